@@ -1,0 +1,313 @@
+Imports System.Runtime.InteropServices
+Imports EldeLin
+
+Public Module modMiningUtils
+
+   ''' <summary>
+   ''' Because this is a Structure, assigning it copies the array references. Both copies then share
+   ''' the same arrays until one of them gets a new array.
+   ''' </summary>
+   Public Structure tVariableStatistics
+      Public afAvg() As Single
+      Public afMedian() As Single
+      Public afMin() As Single
+      Public afMax() As Single
+      Public afStDev() As Single
+      Public afBinHigh() As Single
+      Public afBinLow() As Single
+      Public afQuartileUp() As Single
+      Public afQuartileDown() As Single
+      Public anSamples() As Integer
+      Public dAverage As Double
+      Public dStandardDeviation As Double
+   End Structure
+
+   ''' <summary>
+   ''' Counts the inputs for the requested side that come before the point where nNumber reaches
+   ''' nIndex. Element 0 is skipped. If no input has an nNumber of at least nIndex, the loop ends
+   ''' and 0 is returned.
+   ''' </summary>
+   Public Function GetInputIndex(atInputs() As TypeInput,
+                                 nIndex As Integer,
+                                 bLong As Boolean) As Integer
+      '-------------------------------------------------------------------
+      'Purpose  : Takes as input the Array of Inputs, the Index and the Long/Short
+      '           indication and returns the InputIndex
+      '
+      'Returns  : InputIndex
+      'Parameters  : Array of Inputs, Index, True/False for Long/Short
+      'Created  : 05/02/2008
+      '-------------------------------------------------------------------
+      Dim i As Integer
+      Dim nCnt As Integer
+      Dim sNativeError As String = String.Empty
+
+      Try
+         For i = 1 To atInputs.Length - 1
+            ' When bLong is set, every input not marked Short counts; otherwise every input not
+            ' marked Long counts. CountInputs uses the same rule.
+            If IIf(bLong, atInputs(i).nSignal <> enuAISignalType.enuShort, atInputs(i).nSignal <> enuAISignalType.enuLong) Then
+               If atInputs(i).nNumber > nIndex Then
+                  GetInputIndex = nCnt
+                  Exit Function
+               End If
+               nCnt += 1
+            End If
+            ' A matching input whose nNumber equals nIndex is counted before this test returns,
+            ' but one beyond nIndex is not. So inputs numbered 1, 2, 3 on the requested side with
+            ' nIndex 2 give 2.
+            If (atInputs(i).nNumber >= nIndex) Then
+               GetInputIndex = nCnt
+               Exit Function
+            End If
+         Next i
+
+      Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError)
+         LogError(ex, Err.Number, Err.Description, _
+                  ex.StackTrace & vbCrLf & vbCrLf & _
+                  "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
+      End Try
+
+   End Function
+
+   ''' <summary>
+   ''' The result has colInputs.Count + 1 elements, so index i matches the 1-based Collection index
+   ''' and element 0 stays False. An empty collection gives a one-element array.
+   ''' </summary>
+   Public Function GetRequiredGenes(colInputs As Collection) As Boolean()
+      '-------------------------------------------------------------------
+      'Purpose  :
+      '
+      'Returns  :
+      'Parameters  :
+      '
+      'OUTPUT     :
+      'REVISED    :
+      'Created  : 24/02/2009
+      '-------------------------------------------------------------------
+      Dim sNativeError As String = String.Empty
+
+      Try
+         Dim i As Integer
+         Dim typInput As TypeInput
+         Dim abRequired() As Boolean
+
+         ReDim abRequired(colInputs.Count)
+
+         For i = 1 To colInputs.Count
+            typInput = colInputs(i)
+            abRequired(i) = typInput.bRequired
+         Next i
+
+         GetRequiredGenes = abRequired
+
+      Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError)
+         ' On a caught exception the function returns Nothing rather than an array.
+         LogError(ex, Err.Number, Err.Description, _
+                  ex.StackTrace & vbCrLf & vbCrLf & _
+                  "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
+      End Try
+
+   End Function
+
+   ''' <summary>
+   ''' Same layout as GetRequiredGenes: element 0 is left at 0 and unused.
+   ''' </summary>
+   Public Function GetFrequencyDomains(colInputs As Collection) As Integer()
+      '-------------------------------------------------------------------
+      'Purpose  :
+      '
+      'Returns  :
+      'Parameters  :
+      '
+      'OUTPUT     :
+      'REVISED    :
+      'Created  : 24/02/2009
+      '-------------------------------------------------------------------
+      Dim sNativeError As String = String.Empty
+
+      Try
+         Dim i As Integer
+         Dim typInput As TypeInput
+         Dim anFrequencies() As Integer
+
+         ReDim anFrequencies(colInputs.Count)
+
+         For i = 1 To colInputs.Count
+            typInput = colInputs(i)
+            anFrequencies(i) = typInput.nFrequencyDomain
+         Next i
+
+         GetFrequencyDomains = anFrequencies
+
+      Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError)
+         LogError(ex, Err.Number, Err.Description, _
+                  ex.StackTrace & vbCrLf & vbCrLf & _
+                  "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
+      End Try
+
+   End Function
+
+   ''' <summary>
+   ''' Counts the inputs for one side by the same rule as GetInputIndex. An empty collection gives
+   ''' 0.
+   ''' </summary>
+   Public Function CountInputs(colInputs As Collection,
+                               bLong As Boolean) As Integer
+      '-------------------------------------------------------------------
+      'Purpose    : Count number of Inputs
+      '
+      'INPUT      : Inputs Collection, Boolean Long
+      'OUTPUT     :
+      'REVISED    : 25/04/2008
+      '-------------------------------------------------------------------
+      Dim sNativeError As String = String.Empty
+      Dim i, nCnt As Integer
+
+      Try
+         For i = 1 To colInputs.Count
+            With CType(colInputs(i), TypeInput)
+               If .nSignal <> CInt(IIf(bLong, enuAISignalType.enuShort, enuAISignalType.enuLong)) Then
+                  nCnt += 1
+               End If
+            End With
+         Next i
+         CountInputs = nCnt
+
+      Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError)
+         LogError(ex, Err.Number, Err.Description, _
+                  ex.StackTrace & vbCrLf & vbCrLf & _
+                  "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
+      End Try
+
+   End Function
+
+   ''' <summary>
+   ''' Element 0 holds the enum's zero value and is unused. Elements 1 to Count follow the
+   ''' Collection order.
+   ''' </summary>
+   Public Function GetSignalTypes(colInputs As Collection) As enuAISignalType()
+      '-------------------------------------------------------------------
+      'Purpose  :
+      '
+      'Returns  :
+      'Parameters  :
+      '
+      'OUTPUT     :
+      'REVISED    :
+      'Created  : 24/02/2009
+      '-------------------------------------------------------------------
+      Dim sNativeError As String = String.Empty
+
+      Try
+         Dim i As Integer
+         Dim typInput As TypeInput
+         Dim atSignals() As enuAISignalType
+
+         ReDim atSignals(colInputs.Count)
+
+         For i = 1 To colInputs.Count
+            typInput = colInputs(i)
+            atSignals(i) = typInput.nSignal
+         Next i
+
+         GetSignalTypes = atSignals
+
+      Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError)
+         LogError(ex, Err.Number, Err.Description, _
+                  ex.StackTrace & vbCrLf & vbCrLf & _
+                  "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
+      End Try
+
+   End Function
+
+   ''' <summary>
+   ''' Inputs of either the Symbol or the Group type count. An empty collection gives False.
+   ''' </summary>
+   Public Function HasSymbolInput(colInputs As Collection) As Boolean
+      '-------------------------------------------------------------------
+      'Purpose  :
+      '
+      'Returns  :
+      'Parameters  :
+      '
+      'OUTPUT     :
+      'REVISED    :
+      'Created  : 24/02/2009
+      '-------------------------------------------------------------------
+      Dim sNativeError As String = String.Empty
+
+      Try
+         Dim i As Integer
+         Dim typInput As TypeInput
+
+         For i = 1 To colInputs.Count
+            typInput = colInputs(i)
+            With typInput
+               If .nType = enuAIMeasurementType.enuSymbol Then
+                  HasSymbolInput = True
+                  Exit Function
+               ElseIf .nType = enuAIMeasurementType.enuGroup Then
+                  HasSymbolInput = True
+                  Exit Function
+               End If
+            End With
+         Next i
+
+         HasSymbolInput = False
+
+      Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError)
+         LogError(ex, Err.Number, Err.Description, _
+                  ex.StackTrace & vbCrLf & vbCrLf & _
+                  "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
+      End Try
+
+   End Function
+
+   ''' <summary>
+   ''' Returns True on the first Filter input. Returns False for an empty collection or when no
+   ''' Filter input is found.
+   ''' </summary>
+   Public Function HasFilterInput(colInputs As Collection) As Boolean
+      '-------------------------------------------------------------------
+      'Purpose  :
+      '
+      'Returns  :
+      'Parameters  :
+      '
+      'OUTPUT     :
+      'REVISED    :
+      'Created  : 24/02/2009
+      '-------------------------------------------------------------------
+      Dim sNativeError As String = String.Empty
+
+      Try
+         Dim nInput As Integer
+
+         For nInput = 1 To colInputs.Count
+            If CType(colInputs(nInput), TypeInput).nType = enuAIMeasurementType.enuFilter Then
+               HasFilterInput = True
+               Return HasFilterInput
+            End If
+         Next nInput
+         HasFilterInput = False
+
+      Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError)
+         LogError(ex, Err.Number, Err.Description, _
+                  ex.StackTrace & vbCrLf & vbCrLf & _
+                  "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
+      End Try
+
+   End Function
+
+   Public Sub LogBadInput(sInputFormula As String,
+                          sInputSymbol As String,
+                          oDP As CNSDPBase,
+                          sStrategy As String,
+                          sMethodName As String,
+                          sMessage As String)
+      Dim sFullMessage As String = String.Empty
+
+   End Sub
+
+End Module

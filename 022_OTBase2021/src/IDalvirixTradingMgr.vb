@@ -1,0 +1,48 @@
+Imports System.Runtime.InteropServices
+
+''' <summary>
+''' Implicit values 0 to 5; an unset contract type is enuUndefinedContractType.
+''' </summary>
+<GuidAttribute("2A842A23-AC08-40F6-AA64-0C2628C902B8")>
+Public Enum enuContractType
+    enuUndefinedContractType
+    enuU_S_Option
+    enuEuropeanSPXOption
+    enuU_S_Future
+    enuE_Mini_Future
+    enuF_OREX_Future
+End Enum
+
+<GuidAttribute("10BE1986-D549-4DFD-A01B-A813DFC61AB7")>
+Public Enum enuOrderModification
+    enuOrderModificationSuccess = 0
+    enuOrderModificationUnknownError = 1
+    enuOrderModificationAlreadyExecuted = 2
+    enuOrderModificationUnknownOrder = 3
+End Enum
+
+''' <summary>
+''' Starts at 1 and counts up: good-till-cancelled is 2, immediate-or-cancel 5; 0 matches no
+''' time frame.
+''' </summary>
+<GuidAttribute("BAE06705-D903-4BC3-B2D8-7692A3CB8C44")>
+Public Enum enuOrderTimeFrame
+    enuOrderTimeFrameGoodForDay = 1
+    enuOrderTimeFrameGoodTillCancelled
+    enuOrderTimeFrameGoodForDayAfterHours
+    enuOrderTimeFrameGoodTillCancelledAfterHours
+    enuOrderTimeFrameImmediateOrCancel
+End Enum
+
+''' <summary>
+''' Starts at 1, so enuOrderTransactionsNone is 5, not 0; an unset value is not None.
+''' </summary>
+<GuidAttribute("175F6CED-B848-4ABE-8CD4-51865C7CCF1C")>
+Public Enum enuOrderTransactions
+    enuOrderTransactionsBuy = 1
+    enuOrderTransactionsSell
+    enuOrderTransactionsSellShort
+    enuOrderTransactionsCover
+    enuOrderTransactionsNone
+    enuOrderTransactionsInLong
+End Enum

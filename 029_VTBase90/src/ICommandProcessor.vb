@@ -1,0 +1,21 @@
+Imports System.Runtime.InteropServices
+
+<Guid("20475C1C-94D2-4442-868D-AEC59C0BEA73")> Public Interface ICommandProcessor
+
+    Sub ProcessGeneralCommand(ByVal nCommand As enuCommandId, ByVal oData As Object)
+
+    ''' <summary>
+    ''' Every flag is a positional Boolean, so swapping two adjacent arguments still compiles.
+    ''' Passing them by name keeps each value on the intended flag.
+    ''' </summary>
+    Sub PerformSymbolCommand(ByVal sList As String, ByVal sGroup As String, ByVal sSymbol As String,
+        ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType,
+        ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short,
+        ByVal bCopyFields As Boolean, ByVal bDataOnDemandOnly As Boolean, ByVal bDataDownload As Boolean,
+        ByVal bAnalyze As Boolean, ByVal bRTAnalyzeAsNeeded As Boolean, ByVal bRunStrategies As Boolean,
+        ByVal bRunPatterns As Boolean, ByVal bForceBT As Boolean, ByVal bCalcGroupStats As Boolean,
+        ByVal bCacheData As Boolean, ByVal bCalcIndicatorColumns As Boolean, ByVal bCalcEasyColumns As Boolean,
+        ByVal dDownloadOptionChain As Boolean, ByVal bDownloadModeledData As Boolean,
+        ByVal nTrainingPass As enuNeuralNetworkPass)
+
+End Interface

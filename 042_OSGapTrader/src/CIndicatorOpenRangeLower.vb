@@ -1,0 +1,220 @@
+Imports System.Drawing
+
+''' <summary>
+''' Price indicator that holds the lowest low of each opening window. The window is found from two
+''' AfterSessionOpen series, one for 0:00 and one for After_Hour:After_Min. The value is carried
+''' forward as a step line on every bar until the next window starts.
+''' </summary>
+Public Class CIndicatorOpenRangeLower
+Inherits EldeLin.CIndicatorBase
+
+    Public Sub New()
+
+        Dim sName As String = "Open Range Lower"
+        Dim sDescription As String = sName
+
+        '---these are the names for the indicators, change as necessary for the number
+        'of indicators plotted by this OSGT and the names you wish to give them
+        Dim asIndicatorName() As String = {sName}
+
+        Dim aclrIndicatorColor() As Color = {Color.Red}
+        Dim aenuIndicatorStyle() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.SOLID}
+        Dim anIndicatorWidth() As Short = {1}
+
+        '---names for parameters: change as necessary for the number
+        'of parameters for your OSGT and the names you wish to give them
+        Dim asParamName() As String = {"After_Hour", "After_Min"}
+
+        '---Types and default values for your parameters
+        Dim aenuParamType() As EldeLin.enuParamType = {EldeLin.enuParamType.INTEGER_TIME, _
+            EldeLin.enuParamType.INTEGER_TIME}
+        ' Defaults are After_Hour 1 and After_Min 0. The values pass through mafParamValue into
+        ' the Integer hour and minute arguments of indOpenRangeLower.
+        Dim afDefault() As Single = {1, 0}
+
+        '---Defaults are used for min and max for de-optimization
+        Dim afDefaultMax() As Single = {12, 59}
+
+        '---Defaults are used for min and max for de-optimization
+        Dim afDefaultMin() As Single = {1, 0}
+
+        '---Other defaults used for optimization
+        Dim afMin() As Single = {1, 0}
+        Dim afMax() As Single = {12, 59}
+        Dim afStep() As Single = {1, 1}
+        Dim abIsKeyWord() As Boolean = {False, False}
+        Dim abIsActive() As Boolean = {False, False}
+
+        '****************************************************************************
+        '  USERS SHOULD NOT MODIFY THE PORTION OF CODE BELOW
+        '****************************************************************************
+
+        '---Finalize the settings
+        Call InitializeIndicator(EldeLin.enuIndicatorType.PRICE)
+        Call InitializeDescription(sName, "RANGE-LOWER", sDescription)
+        Call InitializeDisplaySettings(asIndicatorName.Length, asIndicatorName, _
+                                        aclrIndicatorColor, aenuIndicatorStyle, _
+                                        anIndicatorWidth)
+        Call InitializeParameters(asParamName.Length, asParamName, aenuParamType, _
+                                  afDefault)
+        Call InitializeParameterDisplaySettings(afDefaultMin, afDefaultMax, _
+                                                abIsKeyWord, CType(Nothing, Integer()), _
+                                                CType(Nothing, Integer()()), _
+                                                CType(Nothing, String()()))
+        Call InitializeOptimization(afMin, afMax, afStep, abIsActive)
+
+    End Sub
+
+    Public Overrides Function WarmupPeriod(ByRef afMaxParam() As Single) As Integer
+
+        ' One bar of warm-up, because the loop reads bar i-1.
+        Return 1
+
+    End Function
+
+    Public Overrides Function ValidParameters(ByRef sErrorDescription As String) _
+                                              As Boolean
+
+        Return MyBase.ValidParameters(sErrorDescription)
+
+    End Function
+
+
+    Public Overrides Sub Plot(ByVal oDP As EldeLin.CNSDPBase, _
+                              ByVal oIndicators As EldeLin.CIndicatorLibBase, _
+                              ByVal oPlot As EldeLin.CSystemPlotExBase, _
+                              ByVal oSignals As EldeLin.CVoteLineBase)
+
+        Dim afOpenRangeLower() As Single = Nothing
+        ' This call does its own line drawing through oPlot, so Plot has nothing left to draw
+        ' after it.
+        If Not indOpenRangeLower(oDP, 0, oDP.NumRec, oDP.ArrClose, oDP.ArrLow, _
+            mafParamValue(0), mafParamValue(1), True, oPlot, manLineColor(0), _
+            manLineWidth(0), manLineStyle(0), _
+            afOpenRangeLower) Then
+            Exit Sub
+        End If
+
+    End Sub
+
+    Public Overrides Function GetEntryFilterData(ByVal oDP As EldeLin.CNSDPBase, _
+                              ByVal oIndicators As EldeLin.CIndicatorLibBase, _
+                              ByRef afLongIndicator() As Single, _
+                              ByRef afShortIndicator() As Single, _
+                              ByRef bSeperateArrays As Boolean) As Boolean
+
+        Dim afOpenRangeLower() As Single = Nothing
+        ' bPlot is False here, so the Nothing passed for oPlot is never touched.
+        If Not indOpenRangeLower(oDP, 0, oDP.NumRec, oDP.ArrClose, _
+                                 oDP.ArrLow, mafParamValue(0), mafParamValue(1), _
+                                 False, Nothing, manLineColor(0), _
+                                 manLineWidth(0), manLineStyle(0), afOpenRangeLower) _
+            Then
+            Return False
+        End If
+
+        afLongIndicator = afOpenRangeLower
+        afShortIndicator = afOpenRangeLower
+        bSeperateArrays = False
+
+        Return True
+
+    End Function
+
+    ''' <summary>
+    ''' Shared and Friend so the range can be computed without an instance. oPlot is used only when
+    ''' bPlot is True.
+    ''' </summary>
+    Friend Shared Function indOpenRangeLower(ByVal oDP As EldeLin.CNSDPBase, _
+                              ByVal nStartRec As Integer, _
+                              ByVal nNumRec As Integer, _
+                              ByVal afClose() As Single, _
+                              ByVal afLow() As Single, _
+                              ByVal nAfterHour As Integer, _
+                              ByVal nAfterMin As Integer, _
+                              ByVal bPlot As Boolean, _
+                              ByVal oPlot As EldeLin.CSystemPlotBase, _
+                              ByVal nLineColor As Integer, _
+                              ByVal nLineWidth As Short, _
+                              ByVal nLineStyle As EldeLin.enuLineStyle, _
+                              ByRef afOpenRangeLower() As Single) As Boolean
+
+        ' Returns False when the close series is missing or shorter than the requested span. The
+        ' low series is indexed over the same span.
+        If afClose Is Nothing OrElse afClose.Length < nStartRec + nNumRec Then
+            Return False
+        End If
+
+        Dim afAfterSessionOffset() As Single = _
+            AfterSessionOpen(oDP, 0, 0)
+
+        Dim afAfterSessionChosen() As Single = _
+            AfterSessionOpen(oDP, nAfterHour, nAfterMin)
+
+        Dim bIsNewDay As Boolean
+        Dim bPosChange As Boolean
+
+        ReDim afOpenRangeLower(nStartRec + nNumRec - 1)
+        ' The first bar is seeded with its own low. fPrevChangeLow starts at 0, though, so bars
+        ' before the first window carry 0.
+        afOpenRangeLower(nStartRec) = afLow(nStartRec)
+        Dim nPrevChange As Integer
+        Dim fPrevChangeLow As Single
+
+
+        For i As Integer = nStartRec + 1 To nStartRec + nNumRec - 1
+
+            '---Are you after the first bar?
+            bPosChange = afAfterSessionOffset(i) <> 0 AndAlso _
+                    afAfterSessionChosen(i) = 0
+
+            If bPosChange Then
+
+                '---Is the previous bar after the first bar of the trading session?
+                bIsNewDay = afAfterSessionOffset(i - 1) = 0 OrElse _
+                    afAfterSessionChosen(i - 1) <> 0
+
+                '  Yes, this is a new day
+                If bIsNewDay Then
+
+                    '---Plot the previous day's Range Low
+                    If bPlot Then
+                        ' Closes the finished range as a horizontal line from its first bar to the
+                        ' bar before the new one.
+                        oPlot.PlotPriceLine(nPrevChange, fPrevChangeLow, _
+                            i - 1, fPrevChangeLow, nLineColor, nLineStyle, _
+                            nLineWidth)
+                    End If
+                    nPrevChange = i
+                    ' Starts the new range from this bar's low.
+                    fPrevChangeLow = afLow(i)
+
+                Else
+                    '  No, this is not a new day, keep adjusting the range
+                    If afLow(i) < fPrevChangeLow Then
+                        fPrevChangeLow = afLow(i)
+                    End If
+
+                End If
+            End If
+
+            '---Assign the range for each bar in the pattern
+            afOpenRangeLower(i) = fPrevChangeLow
+
+            '---Update the last point of the filter on the last bar of the plot
+            If i = oDP.NumRec - 1 Then
+                If bPlot Then
+                    oPlot.PlotPriceLine(nPrevChange, fPrevChangeLow, i, _
+                        fPrevChangeLow, nLineColor, nLineStyle, _
+                        nLineWidth)
+                End If
+            End If
+
+        Next
+
+        Return True
+
+    End Function
+
+
+End Class

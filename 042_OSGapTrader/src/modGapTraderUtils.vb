@@ -1,0 +1,58 @@
+Imports EldeLin
+
+Module modGapTraderUtils
+
+	''' <summary>
+	''' Returns the previous trading day's close. It returns 0 when nRec is out of range or no
+	''' record matches that day's close time.
+	''' </summary>
+	Friend Function PrevClose(ByVal oDP As CNSDPBase, ByVal nRec As Integer) As Single
+		Dim nPrevRec As Integer
+		Dim dtDate As Date
+		Dim oTP As INSTradePeriodPC
+
+		If nRec < 0 OrElse nRec >= oDP.NumRec Then
+			Return 0
+		End If
+
+		If oDP.Periodicity = enuPeriodicity.Day Then
+			Return oDP.Close(nRec - 1)
+		Else
+			oTP = oDP.TradePeriod(enuPeriodicity.Day, 1)
+			dtDate = oTP.MakeCloseDate(oTP.PrevTradeDate(oDP.Date(nRec)))
+			nPrevRec = oDP.FindRecordByDate(dtDate)
+			If nPrevRec < 0 OrElse nPrevRec >= oDP.NumRec Then
+				Return 0
+			Else
+				Return oDP.Close(nPrevRec)
+			End If
+		End If
+	End Function
+
+	''' <summary>
+	''' Returns the open of the record at nRec's trade date, or the bar's own open on daily
+	''' data. It returns 0 when no record is found.
+	''' </summary>
+	Friend Function DailyOpen(ByVal oDP As CNSDPBase, ByVal nRec As Integer) As Single
+		Dim nPrevRec As Integer
+		Dim dtDate As Date
+		Dim oTP As INSTradePeriodPC
+
+		If nRec < 0 OrElse nRec >= oDP.NumRec Then
+			Return 0
+		End If
+
+		If oDP.Periodicity = enuPeriodicity.Day Then
+			Return oDP.Open(nRec)
+		Else
+			oTP = oDP.TradePeriod(enuPeriodicity.Day, 1)
+			dtDate = oTP.MakeTradeDate(oDP.Date(nRec))
+			nPrevRec = oDP.FindRecordByDate(dtDate)
+			If nPrevRec < 0 OrElse nPrevRec >= oDP.NumRec Then
+				Return 0
+			Else
+				Return oDP.Open(nPrevRec)
+			End If
+		End If
+	End Function
+End Module

@@ -1,0 +1,68 @@
+Imports OSIndi
+Namespace Global.MilaRex
+''' <summary>
+''' Chaikin volatility. It uses only high and low, with the period read directly from
+''' mafParamValue(0).
+''' </summary>
+Public NotInheritable Class CChaikinVolatility
+	Inherits EldeLin.CIndicatorBase
+
+	Public Overloads Overrides Sub Plot(ByVal oDP As EldeLin.CNSDPBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByVal oPlot As EldeLin.CSystemPlotExBase, ByVal oSignals As EldeLin.CVoteLineBase)
+		Const sFUNCTION_NAME As String = "Plot"
+		Dim sNativeStack As String = String.Empty
+		Dim afIndicator() As Single
+
+		Try
+			With oDP
+				' The period is not checked here. Values below 1 are refused only by
+				' ValidParameters.
+				If oIndicators.indChaikinVolatility(0, .NumRec, ArrHigh:=.ArrHigh, ArrLow:=.ArrLow, nPeriod:=CInt(Me.mafParamValue(0)), afIndicator:=afIndicator) Then
+					oPlot.PlotFullIndicator( _
+					  nStartIndex:=0, nStopIndex:=.NumRec - 1, afIndicator:=afIndicator, _
+					  nColor:=manLineColor(0), nStyle:=manLineStyle(0), nWidth:=manLineWidth(0), _
+					  afRTLow:=afIndicator, afRTHigh:=afIndicator)
+					oPlot.PlotFullScaleAuto(afRTLow:=afIndicator, afRTHigh:=afIndicator)
+				End If
+			End With
+		Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+			EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, False)
+		End Try
+	End Sub
+	Public Overloads Overrides Function ValidParameters(ByRef sErrorDescription As String) As Boolean
+		Const sFUNCTION_NAME As String = "ValidParameters"
+		Dim sNativeStack As String = String.Empty
+
+		Try
+			' Unlike CCI and money flow, a period of 1 is accepted. Exit Function leaves the
+			' result at False.
+			If Me.mafParamValue(0) < 1 Then
+				sErrorDescription = "Periods cannot be less than one (1)."
+				Exit Function
+			End If
+			ValidParameters = True
+		Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+			EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, False)
+		End Try
+	End Function
+	Public Overrides Function GetEntryFilterData(ByVal oDP As EldeLin.CNSDPBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByRef afLongIndicator() As Single, ByRef afShortIndicator() As Single, ByRef bSeperateArrays As Boolean) As Boolean
+		Const sFUNCTION_NAME As String = "GetEntryFilterData"
+		Dim sNativeStack As String = String.Empty
+
+		Try
+			With oDP
+				' The period has no guard here, unlike in CCCI. What the library does with 0 or a
+				' negative period decides the result.
+				GetEntryFilterData = oIndicators.indChaikinVolatility(0, .NumRec, ArrHigh:=.ArrHigh, ArrLow:=.ArrLow, nPeriod:=CInt(Me.mafParamValue(0)), afIndicator:=afLongIndicator)
+				If GetEntryFilterData Then
+					' This is set only on success. Both sides then share one array reference.
+					afShortIndicator = afLongIndicator
+				End If
+				bSeperateArrays = False
+			End With
+		Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+			EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, False)
+		End Try
+	End Function
+
+End Class
+End Namespace

@@ -1,0 +1,21 @@
+Option Explicit On 
+
+''' <summary>
+''' Binds each INSVoteLine member to an abstract method, so a subclass supplies only the
+''' bodies.
+''' </summary>
+Public MustInherit Class CVoteLineBase
+   Implements INSVoteLine
+   Public MustOverride Function GetOrders(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByRef atOrders() As COrderStrategy) As Integer Implements INSVoteLine.GetOrders
+   Public MustOverride Function NumOrders(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As Integer Implements INSVoteLine.NumOrders
+   Public MustOverride Function NumVotedSignals(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As Integer Implements INSVoteLine.NumVotedSignals
+
+   ''' <summary>
+   ''' The four arrays are ByRef, so an implementation can replace them with arrays of its own
+   ''' size.
+   ''' </summary>
+   Public MustOverride Function VotedSignals(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short,
+                                          ByRef anSig() As Integer, ByRef anRec() As Integer, ByRef anLongScore() As Short, ByRef anShortScore() As Short) As Integer Implements INSVoteLine.VotedSignals
+
+   Public MustOverride Sub VotedStatistics(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByRef TSTATS As TSTATS) Implements INSVoteLine.VotedStatistics
+End Class

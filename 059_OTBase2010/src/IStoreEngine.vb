@@ -1,0 +1,9 @@
+''' <summary>
+''' It has no Guid or Option statements, so project defaults apply.
+''' </summary>
+Public Interface IStoreEngine
+
+    Sub Initialize()
+    Sub Terminate()
+
+End Interface

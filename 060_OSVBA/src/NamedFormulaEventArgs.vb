@@ -1,0 +1,11 @@
+Imports EldeLin
+
+''' <summary>
+''' Event data for a named formula; OldName holds its prior name.
+''' </summary>
+Public Class NamedFormulaEventArgs : Inherits EventArgs
+
+    Public NamedFormula As CNamedFormula
+    Public OldName As String
+
+End Class

@@ -1,0 +1,2 @@
+Imports System.Windows.Forms
+Imports Microsoft.VisualBasic

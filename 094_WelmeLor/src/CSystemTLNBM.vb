@@ -1,0 +1,83 @@
+Option Explicit On
+
+Imports EldeLin
+Imports OSUtility
+Imports System.Math
+
+''' <summary>
+''' Short-term trend line break system; GenerateTrendLineSignals does all the work.
+''' </summary>
+Public Class CSystemTLNBM
+    Inherits CSystemBase
+
+    Public Overrides ReadOnly Property AdvisorText() As String
+        Get
+            Dim sPrevSource As String = String.Empty
+            Try
+                AdvisorText = "a Trend Line Break"
+            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sPrevSource)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sPrevSource, False)
+            End Try
+        End Get
+    End Property
+
+    Public Overrides Function WarmupPeriod(ByRef afMaxParm() As Single) As Integer
+        Dim sPrevSource As String = String.Empty
+        Try
+            ' This is fixed at 32 and ignores afMaxParm. It must match the 32-bar offset in
+            ' RunSignals.
+            WarmupPeriod = 32
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sPrevSource)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sPrevSource, False)
+        End Try
+    End Function
+
+    Public Overrides Sub CreateSignals( _
+            ByVal lStartRec As Integer, _
+            ByVal lEndRec As Integer, _
+            ByVal oDP As CNSDPBase, _
+            ByVal oSignals As CSignalsBase, _
+            ByVal oIndicators As CIndicatorLibBase)
+        Dim sPrevSource As String = String.Empty
+        Try
+            ' oIndicators is not passed on; RunSignals takes no indicator library.
+            RunSignals(lStartRec, lEndRec, oDP, oSignals, Nothing, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sPrevSource)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sPrevSource, False)
+        End Try
+    End Sub
+
+    Public Overrides Sub CreatePlot(ByVal oDP As CNSDPBase, ByVal oSignals As CSignalsBase, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotBase)
+        Dim sPrevSource As String = String.Empty
+        Try
+            RunSignals(0, oDP.NumRec - 1, oDP, oSignals, oPlot, True)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sPrevSource)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sPrevSource, False)
+        End Try
+    End Sub
+
+    Private Sub RunSignals( _
+            ByVal lStartRec As Integer, _
+            ByVal lEndRec As Integer, _
+            ByVal oDP As CNSDPBase, _
+            ByVal oSignals As CSignalsBase, _
+            ByVal oPlot As CSystemPlotBase, _
+            ByVal bPlot As Boolean)
+
+        ' The first parameter is handed on as the ATR term, with bATRTermFromUser always True
+        ' here.
+        Dim fUserAtrTerm As Single = mafParamValue(0)
+        Dim bATRTermFromUser As Boolean = True
+        Dim eTerm As enuTerm = enuTerm.sterShort
+
+        ' Signals start 32 bars after lStartRec, so at least 33 records are needed. Shorter ranges
+        ' produce neither signals nor plot.
+        If lStartRec + 32 <= lEndRec Then
+            ' CType throws InvalidCastException when oDP is not a COTDPBase.
+            GenerateTrendLineSignals( _
+                    lStartRec + 32, lEndRec, CType(oDP, COTDPBase), bATRTermFromUser, fUserAtrTerm, _
+                    eTerm, oSignals, oPlot, bPlot, manLineColor, manLineStyle, manLineWidth)
+        End If
+    End Sub
+
+End Class

@@ -1,0 +1,89 @@
+Option Explicit On
+
+Imports System.Runtime.InteropServices
+
+''' <summary>
+''' Trend-line system that runs with bUseHLB off and the long term; its 64-bar warmup matches
+''' the offset applied in RunSignals.
+''' </summary>
+Public Class CSystemTLNRL
+    Inherits EldeLin.CSystemBase
+
+#Region "Properties"
+    Public Overrides ReadOnly Property AdvisorText() As String
+        Get
+
+            Dim sNativeInfo As String = String.Empty
+
+            Try
+                AdvisorText = "a Trend Line Reversal"
+            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                ' The When filter has already run and filled sNativeInfo before this line, so
+                ' the native details get logged; exceptions the filter rejects propagate to
+                ' the caller.
+                EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
+            End Try
+
+        End Get
+    End Property
+#End Region
+
+#Region "Defaults"
+    Public Overrides Function WarmupPeriod(ByRef afMaxParm() As Single) As Integer
+
+        Dim sNativeInfo As String = String.Empty
+
+        Try
+            ' Kept equal to the 64-bar offset in RunSignals.
+            WarmupPeriod = 64
+        Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+            EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
+        End Try
+
+    End Function
+#End Region
+
+#Region "CreateSignals"
+    Public Overrides Sub CreateSignals(ByVal lStartRec As Integer, ByVal lEndRec As Integer, ByVal oDP As EldeLin.CNSDPBase, ByVal oSignals As EldeLin.CSignalsBase, ByVal oIndicators As EldeLin.CIndicatorLibBase)
+
+        Dim sNativeInfo As String = String.Empty
+
+        Try
+            ' No plot object is passed, so only signals are produced.
+            RunSignals(lStartRec, lEndRec, oDP, oSignals, Nothing, False)
+        Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+            EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
+        End Try
+
+    End Sub
+    Public Overrides Sub CreatePlot(ByVal oDP As EldeLin.CNSDPBase, ByVal oSignals As EldeLin.CSignalsBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByVal oPlot As EldeLin.CSystemPlotBase)
+
+        Dim sNativeInfo As String = String.Empty
+
+        Try
+            ' Plotting always recomputes over every record, 0 through NumRec - 1, whatever
+            ' window was used for signals.
+            RunSignals(0, oDP.NumRec - 1, oDP, oSignals, oPlot, True)
+        Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+            EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
+        End Try
+
+    End Sub
+#End Region
+
+#Region "Run Script"
+    Private Sub RunSignals(ByVal lStartRec As Integer, ByVal lEndRec As Integer, ByVal oDP As EldeLin.CNSDPBase, ByVal oSignals As EldeLin.CSignalsBase, ByVal oPlot As EldeLin.CSystemPlotBase, ByVal bPlot As Boolean)
+        Dim fTLinePeriod As Single = mafParamValue(0)
+        Dim bUseHLB As Boolean = False
+        Dim enuTerm As EldeLin.enuTerm = EldeLin.enuTerm.LONG_TERM
+
+        ' The first 64 bars of the range are skipped: with lStartRec 100 and lEndRec 200,
+        ' signals cover 164 to 200, and a range shorter than 65 bars produces nothing.
+        If lStartRec + 64 <= lEndRec Then
+            GenerateTrendLineSignals(lStartRec + 64, lEndRec, CType(oDP, EldeLin.COTDPBase), bUseHLB, fTLinePeriod, enuTerm, oSignals, oPlot, bPlot, manLineColor, manLineStyle, manLineWidth)
+        End If
+
+    End Sub
+#End Region
+
+End Class

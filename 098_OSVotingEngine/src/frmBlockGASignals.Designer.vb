@@ -1,0 +1,50 @@
+Partial Class frmBlockGASignals
+    Inherits EldeLin.frmBase
+
+    Friend WithEvents optManual As System.Windows.Forms.RadioButton
+    Friend WithEvents optMaxIter As System.Windows.Forms.RadioButton
+    Public WithEvents txtIterations As System.Windows.Forms.TextBox
+    Friend WithEvents chkDontCare As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAutomatic As System.Windows.Forms.CheckBox
+    Friend WithEvents lblIter As System.Windows.Forms.Label
+    Friend WithEvents fraConstraints As System.Windows.Forms.GroupBox
+    Friend WithEvents txtHitRate As System.Windows.Forms.TextBox
+    Friend WithEvents chkHitRate As System.Windows.Forms.CheckBox
+    Friend WithEvents txtMinHits As System.Windows.Forms.TextBox
+    Friend WithEvents txtProfit As System.Windows.Forms.TextBox
+    Friend WithEvents chkMinHits As System.Windows.Forms.CheckBox
+    Friend WithEvents chkProfit As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAPR As System.Windows.Forms.CheckBox
+    Friend WithEvents txtAPR As System.Windows.Forms.TextBox
+    Public WithEvents txtReInitialize As System.Windows.Forms.TextBox
+    Public WithEvents txtMinGenes As System.Windows.Forms.TextBox
+    Public WithEvents lblMinGenes As System.Windows.Forms.Label
+    Public WithEvents lblMinProfit As System.Windows.Forms.Label
+    Friend WithEvents txtMinProfit As System.Windows.Forms.TextBox
+    Friend WithEvents optBoth As System.Windows.Forms.RadioButton
+    Friend WithEvents optShorts As System.Windows.Forms.RadioButton
+    Friend WithEvents optLongs As System.Windows.Forms.RadioButton
+    Friend WithEvents fraGenRules As System.Windows.Forms.GroupBox
+    Friend WithEvents chkRerun As System.Windows.Forms.CheckBox
+    Friend WithEvents cmdReset As System.Windows.Forms.Button
+    Friend WithEvents lblBarsPriorTo As System.Windows.Forms.Label
+    Public WithEvents txtBarsPriorTo As System.Windows.Forms.TextBox
+    Friend WithEvents optCustomDate As System.Windows.Forms.RadioButton
+    Friend WithEvents optBacktest As System.Windows.Forms.RadioButton
+    Friend WithEvents fraDataPeriod As System.Windows.Forms.GroupBox
+    Friend WithEvents lblctlAIEditor As System.Windows.Forms.Label
+    Friend WithEvents fraConvergenceSettings As System.Windows.Forms.GroupBox
+    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
+    Friend WithEvents optDynamic As System.Windows.Forms.RadioButton
+    Friend WithEvents lstDynamicStep As System.Windows.Forms.ComboBox
+    Friend WithEvents optStatic As System.Windows.Forms.RadioButton
+    Friend WithEvents fraTrain As System.Windows.Forms.GroupBox
+    Friend WithEvents txtUniqueness As System.Windows.Forms.TextBox
+    Friend WithEvents chkUniqueness As System.Windows.Forms.CheckBox
+    Friend WithEvents tpLastDate As System.Windows.Forms.DateTimePicker
+    Friend WithEvents tabGrids As System.Windows.Forms.TabControl
+    Friend WithEvents tabGenes As System.Windows.Forms.TabPage
+    Friend WithEvents tabFilters As System.Windows.Forms.TabPage
+    Friend WithEvents lblctlAIDataFilters As System.Windows.Forms.Label
+    Friend WithEvents chkFrequencyDomain As System.Windows.Forms.CheckBox
+End Class

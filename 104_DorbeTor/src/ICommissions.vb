@@ -1,0 +1,73 @@
+Option Strict On
+Option Explicit On
+
+Public Interface ICommissions
+
+    Property CommissionStocks() As Double
+
+    Property CommissionTypeStocks() As enuCalculationMethod
+
+    Property CommissionReferenceStocks() As enuCommissionReference
+
+    Property MaxCommissionEnabled() As Boolean
+
+    Property MaxCommission() As Double
+
+    Property MaxCommissionType() As enuCalculationMethod
+
+    Property MinCommissionEnabled() As Boolean
+
+    Property MinCommission() As Double
+
+    Property IncrementalCommissionEnabled() As Boolean
+
+    Property IncrementalCommission() As Double
+
+    Property IncrementalCommissionType() As enuCalculationMethod
+
+    Property IncrementalCommissionLimit() As Integer
+
+    Property CommissionFunds() As Double
+
+    Property CommissionTypeFunds() As enuCalculationMethod
+
+    Property CommissionOptionsPerTrade() As Double
+
+    Property CommissionOptionsPerContract() As Double
+
+    Property CommissionFutures() As Double
+
+    Property CommissionTypeFutures() As enuCalculationMethod
+
+    Property CommissionReferenceFutures() As enuCommissionReference
+
+    Property SlippageStocks() As Double
+
+    Property SlippageTypeStocks() As enuCalculationMethod
+
+    Property SlippageFunds() As Double
+
+    Property SlippageTypeFunds() As enuCalculationMethod
+
+    Property SlippageOptions() As Double
+
+    Property SlippageTypeOptions() As enuCalculationMethod
+
+    Property SlippageFutures() As Double
+
+    Property SlippageTypeFutures() As enuCalculationMethod
+
+    ''' <summary>
+    ''' ToBinary and FromBinary share an unlabelled binary stream, so FromBinary must read
+    ''' fields in exactly the order ToBinary writes them. When adding a property, change both
+    ''' together, or stored data will be misread.
+    ''' </summary>
+    Sub ToBinary(ByVal oWriter As System.IO.BinaryWriter)
+
+    Sub FromBinary(ByVal oReader As System.IO.BinaryReader)
+
+    Sub SetCommissions(ByVal oCommissions As ICommissions)
+
+    Function CalculateCommissions(ByVal oProfitData As IProfitData, ByVal nSymbolType As enuSymbolType, ByVal dQuantity As Double, ByVal dPrice As Double, ByVal bEntry As Boolean) As Double
+
+End Interface
