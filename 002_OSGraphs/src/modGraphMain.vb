@@ -12,6 +12,19 @@ Friend Module modGraphMain
     Public Const BITMAPPATH As String = "\Textures\AlertGraph.bmp"
     Public Const BITMAPSIZE As Short = 32
 
+    ''' <summary>
+    ''' Generic property ids (the host's enuGraphProp range) that CDrawGannFan answers.
+    ''' </summary>
+    Public Enum enuGraphPropIds
+        enuChartZone = enuGraphProp.enuGraphPropChartZone
+        enuPeriodicity = enuGraphProp.enuGraphPropDataPeriod
+        enuCompression = enuGraphProp.enuGraphPropDataCompression
+        enuTPExchange = enuGraphProp.enuGraphTPExchange
+        enuShowAcrossTimeframes = enuGraphProp.enuGraphPropShowAcrossAllTimeframes
+        enuMeasureUnit = -9991
+        enuMeasureIndicatorParams = -9990
+    End Enum
+
     '***************************************************************************************************************************
     '* Main
     '***************************************************************************************************************************

@@ -103,16 +103,16 @@ Public Class CPatternSupportResistance
       System.Diagnostics.Debug.Assert(aasPatternsName.Length = anPatternsValue.Length)
 
       '-----------------------------------------------------------------------------------------------------------
-      anType = New EldeLin.enuParamType() {EldeLin.enuParamType.List, _
-                                          EldeLin.enuParamType.List, _
-                                          EldeLin.enuParamType.Single, _
-                                          EldeLin.enuParamType.Integer, _
-                                          EldeLin.enuParamType.Integer, _
-                                          EldeLin.enuParamType.Integer, _
-                                          EldeLin.enuParamType.Yes_No, _
-                                          EldeLin.enuParamType.Yes_No, _
-                                          EldeLin.enuParamType.Single, _
-                                          EldeLin.enuParamType.Yes_No}
+      anType = New EldeLin.enuParamType() {EldeLin.enuParamType.enuParamTypeEnum, _
+                                          EldeLin.enuParamType.enuParamTypeEnum, _
+                                          EldeLin.enuParamType.enuParamTypeFloat, _
+                                          EldeLin.enuParamType.enuParamTypeInteger, _
+                                          EldeLin.enuParamType.enuParamTypeInteger, _
+                                          EldeLin.enuParamType.enuParamTypeInteger, _
+                                          EldeLin.enuParamType.enuParamTypeBoolean, _
+                                          EldeLin.enuParamType.enuParamTypeBoolean, _
+                                          EldeLin.enuParamType.enuParamTypeFloat, _
+                                          EldeLin.enuParamType.enuParamTypeBoolean}
 
       asParamName = New String() {"Term of Pivots", _
                                   "Break Type", _
@@ -235,7 +235,7 @@ Public Class CPatternSupportResistance
       ' The index order is the line type: 0 and 1 come from the signal direction, 2 is
       ' nFORMINGLINE and 3 is nATRBAND.
       aclrColors = New Color() {Color.Red, Color.LimeGreen, Color.Gray, Color.Gray}
-      aeLineStyles = New EldeLin.enuLineStyle() {EldeLin.enuLineStyle.Solid, EldeLin.enuLineStyle.Solid, EldeLin.enuLineStyle.Solid, EldeLin.enuLineStyle.Solid}
+      aeLineStyles = New EldeLin.enuLineStyle() {EldeLin.enuLineStyle.enuLineStyleSolid, EldeLin.enuLineStyle.enuLineStyleSolid, EldeLin.enuLineStyle.enuLineStyleSolid, EldeLin.enuLineStyle.enuLineStyleSolid}
       anWidth = New Short() {1, 1, 1, 1}
 
       '-----------------------------------------------------------------------------------------------------------
@@ -379,17 +379,17 @@ Public Class CPatternSupportResistance
       afRange(0) = oDP.ArrLow
       afRange(1) = oDP.ArrHigh
 
-      If nType = EldeLin.CPatternBase.enuPatternType.enuTypePattern Then
+      If nType = EldeLin.CPatternBase.enuPatternType.enuPatternFormed Then
          nLineType = CType(CTrendline.SignToData(nDirection), Int16)    '1 = Up, 0 = Down
       Else
          nLineType = nFORMINGLINE                       '2 = Forming
       End If
 
       'Add support / resistance line
-      oLines.AddNewLine(nStartRec, oBlob.fLinePrice, nEndRec, oBlob.fLinePrice, nLineType, EldeLin.enuBoxStyle.enuLine, oDP)
+      oLines.AddNewLine(nStartRec, oBlob.fLinePrice, nEndRec, oBlob.fLinePrice, nLineType, EldeLin.enuBoxStyle.enuBoxStyleNone, oDP)
       If mbDrawATRBand Then
-         oLines.AddNewLine(nStartRec, oBlob.fLinePrice + oBlob.fATR, nEndRec, oBlob.fLinePrice + oBlob.fATR, nATRBAND, EldeLin.enuBoxStyle.enuLine, oDP)
-         oLines.AddNewLine(nStartRec, oBlob.fLinePrice - oBlob.fATR, nEndRec, oBlob.fLinePrice - oBlob.fATR, nATRBAND, EldeLin.enuBoxStyle.enuLine, oDP)
+         oLines.AddNewLine(nStartRec, oBlob.fLinePrice + oBlob.fATR, nEndRec, oBlob.fLinePrice + oBlob.fATR, nATRBAND, EldeLin.enuBoxStyle.enuBoxStyleNone, oDP)
+         oLines.AddNewLine(nStartRec, oBlob.fLinePrice - oBlob.fATR, nEndRec, oBlob.fLinePrice - oBlob.fATR, nATRBAND, EldeLin.enuBoxStyle.enuBoxStyleNone, oDP)
       End If
    End Sub
 
@@ -550,8 +550,8 @@ Public Class CPatternSupportResistance
          ' Lines still open at the end are reported as forming, with no direction, up to the last
          ' record of the data rather than nEndRec.
          tPattern.tKey.nEndRec = oTLData.NumRec - 1
-         tPattern.tKey.nType = EldeLin.CPatternBase.enuPatternType.enuTypeForming
-         tPattern.nDirection = EldeLin.CPatternBase.enuSignalSign.enuNA
+         tPattern.tKey.nType = EldeLin.CPatternBase.enuPatternType.enuPatternForming
+         tPattern.nDirection = EldeLin.CPatternBase.enuSignalSign.enuNone
          DumpPattern("FORMING", tPattern, oTLData, slPatternData)
       Next
    End Sub
@@ -623,7 +623,7 @@ Public Class CPatternSupportResistance
                   tBlob.nNumPivots = nNumPivots
                   tBlob.nPivotTerm = oTLData.nPivotTerm
                   tPattern.tKey.nStartRec = nPivot
-                  tPattern.tKey.nType = EldeLin.CPatternBase.enuPatternType.enuTypeForming       'Forming or Breaking Pattern
+                  tPattern.tKey.nType = EldeLin.CPatternBase.enuPatternType.enuPatternForming       'Forming or Breaking Pattern
                   tPattern.nFormRec = nBar
                   If Not slFormingData.Contains(tPattern.tKey) Then slFormingData.Add(tPattern.tKey, tPattern)
                   ' Once the cutoff is raised to this pivot, any further pivot in this walk must
@@ -699,7 +699,7 @@ Public Class CPatternSupportResistance
          DumpReversal(nBar, tPattern, oTLData, slPatternData)
          ' DumpReversal rewrote this copy as a finished pattern. It is set back to forming because
          ' the line stays in the list.
-         tPattern.tKey.nType = EldeLin.CPatternBase.enuPatternType.enuTypeForming       'Forming or Breaking Pattern
+         tPattern.tKey.nType = EldeLin.CPatternBase.enuPatternType.enuPatternForming       'Forming or Breaking Pattern
          tBlob.bInBand = False
       End If
 
@@ -715,8 +715,8 @@ Public Class CPatternSupportResistance
          'Store Position LastBar so line can be deleted if max length is exceeded
          If (fPrice - (tBlob.fLinePrice - fVisibility)) * tBlob.nDataSign < 0 OrElse nBar - tPattern.tKey.nStartRec > mnMaxLength Then
             tPattern.tKey.nEndRec = nBar - 1
-            tPattern.nDirection = EldeLin.CPatternBase.enuSignalSign.enuNA
-            tPattern.tKey.nType = EldeLin.CPatternBase.enuPatternType.enuTypeUndefined
+            tPattern.nDirection = EldeLin.CPatternBase.enuSignalSign.enuNone
+            tPattern.tKey.nType = EldeLin.CPatternBase.enuPatternType.enuPatternExpired
             Return True
          End If
       End If
@@ -796,8 +796,8 @@ Public Class CPatternSupportResistance
 
       If tPattern.nFormRec < nEndRec Then
          tPattern.tKey.nEndRec = nEndRec - 1
-         tPattern.nDirection = EldeLin.CPatternBase.enuSignalSign.enuNA
-         tPattern.tKey.nType = EldeLin.CPatternBase.enuPatternType.enuTypeUndefined
+         tPattern.nDirection = EldeLin.CPatternBase.enuSignalSign.enuNone
+         tPattern.tKey.nType = EldeLin.CPatternBase.enuPatternType.enuPatternExpired
       End If
 
       tPattern.nFormRec = nEndRec
@@ -805,7 +805,7 @@ Public Class CPatternSupportResistance
       ' A reversal's direction is the opposite of the side's sign, while DumpBreak uses the sign
       ' itself, so a bounce and a break off the same line give opposite signals.
       tPattern.nDirection = CType(-tBlob.nDataSign, EldeLin.CPatternBase.enuSignalSign)
-      tPattern.tKey.nType = EldeLin.CPatternBase.enuPatternType.enuTypePattern
+      tPattern.tKey.nType = EldeLin.CPatternBase.enuPatternType.enuPatternFormed
 
       DumpPattern(sPatternCode, tPattern, oTLData, slPatternData)
    End Sub
@@ -820,14 +820,14 @@ Public Class CPatternSupportResistance
 
       If tPattern.nFormRec < nEndRec Then
          tPattern.tKey.nEndRec = nEndRec - 1
-         tPattern.nDirection = EldeLin.CPatternBase.enuSignalSign.enuNA
-         tPattern.tKey.nType = EldeLin.CPatternBase.enuPatternType.enuTypeUndefined
+         tPattern.nDirection = EldeLin.CPatternBase.enuSignalSign.enuNone
+         tPattern.tKey.nType = EldeLin.CPatternBase.enuPatternType.enuPatternExpired
       End If
 
       tPattern.nFormRec = nEndRec
       tPattern.tKey.nEndRec = nEndRec
       tPattern.nDirection = CType(tBlob.nDataSign, EldeLin.CPatternBase.enuSignalSign)
-      tPattern.tKey.nType = EldeLin.CPatternBase.enuPatternType.enuTypePattern
+      tPattern.tKey.nType = EldeLin.CPatternBase.enuPatternType.enuPatternFormed
 
       DumpPattern(sPatternCode, tPattern, oTLData, slPatternData)
    End Sub
@@ -892,7 +892,7 @@ Public Class CPatternSupportResistance
          If Not oRPattern.oBlob Is Nothing Then
             bHasErrors = bHasErrors Or CType(oRPattern.oBlob, CBlob).bHasError
             oRPattern.RebuildPattern(atResults(nLoop), oData.oDP)
-            If oRPattern.tKey.nType = EldeLin.CPatternBase.enuPatternType.enuTypeForming Then
+            If oRPattern.tKey.nType = EldeLin.CPatternBase.enuPatternType.enuPatternForming Then
                'Forming List
                If Not slFormingData.Contains(oRPattern.tKey) Then slFormingData.Add(oRPattern.tKey, oRPattern)
             Else

@@ -55,10 +55,10 @@ Public Overrides Sub CreateSignals(ByVal lStartRec As Integer, ByVal lEndRec As 
             ' value is read at the signal record itself.
             If afAskBidRatio(lIndex - 1) < Me.ParameterValue(0) And afAccdDvg(lIndex) = 0 Then
                 ' Patterns with any direction other than Positive or Negative add no signal.
-                If aoSupportResistance(i).nDirection = EldeLin.CPatternBase.enuSignalSign.Positive Then
-                    Call oSignals.AddSignalToPlot(EldeLin.enuSignals.Buy, lIndex, 0, EldeLin.enuPCDChartZone.PriceZone)
-                ElseIf aoSupportResistance(i).nDirection = EldeLin.CPatternBase.enuSignalSign.Negative Then
-                    Call oSignals.AddSignalToPlot(EldeLin.enuSignals.Sell, lIndex, 0, EldeLin.enuPCDChartZone.PriceZone)
+                If aoSupportResistance(i).nDirection = EldeLin.CPatternBase.enuSignalSign.enuLong Then
+                    Call oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, lIndex, 0, EldeLin.enuPCDChartZone.enuChartZonePricePlot)
+                ElseIf aoSupportResistance(i).nDirection = EldeLin.CPatternBase.enuSignalSign.enuShort Then
+                    Call oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsShort, lIndex, 0, EldeLin.enuPCDChartZone.enuChartZonePricePlot)
                 End If
             End If
         End If
@@ -92,7 +92,7 @@ Public Sub New()
 
     ' This is the only parameter; CreateSignals reads it as ParameterValue(0).
     sParmNames(0) = "Range Size"
-    aenParmTypes(0) = EldeLin.enuParamType.ptFloat
+    aenParmTypes(0) = EldeLin.enuParamType.enuParamTypeFloat
     ' Optimization steps from 1 to 3 by 0.25, giving nine values. The default of 2.5 is one of
     ' them.
     afMinRange(0) = 1
@@ -103,7 +103,7 @@ Public Sub New()
     afMaxDisplay(0) = 3
     afDefaultValue(0) = 2.5
 
-    Call InitializeSystem(EldeLin.enuSystemClass.scRealTime)
+    Call InitializeSystem(EldeLin.enuSystemClass.enuSystemClassPattern)
     Call InitializeDescription("RT Breakaway", "RTB", "RT Breakaway")
 
     Call InitializeParameters(sParmNames.Length, sParmNames, aenParmTypes, afDefaultValue)

@@ -46,10 +46,10 @@ Public Overrides Sub CreateSignals(ByVal lStartRec As Integer, ByVal lEndRec As 
             If afAskBidRatio(lIndex - 1) > Me.ParameterValue(0) And afAccdDvg(lIndex) = 0 Then
 
                 ' Signal types other than Buy and Sell are dropped.
-                If oSignalsEx.ArrSignals(i) = EldeLin.enuSignals.Buy Then
-                    Call oSignals.AddSignalToPlot(EldeLin.enuSignals.Buy, lIndex, 0, EldeLin.enuPCDChartZone.PriceZone)
-                ElseIf oSignalsEx.ArrSignals(i) = EldeLin.enuSignals.Sell Then
-                    Call oSignals.AddSignalToPlot(EldeLin.enuSignals.Sell, lIndex, 0, EldeLin.enuPCDChartZone.PriceZone)
+                If oSignalsEx.ArrSignals(i) = EldeLin.enuSignals.enuSignalsLong Then
+                    Call oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, lIndex, 0, EldeLin.enuPCDChartZone.enuChartZonePricePlot)
+                ElseIf oSignalsEx.ArrSignals(i) = EldeLin.enuSignals.enuSignalsShort Then
+                    Call oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsShort, lIndex, 0, EldeLin.enuPCDChartZone.enuChartZonePricePlot)
                 End If
             End If
         End If
@@ -84,7 +84,7 @@ Public Sub New()
 
     ' This is the only parameter; CreateSignals reads it as ParameterValue(0).
     sParmNames(0) = "Range Size"
-    aenParmTypes(0) = EldeLin.enuParamType.ptFloat
+    aenParmTypes(0) = EldeLin.enuParamType.enuParamTypeFloat
     ' Optimization steps from 3 to 7 by 0.5, giving nine values. The default of 6 is one of them.
     afMinRange(0) = 3
     afMaxRange(0) = 7
@@ -94,7 +94,7 @@ Public Sub New()
     afMaxDisplay(0) = 7
     afDefaultValue(0) = 6
 
-    Call InitializeSystem(EldeLin.enuSystemClass.scRealTime)
+    Call InitializeSystem(EldeLin.enuSystemClass.enuSystemClassOscillator)
     Call InitializeDescription("RT Snapback", "RTS", "RT Snapback")
 
     Call InitializeParameters(sParmNames.Length, sParmNames, aenParmTypes, afDefaultValue)

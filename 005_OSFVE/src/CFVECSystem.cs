@@ -22,7 +22,7 @@ namespace OSFVE
                                         Color.Red,
                                         Color.Blue
                                     };
-            enuLineStyle[] aLineStyles = {enuLineStyle.Solid, enuLineStyle.Solid};
+            enuLineStyle[] aLineStyles = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid};
 
             //pArames
             string[] asParameters =     { 
@@ -30,7 +30,7 @@ namespace OSFVE
                                             "FVE Long period"
                                         };
         
-            enuParamType[] aeParmTypes =  {enuParamType.Int, enuParamType.Int};
+            enuParamType[] aeParmTypes =  {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger};
 
             // Defaults, steps, maxima and minima are parallel to asParameters: index 0 is the
             // short period, index 1 the long period.
@@ -58,11 +58,11 @@ namespace OSFVE
                                             false
                                         };
 
-            InitializeSystem(enuSystemClass.Simple);
+            InitializeSystem(enuSystemClass.enuSystemClassOscillator);
             InitializeDescription("FVE Crossover system", "FVEC", sDescription);
             InitializeDisplaySettings(2, null, adefColors, aLineStyles, null);
             InitializeParameters(2, asParameters, aeParmTypes, afDefault);
-            InitializeOptimization(afStep, afMax, afMin, abIsOptimizable);
+            InitializeOptimization(afMin, afMax, afStep, abIsOptimizable);
         }
         //***** WarmupPeriod() *****
         public override int WarmupPeriod(ref float[] afMaxParm)
@@ -134,11 +134,11 @@ namespace OSFVE
                 // strictly above it now. Equality on both bars gives no signal.
                 if ((afFast[l - 1] <= afSlow[l - 1] && afFast[l] > afSlow[l]))
                 {
-                    oSignals.AddSignal(enuSignals.Buy, l);
+                    oSignals.AddSignal(enuSignals.enuSignalsLong, l);
                 }
                 else if ((afFast[l - 1] >= afSlow[l - 1] && afFast[l] < afSlow[l]))
                 {
-                    oSignals.AddSignal(enuSignals.Sell, l);
+                    oSignals.AddSignal(enuSignals.enuSignalsShort, l);
                 }
             }
         
@@ -161,7 +161,7 @@ namespace OSFVE
                 asOverboughtLine[1] = "0";
                 asOverboughtLine[2] = "-50";
 
-                oPlot.PlotFullScaleCustom(3, ref afOverboughtLine, ref asOverboughtLine, ref afFast, ref afFast, false, oPlot.get_Palette(enuPCDPalette.OVERBOUGHT_OVERSOLD_PALE));
+                oPlot.PlotFullScaleCustom(3, ref afOverboughtLine, ref asOverboughtLine, ref afFast, ref afFast, false, oPlot.get_Palette(enuPCDPalette.enuPalAsstlines));
             }
         }
 

@@ -17,14 +17,14 @@ namespace OSFVE
                                         Color.Red,
                                         Color.Blue
                                     };
-            enuLineStyle[] aLineStyles = {enuLineStyle.Solid, enuLineStyle.Solid};
+            enuLineStyle[] aLineStyles = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid};
             //Parameters
             string[] asParameters = { 
                                         "FVE period", 
                                         "FVE Reg line period", 
                                         "Price Reg line period"
                                      };
-            enuParamType[] aeParmTypes =  {enuParamType.Int, enuParamType.Int, enuParamType.Int};
+            enuParamType[] aeParmTypes =  {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger};
             // Index 0 is the FVE period, index 1 the regression period over FVE, and index 2 the
             // regression period over closing prices.
             float[] afDefault =       {  
@@ -53,11 +53,11 @@ namespace OSFVE
                                             false
                                         };
 
-            InitializeSystem(enuSystemClass.Complex);
+            InitializeSystem(enuSystemClass.enuSystemClassDivergence);
             InitializeDescription("FVED system", "FVED", sDescription);
             InitializeDisplaySettings(2, null, adefColors, aLineStyles, null);
             InitializeParameters(3, asParameters, aeParmTypes, afDefault);
-            InitializeOptimization(afStep, afMax, afMin, abIsOptimizable);
+            InitializeOptimization(afMin, afMax, afStep, abIsOptimizable);
         }
 
         //***** Property - AdvisorText *****
@@ -117,11 +117,11 @@ namespace OSFVE
                 // is strict.
                 if (afSlope[l - 1] < 0 && afSlope[l] > 0 && afSlope1[l] < 0)
                 {
-                    oSignals.AddSignal(enuSignals.Buy, l);
+                    oSignals.AddSignal(enuSignals.enuSignalsLong, l);
                 }
                 else if (afSlope[l - 1] > 0 && afSlope[l] < 0 && afSlope1[l] > 0)
                 {
-                    oSignals.AddSignal(enuSignals.Sell, l);
+                    oSignals.AddSignal(enuSignals.enuSignalsShort, l);
                 }
             }
 
@@ -143,7 +143,7 @@ namespace OSFVE
                 asOverboughtLine[1] = "0";
                 asOverboughtLine[2] = "-1";
 
-                oPlot.PlotFullScaleCustom(3, ref afOverboughtLine, ref asOverboughtLine, ref afSlope, ref afSlope, false, oPlot.get_Palette(enuPCDPalette.OVERBOUGHT_OVERSOLD_PALE));
+                oPlot.PlotFullScaleCustom(3, ref afOverboughtLine, ref asOverboughtLine, ref afSlope, ref afSlope, false, oPlot.get_Palette(enuPCDPalette.enuPalAsstlines));
         }
     }
 

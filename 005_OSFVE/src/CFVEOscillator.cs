@@ -23,7 +23,7 @@ namespace OSFVE
 
             //***** PArameters
             asParameters = new string[] { "Periods" };
-            aeParmTypes = new enuParamType[] { enuParamType.Int };
+            aeParmTypes = new enuParamType[] { enuParamType.enuParamTypeInteger };
             afDefaultParmValues = new float[] { 22F };
 
             //***** Optimization
@@ -32,12 +32,12 @@ namespace OSFVE
             afOptMinParmValue = new float[] { 5F };
             abParmNA = new bool[] { false };
 
-            InitializeIndicator(enuIndicatorType.Volume);
+            InitializeIndicator(enuIndicatorType.enuIndicatorTypeVolumeBased);
             InitializeDescription("FVE Oscillator", "FVEO", "");
             InitializeDisplaySettings(1);
             InitializeParameters(1, asParameters, aeParmTypes, afDefaultParmValues);
             InitializeParameterDisplaySettings(afOptStepParmValue, afOptMaxParmValue, null, null, null, null);
-            InitializeOptimization(afOptStepParmValue, afOptMaxParmValue, afOptMinParmValue, abParmNA);
+            InitializeOptimization(afOptMinParmValue, afOptMaxParmValue, afOptStepParmValue, abParmNA);
         }
 
         //***** ValidParameters() *****
@@ -81,7 +81,7 @@ namespace OSFVE
                     asOverboughtLine[1] = "0";
                     asOverboughtLine[2] = "-50";
                     
-                    oPlot.PlotFullScaleCustom(3, ref afOverboughtLine, ref asOverboughtLine, ref afFVEOsc, ref afFVEOsc, false, oPlot.get_Palette(enuPCDPalette.OVERBOUGHT_OVERSOLD_PALE));
+                    oPlot.PlotFullScaleCustom(3, ref afOverboughtLine, ref asOverboughtLine, ref afFVEOsc, ref afFVEOsc, false, oPlot.get_Palette(enuPCDPalette.enuPalAsstlines));
             }            
         }
 

@@ -26,7 +26,7 @@ Public Class CShortTurtleInd : Inherits CIndicatorBase
         ' InitializeDisplaySettings.
         Dim sName() As String = {"Short Turtle Profit"}            'Name of line being displayed
         Dim anColor() As Color = {Color.Red}                               'RGB color of line
-        Dim aeStyle() As enuLineStyle = {enuLineStyle.Line}                   'Solid or Dotted(series of dashes)
+        Dim aeStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid}                   'Solid or Dotted(series of dashes)
         Dim anWidth() As Int16 = {1}                                     'Width of line
 
 
@@ -40,8 +40,8 @@ Public Class CShortTurtleInd : Inherits CIndicatorBase
         ' The order is entry window, exit window, stop distance in ATR multiples and ATR
         ' window; Plot and GetEntryFilterData pass ParameterValue(0..3) to indLastTrade in
         ' this order.
-        Dim aeParamType() As enuParamType = {enuParamType.IntegerType, enuParamType.IntegerType,
-                                             enuParamType.FloatType, enuParamType.IntegerType}
+        Dim aeParamType() As enuParamType = {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger,
+                                             enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger}
         ' With the defaults, a 20-bar breakout opens a trade, and a 10-bar breakout against it
         ' or a stop 2 ATRs (14-bar) away closes it.
         Dim afDefaultValue() As Single = {20, 10, 2, 14}
@@ -62,7 +62,7 @@ Public Class CShortTurtleInd : Inherits CIndicatorBase
         Dim abIsFixed() As Boolean = {0, 0, 0, 0}
         Dim abParamFlag() As Boolean = {0, 0, 0, 0}
 
-        InitializeIndicator(enuIndicatorType.Standard)
+        InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
         InitializeDescription("Turtle Trade Short Indicator", "TT-Short",
                                sDescription)
         InitializeDisplaySettings(1, sName, anColor, aeStyle, anWidth)

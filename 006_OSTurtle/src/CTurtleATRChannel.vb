@@ -27,7 +27,7 @@ Public Class CTurtleATRChannel : Inherits CSystemBase
         Dim sName() As String = {"Simple Moving Average",
                                  "Upper Band", "Lower Band"}
         Dim anColor() As Color = {Color.Black, Color.Blue, Color.Blue}
-        Dim aeStyle() As enuLineStyle = {enuLineStyle.Line, enuLineStyle.Line, enuLineStyle.Line}
+        Dim aeStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
         Dim anWidth() As Int16 = {1, 1, 1}
 
         '-------------------------------------------------------------------------------
@@ -35,8 +35,8 @@ Public Class CTurtleATRChannel : Inherits CSystemBase
         '-------------------------------------------------------------------------------
         Dim sParamName() As String = {"Periods", "Upper Bandwidth",
                                       "Lower Bandwidth", "ATR Periods"}
-        Dim aeParamType() As enuParamType = {enuParamType.IntegerType, enuParamType.FloatType,
-                                             enuParamType.FloatType, enuParamType.IntegerType}
+        Dim aeParamType() As enuParamType = {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat,
+                                             enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger}
         ' The bands are asymmetric by default: 7 ATRs above and 3 ATRs below a 350-period SMA,
         ' with a 14-bar ATR.
         Dim afDefaultValue() As Single = {350, 7, 3, 14}
@@ -57,7 +57,7 @@ Public Class CTurtleATRChannel : Inherits CSystemBase
         Dim afParamStep() As Single = {10, 2, 2, 20}
         Dim abIsFixed() As Boolean = {0, 0, 0, 0}
 
-        InitializeSystem(enuSystemClass.Template)
+        InitializeSystem(enuSystemClass.enuSystemClassTrend)
         InitializeDescription("Turtle ATR Channel", "TT-ATRChannel",
                                sDescription)
         InitializeDisplaySettings(3, sName, anColor, aeStyle, anWidth)
@@ -163,9 +163,9 @@ Public Class CTurtleATRChannel : Inherits CSystemBase
                 ' This is a crossing test: a prior close of 104 at or under a band of 105,
                 ' followed by a close of 106, gives one buy. The next bar above the band gives
                 ' none.
-                oSignals.AddSignal(enuSignals.BuyNextOpen, i)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, i)
             ElseIf oDP.ArrClose(i) < afLBand(i) And oDP.ArrClose(i - 1) >= afLBand(i - 1) Then
-                oSignals.AddSignal(enuSignals.SellNextOpen, i)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, i)
             End If
         Next
 

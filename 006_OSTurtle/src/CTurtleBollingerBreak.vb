@@ -29,14 +29,14 @@ Public Class CTurtleBollingerBreak
         Dim sName() As String = {"Simple Moving Average",
                                  "Upper Band", "Lower Band"}
         Dim anColor() As Color = {Color.Black, Color.Blue, Color.Blue}
-        Dim aeStyle() As enuLineStyle = {enuLineStyle.Line, enuLineStyle.Line, enuLineStyle.Line}
+        Dim aeStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
         Dim anWidth() As Int16 = {1, 1, 1}
 
         '-------------------------------------------------------------------------------
         '   Define Default Parameter Settings
         '-------------------------------------------------------------------------------
         Dim sParamName() As String = {"Periods", "Bandwidth"}
-        Dim aeParamType() As enuParamType = {enuParamType.IntegerType, enuParamType.FloatType}
+        Dim aeParamType() As enuParamType = {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat}
         ' By default the bands sit 2.5 standard deviations of the close above and below a
         ' 350-period SMA.
         Dim afDefaultValue() As Single = {350, 2.5}
@@ -56,7 +56,7 @@ Public Class CTurtleBollingerBreak
         Dim afParamStep() As Single = {10, 2}
         Dim abIsFixed() As Boolean = {0, 0}
 
-        InitializeSystem(enuSystemClass.Template)
+        InitializeSystem(enuSystemClass.enuSystemClassTrend)
         InitializeDescription("Turtle Bollinger Breakout", "TT-BB",
                                sDescription)
         InitializeDisplaySettings(3, sName, anColor, aeStyle, anWidth)
@@ -155,9 +155,9 @@ Public Class CTurtleBollingerBreak
             If oDP.ArrClose(i) > afUBand(i) And oDP.ArrClose(i - 1) <= afUBand(i - 1) Then
                 ' A buy needs the prior close at or under its own upper band and the current
                 ' close above it, so a run outside the band signals once.
-                oSignals.AddSignal(enuSignals.BuyNextOpen, i)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, i)
             ElseIf oDP.ArrClose(i) < afLBand(i) And oDP.ArrClose(i - 1) >= afLBand(i - 1) Then
-                oSignals.AddSignal(enuSignals.SellNextOpen, i)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, i)
             End If
         Next
 

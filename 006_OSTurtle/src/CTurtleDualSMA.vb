@@ -28,14 +28,14 @@ Public Class CTurtleDualSMA
 
         Dim sName() As String = {"FastSMA", "SlowSMA"}
         Dim anColor() As Color = {Color.Blue, Color.Red}
-        Dim aeStyle() As enuLineStyle = {enuLineStyle.Line, enuLineStyle.Line}
+        Dim aeStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
         Dim anWidth() As Int16 = {1, 1}
 
         '-------------------------------------------------------------------------------
         '   Define Default Parameter Settings
         '-------------------------------------------------------------------------------
         Dim sParamName() As String = {"Fast Periods", "Slow Periods"}
-        Dim aeParamType() As enuParamType = {enuParamType.IntegerType, enuParamType.IntegerType}
+        Dim aeParamType() As enuParamType = {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}
         ' The defaults are a 150-period fast average against a 250-period slow one.
         Dim afDefaultValue() As Single = {150, 250}
 
@@ -54,7 +54,7 @@ Public Class CTurtleDualSMA
         Dim afParamStep() As Single = {10, 10}
         Dim abIsFixed() As Boolean = {0, 0}
 
-        InitializeSystem(enuSystemClass.Template)
+        InitializeSystem(enuSystemClass.enuSystemClassMovingAverage)
         InitializeDescription("Turtle Dual SMA", "TT-2SMA",
                                sDescription)
         InitializeDisplaySettings(2, sName, anColor, aeStyle, anWidth)
@@ -145,11 +145,11 @@ Public Class CTurtleDualSMA
             If afFastSMA(i) > afSlowSMA(i) And afFastSMA(i - 1) <= afSlowSMA(i - 1) Then
                 ' Equal averages on the prior bar count as not yet above. For example, a
                 ' fast/slow of 100/100 followed by 101/100 gives a buy.
-                oSignals.AddSignal(enuSignals.BuyNextOpen, i)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, i)
             ElseIf afFastSMA(i) < afSlowSMA(i) And afFastSMA(i - 1) >= afSlowSMA(i - 1) Then
                 ' This mirrors the buy test. An ElseIf means one bar can never give both
                 ' signals.
-                oSignals.AddSignal(enuSignals.SellNextOpen, i)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, i)
             End If
         Next
 

@@ -10,12 +10,12 @@ Public Class CTurtleStop
         MyBase.InitializeStop( _
                             False, _
                             True, _
-                            enuPriceUnit.NoUnit, _
-                            enuTerm.NoTerm, _
+                            enuPriceUnit.enuPriceUnitNone, _
+                            enuTerm.enuTermNone, _
                             False, _
                             True, _
                             False, _
-                            INSStops.enuEntryCalcOptions.OnStop, _
+                            INSStops.enuEntryCalcOptions.enuEntry, _
                             False)
 
         MyBase.InitializeDescription( _
@@ -27,7 +27,7 @@ Public Class CTurtleStop
             1, _
             New String() {"Stop Level"}, _
             New System.Drawing.Color() {System.Drawing.Color.Red}, _
-            New enuLineStyle() {enuLineStyle.SolidLine}, _
+            New enuLineStyle() {enuLineStyle.enuLineStyleSolid}, _
             New Short() {1})
 
         ' One parameter, Periods, defaulting to 10 bars and read everywhere as
@@ -35,7 +35,7 @@ Public Class CTurtleStop
         MyBase.InitializeParameters( _
             1, _
             New String() {"Periods"}, _
-            New enuParamType() {enuParamType.LookBack}, _
+            New enuParamType() {enuParamType.enuParamTypePeriod}, _
             New Single() {10})
 
         MyBase.InitializeParameterDisplaySettings( _
@@ -130,7 +130,7 @@ Public Class CTurtleStop
                 ' Touching the level counts as a hit, and the first hit ends the scan.
                 If arrComparison(lRec) <= tExitInfo.fCurrentLossLevel Then
                     tExitInfo.nExitBar = lRec
-                    tExitInfo.nSigExit = enuStops.TurtleStop
+                    tExitInfo.nSigExit = enuStops.enuStopLossPivot
                     Exit For
                 End If
             Next
@@ -155,7 +155,7 @@ Public Class CTurtleStop
 
                 If arrComparison(lRec) >= tExitInfo.fCurrentLossLevel Then
                     tExitInfo.nExitBar = lRec
-                    tExitInfo.nSigExit = enuStops.TurtleStop
+                    tExitInfo.nSigExit = enuStops.enuStopLossPivot
                     Exit For
                 End If
             Next
@@ -197,7 +197,7 @@ Public Class CTurtleStop
         Dim lSigType As Integer
         Dim fEntryPrice As Single
 
-        bValid = oSignals.GetNextTrade(0, lEntryBar, lExitRec, lEntryRec, _
+        bValid = oSignals.GetNextTradeEx(0, lEntryBar, lExitRec, lEntryRec, _
                             lSigType, fEntryPrice, bLong)
 
         ' No trade found means there is nothing to draw.
@@ -239,7 +239,7 @@ Public Class CTurtleStop
                 manLineWidth(0))
             End If
 
-            bValid = oSignals.GetNextTrade(lExitRec, _
+            bValid = oSignals.GetNextTradeEx(lExitRec, _
                     lEntryBar, lExitRec, lEntryRec, _
                     lSigType, fEntryPrice, bLong)
 

@@ -16,14 +16,14 @@ Public Class CSystemVPTC
                 New System.Drawing.Color() {Drawing.Color.Green, _
                                             Drawing.Color.DarkGray}
         Dim panSigLineStyle() As EldeLin.enuLineStyle = _
-                New EldeLin.enuLineStyle() {EldeLin.enuLineStyle.Line, EldeLin.enuLineStyle.Dot}
+                New EldeLin.enuLineStyle() {EldeLin.enuLineStyle.enuLineStyleSolid, EldeLin.enuLineStyle.enuLineStyleDot}
         Dim pastrParamNames() As String = New String() {"Indicator Period", _
                                                         "Mov Avg #1 Periods", _
                                                         "Mov Avg #2 Periods"}
         Dim paenuParamType() As EldeLin.enuParamType = _
-                New EldeLin.enuParamType() {EldeLin.enuParamType.Int, _
-                                           EldeLin.enuParamType.Int, _
-                                           EldeLin.enuParamType.Int}
+                New EldeLin.enuParamType() {EldeLin.enuParamType.enuParamTypeInteger, _
+                                           EldeLin.enuParamType.enuParamTypeInteger, _
+                                           EldeLin.enuParamType.enuParamTypeInteger}
         ' Order matters: RunSignals reads index 0 as the VPT period, 1 as the shorter average and
         ' 2 as the longer.
         Dim pasngParamValue() As Single = New Single() {51, 9, 35}
@@ -35,9 +35,9 @@ Public Class CSystemVPTC
         Dim pblnEnabled() As Boolean = New Boolean() {True, True, True}
 
 
-        MyBase.InitializeSystem(EldeLin.enuSystemClass.VolumeSystem)
+        MyBase.InitializeSystem(EldeLin.enuSystemClass.enuSystemClassMovingAverage)
         MyBase.InitializeDescription("Volume Price Trend - Crossover", "VPT-C", psngDescription)
-        MyBase.InitializeDisplaySettings(2, , palngIndLineColor, panSigLineStyle)
+        MyBase.InitializeDisplaySettings(2, Nothing, palngIndLineColor, panSigLineStyle, Nothing)
         MyBase.InitializeParameters(3, pastrParamNames, paenuParamType, pasngParamValue)
         MyBase.InitializeOptimization(pasngMinValue, pasngMaxValue, pasngStepValue, pblnEnabled)
     End Sub

@@ -17,9 +17,9 @@ Public Class CSystemVPTD
                                             Drawing.Color.Cyan, _
                                             Drawing.Color.DarkGray}
         Dim panSigLineStyle() As EldeLin.enuLineStyle = _
-                New EldeLin.enuLineStyle() {EldeLin.enuLineStyle.Line, _
-                                           EldeLin.enuLineStyle.Line, _
-                                           EldeLin.enuLineStyle.Line}
+                New EldeLin.enuLineStyle() {EldeLin.enuLineStyle.enuLineStyleSolid, _
+                                           EldeLin.enuLineStyle.enuLineStyleSolid, _
+                                           EldeLin.enuLineStyle.enuLineStyleSolid}
         Dim pastrLineNames() As String = New String() {"VPT", _
                                                        "Divergence", _
                                                        "Pivot Points"}
@@ -27,9 +27,9 @@ Public Class CSystemVPTD
                                                         "Zig Zag Percentage", _
                                                         "Zig Zag Periods (min.)"}
         Dim paenuParamType() As EldeLin.enuParamType = _
-                New EldeLin.enuParamType() {EldeLin.enuParamType.Int, _
-                                           EldeLin.enuParamType.Flt, _
-                                           EldeLin.enuParamType.Int}
+                New EldeLin.enuParamType() {EldeLin.enuParamType.enuParamTypeInteger, _
+                                           EldeLin.enuParamType.enuParamTypeFloat, _
+                                           EldeLin.enuParamType.enuParamTypeInteger}
         ' Order matters: index 0 is the VPT period, 1 the zig zag percentage, with its
         ' optimisation flag off, and 2 the minimum zig zag periods.
         Dim pasngParamValue() As Single = New Single() {51, 25, 5}
@@ -39,9 +39,9 @@ Public Class CSystemVPTD
         Dim pblnEnabled() As Boolean = New Boolean() {True, False, True}
 
 
-        MyBase.InitializeSystem(EldeLin.enuSystemClass.VolumeSystem)
+        MyBase.InitializeSystem(EldeLin.enuSystemClass.enuSystemClassDivergence)
         MyBase.InitializeDescription("Volume Price Trend - Divergence", "VPT-D", psngDescription)
-        MyBase.InitializeDisplaySettings(3, pastrLineNames, palngIndLineColor, panSigLineStyle)
+        MyBase.InitializeDisplaySettings(3, pastrLineNames, palngIndLineColor, panSigLineStyle, Nothing)
         MyBase.InitializeParameters(3, pastrParamNames, paenuParamType, pasngParamValue)
         MyBase.InitializeOptimization(pasngMinValue, pasngMaxValue, pasngStepValue, pblnEnabled)
 

@@ -29,11 +29,11 @@ Public Class CSystemVPTP
                                             Drawing.Color.DarkGray, _
                                             Drawing.Color.Cyan}
         Dim panSigLineStyle() As EldeLin.enuLineStyle = _
-                New EldeLin.enuLineStyle() {EldeLin.enuLineStyle.Line, _
-                                           EldeLin.enuLineStyle.Line, _
-                                           EldeLin.enuLineStyle.Line, _
-                                           EldeLin.enuLineStyle.Line, _
-                                           EldeLin.enuLineStyle.Line}
+                New EldeLin.enuLineStyle() {EldeLin.enuLineStyle.enuLineStyleSolid, _
+                                           EldeLin.enuLineStyle.enuLineStyleSolid, _
+                                           EldeLin.enuLineStyle.enuLineStyleSolid, _
+                                           EldeLin.enuLineStyle.enuLineStyleSolid, _
+                                           EldeLin.enuLineStyle.enuLineStyleSolid}
         Dim pastrLineNames() As String = New String() {"VPT", _
                                                        "Boundary Up", _
                                                        "Boundary Down", _
@@ -41,8 +41,8 @@ Public Class CSystemVPTP
         Dim pastrParamNames() As String = New String() {"Indicator Period", _
                                                         "Boundary (Volume MA %)"}
         Dim paenuParamType() As EldeLin.enuParamType = _
-                New EldeLin.enuParamType() {EldeLin.enuParamType.Int, _
-                                           EldeLin.enuParamType.Flt}
+                New EldeLin.enuParamType() {EldeLin.enuParamType.enuParamTypeInteger, _
+                                           EldeLin.enuParamType.enuParamTypeFloat}
         ' Index 0 is the VPT period, index 1 the bound as a percentage of the volume average.
         Dim pasngParamValue() As Single = New Single() {51, 20}
         Dim pasngMinValue() As Single = New Single() {31, 20}
@@ -51,9 +51,9 @@ Public Class CSystemVPTP
         Dim pblnEnabled() As Boolean = New Boolean() {True, True}
 
 
-        MyBase.InitializeSystem(EldeLin.enuSystemClass.VolumeSystem)
+        MyBase.InitializeSystem(EldeLin.enuSystemClass.enuSystemClassOscillator)
         MyBase.InitializeDescription("Volume Price Trend - Peaks", "VPT-P", psngDescription)
-        MyBase.InitializeDisplaySettings(5, pastrLineNames, palngIndLineColor, panSigLineStyle)
+        MyBase.InitializeDisplaySettings(5, pastrLineNames, palngIndLineColor, panSigLineStyle, Nothing)
         MyBase.InitializeParameters(2, pastrParamNames, paenuParamType, pasngParamValue)
         MyBase.InitializeOptimization(pasngMinValue, pasngMaxValue, pasngStepValue, pblnEnabled)
 

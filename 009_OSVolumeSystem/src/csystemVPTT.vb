@@ -18,16 +18,16 @@ Public Class CSystemVPTT
                                             Drawing.Color.Green, _
                                             Drawing.Color.Green}
         Dim panSigLineStyle() As EldeLin.enuLineStyle = _
-                New EldeLin.enuLineStyle() {EldeLin.enuLineStyle.Line, _
-                                           EldeLin.enuLineStyle.Dot, _
-                                           EldeLin.enuLineStyle.Dot}
+                New EldeLin.enuLineStyle() {EldeLin.enuLineStyle.enuLineStyleSolid, _
+                                           EldeLin.enuLineStyle.enuLineStyleDot, _
+                                           EldeLin.enuLineStyle.enuLineStyleDot}
         Dim pastrParamNames() As String = New String() {"Indicator Period", _
                                                         "Volume Mov Avg periods", _
                                                         "Boundary (Volume MA %)"}
         Dim paenuParamType() As EldeLin.enuParamType = _
-                New EldeLin.enuParamType() {EldeLin.enuParamType.Int, _
-                                           EldeLin.enuParamType.Int, _
-                                           EldeLin.enuParamType.Flt}
+                New EldeLin.enuParamType() {EldeLin.enuParamType.enuParamTypeInteger, _
+                                           EldeLin.enuParamType.enuParamTypeInteger, _
+                                           EldeLin.enuParamType.enuParamTypeFloat}
         ' Order matters: index 0 is the VPT period, 1 the volume average periods, 2 the bound
         ' percentage.
         Dim pasngParamValue() As Single = New Single() {51, 40, 5}
@@ -37,9 +37,9 @@ Public Class CSystemVPTT
         Dim pblnEnabled() As Boolean = New Boolean() {True, True, True}
 
 
-        MyBase.InitializeSystem(EldeLin.enuSystemClass.VolumeSystem)
+        MyBase.InitializeSystem(EldeLin.enuSystemClass.enuSystemClassTrend)
         MyBase.InitializeDescription("Volume Price Trend", "VPT-T", psngDescription)
-        MyBase.InitializeDisplaySettings(3, , palngIndLineColor, panSigLineStyle)
+        MyBase.InitializeDisplaySettings(3, Nothing, palngIndLineColor, panSigLineStyle, Nothing)
         MyBase.InitializeParameters(3, pastrParamNames, paenuParamType, pasngParamValue)
         MyBase.InitializeOptimization(pasngMinValue, pasngMaxValue, pasngStepValue, pblnEnabled)
     End Sub

@@ -30,12 +30,12 @@ Module modSystemSignals
                 afData1(n - 1) <= afData2(n - 1) Then
                     ' Each signal is placed twice: in the indicator zone without a value, and on
                     ' the price zone at afData1(n).
-                    oSignals.AddSignalToPlot(EldeLin.enuSignals.BuySignal, n, Nothing, EldeLin.enuPCDChartZone.Zone1)
-                    oSignals.AddSignalToPlot(EldeLin.enuSignals.BuySignal, n, afData1(n), EldeLin.enuPCDChartZone.Price)
+                    oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, n, Nothing, EldeLin.enuPCDChartZone.enuChartZonePlot1)
+                    oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, n, afData1(n), EldeLin.enuPCDChartZone.enuChartZonePricePlot)
                 ElseIf afData1(n) < afData2(n) AndAlso _
                     afData1(n - 1) >= afData2(n - 1) Then
-                    oSignals.AddSignalToPlot(EldeLin.enuSignals.SellSignal, n, Nothing, EldeLin.enuPCDChartZone.Zone1)
-                    oSignals.AddSignalToPlot(EldeLin.enuSignals.SellSignal, n, afData1(n), EldeLin.enuPCDChartZone.Price)
+                    oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsShort, n, Nothing, EldeLin.enuPCDChartZone.enuChartZonePlot1)
+                    oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsShort, n, afData1(n), EldeLin.enuPCDChartZone.enuChartZonePricePlot)
                 End If
             End If
         Next
@@ -72,14 +72,14 @@ Module modSystemSignals
             If nSignal = 1 Then
                 ' With zero volume, any positive gap fires at once.
                 If (afData1(n) - afData2(n)) > (afVol(n) * fBound) Then
-                    oSignals.AddSignalToPlot(EldeLin.enuSignals.BuySignal, n, Nothing, EldeLin.enuPCDChartZone.Zone1)
-                    oSignals.AddSignalToPlot(EldeLin.enuSignals.BuySignal, n, afData1(n), EldeLin.enuPCDChartZone.Price)
+                    oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, n, Nothing, EldeLin.enuPCDChartZone.enuChartZonePlot1)
+                    oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, n, afData1(n), EldeLin.enuPCDChartZone.enuChartZonePricePlot)
                     nSignal = 0
                 End If
             ElseIf nSignal = 2 Then
                 If (afData1(n) - afData2(n)) < (-afVol(n) * fBound) Then
-                    oSignals.AddSignalToPlot(EldeLin.enuSignals.SellSignal, n, Nothing, EldeLin.enuPCDChartZone.Zone1)
-                    oSignals.AddSignalToPlot(EldeLin.enuSignals.SellSignal, n, afData1(n), EldeLin.enuPCDChartZone.Price)
+                    oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsShort, n, Nothing, EldeLin.enuPCDChartZone.enuChartZonePlot1)
+                    oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsShort, n, afData1(n), EldeLin.enuPCDChartZone.enuChartZonePricePlot)
                     nSignal = 0
                 End If
             End If
@@ -186,8 +186,8 @@ Module modSystemSignals
                         If (fTime < -fSlopeTolIndic) AndAlso (fPrice > fSlopeTolClose) Then
                             ' The marker goes on the record where the second peak becomes known,
                             ' which can be later than the peak.
-                            oSignals.AddSignalToPlot(EldeLin.enuSignals.SellSignal, lStart, Nothing, EldeLin.enuPCDChartZone.Zone1)
-                            oSignals.AddSignalToPlot(EldeLin.enuSignals.SellSignal, lStart, afIndicator(lStart), EldeLin.enuPCDChartZone.Price)
+                            oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsShort, lStart, Nothing, EldeLin.enuPCDChartZone.enuChartZonePlot1)
+                            oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsShort, lStart, afIndicator(lStart), EldeLin.enuPCDChartZone.enuChartZonePricePlot)
                             If bPlot Then
                                 oPlot.PlotFullLine(lPeak2, afIndicator(lPeak2), lPeak1, afIndicator(lPeak1), anLineColor(1), anLineStyle(1), anLineWidth(1), afMin, afMax)
                                 oPlot.PlotPriceLine(lPeak2, afPrice(lPeak2), lPeak1, afPrice(lPeak1), anLineColor(1), anLineStyle(1), CShort(1))
@@ -218,8 +218,8 @@ Module modSystemSignals
                         fTime = (afIndicator(lValley1) - afIndicator(lValley2)) / (alTBO(lValley1) - alTBO(lValley2))
                         fPrice = (afPrice(lValley1) - afPrice(lValley2)) / (alTBO(lValley1) - alTBO(lValley2))
                         If (fTime > fSlopeTolIndic) AndAlso (fPrice < -fSlopeTolClose) Then
-                            oSignals.AddSignalToPlot(EldeLin.enuSignals.BuySignal, lStart, Nothing, EldeLin.enuPCDChartZone.Zone1)
-                            oSignals.AddSignalToPlot(EldeLin.enuSignals.BuySignal, lStart, afIndicator(lStart), EldeLin.enuPCDChartZone.Price)
+                            oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, lStart, Nothing, EldeLin.enuPCDChartZone.enuChartZonePlot1)
+                            oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, lStart, afIndicator(lStart), EldeLin.enuPCDChartZone.enuChartZonePricePlot)
                             If bPlot Then
                                 oPlot.PlotFullLine(lValley2, afIndicator(lValley2), lValley1, afIndicator(lValley1), anLineColor(1), anLineStyle(1), anLineWidth(1), afMin, afMax)
                                 oPlot.PlotPriceLine(lValley2, afPrice(lValley2), lValley1, afPrice(lValley1), anLineColor(1), anLineStyle(1), anLineWidth(1))
@@ -345,12 +345,12 @@ Module modSystemSignals
                                     anPeaks(lStart), afIndicator(anPeaks(lStart)), anLineColor(nLineIndex + 1), _
                                     anLineStyle(nLineIndex + 1), anLineWidth(nLineIndex + 1), afMax, afMin)
                             End If
-                            oSignals.AddSignalToPlot(EldeLin.enuSignals.SellSignal, lStart, Nothing, EldeLin.enuPCDChartZone.Zone1)
-                            oSignals.AddSignalToPlot(EldeLin.enuSignals.SellSignal, lStart, afIndicator(lStart), EldeLin.enuPCDChartZone.Price)
+                            oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsShort, lStart, Nothing, EldeLin.enuPCDChartZone.enuChartZonePlot1)
+                            oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsShort, lStart, afIndicator(lStart), EldeLin.enuPCDChartZone.enuChartZonePricePlot)
                         End If
                     End If
                 ElseIf CBool(afIndicator(lStart) < afPRV_LBound(lStart)) And CBool(afIndicator(lStart - 1) < afPRV_LBound(lStart - 1)) And _
-                    CBool(afIndicator(lStart - 2) < afPRV_UBound(lStart - 2)) Then
+                    CBool(afIndicator(lStart - 2) < afPRV_LBound(lStart - 2)) Then
                     If (afIndicator(lStart) > afIndicator(lStart - 1)) AndAlso (afIndicator(lStart - 1) < afIndicator(lStart - 2)) Then
                         lLastValley = anValleys(lStart)
                         Do While (lStart <= lEndRec) AndAlso (NextPeakValley(lLastValley, anValleys, lStart, lEndRec, alTBO, lMinDays))
@@ -364,8 +364,8 @@ Module modSystemSignals
                                     anValleys(lStart), afIndicator(anValleys(lStart)), anLineColor(nLineIndex + 1), _
                                     anLineStyle(nLineIndex + 1), anLineWidth(nLineIndex + 1), afMax, afMin)
                             End If
-                            oSignals.AddSignalToPlot(EldeLin.enuSignals.BuySignal, lStart, Nothing, EldeLin.enuPCDChartZone.Zone1)
-                            oSignals.AddSignalToPlot(EldeLin.enuSignals.BuySignal, lStart, afIndicator(lStart), EldeLin.enuPCDChartZone.Price)
+                            oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, lStart, Nothing, EldeLin.enuPCDChartZone.enuChartZonePlot1)
+                            oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, lStart, afIndicator(lStart), EldeLin.enuPCDChartZone.enuChartZonePricePlot)
                         End If
 
                     End If
@@ -389,15 +389,15 @@ Module modSystemSignals
                 ' that same record. A zero bound suppresses it.
                 If (afData(n) > fBound(n)) AndAlso _
                 fBound(n) <> 0.0F Then
-                    oSignals.AddSignalToPlot(EldeLin.enuSignals.BuySignal, n, Nothing, EldeLin.enuPCDChartZone.Zone1)
-                    oSignals.AddSignalToPlot(EldeLin.enuSignals.BuySignal, n, afData(n), EldeLin.enuPCDChartZone.Price)
+                    oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, n, Nothing, EldeLin.enuPCDChartZone.enuChartZonePlot1)
+                    oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, n, afData(n), EldeLin.enuPCDChartZone.enuChartZonePricePlot)
                 End If
             ElseIf afData(n) < 0.0 AndAlso _
                 afData(n - 1) > 0.0 Then
                 If (afData(n) < -fBound(n)) AndAlso _
                 -fBound(n) <> 0.0F Then
-                    oSignals.AddSignalToPlot(EldeLin.enuSignals.SellSignal, n, Nothing, EldeLin.enuPCDChartZone.Zone1)
-                    oSignals.AddSignalToPlot(EldeLin.enuSignals.SellSignal, n, afData(n), EldeLin.enuPCDChartZone.Price)
+                    oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsShort, n, Nothing, EldeLin.enuPCDChartZone.enuChartZonePlot1)
+                    oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsShort, n, afData(n), EldeLin.enuPCDChartZone.enuChartZonePricePlot)
                 End If
             End If
         Next

@@ -29,10 +29,10 @@ Public Class CRhinoSummary2
         anIndColor(1) = Color.LightGreen
         anIndColor(2) = Color.LightCoral
         anIndColor(3) = Color.Red
-        aeIndLineStyle(0) = enuLineStyle.Styles_Solid
-        aeIndLineStyle(1) = enuLineStyle.Styles_Solid
-        aeIndLineStyle(2) = enuLineStyle.Styles_Solid
-        aeIndLineStyle(3) = enuLineStyle.Styles_Solid
+        aeIndLineStyle(0) = enuLineStyle.enuLineStyleSolid
+        aeIndLineStyle(1) = enuLineStyle.enuLineStyleSolid
+        aeIndLineStyle(2) = enuLineStyle.enuLineStyleSolid
+        aeIndLineStyle(3) = enuLineStyle.enuLineStyleSolid
         asmLineWidth(0) = 3
         asmLineWidth(1) = 3
         asmLineWidth(2) = 3
@@ -40,7 +40,7 @@ Public Class CRhinoSummary2
 
         SeparateArrays = True
 
-        Call InitializeIndicator(enuIndicatorType.Standard)
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
 
         Call InitializeDescription("Rhino Summary 2", "RhinoSummary2", sName)
         Call InitializeDisplaySettings(sIndArray.Length, sIndArray, anIndColor, aeIndLineStyle, asmLineWidth)

@@ -22,8 +22,8 @@ Public Class CRhinoSynapse
         sIndArray(1) = "Filter"
         anIndColor(0) = Color.Blue
         anIndColor(1) = Color.Red
-        aeIndLineStyle(0) = enuLineStyle.Styles_Solid
-        aeIndLineStyle(1) = enuLineStyle.Styles_Solid
+        aeIndLineStyle(0) = enuLineStyle.enuLineStyleSolid
+        aeIndLineStyle(1) = enuLineStyle.enuLineStyleSolid
         asmLineWidth(0) = 1
         asmLineWidth(1) = 1
 
@@ -38,9 +38,9 @@ Public Class CRhinoSynapse
         sParmArray(0) = "Period"
         sParmArray(1) = "Predict"
         sParmArray(2) = "Bandwidth"
-        aeParmType(0) = enuParamType.Points
-        aeParmType(1) = enuParamType.Points
-        aeParmType(2) = enuParamType.Float
+        aeParmType(0) = enuParamType.enuParamTypePeriod
+        aeParmType(1) = enuParamType.enuParamTypePeriod
+        aeParmType(2) = enuParamType.enuParamTypeFloat
         afParmDefault(0) = 20
         afParmDefault(1) = 10
         afParmDefault(2) = 0.25
@@ -63,7 +63,7 @@ Public Class CRhinoSynapse
 
         SeparateArrays = True
 
-        Call InitializeIndicator(enuIndicatorType.Standard)
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
         Call InitializeDescription("Rhino Synapse", "RhinoSynapse", sName)
         Call InitializeDisplaySettings(sIndArray.Length, sIndArray, anIndColor, aeIndLineStyle, asmLineWidth)
         Call InitializeParameters(sParmArray.Length, sParmArray, aeParmType, afParmDefault)

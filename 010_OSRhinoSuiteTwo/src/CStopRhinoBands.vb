@@ -2,8 +2,8 @@ Option Explicit On
 
 Imports EldeLin
 ''' <summary>
-''' Exit stop that ends a trade on the first bar where the band indicator's short array turns
-''' against the position.
+''' Exit stop that ends a long on the first bar where the Rhino Bands trigger stands above the upper
+''' band (short array above 0), and a short where it stands below the lower band (below 0).
 ''' </summary>
 Public Class CStopRhinoBands
     Inherits [CStopBase]
@@ -28,8 +28,8 @@ Public Class CStopRhinoBands
 
         sParmArray(0) = "Slow Period"
         sParmArray(1) = "Fast Period"
-        aeParmType(0) = enuParamType.Points
-        aeParmType(1) = enuParamType.Points
+        aeParmType(0) = enuParamType.enuParamTypePeriod
+        aeParmType(1) = enuParamType.enuParamTypePeriod
         afParmDefault(0) = 20
         afParmDefault(1) = 10
         afParmMin(0) = 3
@@ -46,7 +46,7 @@ Public Class CStopRhinoBands
         Dim abFixedParm(1) As Boolean
         Dim abFixedParmDisplay(1) As Boolean
 
-        Call InitializeStop(False, True, enuPriceUnit.Percent, False, False, False, INSStops.enuEntryCalcOptions.PercentOfBreakoutDistance, False)
+        Call InitializeStop(False, True, enuPriceUnit.enuPriceUnitPercent, False, False, False, INSStops.enuEntryCalcOptions.enuHighLow, False)
         Call InitializeDescription("RhinoBands Stop", "RhinoBands Stop", sDescription, "RhinoBands")
         Call InitializeDisplaySettings(sIndArray.Length, sIndArray, anIndColor, aeIndLineStyle, asmLineWidth)
         Call InitializeParameters(sParmArray.Length, sParmArray, aeParmType, afParmDefault)
@@ -90,11 +90,11 @@ Public Class CStopRhinoBands
                 ' Scans only from entry up to the exit bar already set, so this stop can move the
                 ' exit earlier but never later. nExitBar must lie within the indicator arrays.
                 For n = lEntryRec To tExitInfo.nExitBar
-                    ' Long trades exit on the first positive value; short trades exit below on the
-                    ' first negative one.
+                    ' Long trades exit on the first positive value (trigger above the upper band);
+                    ' short trades on the first negative one (below the lower band).
                     If afShortIndicator(n) > 0 Then
                         tExitInfo.nExitBar = n
-                        tExitInfo.nSigExit = enuStops.RhinoBands_Right2LEX
+                        tExitInfo.nSigExit = enuStops.enuStopUserDefined
                         Exit Sub
                     End If
                 Next n
@@ -102,7 +102,7 @@ Public Class CStopRhinoBands
                 For n = lEntryRec To tExitInfo.nExitBar
                     If afShortIndicator(n) < 0 Then
                         tExitInfo.nExitBar = n
-                        tExitInfo.nSigExit = enuStops.RhinoBands_Right2SEX
+                        tExitInfo.nSigExit = enuStops.enuStopUserDefined
                         Exit Sub
                     End If
                 Next n

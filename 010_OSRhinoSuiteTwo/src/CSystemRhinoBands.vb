@@ -20,9 +20,9 @@ Partial Public Class CSystemRhinoBands
         aePlotColor(0) = System.Drawing.Color.Green
         aePlotColor(1) = System.Drawing.Color.Red
         aePlotColor(2) = System.Drawing.Color.Blue
-        aePlotTextureStyle(0) = enuLineStyle.Styles_Solid
-        aePlotTextureStyle(1) = enuLineStyle.Styles_Solid
-        aePlotTextureStyle(2) = enuLineStyle.Styles_Solid
+        aePlotTextureStyle(0) = enuLineStyle.enuLineStyleSolid
+        aePlotTextureStyle(1) = enuLineStyle.enuLineStyleSolid
+        aePlotTextureStyle(2) = enuLineStyle.enuLineStyleSolid
         anPlotWidth(0) = 1
         anPlotWidth(1) = 1
         anPlotWidth(2) = 1
@@ -39,11 +39,11 @@ Partial Public Class CSystemRhinoBands
         sParmArray(0) = "Slow Period"
         sParmArray(1) = "Fast Period"
         sParmArray(2) = "Strength"
-        aeParmType(0) = enuParamType.Points
-        aeParmType(1) = enuParamType.Points
+        aeParmType(0) = enuParamType.enuParamTypePeriod
+        aeParmType(1) = enuParamType.enuParamTypePeriod
         ' Strength is an integer from 1 to 19, stepped by 1 in optimisation. Both periods are
         ' stepped by 5.
-        aeParmType(2) = enuParamType.Int
+        aeParmType(2) = enuParamType.enuParamTypeInteger
         afParmDefault(0) = 20
         afParmDefault(1) = 10
         afParmDefault(2) = 7
@@ -65,7 +65,7 @@ Partial Public Class CSystemRhinoBands
 
         Dim abFixedParm(2) As Boolean
 
-        Call InitializeSystem(enuSystemClass.Standard)
+        Call InitializeSystem(enuSystemClass.enuSystemClassMovingAverage)
         Call InitializeDescription("Rhino Bands", "RhinoBands", sDescription)
         Call InitializeDisplaySettings(sPlotArray.Length, sPlotArray, aePlotColor, aePlotTextureStyle, anPlotWidth)
         Call InitializeParameters(sParmArray.Length, sParmArray, aeParmType, afParmDefault)
@@ -87,9 +87,9 @@ Partial Public Class CSystemRhinoBands
                                 ByVal oDP As CNSDPBase, _
                                 ByVal oSignals As CSignalsBase, _
                                 ByVal oIndicators As CIndicatorLibBase)
-        ' Always runs over every record from 0 to NumRec, whatever start and end records are
+        ' Always runs over every record from 0 to NumRec - 1, whatever start and end records are
         ' passed, with no plot object and plotting off.
-        RunSignals(0, oDP.NumRec, oDP, oSignals, oIndicators, Nothing, False)
+        RunSignals(0, oDP.NumRec - 1, oDP, oSignals, oIndicators, Nothing, False)
     End Sub
 
     '*******************************************************************************
@@ -99,7 +99,7 @@ Partial Public Class CSystemRhinoBands
                                 ByVal oPlot As CSystemPlotBase)
         ' Runs the same full range as CreateSignals but with the plot object and plotting on, so
         ' the chart and the signals come from one path.
-        RunSignals(0, oDP.NumRec, oDP, oSignals, oIndicators, oPlot, True)
+        RunSignals(0, oDP.NumRec - 1, oDP, oSignals, oIndicators, oPlot, True)
     End Sub
 
 End Class

@@ -20,8 +20,8 @@ Partial Public Class CSystemRhinoSynapse
 
         aePlotColor(0) = System.Drawing.Color.Blue
         aePlotColor(1) = System.Drawing.Color.Red
-        aePlotTextureStyle(0) = enuLineStyle.Styles_Solid
-        aePlotTextureStyle(1) = enuLineStyle.Styles_Solid
+        aePlotTextureStyle(0) = enuLineStyle.enuLineStyleSolid
+        aePlotTextureStyle(1) = enuLineStyle.enuLineStyleSolid
         anPlotWidth(0) = 1
         anPlotWidth(1) = 1
 
@@ -39,10 +39,10 @@ Partial Public Class CSystemRhinoSynapse
         ' Trigger is an extra float from 0 to 1 with default 0.2. The first three parameters match
         ' the indicator's names, defaults and ranges.
         sParmArray(3) = "Trigger"
-        aeParmType(0) = enuParamType.Points
-        aeParmType(1) = enuParamType.Points
-        aeParmType(2) = enuParamType.Float
-        aeParmType(3) = enuParamType.Float
+        aeParmType(0) = enuParamType.enuParamTypePeriod
+        aeParmType(1) = enuParamType.enuParamTypePeriod
+        aeParmType(2) = enuParamType.enuParamTypeFloat
+        aeParmType(3) = enuParamType.enuParamTypeFloat
         afParmDefault(0) = 20
         afParmDefault(1) = 10
         afParmDefault(2) = 0.25
@@ -69,7 +69,7 @@ Partial Public Class CSystemRhinoSynapse
         afParmNumOptSteps(3) = 0.1
         Dim abFixedParm(3) As Boolean
 
-        Call InitializeSystem(enuSystemClass.Standard)
+        Call InitializeSystem(enuSystemClass.enuSystemClassOscillator)
         Call InitializeDescription("Rhino Synapse", "RhinoSynapse", sDescription)
         Call InitializeDisplaySettings(sPlotArray.Length, sPlotArray, aePlotColor, aePlotTextureStyle, anPlotWidth)
         Call InitializeParameters(sParmArray.Length, sParmArray, aeParmType, afParmDefault)
@@ -92,9 +92,9 @@ Partial Public Class CSystemRhinoSynapse
                                 ByVal oDP As CNSDPBase, _
                                 ByVal oSignals As CSignalsBase, _
                                 ByVal oIndicators As CIndicatorLibBase)
-        ' Always covers all records from 0 to NumRec, regardless of nStartRec and nEndRec, without
+        ' Always covers all records from 0 to NumRec - 1, regardless of nStartRec and nEndRec, without
         ' plotting.
-        RunSignals(0, oDP.NumRec, oDP, oSignals, oIndicators, Nothing, False)
+        RunSignals(0, oDP.NumRec - 1, oDP, oSignals, oIndicators, Nothing, False)
     End Sub
 
     '*******************************************************************************
@@ -103,7 +103,7 @@ Partial Public Class CSystemRhinoSynapse
                                 ByVal oIndicators As CIndicatorLibBase, _
                                 ByVal oPlot As CSystemPlotBase)
         ' Runs the same full range as CreateSignals with plotting switched on.
-        RunSignals(0, oDP.NumRec, oDP, oSignals, oIndicators, oPlot, True)
+        RunSignals(0, oDP.NumRec - 1, oDP, oSignals, oIndicators, oPlot, True)
     End Sub
 
 End Class

@@ -28,6 +28,10 @@ Public Class CAIProbe
     'relevant rule filter index (corresponds to IndexOfFilter field in interval index dbs)
     Private mnFilterIndex As Integer
 
+    Public Sub New()
+        moAIResults = New CAIResults
+    End Sub
+
     ''' <summary>
     ''' Every getter in this class follows the same pattern. If the exception filter accepts an
     ''' exception, it is logged and the getter returns the type's default, because the assignment

@@ -21,6 +21,16 @@ Public Class CAIResult
     ' specify whether the bool resides within a "group"  or not
     Private mbGroup As Boolean
 
+    Public Sub New(ByVal bSystem As Boolean, ByVal fValue As Single)
+        mbSystem = bSystem
+        mfValue = fValue
+    End Sub
+
+    Public Sub New(ByVal bSystem As Boolean, ByVal fValue As Single, ByVal bCondition As Boolean)
+        Me.New(bSystem, fValue)
+        mbCondition = bCondition
+    End Sub
+
 
     Public Property SystemBased() As Boolean
         Get

@@ -13,6 +13,27 @@ Implements ISerializable
 
 Private moDataTable As DataTable
 
+   Public Sub New(ByVal oDataTable As DataTable)
+      moDataTable = oDataTable
+   End Sub
+
+   ''' <summary>
+   ''' Rebuilds the table from the column names, column types and row values GetObjectData wrote.
+   ''' </summary>
+   Protected Sub New(ByVal oData As SerializationInfo, ByVal oContext As StreamingContext)
+      Dim axColNames As ArrayList = DirectCast(oData.GetValue("ColNames", GetType(ArrayList)), ArrayList)
+      Dim axColTypes As ArrayList = DirectCast(oData.GetValue("ColTypes", GetType(ArrayList)), ArrayList)
+      Dim axDataRows As ArrayList = DirectCast(oData.GetValue("DataRows", GetType(ArrayList)), ArrayList)
+
+      moDataTable = New DataTable
+      For i As Integer = 0 To axColNames.Count - 1
+         moDataTable.Columns.Add(CStr(axColNames(i)), Type.GetType(CStr(axColTypes(i))))
+      Next
+      For Each aoValues As Object() In axDataRows
+         moDataTable.Rows.Add(aoValues)
+      Next
+   End Sub
+
    Public ReadOnly Property DataTable() As DataTable
    Get
       Dim sNativeError As String = String.Empty

@@ -175,7 +175,7 @@ Public Class CBusy
 
             If Me.mnIndex < MAX_DEPTH Then
                 Me.mnIndex = Me.mnIndex + 1
-                Me.maMouse(mnIndex).nMousePointer = enuMousePointers.moHourGlass
+                Me.maMouse(mnIndex).nMousePointer = enuMousePointers.enuHourGlass
                 UpdateMouse()
             End If
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sWhere)
@@ -220,7 +220,7 @@ Public Class CBusy
                 Me.mnIndex = Me.mnIndex + 1
                 ' The form and listeners receive only moMAX; the cursor object itself is reachable
                 ' only through the MouseIcon getter.
-                Me.maMouse(mnIndex).nMousePointer = enuMousePointers.moMAX
+                Me.maMouse(mnIndex).nMousePointer = enuMousePointers.enuCustom
                 Me.maMouse(mnIndex).icMouseIcon = oIcon
                 UpdateMouse()
             End If
@@ -248,7 +248,7 @@ Public Class CBusy
                         Me.MouseIcon = New Cursor(ms)
                         ms.Dispose()
                     Else
-                        Pointer = enuMousePointers.moSizeNS
+                        Pointer = enuMousePointers.enuSizeNS
                     End If
 
                 Else
@@ -284,7 +284,7 @@ Public Class CBusy
                     Me.MouseIcon = New Cursor(ms)
                     ms.Dispose()
                 Else
-                    Pointer = enuMousePointers.moSizeNS
+                    Pointer = enuMousePointers.enuSizeNS
                 End If
             End If
 
@@ -292,7 +292,7 @@ Public Class CBusy
         End Set
     End Property
 
-    Public Property MouseForm() As INSMouseForm Implements INSMouse.MouseForm
+    Public Property MouseForm() As INSMouseForm
         Get
             Dim sWhere As String = String.Empty
             Try
@@ -333,7 +333,7 @@ Public Class CBusy
     End Sub
 
 
-    Public Property UIProcessStatus() As IOTProcessStatus Implements INSMouse.UIProcessStatus
+    Public Property UIProcessStatus() As IOTProcessStatus
         Get
             Dim sWhere As String = String.Empty
             Try

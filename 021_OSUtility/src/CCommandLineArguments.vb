@@ -16,6 +16,19 @@ Partial Public Class CCommandLineArguments
     Private mcolMatches As MatchCollection
 
     ''' <summary>
+    ''' Starts with no valid arguments; AddArgument adds them.
+    ''' </summary>
+    Public Sub New()
+        masArguments = New String() {}
+        mabData = New Boolean() {}
+    End Sub
+
+    Public Sub New(ByVal sCommand As String)
+        Me.New()
+        msCommand = sCommand
+    End Sub
+
+    ''' <summary>
     ''' Adds an argument to the list of valid arguments
     ''' </summary>
     ''' <param name="sArgument">The name of the argument.</param>

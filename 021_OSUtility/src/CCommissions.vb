@@ -500,7 +500,7 @@ Public Class CCommissions
             ' soNone returns 0 at once. Any symbol type not listed below also returns 0, as does a
             ' calculation method other than FixedValue or PercentPrice, because dCommissions
             ' starts at 0.
-            If nSymbolType = enuSymbolType.soNone Then
+            If nSymbolType = enuSymbolType.enuSymbolTypeNotSet Then
                 CalculateCommissions = 0#
                 Exit Function
             End If
@@ -508,13 +508,13 @@ Public Class CCommissions
             Select Case nSymbolType
                 ' soFX is charged with the stock settings; soForex is handled by its own branch
                 ' below.
-                Case enuSymbolType.soEquity, enuSymbolType.soIndex, enuSymbolType.soFX, enuSymbolType.soSingleStockFuture, enuSymbolType.soStockIndex
+                Case enuSymbolType.enuSymbolTypeStock, enuSymbolType.enuSymbolTypeIndex, enuSymbolType.enuSymbolTypeForexBase, enuSymbolType.enuSymbolTypeStock, enuSymbolType.enuSymbolTypeIndex
                     Select Case mnCommissionTypeStocks
-                        Case enuCalculationMethod.FixedValue
+                        Case enuCalculationMethod.enuCalculationMethodNet
 
                             dCommissions = mdCommissionStocks
 
-                        Case enuCalculationMethod.PercentPrice
+                        Case enuCalculationMethod.enuCalculationMethodPercent
 
                             ' The rate is a percent of one unit's price: 0.1 percent of 50.00 is
                             ' 0.05, which the per-share step then multiplies by quantity.
@@ -522,7 +522,7 @@ Public Class CCommissions
 
                     End Select
                     Select Case mnCommissionReferenceStocks
-                        Case enuCommissionReference.PerShare
+                        Case enuCommissionReference.enuShareContract
 
                             ' Only shares beyond the limit are charged at the incremental rate;
                             ' the first Limit shares keep the base rate. With a base of 0.01 per
@@ -537,9 +537,9 @@ Public Class CCommissions
                                 dCommissions *= mnIncrementalCommissionLimit
 
                                 Select Case mnIncrementalCommissionType
-                                    Case enuCalculationMethod.FixedValue
+                                    Case enuCalculationMethod.enuCalculationMethodNet
                                         dMiscCommission = mdIncrementalCommission * (System.Math.Abs(dQuantity) - mnIncrementalCommissionLimit)
-                                    Case enuCalculationMethod.PercentPrice
+                                    Case enuCalculationMethod.enuCalculationMethodPercent
                                         ' Percent mode charges the incremental percent of price
                                         ' for each extra share. For example, 0.05 percent, 300
                                         ' extra shares and a price of 40 give 0.05 × 300 / 100 ×
@@ -553,7 +553,7 @@ Public Class CCommissions
 
                         ' Per order leaves the base amount unchanged regardless of quantity, and
                         ' the incremental tier does not apply.
-                        Case enuCommissionReference.PerOrder
+                        Case enuCommissionReference.enuTrade
 
                     End Select
 
@@ -562,9 +562,9 @@ Public Class CCommissions
                     ' this stock-like group.
                     If mbMaxCommissionEnabled Then
                         Select Case mnMaxCommissionType
-                            Case enuCalculationMethod.FixedValue
+                            Case enuCalculationMethod.enuCalculationMethodNet
                                 dCommissions = System.Math.Min(dCommissions, mdMaxCommission)
-                            Case enuCalculationMethod.PercentPrice
+                            Case enuCalculationMethod.enuCalculationMethodPercent
                                 ' A percent cap is measured against the whole trade value, while a
                                 ' fixed cap is an absolute amount. For example, 1 percent of 50.00
                                 ' times 200 shares caps the commission at 100.00.
@@ -574,14 +574,14 @@ Public Class CCommissions
                     If mbMinCommissionEnabled Then dCommissions = System.Math.Max(dCommissions, mdMinCommission)
 
                 ' Fund commission is never multiplied by quantity, and no cap or minimum applies.
-                Case enuSymbolType.soMutualFund
+                Case enuSymbolType.enuSymbolTypeFund
 
                     Select Case mnCommissionTypeFunds
-                        Case enuCalculationMethod.FixedValue
+                        Case enuCalculationMethod.enuCalculationMethodNet
 
                             dCommissions = mdCommissionFunds
 
-                        Case enuCalculationMethod.PercentPrice
+                        Case enuCalculationMethod.enuCalculationMethodPercent
 
                             ' Funds apply the percent once per order, so 1 percent at a price of
                             ' 20.00 is 0.20 whatever the quantity.
@@ -589,20 +589,20 @@ Public Class CCommissions
 
                     End Select
 
-                Case enuSymbolType.soEquityOption
+                Case enuSymbolType.enuSymbolTypeOption
 
                     ' The per-contract fee scales with quantity, while the per-trade fee is added
                     ' once: 0.75 × 10 contracts + 5.00 = 12.50.
                     dCommissions = (mdCommissionOptionsPerContract * Math.Abs(dQuantity)) + mdCommissionOptionsPerTrade
 
-                Case enuSymbolType.soFutureCommodities, enuSymbolType.soFutureIndex, enuSymbolType.soFutureInterest
+                Case enuSymbolType.enuSymbolTypeCommodity, enuSymbolType.enuSymbolTypeFuture, enuSymbolType.enuSymbolTypeFuture
 
                     Select Case mnCommissionTypeFutures
-                        Case enuCalculationMethod.FixedValue
+                        Case enuCalculationMethod.enuCalculationMethodNet
 
                             dCommissions = mdCommissionFutures
 
-                        Case enuCalculationMethod.PercentPrice
+                        Case enuCalculationMethod.enuCalculationMethodPercent
 
                             dCommissions = (mdCommissionFutures / 100#) * dPrice
 
@@ -610,12 +610,12 @@ Public Class CCommissions
 
                     ' Unlike stocks, futures have no incremental tier, cap or minimum.
                     Select Case mnCommissionReferenceFutures
-                        Case enuCommissionReference.PerOrder
+                        Case enuCommissionReference.enuTrade
 
-                        Case enuCommissionReference.PerShare
+                        Case enuCommissionReference.enuShareContract
                             dCommissions *= Math.Abs(dQuantity)
                     End Select
-                Case enuSymbolType.soForex
+                Case enuSymbolType.enuSymbolTypeForex
                     ' Forex is charged only on the entry side; an exit call returns 0. oProfitData
                     ' is read only in this branch, so other symbol types never touch it.
                     If bEntry Then

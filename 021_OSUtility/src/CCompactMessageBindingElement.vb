@@ -17,6 +17,14 @@ Partial Public Class CCompactMessageBindingElement
    Public Sub New()
    End Sub
 
+   ''' <summary>
+   ''' The copy Clone makes: the same inner element, and this one as its base.
+   ''' </summary>
+   Public Sub New(ByVal oBaseBindingElement As CCompactMessageBindingElement)
+      moBaseBindingElement = oBaseBindingElement
+      moInnerBindingElement = oBaseBindingElement.moInnerBindingElement
+   End Sub
+
    Public Sub SetInnerBindingElement(ByVal oInnerBindingElement As MessageEncodingBindingElement)
 
       Dim sNativeInfo As String = String.Empty

@@ -11,6 +11,13 @@ Public Class CCompactMessageEncoder
 
    Private ReadOnly moInnerEncoder As MessageEncoder
 
+   ''' <summary>
+   ''' Messages are written and read by oInnerEncoder and gzip-compressed around it.
+   ''' </summary>
+   Public Sub New(ByVal oInnerEncoder As MessageEncoder)
+      moInnerEncoder = oInnerEncoder
+   End Sub
+
    Public Overloads Overrides Function ReadMessage(ByVal oBuffer As System.ArraySegment(Of Byte), _
                  ByVal oBufferManager As System.ServiceModel.Channels.BufferManager, _
                  ByVal sContentType As String) As System.ServiceModel.Channels.Message

@@ -7,6 +7,11 @@ Public Class CCompactMessageFactory
    Private moEncoder As CCompactMessageEncoder
    Private moInnerFactory As MessageEncoderFactory
 
+   Public Sub New(ByVal oInnerFactory As MessageEncoderFactory)
+      moInnerFactory = oInnerFactory
+      moEncoder = New CCompactMessageEncoder(oInnerFactory.Encoder)
+   End Sub
+
    Public Overrides ReadOnly Property Encoder() As MessageEncoder
 
       Get

@@ -144,12 +144,12 @@ Public Class CEventProcessingManager
 
                 If moEventsPriority.ContainsKey(nEvent) = False Then
                     'DEFAULT PRIORITY FOR NOT ADDED EVENT...
-                    Return EldeLin.enuEventPriority.eFIFO
+                    Return EldeLin.enuEventPriority.enuPriorityNone
                 End If
 
                 ' A STORED EVENT ALWAYS HAS AT LEAST ONE SOURCE, SO PRESENCE ALONE MEANS MAX
                 ' PRIORITY.
-                Return EldeLin.enuEventPriority.eMaxPriority
+                Return EldeLin.enuEventPriority.enuPriorityMax
             End SyncLock
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeErrorInfo)

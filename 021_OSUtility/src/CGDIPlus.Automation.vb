@@ -428,7 +428,7 @@ Partial Public Class CGDIPlus
                 .nFlags = nFlags
                 ' PCD_DRAWMODENOT makes DrawPrimitiveLines draw a reversible line straight
                 ' onto the screen.
-                .bXOR = (mnDrawMode = EldeLin.enuPCDDrawMode.PCD_DRAWMODENOT)
+                .bXOR = (mnDrawMode = EldeLin.enuPCDDrawMode.enuDrawNot)
             End With
         End With
 
@@ -523,7 +523,7 @@ Partial Public Class CGDIPlus
     ''' In buffer mode the text goes into the active buffer. Otherwise the non-buffered buffer
     ''' is emptied, receives just this string and paints it immediately when a Graphics is set.
     ''' </summary>
-    Private Sub Text(ByVal sText As String, ByVal fX As Single, ByVal fY As Single, ByVal fWidth As Single, ByVal fHeight As Single, ByVal oColor As Object, ByVal oFont As Object, Optional ByVal nFormat As EldeLin.enuTextFormat = EldeLin.enuTextFormat.SDRAW_LEFTTOP) Implements EldeLin.IOTPicture.Text
+    Private Sub Text(ByVal sText As String, ByVal fX As Single, ByVal fY As Single, ByVal fWidth As Single, ByVal fHeight As Single, ByVal oColor As Object, ByVal oFont As Object, Optional ByVal nFormat As EldeLin.enuTextFormat = EldeLin.enuTextFormat.enuTextFormatLeftTop) Implements EldeLin.IOTPicture.Text
         Dim nBuffer As Integer
         If mbBufferDrawing Then
             'Text is drawn into graph buffer
@@ -760,8 +760,8 @@ Partial Public Class CGDIPlus
         End Get
         Set(ByVal Value As EldeLin.enuLineStyle)
             ' Out-of-range styles fall back to LS_SOLID instead of raising an error.
-            If Value < EldeLin.enuLineStyle.LS_SOLID Or Value > EldeLin.enuLineStyle.LS_THICKDOT Then
-                Value = EldeLin.enuLineStyle.LS_SOLID 'Set to a default value
+            If Value < EldeLin.enuLineStyle.enuLineStyleSolid Or Value > EldeLin.enuLineStyle.enuLineStyleLast Then
+                Value = EldeLin.enuLineStyle.enuLineStyleSolid 'Set to a default value
             End If
             mnLineStyle = Value
         End Set
@@ -974,34 +974,34 @@ Partial Public Class CGDIPlus
         'Draw different signals
         'DISPLAY_SIGNAL_UP_TRIANGLES
         Select Case nSignal
-            Case EldeLin.enuSignals.DISPLAY_SIGNAL_UP_TRIANGLES
+            Case EldeLin.enuSignals.enuSignalsLong
                 Triangle(fX - fDevX, fY + fDevY, fX, fY - fDevY, fX + fDevX, fY + fDevY, vbBlack Or &HFF000000, &HC000 Or &HFF000000)
                 'DISPLAY_SIGNAL_DOWN_TRIANGLES
-            Case EldeLin.enuSignals.DISPLAY_SIGNAL_DOWN_TRIANGLES
+            Case EldeLin.enuSignals.enuSignalsShort
                 Triangle(fX - fDevX, fY - fDevY, fX + fDevX, fY - fDevY, fX, fY + fDevY, vbBlack Or &HFF000000, vbRed Or &HFF000000)
                 'DISPLAY_SIGNAL_UP_TRIANGLES_FILLED
-            Case EldeLin.enuSignals.DISPLAY_SIGNAL_UP_TRIANGLES_FILLED
+            Case EldeLin.enuSignals.enuSignalsReinforcingLong
                 Triangle(fX - fDevX, fY + fDevY, fX, fY - fDevY, fX + fDevX, fY + fDevY, &HC000 Or &HFF000000, vbWhite Or &HFF000000)
                 'DISPLAY_SIGNAL_DOWN_TRIANGLES_FILLED
-            Case EldeLin.enuSignals.DISPLAY_SIGNAL_DOWN_TRIANGLES_FILLED
+            Case EldeLin.enuSignals.enuSignalsReinforcingShort
                 Triangle(fX - fDevX, fY - fDevY, fX + fDevX, fY - fDevY, fX, fY + fDevY, vbRed Or &HFF000000, vbWhite Or &HFF000000)
                 'DISPLAY_SIGNAL_X
-            Case EldeLin.enuSignals.DISPLAY_SIGNAL_X
+            Case EldeLin.enuSignals.enuSignalsExit
                 ' The X marker is three quarters of the base size: a filled square with a box
                 ' outline drawn over it.
                 fDevX = fDevX * 3 / 4
                 fDevY = fDevY * 3 / 4
-                Line(EldeLin.enuLineFlags.LF_FILLED_BAR, fX - fDevX, fY - fDevY, fX + fDevX, fY + fDevY, 0, &H808000 Or &HFF000000)
-                Line(EldeLin.enuLineFlags.LF_BOX, fX - fDevX, fY - fDevY, fX + fDevX, fY + fDevY, 0, vbBlack Or &HFF000000)
+                Line(EldeLin.enuLineFlags.BF, fX - fDevX, fY - fDevY, fX + fDevX, fY + fDevY, 0, &H808000 Or &HFF000000)
+                Line(EldeLin.enuLineFlags.B, fX - fDevX, fY - fDevY, fX + fDevX, fY + fDevY, 0, vbBlack Or &HFF000000)
                 'DISPLAY_SIGNAL_UP_ARROWS
-            Case EldeLin.enuSignals.DISPLAY_SIGNAL_UP_ARROWS
+            Case EldeLin.enuSignals.enuSignalsTradingLong
                 ' An arrow is a vertical shaft plus two head strokes. Each stroke runs from
                 ' two thirds of the half-width out at fY to the tip.
                 Line(0, fX, fY - fDevY, fX, fY + fDevY, 0, &HC000 Or &HFF000000)
                 Line(0, fX - fDevX * 2 / 3, fY, fX, fY - fDevY, 0, &HC000 Or &HFF000000)
                 Line(0, fX + fDevX * 2 / 3, fY, fX, fY - fDevY, 0, &HC000 Or &HFF000000)
                 'DISPLAY_SIGNAL_DOWN_ARROWS
-            Case EldeLin.enuSignals.DISPLAY_SIGNAL_DOWN_ARROWS
+            Case EldeLin.enuSignals.enuSignalsTradingShort
                 Line(0, fX, fY - fDevY, fX, fY + fDevY, 0, vbRed Or &HFF000000)
                 Line(0, fX - fDevX * 2 / 3, fY, fX, fY + fDevY, 0, vbRed Or &HFF000000)
                 Line(0, fX + fDevX * 2 / 3, fY, fX, fY + fDevY, 0, vbRed Or &HFF000000)

@@ -207,14 +207,14 @@ Partial Public Class CGDIPlus
             ReDim matBuffers(mnNumBuffers - 1)
 
             matBuffers(0).sName = "Default buffer"
-            matBuffers(0).nZOrder = EldeLin.enuZOrder.ZO_NORMAL_BACKGROUND
+            matBuffers(0).nZOrder = EldeLin.enuZOrder.enuZOrderBack
             matBuffers(0).bUsed = True
 
             'Buffer for non-buffered drawing
             mnNonBufferedBuffer = 1
 
             matBuffers(mnNonBufferedBuffer).sName = "Non-buffer drawing"
-            matBuffers(mnNonBufferedBuffer).nZOrder = EldeLin.enuZOrder.ZO_OVEREXTENSION
+            matBuffers(mnNonBufferedBuffer).nZOrder = EldeLin.enuZOrder.enuZOrderFrontFront
             matBuffers(mnNonBufferedBuffer).bUsed = True
             ' The non-buffered buffer starts on scale 0. Line and Text copy the active
             ' buffer's scale into it before each immediate draw.
@@ -236,7 +236,7 @@ Partial Public Class CGDIPlus
             mfOnePixelSizeY = 1
 
             'CGDI.bas
-            mnGraphMode = EldeLin.enuPCDGraphMode.PCD_GRAPHMODE_NORMAL
+            mnGraphMode = EldeLin.enuPCDGraphMode.enuGraphModeNone
 
             ' Must come after moSurface is stored, because Resize leaves scale 0 untouched
             ' while the surface is Nothing.
@@ -338,7 +338,7 @@ Partial Public Class CGDIPlus
                     bValue = True
                     ' Only chart graphs are asked for their dirty state. Any one reporting
                     ' dirty triggers a single full render after the loop.
-                    If oGraph.Type = EldeLin.enuGraphType.GT_CHART Then
+                    If oGraph.Type = EldeLin.enuGraphType.enuGraphTypeChart Then
                         bDirty = bDirty Or oGraph.Dirty()
                     End If
                 End If
@@ -395,7 +395,7 @@ Partial Public Class CGDIPlus
 
             For Each oGraph As EldeLin.IOTGraph In mcolGraphs.Values
                 If oGraph.MouseDown(nButton, nShift, fX, fY, 0, 0, 0, 0) Then
-                    If oGraph.Type = EldeLin.enuGraphType.GT_CHART Then
+                    If oGraph.Type = EldeLin.enuGraphType.enuGraphTypeChart Then
                         bDirty = bDirty Or oGraph.Dirty()
                     End If
                 End If
@@ -427,7 +427,7 @@ Partial Public Class CGDIPlus
 
             For Each oGraph As EldeLin.IOTGraph In mcolGraphs.Values
                 If oGraph.MouseMove(nButton, nShift, fX, fY, 0, 0, 0, 0) Then
-                    If oGraph.Type = EldeLin.enuGraphType.GT_CHART Then
+                    If oGraph.Type = EldeLin.enuGraphType.enuGraphTypeChart Then
                         bDirty = bDirty Or oGraph.Dirty()
                     End If
                 End If
@@ -459,7 +459,7 @@ Partial Public Class CGDIPlus
 
             For Each oGraph As EldeLin.IOTGraph In mcolGraphs.Values
                 If oGraph.MouseUp(nButton, nShift, fX, fY, 0, 0, 0, 0) Then
-                    If oGraph.Type = EldeLin.enuGraphType.GT_CHART Then
+                    If oGraph.Type = EldeLin.enuGraphType.enuGraphTypeChart Then
                         bDirty = bDirty Or oGraph.Dirty()
                     End If
                 End If
@@ -647,7 +647,7 @@ Partial Public Class CGDIPlus
                 CScaling.ConvertCoordinates(matScales(.nScale), True, .atLines(nI).fX1, .atLines(nI).fY1, X1, Y1)
                 CScaling.ConvertCoordinates(matScales(.nScale), True, .atLines(nI).fX2, .atLines(nI).fY2, X2, Y2)
 
-                If .atLines(nI).nFlags <> EldeLin.enuLineFlags.LF_FILLED_BAR Then
+                If .atLines(nI).nFlags <> EldeLin.enuLineFlags.BF Then
                     'set the pen to the correct color and style
                     If Not .atLines(nI).oColor.Equals(o.Color) Or .atLines(nI).nLineStyle <> o.DashStyle Then
                         'dispose of the old pen and create the new one.
@@ -666,7 +666,7 @@ Partial Public Class CGDIPlus
                 End If
 
 
-                If .atLines(nI).nFlags = EldeLin.enuLineFlags.LF_BOX Then
+                If .atLines(nI).nFlags = EldeLin.enuLineFlags.B Then
                     'Drawing a box
                     'calling drawrectangle() causes half-pixel rendering problems.
                     'the corners are messed up, and the top is one pixel high.  
@@ -682,7 +682,7 @@ Partial Public Class CGDIPlus
 
                     'draw again with lyne compensated coordinates to make thin box borders correct
                     oGraphics.DrawRectangle(o, X1, Y1, X2 - X1, Y2 - Y1)
-                ElseIf .atLines(nI).nFlags = EldeLin.enuLineFlags.LF_FILLED_BAR Then
+                ElseIf .atLines(nI).nFlags = EldeLin.enuLineFlags.BF Then
                     'Drawing a filled rectangle
                     'make negative height bars a blob long enough to draw (one pixel)
                     If Y2 - Y1 < 0 Then
@@ -955,22 +955,22 @@ Partial Public Class CGDIPlus
 
         'Check the vertical alighnment
         oDrawFormat.LineAlignment = StringAlignment.Near
-        If (nFormat And EldeLin.enuTextFormat.SDRAW_BOTTOM) <> 0 Then oDrawFormat.LineAlignment = StringAlignment.Far
-        If (nFormat And EldeLin.enuTextFormat.SDRAW_CENTER_VER) <> 0 Then oDrawFormat.LineAlignment = StringAlignment.Center
+        If (nFormat And EldeLin.enuTextFormat.enuTextFormatBottom) <> 0 Then oDrawFormat.LineAlignment = StringAlignment.Far
+        If (nFormat And EldeLin.enuTextFormat.enuTextFormatVCenter) <> 0 Then oDrawFormat.LineAlignment = StringAlignment.Center
 
         'Check horizontal alighnment
         oDrawFormat.Alignment = StringAlignment.Near
-        If (nFormat And EldeLin.enuTextFormat.SDRAW_CENTER_HOR) <> 0 Then oDrawFormat.Alignment = StringAlignment.Center
-        If (nFormat And EldeLin.enuTextFormat.SDRAW_RIGHT) <> 0 Then oDrawFormat.Alignment = StringAlignment.Far
+        If (nFormat And EldeLin.enuTextFormat.enuTextFormatHCenter) <> 0 Then oDrawFormat.Alignment = StringAlignment.Center
+        If (nFormat And EldeLin.enuTextFormat.enuTextFormatRight) <> 0 Then oDrawFormat.Alignment = StringAlignment.Far
 
         'Check trimming options
-        If (nFormat And EldeLin.enuTextFormat.SDRAW_PATH_ELLIPSIS) <> 0 Then oDrawFormat.Trimming = StringTrimming.EllipsisPath
-        If (nFormat And EldeLin.enuTextFormat.SDRAW_WORD_ELLIPSIS) <> 0 Then oDrawFormat.Trimming = StringTrimming.EllipsisWord
-        If (nFormat And EldeLin.enuTextFormat.SDRAW_END_ELLIPSIS) <> 0 Then oDrawFormat.Trimming = StringTrimming.EllipsisCharacter
+        If (nFormat And EldeLin.enuTextFormat.enuTextFormatPathEllipsis) <> 0 Then oDrawFormat.Trimming = StringTrimming.EllipsisPath
+        If (nFormat And EldeLin.enuTextFormat.enuTextFormatWordEllipsis) <> 0 Then oDrawFormat.Trimming = StringTrimming.EllipsisWord
+        If (nFormat And EldeLin.enuTextFormat.enuTextFormatEndEllipsis) <> 0 Then oDrawFormat.Trimming = StringTrimming.EllipsisCharacter
 
         'Check for other options
-        If (nFormat And EldeLin.enuTextFormat.SDRAW_NO_CLIP) <> 0 Then oDrawFormat.FormatFlags = StringFormatFlags.NoWrap Or StringFormatFlags.NoClip 'Don't clip the string if extends the draw region
-        If (nFormat And EldeLin.enuTextFormat.SDRAW_NO_PREFIX) <> 0 Then oDrawFormat.HotkeyPrefix = System.Drawing.Text.HotkeyPrefix.None 'No ampersand prefix
+        If (nFormat And EldeLin.enuTextFormat.enuTextFormatNoClip) <> 0 Then oDrawFormat.FormatFlags = StringFormatFlags.NoWrap Or StringFormatFlags.NoClip 'Don't clip the string if extends the draw region
+        If (nFormat And EldeLin.enuTextFormat.enuTextFormatNoPrefix) <> 0 Then oDrawFormat.HotkeyPrefix = System.Drawing.Text.HotkeyPrefix.None 'No ampersand prefix
     End Sub
 
     ''' <summary>

@@ -111,7 +111,7 @@ Partial Public Class CGlobals
             Try
                 ' Fixed value, so every read reports enuHF; changing the release type means
                 ' editing this line.
-                RELEASE_TYPE = enuReleaseType.enuHF
+                RELEASE_TYPE = enuReleaseType.OFFICIALRELEASE
             Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), lzSource)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & _
                                         "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & lzSource, False)

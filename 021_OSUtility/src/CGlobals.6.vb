@@ -536,14 +536,14 @@ Partial Public Class CGlobals
         End If
 
         Select Case goGlobals.Mode
-            Case EldeLin.enuMode.ModeReplay                    'class Globals  -- main enum var replay mode
+            Case EldeLin.enuMode.GAME_MODE                    'class Globals  -- main enum var replay mode
                 GetTestingEnvironment = enuTestingEnvironment.enuTestingEnvironmentGame
                 Exit Function
             Case Else
                 ' A test profile counts only in real-time or data-collect mode with a profile
                 ' loaded. In every other mode the result falls through to Default.
-                If (goGlobals.Mode = EldeLin.enuMode.ModeRealTime Or goGlobals.Mode = EldeLin.enuMode.ModeDataCollect) And goProfile IsNot Nothing Then  'testprofile only in realtime mode   --  T.P. arrives after successful login in realtime
-                    If goProfile.ProfileMode = EldeLin.enuProfileMode.lItem Then
+                If (goGlobals.Mode = EldeLin.enuMode.REAL_MODE Or goGlobals.Mode = EldeLin.enuMode.AUTO_MODE) And goProfile IsNot Nothing Then  'testprofile only in realtime mode   --  T.P. arrives after successful login in realtime
+                    If goProfile.ProfileMode = EldeLin.enuProfileMode.enuTest Then
                         'user not satisfied with data in Playalong, asked for a test profile
                         'set this flag in login only, not when jump button
                         GetTestingEnvironment = enuTestingEnvironment.enuTestingEnvironmentTestProfile

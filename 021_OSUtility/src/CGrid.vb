@@ -35,6 +35,23 @@ Public Class CGrid
     Dim mbPageOneRow As Boolean
     Dim mcolNoSelectCols As ArrayList ' Collection of column index that should not be selected
 
+    ''' <summary>
+    ''' Mouse moves and key releases on oGrid drive the selection from here; MouseDown and
+    ''' MouseUp are forwarded by the owner. Drag scrolling runs at 20 rows per second.
+    ''' </summary>
+    Public Sub New(ByVal oGrid As C1TrueDBGrid, ByVal nMultiSelect As enuMultiSelect, ByVal bAllowSort As Boolean)
+        moGrid = oGrid
+        mnMultiSelect = nMultiSelect
+        mbAllowSort = bAllowSort
+        mcolSelection = New ArrayList
+        mcolSavedValues = New ArrayList
+        mcolNoSelectCols = New ArrayList
+        mnRowsPerSecond = 20
+        moTimer = New Timers.Timer
+        AddHandler moGrid.MouseMove, AddressOf MouseMove
+        AddHandler moGrid.KeyUp, AddressOf KeyUp
+    End Sub
+
     Public Shared Sub InitGrid(oGrid As C1TrueDBGrid)
         Const ProcName As String = "InitGrid"
         Dim sNativeError As String = String.Empty

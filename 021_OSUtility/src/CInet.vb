@@ -155,6 +155,21 @@ Public Class CInet
 
 #End Region
 
+#Region " Public Constructors "
+
+	''' <summary>
+	''' nTimeout is in seconds. bEncoding posts the values URL-encoded as name=value pairs;
+	''' without it the values are posted as they are, one after another.
+	''' </summary>
+	Public Sub New(ByVal nTimeout As Integer, ByVal bEncoding As Boolean)
+		moCookies = New CookieContainer
+		moResetEvent = New ManualResetEvent(False)
+		mnTimeout = nTimeout
+		mbEncoding = bEncoding
+	End Sub
+
+#End Region
+
 #Region " Public Events "
 
 	Public Event StatusUpdate(ByVal sMsg As String)

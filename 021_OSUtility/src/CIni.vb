@@ -83,6 +83,38 @@ Partial Public Class CIni
     ''' </summary>
     Public Shared mnSaveCount As Long
 
+#Region "Constructors"
+    ''' <summary>
+    ''' Starts in memory with an empty cache; Initialize or SwitchToDB attach a table later.
+    ''' </summary>
+    Public Sub New()
+        mcolData = New SortedList(Of String, SortedList)(StringComparer.CurrentCultureIgnoreCase)
+    End Sub
+
+    Public Sub New(ByVal sPath As String, ByVal sTable As String)
+        Me.New()
+        Initialize(sPath, sTable)
+    End Sub
+
+    Public Sub New(ByVal sPath As String, ByVal sTable As String, ByVal sPassword As String)
+        Me.New()
+        Initialize(sPath, sTable, sPassword)
+    End Sub
+
+    ''' <summary>
+    ''' Without oDB this opens sPath as the other overloads do, creating the file when missing.
+    ''' </summary>
+    <CLSCompliant(False)> _
+    Public Sub New(ByVal sPath As String, ByVal sTable As String, ByVal sPassword As String, ByVal oDB As DAO.Database)
+        Me.New()
+        If oDB Is Nothing Then
+            Initialize(sPath, sTable, sPassword)
+        Else
+            Initialize(sPath, sTable, sPassword, oDB, Nothing)
+        End If
+    End Sub
+#End Region
+
 #Region "Serialization"
     ''' <summary>
     ''' Only the cache is serialized. The restored object has no database or table, and mbDatabase

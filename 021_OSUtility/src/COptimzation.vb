@@ -23,7 +23,8 @@ Public Class COptimzation
                         Return Int32.MinValue
                     End If
 
-                    fValue = (fMax - fMin) / fIncrement
+                    ' Values tried: Min, Min + Increment, ... up to Max (10 to 20 by 2 is 6 values).
+                    fValue = Int((fMax - fMin) / fIncrement) + 1
                     ' A negative increment makes the quotient negative.
                     If fValue < 0 Then
                         Return Int32.MinValue

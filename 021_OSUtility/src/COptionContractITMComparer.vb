@@ -3,6 +3,10 @@ Public Class COptionContractITMComparer
 
     Private mfStock As Single
 
+    Public Sub New(ByVal fStock As Single)
+        mfStock = fStock
+    End Sub
+
     Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.IComparer.Compare
         Dim oContractX As EldeLin.IOptionContract
         Dim oContractY As EldeLin.IOptionContract

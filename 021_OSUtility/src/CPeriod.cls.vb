@@ -46,6 +46,46 @@ Partial Public Class CPeriod
     ''' </summary>
     Private msParameters As String
 
+    ''' <summary>
+    ''' The wording of GetDescription: regular (upper case), nice case, short and extra short, each
+    ''' also translated (TL).
+    ''' </summary>
+    Public Enum enuCPeriodDescription
+        enuRegular
+        enuRegularTL
+        enuNiceCase
+        enuNiceCaseTL
+        enuShort
+        enuShortTL
+        enuXShort
+        enuXShortTL
+    End Enum
+
+    Public Sub New()
+    End Sub
+
+    ''' <summary>
+    ''' The base timeframe is the timeframe itself, as the profile's default timeframes set it.
+    ''' </summary>
+    Public Sub New(ByVal nPeriodicity As EldeLin.enuPeriodicity, ByVal nCompression As Short)
+        Initialize(nPeriodicity, nCompression, nPeriodicity, nCompression, String.Empty)
+    End Sub
+
+    Public Sub New(ByVal nPeriodicity As EldeLin.enuPeriodicity, ByVal nCompression As Short, ByVal nBasePeriodicity As EldeLin.enuPeriodicity, ByVal nBaseCompression As Short, ByVal sParameters As String)
+        Initialize(nPeriodicity, nCompression, nBasePeriodicity, nBaseCompression, sParameters)
+    End Sub
+
+    ''' <summary>
+    ''' Copies the timeframe and the analysis settings of oPeriod.
+    ''' </summary>
+    Public Sub New(ByVal oPeriod As CPeriod)
+        Initialize(oPeriod.mnPeriodicity, oPeriod.mnCompression, oPeriod.mnBasePeriodicity, oPeriod.mnBaseCompression, oPeriod.msParameters)
+        mbAnalyzeStrategies = oPeriod.mbAnalyzeStrategies
+        mbAnalyzePatterns = oPeriod.mbAnalyzePatterns
+        mnLastBars = oPeriod.mnLastBars
+        mnMinRecs = oPeriod.mnMinRecs
+    End Sub
+
     '---------------------------------------------------------------------------------------
     ' Method: Initialize
     '---------------------------------------------------------------------------------------
@@ -172,8 +212,8 @@ Partial Public Class CPeriod
                 End If
             Else
                 'MTS VERSION...
-                Dim ftaDaily As EldeLin.INSTradePeriodPC = goTradePeriodMgr(EldeLin.enuPeriodicity.PERIODICITY_DAY, 1)
-                Dim ftaWeekly As EldeLin.INSTradePeriodPC = goTradePeriodMgr(EldeLin.enuPeriodicity.PERIODICITY_WEEK, 1)
+                Dim ftaDaily As EldeLin.INSTradePeriodPC = goTradePeriodMgr(EldeLin.enuPeriodicity.enuPeriodDaily, 1)
+                Dim ftaWeekly As EldeLin.INSTradePeriodPC = goTradePeriodMgr(EldeLin.enuPeriodicity.enuPeriodWeekly, 1)
                 ' dt is the weekly trade date before the one made from a fixed reference date.
                 Dim dt As Date = ftaWeekly.PrevTradeDate(ftaWeekly.MakeTradeDate(New Date(2009, 11, 22)))
                 ' The daily bars between those two weekly dates give the trading days in one week.
@@ -187,27 +227,27 @@ Partial Public Class CPeriod
                 ' week this gives WEEK 5, MONTH 22, QUARTER 65 and YEAR 260, so 2 MONTHS (44)
                 ' sorts above 8 WEEKS (40). Any periodicity not listed keeps a count of 0 and
                 ' sorts below all of these.
-                If nPeriodicityX = EldeLin.enuPeriodicity.PERIODICITY_DAY Then
+                If nPeriodicityX = EldeLin.enuPeriodicity.enuPeriodDaily Then
                     nDaysPerX = nCompressionX
-                ElseIf nPeriodicityX = EldeLin.enuPeriodicity.PERIODICITY_WEEK Then
+                ElseIf nPeriodicityX = EldeLin.enuPeriodicity.enuPeriodWeekly Then
                     nDaysPerX = (nBarsPerDay * nCompressionX)
-                ElseIf nPeriodicityX = EldeLin.enuPeriodicity.PERIODICITY_MONTH Then
+                ElseIf nPeriodicityX = EldeLin.enuPeriodicity.enuPeriodMonthly Then
                     nDaysPerX = CInt(Math.Round(nBarsPerDay * 4.4) * nCompressionX)
-                ElseIf nPeriodicityX = EldeLin.enuPeriodicity.PERIODICITY_QUARTER Then
+                ElseIf nPeriodicityX = EldeLin.enuPeriodicity.enuPeriodQuarterly Then
                     nDaysPerX = nBarsPerDay * 13 * nCompressionX
-                ElseIf nPeriodicityX = EldeLin.enuPeriodicity.PERIODICITY_YEAR Then
+                ElseIf nPeriodicityX = EldeLin.enuPeriodicity.enuPeriodYearly Then
                     nDaysPerX = nBarsPerDay * 52 * nCompressionX
                 End If
 
-                If nPeriodicityY = EldeLin.enuPeriodicity.PERIODICITY_DAY Then
+                If nPeriodicityY = EldeLin.enuPeriodicity.enuPeriodDaily Then
                     nDaysPerY = nCompressionY
-                ElseIf nPeriodicityY = EldeLin.enuPeriodicity.PERIODICITY_WEEK Then
+                ElseIf nPeriodicityY = EldeLin.enuPeriodicity.enuPeriodWeekly Then
                     nDaysPerY = (nBarsPerDay * nCompressionY)
-                ElseIf nPeriodicityY = EldeLin.enuPeriodicity.PERIODICITY_MONTH Then
+                ElseIf nPeriodicityY = EldeLin.enuPeriodicity.enuPeriodMonthly Then
                     nDaysPerY = CInt(Math.Round(nBarsPerDay * 4.4) * nCompressionY)
-                ElseIf nPeriodicityY = EldeLin.enuPeriodicity.PERIODICITY_QUARTER Then
+                ElseIf nPeriodicityY = EldeLin.enuPeriodicity.enuPeriodQuarterly Then
                     nDaysPerY = nBarsPerDay * 13 * nCompressionY
-                ElseIf nPeriodicityY = EldeLin.enuPeriodicity.PERIODICITY_YEAR Then
+                ElseIf nPeriodicityY = EldeLin.enuPeriodicity.enuPeriodYearly Then
                     nDaysPerY = nBarsPerDay * 52 * nCompressionY
                 End If
 
@@ -411,7 +451,7 @@ Partial Public Class CPeriod
 
         Try
             Dim sPcUnit As String = String.Empty
-            Dim sParamUnit As EldeLin.enuPriceUnit = enuPriceUnit.enuDollar
+            Dim sParamUnit As EldeLin.enuPriceUnit = enuPriceUnit.enuPriceUnitPoints
 
             ' The parameters string must have the layout BuildPeriodParamsString writes:
             ' value|unit|ATR periods|user parameter|update-on-ticks flag. Without parameters, a
@@ -430,24 +470,24 @@ Partial Public Class CPeriod
             ' "Shares") otherwise. Percent prints "%". Any other unit prints the ATR length,
             ' "A(14)" or "Atr(14)" for example, with "AV"/"AvgVol" for volume bars.
             If CPeriod.HasParameters(nPeriodicity) Then
-                If sParamUnit = EldeLin.enuPriceUnit.enuDollar Then
+                If sParamUnit = EldeLin.enuPriceUnit.enuPriceUnitPoints Then
                     If nFormat = enuCPeriodDescription.enuShort OrElse _
                     nFormat = enuCPeriodDescription.enuShortTL OrElse _
                     nFormat = enuCPeriodDescription.enuXShort OrElse _
                     nFormat = enuCPeriodDescription.enuXShortTL Then
-                        sPcUnit = modUtility.TIIf(nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_SHARE, "S", "P")
+                        sPcUnit = modUtility.TIIf(nPeriodicity = EldeLin.enuPeriodicity.enuPeriodVolume, "S", "P")
                     Else
-                        sPcUnit = modUtility.TIIf(nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_SHARE, "Shares", "Pt")
+                        sPcUnit = modUtility.TIIf(nPeriodicity = EldeLin.enuPeriodicity.enuPeriodVolume, "Shares", "Pt")
                     End If
-                ElseIf sParamUnit = EldeLin.enuPriceUnit.enuPct Then
+                ElseIf sParamUnit = EldeLin.enuPriceUnit.enuPriceUnitPercent Then
                     sPcUnit = "%"
                 ElseIf nFormat = enuCPeriodDescription.enuShort OrElse _
                 nFormat = enuCPeriodDescription.enuShortTL OrElse _
                 nFormat = enuCPeriodDescription.enuXShort OrElse _
                 nFormat = enuCPeriodDescription.enuXShortTL Then
-                    sPcUnit = modUtility.TIIf(nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_SHARE, "AV(", "A(") & nATRPeriods.ToString & ")"
+                    sPcUnit = modUtility.TIIf(nPeriodicity = EldeLin.enuPeriodicity.enuPeriodVolume, "AV(", "A(") & nATRPeriods.ToString & ")"
                 Else
-                    sPcUnit = modUtility.TIIf(nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_SHARE, "AvgVol(", "Atr(") & nATRPeriods.ToString & ")"
+                    sPcUnit = modUtility.TIIf(nPeriodicity = EldeLin.enuPeriodicity.enuPeriodVolume, "AvgVol(", "Atr(") & nATRPeriods.ToString & ")"
                 End If
                 ' A nonzero user parameter is appended as ";R<value>", which ParseTimeframe reads
                 ' back after the semicolon. Value 2.5 in dollars with user parameter 3 gives
@@ -469,11 +509,11 @@ Partial Public Class CPeriod
                 Case enuCPeriodDescription.enuRegular
                     Select Case nPeriodicity
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_3LINEBREAK
+                        Case EldeLin.enuPeriodicity.enuPeriodThreeLineBreak
                             ' In this format a 3-line-break that is its own base prints only its
                             ' name. The other formats decode the real base from the packed
                             ' compression and print it.
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_3LINEBREAK Then
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodThreeLineBreak Then
                                 nResult = "3LINE BREAK"
                             Else
                                 ' The base is described through the overload without parameters. A
@@ -481,8 +521,8 @@ Partial Public Class CPeriod
                                 nResult = "3LINE BREAK" & " - " & GetDescription(nBasePeriodicity, nBaseCompression, nFormat)
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_SHARE
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_SHARE Then
+                        Case EldeLin.enuPeriodicity.enuPeriodVolume
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodVolume Then
                                 nResult = "VOLUME" & " - " & Format(fParamValue) & sPcUnit.ToUpper
                             Else
                                 ' The regular format upper-cases the unit text, e.g. "PT" and
@@ -490,36 +530,36 @@ Partial Public Class CPeriod
                                 nResult = "VOLUME" & " - " & Format(fParamValue) & sPcUnit.ToUpper & "/" & GetDescription(nBasePeriodicity, nBaseCompression, nFormat) & ":" & sTB
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_PERCENTRANGE
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_PERCENTRANGE Then
+                        Case EldeLin.enuPeriodicity.enuPeriodRange
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodRange Then
                                 nResult = "RANGE" & " - " & Format(fParamValue) & sPcUnit.ToUpper
                             Else
                                 nResult = "RANGE" & " - " & Format(fParamValue) & sPcUnit.ToUpper & "/" & GetDescription(nBasePeriodicity, nBaseCompression, nFormat) & ":" & sTB
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_RENKO1
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO1 Then
+                        Case EldeLin.enuPeriodicity.enuPeriodRenkoV2
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodRenkoV2 Then
                                 nResult = "RENKO1" & " - " & Format(fParamValue) & sPcUnit.ToUpper
                             Else
                                 nResult = "RENKO1" & " - " & Format(fParamValue) & sPcUnit.ToUpper & "/" & GetDescription(nBasePeriodicity, nBaseCompression, nFormat) & ":" & sTB
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_RENKO
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO Then
+                        Case EldeLin.enuPeriodicity.enuPeriodRenko
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodRenko Then
                                 nResult = "RENKO" & " - " & Format(fParamValue) & sPcUnit.ToUpper
                             Else
                                 nResult = "RENKO" & " - " & Format(fParamValue) & sPcUnit.ToUpper & "/" & GetDescription(nBasePeriodicity, nBaseCompression, nFormat) & ":" & sTB
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_HA
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_HA Then
+                        Case EldeLin.enuPeriodicity.enuPeriodHeikinAshi
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodHeikinAshi Then
                                 nResult = "HEIKINASHI"
                             Else
                                 nResult = "HEIKINASHI" & " - " & GetDescription(nBasePeriodicity, nBaseCompression, nFormat)
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_POINTANDFIGURE
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_POINTANDFIGURE Then
+                        Case EldeLin.enuPeriodicity.enuPeriodPointAndFigure
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodPointAndFigure Then
                                 nResult = "POINT&FIGURE" & " - " & Format(fParamValue) & sPcUnit.ToUpper
                             Else
                                 nResult = "POINT&FIGURE" & " - " & Format(fParamValue) & sPcUnit.ToUpper & "/" & GetDescription(nBasePeriodicity, nBaseCompression, nFormat) & ":" & sTB
@@ -527,28 +567,28 @@ Partial Public Class CPeriod
 
                         ' Compression 1 or less prints the singular form ("TICK", "DAILY"). Higher
                         ' values print the count ("10 DAYS"), here and in every format below.
-                        Case EldeLin.enuPeriodicity.PERIODICITY_TICK
+                        Case EldeLin.enuPeriodicity.enuPeriodTicks
                             nResult = modUtility.TIIf(nCompression <= 1, "TICK", Format(nCompression) & " TICKS")
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_1MIN
+                        Case EldeLin.enuPeriodicity.enuPeriodMinutes
                             nResult = modUtility.TIIf(nCompression <= 1, "1 MINUTE", Format(nCompression) & " MINUTES")
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_DAY
+                        Case EldeLin.enuPeriodicity.enuPeriodDaily
                             nResult = modUtility.TIIf(nCompression <= 1, "DAILY", Format(nCompression) & " DAYS")
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_WEEK
+                        Case EldeLin.enuPeriodicity.enuPeriodWeekly
                             nResult = modUtility.TIIf(nCompression <= 1, "WEEKLY", Format(nCompression) & " WEEKS")
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_MONTH
+                        Case EldeLin.enuPeriodicity.enuPeriodMonthly
                             nResult = modUtility.TIIf(nCompression <= 1, "MONTHLY", Format(nCompression) & " MONTHS")
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_QUARTER
+                        Case EldeLin.enuPeriodicity.enuPeriodQuarterly
                             nResult = modUtility.TIIf(nCompression <= 1, "QUARTERLY", Format(nCompression) & " QUARTERS")
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_YEAR
+                        Case EldeLin.enuPeriodicity.enuPeriodYearly
                             nResult = modUtility.TIIf(nCompression <= 1, "YEARLY", Format(nCompression) & " YEARS")
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_INTRADAY_CUR_HOUR
+                        Case EldeLin.enuPeriodicity.enuPeriodAll
                             nResult = "ALL"
 
                         Case Else
@@ -559,8 +599,8 @@ Partial Public Class CPeriod
                 Case enuCPeriodDescription.enuRegularTL
                     Select Case nPeriodicity
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_3LINEBREAK
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_3LINEBREAK Then
+                        Case EldeLin.enuPeriodicity.enuPeriodThreeLineBreak
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodThreeLineBreak Then
                                 ' DecodeCompression overwrites nBasePeriodicity and
                                 ' nBaseCompression with the base packed into the compression
                                 ' before that base is described.
@@ -570,70 +610,70 @@ Partial Public Class CPeriod
                                 nResult = TL("3LINE BREAK - %1", GetDescription(nBasePeriodicity, nBaseCompression, nFormat))
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_SHARE
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_SHARE Then
+                        Case EldeLin.enuPeriodicity.enuPeriodVolume
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodVolume Then
                                 nResult = TL("VOLUME - %1%2", Format(fParamValue), sPcUnit.ToUpper)
                             Else
                                 nResult = TL("VOLUME - %1%2/%3:%4", Format(fParamValue), sPcUnit.ToUpper, GetDescription(nBasePeriodicity, nBaseCompression, nFormat), sTB)
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_PERCENTRANGE
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_PERCENTRANGE Then
+                        Case EldeLin.enuPeriodicity.enuPeriodRange
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodRange Then
                                 nResult = TL("RANGE - %1%2", Format(fParamValue), sPcUnit.ToUpper)
                             Else
                                 nResult = TL("RANGE - %1%2/%3:%4", Format(fParamValue), sPcUnit.ToUpper, GetDescription(nBasePeriodicity, nBaseCompression, nFormat), sTB)
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_RENKO1
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO1 Then
+                        Case EldeLin.enuPeriodicity.enuPeriodRenkoV2
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodRenkoV2 Then
                                 nResult = TL("RENKO1 - %1%2", Format(fParamValue), sPcUnit.ToUpper)
                             Else
                                 nResult = TL("RENKO1 - %1%2/%3:%4", Format(fParamValue), sPcUnit.ToUpper, GetDescription(nBasePeriodicity, nBaseCompression, nFormat), sTB)
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_RENKO
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO Then
+                        Case EldeLin.enuPeriodicity.enuPeriodRenko
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodRenko Then
                                 nResult = TL("RENKO - %1%2", Format(fParamValue), sPcUnit.ToUpper)
                             Else
                                 nResult = TL("RENKO - %1%2/%3:%4", Format(fParamValue), sPcUnit.ToUpper, GetDescription(nBasePeriodicity, nBaseCompression, nFormat), sTB)
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_HA
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_HA Then
+                        Case EldeLin.enuPeriodicity.enuPeriodHeikinAshi
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodHeikinAshi Then
                                 nResult = TL("HEIKINASHI")
                             Else
                                 nResult = TL("HEIKINASHI - %1", GetDescription(nBasePeriodicity, nBaseCompression, nFormat))
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_POINTANDFIGURE
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_POINTANDFIGURE Then
+                        Case EldeLin.enuPeriodicity.enuPeriodPointAndFigure
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodPointAndFigure Then
                                 nResult = TL("POINT&FIGURE - %1%2", Format(fParamValue), sPcUnit.ToUpper)
                             Else
                                 nResult = TL("POINT&FIGURE - %1%2/%3:%4", Format(fParamValue), sPcUnit.ToUpper, GetDescription(nBasePeriodicity, nBaseCompression, nFormat), sTB)
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_TICK
+                        Case EldeLin.enuPeriodicity.enuPeriodTicks
                             nResult = modUtility.TIIf(nCompression <= 1, TL("TICK"), TL("%1 TICKS", nCompression))
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_1MIN
+                        Case EldeLin.enuPeriodicity.enuPeriodMinutes
                             nResult = modUtility.TIIf(nCompression <= 1, TL("1 MINUTE"), TL("%1 MINUTES", nCompression))
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_DAY
+                        Case EldeLin.enuPeriodicity.enuPeriodDaily
                             nResult = modUtility.TIIf(nCompression <= 1, TL("DAILY"), TL("%1 DAYS", nCompression))
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_WEEK
+                        Case EldeLin.enuPeriodicity.enuPeriodWeekly
                             nResult = modUtility.TIIf(nCompression <= 1, TL("WEEKLY"), TL("%1 WEEKS", nCompression))
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_MONTH
+                        Case EldeLin.enuPeriodicity.enuPeriodMonthly
                             nResult = modUtility.TIIf(nCompression <= 1, TL("MONTHLY"), TL("%1 MONTHS", nCompression))
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_QUARTER
+                        Case EldeLin.enuPeriodicity.enuPeriodQuarterly
                             nResult = modUtility.TIIf(nCompression <= 1, TL("QUARTERLY"), TL("%1 QUARTERS", nCompression))
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_YEAR
+                        Case EldeLin.enuPeriodicity.enuPeriodYearly
                             nResult = modUtility.TIIf(nCompression <= 1, TL("YEARLY"), TL("%1 YEARS", nCompression))
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_INTRADAY_CUR_HOUR
+                        Case EldeLin.enuPeriodicity.enuPeriodAll
                             nResult = TL("ALL")
 
                         Case Else
@@ -644,78 +684,78 @@ Partial Public Class CPeriod
                 Case enuCPeriodDescription.enuNiceCase
                     Select Case nPeriodicity
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_3LINEBREAK
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_3LINEBREAK Then
+                        Case EldeLin.enuPeriodicity.enuPeriodThreeLineBreak
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodThreeLineBreak Then
                                 DecodeCompression(nCompression, nBasePeriodicity, nBaseCompression)
                                 nResult = "3Line Break" & " - " & GetDescription(nBasePeriodicity, nBaseCompression, nFormat)
                             Else
                                 nResult = "3Line Break" & " - " & GetDescription(nBasePeriodicity, nBaseCompression, nFormat)
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_SHARE
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_SHARE Then
+                        Case EldeLin.enuPeriodicity.enuPeriodVolume
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodVolume Then
                                 nResult = "Volume" & " - " & Format(fParamValue) & sPcUnit
                             Else
                                 nResult = "Volume" & " - " & Format(fParamValue) & sPcUnit & "/" & GetDescription(nBasePeriodicity, nBaseCompression, nFormat) & ":" & sTB
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_PERCENTRANGE
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_PERCENTRANGE Then
+                        Case EldeLin.enuPeriodicity.enuPeriodRange
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodRange Then
                                 nResult = "Range" & " - " & Format(fParamValue) & sPcUnit
                             Else
                                 nResult = "Range" & " - " & Format(fParamValue) & sPcUnit & "/" & GetDescription(nBasePeriodicity, nBaseCompression, nFormat) & ":" & sTB
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_RENKO1
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO1 Then
+                        Case EldeLin.enuPeriodicity.enuPeriodRenkoV2
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodRenkoV2 Then
                                 nResult = "Renko1" & " - " & Format(fParamValue) & sPcUnit
                             Else
                                 nResult = "Renko1" & " - " & Format(fParamValue) & sPcUnit & "/" & GetDescription(nBasePeriodicity, nBaseCompression, nFormat) & ":" & sTB
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_RENKO
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO Then
+                        Case EldeLin.enuPeriodicity.enuPeriodRenko
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodRenko Then
                                 nResult = "Renko" & " - " & Format(fParamValue) & sPcUnit
                             Else
                                 nResult = "Renko" & " - " & Format(fParamValue) & sPcUnit & "/" & GetDescription(nBasePeriodicity, nBaseCompression, nFormat) & ":" & sTB
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_HA
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_HA Then
+                        Case EldeLin.enuPeriodicity.enuPeriodHeikinAshi
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodHeikinAshi Then
                                 nResult = "HeikinAshi"
                             Else
                                 nResult = "HeikinAshi" & " - " & GetDescription(nBasePeriodicity, nBaseCompression, nFormat)
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_POINTANDFIGURE
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_POINTANDFIGURE Then
+                        Case EldeLin.enuPeriodicity.enuPeriodPointAndFigure
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodPointAndFigure Then
                                 nResult = "Point&Figure" & " - " & Format(fParamValue) & sPcUnit
                             Else
                                 nResult = "Point&Figure" & " - " & Format(fParamValue) & sPcUnit & "/" & GetDescription(nBasePeriodicity, nBaseCompression, nFormat) & ":" & sTB
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_TICK
+                        Case EldeLin.enuPeriodicity.enuPeriodTicks
                             nResult = modUtility.TIIf(nCompression <= 1, "Tick", Format(nCompression) & " Ticks")
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_1MIN
+                        Case EldeLin.enuPeriodicity.enuPeriodMinutes
                             nResult = modUtility.TIIf(nCompression <= 1, "1 Minute", Format(nCompression) & " Minutes")
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_DAY
+                        Case EldeLin.enuPeriodicity.enuPeriodDaily
                             nResult = modUtility.TIIf(nCompression <= 1, "Daily", Format(nCompression) & " Days")
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_WEEK
+                        Case EldeLin.enuPeriodicity.enuPeriodWeekly
                             nResult = modUtility.TIIf(nCompression <= 1, "Weekly", Format(nCompression) & " Weeks")
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_MONTH
+                        Case EldeLin.enuPeriodicity.enuPeriodMonthly
                             nResult = modUtility.TIIf(nCompression <= 1, "Monthly", Format(nCompression) & " Months")
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_QUARTER
+                        Case EldeLin.enuPeriodicity.enuPeriodQuarterly
                             nResult = modUtility.TIIf(nCompression <= 1, "Quarterly", Format(nCompression) & " Quarters")
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_YEAR
+                        Case EldeLin.enuPeriodicity.enuPeriodYearly
                             nResult = modUtility.TIIf(nCompression <= 1, "Yearly", Format(nCompression) & " Years")
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_INTRADAY_CUR_HOUR
+                        Case EldeLin.enuPeriodicity.enuPeriodAll
                             nResult = "All"
 
                         Case Else
@@ -726,78 +766,78 @@ Partial Public Class CPeriod
                 Case enuCPeriodDescription.enuNiceCaseTL
                     Select Case nPeriodicity
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_3LINEBREAK
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_3LINEBREAK Then
+                        Case EldeLin.enuPeriodicity.enuPeriodThreeLineBreak
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodThreeLineBreak Then
                                 DecodeCompression(nCompression, nBasePeriodicity, nBaseCompression)
                                 nResult = TL("3Line Break - %1", GetDescription(nBasePeriodicity, nBaseCompression, nFormat))
                             Else
                                 nResult = TL("3Line Break - %1", GetDescription(nBasePeriodicity, nBaseCompression, nFormat))
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_SHARE
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_SHARE Then
+                        Case EldeLin.enuPeriodicity.enuPeriodVolume
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodVolume Then
                                 nResult = TL("Volume - %1%2", Format(fParamValue), sPcUnit)
                             Else
                                 nResult = TL("Volume - %1%2/%3:%4", Format(fParamValue), sPcUnit, GetDescription(nBasePeriodicity, nBaseCompression, nFormat), sTB)
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_PERCENTRANGE
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_PERCENTRANGE Then
+                        Case EldeLin.enuPeriodicity.enuPeriodRange
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodRange Then
                                 nResult = TL("Range - %1%2", Format(fParamValue), sPcUnit)
                             Else
                                 nResult = TL("Range - %1%2/%3:%4", Format(fParamValue), sPcUnit, GetDescription(nBasePeriodicity, nBaseCompression, nFormat), sTB)
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_RENKO1
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO1 Then
+                        Case EldeLin.enuPeriodicity.enuPeriodRenkoV2
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodRenkoV2 Then
                                 nResult = TL("Renko1 - %1%2", Format(fParamValue), sPcUnit)
                             Else
                                 nResult = TL("Renko1 - %1%2/%3:%4", Format(fParamValue), sPcUnit, GetDescription(nBasePeriodicity, nBaseCompression, nFormat), sTB)
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_RENKO
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO Then
+                        Case EldeLin.enuPeriodicity.enuPeriodRenko
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodRenko Then
                                 nResult = TL("Renko - %1%2", Format(fParamValue), sPcUnit)
                             Else
                                 nResult = TL("Renko - %1%2/%3:%4", Format(fParamValue), sPcUnit, GetDescription(nBasePeriodicity, nBaseCompression, nFormat), sTB)
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_HA
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_HA Then
+                        Case EldeLin.enuPeriodicity.enuPeriodHeikinAshi
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodHeikinAshi Then
                                 nResult = TL("HeikinAshi")
                             Else
                                 nResult = TL("HeikinAshi - %1", GetDescription(nBasePeriodicity, nBaseCompression, nFormat))
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_POINTANDFIGURE
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_POINTANDFIGURE Then
+                        Case EldeLin.enuPeriodicity.enuPeriodPointAndFigure
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodPointAndFigure Then
                                 nResult = TL("Point&Figure - %1%2", Format(fParamValue), sPcUnit)
                             Else
                                 nResult = TL("Point&Figure - %1%2/%3:%4", Format(fParamValue), sPcUnit, GetDescription(nBasePeriodicity, nBaseCompression, nFormat), sTB)
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_TICK
+                        Case EldeLin.enuPeriodicity.enuPeriodTicks
                             nResult = modUtility.TIIf(nCompression <= 1, TL("Tick"), TL("%1 Ticks", nCompression))
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_1MIN
+                        Case EldeLin.enuPeriodicity.enuPeriodMinutes
                             nResult = modUtility.TIIf(nCompression <= 1, TL("1 Minute"), TL("%1 Minutes", nCompression))
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_DAY
+                        Case EldeLin.enuPeriodicity.enuPeriodDaily
                             nResult = modUtility.TIIf(nCompression <= 1, TL("Daily"), TL("%1 Days", nCompression))
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_WEEK
+                        Case EldeLin.enuPeriodicity.enuPeriodWeekly
                             nResult = modUtility.TIIf(nCompression <= 1, TL("Weekly"), TL("%1 Weeks", nCompression))
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_MONTH
+                        Case EldeLin.enuPeriodicity.enuPeriodMonthly
                             nResult = modUtility.TIIf(nCompression <= 1, TL("Monthly"), TL("%1 Months", nCompression))
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_QUARTER
+                        Case EldeLin.enuPeriodicity.enuPeriodQuarterly
                             nResult = modUtility.TIIf(nCompression <= 1, TL("Quarterly"), TL("%1 Quarters", nCompression))
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_YEAR
+                        Case EldeLin.enuPeriodicity.enuPeriodYearly
                             nResult = modUtility.TIIf(nCompression <= 1, TL("Yearly"), TL("%1 Years", nCompression))
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_INTRADAY_CUR_HOUR
+                        Case EldeLin.enuPeriodicity.enuPeriodAll
                             nResult = TL("All")
 
                         Case Else
@@ -808,16 +848,16 @@ Partial Public Class CPeriod
                 Case enuCPeriodDescription.enuShort
                     Select Case nPeriodicity
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_3LINEBREAK
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_3LINEBREAK Then
+                        Case EldeLin.enuPeriodicity.enuPeriodThreeLineBreak
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodThreeLineBreak Then
                                 DecodeCompression(nCompression, nBasePeriodicity, nBaseCompression)
                                 nResult = "3LPB" & " - " & GetDescription(nBasePeriodicity, nBaseCompression, nFormat)
                             Else
                                 nResult = "3LPB" & " - " & GetDescription(nBasePeriodicity, nBaseCompression, nFormat)
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_SHARE
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_SHARE Then
+                        Case EldeLin.enuPeriodicity.enuPeriodVolume
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodVolume Then
                                 nResult = "VOL" & " - " & Format(fParamValue) & sPcUnit.ToUpper
                             Else
                                 ' Only enuShort joins value and base with a comma. Every other
@@ -826,8 +866,8 @@ Partial Public Class CPeriod
                                 nResult = "VOL" & " - " & Format(fParamValue) & sPcUnit.ToUpper & "," & GetDescription(nBasePeriodicity, nBaseCompression, nFormat) & ":" & sTB
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_PERCENTRANGE
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_PERCENTRANGE Then
+                        Case EldeLin.enuPeriodicity.enuPeriodRange
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodRange Then
                                 nResult = "RN" & " - " & Format(fParamValue) & sPcUnit.ToUpper
                             Else
                                 nResult = "RN" & " - " & Format(fParamValue) & sPcUnit.ToUpper & "," & GetDescription(nBasePeriodicity, nBaseCompression, nFormat) & ":" & sTB
@@ -835,56 +875,56 @@ Partial Public Class CPeriod
 
                         ' RENKO1 and RENKO both print "RK" in the short formats. GetTimeframe
                         ' tests RENKO1 first, so an "RK" text parses as RENKO1.
-                        Case EldeLin.enuPeriodicity.PERIODICITY_RENKO1
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO1 Then
+                        Case EldeLin.enuPeriodicity.enuPeriodRenkoV2
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodRenkoV2 Then
                                 nResult = "RK" & " - " & Format(fParamValue) & sPcUnit.ToUpper
                             Else
                                 nResult = "RK" & " - " & Format(fParamValue) & sPcUnit.ToUpper & "," & GetDescription(nBasePeriodicity, nBaseCompression, nFormat) & ":" & sTB
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_RENKO
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO Then
+                        Case EldeLin.enuPeriodicity.enuPeriodRenko
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodRenko Then
                                 nResult = "RK" & " - " & Format(fParamValue) & sPcUnit.ToUpper
                             Else
                                 nResult = "RK" & " - " & Format(fParamValue) & sPcUnit.ToUpper & "," & GetDescription(nBasePeriodicity, nBaseCompression, nFormat) & ":" & sTB
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_HA
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_HA Then
+                        Case EldeLin.enuPeriodicity.enuPeriodHeikinAshi
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodHeikinAshi Then
                                 nResult = "HA"
                             Else
                                 nResult = "HA" & " - " & GetDescription(nBasePeriodicity, nBaseCompression, nFormat)
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_POINTANDFIGURE
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_POINTANDFIGURE Then
+                        Case EldeLin.enuPeriodicity.enuPeriodPointAndFigure
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodPointAndFigure Then
                                 nResult = "P&F" & " - " & Format(fParamValue) & sPcUnit.ToUpper
                             Else
                                 nResult = "P&F" & " - " & Format(fParamValue) & sPcUnit.ToUpper & "," & GetDescription(nBasePeriodicity, nBaseCompression, nFormat) & ":" & sTB
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_TICK
+                        Case EldeLin.enuPeriodicity.enuPeriodTicks
                             nResult = modUtility.TIIf(nCompression <= 1, "T", Format(nCompression) & " T")
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_1MIN
+                        Case EldeLin.enuPeriodicity.enuPeriodMinutes
                             nResult = modUtility.TIIf(nCompression <= 1, "1 M", Format(nCompression) & " M")
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_DAY
+                        Case EldeLin.enuPeriodicity.enuPeriodDaily
                             nResult = modUtility.TIIf(nCompression <= 1, "DAY", Format(nCompression) & " DAYS")
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_WEEK
+                        Case EldeLin.enuPeriodicity.enuPeriodWeekly
                             nResult = modUtility.TIIf(nCompression <= 1, "WK", Format(nCompression) & " WK")
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_MONTH
+                        Case EldeLin.enuPeriodicity.enuPeriodMonthly
                             nResult = modUtility.TIIf(nCompression <= 1, "MN", Format(nCompression) & " MN")
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_QUARTER
+                        Case EldeLin.enuPeriodicity.enuPeriodQuarterly
                             nResult = modUtility.TIIf(nCompression <= 1, "QT", Format(nCompression) & " QT")
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_YEAR
+                        Case EldeLin.enuPeriodicity.enuPeriodYearly
                             nResult = modUtility.TIIf(nCompression <= 1, "YR", Format(nCompression) & " YR")
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_INTRADAY_CUR_HOUR
+                        Case EldeLin.enuPeriodicity.enuPeriodAll
                             nResult = "ALL"
 
                         Case Else
@@ -895,78 +935,78 @@ Partial Public Class CPeriod
                 Case enuCPeriodDescription.enuShortTL
                     Select Case nPeriodicity
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_3LINEBREAK
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_3LINEBREAK Then
+                        Case EldeLin.enuPeriodicity.enuPeriodThreeLineBreak
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodThreeLineBreak Then
                                 DecodeCompression(nCompression, nBasePeriodicity, nBaseCompression)
                                 nResult = TL("3LPB - %1", GetDescription(nBasePeriodicity, nBaseCompression, nFormat))
                             Else
                                 nResult = TL("3LPB - %1", GetDescription(nBasePeriodicity, nBaseCompression, nFormat))
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_SHARE
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_SHARE Then
+                        Case EldeLin.enuPeriodicity.enuPeriodVolume
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodVolume Then
                                 nResult = TL("VOL - %1%2", Format(fParamValue), sPcUnit.ToUpper)
                             Else
                                 nResult = TL("VOL - %1%2/%3:%4", Format(fParamValue), sPcUnit.ToUpper, GetDescription(nBasePeriodicity, nBaseCompression, nFormat), sTB)
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_PERCENTRANGE
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_PERCENTRANGE Then
+                        Case EldeLin.enuPeriodicity.enuPeriodRange
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodRange Then
                                 nResult = TL("RN - %1%2", Format(fParamValue), sPcUnit.ToUpper)
                             Else
                                 nResult = TL("RN - %1%2/%3:%4", Format(fParamValue), sPcUnit.ToUpper, GetDescription(nBasePeriodicity, nBaseCompression, nFormat), sTB)
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_RENKO1
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO1 Then
+                        Case EldeLin.enuPeriodicity.enuPeriodRenkoV2
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodRenkoV2 Then
                                 nResult = TL("RK - %1%2", Format(fParamValue), sPcUnit.ToUpper)
                             Else
                                 nResult = TL("RK - %1%2/%3:%4", Format(fParamValue), sPcUnit.ToUpper, GetDescription(nBasePeriodicity, nBaseCompression, nFormat), sTB)
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_RENKO
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO Then
+                        Case EldeLin.enuPeriodicity.enuPeriodRenko
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodRenko Then
                                 nResult = TL("RK - %1%2", Format(fParamValue), sPcUnit.ToUpper)
                             Else
                                 nResult = TL("RK - %1%2/%3:%4", Format(fParamValue), sPcUnit.ToUpper, GetDescription(nBasePeriodicity, nBaseCompression, nFormat), sTB)
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_HA
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_HA Then
+                        Case EldeLin.enuPeriodicity.enuPeriodHeikinAshi
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodHeikinAshi Then
                                 nResult = TL("HA")
                             Else
                                 nResult = TL("HA - %1", GetDescription(nBasePeriodicity, nBaseCompression, nFormat))
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_POINTANDFIGURE
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_POINTANDFIGURE Then
+                        Case EldeLin.enuPeriodicity.enuPeriodPointAndFigure
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodPointAndFigure Then
                                 nResult = TL("P&F - %1%2", Format(fParamValue), sPcUnit.ToUpper)
                             Else
                                 nResult = TL("P&F - %1%2/%3:%4", Format(fParamValue), sPcUnit.ToUpper, GetDescription(nBasePeriodicity, nBaseCompression, nFormat), sTB)
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_TICK
+                        Case EldeLin.enuPeriodicity.enuPeriodTicks
                             nResult = modUtility.TIIf(nCompression <= 1, TL("T"), TL("%1 T", nCompression))
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_1MIN
+                        Case EldeLin.enuPeriodicity.enuPeriodMinutes
                             nResult = modUtility.TIIf(nCompression <= 1, TL("1 M"), TL("%1 M", nCompression))
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_DAY
+                        Case EldeLin.enuPeriodicity.enuPeriodDaily
                             nResult = modUtility.TIIf(nCompression <= 1, TL("DAY"), TL("%1 DAYS", nCompression))
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_WEEK
+                        Case EldeLin.enuPeriodicity.enuPeriodWeekly
                             nResult = modUtility.TIIf(nCompression <= 1, TL("WK"), TL("%1 WK", nCompression))
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_MONTH
+                        Case EldeLin.enuPeriodicity.enuPeriodMonthly
                             nResult = modUtility.TIIf(nCompression <= 1, TL("MN"), TL("%1 MN", nCompression))
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_QUARTER
+                        Case EldeLin.enuPeriodicity.enuPeriodQuarterly
                             nResult = modUtility.TIIf(nCompression <= 1, TL("QT"), TL("%1 QT", nCompression))
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_YEAR
+                        Case EldeLin.enuPeriodicity.enuPeriodYearly
                             nResult = modUtility.TIIf(nCompression <= 1, TL("YR"), TL("%1 YR", nCompression))
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_INTRADAY_CUR_HOUR
+                        Case EldeLin.enuPeriodicity.enuPeriodAll
                             nResult = TL("ALL")
 
                         Case Else
@@ -977,8 +1017,8 @@ Partial Public Class CPeriod
                 Case enuCPeriodDescription.enuXShort
                     Select Case nPeriodicity
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_3LINEBREAK
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_3LINEBREAK Then
+                        Case EldeLin.enuPeriodicity.enuPeriodThreeLineBreak
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodThreeLineBreak Then
                                 DecodeCompression(nCompression, nBasePeriodicity, nBaseCompression)
                                 ' The extra-short formats join a 3-line-break and its base with
                                 ' "-" and no spaces. ParseTimeframe splits at the first "-" and
@@ -988,70 +1028,70 @@ Partial Public Class CPeriod
                                 nResult = "3LPB" & "-" & GetDescription(nBasePeriodicity, nBaseCompression, nFormat)
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_SHARE
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_SHARE Then
+                        Case EldeLin.enuPeriodicity.enuPeriodVolume
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodVolume Then
                                 nResult = "V" & " - " & Format(fParamValue) & sPcUnit.ToUpper
                             Else
                                 nResult = "V" & " - " & Format(fParamValue) & sPcUnit.ToUpper & "/" & GetDescription(nBasePeriodicity, nBaseCompression, nFormat) & ":" & sTB
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_PERCENTRANGE
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_PERCENTRANGE Then
+                        Case EldeLin.enuPeriodicity.enuPeriodRange
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodRange Then
                                 nResult = "RN" & " - " & Format(fParamValue) & sPcUnit.ToUpper
                             Else
                                 nResult = "RN" & " - " & Format(fParamValue) & sPcUnit.ToUpper & "/" & GetDescription(nBasePeriodicity, nBaseCompression, nFormat) & ":" & sTB
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_RENKO1
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO1 Then
+                        Case EldeLin.enuPeriodicity.enuPeriodRenkoV2
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodRenkoV2 Then
                                 nResult = "RK" & " - " & Format(fParamValue) & sPcUnit.ToUpper
                             Else
                                 nResult = "RK" & " - " & Format(fParamValue) & sPcUnit.ToUpper & "/" & GetDescription(nBasePeriodicity, nBaseCompression, nFormat) & ":" & sTB
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_RENKO
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO Then
+                        Case EldeLin.enuPeriodicity.enuPeriodRenko
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodRenko Then
                                 nResult = "RK" & " - " & Format(fParamValue) & sPcUnit.ToUpper
                             Else
                                 nResult = "RK" & " - " & Format(fParamValue) & sPcUnit.ToUpper & "/" & GetDescription(nBasePeriodicity, nBaseCompression, nFormat) & ":" & sTB
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_HA
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_HA Then
+                        Case EldeLin.enuPeriodicity.enuPeriodHeikinAshi
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodHeikinAshi Then
                                 nResult = "HA"
                             Else
                                 nResult = "HA" & " - " & GetDescription(nBasePeriodicity, nBaseCompression, nFormat)
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_POINTANDFIGURE
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_POINTANDFIGURE Then
+                        Case EldeLin.enuPeriodicity.enuPeriodPointAndFigure
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodPointAndFigure Then
                                 nResult = "PF" & " - " & Format(fParamValue) & sPcUnit.ToUpper
                             Else
                                 nResult = "PF" & " - " & Format(fParamValue) & sPcUnit.ToUpper & "/" & GetDescription(nBasePeriodicity, nBaseCompression, nFormat) & ":" & sTB
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_TICK
+                        Case EldeLin.enuPeriodicity.enuPeriodTicks
                             nResult = modUtility.TIIf(nCompression <= 1, "T", Format(nCompression) & " T")
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_1MIN
+                        Case EldeLin.enuPeriodicity.enuPeriodMinutes
                             nResult = modUtility.TIIf(nCompression <= 1, "1 M", Format(nCompression) & " M")
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_DAY
+                        Case EldeLin.enuPeriodicity.enuPeriodDaily
                             nResult = modUtility.TIIf(nCompression <= 1, "D", Format(nCompression) & " D")
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_WEEK
+                        Case EldeLin.enuPeriodicity.enuPeriodWeekly
                             nResult = modUtility.TIIf(nCompression <= 1, "W", Format(nCompression) & " W")
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_MONTH
+                        Case EldeLin.enuPeriodicity.enuPeriodMonthly
                             nResult = modUtility.TIIf(nCompression <= 1, "MN", Format(nCompression) & " MN")
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_QUARTER
+                        Case EldeLin.enuPeriodicity.enuPeriodQuarterly
                             nResult = modUtility.TIIf(nCompression <= 1, "Q", Format(nCompression) & " Q")
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_YEAR
+                        Case EldeLin.enuPeriodicity.enuPeriodYearly
                             nResult = modUtility.TIIf(nCompression <= 1, "Y", Format(nCompression) & " Y")
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_INTRADAY_CUR_HOUR
+                        Case EldeLin.enuPeriodicity.enuPeriodAll
                             nResult = "A"
 
                         Case Else
@@ -1062,78 +1102,78 @@ Partial Public Class CPeriod
                 Case enuCPeriodDescription.enuXShortTL
                     Select Case nPeriodicity
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_3LINEBREAK
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_3LINEBREAK Then
+                        Case EldeLin.enuPeriodicity.enuPeriodThreeLineBreak
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodThreeLineBreak Then
                                 DecodeCompression(nCompression, nBasePeriodicity, nBaseCompression)
                                 nResult = TL("3LPB-%1", GetDescription(nBasePeriodicity, nBaseCompression, nFormat))
                             Else
                                 nResult = TL("3LPB-%1", GetDescription(nBasePeriodicity, nBaseCompression, nFormat))
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_SHARE
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_SHARE Then
+                        Case EldeLin.enuPeriodicity.enuPeriodVolume
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodVolume Then
                                 nResult = TL("V - %1%2", Format(fParamValue), sPcUnit.ToUpper)
                             Else
                                 nResult = TL("V - %1%2/%3:%4", Format(fParamValue), sPcUnit.ToUpper, GetDescription(nBasePeriodicity, nBaseCompression, nFormat), sTB)
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_PERCENTRANGE
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_PERCENTRANGE Then
+                        Case EldeLin.enuPeriodicity.enuPeriodRange
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodRange Then
                                 nResult = TL("RN - %1%2", Format(fParamValue), sPcUnit.ToUpper)
                             Else
                                 nResult = TL("RN - %1%2/%3:%4", Format(fParamValue), sPcUnit.ToUpper, GetDescription(nBasePeriodicity, nBaseCompression, nFormat), sTB)
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_RENKO1
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO1 Then
+                        Case EldeLin.enuPeriodicity.enuPeriodRenkoV2
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodRenkoV2 Then
                                 nResult = TL("RK - %1%2", Format(fParamValue), sPcUnit.ToUpper)
                             Else
                                 nResult = TL("RK - %1%2/%3:%4", Format(fParamValue), sPcUnit.ToUpper, GetDescription(nBasePeriodicity, nBaseCompression, nFormat), sTB)
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_RENKO
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO Then
+                        Case EldeLin.enuPeriodicity.enuPeriodRenko
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodRenko Then
                                 nResult = TL("RK - %1%2", Format(fParamValue), sPcUnit.ToUpper)
                             Else
                                 nResult = TL("RK - %1%2/%3:%4", Format(fParamValue), sPcUnit.ToUpper, GetDescription(nBasePeriodicity, nBaseCompression, nFormat), sTB)
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_HA
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_HA Then
+                        Case EldeLin.enuPeriodicity.enuPeriodHeikinAshi
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodHeikinAshi Then
                                 nResult = TL("HA")
                             Else
                                 nResult = TL("HA - %1", GetDescription(nBasePeriodicity, nBaseCompression, nFormat))
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_POINTANDFIGURE
-                            If nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_POINTANDFIGURE Then
+                        Case EldeLin.enuPeriodicity.enuPeriodPointAndFigure
+                            If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodPointAndFigure Then
                                 nResult = TL("PF - %1%2", Format(fParamValue), sPcUnit.ToUpper)
                             Else
                                 nResult = TL("PF - %1%2/%3:%4", Format(fParamValue), sPcUnit.ToUpper, GetDescription(nBasePeriodicity, nBaseCompression, nFormat), sTB)
                             End If
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_TICK
+                        Case EldeLin.enuPeriodicity.enuPeriodTicks
                             nResult = modUtility.TIIf(nCompression <= 1, TL("T"), TL("%1 T", nCompression))
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_1MIN
+                        Case EldeLin.enuPeriodicity.enuPeriodMinutes
                             nResult = modUtility.TIIf(nCompression <= 1, TL("1 M"), TL("%1 M", nCompression))
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_DAY
+                        Case EldeLin.enuPeriodicity.enuPeriodDaily
                             nResult = modUtility.TIIf(nCompression <= 1, TL("D"), TL("%1 D", nCompression))
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_WEEK
+                        Case EldeLin.enuPeriodicity.enuPeriodWeekly
                             nResult = modUtility.TIIf(nCompression <= 1, TL("W"), TL("%1 W", nCompression))
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_MONTH
+                        Case EldeLin.enuPeriodicity.enuPeriodMonthly
                             nResult = modUtility.TIIf(nCompression <= 1, TL("MN"), TL("%1 MN", nCompression))
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_QUARTER
+                        Case EldeLin.enuPeriodicity.enuPeriodQuarterly
                             nResult = modUtility.TIIf(nCompression <= 1, TL("Q"), TL("%1 Q", nCompression))
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_YEAR
+                        Case EldeLin.enuPeriodicity.enuPeriodYearly
                             nResult = modUtility.TIIf(nCompression <= 1, TL("Y"), TL("%1 Y", nCompression))
 
-                        Case EldeLin.enuPeriodicity.PERIODICITY_INTRADAY_CUR_HOUR
+                        Case EldeLin.enuPeriodicity.enuPeriodAll
                             nResult = TL("A")
 
                         Case Else
@@ -1172,7 +1212,7 @@ Partial Public Class CPeriod
         ByVal nFormat As enuCPeriodDescription, _
         ByRef nPeriodicity As EldeLin.enuPeriodicity, _
         ByRef nCompression As Short, _
-        Optional ByRef nBasePeriodicity As EldeLin.enuPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_TICK, _
+        Optional ByRef nBasePeriodicity As EldeLin.enuPeriodicity = EldeLin.enuPeriodicity.enuPeriodTicks, _
         Optional ByRef nBaseCompression As Short = 0, _
         Optional ByRef sParameters As String = Nothing)
 
@@ -1222,89 +1262,89 @@ Partial Public Class CPeriod
             ' would produce in that format is recognised. Text that matches nothing leaves
             ' nPeriodicity at its reset value.
             Select Case True
-                Case StrComp(GetDescription(EldeLin.enuPeriodicity.PERIODICITY_1MIN, nCompression, nFormat), sDescription, vbTextCompare) = 0
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_1MIN
+                Case StrComp(GetDescription(EldeLin.enuPeriodicity.enuPeriodMinutes, nCompression, nFormat), sDescription, vbTextCompare) = 0
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodMinutes
 
-                Case StrComp(GetDescription(EldeLin.enuPeriodicity.PERIODICITY_DAY, nCompression, nFormat), sDescription, vbTextCompare) = 0
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_DAY
+                Case StrComp(GetDescription(EldeLin.enuPeriodicity.enuPeriodDaily, nCompression, nFormat), sDescription, vbTextCompare) = 0
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodDaily
 
-                Case StrComp(GetDescription(EldeLin.enuPeriodicity.PERIODICITY_WEEK, nCompression, nFormat), sDescription, vbTextCompare) = 0
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_WEEK
+                Case StrComp(GetDescription(EldeLin.enuPeriodicity.enuPeriodWeekly, nCompression, nFormat), sDescription, vbTextCompare) = 0
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodWeekly
 
-                Case StrComp(GetDescription(EldeLin.enuPeriodicity.PERIODICITY_MONTH, nCompression, nFormat), sDescription, vbTextCompare) = 0
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_MONTH
+                Case StrComp(GetDescription(EldeLin.enuPeriodicity.enuPeriodMonthly, nCompression, nFormat), sDescription, vbTextCompare) = 0
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodMonthly
 
-                Case StrComp(GetDescription(EldeLin.enuPeriodicity.PERIODICITY_QUARTER, nCompression, nFormat), sDescription, vbTextCompare) = 0
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_QUARTER
+                Case StrComp(GetDescription(EldeLin.enuPeriodicity.enuPeriodQuarterly, nCompression, nFormat), sDescription, vbTextCompare) = 0
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodQuarterly
 
-                Case StrComp(GetDescription(EldeLin.enuPeriodicity.PERIODICITY_YEAR, nCompression, nFormat), sDescription, vbTextCompare) = 0
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_YEAR
+                Case StrComp(GetDescription(EldeLin.enuPeriodicity.enuPeriodYearly, nCompression, nFormat), sDescription, vbTextCompare) = 0
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodYearly
 
-                Case StrComp(GetDescription(EldeLin.enuPeriodicity.PERIODICITY_TICK, nCompression, nFormat), sDescription, vbTextCompare) = 0
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_TICK
+                Case StrComp(GetDescription(EldeLin.enuPeriodicity.enuPeriodTicks, nCompression, nFormat), sDescription, vbTextCompare) = 0
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodTicks
                     ' Ticks get a one-minute base here. The time-based step at the end does not
                     ' cover ticks, so this is the only place their base is set.
-                    nBasePeriodicity = EldeLin.enuPeriodicity.PERIODICITY_1MIN
+                    nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodMinutes
                     nBaseCompression = 1
 
                 'CHART PATTERN?
-                Case StrComp(GetDescription(EldeLin.enuPeriodicity.PERIODICITY_3LINEBREAK, nCompression, nFormat), sBasePeriodicity, vbTextCompare) = 0
+                Case StrComp(GetDescription(EldeLin.enuPeriodicity.enuPeriodThreeLineBreak, nCompression, nFormat), sBasePeriodicity, vbTextCompare) = 0
                     ' Chart patterns and calculated periodicities compare only the head before the
                     ' base (sBasePeriodicity). The base text is then parsed through a recursive
                     ' call.
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_3LINEBREAK
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodThreeLineBreak
                     GetTimeframe(sDescr, nFormat, nBasePeriodicity, nBaseCompression)
                     ' The base timeframe is packed into the compression. A base periodicity value
                     ' of 2 with compression 5 gives 8197.
                     nCompression = CodeCompression(nBasePeriodicity, nBaseCompression)
 
-                Case StrComp(GetDescription(EldeLin.enuPeriodicity.PERIODICITY_HA, nCompression, nFormat), sBasePeriodicity, vbTextCompare) = 0
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_HA
+                Case StrComp(GetDescription(EldeLin.enuPeriodicity.enuPeriodHeikinAshi, nCompression, nFormat), sBasePeriodicity, vbTextCompare) = 0
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodHeikinAshi
                     GetTimeframe(sDescr, nFormat, nBasePeriodicity, nBaseCompression)
                     nCompression = CodeCompression(nBasePeriodicity, nBaseCompression)
 
 
                 'NON-TIMEBASED PERIODICITY?
-                Case StrComp(GetDescription(EldeLin.enuPeriodicity.PERIODICITY_SHARE, nCompression, sParameters, nFormat), sBasePeriodicity, vbTextCompare) = 0
+                Case StrComp(GetDescription(EldeLin.enuPeriodicity.enuPeriodVolume, nCompression, sParameters, nFormat), sBasePeriodicity, vbTextCompare) = 0
                     ' The candidate text above was built from the parsed sParameters, so the value
                     ' and unit must match as well as the name.
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_SHARE
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodVolume
                     GetTimeframe(sDescr, nFormat, nBasePeriodicity, nBaseCompression)
                     ' Volume bars in dollar units keep compression 1. Other units pack unit and
                     ' value with CodeCompressionV1.
-                    If nUnit = EldeLin.enuPriceUnit.enuDollar Then
+                    If nUnit = EldeLin.enuPriceUnit.enuPriceUnitPoints Then
                         nCompression = 1
                     Else
                         nCompression = CodeCompressionV1(nUnit, fValue)
                     End If
 
-                Case StrComp(GetDescription(EldeLin.enuPeriodicity.PERIODICITY_PERCENTRANGE, nCompression, sParameters, nFormat), sBasePeriodicity, vbTextCompare) = 0
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_PERCENTRANGE
+                Case StrComp(GetDescription(EldeLin.enuPeriodicity.enuPeriodRange, nCompression, sParameters, nFormat), sBasePeriodicity, vbTextCompare) = 0
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodRange
                     GetTimeframe(sDescr, nFormat, nBasePeriodicity, nBaseCompression)
                     nCompression = CodeCompressionV1(nUnit, fValue)
 
-                Case StrComp(GetDescription(EldeLin.enuPeriodicity.PERIODICITY_RENKO1, nCompression, sParameters, nFormat), sBasePeriodicity, vbTextCompare) = 0
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO1
+                Case StrComp(GetDescription(EldeLin.enuPeriodicity.enuPeriodRenkoV2, nCompression, sParameters, nFormat), sBasePeriodicity, vbTextCompare) = 0
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodRenkoV2
                     GetTimeframe(sDescr, nFormat, nBasePeriodicity, nBaseCompression)
                     nCompression = CodeCompressionV1(nUnit, fValue)
 
-                Case StrComp(GetDescription(EldeLin.enuPeriodicity.PERIODICITY_RENKO, nCompression, sParameters, nFormat), sBasePeriodicity, vbTextCompare) = 0
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO
+                Case StrComp(GetDescription(EldeLin.enuPeriodicity.enuPeriodRenko, nCompression, sParameters, nFormat), sBasePeriodicity, vbTextCompare) = 0
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodRenko
                     GetTimeframe(sDescr, nFormat, nBasePeriodicity, nBaseCompression)
                     ' Only RENKO packs the base compression together with unit and value. Base
                     ' compression 5, unit 1 and value 2.5 give 5426.
                     nCompression = CodeCompression(nBaseCompression, nUnit, fValue)
 
-                Case StrComp(GetDescription(EldeLin.enuPeriodicity.PERIODICITY_POINTANDFIGURE, nCompression, sParameters, nFormat), sBasePeriodicity, vbTextCompare) = 0
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_POINTANDFIGURE
+                Case StrComp(GetDescription(EldeLin.enuPeriodicity.enuPeriodPointAndFigure, nCompression, sParameters, nFormat), sBasePeriodicity, vbTextCompare) = 0
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodPointAndFigure
                     GetTimeframe(sDescr, nFormat, nBasePeriodicity, nBaseCompression)
                     nCompression = CodeCompressionV1(nUnit, fValue)
 
-                Case StrComp(GetDescription(EldeLin.enuPeriodicity.PERIODICITY_INTRADAY_CUR_HOUR, nCompression, nFormat), sDescription, vbTextCompare) = 0
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_INTRADAY_CUR_HOUR
+                Case StrComp(GetDescription(EldeLin.enuPeriodicity.enuPeriodAll, nCompression, nFormat), sDescription, vbTextCompare) = 0
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodAll
 
-                Case StrComp(GetDescription(EldeLin.enuPeriodicity.PERIODICITY_NONE, nCompression, nFormat), sDescription, vbTextCompare) = 0
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_NONE
+                Case StrComp(GetDescription(EldeLin.enuPeriodicity.enuPeriodInvalid, nCompression, nFormat), sDescription, vbTextCompare) = 0
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodInvalid
 
             End Select
 
@@ -1401,8 +1441,8 @@ Partial Public Class CPeriod
         Try
             ' Only minute and tick bars are intraday. Calculated bars are not, whatever their
             ' base.
-            IsIntradayPeriodicity = nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_1MIN OrElse _
-                 nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_TICK
+            IsIntradayPeriodicity = nPeriodicity = EldeLin.enuPeriodicity.enuPeriodMinutes OrElse _
+                 nPeriodicity = EldeLin.enuPeriodicity.enuPeriodTicks
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1434,13 +1474,13 @@ Partial Public Class CPeriod
         Try
             ' Heikin-Ashi is included and ticks are not. Heikin-Ashi is also in IsCalculated, so
             ' the two sets overlap.
-            IsTimeBased = nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_1MIN OrElse _
-                 nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_DAY OrElse _
-                 nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_WEEK OrElse _
-                 nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_MONTH OrElse _
-                 nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_QUARTER OrElse _
-                 nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_YEAR OrElse _
-                 nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_HA
+            IsTimeBased = nPeriodicity = EldeLin.enuPeriodicity.enuPeriodMinutes OrElse _
+                 nPeriodicity = EldeLin.enuPeriodicity.enuPeriodDaily OrElse _
+                 nPeriodicity = EldeLin.enuPeriodicity.enuPeriodWeekly OrElse _
+                 nPeriodicity = EldeLin.enuPeriodicity.enuPeriodMonthly OrElse _
+                 nPeriodicity = EldeLin.enuPeriodicity.enuPeriodQuarterly OrElse _
+                 nPeriodicity = EldeLin.enuPeriodicity.enuPeriodYearly OrElse _
+                 nPeriodicity = EldeLin.enuPeriodicity.enuPeriodHeikinAshi
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1470,14 +1510,14 @@ Partial Public Class CPeriod
         Try
             ' Heikin-Ashi is in both this set and IsTimeBased. Kagi counts as calculated here, but
             ' the description code has no Kagi case and prints it as unknown.
-            IsCalculated = nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_3LINEBREAK OrElse _
-                nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_KAGI OrElse _
-                nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO1 OrElse _
-                nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO OrElse _
-                nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_POINTANDFIGURE OrElse _
-                nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_SHARE OrElse _
-                nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_PERCENTRANGE OrElse _
-                 nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_HA
+            IsCalculated = nPeriodicity = EldeLin.enuPeriodicity.enuPeriodThreeLineBreak OrElse _
+                nPeriodicity = EldeLin.enuPeriodicity.enuPeriodKagi OrElse _
+                nPeriodicity = EldeLin.enuPeriodicity.enuPeriodRenkoV2 OrElse _
+                nPeriodicity = EldeLin.enuPeriodicity.enuPeriodRenko OrElse _
+                nPeriodicity = EldeLin.enuPeriodicity.enuPeriodPointAndFigure OrElse _
+                nPeriodicity = EldeLin.enuPeriodicity.enuPeriodVolume OrElse _
+                nPeriodicity = EldeLin.enuPeriodicity.enuPeriodRange OrElse _
+                 nPeriodicity = EldeLin.enuPeriodicity.enuPeriodHeikinAshi
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1507,12 +1547,12 @@ Partial Public Class CPeriod
             ' Only these need a parameters string for value and unit. 3-line-break and Heikin-Ashi
             ' are calculated but take none. GetDescription throws for the periodicities listed
             ' here when the string is empty.
-            HasParameters = nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_KAGI OrElse _
-                nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_POINTANDFIGURE OrElse _
-                nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_PERCENTRANGE OrElse _
-                nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_SHARE OrElse _
-                nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO1 OrElse _
-                nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO
+            HasParameters = nPeriodicity = EldeLin.enuPeriodicity.enuPeriodKagi OrElse _
+                nPeriodicity = EldeLin.enuPeriodicity.enuPeriodPointAndFigure OrElse _
+                nPeriodicity = EldeLin.enuPeriodicity.enuPeriodRange OrElse _
+                nPeriodicity = EldeLin.enuPeriodicity.enuPeriodVolume OrElse _
+                nPeriodicity = EldeLin.enuPeriodicity.enuPeriodRenkoV2 OrElse _
+                nPeriodicity = EldeLin.enuPeriodicity.enuPeriodRenko
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1536,14 +1576,14 @@ Partial Public Class CPeriod
 
         Try
             ' Ticks plus every calculated periodicity except Heikin-Ashi.
-            IsNonTimeBased = nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_TICK OrElse _
-                nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_SHARE OrElse _
-                nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_PERCENTRANGE OrElse _
-                nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_KAGI OrElse _
-                nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO1 OrElse _
-                nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO OrElse _
-                nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_POINTANDFIGURE OrElse _
-                nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_3LINEBREAK
+            IsNonTimeBased = nPeriodicity = EldeLin.enuPeriodicity.enuPeriodTicks OrElse _
+                nPeriodicity = EldeLin.enuPeriodicity.enuPeriodVolume OrElse _
+                nPeriodicity = EldeLin.enuPeriodicity.enuPeriodRange OrElse _
+                nPeriodicity = EldeLin.enuPeriodicity.enuPeriodKagi OrElse _
+                nPeriodicity = EldeLin.enuPeriodicity.enuPeriodRenkoV2 OrElse _
+                nPeriodicity = EldeLin.enuPeriodicity.enuPeriodRenko OrElse _
+                nPeriodicity = EldeLin.enuPeriodicity.enuPeriodPointAndFigure OrElse _
+                nPeriodicity = EldeLin.enuPeriodicity.enuPeriodThreeLineBreak
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -2027,78 +2067,78 @@ Partial Public Class CPeriod
             ' minutes. "D" is tested first, so any text with a D among its first four characters
             ' is daily. "5 min" finds M at position 3 and gives minutes. "10 ticks" finds T at
             ' position 4 and gives ticks.
-            nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_NONE
+            nPeriodicity = EldeLin.enuPeriodicity.enuPeriodInvalid
 
             i = InStr(sDescription, "D", vbTextCompare)
-            If i >= 1 And i <= 4 Then nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_DAY
+            If i >= 1 And i <= 4 Then nPeriodicity = EldeLin.enuPeriodicity.enuPeriodDaily
 
             i = InStr(sDescription, "W", vbTextCompare)
-            If nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_NONE AndAlso i >= 1 AndAlso i <= 4 Then nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_WEEK
+            If nPeriodicity = EldeLin.enuPeriodicity.enuPeriodInvalid AndAlso i >= 1 AndAlso i <= 4 Then nPeriodicity = EldeLin.enuPeriodicity.enuPeriodWeekly
 
             i = InStr(sDescription, "MN", vbTextCompare)
-            If nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_NONE AndAlso i >= 1 AndAlso i <= 4 Then nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_MONTH
+            If nPeriodicity = EldeLin.enuPeriodicity.enuPeriodInvalid AndAlso i >= 1 AndAlso i <= 4 Then nPeriodicity = EldeLin.enuPeriodicity.enuPeriodMonthly
 
             i = InStr(sDescription, "MO", vbTextCompare)
-            If nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_NONE AndAlso i >= 1 AndAlso i <= 4 Then nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_MONTH
+            If nPeriodicity = EldeLin.enuPeriodicity.enuPeriodInvalid AndAlso i >= 1 AndAlso i <= 4 Then nPeriodicity = EldeLin.enuPeriodicity.enuPeriodMonthly
 
             i = InStr(sDescription, "Q", vbTextCompare)
-            If nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_NONE AndAlso i >= 1 AndAlso i <= 4 Then nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_QUARTER
+            If nPeriodicity = EldeLin.enuPeriodicity.enuPeriodInvalid AndAlso i >= 1 AndAlso i <= 4 Then nPeriodicity = EldeLin.enuPeriodicity.enuPeriodQuarterly
 
             i = InStr(sDescription, "Y", vbTextCompare)
-            If nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_NONE AndAlso i >= 1 AndAlso i <= 4 Then nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_YEAR
+            If nPeriodicity = EldeLin.enuPeriodicity.enuPeriodInvalid AndAlso i >= 1 AndAlso i <= 4 Then nPeriodicity = EldeLin.enuPeriodicity.enuPeriodYearly
 
             i = InStr(sDescription, "M", vbTextCompare)
-            If nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_NONE AndAlso i >= 1 AndAlso i <= 5 Then nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_1MIN
+            If nPeriodicity = EldeLin.enuPeriodicity.enuPeriodInvalid AndAlso i >= 1 AndAlso i <= 5 Then nPeriodicity = EldeLin.enuPeriodicity.enuPeriodMinutes
 
             i = InStr(sDescription, "T", vbTextCompare)
-            If nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_NONE AndAlso i >= 1 AndAlso i <= 5 Then nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_TICK
+            If nPeriodicity = EldeLin.enuPeriodicity.enuPeriodInvalid AndAlso i >= 1 AndAlso i <= 5 Then nPeriodicity = EldeLin.enuPeriodicity.enuPeriodTicks
 
             i = InStr(sDescription, "V", vbTextCompare)
-            If nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_NONE AndAlso i >= 1 AndAlso i <= 5 Then nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_SHARE
+            If nPeriodicity = EldeLin.enuPeriodicity.enuPeriodInvalid AndAlso i >= 1 AndAlso i <= 5 Then nPeriodicity = EldeLin.enuPeriodicity.enuPeriodVolume
 
             i = InStr(sDescription, "R", vbTextCompare)
-            If nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_NONE AndAlso i >= 1 AndAlso i <= 5 Then nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_PERCENTRANGE
+            If nPeriodicity = EldeLin.enuPeriodicity.enuPeriodInvalid AndAlso i >= 1 AndAlso i <= 5 Then nPeriodicity = EldeLin.enuPeriodicity.enuPeriodRange
 
             i = InStr(sDescription, "3L", vbTextCompare)
-            If nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_NONE AndAlso i >= 1 AndAlso i <= 3 Then nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_3LINEBREAK
+            If nPeriodicity = EldeLin.enuPeriodicity.enuPeriodInvalid AndAlso i >= 1 AndAlso i <= 3 Then nPeriodicity = EldeLin.enuPeriodicity.enuPeriodThreeLineBreak
 
             ' From here on the keyword may sit anywhere in the text, but it is only taken when no
             ' earlier test matched.
             i = InStr(sDescription, "RK1", vbTextCompare)
-            If nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_NONE AndAlso i >= 1 Then nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO1
+            If nPeriodicity = EldeLin.enuPeriodicity.enuPeriodInvalid AndAlso i >= 1 Then nPeriodicity = EldeLin.enuPeriodicity.enuPeriodRenkoV2
 
             i = InStr(sDescription, "RENKO1", vbTextCompare)
-            If nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_NONE AndAlso i >= 1 Then nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO1
+            If nPeriodicity = EldeLin.enuPeriodicity.enuPeriodInvalid AndAlso i >= 1 Then nPeriodicity = EldeLin.enuPeriodicity.enuPeriodRenkoV2
 
             i = InStr(sDescription, "RK", vbTextCompare)
-            If nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_NONE AndAlso i >= 1 Then nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO
+            If nPeriodicity = EldeLin.enuPeriodicity.enuPeriodInvalid AndAlso i >= 1 Then nPeriodicity = EldeLin.enuPeriodicity.enuPeriodRenko
 
             i = InStr(sDescription, "RENKO", vbTextCompare)
-            If nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_NONE AndAlso i >= 1 Then nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO
+            If nPeriodicity = EldeLin.enuPeriodicity.enuPeriodInvalid AndAlso i >= 1 Then nPeriodicity = EldeLin.enuPeriodicity.enuPeriodRenko
 
             i = InStr(sDescription, "HA", vbTextCompare)
-            If nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_NONE AndAlso i >= 1 Then nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_HA
+            If nPeriodicity = EldeLin.enuPeriodicity.enuPeriodInvalid AndAlso i >= 1 Then nPeriodicity = EldeLin.enuPeriodicity.enuPeriodHeikinAshi
 
             i = InStr(sDescription, "HeikinAshi", vbTextCompare)
-            If nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_NONE AndAlso i >= 1 Then nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_HA
+            If nPeriodicity = EldeLin.enuPeriodicity.enuPeriodInvalid AndAlso i >= 1 Then nPeriodicity = EldeLin.enuPeriodicity.enuPeriodHeikinAshi
 
             i = InStr(sDescription, "Point&Figure", vbTextCompare)
-            If nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_NONE AndAlso i >= 1 Then nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_POINTANDFIGURE
+            If nPeriodicity = EldeLin.enuPeriodicity.enuPeriodInvalid AndAlso i >= 1 Then nPeriodicity = EldeLin.enuPeriodicity.enuPeriodPointAndFigure
 
             i = InStr(sDescription, "P&F", vbTextCompare)
-            If nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_NONE AndAlso i >= 1 Then nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_POINTANDFIGURE
+            If nPeriodicity = EldeLin.enuPeriodicity.enuPeriodInvalid AndAlso i >= 1 Then nPeriodicity = EldeLin.enuPeriodicity.enuPeriodPointAndFigure
 
             i = InStr(sDescription, "PF", vbTextCompare)
-            If nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_NONE AndAlso i >= 1 Then nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_POINTANDFIGURE
+            If nPeriodicity = EldeLin.enuPeriodicity.enuPeriodInvalid AndAlso i >= 1 Then nPeriodicity = EldeLin.enuPeriodicity.enuPeriodPointAndFigure
 
             i = InStr(sDescription, "KG", vbTextCompare)
-            If nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_NONE AndAlso i >= 1 Then nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_KAGI
+            If nPeriodicity = EldeLin.enuPeriodicity.enuPeriodInvalid AndAlso i >= 1 Then nPeriodicity = EldeLin.enuPeriodicity.enuPeriodKagi
 
             i = InStr(sDescription, "KAGI", vbTextCompare)
-            If nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_NONE AndAlso i >= 1 Then nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_KAGI
+            If nPeriodicity = EldeLin.enuPeriodicity.enuPeriodInvalid AndAlso i >= 1 Then nPeriodicity = EldeLin.enuPeriodicity.enuPeriodKagi
 
             i = InStr(sDescription, "PF", vbTextCompare)
-            If nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_NONE AndAlso i >= 1 Then nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_POINTANDFIGURE
+            If nPeriodicity = EldeLin.enuPeriodicity.enuPeriodInvalid AndAlso i >= 1 Then nPeriodicity = EldeLin.enuPeriodicity.enuPeriodPointAndFigure
 
             ' Same longest-numeric-prefix rule as GetTimeframe, so "15 min" gives 15. A Nothing or
             ' unmatched description ends as PERIODICITY_NONE with compression 1.
@@ -2248,33 +2288,33 @@ Partial Public Class CPeriod
             ' One letter per periodicity: "o" stands for months because "m" is taken by minutes.
             ' An unlisted periodicity gets no letter.
             Select Case nPeriodicity
-                Case EldeLin.enuPeriodicity.PERIODICITY_YEAR
+                Case EldeLin.enuPeriodicity.enuPeriodYearly
                     sReturn = "y"
-                Case EldeLin.enuPeriodicity.PERIODICITY_QUARTER
+                Case EldeLin.enuPeriodicity.enuPeriodQuarterly
                     sReturn = "q"
-                Case EldeLin.enuPeriodicity.PERIODICITY_MONTH
+                Case EldeLin.enuPeriodicity.enuPeriodMonthly
                     sReturn = "o"
-                Case EldeLin.enuPeriodicity.PERIODICITY_WEEK
+                Case EldeLin.enuPeriodicity.enuPeriodWeekly
                     sReturn = "w"
-                Case EldeLin.enuPeriodicity.PERIODICITY_DAY
+                Case EldeLin.enuPeriodicity.enuPeriodDaily
                     sReturn = "d"
-                Case EldeLin.enuPeriodicity.PERIODICITY_1MIN
+                Case EldeLin.enuPeriodicity.enuPeriodMinutes
                     sReturn = "m"
-                Case EldeLin.enuPeriodicity.PERIODICITY_TICK
+                Case EldeLin.enuPeriodicity.enuPeriodTicks
                     sReturn = "t"
-                Case EldeLin.enuPeriodicity.PERIODICITY_SHARE
+                Case EldeLin.enuPeriodicity.enuPeriodVolume
                     sReturn = "s"
-                Case EldeLin.enuPeriodicity.PERIODICITY_PERCENTRANGE
+                Case EldeLin.enuPeriodicity.enuPeriodRange
                     sReturn = "r"
-                Case EldeLin.enuPeriodicity.PERIODICITY_3LINEBREAK
+                Case EldeLin.enuPeriodicity.enuPeriodThreeLineBreak
                     sReturn = "p"
-                Case EldeLin.enuPeriodicity.PERIODICITY_RENKO1
+                Case EldeLin.enuPeriodicity.enuPeriodRenkoV2
                     sReturn = "e"
-                Case EldeLin.enuPeriodicity.PERIODICITY_RENKO
+                Case EldeLin.enuPeriodicity.enuPeriodRenko
                     sReturn = "n"
-                Case EldeLin.enuPeriodicity.PERIODICITY_POINTANDFIGURE
+                Case EldeLin.enuPeriodicity.enuPeriodPointAndFigure
                     sReturn = "x"
-                Case EldeLin.enuPeriodicity.PERIODICITY_HA
+                Case EldeLin.enuPeriodicity.enuPeriodHeikinAshi
                     sReturn = "h"
             End Select
             ' The count is added when it is above 1, and always for minutes and ticks. DAY 1 gives
@@ -2349,59 +2389,59 @@ Partial Public Class CPeriod
 
             Select Case sType
                 Case "y"           'yearly
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_YEAR
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodYearly
                     bReturn = True
 
                 Case "q"           'quarterly
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_QUARTER
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodQuarterly
                     bReturn = True
 
                 Case "o"           'monthly
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_MONTH
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodMonthly
                     bReturn = True
 
                 Case "w"
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_WEEK
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodWeekly
                     bReturn = True
 
                 Case "d"
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_DAY
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodDaily
                     bReturn = True
 
                 Case "m"
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_1MIN
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodMinutes
                     bReturn = True
 
                 Case "t"
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_TICK
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodTicks
                     bReturn = True
 
                 Case "s"
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_SHARE
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodVolume
                     bReturn = True
 
                 Case "r"
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_PERCENTRANGE
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodRange
                     bReturn = True
 
                 Case "p"
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_3LINEBREAK
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodThreeLineBreak
                     bReturn = True
 
                 Case "e"
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO1
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodRenkoV2
                     bReturn = True
 
                 Case "n"
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_RENKO
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodRenko
                     bReturn = True
 
                 Case "x"
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_POINTANDFIGURE
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodPointAndFigure
                     bReturn = True
 
                 Case "h"
-                    nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_HA
+                    nPeriodicity = EldeLin.enuPeriodicity.enuPeriodHeikinAshi
                     bReturn = True
             End Select
 
@@ -2447,7 +2487,7 @@ Partial Public Class CPeriod
             ' name unchanged.
             If Not bReturn Then
                 'No timeframe prefix
-                nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_TICK
+                nPeriodicity = EldeLin.enuPeriodicity.enuPeriodTicks
                 nCompression = 0
                 sCleanFieldName = sFieldName
             End If
@@ -2739,7 +2779,7 @@ Partial Public Class CPeriod
             fParamValue = Convert.ToSingle(modDBUtils.StringToDecimalUS(aParams(0)))
             ' Only the first field is required. Unit, ATR periods, user parameter and tick flag
             ' default to dollar, 0, 0 and True.
-            nParamType = enuPriceUnit.enuDollar
+            nParamType = enuPriceUnit.enuPriceUnitPoints
             nATRPeriods = 0
             fUserParam1 = 0.0F
             bUpdateOnTicks = True
@@ -2823,18 +2863,18 @@ Partial Public Class CPeriod
         Try
             ' nNumTests grows by one per periodicity. nNumFailed grows by one for every format and
             ' compression that fails the round trip.
-            TestPC(EldeLin.enuPeriodicity.PERIODICITY_NONE, nNumTests, nNumFailed)
-            TestPC(EldeLin.enuPeriodicity.PERIODICITY_TICK, nNumTests, nNumFailed)
-            TestPC(EldeLin.enuPeriodicity.PERIODICITY_SHARE, nNumTests, nNumFailed)
-            TestPC(EldeLin.enuPeriodicity.PERIODICITY_PERCENTRANGE, nNumTests, nNumFailed)
-            TestPC(EldeLin.enuPeriodicity.PERIODICITY_3LINEBREAK, nNumTests, nNumFailed)
-            TestPC(EldeLin.enuPeriodicity.PERIODICITY_1MIN, nNumTests, nNumFailed)
-            TestPC(EldeLin.enuPeriodicity.PERIODICITY_DAY, nNumTests, nNumFailed)
-            TestPC(EldeLin.enuPeriodicity.PERIODICITY_WEEK, nNumTests, nNumFailed)
-            TestPC(EldeLin.enuPeriodicity.PERIODICITY_MONTH, nNumTests, nNumFailed)
-            TestPC(EldeLin.enuPeriodicity.PERIODICITY_QUARTER, nNumTests, nNumFailed)
-            TestPC(EldeLin.enuPeriodicity.PERIODICITY_YEAR, nNumTests, nNumFailed)
-            TestPC(EldeLin.enuPeriodicity.PERIODICITY_INTRADAY_CUR_HOUR, nNumTests, nNumFailed)
+            TestPC(EldeLin.enuPeriodicity.enuPeriodInvalid, nNumTests, nNumFailed)
+            TestPC(EldeLin.enuPeriodicity.enuPeriodTicks, nNumTests, nNumFailed)
+            TestPC(EldeLin.enuPeriodicity.enuPeriodVolume, nNumTests, nNumFailed)
+            TestPC(EldeLin.enuPeriodicity.enuPeriodRange, nNumTests, nNumFailed)
+            TestPC(EldeLin.enuPeriodicity.enuPeriodThreeLineBreak, nNumTests, nNumFailed)
+            TestPC(EldeLin.enuPeriodicity.enuPeriodMinutes, nNumTests, nNumFailed)
+            TestPC(EldeLin.enuPeriodicity.enuPeriodDaily, nNumTests, nNumFailed)
+            TestPC(EldeLin.enuPeriodicity.enuPeriodWeekly, nNumTests, nNumFailed)
+            TestPC(EldeLin.enuPeriodicity.enuPeriodMonthly, nNumTests, nNumFailed)
+            TestPC(EldeLin.enuPeriodicity.enuPeriodQuarterly, nNumTests, nNumFailed)
+            TestPC(EldeLin.enuPeriodicity.enuPeriodYearly, nNumTests, nNumFailed)
+            TestPC(EldeLin.enuPeriodicity.enuPeriodAll, nNumTests, nNumFailed)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -2852,10 +2892,10 @@ Partial Public Class CPeriod
         For nDescr As CPeriod.enuCPeriodDescription = CPeriod.enuCPeriodDescription.enuRegular To CPeriod.enuCPeriodDescription.enuXShortTL
             For nCompress As Short = 1 To 15
                 Dim s As String = GetDescription(nPeriodicity, nCompress, nDescr)
-                Dim nP As EldeLin.enuPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_NONE
+                Dim nP As EldeLin.enuPeriodicity = EldeLin.enuPeriodicity.enuPeriodInvalid
                 Dim nC As Short = -5
                 GetTimeframe(LCase$(s), nDescr, nP, nC)
-                If Not (nPeriodicity = nP And (nCompress = nC Or nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_NONE Or nPeriodicity = EldeLin.enuPeriodicity.PERIODICITY_INTRADAY_CUR_HOUR)) Then
+                If Not (nPeriodicity = nP And (nCompress = nC Or nPeriodicity = EldeLin.enuPeriodicity.enuPeriodInvalid Or nPeriodicity = EldeLin.enuPeriodicity.enuPeriodAll)) Then
                     nNumFailed += 1
                 End If
             Next nCompress
@@ -2873,22 +2913,22 @@ Partial Public Class CPeriod
         ' not capped at 15. Months, quarters, years, PERIODICITY_NONE and the current-hour value
         ' all land in Case Else.
         Select Case nPeriodicity
-            Case EldeLin.enuPeriodicity.PERIODICITY_WEEK
+            Case EldeLin.enuPeriodicity.enuPeriodWeekly
                 If nCompression > 15 Then
                     nCompression = 1
                 End If
 
-            Case EldeLin.enuPeriodicity.PERIODICITY_RENKO
-            Case EldeLin.enuPeriodicity.PERIODICITY_HA
-            Case EldeLin.enuPeriodicity.PERIODICITY_POINTANDFIGURE
-            Case EldeLin.enuPeriodicity.PERIODICITY_RENKO1
-            Case EldeLin.enuPeriodicity.PERIODICITY_KAGI
-            Case EldeLin.enuPeriodicity.PERIODICITY_3LINEBREAK
-            Case EldeLin.enuPeriodicity.PERIODICITY_PERCENTRANGE
-            Case EldeLin.enuPeriodicity.PERIODICITY_SHARE
-            Case EldeLin.enuPeriodicity.PERIODICITY_TICK
-            Case EldeLin.enuPeriodicity.PERIODICITY_1MIN
-            Case EldeLin.enuPeriodicity.PERIODICITY_DAY
+            Case EldeLin.enuPeriodicity.enuPeriodRenko
+            Case EldeLin.enuPeriodicity.enuPeriodHeikinAshi
+            Case EldeLin.enuPeriodicity.enuPeriodPointAndFigure
+            Case EldeLin.enuPeriodicity.enuPeriodRenkoV2
+            Case EldeLin.enuPeriodicity.enuPeriodKagi
+            Case EldeLin.enuPeriodicity.enuPeriodThreeLineBreak
+            Case EldeLin.enuPeriodicity.enuPeriodRange
+            Case EldeLin.enuPeriodicity.enuPeriodVolume
+            Case EldeLin.enuPeriodicity.enuPeriodTicks
+            Case EldeLin.enuPeriodicity.enuPeriodMinutes
+            Case EldeLin.enuPeriodicity.enuPeriodDaily
             Case Else
                 nCompression = 1
         End Select
@@ -2945,10 +2985,10 @@ Partial Public Class CPeriod
                 If i < sParams.Length Then
                     Select Case sParams.Chars(i)
                         Case "S"c, "P"c, "p"c
-                            nParamUnit = EldeLin.enuPriceUnit.enuDollar
+                            nParamUnit = EldeLin.enuPriceUnit.enuPriceUnitPoints
                             i += 1
                         Case "A"c, "a"c
-                            nParamUnit = EldeLin.enuPriceUnit.enuATR
+                            nParamUnit = EldeLin.enuPriceUnit.enuPriceUnitATR
                             ' The ATR form needs "(n)" after the A. "2Atr(14)" reads 14 between
                             ' the parentheses and continues from the ')'. Without parentheses the
                             ' Substring call throws.
@@ -2957,10 +2997,10 @@ Partial Public Class CPeriod
                             nATRPeriods = CInt(sParams.Substring(nEndParen + 1, nEnd - nEndParen - 1))
                             i = nEnd
                         Case "%"c
-                            nParamUnit = EldeLin.enuPriceUnit.enuPct
+                            nParamUnit = EldeLin.enuPriceUnit.enuPriceUnitPercent
                             i += 1
                         Case Else
-                            nParamUnit = EldeLin.enuPriceUnit.enuDollar
+                            nParamUnit = EldeLin.enuPriceUnit.enuPriceUnitPoints
                             i += 1
                     End Select
                 Else
@@ -2998,7 +3038,7 @@ Partial Public Class CPeriod
                 sBaseDescription = sDescription.Substring(i + 1).Trim
 
                 i = 0
-                nParamUnit = EldeLin.enuPriceUnit.enuDollar
+                nParamUnit = EldeLin.enuPriceUnit.enuPriceUnitPoints
                 ' The value is read from the start of the whole description. One leading non-digit
                 ' is skipped, and it sets the unit when it is '%' or 'A'.
                 If Not Char.IsDigit(sDescription.Chars(0)) Then
@@ -3006,9 +3046,9 @@ Partial Public Class CPeriod
 
                     Select Case sDescription.Chars(0)
                         Case "%"c
-                            nParamUnit = EldeLin.enuPriceUnit.enuPct
+                            nParamUnit = EldeLin.enuPriceUnit.enuPriceUnitPercent
                         Case "A"c, "a"c
-                            nParamUnit = EldeLin.enuPriceUnit.enuATR
+                            nParamUnit = EldeLin.enuPriceUnit.enuPriceUnitATR
                         Case Else
 
                     End Select

@@ -16,6 +16,13 @@ Partial Public Class CPlotTemplate
     Private mnSubProgId As Integer
     Private msScale As String
 
+    Public Sub New()
+    End Sub
+
+    Public Sub New(ByVal nPlotArea As EldeLin.enuPCDChartZone, ByVal nType As EldeLin.enuPlotType, ByVal oPlottable As EldeLin.INSPlottable, ByVal sProgID As String, ByVal nSubProgId As Integer, ByVal nTabIndex As Integer, ByVal sScale As String)
+        Initialize(nPlotArea, nType, oPlottable, sProgID, nSubProgId, nTabIndex, sScale)
+    End Sub
+
     ''' <summary>
     ''' Short form for a template's first plot. SubProgId and TabIndex both start at 0.
     ''' </summary>

@@ -76,7 +76,7 @@ Public Class CPlottableUtil
                 For lParamIndex = 0 To oPlottable.NumParameters - 1
                     ' Custom parameters are stored as text and all others as numbers, under the
                     ' same Param_N key.
-                    If oPlottable.ParameterType(lParamIndex) = EldeLin.enuParamType.Custom Then
+                    If oPlottable.ParameterType(lParamIndex) = EldeLin.enuParamType.enuParamTypeString Then
                         oPlottable.ParameterValueString(lParamIndex) = oIni.LoadData(sSection, "Param_" & lParamIndex, oPlottable.ParameterValueString(lParamIndex))
                     Else
                         oPlottable.ParameterValue(lParamIndex) = oIni.LoadData(sSection, "Param_" & lParamIndex, oPlottable.ParameterValue(lParamIndex))
@@ -88,11 +88,11 @@ Public Class CPlottableUtil
                 sExchange = oIni.LoadData(sSection, "ParamExchange", "")
                 ' A missing symbol type defaults to Forcible. Missing symbol, country and exchange
                 ' default to empty strings.
-                nSymbolType = CType(oIni.LoadData(sSection, "ParamSymbolType", CInt(EldeLin.enuSymbolType.Forcible)), EldeLin.enuSymbolType)
+                nSymbolType = CType(oIni.LoadData(sSection, "ParamSymbolType", CInt(EldeLin.enuSymbolType.enuSymbolTypeNotSet)), EldeLin.enuSymbolType)
                 oPlottable.SetSymbol(sSymbol, sCountry, sExchange, nSymbolType)
                 ' A timeframe of 0 is used when none was saved.
                 oPlottable.SetTimeframe(oIni.LoadData(sSection, "ParamTimeframe", 0))
-                oPlottable.SetTimeframeMethod(CType(oIni.LoadData(sSection, "ParamTimeframeMethod", CInt(EldeLin.enuHigherTimeframesMethod.LastOfPeriod)), EldeLin.enuHigherTimeframesMethod))
+                oPlottable.SetTimeframeMethod(CType(oIni.LoadData(sSection, "ParamTimeframeMethod", CInt(EldeLin.enuHigherTimeframesMethod.enuUsePreviousBar)), EldeLin.enuHigherTimeframesMethod))
 
             End If
 
@@ -113,7 +113,7 @@ Public Class CPlottableUtil
                 ' white. Bins default to equal binning from 0 to 100, with 5 bins and custom edges
                 ' "0, 20, 80, 100".
                 oPlottable.MakeMarketVision()
-                oPlottable.MTVBinMethod = CType(oIni.LoadData(sSection, "MTVBinMethod", CInt(EldeLin.enuMTVisionBinMethod.EqualBinning)), EldeLin.enuMTVisionBinMethod)
+                oPlottable.MTVBinMethod = CType(oIni.LoadData(sSection, "MTVBinMethod", CInt(EldeLin.enuMTVisionBinMethod.enuEqualSize)), EldeLin.enuMTVisionBinMethod)
                 oPlottable.MTVBinMinimum = CType(oIni.LoadData(sSection, "MTVBinLow", CDbl(0)), Single)
                 oPlottable.MTVBinMaximum = CType(oIni.LoadData(sSection, "MTVBinHigh", CDbl(100)), Single)
                 oPlottable.MTVBinNumbers = oIni.LoadData(sSection, "MTVBinNumbers", 5)
@@ -157,7 +157,7 @@ Public Class CPlottableUtil
             oIni.SaveData(sSection, "RightClickGraph", oPlottable.RightClickGraph)
             If bSaveParameters Then
                 For lParamIndex = 0 To oPlottable.NumParameters - 1
-                    If oPlottable.ParameterType(lParamIndex) = EldeLin.enuParamType.Custom Then
+                    If oPlottable.ParameterType(lParamIndex) = EldeLin.enuParamType.enuParamTypeString Then
                         oIni.SaveData(sSection, "Param_" & lParamIndex, oPlottable.ParameterValueString(lParamIndex))
                     Else
                         oIni.SaveData(sSection, "Param_" & lParamIndex, oPlottable.ParameterValue(lParamIndex))

@@ -52,12 +52,12 @@ Partial Public Class CProfile
                 Else
 
                     Select Case mnUpdatePeriodicity
-                        Case enuPeriodicity.enuPeriodicityDaily : BTMaxPeriodLength = 1
-                        Case enuPeriodicity.enuPeriodicityWeekly : BTMaxPeriodLength = 7
-                        Case enuPeriodicity.enuPeriodicityMonthly : BTMaxPeriodLength = 31
-                        Case enuPeriodicity.enuPeriodicityQuarterly : BTMaxPeriodLength = 92
-                        Case enuPeriodicity.enuPeriodicityYearly : BTMaxPeriodLength = 366
-                        Case enuPeriodicity.enuPeriodicityMinutes : BTMaxPeriodLength = mnUpdateCompression
+                        Case enuPeriodicity.enuPeriodDaily : BTMaxPeriodLength = 1
+                        Case enuPeriodicity.enuPeriodWeekly : BTMaxPeriodLength = 7
+                        Case enuPeriodicity.enuPeriodMonthly : BTMaxPeriodLength = 31
+                        Case enuPeriodicity.enuPeriodQuarterly : BTMaxPeriodLength = 92
+                        Case enuPeriodicity.enuPeriodYearly : BTMaxPeriodLength = 366
+                        Case enuPeriodicity.enuPeriodMinutes : BTMaxPeriodLength = mnUpdateCompression
                         Case Else
                             ' Any other periodicity raises an error instead of returning a length.
                             Err.Raise(vbObjectError, , "Invalid backtest update periodicity " & CStr(mnUpdatePeriodicity))
@@ -442,14 +442,14 @@ Partial Public Class CProfile
 
             Select Case msSymbolType
                 Case "Stocks"
-                    mnProfileType = enuProfileType.Stocks
-                    mnSymbolType = enuSymbolType.enuSymbolTypeStocks
+                    mnProfileType = enuProfileType.enuStocks
+                    mnSymbolType = enuSymbolType.enuSymbolTypeStock
                 Case "Futures"
-                    mnProfileType = enuProfileType.Futures
-                    mnSymbolType = enuSymbolType.enuSymbolTypeContCntrcts
+                    mnProfileType = enuProfileType.enuFutures
+                    mnSymbolType = enuSymbolType.enuSymbolTypeFuture
                 Case "Funds"
-                    mnProfileType = enuProfileType.Funds
-                    mnSymbolType = enuSymbolType.enuSymbolTypeFunds
+                    mnProfileType = enuProfileType.enuFunds
+                    mnSymbolType = enuSymbolType.enuSymbolTypeFund
                 ' An unknown type clears the name, database path and type and returns early
                 ' without setting mbInitialized. A later call will therefore run the loading
                 ' again.
@@ -458,18 +458,18 @@ Partial Public Class CProfile
                     msSymbolType = ""
                     msProfileName = ""
                     msProfileDatabase = ""
-                    mnProfileType = enuProfileType.Stocks
-                    mnSymbolType = enuSymbolType.enuSymbolTypeStocks
+                    mnProfileType = enuProfileType.enuStocks
+                    mnSymbolType = enuSymbolType.enuSymbolTypeStock
                     Exit Sub
             End Select
 
             ' UCase makes the mode match case-insensitive. A missing or unknown mode becomes
             ' EndOfDay.
             Select Case UCase(moIni.LoadData(PROFILE_SECT_DESC, PROFILE_ITEM_MODE, "EOD"))
-                Case "RT" : mnProfileMode = enuProfileMode.RealTime
-                Case "EOD" : mnProfileMode = enuProfileMode.EndOfDay
-                Case "TEST" : mnProfileMode = enuProfileMode.Test
-                Case Else : mnProfileMode = enuProfileMode.EndOfDay
+                Case "RT" : mnProfileMode = enuProfileMode.enuRT
+                Case "EOD" : mnProfileMode = enuProfileMode.enuEOD
+                Case "TEST" : mnProfileMode = enuProfileMode.enuTest
+                Case Else : mnProfileMode = enuProfileMode.enuEOD
             End Select
 
             mbGlobalScope = moIni.LoadData(PROFILE_SECT_DESC, PROFILE_GLOBAL, False)
@@ -492,7 +492,7 @@ Partial Public Class CProfile
             msSymbolType = ""
             msProfileName = ""
             msProfileDatabase = ""
-            mnProfileType = enuProfileType.Stocks
+            mnProfileType = enuProfileType.enuStocks
             Throw New CException("Profile Initialization Error", ex)
 
         End Try

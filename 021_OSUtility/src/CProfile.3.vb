@@ -87,7 +87,7 @@ GotSomething:
         End While
 
         ' Computed only after every loaded period has been added to goVote.
-        If ProfileMode = enuProfileMode.pmMDI Then
+        If ProfileMode = enuProfileMode.enuEOD Then
           goGlobals.LimitBarsDaily = CalculateLimitBarDaily()
         Else
           goGlobals.LimitBarsDaily = 1
@@ -122,16 +122,16 @@ ReadingDefaults:
           oPeriod = New CPeriod
 
           If nCtr = 1 Then 'Daily (Base Values)
-            oPeriod.Initialize(enuPeriodicity.DAY, 1, enuPeriodicity.DAY, 1, "")
+            oPeriod.Initialize(enuPeriodicity.enuPeriodDaily, 1, enuPeriodicity.enuPeriodDaily, 1, "")
             oPeriod.MinRecs = LIMITBARSDAILYDEFAULT
             goGlobals.LimitBarsDaily = LIMITBARSDAILYDEFAULT
             oPeriod.Analyze = True
           ElseIf nCtr = 2 Then 'W
-            oPeriod.Initialize(enuPeriodicity.WEEK, 1, enuPeriodicity.WEEK, 1, "")
+            oPeriod.Initialize(enuPeriodicity.enuPeriodWeekly, 1, enuPeriodicity.enuPeriodWeekly, 1, "")
             oPeriod.MinRecs = 100
             oPeriod.Analyze = False
           Else 'M
-            oPeriod.Initialize(enuPeriodicity.WEEK, 4, enuPeriodicity.WEEK, 4, "")
+            oPeriod.Initialize(enuPeriodicity.enuPeriodWeekly, 4, enuPeriodicity.enuPeriodWeekly, 4, "")
             oPeriod.MinRecs = 25
             oPeriod.Analyze = False
           End If

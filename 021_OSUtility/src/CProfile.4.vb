@@ -321,10 +321,10 @@ Partial Public Class CProfile
 
         Try
             With mtSettings
-                .nPass = enuNeuralNetworkPass.OSPass_None
+                .nPass = enuNeuralNetworkPass.enuAnalyze
                 .bOptimized = False
                 .dLastOptimized = #1/1/1998#
-                .nAnalyzedStrategies = enuAnalyzedStrategies.OTPursuitOnly
+                .nAnalyzedStrategies = enuAnalyzedStrategies.enuSpecified
                 ' The stored market date is read only when FixedMarketDate is set. Otherwise the
                 ' default date stands, and stats use the same date.
                 .bFixedMarketDate = moIni.LoadData("Time Periods", "FixedMarketDate", False)
@@ -373,7 +373,7 @@ Partial Public Class CProfile
                 mtSettings.dBTEndDate = moIni.LoadData("Time Periods", "BTEndDate", #1/1/1998#)
 
                 ' Profit calculation properties
-                .tCommissions.nCalculationMethod = moIni.LoadData("Profit Calculation", "CalculationMethod", CInt(enuCalculationMethod.OTShortDynamic))
+                .tCommissions.nCalculationMethod = moIni.LoadData("Profit Calculation", "CalculationMethod", CInt(enuCalculationMethod.enuCalculationMethodNet))
                 .tCommissions.fSlippage = moIni.LoadData("Profit Calculation", "Slippage", 0.0F)
                 .tCommissions.fEntryCommission = moIni.LoadData("Profit Calculation", "EntryCommission", 0.0F)
                 .tCommissions.fExitCommission = moIni.LoadData("Profit Calculation", "ExitCommission", 0.0F)
@@ -395,7 +395,7 @@ Partial Public Class CProfile
             mnSecondsPriorBarCompletion = moIni.LoadData("Analysis", "SecondsPriorBarCompletion", MAX_PROFILE_LEN)
             ' If no value is stored, reports are enabled for portfolio profiles and for base
             ' profiles that run a portfolio simulation.
-            mbEnableDataForReports = moIni.LoadData("Analysis", "EnableDataForReports", mnProfileMode = enuProfileMode.Portfolios Or (mnProfileMode = enuProfileMode.BaseProfile And RunPortfolioSimulation))
+            mbEnableDataForReports = moIni.LoadData("Analysis", "EnableDataForReports", mnProfileMode = enuProfileMode.enuInvalid Or (mnProfileMode = enuProfileMode.enuEOD And RunPortfolioSimulation))
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -406,9 +406,9 @@ Partial Public Class CProfile
         Dim sNativeInfo As String = String.Empty
 
         Try
-            goGlobals.RenkoCalculationPrice = moIni.LoadData(PERIODSETTINGS_TABLE, "RenkoCalculationPrice", enuNTBCalcPrice.CLOSEPRICE)
-            goGlobals.RangeBarCalculationPrice = moIni.LoadData(PERIODSETTINGS_TABLE, "RangeBarCalculationPrice", enuNTBCalcPrice.CLOSEPRICE)
-            goGlobals.PFCalculationPrice = moIni.LoadData(PERIODSETTINGS_TABLE, "PFCalculationPrice", enuNTBCalcPrice.CLOSEPRICE)
+            goGlobals.RenkoCalculationPrice = moIni.LoadData(PERIODSETTINGS_TABLE, "RenkoCalculationPrice", enuNTBCalcPrice.enuClose)
+            goGlobals.RangeBarCalculationPrice = moIni.LoadData(PERIODSETTINGS_TABLE, "RangeBarCalculationPrice", enuNTBCalcPrice.enuClose)
+            goGlobals.PFCalculationPrice = moIni.LoadData(PERIODSETTINGS_TABLE, "PFCalculationPrice", enuNTBCalcPrice.enuClose)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -456,7 +456,7 @@ Partial Public Class CProfile
             tSettings.sSortField = moIni.LoadData(sSection, PROFILE_VOTING_ITEM_SORTFIELD, sSortDefault)
             tSettings.nTopCharts = moIni.LoadData(sSection, PROFILE_VOTING_ITEM_TOPCHARTS, 10)
             tSettings.nLoopBack = moIni.LoadData(sSection, PROFILE_VOTING_ITEM_LOOPBACK, 15)
-            tSettings.nVotingMethod = moIni.LoadData(sSection, PROFILE_VOTING_ITEM_METHOD, CInt(enuGroupVotingMethod.DecisionMatrix))
+            tSettings.nVotingMethod = moIni.LoadData(sSection, PROFILE_VOTING_ITEM_METHOD, CInt(enuGroupVotingMethod.enuMajority))
             tSettings.fPercentage = moIni.LoadData(sSection, PROFILE_VOTING_ITEM_PERCENT, 0.4F)
             tSettings.bAnalyzeAll = moIni.LoadData(sSection, PROFILE_VOTING_ITEM_ANALYZEALL, False)
             tSettings.bUseNewAndReinforced = moIni.LoadData(sSection, PROFILE_VOTING_ITEM_USENEW, True)

@@ -247,7 +247,7 @@ Partial Public Class CProfile
                Exit For
             End If
          Next
-         If ProfileMode = enuProfileMode.eDaily Then
+         If ProfileMode = enuProfileMode.enuEOD Then
             ' Only daily profiles derive the limit from the periods. Every other mode uses 1.
             goGlobals.LimitBarsDaily = CalculateLimitBarDaily()
          Else
@@ -270,7 +270,7 @@ Partial Public Class CProfile
       Try
          AdjustNumRecForTestPeriod = nNumRec
          If mtSettings.bFloatingBacktest Then
-            oRefTP = goTradePeriodMgr.GetReference(oTP.Symbol, oTP.Country, oTP.Exchange, mnUpdatePeriodicity, mnUpdateCompression, enuNSTimeZone.eGMT0, Nothing)
+            oRefTP = goTradePeriodMgr.GetReference(oTP.Symbol, oTP.Country, oTP.Exchange, mnUpdatePeriodicity, mnUpdateCompression, enuNSTimeZone.enuTZGMT, Nothing)
             ' With no reference period the incoming count is returned and dStartDateAdjusted is
             ' left untouched.
             If (oRefTP Is Nothing) Then Exit Function
@@ -322,7 +322,7 @@ Partial Public Class CProfile
 
       Try
          bModified = False
-         If ProfileMode = enuProfileMode.eDaily Then
+         If ProfileMode = enuProfileMode.enuEOD Then
             'Validate bars loaded against min period lenght. All symbols must have at least that.
             nOldbars = goGlobals.LimitBarsDaily
             If (PeriodExists(mnMinPeriodicity, mnMinCompression)) Then
@@ -438,17 +438,17 @@ Partial Public Class CProfile
       CalculateLimitBarDaily = 1
       For nIdx As Integer = 0 To goVote.NumPeriods - 1
          Select Case goVote(nIdx).Periodicity
-         Case enuPeriodicity.eMinute
+         Case enuPeriodicity.enuPeriodMinutes
             fFactor = 1 * goVote(nIdx).Compression
-         Case enuPeriodicity.eHour
+         Case enuPeriodicity.enuPeriodMinutes
             fFactor = 5 * goVote(nIdx).Compression
-         Case enuPeriodicity.eDay
+         Case enuPeriodicity.enuPeriodDaily
             fFactor = 22 * goVote(nIdx).Compression
-         Case enuPeriodicity.eWeek
+         Case enuPeriodicity.enuPeriodWeekly
             fFactor = 65 * goVote(nIdx).Compression
-         Case enuPeriodicity.eMonth
+         Case enuPeriodicity.enuPeriodMonthly
             fFactor = 260 * goVote(nIdx).Compression
-         Case enuPeriodicity.eRenko, enuPeriodicity.ePnF, enuPeriodicity.eLineBreak, enuPeriodicity.eRange, enuPeriodicity.eVolume, enuPeriodicity.eKase
+         Case enuPeriodicity.enuPeriodRenko, enuPeriodicity.enuPeriodPointAndFigure, enuPeriodicity.enuPeriodThreeLineBreak, enuPeriodicity.enuPeriodRange, enuPeriodicity.enuPeriodVolume, enuPeriodicity.enuPeriodKagi
             fFactor = 1
          Case Else
             fFactor = 1
@@ -495,7 +495,7 @@ Partial Public Class CProfile
       ' mbInitialized is set by ValidateNumberOfBarsLoadedVT. Until then, and for non-time-based
       ' periods, this returns False and leaves nTotalBars unchanged, so callers' nNewbars keep
       ' their previous value.
-      If Not mbInitialized Or (mnUpdatePeriodicity = enuPeriodicity.ePeriodNone) Then Return False
+      If Not mbInitialized Or (mnUpdatePeriodicity = enuPeriodicity.enuPeriodInvalid) Then Return False
       If Not CPeriod.IsTimeBased(nPeriodicity) Then Return False
       oTP = goTradePeriodMgr(nPeriodicity, nCompression)
 

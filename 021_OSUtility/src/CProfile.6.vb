@@ -23,7 +23,7 @@ Partial Public Class CProfile
 
             ' Each strength level from 0 through Saturation has its own table, so the same
             ' security gets one row per table.
-            For x = 0 To enuPatternPower.Saturation
+            For x = 0 To enuPatternPower.enuPatternPower5
                 sql = "Select * From [" & _
                     SQLFixup(PAT_STATS_TABLE & CStr(x)) & _
                     "] Where [Symbol] = '" & _
@@ -52,8 +52,8 @@ Partial Public Class CProfile
                     rs.Fields("SymbolType").Value = oDP.SymbolType
                     rs.Fields("Periodicity").Value = oDP.Periodicity
                     rs.Fields("Compression").Value = oDP.Compression
-                    rs.Fields("STR").Value = enuPatternPower.Unknown  'STR set to enuPatternPower.Unknown is the ODP for this symbol
-                    rs.Fields("PD").Value = enuPatternDirection.Unknown 'unknown
+                    rs.Fields("STR").Value = enuPatternPower.enuPatternPowerToolbarDefined  'STR set to enuPatternPower.enuPatternPowerToolbarDefined is the ODP for this symbol
+                    rs.Fields("PD").Value = enuPatternDirection.enuNone 'unknown
                     rs.Update(1, False)
                 End If
                 rs.Close()
@@ -96,7 +96,7 @@ Partial Public Class CProfile
 
             ' Periodicity and Compression are not in the filter, so every row for the security is
             ' removed from every strength table.
-            For x = 0 To enuPatternPower.Saturation
+            For x = 0 To enuPatternPower.enuPatternPower5
                 sql = "Delete From [" & _
                    SQLFixup(PAT_STATS_TABLE & CStr(x)) & _
                    "] Where [Symbol] = '" & _

@@ -302,7 +302,7 @@ Partial Public Class CProfile
                 anParameterType(nCount) = CType(CInt(GetXMLValue(xmlNodesParameters(nCount), "@type")), enuParamType)
                 ' Only the array that matches the type is filled. The other array keeps 0 or
                 ' Nothing at that index.
-                If (anParameterType(nCount) = enuParamType.PARAM_STRING) Then
+                If (anParameterType(nCount) = enuParamType.enuParamTypeString) Then
                     asParameterString(nCount) = GetXMLValue(xmlNodesParameters(nCount), "@value")
                 Else
                     afParameterSingle(nCount) = Single.Parse(GetXMLValue(xmlNodesParameters(nCount), "@value"))
@@ -343,7 +343,7 @@ Partial Public Class CProfile
                 ' least that many entries. The indicator is changed in place and the same object
                 ' is returned.
                 For nCount = 0 To .NumParameters - 1
-                    If anParameterType(nCount) = enuParamType.PARAM_STRING Then
+                    If anParameterType(nCount) = enuParamType.enuParamTypeString Then
                         .ParameterValueString(nCount) = asParameterString(nCount)
                     Else
                         .ParameterValue(nCount) = afParameterSingle(nCount)
@@ -380,7 +380,7 @@ Partial Public Class CProfile
                 ' The type is stored as its integer value and read back with CInt, so renumbering
                 ' enuParamType changes the meaning of saved settings.
                 .WriteAttributeString("type", CInt(anParameterType(nCount)).ToString)
-                If (anParameterType(nCount) = enuParamType.PARAM_STRING) Then
+                If (anParameterType(nCount) = enuParamType.enuParamTypeString) Then
                     .WriteAttributeString("value", asParameterString(nCount))
                 Else
                     ' Single.ToString uses the current culture, and Single.Parse in
@@ -470,7 +470,7 @@ Partial Public Class CProfile
             ' Defaults are set first so that every early exit returns EOD, compression 1 and no
             ' parameters. GetPeriod uses the same EOD base and compression 1 when goVote is
             ' missing.
-            nBasePeriodicity = enuPeriodicity.PERIOD_EOD
+            nBasePeriodicity = enuPeriodicity.enuPeriodDaily
             nBaseCompression = 1
 
             If goVote Is Nothing Then Exit Sub
@@ -492,7 +492,7 @@ Partial Public Class CProfile
 
             'Return the base periodicity and parameters.
             If (CInt(oPeriod.BasePeriodicity) = 0) Then
-                nBasePeriodicity = enuPeriodicity.PERIOD_INTRADAY
+                nBasePeriodicity = enuPeriodicity.enuPeriodMinutes
                 nBaseCompression = 1
             Else
                 nBasePeriodicity = oPeriod.BasePeriodicity
@@ -527,7 +527,7 @@ Partial Public Class CProfile
             If (goVote Is Nothing) Then
                 ' Without goVote, a new period is built with an EOD base, compression 1 and no
                 ' parameters. These match the defaults that GetBasePeriodicity returns.
-                Return New CPeriod(nPeriodicity, nCompression, enuPeriodicity.PERIOD_EOD, 1, String.Empty)
+                Return New CPeriod(nPeriodicity, nCompression, enuPeriodicity.enuPeriodDaily, 1, String.Empty)
             End If
 
             Return goVote(nPeriodicity, nCompression)
@@ -575,7 +575,7 @@ Partial Public Class CProfile
 
         Try
             ' Dynamic scans only exist in EOD profiles.
-            If (IsRTProfile = True) OrElse (mnProfileType <> enuProfileType.PROFILE_EOD) Then
+            If (IsRTProfile = True) OrElse (mnProfileType <> enuProfileType.enuStocks) Then
                 Return False
             End If
 

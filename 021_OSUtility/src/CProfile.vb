@@ -26,6 +26,10 @@ Partial Public Class CProfile
     Public Const InterfaceId As String = "E02B52EE-7830-4632-96EE-D6C43536B7C5"
 
 #Region "Public Variables"
+    Public Enum enuRetraceBehaviorMode
+        enuNone = 0
+    End Enum
+
     'Scans as well...
     Public Structure Settings
         Dim bProcessDR As Boolean
@@ -470,7 +474,7 @@ Partial Public Class CProfile
                 Initialize(False)
                 ' This tests modOmniScan, the same value IsOmniScanProfile tests, so the two
                 ' properties always agree.
-                IsEODProfile = (mnProfileMode = enuProfileMode.modOmniScan)
+                IsEODProfile = (mnProfileMode = enuProfileMode.enuEOD)
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, False)
             End Try
@@ -483,7 +487,7 @@ Partial Public Class CProfile
 
             Try
                 Initialize(False)
-                IsRTProfile = (mnProfileMode = enuProfileMode.modRealtime)
+                IsRTProfile = (mnProfileMode = enuProfileMode.enuRT)
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, False)
             End Try
@@ -498,7 +502,7 @@ Partial Public Class CProfile
             Try
                 Initialize(False)
                 'Return whether the profile is an OmniScan or Live Scans profile ...
-                IsOmniScanProfile = (mnProfileMode = enuProfileMode.modOmniScan)
+                IsOmniScanProfile = (mnProfileMode = enuProfileMode.enuEOD)
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, False)
             End Try
@@ -512,7 +516,7 @@ Partial Public Class CProfile
 
             Try
                 Initialize(False)
-                IsTestProfile = (mnProfileMode = enuProfileMode.modSpecial)
+                IsTestProfile = (mnProfileMode = enuProfileMode.enuTest)
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, False)
             End Try

@@ -212,6 +212,21 @@ Partial Public Class CProfile
         Return False
     End Function
     Partial Public Class CDynamicScanSymbols
+        ''' <summary>
+        ''' The quoted, comma-separated list ids whose symbols LoadSymbols reads.
+        ''' </summary>
+        Public ReadOnly ListsCSV As String
+        ''' <summary>
+        ''' The scan run date the loaded symbols belong to.
+        ''' </summary>
+        Public LastRun As Date
+        Public ReadOnly Symbols As New HashSet(Of String)(StringComparer.CurrentCultureIgnoreCase)
+        Public ReadOnly SymbolsByDate As New Dictionary(Of Date, HashSet(Of String))
+
+        Public Sub New(ByVal sListsCSV As String)
+            ListsCSV = sListsCSV
+        End Sub
+
         Public Sub LoadSymbols(ByVal dbProfile As dao.Database)
             Const PROCEDURE As String = "CDynamicScanSymbols.LoadSymbols"
 

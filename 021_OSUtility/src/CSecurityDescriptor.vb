@@ -6,6 +6,12 @@ Public Class CSecurityDescriptor
    Private ReadOnly mabKey() As Byte = System.Text.Encoding.ASCII.GetBytes("SECURITY_KEY_PLACEHOLDER")
    Private mbAuthorized As Boolean
 
+   ' The caller's random bytes replace the fixed key, so each key answers only the bytes it was
+   ' made for.
+   Public Sub New(ByVal abKey() As Byte)
+      mabKey = abKey
+   End Sub
+
    ' -----------------------------------------------------------------------------------------
 
    Public Sub SetAuthorization(ByVal sKey As String, ByVal bAuthorized As Boolean)

@@ -23,11 +23,11 @@ Public Class CSignals
         Try
             ' Only this overload discards SS_NONE. The other AddSignal overloads pass it on to be
             ' stored.
-            If nSignal = EldeLin.enuSignals.SS_NONE Then Return
+            If nSignal = EldeLin.enuSignals.enuSignalsNone Then Return
 
             ' Signals added without a plot value get a plot value and an execution value of 0,
             ' zone PCDS_ZONE1 and default pattern info.
-            AddSignal_Private(nSignal, nRecordNumber, tDummyPatternInfo, 0, 0, EldeLin.enuPCDChartZone.PCDS_ZONE1, Nothing)
+            AddSignal_Private(nSignal, nRecordNumber, tDummyPatternInfo, 0, 0, EldeLin.enuPCDChartZone.enuChartZonePricePlot, Nothing)
 
         Catch e As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strMsg)
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strMsg, False)
@@ -44,7 +44,7 @@ Public Class CSignals
         Dim strMsg As String = String.Empty
 
         Try
-            AddSignal_Private(nSignal, nRecordNumber, tDummyPatternInfo, 0, 0, EldeLin.enuPCDChartZone.PCDS_ZONE1, aoPositions)
+            AddSignal_Private(nSignal, nRecordNumber, tDummyPatternInfo, 0, 0, EldeLin.enuPCDChartZone.enuChartZonePricePlot, aoPositions)
 
         Catch e As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strMsg)
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strMsg, False)
@@ -59,7 +59,7 @@ Public Class CSignals
         Dim strMsg As String = String.Empty
 
         Try
-            AddSignal_Private(nSignal, nRecordNumber, tDummyPatternInfo, 0, fValue, EldeLin.enuPCDChartZone.PCDS_ZONE1, Nothing)
+            AddSignal_Private(nSignal, nRecordNumber, tDummyPatternInfo, 0, fValue, EldeLin.enuPCDChartZone.enuChartZonePricePlot, Nothing)
 
         Catch e As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strMsg)
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strMsg, False)
@@ -74,7 +74,7 @@ Public Class CSignals
         Dim strMsg As String = String.Empty
 
         Try
-            AddSignal_Private(nSignal, nRecordNumber, tDummyPatternInfo, 0, fValue, EldeLin.enuPCDChartZone.PCDS_ZONE1, aoPositions)
+            AddSignal_Private(nSignal, nRecordNumber, tDummyPatternInfo, 0, fValue, EldeLin.enuPCDChartZone.enuChartZonePricePlot, aoPositions)
 
         Catch e As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strMsg)
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strMsg, False)
@@ -90,7 +90,7 @@ Public Class CSignals
 
         Try
             ' Plot-only signals never record a stop, so they cannot close a trade in GetNextTrade.
-            If nSignal = enuSignals.SS_NONE Or nSignal = enuSignals.SS_STOP Then Return
+            If nSignal = enuSignals.enuSignalsNone Or nSignal = enuSignals.enuSignalsExit Then Return
 
             AddSignal_Private(nSignal, nRec, tDummyPatternInfo, fPlotAtValue, 0, nZone, Nothing)
         Catch e As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strMsg)
@@ -104,7 +104,7 @@ Public Class CSignals
         Dim strMsg As String = String.Empty
 
         Try
-            If nSignal = enuSignals.SS_NONE Or nSignal = enuSignals.SS_STOP Then Return
+            If nSignal = enuSignals.enuSignalsNone Or nSignal = enuSignals.enuSignalsExit Then Return
 
 
             AddSignal_Private(nSignal, nRec, tPatternInfo, fPlotAtValue, 0, nZone, Nothing)
@@ -122,7 +122,7 @@ Public Class CSignals
 
             Try
                 If mnNumSignals = 0 Then
-                    Return EldeLin.enuSignals.SS_NONE
+                    Return EldeLin.enuSignals.enuSignalsNone
                 Else
                     Return manSignals(mnNumSignals - 1)
                 End If
@@ -168,7 +168,7 @@ Public Class CSignals
         End Get
     End Property
 
-    Public Overrides Function GetNextTrade(ByVal nStartRec As Integer, ByRef nEntryRec As Integer, ByRef nExitRec As Integer, ByRef nNextEntryRec As Integer, ByRef nLastExitRec As Integer, ByRef fEntryValue As Single, ByRef bLong As Boolean) As Boolean
+    Public Overrides Function GetNextTradeEx(ByVal nStartRec As Integer, ByRef nEntryRec As Integer, ByRef nExitRec As Integer, ByRef nNextEntryRec As Integer, ByRef nLastExitRec As Integer, ByRef fEntryValue As Single, ByRef bLong As Boolean) As Boolean
 
         Dim strMsg As String = String.Empty
 
@@ -323,7 +323,7 @@ Public Class CSignals
     ''' <summary>
     ''' New instances accept every signal until this is changed.
     ''' </summary>
-    Private mnAcceptableSignals As CSignalsBase.enumAcceptableSignals = CSignalsBase.enumAcceptableSignals.AllSignals
+    Private mnAcceptableSignals As CSignalsBase.enumAcceptableSignals = CSignalsBase.enumAcceptableSignals.enuBoth
 
 
     Private Overloads Sub AddSignal_Private(ByVal nSignal As EldeLin.enuSignals, ByVal nRecordNumber As Integer, ByVal tPatternInfo As TypePatternSystemInfo, ByVal fPlotAtValue As Single, ByVal fExecutionValue As Single, ByVal nZone As EldeLin.enuPCDChartZone, ByVal aoPositions As EldeLin.CPositionInfo())
@@ -333,8 +333,8 @@ Public Class CSignals
         ' In LongExitsOnly mode a long entry is dropped, and in ShortExitsOnly mode a short entry
         ' is dropped. The test uses the raw value before masking, so only an exact SS_LONG or
         ' SS_SHORT_ENTRY is filtered here.
-        If mnAcceptableSignals = enumAcceptableSignals.LongExitsOnly And nSignal = EldeLin.enuSignals.SS_LONG Then Exit Sub
-        If mnAcceptableSignals = enumAcceptableSignals.ShortExitsOnly And nSignal = EldeLin.enuSignals.SS_SHORT_ENTRY Then Exit Sub
+        If mnAcceptableSignals = enumAcceptableSignals.enuShorts And nSignal = EldeLin.enuSignals.enuSignalsLong Then Exit Sub
+        If mnAcceptableSignals = enumAcceptableSignals.enuLongs And nSignal = EldeLin.enuSignals.enuSignalsShort Then Exit Sub
         ' All seven arrays share the length mnNumAlloc, and mnNumSignals never exceeds it. Growth
         ' goes 1, 12, 34, 78, so appending costs amortised constant time. A new array added here
         ' must also be added to Reset and FixArraySize.
@@ -354,7 +354,7 @@ Public Class CSignals
         ' The full value is stored only when the entry flips between long and short, or when the
         ' signal is a stop. Anything else, including a repeat of the previous entry type, is
         ' stored with only its low two bits.
-        If (nPrevSignal = EldeLin.enuSignals.SS_LONG And nNewSignal = EldeLin.enuSignals.SS_SHORT_ENTRY) Or (nPrevSignal = EldeLin.enuSignals.SS_SHORT_ENTRY And nNewSignal = EldeLin.enuSignals.SS_LONG) Or nSignal = EldeLin.enuSignals.SS_STOP Then
+        If (nPrevSignal = EldeLin.enuSignals.enuSignalsLong And nNewSignal = EldeLin.enuSignals.enuSignalsShort) Or (nPrevSignal = EldeLin.enuSignals.enuSignalsShort And nNewSignal = EldeLin.enuSignals.enuSignalsLong) Or nSignal = EldeLin.enuSignals.enuSignalsExit Then
             manSignals(mnNumSignals) = nSignal
         Else
             manSignals(mnNumSignals) = nNewSignal
@@ -393,8 +393,8 @@ Public Class CSignals
         ' nNextEntryRec, the result is False and no ByRef argument changes.
         For nPos = 0 To mnNumSignals - 1
             If manRecordNumbers(nPos) >= nNextEntryRec Then
-                If manSignals(nPos) = EldeLin.enuSignals.SS_LONG Or manSignals(nPos) = EldeLin.enuSignals.SS_SHORT_ENTRY Then
-                    bLong = manSignals(nPos) = EldeLin.enuSignals.SS_LONG
+                If manSignals(nPos) = EldeLin.enuSignals.enuSignalsLong Or manSignals(nPos) = EldeLin.enuSignals.enuSignalsShort Then
+                    bLong = manSignals(nPos) = EldeLin.enuSignals.enuSignalsLong
                     nEntryRec = manRecordNumbers(nPos)
                     nNextEntryRec = nEntryRec + 1
                     ' This is the execution value, which only the AddSignal overloads taking
@@ -407,7 +407,7 @@ Public Class CSignals
                         ' A stop counts as the exit only when its record lies past the previous
                         ' exit. Entries met while scanning are passed over, so the trade closes at
                         ' the first such stop.
-                        If manRecordNumbers(nPos) > nLastExitRec And manSignals(nPos) = EldeLin.enuSignals.SS_STOP Then
+                        If manRecordNumbers(nPos) > nLastExitRec And manSignals(nPos) = EldeLin.enuSignals.enuSignalsExit Then
                             nExitRec = manRecordNumbers(nPos)
                             nLastExitRec = nExitRec
                             Return True

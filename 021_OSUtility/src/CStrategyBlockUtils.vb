@@ -184,7 +184,7 @@ Public Class CStrategyBlockUtils
             bSymbolChanged = False
             bDPChanged = False
             If sSymbol.Length > 0 And oDPMain.Symbol <> sSymbol Then
-                oDPRun = oDPMain.GetDPExEx(sSymbol, "", "", enuSymbolType.AutoDetect, oPeriod.Periodicity, oPeriod.Compression, True)
+                oDPRun = oDPMain.GetDPExEx(sSymbol, "", "", enuSymbolType.enuSymbolTypeNotSet, oPeriod.Periodicity, oPeriod.Compression, True)
                 If Not oDPRun Is Nothing Then
                     bDPChanged = True
                     With oDPRun
@@ -214,7 +214,7 @@ Public Class CStrategyBlockUtils
                     End With
                 End If
             ElseIf oDPMain.Periodicity <> oPeriod.Periodicity Or oDPMain.Compression <> oPeriod.Compression Then
-                oDPRun = oDPMain.GetDP(enuDPConfirmation.PreviousDPConfirm, oPeriod.Periodicity, oPeriod.Compression)
+                oDPRun = oDPMain.GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, oPeriod.Periodicity, oPeriod.Compression)
                 bDPChanged = True
             Else
                 ' Neither the symbol nor the period differs, so oDPRun and the interval are left
@@ -274,7 +274,7 @@ Public Class CStrategyBlockUtils
                 Return True
             End If
 
-            oDPRun = oDP.GetDP(enuDPConfirmation.PreviousDPConfirm, oPeriod.Periodicity, oPeriod.Compression)
+            oDPRun = oDP.GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, oPeriod.Periodicity, oPeriod.Compression)
             Return (oDPRun IsNot Nothing)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackInfo)
@@ -916,10 +916,10 @@ FindByIndex:
         Dim sNativeStackInfo As String = String.Empty
 
         Try
-            If oAlignPeriod.BasePeriodicity = enuPeriodicity.cnsNone Then
+            If oAlignPeriod.BasePeriodicity = enuPeriodicity.enuPeriodInvalid Then
                 tp = goTradePeriodMgr.GetReferenceEx(oDP.Symbol, oDP.Country, oDP.Exchange,
                                                     oAlignPeriod.Periodicity, oAlignPeriod.Compression,
-                                                    enuPeriodicity.cnsMinute, 1, 0, 0, oDP.Periodicity, True, Nothing)
+                                                    enuPeriodicity.enuPeriodMinutes, 1, 0, 0, oDP.Periodicity, True, Nothing)
             Else
                 tp = goTradePeriodMgr.GetReferenceEx(oDP.Symbol, oDP.Country, oDP.Exchange,
                                                      oAlignPeriod.Periodicity, oAlignPeriod.Compression,
@@ -929,12 +929,12 @@ FindByIndex:
             ' The offset is counted in base units. Three 15-minute bars into an hourly period give
             ' 3 * 15 = 45.
             nPeriodOffset = oDP.TradePeriodPC.NumTradeBarsBetween(dValue, dAlignToDate)
-            nBarLen = If(oDP.Period.TimeBased AndAlso oDP.Period.Periodicity <> enuPeriodicity.cnsUnrelated, oDP.Compression, oDP.Period.BaseCompression)
+            nBarLen = If(oDP.Period.TimeBased AndAlso oDP.Period.Periodicity <> enuPeriodicity.enuPeriodInvalid, oDP.Compression, oDP.Period.BaseCompression)
             nOffset = nPeriodOffset * nBarLen
 
-            If oAlignPeriod.Periodicity = enuPeriodicity.cnsWeeklySun2Sun AndAlso
+            If oAlignPeriod.Periodicity = enuPeriodicity.enuPeriodWeekly AndAlso
                 oAlignPeriod.Compression = 1 AndAlso
-                oDP.Periodicity = enuPeriodicity.cnsDaily AndAlso
+                oDP.Periodicity = enuPeriodicity.enuPeriodDaily AndAlso
                 nBarLen = 1 Then
                 ' Daily bars in a Sunday-to-Sunday week map offset 0 to Monday. The upper label is
                 ' the day before, and Sunday or Saturday become Friday, so offset 0 is labelled
@@ -1009,9 +1009,9 @@ FindByIndex:
         Dim sNativeStackInfo As String = String.Empty
 
         Try
-            If oAlignPeriod.BasePeriodicity = enuPeriodicity.cnsNone Then
+            If oAlignPeriod.BasePeriodicity = enuPeriodicity.enuPeriodInvalid Then
                 tp = goTradePeriodMgr.GetReferenceEx(oDP.Symbol, oDP.Country, oDP.Exchange,
-                                                    enuPeriodicity.cnsMinute, 1,
+                                                    enuPeriodicity.enuPeriodMinutes, 1,
                                                     oAlignPeriod.BasePeriodicity, oAlignPeriod.BaseCompression, 0, 0, oDP.Periodicity, True, Nothing)
             Else
                 tp = goTradePeriodMgr.GetReferenceEx(oDP.Symbol, oDP.Country, oDP.Exchange,
@@ -1020,12 +1020,12 @@ FindByIndex:
             End If
             dValue = tp.MakeTradeDate(dAlignToDate)
             nPeriodOffset = oDP.TradePeriodPC.NumTradeBarsBetween(dValue, dAlignToDate)
-            nBarLen = If(oDP.Period.TimeBased AndAlso oDP.Period.Periodicity <> enuPeriodicity.cnsUnrelated, oDP.Compression, oDP.Period.BaseCompression)
+            nBarLen = If(oDP.Period.TimeBased AndAlso oDP.Period.Periodicity <> enuPeriodicity.enuPeriodInvalid, oDP.Compression, oDP.Period.BaseCompression)
             nOffset = nPeriodOffset * nBarLen
             'calculate the alignment date offset
-            If oAlignPeriod.Periodicity = enuPeriodicity.cnsWeeklySun2Sun AndAlso
+            If oAlignPeriod.Periodicity = enuPeriodicity.enuPeriodWeekly AndAlso
                 oAlignPeriod.Compression = 1 AndAlso
-                oDP.Periodicity = enuPeriodicity.cnsDaily AndAlso
+                oDP.Periodicity = enuPeriodicity.enuPeriodDaily AndAlso
                 nBarLen = 1 Then
                 'move to the next trading day of the week
                 If bUpperInterval Then

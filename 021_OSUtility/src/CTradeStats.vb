@@ -50,7 +50,7 @@ Public Class CTradeStats
 				oPosInfo.EntryPrice = CSng(oPosition.LastPrice)
 				oPosInfo.Quantity = oPosition.CloseableQuantity
 
-				If oPosInfo.SymbolType = EldeLin.enuSymbolType.Option Then
+				If oPosInfo.SymbolType = EldeLin.enuSymbolType.enuSymbolTypeOption Then
 
 					Dim oOption As EldeLin.IOption = New EldeLin.COption
 
@@ -150,7 +150,7 @@ Public Class CTradeStats
 
 				oPosInfo.Quantity = oOrder.fQuantity
 
-				If oPosInfo.SymbolType = EldeLin.enuSymbolType.Option Then
+				If oPosInfo.SymbolType = EldeLin.enuSymbolType.enuSymbolTypeOption Then
 
 					Dim oOption As EldeLin.IOption = New EldeLin.COption
 
@@ -259,7 +259,7 @@ Public Class CTradeStats
 						oPosInfo.StockPriceAtEntry = oOrderTradePlan.fPrice
 					End If
 
-					If oPosInfo.SymbolType = EldeLin.enuSymbolType.Option Then
+					If oPosInfo.SymbolType = EldeLin.enuSymbolType.enuSymbolTypeOption Then
 
 						Dim oOption As EldeLin.IOption = New EldeLin.COption
 
@@ -470,17 +470,17 @@ Public Class CTradeStats
 		Dim dMarginPerContract, dStockObProtection, dObOptValue, dOption10Protection As Double
 
 		Select Case oPosition.SymbolType
-			Case EldeLin.enuSymbolType.Stock, EldeLin.enuSymbolType.ForexCash, EldeLin.enuSymbolType.Commodity, _
-				EldeLin.enuSymbolType.Index, EldeLin.enuSymbolType.ETF, EldeLin.enuSymbolType.eSignal, EldeLin.enuSymbolType.ContinuousContract
+			Case EldeLin.enuSymbolType.enuSymbolTypeStock, EldeLin.enuSymbolType.enuSymbolTypeForex, EldeLin.enuSymbolType.enuSymbolTypeCommodity, _
+				EldeLin.enuSymbolType.enuSymbolTypeIndex, EldeLin.enuSymbolType.enuSymbolTypeFund, EldeLin.enuSymbolType.enuSymbolTypeStock, EldeLin.enuSymbolType.enuSymbolTypeComposite
 				' Cash-style symbols need their price divided by the leverage. Example: price 50
 				' with leverage 2 is 25 per share, so 2500 for 100 shares. A leverage of 0 gives
 				' Infinity, not an exception.
 				dMarginPerContract = oPosition.EntryPrice / fStockLeverage
-			Case EldeLin.enuSymbolType.FutureContract, EldeLin.enuSymbolType.ControlledFuturesEquivalent, EldeLin.enuSymbolType.SyntheticFuturesEquivalent, _
-				EldeLin.enuSymbolType.CFD, EldeLin.enuSymbolType.FuturesSpread
+			Case EldeLin.enuSymbolType.enuSymbolTypeFuture, EldeLin.enuSymbolType.enuSymbolTypeFuture, EldeLin.enuSymbolType.enuSymbolTypeFuture, _
+				EldeLin.enuSymbolType.enuSymbolTypeFuture, EldeLin.enuSymbolType.enuSymbolTypeFutureSpread
 				' Futures-type symbols use the stored per-contract margin, not the price.
 				dMarginPerContract = oPosition.Margin
-			Case EldeLin.enuSymbolType.Option, EldeLin.enuSymbolType.Warrant
+			Case EldeLin.enuSymbolType.enuSymbolTypeOption, EldeLin.enuSymbolType.enuSymbolTypeOption
 				' Long options and warrants need only their premium. A zero quantity counts as
 				' long and margins to 0.
 				If oPosition.Quantity >= 0 Then
@@ -528,10 +528,10 @@ Public Class CTradeStats
 
 		' Only one option with one non-option leg fills oPosition and oOption. Otherwise both stay
 		' Nothing and the stock-with-option forms are skipped.
-		If colPositions(0).SymbolType <> EldeLin.enuSymbolType.Option AndAlso colPositions(1).SymbolType = EldeLin.enuSymbolType.Option Then
+		If colPositions(0).SymbolType <> EldeLin.enuSymbolType.enuSymbolTypeOption AndAlso colPositions(1).SymbolType = EldeLin.enuSymbolType.enuSymbolTypeOption Then
 			oPosition = colPositions(0)
 			oOption = colPositions(1)
-		ElseIf colPositions(1).SymbolType <> EldeLin.enuSymbolType.Option AndAlso colPositions(0).SymbolType = EldeLin.enuSymbolType.Option Then
+		ElseIf colPositions(1).SymbolType <> EldeLin.enuSymbolType.enuSymbolTypeOption AndAlso colPositions(0).SymbolType = EldeLin.enuSymbolType.enuSymbolTypeOption Then
 			oPosition = colPositions(1)
 			oOption = colPositions(0)
 		End If
@@ -565,7 +565,7 @@ Public Class CTradeStats
 		End If
 
 		' From here on, only two option legs on the same underlier can still match.
-		If colPositions(0).SymbolType <> EldeLin.enuSymbolType.Option OrElse colPositions(1).SymbolType <> EldeLin.enuSymbolType.Option Then Return False
+		If colPositions(0).SymbolType <> EldeLin.enuSymbolType.enuSymbolTypeOption OrElse colPositions(1).SymbolType <> EldeLin.enuSymbolType.enuSymbolTypeOption Then Return False
 
 		If colPositions(0).Contract.UnderlyingSymbol <> colPositions(1).Contract.UnderlyingSymbol Then Return False
 
@@ -645,18 +645,18 @@ Public Class CTradeStats
 
 		dMargin = 0
 
-		If colPositions(0).SymbolType <> EldeLin.enuSymbolType.Option AndAlso _
-			colPositions(1).SymbolType = EldeLin.enuSymbolType.Option AndAlso colPositions(2).SymbolType = EldeLin.enuSymbolType.Option Then
+		If colPositions(0).SymbolType <> EldeLin.enuSymbolType.enuSymbolTypeOption AndAlso _
+			colPositions(1).SymbolType = EldeLin.enuSymbolType.enuSymbolTypeOption AndAlso colPositions(2).SymbolType = EldeLin.enuSymbolType.enuSymbolTypeOption Then
 			oPosition = colPositions(0)
 			oOption1 = colPositions(1)
 			oOption2 = colPositions(2)
-		ElseIf colPositions(0).SymbolType = EldeLin.enuSymbolType.Option AndAlso _
-			colPositions(1).SymbolType <> EldeLin.enuSymbolType.Option AndAlso colPositions(2).SymbolType = EldeLin.enuSymbolType.Option Then
+		ElseIf colPositions(0).SymbolType = EldeLin.enuSymbolType.enuSymbolTypeOption AndAlso _
+			colPositions(1).SymbolType <> EldeLin.enuSymbolType.enuSymbolTypeOption AndAlso colPositions(2).SymbolType = EldeLin.enuSymbolType.enuSymbolTypeOption Then
 			oPosition = colPositions(1)
 			oOption1 = colPositions(0)
 			oOption2 = colPositions(2)
-		ElseIf colPositions(0).SymbolType = EldeLin.enuSymbolType.Option AndAlso _
-			colPositions(1).SymbolType = EldeLin.enuSymbolType.Option AndAlso colPositions(2).SymbolType <> EldeLin.enuSymbolType.Option Then
+		ElseIf colPositions(0).SymbolType = EldeLin.enuSymbolType.enuSymbolTypeOption AndAlso _
+			colPositions(1).SymbolType = EldeLin.enuSymbolType.enuSymbolTypeOption AndAlso colPositions(2).SymbolType <> EldeLin.enuSymbolType.enuSymbolTypeOption Then
 			oPosition = colPositions(2)
 			oOption1 = colPositions(0)
 			oOption2 = colPositions(1)
@@ -706,8 +706,8 @@ Public Class CTradeStats
 
 		dMargin = 0
 
-		If colPositions(0).SymbolType <> EldeLin.enuSymbolType.Option OrElse colPositions(1).SymbolType <> EldeLin.enuSymbolType.Option OrElse _
-			colPositions(2).SymbolType <> EldeLin.enuSymbolType.Option OrElse colPositions(3).SymbolType <> EldeLin.enuSymbolType.Option Then Return False
+		If colPositions(0).SymbolType <> EldeLin.enuSymbolType.enuSymbolTypeOption OrElse colPositions(1).SymbolType <> EldeLin.enuSymbolType.enuSymbolTypeOption OrElse _
+			colPositions(2).SymbolType <> EldeLin.enuSymbolType.enuSymbolTypeOption OrElse colPositions(3).SymbolType <> EldeLin.enuSymbolType.enuSymbolTypeOption Then Return False
 		If colPositions(0).Contract.ExpirationDate <> colPositions(1).Contract.ExpirationDate OrElse _
 			colPositions(0).Contract.ExpirationDate <> colPositions(2).Contract.ExpirationDate OrElse _
 			colPositions(0).Contract.ExpirationDate <> colPositions(3).Contract.ExpirationDate Then Return False
@@ -908,7 +908,7 @@ Public Class CTradeStats
 				If fPrice = 0 Then fPrice = oPosition.Last
 
 				If fPrice = 0 Then
-					If oPosition.SymbolType = EldeLin.enuSymbolType.Option Then
+					If oPosition.SymbolType = EldeLin.enuSymbolType.enuSymbolTypeOption Then
 						CalculateOptionValue(oPosition.Contract.Call, fPriceUnderlier, oPosition.Contract.StrikePrice, oPosition.Interest(nDPRec), oPosition.IV(nDPRec), dDate, oPosition.Contract.ExpirationDate, fPrice)
 					Else
 						fPrice = fPriceUnderlier
@@ -965,7 +965,7 @@ Public Class CTradeStats
 				End If
 
 				If fPrice = 0 Then
-					If oPosition.SymbolType = EldeLin.enuSymbolType.Option Then
+					If oPosition.SymbolType = EldeLin.enuSymbolType.enuSymbolTypeOption Then
 						CalculateOptionValue(oPosition.Contract.Call, fPriceUnderlier, oPosition.Contract.StrikePrice, oPosition.Interest(nDPRec), oPosition.IV(nDPRec), dDate, oPosition.Contract.ExpirationDate, fPrice)
 					Else
 						fPrice = fPriceUnderlier
@@ -1013,18 +1013,18 @@ Public Class CTradeStats
 			dCurrentDate = oDP.Date(nRec)
 			' In replay or live mode the date is clamped to OT_Now, so no daily record after the
 			' current time is read.
-			If goGlobals.Mode = EldeLin.enuMode.Replay OrElse goGlobals.Mode = EldeLin.enuMode.Live Then
+			If goGlobals.Mode = EldeLin.enuMode.GAME_MODE OrElse goGlobals.Mode = EldeLin.enuMode.REAL_MODE Then
 				If dCurrentDate > goGlobals.OT_Now Then dCurrentDate = goGlobals.OT_Now
 			End If
 
-			oDPDaily = oDP.GetDP(EldeLin.enuDPConfirmation.Default, EldeLin.enuPeriodicity.Day, 1)
+			oDPDaily = oDP.GetDP(EldeLin.enuDPConfirmation.enuDPConfirmationTimeFrame, EldeLin.enuPeriodicity.enuPeriodDaily, 1)
 			nDPRecDaily = oDPDaily.FindRecordByDate(dCurrentDate)
 			' No daily record for the date gives 0.
 			If nDPRecDaily < 0 Then Return 0
 
 			For nLeg As Integer = 0 To colPositions.Count - 1
 				Dim oPosition As EldeLin.CPositionInfo = colPositions(nLeg)
-				If oPosition.SymbolType = EldeLin.enuSymbolType.Option Then
+				If oPosition.SymbolType = EldeLin.enuSymbolType.enuSymbolTypeOption Then
 					dMarketValue += oPosition.Quantity * oPosition.OptionLast(oDPDaily, nDPRecDaily)
 				Else
 					' Non-option legs must be the symbol of oDP; any other symbol throws
@@ -1077,10 +1077,10 @@ Public Class CTradeStats
 				Exit Function
 			End If
 
-			oDPDaily = oDP.GetDP(EldeLin.enuDPConfirmation.Default, EldeLin.enuPeriodicity.Day, 1)
+			oDPDaily = oDP.GetDP(EldeLin.enuDPConfirmation.enuDPConfirmationTimeFrame, EldeLin.enuPeriodicity.enuPeriodDaily, 1)
 			nDPRecDaily = oDPDaily.FindRecordByDate(dDate)
 
-			If goGlobals.Mode = EldeLin.enuMode.Replay OrElse goGlobals.Mode = EldeLin.enuMode.Live Then
+			If goGlobals.Mode = EldeLin.enuMode.GAME_MODE OrElse goGlobals.Mode = EldeLin.enuMode.REAL_MODE Then
 				' The record is searched again only when dDate lies after OT_Now.
 				If dDate > goGlobals.OT_Now Then nDPRecDaily = oDPDaily.FindRecordByDate(goGlobals.OT_Now)
 			End If
@@ -1093,7 +1093,7 @@ Public Class CTradeStats
 
 			For nLeg As Integer = 0 To colPositions.Count - 1
 				Dim oPosition As EldeLin.CPositionInfo = colPositions(nLeg)
-				If oPosition.SymbolType = EldeLin.enuSymbolType.Option Then
+				If oPosition.SymbolType = EldeLin.enuSymbolType.enuSymbolTypeOption Then
 					' IV and interest come from the daily record for dDate, but the option is
 					' priced at dTargetDate with the underlier at fPrice.
 					CalculateOptionValue(oPosition.Contract.Call, fPrice, oPosition.Contract.StrikePrice, oPosition.Interest(nDPRecDaily), oPosition.IV(nDPRecDaily), dTargetDate, oPosition.Contract.ExpirationDate, fMarketPrice)
@@ -1150,7 +1150,7 @@ Public Class CTradeStats
 			'Find the furthest expiration date among all positions
 			dExpirationDate = #1/1/1970#
 			For nLeg As Integer = 0 To colPositions.Count - 1
-				If colPositions(nLeg).SymbolType = EldeLin.enuSymbolType.Option Then
+				If colPositions(nLeg).SymbolType = EldeLin.enuSymbolType.enuSymbolTypeOption Then
 					If colPositions(nLeg).Contract.ExpirationDate > dExpirationDate OrElse dExpirationDate = #1/1/1970# Then
 						dExpirationDate = colPositions(nLeg).Contract.ExpirationDate
 					End If
@@ -1162,7 +1162,7 @@ Public Class CTradeStats
 				Dim oPosition As EldeLin.CPositionInfo = colPositions(nLeg)
 
 				'Calculate the current spot option value
-				If oPosition.SymbolType = EldeLin.enuSymbolType.Option Then
+				If oPosition.SymbolType = EldeLin.enuSymbolType.enuSymbolTypeOption Then
 					If oPosition.Bid = 0 And oPosition.Ask = 0 Then
 						'No bid or ask, use the current theoretical IV value
 						fIV = oPosition.IV(nDPRec)
@@ -1355,7 +1355,7 @@ Public Class CTradeStats
 		Try
 
 			For nLeg As Integer = 0 To colPositions.Count - 1
-				If colPositions(nLeg).SymbolType = EldeLin.enuSymbolType.Option Then
+				If colPositions(nLeg).SymbolType = EldeLin.enuSymbolType.enuSymbolTypeOption Then
 					' CInt rounds halves to even: 150 units count as 2 contracts, 250 as 2, and 50
 					' as 0.
 					nContracts += CInt(Math.Abs(colPositions(nLeg).Quantity) / 100)

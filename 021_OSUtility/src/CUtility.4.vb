@@ -439,13 +439,13 @@ Partial Public Class CUtility
             ' Reads the live keyboard state at the time of the call, not the state stored in an
             ' event. Ctrl+Shift yields CTRLMask Or ShiftMask.
             If My.Computer.Keyboard.AltKeyDown Then
-                nReturn = enuKeyMasks.AltMask
+                nReturn = enuKeyMasks.enuAltMask
             End If
             If My.Computer.Keyboard.CtrlKeyDown Then
-                nReturn = nReturn Or enuKeyMasks.CTRLMask
+                nReturn = nReturn Or enuKeyMasks.enuCtrlMask
             End If
             If My.Computer.Keyboard.ShiftKeyDown Then
-                nReturn = nReturn Or enuKeyMasks.ShiftMask
+                nReturn = nReturn Or enuKeyMasks.enuShiftMask
             End If
 
             Return nReturn
@@ -466,9 +466,9 @@ Partial Public Class CUtility
 
             ' Equality tests match only one button at a time. An event reporting two buttons
             ' together returns 0.
-            If nEventMouseButtons = MouseButtons.Left Then nReturn = enuMouseButtons.leftButton
-            If nEventMouseButtons = MouseButtons.Middle Then nReturn = nReturn Or enuMouseButtons.middleButton
-            If nEventMouseButtons = MouseButtons.Right Then nReturn = nReturn Or enuMouseButtons.rightButton
+            If nEventMouseButtons = MouseButtons.Left Then nReturn = enuMouseButtons.enuLeftButton
+            If nEventMouseButtons = MouseButtons.Middle Then nReturn = nReturn Or enuMouseButtons.enuMiddleButton
+            If nEventMouseButtons = MouseButtons.Right Then nReturn = nReturn Or enuMouseButtons.enuRightButton
 
             Return nReturn
 

@@ -69,7 +69,7 @@ Partial Public Class CUtility
       Dim oPC As INSTradePeriodPC
       Dim dDate As Date
 
-      oPC = goTradePeriodMgr.GetReference(String.Empty, goTradePeriodMgr.DefaultCountry, goTradePeriodMgr.DefaultExchange, nPeriodicity, nCompression, enuNSTimeZone.nsTZUndefined, Nothing)
+      oPC = goTradePeriodMgr.GetReference(String.Empty, goTradePeriodMgr.DefaultCountry, goTradePeriodMgr.DefaultExchange, nPeriodicity, nCompression, enuNSTimeZone.enuTZInvalid, Nothing)
 
       ' Probes downward one bar at a time. DateBarsAfter throws when the period cannot reach that
       ' far back, so each failure lowers the request by one. A request with no reachable history
@@ -239,24 +239,24 @@ Partial Public Class CUtility
 
     Try
 
-      GenerateGroupSignal = enuSignals.snNone
+      GenerateGroupSignal = enuSignals.enuSignalsNone
       ' And binds tighter than Or, so this reads: no sources, or no votes either way. Either case
       ' gives snNone.
       If nNumSources = 0 Or nNumLongs = 0 And nNumShorts = 0 Then Exit Function
 
       Select Case nVoteMethod
-        Case enuGroupVotingMethod.nsMajorityWinsGroupVote
+        Case enuGroupVotingMethod.enuMajority
           '.5 + one vote
           fPct = 0.501
           ' Majority divides by the sources that voted, so abstainers do not block a signal.
           ' Example: 3 longs and 2 shorts give 3 / 5 = 0.6, which meets 0.501, so snLong.
           nNum = nNumLongs + nNumShorts
-        Case enuGroupVotingMethod.nsUnanimousGroupVote
+        Case enuGroupVotingMethod.enuAll
           fPct = 1
           ' Unanimous and percentage votes divide by all sources, so abstainers count against the
           ' signal. Example: 4 sources, 3 longs and 0 shorts give 0.75, below 1, so no signal.
           nNum = nNumSources
-        Case enuGroupVotingMethod.nsPctOfGroupVote
+        Case enuGroupVotingMethod.enuPercentage
           fPct = fVotePct
           nNum = nNumSources
         Case Else
@@ -274,13 +274,13 @@ Partial Public Class CUtility
         '--- Handle if the longs are positive and the votes
         'are 100%
         If nNumLongs > 0 And nNumLongs / nNum >= fPct Then
-          Return enuSignals.snLong
+          Return enuSignals.enuSignalsLong
         End If
       ElseIf nNumShorts > nNumLongs Then
         '--- Handle if the shorts are positive and the votes
         'are 100%
         If nNumShorts > 0 And nNumShorts / nNum >= fPct Then
-          Return enuSignals.snShort
+          Return enuSignals.enuSignalsShort
         End If
 
       End If
@@ -763,8 +763,8 @@ Partial Public Class CUtility
         Return False
       End If
 
-      If oDP.Periodicity <> enuPeriodicity.Daily Then
-        oDayDP = CType(oDP.GetDP(enuDPConfirmation.nsCnfStandard, enuPeriodicity.Daily, 1S), CNSDPBase)
+      If oDP.Periodicity <> enuPeriodicity.enuPeriodDaily Then
+        oDayDP = CType(oDP.GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, enuPeriodicity.enuPeriodDaily, 1S), CNSDPBase)
         ' With no daily data, or fewer than two daily records, there is no basis for the change.
         If oDayDP Is Nothing OrElse oDayDP.NumRec < 2 Then
           Return False

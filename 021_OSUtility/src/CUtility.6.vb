@@ -287,18 +287,18 @@ ByRef dExpirationDate As Date, ByRef fStrikePrice As Single) As Boolean
                 fSpreadValue = (fPrice1 * fWt1 * fPriceFactor1) + (fPrice2 * fWt2 * fPriceFactor2)
             Else
                 Select Case nOperation
-                    Case enuSpreadOperation.enuSpreadOperation_Add
+                    Case enuSpreadOperation.Addition
                         fSpreadValue = ((fPrice1 * fWt1) + (fPrice2 * fWt2))
-                    Case enuSpreadOperation.enuSpreadOperation_Sub
+                    Case enuSpreadOperation.SubtractionAB
                         fSpreadValue = ((fPrice1 * fWt1) - (fPrice2 * fWt2))
-                    Case enuSpreadOperation.enuSpreadOperation_SubReverse
+                    Case enuSpreadOperation.SubtractionBA
                         fSpreadValue = ((fPrice2 * fWt2) - (fPrice1 * fWt1))
-                    Case enuSpreadOperation.enuSpreadOperation_Mult
+                    Case enuSpreadOperation.Multiplication
                         fSpreadValue = (fPrice1 * fWt1 * fPrice2 * fWt2)
-                    Case enuSpreadOperation.enuSpreadOperation_Div
+                    Case enuSpreadOperation.DivisionAB
                         ' Single division by zero gives Infinity or NaN rather than an exception.
                         fSpreadValue = ((fPrice1 * fWt1) / (fPrice2 * fWt2))
-                    Case enuSpreadOperation.enuSpreadOperation_DivReverse
+                    Case enuSpreadOperation.DivisionBA
                         fSpreadValue = ((fPrice2 * fWt2) / (fPrice1 * fWt1))
                 End Select
             End If

@@ -58,6 +58,20 @@ Public Interface ITradePeriodMgr
 
    ReadOnly Property BASETBOOFFSET() As Integer
 
+   ReadOnly Property CurrencySymbols() As INSCollection
+
+   ReadOnly Property ExchageFile() As String
+
+   ReadOnly Property ExchangesCountriesList() As IList(Of String)
+
+   Property FixedMarketDate() As Boolean
+
+   Property MarketDate() As Date
+
+   ReadOnly Property SystemTimeZone() As enuNSTimeZone
+
+   Property UseExchangeTimeZone() As Boolean
+
    Function GetExchangeCountry(ByVal sExchange As String) As String
 
 End Interface

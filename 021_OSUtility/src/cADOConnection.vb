@@ -3,7 +3,16 @@ Imports EldeLin
 Partial Public Class CADOConnection
     Implements IDisposable
 
-    Private moConnection As OleDb.OleDbConnection
+    Private moConnection As Common.DbConnection
+    ''' <summary>
+    ''' Makes the commands, adapters and reader connections for moConnection's provider.
+    ''' </summary>
+    Private moFactory As Common.DbProviderFactory
+    ''' <summary>
+    ''' Mono has no OLE DB (its OleDb classes only throw). There a Jet connection string opens the
+    ''' same file through SQLite, the store the DAO stand-in writes; elsewhere OLE DB is used as is.
+    ''' </summary>
+    Private Shared ReadOnly mbNoOleDb As Boolean = (Type.GetType("Mono.Runtime") IsNot Nothing)
     Private mbExternalConnection As Boolean
 
     ''' <summary>
@@ -22,7 +31,7 @@ Partial Public Class CADOConnection
 
 #Region "Constructor - Destructor Functions"
 
-    Public ReadOnly Property Connection() As OleDb.OleDbConnection
+    Public ReadOnly Property Connection() As Common.DbConnection
         Get
             Dim hr As VbErrors
             Dim sErrStack As String = String.Empty
@@ -96,7 +105,22 @@ Partial Public Class CADOConnection
     ''' password are ignored; Close and Dispose then leave it alone. With neither given,
     ''' moConnection stays Nothing and every later call fails.
     ''' </summary>
-    Private Sub Init(ByVal sConnectionString As String, ByVal sPassWord As String, ByVal oConnection As OleDb.OleDbConnection)
+    Public Sub New()
+    End Sub
+
+    Public Sub New(ByVal sConnectionString As String)
+        Init(sConnectionString, Nothing, Nothing)
+    End Sub
+
+    Public Sub New(ByVal sConnectionString As String, ByVal sPassWord As String)
+        Init(sConnectionString, sPassWord, Nothing)
+    End Sub
+
+    Public Sub New(ByVal oConnection As Common.DbConnection)
+        Init(Nothing, Nothing, oConnection)
+    End Sub
+
+    Private Sub Init(ByVal sConnectionString As String, ByVal sPassWord As String, ByVal oConnection As Common.DbConnection)
         'Initialize the connection object
         Try
 
@@ -110,9 +134,14 @@ Partial Public Class CADOConnection
             If Not oConnection Is Nothing Then
                 moConnection = oConnection
                 mbExternalConnection = True
+                If TypeOf oConnection Is OleDb.OleDbConnection Then
+                    moFactory = OleDb.OleDbFactory.Instance
+                Else
+                    moFactory = Common.DbProviderFactories.GetFactory(oConnection)
+                End If
 
             ElseIf Not sConnectionString Is Nothing Then
-                moConnection = New OleDb.OleDbConnection(sConnectionString)
+                moConnection = NewConnection(sConnectionString)
             End If
 
         Catch oEx As OleDb.OleDbException
@@ -158,7 +187,11 @@ Partial Public Class CADOConnection
         Try
             Try
                 ' ConnectionString can only be set while the connection is closed.
-                moConnection.ConnectionString = sConnectionString
+                If moConnection Is Nothing Then
+                    moConnection = NewConnection(sConnectionString)
+                Else
+                    moConnection.ConnectionString = ProviderConnectionString(sConnectionString)
+                End If
                 TraceInfo("CADOConnection.Open(). ConnectionString=" & HidePassword(moConnection.ConnectionString))
                 moConnection.Open()
 
@@ -204,10 +237,59 @@ Partial Public Class CADOConnection
     ''' builder cannot parse comes back empty, so none of it is logged. Null or empty input comes
     ''' back unchanged.
     ''' </summary>
+    Private Function NewConnection(ByVal sConnectionString As String) As Common.DbConnection
+        If mbNoOleDb Then
+            moFactory = Common.DbProviderFactories.GetFactory("Mono.Data.Sqlite")
+        Else
+            moFactory = OleDb.OleDbFactory.Instance
+        End If
+        NewConnection = moFactory.CreateConnection()
+        NewConnection.ConnectionString = ProviderConnectionString(sConnectionString)
+    End Function
+
+    ''' <summary>
+    ''' Without OLE DB only the file of the connection string is kept, with forward slashes for
+    ''' the native library; as with Jet, a missing file is an error rather than a new database.
+    ''' </summary>
+    Private Shared Function ProviderConnectionString(ByVal sConnectionString As String) As String
+        If Not mbNoOleDb Then Return sConnectionString
+        Dim oBuilder As New Common.DbConnectionStringBuilder()
+        oBuilder.ConnectionString = sConnectionString
+        Return "Data Source=" & Replace(CStr(oBuilder("Data Source")), "\", "/") & ";FailIfMissing=True"
+    End Function
+
+    Private Shared Function NewCommand(ByVal sSQL As String, ByVal oConn As Common.DbConnection, ByVal oTransaction As Common.DbTransaction) As Common.DbCommand
+        NewCommand = oConn.CreateCommand()
+        NewCommand.CommandText = sSQL
+        NewCommand.Transaction = oTransaction
+    End Function
+
+    ''' <summary>
+    ''' OLE DB schema rowsets; other providers answer the Tables and Columns collections, whose
+    ''' restrictions come in the same order (catalog, schema, table, type or column).
+    ''' </summary>
+    Private Function GetSchemaTable(ByVal oSchema As Guid, ByVal aosRestrictions() As Object) As DataTable
+        If TypeOf moConnection Is OleDb.OleDbConnection Then
+            Return CType(moConnection, OleDb.OleDbConnection).GetOleDbSchemaTable(oSchema, aosRestrictions)
+        End If
+        Dim asRestrictions(aosRestrictions.Length - 1) As String
+        For i As Integer = 0 To aosRestrictions.Length - 1
+            If aosRestrictions(i) IsNot Nothing Then asRestrictions(i) = CStr(aosRestrictions(i))
+        Next
+        If oSchema = OleDb.OleDbSchemaGuid.Tables Then
+            If asRestrictions(3) = "TABLE" Then asRestrictions(3) = "table"
+            Return moConnection.GetSchema("Tables", asRestrictions)
+        ElseIf oSchema = OleDb.OleDbSchemaGuid.Columns Then
+            Return moConnection.GetSchema("Columns", asRestrictions)
+        End If
+        Throw New NotSupportedException("Schema " & oSchema.ToString & " needs OLE DB.")
+    End Function
+
     Private Shared Function HidePassword(ByVal sConnectionString As String) As String
         If String.IsNullOrEmpty(sConnectionString) Then Return sConnectionString
         Try
-            Dim oBuilder As New OleDb.OleDbConnectionStringBuilder(sConnectionString)
+            Dim oBuilder As New Common.DbConnectionStringBuilder()
+            oBuilder.ConnectionString = sConnectionString
             oBuilder.Remove("Password")
             oBuilder.Remove("Jet OLEDB:Database Password")
             Return oBuilder.ConnectionString
@@ -866,13 +948,13 @@ Partial Public Class CADOConnection
 
         Try
             Dim nRows As Integer
-            Dim oCmd As OleDb.OleDbCommand
+            Dim oCmd As Common.DbCommand
 
             Try
                 ConvertSQLToANSI92(sSQL)
 
                 'Create a new ADO Command object
-                oCmd = New OleDb.OleDbCommand(sSQL, moConnection)
+                oCmd = NewCommand(sSQL, moConnection, Nothing)
 
                 'Run execute method, returns total number of records affected by the Command statement
                 nRows = oCmd.ExecuteNonQuery()
@@ -897,7 +979,7 @@ Partial Public Class CADOConnection
     ''' <summary>
     ''' oTransaction must belong to moConnection.
     ''' </summary>
-    Public Function ExecuteNonQuery(ByVal sSQL As String, ByVal oTransaction As OleDb.OleDbTransaction) As Integer
+    Public Function ExecuteNonQuery(ByVal sSQL As String, ByVal oTransaction As Common.DbTransaction) As Integer
         'Given a SQL update query, this function executes the query against the 
         'currently open var. of this class and returns the number of rows affected.
         Dim hr As VbErrors
@@ -905,13 +987,13 @@ Partial Public Class CADOConnection
 
         Try
             Dim nRows As Integer
-            Dim oCmd As OleDb.OleDbCommand
+            Dim oCmd As Common.DbCommand
 
             Try
                 ConvertSQLToANSI92(sSQL)
 
                 'Create a new ADO Command object
-                oCmd = New OleDb.OleDbCommand(sSQL, moConnection, oTransaction)
+                oCmd = NewCommand(sSQL, moConnection, oTransaction)
 
                 'Run execute method, returns total number of records affected by the Command statement
                 nRows = oCmd.ExecuteNonQuery()
@@ -946,13 +1028,13 @@ Partial Public Class CADOConnection
 
         Try
             Dim oResult As Object
-            Dim oCmd As OleDb.OleDbCommand
+            Dim oCmd As Common.DbCommand
 
             Try
                 ConvertSQLToANSI92(sSQL)
 
                 'Create a new ADO Command object
-                oCmd = New OleDb.OleDbCommand(sSQL, moConnection)
+                oCmd = NewCommand(sSQL, moConnection, Nothing)
 
                 'Get the result of our query which can only be a singular type.
                 oResult = oCmd.ExecuteScalar
@@ -974,7 +1056,7 @@ Partial Public Class CADOConnection
     End Function
 
 
-    Public Function ExecuteScalar(ByVal sSQL As String, ByVal oTransaction As OleDb.OleDbTransaction) As Object
+    Public Function ExecuteScalar(ByVal sSQL As String, ByVal oTransaction As Common.DbTransaction) As Object
         'Given a SQL query, this function executes the query against the 
         'passed in connection object returning a data set of the query
         Dim hr As VbErrors
@@ -982,13 +1064,13 @@ Partial Public Class CADOConnection
 
         Try
             Dim oResult As Object
-            Dim oCmd As OleDb.OleDbCommand
+            Dim oCmd As Common.DbCommand
 
             Try
                 ConvertSQLToANSI92(sSQL)
 
                 'Create a new ADO Command object
-                oCmd = New OleDb.OleDbCommand(sSQL, moConnection, oTransaction)
+                oCmd = NewCommand(sSQL, moConnection, oTransaction)
 
                 'Get the result of our query which can only be a singular type.
                 oResult = oCmd.ExecuteScalar
@@ -1015,24 +1097,25 @@ Partial Public Class CADOConnection
     ''' reader does not block other commands on moConnection. CloseConnection ties that connection's
     ''' life to the reader: the caller must close the reader, or the connection stays open.
     ''' </summary>
-    Public Function GetDataReader(ByVal sSQL As String) As OleDb.OleDbDataReader
+    Public Function GetDataReader(ByVal sSQL As String) As Common.DbDataReader
         'Given a SQL query, this function executes the query against the 
         'passed in connection object returning a data set of the query
         Dim hr As VbErrors
         Dim sErrStack As String = String.Empty
 
         Try
-            Dim oConn As OleDb.OleDbConnection
-            Dim oCmd As OleDb.OleDbCommand
+            Dim oConn As Common.DbConnection
+            Dim oCmd As Common.DbCommand
 
             Try
 
-                oConn = New OleDb.OleDbConnection(moConnection.ConnectionString)
+                oConn = moFactory.CreateConnection()
+                oConn.ConnectionString = moConnection.ConnectionString
 
                 ConvertSQLToANSI92(sSQL)
 
                 'Create a new ADO Command object
-                oCmd = New OleDb.OleDbCommand(sSQL, oConn)
+                oCmd = NewCommand(sSQL, oConn, Nothing)
 
                 TraceInfo("CADOConnection.GetDataReader(). ConnectionString=" & HidePassword(moConnection.ConnectionString))
 
@@ -1058,21 +1141,21 @@ Partial Public Class CADOConnection
     ''' Runs on moConnection itself. While this reader is open no other command can run on that
     ''' connection, and closing the reader leaves the connection open.
     ''' </summary>
-    Public Function GetDataReaderEx(ByVal sSQL As String) As OleDb.OleDbDataReader
+    Public Function GetDataReaderEx(ByVal sSQL As String) As Common.DbDataReader
         'Given a SQL query, this function executes the query against the 
         'passed in connection object returning a data set of the query
         Dim hr As VbErrors
         Dim sErrStack As String = String.Empty
 
         Try
-            Dim oCmd As OleDb.OleDbCommand
+            Dim oCmd As Common.DbCommand
 
             Try
 
                 ConvertSQLToANSI92(sSQL)
 
                 'Create a new ADO Command object
-                oCmd = New OleDb.OleDbCommand(sSQL, moConnection)
+                oCmd = NewCommand(sSQL, moConnection, Nothing)
 
                 'Caution: If you attempt to update the database while using the DataReader Object, 
                 'then an OleDb Exception with a Message similar to Cannot update due to pending 
@@ -1107,7 +1190,7 @@ Partial Public Class CADOConnection
         Try
             Dim sErr As String
             Dim oData As DataSet
-            Dim oCmd As OleDb.OleDbDataAdapter
+            Dim oCmd As Common.DbDataAdapter
 
             Try
                 'This return value could be either a recordset or a dataset depending on which
@@ -1128,7 +1211,8 @@ Partial Public Class CADOConnection
                 ConvertSQLToANSI92(sSQL)
 
                 'Extract the data from the data base
-                oCmd = New OleDb.OleDbDataAdapter(sSQL, moConnection)
+                oCmd = moFactory.CreateDataAdapter()
+                oCmd.SelectCommand = NewCommand(sSQL, moConnection, Nothing)
 
                 'Add the schema info to the data set so we automatically have primary key and unique constraints.
                 oCmd.MissingSchemaAction = MissingSchemaAction.AddWithKey
@@ -1169,7 +1253,7 @@ Partial Public Class CADOConnection
 
         Try
             Dim oTable As DataTable
-            Dim oCmd As OleDb.OleDbDataAdapter
+            Dim oCmd As Common.DbDataAdapter
 
             Try
                 'Initialize our output table
@@ -1178,7 +1262,8 @@ Partial Public Class CADOConnection
                 ConvertSQLToANSI92(sSQL)
 
                 'Extract the data from the data base
-                oCmd = New OleDb.OleDbDataAdapter(sSQL, moConnection)
+                oCmd = moFactory.CreateDataAdapter()
+                oCmd.SelectCommand = NewCommand(sSQL, moConnection, Nothing)
 
                 'Add the schema info to the data table so we automatically have primary key and unique constraints.
                 oCmd.MissingSchemaAction = MissingSchemaAction.AddWithKey
@@ -1264,21 +1349,23 @@ Partial Public Class CADOConnection
     ''' </summary>
     Public Sub Update(ByVal dtData As DataTable, _
                       ByVal sSQL As String, _
-                      ByVal oTransaction As OleDb.OleDbTransaction)
+                      ByVal oTransaction As Common.DbTransaction)
         'Save the linked tables using the InsertSQL, deleteSQL and updateSQL strings
         Dim hr As VbErrors
         Dim sErrStack As String = String.Empty
 
         Try
             Try
-                Dim oCmd As OleDb.OleDbDataAdapter
-                Dim oBld As OleDb.OleDbCommandBuilder
+                Dim oCmd As Common.DbDataAdapter
+                Dim oBld As Common.DbCommandBuilder
 
                 ConvertSQLToANSI92(sSQL)
 
                 'Extract the data from the data base
-                oCmd = New OleDb.OleDbDataAdapter(sSQL, moConnection)
-                oBld = New OleDb.OleDbCommandBuilder(oCmd)
+                oCmd = moFactory.CreateDataAdapter()
+                oCmd.SelectCommand = NewCommand(sSQL, moConnection, Nothing)
+                oBld = moFactory.CreateCommandBuilder()
+                oBld.DataAdapter = oCmd
                 oBld.QuotePrefix = "["
                 oBld.QuoteSuffix = "]"
 
@@ -1324,7 +1411,7 @@ Partial Public Class CADOConnection
                 'Open our query
                 Dim aosRestrictions() As Object = {Nothing, Nothing, sTable, "TABLE"}
 
-                oRst = moConnection.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, aosRestrictions)
+                oRst = GetSchemaTable(OleDb.OleDbSchemaGuid.Tables, aosRestrictions)
 
                 'Check if one table is returned.
                 Return oRst.Rows.Count > 0
@@ -1366,7 +1453,7 @@ Partial Public Class CADOConnection
                 'Open our query
                 Dim aosRestrictions() As Object = {Nothing, Nothing, sTable, sField}
 
-                oRst = moConnection.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Columns, aosRestrictions)
+                oRst = GetSchemaTable(OleDb.OleDbSchemaGuid.Columns, aosRestrictions)
 
                 'Check if one table is returned.
                 Return oRst.Rows.Count > 0
@@ -1405,7 +1492,7 @@ Partial Public Class CADOConnection
                 'Open our query
                 Dim aosRestrictions() As Object = {Nothing, Nothing, Nothing, "TABLE"}
 
-                oRst = moConnection.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, aosRestrictions)
+                oRst = GetSchemaTable(OleDb.OleDbSchemaGuid.Tables, aosRestrictions)
 
                 'Check if one table is returned.
                 Return oRst.Rows.Count
@@ -1443,7 +1530,7 @@ Partial Public Class CADOConnection
                 'Open our query
                 Dim aosRestrictions() As Object = {Nothing, Nothing, sTable, Nothing}
 
-                oRst = moConnection.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Columns, aosRestrictions)
+                oRst = GetSchemaTable(OleDb.OleDbSchemaGuid.Columns, aosRestrictions)
 
                 'Check if one table is returned.
                 If oRst.Rows.Count <> nNumFields Then
@@ -1481,7 +1568,7 @@ Partial Public Class CADOConnection
                 'Open our query
                 Dim aosRestrictions() As Object = {Nothing, Nothing, sTable, Nothing}
 
-                oRst = moConnection.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Columns, aosRestrictions)
+                oRst = GetSchemaTable(OleDb.OleDbSchemaGuid.Columns, aosRestrictions)
 
                 'Check if one table is returned.
                 Return oRst.Rows.Count
@@ -1526,7 +1613,7 @@ Partial Public Class CADOConnection
                 Dim oRst As DataTable
                 Dim sErrorDetail As String = ""
 
-                oRst = moConnection.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Columns, aosRestrictions)
+                oRst = GetSchemaTable(OleDb.OleDbSchemaGuid.Columns, aosRestrictions)
                 Dim bResult As Boolean = True
 
                 If bResult And oRst.Rows.Count = 0 Then
@@ -1624,7 +1711,7 @@ Partial Public Class CADOConnection
 
                 aosRestrictions = {Nothing, Nothing, sTable}
 
-                oRst = moConnection.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Primary_Keys, aosRestrictions)
+                oRst = GetSchemaTable(OleDb.OleDbSchemaGuid.Primary_Keys, aosRestrictions)
                 If oRst.Rows.Count <> asColumns.Length Then
                     Log(TL("Primary key on table [%1] is missing, or has wrong number of fields (%2 vs %3).", sTable, _
                         oRst.Rows.Count, asColumns.Length))

@@ -192,8 +192,8 @@ ErrorHandler:
 
         ' Only forex pairs measured through a currency pair need a margin or a rate source. They
         ' need a non-zero default or pair data with records, for each of the two.
-        If mnSymbolType = enuSymbolType.SYMBOL_TYPE_FOREX _
-           And mnCurrencyIndicator = enuGlobalCurrencyIndicator.CURRENCY_INDICATOR_CURRENCY Then
+        If mnSymbolType = enuSymbolType.enuSymbolTypeForex _
+           And mnCurrencyIndicator = enuGlobalCurrencyIndicator.enuGlobalCurrencyNotPresent Then
             If mdDefaultMargin = 0 And (moDPMargin Is Nothing OrElse moDPMargin.NumRec = 0) Then
                 IsValid = FALSE_RESULT
                 Exit Function
@@ -256,7 +256,7 @@ ErrorHandler:
         mfTypicalPrice = 0
 
         ' Any other symbol type keeps only the defaults above.
-        If mnSymbolType <> enuSymbolType.SYMBOL_TYPE_FUTURES And mnSymbolType <> enuSymbolType.SYMBOL_TYPE_CRYPTOCURRENCY And mnSymbolType <> enuSymbolType.SYMBOL_TYPE_FOREX Then
+        If mnSymbolType <> enuSymbolType.enuSymbolTypeFuture And mnSymbolType <> enuSymbolType.enuSymbolTypeForexBase And mnSymbolType <> enuSymbolType.enuSymbolTypeForex Then
             Exit Sub
         End If
 
@@ -268,7 +268,7 @@ ErrorHandler:
         mdDefaultMargin = oSymbol.Margin
         ' A future with no margin stops here, keeping the default price factor, lot size and
         ' leverage.
-        If mnSymbolType <> enuSymbolType.SYMBOL_TYPE_FOREX And mnSymbolType <> enuSymbolType.SYMBOL_TYPE_CRYPTOCURRENCY And mdDefaultMargin = 0 Then
+        If mnSymbolType <> enuSymbolType.enuSymbolTypeForex And mnSymbolType <> enuSymbolType.enuSymbolTypeForexBase And mdDefaultMargin = 0 Then
             Exit Sub
         End If
 
@@ -278,7 +278,7 @@ ErrorHandler:
         mdPriceFactor = oSymbol.PriceFactor
         ' A zero price factor becomes 1 for futures and forex and ends setup there. A crypto
         ' symbol keeps the 0 and carries on.
-        If mdPriceFactor = 0 And mnSymbolType <> enuSymbolType.SYMBOL_TYPE_CRYPTOCURRENCY Then
+        If mdPriceFactor = 0 And mnSymbolType <> enuSymbolType.enuSymbolTypeForexBase Then
             mdPriceFactor = 1
             Exit Sub
         End If
@@ -287,7 +287,7 @@ ErrorHandler:
         mdLotSize = oSymbol.LotSize
         mfTypicalPrice = oSymbol.TypicalPrice
 
-        If mnSymbolType = enuSymbolType.SYMBOL_TYPE_FOREX Or mnSymbolType = enuSymbolType.SYMBOL_TYPE_CRYPTOCURRENCY Then
+        If mnSymbolType = enuSymbolType.enuSymbolTypeForex Or mnSymbolType = enuSymbolType.enuSymbolTypeForexBase Then
             mnCurrencyIndicator = oSymbol.GlobalCurrencyIndicator
 
             ' get forex spread data
@@ -311,7 +311,7 @@ ErrorHandler:
             If mdLeverage <= 0 Then mdLeverage = 100
 
             '--------------------------------------------------------
-            If mnCurrencyIndicator = enuGlobalCurrencyIndicator.CURRENCY_INDICATOR_CURRENCY Then
+            If mnCurrencyIndicator = enuGlobalCurrencyIndicator.enuGlobalCurrencyNotPresent Then
                 ' Default the exchange rate DPs
                 ' these can be set later once the actual record dates are selected
                 If oSymbol.Commodity.Length >= 6 Then
@@ -424,7 +424,7 @@ ErrorHandler:
 
         ' Futures are included, although only forex and crypto take the currency-pair path in
         ' SetMarginInternal.
-        UseMargin = (mnSymbolType = enuSymbolType.SYMBOL_TYPE_FOREX Or mnSymbolType = enuSymbolType.SYMBOL_TYPE_CRYPTOCURRENCY Or mnSymbolType = enuSymbolType.SYMBOL_TYPE_FUTURES)
+        UseMargin = (mnSymbolType = enuSymbolType.enuSymbolTypeForex Or mnSymbolType = enuSymbolType.enuSymbolTypeForexBase Or mnSymbolType = enuSymbolType.enuSymbolTypeFuture)
 
         Exit Function
 ErrorHandler:
@@ -439,7 +439,7 @@ ErrorHandler:
 
         ' Only crypto symbols with a positive typical price and a positive close are adjusted. All
         ' others keep their price factor as it is.
-        If mnSymbolType <> enuSymbolType.SYMBOL_TYPE_CRYPTOCURRENCY OrElse mfTypicalPrice <= 0 OrElse fClose <= 0 Then Exit Sub
+        If mnSymbolType <> enuSymbolType.enuSymbolTypeForexBase OrElse mfTypicalPrice <= 0 OrElse fClose <= 0 Then Exit Sub
 
         mfPriceAdjustment = CalculatePriceAdjustment(mfTypicalPrice, fClose)
         ' Each call multiplies the price factor again, so two calls compound. SetProfitData must
@@ -625,12 +625,12 @@ ErrorHandler:
         ' The default is set first so that every early FALSE_RESULT return leaves Margin at the
         ' default margin.
         mdCurrentMargin = mdDefaultMargin  ' use fallback as not yet able to set the actual margin
-        If mnSymbolType = enuSymbolType.SYMBOL_TYPE_FOREX Or mnSymbolType = enuSymbolType.SYMBOL_TYPE_CRYPTOCURRENCY Then
+        If mnSymbolType = enuSymbolType.enuSymbolTypeForex Or mnSymbolType = enuSymbolType.enuSymbolTypeForexBase Then
             ' VALUEINUSD takes the margin from the passed value and fixes the exchange rate at 1.
             ' CURRENCY_INDICATOR_ONE does the reverse.
-            If mnCurrencyIndicator = enuGlobalCurrencyIndicator.CURRENCY_INDICATOR_VALUEINUSD Then
+            If mnCurrencyIndicator = enuGlobalCurrencyIndicator.enuGlobalCurrencyCounter Then
                 dMargin = dExchangeRate
-            ElseIf mnCurrencyIndicator = enuGlobalCurrencyIndicator.CURRENCY_INDICATOR_ONE Then
+            ElseIf mnCurrencyIndicator = enuGlobalCurrencyIndicator.enuGlobalCurrencyBase Then
                 dMargin = 1
             Else
                 If Not mbMarginDPUpdated Then
@@ -691,10 +691,10 @@ ErrorHandler:
         ' The default is set first so that every early FALSE_RESULT return leaves ExchangeRate at
         ' the default rate.
         mdCurrentExchangeRate = mdDefaultExchangeRate  ' use fallback as not yet able to set the actual exchange rate
-        If mnSymbolType = enuSymbolType.SYMBOL_TYPE_FOREX Or mnSymbolType = enuSymbolType.SYMBOL_TYPE_CRYPTOCURRENCY Then
-            If mnCurrencyIndicator = enuGlobalCurrencyIndicator.CURRENCY_INDICATOR_VALUEINUSD Then
+        If mnSymbolType = enuSymbolType.enuSymbolTypeForex Or mnSymbolType = enuSymbolType.enuSymbolTypeForexBase Then
+            If mnCurrencyIndicator = enuGlobalCurrencyIndicator.enuGlobalCurrencyCounter Then
                 mdCurrentExchangeRate = 1
-            ElseIf mnCurrencyIndicator = enuGlobalCurrencyIndicator.CURRENCY_INDICATOR_ONE Then
+            ElseIf mnCurrencyIndicator = enuGlobalCurrencyIndicator.enuGlobalCurrencyBase Then
                 mdCurrentExchangeRate = dExchangeRate
             Else
                 If Not mbExchangeRateDPUpdated Then

@@ -52,6 +52,11 @@ Partial Public Class ctlCmbPC
         Inherits EventArgs
         Public nPeriodicity As EldeLin.enuPeriodicity
         Public nCompression As Short
+
+        Public Sub New(ByVal nPeriodicity As EldeLin.enuPeriodicity, ByVal nCompression As Short)
+            Me.nPeriodicity = nPeriodicity
+            Me.nCompression = nCompression
+        End Sub
     End Class
 
     ''' <summary>

@@ -73,25 +73,25 @@ Public Class ctlCommissions
             ' that way by GetValues.
             txtStocks.Text = Format(oCommissions.CommissionStocks, "0.####")
             Select Case oCommissions.CommissionTypeStocks
-                Case enuCalculationMethod.Dollar
+                Case enuCalculationMethod.enuCalculationMethodNet
                     optStocksDollar.Checked = True
-                Case enuCalculationMethod.Percent
+                Case enuCalculationMethod.enuCalculationMethodPercent
                     optStocksPercent.Checked = True
             End Select
             ' The stock reference is set before chkIncremental is loaded, because switching to
             ' Trade fires optStocksShare_CheckedChanged, which clears chkIncremental; in this
             ' order the stored flag at the next step is what remains.
             Select Case oCommissions.CommissionReferenceStocks
-                Case enuCommissionReference.Per_Share
+                Case enuCommissionReference.enuShareContract
                     optStocksShare.Checked = True
-                Case enuCommissionReference.Per_Trade
+                Case enuCommissionReference.enuTrade
                     optStocksTrade.Checked = True
             End Select
             chkIncremental.Checked = oCommissions.IncrementalCommissionEnabled
             Select Case oCommissions.IncrementalCommissionType
-                Case enuCalculationMethod.Dollar
+                Case enuCalculationMethod.enuCalculationMethodNet
                     optIncrementalDollar.Checked = True
-                Case enuCalculationMethod.Percent
+                Case enuCalculationMethod.enuCalculationMethodPercent
                     optIncrementalPercent.Checked = True
             End Select
             ' The limit is a whole share count, so it is written without a format string.
@@ -99,9 +99,9 @@ Public Class ctlCommissions
             chkMaxPerTrade.Checked = oCommissions.MaxCommissionEnabled
             txtMaxPerTrade.Text = Format(oCommissions.MaxCommission, "0.####")
             Select Case oCommissions.MaxCommissionType
-                Case enuCalculationMethod.Dollar
+                Case enuCalculationMethod.enuCalculationMethodNet
                     optMaxDollar.Checked = True
-                Case enuCalculationMethod.Percent
+                Case enuCalculationMethod.enuCalculationMethodPercent
                     optMaxPercent.Checked = True
             End Select
             chkMinPerTrade.Checked = oCommissions.MinCommissionEnabled
@@ -109,9 +109,9 @@ Public Class ctlCommissions
             txtIncremental.Text = Format(oCommissions.IncrementalCommission, "0.####")
             txtFunds.Text = Format(oCommissions.CommissionFunds, "0.####")
             Select Case oCommissions.CommissionTypeFunds
-                Case enuCalculationMethod.Dollar
+                Case enuCalculationMethod.enuCalculationMethodNet
                     optFundsDollar.Checked = True
-                Case enuCalculationMethod.Percent
+                Case enuCalculationMethod.enuCalculationMethodPercent
                     optFundsPercent.Checked = True
             End Select
             txtOptionsPerContract.Text = Format(oCommissions.CommissionOptionsPerContract, "0.####")
@@ -120,46 +120,46 @@ Public Class ctlCommissions
             txtOptionsPerTrade.Text = Format(oCommissions.CommissionOptionsPerTrade, "#0.##")
             txtFutures.Text = Format(oCommissions.CommissionFutures, "0.####")
             Select Case oCommissions.CommissionTypeFutures
-                Case enuCalculationMethod.Dollar
+                Case enuCalculationMethod.enuCalculationMethodNet
                     optFuturesDollar.Checked = True
-                Case enuCalculationMethod.Percent
+                Case enuCalculationMethod.enuCalculationMethodPercent
                     optFuturesPercent.Checked = True
             End Select
             ' The futures Contract option is stored as Per_Share; GetValues maps it back the same
             ' way, so both sides must change together.
             Select Case oCommissions.CommissionReferenceFutures
-                Case enuCommissionReference.Per_Share
+                Case enuCommissionReference.enuShareContract
                     optFuturesContract.Checked = True
-                Case enuCommissionReference.Per_Trade
+                Case enuCommissionReference.enuTrade
                     optFuturesTrade.Checked = True
             End Select
 
             txtStockSlippage.Text = Format(oCommissions.SlippageStocks, "0.####")
             Select Case oCommissions.SlippageTypeStocks
-                Case enuCalculationMethod.Dollar
+                Case enuCalculationMethod.enuCalculationMethodNet
                     optStockSlippageDollar.Checked = True
-                Case enuCalculationMethod.Percent
+                Case enuCalculationMethod.enuCalculationMethodPercent
                     optStockSlippagePercent.Checked = True
             End Select
             txtFundSlippage.Text = Format(oCommissions.SlippageFunds, "0.####")
             Select Case oCommissions.SlippageTypeFunds
-                Case enuCalculationMethod.Dollar
+                Case enuCalculationMethod.enuCalculationMethodNet
                     optFundSlippageDollar.Checked = True
-                Case enuCalculationMethod.Percent
+                Case enuCalculationMethod.enuCalculationMethodPercent
                     optFundSlippagePercent.Checked = True
             End Select
             txtOptionSlippage.Text = Format(oCommissions.SlippageOptions, "0.####")
             Select Case oCommissions.SlippageTypeOptions
-                Case enuCalculationMethod.Dollar
+                Case enuCalculationMethod.enuCalculationMethodNet
                     optOptionSlippageDollar.Checked = True
-                Case enuCalculationMethod.Percent
+                Case enuCalculationMethod.enuCalculationMethodPercent
                     optOptionSlippagePercent.Checked = True
             End Select
             txtFutureSlippage.Text = Format(oCommissions.SlippageFutures, "0.####")
             Select Case oCommissions.SlippageTypeFutures
-                Case enuCalculationMethod.Dollar
+                Case enuCalculationMethod.enuCalculationMethodNet
                     optFutureSlippageDollar.Checked = True
-                Case enuCalculationMethod.Percent
+                Case enuCalculationMethod.enuCalculationMethodPercent
                     optFutureSlippagePercent.Checked = True
             End Select
 
@@ -277,23 +277,23 @@ Public Class ctlCommissions
             ' Each unit and reference pair sits in its own panel, so exactly one button is checked
             ' and exactly one of these two assignments applies.
             If optStocksDollar.Checked Then
-                oCommissions.CommissionTypeStocks = enuCalculationMethod.Dollar
+                oCommissions.CommissionTypeStocks = enuCalculationMethod.enuCalculationMethodNet
             End If
             If optStocksPercent.Checked Then
-                oCommissions.CommissionTypeStocks = enuCalculationMethod.Percent
+                oCommissions.CommissionTypeStocks = enuCalculationMethod.enuCalculationMethodPercent
             End If
             If optStocksShare.Checked Then
-                oCommissions.CommissionReferenceStocks = enuCommissionReference.Per_Share
+                oCommissions.CommissionReferenceStocks = enuCommissionReference.enuShareContract
             End If
             If optStocksTrade.Checked Then
-                oCommissions.CommissionReferenceStocks = enuCommissionReference.Per_Trade
+                oCommissions.CommissionReferenceStocks = enuCommissionReference.enuTrade
             End If
             oCommissions.MaxCommission = CDbl(txtMaxPerTrade.Text)
             If optMaxDollar.Checked Then
-                oCommissions.MaxCommissionType = enuCalculationMethod.Dollar
+                oCommissions.MaxCommissionType = enuCalculationMethod.enuCalculationMethodNet
             End If
             If optMaxPercent.Checked Then
-                oCommissions.MaxCommissionType = enuCalculationMethod.Percent
+                oCommissions.MaxCommissionType = enuCalculationMethod.enuCalculationMethodPercent
             End If
             oCommissions.MaxCommissionEnabled = chkMaxPerTrade.Checked
 
@@ -302,10 +302,10 @@ Public Class ctlCommissions
 
             oCommissions.IncrementalCommission = CDbl(txtIncremental.Text)
             If optIncrementalDollar.Checked Then
-                oCommissions.IncrementalCommissionType = enuCalculationMethod.Dollar
+                oCommissions.IncrementalCommissionType = enuCalculationMethod.enuCalculationMethodNet
             End If
             If optIncrementalPercent.Checked Then
-                oCommissions.IncrementalCommissionType = enuCalculationMethod.Percent
+                oCommissions.IncrementalCommissionType = enuCalculationMethod.enuCalculationMethodPercent
             End If
             ' CInt rounds half to even, so "2.5" is stored as 2 and "3.5" as 4.
             oCommissions.IncrementalCommissionLimit = CInt(txtIncrementalLimit.Text)
@@ -313,10 +313,10 @@ Public Class ctlCommissions
 
             oCommissions.CommissionFunds = CDbl(txtFunds.Text)
             If optFundsDollar.Checked Then
-                oCommissions.CommissionTypeFunds = enuCalculationMethod.Dollar
+                oCommissions.CommissionTypeFunds = enuCalculationMethod.enuCalculationMethodNet
             End If
             If optFundsPercent.Checked Then
-                oCommissions.CommissionTypeFunds = enuCalculationMethod.Percent
+                oCommissions.CommissionTypeFunds = enuCalculationMethod.enuCalculationMethodPercent
             End If
 
             oCommissions.CommissionOptionsPerContract = CDbl(txtOptionsPerContract.Text)
@@ -324,49 +324,49 @@ Public Class ctlCommissions
 
             oCommissions.CommissionFutures = CDbl(txtFutures.Text)
             If optFuturesDollar.Checked Then
-                oCommissions.CommissionTypeFutures = enuCalculationMethod.Dollar
+                oCommissions.CommissionTypeFutures = enuCalculationMethod.enuCalculationMethodNet
             End If
             If optFuturesPercent.Checked Then
-                oCommissions.CommissionTypeFutures = enuCalculationMethod.Percent
+                oCommissions.CommissionTypeFutures = enuCalculationMethod.enuCalculationMethodPercent
             End If
             ' Contract maps to Per_Share to match Initialize.
             If optFuturesContract.Checked Then
-                oCommissions.CommissionReferenceFutures = enuCommissionReference.Per_Share
+                oCommissions.CommissionReferenceFutures = enuCommissionReference.enuShareContract
             End If
             If optFuturesTrade.Checked Then
-                oCommissions.CommissionReferenceFutures = enuCommissionReference.Per_Trade
+                oCommissions.CommissionReferenceFutures = enuCommissionReference.enuTrade
             End If
 
             oCommissions.SlippageStocks = CDbl(txtStockSlippage.Text)
             If optStockSlippageDollar.Checked Then
-                oCommissions.SlippageTypeStocks = enuCalculationMethod.Dollar
+                oCommissions.SlippageTypeStocks = enuCalculationMethod.enuCalculationMethodNet
             End If
             If optStockSlippagePercent.Checked Then
-                oCommissions.SlippageTypeStocks = enuCalculationMethod.Percent
+                oCommissions.SlippageTypeStocks = enuCalculationMethod.enuCalculationMethodPercent
             End If
 
             oCommissions.SlippageFunds = CDbl(txtFundSlippage.Text)
             If optFundSlippageDollar.Checked Then
-                oCommissions.SlippageTypeFunds = enuCalculationMethod.Dollar
+                oCommissions.SlippageTypeFunds = enuCalculationMethod.enuCalculationMethodNet
             End If
             If optFundSlippagePercent.Checked Then
-                oCommissions.SlippageTypeFunds = enuCalculationMethod.Percent
+                oCommissions.SlippageTypeFunds = enuCalculationMethod.enuCalculationMethodPercent
             End If
 
             oCommissions.SlippageOptions = CDbl(txtOptionSlippage.Text)
             If optOptionSlippageDollar.Checked Then
-                oCommissions.SlippageTypeOptions = enuCalculationMethod.Dollar
+                oCommissions.SlippageTypeOptions = enuCalculationMethod.enuCalculationMethodNet
             End If
             If optOptionSlippagePercent.Checked Then
-                oCommissions.SlippageTypeOptions = enuCalculationMethod.Percent
+                oCommissions.SlippageTypeOptions = enuCalculationMethod.enuCalculationMethodPercent
             End If
 
             oCommissions.SlippageFutures = CDbl(txtFutureSlippage.Text)
             If optFutureSlippageDollar.Checked Then
-                oCommissions.SlippageTypeFutures = enuCalculationMethod.Dollar
+                oCommissions.SlippageTypeFutures = enuCalculationMethod.enuCalculationMethodNet
             End If
             If optFutureSlippagePercent.Checked Then
-                oCommissions.SlippageTypeFutures = enuCalculationMethod.Percent
+                oCommissions.SlippageTypeFutures = enuCalculationMethod.enuCalculationMethodPercent
             End If
 
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, strLastError)

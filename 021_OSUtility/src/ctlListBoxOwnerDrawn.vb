@@ -46,7 +46,7 @@ Imports EldeLin.IOTListBoxOwnerDrawn
         Public Sub New(ByVal nType As EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn, ByVal oFont As System.Drawing.Font)
             ' For nType Blank, Horizontal_Line, Double_Horizontal_Line or Line. only
             Select Case nType
-                Case EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.Blank, EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.Double_Horizontal_Line, EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.Horizontal_Line
+                Case EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.enuEmpty, EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.enuEmptyHalf, EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.enuLine
                 Case Else
                     Throw New System.ArgumentException("Constructor not supported for type (" & CInt(nType) & ")!")
             End Select
@@ -67,7 +67,7 @@ Imports EldeLin.IOTListBoxOwnerDrawn
             Try
                 Dim nIndex As Int32
                 Select Case mnType
-                    Case EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.Text
+                    Case EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.enuText
                         Dim oBrush As System.Drawing.Brush
                         oBrush = New System.Drawing.SolidBrush(moColor)
                         Dim onRect As System.Drawing.RectangleF
@@ -100,7 +100,7 @@ Imports EldeLin.IOTListBoxOwnerDrawn
                             onRect.Location = New System.Drawing.PointF(onRect.Location.X + onRect.Size.Width, onRect.Location.Y)
                         Next
                         oBrush.Dispose()
-                    Case EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.Horizontal_Line
+                    Case EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.enuLine
                         Dim oPen As System.Drawing.Pen
                         oPen = New Pen(moColor)
                         ' The line is drawn along the top edge of the row. It ends at the list's
@@ -109,8 +109,8 @@ Imports EldeLin.IOTListBoxOwnerDrawn
                         oPen.Dispose()
                     ' Double lines and blank rows draw nothing. They only take up the height set
                     ' in MeasureItem.
-                    Case EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.Double_Horizontal_Line
-                    Case EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.Blank
+                    Case EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.enuEmptyHalf
+                    Case EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.enuEmpty
                 End Select
             Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrorNativeCallStack)
                 Call EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sErrorNativeCallStack, True)
@@ -121,18 +121,18 @@ Imports EldeLin.IOTListBoxOwnerDrawn
             Dim sErrorNativeCallStack As String = String.Empty
             Try
                 Select Case mnType
-                    Case EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.Text
+                    Case EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.enuText
                         ' Every text row is measured with the same fixed sample string, so all
                         ' rows with the same font get the same height whatever their content. The
                         ' Single result is rounded to an Integer on assignment.
                         e.ItemHeight = e.Graphics.MeasureString("Testq", moFont).Height
-                    Case EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.Horizontal_Line
+                    Case EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.enuLine
                         ' A horizontal line row is a quarter of a text row's height, and a blank
                         ' row is half. For example, a text height of 16 gives 4 and 8.
                         e.ItemHeight = e.Graphics.MeasureString("Testq", moFont).Height / 4
-                    Case EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.Double_Horizontal_Line
+                    Case EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.enuEmptyHalf
                         e.ItemHeight = e.Graphics.MeasureString("Testq", moFont).Height
-                    Case EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.Blank
+                    Case EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.enuEmpty
                         e.ItemHeight = e.Graphics.MeasureString("Testq", moFont).Height / 2
                 End Select
             Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrorNativeCallStack)
@@ -149,17 +149,17 @@ Imports EldeLin.IOTListBoxOwnerDrawn
             Dim sText As String = ""
             Dim nIndex As Int32
             Select Case mnType
-                Case EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.Text
+                Case EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.enuText
                     For nIndex = 0 To masText.Length - 1
                         sText = sText & masText(nIndex)
                         If nIndex < masText.Length - 1 Then sText = sText & sDelimiter
                     Next
                     ToString = sText
-                Case EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.Horizontal_Line
+                Case EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.enuLine
                     ToString = "_______________"
-                Case EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.Double_Horizontal_Line
+                Case EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.enuEmptyHalf
                     ToString = ""
-                Case EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.Blank
+                Case EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.enuEmpty
                     ToString = ""
                 Case Else
                     ToString = "Unknown type(" & CInt(mnType) & ")"
@@ -220,7 +220,7 @@ Imports EldeLin.IOTListBoxOwnerDrawn
     Public Sub Add(ByVal sText As String) Implements EldeLin.IOTListBoxOwnerDrawn.Add
         Dim sErrorNativeCallStack As String = String.Empty
         Try
-            Me.lstOwnerDrawn.Items.Add(New CListBoxOwnerDrawn(EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.Text, CType(Me.Font.Clone, System.Drawing.Font), Me.ForeColor, New String() {sText}))
+            Me.lstOwnerDrawn.Items.Add(New CListBoxOwnerDrawn(EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.enuText, CType(Me.Font.Clone, System.Drawing.Font), Me.ForeColor, New String() {sText}))
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrorNativeCallStack)
             Call EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sErrorNativeCallStack, False)
         End Try
@@ -229,7 +229,7 @@ Imports EldeLin.IOTListBoxOwnerDrawn
     Public Sub Add(ByVal sText1 As String, ByVal sText2 As String) Implements EldeLin.IOTListBoxOwnerDrawn.Add
         Dim sErrorNativeCallStack As String = String.Empty
         Try
-            Me.lstOwnerDrawn.Items.Add(New CListBoxOwnerDrawn(EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.Text, CType(Me.Font.Clone, System.Drawing.Font), Me.ForeColor, New String() {sText1, sText2}))
+            Me.lstOwnerDrawn.Items.Add(New CListBoxOwnerDrawn(EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.enuText, CType(Me.Font.Clone, System.Drawing.Font), Me.ForeColor, New String() {sText1, sText2}))
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrorNativeCallStack)
             Call EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sErrorNativeCallStack, False)
         End Try
@@ -239,7 +239,7 @@ Imports EldeLin.IOTListBoxOwnerDrawn
         Dim sErrorNativeCallStack As String = String.Empty
         Try
             ' A new font is built from the control's font with the given style. The row owns it.
-            Me.lstOwnerDrawn.Items.Add(New CListBoxOwnerDrawn(EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.Text, New System.Drawing.Font(Me.Font, nFontStyle), oColor, New String() {sText1, sText2}))
+            Me.lstOwnerDrawn.Items.Add(New CListBoxOwnerDrawn(EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.enuText, New System.Drawing.Font(Me.Font, nFontStyle), oColor, New String() {sText1, sText2}))
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrorNativeCallStack)
             Call EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sErrorNativeCallStack, False)
         End Try
@@ -250,7 +250,7 @@ Imports EldeLin.IOTListBoxOwnerDrawn
         Try
             ' A new font is built from the control's font family with the given size and style.
             ' The row owns it.
-            Me.lstOwnerDrawn.Items.Add(New CListBoxOwnerDrawn(EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.Text, New System.Drawing.Font(Me.Font.FontFamily, fFontSize, nFontStyle), oColor, New String() {sText1, sText2}))
+            Me.lstOwnerDrawn.Items.Add(New CListBoxOwnerDrawn(EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.enuText, New System.Drawing.Font(Me.Font.FontFamily, fFontSize, nFontStyle), oColor, New String() {sText1, sText2}))
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrorNativeCallStack)
             Call EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sErrorNativeCallStack, False)
         End Try
@@ -261,7 +261,7 @@ Imports EldeLin.IOTListBoxOwnerDrawn
         Try
             ' The caller's font is cloned, so the caller keeps ownership of oFont and may dispose
             ' it.
-            Me.lstOwnerDrawn.Items.Add(New CListBoxOwnerDrawn(EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.Text, CType(oFont.Clone, System.Drawing.Font), oColor, New String() {sText1, sText2}))
+            Me.lstOwnerDrawn.Items.Add(New CListBoxOwnerDrawn(EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn.enuText, CType(oFont.Clone, System.Drawing.Font), oColor, New String() {sText1, sText2}))
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrorNativeCallStack)
             Call EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sErrorNativeCallStack, False)
         End Try

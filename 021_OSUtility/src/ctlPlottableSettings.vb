@@ -234,7 +234,7 @@ Partial Public Class ctlPlottableSettings
             Dim nIndex As Integer
 
             For nIndex = 0 To moPlottable.NumParameters - 1
-                If moPlottable.ParameterType(nIndex) = EldeLin.enuParamType.ParamString Then
+                If moPlottable.ParameterType(nIndex) = EldeLin.enuParamType.enuParamTypeString Then
                     If oClone IsNot Nothing Then
                         moPlottable.ParameterValueString(nIndex) = oClone.ParameterValueString(nIndex)
                     Else
@@ -271,10 +271,10 @@ Partial Public Class ctlPlottableSettings
             If oClone IsNot Nothing Then
                 moPlottable.SetSymbol(oClone.Symbol, oClone.Country, oClone.Exchange, oClone.SymbolType)
             Else
-                moPlottable.SetSymbol("", "", "", EldeLin.enuSymbolType.Undefined)
+                moPlottable.SetSymbol("", "", "", EldeLin.enuSymbolType.enuSymbolTypeNotSet)
             End If
             moPlottable.SetTimeframe(0)
-            moPlottable.SetTimeframeMethod(EldeLin.enuHigherTimeframesMethod.htfAlignHigherTimeframes)
+            moPlottable.SetTimeframeMethod(EldeLin.enuHigherTimeframesMethod.enuAlign)
 
             SetControls(moPlottable)
         Catch xx As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), nameOfMethodSeri)
@@ -394,9 +394,9 @@ Partial Public Class ctlPlottableSettings
                     ' the range slot the Select below gives the same parameter, so
                     ' HeatmapIndex_Changed can use the Tag to index maoRangeEdit and
                     ' maoValueRange.
-                    bVisible = (oPlottable.ParameterType(i) = EldeLin.enuParamType.ParamNumeric Or _
-                                oPlottable.ParameterType(i) = EldeLin.enuParamType.ParamByte Or _
-                                oPlottable.ParameterType(i) = EldeLin.enuParamType.ParamScroll)
+                    bVisible = (oPlottable.ParameterType(i) = EldeLin.enuParamType.enuParamTypeInteger Or _
+                                oPlottable.ParameterType(i) = EldeLin.enuParamType.enuParamTypeInteger Or _
+                                oPlottable.ParameterType(i) = EldeLin.enuParamType.enuParamTypeFloat)
                     .Visible = bVisible
                     If bVisible = True Then
                         .Tag = nRadioIndex
@@ -408,7 +408,7 @@ Partial Public Class ctlPlottableSettings
             End If
 
             Select Case oPlottable.ParameterType(i)
-                Case EldeLin.enuParamType.ParamBoolean
+                Case EldeLin.enuParamType.enuParamTypeBoolean
                     ReDim Preserve maoValueBoolean(maoValueBoolean.Length)
                     maoValueBoolean(maoValueBoolean.Length - 1) = New System.Windows.Forms.CheckBox()
                     With maoValueBoolean(maoValueBoolean.Length - 1)
@@ -418,7 +418,7 @@ Partial Public Class ctlPlottableSettings
                         .Parent = Me.fraParameters
                         AddHandler .CheckedChanged, AddressOf ParamValue_Changed
                     End With
-                Case EldeLin.enuParamType.ParamNumeric, EldeLin.enuParamType.ParamByte, EldeLin.enuParamType.ParamScroll
+                Case EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeFloat
                     ReDim Preserve maoRangeEdit(maoRangeEdit.Length)
                     maoRangeEdit(maoRangeEdit.Length - 1) = New System.Windows.Forms.TextBox()
                     With maoRangeEdit(maoRangeEdit.Length - 1)
@@ -440,7 +440,7 @@ Partial Public Class ctlPlottableSettings
                             ' Scroll parameters always use a 0..100 bar. TranslateScrollValue and
                             ' TranslateToScrollValue convert between that scale and the display
                             ' range.
-                            If oPlottable.ParameterType(i) = EldeLin.enuParamType.ParamScroll Then
+                            If oPlottable.ParameterType(i) = EldeLin.enuParamType.enuParamTypeFloat Then
                                 .Minimum = 0
                                 .Maximum = 100
                             Else
@@ -462,7 +462,7 @@ Partial Public Class ctlPlottableSettings
                     End With
                     ReDim Preserve manRangeParam(manRangeParam.Length)
                     manRangeParam(manRangeParam.Length - 1) = nIndex
-                Case EldeLin.enuParamType.ParamString
+                Case EldeLin.enuParamType.enuParamTypeString
                     ReDim Preserve maoValueString(maoValueString.Length)
                     maoValueString(maoValueString.Length - 1) = New System.Windows.Forms.TextBox()
                     With maoValueString(maoValueString.Length - 1)
@@ -470,7 +470,7 @@ Partial Public Class ctlPlottableSettings
                         .Parent = Me.fraParameters
                         AddHandler .Leave, AddressOf ParamValue_Changed
                     End With
-                Case EldeLin.enuParamType.ParamEnum, EldeLin.enuParamType.ParamYesNo     'numeric enum
+                Case EldeLin.enuParamType.enuParamTypeEnum, EldeLin.enuParamType.enuParamTypeBoolean     'numeric enum
                     ReDim Preserve maoValueEnum(maoValueEnum.Length)
                     maoValueEnum(maoValueEnum.Length - 1) = New System.Windows.Forms.ComboBox()
                     With maoValueEnum(maoValueEnum.Length - 1)
@@ -710,7 +710,7 @@ Partial Public Class ctlPlottableSettings
             End If
 
             Select Case moPlottable.ParameterType(i)
-                Case EldeLin.enuParamType.ParamBoolean
+                Case EldeLin.enuParamType.enuParamTypeBoolean
                     With maoValueBoolean(nBoolIndex)
                         'Size and place the Value checkbox 
                         .Left = nLeft
@@ -722,7 +722,7 @@ Partial Public Class ctlPlottableSettings
                         nBoolIndex += 1
 
                     End With
-                Case EldeLin.enuParamType.ParamNumeric, EldeLin.enuParamType.ParamScroll, EldeLin.enuParamType.ParamByte
+                Case EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeFloat, EldeLin.enuParamType.enuParamTypeInteger
                     With maoValueRange(nRangeIndex)
                         'Size and place the Value scrollbar
                         .Left = nLeft + 35
@@ -741,7 +741,7 @@ Partial Public Class ctlPlottableSettings
                     End With
                     nRangeIndex += 1
                     bHasRange = True
-                Case EldeLin.enuParamType.ParamString
+                Case EldeLin.enuParamType.enuParamTypeString
                     With maoValueString(nStrIndex)
                         'Size and place the Value editbox 
                         .Left = nLeft
@@ -753,7 +753,7 @@ Partial Public Class ctlPlottableSettings
                         nStrIndex += 1
 
                     End With
-                Case EldeLin.enuParamType.ParamEnum, EldeLin.enuParamType.ParamYesNo     'numeric enum
+                Case EldeLin.enuParamType.enuParamTypeEnum, EldeLin.enuParamType.enuParamTypeBoolean     'numeric enum
                     With maoValueEnum(nEnumIndex)
                         'Size and place the Value combobox 
                         .Left = nLeft
@@ -944,7 +944,7 @@ Partial Public Class ctlPlottableSettings
                     End If
                 End If
                 Select Case oPlottable.ParameterType(i)
-                    Case EldeLin.enuParamType.ParamBoolean
+                    Case EldeLin.enuParamType.enuParamTypeBoolean
                         With maoValueBoolean(nBoolIndex)
                             ' Handlers are detached around every programmatic change, so loading
                             ' values does not write them back or raise ParamChanged.
@@ -953,10 +953,10 @@ Partial Public Class ctlPlottableSettings
                             AddHandler .CheckedChanged, AddressOf ParamValue_Changed
                         End With
                         nBoolIndex += 1
-                    Case EldeLin.enuParamType.ParamNumeric, EldeLin.enuParamType.ParamScroll, EldeLin.enuParamType.ParamByte
+                    Case EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeFloat, EldeLin.enuParamType.enuParamTypeInteger
                         With maoRangeEdit(nRangeIndex)
                             RemoveHandler .Leave, AddressOf ParamEditValue_Leave
-                            If oPlottable.ParameterType(i) = EldeLin.enuParamType.ParamScroll Then
+                            If oPlottable.ParameterType(i) = EldeLin.enuParamType.enuParamTypeFloat Then
                                 .Text = Format(oPlottable.ParameterValue(i), "0.00")
                             Else
                                 .Text = Format(oPlottable.ParameterValue(i), "0")
@@ -968,7 +968,7 @@ Partial Public Class ctlPlottableSettings
                             ' InitializeControls and are left unset.
                             If oPlottable.ParameterDisplayMax(i) - oPlottable.ParameterDisplayMin(i) > 0 Then
                                 RemoveHandler .ValueChanged, AddressOf ParamValue_Changed
-                                If oPlottable.ParameterType(i) = EldeLin.enuParamType.ParamScroll Then
+                                If oPlottable.ParameterType(i) = EldeLin.enuParamType.enuParamTypeFloat Then
                                     .Value = TranslateToScrollValue(oPlottable.ParameterDisplayMin(i), oPlottable.ParameterDisplayMax(i), oPlottable.ParameterValue(i), .Maximum)
                                 ElseIf CInt(oPlottable.ParameterValue(i)) < CInt(oPlottable.ParameterDisplayMin(i)) Then
                                     .Value = oPlottable.ParameterDisplayMin(i)
@@ -982,14 +982,14 @@ Partial Public Class ctlPlottableSettings
                         End With
                         nRangeIndex += 1
                         bHasRange = True
-                    Case EldeLin.enuParamType.ParamString
+                    Case EldeLin.enuParamType.enuParamTypeString
                         With maoValueString(nStrIndex)
                             RemoveHandler .Leave, AddressOf ParamValue_Changed
                             .Text = oPlottable.ParameterValueString(i)
                             AddHandler .Leave, AddressOf ParamValue_Changed
                         End With
                         nStrIndex += 1
-                    Case EldeLin.enuParamType.ParamEnum, EldeLin.enuParamType.ParamYesNo     'numeric enum
+                    Case EldeLin.enuParamType.enuParamTypeEnum, EldeLin.enuParamType.enuParamTypeBoolean     'numeric enum
                         With maoValueEnum(nEnumIndex)
                             RemoveHandler .SelectedIndexChanged, AddressOf ParamValue_Changed
                             'find matching index and set combobox selected index
@@ -1022,9 +1022,9 @@ Partial Public Class ctlPlottableSettings
                     RemoveHandler .CheckedChanged, AddressOf ParamValue_Changed
                     'check if parameter is currently selected as heatmap parameter
                     If i = oPlottable.HeatmapParameterIndex Then
-                        If oPlottable.ParameterType(i) = EldeLin.enuParamType.ParamNumeric OrElse _
-                                oPlottable.ParameterType(i) = EldeLin.enuParamType.ParamByte OrElse _
-                                oPlottable.ParameterType(i) = EldeLin.enuParamType.ParamScroll Then
+                        If oPlottable.ParameterType(i) = EldeLin.enuParamType.enuParamTypeInteger OrElse _
+                                oPlottable.ParameterType(i) = EldeLin.enuParamType.enuParamTypeInteger OrElse _
+                                oPlottable.ParameterType(i) = EldeLin.enuParamType.enuParamTypeFloat Then
                             ' Checking the radio raises HeatmapIndex_Changed, which disables that
                             ' parameter's edit box and bar while the heatmap varies it.
                             maoValueRadio(i).Checked = True
@@ -1037,9 +1037,9 @@ Partial Public Class ctlPlottableSettings
             'if a selectable radio button range was not found when loading, check first numeric in list
             If bHasRange = False Then
                 For i = 0 To oPlottable.NumParameters - 1
-                    If oPlottable.ParameterType(i) = EldeLin.enuParamType.ParamNumeric OrElse _
-                            oPlottable.ParameterType(i) = EldeLin.enuParamType.ParamByte OrElse _
-                            oPlottable.ParameterType(i) = EldeLin.enuParamType.ParamScroll Then
+                    If oPlottable.ParameterType(i) = EldeLin.enuParamType.enuParamTypeInteger OrElse _
+                            oPlottable.ParameterType(i) = EldeLin.enuParamType.enuParamTypeInteger OrElse _
+                            oPlottable.ParameterType(i) = EldeLin.enuParamType.enuParamTypeFloat Then
                         oPlottable.HeatmapParameterIndex = i
                         maoValueRadio(i).Checked = True
                         Exit For
@@ -1074,11 +1074,11 @@ Partial Public Class ctlPlottableSettings
             RemoveHandler Me.OptMTVCustomBoundaries.CheckedChanged, AddressOf ParamValue_Changed
 
             Select Case moPlottable.MTVBinMethod
-                Case EldeLin.enuMTVisionBinMethod.MTVBinsAutomatic
+                Case EldeLin.enuMTVisionBinMethod.enuAuto
                     optMTVAutomatic.Checked = True
-                Case EldeLin.enuMTVisionBinMethod.MTVBinsEqualBinSize
+                Case EldeLin.enuMTVisionBinMethod.enuEqualSize
                     optMTVEqualBinSize.Checked = True
-                Case EldeLin.enuMTVisionBinMethod.MTVBinsCusomBoundaries
+                Case EldeLin.enuMTVisionBinMethod.enuCustom
                     OptMTVCustomBoundaries.Checked = True
             End Select
 
@@ -1128,9 +1128,9 @@ Partial Public Class ctlPlottableSettings
         cmbTimeframe.SelectedIndex = 3 - oPlottable.Timeframe
 
         Select Case oPlottable.TimeframeMethod
-            Case EldeLin.enuHigherTimeframesMethod.htfAlignHigherTimeframes
+            Case EldeLin.enuHigherTimeframesMethod.enuAlign
                 optAlignHigherTimeframes.Checked = True
-            Case EldeLin.enuHigherTimeframesMethod.htfUsePreviousFullBar
+            Case EldeLin.enuHigherTimeframesMethod.enuUsePreviousBar
                 Me.optUsePreviousFullBar.Checked = True
             Case Else
                 Me.optAlignHigherTimeframes.Checked = True
@@ -1365,7 +1365,7 @@ Partial Public Class ctlPlottableSettings
                 ' shown parameter position, and ParameterIndex turns that into the plottable's own
                 ' parameter index.
                 nParam = ParameterIndex(manRangeParam(Tag))
-                If moPlottable.ParameterType(nParam) = EldeLin.enuParamType.ParamScroll Then
+                If moPlottable.ParameterType(nParam) = EldeLin.enuParamType.enuParamTypeFloat Then
                     ' Scroll-type parameters use the fixed 0..100 bar. The position is scaled into
                     ' the display range and shown with two decimals.
                     nParameter = TranslateScrollValue(moPlottable.ParameterDisplayMin(nParam), moPlottable.ParameterDisplayMax(nParam), CType(CType(sender, System.Windows.Forms.HScrollBar).Value, System.Int32), CType(sender, System.Windows.Forms.HScrollBar).Maximum)
@@ -1420,11 +1420,11 @@ Partial Public Class ctlPlottableSettings
                 ElseIf moPlottable.MarketVision Then
                     Dim bTrue As Boolean = True
                     If bTrue = optMTVAutomatic.Checked Then
-                        moPlottable.MTVBinMethod = EldeLin.enuMTVisionBinMethod.MTVBinsAutomatic
+                        moPlottable.MTVBinMethod = EldeLin.enuMTVisionBinMethod.enuAuto
                     ElseIf bTrue = optMTVEqualBinSize.Checked Then
-                        moPlottable.MTVBinMethod = EldeLin.enuMTVisionBinMethod.MTVBinsEqualBinSize
+                        moPlottable.MTVBinMethod = EldeLin.enuMTVisionBinMethod.enuEqualSize
                     ElseIf bTrue = OptMTVCustomBoundaries.Checked Then
-                        moPlottable.MTVBinMethod = EldeLin.enuMTVisionBinMethod.MTVBinsCusomBoundaries
+                        moPlottable.MTVBinMethod = EldeLin.enuMTVisionBinMethod.enuCustom
                     End If
 
                     If IsNumeric(Me.txtMTVLow.Text) Then
@@ -1444,7 +1444,7 @@ Partial Public Class ctlPlottableSettings
                 End If
             Else
 
-                If moPlottable.ParameterType(nParam) = EldeLin.enuParamType.ParamString Then
+                If moPlottable.ParameterType(nParam) = EldeLin.enuParamType.enuParamTypeString Then
                     moPlottable.ParameterValueString(nParam) = sParamValueString
                 Else
                     moPlottable.ParameterValue(nParam) = nParameter
@@ -1512,7 +1512,7 @@ Partial Public Class ctlPlottableSettings
                 Throw New System.NotImplementedException("Parameter type not implemeneted.")
             End If
             Select Case moPlottable.ParameterType(nParameter)
-                Case EldeLin.enuParamType.ParamNumeric, EldeLin.enuParamType.ParamByte, EldeLin.enuParamType.ParamScroll
+                Case EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeFloat
                     ' Non-numeric text is reported and the stored parameter is left untouched.
                     If IsNumeric(sParamValue) = False Then
                         fraMessage.ForeColor = Color.Red
@@ -1551,7 +1551,7 @@ Partial Public Class ctlPlottableSettings
             ' ParamValue_Changed. For a numeric parameter the bar only holds whole numbers, so a
             ' typed 2.7 would come back as 3 and overwrite the value just stored.
             RemoveHandler maoValueRange(Tag).ValueChanged, AddressOf ParamValue_Changed
-            If moPlottable.ParameterType(Tag) = EldeLin.enuParamType.ParamScroll Then
+            If moPlottable.ParameterType(Tag) = EldeLin.enuParamType.enuParamTypeFloat Then
                 nScrollValue = TranslateToScrollValue(moPlottable.ParameterDisplayMin(nParameter), moPlottable.ParameterDisplayMax(nParameter), nParamValue, maoValueRange(Tag).Maximum)
             Else
                 ' Assigning the Single to an Integer rounds it, so 2.7 becomes 3.
@@ -1606,7 +1606,7 @@ Partial Public Class ctlPlottableSettings
                 Me.txtSymbol.Text = Me.txtSymbol.Text.ToUpper
                 ' A new symbol is set with empty country and exchange and an undefined type, after
                 ' the text has been upper-cased.
-                moPlottable.SetSymbol(Me.txtSymbol.Text, "", "", EldeLin.enuSymbolType.Undefined)
+                moPlottable.SetSymbol(Me.txtSymbol.Text, "", "", EldeLin.enuSymbolType.enuSymbolTypeNotSet)
                 RaiseEvent SymbolChanged()
             End If
         Catch xx As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), nameOfMethodSeri)
@@ -1840,7 +1840,7 @@ Partial Public Class ctlPlottableSettings
             ' method is set and SymbolChanged raised once.
             If mbSettingControls Then Exit Sub
             If Not optAlignHigherTimeframes.Checked Then Exit Sub
-            moPlottable.SetTimeframeMethod(EldeLin.enuHigherTimeframesMethod.htfAlignHigherTimeframes)
+            moPlottable.SetTimeframeMethod(EldeLin.enuHigherTimeframesMethod.enuAlign)
             RaiseEvent SymbolChanged()
         Catch xx As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), nameOfMethodSeri)
             modOTError.LogError(xx, Err.Number, Err.Description, xx.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & nameOfMethodSeri, True)
@@ -1852,7 +1852,7 @@ Partial Public Class ctlPlottableSettings
         Try
             If mbSettingControls Then Exit Sub
             If Not optUsePreviousFullBar.Checked Then Exit Sub
-            moPlottable.SetTimeframeMethod(EldeLin.enuHigherTimeframesMethod.htfUsePreviousFullBar)
+            moPlottable.SetTimeframeMethod(EldeLin.enuHigherTimeframesMethod.enuUsePreviousBar)
             RaiseEvent SymbolChanged()
         Catch xx As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), nameOfMethodSeri)
             modOTError.LogError(xx, Err.Number, Err.Description, xx.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & nameOfMethodSeri, True)

@@ -13,18 +13,18 @@ Public Class frmAbout
         Try
             ' A release type matching no case leaves the designer text "Release Number".
             Select Case goGlobals.RELEASE_TYPE
-                Case EldeLin.enuReleaseType.RT_ALPHA
+                Case EldeLin.enuReleaseType.ALPHARELEASE
                     ' Subtraction binds tighter than &, so the difference is computed first:
                     ' BUILD_NUMBER 120 with BUILD_OFFSET 100 shows Alpha 20 followed by the
                     ' revision.
                     Me.lblReleaseNum.Text = "Alpha " & goGlobals.BUILD_NUMBER - goGlobals.BUILD_OFFSET & " (" & goGlobals.REVISION & ")"
-                Case EldeLin.enuReleaseType.RT_BETA
+                Case EldeLin.enuReleaseType.BETARELEASE
                     Me.lblReleaseNum.Text = "Beta " & goGlobals.BUILD_NUMBER - goGlobals.BUILD_OFFSET & " (" & goGlobals.REVISION & ")"
-                Case EldeLin.enuReleaseType.RT_AUTOBUILD
+                Case EldeLin.enuReleaseType.AUTOBUILD
                     Me.lblReleaseNum.Text = "AUTOBUILD " & AppMinor & goGlobals.REVISION_LETTER & " (" & goGlobals.REVISION & ")"
-                Case EldeLin.enuReleaseType.RT_PRE_RELEASE
+                Case EldeLin.enuReleaseType.PRERELEASE
                     Me.lblReleaseNum.Text = "Pre-Release " & AppMinor & goGlobals.REVISION_LETTER & " (" & goGlobals.REVISION & ")"
-                Case EldeLin.enuReleaseType.RT_RELEASE
+                Case EldeLin.enuReleaseType.OFFICIALRELEASE
                     Me.lblReleaseNum.Text = "Release " & AppMinor & goGlobals.REVISION_LETTER & " (" & goGlobals.REVISION & ")"
             End Select
 

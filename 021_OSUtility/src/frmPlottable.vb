@@ -38,7 +38,7 @@ Public Class frmPlottable
             Me.Width = Me.ctlPlottableSettings1.Width + (2 * SystemInformation.FixedFrameBorderSize.Width) + 6
 
             Select Case oPlottable.PlotType
-                Case EldeLin.enuPlotType.ptINDICATOR
+                Case EldeLin.enuPlotType.enuPlotTypeIndicator
                     ' HeatMap is tested before MarketVision, so an indicator with both flags gets
                     ' the heatmap title.
                     If oPlottable.HeatMap Then
@@ -48,13 +48,13 @@ Public Class frmPlottable
                     Else
                         Me.Text = EldeLin.modLocalize.TL("Edit Indicator Properties")
                     End If
-                Case EldeLin.enuPlotType.ptSTOP
+                Case EldeLin.enuPlotType.enuPlotTypeStops
                     Me.Text = EldeLin.modLocalize.TL("Edit Stop Properties")
-                Case EldeLin.enuPlotType.ptSYSTEM
+                Case EldeLin.enuPlotType.enuPlotTypeSystem
                     Me.Text = EldeLin.modLocalize.TL("Edit System Properties")
-                Case EldeLin.enuPlotType.ptCHARTPATTERN
+                Case EldeLin.enuPlotType.enuPlotTypePatterns
                     Me.Text = EldeLin.modLocalize.TL("Edit Pattern Properties")
-                Case EldeLin.enuPlotType.ptMEASUREMENT
+                Case EldeLin.enuPlotType.enuPlotTypeMeasurement
                     Me.Text = EldeLin.modLocalize.TL("Edit Measurement Properties")
                 Case Else
                     Me.Text = EldeLin.modLocalize.TL("Edit Plot Properties")

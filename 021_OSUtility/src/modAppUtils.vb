@@ -1131,37 +1131,37 @@ Public Module modAppUtils
         Try
             Dim oMousePointer As Cursor
             Select Case nPointer
-                Case EldeLin.enuMousePointers.vbArrow
+                Case EldeLin.enuMousePointers.enuArrow
                     oMousePointer = Cursors.Arrow
-                Case EldeLin.enuMousePointers.vbArrowHourglass
+                Case EldeLin.enuMousePointers.enuArrowHourGlass
                     oMousePointer = Cursors.AppStarting
-                Case EldeLin.enuMousePointers.vbArrowQuestion
+                Case EldeLin.enuMousePointers.enuArrowQuestion
                     oMousePointer = Cursors.Help
-                Case EldeLin.enuMousePointers.vbCrosshair
+                Case EldeLin.enuMousePointers.enuCrossHair
                     oMousePointer = Cursors.Cross
-                Case EldeLin.enuMousePointers.vbCustom
+                Case EldeLin.enuMousePointers.enuCustom
                     ' A custom pointer has no cursor to map, so it falls back to the default
                     ' cursor.
                     oMousePointer = Cursors.Default
-                Case EldeLin.enuMousePointers.vbDefault
+                Case EldeLin.enuMousePointers.enuDefault
                     oMousePointer = Cursors.Default
-                Case EldeLin.enuMousePointers.vbHourglass
+                Case EldeLin.enuMousePointers.enuHourGlass
                     oMousePointer = Cursors.WaitCursor
-                Case EldeLin.enuMousePointers.vbUpArrow
+                Case EldeLin.enuMousePointers.enuUpArrow
                     oMousePointer = Cursors.UpArrow 'UpArrow
-                Case EldeLin.enuMousePointers.vbIbeam
+                Case EldeLin.enuMousePointers.enuIBeam
                     oMousePointer = Cursors.IBeam 'Beam
-                Case EldeLin.enuMousePointers.vbNoDrop
+                Case EldeLin.enuMousePointers.enuNoDrop
                     oMousePointer = Cursors.No
-                Case EldeLin.enuMousePointers.vbSizeAll
+                Case EldeLin.enuMousePointers.enuSizeAll
                     oMousePointer = Cursors.SizeAll
-                Case EldeLin.enuMousePointers.vbSizeNESW
+                Case EldeLin.enuMousePointers.enuSizeNESW
                     oMousePointer = Cursors.SizeNESW
-                Case EldeLin.enuMousePointers.vbSizeNS
+                Case EldeLin.enuMousePointers.enuSizeNS
                     oMousePointer = Cursors.SizeNS
-                Case EldeLin.enuMousePointers.vbSizeNWSE
+                Case EldeLin.enuMousePointers.enuSizeNWSE
                     oMousePointer = Cursors.SizeNWSE
-                Case EldeLin.enuMousePointers.vbSizeWE
+                Case EldeLin.enuMousePointers.enuSizeWE
                     oMousePointer = Cursors.SizeWE
                 Case Else
                     oMousePointer = Cursors.Default

@@ -978,7 +978,7 @@ Public Module modFuturesUtils
 
             ' A string shorter than six characters cannot hold two three-letter codes.
             If sCrossRate.Length < 6 Then
-                Return enuGlobalCurrencyIndicator.enuGCI_Unknown
+                Return enuGlobalCurrencyIndicator.enuInvalid
             End If
 
             ' Compares characters 3 to 5, then 0 to 2, ignoring case. For "USDCAD", a global
@@ -986,12 +986,12 @@ Public Module modFuturesUtils
             ' first, so it wins if both match. An empty sGlobalCurrency matches neither and gives
             ' Crossed.
             If String.Compare(sCrossRate.Substring(3, 3), sGlobalCurrency, True) = 0 Then
-                Return enuGlobalCurrencyIndicator.enuGCI_Secondary
+                Return enuGlobalCurrencyIndicator.enuGlobalCurrencyCounter
 
             ElseIf String.Compare(sCrossRate.Substring(0, 3), sGlobalCurrency, True) = 0 Then
-                Return enuGlobalCurrencyIndicator.enuGCI_Primary
+                Return enuGlobalCurrencyIndicator.enuGlobalCurrencyBase
             Else
-                Return enuGlobalCurrencyIndicator.enuGCI_Crossed
+                Return enuGlobalCurrencyIndicator.enuGlobalCurrencyNotPresent
             End If
         
         Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeErrorStack)

@@ -1,6 +1,48 @@
 Imports System.Runtime.InteropServices
 Imports EldeLin
 
+''' <summary>
+''' The side an AI input speaks for.
+''' </summary>
+Public Enum enuAISignalType
+   enuNone = 0
+   enuLong
+   enuShort
+   enuBoth
+End Enum
+
+''' <summary>
+''' What an AI input measures; filters only gate the others.
+''' </summary>
+Public Enum enuAIMeasurementType
+   enuMeasurement = 0
+   enuFilter
+   enuSystem
+   enuSymbol
+   enuBoolean
+   enuGroup
+End Enum
+
+''' <summary>
+''' One input of an AI probe: its number, side, kind, the formula or system it reads and the
+''' symbol and timeframe it reads them on.
+''' </summary>
+Public Structure TypeInput
+   Public nNumber As Integer
+   Public nSignal As enuAISignalType
+   Public nType As enuAIMeasurementType
+   Public bRequired As Boolean
+   Public bDynamic As Boolean
+   Public bFrequencyDomain As Boolean
+   Public nFrequencyDomain As Integer
+   Public sFrequencyDomain As String
+   Public sFormula As String
+   Public oSystem As Object
+   Public nTolerance As Integer
+   Public sSymbol As String
+   Public nTimeframe As Integer
+End Structure
+
 Public Module modMiningUtils
 
    ''' <summary>

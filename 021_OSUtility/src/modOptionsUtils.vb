@@ -119,7 +119,7 @@ Public Module modOptionsUtils
             ' Only option legs are scanned. #1/1/1970# and 0 mark values not yet set, and when no
             ' option leg exists the function returns False.
             For i = 0 To colPositions.Count - 1
-                If colPositions(i).SymbolType = enuSymbolType.opt Then
+                If colPositions(i).SymbolType = enuSymbolType.enuSymbolTypeOption Then
                     If dExpDate = #1/1/1970# OrElse colPositions(i).Contract.ExpirationDate < dExpDate Then
                         dExpDate = colPositions(i).Contract.ExpirationDate
                     End If
@@ -405,14 +405,14 @@ Public Module modOptionsUtils
                dExpirationDate.Date <> modOptionsUtils.MakeMonthThirdWeekday(dExpirationDate, DayOfWeek.Friday).Date AndAlso _
                dExpirationDate.Date <> modOptionsUtils.MakeMonthThirdWeekday(dExpirationDate, DayOfWeek.Thursday).Date Then
                 If dExpirationDate.Date = modOptionsUtils.MakeQuarterLastTradingDay(dExpirationDate).Date Then
-                    Return enuOptionType.Quarterly
+                    Return enuOptionType.enuQuarterly
                 End If
                 If dExpirationDate.DayOfWeek = DayOfWeek.Friday OrElse dExpirationDate.DayOfWeek = DayOfWeek.Thursday Then
-                    Return enuOptionType.Weekly
+                    Return enuOptionType.enuWeekly
                 End If
-                Return enuOptionType.Other
+                Return enuOptionType.enuUnknown
             End If
-            Return enuOptionType.Monthly
+            Return enuOptionType.enuRegular
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & _
@@ -689,7 +689,7 @@ Public Module modOptionsUtils
             ' Live with a target price it reaches six months past the first expiration. Live
             ' without a target price it stops at today's date, so it covers only expirations
             ' between the bar and today.
-            If ((goGlobals.Mode = EldeLin.enuMode.Backtesting) OrElse (goGlobals.Mode = EldeLin.enuMode.PostTrading)) Then
+            If ((goGlobals.Mode = EldeLin.enuMode.LAB_MODE) OrElse (goGlobals.Mode = EldeLin.enuMode.SIMULATION_MODE)) Then
                 Dim tdNow = goGlobals.OT_Now()
                 dEndDate = MakeMonthThirdSaturday(tdNow.AddMonths(6))
             Else
@@ -993,11 +993,11 @@ Public Module modOptionsUtils
             ' The search always runs on one-day bars because the ATR used for step sizes comes
             ' from the daily series. A bar with no daily record at its date ends the search with
             ' False.
-            If oDP.Periodicity = enuPeriodicity.Daily AndAlso oDP.Compression = 1 Then
+            If oDP.Periodicity = enuPeriodicity.enuPeriodDaily AndAlso oDP.Compression = 1 Then
                 oDailyDP = oDP
                 nDailyRec = nRec
             Else
-                oDailyDP = oDP.GetDP(enuDPConfirmation.Last, enuPeriodicity.Daily, 1)
+                oDailyDP = oDP.GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, enuPeriodicity.enuPeriodDaily, 1)
                 nDailyRec = oDailyDP.FindRecordByDate(oDP.Date(nRec))
                 If nDailyRec < 0 Then Return False
             End If
@@ -1041,7 +1041,7 @@ Public Module modOptionsUtils
                 ' slope at its strikes, so a strike can land on the far side of the target when
                 ' the symmetric probes did not.
                 For n As Integer = 0 To colPositions.Count - 1
-                    If colPositions(n).SymbolType = enuSymbolType.opt Then
+                    If colPositions(n).SymbolType = enuSymbolType.enuSymbolTypeOption Then
                         dPriceRangeUpper = colPositions(n).Contract.StrikePrice
                         dPositionValueRangeUpper = CTradeStats.PositionValueWithIV(colPositions, nDailyRec, fIVMultiplier, oDailyDP.Date(nDailyRec), dTargetDate, dMultiplierDate, fPriceUnderlier, dPriceRangeUpper, fCommissions)
                         SelectPrice(fTargetPositionValue, colPositions, oDailyDP, nDailyRec, dTargetDate, fPZero, dPriceRangeUpper, bHistorical, fIVMultiplier, dMultiplierDate, fPriceUnderlier, fCommissions, bFoundUpper, dPriceOfHighValue, dPositionValueHigh, bFoundLower, fPriceOfLowValue, dPositionValueLow)

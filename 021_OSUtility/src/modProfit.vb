@@ -87,7 +87,7 @@ Public Module modProfit
                     End If
                 End If
 
-                If oProfitData.SymbolType = enuSymbolType.stOption Then
+                If oProfitData.SymbolType = enuSymbolType.enuSymbolTypeOption Then
                     fPositionSz = fPriceEntry * oProfitData.PriceFactor
                 ElseIf (oProfitData.UseMargin() = True) Then
                     fPositionSz = oProfitData.Margin
@@ -107,17 +107,17 @@ Public Module modProfit
                     Exit Sub
                 End If
 
-                If oProfitData.SymbolType = enuSymbolType.stForex Then
+                If oProfitData.SymbolType = enuSymbolType.enuSymbolTypeForex Then
                     Dim fFXRate As Double
                     Dim lFXChange As Double
                     ' Forex profit is pips moved times the value of one pip. For example, with Pip
                     ' 0.0001 and PriceFactor 100000, one pip is worth 10; a long move of 0.0050 is
                     ' 50 pips, giving a gross of 500.
-                    If (oProfitData.CurrencyIndicator = enuGlobalCurrencyIndicator.gciCurrency2) Then
+                    If (oProfitData.CurrencyIndicator = enuGlobalCurrencyIndicator.enuGlobalCurrencyCounter) Then
                         fFXRate = oProfitData.Pip * oProfitData.PriceFactor
                         lFXChange = ((fPriceExit - fPriceEntry) * CInt(nSigSign)) / oProfitData.Pip
                         Me.fGross = fFXRate * lFXChange
-                    ElseIf (oProfitData.CurrencyIndicator = enuGlobalCurrencyIndicator.gciCurrency1) Then
+                    ElseIf (oProfitData.CurrencyIndicator = enuGlobalCurrencyIndicator.enuGlobalCurrencyBase) Then
                         'In the case of a BASE/OTHER FX rate, invert pip value to get OTHER/BASE pip value
                         fFXRate = oProfitData.Pip * oProfitData.PriceFactor / fPriceExit
                         ' For this indicator the pip value is divided by the exit price. In the
@@ -749,15 +749,15 @@ Public Module modProfit
         Dim strStack As String = String.Empty
 
         Try
-            If oProfitData.SymbolType <> enuSymbolType.stForex Then
+            If oProfitData.SymbolType <> enuSymbolType.enuSymbolTypeForex Then
 
                 ' Returns the cost of one round trip. An unrecognised method leaves both
                 ' commission and slippage at zero.
                 Select Case tCommissions.nCalculationMethod
-                Case enuCalculationMethod.cmStockIndexDollarValue
+                Case enuCalculationMethod.enuCalculationMethodNet
                     fCommission = tCommissions.fEntryCommission + tCommissions.fExitCommission
                     fSlippage = tCommissions.fSlippage
-                Case enuCalculationMethod.cmPercentageOfEntryExitPrice
+                Case enuCalculationMethod.enuCalculationMethodPercent
                     ' For example, 0.1 percent each way on entry 50 and exit 60, with 0.05 percent
                     ' slippage, gives 0.05 + 0.06 + 0.025 = 0.135. Slippage is charged on the
                     ' entry price only.
@@ -793,17 +793,17 @@ Public Module modProfit
         Try
             Dim fCommission As Double
 
-            If oProfitData.SymbolType <> enuSymbolType.stForex Then
+            If oProfitData.SymbolType <> enuSymbolType.enuSymbolTypeForex Then
 
                 Select Case tCommissions.nCalculationMethod
-                Case enuCalculationMethod.cmStockIndexDollarValue
+                Case enuCalculationMethod.enuCalculationMethodNet
                     If bEntry Then
                         fCommissionTmp = tCommissions.fEntryCommission
                         fSlippage = tCommissions.fSlippage
                     Else
                         fCommissionTmp = tCommissions.fExitCommission
                     End If
-                Case enuCalculationMethod.cmPercentageOfEntryExitPrice
+                Case enuCalculationMethod.enuCalculationMethodPercent
                     If bEntry Then
                         fCommissionTmp = CSng(tCommissions.fEntryCommission / 100 * fPrice)
                         fSlippage = CSng(tCommissions.fSlippage / 100 * fPrice)

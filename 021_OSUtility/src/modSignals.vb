@@ -440,27 +440,27 @@ Public Module modSignals
             'Let's check if the entrySig has been recorded
             If (nSig And SIG_LONG) <> 0 Then
 
-                SignalEnum = enuSignals.LONGS
+                SignalEnum = enuSignals.enuSignalsLong
                 Exit Function
 
             ElseIf (nSig And SIG_XLONG) <> 0 Then
 
-                SignalEnum = enuSignals.XLONG
+                SignalEnum = enuSignals.enuSignalsExit
                 Exit Function
 
             ElseIf (nSig And SIG_SHORT) <> 0 Then
 
-                SignalEnum = enuSignals.SHORTS
+                SignalEnum = enuSignals.enuSignalsShort
                 Exit Function
 
             ElseIf (nSig And SIG_XSHORT) <> 0 Then
 
-                SignalEnum = enuSignals.XSHORT
+                SignalEnum = enuSignals.enuSignalsExit
                 Exit Function
 
             Else
 
-                SignalEnum = enuSignals.NOACTION
+                SignalEnum = enuSignals.enuSignalsNone
                 Exit Function
 
             End If
@@ -479,17 +479,17 @@ Public Module modSignals
             'Let's check if the entrySig has been recorded
             If (nSig And SIG_ORDER_ENTER_LONG) <> 0 Then
 
-                OrderSignal = enuSignals.LONGS
+                OrderSignal = enuSignals.enuSignalsLong
                 Exit Function
 
             ElseIf (nSig And SIG_ORDER_ENTER_SHORT) <> 0 Then
 
-                OrderSignal = enuSignals.SHORTS
+                OrderSignal = enuSignals.enuSignalsShort
                 Exit Function
 
             Else
 
-                OrderSignal = enuSignals.NOACTION
+                OrderSignal = enuSignals.enuSignalsNone
                 Exit Function
 
             End If
@@ -683,57 +683,57 @@ Public Module modSignals
             ' exit field. NONE yields an empty string, which SigName relies on to skip the exit
             ' name.
             Select Case CType(lSig And SIG_EXIT_MASK, enuStops)
-                Case enuStops.NONE
+                Case 0
                     SigExitName = ""
-                Case enuStops.REVERSE
+                Case enuStops.enuStopReversing
                     SigExitName = TL("Reversing Signal")
-                Case enuStops.SYSTEM
+                Case enuStops.enuStopSystemDefined
                     SigExitName = TL("System-Defined")
-                Case enuStops.FIXEDLOSS
+                Case enuStops.enuStopFixedLoss
                     SigExitName = TL("Fixed Loss")
-                Case enuStops.PIVOTLOSS
+                Case enuStops.enuStopLossPivot
                     SigExitName = TL("Pivot Fixed Loss")
-                Case enuStops.INACTIVITY
+                Case enuStops.enuStopInactivity
                     SigExitName = TL("Inactivity")
-                Case enuStops.FIXEDPROFIT
+                Case enuStops.enuStopFixedProfit
                     SigExitName = TL("Fixed Profit")
-                Case enuStops.PIVOTPROFIT
+                Case enuStops.enuStopProfitPivot
                     SigExitName = TL("Pivot Profit")
-                Case enuStops.TRAILINGPROFIT
+                Case enuStops.enuStopProfitTrail
                     SigExitName = TL("Trailing Profit")
-                Case enuStops.BREAKEVEN
+                Case enuStops.enuStopBreakEven
                     SigExitName = TL("Breakeven")
-                Case enuStops.TRAILINGPIVOT
+                Case enuStops.enuStopTrailPivot
                     SigExitName = TL("Trailing Pivot")
-                Case enuStops.NEXTPIVOT
+                Case enuStops.enuStopNextPivot
                     SigExitName = TL("Next Pivot Point")
-                Case enuStops.MACROSS
+                Case enuStops.enuStopMovAvgXOver
                     SigExitName = TL("MA Crossover")
-                Case enuStops.MA2CROSS
+                Case enuStops.enuStop2MovAvgXOver
                     SigExitName = TL("2MA Crossover")
-                Case enuStops.USERDEFINED
+                Case enuStops.enuStopUserDefined
                     SigExitName = TL("User Defined")
-                Case enuStops.NPERCENT
+                Case enuStops.enuStopEights
                     SigExitName = TL("Rule of Eights")
-                Case enuStops.NBARS
+                Case enuStops.enuStopNBar
                     SigExitName = TL("N-Bars")
-                Case enuStops.ENDOFTIME
+                Case enuStops.enuStopTimeBoundary
                     SigExitName = TL("Time Boundary")
-                Case enuStops.POSITIONLOSS
+                Case enuStops.enuStopPositionFixedLoss
                     SigExitName = TL("Position Fixed Loss")
-                Case enuStops.POSITIONPROFIT
+                Case enuStops.enuStopPositionFixedProfit
                     SigExitName = TL("Position Fixed Profit")
-                Case enuStops.POSITIONTRAILING
+                Case enuStops.enuStopPositionTrailing
                     SigExitName = TL("Position Fixed Trailing")
-                Case enuStops.EXPIRE
+                Case enuStops.enuStopOptionExpiration
                     SigExitName = TL("Option Expiration")
-                Case enuStops.STRIKE
+                Case enuStops.enuStopOptionStrike
                     SigExitName = TL("Position Strike")
-                Case enuStops.ORDERBLOCKSTART
+                Case enuStops.enuStopGENERATED
                     SigExitName = TL("Orders Block Generated")
-                Case enuStops.DEFERREDSIG
+                Case enuStops.enuStopTRADEPLAN
                     SigExitName = TL("Tradeplan Generated")
-                Case enuStops.INTRADE
+                Case enuStops.enuStopEndOfData
                     SigExitName = TL("In Trade")
                 Case Else
                     SigExitName = TL("EXIT-" & CStr(lSig))
@@ -1250,16 +1250,16 @@ Public Module modSignals
 
             ElseIf (((nSig And SIG_LONG) = SIG_LONG) Or _
                     ((nSig And SIG_ORDER_ENTER_LONG) = SIG_ORDER_ENTER_LONG)) And _
-                    ((nSig And SIG_EXIT_MASK) = enuStops.NONE) Then
+                    ((nSig And SIG_EXIT_MASK) = 0) Then
 
                 ' Plain or order-entry long counts as ID_LONG only while the exit field equals
-                ' enuStops.NONE. A long carrying an exit code falls through to the trading, X and
+                ' 0. A long carrying an exit code falls through to the trading, X and
                 ' exit tests below.
                 MaskSignal = ID_LONG
 
             ElseIf (((nSig And SIG_SHORT) = SIG_SHORT Or _
                     ((nSig And SIG_ORDER_ENTER_SHORT) = SIG_ORDER_ENTER_SHORT))) And _
-                    ((nSig And SIG_EXIT_MASK) = enuStops.NONE) Then
+                    ((nSig And SIG_EXIT_MASK) = 0) Then
 
                 MaskSignal = ID_SHORT
 
@@ -1279,7 +1279,7 @@ Public Module modSignals
 
                 MaskSignal = ID_XSHORT
 
-            ElseIf (nSig And SIG_EXIT_MASK) <> enuStops.NONE And Not ((nSig And SIG_EXIT_MASK) = SIG_EXIT_MASK) Then
+            ElseIf (nSig And SIG_EXIT_MASK) <> 0 And Not ((nSig And SIG_EXIT_MASK) = SIG_EXIT_MASK) Then
 
                 'pick reversing order exit
                 MaskSignal = ID_EXIT
@@ -1365,18 +1365,18 @@ Public Module modSignals
 
                     If nPendingSig > 0 Then
 
-                        ConvertSignalToSignalEnum = enuSignals.PENDING_LONG
+                        ConvertSignalToSignalEnum = enuSignals.enuSignalsPendingLong
 
                     Else
 
-                        ConvertSignalToSignalEnum = enuSignals.PENDING_SHORT
+                        ConvertSignalToSignalEnum = enuSignals.enuSignalsPendingShort
 
                     End If
                     Exit Function
 
-                ElseIf (lSignal And SIG_EXIT_MASK) <> enuStops.NONE AndAlso _
+                ElseIf (lSignal And SIG_EXIT_MASK) <> 0 AndAlso _
                         (lSignal And SIG_EXIT_MASK) <> SIG_EXIT_MASK AndAlso _
-                        (lSignal And SIG_EXIT_MASK) <> enuStops.REVERSE Then
+                        (lSignal And SIG_EXIT_MASK) <> enuStops.enuStopReversing Then
 
                     'Reversing exit type will be traded on order
                     If (lSignal And SIG_ORDER_EXIT_MASK) = 0 Then
@@ -1384,21 +1384,21 @@ Public Module modSignals
                         ' Exit codes other than REVERSE or all-ones become PENDING_EXIT while no
                         ' order-exit bit is set. With an order-exit bit already present, they
                         ' become RESET.
-                        ConvertSignalToSignalEnum = enuSignals.PENDING_EXIT
+                        ConvertSignalToSignalEnum = enuSignals.enuSignalsPendingExit
 
                     Else  'order exit will be executed tomorrow
 
-                        ConvertSignalToSignalEnum = enuSignals.RESET
+                        ConvertSignalToSignalEnum = enuSignals.enuSignalsExit
 
                     End If
 
                 ElseIf (lSignal And SIG_ORDER_ENTER_MASK) = SIG_ORDER_ENTER_LONG Then
                     ' This is an equality test on the enter field, so a signal carrying both
                     ' enter-long and enter-short bits skips both branches and goes to SignalEnum.
-                    ConvertSignalToSignalEnum = enuSignals.LONGS
+                    ConvertSignalToSignalEnum = enuSignals.enuSignalsLong
 
                 ElseIf (lSignal And SIG_ORDER_ENTER_MASK) = SIG_ORDER_ENTER_SHORT Then
-                    ConvertSignalToSignalEnum = enuSignals.SHORTS
+                    ConvertSignalToSignalEnum = enuSignals.enuSignalsShort
 
                 Else
                     ConvertSignalToSignalEnum = SignalEnum(lSignal)

@@ -22,6 +22,7 @@ Public Module modUtilityMain
     Public goVote As IStrategyManager
     Public goTradePeriodMgr As ITradePeriodMgr
     Public goProfileIni As CIni
+    Public goProfile As CProfile
     Public goWorld As IWorld
     Public goBrokerManager As IBrokerManager
     Public goAlertManager As IAlertManager

@@ -20,7 +20,7 @@ Public MustInherit Class CSignalsBase
     ''' aoPositions is not passed on and stays untouched. If a filtered exception is logged, this
     ''' returns False, and the ByRef outputs may already be partly written.
     ''' </summary>
-    Public Overridable Function GetNextTrade(ByVal nStartRec As Integer, ByRef nEntryRec As Integer, ByRef nExitRec As Integer, ByRef nNextEntryRec As Integer, ByRef nLastExitRec As Integer, ByRef fEntryValue As Single, ByRef bLong As Boolean, ByRef aoPositions() As CPositionInfo) As Boolean Implements EldeLin.IOTSignals.GetNextTrade
+    Public Overloads Overridable Function GetNextTrade(ByVal nStartRec As Integer, ByRef nEntryRec As Integer, ByRef nExitRec As Integer, ByRef nNextEntryRec As Integer, ByRef nLastExitRec As Integer, ByRef fEntryValue As Single, ByRef bLong As Boolean, ByRef aoPositions() As CPositionInfo) As Boolean Implements EldeLin.IOTSignals.GetNextTrade
         Const cProcName As String = "SI1_GetNextTrade"
         Dim sNatErrStack As String = String.Empty
 
@@ -30,6 +30,12 @@ Public MustInherit Class CSignalsBase
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNatErrStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNatErrStack, False)
         End Try
+    End Function
+    ''' <summary>
+    ''' The form the plug-ins call, without the positions list.
+    ''' </summary>
+    Public Overloads Function GetNextTrade(ByVal nStartRec As Integer, ByRef nEntryRec As Integer, ByRef nExitRec As Integer, ByRef nNextEntryRec As Integer, ByRef nLastExitRec As Integer, ByRef fEntryValue As Single, ByRef bLong As Boolean) As Boolean
+        Return GetNextTrade(nStartRec, nEntryRec, nExitRec, nNextEntryRec, nLastExitRec, fEntryValue, bLong, Nothing)
     End Function
     ''' <summary>
     ''' This is the one trade-walking routine derived classes must write. Both GetNextTrade and the

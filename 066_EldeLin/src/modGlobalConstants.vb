@@ -27,6 +27,8 @@ Public Module modGlobalConstants
     Public Const PRODUCTEXENAME As String = "OS" 'the EXE name for this product
     Public Const LICENSE_FILE As String = "OS.lfi"
     Public Const PRODUCT_DRIVE As String = "Z:"
+    ' Bars of an intermediate-term average true range (at least 2, or no range is built).
+    Public Const TERM_INTERMEDIATE As Integer = 14
     Public Const WEBINI_FILE As String = "MSWeb.INI"
 
 

@@ -1,0 +1,22 @@
+Option Explicit On 
+
+''' <summary>
+''' Binds each INSVoteLine member to an abstract method, so a subclass supplies only the
+''' bodies.
+''' </summary>
+Public MustInherit Class CVoteLineBase
+   Implements INSVoteLine
+   Public MustOverride Function GetOrders(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByRef atOrders() As COrderStrategy) As Integer Implements INSVoteLine.GetOrders
+   Public MustOverride Function GetOrdersEx(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByRef aoOrders() As IOrderStrategy) As Integer Implements INSVoteLine.GetOrdersEx
+   Public MustOverride Function NumOrders(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As Integer Implements INSVoteLine.NumOrders
+   Public MustOverride Function NumVotedSignals(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As Integer Implements INSVoteLine.NumVotedSignals
+
+   ''' <summary>
+   ''' The five arrays are ByRef, so an implementation can replace them with arrays of its own
+   ''' size.
+   ''' </summary>
+   Public MustOverride Function VotedSignals(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short,
+                                          ByRef anSig() As Integer, ByRef anRec() As Integer, ByRef atPatternInfo() As TypePatternSystemInfo, ByRef anLongScore() As Short, ByRef anShortScore() As Short) As Integer Implements INSVoteLine.VotedSignals
+
+   Public MustOverride Sub VotedStatistics(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByRef TSTATS As TSTATS) Implements INSVoteLine.VotedStatistics
+End Class

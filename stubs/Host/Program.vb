@@ -1,0 +1,352 @@
+'-------------------------------------------------------------------------------
+' Host: stands in for the host trading program that loads the suite's plug-in libraries
+' (systems, indicators, stops, strategy blocks, forms). It does the host's part and no more:
+' it supplies the bars (CBarsDP, read from a CSV file) and the no-op goMouse/goProcess, and
+' drives each plug-in through the interface the host calls (IOTSystem, INSIndicator,
+' INSStops) with OSIndi's CIndicatorLib, OSUtility's CSignals and a recorder of the Plot*
+' calls. It authorizes no product and leaves CSecurity as it is.
+'
+'   Host.exe list <assembly>
+'   Host.exe run <assembly> <class> <bars.csv> [name=value ...]
+'   Host.exe show <assembly> <form or control class> [seconds]
+'-------------------------------------------------------------------------------
+Public Module Program
+
+    Private Const USAGE As String = "usage: Host.exe list <assembly>" & vbLf &
+        "       Host.exe run <assembly> <class> <bars.csv> [name=value ...]" & vbLf &
+        "       Host.exe show <assembly> <form or control class> [seconds]"
+
+    ''' <summary>
+    ''' The first bar a stop is entered on when the host runs a stop on its own.
+    ''' </summary>
+    Private Const STOP_FIRST_ENTRY As Integer = 20
+
+    ''' <summary>
+    ''' Thrown for a fault in what the user asked for; Main prints its message and returns 2.
+    ''' </summary>
+    Public Class HostException
+        Inherits Exception
+        Public Sub New(ByVal sMessage As String)
+            MyBase.New(sMessage)
+        End Sub
+    End Class
+
+    Public Function Main(ByVal asArgs() As String) As Integer
+        Try
+            If asArgs.Length = 2 AndAlso asArgs(0) = "list" Then Return List(asArgs(1))
+            If asArgs.Length >= 4 AndAlso asArgs(0) = "run" Then Return Run(asArgs(1), asArgs(2), asArgs(3), asArgs.Skip(4).ToArray())
+            If (asArgs.Length = 3 OrElse asArgs.Length = 4) AndAlso asArgs(0) = "show" Then
+                Return Show(asArgs(1), asArgs(2), If(asArgs.Length = 4, asArgs(3), Nothing))
+            End If
+            Console.Error.WriteLine(USAGE)
+            Return 1
+        Catch ex As HostException
+            Console.Error.WriteLine("error: " & ex.Message)
+            Return 2
+        End Try
+    End Function
+
+#Region "list"
+
+    Private Function List(ByVal sAssembly As String) As Integer
+        Dim oAssembly As Assembly = LoadLibrary(sAssembly)
+        Dim oType As Type
+
+        For Each oType In PluginTypes(oAssembly)
+            Dim sKind As String = KindOf(oType)
+            Console.WriteLine("{0,-15}{1}", sKind, oType.FullName)
+            If sKind = "form" OrElse sKind = "control" Then Continue For
+
+            Dim oObject As Object
+            Try
+                oObject = Activator.CreateInstance(oType)
+            Catch ex As TargetInvocationException
+                Console.WriteLine("               cannot be created: " & ex.InnerException.Message)
+                Continue For
+            End Try
+
+            If TypeOf oObject Is CLibraryBase Then
+                Dim oLib As CLibraryBase = CType(oObject, CLibraryBase)
+                Console.WriteLine("               ID {0}, ""{1}""", oLib.LibraryID, oLib.Name)
+            ElseIf TypeOf oObject Is CStrategyBlockBase Then
+                Dim oBlock As CStrategyBlockBase = CType(oObject, CStrategyBlockBase)
+                Console.WriteLine("               ""{0}"": {1}", oBlock.Name(), oBlock.Description())
+            ElseIf TypeOf oObject Is CPlottableBase Then
+                Dim oPlottable As CPlottableBase = CType(oObject, CPlottableBase)
+                Dim nItem As Integer
+                Console.WriteLine("               ""{0}"" ({1})", oPlottable.Name, oPlottable.ShortName)
+                For nItem = 0 To oPlottable.NumParameters - 1
+                    Console.WriteLine("               {0} = {1}", oPlottable.ParameterName(nItem), Num(oPlottable.ParameterValue(nItem)))
+                Next
+                For nItem = 0 To oPlottable.NumLines - 1
+                    Console.WriteLine("               line {0}: {1}", nItem + 1, oPlottable.LineName(nItem))
+                Next
+            End If
+        Next
+        Return 0
+    End Function
+
+#End Region
+
+#Region "run"
+
+    Private Function Run(ByVal sAssembly As String, ByVal sClass As String, ByVal sBars As String, ByVal asParams() As String) As Integer
+        Dim oAssembly As Assembly = LoadLibrary(sAssembly)
+        Dim oType As Type = FindClass(oAssembly, sClass)
+        Dim sKind As String = KindOf(oType)
+        If sKind = "form" OrElse sKind = "control" Then Throw New HostException(oType.Name & " is a " & sKind & "; use show")
+
+        Dim oDP As CBarsDP = CBarsDP.FromCsv(sBars)
+        InitLibraries(oAssembly)
+        Dim oObject As Object = Activator.CreateInstance(oType)
+
+        If sKind = "library" Then
+            Console.WriteLine("library {0}: nothing to run; list its classes", oType.Name)
+            Return 0
+        End If
+        If sKind = "strategy block" Then
+            ' Analyze needs the voting-signals and results objects of a strategy run, which this host does not hold.
+            Throw New HostException(oType.Name & " is a strategy block; this host runs systems, indicators and stops")
+        End If
+
+        Dim oPlottable As CPlottableBase = CType(oObject, CPlottableBase)
+        SetParameters(oPlottable, asParams)
+
+        Console.WriteLine("{0} ""{1}"" ({2}) on {3}: {4} bars {5:yyyy-MM-dd}..{6:yyyy-MM-dd}", sKind, oPlottable.Name, oType.FullName,
+                          Path.GetFileName(sBars), oDP.NumRec, oDP.Date(0), oDP.Date(oDP.NumRec - 1))
+        Console.WriteLine("parameters: " & String.Join(", ", Enumerable.Range(0, oPlottable.NumParameters).Select(
+                          Function(i) oPlottable.ParameterName(i) & "=" & Num(oPlottable.ParameterValue(i)))))
+
+        Dim oIndicators As CIndicatorLibBase = New OSIndi.CIndicatorLib()
+        Select Case sKind
+            Case "system"
+                RunSystem(CType(oObject, IOTSystem), oDP, oIndicators)
+            Case "indicator"
+                RunIndicator(CType(oObject, INSIndicator), oDP, oIndicators)
+            Case "stop"
+                RunStop(CType(oObject, INSStops), oDP, oIndicators)
+        End Select
+        Return 0
+    End Function
+
+    Private Sub RunSystem(ByVal oSystem As IOTSystem, ByVal oDP As CBarsDP, ByVal oIndicators As CIndicatorLibBase)
+        Dim oSignals As New OSUtility.CSignals()
+        Dim oPlot As New CPlotRecorder()
+
+        oSystem.CreateSignals(0, oDP.NumRec - 1, oDP, oSignals, oIndicators)
+        Console.WriteLine("CreateSignals: {0} signals", oSignals.NumberOfSignals)
+        PrintSignals(oSignals, oDP)
+
+        oSystem.CreatePlot(oDP, New OSUtility.CSignals(), oIndicators, oPlot)
+        Console.WriteLine("CreatePlot:")
+        oPlot.Print(oDP)
+    End Sub
+
+    Private Sub RunIndicator(ByVal oIndicator As INSIndicator, ByVal oDP As CBarsDP, ByVal oIndicators As CIndicatorLibBase)
+        Dim afLong() As Single = Nothing
+        Dim afShort() As Single = Nothing
+        Dim bSeparate As Boolean
+        Dim oPlot As New CPlotRecorder()
+
+        If oIndicator.GetEntryFilterData(oDP, oIndicators, afLong, afShort, bSeparate) Then
+            Console.WriteLine("GetEntryFilterData: " & If(bSeparate, "long, short", "one array for long and short"))
+            For nRec As Integer = 0 To oDP.NumRec - 1
+                Console.WriteLine("  {0:yyyy-MM-dd}  {1}{2}", oDP.Date(nRec), Num(afLong(nRec)), If(bSeparate, "  " & Num(afShort(nRec)), ""))
+            Next
+        Else
+            Console.WriteLine("GetEntryFilterData: returned False")
+        End If
+
+        oIndicator.Plot(oDP, oIndicators, oPlot, Nothing)
+        Console.WriteLine("Plot:")
+        oPlot.Print(oDP)
+    End Sub
+
+    ''' <summary>
+    ''' The stop is run on a chain of trades: long from bar STOP_FIRST_ENTRY, then each exit the stop
+    ''' finds opens a trade the other way on the next bar. Each entry gets one CalculateExit that may
+    ''' run to the last bar; the trades then go to CSignals for the stop's Plot.
+    ''' </summary>
+    Private Sub RunStop(ByVal oStop As INSStops, ByVal oDP As CBarsDP, ByVal oIndicators As CIndicatorLibBase)
+        Dim anLongAdvisor(oDP.NumRec - 1) As Short
+        Dim anShortAdvisor(oDP.NumRec - 1) As Short
+        Dim oSignals As New OSUtility.CSignals()
+        Dim oPlot As New CPlotRecorder()
+        Dim nEntry As Integer = STOP_FIRST_ENTRY
+        Dim bLong As Boolean = True
+
+        Console.WriteLine("CalculateExit (close through stop: {0}):", oStop.UseClosePrice)
+        Do While nEntry < oDP.NumRec
+            Dim tExit As New INSStops.TypeExitInfo
+            tExit.nExitBar = oDP.NumRec - 1
+            oStop.CalculateExit(bLong, oDP, oIndicators, nEntry, oDP.Close(nEntry), oStop.UseClosePrice, anLongAdvisor, anShortAdvisor, tExit)
+
+            oSignals.AddSignal(If(bLong, enuSignals.enuSignalsLong, enuSignals.enuSignalsShort), nEntry)
+            Console.Write("  {0,-5} entry {1:yyyy-MM-dd} (rec {2}) at {3}: ", If(bLong, "long", "short"), oDP.Date(nEntry), nEntry, Num(oDP.Close(nEntry)))
+            If tExit.nSigExit = 0 Then
+                Console.WriteLine("no exit up to the last bar, level {0}", Num(tExit.fCurrentLossLevel))
+                Exit Do
+            End If
+            Console.WriteLine("exit {0:yyyy-MM-dd} (rec {1}) at level {2} [{3}]", oDP.Date(tExit.nExitBar), tExit.nExitBar, Num(tExit.fCurrentLossLevel), tExit.nSigExit)
+            oSignals.AddSignal(enuSignals.enuSignalsExit, tExit.nExitBar)
+            nEntry = tExit.nExitBar + 1
+            bLong = Not bLong
+        Loop
+
+        oStop.Plot(oDP, oSignals, oIndicators, oPlot, anLongAdvisor, anShortAdvisor)
+        Console.WriteLine("Plot:")
+        oPlot.Print(oDP)
+    End Sub
+
+    Private Sub PrintSignals(ByVal oSignals As CSignalsExBase, ByVal oDP As CBarsDP)
+        Dim anSignals() As enuSignals = oSignals.ArrSignals
+        Dim anRecs() As Integer = oSignals.ArrRecordNumbers
+        For nItem As Integer = 0 To oSignals.NumberOfSignals - 1
+            Console.WriteLine("  {0:yyyy-MM-dd}  rec {1,4}  {2}", oDP.Date(anRecs(nItem)), anRecs(nItem), anSignals(nItem))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Sets parameters by display name (any letter case) and asks the plug-in whether they are valid.
+    ''' </summary>
+    Private Sub SetParameters(ByVal oPlottable As CPlottableBase, ByVal asParams() As String)
+        Dim asNames() As String = Enumerable.Range(0, oPlottable.NumParameters).Select(Function(i) oPlottable.ParameterName(i)).ToArray()
+
+        For Each sPair As String In asParams
+            Dim nEquals As Integer = sPair.IndexOf("="c)
+            If nEquals <= 0 Then Throw New HostException("'" & sPair & "' is not name=value")
+            Dim sName As String = sPair.Substring(0, nEquals).Trim()
+            Dim sValue As String = sPair.Substring(nEquals + 1).Trim()
+            Dim nIndex As Integer = Array.FindIndex(asNames, Function(s) String.Compare(s, sName, True) = 0)
+            If nIndex < 0 Then
+                Throw New HostException("no parameter '" & sName & "' in " & oPlottable.Name & "; its parameters are: " & String.Join(", ", asNames))
+            End If
+            Dim fValue As Single
+            If Not Single.TryParse(sValue, NumberStyles.Float, CultureInfo.InvariantCulture, fValue) Then
+                Throw New HostException("'" & sValue & "' is not a number (parameter " & asNames(nIndex) & ")")
+            End If
+            oPlottable.ParameterValue(nIndex) = fValue
+        Next
+
+        Dim sError As String = ""
+        If Not oPlottable.ValidParameters(sError) Then Throw New HostException("parameters not valid: " & sError)
+    End Sub
+
+#End Region
+
+#Region "show"
+
+    Private Function Show(ByVal sAssembly As String, ByVal sClass As String, ByVal sSeconds As String) As Integer
+        Dim oType As Type = FindClass(LoadLibrary(sAssembly), sClass)
+        Dim sKind As String = KindOf(oType)
+        Dim nSeconds As Integer
+        If sKind <> "form" AndAlso sKind <> "control" Then Throw New HostException(oType.Name & " is a " & sKind & "; use run")
+        If sSeconds IsNot Nothing AndAlso Not Integer.TryParse(sSeconds, nSeconds) Then Throw New HostException("'" & sSeconds & "' is not a number of seconds")
+
+        Dim oForm As Form
+        If sKind = "form" Then
+            oForm = CType(Activator.CreateInstance(oType), Form)
+        Else
+            Dim oControl As Control = CType(Activator.CreateInstance(oType), Control)
+            oForm = New Form() With {.Text = oType.Name, .ClientSize = oControl.Size}
+            oControl.Dock = DockStyle.Fill
+            oForm.Controls.Add(oControl)
+        End If
+
+        AddHandler oForm.Shown, Sub()
+                                    Console.WriteLine("shown: {0} ""{1}"" {2}x{3}", oType.FullName, oForm.Text, oForm.Width, oForm.Height)
+                                    PrintControls(oForm, "  ")
+                                End Sub
+        If sSeconds IsNot Nothing Then
+            Dim oTimer As New Timer() With {.Interval = Math.Max(1, nSeconds * 1000)}
+            AddHandler oTimer.Tick, Sub() oForm.Close()
+            oTimer.Start()
+        End If
+        Application.Run(oForm)
+        Return 0
+    End Function
+
+    Private Sub PrintControls(ByVal oParent As Control, ByVal sIndent As String)
+        For Each oControl As Control In oParent.Controls
+            Console.WriteLine("{0}{1} {2} ""{3}""", sIndent, oControl.GetType().Name, oControl.Name, oControl.Text)
+            PrintControls(oControl, sIndent & "  ")
+        Next
+    End Sub
+
+#End Region
+
+#Region "Loading"
+
+    Private mbHostReady As Boolean
+
+    ''' <summary>
+    ''' Loads a plug-in library after setting up what the host owns.
+    ''' </summary>
+    Private Function LoadLibrary(ByVal sPath As String) As Assembly
+        If Not File.Exists(sPath) Then Throw New HostException("assembly not found: " & sPath)
+        If Not mbHostReady Then
+            modMain.goMouse = New CHostMouse()
+            modMain.goProcess = New CHostProcess()
+            ' A console host shows no error dialogs; errors go to the log and on to the caller.
+            modOTError.SilentReport = True
+            mbHostReady = True
+        End If
+        Try
+            Return Assembly.LoadFrom(Path.GetFullPath(sPath))
+        Catch ex As BadImageFormatException
+            Throw New HostException(sPath & " is not a .NET assembly")
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' As the host does when it loads a library: each CLibraryBase gets the error log set up.
+    ''' </summary>
+    Private Sub InitLibraries(ByVal oAssembly As Assembly)
+        For Each oType As Type In PluginTypes(oAssembly).Where(Function(t) KindOf(t) = "library")
+            CType(Activator.CreateInstance(oType), CLibraryBase).InitError(Path.GetTempPath(), "Host.log")
+        Next
+    End Sub
+
+    Private Function PluginTypes(ByVal oAssembly As Assembly) As IEnumerable(Of Type)
+        Dim aoTypes() As Type
+        Try
+            aoTypes = oAssembly.GetTypes()
+        Catch ex As ReflectionTypeLoadException
+            aoTypes = ex.Types.Where(Function(t) t IsNot Nothing).ToArray()
+        End Try
+        Return aoTypes.Where(Function(t) t.IsPublic AndAlso Not t.IsAbstract AndAlso KindOf(t) IsNot Nothing).OrderBy(Function(t) KindOrder(KindOf(t))).ThenBy(Function(t) t.FullName)
+    End Function
+
+    Private ReadOnly masKinds() As String = {"library", "system", "indicator", "stop", "strategy block", "form", "control"}
+
+    Private Function KindOrder(ByVal sKind As String) As Integer
+        Return Array.IndexOf(masKinds, sKind)
+    End Function
+
+    Private Function KindOf(ByVal oType As Type) As String
+        If GetType(CLibraryBase).IsAssignableFrom(oType) Then Return "library"
+        If GetType(CSystemBase).IsAssignableFrom(oType) Then Return "system"
+        If GetType(CIndicatorBase).IsAssignableFrom(oType) Then Return "indicator"
+        If GetType(CStopBase).IsAssignableFrom(oType) Then Return "stop"
+        If GetType(CStrategyBlockBase).IsAssignableFrom(oType) Then Return "strategy block"
+        If GetType(Form).IsAssignableFrom(oType) Then Return "form"
+        If GetType(UserControl).IsAssignableFrom(oType) Then Return "control"
+        Return Nothing
+    End Function
+
+    Private Function FindClass(ByVal oAssembly As Assembly, ByVal sClass As String) As Type
+        Dim aoTypes() As Type = PluginTypes(oAssembly).ToArray()
+        Dim oType As Type = aoTypes.FirstOrDefault(Function(t) String.Compare(t.FullName, sClass, True) = 0 OrElse String.Compare(t.Name, sClass, True) = 0)
+        If oType Is Nothing Then
+            Throw New HostException("no plug-in class '" & sClass & "' in " & oAssembly.GetName().Name & "; its classes are: " & String.Join(", ", aoTypes.Select(Function(t) t.Name)))
+        End If
+        Return oType
+    End Function
+
+#End Region
+
+    Friend Function Num(ByVal fValue As Single) As String
+        Return fValue.ToString("0.####", CultureInfo.InvariantCulture)
+    End Function
+
+End Module

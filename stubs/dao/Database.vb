@@ -1,0 +1,480 @@
+' Stands in for DAO (the Jet/Access COM data objects): DBEngine, Database and the enums, with the Jet SQL the suite
+' passes translated for SQLite. An .mdb/.otd/.otp path is an SQLite file at that path. Only the members the suite calls.
+Imports System.Globalization
+Imports System.IO
+Imports System.Runtime.InteropServices
+Imports System.Linq
+
+Public Enum RecordsetTypeEnum
+    dbOpenTable = 1
+    dbOpenDynaset = 2
+    dbOpenSnapshot = 4
+    dbOpenForwardOnly = 8
+End Enum
+
+Public Enum RecordsetOptionEnum
+    dbReadOnly = 4
+    dbFailOnError = 128
+End Enum
+
+Public Enum DataTypeEnum
+    dbBoolean = 1
+    dbByte = 2
+    dbInteger = 3
+    dbLong = 4
+    dbCurrency = 5
+    dbSingle = 6
+    dbDouble = 7
+    dbDate = 8
+    dbBinary = 9
+    dbText = 10
+    dbLongBinary = 11
+    dbMemo = 12
+    dbGUID = 15
+End Enum
+
+Public Enum UpdateTypeEnum
+    dbUpdateRegular = 1
+End Enum
+
+Public Enum IdleEnum
+    dbRefreshCache = 8
+End Enum
+
+Public Enum DatabaseTypeEnum
+    dbVersion40 = 64
+End Enum
+
+''' <summary>The engine: opens, creates and compacts database files.</summary>
+Public Class DBEngine
+    Public Function OpenDatabase(ByVal Name As String, Optional ByVal Options As Object = Nothing, Optional ByVal [ReadOnly] As Object = Nothing, Optional ByVal Connect As Object = Nothing) As Database
+        If Not File.Exists(Database.MapPath(Name)) Then Throw Database.DaoError(3024, "Could not find file '" & Name & "'.")
+        Return New Database(Name, TypeOf [ReadOnly] Is Boolean AndAlso CBool([ReadOnly]))
+    End Function
+
+    Public Function CreateDatabase(ByVal Name As String, ByVal Locale As String, Optional ByVal Option1 As Object = Nothing) As Database
+        If File.Exists(Database.MapPath(Name)) Then Throw Database.DaoError(3204, "Database already exists.")
+        Return New Database(Name, False)
+    End Function
+
+    ''' <summary>Copies the file to its new name and rebuilds the copy; the destination must not exist.</summary>
+    Public Sub CompactDatabase(ByVal SrcName As String, ByVal DstName As String, Optional ByVal DstLocale As Object = Nothing, Optional ByVal Options As Object = Nothing, Optional ByVal SrcLocale As Object = Nothing)
+        If File.Exists(Database.MapPath(DstName)) Then Throw Database.DaoError(3204, "Database already exists.")
+        File.Copy(Database.MapPath(SrcName), Database.MapPath(DstName))
+        Dim oDB As New Database(DstName, False)
+        oDB.Execute("VACUUM")
+        oDB.Close()
+    End Sub
+
+    Public Sub Idle(Optional ByVal Action As Object = Nothing)
+    End Sub
+End Class
+
+''' <summary>Jet's Left(text, n), which SQLite lacks.</summary>
+<SqliteFunction(Name:="LEFT", Arguments:=2, FuncType:=FunctionType.Scalar)>
+Friend Class JetLeft
+    Inherits SqliteFunction
+    Public Overrides Function Invoke(ByVal args() As Object) As Object
+        If IsDBNull(args(0)) Then Return DBNull.Value
+        Return Strings.Left(CStr(args(0)), CInt(args(1)))
+    End Function
+End Class
+
+Public Class DBEngineClass
+    Inherits DBEngine
+End Class
+
+Public Class Field2Class
+    Inherits Field
+End Class
+
+''' <summary>An open database file.</summary>
+Public Class Database
+    Friend Const QUERY_TABLE As String = "MSysDaoQueries"
+    Friend moConn As SqliteConnection
+    Friend mnChanges As Integer
+    Private moTableDefs As TableDefs
+    Private moQueryDefs As QueryDefs
+
+    Shared Sub New()
+        SqliteFunction.RegisterFunction(GetType(JetLeft))
+    End Sub
+
+    Friend Sub New(ByVal sName As String, ByVal bReadOnly As Boolean)
+        Me.Name = sName
+        moConn = New SqliteConnection("Data Source=" & MapPath(sName) & CStr(IIf(bReadOnly, ";Read Only=True", "")))
+        moConn.Open()
+        Using oCmd As New SqliteCommand("PRAGMA synchronous=OFF", moConn)
+            oCmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    Public ReadOnly Property Name As String
+    Public ReadOnly Property RecordsAffected As Integer
+
+    Public ReadOnly Property TableDefs() As TableDefs
+        Get
+            If moTableDefs Is Nothing Then moTableDefs = New TableDefs(Me)
+            Return moTableDefs
+        End Get
+    End Property
+
+    Public ReadOnly Property QueryDefs() As QueryDefs
+        Get
+            If moQueryDefs Is Nothing Then moQueryDefs = New QueryDefs(Me)
+            Return moQueryDefs
+        End Get
+    End Property
+
+    ''' <summary>A table name opens a table-type recordset unless a type is given; a query name or SQL a dynaset.</summary>
+    Public Function OpenRecordset(ByVal Name As String, Optional ByVal Type As Object = Nothing, Optional ByVal Options As Object = Nothing, Optional ByVal LockEdit As Object = Nothing) As Recordset
+        Dim eType As RecordsetTypeEnum = RecordsetTypeEnum.dbOpenDynaset
+        If Type IsNot Nothing AndAlso Not TypeOf Type Is Reflection.Missing Then eType = CType(CInt(Type), RecordsetTypeEnum)
+        If Not Regex.IsMatch(Name, "^\s*(SELECT|PARAMETERS|TRANSFORM)\b", RegexOptions.IgnoreCase) Then
+            For Each oQD As QueryDef In QueryDefs
+                If String.Compare(oQD.Name, Name, True) = 0 Then Return oQD.OpenRecordset(Type)
+            Next
+            If Type Is Nothing OrElse TypeOf Type Is Reflection.Missing Then eType = RecordsetTypeEnum.dbOpenTable
+            Return New Recordset(Me, "SELECT * FROM [" & Name & "]", Nothing, eType, Options)
+        End If
+        If eType = RecordsetTypeEnum.dbOpenTable Then Throw DaoError(3219, "Invalid operation.")
+        Return New Recordset(Me, Translate(Name, Nothing), Nothing, eType, Options)
+    End Function
+
+    Public Sub Execute(ByVal Query As String, Optional ByVal Options As Object = Nothing)
+        _RecordsAffected = RunAction(Translate(Query, Nothing), Nothing, Options)
+    End Sub
+
+    ''' <summary>
+    ''' Runs a translated action query. Without dbFailOnError, rows that break a key are skipped as Jet does.
+    ''' SELECT * INTO makes the new table with the source's columns; another SELECT ... INTO uses CREATE TABLE AS.
+    ''' </summary>
+    Friend Function RunAction(ByVal sSQL As String, ByVal aoParams As IList(Of Object), ByVal oOptions As Object) As Integer
+        If Not IsNumeric(oOptions) OrElse (CInt(oOptions) And RecordsetOptionEnum.dbFailOnError) = 0 Then
+            sSQL = Regex.Replace(sSQL, "^\s*(INSERT|UPDATE)\b", "$1 OR IGNORE", RegexOptions.IgnoreCase)
+        End If
+        Dim oInto As Match = Regex.Match(sSQL, "^SELECT\s+(.*?)\s+INTO\s+(\[[^\]]+\]|\w+)\s+(FROM\s+(\[[^\]]+\]|\w+).*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+        If oInto.Success AndAlso Regex.IsMatch(oInto.Groups(1).Value, "^(\[?\w+\]?\.)?\*$") Then
+            Dim asColumns As New List(Of String)
+            For Each oField As Field In New TableDef(Me, oInto.Groups(4).Value.Trim("["c, "]"c)).Fields
+                asColumns.Add("[" & oField.Name & "] " & oField.Declared)
+            Next
+            Run("CREATE TABLE " & oInto.Groups(2).Value & " (" & String.Join(", ", asColumns) & ")", Nothing)
+            sSQL = "INSERT INTO " & oInto.Groups(2).Value & " SELECT " & oInto.Groups(1).Value & " " & oInto.Groups(3).Value
+        ElseIf oInto.Success Then
+            sSQL = "CREATE TABLE " & oInto.Groups(2).Value & " AS SELECT " & oInto.Groups(1).Value & " " & oInto.Groups(3).Value
+        End If
+        Return Run(sSQL, aoParams)
+    End Function
+
+    Public Function CreateTableDef(Optional ByVal Name As Object = Nothing, Optional ByVal Attributes As Object = Nothing, Optional ByVal SourceTableName As Object = Nothing, Optional ByVal Connect As Object = Nothing) As TableDef
+        Dim oTD As New TableDef
+        If TypeOf Name Is String Then oTD.Name = CStr(Name)
+        If TypeOf SourceTableName Is String Then oTD.SourceTableName = CStr(SourceTableName)
+        If TypeOf Connect Is String Then oTD.Connect = CStr(Connect)
+        Return oTD
+    End Function
+
+    ''' <summary>A named query definition is stored in the file at once; the name must be new.</summary>
+    Public Function CreateQueryDef(Optional ByVal Name As Object = Nothing, Optional ByVal SQLText As Object = Nothing) As QueryDef
+        Dim oQD As New QueryDef(Me, CStr(IIf(TypeOf Name Is String, Name, "")), CStr(IIf(TypeOf SQLText Is String, SQLText, "")))
+        If oQD.Name.Length > 0 Then QueryDefs.Append(oQD)
+        Return oQD
+    End Function
+
+    Public Sub Close()
+        If moConn IsNot Nothing Then moConn.Dispose()
+        moConn = Nothing
+    End Sub
+
+#Region "SQLite access"
+    ''' <summary>Runs translated SQL with @pN parameters; schema changes drop the cached TableDefs.</summary>
+    Friend Function Run(ByVal sSQL As String, ByVal aoParams As IList(Of Object)) As Integer
+        If moConn Is Nothing Then Throw DaoError(3420, "Object invalid or no longer set.")
+        Dim asPost As New List(Of String)
+        sSQL = TranslateCreate(sSQL, asPost)
+        Try
+            Using oCmd As SqliteCommand = Command(sSQL, aoParams)
+                Run = oCmd.ExecuteNonQuery()
+            End Using
+            For Each s As String In asPost
+                Using oCmd As SqliteCommand = Command(s, Nothing)
+                    oCmd.ExecuteNonQuery()
+                End Using
+            Next
+        Catch ex As SqliteException
+            Throw DaoError(3000, ex.Message)
+        End Try
+        mnChanges += 1
+        If Regex.IsMatch(sSQL, "^\s*(CREATE|DROP|ALTER)\b", RegexOptions.IgnoreCase) Then moTableDefs = Nothing
+    End Function
+
+    Friend Function Command(ByVal sSQL As String, ByVal aoParams As IList(Of Object)) As SqliteCommand
+        Command = New SqliteCommand(sSQL, moConn)
+        If aoParams IsNot Nothing Then
+            For n As Integer = 0 To aoParams.Count - 1
+                Command.Parameters.AddWithValue("@p" & n, ToStore(aoParams(n)))
+            Next
+        End If
+    End Function
+
+    ''' <summary>Values as the file holds them: True as -1 like Jet, dates as sortable text.</summary>
+    Friend Shared Function ToStore(ByVal oValue As Object) As Object
+        If oValue Is Nothing Then Return DBNull.Value
+        If TypeOf oValue Is Boolean Then Return CInt(IIf(CBool(oValue), -1, 0))
+        If TypeOf oValue Is Date Then Return FormatDate(CDate(oValue))
+        Return oValue
+    End Function
+
+    Friend Shared Function FormatDate(ByVal dValue As Date) As String
+        Return dValue.ToString(CStr(IIf(dValue.Millisecond = 0, "yyyy-MM-dd HH:mm:ss", "yyyy-MM-dd HH:mm:ss.fff")), CultureInfo.InvariantCulture)
+    End Function
+
+    Friend Shared Function MapPath(ByVal sPath As String) As String
+        If Path.DirectorySeparatorChar = "/"c Then Return sPath.Replace("\"c, "/"c)
+        Return sPath
+    End Function
+
+    ''' <summary>Errors as DAO raises them: Err.Number is the Jet number and HelpLink ends with it.</summary>
+    Friend Shared Function DaoError(ByVal nNumber As Integer, ByVal sMessage As String) As COMException
+        DaoError = New COMException(sMessage, &H800A0000 Or nNumber)
+        DaoError.HelpLink = "jeterr40.chm#500" & nNumber
+    End Function
+#End Region
+
+    ''' <summary>Whether the file has a table, or the session a temporary view (a linked table), of that name.</summary>
+    Friend Function Exists(ByVal sName As String, Optional ByVal bTempView As Boolean = False) As Boolean
+        Using oCmd As SqliteCommand = Command("SELECT COUNT(*) FROM " & CStr(IIf(bTempView, "sqlite_temp_master WHERE type = 'view'", "sqlite_master WHERE type = 'table'")) &
+                                              " AND name = @p0 COLLATE NOCASE", {sName})
+            Return CLng(oCmd.ExecuteScalar()) > 0
+        End Using
+    End Function
+
+    ''' <summary>A table's indexes; the primary key's is named PrimaryKey as Jet names it.</summary>
+    Friend Function IndexList(ByVal sTable As String) As List(Of Index)
+        IndexList = New List(Of Index)
+        Dim asPrimary As New List(Of String)
+        Using oCmd As SqliteCommand = Command("PRAGMA table_info([" & sTable & "])", Nothing), oRd As SqliteDataReader = oCmd.ExecuteReader()
+            Do While oRd.Read()
+                If CLng(oRd("pk")) > 0 Then asPrimary.Add(CStr(oRd("name")))
+            Loop
+        End Using
+        Using oCmd As SqliteCommand = Command("PRAGMA index_list([" & sTable & "])", Nothing), oRd As SqliteDataReader = oCmd.ExecuteReader()
+            Do While oRd.Read()
+                Dim bPrimary As Boolean = CStr(oRd("origin")) = "pk"
+                Dim oIndex As New Index With {.Name = CStr(IIf(bPrimary, "PrimaryKey", oRd("name")))}
+                Using oInfo As SqliteCommand = Command("PRAGMA index_info([" & CStr(oRd("name")) & "])", Nothing), oFields As SqliteDataReader = oInfo.ExecuteReader()
+                    Do While oFields.Read()
+                        oIndex.Fields.moItems.Add(New Field With {.Name = CStr(oFields("name"))})
+                    Loop
+                End Using
+                IndexList.Add(oIndex)
+                If bPrimary Then asPrimary.Clear()
+            Loop
+        End Using
+        If asPrimary.Count > 0 Then
+            Dim oKey As New Index With {.Name = "PrimaryKey"}
+            oKey.Fields.moItems.AddRange(asPrimary.Select(Function(s) New Field With {.Name = s}))
+            IndexList.Add(oKey)
+        End If
+    End Function
+
+    ''' <summary>The names of the tables and of their columns, which a query's [names] may refer to.</summary>
+    Friend Function KnownNames() As HashSet(Of String)
+        KnownNames = New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+        For Each oTable As TableDef In TableDefs
+            KnownNames.Add(oTable.Name)
+            For Each oField As Field In oTable.Fields
+                KnownNames.Add(oField.Name)
+            Next
+        Next
+    End Function
+
+#Region "Jet SQL"
+    Private Shared ReadOnly masFunctions As String() = {"UCASE", "UPPER", "LCASE", "LOWER", "MID", "SUBSTR", "LEN", "LENGTH", "NZ", "IFNULL", "FIX", "TRUNC"}
+
+    ''' <summary>
+    ''' Jet SQL to SQLite: drops a PARAMETERS clause, turns the named parameters into @pN (in the order of asParams),
+    ''' "..." strings into '...', #dates# into text, True into -1, &amp; into ||, LIKE wildcards * and ? into % and _,
+    ''' DELETE * and SELECT TOP n into their SQLite forms.
+    ''' </summary>
+    Friend Shared Function Translate(ByVal sSQL As String, ByVal asParams As IList(Of String)) As String
+        Dim oOut As New System.Text.StringBuilder
+        Dim sLastWord As String = ""
+        Dim sLimit As String = ""
+        sSQL = Regex.Replace(sSQL.Trim().TrimEnd(";"c).Trim(), "^PARAMETERS\b[^;]*;\s*", "", RegexOptions.IgnoreCase)
+        sSQL = Regex.Replace(sSQL, "^DELETE\s+(\[?\w+\]?\.)?\*\s+FROM\b", "DELETE FROM", RegexOptions.IgnoreCase)
+        sSQL = Regex.Replace(sSQL, "\bDISTINCTROW\b", "DISTINCT", RegexOptions.IgnoreCase)
+        Dim oTop As Match = Regex.Match(sSQL, "^SELECT\s+(DISTINCT\s+)?TOP\s+(\d+)\s+", RegexOptions.IgnoreCase)
+        If oTop.Success Then
+            sSQL = "SELECT " & oTop.Groups(1).Value & sSQL.Substring(oTop.Length)
+            sLimit = " LIMIT " & oTop.Groups(2).Value
+        End If
+        Dim i As Integer = 0
+        Do While i < sSQL.Length
+            Dim c As Char = sSQL(i)
+            If c = "'"c OrElse c = """"c Then
+                Dim j As Integer = i + 1
+                Dim sText As New System.Text.StringBuilder
+                Do While j < sSQL.Length
+                    If sSQL(j) = c Then
+                        If j + 1 < sSQL.Length AndAlso sSQL(j + 1) = c Then
+                            sText.Append(c) : j += 2 : Continue Do
+                        End If
+                        Exit Do
+                    End If
+                    sText.Append(sSQL(j)) : j += 1
+                Loop
+                Dim sValue As String = sText.ToString()
+                If sLastWord = "LIKE" Then sValue = sValue.Replace("*"c, "%"c).Replace("?"c, "_"c)
+                oOut.Append("'").Append(sValue.Replace("'", "''")).Append("'")
+                i = j + 1
+            ElseIf c = "["c AndAlso sSQL.IndexOf("]"c, i) > i Then
+                Dim j As Integer = sSQL.IndexOf("]"c, i)
+                oOut.Append(Placeholder(sSQL.Substring(i + 1, j - i - 1), asParams, sSQL.Substring(i, j - i + 1)))
+                sLastWord = ""
+                i = j + 1
+            ElseIf c = "#"c AndAlso sSQL.IndexOf("#"c, i + 1) > i Then
+                Dim j As Integer = sSQL.IndexOf("#"c, i + 1)
+                oOut.Append("'").Append(FormatDate(Date.Parse(sSQL.Substring(i + 1, j - i - 1), CultureInfo.GetCultureInfo("en-US")))).Append("'")
+                i = j + 1
+            ElseIf Char.IsLetter(c) OrElse c = "_"c Then
+                Dim j As Integer = i
+                Do While j < sSQL.Length AndAlso (Char.IsLetterOrDigit(sSQL(j)) OrElse sSQL(j) = "_"c)
+                    j += 1
+                Loop
+                Dim sWord As String = sSQL.Substring(i, j - i)
+                sLastWord = sWord.ToUpperInvariant()
+                Dim nFunction As Integer = Array.IndexOf(masFunctions, sLastWord)
+                If (i = 0 OrElse sSQL(i - 1) <> "."c) AndAlso (sLastWord = "TRUE" OrElse sLastWord = "FALSE") Then
+                    oOut.Append(IIf(sLastWord = "TRUE", "-1", "0"))
+                ElseIf nFunction >= 0 AndAlso nFunction Mod 2 = 0 AndAlso sSQL.Substring(j).TrimStart().StartsWith("(") Then
+                    oOut.Append(masFunctions(nFunction + 1))
+                Else
+                    oOut.Append(Placeholder(sWord, asParams, sWord))
+                End If
+                i = j
+            Else
+                If c = "&"c Then oOut.Append("||") Else oOut.Append(c)
+                If Not Char.IsWhiteSpace(c) Then sLastWord = ""
+                i += 1
+            End If
+        Loop
+        Return oOut.ToString() & sLimit
+    End Function
+
+    Private Shared Function Placeholder(ByVal sName As String, ByVal asParams As IList(Of String), ByVal sAsIs As String) As String
+        If asParams IsNot Nothing Then
+            For n As Integer = 0 To asParams.Count - 1
+                If String.Compare(asParams(n), sName, True) = 0 Then Return "@p" & n
+            Next
+        End If
+        Return sAsIs
+    End Function
+
+    ''' <summary>
+    ''' CREATE TABLE and ALTER TABLE ADD: text columns compare without case as in Jet; a COUNTER column loses NOT NULL
+    ''' and an insert trigger (in asPost) numbers it. CREATE INDEX loses Jet's WITH options.
+    ''' </summary>
+    Private Shared Function TranslateCreate(ByVal sSQL As String, ByVal asPost As List(Of String)) As String
+        Dim oIndex As Match = Regex.Match(sSQL, "^(\s*CREATE\s+(UNIQUE\s+)?INDEX\b.*?\))\s*WITH\b.*$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+        If oIndex.Success Then Return oIndex.Groups(1).Value
+        Dim oAdd As Match = Regex.Match(sSQL, "^(\s*ALTER\s+TABLE\s+(?:\[[^\]]+\]|\w+)\s+ADD\s+(?:COLUMN\s+)?)(?!CONSTRAINT|PRIMARY)(.*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+        If oAdd.Success Then Return oAdd.Groups(1).Value & ColumnDef(oAdd.Groups(2).Value, Nothing)
+        Dim oCreate As Match = Regex.Match(sSQL, "^\s*CREATE\s+TABLE\s+(\[[^\]]+\]|\w+)\s*\((.*)\)\s*$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+        If Not oCreate.Success Then Return sSQL
+        Dim asParts As New List(Of String)
+        Dim nDepth, nStart As Integer
+        Dim sBody As String = oCreate.Groups(2).Value
+        For n As Integer = 0 To sBody.Length
+            If n = sBody.Length OrElse (sBody(n) = ","c AndAlso nDepth = 0) Then
+                Dim sCounter As String = Nothing
+                asParts.Add(ColumnDef(sBody.Substring(nStart, n - nStart), sCounter))
+                If sCounter IsNot Nothing Then
+                    Dim sTable As String = oCreate.Groups(1).Value.Trim("["c, "]"c)
+                    asPost.Add("CREATE TRIGGER [" & sTable & "_" & sCounter & "_COUNTER] AFTER INSERT ON [" & sTable & "] WHEN NEW.[" & sCounter & "] IS NULL BEGIN " &
+                               "UPDATE [" & sTable & "] SET [" & sCounter & "] = (SELECT IFNULL(MAX([" & sCounter & "]), 0) + 1 FROM [" & sTable & "]) WHERE rowid = NEW.rowid; END")
+                End If
+                nStart = n + 1
+            ElseIf sBody(n) = "("c Then
+                nDepth += 1
+            ElseIf sBody(n) = ")"c Then
+                nDepth -= 1
+            End If
+        Next
+        Return "CREATE TABLE " & oCreate.Groups(1).Value & " (" & String.Join(",", asParts) & ")"
+    End Function
+
+    Private Shared Function ColumnDef(ByVal sDef As String, ByRef sCounter As String) As String
+        Dim oColumn As Match = Regex.Match(sDef, "^(\s*(\[[^\]]+\]|\w+)\s+)(\w+)(\s*\([\d\s,]*\))?(.*)$", RegexOptions.Singleline)
+        If Not oColumn.Success OrElse Regex.IsMatch(oColumn.Groups(2).Value, "^(CONSTRAINT|PRIMARY|UNIQUE|FOREIGN|CHECK)$", RegexOptions.IgnoreCase) Then Return sDef
+        Dim sType As String = oColumn.Groups(3).Value.ToUpperInvariant()
+        Dim sRest As String = oColumn.Groups(5).Value
+        If sType = "COUNTER" OrElse sType = "AUTOINCREMENT" OrElse sType = "IDENTITY" Then
+            sCounter = oColumn.Groups(2).Value.Trim("["c, "]"c)
+            sRest = Regex.Replace(sRest, "\bNOT\s+NULL\b", "", RegexOptions.IgnoreCase)
+        ElseIf FieldType(sType) = DataTypeEnum.dbText OrElse FieldType(sType) = DataTypeEnum.dbMemo Then
+            ' Text keeps text affinity (MEMO alone would turn '2.0' into 2): MEMO becomes its synonym LONGTEXT.
+            If Not Regex.IsMatch(sType, "CHAR|CLOB|TEXT") Then sType = CStr(IIf(FieldType(sType) = DataTypeEnum.dbMemo, "LONGTEXT", "TEXT"))
+            Return oColumn.Groups(1).Value & sType & oColumn.Groups(4).Value & " COLLATE NOCASE" & sRest
+        End If
+        Return oColumn.Groups(1).Value & oColumn.Groups(3).Value & oColumn.Groups(4).Value & sRest
+    End Function
+
+    ''' <summary>The DAO type of a declared column type (the Jet names; SQLite's own for expressions).</summary>
+    Friend Shared Function FieldType(ByVal sDeclared As String) As DataTypeEnum
+        Select Case Regex.Replace(sDeclared.ToUpperInvariant(), "\(.*$", "").Trim()
+            Case "BIT", "YESNO", "LOGICAL", "BOOLEAN", "BOOL" : Return DataTypeEnum.dbBoolean
+            Case "BYTE", "TINYINT" : Return DataTypeEnum.dbByte
+            Case "SHORT", "SMALLINT" : Return DataTypeEnum.dbInteger
+            Case "LONG", "INT", "INTEGER", "COUNTER", "AUTOINCREMENT", "IDENTITY" : Return DataTypeEnum.dbLong
+            Case "CURRENCY", "MONEY" : Return DataTypeEnum.dbCurrency
+            Case "SINGLE", "REAL", "FLOAT4" : Return DataTypeEnum.dbSingle
+            Case "DOUBLE", "FLOAT", "NUMBER", "NUMERIC", "DECIMAL" : Return DataTypeEnum.dbDouble
+            Case "DATETIME", "DATE", "TIME", "TIMESTAMP" : Return DataTypeEnum.dbDate
+            Case "BINARY", "VARBINARY" : Return DataTypeEnum.dbBinary
+            Case "LONGBINARY", "IMAGE", "OLEOBJECT", "GENERAL", "BLOB" : Return DataTypeEnum.dbLongBinary
+            Case "MEMO", "LONGTEXT", "LONGCHAR", "NOTE", "NTEXT" : Return DataTypeEnum.dbMemo
+            Case "GUID", "UNIQUEIDENTIFIER" : Return DataTypeEnum.dbGUID
+            Case "" : Return 0
+            Case Else : Return DataTypeEnum.dbText
+        End Select
+    End Function
+
+    Friend Shared Function TypeName(ByVal eType As DataTypeEnum, ByVal nSize As Integer) As String
+        Select Case eType
+            Case DataTypeEnum.dbBoolean : Return "BIT"
+            Case DataTypeEnum.dbByte : Return "BYTE"
+            Case DataTypeEnum.dbInteger : Return "SHORT"
+            Case DataTypeEnum.dbLong : Return "LONG"
+            Case DataTypeEnum.dbCurrency : Return "CURRENCY"
+            Case DataTypeEnum.dbSingle : Return "SINGLE"
+            Case DataTypeEnum.dbDouble : Return "DOUBLE"
+            Case DataTypeEnum.dbDate : Return "DATETIME"
+            Case DataTypeEnum.dbBinary : Return "BINARY"
+            Case DataTypeEnum.dbLongBinary : Return "LONGBINARY"
+            Case DataTypeEnum.dbMemo : Return "MEMO"
+            Case DataTypeEnum.dbGUID : Return "GUID"
+            Case Else : Return "TEXT(" & CStr(IIf(nSize > 0, nSize, 255)) & ")"
+        End Select
+    End Function
+
+    ''' <summary>A value read from the file as the DAO type of its column.</summary>
+    Friend Shared Function FromStore(ByVal oValue As Object, ByVal eType As DataTypeEnum) As Object
+        If oValue Is Nothing OrElse IsDBNull(oValue) Then Return DBNull.Value
+        Select Case eType
+            Case DataTypeEnum.dbBoolean : Return CDbl(oValue) <> 0
+            Case DataTypeEnum.dbByte : Return CByte(oValue)
+            Case DataTypeEnum.dbInteger : Return CShort(oValue)
+            Case DataTypeEnum.dbLong : Return CInt(oValue)
+            Case DataTypeEnum.dbCurrency : Return CDec(oValue)
+            Case DataTypeEnum.dbSingle : Return CSng(oValue)
+            Case DataTypeEnum.dbDouble : Return CDbl(oValue)
+            Case DataTypeEnum.dbDate : If TypeOf oValue Is String Then Return Date.Parse(CStr(oValue), CultureInfo.InvariantCulture) Else Return CDate(oValue)
+            Case DataTypeEnum.dbText, DataTypeEnum.dbMemo : If TypeOf oValue Is Byte() Then Return oValue Else Return CStr(oValue)
+            Case 0 : If TypeOf oValue Is Long AndAlso Math.Abs(CLng(oValue)) <= Integer.MaxValue Then Return CInt(oValue)
+        End Select
+        Return oValue
+    End Function
+#End Region
+End Class
