@@ -332,11 +332,11 @@ Public Class CDrawAlert
             ' A line not yet placed takes colour, style and width from the trend-line defaults and
             ' its timeframe from the provider. It starts enabled and shown across timeframes.
             If Not mbRealLine Then
-                If moPCD.GetDefaultSettings(enuGraphType.conGraphTrendLine, abySettings) Then
+                If moPCD.GetDefaultSettings(enuGraphType.enuGraphTypeSegment, abySettings) Then
                     SetDefaultSettings(CType(abySettings, Byte()))
                     abySettings = CType(abySettings, Byte())
                 Else
-                    moSettings.lColor = moPCD.Palette(enuPCDPalette.paletteAccessory3)
+                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphAlert)
                 End If
 
                 moSettings.nPeriod = moDP.Periodicity
@@ -412,13 +412,13 @@ Public Class CDrawAlert
             moPCD.DrawScale = mlScale
 
             'Set the draw mode to XOR for selection and default for everything else.
-            moPCD.DrawMode = CInt(IIf(mbMouseIn, enuPCDDrawMode.pcdDrawModeXorPen, enuPCDDrawMode.pcdDrawModeCopyPen))
+            moPCD.DrawMode = CInt(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen))
             moPCD.ForeColor = moSettings.lColor
             moPCD.LineStyle = moSettings.lLineStyle
             moPCD.LineWidth = CShort(moSettings.lLineWidth)
 
-            DrawTrendLine(enuGraphType.conGraphTrendLine, moPCD, fOri_X, fOri_Y, fWidth, fHeight, _
-                mfX1, mfY1, mfX2, mfY2, enuLineStyle.lsSolidLine, moSettings.lColor)
+            DrawTrendLine(enuGraphType.enuGraphTypeSegment, moPCD, fOri_X, fOri_Y, fWidth, fHeight, _
+                mfX1, mfY1, mfX2, mfY2, enuLineStyle.enuLineStyleSolid, moSettings.lColor)
 
             ' The alert icon is drawn only when not dragging, 3 device pixels right of the first
             ' end. Enabled and disabled use different regions of the same texture.
@@ -466,7 +466,7 @@ Public Class CDrawAlert
             nSelect = DoSelection(fX, fY, fOri_X, fOri_Y, fWidth, fHeight)
             ' Only the left button starts a drag. The positions saved here let MouseUp detect a
             ' real change.
-            If (nButton And enuMouseButtons.conLeftButton) Then
+            If (nButton And enuMouseButtons.enuLeftButton) Then
                 mfX1Orig = mfX1
                 mfX2Orig = mfX2
                 mfY1Orig = mfY1
@@ -739,8 +739,8 @@ Public Class CDrawAlert
         nDrawScale = moPCD.DrawScale
 
         'Set the Selection Drawing Style
-        moPCD.DrawMode = CInt(IIf(mbMouseIn, enuPCDDrawMode.pcdDrawModeXorPen, enuPCDDrawMode.pcdDrawModeCopyPen))
-        moPCD.LineStyle = enuLineStyle.lsSolidLine
+        moPCD.DrawMode = CInt(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen))
+        moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
         moPCD.LineWidth = 1S
         moPCD.ForeColor = moSettings.lColor
 
@@ -806,5 +806,11 @@ Public Class CDrawAlert
             End If
         End If
     End Function
+
+    Public Sub New()
+        moSettings = New CDrawSettingsAlert
+        ' -1: the alert texture is not loaded yet (InitTexture).
+        mlAlertTexture = -1
+    End Sub
 
 End Class

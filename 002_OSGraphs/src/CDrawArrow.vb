@@ -109,7 +109,7 @@ Inherits CGraphBase
             ' NOT-XOR drawing restores the pixels when the same figure is painted twice, which is
             ' how the mouse handlers erase the previous image. The mode is picked from mbMouseIn,
             ' so the erase pass must run with the same mbMouseIn value as the pass that drew it.
-            moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuPCDNotXOR, enuPCDDrawMode.enuPCDNotXORPen), enuPCDDrawMode)
+            moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuDrawNotXorPen, enuPCDDrawMode.enuDrawNotXorPen), enuPCDDrawMode)
             moPCD.DrawScale = mlScale
             moPCD.ForeColor = moSettings.lColor
             moPCD.LineStyle = eLineStyle
@@ -265,7 +265,7 @@ Inherits CGraphBase
                     SetDefaultSettings(aSettings)
                     vSetting = aSettings
                 Else
-                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalette_OTGraphMain_RightScale)
+                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
                 End If
 
                 moSettings.nPeriod = moDP.Periodicity
@@ -580,7 +580,7 @@ Inherits CGraphBase
             Dim sNativePrefix As String = String.Empty
 
             Try
-                Return enuGraphType.enuGTLine
+                Return enuGraphType.enuGraphTypeArrow
 
             Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativePrefix)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf + sNativePrefix, False)
@@ -643,8 +643,8 @@ Inherits CGraphBase
         eLineStyle = moPCD.LineStyle
         nLineWidth = moPCD.LineWidth
 
-        moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuPCDNotXOR, enuPCDDrawMode.enuPCDNotXORPen), enuPCDDrawMode)
-        moPCD.LineStyle = enuLineStyle.enuLS_Solid
+        moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuDrawNotXorPen, enuPCDDrawMode.enuDrawNotXorPen), enuPCDDrawMode)
+        moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
         moPCD.LineWidth = 1
         moPCD.ForeColor = moSettings.lColor
         moPCD.DrawScale = 0
@@ -787,5 +787,9 @@ Inherits CGraphBase
         End If
     End Sub
 #End Region
+
+    Public Sub New()
+        moSettings = New CDrawSettingsArrow
+    End Sub
 
 End Class

@@ -59,7 +59,7 @@ Public Class CDrawCycleLines : Inherits CGraphBase
       Dim TheStyle As enuLineStyle = moSettings.lLineStyle
 
       ' While a drag is in progress the XOR pen is used so the next Draw can erase this image.
-      moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuPCDXorPen, enuPCDDrawMode.enuPCDCopyPen)
+      moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
       moPCD.DrawScale = mlScale
       moPCD.ForeColor = moSettings.lColor
       moPCD.LineStyle = TheStyle
@@ -199,7 +199,7 @@ Public Class CDrawCycleLines : Inherits CGraphBase
         If (moPCD.GetDefaultSettings(moSettings.GraphType, vVbl)) Then
           SetDefaultSettings(vVbl)
         Else
-          moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPCDPref2)
+          moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
         End If
         moSettings.nPeriod = moDP.Periodicity
         moSettings.nCompression = moDP.Compression
@@ -490,7 +490,7 @@ Public Class CDrawCycleLines : Inherits CGraphBase
       Dim sSource As String = String.Empty
 
       Try
-        Return enuGraphType.enuGTCycleLines
+        Return enuGraphType.enuGraphTypeCycleLines
       Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
         LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
       End Try
@@ -555,16 +555,16 @@ Public Class CDrawCycleLines : Inherits CGraphBase
     nStyle = moPCD.LineStyle
     nWidth = moPCD.LineWidth
 
-    moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuPCDXorPen, enuPCDDrawMode.enuPCDCopyPen)
-    moPCD.LineStyle = enuLineStyle.enuLSSolid
+    moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
+    moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
     moPCD.LineWidth = 1
     moPCD.ForeColor = moSettings.lColor
     moPCD.DrawScale = 0
 
     ' Handles are 3 device units around each point, matching the hit box in DoSelection. DrawScale
     ' 0 means these coordinates are device units.
-    moPCD.Line(enuPCDLine.enuPCDLineHighLight, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, 0, HighLightColor(moPCD.BackColor))
-    moPCD.Line(enuPCDLine.enuPCDLineHighLight, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, 0, HighLightColor(moPCD.BackColor))
+    moPCD.Line(enuLineFlags.B, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, 0, HighLightColor(moPCD.BackColor))
+    moPCD.Line(enuLineFlags.B, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, 0, HighLightColor(moPCD.BackColor))
 
     moPCD.LineStyle = nStyle
     moPCD.LineWidth = nWidth
@@ -689,5 +689,9 @@ Public Class CDrawCycleLines : Inherits CGraphBase
   End Enum
 
 #End Region
+
+    Public Sub New()
+        moSettings = New CDrawSettingsCycleLines
+    End Sub
 
 End Class

@@ -172,7 +172,7 @@ Public Class CDrawEights
                     moSettings.nSubType = Value
                     ' The FibRT level filter in IsValidLine counts in eighths, so choosing that
                     ' subtype forces the division count to 8.
-                    If moSettings.nSubType = enuGraphType.enuGraphFibRT Then
+                    If moSettings.nSubType = enuGraphType.enuGraphTypeFibonacciRetracement Then
                         moSettings.nDivideBy = 8
                     End If
                 Case enuOGProp.enuScaleType : moSettings.nScaleType = Value
@@ -317,7 +317,7 @@ Public Class CDrawEights
                     SetDefaultSettings(abySettings)
                     vSettings = abySettings
                 Else
-                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPCDPalNeutralColor)
+                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphEights)
                     moSettings.bExtendLines = True
                 End If
                 moSettings.nPeriod = oDP.Periodicity
@@ -397,7 +397,7 @@ Public Class CDrawEights
             ' shape twice inverts the pixels back. MouseMove and MouseUp rely on this to erase the
             ' previous frame by calling Draw again with the old coordinates. Copy-pen mode is used
             ' only once the drag has ended.
-            nOldDrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuPCDDrawModeNot, enuPCDDrawMode.enuPCDDrawModeCopyPen), enuPCDDrawMode)
+            nOldDrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuDrawNot, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)
             moPCD.ForeColor = moSettings.lColor
             moPCD.DrawMode = nOldDrawMode
             moPCD.LineStyle = moSettings.lLineStyle
@@ -647,7 +647,7 @@ CheckAlert:
             oDlg = New frmTrendLineSet()
             oDlg.Initialize(Me, moPCD)
             ' Any subtype other than Eights gets the retracement title.
-            oDlg.Text = modLocalize.TL(CStr(IIf(moSettings.nSubType = enuGraphType.enuGraphEights, "Eights Study Settings", "Fibonacci Retracement Settings")))
+            oDlg.Text = modLocalize.TL(CStr(IIf(moSettings.nSubType = enuGraphType.enuGraphTypeEights, "Eights Study Settings", "Fibonacci Retracement Settings")))
             oDlg.ShowDialog()
 
             DoSettings = oDlg.SettingsChanged
@@ -807,19 +807,19 @@ CheckAlert:
 
         ' This mirrors Draw's mode choice, so handles drawn during a drag are erased by the next
         ' redraw in the same way.
-        moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuPCDDrawModeNot, enuPCDDrawMode.enuPCDDrawModeCopyPen), enuPCDDrawMode)
-        moPCD.LineStyle = enuLineStyle.enuSolid
+        moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuDrawNot, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)
+        moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
         moPCD.LineWidth = 1
         moPCD.ForeColor = moSettings.lColor
 
         moPCD.DrawScale = 0
         fNewColor = HighLightColor(moPCD.BackColor)
 
-        moPCD.Line(enuPCDDevMode.enuPCDUser, fXTmp - 3, fYTmp - 3, fXTmp + 3, fYTmp + 3, 0, fNewColor)
-        moPCD.Line(enuPCDDevMode.enuPCDUser, fX3 - 3, fY3 - 3, fX3 + 3, fY3 + 3, 0, fNewColor)
+        moPCD.Line(enuLineFlags.B, fXTmp - 3, fYTmp - 3, fXTmp + 3, fYTmp + 3, 0, fNewColor)
+        moPCD.Line(enuLineFlags.B, fX3 - 3, fY3 - 3, fX3 + 3, fY3 + 3, 0, fNewColor)
         If Not moSettings.bExtendLines Then
-            moPCD.Line(enuPCDDevMode.enuPCDUser, fX4 - 3, fYTmp - 3, fX4 + 3, fYTmp + 3, 0, fNewColor)
-            moPCD.Line(enuPCDDevMode.enuPCDUser, fX4 - 3, fY3 - 3, fX4 + 3, fY3 + 3, 0, fNewColor)
+            moPCD.Line(enuLineFlags.B, fX4 - 3, fYTmp - 3, fX4 + 3, fYTmp + 3, 0, fNewColor)
+            moPCD.Line(enuLineFlags.B, fX4 - 3, fY3 - 3, fX4 + 3, fY3 + 3, 0, fNewColor)
         End If
 
         moPCD.LineStyle = nOldLineStyle
@@ -951,9 +951,9 @@ Found_line:
     ''' </summary>
     Private Function IsValidLine(ByVal fHigh As Single, ByVal fLow As Single, ByVal nLine As Short) As Boolean
         Select Case moSettings.nSubType
-            Case enuGraphType.enuGraphEights
+            Case enuGraphType.enuGraphTypeEights
                 IsValidLine = True
-            Case enuGraphType.enuGraphFibRT
+            Case enuGraphType.enuGraphTypeFibonacciRetracement
                 IsValidLine = nLine = 0 Or nLine = 3 Or nLine = 4 Or nLine = 5 Or nLine = 8
         End Select
     End Function
@@ -973,7 +973,7 @@ Found_line:
         moPCD.DrawScale = 0
         ' Right and bottom alignment makes the label end just left of and beside where the level
         ' starts. DrawScale is restored afterwards.
-        moPCD.Text(sLabel, moPCD.XUserToDev(fX - fXOffset, mlScale), moPCD.YUserToDev(fY + fYOffset, mlScale), 0, 0, moPCD.Palette(enuPCDPalette.enuPCDPalNeutralText), Nothing, enuTextFormat.enuRight Or enuTextFormat.enuBottom)
+        moPCD.Text(sLabel, moPCD.XUserToDev(fX - fXOffset, mlScale), moPCD.YUserToDev(fY + fYOffset, mlScale), 0, 0, moPCD.Palette(enuPCDPalette.enuPalGraphText), Nothing, enuTextFormat.enuTextFormatRight Or enuTextFormat.enuTextFormatBottom)
         moPCD.DrawScale = lScale
     End Sub
 
@@ -998,5 +998,11 @@ Found_line:
         FormatPrice = Format(fPrice, sTemp)
     End Function
 #End Region
+
+    Public Sub New()
+        moSettings = New CDrawSettingsEights
+        ' -1: the alert texture is not loaded yet (InitTexture).
+        mlAlertTexture = -1
+    End Sub
 
 End Class

@@ -67,7 +67,7 @@ Imports OSUtility
 			' While a drag is active the shape is drawn with the XOR pen, so drawing it a second
 			' time at the same coordinates erases it. MouseMove and MouseUp rely on this by
 			' calling Draw once before and once after changing the points.
-			moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuPCDDMXorPen, enuPCDDrawMode.enuPCDDMCopyPen), enuPCDDrawMode)
+			moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)
 			moPCD.DrawScale = mlScale
 			moPCD.ForeColor = moSettings.lColor
 			moPCD.LineStyle = lLineStyle
@@ -91,7 +91,7 @@ Imports OSUtility
 			End If
 
 			If mbSelected Then
-				moPCD.LineStyle = enuLineStyle.enuLineDash
+				moPCD.LineStyle = enuLineStyle.enuLineStyleDash
 				moPCD.Line(0, mfX1, mfY1, mfX2, mfY2, 0, moSettings.lColor)
 			End If
 
@@ -217,7 +217,7 @@ Imports OSUtility
 				If moPCD.GetDefaultSettings(moSettings.GraphType, oDefaultSettings) Then
 					SetDefaultSettings(oDefaultSettings)
 				Else
-					moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPCDPaletteCoralOrange)
+					moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
 				End If
 
 				moSettings.nPeriod = moDP.Periodicity
@@ -633,9 +633,9 @@ Imports OSUtility
 
 			Try
 				If mbArc Then
-					[Type] = enuGraphType.enuGTArcLine
+					[Type] = enuGraphType.enuGraphTypeArc
 				Else
-					[Type] = enuGraphType.enuGTEllipseLine
+					[Type] = enuGraphType.enuGraphTypeEllipse
 				End If
 
 			Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
@@ -698,8 +698,8 @@ Imports OSUtility
 		lLineStyle = moPCD.LineStyle
 		nLineWidth = moPCD.LineWidth
 
-		moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuPCDDMXorPen, enuPCDDrawMode.enuPCDDMCopyPen), enuPCDDrawMode)
-		moPCD.LineStyle = enuLineStyle.enuLineSolid
+		moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)
+		moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
 		moPCD.LineWidth = 1
 		moPCD.ForeColor = moSettings.lColor
 		moPCD.DrawScale = 0
@@ -824,5 +824,9 @@ Imports OSUtility
 		enuSelectPoint2 = 2
 		enuSelectAll = 3
 	End Enum
+
+	Public Sub New()
+		moSettings = New CDrawSettingsEllipse
+	End Sub
 
 End Class

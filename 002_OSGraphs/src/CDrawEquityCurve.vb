@@ -45,7 +45,7 @@ Public Class CDrawEquityCurve
             Dim NativeExceptionInfo As String = String.Empty
             Try
 
-                Type = enuGraphType.GRAPH_EQUITYCURVE
+                Type = enuGraphType.enuGraphTypeEquityCurve
 
             Catch ex As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), NativeExceptionInfo)
                 Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & NativeExceptionInfo, False)
@@ -125,7 +125,7 @@ Public Class CDrawEquityCurve
             If (moPicture Is Nothing) Or (moDP Is Nothing) Then
                 Exit Function
 
-            ElseIf (nButton <> enuMouseButtons.vbLeftButton) Then
+            ElseIf (nButton <> enuMouseButtons.enuLeftButton) Then
                 Selected = False
                 mnSelectedMethod = -1
 
@@ -160,7 +160,7 @@ Public Class CDrawEquityCurve
 
         ' Hit testing uses only the top zone, where the unleveraged curve is drawn. The leveraged
         ' curve in the bottom zone is never hit-tested.
-        nScale = moPicture.GetScale(enuPCDChartZone.CHARTZONE_TOP)
+        nScale = moPicture.GetScale(enuPCDChartZone.enuChartZonePricePlot)
 
         afX = moPicture.XDevToUser(fX, nScale)
         afY = moPicture.YDevToUser(fY, nScale)
@@ -215,7 +215,7 @@ Public Class CDrawEquityCurve
                     ' When mnMethod equals mnNumMethods, every method is shown, so every method is
                     ' tested. Otherwise only the one shown method is tested.
                     If (i = mnMethod) Or (mnMethod = mnNumMethods) Then
-                        oEquityBal = moDP.GetDPCalculation(enuDPCalculationType.DPVAL_EQUITY, CType(-1, enuTerm), i)
+                        oEquityBal = moDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationEquityCurve, CType(-1, enuTerm), New Single() {i})
 
                         afEquityData = oEquityBal.ArraySingleData(1)
                         ' A method whose data is shorter than the bracketing records is skipped
@@ -289,7 +289,7 @@ Public Class CDrawEquityCurve
                 Case 0 : GetProperties = mnMethod
                 Case 100 : GetProperties = moSettings.LineStyle(nMethodID)
                 Case 101 : GetProperties = moSettings.LineWidth(nMethodID)
-                Case 102 : GetProperties = moSettings.nLineColor(nMethodID)
+                Case 102 : GetProperties = moSettings.Color(nMethodID)
                 Case -9999 : GetProperties = moSettings.nChartZone
                 Case -9998 : GetProperties = moSettings.nPeriodicity
                 Case -9997 : GetProperties = moSettings.nCompression
@@ -338,7 +338,7 @@ Public Class CDrawEquityCurve
             Else
                 ' Set before each draw. DrawSelectionBox saves and restores DrawMode around its
                 ' own changes.
-                moPicture.DrawMode = enuPCDDrawMode.PCMODE_COPY
+                moPicture.DrawMode = enuPCDDrawMode.enuDrawCopyPen
 
                 If (mnMethod = mnNumMethods) Then
                     Dim i As Integer
@@ -366,7 +366,7 @@ Public Class CDrawEquityCurve
 #Region "Helper Functions"
     Private Sub DrawCurve(ByVal nMethod As Integer, ByVal bSummary As Boolean, ByVal nStartRec As Integer, ByVal nEndRec As Integer)
         Dim oEquityBal As CCalculationsBase
-        oEquityBal = moDP.GetDPCalculation(enuDPCalculationType.DPVAL_EQUITY, CType(-1, enuTerm), nMethod)
+        oEquityBal = moDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationEquityCurve, CType(-1, enuTerm), New Single() {nMethod})
 
         ' BooleanValue(0) false means this method has nothing to draw. Its caption is skipped the
         ' same way.
@@ -375,7 +375,7 @@ Public Class CDrawEquityCurve
         Dim nColor As Integer
 
         If (oEquityBal.BooleanValue(1)) Then
-            nColor = moSettings.nLineColor(nMethod)
+            nColor = moSettings.Color(nMethod)
         Else
             ' In the all-methods view, curves that are not parameterised are left out entirely,
             ' caption included.
@@ -411,16 +411,16 @@ Public Class CDrawEquityCurve
         Array.Copy(moDP.ArrTBO, afTBO, moDP.NumRec)
 
         'Draw the main series...
-        moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.CHARTZONE_BOTTOM) 'First, we draw the leveraged equity curve...
+        moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.enuChartZoneVolumePlot) 'First, we draw the leveraged equity curve...
         moPicture.PolyLine(afTBO, afLeveragedEquityData, afLeveragedEquityData.Length, nColor)
-        moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.CHARTZONE_TOP) 'Then, we draw the unleveraged equity curve...
+        moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.enuChartZonePricePlot) 'Then, we draw the unleveraged equity curve...
         moPicture.PolyLine(afTBO, afEquityData, afEquityData.Length, nColor)
 
         'Draw the hedge...
         If (oEquityBal.BooleanValue(2)) Then
             ' The hedge is drawn dotted. The user's style is then restored so later drawing is not
             ' left dotted.
-            moPicture.LineStyle = enuLineStyle.LINESTYLE_DOT
+            moPicture.LineStyle = enuLineStyle.enuLineStyleDot
             moPicture.PolyLine(afTBO, afLongEquityHedge, afLongEquityHedge.Length, nColor)
             moPicture.LineStyle = moSettings.LineStyle(nMethod)
         End If
@@ -431,7 +431,7 @@ Public Class CDrawEquityCurve
     End Sub
     Private Function DrawSingleCaption(ByVal nMethod As Integer, ByVal bSummary As Boolean, ByVal fOri_X As Single, ByVal fOri_Y As Single, ByVal fWidth As Single, ByVal fHeight As Single) As Single
         Dim oEquityBal As CCalculationsBase
-        oEquityBal = moDP.GetDPCalculation(enuDPCalculationType.DPVAL_EQUITY, CType(-1, enuTerm), nMethod)
+        oEquityBal = moDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationEquityCurve, CType(-1, enuTerm), New Single() {nMethod})
 
         If Not oEquityBal.BooleanValue(0) Then
             Exit Function
@@ -447,7 +447,7 @@ Public Class CDrawEquityCurve
         Dim fPenX As Single
         Dim fWidth_U As Single
 
-        moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.CHARTZONE_TOP) 'Draw in the top chart zone...
+        moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.enuChartZonePricePlot) 'Draw in the top chart zone...
 
         sTitle = oEquityBal.StringValue(0)
         If oEquityBal.BooleanValue(2) Then sTitle = sTitle & " w/ Hedge Level"
@@ -461,7 +461,7 @@ Public Class CDrawEquityCurve
         ' The extra 15 units are the gap before the next caption in the all-methods row.
         fWidth_U = moPicture.TextWidthEx(sTitle, oFont) + 15
 
-        moPicture.Text(sTitle, fPenX, fPenY, fWidth_U, xFormat:=enuTextFormat.TEXTFORMAT_LEFT, lColor:=moSettings.nLineColor(nMethod), oFont:=oFont, nOptions:=enuPCDTextDrawOptions.TDO_UNDERLINE)
+        moPicture.Text(sTitle, fPenX, fPenY, fWidth_U, 0, moSettings.Color(nMethod), oFont, enuTextFormat.enuTextFormatLeft)
 
         ' Releases the font taken from GetGraphFont above. The two calls are paired.
         Call moPicture.ResetGraphFont(oFont)
@@ -504,18 +504,18 @@ Public Class CDrawEquityCurve
         nPrevWidth = moPicture.LineWidth
 
         'Set new settings...
-        moPicture.LineStyle = enuLineStyle.LINESTYLE_SOLID
+        moPicture.LineStyle = enuLineStyle.enuLineStyleSolid
         moPicture.LineWidth = 1
         ' The box is placed in pixels. Its position is converted through the top zone scale, where
         ' the unleveraged curve is drawn.
-        moPicture.DrawScale = enuPCDDrawScale.PCSCALE_PIX
+        moPicture.DrawScale = enuScales.enuScaleScreen
 
-        nScale = moPicture.GetScale(enuPCDChartZone.CHARTZONE_TOP)
+        nScale = moPicture.GetScale(enuPCDChartZone.enuChartZonePricePlot)
         fX = moPicture.XUserToDev(fUserX, nScale)
         fY = moPicture.YUserToDev(fUserY, nScale)
         ' An X mark spanning 3 pixels on each side of the point, coloured from the background
         ' colour.
-        moPicture.Line(enuPCDBoxStyle.BOXSTYLE_X, fX - 3, fY - 3, fX + 3, fY + 3, 0, HighLightColor(moPicture.BackColor))
+        moPicture.Line(enuLineFlags.B, fX - 3, fY - 3, fX + 3, fY + 3, 0, HighLightColor(moPicture.BackColor))
 
         'Reset old settings...
         moPicture.LineStyle = nPrevStyle
@@ -523,5 +523,9 @@ Public Class CDrawEquityCurve
         moPicture.DrawMode = nPrevMode
     End Sub
 #End Region
+
+    Public Sub New()
+        moSettings = New CDrawSettingsEquityCurve
+    End Sub
 
 End Class

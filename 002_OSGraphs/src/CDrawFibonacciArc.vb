@@ -148,7 +148,7 @@ Option Explicit On
             nOldLineStyle = moSettings.lLineStyle
             ' While a drag is in progress, XOR pen is used, so drawing the same shape twice erases
             ' it. MouseMove relies on this to wipe the previous image before drawing the new one.
-            moPCD.DrawMode = IIf(mbMouseIn, EldeLin.enuPCDDrawMode.PCDXorPen, EldeLin.enuPCDDrawMode.PCDCopyPen)
+            moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
 
             ' The user-to-device conversions below use mlScale. DrawScale is set back to twips at
             ' the end, because DrawSelection draws in device coordinates.
@@ -211,12 +211,12 @@ Option Explicit On
 
             ' The segment joining the two points is drawn dashed, whatever line style the arcs
             ' use.
-            moPCD.LineStyle = EldeLin.enuLineStyle.PCDDash
+            moPCD.LineStyle = enuLineStyle.enuLineStyleDash
             moPCD.Line(0, mfX1, mfY1, mfX2, mfY2, 0, moSettings.lColor)
 
             ' Restore screen scale and etc.
 
-            moPCD.DrawScale = EldeLin.enuPCDScale.PCDTwipsScale
+            moPCD.DrawScale = enuScales.enuScaleScreen
             ' Draw mode is restored so that later drawing on the shared picture is not left in XOR
             ' mode.
             moPCD.DrawMode = nOldPCDDrawMode
@@ -236,16 +236,16 @@ Option Explicit On
         'and logs the stack as well as the native stack (if available)
         Try
             Select Case nPropId
-                Case EldeLin.enuPCDGraphLine.PCDLINE_LINESTYLE
+                Case enuPCDGraphLine.PCDLINE_LINESTYLE
                     GetProperties = moSettings.lLineStyle
 
-                Case EldeLin.enuPCDGraphLine.PCDLINE_LINEWIDTH
+                Case enuPCDGraphLine.PCDLINE_LINEWIDTH
                     GetProperties = moSettings.lLineWidth
 
-                Case EldeLin.enuPCDGraphLine.PCDLINE_COLOR
+                Case enuPCDGraphLine.PCDLINE_COLOR
                     GetProperties = moSettings.lColor
 
-                Case EldeLin.enuPCDGraphLine.PCDLINE_X1
+                Case enuPCDGraphLine.PCDLINE_X1
                     If moDP IsNot Nothing Then
                         ' The X values are returned as dates, converted in the saved timeframe
                         ' unless the drawing is shown across timeframes.
@@ -255,38 +255,38 @@ Option Explicit On
                         GetProperties = Now
                     End If
 
-                Case EldeLin.enuPCDGraphLine.PCDLINE_X2
+                Case enuPCDGraphLine.PCDLINE_X2
                     If moDP IsNot Nothing Then
                         GetProperties = ConvertTBOToDate(mfX2, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     Else
                         GetProperties = Now
                     End If
 
-                Case EldeLin.enuPCDGraphLine.PCDLINE_Y1
+                Case enuPCDGraphLine.PCDLINE_Y1
                     GetProperties = mfY1
 
-                Case EldeLin.enuPCDGraphLine.PCDLINE_Y2
+                Case enuPCDGraphLine.PCDLINE_Y2
                     GetProperties = mfY2
 
-                Case EldeLin.enuPCDGraphLine.PCDLINE_TAG
+                Case enuPCDGraphLine.PCDLINE_TAG
                     GetProperties = moSettings.lTag
 
-                Case EldeLin.enuPCDGraphGeneric.PCDGRA_GRAPH_TYPE
+                Case enuPCDGraphGeneric.PCDGRA_GRAPH_TYPE
                     GetProperties = moSettings.GraphType
 
-                Case EldeLin.enuPCDGraphGeneric.PCDGRA_CHART_ZONE
+                Case enuPCDGraphGeneric.PCDGRA_CHART_ZONE
                     GetProperties = moSettings.nChartZone
 
-                Case EldeLin.enuPCDGraphGeneric.PCDGRA_PERIODICITY
+                Case enuPCDGraphGeneric.PCDGRA_PERIODICITY
                     GetProperties = moSettings.nPeriod
 
-                Case EldeLin.enuPCDGraphGeneric.PCDGRA_COMPRESSION
+                Case enuPCDGraphGeneric.PCDGRA_COMPRESSION
                     GetProperties = moSettings.nCompression
 
-                Case EldeLin.enuPCDGraphGeneric.PCDGRA_EXCHANGE
+                Case enuPCDGraphGeneric.PCDGRA_EXCHANGE
                     GetProperties = moSettings.sTPExchange
 
-                Case EldeLin.enuPCDGraphGeneric.PCDGRA_SAT
+                Case enuPCDGraphGeneric.PCDGRA_SAT
                     GetProperties = moSettings.bShowAcrossTimeframes
 
                 ' Unknown property ids return 0 and raise no error.
@@ -387,7 +387,7 @@ Option Explicit On
                     SetDefaultSettings(abySettings)
                     oTemp = abySettings
                 Else
-                    moSettings.lColor = moPCD.Palette(EldeLin.enuPCDPalette.PCDPAL_LINE6)
+                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
                 End If
 
                 ' A new drawing is tied to the timeframe and exchange that are current when it is
@@ -588,7 +588,7 @@ Option Explicit On
             nSelect = DoSelection(fX, fY, fOri_X, fOri_Y, fWidth, fHeight)
 
             ' This is a bitmask test, so a left press combined with other buttons still counts.
-            If nButton And EldeLin.enuMouseButtons.PCDMB_LEFT Then
+            If nButton And enuMouseButtons.enuLeftButton Then
                 ' The snapshot is taken before any change. This lets MouseUp detect whether
                 ' anything moved.
                 mfX1Orig = mfX1
@@ -786,61 +786,61 @@ Option Explicit On
         'and logs the stack as well as the native stack (if available)
         Try
             Select Case nPropId
-                Case EldeLin.enuPCDGraphLine.PCDLINE_LINESTYLE
+                Case enuPCDGraphLine.PCDLINE_LINESTYLE
                     moSettings.lLineStyle = Value
 
-                Case EldeLin.enuPCDGraphLine.PCDLINE_LINEWIDTH
+                Case enuPCDGraphLine.PCDLINE_LINEWIDTH
                     moSettings.lLineWidth = Value
 
-                Case EldeLin.enuPCDGraphLine.PCDLINE_COLOR
+                Case enuPCDGraphLine.PCDLINE_COLOR
                     moSettings.lColor = Value
 
-                Case EldeLin.enuPCDGraphLine.PCDLINE_X1
+                Case enuPCDGraphLine.PCDLINE_X1
                     ' Without a data provider, dates cannot be converted to bar offsets, so X
                     ' updates are ignored.
                     If moDP IsNot Nothing Then
                         mfX1 = ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     End If
 
-                Case EldeLin.enuPCDGraphLine.PCDLINE_X2
+                Case enuPCDGraphLine.PCDLINE_X2
                     If moDP IsNot Nothing Then
                         mfX2 = ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     End If
 
-                Case EldeLin.enuPCDGraphLine.PCDLINE_Y1
+                Case enuPCDGraphLine.PCDLINE_Y1
                     mfY1 = Value
 
-                Case EldeLin.enuPCDGraphLine.PCDLINE_Y2
+                Case enuPCDGraphLine.PCDLINE_Y2
                     mfY2 = Value
 
-                Case EldeLin.enuPCDGraphLine.PCDLINE_TAG
+                Case enuPCDGraphLine.PCDLINE_TAG
                     moSettings.lTag = Value
 
-                Case EldeLin.enuPCDGraphGeneric.PCDGRA_GRAPH_TYPE
+                Case enuPCDGraphGeneric.PCDGRA_GRAPH_TYPE
                     moSettings.GraphType = Value
 
-                Case EldeLin.enuPCDGraphGeneric.PCDGRA_CHART_ZONE
+                Case enuPCDGraphGeneric.PCDGRA_CHART_ZONE
                     moSettings.nChartZone = Value
 
-                Case EldeLin.enuPCDGraphGeneric.PCDGRA_PERIODICITY
+                Case enuPCDGraphGeneric.PCDGRA_PERIODICITY
                     moSettings.nPeriod = Value
 
-                Case EldeLin.enuPCDGraphGeneric.PCDGRA_COMPRESSION
+                Case enuPCDGraphGeneric.PCDGRA_COMPRESSION
                     moSettings.nCompression = Value
 
-                Case EldeLin.enuPCDGraphGeneric.PCDGRA_EXCHANGE
+                Case enuPCDGraphGeneric.PCDGRA_EXCHANGE
                     moSettings.sTPExchange = Value
 
-                Case EldeLin.enuPCDGraphGeneric.PCDGRA_SAT
+                Case enuPCDGraphGeneric.PCDGRA_SAT
                     moSettings.bShowAcrossTimeframes = Value
                     ' Only the across-timeframes flag triggers a change notification, because it
                     ' changes where the saved dates map on the chart.
                     bRefresh = True
 
                 ' Symbol and investor mode are accepted and ignored.
-                Case EldeLin.enuPCDGraphGeneric.PCDGRA_SYMBOL
+                Case enuPCDGraphGeneric.PCDGRA_SYMBOL
 
-                Case EldeLin.enuPCDGraphGeneric.PCDGRA_INVESTOR_MODE
+                Case enuPCDGraphGeneric.PCDGRA_INVESTOR_MODE
 
             End Select
 
@@ -909,7 +909,7 @@ Option Explicit On
             Dim sNativeStack As String = String.Empty
 
             Try
-                Type = EldeLin.enuGraphType.PCDGRA_FIBONACCI_ARC
+                Type = enuGraphType.enuGraphTypeFibonacciArc
 
             Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
                 EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, False)
@@ -1016,22 +1016,22 @@ Option Explicit On
         nOldLineWidth = moPCD.LineWidth
 
         ' Set drawmode
-        moPCD.DrawMode = IIf(mbMouseIn, EldeLin.enuPCDDrawMode.PCDXorPen, EldeLin.enuPCDDrawMode.PCDCopyPen)
+        moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
 
         ' Set line
-        moPCD.LineStyle = EldeLin.enuLineStyle.PCDSolid
+        moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
         ' Handles use a thin solid line whatever the drawing's style. Style, width and draw mode
         ' are put back afterwards.
         moPCD.LineWidth = 1
         moPCD.ForeColor = moSettings.lColor
 
         ' Draw selection points
-        moPCD.DrawScale = EldeLin.enuPCDScale.PCDTwipsScale
+        moPCD.DrawScale = enuScales.enuScaleScreen
 
         ' Each handle is a box reaching 3 units either side of its endpoint. This matches the
         ' 3-unit hit tolerance in DoSelection.
-        moPCD.Line(EldeLin.enuPCDLineType.PCDLINE_TYPE_SELECTION, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, 0, OSUtility.modGraphUtils.HighLightColor(moPCD.BackColor))
-        moPCD.Line(EldeLin.enuPCDLineType.PCDLINE_TYPE_SELECTION, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, 0, OSUtility.modGraphUtils.HighLightColor(moPCD.BackColor))
+        moPCD.Line(enuLineFlags.B, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, 0, OSUtility.modGraphUtils.HighLightColor(moPCD.BackColor))
+        moPCD.Line(enuLineFlags.B, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, 0, OSUtility.modGraphUtils.HighLightColor(moPCD.BackColor))
 
         moPCD.LineStyle = nOldLineStyle
         moPCD.LineWidth = nOldLineWidth
@@ -1117,5 +1117,9 @@ Option Explicit On
     End Function
 
 #End Region
+
+    Public Sub New()
+        moSettings = New CDrawsettingsFibonacciArc
+    End Sub
 
 End Class

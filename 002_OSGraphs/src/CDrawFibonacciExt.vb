@@ -9,8 +9,6 @@ Imports OSGraphs.modGraphMain
 ''' COM-visible drawing with fixed GUIDs. Changing them breaks callers registered against the
 ''' existing class and interface ids.
 ''' </summary>
-<Guid("B380E4B0-247A-4D07-83B9-6E47B0DE4DA3")> _
-<ClassInterface(ClassInterfaceType.None)> _
 <ComClass("B380E4B0-247A-4D07-83B9-6E47B0DE4DA3", "B2E799E2-AC48-4EF2-B1E6-73EBB8397E68")> _
 Public Class CDrawFibonacciExt
     Inherits CGraphBase
@@ -102,7 +100,7 @@ Public Class CDrawFibonacciExt
             ' While a drag is in progress the drawing is painted in XOR mode, so painting the same
             ' shape twice erases it. The mouse handlers rely on this to remove the old position
             ' before drawing the new one. In pen mode a second pass does not erase.
-            moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuXor, enuPCDDrawMode.enuPen), enuPCDDrawMode)
+            moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)
             moPCD.DrawScale = mlScale
 
             'actual trendline
@@ -116,12 +114,12 @@ Public Class CDrawFibonacciExt
             For nIndex = 0 To mafY.Length - 1
                 DrawLabel(FormatPrice(mafY(nIndex)), mfX2, mafY(nIndex), True)
                 DrawLabel(Format(mafRatios(nIndex) * 100, "") & "%", mfX3, mafY(nIndex), False)
-                moPCD.Line(0, mfX2, mafY(nIndex), mfX3, mafY(nIndex), , moSettings.lColor)
+                moPCD.Line(0, mfX2, mafY(nIndex), mfX3, mafY(nIndex), 0, moSettings.lColor)
             Next
 
             ' The dashed segment joins point 1 to point 2, the move the levels are projected from.
-            moPCD.LineStyle = enuLineStyle.enuLineDash
-            moPCD.Line(0, mfX1, mfY1, mfX2, mfY2, , moSettings.lColor)
+            moPCD.LineStyle = enuLineStyle.enuLineStyleDash
+            moPCD.Line(0, mfX1, mfY1, mfX2, mfY2, 0, moSettings.lColor)
 
             ' DrawScale is reset to 0 so later device-coordinate drawing on the shared picture is
             ' not scaled.
@@ -319,7 +317,7 @@ Public Class CDrawFibonacciExt
                 If moPCD.GetDefaultSettings(moSettings.GraphType, vDefault) Then
                     SetDefaultSettings(CType(vDefault, Byte()))
                 Else
-                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPCDPaletteForeground)
+                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
                 End If
                 moSettings.nPeriod = moDP.Periodicity
                 moSettings.nCompression = moDP.Compression
@@ -694,7 +692,7 @@ Public Class CDrawFibonacciExt
 
             Try
 
-                Type = enuGraphType.enuFibonacciExt
+                Type = enuGraphType.enuGraphTypeFibonacciExt
 
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sError)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
@@ -879,16 +877,16 @@ Public Class CDrawFibonacciExt
         nOldLineStyle = moPCD.LineStyle
         nOldLineWidth = moPCD.LineWidth
 
-        moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuXor, enuPCDDrawMode.enuPen), enuPCDDrawMode)
-        moPCD.LineStyle = enuLineStyle.enuLineSolid
+        moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)
+        moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
         moPCD.LineWidth = 1
         moPCD.ForeColor = moSettings.lColor
         moPCD.DrawScale = 0
         ' Each handle is a square 3 device pixels around the point in every direction, drawn with
         ' DrawScale 0 because the corners are device coordinates.
-        moPCD.Line(enuPCDLineMode.pcdLineModeSquare, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, , HighLightColor(moPCD.BackColor))
-        moPCD.Line(enuPCDLineMode.pcdLineModeSquare, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, , HighLightColor(moPCD.BackColor))
-        moPCD.Line(enuPCDLineMode.pcdLineModeSquare, fX3 - 3, fY3 - 3, fX3 + 3, fY3 + 3, , HighLightColor(moPCD.BackColor))
+        moPCD.Line(enuLineFlags.B, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, 0, HighLightColor(moPCD.BackColor))
+        moPCD.Line(enuLineFlags.B, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, 0, HighLightColor(moPCD.BackColor))
+        moPCD.Line(enuLineFlags.B, fX3 - 3, fY3 - 3, fX3 + 3, fY3 + 3, 0, HighLightColor(moPCD.BackColor))
         moPCD.LineStyle = nOldLineStyle
         moPCD.LineWidth = nOldLineWidth
         moPCD.DrawMode = nDrawMode
@@ -1039,11 +1037,11 @@ Public Class CDrawFibonacciExt
         If bShowAtLeft Then
             fX1 = moPCD.XUserToDev(fX - fX0, mlScale)
             fY1 = moPCD.YUserToDev(fY + fY0, mlScale)
-            moPCD.Text(sLabel, fX1, fY1, , , moPCD.Palette(enuPCDPalette.enuPCDPaletteControlText), , enuTextFormat.pcdTextFormatLeft)
+            moPCD.Text(sLabel, fX1, fY1, 0, 0, moPCD.Palette(enuPCDPalette.enuPalGraphText), Nothing, enuTextFormat.enuTextFormatLeft)
         Else
             fX1 = moPCD.XUserToDev(fX + fX0, mlScale)
             fY1 = moPCD.YUserToDev(fY + fY0, mlScale)
-            moPCD.Text(sLabel, fX1, fY1, , , moPCD.Palette(enuPCDPalette.enuPCDPaletteControlText), , enuTextFormat.pcdTextFormatRight)
+            moPCD.Text(sLabel, fX1, fY1, 0, 0, moPCD.Palette(enuPCDPalette.enuPalGraphText), Nothing, enuTextFormat.enuTextFormatRight)
         End If
         moPCD.DrawScale = nOldScale
 
@@ -1068,4 +1066,8 @@ Public Class CDrawFibonacciExt
         FormatPrice = Format(fPrice, sFormat)
 
     End Function
+    Public Sub New()
+        moSettings = New CDrawSettingsFibonacciExt
+    End Sub
+
 End Class

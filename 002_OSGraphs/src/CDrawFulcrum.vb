@@ -4,7 +4,6 @@ Imports OSUtility.modGraphUtils
 Imports EldeLin.modDataStructures
 Imports EldeLin.modConstants
 Imports EldeLin
-Imports EldeLin.IOrder
 Imports EldeLin.IObjectiveSignal
 Imports EldeLin.modOTError
 Imports OSUtility
@@ -94,8 +93,8 @@ Public Class CDrawFulcrum
     Private moSettings As CDrawSettingsFulcrum
     Private mfTradingCushion As Single
     Private mfFulcrumCushion As Single
-    Private mnTradingCushionUnit As enuOffsetUnit
-    Private mnFulcrumCushionUnit As enuOffsetUnit
+    Private mnTradingCushionUnit As IOrder.enuOffsetUnit
+    Private mnFulcrumCushionUnit As IOrder.enuOffsetUnit
     Private mbTradingCushionActive As Boolean
     Private mbFulcrumCushionActive As Boolean
     Private mnATRPeriods As Integer
@@ -210,13 +209,11 @@ Public Class CDrawFulcrum
                     'drawing properties of this graph that are stored in CDrawSettings must be accessed thru the settings object            
                 Case GRAPH_PROP.enuType
                     GetProperties = moSettings.GraphType()
-                ' enuPeriod reads nChartZone, enuCompression reads nPeriod and enuGraphCompression
-                ' reads nCompression. SetProperties uses the same mapping.
-                Case GRAPH_PROP.enuPeriod
+                Case GRAPH_PROP.enuChartZone
                     GetProperties = moSettings.nChartZone
-                Case GRAPH_PROP.enuCompression
+                Case GRAPH_PROP.enuPeriod
                     GetProperties = moSettings.nPeriod
-                Case GRAPH_PROP.enuGraphCompression
+                Case GRAPH_PROP.enuCompression
                     GetProperties = moSettings.nCompression
                 Case GRAPH_PROP.enuTPExchange
                     GetProperties = moSettings.sTPExchange
@@ -290,9 +287,9 @@ Public Class CDrawFulcrum
                 Case GRAPH_PROP.enuFulcrumCushion
                     mfFulcrumCushion = CSng(Value)
                 Case GRAPH_PROP.enuTradingCushionUnit
-                    mnTradingCushionUnit = CType(Value, enuOffsetUnit)
+                    mnTradingCushionUnit = CType(Value, IOrder.enuOffsetUnit)
                 Case GRAPH_PROP.enuFulcrumCushionUnit
-                    mnFulcrumCushionUnit = CType(Value, enuOffsetUnit)
+                    mnFulcrumCushionUnit = CType(Value, IOrder.enuOffsetUnit)
                 Case GRAPH_PROP.enuATRPeriods
                     mnATRPeriods = CInt(Value)
                 Case GRAPH_PROP.enuDateActivated
@@ -325,11 +322,11 @@ Public Class CDrawFulcrum
                     End If
 
                     'drawing properties of this graph that are stored in CDrawSettings must be set thru the settings object
-                Case GRAPH_PROP.enuPeriod
+                Case GRAPH_PROP.enuChartZone
                     moSettings.nChartZone = CByte(Value)
-                Case GRAPH_PROP.enuCompression
+                Case GRAPH_PROP.enuPeriod
                     moSettings.nPeriod = CType(Value, enuPeriodicity)
-                Case GRAPH_PROP.enuGraphCompression
+                Case GRAPH_PROP.enuCompression
                     moSettings.nCompression = CShort(Value)
                 Case GRAPH_PROP.enuTPExchange
                     moSettings.sTPExchange = CStr(Value)
@@ -514,7 +511,7 @@ Public Class CDrawFulcrum
                     ' defaults, only lColor is set from the palette.
                     SetDefaultSettings(CType(vDefaultSettings, Byte()))
                 Else
-                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPCDPaletteFulcrum)
+                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
                 End If
 
                 moSettings.nPeriod = moDP.Periodicity
@@ -602,7 +599,7 @@ Public Class CDrawFulcrum
             'save the current drawing mode
             nDrawMode = moPCD.DrawMode
             'set the drawing color depending on mouse overs
-            moPCD.DrawMode = CType(IIf(mbMouseIn, EldeLin.enuPCDDrawMode.enuPCDDrawModeHighlight, EldeLin.enuPCDDrawMode.enuPCDDrawModeCopyPen), EldeLin.enuPCDDrawMode)
+            moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), EldeLin.enuPCDDrawMode)
             moPCD.DrawScale = mlScale
 
             'use the settings for line style and width
@@ -617,17 +614,17 @@ Public Class CDrawFulcrum
             ' both ends, so the bands run parallel to the fulcrum line. fX1USScaled and
             ' fX2USScaled hold the upper fulcrum-cushion prices at start and end; fY1USScaled and
             ' fY2USScaled hold the lower ones.
-            fX1USScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfFulcrumCushion, enuOffsetDirection.enuOffsetDirectionFromAbove, mnFulcrumCushionUnit, mfY1, False))
-            fX2USScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfFulcrumCushion, enuOffsetDirection.enuOffsetDirectionFromAbove, mnFulcrumCushionUnit, mfY2, False))
-            fY1USScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfFulcrumCushion, enuOffsetDirection.enuOffsetDirectionFromBelow, mnFulcrumCushionUnit, mfY1, False))
-            fY2USScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfFulcrumCushion, enuOffsetDirection.enuOffsetDirectionFromBelow, mnFulcrumCushionUnit, mfY2, False))
+            fX1USScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfFulcrumCushion, IOrder.enuOffsetDirection.enuAbovePriorFill, mnFulcrumCushionUnit, mfY1, False))
+            fX2USScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfFulcrumCushion, IOrder.enuOffsetDirection.enuAbovePriorFill, mnFulcrumCushionUnit, mfY2, False))
+            fY1USScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfFulcrumCushion, IOrder.enuOffsetDirection.enuBelowPriorFill, mnFulcrumCushionUnit, mfY1, False))
+            fY2USScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfFulcrumCushion, IOrder.enuOffsetDirection.enuBelowPriorFill, mnFulcrumCushionUnit, mfY2, False))
 
             ' fY2minATRUSScaled and fY2plusATRUSScaled hold the upper trading-cushion prices at
             ' start and end; the two PTS values hold the lower ones.
-            fY2minATRUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfTradingCushion, enuOffsetDirection.enuOffsetDirectionFromAbove, mnTradingCushionUnit, mfY1, False))
-            fY2plusATRUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfTradingCushion, enuOffsetDirection.enuOffsetDirectionFromAbove, mnTradingCushionUnit, mfY2, False))
-            fY2minPTSUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfTradingCushion, enuOffsetDirection.enuOffsetDirectionFromBelow, mnTradingCushionUnit, mfY1, False))
-            fY2plusPTSUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfTradingCushion, enuOffsetDirection.enuOffsetDirectionFromBelow, mnTradingCushionUnit, mfY2, False))
+            fY2minATRUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfTradingCushion, IOrder.enuOffsetDirection.enuAbovePriorFill, mnTradingCushionUnit, mfY1, False))
+            fY2plusATRUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfTradingCushion, IOrder.enuOffsetDirection.enuAbovePriorFill, mnTradingCushionUnit, mfY2, False))
+            fY2minPTSUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfTradingCushion, IOrder.enuOffsetDirection.enuBelowPriorFill, mnTradingCushionUnit, mfY1, False))
+            fY2plusPTSUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfTradingCushion, IOrder.enuOffsetDirection.enuBelowPriorFill, mnTradingCushionUnit, mfY2, False))
 
             ' The fulcrum line is drawn first and the bands after it. Every call ends at mfX2.
             DrawFulcrumLine(mfX1, mfY1, mfX2, mfY2, mfX2, moSettings.nFulcrumStyle, moSettings.nFulcrumColor, moSettings.nFulcrumWidth)
@@ -675,7 +672,7 @@ Public Class CDrawFulcrum
             nSelected = DoSelection(fX, fY, fOri_X, fOri_Y, fWidth, fHeight)
 
             'if not left button, skip editing
-            If (nButton And EldeLin.enuMouseButtons.enuMouseButtonLeft) = 0 Then GoTo NonClick
+            If (nButton And enuMouseButtons.enuLeftButton) = 0 Then GoTo NonClick
 
             'begin editing graph by getting original extents of graph, chart, and X/Y
             mfX1Orig = mfX1
@@ -770,41 +767,41 @@ NonClick:
             Select Case mnSelect
                 Case enuSelect.enuSelectTradingAbove
                     Dim dUpper As Single
-                    dUpper = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfFulcrumCushion, enuOffsetDirection.enuOffsetDirectionFromAbove, mnFulcrumCushionUnit, fMidPrice, False))
+                    dUpper = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfFulcrumCushion, IOrder.enuOffsetDirection.enuAbovePriorFill, mnFulcrumCushionUnit, fMidPrice, False))
                     ' OrElse binds looser than AndAlso. The test reads: the cursor is above the
                     ' upper fulcrum-cushion band, or, with that cushion off, above the fulcrum
                     ' price. The new cushion is the absolute offset from fMidPrice in the trading
                     ' unit. In points, a mid price of 100 and a cursor at 104 give 4.
                     If fNewY - dUpper > 0 OrElse Not mbFulcrumCushionActive AndAlso fNewY - fMidPrice > 0 Then
-                        mfTradingCushion = CSng(System.Math.Abs(CalculateOffset(moDP, nFirstBarAfterTrade, enuOffsetDirection.enuOffsetDirectionFromAbove, _
+                        mfTradingCushion = CSng(System.Math.Abs(CalculateOffset(moDP, nFirstBarAfterTrade, IOrder.enuOffsetDirection.enuAbovePriorFill, _
                                 mnTradingCushionUnit, mnATRPeriods, fMidPrice, fNewY, moDP.TickSize, False)))
                     End If
                 Case enuSelect.enuSelectTradingBelow
                     Dim dLower As Single
-                    dLower = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfFulcrumCushion, enuOffsetDirection.enuOffsetDirectionFromBelow, mnFulcrumCushionUnit, fMidPrice, False))
+                    dLower = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfFulcrumCushion, IOrder.enuOffsetDirection.enuBelowPriorFill, mnFulcrumCushionUnit, fMidPrice, False))
                     ' Mirror of the case above: the cursor must be below the lower fulcrum-cushion
                     ' band, or below the fulcrum price when that cushion is off.
                     If dLower - fNewY > 0 OrElse Not mbFulcrumCushionActive AndAlso fMidPrice - fNewY > 0 Then
-                        mfTradingCushion = CSng(System.Math.Abs(CalculateOffset(moDP, nFirstBarAfterTrade, enuOffsetDirection.enuOffsetDirectionFromBelow, _
+                        mfTradingCushion = CSng(System.Math.Abs(CalculateOffset(moDP, nFirstBarAfterTrade, IOrder.enuOffsetDirection.enuBelowPriorFill, _
                                 mnTradingCushionUnit, mnATRPeriods, fMidPrice, fNewY, moDP.TickSize, False)))
                     End If
                 Case enuSelect.enuSelectFulcrumAbove
                     Dim dTrade As Single
-                    dTrade = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfTradingCushion, enuOffsetDirection.enuOffsetDirectionFromAbove, mnTradingCushionUnit, fMidPrice, False))
+                    dTrade = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfTradingCushion, IOrder.enuOffsetDirection.enuAbovePriorFill, mnTradingCushionUnit, fMidPrice, False))
                     ' The upper fulcrum cushion must stay above the fulcrum price. While the
                     ' trading cushion is shown, it must also stay below the upper trading band,
                     ' which keeps the order fulcrum, fulcrum cushion, trading cushion.
                     If fNewY - fMidPrice > 0 And (dTrade - fNewY > 0 OrElse Not mbTradingCushionActive AndAlso fNewY - fMidPrice > 0) Then
-                        mfFulcrumCushion = CSng(System.Math.Abs(CalculateOffset(moDP, nFirstBarAfterTrade, enuOffsetDirection.enuOffsetDirectionFromAbove, _
+                        mfFulcrumCushion = CSng(System.Math.Abs(CalculateOffset(moDP, nFirstBarAfterTrade, IOrder.enuOffsetDirection.enuAbovePriorFill, _
                                 mnFulcrumCushionUnit, mnATRPeriods, fMidPrice, fNewY, moDP.TickSize, False)))
                     End If
                 Case enuSelect.enuSelectFulcrumBelow
                     Dim dTrade As Single
-                    dTrade = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfTradingCushion, enuOffsetDirection.enuOffsetDirectionFromBelow, mnTradingCushionUnit, fMidPrice, False))
+                    dTrade = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfTradingCushion, IOrder.enuOffsetDirection.enuBelowPriorFill, mnTradingCushionUnit, fMidPrice, False))
                     ' Mirror below the line: the cursor must be under the fulcrum price and, while
                     ' the trading cushion is shown, above the lower trading band.
                     If fMidPrice - fNewY > 0 And (fNewY - dTrade > 0 OrElse Not mbTradingCushionActive AndAlso fMidPrice - fNewY > 0) Then
-                        mfFulcrumCushion = CSng(System.Math.Abs(CalculateOffset(moDP, nFirstBarAfterTrade, enuOffsetDirection.enuOffsetDirectionFromBelow, _
+                        mfFulcrumCushion = CSng(System.Math.Abs(CalculateOffset(moDP, nFirstBarAfterTrade, IOrder.enuOffsetDirection.enuBelowPriorFill, _
                                 mnFulcrumCushionUnit, mnATRPeriods, fMidPrice, fNewY, moDP.TickSize, False)))
                     End If
                 Case enuSelect.enuSelectPoint1
@@ -979,7 +976,7 @@ EditingTradeParams:
                     Return False
                 End If
 
-                If moSettings.GraphType = EldeLin.enuGraphType.enuGraphTypeLinearRegression Then
+                If moSettings.GraphType = enuGraphType.enuGraphTypeRegressionChannel Then
 
                     'neither point is inside, an update is needed
                     If Not (bP1Inside Or bP2Inside) Then
@@ -1080,15 +1077,15 @@ EditingTradeParams:
         nFirstBarAfterTrade = moDP.FindRecordByDate(mdDateActivated)
         If nFirstBarAfterTrade < 0 Then nFirstBarAfterTrade = nLastRec
 
-        fY1minATRUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfFulcrumCushion, enuOffsetDirection.enuOffsetDirectionFromAbove, mnFulcrumCushionUnit, mfY1, False))
-        fY1plusATRUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfFulcrumCushion, enuOffsetDirection.enuOffsetDirectionFromBelow, mnFulcrumCushionUnit, mfY1, False))
-        fY1minPTSUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfTradingCushion, enuOffsetDirection.enuOffsetDirectionFromAbove, mnTradingCushionUnit, mfY1, False))
-        fY1plusPTSUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfTradingCushion, enuOffsetDirection.enuOffsetDirectionFromBelow, mnTradingCushionUnit, mfY1, False))
+        fY1minATRUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfFulcrumCushion, IOrder.enuOffsetDirection.enuAbovePriorFill, mnFulcrumCushionUnit, mfY1, False))
+        fY1plusATRUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfFulcrumCushion, IOrder.enuOffsetDirection.enuBelowPriorFill, mnFulcrumCushionUnit, mfY1, False))
+        fY1minPTSUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfTradingCushion, IOrder.enuOffsetDirection.enuAbovePriorFill, mnTradingCushionUnit, mfY1, False))
+        fY1plusPTSUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfTradingCushion, IOrder.enuOffsetDirection.enuBelowPriorFill, mnTradingCushionUnit, mfY1, False))
 
-        fY2minATRUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfFulcrumCushion, enuOffsetDirection.enuOffsetDirectionFromAbove, mnFulcrumCushionUnit, mfY2, False))
-        fY2plusATRUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfFulcrumCushion, enuOffsetDirection.enuOffsetDirectionFromBelow, mnFulcrumCushionUnit, mfY2, False))
-        fY2minPTSUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfTradingCushion, enuOffsetDirection.enuOffsetDirectionFromAbove, mnTradingCushionUnit, mfY2, False))
-        fY2plusPTSUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfTradingCushion, enuOffsetDirection.enuOffsetDirectionFromBelow, mnTradingCushionUnit, mfY2, False))
+        fY2minATRUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfFulcrumCushion, IOrder.enuOffsetDirection.enuAbovePriorFill, mnFulcrumCushionUnit, mfY2, False))
+        fY2plusATRUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfFulcrumCushion, IOrder.enuOffsetDirection.enuBelowPriorFill, mnFulcrumCushionUnit, mfY2, False))
+        fY2minPTSUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfTradingCushion, IOrder.enuOffsetDirection.enuAbovePriorFill, mnTradingCushionUnit, mfY2, False))
+        fY2plusPTSUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfTradingCushion, IOrder.enuOffsetDirection.enuBelowPriorFill, mnTradingCushionUnit, mfY2, False))
 
         'convert to device coordinates
         fXStart = moPCD.XUserToDev(mfX1, mlScale)
@@ -1114,42 +1111,42 @@ EditingTradeParams:
         nOldLineWidth = moPCD.LineWidth
 
         'set the drawing color depending on mouse overs
-        moPCD.DrawMode = CType(IIf(mbMouseIn, EldeLin.enuPCDDrawMode.enuPCDDrawModeHighlight, EldeLin.enuPCDDrawMode.enuPCDDrawModeCopyPen), EldeLin.enuPCDDrawMode)
+        moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), EldeLin.enuPCDDrawMode)
         moPCD.LineStyle = CType(0, enuLineStyle)
         moPCD.LineWidth = 1
         moPCD.DrawScale = 0
 
         If mbFulcrumCushionActive Then
             'draw START point
-            moPCD.Line(CShort(EldeLin.enuPCDMisc.enuMiscSetDevScale), (fXStart - 3), (fY1minATRUSScaled - 3), (fXStart + 3), (fY1minATRUSScaled + 3), 0, HighLightColor(moPCD.BackColor))
-            moPCD.Line(CShort(EldeLin.enuPCDMisc.enuMiscSetDevScale), (fXStart - 3), (fY1plusATRUSScaled - 3), (fXStart + 3), (fY1plusATRUSScaled + 3), 0, HighLightColor(moPCD.BackColor))
+            moPCD.Line(CShort(enuLineFlags.B), (fXStart - 3), (fY1minATRUSScaled - 3), (fXStart + 3), (fY1minATRUSScaled + 3), 0, HighLightColor(moPCD.BackColor))
+            moPCD.Line(CShort(enuLineFlags.B), (fXStart - 3), (fY1plusATRUSScaled - 3), (fXStart + 3), (fY1plusATRUSScaled + 3), 0, HighLightColor(moPCD.BackColor))
 
             'draw END point
             fY2minATRUSScaled = CalculateY(fXStart, fXEnd, fXEnd, fY1minATRUSScaled, fY2minATRUSScaled)
             fY2plusATRUSScaled = CalculateY(fXStart, fXEnd, fXEnd, fY1plusATRUSScaled, fY2plusATRUSScaled)
-            moPCD.Line(CShort(EldeLin.enuPCDMisc.enuMiscSetDevScale), (fXEnd - 3), (fY2minATRUSScaled - 3), (fXEnd + 3), (fY2minATRUSScaled + 3), 0, HighLightColor(moPCD.BackColor))
-            moPCD.Line(CShort(EldeLin.enuPCDMisc.enuMiscSetDevScale), (fXEnd - 3), (fY2plusATRUSScaled - 3), (fXEnd + 3), (fY2plusATRUSScaled + 3), 0, HighLightColor(moPCD.BackColor))
+            moPCD.Line(CShort(enuLineFlags.B), (fXEnd - 3), (fY2minATRUSScaled - 3), (fXEnd + 3), (fY2minATRUSScaled + 3), 0, HighLightColor(moPCD.BackColor))
+            moPCD.Line(CShort(enuLineFlags.B), (fXEnd - 3), (fY2plusATRUSScaled - 3), (fXEnd + 3), (fY2plusATRUSScaled + 3), 0, HighLightColor(moPCD.BackColor))
         End If
 
 
         If mbTradingCushionActive Then
             'draw START point
-            moPCD.Line(CShort(EldeLin.enuPCDMisc.enuMiscSetDevScale), (fXStart - 3), (fY1minPTSUSScaled - 3), (fXStart + 3), (fY1minPTSUSScaled + 3), 0, HighLightColor(moPCD.BackColor))
-            moPCD.Line(CShort(EldeLin.enuPCDMisc.enuMiscSetDevScale), (fXStart - 3), (fY1plusPTSUSScaled - 3), (fXStart + 3), (fY1plusPTSUSScaled + 3), 0, HighLightColor(moPCD.BackColor))
+            moPCD.Line(CShort(enuLineFlags.B), (fXStart - 3), (fY1minPTSUSScaled - 3), (fXStart + 3), (fY1minPTSUSScaled + 3), 0, HighLightColor(moPCD.BackColor))
+            moPCD.Line(CShort(enuLineFlags.B), (fXStart - 3), (fY1plusPTSUSScaled - 3), (fXStart + 3), (fY1plusPTSUSScaled + 3), 0, HighLightColor(moPCD.BackColor))
 
             'draw END point
             fY2minPTSUSScaled = CalculateY(fXStart, fXEnd, fXEnd, fY1minPTSUSScaled, fY2minPTSUSScaled)
             fY2plusPTSUSScaled = CalculateY(fXStart, fXEnd, fXEnd, fY1plusPTSUSScaled, fY2plusPTSUSScaled)
-            moPCD.Line(CShort(EldeLin.enuPCDMisc.enuMiscSetDevScale), (fXEnd - 3), (fY2minPTSUSScaled - 3), (fXEnd + 3), (fY2minPTSUSScaled + 3), 0, HighLightColor(moPCD.BackColor))
-            moPCD.Line(CShort(EldeLin.enuPCDMisc.enuMiscSetDevScale), (fXEnd - 3), (fY2plusPTSUSScaled - 3), (fXEnd + 3), (fY2plusPTSUSScaled + 3), 0, HighLightColor(moPCD.BackColor))
+            moPCD.Line(CShort(enuLineFlags.B), (fXEnd - 3), (fY2minPTSUSScaled - 3), (fXEnd + 3), (fY2minPTSUSScaled + 3), 0, HighLightColor(moPCD.BackColor))
+            moPCD.Line(CShort(enuLineFlags.B), (fXEnd - 3), (fY2plusPTSUSScaled - 3), (fXEnd + 3), (fY2plusPTSUSScaled + 3), 0, HighLightColor(moPCD.BackColor))
         End If
 
         'draw START point
-        moPCD.Line(CShort(EldeLin.enuPCDMisc.enuMiscSetDevScale), (fXStart - 3), (fYStart - 3), (fXStart + 3), (fYStart + 3), 0, HighLightColor(moPCD.BackColor))
+        moPCD.Line(CShort(enuLineFlags.B), (fXStart - 3), (fYStart - 3), (fXStart + 3), (fYStart + 3), 0, HighLightColor(moPCD.BackColor))
         'draw MID point
-        moPCD.Line(CShort(EldeLin.enuPCDMisc.enuMiscSetDevScale), (fXMid - 3), (fYMid - 3), (fXMid + 3), (fYMid + 3), 0, HighLightColor(moPCD.BackColor))
+        moPCD.Line(CShort(enuLineFlags.B), (fXMid - 3), (fYMid - 3), (fXMid + 3), (fYMid + 3), 0, HighLightColor(moPCD.BackColor))
         'draw END point
-        moPCD.Line(CShort(EldeLin.enuPCDMisc.enuMiscSetDevScale), (fXEnd - 3), (fYEnd - 3), (fXEnd + 3), (fYEnd + 3), 0, HighLightColor(moPCD.BackColor))
+        moPCD.Line(CShort(enuLineFlags.B), (fXEnd - 3), (fYEnd - 3), (fXEnd + 3), (fYEnd + 3), 0, HighLightColor(moPCD.BackColor))
 
         moPCD.LineStyle = nOldLineStyle
         moPCD.LineWidth = nOldLineWidth
@@ -1205,15 +1202,15 @@ EditingTradeParams:
         nFirstBarAfterTrade = moDP.FindRecordByDate(mdDateActivated)
         If nFirstBarAfterTrade < 0 Then nFirstBarAfterTrade = nLastRec
 
-        fY1minATRUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfFulcrumCushion, enuOffsetDirection.enuOffsetDirectionFromAbove, mnFulcrumCushionUnit, mfY1, False))
-        fY1plusATRUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfFulcrumCushion, enuOffsetDirection.enuOffsetDirectionFromBelow, mnFulcrumCushionUnit, mfY1, False))
-        fY1minPTSUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfTradingCushion, enuOffsetDirection.enuOffsetDirectionFromAbove, mnTradingCushionUnit, mfY1, False))
-        fY1plusPTSUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfTradingCushion, enuOffsetDirection.enuOffsetDirectionFromBelow, mnTradingCushionUnit, mfY1, False))
+        fY1minATRUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfFulcrumCushion, IOrder.enuOffsetDirection.enuAbovePriorFill, mnFulcrumCushionUnit, mfY1, False))
+        fY1plusATRUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfFulcrumCushion, IOrder.enuOffsetDirection.enuBelowPriorFill, mnFulcrumCushionUnit, mfY1, False))
+        fY1minPTSUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfTradingCushion, IOrder.enuOffsetDirection.enuAbovePriorFill, mnTradingCushionUnit, mfY1, False))
+        fY1plusPTSUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfTradingCushion, IOrder.enuOffsetDirection.enuBelowPriorFill, mnTradingCushionUnit, mfY1, False))
 
-        fY2minATRUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfFulcrumCushion, enuOffsetDirection.enuOffsetDirectionFromAbove, mnFulcrumCushionUnit, mfY2, False))
-        fY2plusATRUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfFulcrumCushion, enuOffsetDirection.enuOffsetDirectionFromBelow, mnFulcrumCushionUnit, mfY2, False))
-        fY2minPTSUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfTradingCushion, enuOffsetDirection.enuOffsetDirectionFromAbove, mnTradingCushionUnit, mfY2, False))
-        fY2plusPTSUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfTradingCushion, enuOffsetDirection.enuOffsetDirectionFromBelow, mnTradingCushionUnit, mfY2, False))
+        fY2minATRUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfFulcrumCushion, IOrder.enuOffsetDirection.enuAbovePriorFill, mnFulcrumCushionUnit, mfY2, False))
+        fY2plusATRUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfFulcrumCushion, IOrder.enuOffsetDirection.enuBelowPriorFill, mnFulcrumCushionUnit, mfY2, False))
+        fY2minPTSUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfTradingCushion, IOrder.enuOffsetDirection.enuAbovePriorFill, mnTradingCushionUnit, mfY2, False))
+        fY2plusPTSUSScaled = CSng(GetPriceFromOffset(moDP, nFirstBarAfterTrade, mnATRPeriods, mfTradingCushion, IOrder.enuOffsetDirection.enuBelowPriorFill, mnTradingCushionUnit, mfY2, False))
 
         'convert to device coordinates
         fStartX = moPCD.XUserToDev(mfX1, mlScale)
@@ -1352,7 +1349,7 @@ BoxExit:
         nOldWidth = moPCD.LineWidth
         moPCD.LineStyle = nStyle
         moPCD.LineWidth = nWidth
-        moPCD.Line(CShort(EldeLin.enuPCDMisc.enuMiscSetUserScale), fX1, fY1, fExpiredTBO, fY2UserNew, 0, nColor)
+        moPCD.Line(CShort(0), fX1, fY1, fExpiredTBO, fY2UserNew, 0, nColor)
         moPCD.LineStyle = nOldStyle
         moPCD.LineWidth = nOldWidth
     End Sub
@@ -1388,11 +1385,11 @@ BoxExit:
 
         If Not oDP Is Nothing Then
             If oDP.NumRec > 0 Then
-                If goGlobals.Mode = EldeLin.enuMode.enuModeLive Or goGlobals.Mode = EldeLin.enuMode.enuModeHistoryDev Then
+                If goGlobals.Mode = enuMode.REAL_MODE Or goGlobals.Mode = enuMode.SIMULATION_MODE Then
                     nEndRec = oDP.NumRec - 1
                     dEndDate = oDP.Date(nEndRec)
                     dLastClose = oDP.Close(nEndRec)
-                ElseIf goGlobals.Mode = EldeLin.enuMode.enuModeLab Then
+                ElseIf goGlobals.Mode = enuMode.LAB_MODE Then
                     Dim dLabDate As Date = goGlobals.LabMarketDate
                     nEndRec = oDP.FindRecordByDate(dLabDate)
 
@@ -1401,7 +1398,7 @@ BoxExit:
                         dLastClose = oDP.Close(nEndRec)
                     End If
 
-                ElseIf goGlobals.Mode = EldeLin.enuMode.enuModeGame Then
+                ElseIf goGlobals.Mode = enuMode.GAME_MODE Then
                     Dim dGameDate As Date = goGlobals.GameMarketDate
                     nEndRec = oDP.FindRecordByDate(dGameDate)
 
@@ -1439,7 +1436,7 @@ BoxExit:
     ''' only calls it with FromAbove and FromBelow.
     ''' </summary>
     Private Function GetPriceFromOffset(ByVal oDP As CNSDPBase, ByVal nCalcRec As Integer, ByVal nATRPeriods As Integer, _
-            ByVal dOffset As Double, ByVal nDirection As enuOffsetDirection, ByVal nUnit As enuOffsetUnit, _
+            ByVal dOffset As Double, ByVal nDirection As IOrder.enuOffsetDirection, ByVal nUnit As IOrder.enuOffsetUnit, _
             ByVal dEntry As Double, ByVal bRound As Boolean) As Double
         Dim nPtsOffset As Single
         Dim dPrice As Double
@@ -1448,41 +1445,41 @@ BoxExit:
         If nATRPeriods <= 0 Then nATRPeriods = DEFAULT_ATR
 
         Select Case nUnit
-            Case enuOffsetUnit.enuOffsetUnitATRs 'atrs
+            Case IOrder.enuOffsetUnit.enuOffsetUnitATR 'atrs
                 nPtsOffset = CSng(dOffset * oDP.ATREx(nCalcRec - 1, nATRPeriods))
-            Case enuOffsetUnit.enuOffsetUnitPercent '%
+            Case IOrder.enuOffsetUnit.enuOffsetUnitPercent '%
                 nPtsOffset = CSng(dOffset / 100 * oDP.Close(nCalcRec - 1))
-            Case enuOffsetUnit.enuOffsetUnitPoints 'pts
+            Case IOrder.enuOffsetUnit.enuOffsetUnitPoints 'pts
                 nPtsOffset = CSng(dOffset)
-            Case enuOffsetUnit.enuOffsetUnitRatio, enuOffsetUnit.enuOffsetUnitPrice
+            Case IOrder.enuOffsetUnit.enuOffsetVirtualLevel, IOrder.enuOffsetUnit.enuOffsetVirtualLevel
                 dPrice = dOffset
         End Select
 
-        If nUnit <> enuOffsetUnit.enuOffsetUnitPrice And nUnit <> enuOffsetUnit.enuOffsetUnitRatio Then
+        If nUnit <> IOrder.enuOffsetUnit.enuOffsetVirtualLevel And nUnit <> IOrder.enuOffsetUnit.enuOffsetVirtualLevel Then
             Select Case nDirection
-                Case enuOffsetDirection.enuOffsetDirectionFromClose
+                Case IOrder.enuOffsetDirection.enuAboveClose
                     dPrice = oDP.Close(nCalcRec) + nPtsOffset
-                Case enuOffsetDirection.enuOffsetDirectionFromCurrentHigh
+                Case IOrder.enuOffsetDirection.enuAboveHigh
                     dPrice = oDP.High(nCalcRec) + nPtsOffset
-                Case enuOffsetDirection.enuOffsetDirectionFromCurrentLow
+                Case IOrder.enuOffsetDirection.enuBelowClose
                     dPrice = oDP.Close(nCalcRec) - nPtsOffset
-                Case enuOffsetDirection.enuOffsetDirectionFromLow
+                Case IOrder.enuOffsetDirection.enuBelowLow
                     dPrice = oDP.Low(nCalcRec) - nPtsOffset
-                Case enuOffsetDirection.enuOffsetDirectionFromAbove
+                Case IOrder.enuOffsetDirection.enuAbovePriorFill
                     dPrice = dEntry + nPtsOffset
-                Case enuOffsetDirection.enuOffsetDirectionFromBelow
+                Case IOrder.enuOffsetDirection.enuBelowPriorFill
                     dPrice = dEntry - nPtsOffset
-                Case enuOffsetDirection.enuOffsetDirectionFromPrevClose
+                Case IOrder.enuOffsetDirection.enuAboveClosePrior
                     dPrice = oDP.Close(nCalcRec - 1) + nPtsOffset
-                Case enuOffsetDirection.enuOffsetDirectionFromPrevHigh
+                Case IOrder.enuOffsetDirection.enuAboveHighPrior
                     dPrice = oDP.High(nCalcRec - 1) + nPtsOffset
-                Case enuOffsetDirection.enuOffsetDirectionFromPrevCurrentLow
+                Case IOrder.enuOffsetDirection.enuBelowClosePrior
                     dPrice = oDP.Close(nCalcRec - 1) - nPtsOffset
-                Case enuOffsetDirection.enuOffsetDirectionFromPrevLow
+                Case IOrder.enuOffsetDirection.enuBelowLowPrior
                     dPrice = oDP.Low(nCalcRec - 1) - nPtsOffset
-                Case enuOffsetDirection.enuOffsetDirectionFromOpenBelow
+                Case IOrder.enuOffsetDirection.enuBelowOpen
                     dPrice = oDP.Open(nCalcRec) - nPtsOffset
-                Case enuOffsetDirection.enuOffsetDirectionFromOpenAbove
+                Case IOrder.enuOffsetDirection.enuAboveOpen
                     dPrice = oDP.Open(nCalcRec) + nPtsOffset
             End Select
         End If
@@ -1500,29 +1497,29 @@ BoxExit:
     ''' FromAbove and FromBelow the basis is dEntry, and price and ratio units return dLevel itself.
     ''' Example in points from below: basis 100 and level 97 give 3.
     ''' </summary>
-    Private Function CalculateOffset(ByVal oDP As CNSDPBase, ByVal nRec As Integer, ByVal nDirection As enuOffsetDirection, _
-            ByVal nUnit As enuOffsetUnit, ByVal nATRPeriods As Integer, ByVal dEntry As Double, ByVal dLevel As Double, _
+    Private Function CalculateOffset(ByVal oDP As CNSDPBase, ByVal nRec As Integer, ByVal nDirection As IOrder.enuOffsetDirection, _
+            ByVal nUnit As IOrder.enuOffsetUnit, ByVal nATRPeriods As Integer, ByVal dEntry As Double, ByVal dLevel As Double, _
             ByVal dTickSize As Double, ByVal bRoundToTick As Boolean) As Double
         Dim dBasis As Double
 
         Select Case nDirection
-            Case enuOffsetDirection.enuOffsetDirectionFromClose
+            Case IOrder.enuOffsetDirection.enuAboveClose
                 dBasis = oDP.Close(nRec)
-            Case enuOffsetDirection.enuOffsetDirectionFromCurrentHigh
+            Case IOrder.enuOffsetDirection.enuAboveHigh
                 dBasis = oDP.High(nRec)
-            Case enuOffsetDirection.enuOffsetDirectionFromCurrentLow
+            Case IOrder.enuOffsetDirection.enuBelowClose
                 dBasis = oDP.Close(nRec)
-            Case enuOffsetDirection.enuOffsetDirectionFromLow
+            Case IOrder.enuOffsetDirection.enuBelowLow
                 dBasis = oDP.Low(nRec)
-            Case enuOffsetDirection.enuOffsetDirectionFromAbove, enuOffsetDirection.enuOffsetDirectionFromBelow
+            Case IOrder.enuOffsetDirection.enuAbovePriorFill, IOrder.enuOffsetDirection.enuBelowPriorFill
                 dBasis = dEntry
-            Case enuOffsetDirection.enuOffsetDirectionFromPrevClose, enuOffsetDirection.enuOffsetDirectionFromPrevCurrentLow
+            Case IOrder.enuOffsetDirection.enuAboveClosePrior, IOrder.enuOffsetDirection.enuBelowClosePrior
                 dBasis = oDP.Close(nRec - 1)
-            Case enuOffsetDirection.enuOffsetDirectionFromPrevHigh
+            Case IOrder.enuOffsetDirection.enuAboveHighPrior
                 dBasis = oDP.High(nRec - 1)
-            Case enuOffsetDirection.enuOffsetDirectionFromPrevLow
+            Case IOrder.enuOffsetDirection.enuBelowLowPrior
                 dBasis = oDP.Low(nRec - 1)
-            Case enuOffsetDirection.enuOffsetDirectionFromOpenBelow, enuOffsetDirection.enuOffsetDirectionFromOpenAbove
+            Case IOrder.enuOffsetDirection.enuBelowOpen, IOrder.enuOffsetDirection.enuAboveOpen
                 dBasis = oDP.Open(nRec)
         End Select
 
@@ -1533,15 +1530,15 @@ BoxExit:
         End If
 
         Select Case nUnit
-            Case enuOffsetUnit.enuOffsetUnitATRs
+            Case IOrder.enuOffsetUnit.enuOffsetUnitATR
                 ' The ATR is read at nRec - 1, the same record GetPriceFromOffset uses, so a
                 ' dragged cushion redraws where the mouse left it.
                 CalculateOffset = CalculateATROffset(nDirection, oDP.ATREx(nRec - 1, nATRPeriods), dLevel, dBasis)
-            Case enuOffsetUnit.enuOffsetUnitPercent
+            Case IOrder.enuOffsetUnit.enuOffsetUnitPercent
                 CalculateOffset = CalculatePercentOffset(nDirection, dLevel, dBasis)
-            Case enuOffsetUnit.enuOffsetUnitPoints
+            Case IOrder.enuOffsetUnit.enuOffsetUnitPoints
                 CalculateOffset = CalculatePointsOffset(nDirection, dLevel, dBasis)
-            Case enuOffsetUnit.enuOffsetUnitPrice, enuOffsetUnit.enuOffsetUnitRatio
+            Case IOrder.enuOffsetUnit.enuOffsetVirtualLevel, IOrder.enuOffsetUnit.enuOffsetVirtualLevel
                 CalculateOffset = dLevel
         End Select
 
@@ -1554,32 +1551,32 @@ BoxExit:
     ''' above give 2. The division is floating-point, so a zero ATR yields infinity or NaN rather
     ''' than an exception.
     ''' </summary>
-    Private Function CalculateATROffset(ByVal nDirection As enuOffsetDirection, ByVal dATR As Single, ByVal dLevel As Double, ByVal dBasis As Double) As Double
+    Private Function CalculateATROffset(ByVal nDirection As IOrder.enuOffsetDirection, ByVal dATR As Single, ByVal dLevel As Double, ByVal dBasis As Double) As Double
 
         Select Case nDirection
-            Case enuOffsetDirection.enuOffsetDirectionFromClose
+            Case IOrder.enuOffsetDirection.enuAboveClose
                 CalculateATROffset = (dLevel - dBasis) / dATR
-            Case enuOffsetDirection.enuOffsetDirectionFromPrevClose
+            Case IOrder.enuOffsetDirection.enuAboveClosePrior
                 CalculateATROffset = (dLevel - dBasis) / dATR
-            Case enuOffsetDirection.enuOffsetDirectionFromCurrentHigh
+            Case IOrder.enuOffsetDirection.enuAboveHigh
                 CalculateATROffset = (dLevel - dBasis) / dATR
-            Case enuOffsetDirection.enuOffsetDirectionFromPrevHigh
+            Case IOrder.enuOffsetDirection.enuAboveHighPrior
                 CalculateATROffset = (dLevel - dBasis) / dATR
-            Case enuOffsetDirection.enuOffsetDirectionFromCurrentLow
+            Case IOrder.enuOffsetDirection.enuBelowClose
                 CalculateATROffset = (dBasis - dLevel) / dATR
-            Case enuOffsetDirection.enuOffsetDirectionFromPrevCurrentLow
+            Case IOrder.enuOffsetDirection.enuBelowClosePrior
                 CalculateATROffset = (dBasis - dLevel) / dATR
-            Case enuOffsetDirection.enuOffsetDirectionFromLow
+            Case IOrder.enuOffsetDirection.enuBelowLow
                 CalculateATROffset = (dBasis - dLevel) / dATR
-            Case enuOffsetDirection.enuOffsetDirectionFromPrevLow
+            Case IOrder.enuOffsetDirection.enuBelowLowPrior
                 CalculateATROffset = (dBasis - dLevel) / dATR
-            Case enuOffsetDirection.enuOffsetDirectionFromAbove
+            Case IOrder.enuOffsetDirection.enuAbovePriorFill
                 CalculateATROffset = (dLevel - dBasis) / dATR
-            Case enuOffsetDirection.enuOffsetDirectionFromBelow
+            Case IOrder.enuOffsetDirection.enuBelowPriorFill
                 CalculateATROffset = (dBasis - dLevel) / dATR
-            Case enuOffsetDirection.enuOffsetDirectionFromOpenBelow
+            Case IOrder.enuOffsetDirection.enuBelowOpen
                 CalculateATROffset = (dBasis - dLevel) / dATR
-            Case enuOffsetDirection.enuOffsetDirectionFromOpenAbove
+            Case IOrder.enuOffsetDirection.enuAboveOpen
                 CalculateATROffset = (dLevel - dBasis) / dATR
         End Select
 
@@ -1589,62 +1586,62 @@ BoxExit:
     ''' The offset is a percent of the basis: level 52 over basis 50 from above gives 4. A zero
     ''' basis yields infinity or NaN.
     ''' </summary>
-    Private Function CalculatePercentOffset(ByVal nDirection As enuOffsetDirection, ByVal dLevel As Double, ByVal dBasis As Double) As Double
+    Private Function CalculatePercentOffset(ByVal nDirection As IOrder.enuOffsetDirection, ByVal dLevel As Double, ByVal dBasis As Double) As Double
 
         Select Case nDirection
-            Case enuOffsetDirection.enuOffsetDirectionFromClose
+            Case IOrder.enuOffsetDirection.enuAboveClose
                 CalculatePercentOffset = (dLevel - dBasis) / dBasis * 100
-            Case enuOffsetDirection.enuOffsetDirectionFromPrevClose
+            Case IOrder.enuOffsetDirection.enuAboveClosePrior
                 CalculatePercentOffset = (dLevel - dBasis) / dBasis * 100
-            Case enuOffsetDirection.enuOffsetDirectionFromCurrentHigh
+            Case IOrder.enuOffsetDirection.enuAboveHigh
                 CalculatePercentOffset = (dLevel - dBasis) / dBasis * 100
-            Case enuOffsetDirection.enuOffsetDirectionFromPrevHigh
+            Case IOrder.enuOffsetDirection.enuAboveHighPrior
                 CalculatePercentOffset = (dLevel - dBasis) / dBasis * 100
-            Case enuOffsetDirection.enuOffsetDirectionFromCurrentLow
+            Case IOrder.enuOffsetDirection.enuBelowClose
                 CalculatePercentOffset = (dBasis - dLevel) / dBasis * 100
-            Case enuOffsetDirection.enuOffsetDirectionFromPrevCurrentLow
+            Case IOrder.enuOffsetDirection.enuBelowClosePrior
                 CalculatePercentOffset = (dBasis - dLevel) / dBasis * 100
-            Case enuOffsetDirection.enuOffsetDirectionFromLow
+            Case IOrder.enuOffsetDirection.enuBelowLow
                 CalculatePercentOffset = (dBasis - dLevel) / dBasis * 100
-            Case enuOffsetDirection.enuOffsetDirectionFromPrevLow
+            Case IOrder.enuOffsetDirection.enuBelowLowPrior
                 CalculatePercentOffset = (dBasis - dLevel) / dBasis * 100
-            Case enuOffsetDirection.enuOffsetDirectionFromAbove
+            Case IOrder.enuOffsetDirection.enuAbovePriorFill
                 CalculatePercentOffset = (dLevel - dBasis) / dBasis * 100
-            Case enuOffsetDirection.enuOffsetDirectionFromBelow
+            Case IOrder.enuOffsetDirection.enuBelowPriorFill
                 CalculatePercentOffset = (dBasis - dLevel) / dBasis * 100
-            Case enuOffsetDirection.enuOffsetDirectionFromOpenBelow
+            Case IOrder.enuOffsetDirection.enuBelowOpen
                 CalculatePercentOffset = (dBasis - dLevel) / dBasis * 100
-            Case enuOffsetDirection.enuOffsetDirectionFromOpenAbove
+            Case IOrder.enuOffsetDirection.enuAboveOpen
                 CalculatePercentOffset = (dLevel - dBasis) / dBasis * 100
         End Select
     End Function
 
-    Private Function CalculatePointsOffset(ByVal nDirection As enuOffsetDirection, ByVal dLevel As Double, ByVal dBasis As Double) As Double
+    Private Function CalculatePointsOffset(ByVal nDirection As IOrder.enuOffsetDirection, ByVal dLevel As Double, ByVal dBasis As Double) As Double
 
         Select Case nDirection
-            Case enuOffsetDirection.enuOffsetDirectionFromClose
+            Case IOrder.enuOffsetDirection.enuAboveClose
                 CalculatePointsOffset = dLevel - dBasis
-            Case enuOffsetDirection.enuOffsetDirectionFromPrevClose
+            Case IOrder.enuOffsetDirection.enuAboveClosePrior
                 CalculatePointsOffset = dLevel - dBasis
-            Case enuOffsetDirection.enuOffsetDirectionFromCurrentHigh
+            Case IOrder.enuOffsetDirection.enuAboveHigh
                 CalculatePointsOffset = dLevel - dBasis
-            Case enuOffsetDirection.enuOffsetDirectionFromPrevHigh
+            Case IOrder.enuOffsetDirection.enuAboveHighPrior
                 CalculatePointsOffset = dLevel - dBasis
-            Case enuOffsetDirection.enuOffsetDirectionFromCurrentLow
+            Case IOrder.enuOffsetDirection.enuBelowClose
                 CalculatePointsOffset = dBasis - dLevel
-            Case enuOffsetDirection.enuOffsetDirectionFromPrevCurrentLow
+            Case IOrder.enuOffsetDirection.enuBelowClosePrior
                 CalculatePointsOffset = dBasis - dLevel
-            Case enuOffsetDirection.enuOffsetDirectionFromLow
+            Case IOrder.enuOffsetDirection.enuBelowLow
                 CalculatePointsOffset = dBasis - dLevel
-            Case enuOffsetDirection.enuOffsetDirectionFromPrevLow
+            Case IOrder.enuOffsetDirection.enuBelowLowPrior
                 CalculatePointsOffset = dBasis - dLevel
-            Case enuOffsetDirection.enuOffsetDirectionFromAbove
+            Case IOrder.enuOffsetDirection.enuAbovePriorFill
                 CalculatePointsOffset = dLevel - dBasis
-            Case enuOffsetDirection.enuOffsetDirectionFromBelow
+            Case IOrder.enuOffsetDirection.enuBelowPriorFill
                 CalculatePointsOffset = dBasis - dLevel
-            Case enuOffsetDirection.enuOffsetDirectionFromOpenBelow
+            Case IOrder.enuOffsetDirection.enuBelowOpen
                 CalculatePointsOffset = dBasis - dLevel
-            Case enuOffsetDirection.enuOffsetDirectionFromOpenAbove
+            Case IOrder.enuOffsetDirection.enuAboveOpen
                 CalculatePointsOffset = dLevel - dBasis
         End Select
     End Function
@@ -1671,5 +1668,9 @@ BoxExit:
 
 #End Region
 
+
+    Public Sub New()
+        moSettings = New CDrawSettingsFulcrum
+    End Sub
 
 End Class

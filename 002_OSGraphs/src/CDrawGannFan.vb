@@ -93,7 +93,7 @@ Public Class CDrawGannFan
             Dim oLineStyle As enuLineStyle = CType(moSettings.lLineStyle, enuLineStyle)
             ' XOR is used while dragging so that drawing the same image twice erases it. Without a
             ' drag, copy mode paints permanently.
-            moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuXorPen, enuPCDDrawMode.enuCopyPen)
+            moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
             moPCD.DrawScale = mlScale
             moPCD.ForeColor = moSettings.lColor
             moPCD.LineStyle = oLineStyle
@@ -273,7 +273,7 @@ Public Class CDrawGannFan
                     Call SetDefaultSettings(CType(abySettings, Byte()))
                 Else
                     'Default settings not found
-                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuColorTrendLine)
+                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
                 End If
                 moSettings.nPeriod = moDP.Periodicity
                 moSettings.nCompression = moDP.Compression
@@ -395,7 +395,7 @@ Public Class CDrawGannFan
 
                 ' This is reached only when neither anchor is inside. For a trend-line type, the
                 ' result then depends only on whether the timeframes match.
-                If moSettings.GraphType = enuGraphType.enuTrendLine Then
+                If moSettings.GraphType = enuGraphType.enuGraphTypeSegment Then
                     If (Not bCont1 Or Not bCont2) Then
                         If moSettings.nPeriod <> oDP.Periodicity Or _
                             Not moSettings.nCompression = oDP.Compression Then
@@ -787,7 +787,7 @@ Public Class CDrawGannFan
             Dim sSource As String = String.Empty
 
             Try
-                Type = enuGraphType.enuGannFan
+                Type = enuGraphType.enuGraphTypeGannFan
             Catch e As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sSource)
                 modOTError.LogError(e, Err.Number, Err.Description, e.StackTrace & _
                 vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
@@ -872,15 +872,15 @@ Public Class CDrawGannFan
         Dim oOldStyle As enuLineStyle = moPCD.LineStyle
         Dim nOldWidth As Short = moPCD.LineWidth
 
-        moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuXorPen, enuPCDDrawMode.enuCopyPen)
+        moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
         moPCD.LineStyle = 0
         moPCD.LineWidth = 1
         moPCD.ForeColor = moSettings.lColor
         moPCD.DrawScale = 0
 
         'Draw boxes
-        moPCD.Line(enuLineStyle.enuBoxAlpha, fX1Dev - 3, fY1Dev - 3, fX1Dev + 3, fY1Dev + 3, 0, HighLightColor(moPCD.BackColor))
-        moPCD.Line(enuLineStyle.enuBoxAlpha, fX2Dev - 3, fY2Dev - 3, fX2Dev + 3, fY2Dev + 3, 0, HighLightColor(moPCD.BackColor))
+        moPCD.Line(enuLineFlags.B, fX1Dev - 3, fY1Dev - 3, fX1Dev + 3, fY1Dev + 3, 0, HighLightColor(moPCD.BackColor))
+        moPCD.Line(enuLineFlags.B, fX2Dev - 3, fY2Dev - 3, fX2Dev + 3, fY2Dev + 3, 0, HighLightColor(moPCD.BackColor))
 
         moPCD.LineStyle = oOldStyle
         moPCD.LineWidth = nOldWidth
@@ -1028,14 +1028,18 @@ Public Class CDrawGannFan
         Dim fYDev As Single = moPCD.YUserToDev(fY + fYOffset, mlScale)
 
         'Draw
-        moPCD.Text(sLabel, fXDev1, fYDev, , , _
-            moPCD.Palette(enuPCDPalette.enuColorChartText), , _
-            enuTextFormat.enuTextAlignCenter)
+        moPCD.Text(sLabel, fXDev1, fYDev, 0, 0, _
+            moPCD.Palette(enuPCDPalette.enuPalGraphText), Nothing, _
+            enuTextFormat.enuTextFormatCenter)
         moPCD.DrawScale = nOldScale
     End Sub
 #End Region
 
 #Region "Event handlers"
 #End Region
+
+    Public Sub New()
+        moSettings = New CDrawSettingsGannFan
+    End Sub
 
 End Class

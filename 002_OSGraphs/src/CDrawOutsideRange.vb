@@ -122,7 +122,7 @@ Public Class CDrawOutsideRange
             nOldStyle = moSettings.nStyle
 
             ' Not mode while dragging makes the drawing reversible, as described for mbMouseIn.
-            moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuPCDNot, enuPCDDrawMode.enuPCDCopy), EldeLin.enuPCDDrawMode)
+            moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuDrawNot, enuPCDDrawMode.enuDrawCopyPen), EldeLin.enuPCDDrawMode)
 
             moPCD.DrawScale = mlScale
             moPCD.ForeColor = moSettings.nColor
@@ -133,19 +133,19 @@ Public Class CDrawOutsideRange
             ' AndAlso binds tighter than OrElse, so the date and price labels at the second corner
             ' appear for enuOutsideRange at all times, and for the real-time type only while
             ' dragging.
-            If mbMouseIn AndAlso moSettings.GraphType = EldeLin.enuGraphType.enuOutsideRangeRealTime OrElse moSettings.GraphType = EldeLin.enuGraphType.enuOutsideRange Then
+            If mbMouseIn AndAlso moSettings.GraphType = enuGraphType.enuGraphTypeOutsideRange OrElse moSettings.GraphType = enuGraphType.enuGraphTypeOutsideRange Then
                 dDate = moDP.TradePeriodPC.ConvertTBOToDate(CInt(mfX2))
                 ' Converting both TextHeight and 0 and taking the difference gives a height in
                 ' price units rather than a position. Labels are stacked below the corner in steps
                 ' of it.
                 fTextHeight = moPCD.YDevToUser(moPCD.TextHeight("A"), mlScale) - moPCD.YDevToUser(0, mlScale)
                 If moDP.Period.Intraday Then
-                    moPCD.Text(dDate.ToShortDateString, mfX2, mfY2 + fTextHeight / 2, 0, 0, moSettings.nColor, Nothing, EldeLin.enuTextFormat.enuTextCenterTop)
-                    moPCD.Text(dDate.ToLongTimeString, mfX2, mfY2 + 1.5F * fTextHeight, 0, 0, moSettings.nColor, Nothing, EldeLin.enuTextFormat.enuTextCenterTop)
-                    moPCD.Text(Math.Round(mfY2, 2).ToString, mfX2, mfY2 + 2.5F * fTextHeight, 0, 0, moSettings.nColor, Nothing, EldeLin.enuTextFormat.enuTextCenterTop)
+                    moPCD.Text(dDate.ToShortDateString, mfX2, mfY2 + fTextHeight / 2, 0, 0, moSettings.nColor, Nothing, enuTextFormat.enuTextFormatHCenter)
+                    moPCD.Text(dDate.ToLongTimeString, mfX2, mfY2 + 1.5F * fTextHeight, 0, 0, moSettings.nColor, Nothing, enuTextFormat.enuTextFormatHCenter)
+                    moPCD.Text(Math.Round(mfY2, 2).ToString, mfX2, mfY2 + 2.5F * fTextHeight, 0, 0, moSettings.nColor, Nothing, enuTextFormat.enuTextFormatHCenter)
                 Else
-                    moPCD.Text(dDate.ToShortDateString, mfX2, mfY2 + fTextHeight / 2, 0, 0, moSettings.nColor, Nothing, EldeLin.enuTextFormat.enuTextCenterTop)
-                    moPCD.Text(Math.Round(mfY2, 2).ToString, mfX2, mfY2 + 1.5F * fTextHeight, 0, 0, moSettings.nColor, Nothing, EldeLin.enuTextFormat.enuTextCenterTop)
+                    moPCD.Text(dDate.ToShortDateString, mfX2, mfY2 + fTextHeight / 2, 0, 0, moSettings.nColor, Nothing, enuTextFormat.enuTextFormatHCenter)
+                    moPCD.Text(Math.Round(mfY2, 2).ToString, mfX2, mfY2 + 1.5F * fTextHeight, 0, 0, moSettings.nColor, Nothing, enuTextFormat.enuTextFormatHCenter)
                 End If
             End If
 
@@ -182,7 +182,7 @@ Public Class CDrawOutsideRange
             moPCD.LineIntoMargin(0, mfX1, mfYR1, mfX2, mfYR1, moSettings.nColor)
             moPCD.LineIntoMargin(0, mfX1, mfYR2, mfX2, mfYR2, moSettings.nColor)
 
-            moPCD.LineStyle = enuLineStyle.enuDash
+            moPCD.LineStyle = enuLineStyle.enuLineStyleDash
 
             ' Dashed guides: a horizontal line halfway between each edge and its level, and a
             ' vertical line at the box's centre spanning that band. Example: Y1 = 110, YR1 = 105.5
@@ -350,7 +350,7 @@ Public Class CDrawOutsideRange
                     Dim bySettings() As Byte = CType(v, Byte())
                     SetDefaultSettings(bySettings)
                     v = bySettings
-                Else : moSettings.nColor = moPCD.Palette(enuPCDPalette.enuPalette_VeryLightGray)
+                Else : moSettings.nColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
                 End If
 
                 moSettings.nPeriod = moDP.Periodicity
@@ -766,7 +766,7 @@ Public Class CDrawOutsideRange
             Dim e As String = String.Empty
             Try
 
-                Type = EldeLin.enuGraphType.enuOutsideRange
+                Type = enuGraphType.enuGraphTypeOutsideRange
 
             Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), e)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & e, False)
@@ -1041,18 +1041,18 @@ Public Class CDrawOutsideRange
         nOldLineStyle = moPCD.LineStyle
         nOldLineWidth = moPCD.LineWidth
 
-        moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuPCDNot, enuPCDDrawMode.enuPCDCopy), EldeLin.enuPCDDrawMode)
-        moPCD.LineStyle = enuLineStyle.enuBlank
+        moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuDrawNot, enuPCDDrawMode.enuDrawCopyPen), EldeLin.enuPCDDrawMode)
+        moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
         moPCD.LineWidth = 1
         moPCD.ForeColor = moSettings.nColor
         moPCD.DrawScale = 0
 
 
-        moPCD.LineIntoMargin(enuPCDChartZone.enuChartZonePriceGraph, fShape_X1 - 3, fShape_Y1 - 3, fShape_X1 + 3, fShape_Y1 + 3, HighLightColor(moPCD.BackColor))
+        moPCD.LineIntoMargin(enuLineFlags.B, fShape_X1 - 3, fShape_Y1 - 3, fShape_X1 + 3, fShape_Y1 + 3, HighLightColor(moPCD.BackColor))
 
-        moPCD.LineIntoMargin(enuPCDChartZone.enuChartZonePriceGraph, fShape_X2 - 3, fShape_Y2 - 3, fShape_X2 + 3, fShape_Y2 + 3, HighLightColor(moPCD.BackColor))
-        moPCD.LineIntoMargin(enuPCDChartZone.enuChartZonePriceGraph, fShape_X2 - 3, fShape_YR1 - 3, fShape_X2 + 3, fShape_YR1 + 3, HighLightColor(moPCD.BackColor))
-        moPCD.LineIntoMargin(enuPCDChartZone.enuChartZonePriceGraph, fShape_X2 - 3, fShape_YR2 - 3, fShape_X2 + 3, fShape_YR2 + 3, HighLightColor(moPCD.BackColor))
+        moPCD.LineIntoMargin(enuLineFlags.B, fShape_X2 - 3, fShape_Y2 - 3, fShape_X2 + 3, fShape_Y2 + 3, HighLightColor(moPCD.BackColor))
+        moPCD.LineIntoMargin(enuLineFlags.B, fShape_X2 - 3, fShape_YR1 - 3, fShape_X2 + 3, fShape_YR1 + 3, HighLightColor(moPCD.BackColor))
+        moPCD.LineIntoMargin(enuLineFlags.B, fShape_X2 - 3, fShape_YR2 - 3, fShape_X2 + 3, fShape_YR2 + 3, HighLightColor(moPCD.BackColor))
         moPCD.LineStyle = nOldLineStyle
         moPCD.LineWidth = nOldLineWidth
         moPCD.DrawMode = nOldDrawMode
@@ -1112,5 +1112,9 @@ Public Class CDrawOutsideRange
     End Function
 
 #End Region
+
+    Public Sub New()
+        moSettings = New CDrawSettingsOutsideRange
+    End Sub
 
 End Class

@@ -121,7 +121,7 @@ Public Class CDrawParallelLines
             ' While a drag is active the XOR pen is used, so drawing the same lines twice erases
             ' them. MouseMove and MouseUp depend on this and call Draw once to erase before
             ' changing coordinates. The copy pen is used otherwise.
-            moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.vbXorPen, enuPCDDrawMode.vbCopyPen)
+            moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
             moPCD.DrawScale = mlScale
             moPCD.ForeColor = moSettings.lColor
             moPCD.LineStyle = nLineStyle
@@ -276,7 +276,7 @@ Public Class CDrawParallelLines
                 If moPCD.GetDefaultSettings(moSettings.GraphType, vDefaultSettings) Then
                     SetDefaultSettings(vDefaultSettings)
                 Else
-                    moSettings.lColor = moPCD.Palette(enuPCDPalette.DPC_FORE_BOLDLINE)
+                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
                 End If
 
                 moSettings.nPeriod = moDP.Periodicity
@@ -368,7 +368,7 @@ Public Class CDrawParallelLines
             End If
 
             nSelect = DoSelection(fX, fY, fOri_X, fOri_Y, fWidth, fHeight)
-            If (nButton And enuMouseButtons.MOUSE_BUTTON_LEFT) Then
+            If (nButton And enuMouseButtons.enuLeftButton) Then
                 ' This snapshot lets MouseUp tell whether anything moved. GraphChange is raised
                 ' only then.
                 mfX1Orig = mfX1
@@ -642,7 +642,7 @@ Public Class CDrawParallelLines
             sSource = String.Empty
 
             Try
-                Type = enuGraphType.enuGraphTrendLine
+                Type = enuGraphType.enuGraphTypeParallelLines
 
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
@@ -716,8 +716,8 @@ Public Class CDrawParallelLines
 
         ' Handles use the same pen mode as the lines so that XOR redraws toggle them off and on
         ' together.
-        moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.vbXorPen, enuPCDDrawMode.vbCopyPen), enuPCDDrawMode)
-        moPCD.LineStyle = enuLineStyle.DPC_SOLID
+        moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)
+        moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
         moPCD.LineWidth = 1
         moPCD.ForeColor = moSettings.lColor
         moPCD.DrawScale = enuScales.enuScaleScreen
@@ -725,11 +725,11 @@ Public Class CDrawParallelLines
         ' While the gap is being dragged, the handles sit on the offset line instead of on the
         ' base ends.
         If mnSelect = enuSelect.enuSelectDistance Then
-            moPCD.Line(enuDrawingToolID.DP_DT_POINTOP, fX1_PCD - 3, fY1_PCD + fDistance - 3, fX1_PCD + 3, fY1_PCD + fDistance + 3, enuScales.enuScaleScreen, HighLightColor(moPCD.BackColor))
-            moPCD.Line(enuDrawingToolID.DP_DT_POINTOP, fX2_PCD - 3, fY2_PCD + fDistance - 3, fX2_PCD + 3, fY2_PCD + fDistance + 3, enuScales.enuScaleScreen, HighLightColor(moPCD.BackColor))
+            moPCD.Line(enuLineFlags.B, fX1_PCD - 3, fY1_PCD + fDistance - 3, fX1_PCD + 3, fY1_PCD + fDistance + 3, enuScales.enuScaleScreen, HighLightColor(moPCD.BackColor))
+            moPCD.Line(enuLineFlags.B, fX2_PCD - 3, fY2_PCD + fDistance - 3, fX2_PCD + 3, fY2_PCD + fDistance + 3, enuScales.enuScaleScreen, HighLightColor(moPCD.BackColor))
         Else
-            moPCD.Line(enuDrawingToolID.DP_DT_POINTOP, fX1_PCD - 3, fY1_PCD - 3, fX1_PCD + 3, fY1_PCD + 3, enuScales.enuScaleScreen, HighLightColor(moPCD.BackColor))
-            moPCD.Line(enuDrawingToolID.DP_DT_POINTOP, fX2_PCD - 3, fY2_PCD - 3, fX2_PCD + 3, fY2_PCD + 3, enuScales.enuScaleScreen, HighLightColor(moPCD.BackColor))
+            moPCD.Line(enuLineFlags.B, fX1_PCD - 3, fY1_PCD - 3, fX1_PCD + 3, fY1_PCD + 3, enuScales.enuScaleScreen, HighLightColor(moPCD.BackColor))
+            moPCD.Line(enuLineFlags.B, fX2_PCD - 3, fY2_PCD - 3, fX2_PCD + 3, fY2_PCD + 3, enuScales.enuScaleScreen, HighLightColor(moPCD.BackColor))
         End If
 
         moPCD.LineStyle = nLineStyle
@@ -800,5 +800,9 @@ Public Class CDrawParallelLines
 
 
     End Function
+
+    Public Sub New()
+        moSettings = New CDrawSettingsParallelLines
+    End Sub
 
 End Class

@@ -134,9 +134,9 @@ Public Class CDrawPitchfork
 			nLS = moSettings.nStyle
 			
 			If mbMouseIn Then
-				moPCD.DrawMode = enuPCDDrawMode.enuPCDXorPen
+				moPCD.DrawMode = enuPCDDrawMode.enuDrawXorPen
 			Else
-				moPCD.DrawMode = enuPCDDrawMode.enuPCDCopyPen
+				moPCD.DrawMode = enuPCDDrawMode.enuDrawCopyPen
 			End If
 			
 			moPCD.DrawScale = mlScale
@@ -374,7 +374,7 @@ Public Class CDrawPitchfork
 			
 			nSelect = DoSelection(fX, fY, fOri_X, fOri_Y, fWidth, fHeight)
 			
-			If (CInt(nButton) And enuMouseButtons.enuButtonLeft) <> 0 Then
+			If (CInt(nButton) And enuMouseButtons.enuLeftButton) <> 0 Then
 				' begin interactive part:  get original values
 				mfX1Orig = mfX1
 				mfX2Orig = mfX2
@@ -680,7 +680,7 @@ Public Class CDrawPitchfork
 			Dim sEL As String = ""
 			
 			Try
-				Type = enuGraphType.enuGraphTypeDrawPitchfork
+				Type = enuGraphType.enuGraphTypePitchfork
 			Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sEL)
 				modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sEL, False)
 			End Try
@@ -873,25 +873,25 @@ Public Class CDrawPitchfork
 		nLW = moPCD.LineWidth
 		
 		If mbMouseIn Then
-			moPCD.DrawMode = enuPCDDrawMode.enuPCDXorPen
+			moPCD.DrawMode = enuPCDDrawMode.enuDrawXorPen
 		Else
-			moPCD.DrawMode = enuPCDDrawMode.enuPCDCopyPen
+			moPCD.DrawMode = enuPCDDrawMode.enuDrawCopyPen
 		End If
 		
-		moPCD.LineStyle = enuLineStyle.enuPCDStyleSolid
+		moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
 		moPCD.LineWidth = 1
 		moPCD.ForeColor = moSettings.nColor
 		moPCD.DrawScale = 0
 		
 		' draw selection boxes
-		moPCD.Line(enuPCDPrimitive.enuPCDPrimitiveRectangle, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, 0, HighLightColor(moPCD.BackColor))
+		moPCD.Line(enuLineFlags.B, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, 0, HighLightColor(moPCD.BackColor))
 		' While placing, the mid-point handle is shown. Once placed, the handles for points 2 and
 		' 3 are shown instead.
 		If Not mbEditing Then
-			moPCD.Line(enuPCDPrimitive.enuPCDPrimitiveRectangle, fXM - 3, fYM - 3, fXM + 3, fYM + 3, 0, HighLightColor(moPCD.BackColor))
+			moPCD.Line(enuLineFlags.B, fXM - 3, fYM - 3, fXM + 3, fYM + 3, 0, HighLightColor(moPCD.BackColor))
 		Else
-			moPCD.Line(enuPCDPrimitive.enuPCDPrimitiveRectangle, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, 0, HighLightColor(moPCD.BackColor))
-			moPCD.Line(enuPCDPrimitive.enuPCDPrimitiveRectangle, fX3 - 3, fY3 - 3, fX3 + 3, fY3 + 3, 0, HighLightColor(moPCD.BackColor))
+			moPCD.Line(enuLineFlags.B, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, 0, HighLightColor(moPCD.BackColor))
+			moPCD.Line(enuLineFlags.B, fX3 - 3, fY3 - 3, fX3 + 3, fY3 + 3, 0, HighLightColor(moPCD.BackColor))
 		End If
 		
 		moPCD.LineStyle = nPen
@@ -1067,4 +1067,8 @@ Public Class CDrawPitchfork
 		fX = (fXH + fXL) / 2
 		fY = (fYH + fYL) / 2
 	End Sub
+	Public Sub New()
+		moSettings = New CDrawSettingsPitchfork
+	End Sub
+
 End Class

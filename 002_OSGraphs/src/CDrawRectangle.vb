@@ -98,15 +98,15 @@ Public Class CDrawRectangle
             ' back the pixels underneath. MouseMove and MouseUp rely on this: they draw once
             ' with the old coordinates to erase, then again with the new ones. Outside a drag
             ' the box is drawn normally.
-            moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuPCDDrawNotXOR, enuPCDDrawMode.enuPCDDrawNormal)
+            moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawNotXorPen, enuPCDDrawMode.enuDrawCopyPen)
             moPCD.DrawScale = mlScale
             moPCD.ForeColor = moSettings.lColor
             moPCD.LineStyle = oldLineStyle
             moPCD.LineWidth = moSettings.lLineWidth
             ' A labeled rectangle always shows its labels. An inside-range box shows them only
             ' while it is being dragged.
-            If (mbMouseIn AndAlso moSettings.GraphType = enuGraphType.InsideRectangle) _
-            OrElse moSettings.GraphType = enuGraphType.LabeledRectangle Then
+            If (mbMouseIn AndAlso moSettings.GraphType = enuGraphType.enuGraphTypeInsideRange) _
+            OrElse moSettings.GraphType = enuGraphType.enuGraphTypeInsideRange Then
 
                 Dim dDate As DateTime
                 Dim fHeightText As Single
@@ -126,12 +126,12 @@ Public Class CDrawRectangle
                 ' stack date, time and price at 0.5, 1.5 and 2.5 line heights. Other charts
                 ' stack date and price at 0.5 and 1.5.
                 If moDP.Period.Intraday Then
-                    moPCD.Text(dDate.ToShortDateString, mfX2, mfY2 - 0.5 * fHeightText, 0, 0, moSettings.lColor, Nothing, enuTextFormat.TxtFmtCenter)
-                    moPCD.Text(dDate.ToLongTimeString, mfX2, mfY2 - 1.5 * fHeightText, 0, 0, moSettings.lColor, Nothing, enuTextFormat.TxtFmtCenter)
-                    moPCD.Text((Math.Round(mfY2, 2)).ToString, mfX2, mfY2 - 2.5 * fHeightText, 0, 0, moSettings.lColor, Nothing, enuTextFormat.TxtFmtCenter)
+                    moPCD.Text(dDate.ToShortDateString, mfX2, mfY2 - 0.5 * fHeightText, 0, 0, moSettings.lColor, Nothing, enuTextFormat.enuTextFormatCenter)
+                    moPCD.Text(dDate.ToLongTimeString, mfX2, mfY2 - 1.5 * fHeightText, 0, 0, moSettings.lColor, Nothing, enuTextFormat.enuTextFormatCenter)
+                    moPCD.Text((Math.Round(mfY2, 2)).ToString, mfX2, mfY2 - 2.5 * fHeightText, 0, 0, moSettings.lColor, Nothing, enuTextFormat.enuTextFormatCenter)
                 Else
-                    moPCD.Text(dDate.ToShortDateString, mfX2, mfY2 - fHeightText / 2, 0, 0, moSettings.lColor, Nothing, enuTextFormat.TxtFmtCenter)
-                    moPCD.Text((Math.Round(mfY2, 2)).ToString, mfX2, mfY2 - 1.5 * fHeightText, 0, 0, moSettings.lColor, Nothing, enuTextFormat.TxtFmtCenter)
+                    moPCD.Text(dDate.ToShortDateString, mfX2, mfY2 - fHeightText / 2, 0, 0, moSettings.lColor, Nothing, enuTextFormat.enuTextFormatCenter)
+                    moPCD.Text((Math.Round(mfY2, 2)).ToString, mfX2, mfY2 - 1.5 * fHeightText, 0, 0, moSettings.lColor, Nothing, enuTextFormat.enuTextFormatCenter)
                 End If
 
             End If
@@ -161,14 +161,14 @@ Public Class CDrawRectangle
             ' bar. For X 10 to 20 and Y 100 to 110, they sit at y = 105 and x = 15.
             If mbInRange Then
                 For i = 0 To 3
-                    moPCD.LineIntoMargin(enuPCDChartZone.enuPCDChart, fX(i), fY(i), fX(i + 1), fY(i + 1), moSettings.lColor)
+                    moPCD.LineIntoMargin(0, fX(i), fY(i), fX(i + 1), fY(i + 1), moSettings.lColor)
                 Next i
-                moPCD.LineStyle = enuLineStyle.enuLineDot
-                moPCD.LineIntoMargin(enuPCDChartZone.enuPCDChart, mfX1, (mfY1 + mfY2) / 2, mfX2, (mfY1 + mfY2) / 2, moSettings.lColor)
-                moPCD.LineIntoMargin(enuPCDChartZone.enuPCDChart, (mfX1 + mfX2) / 2, mfY1, (mfX1 + mfX2) / 2, mfY2, moSettings.lColor)
+                moPCD.LineStyle = enuLineStyle.enuLineStyleDot
+                moPCD.LineIntoMargin(0, mfX1, (mfY1 + mfY2) / 2, mfX2, (mfY1 + mfY2) / 2, moSettings.lColor)
+                moPCD.LineIntoMargin(0, (mfX1 + mfX2) / 2, mfY1, (mfX1 + mfX2) / 2, mfY2, moSettings.lColor)
             Else
                 For i = 0 To 3
-                    moPCD.Line(enuPCDChartZone.enuPCDChart, fX(i), fY(i), fX(i + 1), fY(i + 1), 0, moSettings.lColor)
+                    moPCD.Line(0, fX(i), fY(i), fX(i + 1), fY(i + 1), 0, moSettings.lColor)
                 Next i
             End If
 
@@ -314,7 +314,7 @@ Public Class CDrawRectangle
                 If moPCD.GetDefaultSettings(moSettings.GraphType, abyTemp) Then
                     SetDefaultSettings(abyTemp)
                 Else
-                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPCDPFO)
+                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
                 End If
                 moSettings.nPeriod = moDP.Periodicity
                 moSettings.nCompression = moDP.Compression
@@ -667,9 +667,9 @@ Public Class CDrawRectangle
 
                 ' This returns only InsideRectangle or EdgeRectangle, chosen by mbInRange.
                 If mbInRange Then
-                    Type = enuGraphType.InsideRectangle
+                    Type = enuGraphType.enuGraphTypeInsideRange
                 Else
-                    Type = enuGraphType.EdgeRectangle
+                    Type = enuGraphType.enuGraphTypeRectangle
                 End If
 
             Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeInfo)
@@ -751,18 +751,18 @@ Public Class CDrawRectangle
         oldDrawMode = moPCD.DrawMode
         oldLineStyle = moPCD.LineStyle
         oldLineWidth = moPCD.LineWidth
-        moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuPCDDrawNotXOR, enuPCDDrawMode.enuPCDDrawNormal)
-        moPCD.LineStyle = enuLineStyle.enuLineSolid
+        moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawNotXorPen, enuPCDDrawMode.enuDrawCopyPen)
+        moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
         moPCD.LineWidth = 1
         moPCD.ForeColor = moSettings.lColor
 
         moPCD.DrawScale = 0
         If mbInRange Then
-            moPCD.LineIntoMargin(enuPCDChartZone.enuPCDNoChartFrame, fX - 3, fY - 3, fX + 3, fY + 3, HighLightColor(moPCD.BackColor))
-            moPCD.LineIntoMargin(enuPCDChartZone.enuPCDNoChartFrame, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, HighLightColor(moPCD.BackColor))
+            moPCD.LineIntoMargin(enuLineFlags.B, fX - 3, fY - 3, fX + 3, fY + 3, HighLightColor(moPCD.BackColor))
+            moPCD.LineIntoMargin(enuLineFlags.B, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, HighLightColor(moPCD.BackColor))
         Else
-            moPCD.Line(enuPCDChartZone.enuPCDNoChartFrame, fX - 3, fY - 3, fX + 3, fY + 3, 0, HighLightColor(moPCD.BackColor))
-            moPCD.Line(enuPCDChartZone.enuPCDNoChartFrame, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, 0, HighLightColor(moPCD.BackColor))
+            moPCD.Line(enuLineFlags.B, fX - 3, fY - 3, fX + 3, fY + 3, 0, HighLightColor(moPCD.BackColor))
+            moPCD.Line(enuLineFlags.B, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, 0, HighLightColor(moPCD.BackColor))
         End If
         moPCD.LineStyle = oldLineStyle
         moPCD.LineWidth = oldLineWidth
@@ -915,5 +915,9 @@ Public Class CDrawRectangle
         End If
         Return oPoints
     End Function
+
+    Public Sub New()
+        moSettings = New CDrawSettingsRectangle
+    End Sub
 
 End Class

@@ -112,7 +112,7 @@ Public Class CDrawRegressionChannel
             ' A drag uses the XOR pen, so drawing the same image twice erases it. MouseMove and
             ' MouseUp rely on this to remove the previous position. Outside a drag the copy pen
             ' draws normally.
-            moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuPCDDrawModeXORPen, enuPCDDrawMode.enuPCDDrawModeCopyPen), enuPCDDrawMode)
+            moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)
 
             moPCD.DrawScale = mlScale
             moPCD.ForeColor = moSettings.lColor
@@ -301,7 +301,7 @@ Public Class CDrawRegressionChannel
                 If moPCD.GetDefaultSettings(moSettings.GraphType, oTemp) Then
                     SetDefaultSettings(oTemp)
                 Else
-                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPCDPaletteIndexLineStudies)
+                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
                 End If
                 moSettings.nPeriod = moDP.Periodicity
                 moSettings.nCompression = moDP.Compression
@@ -870,7 +870,7 @@ Public Class CDrawRegressionChannel
             sErrDesc = ""
 
             Try
-                Type = enuGraphType.enuRegressionChannelStudy
+                Type = enuGraphType.enuGraphTypeRegressionChannel
 
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sErrDesc)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrDesc, False)
@@ -961,14 +961,14 @@ Public Class CDrawRegressionChannel
         eOldDrawMode = moPCD.DrawMode
         eOldLineStyle = moPCD.LineStyle
         nOldLineWidth = moPCD.LineWidth
-        moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuPCDDrawModeXORPen, enuPCDDrawMode.enuPCDDrawModeCopyPen), enuPCDDrawMode)
-        moPCD.LineStyle = enuLineStyle.enuLineSolid
+        moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)
+        moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
         moPCD.LineWidth = 1
         moPCD.ForeColor = moSettings.lColor
         moPCD.DrawScale = 0
-        moPCD.Line(enuGraphicsElementType.enuPCDSquare, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, 0, HighLightColor(moPCD.BackColor))
-        If Not moSettings.GraphType = enuGraphType.enuRayLineStudy Then 'Show selection for end point only if it is not a ray line
-            moPCD.Line(enuGraphicsElementType.enuPCDSquare, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, 0, HighLightColor(moPCD.BackColor))
+        moPCD.Line(enuLineFlags.B, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, 0, HighLightColor(moPCD.BackColor))
+        If Not moSettings.GraphType = enuGraphType.enuGraphTypeRay Then 'Show selection for end point only if it is not a ray line
+            moPCD.Line(enuLineFlags.B, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, 0, HighLightColor(moPCD.BackColor))
         End If
 
         moPCD.LineStyle = eOldLineStyle
@@ -1148,6 +1148,10 @@ Public Class CDrawRegressionChannel
         fHighVal = fRetVal
         fLowVal = fRetVal
 
+    End Sub
+
+    Public Sub New()
+        moSettings = New CDrawSettingsRegressionChannel
     End Sub
 
 End Class

@@ -448,7 +448,7 @@ Public Class CDrawRewardRisk
                 If moPCD.GetDefaultSettings(enuGraphType.enuGraphTypeRewardRisk, oDefault) Then
                     SetDefaultSettings(oDefault)
                 Else
-                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPCDPaletteLines)
+                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
                 End If
 
                 moSettings.nPeriod = moDP.Periodicity
@@ -552,7 +552,7 @@ Public Class CDrawRewardRisk
 
             ' While a drag is active, the figure is drawn in XOR mode, so drawing it a second time
             ' in the same place erases it.
-            nDrawModeNew = IIf(mbMouseIn, enuPCDDrawMode.enuPCDModeXOR, enuPCDDrawMode.enuPCDModeNormal)
+            nDrawModeNew = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
             moPCD.ForeColor = moSettings.lColor
             moPCD.DrawMode = nDrawModeNew
             moPCD.LineStyle = moSettings.lLineStyle
@@ -575,10 +575,10 @@ Public Class CDrawRewardRisk
             fX2Ext = IIf(moSettings.bExtendLines, fX2, Math.Min(Math.Max(mfXR, Math.Max(mfX1, mfX2)) + moSettings.fWidth, fX2))
 
             'Draw Trend line
-            Call MyBase.DrawTrendLine(enuGraphType.enuGraphTypeTrendLine, moPCD, fOri_X, fOri_Y, fWidth, fHeight, mfX2, mfY2, mfXR, mfYR, 0, moSettings.lColor)
+            Call MyBase.DrawTrendLine(enuGraphType.enuGraphTypeSegment, moPCD, fOri_X, fOri_Y, fWidth, fHeight, mfX2, mfY2, mfXR, mfYR, 0, moSettings.lColor)
 
             'Eff horizontal P2
-            moPCD.Line(enuGraphType.enuGraphTypeNoType, mfX2, mfY2, fX2Ext, mfY2, 0, lClrEff)
+            moPCD.Line(enuGraphType.enuGraphTypeOther, mfX2, mfY2, fX2Ext, mfY2, 0, lClrEff)
             If moSettings.bPriceLabels Then
                 If moSettings.nScaleType = 12 Then
                     ' Percent scale labels show distance from P1. With P1 at 100 and P2 at 95, the
@@ -591,13 +591,13 @@ Public Class CDrawRewardRisk
             End If
 
             'P1 horizontal
-            moPCD.Line(enuGraphType.enuGraphTypeNoType, mfX1, mfY1, fX2Ext, mfY1, 0, moSettings.lColor)
+            moPCD.Line(enuGraphType.enuGraphTypeOther, mfX1, mfY1, fX2Ext, mfY1, 0, moSettings.lColor)
             If moSettings.bPriceLabels Then
                 DrawLabel(FormatPrice(mfY1), mfX1, mfY1)
             End If
 
             'R horizontal
-            moPCD.Line(enuGraphType.enuGraphTypeNoType, mfXR, mfYR, fX2Ext, mfYR, 0, lClr)
+            moPCD.Line(enuGraphType.enuGraphTypeOther, mfXR, mfYR, fX2Ext, mfYR, 0, lClr)
             If moSettings.bPriceLabels Then
                 If moSettings.nScaleType = 12 Then
                     DrawLabel(FormatPrice(Math.Abs(mfY1 - mfYR) / mfY1 * 100) & "%", mfXR, mfYR)
@@ -1015,7 +1015,7 @@ Public Class CDrawRewardRisk
         nLWidth = moPCD.LineWidth
 
         'Draw
-        moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuPCDModeXOR, enuPCDDrawMode.enuPCDModeNormal)
+        moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
         moPCD.LineStyle = 0
         moPCD.LineWidth = 1
         moPCD.ForeColor = moSettings.lColor
@@ -1033,12 +1033,12 @@ Public Class CDrawRewardRisk
         lClr = HighLightColor(moPCD.BackColor)
         ' Handles are drawn at R, P1 and P2; the width handle below sits on P1's row, matching
         ' DoSelection.
-        Call moPCD.Line(enuPCDHotMode.enuHotModeNone, fXR - 3, fYR - 3, fXR + 3, fYR + 3, , lClr)
-        Call moPCD.Line(enuPCDHotMode.enuHotModeNone, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, , lClr)
-        Call moPCD.Line(enuPCDHotMode.enuHotModeNone, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, , lClr)
+        Call moPCD.Line(enuLineFlags.B, fXR - 3, fYR - 3, fXR + 3, fYR + 3, 0, lClr)
+        Call moPCD.Line(enuLineFlags.B, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, 0, lClr)
+        Call moPCD.Line(enuLineFlags.B, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, 0, lClr)
 
         'The end width line is only visible when the extend lines setting is off
-        If Not moSettings.bExtendLines Then Call moPCD.Line(enuPCDHotMode.enuHotModeNone, fXWidth - 3, fY1 - 3, fXWidth + 3, fY1 + 3, , lClr)
+        If Not moSettings.bExtendLines Then Call moPCD.Line(enuLineFlags.B, fXWidth - 3, fY1 - 3, fXWidth + 3, fY1 + 3, 0, lClr)
 
         moPCD.LineStyle = nLStyle
         moPCD.LineWidth = nLWidth
@@ -1244,5 +1244,9 @@ Skip:
     End Function
 
 #End Region
+
+    Public Sub New()
+        moSettings = New CDrawSettingsRewardRisk
+    End Sub
 
 End Class

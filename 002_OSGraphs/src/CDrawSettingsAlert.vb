@@ -18,7 +18,7 @@ Friend Class CDrawSettingsAlert
     Friend bShowAcrossTimeframes As Boolean
 
     Public Sub New()
-        Me.mnGraphType = EldeLin.enuGraphType.Alert
+        Me.mnGraphType = enuGraphType.enuGraphTypeAlert
         Me.lTag = -1
         Me.mnVersion = VERSION_1
         Me.sTPExchange = ""
@@ -55,7 +55,7 @@ Friend Class CDrawSettingsAlert
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return Me.mnGraphType = EldeLin.enuGraphType.Alert
+        Return Me.mnGraphType = enuGraphType.enuGraphTypeAlert
     End Function
 
 End Class

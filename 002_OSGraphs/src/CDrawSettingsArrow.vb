@@ -17,7 +17,7 @@ Friend Class CDrawSettingsArrow
     Friend bShowAcrossTimeframes As Boolean
 
     Public Sub New()
-        Me.mnGraphType = EldeLin.enuGraphType.Arrow
+        Me.mnGraphType = enuGraphType.enuGraphTypeArrow
         Me.mnVersion = 1
         Me.lTag = -1
         Me.sTPExchange = ""
@@ -52,7 +52,7 @@ Friend Class CDrawSettingsArrow
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return Me.mnGraphType = EldeLin.enuGraphType.Arrow
+        Return Me.mnGraphType = enuGraphType.enuGraphTypeArrow
     End Function
 
 End Class

@@ -17,7 +17,7 @@ Friend Class CDrawSettingsCycleLines
     Friend bShowAcrossTimeframes As Boolean
 
     Public Sub New()
-        Me.mnGraphType = EldeLin.enuGraphType.CycleLines
+        Me.mnGraphType = enuGraphType.enuGraphTypeCycleLines
         Me.mnVersion = 1
         Me.lTag = -1
         Me.sTPExchange = ""
@@ -52,7 +52,7 @@ Friend Class CDrawSettingsCycleLines
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return Me.mnGraphType = EldeLin.enuGraphType.CycleLines
+        Return Me.mnGraphType = enuGraphType.enuGraphTypeCycleLines
     End Function
 
 End Class

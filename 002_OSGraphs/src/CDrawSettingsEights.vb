@@ -28,7 +28,7 @@ Friend Class CDrawSettingsEights
     Friend bShowAcrossTimeframes As Boolean
 
     Public Sub New()
-        Me.mnGraphType = EldeLin.enuGraphType.Eights
+        Me.mnGraphType = enuGraphType.enuGraphTypeEights
         Me.lTag = -1
         Me.nDivideBy = 8
         Me.fWidth = 0
@@ -99,7 +99,7 @@ Friend Class CDrawSettingsEights
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return Me.mnGraphType = EldeLin.enuGraphType.Eights Or Me.mnGraphType = EldeLin.enuGraphType.Thirds
+        Return Me.mnGraphType = enuGraphType.enuGraphTypeEights Or Me.mnGraphType = enuGraphType.enuGraphTypeFibonacciRetracement
     End Function
 
 End Class

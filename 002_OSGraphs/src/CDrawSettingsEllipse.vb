@@ -47,9 +47,9 @@ Public Class CDrawSettingsEllipse
         ' While mbArc is False an Arc graph type fails this check, so Arc must be True before the
         ' check runs.
         If mbArc Then
-            Return mnGraphType = EldeLin.enuGraphType.Arc
+            Return mnGraphType = enuGraphType.enuGraphTypeArc
         Else
-            Return mnGraphType = EldeLin.enuGraphType.Ellipse
+            Return mnGraphType = enuGraphType.enuGraphTypeEllipse
         End If
     End Function
 
@@ -67,7 +67,7 @@ Public Class CDrawSettingsEllipse
         Set(ByVal value As Boolean)
             mbArc = value
             ' Setting False leaves mnGraphType as it is; only True switches it to Arc.
-            If mbArc Then mnGraphType = EldeLin.enuGraphType.Arc
+            If mbArc Then mnGraphType = enuGraphType.enuGraphTypeArc
         End Set
     End Property
 

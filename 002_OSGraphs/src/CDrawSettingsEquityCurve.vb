@@ -119,7 +119,7 @@ Public Class CDrawSettingsEquityCurve
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return mnGraphType = enuGraphType.EquityCurve
+        Return mnGraphType = enuGraphType.enuGraphTypeEquityCurve
     End Function
 
 End Class

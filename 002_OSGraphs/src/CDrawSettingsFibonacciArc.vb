@@ -43,7 +43,7 @@ Public Class CDrawsettingsFibonacciArc
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return mnGraphType = EldeLin.enuGraphType.FibonacciArc
+        Return mnGraphType = enuGraphType.enuGraphTypeFibonacciArc
     End Function
 
 End Class

@@ -73,7 +73,7 @@ Public Class CDrawSettingsFibonacciExt
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return mnGraphType = enuGraphType.FibonacciExt
+        Return mnGraphType = enuGraphType.enuGraphTypeFibonacciExt
     End Function
 
 End Class

@@ -36,17 +36,17 @@ Friend Class CDrawSettingsFulcrum
     ''' fulcrum is solid.
     ''' </summary>
     Public Sub New()
-        Me.mnGraphType = EldeLin.enuGraphType.Fulcrum
+        Me.mnGraphType = enuGraphType.enuGraphTypeFulcrum
         Me.lTag = -1
         Me.mnVersion = VERSION_1
         Me.nTradingCushionWidth = 1
         Me.nFulcrumCushionWidth = 1
         Me.nFulcrumWidth = 1
-        Me.nTradingCushionStyle = EldeLin.enuLineStyle.Dot
+        Me.nTradingCushionStyle = enuLineStyle.enuLineStyleDot
         Me.nTradingCushionColor = OSUtility.CGDIPlus.ReverseColor(System.Drawing.Color.Goldenrod.ToArgb)
-        Me.nFulcrumCushionStyle = EldeLin.enuLineStyle.Dot
+        Me.nFulcrumCushionStyle = enuLineStyle.enuLineStyleDot
         Me.nFulcrumCushionColor = OSUtility.CGDIPlus.ReverseColor(System.Drawing.Color.Goldenrod.ToArgb)
-        Me.nFulcrumStyle = EldeLin.enuLineStyle.Solid
+        Me.nFulcrumStyle = enuLineStyle.enuLineStyleSolid
         Me.nFulcrumColor = OSUtility.CGDIPlus.ReverseColor(System.Drawing.Color.Goldenrod.ToArgb)
         Me.sTPExchange = ""
     End Sub
@@ -80,7 +80,7 @@ Friend Class CDrawSettingsFulcrum
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return Me.mnGraphType = EldeLin.enuGraphType.Fulcrum
+        Return Me.mnGraphType = enuGraphType.enuGraphTypeFulcrum
     End Function
 
 End Class

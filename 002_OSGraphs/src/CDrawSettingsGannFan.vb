@@ -42,7 +42,7 @@ Public Class CDrawSettingsGannFan
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return mnGraphType = EldeLin.enuGraphType.GannFan
+        Return mnGraphType = enuGraphType.enuGraphTypeGannFan
     End Function
 
 End Class

@@ -26,11 +26,11 @@ Friend Class CDrawSettingsOutsideRange
     Friend bShowAcrossTimeframes As Boolean
 
     Public Sub New()
-        Me.mnGraphType = EldeLin.enuGraphType.OutsideRange
+        Me.mnGraphType = enuGraphType.enuGraphTypeOutsideRange
         Me.lTag = -1
         Me.mnVersion = VERSION_1
         Me.nWidth = 1
-        Me.nStyle = EldeLin.enuLineStyle.Solid
+        Me.nStyle = enuLineStyle.enuLineStyleSolid
         Me.sTPExchange = ""
         Me.bShowAcrossTimeframes = True
     End Sub
@@ -83,7 +83,7 @@ Friend Class CDrawSettingsOutsideRange
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return Me.mnGraphType = EldeLin.enuGraphType.OutsideRange
+        Return Me.mnGraphType = enuGraphType.enuGraphTypeOutsideRange
     End Function
 
 End Class

@@ -17,7 +17,7 @@ Friend Class CDrawSettingsParallelLines
     Friend bShowAcrossTimeframes As Boolean
 
     Public Sub New()
-        Me.mnGraphType = EldeLin.enuGraphType.Parallel
+        Me.mnGraphType = enuGraphType.enuGraphTypeParallelLines
         Me.mnVersion = VERSION_1
         Me.lTag = -1
         ' New parallel lines are shown across timeframes until this is turned off.
@@ -53,7 +53,7 @@ Friend Class CDrawSettingsParallelLines
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return Me.mnGraphType = EldeLin.enuGraphType.Parallel
+        Return Me.mnGraphType = enuGraphType.enuGraphTypeParallelLines
     End Function
 
 End Class

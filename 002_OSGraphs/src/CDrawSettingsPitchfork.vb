@@ -81,6 +81,6 @@ Public Class CDrawSettingsPitchfork : Inherits CDrawSettingsBase
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return mnGraphType = enuGraphType.Pitchfork
+        Return mnGraphType = enuGraphType.enuGraphTypePitchfork
     End Function
 End Class

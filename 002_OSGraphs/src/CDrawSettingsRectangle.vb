@@ -54,9 +54,9 @@ Public Class CDrawSettingsRectangle : Inherits CDrawSettingsLineBase
     ''' </summary>
     Protected Overrides Function CheckGraphType() As Boolean
         If mbInRange = True Then
-            Return mnGraphType = enuGraphType.EarningsRange
+            Return mnGraphType = enuGraphType.enuGraphTypeInsideRange
         Else
-            Return mnGraphType = enuGraphType.Rectangle
+            Return mnGraphType = enuGraphType.enuGraphTypeRectangle
         End If
     End Function
 
@@ -74,7 +74,7 @@ Public Class CDrawSettingsRectangle : Inherits CDrawSettingsLineBase
             ' Setting True also switches the graph type so CheckGraphType passes. Setting
             ' False leaves the graph type unchanged.
             If mbInRange = True Then
-                mnGraphType = enuGraphType.EarningsRange
+                mnGraphType = enuGraphType.enuGraphTypeInsideRange
             End If
         End Set
     End Property

@@ -23,7 +23,7 @@ Friend Class CDrawSettingsRegressionChannel : Inherits CDrawSettingsLineBase
     ''' flags start False.
     ''' </summary>
     Public Sub New()
-        Me.mnGraphType = enuGraphType.RegressionChannel
+        Me.mnGraphType = enuGraphType.enuGraphTypeRegressionChannel
         Me.mnVersion = CURRENT_VERSION
         Me.bShowAcrossTimeframes = True
         Me.lTag = -1  'defaults to null
@@ -63,6 +63,6 @@ Friend Class CDrawSettingsRegressionChannel : Inherits CDrawSettingsLineBase
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return mnGraphType = enuGraphType.RegressionChannel
+        Return mnGraphType = enuGraphType.enuGraphTypeRegressionChannel
     End Function
 End Class

@@ -29,7 +29,7 @@ Friend Class CDrawSettingsRewardRisk : Inherits CDrawSettingsLineBase
     ''' 11, and shown across timeframes.
     ''' </summary>
     Public Sub New()
-        mnGraphType = enuGraphType.RewardRisk
+        mnGraphType = enuGraphType.enuGraphTypeRewardRisk
         Me.lTag = -1  'defaults to null
         Me.bExtendLines = False
         Me.bPriceLabels = True
@@ -64,6 +64,6 @@ Friend Class CDrawSettingsRewardRisk : Inherits CDrawSettingsLineBase
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return mnGraphType = enuGraphType.RewardRisk
+        Return mnGraphType = enuGraphType.enuGraphTypeRewardRisk
     End Function
 End Class

@@ -20,7 +20,7 @@ Friend Class CDrawSettingsSignal : Inherits CDrawSettingsBase
     Friend bShowAcrossTimeframes As Boolean
 
     Public Sub New()
-        Me.mnGraphType = enuGraphType.Signal
+        Me.mnGraphType = enuGraphType.enuGraphTypeSignal
         Me.lTag = -1  'defaults to null
         Me.mnVersion = CURRENT_VERSION
         Me.fWidth = 1  'default to line width of 1
@@ -51,6 +51,6 @@ Friend Class CDrawSettingsSignal : Inherits CDrawSettingsBase
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return mnGraphType = enuGraphType.Signal
+        Return mnGraphType = enuGraphType.enuGraphTypeSignal
     End Function
 End Class

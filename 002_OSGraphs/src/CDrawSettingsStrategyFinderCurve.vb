@@ -170,6 +170,6 @@ Public Class CDrawSettingsStrategyFinderCurve : Inherits CDrawSettingsBase
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return mnGraphType = enuGraphType.StrategyFinderCurve
+        Return mnGraphType = enuGraphType.enuGraphTypeStrategyFinderCurve
     End Function
 End Class

@@ -48,6 +48,6 @@ Public Class CDrawSettingsTarget : Inherits CDrawSettingsLineBase
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return mnGraphType = enuGraphType.Target
+        Return mnGraphType = enuGraphType.enuGraphTypeTarget
     End Function
 End Class

@@ -21,7 +21,7 @@ Friend Class CDrawSettingsTironeLevels : Inherits CDrawSettingsLineBase
     ''' New records start shown across timeframes with an empty exchange string.
     ''' </summary>
     Public Sub New()
-        Me.mnGraphType = enuGraphType.TironeLevels
+        Me.mnGraphType = enuGraphType.enuGraphTypeTironeLevels
         Me.mnVersion = CURRENT_VERSION
         Me.lTag = -1  'defaults to null
         Me.sTPExchange = ""
@@ -58,6 +58,6 @@ Friend Class CDrawSettingsTironeLevels : Inherits CDrawSettingsLineBase
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return mnGraphType = enuGraphType.TironeLevels
+        Return mnGraphType = enuGraphType.enuGraphTypeTironeLevels
     End Function
 End Class

@@ -25,7 +25,7 @@ Friend Class CDrawSettingsTrendline : Inherits CDrawSettingsLineBase
     ''' exchange and template strings.
     ''' </summary>
     Public Sub New()
-        Me.mnGraphType = enuGraphType.Trendline
+        Me.mnGraphType = enuGraphType.enuGraphTypeSegment
         Me.bAlert = False
         bShowAcrossTimeframes = True    'ticket 1200 change default
         Me.lTag = -1  'defaults to null
@@ -54,10 +54,10 @@ Friend Class CDrawSettingsTrendline : Inherits CDrawSettingsLineBase
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return mnGraphType = enuGraphType.Trendline Or
-               mnGraphType = enuGraphType.Ray Or
-               mnGraphType = enuGraphType.InfiniteLine Or
-               mnGraphType = enuGraphType.ExtendedLine
+        Return mnGraphType = enuGraphType.enuGraphTypeSegment Or
+               mnGraphType = enuGraphType.enuGraphTypeRay Or
+               mnGraphType = enuGraphType.enuGraphTypeLine Or
+               mnGraphType = enuGraphType.enuGraphTypeSupport
     End Function
 
 End Class

@@ -18,7 +18,7 @@ Friend Class CDrawSettingsVLine : Inherits CDrawSettingsLineBase
     Friend bShowAcrossTimeframes As Boolean
 
     Public Sub New()
-        Me.mnGraphType = enuGraphType.VLine
+        Me.mnGraphType = enuGraphType.enuGraphTypeVLine
         Me.mnVersion = VERSION_1
         Me.lTag = -1  'defaults to null
         ' An empty exchange string gives ToBinary a value to write before anything is
@@ -57,6 +57,6 @@ Friend Class CDrawSettingsVLine : Inherits CDrawSettingsLineBase
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return mnGraphType = enuGraphType.VLine
+        Return mnGraphType = enuGraphType.enuGraphTypeVLine
     End Function
 End Class

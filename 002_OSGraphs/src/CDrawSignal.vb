@@ -401,12 +401,12 @@ Public Class CDrawSignal
             bUseClip = moPCD.UseClip
 
             nLineStyle = moPCD.LineStyle
-            moPCD.DrawScale = enuPCDScale.enuPCDScaleTWIPS
-            moPCD.LineStyle = enuLineStyle.enuLineStyleNull
+            moPCD.DrawScale = enuScales.enuScaleScreen
+            moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
 
             ' Xor while dragging: drawing the same shape twice restores the background, which is
             ' how MouseMove and MouseUp erase the previous image.
-            nDrawMode = DirectCast(IIf(mbMouseIn, enuPCDDrawMode.enuPCDDrawModeXor, enuPCDDrawMode.enuPCDDrawModeCopy), enuPCDDrawMode)
+            nDrawMode = DirectCast(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)
             moPCD.DrawMode = nDrawMode
 
             moPCD.UseClip = Not moSettings.bNoClip
@@ -438,7 +438,7 @@ Public Class CDrawSignal
 
             ' Plain buy and sell signals get an &HFFFFFF outline pass; the top variants use their
             ' line color.
-            If moSettings.nSignal = enuSignals.enuBuySignal Or moSettings.nSignal = enuSignals.enuSellSignal Then
+            If moSettings.nSignal = enuSignals.enuSignalsLong Or moSettings.nSignal = enuSignals.enuSignalsShort Then
                 lColor = &HFFFFFF
             Else
                 lColor = ColorTranslator.ToOle(GetLineColor(moSettings.nSignal))
@@ -462,7 +462,7 @@ Public Class CDrawSignal
             If mbSelected Then DrawSelection()
 
             ' Picture state is put back for whatever draws next.
-            moPCD.DrawScale = enuPCDScale.enuPCDScaleTWIPS
+            moPCD.DrawScale = enuScales.enuScaleScreen
             moPCD.DrawMode = nTmpDrawMode
             moPCD.UseClip = bUseClip
             moPCD.LineStyle = nLineStyle
@@ -497,7 +497,7 @@ Public Class CDrawSignal
             ' Only a left press updates mnSelect. For other buttons the result reflects mnSelect
             ' as left by the last left press or MouseUp.
             nSelect = DoSelection(fX, fY, fOri_X, fOri_Y, fWidth, fHeight, True)
-            If (nButton And enuMouseButtons.enuMouseButtonLeft) <> 0 Then
+            If (nButton And enuMouseButtons.enuLeftButton) <> 0 Then
 
                 ' Baseline for MouseUp's change test.
                 mfX1Orig = mfX1
@@ -740,14 +740,14 @@ Public Class CDrawSignal
         nTmpLineStyle = CShort(moPCD.LineStyle)
         nTmpLineWidth = moPCD.LineWidth
 
-        moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuPCDDrawModeXor, enuPCDDrawMode.enuPCDDrawModeCopy), enuPCDDrawMode)
+        moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)
 
-        moPCD.LineStyle = enuLineStyle.enuLineStyleNull
+        moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
         moPCD.LineWidth = 1
 
         lRGB = HighLightColor(moPCD.BackColor)
         moPCD.ForeColor = lRGB
-        moPCD.DrawScale = enuPCDScale.enuPCDScaleTWIPS
+        moPCD.DrawScale = enuScales.enuScaleScreen
 
         moPCD.Line(22, mfDevX1 - 3, mfDevY1 - 3, mfDevX1 + 3, mfDevY1 + 3, 0, lRGB)
         moPCD.Line(22, mfDevX2 - 3, mfDevY2 - 3, mfDevX2 + 3, mfDevY2 + 3, 0, lRGB)
@@ -807,13 +807,13 @@ Public Class CDrawSignal
     Private Function GetFillColor(ByVal nSignal As enuSignals) As System.Drawing.Color
 
         Select Case nSignal
-            Case enuSignals.enuBuySignal
+            Case enuSignals.enuSignalsLong
                 GetFillColor = ColorTranslator.FromOle(RGB(0, 192, 0))
 
-            Case enuSignals.enuSellSignal
-                GetFillColor = ColorTranslator.FromOle(moPCD.Palette(enuPCDPalette.enuPCDPaletteUpColor))
+            Case enuSignals.enuSignalsShort
+                GetFillColor = ColorTranslator.FromOle(moPCD.Palette(enuPCDPalette.enuPalSigShort))
 
-            Case enuSignals.enuBuySignalTop, enuSignals.enuSellSignalTop
+            Case enuSignals.enuSignalsReinforcingLong, enuSignals.enuSignalsReinforcingShort
                 GetFillColor = System.Drawing.Color.White
 
         End Select
@@ -826,19 +826,19 @@ Public Class CDrawSignal
         Dim lColor As Integer
 
         Select Case nSignal
-            Case enuSignals.enuBuySignal, enuSignals.enuSellSignal
+            Case enuSignals.enuSignalsLong, enuSignals.enuSignalsShort
                 ' Keeps the top byte of the background color and inverts the low 24 bits to
                 ' contrast with it. Example: &H102030 becomes &HEFDFCF.
-                lRGB = moPCD.Palette(enuPCDPalette.enuPCDPaletteBackColor) And &HFF000000
-                lColor = moPCD.Palette(enuPCDPalette.enuPCDPaletteBackColor) And &HFFFFFF
+                lRGB = moPCD.Palette(enuPCDPalette.enuPalBackground) And &HFF000000
+                lColor = moPCD.Palette(enuPCDPalette.enuPalBackground) And &HFFFFFF
                 lColor = (Not lColor And &HFFFFFF) Or lRGB
                 GetLineColor = ColorTranslator.FromOle(lColor)
 
-            Case enuSignals.enuBuySignalTop
-                GetLineColor = ColorTranslator.FromOle(moPCD.Palette(enuPCDPalette.enuPCDPaletteDividerColor))
+            Case enuSignals.enuSignalsReinforcingLong
+                GetLineColor = ColorTranslator.FromOle(moPCD.Palette(enuPCDPalette.enuPalSigLong))
 
-            Case enuSignals.enuSellSignalTop
-                GetLineColor = ColorTranslator.FromOle(moPCD.Palette(enuPCDPalette.enuPCDPaletteUpColor))
+            Case enuSignals.enuSignalsReinforcingShort
+                GetLineColor = ColorTranslator.FromOle(moPCD.Palette(enuPCDPalette.enuPalSigShort))
 
         End Select
 
@@ -893,7 +893,7 @@ Public Class CDrawSignal
 
     Private Function SigSign(ByVal nSignal As enuSignals) As Single
         ' Returns +1 for both buy kinds and -1 for every other value.
-        SigSign = CSng(IIf(nSignal = enuSignals.enuBuySignal Or nSignal = enuSignals.enuBuySignalTop, 1, -1))
+        SigSign = CSng(IIf(nSignal = enuSignals.enuSignalsLong Or nSignal = enuSignals.enuSignalsReinforcingLong, 1, -1))
     End Function
 
 End Class

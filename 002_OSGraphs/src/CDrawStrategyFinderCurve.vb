@@ -72,7 +72,7 @@ Public Class CDrawStrategyFinderCurve
         Get
             Dim strNativeErrInfo As String = String.Empty
             Try
-                [Type] = enuGraphType.SYSGRAPH_TYPE_CDRAWSTRATEGYFINDERCURVE
+                [Type] = enuGraphType.enuGraphTypeStrategyFinderCurve
             Catch excExc As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strNativeErrInfo)
                 Call modOTError.LogError(excExc, Err.Number, Err.Description, excExc.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strNativeErrInfo, False)
             End Try
@@ -167,7 +167,7 @@ Public Class CDrawStrategyFinderCurve
 
         ' Any button other than the left one clears the selection and returns False, so the click
         ' falls through to other graphs.
-        If nButton <> enuMouseButtons.LeftButton Then
+        If nButton <> enuMouseButtons.enuLeftButton Then
             Selected = False
             mnSelectedStrategy = -1
             Exit Function
@@ -230,7 +230,7 @@ Public Class CDrawStrategyFinderCurve
         Dim afBinValues() As Single
 
         'first, if the user clicked outside of this Graph's window, then do nothing
-        lPriceScale = moPicture.GetScale(enuPCDChartZone.PCD_CHARTZONE_G1)
+        lPriceScale = moPicture.GetScale(enuPCDChartZone.enuChartZonePricePlot)
         fLocalUserX = moPicture.XDevToUser(fX, lPriceScale)
         fLocalUserY = moPicture.YDevToUser(fY, lPriceScale)
         If Not moPicture.PointVisible(fLocalUserX, fLocalUserY, lPriceScale) Then Exit Function
@@ -322,6 +322,31 @@ Public Class CDrawStrategyFinderCurve
 #End If
     End Function
 
+    ''' <summary>
+    ''' Sets what GetProperties returns; the line ids (frmTrendLineSet's) apply to the selected
+    ''' strategy.
+    ''' </summary>
+    Public Overrides Sub SetProperties(ByVal nPropId As Short, ByVal oValue As Object)
+        Select Case nPropId
+            Case -9999
+                moSettings.nChartZone = CType(oValue, enuPCDChartZone)
+            Case -9998
+                moSettings.nPeriodicity = CType(oValue, enuPeriodicity)
+            Case -9997
+                moSettings.nCompression = CShort(oValue)
+            Case -9993
+                moSettings.sTPExchange = CStr(oValue)
+            Case 0
+                mnSelectedStrategy = CInt(oValue)
+            Case 100
+                moSettings.LineStyle(mnSelectedStrategy) = CType(oValue, enuLineStyle)
+            Case 101
+                moSettings.LineWidth(mnSelectedStrategy) = CShort(oValue)
+            Case 102
+                moSettings(mnSelectedStrategy) = CInt(oValue)
+        End Select
+    End Sub
+
     Public Overrides Function GetSettings() As Byte()
         Dim strNativeErrInfo As String = String.Empty
 #If CATCHEXCEPTIONS Then
@@ -367,7 +392,7 @@ Public Class CDrawStrategyFinderCurve
         If mtRunResults.atResults Is Nothing Then Exit Sub
 
         ' Copy-pen mode gives plain overwriting strokes.
-        moPicture.DrawMode = enuPCDDrawMode.PCD_DRAW_COPYPEN
+        moPicture.DrawMode = enuPCDDrawMode.enuDrawCopyPen
 
         'draw curves first
         Dim nStrategy As Integer
@@ -414,10 +439,10 @@ Public Class CDrawStrategyFinderCurve
         moPicture.LineStyle = moSettings.LineStyle(nStrategy)
         moPicture.LineWidth = moSettings.LineWidth(nStrategy)
 
-        Call moPicture.GetScaleInfo(enuPCDChartZone.PCD_CHARTZONE_G1, False, fYOri, fYVis, fYOri, fYVisLower)
+        Call moPicture.GetScaleInfo(enuPCDChartZone.enuChartZonePricePlot, False, fYOri, fYVis, fYOri, fYVisLower)
 
         nNumPoints = GetPolyValues(nStrategy, nEndRec, afTBO, afBinValues)
-        moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.PCD_CHARTZONE_G1)
+        moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.enuChartZonePricePlot)
         Call moPicture.PolyLine(afTBO, afBinValues, nNumPoints, nPrice)
         If mbSelected And nStrategy = mnSelectedStrategy Then Call DrawSelection(nStartRec, nEndRec, afTBO, afBinValues)
     End Sub
@@ -444,10 +469,10 @@ Public Class CDrawStrategyFinderCurve
 
         'initialize picture settings
         moPicture.ForeColor = nColor
-        moPicture.LineStyle = enuLineStyle.PCD_LN_SOLID
+        moPicture.LineStyle = enuLineStyle.enuLineStyleSolid
         moPicture.LineWidth = 1
 
-        Call moPicture.GetScaleInfo(enuPCDChartZone.PCD_CHARTZONE_G1, False, fYOri, fYVis, fYOri, fYVisLower)
+        Call moPicture.GetScaleInfo(enuPCDChartZone.enuChartZonePricePlot, False, fYOri, fYVis, fYOri, fYVisLower)
         nRecE = moDP.FindRecordByDate(mtRunResults.atBins(nBin).dDateEnd)
         nRecB = moDP.FindRecordByDate(mtRunResults.atBins(nBin).dDateBegin)
         fTBOE = moDP.TBO(nRecE)
@@ -455,7 +480,7 @@ Public Class CDrawStrategyFinderCurve
 
         'draw the vertical border line
         If nBin > 0 Then
-            moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.PCD_CHARTZONE_G1)
+            moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.enuChartZonePricePlot)
             Call moPicture.VerticalMarker(0, fTBOE, fYVis + fYVisLower, fTBOE, fYVis, nColor)
         End If
 
@@ -463,7 +488,7 @@ Public Class CDrawStrategyFinderCurve
         Dim fInitLeft As Single
         Dim foFont As stdole.IFontDisp
         Dim fTextWidth As Single
-        moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.PCD_CHARTZONE_G3)
+        moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.enuChartZoneVolumePlot)
         foFont = moPicture.GetGraphFont
         ' This is the midpoint of the bin in TBO units. For example, a begin of 100 and an end of
         ' 140 gives 120. The number is left-aligned from there.
@@ -471,7 +496,7 @@ Public Class CDrawStrategyFinderCurve
         ' Bin numbers shown to the user are 1-based. The 15 units of padding match the caption
         ' width rule.
         fTextWidth = moPicture.TextWidthEx((nBin + 1).ToString, foFont) + 15
-        Call moPicture.Text((nBin + 1).ToString, fInitLeft, 0.75!, fTextWidth, 0, nColor, foFont, enuTextFormat.PCD_TXT_LEFT Or enuTextFormat.PCD_TXT_UP)
+        Call moPicture.Text((nBin + 1).ToString, fInitLeft, 0.75!, fTextWidth, 0, nColor, foFont, enuTextFormat.enuTextFormatLeft Or enuTextFormat.enuTextFormatTop)
     End Sub
 
     Private Function DrawSingleCaption(ByVal nStrategy As Integer, _
@@ -491,7 +516,7 @@ Public Class CDrawStrategyFinderCurve
         Dim fCaptionTop As Single 'scaled caption top coords
         Dim fCaptionWidth As Single 'caption width
 
-        moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.PCD_CHARTZONE_G1)
+        moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.enuChartZonePricePlot)
 
         'draw the strategy caption
         sCaption = mtRunResults.atResults(nStrategy).sStrategy
@@ -500,7 +525,7 @@ Public Class CDrawStrategyFinderCurve
         fCaptionTop = moPicture.YDevToUser(fOri_Y + 5, moPicture.DrawScale)
         ' The width includes 15 units of padding, which becomes the gap to the next caption.
         fCaptionWidth = moPicture.TextWidthEx(sCaption, foFont) + 15
-        Call moPicture.Text(sCaption, fCaptionLeft, fCaptionTop, fCaptionWidth, 0, moSettings(nStrategy), foFont, enuTextFormat.PCD_TXT_LEFT Or enuTextFormat.PCD_TXT_UP)
+        Call moPicture.Text(sCaption, fCaptionLeft, fCaptionTop, fCaptionWidth, 0, moSettings(nStrategy), foFont, enuTextFormat.enuTextFormatLeft Or enuTextFormat.enuTextFormatTop)
 
         'return the caption width
         DrawSingleCaption = fCaptionWidth
@@ -542,17 +567,17 @@ Public Class CDrawStrategyFinderCurve
         nOrigLineWidth = moPicture.LineWidth
 
         'set the line style, line width and draw scale
-        moPicture.LineStyle = enuLineStyle.PCD_LN_SOLID
+        moPicture.LineStyle = enuLineStyle.enuLineStyleSolid
         moPicture.LineWidth = 1
-        moPicture.DrawScale = enuPCDScale.PCD_SCALE_G1
+        moPicture.DrawScale = enuScales.enuScaleScreen
 
         'convert coords of x/y from user to device
-        nPriceScale = moPicture.GetScale(enuPCDChartZone.PCD_CHARTZONE_G1)
+        nPriceScale = moPicture.GetScale(enuPCDChartZone.enuChartZonePricePlot)
         fDevX = moPicture.XUserToDev(fUserX, nPriceScale)
         fDevY = moPicture.YUserToDev(fUserY, nPriceScale)
 
         'draw a small rectangle around x/y using the highlight color
-        Call moPicture.Line(enuPCDLineStyle.PCD_LS_RECTANGLE, _
+        Call moPicture.Line(enuLineFlags.B, _
           Fix(fDevX - 3), fDevY - 3, Fix(fDevX + 3), fDevY + 3, _
           0, HighLightColor(moPicture.BackColor))
 
@@ -695,5 +720,9 @@ Public Class CDrawStrategyFinderCurve
     End Function
 
 #End Region
+
+    Public Sub New()
+        moSettings = New CDrawSettingsStrategyFinderCurve
+    End Sub
 
 End Class

@@ -8,9 +8,7 @@ Imports System.Runtime.InteropServices
 ''' Chart target marker: one point (mfX1 in TBO, mfY1 as price) drawn as a circle with a crosshair.
 ''' It can be placed, dragged, selected and saved.
 ''' </summary>
-<System.Runtime.InteropServices.Guid("FC358478-CF59-4394-AD11-92E1D80A488C"), _
- System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None), _
- Microsoft.VisualBasic.ComClass("FC358478-CF59-4394-AD11-92E1D80A488C", "BFCE3EF0-FBAA-420E-AA3C-5AE0DB3EB251")> _
+<Microsoft.VisualBasic.ComClass("FC358478-CF59-4394-AD11-92E1D80A488C", "BFCE3EF0-FBAA-420E-AA3C-5AE0DB3EB251")> _
 Public Class CDrawTarget
     Inherits CGraphBase
 
@@ -75,7 +73,7 @@ Public Class CDrawTarget
             Dim nLineStyle As enuLineStyle = moSettings.lLineStyle
 
             'Set the color and draw mode
-            moPCD.DrawMode = VB.IIf(mbMouseIn, enuPCDDrawMode.enuPCDXor, enuPCDDrawMode.enuPCDNormal)
+            moPCD.DrawMode = VB.IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
             moPCD.DrawScale = mlScale
 
             moPCD.ForeColor = moSettings.lColor
@@ -91,7 +89,7 @@ Public Class CDrawTarget
 
             'Draw the circle
             'Coords in UOM
-            moPCD.Arc(mfX1 - fRadius_X, mfY1 - fRadius_Y, mfX1 + fRadius_X, mfY1 + fRadius_Y, 0, 0, moSettings.lColor)
+            moPCD.Arc(mfX1 - fRadius_X, mfY1 - fRadius_Y, mfX1 + fRadius_X, mfY1 + fRadius_Y, 0, 0, moSettings.lColor, 0, 0, 0)
 
 
             ' Date and price labels are drawn only during a drag, in XOR mode, so they disappear
@@ -101,15 +99,15 @@ Public Class CDrawTarget
                 dtDate = moDP.TradePeriodPC.ConvertTBOToDate(mfX1)
                 sDate = If(moDP.Period.Intraday, dtDate.ToLongTimeString, dtDate.ToShortDateString)
 
-                moPCD.Text(sDate, mfX1, mfY1 - 1.5F * fLen_Y, 0, 0, moSettings.lColor, , enuTextFormat.enuTextPosXCYBASE Or enuTextFormat.enuTextPosYAPEX)
+                moPCD.Text(sDate, mfX1, mfY1 - 1.5F * fLen_Y, 0, 0, moSettings.lColor, Nothing, enuTextFormat.enuTextFormatHCenter Or enuTextFormat.enuTextFormatTop)
 
                 fTH = moPCD.YDevToUser(moPCD.TextHeight(sDate), mlScale) - moPCD.YDevToUser(0, mlScale)
 
                 If moDP.Period.Intraday Then
-                    moPCD.Text(dtDate.ToShortDateString, mfX1, mfY1 - 1.5F * fLen_Y - fTH, 0, 0, moSettings.lColor, , enuTextFormat.enuTextPosXCYBASE Or enuTextFormat.enuTextPosYAPEX)
-                    moPCD.Text(Math.Round(mfY1, 2).ToString, mfX1, mfY1 - 1.5F * fLen_Y - 2 * fTH, 0, 0, moSettings.lColor, , enuTextFormat.enuTextPosXCYBASE Or enuTextFormat.enuTextPosYAPEX)
+                    moPCD.Text(dtDate.ToShortDateString, mfX1, mfY1 - 1.5F * fLen_Y - fTH, 0, 0, moSettings.lColor, Nothing, enuTextFormat.enuTextFormatHCenter Or enuTextFormat.enuTextFormatTop)
+                    moPCD.Text(Math.Round(mfY1, 2).ToString, mfX1, mfY1 - 1.5F * fLen_Y - 2 * fTH, 0, 0, moSettings.lColor, Nothing, enuTextFormat.enuTextFormatHCenter Or enuTextFormat.enuTextFormatTop)
                 Else
-                    moPCD.Text(Math.Round(mfY1, 2).ToString, mfX1, mfY1 - 1.5F * fLen_Y - fTH, 0, 0, moSettings.lColor, , enuTextFormat.enuTextPosXCYBASE Or enuTextFormat.enuTextPosYAPEX)
+                    moPCD.Text(Math.Round(mfY1, 2).ToString, mfX1, mfY1 - 1.5F * fLen_Y - fTH, 0, 0, moSettings.lColor, Nothing, enuTextFormat.enuTextFormatHCenter Or enuTextFormat.enuTextFormatTop)
                 End If
             End If
 
@@ -281,7 +279,7 @@ Public Class CDrawTarget
                 If moPCD.GetDefaultSettings(moSettings.GraphType, abySettings) Then
                     SetDefaultSettings(abySettings)
                 Else
-                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPCDPaletteWindowText)
+                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
                 End If
 
                 ' Capturing the creation periodicity and compression lets GetSettings later decide
@@ -367,7 +365,7 @@ Public Class CDrawTarget
             'Do we click inside the line?
             nSelect = DoSelection(fX, fY, fOri_X, fOri_Y, fWidth, fHeight, True)
 
-            If nButton And enuMouseButtons.enuMouseLeftButton Then
+            If nButton And enuMouseButtons.enuLeftButton Then
 
                 'We save the original coords in coase we loose it quickly
                 mfX1Orig = mfX1
@@ -667,7 +665,7 @@ Public Class CDrawTarget
 
             Try
 
-                Type = enuGraphType.enuGraphTypeDrawTarget
+                Type = enuGraphType.enuGraphTypeTarget
 
             Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeException)
 
@@ -744,8 +742,8 @@ Public Class CDrawTarget
 
 
         'Set the color and draw mode
-        moPCD.DrawMode = VB.IIf(mbMouseIn, enuPCDDrawMode.enuPCDXor, enuPCDDrawMode.enuPCDNormal)
-        moPCD.LineStyle = enuLineStyle.enuLSSolid
+        moPCD.DrawMode = VB.IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
+        moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
         moPCD.LineWidth = 1
 
         moPCD.ForeColor = moSettings.lColor
@@ -753,7 +751,7 @@ Public Class CDrawTarget
         moPCD.DrawScale = 0
         ' DrawScale 0 means these coordinates are device pixels: a 6 by 6 pixel square centred on
         ' the point.
-        moPCD.LineIntoMargin(enuPCDObjectType.enuOT_Square, fX_Dev - 3, fY_Dev - 3, fX_Dev + 3, fY_Dev + 3, HighLightColor(moPCD.BackColor))
+        moPCD.LineIntoMargin(enuLineFlags.B, fX_Dev - 3, fY_Dev - 3, fX_Dev + 3, fY_Dev + 3, HighLightColor(moPCD.BackColor))
 
 
         moPCD.LineStyle = nOldLineStyle
@@ -839,5 +837,9 @@ Public Class CDrawTarget
     End Function
 
 #End Region
+
+    Public Sub New()
+        moSettings = New CDrawSettingsTarget
+    End Sub
 
 End Class

@@ -116,7 +116,7 @@ Public Class CDrawTironeLevels : Inherits CGraphBase
             ' While a drag is in progress (mbMouseIn), drawing uses XOR. Drawing the same image
             ' twice erases it, which is how the mouse handlers remove the previous frame before
             ' drawing the new one.
-            moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuModeXOrPen, enuPCDDrawMode.enuModeCopyPen)
+            moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
 
             moPCD.DrawScale = CType(mlScale, enuPCDChartZone)
             moPCD.ForeColor = moSettings.lColor
@@ -136,11 +136,11 @@ Public Class CDrawTironeLevels : Inherits CGraphBase
             mfY2 = mfYCenter
             mfY1 = mfYCenter
 
-            moPCD.Line(0, mfX1, fY1, mfX2, fY1, , moSettings.lColor)
+            moPCD.Line(0, mfX1, fY1, mfX2, fY1, 0, moSettings.lColor)
             ' The middle level always uses the fixed colour value 255, whatever the configured
             ' colour is.
-            moPCD.Line(0, mfX1, fY2, mfX2, fY2, , 255)
-            moPCD.Line(0, mfX1, fY3, mfX2, fY3, , moSettings.lColor)
+            moPCD.Line(0, mfX1, fY2, mfX2, fY2, 0, 255)
+            moPCD.Line(0, mfX1, fY3, mfX2, fY3, 0, moSettings.lColor)
 
             ' DrawScale and DrawMode are put back so that later graphs drawn on the same picture
             ' are not affected.
@@ -208,22 +208,22 @@ Public Class CDrawTironeLevels : Inherits CGraphBase
                 Case 107
                     Return moSettings.lTag
 
-                Case CInt(enuGraphPropID.enuGPType)
+                Case CInt(enuGraphPropId.nGraphType)
                     Return moSettings.GraphType
 
-                Case CInt(enuGraphPropID.enuGPChartZone)
+                Case CInt(enuGraphPropId.nChartZone)
                     Return moSettings.nChartZone
 
-                Case CInt(enuGraphPropID.enuGPPeriod)
+                Case CInt(enuGraphPropId.nPeriod)
                     Return moSettings.nPeriod
 
-                Case CInt(enuGraphPropID.enuGPCompression)
+                Case CInt(enuGraphPropId.nCompression)
                     Return moSettings.nCompression
 
-                Case CInt(enuGraphPropID.enuGPExchange)
+                Case CInt(enuGraphPropId.sExchange)
                     Return moSettings.sTPExchange
 
-                Case CInt(enuGraphPropID.enuGPAcrossTF)
+                Case CInt(enuGraphPropId.bShowAcrossTimeframes)
                     Return moSettings.bShowAcrossTimeframes
 
                 ' Property 108 is always reported as False.
@@ -364,7 +364,7 @@ Public Class CDrawTironeLevels : Inherits CGraphBase
                 If moPCD.GetDefaultSettings(moSettings.GraphType, oSettings) Then
                     SetDefaultSettings(CType(oSettings, Byte()))
                 Else
-                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalRed)
+                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
                 End If
                 moSettings.nPeriod = moDP.Periodicity
                 moSettings.nCompression = moDP.Compression
@@ -620,7 +620,7 @@ Public Class CDrawTironeLevels : Inherits CGraphBase
             Dim nSelected As enuSelect = DoSelection(fX, fY, fOri_X, fOri_Y, fWidth, fHeight)
 
             ' Only the left button starts a drag. Other buttons still change the selection below.
-            If nButton And enuMouseButtons.enuMouseLeft Then
+            If nButton And enuMouseButtons.enuLeftButton Then
                 ' Se e' stato premuto il tasto sinistro del mouse allora memorizzo il punto, durante il trascinamento lo posso cambiare
                 ' (cio fa si che alla fine con il rilascio del tasto la linea abbia come secondo punto l'ultima posizione del mouse)
                 mfX1Orig = mfX1
@@ -907,22 +907,22 @@ Public Class CDrawTironeLevels : Inherits CGraphBase
                 Case 107
                     moSettings.lTag = CInt(Value)
 
-                Case enuGraphPropID.enuGPType
+                Case enuGraphPropId.nGraphType
                     moSettings.GraphType = CType(Value, enuGraphType)
 
-                Case enuGraphPropID.enuGPChartZone
+                Case enuGraphPropId.nChartZone
                     moSettings.nChartZone = CType(Value, enuPCDChartZone)
 
-                Case enuGraphPropID.enuGPPeriod
+                Case enuGraphPropId.nPeriod
                     moSettings.nPeriod = CType(Value, enuPeriodicity)
 
-                Case enuGraphPropID.enuGPCompression
+                Case enuGraphPropId.nCompression
                     moSettings.nCompression = CShort(Value)
 
-                Case enuGraphPropID.enuGPExchange
+                Case enuGraphPropId.sExchange
                     moSettings.sTPExchange = CStr(Value)
 
-                Case enuGraphPropID.enuGPAcrossTF
+                Case enuGraphPropId.bShowAcrossTimeframes
                     moSettings.bShowAcrossTimeframes = CBool(Value)
                     ' Of all the properties, only the across-timeframes switch notifies the
                     ' picture, because it changes which bars the stored dates map to.
@@ -1034,7 +1034,7 @@ Public Class CDrawTironeLevels : Inherits CGraphBase
             Try
 
                 ' return the type by its id
-                Type = enuGraphType.enuGTTironeLevel
+                Type = enuGraphType.enuGraphTypeTironeLevels
 
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sFileName)
                 LogError(ex, _
@@ -1127,8 +1127,8 @@ Public Class CDrawTironeLevels : Inherits CGraphBase
         nDrawMode = moPCD.DrawMode
         lLineStyle = moPCD.LineStyle
         nLineWidth = moPCD.LineWidth
-        moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuModeXOrPen, enuPCDDrawMode.enuModeCopyPen)
-        moPCD.LineStyle = enuLineStyle.enuLSSolid
+        moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
+        moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
         moPCD.LineWidth = 1
         moPCD.ForeColor = moSettings.lColor
         moPCD.DrawScale = 0
@@ -1136,9 +1136,9 @@ Public Class CDrawTironeLevels : Inherits CGraphBase
         ' Handles are circles of plus or minus 3 device units around each endpoint, the same
         ' tolerance DoSelection uses to hit them. DrawScale 0 means these coordinates are in
         ' device units.
-        moPCD.Line(enuPenType.enuPenCircle, sgX1 - 3, sgY1 - 3, sgX1 + 3, sgY1 + 3, , HighLightColor(moPCD.BackColor))
+        moPCD.Line(enuLineFlags.B, sgX1 - 3, sgY1 - 3, sgX1 + 3, sgY1 + 3, 0, HighLightColor(moPCD.BackColor))
         ' A study typed as a horizontal line gets only the first handle.
-        If moSettings.GraphType <> enuGraphType.enuGTHorizontalLine Then moPCD.Line(enuPenType.enuPenCircle, sgTempX2 - 3, sgTempY2 - 3, sgTempX2 + 3, sgTempY2 + 3, , HighLightColor(moPCD.BackColor))
+        If moSettings.GraphType <> enuGraphType.enuGraphTypeSupport Then moPCD.Line(enuLineFlags.B, sgTempX2 - 3, sgTempY2 - 3, sgTempX2 + 3, sgTempY2 + 3, 0, HighLightColor(moPCD.BackColor))
 
         ' Line style, width and draw mode are restored, but ForeColor is left as set and DrawScale
         ' stays 0.
@@ -1296,5 +1296,9 @@ Public Class CDrawTironeLevels : Inherits CGraphBase
     End Sub
 
 #End Region
+
+    Public Sub New()
+        moSettings = New CDrawSettingsTironeLevels
+    End Sub
 
 End Class

@@ -460,7 +460,7 @@ Public Class CDrawTrendline
                 If moPCD.GetDefaultSettings(moSettings.GraphType, abySettings) = True Then
                     Call SetDefaultSettings(abySettings)
                 Else
-                    moSettings.lColor = moPCD.Palette(enuPCDPalette.Trendlines)
+                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
                 End If
 
                 moSettings.nPeriod = moDP.Periodicity
@@ -539,7 +539,7 @@ Public Class CDrawTrendline
             nLineStyle = CType(moSettings.lLineStyle, enuLineStyle)
 
             'Draw
-            moPCD.DrawMode = CType(IIf(mbMouseIn = True, enuPCDDrawMode.XOR_Pen, enuPCDDrawMode.Copy_Pen), enuPCDDrawMode)
+            moPCD.DrawMode = CType(IIf(mbMouseIn = True, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)
             moPCD.DrawScale = mlScale
             moPCD.ForeColor = moSettings.lColor
             moPCD.LineStyle = nLineStyle
@@ -614,7 +614,7 @@ Public Class CDrawTrendline
 
             ' Bitmask test: only a left press records the start positions, starts a drag or places
             ' a new line. Other buttons just report the hit and update the selection.
-            If nButton And enuMouseButtons.vbLeftButton Then
+            If nButton And enuMouseButtons.enuLeftButton Then
 
                 'Remember old position in case of a move
                 mfX1Orig = mfX1
@@ -641,7 +641,7 @@ Public Class CDrawTrendline
 
                     ' A new horizontal line runs from the press point to the right edge of the
                     ' plot area.
-                    If moSettings.GraphType = enuGraphType.nHorizontal Then
+                    If moSettings.GraphType = enuGraphType.enuGraphTypeSupport Then
                         mfX2 = moPCD.XDevToUser(fOri_X + fWidth, mlScale)
                     End If
                 End If
@@ -688,7 +688,7 @@ Public Class CDrawTrendline
                     mfY1 = fY_Abs
                     ' Dragging point 1 of a horizontal line keeps point 2 level with it and pinned
                     ' to the right edge.
-                    If moSettings.GraphType = enuGraphType.nHorizontal Then
+                    If moSettings.GraphType = enuGraphType.enuGraphTypeSupport Then
                         mfY2 = mfY1
                         mfX2 = moPCD.XDevToUser(fOri_X + fWidth, mlScale)
                     End If
@@ -696,7 +696,7 @@ Public Class CDrawTrendline
                     mfX2 = fX_Abs
                     mfY2 = fY_Abs
 
-                    If moSettings.GraphType = enuGraphType.nHorizontal Then
+                    If moSettings.GraphType = enuGraphType.enuGraphTypeSupport Then
                         mfY1 = mfY2
                         mfX2 = moPCD.XDevToUser(fOri_X + fWidth, mlScale) 'try to match to the visible screen, but...keep the trailing edge if it is shy of the far right side of screen
                     End If
@@ -837,7 +837,7 @@ Public Class CDrawTrendline
                 If bInRect1 Or bInRect2 Then Return False
 
                 'Only leave 'daily' object on the right P&F-chart
-                If moSettings.GraphType = enuGraphType.nHypo Then
+                If moSettings.GraphType = enuGraphType.enuGraphTypeSegment Then
                     If Not (bInRect1 Or bInRect2) Then
                         If (moSettings.nPeriod <> oDP.Periodicity) OrElse (moSettings.nCompression <> oDP.Compression) Then Return False
                         Return True
@@ -916,22 +916,22 @@ Public Class CDrawTrendline
         Dim nOldDraw As enuPCDDrawMode = moPCD.DrawMode
         Dim nOldStyle As enuLineStyle = moPCD.LineStyle
         Dim nOldWidth As Short = moPCD.LineWidth
-        moPCD.DrawMode = CType(IIf(mbMouseIn = True, enuPCDDrawMode.XOR_Pen, enuPCDDrawMode.Copy_Pen), enuPCDDrawMode)
-        moPCD.LineStyle = enuLineStyle.nLineStyleSolid
+        moPCD.DrawMode = CType(IIf(mbMouseIn = True, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)
+        moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
         moPCD.LineWidth = 1S
         moPCD.ForeColor = moSettings.lColor
         moPCD.DrawScale = 0
         'X
-        moPCD.Line(enuStackingZOrderlevel.nICGList, _
+        moPCD.Line(enuLineFlags.B, _
             fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, _
-            , HighLightColor(moPCD.BackColor))
+            0, HighLightColor(moPCD.BackColor))
 
         ' Point 2 of a horizontal line sits at the plot edge, so it gets no mark.
-        If moSettings.GraphType = enuGraphType.nHorizontal Then  'don't draw endpoint marker on horizLine selection
+        If moSettings.GraphType = enuGraphType.enuGraphTypeSupport Then  'don't draw endpoint marker on horizLine selection
         Else
-            moPCD.Line(enuStackingZOrderlevel.nICGList, _
+            moPCD.Line(enuLineFlags.B, _
                 fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, _
-                , HighLightColor(moPCD.BackColor))
+                0, HighLightColor(moPCD.BackColor))
         End If
         moPCD.LineStyle = nOldStyle
         moPCD.LineWidth = nOldWidth
@@ -958,20 +958,20 @@ Public Class CDrawTrendline
         'So feasable?
         Dim fMinX As Single, fMinY As Single, fMaxX As Single, fMaxY As Single
         Select Case moSettings.GraphType
-            Case enuGraphType.nHypo
+            Case enuGraphType.enuGraphTypeSegment
                 ' nHypo hit area: the endpoints' bounding box, padded by 3 pixels.
                 fMinX = Math.Min(fX1, fX2) - 3
                 fMinY = Math.Min(fY1, fY2) - 3
                 fMaxX = Math.Max(fX1, fX2) + 3
                 fMaxY = Math.Max(fY1, fY2) + 3
-            Case enuGraphType.nHorizontal
+            Case enuGraphType.enuGraphTypeSupport
                 ' nHorizontal hit area: from 3 pixels before the point out to the right and bottom
                 ' edges of the plot area.
                 fMinX = Math.Min(fX1, fX2) - 3
                 fMinY = Math.Min(fY1, fY2) - 3
                 fMaxX = fOri_X + fWidth
                 fMaxY = fOri_Y + fHeight
-            Case enuGraphType.nFork
+            Case enuGraphType.enuGraphTypeRay
                 ' nFork hit area: from 3 pixels before point 1 out to the plot edge on the side
                 ' where point 2 lies, on each axis.
                 fMinX = IIf(fX2 > fX1, fX1 - 3, fOri_X)
@@ -979,7 +979,7 @@ Public Class CDrawTrendline
 
                 fMinY = IIf(fY2 > fY1, fY1 - 3, fOri_Y)
                 fMaxY = IIf(fY2 > fY1, fOri_Y + fHeight, fY1 + 3)
-            Case enuGraphType.nVertLine
+            Case enuGraphType.enuGraphTypeLine
                 ' nVertLine hit area: the whole plot area, so only the line test below narrows the
                 ' hit.
                 fMinX = fOri_X
@@ -1032,5 +1032,11 @@ Public Class CDrawTrendline
     End Property
 #End Region
 
+
+    Public Sub New()
+        moSettings = New CDrawSettingsTrendline
+        ' -1: the alert texture is not loaded yet (InitTexture).
+        mlAlertTexture = -1
+    End Sub
 
 End Class

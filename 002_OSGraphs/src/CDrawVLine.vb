@@ -108,7 +108,7 @@ Dim sNativeErrInfo As String
 
             ' XOR during a drag lets MouseMove erase the old line by drawing it again before
             ' moving it.
-            moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuXorPen, enuPCDDrawMode.enuCopyPen), enuPCDDrawMode)
+            moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)
 
             moPCD.DrawScale = mlScale
             moPCD.ForeColor = moSettings.lColor
@@ -145,7 +145,7 @@ Dim sNativeErrInfo As String
 
                 ' A vertical line has a single point, so begin and end dates, and begin and end
                 ' values, report the same anchor.
-                Case enuGraphProperties.enuBeginDate
+                Case enuGraphProperties.enuX1
                     If Not moDP Is Nothing Then
                         GetProperties = ConvertTBOToDate(mfX1, _
                                                          moDP, _
@@ -158,7 +158,7 @@ Dim sNativeErrInfo As String
                         GetProperties = Now
                     End If
 
-                Case enuGraphProperties.enuEndDate
+                Case enuGraphProperties.enuX2
                     If Not moDP Is Nothing Then
                         GetProperties = ConvertTBOToDate(mfX1, _
                                                          moDP, _
@@ -169,12 +169,12 @@ Dim sNativeErrInfo As String
                         GetProperties = Now
                     End If
 
-                Case enuGraphProperties.enuBeginValue
+                Case enuGraphProperties.enuY1
                     GetProperties = mfY1
 
-                Case enuGraphProperties.enuEndValue
+                Case enuGraphProperties.enuY2
                     GetProperties = mfY1
-                Case enuTLProperties.enuTag
+                Case enuGraphProperties.enuTAG
                     GetProperties = moSettings.lTag
 
                 Case enuGraphProperties.enuGraphType : GetProperties = moSettings.GraphType
@@ -182,10 +182,10 @@ Dim sNativeErrInfo As String
                 Case enuGraphProperties.enuChartZone : GetProperties = moSettings.nChartZone
                 Case enuGraphProperties.enuPeriod : GetProperties = moSettings.nPeriod
                 Case enuGraphProperties.enuCompression : GetProperties = moSettings.nCompression
-                Case enuGraphProperties.enuExchangeCode : GetProperties = moSettings.sTPExchange
+                Case enuGraphProperties.enuTPExchange : GetProperties = moSettings.sTPExchange
                 Case enuGraphProperties.enuShowAcrossTimeframes : GetProperties = moSettings.bShowAcrossTimeframes
 
-                Case enuTLProperties.enuShowFullLine
+                Case enuGraphProperties.enuShowFullLine
                     GetProperties = False
 
                 Case Else
@@ -274,7 +274,7 @@ Dim abySettings As Object
                 If moPCD.GetDefaultSettings(moSettings.GraphType, abySettings) Then
                     SetDefaultSettings(abySettings)
                 Else
-                    moSettings.lColor = CInt(moPCD.Palette(enuPCDPalette.enuPaletteVOColumns1))
+                    moSettings.lColor = CInt(moPCD.Palette(enuPCDPalette.enuPalGraphLine))
                 End If
                 moSettings.nPeriod = moDP.Periodicity
                 moSettings.nCompression = moDP.Compression
@@ -361,7 +361,7 @@ Dim sNativeErrInfo As String
             nSelect = DoSelection(fX, fY, fOri_X, fOri_Y, fWidth, fHeight)
             ' Only the left button starts a drag or places the line. Other buttons still update
             ' the selection below.
-            If (nButton And enuMouseButtons.enuMouseButtonLeft) Then
+            If (nButton And enuMouseButtons.enuLeftButton) Then
 
                 mfX1Orig = mfX1
                 mfY1Orig = mfY1
@@ -537,7 +537,7 @@ Dim bRefresh As Boolean
                 Case enuGraphProperties.enuColor
                     moSettings.lColor = CInt(Value)
 
-                Case enuGraphProperties.enuBeginDate
+                Case enuGraphProperties.enuX1
                     If Not moDP Is Nothing Then
                         mfX1 = ConvertDateToTBO(CDate(Value), _
                                              moDP, _
@@ -548,16 +548,16 @@ Dim bRefresh As Boolean
 
                 ' End date and end value are ignored. The single anchor is set through the begin
                 ' properties.
-                Case enuGraphProperties.enuEndDate
+                Case enuGraphProperties.enuX2
                     If Not moDP Is Nothing Then
                     End If
 
-                Case enuGraphProperties.enuBeginValue
+                Case enuGraphProperties.enuY1
                     mfY1 = CSng(Value)
 
-                Case enuGraphProperties.enuEndValue
+                Case enuGraphProperties.enuY2
 
-                Case enuTLProperties.enuTag
+                Case enuGraphProperties.enuTAG
                     moSettings.lTag = CInt(Value)
 
                 Case enuGraphProperties.enuGraphType
@@ -568,7 +568,7 @@ Dim bRefresh As Boolean
                     moSettings.nPeriod = CType(Value, enuPeriodicity)
                 Case enuGraphProperties.enuCompression
                     moSettings.nCompression = CShort(Value)
-                Case enuGraphProperties.enuExchangeCode
+                Case enuGraphProperties.enuTPExchange
                     moSettings.sTPExchange = CStr(Value)
                 Case enuGraphProperties.enuShowAcrossTimeframes
                     moSettings.bShowAcrossTimeframes = CBool(Value)
@@ -640,7 +640,7 @@ Dim sNativeErrInfo As String
             sNativeErrInfo = String.Empty
 
             Try
-                [Type] = enuGraphType.enuTLVertical
+                [Type] = enuGraphType.enuGraphTypeVLine
 
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeErrInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & _
@@ -709,14 +709,14 @@ Dim nLineWidth As Short
         nLineStyle = moPCD.LineStyle
         nLineWidth = moPCD.LineWidth
 
-        moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuXorPen, enuPCDDrawMode.enuCopyPen), enuPCDDrawMode)
+        moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)
         moPCD.LineStyle = CType(0, enuLineStyle)
         moPCD.LineWidth = CShort(1)
         moPCD.ForeColor = moSettings.lColor
         moPCD.DrawScale = 0
 
         ' Draw Box
-        moPCD.Line(enuShape.enuRectangle, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, _
+        moPCD.Line(enuLineFlags.B, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, _
             0, HighLightColor(moPCD.BackColor))
 
         ' Restore previous.
@@ -778,5 +778,9 @@ Dim nLineWidth As Short
             End If
         End If
     End Function
+
+    Public Sub New()
+        moSettings = New CDrawSettingsVLine
+    End Sub
 
 End Class

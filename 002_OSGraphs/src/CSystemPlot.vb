@@ -15,6 +15,7 @@ Imports EldeLin
     Inherits CSystemPlotExBase
 
     Private moGraphManager As IOTGraphManager
+    Private moDP As COTDPBase
     ''' <summary>
     ''' VB Collection, so its indexes are 1-based, which GetGraph relies on.
     ''' </summary>
@@ -37,6 +38,10 @@ Imports EldeLin
     Private mnTabIndex As Integer
     Private msScale As String
     Private moCustomDP As COTDPBase
+
+    Public Sub New()
+        mcolGraphs = New Collection
+    End Sub
 
     ''' <summary>
     ''' Periodicity and compression are fixed here and later decide in AdjustDP whether a converted
@@ -80,7 +85,7 @@ Imports EldeLin
 
             For Each nGraph In mcolGraphs
 
-                If nGraph.MouseDown(enuMouseButtons.moLeftButton, 0, fX, fY, fOri_X, fOri_Y, fWidth, fHeight) Then
+                If nGraph.MouseDown(enuMouseButtons.enuLeftButton, 0, fX, fY, fOri_X, fOri_Y, fWidth, fHeight) Then
                     Return True
                 End If
 
@@ -436,14 +441,14 @@ Imports EldeLin
 
             ' The price panel and the sub-chart area are never released here; any other area
             ' resolved by SetFullChartZone is handed back.
-            If (mnPlotArea <> enuPCDChartZone.enuPCDChartPanelY) _
-                And (mnPlotArea <> enuPCDChartZone.zzPCDSubChartArea) _
+            If (mnPlotArea <> enuPCDChartZone.enuChartZonePricePlot) _
+                And (mnPlotArea <> enuPCDChartZone.enuChartZoneSystemPlot) _
                 And (moGraphManager Is Nothing = False) Then _
                     moGraphManager.OTPicture.ReleasePlotArea(mnPlotArea)
 
             ' Resetting to the sub-chart area makes the next SetFullChartZone resolve a panel
             ' again.
-            mnPlotArea = enuPCDChartZone.zzPCDSubChartArea
+            mnPlotArea = enuPCDChartZone.enuChartZoneSystemPlot
 
             If (moChild Is Nothing = False) Then
                 If (TypeOf moChild Is CPlottableBase) Then
@@ -469,7 +474,7 @@ Imports EldeLin
 
         Try
 
-            PlotPriceLineEx(nX1, fY1, enuBarPos.Center, nX2, fY2, enuBarPos.Center, lLineColor, nLineStyle, nLineWidth)
+            PlotPriceLineEx(nX1, fY1, enuBarPos.enuBarPosMiddle, nX2, fY2, enuBarPos.enuBarPosMiddle, lLineColor, nLineStyle, nLineWidth)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -506,7 +511,7 @@ Imports EldeLin
             'Retrieve the min and max values to be plot
             Call GetPriceScaleInformation(afScaleMinValue, afScaleMaxValue, nPlotScale)
 
-            Call AddTrendline(lStartRecord, nStartBarPos, fStartValue, lEndRecord, nEndBarPos, fEndValue, afScaleMinValue, afScaleMaxValue, False, lLineColor, nLineStyle, nLineWidth, nPlotScale, enuPCDChartZone.enuPCDChartPanelY)
+            Call AddTrendline(lStartRecord, nStartBarPos, fStartValue, lEndRecord, nEndBarPos, fEndValue, afScaleMinValue, afScaleMaxValue, False, lLineColor, nLineStyle, nLineWidth, nPlotScale, enuPCDChartZone.enuChartZonePricePlot)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -579,9 +584,9 @@ Imports EldeLin
             ogGraph = osNew
             ' afTrueTBO is indexed directly with no TBO extrapolated past the last record, so
             ' nRecord must be below nNumTBORecs.
-            osNew.InitializeVerticalMarker(msPlottee, afTrueTBO(nRecord), fHigh, fLow, enuPCDChartZone.enuPCDChartPanelY, enuPlotScale.enuDefault, nLineStyle, nLineWidth, lLineColor, afScaleMinValue, afScaleMaxValue)
+            osNew.InitializeVerticalMarker(msPlottee, afTrueTBO(nRecord), fHigh, fLow, enuPCDChartZone.enuChartZonePricePlot, enuPlotScale.enuPlotScalePrice, nLineStyle, nLineWidth, lLineColor, afScaleMinValue, afScaleMaxValue)
 
-            moGraphManager.AddGraph(osNew, enuPCDChartZone.enuPCDChartPanelY)
+            moGraphManager.AddGraph(osNew, enuPCDChartZone.enuChartZonePricePlot)
             mcolGraphs.Add(osNew)
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -657,9 +662,9 @@ Imports EldeLin
 
             osNew = New CSystemPlotObj
             ogGraph = osNew
-            osNew.InitializeEllipse(msPlottee, fRecTBO, fY1, fRadius, enuPCDChartZone.enuPCDChartPanelY, enuPlotScale.enuDefault, nLineStyle, nLineWidth, nLineColor, afScaleMinValue, afScaleMaxValue)
+            osNew.InitializeEllipse(msPlottee, fRecTBO, fY1, fRadius, enuPCDChartZone.enuChartZonePricePlot, enuPlotScale.enuPlotScalePrice, nLineStyle, nLineWidth, nLineColor, afScaleMinValue, afScaleMaxValue)
 
-            moGraphManager.AddGraph(osNew, enuPCDChartZone.enuPCDChartPanelY)
+            moGraphManager.AddGraph(osNew, enuPCDChartZone.enuChartZonePricePlot)
             mcolGraphs.Add(osNew)
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -731,9 +736,9 @@ Imports EldeLin
 
             osNew = New CSystemPlotObj
             ogGraph = osNew
-            osNew.InitializeArrow(msPlottee, fRecTBO, fY1, bArrowUp, enuPCDChartZone.enuPCDChartPanelY, enuPlotScale.enuDefault, nFillColor, afScaleMinValue, afScaleMaxValue)
+            osNew.InitializeArrow(msPlottee, fRecTBO, fY1, bArrowUp, enuPCDChartZone.enuChartZonePricePlot, enuPlotScale.enuPlotScalePrice, nFillColor, afScaleMinValue, afScaleMaxValue)
 
-            moGraphManager.AddGraph(osNew, enuPCDChartZone.enuPCDChartPanelY)
+            moGraphManager.AddGraph(osNew, enuPCDChartZone.enuChartZonePricePlot)
             mcolGraphs.Add(osNew)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
@@ -770,7 +775,7 @@ Imports EldeLin
             'Retrieve the min and max values to be plot
             Call GetPriceScaleInformation(afScaleMinValue, afScaleMaxValue, nPlotScale)
 
-            Call AddEngulfRect(lStartRec, lEndRec, fHighValue, fLowValue, afScaleMinValue, afScaleMaxValue, False, lLineColor, nLineStyle, nLineWidth, nPlotScale, enuPCDChartZone.enuPCDChartPanelY)
+            Call AddEngulfRect(lStartRec, lEndRec, fHighValue, fLowValue, afScaleMinValue, afScaleMaxValue, False, lLineColor, nLineStyle, nLineWidth, nPlotScale, enuPCDChartZone.enuChartZonePricePlot)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -807,7 +812,7 @@ Imports EldeLin
             'Retrieve the min and max values to be plot
             Call GetVolumeScaleInformation(afScaleMinValue, afScaleMaxValue, nPlotScale)
 
-            Call AddTrendline(nX1, enuBarPos.Center, fY1, nX2, enuBarPos.Center, fY2, afScaleMinValue, afScaleMaxValue, False, lLineColor, nLineStyle, nLineWidth, nPlotScale, enuPCDChartZone.enuPCDChartPanelZ)
+            Call AddTrendline(nX1, enuBarPos.enuBarPosMiddle, fY1, nX2, enuBarPos.enuBarPosMiddle, fY2, afScaleMinValue, afScaleMaxValue, False, lLineColor, nLineStyle, nLineWidth, nPlotScale, enuPCDChartZone.enuChartZoneVolumePlot)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -842,9 +847,9 @@ Imports EldeLin
             If nX1 = nX2 AndAlso fY1 = fY2 Then
                 ' A single point would have no length, so it is drawn from the left to the right
                 ' edge of its bar, TBO - 0.5 to TBO + 0.5.
-                Call AddTrendline(nX1, enuBarPos.Left, fY1, nX2, enuBarPos.Right, fY2, afScaleMinValue, afScaleMaxValue, True, lLineColor, nLineStyle, nLineWidth, enuPlotScale.enuSpecified, mnPlotArea)
+                Call AddTrendline(nX1, enuBarPos.enuBarPosLeft, fY1, nX2, enuBarPos.enuBarPosRight, fY2, afScaleMinValue, afScaleMaxValue, True, lLineColor, nLineStyle, nLineWidth, enuPlotScale.enuPlotScaleCustom, mnPlotArea)
             Else
-                Call AddTrendline(nX1, enuBarPos.Center, fY1, nX2, enuBarPos.Center, fY2, afScaleMinValue, afScaleMaxValue, True, lLineColor, nLineStyle, nLineWidth, enuPlotScale.enuSpecified, mnPlotArea)
+                Call AddTrendline(nX1, enuBarPos.enuBarPosMiddle, fY1, nX2, enuBarPos.enuBarPosMiddle, fY2, afScaleMinValue, afScaleMaxValue, True, lLineColor, nLineStyle, nLineWidth, enuPlotScale.enuPlotScaleCustom, mnPlotArea)
             End If
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
@@ -885,15 +890,15 @@ Imports EldeLin
 
             ' The sub-chart area has no panel of its own here, so the line goes onto the price
             ' panel.
-            nPlotArea = IIf(mnPlotArea = enuPCDChartZone.zzPCDSubChartArea, _
-                        enuPCDChartZone.enuPCDChartPanelY, mnPlotArea)
+            nPlotArea = IIf(mnPlotArea = enuPCDChartZone.enuChartZoneSystemPlot, _
+                        enuPCDChartZone.enuChartZonePricePlot, mnPlotArea)
 
             ' Only the price panel keeps the chart's own scale; any other panel is scaled to
             ' moDP's lows and highs per record.
-            nPlotScale = IIf(nPlotArea = enuPCDChartZone.enuPCDChartPanelY, _
-                        enuPlotScale.enuDefault, enuPlotScale.enuSpecified)
+            nPlotScale = IIf(nPlotArea = enuPCDChartZone.enuChartZonePricePlot, _
+                        enuPlotScale.enuPlotScalePrice, enuPlotScale.enuPlotScaleCustom)
 
-            If nPlotScale = enuPlotScale.enuDefault Then
+            If nPlotScale = enuPlotScale.enuPlotScalePrice Then
                 ' May switch to the child's lows and highs with the specified scale when its
                 ' symbol differs.
                 Call GetPriceScaleInformation(afMin, afMax, nPlotScale)
@@ -936,7 +941,7 @@ Imports EldeLin
             'Retrieve the min and max values to be plot
             Call GetPriceScaleInformation(afScaleMinValue, afScaleMaxValue, nPlotScale)
 
-            Call AddMultiPolyLine(afX, afY, anBox, anNumPoints, anStyleIndex, nNumLines, alLineColor, anLineStyle, anLineWidth, afScaleMinValue, afScaleMaxValue, False, nPlotScale, enuPCDChartZone.enuPCDChartPanelY)
+            Call AddMultiPolyLine(afX, afY, anBox, anNumPoints, anStyleIndex, nNumLines, alLineColor, anLineStyle, anLineWidth, afScaleMinValue, afScaleMaxValue, False, nPlotScale, enuPCDChartZone.enuChartZonePricePlot)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -971,7 +976,7 @@ Imports EldeLin
             End If
 
             Call GetVolumeScaleInformation(afMin, afMax, nPlotScale)
-            Call AddCalculatedLine(nStartRecord, nEndRecord, afValues, afMin, afMax, False, lLineColor, nLineStyle, nLineWidth, nPlotScale, enuPCDChartZone.enuPCDChartPanelZ)
+            Call AddCalculatedLine(nStartRecord, nEndRecord, afValues, afMin, afMax, False, lLineColor, nLineStyle, nLineWidth, nPlotScale, enuPCDChartZone.enuChartZoneVolumePlot)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1010,7 +1015,7 @@ Imports EldeLin
                 mbCompareScales = CompareScales(afScaleMinValue, afScaleMaxValue, nEndRecord)
 
             Call SetFullChartZone()
-            Call AddCalculatedLine(nStartRecord, nEndRecord, afValues, afScaleMinValue, afScaleMaxValue, True, lLineColor, nLineStyle, nLineWidth, enuPlotScale.enuSpecified, mnPlotArea)
+            Call AddCalculatedLine(nStartRecord, nEndRecord, afValues, afScaleMinValue, afScaleMaxValue, True, lLineColor, nLineStyle, nLineWidth, enuPlotScale.enuPlotScaleCustom, mnPlotArea)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1048,7 +1053,7 @@ Imports EldeLin
                 mbCompareScales = CompareScales(afScaleMinValue, afScaleMaxValue, nEndRecord)
 
             Call SetFullChartZone()
-            Call AddCalculatedLine(nStartRecord, nEndRecord, afValues, afScaleMinValue, afScaleMaxValue, True, alLineColor, nLineStyle, nLineWidth, enuPlotScale.enuSpecified, mnPlotArea)
+            Call AddCalculatedLine(nStartRecord, nEndRecord, afValues, afScaleMinValue, afScaleMaxValue, True, alLineColor, nLineStyle, nLineWidth, enuPlotScale.enuPlotScaleCustom, mnPlotArea)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1075,7 +1080,7 @@ Imports EldeLin
             End If
 
             Call SetFullChartZone()
-            Call AddMultiPolyLine(afX, afY, anBox, anNumPoints, anStyleIndex, nNumLines, alLineColor, anLineStyle, anLineWidth, afMinScaleValue, afMaxScaleValue, True, enuPlotScale.enuSpecified, mnPlotArea)
+            Call AddMultiPolyLine(afX, afY, anBox, anNumPoints, anStyleIndex, nNumLines, alLineColor, anLineStyle, anLineWidth, afMinScaleValue, afMaxScaleValue, True, enuPlotScale.enuPlotScaleCustom, mnPlotArea)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1109,7 +1114,7 @@ Imports EldeLin
             End If
 
             Call GetPriceScaleInformation(afMinScaleValue, afMaxScaleValue, nPlotScale)
-            Call AddPolyLine(anRecords, afValues, nNumRec, lLineColor, nLineStyle, nLineWidth, nPlotScale, enuPCDChartZone.enuPCDChartPanelY, afMinScaleValue, afMaxScaleValue, False)
+            Call AddPolyLine(anRecords, afValues, nNumRec, lLineColor, nLineStyle, nLineWidth, nPlotScale, enuPCDChartZone.enuChartZonePricePlot, afMinScaleValue, afMaxScaleValue, False)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1140,7 +1145,7 @@ Imports EldeLin
             End If
 
             Call GetPriceScaleInformation(afMinScaleValue, afMaxScaleValue, nPlotScale)
-            Call AddPolyLine(anRecords, afValues, nNumRec, alLineColor, nLineStyle, nLineWidth, nPlotScale, enuPCDChartZone.enuPCDChartPanelY, afMinScaleValue, afMaxScaleValue, False)
+            Call AddPolyLine(anRecords, afValues, nNumRec, alLineColor, nLineStyle, nLineWidth, nPlotScale, enuPCDChartZone.enuChartZonePricePlot, afMinScaleValue, afMaxScaleValue, False)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1171,7 +1176,7 @@ Imports EldeLin
             End If
 
             Call GetVolumeScaleInformation(afMinScaleValue, afMaxScaleValue, nPlotScale)
-            Call AddPolyLine(anRecords, afValues, nNumRec, lLineColor, nLineStyle, nLineWidth, enuPlotScale.enuAutomatic, enuPCDChartZone.enuPCDChartPanelZ, afMinScaleValue, afMaxScaleValue, False)
+            Call AddPolyLine(anRecords, afValues, nNumRec, lLineColor, nLineStyle, nLineWidth, enuPlotScale.enuPlotScaleVolume, enuPCDChartZone.enuChartZoneVolumePlot, afMinScaleValue, afMaxScaleValue, False)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1198,7 +1203,7 @@ Imports EldeLin
             End If
 
             Call SetFullChartZone()
-            Call AddCustomLine(anRecords, afValues, nNumRec, afScaleMinValue, afScaleMaxValue, True, lLineColor, nLineStyle, nLineWidth, enuPlotScale.enuSpecified, mnPlotArea)
+            Call AddCustomLine(anRecords, afValues, nNumRec, afScaleMinValue, afScaleMaxValue, True, lLineColor, nLineStyle, nLineWidth, enuPlotScale.enuPlotScaleCustom, mnPlotArea)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1228,7 +1233,7 @@ Imports EldeLin
             End If
 
             Call SetFullChartZone()
-            Call AddCustomLine(anRecords, afValues, nNumRec, afScaleMinValue, afScaleMaxValue, True, alLineColor, nLineStyle, nLineWidth, enuPlotScale.enuSpecified, mnPlotArea, False)
+            Call AddCustomLine(anRecords, afValues, nNumRec, afScaleMinValue, afScaleMaxValue, True, alLineColor, nLineStyle, nLineWidth, enuPlotScale.enuPlotScaleCustom, mnPlotArea, False)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1286,7 +1291,7 @@ Imports EldeLin
 
             ' The True flag makes AddCustomLine switch the object type to heatmap after
             ' initialization.
-            Call AddCustomLine(anRecords, afValues, nNumRec, afMinScaleValues, afMaxScaleValues, True, alLineColor, enuLineStyle.enuSolidLine, nNumLines, enuPlotScale.enuSpecified, mnPlotArea, True)
+            Call AddCustomLine(anRecords, afValues, nNumRec, afMinScaleValues, afMaxScaleValues, True, alLineColor, enuLineStyle.enuLineStyleSolid, nNumLines, enuPlotScale.enuPlotScaleCustom, mnPlotArea, True)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1323,7 +1328,7 @@ Imports EldeLin
             Call SetFullChartZone()
 
             Dim nColorScaleText As Integer
-            nColorScaleText = moGraphManager.OTPicture.Palette(enuPCDPalette.enuCSGridLabels)
+            nColorScaleText = moGraphManager.OTPicture.Palette(enuPCDPalette.enuPalScaleText)
 
             'Add the scale to the listbox
             Call AddScale(GetPlotScaleArea(mnPlotArea), lColor, nColorScaleText, nNumTicks, afValues, asText, afMinScaleValue, afMaxScaleValue, bDefaultLabels)
@@ -1369,8 +1374,8 @@ Imports EldeLin
             Dim nColorBlack As Integer
             Dim nColorGray As Integer
 
-            nColorBlack = moGraphManager.OTPicture.Palette(enuPCDPalette.enuAxis)
-            nColorGray = moGraphManager.OTPicture.Palette(enuPCDPalette.enuCSGridLabels)
+            nColorBlack = moGraphManager.OTPicture.Palette(enuPCDPalette.enuPalScale)
+            nColorGray = moGraphManager.OTPicture.Palette(enuPCDPalette.enuPalScaleText)
 
             Call SetFullChartZone()
 
@@ -1411,7 +1416,7 @@ Imports EldeLin
             'Retrieve the min and max values to be plot
             Call GetPriceScaleInformation(afScaleMinValue, afScaleMaxValue, nPlotScale)
 
-            Call AddSignals(oSignals, afScaleMinValue, afScaleMaxValue, False, nPlotScale, enuPCDChartZone.enuPCDChartPanelY)
+            Call AddSignals(oSignals, afScaleMinValue, afScaleMaxValue, False, nPlotScale, enuPCDChartZone.enuChartZonePricePlot)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1447,7 +1452,7 @@ Imports EldeLin
             'Retrieve the min and max values to be plot
             Call GetVolumeScaleInformation(afScaleMinValue, afScaleMaxValue, nPlotScale)
 
-            Call AddSignals(oSignals, afScaleMinValue, afScaleMaxValue, False, nPlotScale, enuPCDChartZone.enuPCDChartPanelZ)
+            Call AddSignals(oSignals, afScaleMinValue, afScaleMaxValue, False, nPlotScale, enuPCDChartZone.enuChartZoneVolumePlot)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1478,7 +1483,7 @@ Imports EldeLin
 
             Call SetFullChartZone()
 
-            Call AddSignals(oSignals, afMinScaleValue, afMaxScaleValue, True, enuPlotScale.enuSpecified, mnPlotArea)
+            Call AddSignals(oSignals, afMinScaleValue, afMaxScaleValue, True, enuPlotScale.enuPlotScaleCustom, mnPlotArea)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1515,7 +1520,7 @@ Imports EldeLin
             'Retrieve the min and max values to be plot
             Call GetPriceScaleInformation(afScaleMinValue, afScaleMaxValue, nPlotScale)
 
-            Call AddText(lRecord, fValue, sText, afScaleMinValue, afScaleMaxValue, False, nPlotScale, enuPCDChartZone.enuPCDChartPanelY, fWidth, fHeight, lColor, oFont, nFormat)
+            Call AddText(lRecord, fValue, sText, afScaleMinValue, afScaleMaxValue, False, nPlotScale, enuPCDChartZone.enuChartZonePricePlot, fWidth, fHeight, lColor, oFont, nFormat)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1530,7 +1535,7 @@ Imports EldeLin
         Try
 
             ' Zero size, no color or font and the normal format stand for the defaults.
-            PlotPriceText(lRecord, fValue, sText, 0, 0, Nothing, Nothing, enuTextFormat.enuTextFormatNormal)
+            PlotPriceText(lRecord, fValue, sText, 0, 0, Nothing, Nothing, enuTextFormat.enuTextFormatLeftTop)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1563,7 +1568,7 @@ Imports EldeLin
             'Retrieve the min and max values to be plot
             Call GetVolumeScaleInformation(afScaleMinValue, afScaleMaxValue, nPlotScale)
 
-            Call AddText(lRecord, fValue, sText, afScaleMinValue, afScaleMaxValue, False, nPlotScale, enuPCDChartZone.enuPCDChartPanelZ, fWidth, fHeight, lColor, oFont, nFormat)
+            Call AddText(lRecord, fValue, sText, afScaleMinValue, afScaleMaxValue, False, nPlotScale, enuPCDChartZone.enuChartZoneVolumePlot, fWidth, fHeight, lColor, oFont, nFormat)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1577,7 +1582,7 @@ Imports EldeLin
 
         Try
 
-            PlotVolumeText(lRecord, fValue, sText, 0, 0, Nothing, Nothing, enuTextFormat.enuTextFormatNormal)
+            PlotVolumeText(lRecord, fValue, sText, 0, 0, Nothing, Nothing, enuTextFormat.enuTextFormatLeftTop)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1608,7 +1613,7 @@ Imports EldeLin
             End If
 
             Call SetFullChartZone()
-            Call AddText(lRecord, fValue, sText, afScaleMinValue, afScaleMaxValue, True, enuPlotScale.enuSpecified, mnPlotArea, fWidth, fHeight, lColor, oFont, nFormat)
+            Call AddText(lRecord, fValue, sText, afScaleMinValue, afScaleMaxValue, True, enuPlotScale.enuPlotScaleCustom, mnPlotArea, fWidth, fHeight, lColor, oFont, nFormat)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1622,7 +1627,7 @@ Imports EldeLin
 
         Try
 
-            PlotFullText(lRecord, fValue, sText, afScaleMinValue, afScaleMaxValue, 0, 0, Nothing, Nothing, enuTextFormat.enuTextFormatNormal)
+            PlotFullText(lRecord, fValue, sText, afScaleMinValue, afScaleMaxValue, 0, 0, Nothing, Nothing, enuTextFormat.enuTextFormatLeftTop)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1656,7 +1661,7 @@ Imports EldeLin
             End If
 
             Call SetFullChartZone()
-            Call AddCalculatedHistogram(lStartRecord, lEndRecord, fLevel, afValues, afScaleMinValue, afScaleMaxValue, True, lLineColor, nLineStyle, nLineWidth, enuPlotScale.enuSpecified, mnPlotArea)
+            Call AddCalculatedHistogram(lStartRecord, lEndRecord, fLevel, afValues, afScaleMinValue, afScaleMaxValue, True, lLineColor, nLineStyle, nLineWidth, enuPlotScale.enuPlotScaleCustom, mnPlotArea)
 
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
@@ -1690,7 +1695,7 @@ Imports EldeLin
             End If
 
             Call SetFullChartZone()
-            Call AddCalculatedDots(lStartRecord, lEndRecord, fLevel, afScaleMinValue, afScaleMaxValue, True, alLineColor, nLineWidth, enuPlotScale.enuSpecified, mnPlotArea)
+            Call AddCalculatedDots(lStartRecord, lEndRecord, fLevel, afScaleMinValue, afScaleMaxValue, True, alLineColor, nLineWidth, enuPlotScale.enuPlotScaleCustom, mnPlotArea)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1720,7 +1725,7 @@ Imports EldeLin
             End If
 
             Call SetFullChartZone()
-            Call AddCalculatedHistogram(lStartRecord, lEndRecord, fLevel, afValues, afScaleMinValue, afScaleMaxValue, True, alLineColor, nLineStyle, nLineWidth, enuPlotScale.enuSpecified, mnPlotArea)
+            Call AddCalculatedHistogram(lStartRecord, lEndRecord, fLevel, afValues, afScaleMinValue, afScaleMaxValue, True, alLineColor, nLineStyle, nLineWidth, enuPlotScale.enuPlotScaleCustom, mnPlotArea)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1947,9 +1952,9 @@ Imports EldeLin
             Dim oToDP As COTDPBase
             Dim nRecord As Integer
 
-            oFromDP = moDP.GetDP(enuDPConfirmation.enuDPConfirmed, mnPeriodicity, mnCompression)
+            oFromDP = moDP.GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, mnPeriodicity, mnCompression)
 
-            oToDP = moDP.GetDP(enuDPConfirmation.enuDPConfirmed, nPeriodicity, nCompression)
+            oToDP = moDP.GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, nPeriodicity, nCompression)
 
             'Find the record in specified periodicity that matches the date in current DP record
             nRecord = oToDP.FindRecordByDate(oFromDP.Date(lRecordNumber))
@@ -2048,20 +2053,20 @@ Imports EldeLin
 
         ' The offsets shift an end by half a TBO to the bar's left or right edge.
         Select Case nX1BarPos
-            Case enuBarPos.Left
+            Case enuBarPos.enuBarPosLeft
                 fX1BarOffset = -0.5
-            Case enuBarPos.Center
+            Case enuBarPos.enuBarPosMiddle
                 fX1BarOffset = 0
-            Case enuBarPos.Right
+            Case enuBarPos.enuBarPosRight
                 fX1BarOffset = 0.5
         End Select
 
         Select Case nX2BarPos
-            Case enuBarPos.Left
+            Case enuBarPos.enuBarPosLeft
                 fX2BarOffset = -0.5
-            Case enuBarPos.Center
+            Case enuBarPos.enuBarPosMiddle
                 fX2BarOffset = 0
-            Case enuBarPos.Right
+            Case enuBarPos.enuBarPosRight
                 fX2BarOffset = 0.5
         End Select
 
@@ -2222,7 +2227,7 @@ Imports EldeLin
     ''' lRec must be below the returned record count, because afTBO is indexed directly with no
     ''' extrapolation past the last record.
     ''' </summary>
-    Private Sub AddText(ByVal lRec As Integer, ByVal fY As Single, ByVal sText As String, ByRef afMinScaleValue() As Single, ByRef afMaxScaleValue() As Single, ByVal bScale As Boolean, ByVal nScale As enuPlotScale, ByVal nZone As enuPCDChartZone, Optional ByVal fWidth As Single = 0, Optional ByVal fHeight As Single = 0, Optional ByVal lColor As Object = Nothing, Optional ByRef oFont As Object = Nothing, Optional ByVal nFormat As enuTextFormat = enuTextFormat.enuTextFormatNormal)
+    Private Sub AddText(ByVal lRec As Integer, ByVal fY As Single, ByVal sText As String, ByRef afMinScaleValue() As Single, ByRef afMaxScaleValue() As Single, ByVal bScale As Boolean, ByVal nScale As enuPlotScale, ByVal nZone As enuPCDChartZone, Optional ByVal fWidth As Single = 0, Optional ByVal fHeight As Single = 0, Optional ByVal lColor As Object = Nothing, Optional ByRef oFont As Object = Nothing, Optional ByVal nFormat As enuTextFormat = enuTextFormat.enuTextFormatLeftTop)
         If (moGraphManager Is Nothing) Then Exit Sub
 
         Dim osNew As CSystemPlotObj
@@ -2318,7 +2323,7 @@ Imports EldeLin
         ' On the volume panel both lookups read volume, though AddFilteredSignal uses the plot-at
         ' value off the price panel anyway. On the price panel buys take the bar low (afTmpValues)
         ' and sells the bar high.
-        If nZone = enuPCDChartZone.enuPCDChartPanelZ Then
+        If nZone = enuPCDChartZone.enuChartZoneVolumePlot Then
             afValues = moDP.ArrVolume
             afTmpValues = moDP.ArrVolume
         Else
@@ -2328,7 +2333,7 @@ Imports EldeLin
 
         For i = 0 To nNumSignals - 1
             'Use the specified zone; if set to zzPCDSuperChartArea use the plot area
-            nSignalZone = IIf(anZone(i) = enuPCDChartZone.zzPCDSuperChartArea, mnPlotArea, anZone(i))
+            nSignalZone = IIf(anZone(i) = enuPCDChartZone.enuChartZoneSystemPlot, mnPlotArea, anZone(i))
             ' zzPCDSuperChartArea stands for this plot's own area; signals for other zones are
             ' skipped.
             If (nSignalZone = nZone) Then
@@ -2346,10 +2351,10 @@ Imports EldeLin
 
                 ' Buy is tested first, so a signal with both buy and sell bits is drawn as a buy
                 ' only.
-                If ((anSignals(i) And enuSignals.enuSignalBuyRegular)) = enuSignals.enuSignalBuyRegular Then
-                    Call AddFilteredSignal(afTBO(nRecord), afTmpValues(nRecord), afPlotAtValues(i), nZone, enuSignals.enuSignalBuyRegular, lFilteredRec, anFilteredSignals, afX, afY)
-                ElseIf ((anSignals(i) And enuSignals.enuSignalSellRegular) = enuSignals.enuSignalSellRegular) Then
-                    Call AddFilteredSignal(afTBO(nRecord), afValues(nRecord), afPlotAtValues(i), nZone, enuSignals.enuSignalSellRegular, lFilteredRec, anFilteredSignals, afX, afY)
+                If ((anSignals(i) And enuSignals.enuSignalsLong)) = enuSignals.enuSignalsLong Then
+                    Call AddFilteredSignal(afTBO(nRecord), afTmpValues(nRecord), afPlotAtValues(i), nZone, enuSignals.enuSignalsLong, lFilteredRec, anFilteredSignals, afX, afY)
+                ElseIf ((anSignals(i) And enuSignals.enuSignalsShort) = enuSignals.enuSignalsShort) Then
+                    Call AddFilteredSignal(afTBO(nRecord), afValues(nRecord), afPlotAtValues(i), nZone, enuSignals.enuSignalsShort, lFilteredRec, anFilteredSignals, afX, afY)
                 End If
             End If
 
@@ -2375,7 +2380,7 @@ Imports EldeLin
     Private Sub AddFilteredSignal(ByVal fTBO As Single, ByVal fYValue As Single, ByVal fPlotAt As Single, ByVal nZone As enuPCDChartZone, ByVal nSignal As enuSignals, ByRef nNumFilteredSignals As Integer, ByRef anFilteredSignals() As enuSignals, ByRef afX() As Single, ByRef afY() As Single)
 
         afX(nNumFilteredSignals) = fTBO
-        If (nZone = enuPCDChartZone.enuPCDChartPanelY) Then
+        If (nZone = enuPCDChartZone.enuChartZonePricePlot) Then
             afY(nNumFilteredSignals) = fYValue
         Else
             afY(nNumFilteredSignals) = fPlotAt
@@ -2560,7 +2565,7 @@ Imports EldeLin
     ''' </summary>
     Private Sub SetFullChartZone()
         'If nobody has specified the chart zone then make use of the specified plotArea and plotType
-        If (mnPlotType = enuPlotType.enuPlotLinkForAllPanels) And ((mnPlotArea < enuPCDChartZone.enuPCDChartPanelW) Or (mnPlotArea > enuPCDChartZone.enuPCDChartPanelN)) Or (mnPlotArea = enuPCDChartZone.zzPCDSubChartArea) Then
+        If (mnPlotType = enuPlotType.enuPlotTypeIndicator) And ((mnPlotArea < enuPCDChartZone.enuChartZonePlot1) Or (mnPlotArea > enuPCDChartZone.enuChartZonePlot16)) Or (mnPlotArea = enuPCDChartZone.enuChartZoneSystemPlot) Then
             mnPlotArea = moGraphManager.OTPicture.GetPlotArea(msCaption, mnPlotType)
         End If
 
@@ -2571,44 +2576,44 @@ Imports EldeLin
     ''' </summary>
     Private Function GetPlotScaleArea(ByVal nPlotArea As enuPCDChartZone) As enuPCDChartZone
         Select Case nPlotArea
-            Case enuPCDChartZone.enuPCDChartPanelY
-                GetPlotScaleArea = enuPCDChartZone.enuPCDChartLowerScale
-            Case enuPCDChartZone.enuPCDChartPanelZ
-                GetPlotScaleArea = enuPCDChartZone.enuPCDChartVolumeLowerScale
-            Case enuPCDChartZone.enuPCDChartPanelW
-                GetPlotScaleArea = enuPCDChartZone.enuPCDChartPanelWScale
-            Case enuPCDChartZone.enuPCDChartPanelX
-                GetPlotScaleArea = enuPCDChartZone.enuPCDChartPanelXScale
-            Case enuPCDChartZone.enuPCDChartPanelA
-                GetPlotScaleArea = enuPCDChartZone.enuPCDChartPanelAScale
-            Case enuPCDChartZone.enuPCDChartPanelB
-                GetPlotScaleArea = enuPCDChartZone.enuPCDChartPanelBScale
-            Case enuPCDChartZone.enuPCDChartPanelC
-                GetPlotScaleArea = enuPCDChartZone.enuPCDChartPanelCScale
-            Case enuPCDChartZone.enuPCDChartPanelD
-                GetPlotScaleArea = enuPCDChartZone.enuPCDChartPanelDScale
-            Case enuPCDChartZone.enuPCDChartPanelE
-                GetPlotScaleArea = enuPCDChartZone.enuPCDChartPanelEScale
-            Case enuPCDChartZone.enuPCDChartPanelF
-                GetPlotScaleArea = enuPCDChartZone.enuPCDChartPanelFScale
-            Case enuPCDChartZone.enuPCDChartPanelG
-                GetPlotScaleArea = enuPCDChartZone.enuPCDChartPanelGScale
-            Case enuPCDChartZone.enuPCDChartPanelH
-                GetPlotScaleArea = enuPCDChartZone.enuPCDChartPanelHScale
-            Case enuPCDChartZone.enuPCDChartPanelI
-                GetPlotScaleArea = enuPCDChartZone.enuPCDChartPanelIScale
-            Case enuPCDChartZone.enuPCDChartPanelJ
-                GetPlotScaleArea = enuPCDChartZone.enuPCDChartPanelJScale
-            Case enuPCDChartZone.enuPCDChartPanelK
-                GetPlotScaleArea = enuPCDChartZone.enuPCDChartPanelKScale
-            Case enuPCDChartZone.enuPCDChartPanelL
-                GetPlotScaleArea = enuPCDChartZone.enuPCDChartPanelLScale
-            Case enuPCDChartZone.enuPCDChartPanelM
-                GetPlotScaleArea = enuPCDChartZone.enuPCDChartPanelMScale
-            Case enuPCDChartZone.enuPCDChartPanelN
-                GetPlotScaleArea = enuPCDChartZone.enuPCDChartPanelNScale
+            Case enuPCDChartZone.enuChartZonePricePlot
+                GetPlotScaleArea = enuPCDChartZone.enuChartZonePriceScale
+            Case enuPCDChartZone.enuChartZoneVolumePlot
+                GetPlotScaleArea = enuPCDChartZone.enuChartZoneVolumeScale
+            Case enuPCDChartZone.enuChartZonePlot1
+                GetPlotScaleArea = enuPCDChartZone.enuChartZonePlotScale1
+            Case enuPCDChartZone.enuChartZonePlot2
+                GetPlotScaleArea = enuPCDChartZone.enuChartZonePlotScale2
+            Case enuPCDChartZone.enuChartZonePlot3
+                GetPlotScaleArea = enuPCDChartZone.enuChartZonePlotScale3
+            Case enuPCDChartZone.enuChartZonePlot4
+                GetPlotScaleArea = enuPCDChartZone.enuChartZonePlotScale4
+            Case enuPCDChartZone.enuChartZonePlot5
+                GetPlotScaleArea = enuPCDChartZone.enuChartZonePlotScale5
+            Case enuPCDChartZone.enuChartZonePlot6
+                GetPlotScaleArea = enuPCDChartZone.enuChartZonePlotScale6
+            Case enuPCDChartZone.enuChartZonePlot7
+                GetPlotScaleArea = enuPCDChartZone.enuChartZonePlotScale7
+            Case enuPCDChartZone.enuChartZonePlot8
+                GetPlotScaleArea = enuPCDChartZone.enuChartZonePlotScale8
+            Case enuPCDChartZone.enuChartZonePlot9
+                GetPlotScaleArea = enuPCDChartZone.enuChartZonePlotScale9
+            Case enuPCDChartZone.enuChartZonePlot10
+                GetPlotScaleArea = enuPCDChartZone.enuChartZonePlotScale10
+            Case enuPCDChartZone.enuChartZonePlot11
+                GetPlotScaleArea = enuPCDChartZone.enuChartZonePlotScale11
+            Case enuPCDChartZone.enuChartZonePlot12
+                GetPlotScaleArea = enuPCDChartZone.enuChartZonePlotScale12
+            Case enuPCDChartZone.enuChartZonePlot13
+                GetPlotScaleArea = enuPCDChartZone.enuChartZonePlotScale13
+            Case enuPCDChartZone.enuChartZonePlot14
+                GetPlotScaleArea = enuPCDChartZone.enuChartZonePlotScale14
+            Case enuPCDChartZone.enuChartZonePlot15
+                GetPlotScaleArea = enuPCDChartZone.enuChartZonePlotScale15
+            Case enuPCDChartZone.enuChartZonePlot16
+                GetPlotScaleArea = enuPCDChartZone.enuChartZonePlotScale16
             Case Else
-                GetPlotScaleArea = enuPCDChartZone.enuPCDChartPanelWScale
+                GetPlotScaleArea = enuPCDChartZone.enuChartZonePlotScale1
         End Select
     End Function
 
@@ -2753,7 +2758,7 @@ Imports EldeLin
             ' The test reads moDP's settings. A series swapped by symbol was already fetched at
             ' this plot's periodicity and compression.
             If (moDP.Periodicity <> mnPeriodicity) Or (moDP.Compression <> mnCompression) Then
-                oDP = oDP.GetDP(enuDPConfirmation.enuDPConfirmed, mnPeriodicity, mnCompression)
+                oDP = oDP.GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, mnPeriodicity, mnCompression)
                 bAdjusted = True
             End If
         End If
@@ -2890,7 +2895,7 @@ Imports EldeLin
 
         Dim oDP As COTDPBase
         Dim bTBOAdjusted As Boolean           'the flag that indicates if TBOs where adjusted
-        nPlotScale = enuPlotScale.enuDefault
+        nPlotScale = enuPlotScale.enuPlotScalePrice
         afMin = Nothing
         afMax = Nothing
 
@@ -2901,7 +2906,7 @@ Imports EldeLin
 
         afMin = oDP.ArrLow
         afMax = oDP.ArrHigh
-        nPlotScale = enuPlotScale.enuSpecified
+        nPlotScale = enuPlotScale.enuPlotScaleCustom
 
     End Sub
 
@@ -2915,7 +2920,7 @@ Imports EldeLin
 
         Dim oDP As COTDPBase
         Dim bTBOAdjusted As Boolean           'the flag that indicates if TBOs where adjusted
-        nPlotScale = enuPlotScale.enuAutomatic
+        nPlotScale = enuPlotScale.enuPlotScaleVolume
         afMin = Nothing
         afMax = Nothing
 
@@ -2926,7 +2931,7 @@ Imports EldeLin
 
         afMin = oDP.ArrVolume
         afMax = oDP.ArrVolume
-        nPlotScale = enuPlotScale.enuSpecified
+        nPlotScale = enuPlotScale.enuPlotScaleCustom
 
     End Sub
 
@@ -3054,13 +3059,13 @@ Imports EldeLin
                 Exit Sub
             End If
 
-            nPlotArea = IIf(mnPlotArea = enuPCDChartZone.zzPCDSubChartArea, _
-                        enuPCDChartZone.enuPCDChartPanelY, mnPlotArea)
+            nPlotArea = IIf(mnPlotArea = enuPCDChartZone.enuChartZoneSystemPlot, _
+                        enuPCDChartZone.enuChartZonePricePlot, mnPlotArea)
 
-            nPlotScale = IIf(nPlotArea = enuPCDChartZone.enuPCDChartPanelY, _
-                        enuPlotScale.enuDefault, enuPlotScale.enuSpecified)
+            nPlotScale = IIf(nPlotArea = enuPCDChartZone.enuChartZonePricePlot, _
+                        enuPlotScale.enuPlotScalePrice, enuPlotScale.enuPlotScaleCustom)
 
-            If nPlotScale = enuPlotScale.enuDefault Then
+            If nPlotScale = enuPlotScale.enuPlotScalePrice Then
                 Call GetPriceScaleInformation(afMin, afMax, nPlotScale)
                 Call AddCalculatedLine(nStartRecord, nEndRecord, afValues, afMin, afMax, False, alLineColor, nLineStyle, nLineWidth, nPlotScale, nPlotArea)
             Else
@@ -3097,7 +3102,7 @@ Imports EldeLin
             End If
 
             Call GetVolumeScaleInformation(afMin, afMax, nPlotScale)
-            Call AddCalculatedLine(nStartRecord, nEndRecord, afValues, afMin, afMax, False, alLineColor, nLineStyle, nLineWidth, nPlotScale, enuPCDChartZone.enuPCDChartPanelZ)
+            Call AddCalculatedLine(nStartRecord, nEndRecord, afValues, afMin, afMax, False, alLineColor, nLineStyle, nLineWidth, nPlotScale, enuPCDChartZone.enuChartZoneVolumePlot)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -3126,7 +3131,7 @@ Imports EldeLin
 
             Call GetVolumeScaleInformation(afMinScaleValue, afMaxScaleValue, nPlotScale)
 
-            Call AddPolyLine(anRecords, afValues, nNumRec, alLineColor, nLineStyle, nLineWidth, enuPlotScale.enuAutomatic, enuPCDChartZone.enuPCDChartPanelZ, afMinScaleValue, afMaxScaleValue, False)
+            Call AddPolyLine(anRecords, afValues, nNumRec, alLineColor, nLineStyle, nLineWidth, enuPlotScale.enuPlotScaleVolume, enuPCDChartZone.enuChartZoneVolumePlot, afMinScaleValue, afMaxScaleValue, False)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)

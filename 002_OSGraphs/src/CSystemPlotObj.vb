@@ -283,7 +283,7 @@ Inherits EldeLin.CGraphBase
 				mlColor = lColor
 			Catch exc As Exception 
 				' Logs the plot name and record range, then rethrows to the outer handler.
-				Log("Plottee: '" & sName & "'; StartRec: " & CStr(nStartRec) & "; EndRec: " & CStr(nEndRec))
+				modOTError.Log("Plottee: '" & sName & "'; StartRec: " & CStr(nStartRec) & "; EndRec: " & CStr(nEndRec))
 				Throw exc
 			End Try
         Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), NativeExceptionInfo)
@@ -325,7 +325,7 @@ Inherits EldeLin.CGraphBase
                     mafMaxScaleValue = afMaxScaleValue.Clone
 				End If
 			Catch exc As Exception 
-				Log("Plottee: '" & sName & "'; StartRec: " & CStr(nStartRec) & "; EndRec: " & CStr(nEndRec))
+				modOTError.Log("Plottee: '" & sName & "'; StartRec: " & CStr(nStartRec) & "; EndRec: " & CStr(nEndRec))
 				Throw exc
 			End Try
         Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), NativeExceptionInfo)
@@ -618,7 +618,7 @@ Inherits EldeLin.CGraphBase
                     mafMaxScaleValue = afMaxScaleValue.Clone
 				End If
 			Catch exc As Exception 
-				Log("Plottee: '" & sName & "'; StartRec: " & CStr(nStartRec) & "; EndRec: " & CStr(nEndRec))
+				modOTError.Log("Plottee: '" & sName & "'; StartRec: " & CStr(nStartRec) & "; EndRec: " & CStr(nEndRec))
 				Throw exc
 			End Try
         Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), NativeExceptionInfo)
@@ -666,7 +666,7 @@ Inherits EldeLin.CGraphBase
                     mafMaxScaleValue = afMaxScaleValue.Clone
 				End If
 			Catch exc As Exception 
-				Log("Plottee: '" & sName & "'; StartRec: " & CStr(nStartRec) & "; EndRec: " & CStr(nEndRec))
+				modOTError.Log("Plottee: '" & sName & "'; StartRec: " & CStr(nStartRec) & "; EndRec: " & CStr(nEndRec))
 				Throw exc
 			End Try
         Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), NativeExceptionInfo)
@@ -760,7 +760,7 @@ Inherits EldeLin.CGraphBase
                     mafMaxScaleValue = afMaxScaleValue.Clone
 				End If
 			Catch exc As Exception 
-				Log("Plottee: '" & sName)
+				modOTError.Log("Plottee: '" & sName)
 				Throw exc
 			End Try
         Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), NativeExceptionInfo)
@@ -800,7 +800,7 @@ Inherits EldeLin.CGraphBase
         Get
             Dim NativeExceptionInfo As String = String.Empty
             Try
-                Type = EldeLin.enuGraphType.enuSystem
+                Type = enuGraphType.enuGraphTypeSystem
             Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), NativeExceptionInfo)
                 LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & _
                          NativeExceptionInfo, False)
@@ -937,7 +937,7 @@ Inherits EldeLin.CGraphBase
 
             ' Draw mode, width and style are set here for every type. Later steps may still change
             ' them per line.
-            moPicture.DrawMode = EldeLin.enuPCDDrawMode.enuCopyPen
+            moPicture.DrawMode = enuPCDDrawMode.enuDrawCopyPen
             moPicture.LineWidth = mnLineWidth
             moPicture.LineStyle = mnLineStyle
             DrawPlotObj(nStartRec, nEndRec)
@@ -992,7 +992,7 @@ Inherits EldeLin.CGraphBase
 				moPicture.Text(msText, mfX1, mfY1, mfWidth, mfHeight, mvColor, mvFont, mnFormat)
 				
 			Case enuPlotObjType.enuSignal
-				If mnGraphZone = EldeLin.enuPCDChartZone.enuOverlay Then
+				If mnGraphZone = enuPCDChartZone.enuChartZonePricePlot Then
 					fWidth = moPicture.YDevToUser(0, mlCurrentScale) - moPicture.YDevToUser(10, mlCurrentScale)
 				End If
 				
@@ -1000,7 +1000,7 @@ Inherits EldeLin.CGraphBase
                     ' Sell signals are moved by -fWidth and all others by +fWidth. fWidth is 10
                     ' device pixels expressed in user units in the overlay zone, and 0 in every
                     ' other zone.
-                    moPicture.DrawSignal(manSignals(lIdx), mafX2(lIdx), mafY2(lIdx) + CSng(IIf(manSignals(lIdx) = EldeLin.enuSignals.enuSellSignal, -fWidth, fWidth)))
+                    moPicture.DrawSignal(manSignals(lIdx), mafX2(lIdx), mafY2(lIdx) + CSng(IIf(manSignals(lIdx) = enuSignals.enuSignalsShort, -fWidth, fWidth)))
 				Next 
 			Case enuPlotObjType.enuCalculated
                 moPicture.PolyLine(mafX2, mafValue, nEndRec - mnStartRec + 1, lColor)
@@ -1293,7 +1293,7 @@ Inherits EldeLin.CGraphBase
                 fBottom = .YUserToDev(fMin, lScale)
                 ' In scale units the zone runs from 0 to 1 across, so the text is anchored at
                 ' whichever edge the price digits use.
-                fLeft = CSng(IIf(.PriceScalePosition = EldeLin.enuPriceScalePosition.enuLeftPriceDigits, 0, 1))
+                fLeft = CSng(IIf(.PriceScalePosition = enuPriceScalePosition.enuPriceScaleLeft, 0, 1))
 
                 'Define a drawing scale for the plot area
                 lPlotArea = .CreateScale(GetPlotArea(mnGraphZone), 0, fMax + fYOffset, 1, fMin - fYOffset - (fMax + fYOffset))
@@ -1308,7 +1308,7 @@ Inherits EldeLin.CGraphBase
                     ' DrawScale is set again on every pass because drawing a grid line switches it
                     ' to the plot area.
                     .DrawScale = lScale
-                    .Text(atLabels(lIdx).sLabel, fLeft, atLabels(lIdx).fValue, , , mlColorScaleText, , atLabels(lIdx).nFormat Or EldeLin.enuTextFormat.enuTrimming)
+                    .Text(atLabels(lIdx).sLabel, fLeft, atLabels(lIdx).fValue, 0, 0, mlColorScaleText, Nothing, atLabels(lIdx).nFormat Or enuTextFormat.enuTextFormatEndEllipsis)
                     If atLabels(lIdx).bLine Then
                         .DrawScale = lPlotArea
                         moPicture.Line(0, 0, atLabels(lIdx).fValue, 1, atLabels(lIdx).fValue, 0, atLabels(lIdx).lColor)
@@ -1362,7 +1362,7 @@ Inherits EldeLin.CGraphBase
             mlColor = mlColor Or &HFF000000
 
             'Determine width
-            If mnGraphZone = EldeLin.enuPCDChartZone.enuOverlay Then fX = moPicture.YDevToUser(14, mlCurrentScale) - moPicture.YDevToUser(0, mlCurrentScale)
+            If mnGraphZone = enuPCDChartZone.enuChartZonePricePlot Then fX = moPicture.YDevToUser(14, mlCurrentScale) - moPicture.YDevToUser(0, mlCurrentScale)
 
             ' The stem length is 7 device pixels in user units.
             fRift = moPicture.YDevToUser(7, mlCurrentScale) - moPicture.YDevToUser(0, mlCurrentScale)
@@ -1499,7 +1499,7 @@ Inherits EldeLin.CGraphBase
             Next
 
         Catch exc As Exception
-            Log("Plottee: '" & msName & "'; StartRec: " & CStr(nStartRec) & "; EndRec: " & CStr(nEndRec) & "; UBound(afMin..): " & CStr(UBound(afMinScaleValue)) & "; UBound(afmax..): " & CStr(UBound(afMaxScaleValue)))
+            modOTError.Log("Plottee: '" & msName & "'; StartRec: " & CStr(nStartRec) & "; EndRec: " & CStr(nEndRec) & "; UBound(afMin..): " & CStr(UBound(afMinScaleValue)) & "; UBound(afmax..): " & CStr(UBound(afMaxScaleValue)))
             Throw exc
         End Try
     End Sub
@@ -1509,44 +1509,44 @@ Inherits EldeLin.CGraphBase
     ''' </summary>
     Private Function GetPlotArea(ByVal nPlotScaleArea As EldeLin.enuPCDChartZone) As EldeLin.enuPCDChartZone
         Select Case nPlotScaleArea
-            Case EldeLin.enuPCDChartZone.enuZone2
-                GetPlotArea = EldeLin.enuPCDChartZone.enuZone1
-            Case EldeLin.enuPCDChartZone.enuZone4
-                GetPlotArea = EldeLin.enuPCDChartZone.enuZone3
-            Case EldeLin.enuPCDChartZone.enuZone33
-                GetPlotArea = EldeLin.enuPCDChartZone.enuPlotArea1
-            Case EldeLin.enuPCDChartZone.enuZone34
-                GetPlotArea = EldeLin.enuPCDChartZone.enuPlotArea2
-            Case EldeLin.enuPCDChartZone.enuZone35
-                GetPlotArea = EldeLin.enuPCDChartZone.enuPlotArea3
-            Case EldeLin.enuPCDChartZone.enuZone36
-                GetPlotArea = EldeLin.enuPCDChartZone.enuPlotArea4
-            Case EldeLin.enuPCDChartZone.enuZone37
-                GetPlotArea = EldeLin.enuPCDChartZone.enuPlotArea5
-            Case EldeLin.enuPCDChartZone.enuZone38
-                GetPlotArea = EldeLin.enuPCDChartZone.enuPlotArea6
-            Case EldeLin.enuPCDChartZone.enuZone39
-                GetPlotArea = EldeLin.enuPCDChartZone.enuPlotArea7
-            Case EldeLin.enuPCDChartZone.enuZone40
-                GetPlotArea = EldeLin.enuPCDChartZone.enuPlotArea8
-            Case EldeLin.enuPCDChartZone.enuZone41
-                GetPlotArea = EldeLin.enuPCDChartZone.enuPlotArea9
-            Case EldeLin.enuPCDChartZone.enuZone42
-                GetPlotArea = EldeLin.enuPCDChartZone.enuPlotArea10
-            Case EldeLin.enuPCDChartZone.enuZone43
-                GetPlotArea = EldeLin.enuPCDChartZone.enuPlotArea11
-            Case EldeLin.enuPCDChartZone.enuZone44
-                GetPlotArea = EldeLin.enuPCDChartZone.enuPlotArea12
-            Case EldeLin.enuPCDChartZone.enuZone45
-                GetPlotArea = EldeLin.enuPCDChartZone.enuPlotArea13
-            Case EldeLin.enuPCDChartZone.enuZone46
-                GetPlotArea = EldeLin.enuPCDChartZone.enuPlotArea14
-            Case EldeLin.enuPCDChartZone.enuZone47
-                GetPlotArea = EldeLin.enuPCDChartZone.enuPlotArea15
-            Case EldeLin.enuPCDChartZone.enuZone48
-                GetPlotArea = EldeLin.enuPCDChartZone.enuPlotArea16
+            Case enuPCDChartZone.enuChartZonePriceScale
+                GetPlotArea = enuPCDChartZone.enuChartZonePricePlot
+            Case enuPCDChartZone.enuChartZoneVolumeScale
+                GetPlotArea = enuPCDChartZone.enuChartZoneVolumePlot
+            Case enuPCDChartZone.enuChartZonePlotScale1
+                GetPlotArea = enuPCDChartZone.enuChartZonePlot1
+            Case enuPCDChartZone.enuChartZonePlotScale2
+                GetPlotArea = enuPCDChartZone.enuChartZonePlot2
+            Case enuPCDChartZone.enuChartZonePlotScale3
+                GetPlotArea = enuPCDChartZone.enuChartZonePlot3
+            Case enuPCDChartZone.enuChartZonePlotScale4
+                GetPlotArea = enuPCDChartZone.enuChartZonePlot4
+            Case enuPCDChartZone.enuChartZonePlotScale5
+                GetPlotArea = enuPCDChartZone.enuChartZonePlot5
+            Case enuPCDChartZone.enuChartZonePlotScale6
+                GetPlotArea = enuPCDChartZone.enuChartZonePlot6
+            Case enuPCDChartZone.enuChartZonePlotScale7
+                GetPlotArea = enuPCDChartZone.enuChartZonePlot7
+            Case enuPCDChartZone.enuChartZonePlotScale8
+                GetPlotArea = enuPCDChartZone.enuChartZonePlot8
+            Case enuPCDChartZone.enuChartZonePlotScale9
+                GetPlotArea = enuPCDChartZone.enuChartZonePlot9
+            Case enuPCDChartZone.enuChartZonePlotScale10
+                GetPlotArea = enuPCDChartZone.enuChartZonePlot10
+            Case enuPCDChartZone.enuChartZonePlotScale11
+                GetPlotArea = enuPCDChartZone.enuChartZonePlot11
+            Case enuPCDChartZone.enuChartZonePlotScale12
+                GetPlotArea = enuPCDChartZone.enuChartZonePlot12
+            Case enuPCDChartZone.enuChartZonePlotScale13
+                GetPlotArea = enuPCDChartZone.enuChartZonePlot13
+            Case enuPCDChartZone.enuChartZonePlotScale14
+                GetPlotArea = enuPCDChartZone.enuChartZonePlot14
+            Case enuPCDChartZone.enuChartZonePlotScale15
+                GetPlotArea = enuPCDChartZone.enuChartZonePlot15
+            Case enuPCDChartZone.enuChartZonePlotScale16
+                GetPlotArea = enuPCDChartZone.enuChartZonePlot16
             Case Else
-                GetPlotArea = EldeLin.enuPCDChartZone.enuPlotArea1
+                GetPlotArea = enuPCDChartZone.enuChartZonePlot1
         End Select
     End Function
 
@@ -1580,7 +1580,7 @@ Inherits EldeLin.CGraphBase
         FormatNumber_Renamed = Replace(FormatNumber_Renamed, "E-0", "E-", 1, , CompareMethod.Text)
 
         ' One space of padding is added on the price digits side.
-        If moPicture.PriceScalePosition = EldeLin.enuPriceScalePosition.enuLeftPriceDigits Then
+        If moPicture.PriceScalePosition = enuPriceScalePosition.enuPriceScaleLeft Then
             FormatNumber_Renamed = " " & FormatNumber_Renamed
         Else
             FormatNumber_Renamed = FormatNumber_Renamed & " "
@@ -1658,7 +1658,7 @@ Inherits EldeLin.CGraphBase
 					MouseSelection = False
 			End Select
 		Catch exc As Exception
-			Log("MouseSelection.msName: " & msName & "; " & CStr(mnType))
+			modOTError.Log("MouseSelection.msName: " & msName & "; " & CStr(mnType))
 		End Try
 	End Function
 	
@@ -1885,7 +1885,7 @@ Inherits EldeLin.CGraphBase
         'Check if valid
         If mfY1 > -1.0E+20 AndAlso mfY1 < 1.0E+20 Then
             'Determine width
-            If mnGraphZone = EldeLin.enuPCDChartZone.enuOverlay Then fWidth = moPicture.YDevToUser(14, mlCurrentScale) - moPicture.YDevToUser(0, mlCurrentScale)
+            If mnGraphZone = enuPCDChartZone.enuChartZonePricePlot Then fWidth = moPicture.YDevToUser(14, mlCurrentScale) - moPicture.YDevToUser(0, mlCurrentScale)
             'Get the right factor
             fSmallR = moPicture.XDevToUser(4, mlCurrentScale) - moPicture.XDevToUser(0, mlCurrentScale)
             fFullR = moPicture.YDevToUser(4, mlCurrentScale) - moPicture.YDevToUser(0, mlCurrentScale)
@@ -2064,7 +2064,7 @@ Inherits EldeLin.CGraphBase
                 If (mafLabels(lIdx) >= fMin And mafLabels(lIdx) <= fMax) Then
                     If Len(masLabels(lIdx)) > 0 Then
                         sLabel = masLabels(lIdx)
-                        If .PriceScalePosition = EldeLin.enuPriceScalePosition.enuLeftPriceDigits Then
+                        If .PriceScalePosition = enuPriceScalePosition.enuPriceScaleLeft Then
                             sLabel = " " & sLabel
                         Else
                             sLabel = sLabel & " "
@@ -2085,12 +2085,12 @@ Inherits EldeLin.CGraphBase
             If mbDefLabels Then
                 'If the Min and Max have different signs then add a line arround 0
                 If fMin < 0 And fMax > 0 Then
-                    AddLabel("", 0, .Palette(EldeLin.enuPCDPalette.enuBackground), True, atLabels, lNumLabels)
+                    AddLabel("", 0, .Palette(enuPCDPalette.enuPalBackground), True, atLabels, lNumLabels)
                 End If
 
                 'Always add Min and Max scale marks
-                AddLabel("", fMin, .Palette(EldeLin.enuPCDPalette.enuBackground), False, atLabels, lNumLabels)
-                AddLabel("", fMax, .Palette(EldeLin.enuPCDPalette.enuBackground), False, atLabels, lNumLabels)
+                AddLabel("", fMin, .Palette(enuPCDPalette.enuPalBackground), False, atLabels, lNumLabels)
+                AddLabel("", fMax, .Palette(enuPCDPalette.enuPalBackground), False, atLabels, lNumLabels)
             End If
         End With
 
@@ -2195,9 +2195,9 @@ Inherits EldeLin.CGraphBase
 		Dim nFormatOutside As EldeLin.enuTextFormat
         Dim fHt As Single
 		
-		nDefaultFormat = DirectCast(IIf(moPicture.PriceScalePosition = EldeLin.enuPriceScalePosition.enuLeftPriceDigits, EldeLin.enuTextFormat.enuTopRight, EldeLin.enuTextFormat.enuTopLeft), EldeLin.enuTextFormat)
-        nFormatInside = DirectCast(IIf(moPicture.PriceScalePosition = EldeLin.enuPriceScalePosition.enuLeftPriceDigits, EldeLin.enuTextFormat.enuTopRight, EldeLin.enuTextFormat.enuTopLeft), EldeLin.enuTextFormat) Or EldeLin.enuTextFormat.enuBottom
-        nFormatOutside = DirectCast(IIf(moPicture.PriceScalePosition = EldeLin.enuPriceScalePosition.enuLeftPriceDigits, EldeLin.enuTextFormat.enuBottomRight, EldeLin.enuTextFormat.enuBottomLeft), EldeLin.enuTextFormat)
+		nDefaultFormat = DirectCast(IIf(moPicture.PriceScalePosition = enuPriceScalePosition.enuPriceScaleLeft, enuTextFormat.enuTextFormatRightTop, enuTextFormat.enuTextFormatLeftTop), EldeLin.enuTextFormat)
+        nFormatInside = DirectCast(IIf(moPicture.PriceScalePosition = enuPriceScalePosition.enuPriceScaleLeft, enuTextFormat.enuTextFormatRightTop, enuTextFormat.enuTextFormatLeftTop), EldeLin.enuTextFormat) Or enuTextFormat.enuTextFormatBottom
+        nFormatOutside = DirectCast(IIf(moPicture.PriceScalePosition = enuPriceScalePosition.enuPriceScaleLeft, enuTextFormat.enuTextFormatRightBottom, enuTextFormat.enuTextFormatLeftBottom), EldeLin.enuTextFormat)
 
         fY = moPicture.YUserToDev(tLabel.fValue, lScale)
         fHt = CSng(0.75 * moPicture.TextHeight(tLabel.sLabel))
@@ -2253,12 +2253,12 @@ Inherits EldeLin.CGraphBase
         End If
 
         Select Case mnPlotScale
-            Case EldeLin.enuPlotScale.enuAbove
+            Case enuPlotScale.enuPlotScalePrice
                 ' Above and Below reuse the zone's existing scale. No private scale is created, so
                 ' mlDrawScale stays 0 and nothing is destroyed later.
-                mlCurrentScale = moPicture.GetScale(EldeLin.enuPCDChartZone.enuZone1)
-            Case EldeLin.enuPlotScale.enuBelow
-                mlCurrentScale = moPicture.GetScale(EldeLin.enuPCDChartZone.enuZone3)
+                mlCurrentScale = moPicture.GetScale(enuPCDChartZone.enuChartZonePricePlot)
+            Case enuPlotScale.enuPlotScaleVolume
+                mlCurrentScale = moPicture.GetScale(enuPCDChartZone.enuChartZoneVolumePlot)
             Case Else
 
                 'Determine Min and Max values to be plotted

@@ -1,5 +1,4 @@
 Option Explicit On
-Option Strict On
 
 Imports EldeLin
 
@@ -9,7 +8,7 @@ Imports EldeLin
 ' which frmTrendLineSet also sends; ids a tool alone uses follow from 112. Each enum holds only
 ' the members its tool uses.
 
-Public Enum GRAPH_PROP
+Public Enum GRAPH_PROP As Short
     enuChartZone = enuGraphProp.enuGraphPropChartZone
     enuPeriod = enuGraphProp.enuGraphPropDataPeriod
     enuCompression = enuGraphProp.enuGraphPropDataCompression
@@ -49,7 +48,7 @@ Public Enum GRAPH_PROP
 End Enum
 
 ' CDrawTarget, CDrawVLine
-Public Enum enuGraphProperties
+Public Enum enuGraphProperties As Short
     enuChartZone = enuGraphProp.enuGraphPropChartZone
     enuPeriod = enuGraphProp.enuGraphPropDataPeriod
     enuCompression = enuGraphProp.enuGraphPropDataCompression
@@ -73,7 +72,7 @@ Public Enum enuGraphProperties
 End Enum
 
 ' CDrawRectangle
-Public Enum enuProperty
+Public Enum enuProperty As Short
     enuPropChartZone = enuGraphProp.enuGraphPropChartZone
     enuPropPeriod = enuGraphProp.enuGraphPropDataPeriod
     enuPropCompression = enuGraphProp.enuGraphPropDataCompression
@@ -97,7 +96,7 @@ Public Enum enuProperty
 End Enum
 
 ' CDrawFibonacciExt
-Public Enum enuPCDPropertyID
+Public Enum enuPCDPropertyID As Short
     enuPCDChartZone = enuGraphProp.enuGraphPropChartZone
     enuPCDPeriod = enuGraphProp.enuGraphPropDataPeriod
     enuPCDCompression = enuGraphProp.enuGraphPropDataCompression
@@ -119,7 +118,7 @@ Public Enum enuPCDPropertyID
 End Enum
 
 ' CDrawTrendline, CDrawTironeLevels
-Public Enum enuGraphPropId
+Public Enum enuGraphPropId As Short
     nChartZone = enuGraphProp.enuGraphPropChartZone
     nPeriod = enuGraphProp.enuGraphPropDataPeriod
     nCompression = enuGraphProp.enuGraphPropDataCompression
@@ -141,7 +140,7 @@ Public Enum enuGraphPropId
 End Enum
 
 ' CDrawOutsideRange
-Public Enum enuChartDrawProperty
+Public Enum enuChartDrawProperty As Short
     enuChartZone = enuGraphProp.enuGraphPropChartZone
     enuPeriod = enuGraphProp.enuGraphPropDataPeriod
     enuComp = enuGraphProp.enuGraphPropDataCompression
@@ -163,7 +162,7 @@ Public Enum enuChartDrawProperty
 End Enum
 
 ' CDrawCycleLines
-Public Enum enuPropertyValue
+Public Enum enuPropertyValue As Short
     pvChartZone = enuGraphProp.enuGraphPropChartZone
     pvPeriod = enuGraphProp.enuGraphPropDataPeriod
     pvCompression = enuGraphProp.enuGraphPropDataCompression
@@ -184,7 +183,7 @@ End Enum
 
 ' CDrawRewardRisk: line and Eights-style ids (extend lines, price labels and width as in
 ' CDrawEights.enuEightsProp, which frmTrendLineSet sends to both tools).
-Public Enum enuGraphProps
+Public Enum enuGraphProps As Short
     enuGraphPropLineStyle = 100
     enuGraphPropLineWidth = 101
     enuGraphPropColor = 102
@@ -200,7 +199,7 @@ Public Enum enuGraphProps
 End Enum
 
 ' CDrawRewardRisk: generic ids.
-Public Enum enuGeneralProps
+Public Enum enuGeneralProps As Short
     enuPropZone = enuGraphProp.enuGraphPropChartZone
     enuPropPeriod = enuGraphProp.enuGraphPropDataPeriod
     enuPropCompression = enuGraphProp.enuGraphPropDataCompression
@@ -209,7 +208,7 @@ Public Enum enuGeneralProps
 End Enum
 
 ' CDrawGannFan (its generic ids are modGraphMain.enuGraphPropIds).
-Public Enum enuGraphSettings
+Public Enum enuGraphSettings As Short
     enuGraphType = enuGraphProp.enuGraphType
     enuLineStyle = 100
     enuLineWidth = 101
@@ -223,7 +222,7 @@ Public Enum enuGraphSettings
 End Enum
 
 ' CDrawEights: line ids (its own ids are CDrawEights.enuEightsProp, 50 and up).
-Public Enum enuGDProp
+Public Enum enuGDProp As Short
     enuLineStyle = 100
     enuLineWidth = 101
     enuColor = 102
@@ -238,7 +237,7 @@ End Enum
 
 ' CDrawEights: generic ids. The scale type answers the ids 11 and 12 that frmTrendLineSet
 ' sends (CDrawEights.enuScaleType), as CDrawRewardRisk does.
-Public Enum enuOGProp
+Public Enum enuOGProp As Short
     enuPGrID = enuGraphProp.enuGraphPropChartZone
     enuTimeFr = enuGraphProp.enuGraphPropDataPeriod
     enuCompression = enuGraphProp.enuGraphPropDataCompression
@@ -249,7 +248,7 @@ Public Enum enuOGProp
 End Enum
 
 ' CDrawRegressionChannel
-Public Enum enuTrendLinesPropId
+Public Enum enuTrendLinesPropId As Short
     enuChartZone = enuGraphProp.enuGraphPropChartZone
     enuPeriod = enuGraphProp.enuGraphPropDataPeriod
     enuCompression = enuGraphProp.enuGraphPropDataCompression
@@ -261,7 +260,7 @@ Public Enum enuTrendLinesPropId
 End Enum
 
 ' CDrawParallelLines
-Public Enum enuSettings
+Public Enum enuSettings As Short
     enuChartZone = enuGraphProp.enuGraphPropChartZone
     enuPeriod = enuGraphProp.enuGraphPropDataPeriod
     enuCompression = enuGraphProp.enuGraphPropDataCompression
@@ -273,7 +272,7 @@ Public Enum enuSettings
 End Enum
 
 ' CDrawSignal: generic ids (its own ids are CDrawSignal.enuSignalProp, 0 to 6).
-Public Enum enuPCDProperty
+Public Enum enuPCDProperty As Short
     enuPCDPropChartZone = enuGraphProp.enuGraphPropChartZone
     enuPCDPropPeriod = enuGraphProp.enuGraphPropDataPeriod
     enuPCDPropCompression = enuGraphProp.enuGraphPropDataCompression
@@ -285,7 +284,7 @@ Public Enum enuPCDProperty
 End Enum
 
 ' CDrawFibonacciArc: line ids.
-Public Enum enuPCDGraphLine
+Public Enum enuPCDGraphLine As Short
     PCDLINE_LINESTYLE = 100
     PCDLINE_LINEWIDTH = 101
     PCDLINE_COLOR = 102
@@ -297,7 +296,7 @@ Public Enum enuPCDGraphLine
 End Enum
 
 ' CDrawFibonacciArc: generic ids.
-Public Enum enuPCDGraphGeneric
+Public Enum enuPCDGraphGeneric As Short
     PCDGRA_CHART_ZONE = enuGraphProp.enuGraphPropChartZone
     PCDGRA_PERIODICITY = enuGraphProp.enuGraphPropDataPeriod
     PCDGRA_COMPRESSION = enuGraphProp.enuGraphPropDataCompression
@@ -309,7 +308,7 @@ Public Enum enuPCDGraphGeneric
 End Enum
 
 ' frmTrendLineSet: the line ids it sends to every tool.
-Public Enum TrendVectorProperty
+Public Enum TrendVectorProperty As Short
     Style = 100
     LineWidth = 101
     LineColor = 102
@@ -321,3 +320,37 @@ End Enum
 Public Enum enuScales
     enuScaleScreen = 0
 End Enum
+
+' CDrawEllipse: generic ids.
+Public Enum nPropIdFixed As Short
+    nPropId_ChartZone = enuGraphProp.enuGraphPropChartZone
+    nPropId_Period = enuGraphProp.enuGraphPropDataPeriod
+    nPropId_Compression = enuGraphProp.enuGraphPropDataCompression
+    nPropId_GraphType = enuGraphProp.enuGraphType
+    nPropId_Exchange = enuGraphProp.enuGraphTPExchange
+    nPropId_ShowAcrossTimeframes = enuGraphProp.enuGraphPropShowAcrossAllTimeframes
+    nPropId_PHCurrentPeriodicity = -9991
+    nPropId_ZoomFactor = -9990
+End Enum
+
+' CDrawPitchfork names its property ids unqualified.
+Friend Module modPitchforkPropIds
+    Friend Const enuPropChartZone As Short = enuGraphProp.enuGraphPropChartZone
+    Friend Const enuPropPeriodicity As Short = enuGraphProp.enuGraphPropDataPeriod
+    Friend Const enuPropCompression As Short = enuGraphProp.enuGraphPropDataCompression
+    Friend Const enuPropGraphType As Short = enuGraphProp.enuGraphType
+    Friend Const enuPropExchange As Short = enuGraphProp.enuGraphTPExchange
+    Friend Const enuPropShowAcrossTimeframes As Short = enuGraphProp.enuGraphPropShowAcrossAllTimeframes
+    Friend Const enuPropLineStyle As Short = 100
+    Friend Const enuPropWidth As Short = 101
+    Friend Const enuPropColor As Short = 102
+    Friend Const enuPropP1x As Short = 103
+    Friend Const enuPropP2x As Short = 104
+    Friend Const enuPropP1y As Short = 105
+    Friend Const enuPropP2y As Short = 106
+    Friend Const enuPropTag As Short = 107
+    Friend Const enuPropP3x As Short = 112
+    Friend Const enuPropP3y As Short = 113
+    Friend Const enuPropBarWidth As Short = 114
+    Friend Const enuPropLineDashScale As Short = 115
+End Module

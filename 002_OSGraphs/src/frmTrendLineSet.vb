@@ -44,7 +44,7 @@ Friend Class frmTrendLineSet
         lblStyle.Text = TL("&Style:")
 
         ' moGraph must be set by Initialize before this runs, or reading Type fails.
-        If moGraph.Type = enuGraphType.RewardRisk Then
+        If moGraph.Type = enuGraphType.enuGraphTypeRewardRisk Then
             fraEights.Text = TL("Reward Risk Properties")
             lblDivideBy.Text = TL("&Reward Risk Ratio:")
         Else
@@ -83,21 +83,21 @@ Friend Class frmTrendLineSet
     End Sub
 
     Private Sub ReadSettings()
-        If moGraph.Type = enuGraphType.Polyline Or moGraph.Type = enuGraphType.DrawingTool Then
+        If moGraph.Type = enuGraphType.enuGraphTypeOther Or moGraph.Type = enuGraphType.enuGraphTypeOther Then
             ' The stored color carries a high byte that SetGraphSettings ORs in, so it is masked
             ' off before FromOle. For example, a stored &HFF0000FF becomes &H0000FF, which is red
             ' because OLE colors keep red in the low byte.
-            txtColor.BackColor = System.Drawing.ColorTranslator.FromOle(CInt(moGraph.GetProperties(GeneralProperty.Color)) And &HFFFFFF)
-            cboStyle.SelectedIndex = moGraph.GetProperties(DrawingToolProperty.LineStyle)
+            txtColor.BackColor = System.Drawing.ColorTranslator.FromOle(CInt(moGraph.GetProperties(TrendVectorProperty.LineColor)) And &HFFFFFF)
+            cboStyle.SelectedIndex = moGraph.GetProperties(TrendVectorProperty.Style)
             ' NumericUpDown throws if the value lies outside 1 to 10, so the stored width must be
             ' in that range.
-            UdLineWidth.Value = CDec(moGraph.GetProperties(GeneralProperty.LineWidth))
-            lblSlash.Visible = (moGraph.Type = enuGraphType.RewardRisk)
-            lblDivisor.Visible = (moGraph.Type = enuGraphType.RewardRisk)
-        ElseIf moGraph.Type = enuGraphType.FibTimeZone Then
-            txtColor.BackColor = System.Drawing.ColorTranslator.FromOle(CInt(moGraph.GetProperties(FibTimeZoneProperty.LineColor)) And &HFFFFFF)
-            cboStyle.SelectedIndex = moGraph.GetProperties(FibTimeZoneProperty.LineStyle)
-            UdLineWidth.Value = CDec(moGraph.GetProperties(FibTimeZoneProperty.LineWidth))
+            UdLineWidth.Value = CDec(moGraph.GetProperties(TrendVectorProperty.LineWidth))
+            lblSlash.Visible = (moGraph.Type = enuGraphType.enuGraphTypeRewardRisk)
+            lblDivisor.Visible = (moGraph.Type = enuGraphType.enuGraphTypeRewardRisk)
+        ElseIf moGraph.Type = enuGraphType.enuGraphTypeCycleLines Then
+            txtColor.BackColor = System.Drawing.ColorTranslator.FromOle(CInt(moGraph.GetProperties(TrendVectorProperty.LineColor)) And &HFFFFFF)
+            cboStyle.SelectedIndex = moGraph.GetProperties(TrendVectorProperty.Style)
+            UdLineWidth.Value = CDec(moGraph.GetProperties(TrendVectorProperty.LineWidth))
             lblSlash.Visible = False
             lblDivisor.Visible = False
         Else
@@ -107,41 +107,41 @@ Friend Class frmTrendLineSet
             txtColor.BackColor = System.Drawing.ColorTranslator.FromOle(CInt(moGraph.GetProperties(TrendVectorProperty.LineColor)) And &HFFFFFF)
             cboStyle.SelectedIndex = moGraph.GetProperties(TrendVectorProperty.Style)
             UdLineWidth.Value = CDec(moGraph.GetProperties(TrendVectorProperty.LineWidth))
-            lblSlash.Visible = (moGraph.Type = enuGraphType.RewardRisk)
-            lblDivisor.Visible = (moGraph.Type = enuGraphType.RewardRisk)
+            lblSlash.Visible = (moGraph.Type = enuGraphType.enuGraphTypeRewardRisk)
+            lblDivisor.Visible = (moGraph.Type = enuGraphType.enuGraphTypeRewardRisk)
         End If
 
 
         ' A CheckState of 1 is Checked and 0 is Unchecked.
-        chkShowAccrossTimeframes.CheckState = CInt(IIf(moGraph.GetProperties(GeneralProperty.VisibleAcrossAllTimeframes), 1, 0))
+        chkShowAccrossTimeframes.CheckState = CInt(IIf(moGraph.GetProperties(enuGraphProp.enuGraphPropShowAcrossAllTimeframes), 1, 0))
 
         Select Case moGraph.Type
-            Case enuGraphType.TrendFibSpeedResistFanLinesSquareRoot, enuGraphType.MeasuringGap
+            Case enuGraphType.enuGraphTypeEights, enuGraphType.enuGraphTypeFibonacciRetracement
                 chkAlert.Visible = False
-                lblDivideBy.Enabled = (moGraph.Type = enuGraphType.TrendFibSpeedResistFanLinesSquareRoot)
-                txtDivideBy.Enabled = (moGraph.Type = enuGraphType.TrendFibSpeedResistFanLinesSquareRoot)
-                txtNumExtendBars.Text = CStr(moGraph.GetProperties(GeneralGraphEightthsProperty.NumAdditionalBars))
-                optExtendLinesToLastBar.Checked = moGraph.GetProperties(GeneralGraphEightthsProperty.ExtendLinesToLastBar)
+                lblDivideBy.Enabled = (moGraph.Type = enuGraphType.enuGraphTypeEights)
+                txtDivideBy.Enabled = (moGraph.Type = enuGraphType.enuGraphTypeEights)
+                txtNumExtendBars.Text = CStr(moGraph.GetProperties(CDrawEights.enuEightsProp.enuEightsPropWidth))
+                optExtendLinesToLastBar.Checked = moGraph.GetProperties(CDrawEights.enuEightsProp.enuEightsPropExtendLines)
                 ' Setting a radio button to False does not check its partner, so the other option
                 ' is set explicitly.
                 optExtendLinesBy.Checked = Not optExtendLinesToLastBar.Checked
-                chkPriceLabels.CheckState = CInt(IIf(moGraph.GetProperties(GeneralGraphEightthsProperty.ShowPriceLabels), 1, 0))
+                chkPriceLabels.CheckState = CInt(IIf(moGraph.GetProperties(CDrawEights.enuEightsProp.enuEightsPropPriceLabels), 1, 0))
 
                 fraEights.Visible = True
-                lblDivideBy.Visible = (moGraph.Type = enuGraphType.TrendFibSpeedResistFanLinesSquareRoot)
-                txtDivideBy.Visible = (moGraph.Type = enuGraphType.TrendFibSpeedResistFanLinesSquareRoot)
+                lblDivideBy.Visible = (moGraph.Type = enuGraphType.enuGraphTypeEights)
+                txtDivideBy.Visible = (moGraph.Type = enuGraphType.enuGraphTypeEights)
                 optAbsValues.Visible = True
                 optPercentage.Visible = True
                 ' If neither comparison holds, no option ends up checked, and SetGraphSettings
                 ' then writes no scale type.
-                optAbsValues.Checked = (CInt(moGraph.GetProperties(GeneralGraphEightthsProperty.ScaleTypeAbsValue)) = 11)
-                optPercentage.Checked = (CInt(moGraph.GetProperties(GeneralGraphEightthsProperty.ScaleTypePercentage)) = 12)
+                optAbsValues.Checked = (CInt(moGraph.GetProperties(CDrawEights.enuScaleType.enuScaleTypeAbsValue)) = 11)
+                optPercentage.Checked = (CInt(moGraph.GetProperties(CDrawEights.enuScaleType.enuScaleTypePercentage)) = 12)
                 ' The scale options apply only when price labels are shown.
                 ' chkPriceLabels_CheckStateChanged keeps them in step afterwards.
                 optAbsValues.Enabled = chkPriceLabels.CheckState = 1
                 optPercentage.Enabled = chkPriceLabels.CheckState = 1
 
-                If moGraph.Type <> enuGraphType.TrendFibSpeedResistFanLinesSquareRoot Then
+                If moGraph.Type <> enuGraphType.enuGraphTypeEights Then
                     ' Without the divide row, the group is cut just above it. At the design
                     ' positions, this gives 63 + 10 = 73 instead of 63 + 20 + 10 = 93, and
                     ' fraEights becomes 88 + 73 + 10 = 171.
@@ -152,7 +152,7 @@ Friend Class frmTrendLineSet
                 fraEights.Height = fraExtn.Top + fraExtn.Height + 10
                 Me.Height = Me.Top + fraEights.Top + fraEights.Height + 20
 
-            Case enuGraphType.TrendSpeedLine, enuGraphType.TrendVector, enuGraphType.SpeedResistanceFanLine
+            Case enuGraphType.enuGraphTypeRay, enuGraphType.enuGraphTypeSegment, enuGraphType.enuGraphTypeLine
                 lblDivideBy.Visible = False
                 txtDivideBy.Visible = False
                 fraEights.Visible = False
@@ -162,23 +162,23 @@ Friend Class frmTrendLineSet
                 chkAlert.Enabled = True
                 chkAlert.CheckState = CInt(IIf(moGraph.GetProperties(TrendVectorProperty.Alerts), 1, 0))
 
-            Case enuGraphType.Polyline, _
-             enuGraphType.Polygon, _
-             enuGraphType.Rectangle, _
-             enuGraphType.Ellipse, _
-             enuGraphType.RegressionChannel, _
-             enuGraphType.BoundedLine, _
-             enuGraphType.FibTimeZone, _
-             enuGraphType.FibArc, _
-             enuGraphType.FibFan, _
-             enuGraphType.ArcLine, _
-             enuGraphType.DrawingTool, _
-             enuGraphType.SquareRootForecast, _
-             enuGraphType.GannFan, _
-             enuGraphType.GannSquare, _
-             enuGraphType.FibCircle, _
-             enuGraphType.FibSpiral, _
-             enuGraphType.GannBox
+            Case enuGraphType.enuGraphTypeOther, _
+             enuGraphType.enuGraphTypeOther, _
+             enuGraphType.enuGraphTypeRectangle, _
+             enuGraphType.enuGraphTypeEllipse, _
+             enuGraphType.enuGraphTypeRegressionChannel, _
+             enuGraphType.enuGraphTypeSegment, _
+             enuGraphType.enuGraphTypeCycleLines, _
+             enuGraphType.enuGraphTypeFibonacciArc, _
+             enuGraphType.enuGraphTypeGannFan, _
+             enuGraphType.enuGraphTypeArc, _
+             enuGraphType.enuGraphTypeOther, _
+             enuGraphType.enuGraphTypeOther, _
+             enuGraphType.enuGraphTypeGannFan, _
+             enuGraphType.enuGraphTypeGannFan, _
+             enuGraphType.enuGraphTypeFibonacciArc, _
+             enuGraphType.enuGraphTypeFibonacciArc, _
+             enuGraphType.enuGraphTypeGannFan
 
                 lblDivideBy.Visible = False
                 txtDivideBy.Visible = False
@@ -186,7 +186,7 @@ Friend Class frmTrendLineSet
                 Me.Height = Me.Top + fraEights.Top + 10
                 chkAlert.Visible = False
 
-            Case enuGraphType.Trendline, enuGraphType.HorizontalLine, enuGraphType.VerticalLine, enuGraphType.Comment
+            Case enuGraphType.enuGraphTypeSegment, enuGraphType.enuGraphTypeSupport, enuGraphType.enuGraphTypeVLine, enuGraphType.enuGraphTypeText
                 lblDivideBy.Visible = False
                 txtDivideBy.Visible = False
                 fraEights.Visible = False
@@ -194,32 +194,32 @@ Friend Class frmTrendLineSet
                 chkAlert.Visible = False
                 ' Horizontal and vertical lines hide Set As Default. cmdSetAsDefault_Click has no
                 ' case for them and would exit without saving.
-                cmdSetAsDefault.Visible = ((moGraph.Type <> enuGraphType.HorizontalLine) And (moGraph.Type <> enuGraphType.VerticalLine))
+                cmdSetAsDefault.Visible = ((moGraph.Type <> enuGraphType.enuGraphTypeSupport) And (moGraph.Type <> enuGraphType.enuGraphTypeVLine))
 
-            Case enuGraphType.RewardRisk
+            Case enuGraphType.enuGraphTypeRewardRisk
                 chkAlert.Visible = False
-                lblDivideBy.Enabled = moGraph.Type = enuGraphType.RewardRisk
-                txtDivideBy.Enabled = moGraph.Type = enuGraphType.RewardRisk
-                lblSlash.Enabled = (moGraph.Type = enuGraphType.RewardRisk)
-                lblDivisor.Enabled = (moGraph.Type = enuGraphType.RewardRisk)
+                lblDivideBy.Enabled = moGraph.Type = enuGraphType.enuGraphTypeRewardRisk
+                txtDivideBy.Enabled = moGraph.Type = enuGraphType.enuGraphTypeRewardRisk
+                lblSlash.Enabled = (moGraph.Type = enuGraphType.enuGraphTypeRewardRisk)
+                lblDivisor.Enabled = (moGraph.Type = enuGraphType.enuGraphTypeRewardRisk)
                 lblDivideBy.Text = TL("Reward Risk Ratio")
-                txtNumExtendBars.Text = CStr(moGraph.GetProperties(GeneralGraphEightthsProperty.NumAdditionalBars))
-                optExtendLinesToLastBar.Checked = moGraph.GetProperties(GeneralGraphEightthsProperty.ExtendLinesToLastBar)
+                txtNumExtendBars.Text = CStr(moGraph.GetProperties(CDrawEights.enuEightsProp.enuEightsPropWidth))
+                optExtendLinesToLastBar.Checked = moGraph.GetProperties(CDrawEights.enuEightsProp.enuEightsPropExtendLines)
                 optExtendLinesBy.Checked = Not optExtendLinesToLastBar.Checked
-                chkPriceLabels.CheckState = CInt(IIf(moGraph.GetProperties(GeneralGraphEightthsProperty.ShowPriceLabels), 1, 0))
+                chkPriceLabels.CheckState = CInt(IIf(moGraph.GetProperties(CDrawEights.enuEightsProp.enuEightsPropPriceLabels), 1, 0))
                 optAbsValues.Visible = True
                 optPercentage.Visible = True
-                optAbsValues.Checked = (CInt(moGraph.GetProperties(GeneralGraphEightthsProperty.ScaleTypeAbsValue)) = 11)
-                optPercentage.Checked = (CInt(moGraph.GetProperties(GeneralGraphEightthsProperty.ScaleTypePercentage)) = 12)
+                optAbsValues.Checked = (CInt(moGraph.GetProperties(CDrawEights.enuScaleType.enuScaleTypeAbsValue)) = 11)
+                optPercentage.Checked = (CInt(moGraph.GetProperties(CDrawEights.enuScaleType.enuScaleTypePercentage)) = 12)
                 optAbsValues.Enabled = chkPriceLabels.CheckState = 1
                 optPercentage.Enabled = chkPriceLabels.CheckState = 1
                 fraEights.Visible = True
                 fraEights.Text = TL("Reward Risk Properties")
-                lblDivideBy.Visible = (moGraph.Type = enuGraphType.RewardRisk)
-                txtDivideBy.Visible = (moGraph.Type = enuGraphType.RewardRisk)
+                lblDivideBy.Visible = (moGraph.Type = enuGraphType.enuGraphTypeRewardRisk)
+                txtDivideBy.Visible = (moGraph.Type = enuGraphType.enuGraphTypeRewardRisk)
 
-                txtDivideBy.Visible = (moGraph.Type = enuGraphType.RewardRisk)
-                txtDivideBy.Text = CStr(moGraph.GetProperties(RewardRiskProperty.Ratio))
+                txtDivideBy.Visible = (moGraph.Type = enuGraphType.enuGraphTypeRewardRisk)
+                txtDivideBy.Text = CStr(moGraph.GetProperties(CDrawRewardRisk.enuRewardRiskProp.enuRewardRiskPropRatio))
                 ' The ratio is shown as "value / 1".
                 lblDivisor.Text = "1"
 
@@ -227,7 +227,7 @@ Friend Class frmTrendLineSet
                 fraEights.Height = fraExtn.Top + fraExtn.Height + 10
                 Me.Height = Me.Top + fraEights.Top + fraEights.Height + 20
 
-            Case enuGraphType.BarChart
+            Case enuGraphType.enuGraphTypeChart
         End Select
     End Sub
 
@@ -335,17 +335,17 @@ Friend Class frmTrendLineSet
             End If
 
             Select Case moGraph.Type
-                Case enuGraphType.Trendline, enuGraphType.TrendSpeedLine, enuGraphType.TrendVector, enuGraphType.SpeedResistanceFanLine
+                Case enuGraphType.enuGraphTypeSegment, enuGraphType.enuGraphTypeRay, enuGraphType.enuGraphTypeSegment, enuGraphType.enuGraphTypeLine
                     oTempGraph = New CDrawTrendline()
                     ' The type is copied so that the defaults land under the same type key as the
                     ' graph being edited.
-                    oTempGraph.SetProperties(EnineInternalGraphProperty.GraphType, moGraph.Type)
-                Case enuGraphType.Comment
+                    oTempGraph.SetProperties(enuGraphProp.enuGraphType, moGraph.Type)
+                Case enuGraphType.enuGraphTypeText
                     oTempGraph = New CDrawAlert()
-                Case enuGraphType.MeasuringGap, enuGraphType.TrendFibSpeedResistFanLinesSquareRoot
+                Case enuGraphType.enuGraphTypeFibonacciRetracement, enuGraphType.enuGraphTypeEights
                     oTempGraph = New CDrawEights()
-                    oTempGraph.SetProperties(GeneralGraphEightthsProperty.AddNewGraphsOfType, moGraph.Type)
-                Case enuGraphType.RewardRisk
+                    oTempGraph.SetProperties(enuGraphProp.enuGraphType, moGraph.Type)
+                Case enuGraphType.enuGraphTypeRewardRisk
                     oTempGraph = New CDrawRewardRisk()
                 Case Else
                     ' Generic Graph setting
@@ -385,16 +385,16 @@ Friend Class frmTrendLineSet
     Private Sub SetGraphSettings(ByVal oGraph As IOTGraph)
         ' These three branches must mirror the ones in ReadSettings, so each value is written back
         ' to the same property family it was read from.
-        If oGraph.Type = enuGraphType.Polyline Or oGraph.Type = enuGraphType.DrawingTool Then
-            oGraph.SetProperties(DrawingToolProperty.LineStyle, cboStyle.SelectedIndex)
-            oGraph.SetProperties(GeneralProperty.LineWidth, CShort(UdLineWidth.Value))
+        If oGraph.Type = enuGraphType.enuGraphTypeOther Or oGraph.Type = enuGraphType.enuGraphTypeOther Then
+            oGraph.SetProperties(TrendVectorProperty.Style, cboStyle.SelectedIndex)
+            oGraph.SetProperties(TrendVectorProperty.LineWidth, CShort(UdLineWidth.Value))
             ' This sets the high byte on write, and ReadSettings masks it off again. Red comes out
             ' as &H0000FF Or &HFF000000 = &HFF0000FF.
-            oGraph.SetProperties(GeneralProperty.Color, System.Drawing.ColorTranslator.ToOle(txtColor.BackColor) Or &HFF000000)
-        ElseIf oGraph.Type = enuGraphType.FibTimeZone Then
-            oGraph.SetProperties(FibTimeZoneProperty.LineStyle, cboStyle.SelectedIndex)
-            oGraph.SetProperties(FibTimeZoneProperty.LineWidth, CShort(UdLineWidth.Value))
-            oGraph.SetProperties(FibTimeZoneProperty.LineColor, System.Drawing.ColorTranslator.ToOle(txtColor.BackColor) Or &HFF000000)
+            oGraph.SetProperties(TrendVectorProperty.LineColor, System.Drawing.ColorTranslator.ToOle(txtColor.BackColor) Or &HFF000000)
+        ElseIf oGraph.Type = enuGraphType.enuGraphTypeCycleLines Then
+            oGraph.SetProperties(TrendVectorProperty.Style, cboStyle.SelectedIndex)
+            oGraph.SetProperties(TrendVectorProperty.LineWidth, CShort(UdLineWidth.Value))
+            oGraph.SetProperties(TrendVectorProperty.LineColor, System.Drawing.ColorTranslator.ToOle(txtColor.BackColor) Or &HFF000000)
         Else
             oGraph.SetProperties(TrendVectorProperty.Style, cboStyle.SelectedIndex)
             oGraph.SetProperties(TrendVectorProperty.LineWidth, CShort(UdLineWidth.Value))
@@ -402,51 +402,51 @@ Friend Class frmTrendLineSet
         End If
 
         Select Case oGraph.Type
-            Case enuGraphType.TrendFibSpeedResistFanLinesSquareRoot, enuGraphType.RewardRisk, enuGraphType.MeasuringGap
-                If oGraph.Type = enuGraphType.TrendFibSpeedResistFanLinesSquareRoot Then
+            Case enuGraphType.enuGraphTypeEights, enuGraphType.enuGraphTypeRewardRisk, enuGraphType.enuGraphTypeFibonacciRetracement
+                If oGraph.Type = enuGraphType.enuGraphTypeEights Then
                     ' CheckInput has limited this text to 1 to 16 for this type.
-                    oGraph.SetProperties(EightsProperty.NumberOfEights, CShort(txtDivideBy.Text))
-                    oGraph.SetProperties(GeneralGraphEightthsProperty.AlertsEnabled, (CInt(chkAlert.CheckState) <> 0))
-                ElseIf oGraph.Type = enuGraphType.RewardRisk Then
-                    oGraph.SetProperties(RewardRiskProperty.Ratio, CSng(txtDivideBy.Text))
+                    oGraph.SetProperties(CDrawEights.enuEightsProp.enuEightsPropDivideBy, CShort(txtDivideBy.Text))
+                    oGraph.SetProperties(TrendVectorProperty.Alerts, (CInt(chkAlert.CheckState) <> 0))
+                ElseIf oGraph.Type = enuGraphType.enuGraphTypeRewardRisk Then
+                    oGraph.SetProperties(CDrawRewardRisk.enuRewardRiskProp.enuRewardRiskPropRatio, CSng(txtDivideBy.Text))
                 End If
                 If optAbsValues.Checked Then
-                    oGraph.SetProperties(GeneralGraphEightthsProperty.ScaleTypeAbsValue, CDrawEights.enuScaleType.enuScaleTypeAbsValue)
+                    oGraph.SetProperties(CDrawEights.enuScaleType.enuScaleTypeAbsValue, CDrawEights.enuScaleType.enuScaleTypeAbsValue)
                 ElseIf optPercentage.Checked Then
-                    oGraph.SetProperties(GeneralGraphEightthsProperty.ScaleTypePercentage, CDrawEights.enuScaleType.enuScaleTypePercentage)
+                    oGraph.SetProperties(CDrawEights.enuScaleType.enuScaleTypePercentage, CDrawEights.enuScaleType.enuScaleTypePercentage)
                 End If
 
-                oGraph.SetProperties(GeneralGraphEightthsProperty.ExtendLinesToLastBar, optExtendLinesToLastBar.Checked)
-                oGraph.SetProperties(GeneralGraphEightthsProperty.ShowPriceLabels, (CInt(chkPriceLabels.CheckState) <> 0))
+                oGraph.SetProperties(CDrawEights.enuEightsProp.enuEightsPropExtendLines, optExtendLinesToLastBar.Checked)
+                oGraph.SetProperties(CDrawEights.enuEightsProp.enuEightsPropPriceLabels, (CInt(chkPriceLabels.CheckState) <> 0))
                 ' For all three types, this text was range-checked from 1 to 32000 by CheckInput
                 ' before any write.
-                oGraph.SetProperties(GeneralGraphEightthsProperty.NumAdditionalBars, CShort(txtNumExtendBars.Text))
+                oGraph.SetProperties(CDrawEights.enuEightsProp.enuEightsPropWidth, CShort(txtNumExtendBars.Text))
 
-            Case enuGraphType.TrendVector, enuGraphType.TrendSpeedLine, enuGraphType.SpeedResistanceFanLine
-                oGraph.SetProperties(GeneralGraphEightthsProperty.AlertsEnabled, (CInt(chkAlert.CheckState) <> 0))
+            Case enuGraphType.enuGraphTypeSegment, enuGraphType.enuGraphTypeRay, enuGraphType.enuGraphTypeLine
+                oGraph.SetProperties(TrendVectorProperty.Alerts, (CInt(chkAlert.CheckState) <> 0))
 
-            Case enuGraphType.Trendline
+            Case enuGraphType.enuGraphTypeSegment
                 'Not a lot to do here.....
 
-            Case enuGraphType.TrendChannel
+            Case enuGraphType.enuGraphTypeParallelLines
                 'Not a lot to do here.....
 
         End Select
         ' This property is written for every graph type, whichever branch ran above.
-        oGraph.SetProperties(GeneralProperty.VisibleAcrossAllTimeframes, (CInt(chkShowAccrossTimeframes.CheckState) <> 0))
+        oGraph.SetProperties(enuGraphProp.enuGraphPropShowAcrossAllTimeframes, (CInt(chkShowAccrossTimeframes.CheckState) <> 0))
     End Sub
 
     Private Function CheckInput() As Boolean
         CheckInput = False
 
-        If moGraph.Type = enuGraphType.TrendFibSpeedResistFanLinesSquareRoot Or moGraph.Type = enuGraphType.MeasuringGap Or moGraph.Type = enuGraphType.RewardRisk Then
+        If moGraph.Type = enuGraphType.enuGraphTypeEights Or moGraph.Type = enuGraphType.enuGraphTypeFibonacciRetracement Or moGraph.Type = enuGraphType.enuGraphTypeRewardRisk Then
             ' The upper bound of 32000 stays inside Short, so the CShort in SetGraphSettings
             ' cannot overflow once this check passes.
             If CheckInteger(CType(txtNumExtendBars, Control), CShort(1), CShort(32000)) = False Then
                 Exit Function
             End If
 
-            If moGraph.Type = enuGraphType.TrendFibSpeedResistFanLinesSquareRoot Then
+            If moGraph.Type = enuGraphType.enuGraphTypeEights Then
                 If CheckInteger(CType(txtDivideBy, Control), CShort(1), CShort(16)) = False Then
                     Exit Function
                 End If

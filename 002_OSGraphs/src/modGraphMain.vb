@@ -41,6 +41,13 @@ Friend Module modGraphMain
     End Sub
 
     ''' <summary>
+    ''' Records a call that should not happen (e.g. a property write the graph does not allow).
+    ''' </summary>
+    Friend Sub Trap(ByVal sMessage As String)
+        WLog(sMessage)
+    End Sub
+
+    ''' <summary>
     ''' A texture value of -1 means "not loaded yet". It is passed ByRef, so the file loads once and
     ''' the caller keeps the handle.
     ''' </summary>

@@ -50,8 +50,8 @@ Public Class CAIProbe
                 AIResults = moAIResults
 
 
-            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-                EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+                EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
             End Try
         End Get
     End Property
@@ -65,8 +65,8 @@ Public Class CAIProbe
                 Rule = mnRule
 
 
-            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-                EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+                EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
             End Try
         End Get
         Set(ByVal Value As Integer)
@@ -84,8 +84,8 @@ Public Class CAIProbe
                 Rec = mnRec
 
 
-            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-                EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+                EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
             End Try
         End Get
         Set(ByVal Value As Integer)
@@ -102,8 +102,8 @@ Public Class CAIProbe
                 RuleReqBin = manRuleReqBin
 
 
-            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-                EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+                EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
             End Try
         End Get
         Set(ByVal Value As Integer())
@@ -122,8 +122,8 @@ Public Class CAIProbe
                 HitRate = mfHitRate
 
 
-            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-                EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+                EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
             End Try
         End Get
         Set(ByVal Value As Single)
@@ -140,8 +140,8 @@ Public Class CAIProbe
                 Fitness = mfFitness
 
 
-            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-                EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+                EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
             End Try
         End Get
         Set(ByVal Value As Single)
@@ -159,8 +159,8 @@ Public Class CAIProbe
                 StdDev = mfStdDev
 
 
-            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-                EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+                EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
             End Try
         End Get
         Set(ByVal Value As Single)
@@ -177,8 +177,8 @@ Public Class CAIProbe
                 APR = mfAPR
 
 
-            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-                EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+                EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
             End Try
         End Get
         Set(ByVal Value As Single)
@@ -196,8 +196,8 @@ Public Class CAIProbe
                 Hits = mnHits
 
 
-            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-                EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+                EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
             End Try
         End Get
         Set(ByVal Value As Integer)
@@ -214,8 +214,8 @@ Public Class CAIProbe
                 ProfitPerTrade = mfProfitPerTrade
 
 
-            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-                EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+                EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
             End Try
         End Get
         Set(ByVal Value As Single)
@@ -232,8 +232,8 @@ Public Class CAIProbe
                 LongSig = mbLongSig
 
 
-            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-                EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+                EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
             End Try
         End Get
         Set(ByVal Value As Boolean)
@@ -250,8 +250,8 @@ Public Class CAIProbe
                 Dynamic = mbDynamic
 
 
-            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-                EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+                EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
             End Try
         End Get
         Set(ByVal Value As Boolean)
@@ -268,8 +268,8 @@ Public Class CAIProbe
                 DynamicDate = mdDynamicDate
 
 
-            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-                EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+                EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
             End Try
         End Get
         Set(ByVal Value As Date)
@@ -288,8 +288,8 @@ Public Class CAIProbe
                 DynamicStartDate = mdDynamicStartDate
 
 
-            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-                EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+                EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
             End Try
         End Get
         Set(ByVal Value As Date)
@@ -306,8 +306,8 @@ Public Class CAIProbe
                 FilterIndex = mnFilterIndex
 
 
-            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-                EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+                EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
             End Try
         End Get
         Set(ByVal Value As Integer)

@@ -43,8 +43,8 @@ Public Class CAIResult
                 SystemBased = mbSystem
 
 
-            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-                EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+                EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
             End Try
         End Get
         Set(ByVal Value As Boolean)
@@ -61,8 +61,8 @@ Public Class CAIResult
                 Value = mfValue
 
 
-            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-                EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+                EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
             End Try
         End Get
         Set(ByVal Value As Single)
@@ -80,8 +80,8 @@ Public Class CAIResult
                 ConditionResult = mbCondition
 
 
-            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-                EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+                EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
             End Try
         End Get
         Set(ByVal Value As Boolean)
@@ -99,8 +99,8 @@ Public Class CAIResult
                 Bins = mafBins
 
 
-            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-                EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+                EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
             End Try
         End Get
         Set(ByVal Value As Single())
@@ -120,8 +120,8 @@ Public Class CAIResult
                 Bin = mnBin
 
 
-            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-                EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+                EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
             End Try
         End Get
         Set(ByVal Value As Integer)
@@ -141,8 +141,8 @@ Public Class CAIResult
                 BoolOperator = mbBoolOperator
 
 
-            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-                EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+                EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
             End Try
         End Get
         Set(ByVal Value As Boolean)
@@ -160,8 +160,8 @@ Public Class CAIResult
                 Symbol = mbSymbol
 
 
-            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-                EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+                EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
             End Try
         End Get
         Set(ByVal Value As Boolean)
@@ -179,8 +179,8 @@ Public Class CAIResult
                 Group = mbGroup
 
 
-            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-                EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+                EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
             End Try
         End Get
         Set(ByVal Value As Boolean)

@@ -25,8 +25,8 @@ Public Class CAIResults
 
                 Return oCAIResult
 
-            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-                EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+            Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+                EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
             End Try
         End Get
         Set(ByVal Value As CAIResult)
@@ -46,8 +46,8 @@ Public Class CAIResults
             ' Add an object to the end of the collection.
             Add = Me.List.Add(value:=oValue)
 
-        Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-            EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+        Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+            EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
         End Try
     End Function
 
@@ -63,8 +63,8 @@ Public Class CAIResults
             oCAIResult = New CAIResult(bSystem, fValue)
             Add(oCAIResult)
 
-        Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-            EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+        Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+            EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
         End Try
     End Function
 
@@ -79,8 +79,8 @@ Public Class CAIResults
             oCAIResult = New CAIResult(bSystem, fValue, bCondition)
             Add(oCAIResult)
 
-        Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-            EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+        Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+            EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
         End Try
     End Function
 
@@ -96,8 +96,8 @@ Public Class CAIResults
             Return Me.List.IndexOf(value:=oValue)
 
 
-        Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-            EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+        Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+            EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
         End Try
     End Function
 
@@ -112,8 +112,8 @@ Public Class CAIResults
             ' Insert an object to the collection at the specified index.
             Me.List.Insert(Index:=nIndex, value:=oValue)
 
-        Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-            EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+        Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+            EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
         End Try
     End Sub
 
@@ -128,8 +128,8 @@ Public Class CAIResults
             ' Remove an object from the collection.
             Me.List.Remove(value:=oValue)
 
-        Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-            EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+        Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+            EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
         End Try
     End Sub
 
@@ -140,8 +140,8 @@ Public Class CAIResults
             ' Indicates whether the collection contains the specified object.
             Return Me.List.Contains(value:=oValue)
 
-        Catch ex As Exception When EldeLin.modOTError.FilterNativeException(NativeExceptionPointers:=Runtime.InteropServices.Marshal.GetExceptionPointers(), Source:=sProcName)
-            EldeLin.modOTError.LogError(objException:=ex, nErr:=Err.Number, sDesc:=Err.Description, sSrc:=ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, bSilent:=False)
+        Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+            EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
         End Try
     End Function
 

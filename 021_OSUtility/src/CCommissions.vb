@@ -399,6 +399,31 @@ Public Class CCommissions
     End Property
 
     ''' <summary>
+    ''' Writes the record FromBinary reads, field for field in the same order and width.
+    ''' </summary>
+    Private Sub ToBinary(ByVal oWriter As System.IO.BinaryWriter) Implements EldeLin.ICommissions.ToBinary
+        oWriter.Write(mdCommissionStocks)
+        oWriter.Write(CShort(mnCommissionTypeStocks))
+        oWriter.Write(CShort(mnCommissionReferenceStocks))
+        oWriter.Write(mbIncrementalCommissionEnabled)
+        oWriter.Write(mdIncrementalCommission)
+        oWriter.Write(CShort(mnIncrementalCommissionType))
+        oWriter.Write(CInt(mnIncrementalCommissionLimit))
+        oWriter.Write(mbMaxCommissionEnabled)
+        oWriter.Write(mdMaxCommission)
+        oWriter.Write(CShort(mnMaxCommissionType))
+        oWriter.Write(mbMinCommissionEnabled)
+        oWriter.Write(mdMinCommission)
+        oWriter.Write(mdCommissionFunds)
+        oWriter.Write(CShort(mnCommissionTypeFunds))
+        oWriter.Write(mdCommissionFutures)
+        oWriter.Write(CShort(mnCommissionTypeFutures))
+        oWriter.Write(CShort(mnCommissionReferenceFutures))
+        oWriter.Write(mdCommissionOptionsPerContract)
+        oWriter.Write(mdCommissionOptionsPerTrade)
+    End Sub
+
+    ''' <summary>
     ''' Fields are read in a fixed order and width that must match whatever wrote the record. Double
     ''' is 8 bytes, Int16 is 2, Boolean is 1 and Int32 is 4, so the record is 8 doubles, 7 Int16
     ''' values, 3 booleans and 1 Int32, 85 bytes in all. Reordering or retyping any line shifts
@@ -436,7 +461,7 @@ Public Class CCommissions
     ''' assigned one at a time, so an exception partway through leaves earlier fields overwritten
     ''' and later ones unchanged.
     ''' </summary>
-    Public Sub SetCommissions(ByVal oCommissions As ICommissions)
+    Public Sub SetCommissions(ByVal oCommissions As ICommissions) Implements ICommissions.SetCommissions
         Dim sNativeInfo As String = String.Empty
         Try
 
@@ -491,7 +516,7 @@ Public Class CCommissions
     ''' multiply by it. If the exception filter accepts an error, it is logged and the function
     ''' returns 0. Errors the filter rejects propagate to the caller.
     ''' </summary>
-    Public Function CalculateCommissions(ByVal oProfitData As EldeLin.IProfitData, ByVal nSymbolType As enuSymbolType, ByVal dQuantity As Double, ByVal dPrice As Double, ByVal bEntry As Boolean) As Double
+    Public Function CalculateCommissions(ByVal oProfitData As EldeLin.IProfitData, ByVal nSymbolType As enuSymbolType, ByVal dQuantity As Double, ByVal dPrice As Double, ByVal bEntry As Boolean) As Double Implements ICommissions.CalculateCommissions
         Dim dCommissions As Double
         Dim dMiscCommission As Double
         Dim sNativeInfo As String = String.Empty

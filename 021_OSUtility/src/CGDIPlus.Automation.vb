@@ -450,6 +450,12 @@ Partial Public Class CGDIPlus
         Line(nFlags, fX1, fY1, fX2, fY2, 0, nColor)
     End Sub
     ''' <summary>
+    ''' Margins are not clipped here, so this draws as PolyLine does, as LineIntoMargin draws as Line.
+    ''' </summary>
+    Private Sub PolyLineIntoMargin(ByRef afCoorX() As Single, ByRef afCoorY() As Single, ByVal nNumPoints As Integer, ByVal nColor As Integer) Implements EldeLin.IOTPicture.PolyLineIntoMargin
+        PolyLine(afCoorX, afCoorY, nNumPoints, nColor)
+    End Sub
+    ''' <summary>
     ''' Fewer than two points are ignored. Coordinates and colors are copied, so the caller may
     ''' reuse its arrays. Each color is converted from 00BBGGRR and made opaque.
     ''' </summary>
@@ -489,7 +495,7 @@ Partial Public Class CGDIPlus
     ''' <summary>
     ''' Same as PolyLineWithColors, but with one color for the whole line.
     ''' </summary>
-    Private Sub PolyLine(ByRef afCoorX() As Single, ByRef afCoorY() As Single, ByVal nNumPoints As Integer, ByVal nColor As Integer)
+    Private Sub PolyLine(ByRef afCoorX() As Single, ByRef afCoorY() As Single, ByVal nNumPoints As Integer, ByVal nColor As Integer) Implements EldeLin.IOTPicture.PolyLine
 
         'Draw line, only draw points specified
         If nNumPoints <= 1 Then Exit Sub
@@ -523,7 +529,7 @@ Partial Public Class CGDIPlus
     ''' In buffer mode the text goes into the active buffer. Otherwise the non-buffered buffer
     ''' is emptied, receives just this string and paints it immediately when a Graphics is set.
     ''' </summary>
-    Private Sub Text(ByVal sText As String, ByVal fX As Single, ByVal fY As Single, ByVal fWidth As Single, ByVal fHeight As Single, ByVal oColor As Object, ByVal oFont As Object, Optional ByVal nFormat As EldeLin.enuTextFormat = EldeLin.enuTextFormat.enuTextFormatLeftTop) Implements EldeLin.IOTPicture.Text
+    Private Sub Text(ByVal sText As String, ByVal fX As Single, ByVal fY As Single, ByVal fWidth As Single, ByVal fHeight As Single, ByVal oColor As Object, ByVal oFont As Object, ByVal nFormat As EldeLin.enuTextFormat) Implements EldeLin.IOTPicture.Text
         Dim nBuffer As Integer
         If mbBufferDrawing Then
             'Text is drawn into graph buffer
@@ -703,6 +709,12 @@ Partial Public Class CGDIPlus
         Return Nothing
 
     End Function
+
+    ''' <summary>
+    ''' Pairs with GetGraphFont, which hands out no font here, so there is nothing to release.
+    ''' </summary>
+    Private Sub ResetGraphFont(ByVal oFont As Object) Implements EldeLin.IOTPicture.ResetGraphFont
+    End Sub
 
     Private ReadOnly Property hWnd() As Integer Implements EldeLin.IOTPicture.hWnd
         Get

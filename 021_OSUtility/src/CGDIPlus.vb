@@ -139,6 +139,14 @@ Partial Public Class CGDIPlus
 
     'Textures
     Private mnNumTextures As Integer 'Number of textures
+    ''' <summary>
+    ''' Texture handles are matTextures indexes plus this, so no valid handle is 0.
+    ''' </summary>
+    Private Const TEXTUREHANDLEOFFSET As Integer = 1
+    ' Colours as 00BBGGRR, the form the drawing methods take.
+    Private Const vbBlack As Integer = &H0
+    Private Const vbRed As Integer = &HFF
+    Private Const vbWhite As Integer = &HFFFFFF
 
     'Crosshairs
     Private mbCrosshairsVisible As Boolean 'Cross hairs visible indicator
@@ -324,7 +332,7 @@ Partial Public Class CGDIPlus
     ''' Every graph sees the key, even after another graph has handled it. Returns True if any
     ''' graph handled it.
     ''' </summary>
-    Public Function KeyDown(ByVal nKeyCode As Int16, ByVal nShift As EldeLin.enuKeyMasks) As Boolean
+    Public Function KeyDown(ByVal nKeyCode As Int16, ByVal nShift As EldeLin.enuKeyMasks) As Boolean Implements EldeLin.IOTGraphManager.KeyDown
         Dim bValue As Boolean = Nothing
         Dim bDirty As Boolean = Nothing
         Dim sStackTrace As String = String.Empty
@@ -360,7 +368,7 @@ Partial Public Class CGDIPlus
     ''' Stops at the first graph that handles the double click, so graphs later in key order
     ''' don't see it.
     ''' </summary>
-    Public Function DoubleClick(ByVal fX As Single, ByVal fY As Single) As Boolean
+    Public Function DoubleClick(ByVal fX As Single, ByVal fY As Single) As Boolean Implements EldeLin.IOTGraphManager.DoubleClick
         Dim bValue As Boolean = Nothing
         Dim sStackTrace As String = String.Empty
 
@@ -384,7 +392,7 @@ Partial Public Class CGDIPlus
     ''' <summary>
     ''' Every graph gets the event, and a dirty chart graph causes one render after the loop.
     ''' </summary>
-    Public Function MouseDown(ByVal nButton As EldeLin.enuMouseButtons, ByVal nShift As EldeLin.enuKeyMasks, ByVal fX As Single, ByVal fY As Single) As Boolean
+    Public Function MouseDown(ByVal nButton As EldeLin.enuMouseButtons, ByVal nShift As EldeLin.enuKeyMasks, ByVal fX As Single, ByVal fY As Single) As Boolean Implements EldeLin.IOTGraphManager.MouseDown
         Dim bValue As Boolean = Nothing
         Dim bDirty As Boolean = Nothing
         Dim sStackTrace As String = String.Empty
@@ -416,7 +424,7 @@ Partial Public Class CGDIPlus
     ''' <summary>
     ''' Every graph gets the event, and a dirty chart graph causes one render after the loop.
     ''' </summary>
-    Public Function MouseMove(ByVal nButton As EldeLin.enuMouseButtons, ByVal nShift As EldeLin.enuKeyMasks, ByVal fX As Single, ByVal fY As Single) As Boolean
+    Public Function MouseMove(ByVal nButton As EldeLin.enuMouseButtons, ByVal nShift As EldeLin.enuKeyMasks, ByVal fX As Single, ByVal fY As Single) As Boolean Implements EldeLin.IOTGraphManager.MouseMove
         Dim bValue As Boolean = Nothing
         Dim bDirty As Boolean = Nothing
         Dim sStackTrace As String = String.Empty
@@ -448,7 +456,7 @@ Partial Public Class CGDIPlus
     ''' <summary>
     ''' Every graph gets the event, and a dirty chart graph causes one render after the loop.
     ''' </summary>
-    Public Function MouseUp(ByVal nButton As EldeLin.enuMouseButtons, ByVal nShift As EldeLin.enuKeyMasks, ByVal fX As Single, ByVal fY As Single) As Boolean
+    Public Function MouseUp(ByVal nButton As EldeLin.enuMouseButtons, ByVal nShift As EldeLin.enuKeyMasks, ByVal fX As Single, ByVal fY As Single) As Boolean Implements EldeLin.IOTGraphManager.MouseUp
         Dim bValue As Boolean = Nothing
         Dim bDirty As Boolean = Nothing
         Dim sStackTrace As String = String.Empty
@@ -531,8 +539,8 @@ Partial Public Class CGDIPlus
                     ' The same text is drawn one pixel lower-right in black, then in white on
                     ' top, to give a shadow. The render time is stored in milliseconds, so
                     ' dividing by 1000 shows seconds.
-                    Text("Render Time: " + Format(mdRenderTime / 1000, "0.00"), 101, 101, 0, 0, vbBlack, Nothing)
-                    Text("Render Time: " + Format(mdRenderTime / 1000, "0.00"), 100, 100, 0, 0, vbWhite, Nothing)
+                    Text("Render Time: " + Format(mdRenderTime / 1000, "0.00"), 101, 101, 0, 0, vbBlack, Nothing, EldeLin.enuTextFormat.enuTextFormatLeftTop)
+                    Text("Render Time: " + Format(mdRenderTime / 1000, "0.00"), 100, 100, 0, 0, vbWhite, Nothing, EldeLin.enuTextFormat.enuTextFormatLeftTop)
                 End If
 
                 'Draw graphs

@@ -515,16 +515,6 @@ Partial Public Class CGlobals
 #Region "New"
 
     ''' <summary>
-    ''' This enum is private. Callers see its effect only through OT_Now and UseLastBarOfData.
-    ''' </summary>
-    Private Enum enuTestingEnvironment
-        enuTestingEnvironmentLab
-        enuTestingEnvironmentTestProfile
-        enuTestingEnvironmentGame
-        enuTestingEnvironmentDefault
-    End Enum
-
-    ''' <summary>
     ''' The order of checks decides the result. Lab mode wins over every goGlobals.Mode value, and
     ''' replay wins over any profile setting.
     ''' </summary>

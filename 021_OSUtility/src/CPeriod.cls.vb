@@ -1367,7 +1367,7 @@ Partial Public Class CPeriod
     ''' <summary>
     ''' True if the current period is an intraday period.
     ''' </summary>
-    Public ReadOnly Property Intraday() As Boolean
+    Public ReadOnly Property Intraday() As Boolean Implements EldeLin.IPeriod.Intraday
         Get
             Dim sNativeInfo As String = String.Empty
 
@@ -1387,7 +1387,7 @@ Partial Public Class CPeriod
     ''' <summary>
     ''' True if the current period is time based.
     ''' </summary>
-    Public ReadOnly Property TimeBased() As Boolean
+    Public ReadOnly Property TimeBased() As Boolean Implements EldeLin.IPeriod.TimeBased
         Get
             Dim sNativeInfo As String = String.Empty
 
@@ -1407,7 +1407,7 @@ Partial Public Class CPeriod
     ''' <summary>
     ''' True if the current period is a calculated time frame such as Renko.
     ''' </summary>
-    Public ReadOnly Property Calculated() As Boolean
+    Public ReadOnly Property Calculated() As Boolean Implements EldeLin.IPeriod.Calculated
         Get
             Dim sNativeInfo As String = String.Empty
 
@@ -1671,7 +1671,7 @@ Partial Public Class CPeriod
         End Set
     End Property
 
-    Public Property LastBars() As Integer
+    Public Property LastBars() As Integer Implements EldeLin.IPeriod.NumBarsToLoad
 
         Get
             Dim sNativeInfo As String = String.Empty
@@ -1802,7 +1802,7 @@ Partial Public Class CPeriod
     End Property
 
 
-    Public ReadOnly Property Parameters() As String
+    Public ReadOnly Property Parameters() As String Implements EldeLin.IPeriod.Parameters
         Get
             Dim sNativeInfo As String = String.Empty
 
@@ -1816,7 +1816,7 @@ Partial Public Class CPeriod
         End Get
     End Property
 
-    Public Property Description() As String
+    Public Property Description() As String Implements EldeLin.IPeriod.Description
         Get
             Dim sNativeInfo As String = String.Empty
 
@@ -1887,7 +1887,7 @@ Partial Public Class CPeriod
 
     End Property
 
-    Public Property DescriptionTL() As String
+    Public Property DescriptionTL() As String Implements EldeLin.IPeriod.DescriptionTL
         Get
             Dim sNativeInfo As String = String.Empty
 
@@ -1909,7 +1909,7 @@ Partial Public Class CPeriod
 
     End Property
 
-    Public Property ShortDescription() As String
+    Public Property ShortDescription() As String Implements EldeLin.IPeriod.ShortDescription
         Get
             Dim sNativeInfo As String = String.Empty
 
@@ -1930,7 +1930,7 @@ Partial Public Class CPeriod
         End Set
     End Property
 
-    Public Property ShortDescriptionTL() As String
+    Public Property ShortDescriptionTL() As String Implements EldeLin.IPeriod.ShortDescriptionTL
         Get
             Dim sNativeInfo As String = String.Empty
 
@@ -1952,7 +1952,7 @@ Partial Public Class CPeriod
     End Property
 
 
-    Public Property XShortDescription() As String
+    Public Property XShortDescription() As String Implements EldeLin.IPeriod.XShortDescription
         Get
             Dim sNativeInfo As String = String.Empty
 
@@ -1973,7 +1973,7 @@ Partial Public Class CPeriod
         End Set
     End Property
 
-    Public Property XShortDescriptionTL() As String
+    Public Property XShortDescriptionTL() As String Implements EldeLin.IPeriod.XShortDescriptionTL
         Get
             Dim sNativeInfo As String = String.Empty
 

@@ -11,7 +11,7 @@ Public Class CPlotTemplateCollection
 		moCollection = New SortedList()
 	End Sub
 
-	Public Sub Add(ByVal oKey As Object, ByVal oValue As Object)
+	Public Sub Add(ByVal oKey As Object, ByVal oValue As Object) Implements EldeLin.INSCollection.Add
 
 		Dim sMatch As String = String.Empty
 
@@ -29,7 +29,7 @@ Public Class CPlotTemplateCollection
 	End Sub
 
 
-	Public Sub Clear()
+	Public Sub Clear() Implements EldeLin.INSCollection.Clear
 		Dim sMatch As String = String.Empty
 
 		Try
@@ -42,7 +42,7 @@ Public Class CPlotTemplateCollection
 
 	End Sub
 
-	Public Function Contains(ByVal oValue As Object) As Boolean
+	Public Function Contains(ByVal oValue As Object) As Boolean Implements EldeLin.INSCollection.Contains
 		Dim sMatch As String = String.Empty
 
 		Try
@@ -72,7 +72,7 @@ Public Class CPlotTemplateCollection
 	End Property
 
 
-	Public Function IndexOfKey(ByVal oKey As Object) As Integer
+	Public Function IndexOfKey(ByVal oKey As Object) As Integer Implements EldeLin.INSCollection.IndexOfKey
 		Dim sMatch As String = String.Empty
 
 		Try
@@ -113,7 +113,7 @@ Public Class CPlotTemplateCollection
 	''' An argument typed Integer binds to the index overload. Passing an integer key here needs an
 	''' Object-typed argument.
 	''' </summary>
-	Public Property Item(ByVal oKey As Object) As Object
+	Public Property Item(ByVal oKey As Object) As Object Implements EldeLin.INSCollection.Item
 		Get
 			Dim sMatch As String = String.Empty
 
@@ -132,7 +132,7 @@ Public Class CPlotTemplateCollection
 		End Set
 	End Property
 
-	Public ReadOnly Property Key(ByVal nIndex As Integer) As Object
+	Public ReadOnly Property Key(ByVal nIndex As Integer) As Object Implements EldeLin.INSCollection.Key
 		Get
 			Dim sMatch As String = String.Empty
 
@@ -148,7 +148,7 @@ Public Class CPlotTemplateCollection
 	End Property
 
 
-	Public ReadOnly Property Keys() As ICollection
+	Public ReadOnly Property Keys() As ICollection Implements EldeLin.INSCollection.Keys
 		Get
 			Dim sMatch As String = String.Empty
 
@@ -164,7 +164,7 @@ Public Class CPlotTemplateCollection
 		End Get
 	End Property
 
-	Public Overloads Sub Remove(ByVal nIndex As Integer)
+	Public Overloads Sub Remove(ByVal nIndex As Integer) Implements EldeLin.INSCollection.Remove
 		Dim sMatch As String = String.Empty
 
 		Try
@@ -177,7 +177,7 @@ Public Class CPlotTemplateCollection
 
 	End Sub
 
-	Public Overloads Sub Remove(ByVal oKey As Object)
+	Public Overloads Sub Remove(ByVal oKey As Object) Implements EldeLin.INSCollection.Remove
 		Dim sMatch As String = String.Empty
 
 		Try
@@ -192,7 +192,7 @@ Public Class CPlotTemplateCollection
 	End Sub
 
 
-	Public ReadOnly Property Values() As ICollection
+	Public ReadOnly Property Values() As ICollection Implements EldeLin.INSCollection.Values
 		Get
 			Dim sMatch As String = String.Empty
 

@@ -3,8 +3,6 @@ Imports System.Runtime.InteropServices
 ''' Both GUIDs are the identity registered COM clients bind to: the first is the class ID and the
 ''' second the interface ID. Changing either breaks existing callers until they are re-registered.
 ''' </summary>
-<Guid("D3CF166C-7A39-4365-ADA3-AB64CC6BD5BD")> _
-<ClassInterface(ClassInterfaceType.None)> _
 <ComClass("D3CF166C-7A39-4365-ADA3-AB64CC6BD5BD", _
  "67AF47EC-65B6-4F16-9587-1F31A529E9CB")> _
 Public Class CPlugins

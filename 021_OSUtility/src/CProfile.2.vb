@@ -8,7 +8,6 @@ Imports EldeLin.modOSDecimal
 Imports dao
 
 Imports EldeLin
-<ComClass("37B8245F-D5E5-4D5A-BDE7-9FB3CEED8048", "E02B52EE-7830-4632-96EE-D6C43536B7C5")>
 Partial Public Class CProfile
 
     Implements System.IDisposable

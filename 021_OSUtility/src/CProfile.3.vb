@@ -4,7 +4,6 @@ Option Explicit On
 Imports VB = Microsoft.VisualBasic
 Imports EldeLin
 
-<ComClass("37B8245F-D5E5-4D5A-BDE7-9FB3CEED8048", "E02B52EE-7830-4632-96EE-D6C43536B7C5")> _
 Partial Public Class CProfile
 	Implements System.IDisposable
   Implements EldeLin.IWorld
@@ -212,7 +211,7 @@ ReadingDefaults:
         .Fields("Parameters").Value = TIIf(oPeriod.Parameters Is Nothing, String.Empty, oPeriod.Parameters)
 
 
-        .Update(DAO.UpdateCriteriaEnum.dbUpdateRegular, False)
+        .Update(DAO.UpdateTypeEnum.dbUpdateRegular, False)
 
       Next
 
@@ -435,10 +434,10 @@ ReadingDefaults:
       ' FocusList get a SET clause.
       For nCntr = 0 To oSignals.NumChildSignals - 1
 
-        sCriteria = sCriteriaName & oSignals.ChildSignals(nCntr).UniqueId & "]"
+        sCriteria = sCriteriaName & CType(oSignals, CVotingSignalsBase).ChildSignals(nCntr).UniqueId & "]"
         sInsUpdateSQL = sInsUpdateSQL & sCriteria & " LONG, "
-        If DAOFieldExists(goGlobals.gdbProfile.TableDefs(sFocusListTable), oSignals.ChildSignals(nCntr).UniqueId) Then
-          sSQL = sSQL & "[" & oSignals.ChildSignals(nCntr).UniqueId & "]=" & sCriteria & ", "
+        If DAOFieldExists(goGlobals.gdbProfile.TableDefs(sFocusListTable), CType(oSignals, CVotingSignalsBase).ChildSignals(nCntr).UniqueId) Then
+          sSQL = sSQL & "[" & CType(oSignals, CVotingSignalsBase).ChildSignals(nCntr).UniqueId & "]=" & sCriteria & ", "
         End If
       Next nCntr
 

@@ -14,7 +14,6 @@ Imports EldeLin.modVCSDB
 Imports EldeLin.modMasterSignalDefinitions
 Imports EldeLin.Constants
 
-<ComClass("37B8245F-D5E5-4D5A-BDE7-9FB3CEED8048", "E02B52EE-7830-4632-96EE-D6C43536B7C5")>
 Partial Public Class CProfile
     Implements IDisposable, IWorld
 
@@ -263,7 +262,9 @@ Partial Public Class CProfile
                 oTP.Country, _
                 oTP.Exchange, _
                 nUpdatePeriodicity, _
-                nUpdateCompression).MakeTradeDate(dBTEndDate)
+                nUpdateCompression, _
+                enuNSTimeZone.enuTZGMT, _
+                Nothing).MakeTradeDate(dBTEndDate)
 
             CalculateBTEndDate = dBTEndDate
 
@@ -434,7 +435,7 @@ Partial Public Class CProfile
     ''' ETF defaults sort by Weight, use weighted voting and run strategies on group symbols. A
     ''' stored value always overrides these defaults.
     ''' </summary>
-    Public Sub LoadGroupTraderSettings(ByVal bETF As Boolean, ByRef tSettings As TypeGroupTraderSettings)
+    Public Sub LoadGroupTraderSettings(ByVal bETF As Boolean, ByRef tSettings As TypeGroupTraderSettings) Implements IWorld.LoadGroupTraderSettings
         Dim sNativeInfo As String = String.Empty
         Dim sSection As String
         Dim sSortDefault As String

@@ -4,7 +4,7 @@ Imports dao
 
 Partial Public Class CProfile
    Implements IWorld
-   Public Sub SaveGroupTraderSettings(ByVal bETF As Boolean, ByRef tSettings As TypeGroupTraderSettings)
+   Public Sub SaveGroupTraderSettings(ByVal bETF As Boolean, ByRef tSettings As TypeGroupTraderSettings) Implements IWorld.SaveGroupTraderSettings
       Const sMODULE As String = "CProfile.SaveGroupTraderSettings"
       Dim sProfSect As String
       Dim sMsg As String = String.Empty
@@ -41,7 +41,7 @@ Partial Public Class CProfile
       End Try
    End Sub
    Public Function GetAnalyzeSettings(ByVal oTP As INSTradePeriodPC, ByVal nMinPeriodicity As enuPeriodicity,
-                                      ByVal nMinCompression As Short, ByRef tSettings As TypeAnalyzeSettings) As Boolean
+                                      ByVal nMinCompression As Short, ByRef tSettings As TypeAnalyzeSettings) As Boolean Implements IWorld.GetAnalyzeSettings
       Const sMODULE As String = "CProfile.GetAnalyzeSettings"
       Dim sMsg As String = String.Empty
       Dim bModified As Boolean
@@ -103,7 +103,7 @@ Partial Public Class CProfile
 
       Return bModified
    End Function
-   Public Function GetProfileSymbols(ByVal bCurrentListOnly As Boolean, ByRef atSymbols() As tSymbol) As Integer
+   Public Function GetProfileSymbols(ByVal bCurrentListOnly As Boolean, ByRef atSymbols() As tSymbol) As Integer Implements IWorld.GetProfileSymbols
       Const sMODULE As String = "CProfile.GetProfileSymbols"
       Dim sMsg As String = String.Empty
       Dim oSigWatch As IOTLanbeTro
@@ -125,7 +125,7 @@ Partial Public Class CProfile
          EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg, False)
       End Try
    End Function
-   Public Function GetProfileListSymbols(ByVal sList As String, ByRef atSymbols() As tSymbol) As Integer
+   Public Function GetProfileListSymbols(ByVal sList As String, ByRef atSymbols() As tSymbol) As Integer Implements IWorld.GetProfileListSymbols
       Const sMODULE As String = "CProfile.GetProfileListSymbols"
       Dim sMsg As String = String.Empty
       Dim oSigWatch As IOTLanbeTro
@@ -145,7 +145,7 @@ Partial Public Class CProfile
          EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg, False)
       End Try
    End Function
-   Public Function GetAllSymbols(ByRef atSymbols() As tSymbol) As Integer
+   Public Function GetAllSymbols(ByRef atSymbols() As tSymbol) As Integer Implements IWorld.GetAllSymbols
       Const sMODULE As String = "CProfile.GetAllSymbols"
       Dim sMsg As String = String.Empty
       Dim oSigWatch As IOTLanbeTro
@@ -160,7 +160,7 @@ Partial Public Class CProfile
          EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg, False)
       End Try
    End Function
-   Public Function GetMySymbols(ByRef atSymbols() As tSymbol) As Integer
+   Public Function GetMySymbols(ByRef atSymbols() As tSymbol) As Integer Implements IWorld.GetMySymbols
       Const sMODULE As String = "CProfile.GetMySymbols"
       Dim sMsg As String = String.Empty
       Try

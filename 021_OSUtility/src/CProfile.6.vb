@@ -1,7 +1,6 @@
 Imports dao
 Imports EldeLin
 
-<ComClass("37B8245F-D5E5-4D5A-BDE7-9FB3CEED8048", "E02B52EE-7830-4632-96EE-D6C43536B7C5")>
 Partial Public Class CProfile
     Implements EldeLin.IWorld
     Implements IDisposable
@@ -12,7 +11,7 @@ Partial Public Class CProfile
     ' Checks for Pattern Statistics for ODP record in Profile.
     ' creates a record if one does not exist
     '****
-    Public Sub CheckPatternStatsSymbol(ByVal oDP As EldeLin.INSDP)
+    Public Sub CheckPatternStatsSymbol(ByVal oDP As EldeLin.CNSDPBase)
         
         Dim xCode As String = String.Empty
         
@@ -120,7 +119,7 @@ Partial Public Class CProfile
     '*  this is a simple wrapper to update the pattern stats table
     '   for a given data point and Strength.
     '****
-    Public Sub UpdatePatternStats(ByVal oDP As EldeLin.INSDP, ByVal nStrength As EldeLin.enuPatternPower, ByVal sFinalPattern As String, ByVal nFinalStrength As EldeLin.enuPatternPower, ByVal sFinalShortName As String, ByVal nFinalDirection As EldeLin.enuPatternDirection)
+    Public Sub UpdatePatternStats(ByVal oDP As EldeLin.CNSDPBase, ByVal nStrength As EldeLin.enuPatternPower, ByVal sFinalPattern As String, ByVal nFinalStrength As EldeLin.enuPatternPower, ByVal sFinalShortName As String, ByVal nFinalDirection As EldeLin.enuPatternDirection)
         Dim xCode As String = String.Empty
 
         Try

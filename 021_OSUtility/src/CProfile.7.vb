@@ -6,7 +6,6 @@ Imports dao
 Imports EldeLin
 
 
-<ComClass("37B8245F-D5E5-4D5A-BDE7-9FB3CEED8048", "E02B52EE-7830-4632-96EE-D6C43536B7C5")>
 Partial Public Class CProfile
     Implements IDisposable, EldeLin.IWorld
 
@@ -82,7 +81,7 @@ Partial Public Class CProfile
         Return i
     End Function
 
-    Public Function GetIndicatorColumns(ByRef asFields() As String, ByRef asSettings() As String) As Integer
+    Public Function GetIndicatorColumns(ByRef asFields() As String, ByRef asSettings() As String) As Integer Implements IWorld.GetIndicatorColumns
 
         Dim sMsg As String = String.Empty
 

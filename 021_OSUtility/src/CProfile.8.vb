@@ -3,7 +3,6 @@ Imports System.Runtime.InteropServices.Marshal
 Imports System.ComponentModel
 Imports EldeLin
 
-<ComClass("37B8245F-D5E5-4D5A-BDE7-9FB3CEED8048", "E02B52EE-7830-4632-96EE-D6C43536B7C5")>
 Partial Public Class CProfile
     Implements IDisposable
     Implements IWorld
@@ -34,7 +33,7 @@ Partial Public Class CProfile
                 GetBasePeriodicity(nPeriodicity, nCompression, nStaticPeriodicity, nStaticCompression, Nothing)
             End If
 
-            Return OSUtility.goTradePeriodMgr.Item(nStaticPeriodicity, nStaticCompression)
+            Return OSUtility.goTradePeriodMgr(nStaticPeriodicity, nStaticCompression)
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeTrace)
             Call EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeTrace, False)

@@ -72,7 +72,7 @@ Partial Public Class CProfile
     ''' Fields in Settings that are never set read as zero, False or Nothing, and BTLength returns
     ''' nLenBT as stored.
     ''' </summary>
-    Private mtSettings As Settings
+    Private mtSettings As TypeAnalyzeSettings
     Private mbProcessDSS As Boolean
     Private mbFLUsesDSSView As Boolean
     Private mbInitialized As Boolean
@@ -81,7 +81,7 @@ Partial Public Class CProfile
 #End Region
 
 #Region "Public Methods"
-    Public Property Name() As String
+    Public Property Name() As String Implements IWorld.Name
         Get
             Dim sNativeStack As String = String.Empty
 
@@ -452,7 +452,7 @@ Partial Public Class CProfile
         End Set
     End Property
 
-    Public ReadOnly Property ProfileMode() As enuProfileMode
+    Public ReadOnly Property ProfileMode() As enuProfileMode Implements IWorld.ProfileMode
         Get
             Dim sNativeStack As String = String.Empty
 
@@ -466,7 +466,7 @@ Partial Public Class CProfile
 
         End Get
     End Property
-    Public ReadOnly Property IsEODProfile() As Boolean
+    Public ReadOnly Property IsEODProfile() As Boolean Implements IWorld.IsEODProfile
         Get
             Dim sNativeStack As String = String.Empty
 
@@ -481,7 +481,7 @@ Partial Public Class CProfile
 
         End Get
     End Property
-    Public ReadOnly Property IsRTProfile() As Boolean
+    Public ReadOnly Property IsRTProfile() As Boolean Implements IWorld.IsRTProfile
         Get
             Dim sNativeStack As String = String.Empty
 
@@ -510,7 +510,7 @@ Partial Public Class CProfile
         End Get
     End Property
 
-    Public ReadOnly Property IsTestProfile() As Boolean
+    Public ReadOnly Property IsTestProfile() As Boolean Implements IWorld.IsTestProfile
         Get
             Dim sNativeStack As String = String.Empty
 
@@ -576,7 +576,7 @@ Partial Public Class CProfile
         End Set
     End Property
 
-    Public ReadOnly Property MinPeriodicity() As enuPeriodicity
+    Public ReadOnly Property MinPeriodicity() As enuPeriodicity Implements IWorld.MinPeriodicity
         Get
             Dim sNativeStack As String = String.Empty
 
@@ -591,7 +591,7 @@ Partial Public Class CProfile
 
     End Property
 
-    Public ReadOnly Property MinCompression() As Short
+    Public ReadOnly Property MinCompression() As Short Implements IWorld.MinCompression
         Get
             Dim sNativeStack As String = String.Empty
 

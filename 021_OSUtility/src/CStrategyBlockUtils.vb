@@ -303,8 +303,8 @@ Public Class CStrategyBlockUtils
             End If
             '
             'get the adjusted record
-            nStartRecOld = ConvertRecord(oDPFrom, _
-                                         oDPTo, _
+            nStartRecOld = ConvertRecord(CType(oDPFrom, COTDPBase), _
+                                         CType(oDPTo, COTDPBase), _
                                          nStartRec, _
                                          False, _
                                          False _
@@ -320,8 +320,8 @@ Public Class CStrategyBlockUtils
             End If
             '
             'get the last record to be processed
-            nNumRecOld = ConvertRecord(oDPFrom, _
-                                       oDPTo, _
+            nNumRecOld = ConvertRecord(CType(oDPFrom, COTDPBase), _
+                                       CType(oDPTo, COTDPBase), _
                                        (nStartRec + nNumRec - 1), _
                                        False, _
                                        False _

@@ -194,7 +194,7 @@ Partial Public Class CUtility
 
         ' Remove a complete condition from the ConditionInfo table
 
-        sSQLDelete = "Parameters [Condition] Text; " & _
+        sSQLDelete = "Parameters [parCondition] Text; " & _
                "Delete From [" & SQLFixup(CONDITION_INFO_TABLE) & "] " & _
                "Where [Condition] = [parCondition];"
 
@@ -666,6 +666,9 @@ Partial Public Class CUtility
 
     ' *********************************************************************
     ' *********************************************************************
+    Private Const HWND_TOPMOST As Integer = -1
+    Private Const HWND_NOTOPMOST As Integer = -2
+
     Public Shared Sub MakeWindowStayOnTop(ByVal hWnd As IntPtr, ByVal bOnTop As Boolean)
 
         Dim nFlags As Int32

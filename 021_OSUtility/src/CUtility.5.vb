@@ -17,6 +17,7 @@ Partial Public Class CUtility
   Private moGroups As List(Of String)
   Private msRemovedGroups() As String
   Private msRemovedTimeFrames() As String
+  Private moTimeFrames As SortedList(Of String, CPeriod)
 
   '''---------------------------------------------------------------------
   ''' <summary>

@@ -386,7 +386,7 @@ ByRef dExpirationDate As Date, ByRef fStrikePrice As Single) As Boolean
         End Try
     End Function
 
-    Public Sub DumpDPForDate(oDP As EldeLin.INSDP, dForDate As Date)
+    Public Sub DumpDPForDate(oDP As EldeLin.CNSDPBase, dForDate As Date)
         Dim sProcName As String = String.Empty
         Dim sb As IO.StreamWriter = Nothing
 
@@ -433,7 +433,7 @@ ByRef dExpirationDate As Date, ByRef fStrikePrice As Single) As Boolean
         End Try
     End Sub
 
-    Public Sub DumpDP(oDP As INSDP)
+    Public Sub DumpDP(oDP As CNSDPBase)
         Dim sProcName As String = String.Empty
 
         Try

@@ -115,7 +115,6 @@ Partial Public Class CUtility
 	''' <summary>
 	''' Keyed by GASignalsKey: unique ID and strategy joined with "-".
 	''' </summary>
-	Private mcolGASignalsCache As Dictionary(Of String, CGASignals)
 
 #End Region
 

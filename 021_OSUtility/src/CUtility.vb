@@ -10,15 +10,8 @@ Imports System.Web
 Imports EldeLin
 Imports EldeLin.OTException
 Imports C1.Win.C1TrueDBGrid
-<ComClass("95F26677-DF33-4D02-96FB-0BE143CACFCE", "00B29F8F-F474-4D97-AA58-01BA3C8D5A34")> _
 Partial Public Class CUtility
 
-    Const CONDITION_INFO_TABLE As String = "ConditionInfo"
-    Const SYMBOL_INFO_TABLE As String = "SymbolInfo"
-    Const PATTERN_ANALYSIS_TABLE As String = "PatternAnalysis"
-    Const PATTERN_RESULTS_TABLE As String = "PatternResults"
-    Const STRATEGY_FINDER_RESULTS_TABLE As String = "StrategyFinderResults"
-    Const HOT_STRATEGY_FINDER_PROFILE As String = "StrategyFinder"
 
     Const SND_ASYNC As Integer = &H1
     Const SND_NODEFAULT As Integer = &H2
@@ -30,8 +23,6 @@ Partial Public Class CUtility
     Private Const CUR_VT_SYM32_VERSION As String = "VT11PR3I"
     Public Const PRODUCT_SUBMIT_URL As String = "/bin_Logging/QAOTLog.asp"
     Public Const PRODUCT_SUBMIT_SITE As String = "http://www.productsite.example"
-    Private Const LIMITLOGSIZE As Integer = 256000
-    Private moTimer As System.Threading.Timer
 
     'Sometimes a group has to have multiple tables. We may have to read
     'multiple lists to find a symbol. Therefore, the sreadsymbollist and the
@@ -39,9 +30,6 @@ Partial Public Class CUtility
     'concatentated list of tables
 
     Private masVTListTables() As String
-    Private moGroups As List(Of String)
-    Private msRemovedGroups() As String
-    Private msRemovedTimeFrames() As String
 
     Private mcolGASignalsCache As New Dictionary(Of String, CGASignals)
 
@@ -61,7 +49,6 @@ Partial Public Class CUtility
     Const SYNCHRONIZE As Integer = &H100000
     Const PROCESS_TERMINATE As Integer = (&H1)
     Const PROCESS_QUERY_INFORMATION As Integer = &H400
-    Const PROCESS_VM_READ As Integer = &H10
     Const TH32CS_SNAPPROCESS As Integer = &H2
 
     Private Declare Function Process32First Lib "kernel32" (ByVal hSnapshot As Integer, ByRef lppe As PROCESSENTRY32) As Integer
@@ -152,7 +139,7 @@ Partial Public Class CUtility
         Try
             ' The current process is one of the matches, so a count above 1 means another copy is
             ' running.
-            If NumInstances(Diagnostics.Process.GetCurrentProcess.ProcessName) > 1 Then Return True
+            If NumInstances(System.Diagnostics.Process.GetCurrentProcess.ProcessName) > 1 Then Return True
             Return False
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeStackInfo)

@@ -10,6 +10,20 @@ Public Interface IStrategyManager
 
    ReadOnly Property NumPeriods() As Integer
 
+   Sub AddPeriod(ByVal oPeriod As CPeriod)
+
+   Default ReadOnly Property Period(ByVal nIndex As Integer) As CPeriod
+
+   Default ReadOnly Property Period(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As CPeriod
+
+   Function IsTimeframeEnabled(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As Boolean
+
+   Sub PCArrays(ByRef anPeriods() As enuPeriodicity, ByRef anCompressions() As Short)
+
+   Function GetSFParameterList() As CSFData
+
+   Sub SetSFParameters(ByVal oSFParameters As CSFData)
+
    Property BestStrategy() As String
 
    Function StrategyLoaded(ByVal sStrategy As String) As Boolean

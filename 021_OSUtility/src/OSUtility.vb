@@ -124,7 +124,7 @@ Public Class CNSCollection
     ''' Keys must be non-null and unique. A duplicate or null key throws from the list unless the
     ''' filter claims the exception.
     ''' </summary>
-    Public Sub Add(ByVal oKey As Object, ByVal oValue As Object)
+    Public Sub Add(ByVal oKey As Object, ByVal oValue As Object) Implements EldeLin.INSCollection.Add
 
         Dim sTrace As String = String.Empty
 
@@ -143,7 +143,7 @@ Public Class CNSCollection
         End Try
     End Sub
 
-    Public Overridable Sub Clear()
+    Public Overridable Sub Clear() Implements EldeLin.INSCollection.Clear
 
         Dim sTrace As String = String.Empty
 
@@ -162,7 +162,7 @@ Public Class CNSCollection
     ''' <summary>
     ''' Tests keys, not values.
     ''' </summary>
-    Public Function Contains(ByVal oValue As Object) As Boolean
+    Public Function Contains(ByVal oValue As Object) As Boolean Implements EldeLin.INSCollection.Contains
 
         Dim bRet As Boolean
         Dim sTrace As String = String.Empty
@@ -207,7 +207,7 @@ Public Class CNSCollection
     ''' The index is a position in key order, from 0 to Count - 1. An Integer argument binds to this
     ''' overload, so integer keys must be passed as Object to reach the keyed one.
     ''' </summary>
-    Public Property Item(ByVal nIndex As Integer) As Object
+    Public Property Item(ByVal nIndex As Integer) As Object Implements EldeLin.INSCollection.Item
         Get
 
             Dim oRet As Object
@@ -237,7 +237,7 @@ Public Class CNSCollection
     ''' Reading a missing key returns Nothing. Setting adds the key if it is absent and otherwise
     ''' replaces its value.
     ''' </summary>
-    Public Property Item(ByVal oKey As Object) As Object
+    Public Property Item(ByVal oKey As Object) As Object Implements EldeLin.INSCollection.Item
         Get
 
             Dim oRet As Object
@@ -263,7 +263,7 @@ Public Class CNSCollection
         End Set
     End Property
 
-    Public ReadOnly Property Key(ByVal nIndex As Integer) As Object
+    Public ReadOnly Property Key(ByVal nIndex As Integer) As Object Implements EldeLin.INSCollection.Key
         Get
 
             Dim oRet As Object
@@ -287,7 +287,7 @@ Public Class CNSCollection
     ''' <summary>
     ''' Removes by position in key order. Integer keys must be passed as Object to remove by key.
     ''' </summary>
-    Public Sub Remove(ByVal nIndex As Integer)
+    Public Sub Remove(ByVal nIndex As Integer) Implements EldeLin.INSCollection.Remove
 
         Dim sTrace As String = String.Empty
 
@@ -306,7 +306,7 @@ Public Class CNSCollection
     ''' <summary>
     ''' Removing a key that is not present does nothing.
     ''' </summary>
-    Public Sub Remove(ByVal oKey As Object)
+    Public Sub Remove(ByVal oKey As Object) Implements EldeLin.INSCollection.Remove
 
         Dim sTrace As String = String.Empty
 
@@ -326,7 +326,7 @@ Public Class CNSCollection
     ''' Copies key/value entries in key order, starting at nIndex in the target array.
     ''' </summary>
     Public Sub CopyTo(ByVal Array As System.Array, ByVal nIndex As Integer) _
-        Implements EldeLin.INSCollection.CopyTo, System.Collections.ICollection.CopyTo
+        Implements System.Collections.ICollection.CopyTo
 
         Dim sTrace As String = String.Empty
 
@@ -343,7 +343,7 @@ Public Class CNSCollection
     End Sub
 
     Public ReadOnly Property IsSynchronized() As Boolean _
-        Implements EldeLin.INSCollection.IsSynchronized, System.Collections.ICollection.IsSynchronized
+        Implements System.Collections.ICollection.IsSynchronized
         Get
 
             Dim bRet As Boolean
@@ -365,7 +365,7 @@ Public Class CNSCollection
     End Property
 
     Public ReadOnly Property SyncRoot() As Object _
-        Implements EldeLin.INSCollection.SyncRoot, System.Collections.ICollection.SyncRoot
+        Implements System.Collections.ICollection.SyncRoot
         Get
 
             Dim oRet As Object
@@ -391,7 +391,7 @@ Public Class CNSCollection
     ''' the enumerator.
     ''' </summary>
     Public Function GetEnumerator() As System.Collections.IEnumerator _
-        Implements EldeLin.INSCollection.GetEnumerator, System.Collections.IEnumerable.GetEnumerator
+        Implements System.Collections.IEnumerable.GetEnumerator
 
         Dim oRet As System.Collections.IEnumerator
         Dim sTrace As String = String.Empty
@@ -413,7 +413,7 @@ Public Class CNSCollection
     ''' <summary>
     ''' Returns -1 when the key is absent.
     ''' </summary>
-    Public Function IndexOfKey(ByVal oKey As Object) As Integer
+    Public Function IndexOfKey(ByVal oKey As Object) As Integer Implements EldeLin.INSCollection.IndexOfKey
 
         Dim nRet As Integer
         Dim sTrace As String = String.Empty
@@ -435,7 +435,7 @@ Public Class CNSCollection
     ''' <summary>
     ''' A live view in key order that reflects later changes.
     ''' </summary>
-    Public ReadOnly Property Values() As System.Collections.ICollection
+    Public ReadOnly Property Values() As System.Collections.ICollection Implements EldeLin.INSCollection.Values
         Get
 
             Dim oRet As System.Collections.ICollection
@@ -459,7 +459,7 @@ Public Class CNSCollection
     ''' <summary>
     ''' A live view in key order that reflects later changes.
     ''' </summary>
-    Public ReadOnly Property Keys() As System.Collections.ICollection
+    Public ReadOnly Property Keys() As System.Collections.ICollection Implements EldeLin.INSCollection.Keys
         Get
 
             Dim oRet As System.Collections.ICollection

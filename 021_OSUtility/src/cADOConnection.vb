@@ -1,5 +1,12 @@
 Imports EldeLin
 
+''' <summary>
+''' The type the members keep Err.Number in while logging.
+''' </summary>
+Friend Enum VbErrors
+    vbErrNone = 0
+End Enum
+
 Partial Public Class CADOConnection
     Implements IDisposable
 
@@ -256,6 +263,14 @@ Partial Public Class CADOConnection
         Dim oBuilder As New Common.DbConnectionStringBuilder()
         oBuilder.ConnectionString = sConnectionString
         Return "Data Source=" & Replace(CStr(oBuilder("Data Source")), "\", "/") & ";FailIfMissing=True"
+    End Function
+
+    ''' <summary>
+    ''' Returns the message for an argument that is Nothing, or Nothing when it is set.
+    ''' </summary>
+    Private Shared Function VerifyNonNullReference(ByVal sName As String, ByVal oValue As Object) As String
+        If oValue Is Nothing Then Return sName & " must not be Nothing."
+        Return Nothing
     End Function
 
     Private Shared Function NewCommand(ByVal sSQL As String, ByVal oConn As Common.DbConnection, ByVal oTransaction As Common.DbTransaction) As Common.DbCommand
@@ -575,7 +590,7 @@ Partial Public Class CADOConnection
 
             Try
                 'Check which type of database we text against.
-                If moConnection.Provider.CompareTo("SQLOLEDB") = 0 Then
+                If TypeOf moConnection Is OleDb.OleDbConnection AndAlso CType(moConnection, OleDb.OleDbConnection).Provider.CompareTo("SQLOLEDB") = 0 Then
                     ' Only the exact, case-sensitive provider name SQLOLEDB selects the SQL Server
                     ' builders; every other provider gets Jet syntax.
                     bSQLDB = True

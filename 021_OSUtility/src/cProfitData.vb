@@ -14,7 +14,46 @@ Imports EldeLin
     Implements IComparable
     Implements IProfitData
 
-    Public Property CurrencyIndicator() As enuGlobalCurrencyIndicator
+    Private Const TRUE_RESULT As Boolean = True
+    Private Const FALSE_RESULT As Boolean = False
+
+    Private mnSymbolType As enuSymbolType
+    Private mnCurrencyIndicator As enuGlobalCurrencyIndicator
+    Private msCommodity As String = String.Empty
+    Private mdDefaultMargin As Double
+    Private mdDefaultExchangeRate As Double
+    Private mdCurrentMargin As Double
+    Private mdCurrentExchangeRate As Double
+    Private mdPriceFactor As Double
+    Private mdLotSize As Double
+    Private mdLeverage As Double
+    Private mdPip As Double
+    Private mdSpread As Double
+    Private mfTypicalPrice As Single
+    Private mfPriceAdjustment As Single
+    ''' <summary>
+    ''' The symbol's own data, and the pair data the margin and exchange rate are read from.
+    ''' </summary>
+    Private moDPRun As CNSDPBase
+    Private moDPMargin As CNSDPBase
+    Private moDPExchangeRate As CNSDPBase
+    Private mbDPMarginUSDBase As Boolean
+    Private mbDPExchangeRateUSDBase As Boolean
+    Private mbMarginDPUpdated As Boolean
+    Private mbExchangeRateDPUpdated As Boolean
+
+    ''' <summary>
+    ''' The error an On Error handler caught, as an exception for LogError.
+    ''' </summary>
+    Private Shared Function COMErrorHandler() As Exception
+        Return Err.GetException()
+    End Function
+
+    Private Shared Sub LogError(ByVal oException As Exception)
+        EldeLin.modOTError.LogError(oException, Err.Number, Err.Description, False)
+    End Sub
+
+    Public Property CurrencyIndicator() As enuGlobalCurrencyIndicator Implements EldeLin.IProfitData.CurrencyIndicator
         Get
             On Error GoTo ErrorHandler
             CurrencyIndicator = mnCurrencyIndicator
@@ -30,7 +69,7 @@ ErrorHandler:
     End Property
 
 
-    Public Property DefaultMargin() As Double
+    Public Property DefaultMargin() As Double Implements EldeLin.IProfitData.DefaultMargin
         Get
             DefaultMargin = mdDefaultMargin
         End Get
@@ -41,7 +80,7 @@ ErrorHandler:
     End Property
 
 
-    Public Property DefaultExchangeRate() As Double
+    Public Property DefaultExchangeRate() As Double Implements EldeLin.IProfitData.DefaultExchangeRate
         Get
             DefaultExchangeRate = mdDefaultExchangeRate
         End Get
@@ -51,7 +90,7 @@ ErrorHandler:
         End Set
     End Property
 
-    Public Property PriceFactor() As Double
+    Public Property PriceFactor() As Double Implements EldeLin.IProfitData.PriceFactor
         Get
             PriceFactor = mdPriceFactor
         End Get
@@ -60,7 +99,7 @@ ErrorHandler:
         End Set
     End Property
 
-    Public Property LotSize() As Double
+    Public Property LotSize() As Double Implements EldeLin.IProfitData.LotSize
         Get
             LotSize = mdLotSize
         End Get
@@ -69,14 +108,14 @@ ErrorHandler:
         End Set
     End Property
 
-    Public ReadOnly Property PriceAdjustment() As Single
+    Public ReadOnly Property PriceAdjustment() As Single Implements EldeLin.IProfitData.PriceAdjustment
         Get
             PriceAdjustment = mfPriceAdjustment
         End Get
 
     End Property
 
-    Public Property Leverage() As Double
+    Public Property Leverage() As Double Implements EldeLin.IProfitData.Leverage
         Get
             On Error GoTo ErrorHandler
             Leverage = mdLeverage
@@ -88,7 +127,7 @@ ErrorHandler:
             mdLeverage = Value
         End Set
     End Property
-    Public Property Pip() As Double
+    Public Property Pip() As Double Implements EldeLin.IProfitData.Pip
         Get
             Pip = mdPip
         End Get
@@ -97,7 +136,7 @@ ErrorHandler:
         End Set
     End Property
 
-    Public Property Spread() As Double
+    Public Property Spread() As Double Implements EldeLin.IProfitData.Spread
         Get
             Spread = mdSpread
         End Get
@@ -106,7 +145,7 @@ ErrorHandler:
         End Set
     End Property
 
-    Public Property SymbolType() As enuSymbolType
+    Public Property SymbolType() As enuSymbolType Implements EldeLin.IProfitData.SymbolType
         Get
             SymbolType = mnSymbolType
         End Get
@@ -115,7 +154,7 @@ ErrorHandler:
         End Set
     End Property
 
-    Public ReadOnly Property Margin() As Double
+    Public ReadOnly Property Margin() As Double Implements EldeLin.IProfitData.Margin
         Get
             ' A current margin of 0 or less means none has been worked out yet, so the default is
             ' returned.
@@ -127,14 +166,14 @@ ErrorHandler:
         End Get
     End Property
 
-    Public ReadOnly Property IsMarginValid() As Boolean
+    Public ReadOnly Property IsMarginValid() As Boolean Implements EldeLin.IProfitData.IsMarginValid
         Get
             ' This is true only once a positive margin has been worked out. The default margin
             ' does not count.
             IsMarginValid = mdCurrentMargin > 0.0#
         End Get
     End Property
-    Public ReadOnly Property ExchangeRate() As Double
+    Public ReadOnly Property ExchangeRate() As Double Implements EldeLin.IProfitData.ExchangeRate
         Get
             ' A current rate of 0 or less means none has been worked out yet, so the default is
             ' returned.
@@ -145,7 +184,7 @@ ErrorHandler:
             End If
         End Get
     End Property
-    Public ReadOnly Property ExchangeRateUSDBase() As Boolean
+    Public ReadOnly Property ExchangeRateUSDBase() As Boolean Implements EldeLin.IProfitData.ExchangeRateUSDBase
         Get
             ExchangeRateUSDBase = mbDPExchangeRateUSDBase
         End Get
@@ -523,7 +562,7 @@ ErrorHandler:
                 ' Downloads are attempted only in real-time mode with the server connected, the
                 ' real-time feed on and this periodicity/compression not fully loaded. Otherwise
                 ' bDPUpdated records whether the data can already be treated as final.
-                If goGlobals.Mode = [enuMode].MODE_REALTIME AndAlso goIDataServer.Connected AndAlso goGlobals.RealTimeDataFeed AndAlso Not .DataLoadDonePC(oDP.Periodicity, oDP.Compression) Then
+                If goGlobals.Mode = [enuMode].REAL_MODE AndAlso goIDataServer.Connected AndAlso goGlobals.RealTimeDataFeed AndAlso Not .DataLoadDonePC(oDP.Periodicity, oDP.Compression) Then
                     bDPUpdated = True
                     Dim dtLastDownloadError As Date
                     Dim bDownloadOK As Boolean
@@ -555,7 +594,7 @@ ErrorHandler:
                     End If
                 Else
                     ' Archive Mode, downloading data failed, or the required DataPoint has been completed downloaded
-                    bDPUpdated = goGlobals.Mode <> [enuMode].MODE_REALTIME OrElse Not goGlobals.RealTimeDataFeed OrElse .DataLoadDonePC(oDP.Periodicity, oDP.Compression) OrElse (goProfile IsNot Nothing AndAlso Not goProfile.IsRTProfile)
+                    bDPUpdated = goGlobals.Mode <> [enuMode].REAL_MODE OrElse Not goGlobals.RealTimeDataFeed OrElse .DataLoadDonePC(oDP.Periodicity, oDP.Compression) OrElse (goProfile IsNot Nothing AndAlso Not goProfile.IsRTProfile)
                 End If
                 ' Get Exchange Rate DPs to set these rather than just return the DP (to be ssued only once in this function)
                 If Not .InvalidSymbol Then
@@ -576,7 +615,7 @@ ErrorHandler:
             oRTData = goIDataServer.GetDataReference(sSymbol, oDP.Country, oDP.Exchange, oDP.SymbolType, Nothing, Nothing)
             With oRTData
                 If Not (.InvalidSymbol) Then
-                    If goGlobals.Mode = [enuMode].MODE_REALTIME AndAlso goIDataServer.Connected AndAlso goGlobals.RealTimeDataFeed AndAlso Not .DataLoadDonePC(oDP.Periodicity, oDP.Compression) Then
+                    If goGlobals.Mode = [enuMode].REAL_MODE AndAlso goIDataServer.Connected AndAlso goGlobals.RealTimeDataFeed AndAlso Not .DataLoadDonePC(oDP.Periodicity, oDP.Compression) Then
                         bDPUpdated = True
                         Dim dtLastDownloadError As Date
                         Dim bDownloadOK As Boolean
@@ -603,7 +642,7 @@ ErrorHandler:
                         End If
                     Else
                         ' Archive Mode, downloading data failed, or the required DataPoint has been completed downloaded
-                        bDPUpdated = goGlobals.Mode <> [enuMode].MODE_REALTIME OrElse Not goGlobals.RealTimeDataFeed OrElse .DataLoadDonePC(oDP.Periodicity, oDP.Compression) OrElse (goProfile IsNot Nothing AndAlso Not goProfile.IsRTProfile)
+                        bDPUpdated = goGlobals.Mode <> [enuMode].REAL_MODE OrElse Not goGlobals.RealTimeDataFeed OrElse .DataLoadDonePC(oDP.Periodicity, oDP.Compression) OrElse (goProfile IsNot Nothing AndAlso Not goProfile.IsRTProfile)
                     End If
                     ' Get Exchange Rate DPs to set these rather than just return the DP (to be ssued only once in this function)
                     If Not .InvalidSymbol Then

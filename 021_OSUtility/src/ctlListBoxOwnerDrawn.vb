@@ -1,4 +1,3 @@
-Imports EldeLin.IOTListBoxOwnerDrawn
 
 ''' <summary>
 ''' Hosts a ListBox with variable-height owner drawing and selection turned off. Every row's size
@@ -171,7 +170,7 @@ Imports EldeLin.IOTListBoxOwnerDrawn
     ''' Each row is taken off the list before its font is disposed, so the list never holds a row
     ''' whose font has been disposed. Repainting is suspended while the rows are removed.
     ''' </summary>
-    Public Sub Clear()
+    Public Sub Clear() Implements EldeLin.IOTListBoxOwnerDrawn.Clear
         Dim sErrorNativeCallStack As String = String.Empty
         Try
             Me.lstOwnerDrawn.BeginUpdate()
@@ -206,7 +205,7 @@ Imports EldeLin.IOTListBoxOwnerDrawn
         End Try
     End Sub
 
-    Public Sub Add(ByVal nType As enuOwnerDrawn) Implements EldeLin.IOTListBoxOwnerDrawn.Add
+    Public Sub Add(ByVal nType As EldeLin.IOTListBoxOwnerDrawn.enuOwnerDrawn) Implements EldeLin.IOTListBoxOwnerDrawn.Add
         Dim sErrorNativeCallStack As String = String.Empty
         Try
             ' The control's font is cloned so that disposing the row never disposes the control's
@@ -267,7 +266,7 @@ Imports EldeLin.IOTListBoxOwnerDrawn
         End Try
     End Sub
 
-    Public Property LeftMargin() As Integer Implements EldeLin.IOTListBoxOwnerDrawn.LeftMargin
+    Public Property LeftMargin() As Integer
         Get
             Dim sErrorNativeCallStack As String = String.Empty
             Try
@@ -281,7 +280,7 @@ Imports EldeLin.IOTListBoxOwnerDrawn
         End Set
     End Property
 
-    Public Property RightMargin() As Integer Implements EldeLin.IOTListBoxOwnerDrawn.RightMargin
+    Public Property RightMargin() As Integer
         Get
             Dim sErrorNativeCallStack As String = String.Empty
             Try
@@ -295,7 +294,7 @@ Imports EldeLin.IOTListBoxOwnerDrawn
         End Set
     End Property
 
-    Default Public Property ColumnWidth(ByVal nColumn As Int32) As Integer Implements EldeLin.IOTListBoxOwnerDrawn.ColumnWidth
+    Default Public Property ColumnWidth(ByVal nColumn As Int32) As Integer
         Get
             Dim sErrorNativeCallStack As String = String.Empty
             Try

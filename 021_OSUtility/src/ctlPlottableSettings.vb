@@ -153,6 +153,16 @@ Partial Public Class ctlPlottableSettings
     End Sub
 
     ''' <summary>
+    ''' Takes the place and size of oPlaceHolder, the hidden label the host form lays out for it,
+    ''' on the placeholder's form.
+    ''' </summary>
+    Public Sub SetControlSize(ByVal oPlaceHolder As System.Windows.Forms.Control)
+        Me.Location = oPlaceHolder.Location
+        Me.Size = oPlaceHolder.Size
+        If Me.Parent Is Nothing AndAlso oPlaceHolder.Parent IsNot Nothing Then oPlaceHolder.Parent.Controls.Add(Me)
+    End Sub
+
+    ''' <summary>
     ''' This sets the panel up to edit only line colour, width and style for the given fulcrum
     ''' lines; the parameters, heatmap, symbol and message frames are hidden. The array is held, not
     ''' copied, so edits land in the caller's array. It needs at least one entry. Each nStyle must
@@ -628,12 +638,12 @@ Partial Public Class ctlPlottableSettings
         Me.udLineWidth.Enabled = True
         Me.cmbLineStyle.Enabled = True
 
-        If moPlottable.LineProperty(nIndex) = EldeLin.CPlottableBase.GivenProperty.LinePropertyColor Then
+        If moPlottable.LineProperty(nIndex) = EldeLin.CPlottableBase.GivenProperty.Color Then
             Me.cmdChangeColor.Enabled = False
-        ElseIf moPlottable.LineProperty(nIndex) = EldeLin.CPlottableBase.GivenProperty.LinePropertyColorAndWidth Then
+        ElseIf moPlottable.LineProperty(nIndex) = EldeLin.CPlottableBase.GivenProperty.ColorWidth Then
             Me.cmdChangeColor.Enabled = False
             Me.udLineWidth.Enabled = False
-        ElseIf moPlottable.LineProperty(nIndex) = EldeLin.CPlottableBase.GivenProperty.LinePropertyColorAndWidthAndStyle Then
+        ElseIf moPlottable.LineProperty(nIndex) = EldeLin.CPlottableBase.GivenProperty.All Then
             Me.cmdChangeColor.Enabled = False
             Me.udLineWidth.Enabled = False
             Me.cmbLineStyle.Enabled = False

@@ -69,5 +69,5 @@ Partial Class frmPlottable
 
 #End Region
 
-    Private WithEvents ctlPlottableSettings1 As ctlPlottableSettings
+    Private WithEvents ctlPlottableSettings1 As New ctlPlottableSettings
 End Class

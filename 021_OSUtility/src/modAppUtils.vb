@@ -18,8 +18,8 @@ Public Module modAppUtils
     ''' </summary>
     Const INVALID_FILE_CHARS As String = "\/:*?""<>|"
 
-    Private Const SWP_NOSIZE As Integer = 1
-    Private Const SWP_NOMOVE As Integer = 2
+    Friend Const SWP_NOSIZE As Integer = 1
+    Friend Const SWP_NOMOVE As Integer = 2
     Private Const SWP_NOZORDER As Integer = 4
     Private Const SWP_NOACTIVATE As Integer = 16
     Private Const SWP_FRAMECHANGED As Integer = 32

@@ -569,7 +569,7 @@ Public Module modDBUtils
             ' positions and CreateDBField stores this text as a default, so changes must be made
             ' in step.
             DateFormatToUS = Format(Month(dDate), "00") & "/" & _
-                Format(Day(dDate), "00") & "/" & _
+                Format(DateAndTime.Day(dDate), "00") & "/" & _
                 Format(Year(dDate), "0000") & " " & _
                 Format(Hour(dDate), "00") & ":" & _
                 Format(Minute(dDate), "00") & ":" & _
@@ -629,7 +629,7 @@ Public Module modDBUtils
             ' Same layout as DateFormatToUS plus a period and three-digit milliseconds, 23
             ' characters in all.
             DateFormatToUSFull = Format(Month(dDate), "00") & "/" & _
-                Format(Day(dDate), "00") & "/" & _
+                Format(DateAndTime.Day(dDate), "00") & "/" & _
                 Format(Year(dDate), "0000") & " " & _
                 Format(Hour(dDate), "00") & ":" & _
                 Format(Minute(dDate), "00") & ":" & _
@@ -1593,7 +1593,7 @@ Public Module modDBUtils
                 ' Edits the existing record; no record is added when the table is empty.
                 rsVersion.Edit()
                 rsVersion.Fields.Item("Number").Value = sVersion
-                rsVersion.Update(dao.UpdateCriteriaEnum.dbUpdateRegular)
+                rsVersion.Update(dao.UpdateTypeEnum.dbUpdateRegular)
             Finally
                 rsVersion.Close()
             End Try

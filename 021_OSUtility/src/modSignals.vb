@@ -887,6 +887,8 @@ Public Module modSignals
         Dim n, nPos, nNumSig As Integer
         Dim anSig() As Integer = Nothing, anRec() As Integer = Nothing
         Dim anFillSig() As Short = Nothing, anFillRec() As Short = Nothing
+        Dim atPatternInfo() As TypePatternSystemInfo = Nothing
+        Dim nSystemPeriodicity As enuPeriodicity, nSystemCompression As Short, lColor As Integer
         Dim bIsLong, bIsShort As Boolean
         Dim sTrack As String = Nothing
         Dim oVoteStats As TSTATS
@@ -901,13 +903,13 @@ Public Module modSignals
 
             ' oSignals is also cast to CVoteLineBase, so the object must derive from both base
             ' classes.
-            Trace.WriteLine("SIGNALS for: " & CType(oSignals, CVoteLineBase).Symbol & " " & CStr(nPeriodicity) & "/" & CStr(nCompression) & ", StartRec=" & CStr(nStartRec) & ", NumRec=" & CStr(nNumRec))
+            Trace.WriteLine("SIGNALS for: " & oSignals.Symbol & " " & CStr(nPeriodicity) & "/" & CStr(nCompression) & ", StartRec=" & CStr(nStartRec) & ", NumRec=" & CStr(nNumRec))
 
             If bVote Then
 
                 CType(oSignals, CVoteLineBase).VotedStatistics(nPeriodicity, nCompression, oVoteStats)
 
-                nNumSig = CType(oSignals, CVoteLineBase).VotedSignals(nPeriodicity, nCompression, anRec, anSig, , anFillSig, anFillRec)
+                nNumSig = CType(oSignals, CVoteLineBase).VotedSignals(nPeriodicity, nCompression, anRec, anSig, atPatternInfo, anFillSig, anFillRec)
 
                 Trace.WriteLine("Vote line - " & CStr(nNumSig) & " signals, BTNL=" & CStr(oVoteStats.btnl) & ", BTNS=" & CStr(oVoteStats.btns) & ", BTAPR=" & CStr(oVoteStats.btapr))
                 For n = 0 To nNumSig - 1
@@ -920,7 +922,7 @@ Public Module modSignals
                 ' VB evaluates the For bound once, so NumTracks is read a single time per call.
                 For nPos = 0 To CType(oSignals, CVotingSignalsBase).NumTracks(nPeriodicity, nCompression) - 1
 
-                    nNumSig = CType(oSignals, CVotingSignalsBase).TrackSignals(nPeriodicity, nCompression, nPos, sTrack, bIsLong, bIsShort, , , anRec, anSig)
+                    nNumSig = CType(oSignals, CVotingSignalsBase).TrackSignals(nPeriodicity, nCompression, nPos, sTrack, bIsLong, bIsShort, nSystemPeriodicity, nSystemCompression, anRec, anSig, atPatternInfo, lColor)
 
                     ' Not binds tighter than Or. When bPassedOnly is set, only tracks reported
                     ' long or short by TrackSignals are written.

@@ -106,7 +106,7 @@ Public NotInheritable Class CCOTIndex
         Dim fltTempIndex As Single
         Dim nTempIndex As Integer
 
-        oCalc = oDP.GetDPCalculation(EldeLin.enuDPCalculationType.BasisCalculation, EldeLin.enuTerm.TERM_ALL, New Single(0) {})
+        oCalc = oDP.GetDPCalculation(EldeLin.enuDPCalculationType.enuDPCalculationTypeCOTNetLongData, EldeLin.enuTerm.enuTermNone, New Single(0) {})
         If oCalc Is Nothing Then indCalcCOTIndex = False : Exit Function
         nRecs = oCalc.ArrayNumRec(0)
         nNumRecs = oCalc.ArrayNumRec(5)

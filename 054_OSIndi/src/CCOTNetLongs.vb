@@ -143,7 +143,7 @@ Public NotInheritable Class CCOTNetLongs
         Try
             Dim oCalc As CCalculationsBase
 
-            oCalc = oDP.GetDPCalculation(enuDPCalculationType.COTLongShort, enuTerm.Term1, New Single(0) {})
+            oCalc = oDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationTypeCOTNetLongData, enuTerm.enuTermNone, New Single(0) {})
             If oCalc Is Nothing Then
                 indCOTNetLongs = False
                 Exit Function

@@ -93,17 +93,17 @@ Public NotInheritable Class CCalc_DPCOTData
         Try
             Select Case nArrayIndex
                 Case 0 ' Net Long Commercial
-                    ArrayType = enumCalculationArrayType.enuFloat
+                    ArrayType = enumCalculationArrayType.cat_Single
                 Case 1 ' Net Long Noncommercial
-                    ArrayType = enumCalculationArrayType.enuFloat
+                    ArrayType = enumCalculationArrayType.cat_Single
                 Case 2 ' Net Long Unreportable
-                    ArrayType = enumCalculationArrayType.enuFloat
+                    ArrayType = enumCalculationArrayType.cat_Single
                 Case 3 ' Net min
-                    ArrayType = enumCalculationArrayType.enuFloat
+                    ArrayType = enumCalculationArrayType.cat_Single
                 Case 4 ' Net Max
-                    ArrayType = enumCalculationArrayType.enuFloat
+                    ArrayType = enumCalculationArrayType.cat_Single
                 Case 5 ' Week DP Records
-                    ArrayType = enumCalculationArrayType.enuInteger
+                    ArrayType = enumCalculationArrayType.cat_Integer
                 Case Else
                     ' Unlike the other accessors, an unknown index here throws
                     ' ArgumentOutOfRangeException instead of raising E_NOTIMPL.

@@ -233,7 +233,7 @@ Imports EldeLin
 		Try
 			Select Case nArrayIndex
 				Case 0
-					ArrayType = enumCalculationArrayType.calc_array_single
+					ArrayType = enumCalculationArrayType.cat_Single
 				Case Else
 					' This member throws ArgumentOutOfRangeException rather than the E_NOTIMPL
 					' error the other members use. It is still logged through the same filter,

@@ -89,13 +89,13 @@ Public NotInheritable Class CCalc_DPSWLevels
         Try
             Select Case nArrayIndex
                 Case 0
-                    ArrayType = enumCalculationArrayType.TYPE_Integer
+                    ArrayType = enumCalculationArrayType.cat_Integer
                 Case 1
-                    ArrayType = enumCalculationArrayType.TYPE_Single
+                    ArrayType = enumCalculationArrayType.cat_Single
                 Case 2
-                    ArrayType = enumCalculationArrayType.TYPE_Integer
+                    ArrayType = enumCalculationArrayType.cat_Integer
                 Case 3
-                    ArrayType = enumCalculationArrayType.TYPE_Single
+                    ArrayType = enumCalculationArrayType.cat_Single
                 Case Else
                     ' Unlike the other accessors, this throws a .NET exception instead of using
                     ' Err.Raise. Either way it passes through the same catch filter.
@@ -567,8 +567,11 @@ Public NotInheritable Class CCalc_DPSWLevels
 
         ' If there is no level store, or no entry for this symbol, neither the arrays nor nRecs
         ' change and the previous results stay in place.
+        If moSWLevels Is Nothing AndAlso IO.File.Exists(OSUtility.modAppUtils.UserAppPath & "\" & SWLEVELSDATABASE) Then
+            moSWLevels = New CSWLevels(OSUtility.modAppUtils.UserAppPath & "\" & SWLEVELSDATABASE)
+        End If
         If moSWLevels IsNot Nothing Then
-            oDB = moSWLevels(sSymbol)
+            oDB = moSWLevels(sSymbol, True)
 
             ' Whenever the symbol has stored records, nStartRec must be a valid index into
             ' adDates. The first loop reads adDates(nStartRec) without checking it against

@@ -70,11 +70,11 @@ Public NotInheritable Class CCalc_DPTrendLines
             Try
                 ' che_None and any term not listed get the plain Name with no suffix.
                 Select Case mnTerm
-                    Case EldeLin.enuTerm.che_Primary
+                    Case EldeLin.enuTerm.enuTermShort
                         UniqueID = Name & " Short Term"
-                    Case EldeLin.enuTerm.che_Intermediate
+                    Case EldeLin.enuTerm.enuTermMedium
                         UniqueID = Name & " Medium Term"
-                    Case EldeLin.enuTerm.che_Long
+                    Case EldeLin.enuTerm.enuTermLong
                         UniqueID = Name & " Long Term"
                     Case Else
                         UniqueID = Name
@@ -561,17 +561,17 @@ Public NotInheritable Class CCalc_DPTrendLines
             ' listed here leaves it at 0, the default for a new Single array.
             Select Case mnTerm
                 'afParms(0) is the second best peak/valley
-                Case EldeLin.enuTerm.che_Long
+                Case EldeLin.enuTerm.enuTermLong
                     afParms(0) = 16
-                Case EldeLin.enuTerm.che_Intermediate
+                Case EldeLin.enuTerm.enuTermMedium
                     afParms(0) = 7
-                Case EldeLin.enuTerm.che_Primary
+                Case EldeLin.enuTerm.enuTermShort
                     afParms(0) = 3
-                Case EldeLin.enuTerm.che_None
+                Case EldeLin.enuTerm.enuTermNone
                     afParms(0) = 0
             End Select
 
-            oCalc = oDP.GetDPCalculation(EldeLin.enuDPCalculationType.dpct_PeakValleyIndex, mnTerm, afParms)
+            oCalc = oDP.GetDPCalculation(EldeLin.enuDPCalculationType.enuDPCalculationTypePivotPoints, mnTerm, afParms)
             'Calculate if the peak valley index array is not enough
             If oCalc.ArrayNumRec(0) < DirectCast(oDP, EldeLin.CNSDPBase).NumRec Then oCalc.Calculate(oDP, 0) 'Calculate For whole oDP
             ' Index 0 of the peak/valley calculation is taken as the peak array and index 1 as

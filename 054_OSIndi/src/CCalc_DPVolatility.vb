@@ -206,7 +206,7 @@ Imports EldeLin
         Try
             Select Case nArrayIndex
                 Case 0
-                    ArrayType = enumCalculationArrayType.enumCalculationArrayTypeSingle
+                    ArrayType = enumCalculationArrayType.cat_Single
                 Case Else
                     ' When the filter handles this exception, the function returns the enum's
                     ' default value instead of a type.

@@ -28,11 +28,11 @@ Public NotInheritable Class CCalc_DPZigZags
     ''' </summary>
     Private Shared Function GetTermDefaultPeriods(ByVal nTerm As enuTerm) As Integer
         Select Case nTerm
-            Case enuTerm.ShortTerm
+            Case enuTerm.enuTermShort
                 Return 3
-            Case enuTerm.MediumTerm
+            Case enuTerm.enuTermMedium
                 Return 7
-            Case enuTerm.LongTerm
+            Case enuTerm.enuTermLong
                 Return 16
             Case Else
                 ' Callers outside a Try, such as the Term and ParameterValue setters, get this
@@ -152,7 +152,7 @@ Public NotInheritable Class CCalc_DPZigZags
             Try
                 Select Case nIndex
                     Case 0
-                        ParameterValueDefault = GetTermDefaultPeriods(enuTerm.MediumTerm)
+                        ParameterValueDefault = GetTermDefaultPeriods(enuTerm.enuTermMedium)
                     Case Else
                         Err.Raise(&H80004001)
                 End Select
@@ -203,9 +203,9 @@ Public NotInheritable Class CCalc_DPZigZags
         Try
             Select Case nArrayIndex
                 Case 0 'Peaks
-                    Return enumCalculationArrayType.CAT_DatePeriodQuantity
+                    Return enumCalculationArrayType.cat_Integer
                 Case 1 'Valleys
-                    Return enumCalculationArrayType.CAT_DatePeriodQuantity
+                    Return enumCalculationArrayType.cat_Integer
                 Case Else
                     Throw New System.ArgumentOutOfRangeException("nArrayIndex", nArrayIndex, "Invalid argument value to ArrayType()")
             End Select

@@ -214,13 +214,13 @@ Public NotInheritable Class CCalc_EquityCurve
         Try
             Select Case nArrayIndex
                 Case 0
-                    Return enumCalculationArrayType.DateArray
+                    Return enumCalculationArrayType.cat_Date
                 Case 1
-                    Return enumCalculationArrayType.SingleArray
+                    Return enumCalculationArrayType.cat_Single
                 Case 2
-                    Return enumCalculationArrayType.SingleArray
+                    Return enumCalculationArrayType.cat_Single
                 Case 3
-                    Return enumCalculationArrayType.SingleArray
+                    Return enumCalculationArrayType.cat_Single
                 Case Else
                     ' Unlike ArrayName, an unknown index here raises ArgumentOutOfRangeException
                     ' rather than E_NOTIMPL.

@@ -7,16 +7,13 @@ Imports OSUtility
 ''' and dEndDate, the underlying price at which the position would be worth that value. The results
 ''' are exposed as single-precision arrays for charting.
 ''' </summary>
-<Guid("52FA3447-49F3-4FC8-8EDF-E31020A26EA8"), _
- ClassInterface(ClassInterfaceType.None), _
- ComClass(CCalc_OptionP_LCurves.ClassId, CCalc_OptionP_LCurves.InterfaceId)> _
+<ComClass(CCalc_OptionP_LCurves.ClassId, CCalc_OptionP_LCurves.InterfaceId)> _
 Public NotInheritable Class CCalc_OptionP_LCurves
     Inherits EldeLin.CCalculationsBase
     Implements IDisposable
 
     ''' <summary>
-    ''' This is the same string as the Guid attribute on the class. COM registration identifies the
-    ''' class by it, so the two must change together.
+    ''' ComClass registers the class under this id; COM registration identifies the class by it.
     ''' </summary>
     Public Const ClassId As String = "52FA3447-49F3-4FC8-8EDF-E31020A26EA8"
     Public Const InterfaceId As String = "6C5668EF-B332-43AE-8DC0-929BA414A140"
@@ -297,7 +294,7 @@ Public NotInheritable Class CCalc_OptionP_LCurves
     Public Overrides Function ArrayType(ByVal nArrayIndex As Integer) As EldeLin.CCalculationsBase.enumCalculationArrayType
         Dim errSource As String = String.Empty
         Try
-            ArrayType = enumCalculationArrayType.CalculationArrayType_Single
+            ArrayType = enumCalculationArrayType.cat_Single
             Exit Function
         Catch exception As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, errSource)
             LogError(exception, Err.Number, Err.Description, exception.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & errSource)
@@ -598,8 +595,8 @@ Public NotInheritable Class CCalc_OptionP_LCurves
         If Not mtSettings.bDirty Then Return True
         ' All curve math runs on daily bars, so any other periodicity or compression is swapped
         ' for a daily series of the same symbol.
-        If oDP.Periodicity <> enuPeriodicity.Daily OrElse oDP.Compression <> 1 Then
-            oDPD = oDP.GetDP(enuDPConfirmation.Current, enuPeriodicity.Daily, 1)
+        If oDP.Periodicity <> enuPeriodicity.enuPeriodDaily OrElse oDP.Compression <> 1 Then
+            oDPD = oDP.GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, enuPeriodicity.enuPeriodDaily, 1)
         Else
             oDPD = oDP
         End If
@@ -616,7 +613,7 @@ Public NotInheritable Class CCalc_OptionP_LCurves
         If colPositions Is Nothing Then Return False
 
         For i As Integer = 0 To colPositions.Count - 1
-            If colPositions(i).SymbolType = enuSymbolType.OptionVirtual Then
+            If colPositions(i).SymbolType = enuSymbolType.enuSymbolTypeOption Then
                 ' Keeps the earliest expiration among OptionVirtual legs, and those legs must
                 ' carry a Contract. #1/1/1970# serves as the "not set yet" marker.
                 If dMaxExpDate = #1/1/1970# OrElse colPositions(i).Contract.ExpirationDate < dMaxExpDate Then _
@@ -669,7 +666,7 @@ Public NotInheritable Class CCalc_OptionP_LCurves
         Dim afOptionValueAtEntryATRUp() As Single
         Dim afOptionValueAtMinExpirationATRUp() As Single
         Dim fErrorAtEntry As Single
-        Dim bRTOnly As Boolean = Not OSUtility.modUtilityMain.goGlobals.Mode = enuMode.ModeHistorical
+        Dim bRTOnly As Boolean = Not OSUtility.modUtilityMain.goGlobals.Mode = enuMode.LAB_MODE
         Dim fBidAskSpread As Single
         Dim fATR As Single
         Dim dTickSize As Double
@@ -772,7 +769,7 @@ Public NotInheritable Class CCalc_OptionP_LCurves
         Dim fPercDiff As Single
         Dim fPerc As Single
         Dim sPriceFormat As String
-        Dim bIsRT As Boolean = Not OSUtility.modUtilityMain.goGlobals.Mode = enuMode.ModeHistorical
+        Dim bIsRT As Boolean = Not OSUtility.modUtilityMain.goGlobals.Mode = enuMode.LAB_MODE
 
         'Plot the ATR stop/target lines.
         fLevelValueAtEntry = CTradeStats.PositionValueWithIV(colPositions, nDailyDPRec, fIVMultiplier, mtSettings.dStartDate, mtSettings.dStartDate, mtSettings.dMultiplierDate, oDailyDP.Close(nDailyDPRec), oDailyDP.Close(nDailyDPRec) + fATR * ATRRange, mtSettings.fCommissionPerContract)
@@ -1059,7 +1056,7 @@ Public NotInheritable Class CCalc_OptionP_LCurves
                 bFound = CTradeStats.PositionValueToPriceBinSearch(mtSettings.colPositions, fTargetValue, _
                  fIVMultiplier, fCommissionPerContract, fError, fBidAskSpread, _
                  nDPRec, dTickSize, _
-                 dDateAtBarOutEx, fLowBound, fHighBound, Not OSUtility.modUtilityMain.goGlobals.Mode = enuMode.ModeHistorical, _
+                 dDateAtBarOutEx, fLowBound, fHighBound, Not OSUtility.modUtilityMain.goGlobals.Mode = enuMode.LAB_MODE, _
                  oDP.Date(nDPRec), mtSettings.dMultiplierDate, oDP.Close(nDPRec), fPrice)
 
                 ' The loop condition excludes the seed day itself, so on that day a single search
@@ -1075,14 +1072,14 @@ Public NotInheritable Class CCalc_OptionP_LCurves
                 'In 1.1.18 I added *n so that I could backpropagate through 12:45 bars on a 5 minute chart.
                 'Now we back propagate through every 5 minutes, so only remove that *n when we have an update
 
-                afTBOs(nDaysBeforeExpiration) = oDP.TradePeriodPC.ConvertDateToTBO(oDP.TradePeriod(enuPeriodicity.Daily, 1).MakeTradeDate(dDateAtBarOutEx.AddHours(23).AddMinutes(59)))
+                afTBOs(nDaysBeforeExpiration) = oDP.TradePeriodPC.ConvertDateToTBO(oDP.TradePeriod(enuPeriodicity.enuPeriodDaily, 1).MakeTradeDate(dDateAtBarOutEx.AddHours(23).AddMinutes(59)))
                 'UPDATE 1.1.48, GetTBObySessionEndDatesandDate no longer returns the previous bars tbo+1, to fix CFSB-368,
                 'We must now increment by 1 to keep history mode curves consistant
                 'UPDATE 1.1.53, we CANNOT assume the last pt != last possible point, if you cross a day with a longer session than the
                 'current day, this can happen.
                 'UPDATE 1.1.53, Increment so 1.1.52 tests pass.  To remove, must respin all tests anyway and see what the results look like
                 'then, to see if we can get away without it.
-                If oDP.Periodicity = enuPeriodicity.Intraday OrElse Not OSUtility.modUtilityMain.goGlobals.Mode = enuMode.ModeHistorical Then afTBOs(nDaysBeforeExpiration) += 1
+                If oDP.Periodicity = enuPeriodicity.enuPeriodMinutes OrElse Not OSUtility.modUtilityMain.goGlobals.Mode = enuMode.LAB_MODE Then afTBOs(nDaysBeforeExpiration) += 1
 
                 ' Stored only after the TBO above, so a found day always has both a price and a
                 ' position.
@@ -1117,7 +1114,7 @@ Public NotInheritable Class CCalc_OptionP_LCurves
         Dim fPriceDiffVirtual As Single
         Dim dExpirationDate As Date
         Dim nNumDaysBackPropagation As Integer
-        Dim bIsRT As Boolean = Not OSUtility.modUtilityMain.goGlobals.Mode = enuMode.ModeHistorical
+        Dim bIsRT As Boolean = Not OSUtility.modUtilityMain.goGlobals.Mode = enuMode.LAB_MODE
 
         ' Both branches end on the current record when the start is within nNumDays of it: the
         ' current-bar table uses that bar directly, and the other adds nNumDays to the start and
@@ -1135,7 +1132,7 @@ Public NotInheritable Class CCalc_OptionP_LCurves
         For i As Integer = 0 To colPositions.Count - 1
             'Find the real min and max values based on All real strike prices within the times the
             'position model can be used (not after exp).
-            If colPositions(i).SymbolType = enuSymbolType.OptionVirtual Then
+            If colPositions(i).SymbolType = enuSymbolType.enuSymbolTypeOption Then
                 If colPositions(i).Contract.StrikePrice > fMaxPriceVirtual Then fMaxPriceVirtual = colPositions(i).Contract.StrikePrice + fPriceUnderlier * 0.01F
                 If colPositions(i).Contract.StrikePrice < fMinPriceVirtual Then fMinPriceVirtual = colPositions(i).Contract.StrikePrice - fPriceUnderlier * 0.01F
 
@@ -1255,7 +1252,7 @@ Public NotInheritable Class CCalc_OptionP_LCurves
         Dim nConverge As Integer = -1
         Dim fConvergeOffset As Single
 
-        If oDP.Periodicity <> enuPeriodicity.Daily OrElse oDP.Periodicity <> enuPeriodicity.Intraday Then Return
+        If oDP.Periodicity <> enuPeriodicity.enuPeriodDaily AndAlso oDP.Periodicity <> enuPeriodicity.enuPeriodMinutes Then Return
         ' Only a pair of curves from one seed set can be joined.
         If nNumSeeds <> 2 Then Return
         'collapse two seeds into a single line

@@ -286,7 +286,7 @@ Public NotInheritable Class CCalc_PointAndFigure
 
             Select Case nArrayIndex
                 Case 0
-                    Return enumCalculationArrayType.enumChartTypeMACDLine
+                    Return enumCalculationArrayType.cat_Single
                 Case Else
                     Throw New ArgumentOutOfRangeException("nArrayIndex", nArrayIndex, "Invalid argument value to ArrayType()")
             End Select
@@ -817,7 +817,7 @@ Public NotInheritable Class CCalc_PointAndFigure
             fBoxPrice = GetBoxByPrice(fResizedBoxMult, mafData(mnHIGH)(nStartRec), nBox)
             ' The opening direction compares the first two closes, and equal closes start a
             ' falling column.
-            enuCurDir = DirectCast(IIf(oDP.Close(nStartRec) < oDP.Close(nStartRec + 1), enuDirection.enuUp, enuDirection.enuDown), enuDirection)
+            enuCurDir = DirectCast(IIf(oDP.Close(nStartRec) < oDP.Close(nStartRec + 1), enuDirection.enuDirectionUp, enuDirection.enuDirectionDown), enuDirection)
             AllocColumns(1)
             matColumns(0).nDirection = enuCurDir
             matColumns(0).anBox(mnLOW) = nBox
@@ -843,7 +843,7 @@ Public NotInheritable Class CCalc_PointAndFigure
             ' Re-read each bar because a reversal in the previous bar moved nCol to a new column.
             enuCurDir = matColumns(nCol).nDirection
             enuNewDir = ReverseDirection(enuCurDir)
-            fDir = DirectCast(IIf(enuCurDir = enuDirection.enuUp, 1.0F, -1.0F), Single)
+            fDir = DirectCast(IIf(enuCurDir = enuDirection.enuDirectionUp, 1.0F, -1.0F), Single)
             ' Checked once per bar, before that bar's boxes are added, so one bar can push the
             ' count past MAX_BOXES before this trips. Tripping empties both arrays and zeroes the
             ' counts rather than keeping a partial chart.
@@ -900,11 +900,11 @@ Public NotInheritable Class CCalc_PointAndFigure
                     AllocColumns(nCol + 1)
                     enuCurDir = enuNewDir
                     enuNewDir = ReverseDirection(enuCurDir)
-                    fDir = DirectCast(IIf(enuCurDir = enuDirection.enuUp, 1.0F, -1.0F), Single)
+                    fDir = DirectCast(IIf(enuCurDir = enuDirection.enuDirectionUp, 1.0F, -1.0F), Single)
                     matColumns(nCol).nFirstBoxIndex = nBoxIndex
                     ' Closes the previous column's count from its two ends before moving on; a
                     ' column spanning boxes 117 to 120 holds 4.
-                    matColumns(nPrevCol).nNumBoxes = matColumns(nPrevCol).anBox(enuDirection.enuUp) - matColumns(nPrevCol).anBox(enuDirection.enuDown) + 1
+                    matColumns(nPrevCol).nNumBoxes = matColumns(nPrevCol).anBox(enuDirection.enuDirectionUp) - matColumns(nPrevCol).anBox(enuDirection.enuDirectionDown) + 1
                     matColumns(nCol).nDirection = enuCurDir
                     nCurBox = nBox
                     matColumns(nCol).anBox(enuCurDir) = nBox
@@ -936,7 +936,7 @@ Public NotInheritable Class CCalc_PointAndFigure
                 End If
             End If
         Next nCurPrice
-        matColumns(nCol).nNumBoxes = matColumns(nCol).anBox(enuDirection.enuUp) - matColumns(nCol).anBox(enuDirection.enuDown) + 1
+        matColumns(nCol).nNumBoxes = matColumns(nCol).anBox(enuDirection.enuDirectionUp) - matColumns(nCol).anBox(enuDirection.enuDirectionDown) + 1
         matColumns(nCol).nLastBoxIndex = nBoxIndex - 1
         ' After the loop nCurPrice is one past the last bar, or nStartRec + 1 when the loop did
         ' not run. So the last column's range and the last box's range run to the end of the data.
@@ -962,7 +962,7 @@ Public NotInheritable Class CCalc_PointAndFigure
         Dim nNextBox As Integer
         Dim fSignedDir As Single
 
-        fSignedDir = IIf(nDir = enuDirection.enuUp, 1.0F, -1.0F)
+        fSignedDir = IIf(nDir = enuDirection.enuDirectionUp, 1.0F, -1.0F)
         nNext = nCurBox
         ' Steps one box at a time while the next box's price is at or beyond fData in direction
         ' nDir, and returns the last box reached, so nCurBox comes back unchanged when the very
@@ -1066,10 +1066,10 @@ Public NotInheritable Class CCalc_PointAndFigure
     '
     Private Shared Function ReverseDirection(ByVal enuDir As enuDirection) As enuDirection
         ' Any value other than enuUp becomes enuUp.
-        If enuDir = enuDirection.enuUp Then
-            Return enuDirection.enuDown
+        If enuDir = enuDirection.enuDirectionUp Then
+            Return enuDirection.enuDirectionDown
         Else
-            Return enuDirection.enuUp
+            Return enuDirection.enuDirectionUp
         End If
 
     End Function
@@ -1115,7 +1115,7 @@ Public NotInheritable Class CCalc_PointAndFigure
         Try
 
             'Get next box number in current direction
-            If nDir = enuDirection.enuUp Then
+            If nDir = enuDirection.enuDirectionUp Then
                 nBox = nOldBox + 1
             Else
                 nBox = nOldBox - 1
@@ -1188,7 +1188,7 @@ Public NotInheritable Class CCalc_PointAndFigure
         Try
 
             Select Case oDP.Periodicity
-                Case enuPeriodicity.enuMinute
+                Case enuPeriodicity.enuPeriodMinutes
                     ' Minute bars scale the multiplier by compression. 15-minute bars with
                     ' multiplier 1 give 1 * 15 / 420 * 2, about 0.0714, and 210-minute bars give
                     ' 1. Every other periodicity uses the multiplier unchanged.

@@ -286,7 +286,7 @@ Public NotInheritable Class CCalc_SimpleMovAvg
                 ' Index 0 is the only array, and it holds single-precision data.
                 Case 0
                     ' Moving Average
-                    Return enumCalculationArrayType.enuData
+                    Return enumCalculationArrayType.cat_Single
                 Case Else
                     Throw New ArgumentOutOfRangeException("nArrayIndex", nArrayIndex, "Invalid argument value to ArrayType()")
             End Select
@@ -574,7 +574,7 @@ Public NotInheritable Class CCalc_SimpleMovAvg
                 Case enuPrice.enuVolume
                     afPrice = CType(oDP, CNSDPBase).ArrVolume()
 
-                Case enuPrice.enuOpenInt
+                Case enuPrice.enuOpenInterest
                     afPrice = CType(oDP, CNSDPBase).ArrOpenInt
 
                 ' Any price type outside the listed members, which the ParameterValue setter can

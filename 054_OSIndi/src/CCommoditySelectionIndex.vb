@@ -89,7 +89,7 @@ Public NotInheritable Class CCommoditySelectionIndex
 
         ' Other symbol types exit with the default False result and leave afIndicator
         ' unchanged.
-        If oDP.SymbolType <> EldeLin.enuSymbolType.FUTURE And oDP.SymbolType <> EldeLin.enuSymbolType.ENERGY And oDP.SymbolType <> EldeLin.enuSymbolType.METAL Then Exit Function
+        If oDP.SymbolType <> EldeLin.enuSymbolType.enuSymbolTypeFuture And oDP.SymbolType <> EldeLin.enuSymbolType.enuSymbolTypeCommodity And oDP.SymbolType <> EldeLin.enuSymbolType.enuSymbolTypeCommodity Then Exit Function
 
         ' Parameters are checked again so a call without ValidParameters still returns False
         ' before calculating.

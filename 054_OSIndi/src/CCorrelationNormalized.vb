@@ -81,7 +81,7 @@ Public NotInheritable Class CCorrelationNormalized
         sSymbol2 = ParameterValueString(1)
         ' The second symbol is loaded as UNKNOWN type, with this chart's periodicity and
         ' compression.
-        oTempDP2 = oDP.GetDPEx(sSymbol2, "", "", EldeLin.enuSymbolType.UNKNOWN, oDP.Periodicity, oDP.Compression)
+        oTempDP2 = oDP.GetDPEx(sSymbol2, "", "", EldeLin.enuSymbolType.enuSymbolTypeNotSet, oDP.Periodicity, oDP.Compression)
         If oTempDP2 Is Nothing Then PlotIndicator = False : Exit Function
         If oTempDP2.NumRec <= 0 Then PlotIndicator = False : Exit Function
 

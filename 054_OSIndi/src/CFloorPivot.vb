@@ -131,47 +131,47 @@ Public Class CFloorPivot
                         ' Each line runs from the centre of the session's open bar to the right
                         ' edge of its end bar. Colour and style slots are 0-3 for R1-R4, 4-7 for
                         ' S1-S4, 8 for the centre, 9 for the bottom and 10 for the top.
-                        oPlot.PlotPriceLineEx(nOpenBar, fR1, enuBarPos.Center, nEndBar, fR1, enuBarPos.Right, manLineColor(0), LineStyle(0), LineWidth(0))
+                        oPlot.PlotPriceLineEx(nOpenBar, fR1, enuBarPos.enuBarPosMiddle, nEndBar, fR1, enuBarPos.enuBarPosRight, manLineColor(0), LineStyle(0), LineWidth(0))
                     End If
 
                     If CheckFloorLevel(nCurrLevel, enuFloorPivotLevel.ResistLevel2) Then
-                        oPlot.PlotPriceLineEx(nOpenBar, fR2, enuBarPos.Center, nEndBar, fR2, enuBarPos.Right, manLineColor(1), LineStyle(1), LineWidth(1))
+                        oPlot.PlotPriceLineEx(nOpenBar, fR2, enuBarPos.enuBarPosMiddle, nEndBar, fR2, enuBarPos.enuBarPosRight, manLineColor(1), LineStyle(1), LineWidth(1))
                     End If
 
                     If CheckFloorLevel(nCurrLevel, enuFloorPivotLevel.ResistLevel3) Then
-                        oPlot.PlotPriceLineEx(nOpenBar, fR3, enuBarPos.Center, nEndBar, fR3, enuBarPos.Right, manLineColor(2), LineStyle(2), LineWidth(2))
+                        oPlot.PlotPriceLineEx(nOpenBar, fR3, enuBarPos.enuBarPosMiddle, nEndBar, fR3, enuBarPos.enuBarPosRight, manLineColor(2), LineStyle(2), LineWidth(2))
                     End If
 
                     If CheckFloorLevel(nCurrLevel, enuFloorPivotLevel.ResistLevel4) Then
-                        oPlot.PlotPriceLineEx(nOpenBar, fR4, enuBarPos.Center, nEndBar, fR4, enuBarPos.Right, manLineColor(3), LineStyle(3), LineWidth(3))
+                        oPlot.PlotPriceLineEx(nOpenBar, fR4, enuBarPos.enuBarPosMiddle, nEndBar, fR4, enuBarPos.enuBarPosRight, manLineColor(3), LineStyle(3), LineWidth(3))
                     End If
 
                     If CheckFloorLevel(nCurrLevel, enuFloorPivotLevel.SupportLevel1) Then
-                        oPlot.PlotPriceLineEx(nOpenBar, fS1, enuBarPos.Center, nEndBar, fS1, enuBarPos.Right, manLineColor(4), LineStyle(4), LineWidth(4))
+                        oPlot.PlotPriceLineEx(nOpenBar, fS1, enuBarPos.enuBarPosMiddle, nEndBar, fS1, enuBarPos.enuBarPosRight, manLineColor(4), LineStyle(4), LineWidth(4))
                     End If
 
                     If CheckFloorLevel(nCurrLevel, enuFloorPivotLevel.SupportLevel2) Then
-                        oPlot.PlotPriceLineEx(nOpenBar, fS2, enuBarPos.Center, nEndBar, fS2, enuBarPos.Right, manLineColor(5), LineStyle(5), LineWidth(5))
+                        oPlot.PlotPriceLineEx(nOpenBar, fS2, enuBarPos.enuBarPosMiddle, nEndBar, fS2, enuBarPos.enuBarPosRight, manLineColor(5), LineStyle(5), LineWidth(5))
                     End If
 
                     If CheckFloorLevel(nCurrLevel, enuFloorPivotLevel.SupportLevel3) Then
-                        oPlot.PlotPriceLineEx(nOpenBar, fS3, enuBarPos.Center, nEndBar, fS3, enuBarPos.Right, manLineColor(6), LineStyle(6), LineWidth(6))
+                        oPlot.PlotPriceLineEx(nOpenBar, fS3, enuBarPos.enuBarPosMiddle, nEndBar, fS3, enuBarPos.enuBarPosRight, manLineColor(6), LineStyle(6), LineWidth(6))
                     End If
 
                     If CheckFloorLevel(nCurrLevel, enuFloorPivotLevel.SupportLevel4) Then
-                        oPlot.PlotPriceLineEx(nOpenBar, fS4, enuBarPos.Center, nEndBar, fS4, enuBarPos.Right, manLineColor(7), LineStyle(7), LineWidth(7))
+                        oPlot.PlotPriceLineEx(nOpenBar, fS4, enuBarPos.enuBarPosMiddle, nEndBar, fS4, enuBarPos.enuBarPosRight, manLineColor(7), LineStyle(7), LineWidth(7))
                     End If
 
                     If CheckFloorLevel(nCurrLevel, enuFloorPivotLevel.CenterPivot) Then
-                        oPlot.PlotPriceLineEx(nOpenBar, fP, enuBarPos.Center, nEndBar, fP, enuBarPos.Right, manLineColor(8), LineStyle(8), LineWidth(8))
+                        oPlot.PlotPriceLineEx(nOpenBar, fP, enuBarPos.enuBarPosMiddle, nEndBar, fP, enuBarPos.enuBarPosRight, manLineColor(8), LineStyle(8), LineWidth(8))
                     End If
 
                     If CheckFloorLevel(nCurrLevel, enuFloorPivotLevel.BottomPivot) Then
-                        oPlot.PlotPriceLineEx(nOpenBar, fB, enuBarPos.Center, nEndBar, fB, enuBarPos.Right, manLineColor(9), LineStyle(9), LineWidth(9))
+                        oPlot.PlotPriceLineEx(nOpenBar, fB, enuBarPos.enuBarPosMiddle, nEndBar, fB, enuBarPos.enuBarPosRight, manLineColor(9), LineStyle(9), LineWidth(9))
                     End If
 
                     If CheckFloorLevel(nCurrLevel, enuFloorPivotLevel.TopPivot) Then
-                        oPlot.PlotPriceLineEx(nOpenBar, fT, enuBarPos.Center, nEndBar, fT, enuBarPos.Right, manLineColor(10), LineStyle(10), LineWidth(10))
+                        oPlot.PlotPriceLineEx(nOpenBar, fT, enuBarPos.enuBarPosMiddle, nEndBar, fT, enuBarPos.enuBarPosRight, manLineColor(10), LineStyle(10), LineWidth(10))
                     End If
                 End If
 
@@ -396,10 +396,10 @@ Public Class CFloorPivot
 
         dtSessionDateTimeClose = oDP.Date(nStartRec)
         Select Case (oDP.Periodicity)
-            Case enuPeriodicity.DayBased
+            Case enuPeriodicity.enuPeriodDaily
                 dtSessionDateTimeClose = oDP.TradePeriod(oDP.Periodicity, oDP.Compression).MakeCloseDate(dtSessionDateTimeClose)
 
-            Case enuPeriodicity.MonthBased
+            Case enuPeriodicity.enuPeriodMonthly
                 ' Gives the last second of the bar's month: truncate to the day, step back to the
                 ' 1st, add a month, then subtract one second.
                 dtSessionDateTimeClose = dtSessionDateTimeClose.Date
@@ -407,7 +407,7 @@ Public Class CFloorPivot
                 dtSessionDateTimeClose = dtSessionDateTimeClose.AddMonths(1)
                 dtSessionDateTimeClose = dtSessionDateTimeClose.AddSeconds(-1)
 
-            Case enuPeriodicity.YearBased
+            Case enuPeriodicity.enuPeriodYearly
                 ' Gives the last second of the bar's year in the same way, starting from the first
                 ' day of the year.
                 dtSessionDateTimeClose = dtSessionDateTimeClose.Date
@@ -457,12 +457,12 @@ Public Class CFloorPivot
 
         dtSessionDateTimeClose = oDP.Date(nStartRec)
         Select Case (oDP.Periodicity)
-            Case enuPeriodicity.DayBased
+            Case enuPeriodicity.enuPeriodDaily
 
-            Case enuPeriodicity.MonthBased
+            Case enuPeriodicity.enuPeriodMonthly
                 dtSessionDateTimeClose = dtSessionDateTimeClose.AddDays(-(dtSessionDateTimeClose.Day - 1))
 
-            Case enuPeriodicity.YearBased
+            Case enuPeriodicity.enuPeriodYearly
                 dtSessionDateTimeClose = dtSessionDateTimeClose.AddDays(-(dtSessionDateTimeClose.DayOfYear - 1))
         End Select
 

@@ -122,47 +122,47 @@ Public Class CFloorPivotDaily
                     ' Colour, style and width slots follow this drawing order, not enum values:
                     ' 0-3 R1-R4, 4-7 S1-S4, 8 centre, 9 bottom, 10 top.
                     If CheckFloorLevel(eShowLvl, enuFloorPivotLevel.ResistLevel1) Then
-                        oPlot.PlotPriceLineEx(nBar, fR1, enuBarPos.Open, nEndBar, fR1, enuBarPos.Close, manLineColor(0), Me.LineStyle(0), Me.LineWidth(0))
+                        oPlot.PlotPriceLineEx(nBar, fR1, enuBarPos.enuBarPosLeft, nEndBar, fR1, enuBarPos.enuBarPosRight, manLineColor(0), Me.LineStyle(0), Me.LineWidth(0))
                     End If
 
                     If CheckFloorLevel(eShowLvl, enuFloorPivotLevel.ResistLevel2) Then
-                        oPlot.PlotPriceLineEx(nBar, fR2, enuBarPos.Open, nEndBar, fR2, enuBarPos.Close, manLineColor(1), Me.LineStyle(1), Me.LineWidth(1))
+                        oPlot.PlotPriceLineEx(nBar, fR2, enuBarPos.enuBarPosLeft, nEndBar, fR2, enuBarPos.enuBarPosRight, manLineColor(1), Me.LineStyle(1), Me.LineWidth(1))
                     End If
 
                     If CheckFloorLevel(eShowLvl, enuFloorPivotLevel.ResistLevel3) Then
-                        oPlot.PlotPriceLineEx(nBar, fR3, enuBarPos.Open, nEndBar, fR3, enuBarPos.Close, manLineColor(2), Me.LineStyle(2), Me.LineWidth(2))
+                        oPlot.PlotPriceLineEx(nBar, fR3, enuBarPos.enuBarPosLeft, nEndBar, fR3, enuBarPos.enuBarPosRight, manLineColor(2), Me.LineStyle(2), Me.LineWidth(2))
                     End If
 
                     If CheckFloorLevel(eShowLvl, enuFloorPivotLevel.ResistLevel4) Then
-                        oPlot.PlotPriceLineEx(nBar, fR4, enuBarPos.Open, nEndBar, fR4, enuBarPos.Close, manLineColor(3), Me.LineStyle(3), Me.LineWidth(3))
+                        oPlot.PlotPriceLineEx(nBar, fR4, enuBarPos.enuBarPosLeft, nEndBar, fR4, enuBarPos.enuBarPosRight, manLineColor(3), Me.LineStyle(3), Me.LineWidth(3))
                     End If
 
                     If CheckFloorLevel(eShowLvl, enuFloorPivotLevel.SupportLevel1) Then
-                        oPlot.PlotPriceLineEx(nBar, fS1, enuBarPos.Open, nEndBar, fS1, enuBarPos.Close, manLineColor(4), Me.LineStyle(4), Me.LineWidth(4))
+                        oPlot.PlotPriceLineEx(nBar, fS1, enuBarPos.enuBarPosLeft, nEndBar, fS1, enuBarPos.enuBarPosRight, manLineColor(4), Me.LineStyle(4), Me.LineWidth(4))
                     End If
 
                     If CheckFloorLevel(eShowLvl, enuFloorPivotLevel.SupportLevel2) Then
-                        oPlot.PlotPriceLineEx(nBar, fS2, enuBarPos.Open, nEndBar, fS2, enuBarPos.Close, manLineColor(5), Me.LineStyle(5), Me.LineWidth(5))
+                        oPlot.PlotPriceLineEx(nBar, fS2, enuBarPos.enuBarPosLeft, nEndBar, fS2, enuBarPos.enuBarPosRight, manLineColor(5), Me.LineStyle(5), Me.LineWidth(5))
                     End If
 
                     If CheckFloorLevel(eShowLvl, enuFloorPivotLevel.SupportLevel3) Then
-                        oPlot.PlotPriceLineEx(nBar, fS3, enuBarPos.Open, nEndBar, fS3, enuBarPos.Close, manLineColor(6), Me.LineStyle(6), Me.LineWidth(6))
+                        oPlot.PlotPriceLineEx(nBar, fS3, enuBarPos.enuBarPosLeft, nEndBar, fS3, enuBarPos.enuBarPosRight, manLineColor(6), Me.LineStyle(6), Me.LineWidth(6))
                     End If
 
                     If CheckFloorLevel(eShowLvl, enuFloorPivotLevel.SupportLevel4) Then
-                        oPlot.PlotPriceLineEx(nBar, fS4, enuBarPos.Open, nEndBar, fS4, enuBarPos.Close, manLineColor(7), Me.LineStyle(7), Me.LineWidth(7))
+                        oPlot.PlotPriceLineEx(nBar, fS4, enuBarPos.enuBarPosLeft, nEndBar, fS4, enuBarPos.enuBarPosRight, manLineColor(7), Me.LineStyle(7), Me.LineWidth(7))
                     End If
 
                     If CheckFloorLevel(eShowLvl, enuFloorPivotLevel.CenterPivot) Then
-                        oPlot.PlotPriceLineEx(nBar, fP, enuBarPos.Open, nEndBar, fP, enuBarPos.Close, manLineColor(8), Me.LineStyle(8), Me.LineWidth(8))
+                        oPlot.PlotPriceLineEx(nBar, fP, enuBarPos.enuBarPosLeft, nEndBar, fP, enuBarPos.enuBarPosRight, manLineColor(8), Me.LineStyle(8), Me.LineWidth(8))
                     End If
 
                     If CheckFloorLevel(eShowLvl, enuFloorPivotLevel.BottomPivot) Then
-                        oPlot.PlotPriceLineEx(nBar, fB, enuBarPos.Open, nEndBar, fB, enuBarPos.Close, manLineColor(9), Me.LineStyle(9), Me.LineWidth(9))
+                        oPlot.PlotPriceLineEx(nBar, fB, enuBarPos.enuBarPosLeft, nEndBar, fB, enuBarPos.enuBarPosRight, manLineColor(9), Me.LineStyle(9), Me.LineWidth(9))
                     End If
 
                     If CheckFloorLevel(eShowLvl, enuFloorPivotLevel.TopPivot) Then
-                        oPlot.PlotPriceLineEx(nBar, fT, enuBarPos.Open, nEndBar, fT, enuBarPos.Close, manLineColor(10), Me.LineStyle(10), Me.LineWidth(10))
+                        oPlot.PlotPriceLineEx(nBar, fT, enuBarPos.enuBarPosLeft, nEndBar, fT, enuBarPos.enuBarPosRight, manLineColor(10), Me.LineStyle(10), Me.LineWidth(10))
                     End If
                 End If
 
@@ -362,14 +362,14 @@ Public Class CFloorPivotDaily
                 ' trading day, day charts the month, week charts the year. Any other periodicity
                 ' keeps the bar's own time.
                 Select Case oDP.Periodicity ' Check for PERIOD_MINUTE, PERIOD_DAY, and PERIOD_WEEK settings
-                    Case enuPeriodicity.PERIOD_MINUTE
+                    Case enuPeriodicity.enuPeriodMinutes
                         dOpen = oDP.TradePeriod(oDP.Periodicity, oDP.Compression).MakeCloseDate(dOpen)
-                    Case enuPeriodicity.PERIOD_DAY
+                    Case enuPeriodicity.enuPeriodDaily
                         dOpen = dOpen.Date
                         dOpen = dOpen.AddDays(-(dOpen.Day - 1))
                         dOpen = dOpen.AddMonths(1)
                         dOpen = dOpen.AddSeconds(-1)
-                    Case enuPeriodicity.PERIOD_WEEK
+                    Case enuPeriodicity.enuPeriodWeekly
                         dOpen = dOpen.Date
                         dOpen = dOpen.AddDays(-(dOpen.DayOfYear - 1))
                         dOpen = dOpen.AddYears(1)
@@ -410,9 +410,9 @@ Public Class CFloorPivotDaily
 
         dOriginal = oDP.Date(nStartRec)
         Select Case oDP.Periodicity
-            Case enuPeriodicity.PERIOD_DAY
+            Case enuPeriodicity.enuPeriodDaily
                 dOriginal = dOriginal.AddDays(-(dOriginal.Day - 1))
-            Case enuPeriodicity.PERIOD_WEEK
+            Case enuPeriodicity.enuPeriodWeekly
                 dOriginal = dOriginal.AddDays(-(dOriginal.DayOfYear - 1))
         End Select
         dOpen = oDP.TradePeriod(oDP.Periodicity, oDP.Compression).MakeOpenDate(dOriginal)
@@ -523,14 +523,14 @@ Public Class CFloorPivotDaily
                     dOpen = dOpen.AddSeconds(-1)
                 Case Else
                     Select Case oDP.Periodicity ' Check for PERIOD_MINUTE, PERIOD_DAY, and PERIOD_WEEK settings
-                        Case enuPeriodicity.PERIOD_MINUTE
+                        Case enuPeriodicity.enuPeriodMinutes
                             dOpen = oDP.TradePeriod(oDP.Periodicity, oDP.Compression).MakeCloseDate(dOpen)
-                        Case enuPeriodicity.PERIOD_DAY
+                        Case enuPeriodicity.enuPeriodDaily
                             dOpen = dOpen.Date
                             dOpen = dOpen.AddDays(-(dOpen.Day - 1))
                             dOpen = dOpen.AddMonths(1)
                             dOpen = dOpen.AddSeconds(-1)
-                        Case enuPeriodicity.PERIOD_WEEK
+                        Case enuPeriodicity.enuPeriodWeekly
                             dOpen = dOpen.Date
                             dOpen = dOpen.AddDays(-(dOpen.DayOfYear - 1))
                             dOpen = dOpen.AddYears(1)
@@ -580,9 +580,9 @@ Public Class CFloorPivotDaily
 
         dOriginal = oDP.Date(nStartRec)
         Select Case oDP.Periodicity
-            Case enuPeriodicity.PERIOD_DAY
+            Case enuPeriodicity.enuPeriodDaily
                 dOriginal = dOriginal.AddDays(-(dOriginal.Day - 1))
-            Case enuPeriodicity.PERIOD_WEEK
+            Case enuPeriodicity.enuPeriodWeekly
                 dOriginal = dOriginal.AddDays(-(dOriginal.DayOfYear - 1))
         End Select
         dOpen = oDP.TradePeriod(oDP.Periodicity, oDP.Compression).MakeOpenDate(dOriginal)
@@ -641,7 +641,7 @@ Public Class CFloorPivotDaily
         Dim oDPx As CNSDPBase
 
         Try
-            oDPx = oDP.GetDP(enuDPConfirmation.NoConfirmation, enuPeriodicity.PERIOD_DAY, 1)
+            oDPx = oDP.GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, enuPeriodicity.enuPeriodDaily, 1)
 
             If nStartBar < 0 Then nStartBar = 0
             Dim currentDateTime As Date = oDP.Date(nStartBar)   ' startBar datetime

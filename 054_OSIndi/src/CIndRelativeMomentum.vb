@@ -36,7 +36,7 @@ Public Class CIndRelativeMomentum
         Dim afSymbol() As Single = oDP.ArrClose
         ' The loops index the reference closes with the chart's own bar numbers, so they are read
         ' as aligned bar for bar with oDP.
-        Dim afSym() As Single = goDataArraysCache.GetData(oDP, Sym, oDP.Country, String.Empty, enuSymbolType.Stock, CCustomDataCache.enuField.Close)
+        Dim afSym() As Single = goDataArraysCache.GetData(oDP, Sym, oDP.Country, String.Empty, enuSymbolType.enuSymbolTypeStock, CCustomDataCache.enuField.enuFieldLast)
 
         ' Bars before index Periods are never written and stay 0.
         ReDim afValues(oDP.NumRec - 1)
@@ -69,7 +69,7 @@ Public Class CIndRelativeMomentum
         Dim fFullScale As Single = GetFullScale(oDP.Period)
 
         Dim afSymbol() As Single = oDP.ArrClose
-        Dim afSym() As Single = goDataArraysCache.GetData(oDP, Sym, oDP.Country, String.Empty, enuSymbolType.Stock, CCustomDataCache.enuField.Close)
+        Dim afSym() As Single = goDataArraysCache.GetData(oDP, Sym, oDP.Country, String.Empty, enuSymbolType.enuSymbolTypeStock, CCustomDataCache.enuField.enuFieldLast)
 
         ReDim afValues(oDP.NumRec - 1)
 
@@ -153,7 +153,7 @@ Public Class CIndRelativeMomentum
     End Function
 
     ''' <summary>
-    ''' Range-based periods use their base periodicity and compression. Hour gives 0.5. Minute gives
+    ''' Range-based periods use their base periodicity and compression. Minute gives
     ''' 0.5 below compression 5 and 2 otherwise. Everything else gives 10.
     ''' </summary>
     Private Function GetFullScale(ByVal oPeriod As IPeriod) As Single
@@ -170,13 +170,9 @@ Public Class CIndRelativeMomentum
         End If
 
         Select Case ePeriodicity
-            Case enuPeriodicity.Month, enuPeriodicity.OneTick, enuPeriodicity.Week, enuPeriodicity.Year
+            Case enuPeriodicity.enuPeriodMonthly, enuPeriodicity.enuPeriodTicks, enuPeriodicity.enuPeriodWeekly, enuPeriodicity.enuPeriodYearly
                 Return 10
-            Case enuPeriodicity.Second
-                Return 10
-            Case enuPeriodicity.Hour
-                Return 0.5
-            Case enuPeriodicity.Minute
+            Case enuPeriodicity.enuPeriodMinutes
                 If iCompression < 5 Then
                     Return 0.5
                 Else
@@ -194,11 +190,11 @@ Public Class CIndRelativeMomentum
         Dim sDescription As String = "Relative Momentum Indicator"
 
         ' Identification
-        Call InitializeIndicator(enuIndicatorType.Custom)
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeCustomFilter)
         Call InitializeDescription("Relative Momentum", "RelMom", sDescription)
         Call InitializeDisplaySettings(1, New String() {"RelMom"}, New Color() {Color.Blue}, New enuLineStyle(0) {}, New Short() {1S})
         'Parameters
-        Call InitializeParameters(2, New String() {"Periods", "Reference Symbol"}, New enuParamType() {enuParamType.Integer, enuParamType.String}, New Single(1) {})
+        Call InitializeParameters(2, New String() {"Periods", "Reference Symbol"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeString}, New Single(1) {})
         Call InitializeParametersString(1, New Integer() {1}, New String() {"SPY"})
         Call InitializeParameterDisplaySettings(New Single(1) {}, New Single(1) {100, 0})
         Call InitializeOptimization(New Single(1) {}, New Single(1) {20, 0}, New Single(1) {1, 0}, New Boolean() {True, False})
@@ -225,7 +221,7 @@ Public Class CIndRelativeMomentum
         Dim Sym As String = ParameterValueString(1)
 
         ' Only daily or time-based periods are drawn. Any other period exits without plotting.
-        If Not (oDP.Periodicity = enuPeriodicity.Day Or oDP.Period.TimeBased) Then Exit Sub
+        If Not (oDP.Periodicity = enuPeriodicity.enuPeriodDaily Or oDP.Period.TimeBased) Then Exit Sub
         Select Case Periods
             Case 0
                 If CalculateMultiTimeframe(oDP, oIndicators, Sym, afRelativeMomentum) Then
@@ -258,7 +254,7 @@ Public Class CIndRelativeMomentum
         Dim Sym As String = ParameterValueString(1)
 
         ' The same period rule as Plot applies, so the filter values match what the chart shows.
-        If Not (oDP.Periodicity = enuPeriodicity.Day Or oDP.Period.TimeBased) Then Return False
+        If Not (oDP.Periodicity = enuPeriodicity.enuPeriodDaily Or oDP.Period.TimeBased) Then Return False
 
         Select Case Periods
             Case 0

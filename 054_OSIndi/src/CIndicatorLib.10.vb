@@ -13,10 +13,6 @@ Imports EldeLin.modADF
 Partial Public Class CIndicatorLib
     Inherits EldeLin.CIndicatorLibBase
 
-    ''' <summary>
-    ''' Marker value; the loops below replace entries equal to it with 0 before summing.
-    ''' </summary>
-    Const FLT_FLOOR As Single = Single.MinValue
 #Region "OSIndicators Indicators"
 
 #Region "Cycles"
@@ -40,7 +36,7 @@ Partial Public Class CIndicatorLib
             End If
             ' Only daily data with compression 1 is accepted, since positions count records within
             ' a year.
-            If (oDP.Periodicity <> enuPeriodicity.DailyPeriodicity Or oDP.Compression <> 1) Then
+            If (oDP.Periodicity <> enuPeriodicity.enuPeriodDaily Or oDP.Compression <> 1) Then
                 SeasonalityPerDay = False
                 Exit Function
             End If
@@ -247,7 +243,7 @@ Partial Public Class CIndicatorLib
 
             ' Only weekly alignment is used; any other period leaves oAlignTP Nothing, so slots
             ' follow record offsets.
-            If nAlignPeriod = enuPeriodicity.WeeklyPeriodicity Then
+            If nAlignPeriod = enuPeriodicity.enuPeriodWeekly Then
                 oAlignTP = oDP.TradePeriod(nAlignPeriod, nAlignCompression)
             End If
 
@@ -362,7 +358,7 @@ Partial Public Class CIndicatorLib
         If oDP.NumRec <= 1 Then Return False
         If oDP.Period.TimeBased = False Then Return False
 
-        oNewTP = oDP.TradePeriod(GetSeasonalityFloatingPeriod(nPeriod))
+        oNewTP = oDP.TradePeriod(GetSeasonalityFloatingPeriod(nPeriod), 1)
 
         arrDPDates = oDP.ArrDate()
 
@@ -452,7 +448,7 @@ Partial Public Class CIndicatorLib
     ''' 7.
     ''' </summary>
     Private Shared Function GetIndexInSegment(ByVal dAlignDate As Date, ByVal dDate As Date, ByVal nAlignPeriod As enuPeriodicity) As Integer
-        If nAlignPeriod <> enuPeriodicity.WeeklyPeriodicity Then Throw New ApplicationException("GetIndexInSegment only supported for Weekly alignment")
+        If nAlignPeriod <> enuPeriodicity.enuPeriodWeekly Then Throw New ApplicationException("GetIndexInSegment only supported for Weekly alignment")
         Dim nWeekIndex As Integer = NumWeeksBetweenDates(dAlignDate, dDate) - 1
         Return nWeekIndex * 5 + dDate.DayOfWeek - 1
     End Function

@@ -19,25 +19,25 @@ Partial Public Class CIndicatorLib
         Try
             Dim s As String
             Select Case nMarketBreadth
-                Case enuMarketBreadthIndicator.FiftyDayMA : s = "50.N"
-                Case enuMarketBreadthIndicator.OnePointFiveHundredDayMA : s = "150.N"
-                Case enuMarketBreadthIndicator.TwoHundredDayMA : s = "200.N"
-                Case enuMarketBreadthIndicator.TwoWeekRSI : s = "2W.N"
-                Case enuMarketBreadthIndicator.FourWeekRSI : s = "4W.N"
-                Case enuMarketBreadthIndicator.AdvanceDeclineIssues : s = "AD.N"
-                Case enuMarketBreadthIndicator.AdvanceDeclineRatio : s = "AR.N"
-                Case enuMarketBreadthIndicator.BullishPercent : s = "BP.N"
-                Case enuMarketBreadthIndicator.HighMinusLowOscillator : s = "MO.N"
-                Case enuMarketBreadthIndicator.MomentumIndex : s = "MI.N"
-                Case enuMarketBreadthIndicator.EquityPutCallRatio : s = "PCRE.N"
-                Case enuMarketBreadthIndicator.IndexPutCallRatio : s = "PCRI.N"
-                Case enuMarketBreadthIndicator.TotalPutCallRatio : s = "PCRT.N"
-                Case enuMarketBreadthIndicator.VixFamily
+                Case enuMarketBreadthIndicator.enuAbove50MA : s = "50.N"
+                Case enuMarketBreadthIndicator.enuAbove150MA : s = "150.N"
+                Case enuMarketBreadthIndicator.enuAbove200MA : s = "200.N"
+                Case enuMarketBreadthIndicator.enu2W : s = "2W.N"
+                Case enuMarketBreadthIndicator.enu4W : s = "4W.N"
+                Case enuMarketBreadthIndicator.enuAdvanceDecline : s = "AD.N"
+                Case enuMarketBreadthIndicator.enuTRIN : s = "AR.N"
+                Case enuMarketBreadthIndicator.enuBullishPercentIndex : s = "BP.N"
+                Case enuMarketBreadthIndicator.enuMcClellanOscillator : s = "MO.N"
+                Case enuMarketBreadthIndicator.enuMcClellanSummationIndex : s = "MI.N"
+                Case enuMarketBreadthIndicator.enuPutCallRatioEquities : s = "PCRE.N"
+                Case enuMarketBreadthIndicator.enuPutCallRatioIndexes : s = "PCRI.N"
+                Case enuMarketBreadthIndicator.enuPutCallRatioTotal : s = "PCRT.N"
+                Case enuMarketBreadthIndicator.enuVIX
                     Select Case nExchange
-                        Case enuMarketBreadthExchange.CBOE : s = "VIX.N"
-                        Case enuMarketBreadthExchange.CBOEMidCap : s = "VXO.N"
-                        Case enuMarketBreadthExchange.CBOENASDAQ : s = "VXN.N"
-                        Case enuMarketBreadthExchange.CBOERussell2000 : s = "VXD.N"
+                        Case enuMarketBreadthExchange.enuCBOE : s = "VIX.N"
+                        Case enuMarketBreadthExchange.enuCBOEMidCap : s = "VXO.N"
+                        Case enuMarketBreadthExchange.enuCBOENASDAQ : s = "VXN.N"
+                        Case enuMarketBreadthExchange.enuCBOERussell2000 : s = "VXD.N"
                         Case Else
                             ' Only the four CBOE volatility exchanges are valid for the VIX
                             ' family.
@@ -47,27 +47,27 @@ Partial Public Class CIndicatorLib
                     ' Forcing CBOE here means the prefix Select below falls to Case Else.
                     ' VIX-family symbols therefore never get an exchange prefix, e.g.
                     ' "$VIX.N".
-                    nExchange = enuMarketBreadthExchange.CBOE
+                    nExchange = enuMarketBreadthExchange.enuCBOE
                 Case Else
                     indMarketBreadth = False
                     Exit Function
             End Select
             Dim sMarketBreadthSymbol As String
             Select Case nExchange
-                Case enuMarketBreadthExchange.Synthetic
+                Case enuMarketBreadthExchange.enuGlobal
                     sMarketBreadthSymbol = "$" & s
-                Case enuMarketBreadthExchange.NYSE
+                Case enuMarketBreadthExchange.enuNYSE
                     sMarketBreadthSymbol = "$NY" & s
-                Case enuMarketBreadthExchange.NASDAQ
+                Case enuMarketBreadthExchange.enuNASDAQ
                     sMarketBreadthSymbol = "$NQ" & s
-                Case enuMarketBreadthExchange.AMEX
+                Case enuMarketBreadthExchange.enuAMEX
                     sMarketBreadthSymbol = "$AX" & s
                 Case Else
                     sMarketBreadthSymbol = "$" & s
             End Select
             ' The breadth series is requested with the symbol's own periodicity and
             ' compression, so its bars can be matched to the symbol's bars by date.
-            Dim oMarketBreadthSymbol As CNSDPBase = oDP.GetDPEx(sMarketBreadthSymbol, "US", "", enuSymbolType.Index_Composite, oDP.Periodicity, oDP.Compression)
+            Dim oMarketBreadthSymbol As CNSDPBase = oDP.GetDPEx(sMarketBreadthSymbol, "US", "", enuSymbolType.enuSymbolTypeIndex, oDP.Periodicity, oDP.Compression)
             If oMarketBreadthSymbol Is Nothing OrElse oMarketBreadthSymbol.NumRec <= 0 Then
                 indMarketBreadth = False
                 Exit Function

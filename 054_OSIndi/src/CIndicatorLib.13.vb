@@ -46,7 +46,7 @@ Partial Public Class CIndicatorLib
             afLow = oDP.ArrLow
             afClose = oDP.ArrClose
 
-            If nUnit <> enuMoneyZoneUnit.enuMZPctofRange Then
+            If nUnit <> enuMoneyZoneUnit.enuMoneyZoneUnitIncrements Then
                 fTPOSize = CalculateTPOSize(oDP, nStartRec, fTPOIncrement, nUnit)
 
                 If fTPOSize <= 0 Then
@@ -60,7 +60,7 @@ Partial Public Class CIndicatorLib
 
             fPriceRange = fMaxPriceValue - fMinPriceValue
 
-            If nUnit <> enuMoneyZoneUnit.enuMZPctofRange Then
+            If nUnit <> enuMoneyZoneUnit.enuMoneyZoneUnitIncrements Then
                 ' The scale is capped at 1000 cells. The cell size is then widened to range /
                 ' 1001. For example, range 50 with size 0.01 would give 5000 cells, so the
                 ' size becomes about 0.04995.
@@ -116,7 +116,7 @@ Partial Public Class CIndicatorLib
 
         Try
             ' This form always uses the data-source-based boundaries.
-            indDetermineMoneyZoneRecordRange2(oDP, nLookback, nHistorical, nNumRec, enuMoneyZoneBoundaries.enuMZBDatasourceBased, nStartRec, nEndRec)
+            indDetermineMoneyZoneRecordRange2(oDP, nLookback, nHistorical, nNumRec, enuMoneyZoneBoundaries.enuDefault, nStartRec, nEndRec)
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
@@ -141,7 +141,7 @@ Partial Public Class CIndicatorLib
 
             nEndDailyRec = DetermineMoneyZoneEndRec(oDP.TradePeriodPC, adDates, nNumRec, True, nBoundary)
 
-            If nHistorical = enuMoneyZoneHistorical.enuMZHYes Then
+            If nHistorical = enuMoneyZoneHistorical.enuHistorical Then
                 ' In historical mode the range starts one record past the current period's
                 ' boundary record. The end becomes the last record, because bComplete is False
                 ' below.
@@ -149,12 +149,12 @@ Partial Public Class CIndicatorLib
             Else
                 ' The daily trade period is used so that nLookback counts daily bars back from
                 ' the boundary record.
-                nStartRec = DetermineMoneyZoneStartRec(CType(oDP, CNSDPBase).TradePeriod(enuPeriodicity.enuDaily, 1), adDates, nEndDailyRec, nLookback)
+                nStartRec = DetermineMoneyZoneStartRec(CType(oDP, CNSDPBase).TradePeriod(enuPeriodicity.enuPeriodDaily, 1), adDates, nEndDailyRec, nLookback)
             End If
 
             ' In non-historical mode the end is the boundary record where the current period
             ' begins. Otherwise it is the last record.
-            nEndRec = DetermineMoneyZoneEndRec(oDP.TradePeriodPC, adDates, nNumRec, (nHistorical = enuMoneyZoneHistorical.enuMZHNo), nBoundary)
+            nEndRec = DetermineMoneyZoneEndRec(oDP.TradePeriodPC, adDates, nNumRec, (nHistorical = enuMoneyZoneHistorical.enuCurrent), nBoundary)
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
@@ -175,9 +175,9 @@ Partial Public Class CIndicatorLib
             ' nNumRec must be at least 1.
             dLastDate = adDates(nNumRec - 1)
 
-            If nBoundary = enuMoneyZoneBoundaries.enuMZBDatasourceBased Then
+            If nBoundary = enuMoneyZoneBoundaries.enuDefault Then
                 ' use the default grouping according to the data
-                If oTP.Periodicity = enuPeriodicity.enuIntraday Then
+                If oTP.Periodicity = enuPeriodicity.enuPeriodMinutes Then
                     ' Intraday data groups by day, so the boundary is midnight of the last
                     ' date. Other data groups by month, so it is the first of that month.
                     dLastDate = dLastDate.Date
@@ -188,10 +188,8 @@ Partial Public Class CIndicatorLib
                 ' the boundary is explicitly specified 
                 ' scan for the next higher one and then adjust
                 Select Case nBoundary
-                    Case enuMoneyZoneBoundaries.enuMZBDaily
-                        ' no need to adjust anthing - dates are always aligned at Daily boundaries
-                    Case enuMoneyZoneBoundaries.enuMZBMonth, _
-                         enuMoneyZoneBoundaries.enuMZBQuarter
+                    Case enuMoneyZoneBoundaries.enuMonthly, _
+                         enuMoneyZoneBoundaries.enuQuartly
                         dLastDate = New Date(dLastDate.Year, dLastDate.Month, 1)
                 End Select
             End If
@@ -249,14 +247,14 @@ Partial Public Class CIndicatorLib
         Const cPROCEDURE As String = "CalculateTPOSize"
 
         Select Case nUnit
-            Case enuMoneyZoneUnit.enuMZToTicks
+            Case enuMoneyZoneUnit.enuMoneyZoneUnitTicksPerIncrement
                 fTPOSize = fTPOIncrement
 
-            Case enuMoneyZoneUnit.enuMZToPoints
+            Case enuMoneyZoneUnit.enuMoneyZoneUnitPointsPerIncrement
                 ' In points mode the increment is scaled by the instrument's tick size.
                 fTPOSize = CSng(fTPOIncrement * oDP.TickSize)
 
-            Case enuMoneyZoneUnit.enuMZPctofRange
+            Case enuMoneyZoneUnit.enuMoneyZoneUnitIncrements
                 ' Do nothing
         End Select
 
@@ -886,17 +884,17 @@ Partial Public Class CIndicatorLib
             If nTimeframe > 3 Then
                 Select Case nTimeframe
                     Case 4
-                        oNewInstrumentPeriod = New CPeriod(enuPeriodicity.enuIntraday, 5)
+                        oNewInstrumentPeriod = New CPeriod(enuPeriodicity.enuPeriodMinutes, 5)
                     Case 5
-                        oNewInstrumentPeriod = New CPeriod(enuPeriodicity.enuIntraday, 15)
+                        oNewInstrumentPeriod = New CPeriod(enuPeriodicity.enuPeriodMinutes, 15)
                     Case 6
-                        oNewInstrumentPeriod = New CPeriod(enuPeriodicity.enuIntraday, 30)
+                        oNewInstrumentPeriod = New CPeriod(enuPeriodicity.enuPeriodMinutes, 30)
                     Case 7
-                        oNewInstrumentPeriod = New CPeriod(enuPeriodicity.enuIntraday, 60)
+                        oNewInstrumentPeriod = New CPeriod(enuPeriodicity.enuPeriodMinutes, 60)
                     Case 8
-                        oNewInstrumentPeriod = New CPeriod(enuPeriodicity.enuDaily, 1)
+                        oNewInstrumentPeriod = New CPeriod(enuPeriodicity.enuPeriodDaily, 1)
                     Case 9
-                        oNewInstrumentPeriod = New CPeriod(enuPeriodicity.enuWeekly, 1)
+                        oNewInstrumentPeriod = New CPeriod(enuPeriodicity.enuPeriodWeekly, 1)
                 End Select
             Else
                 For nIndex = 0 To goVote.NumPeriods - 1

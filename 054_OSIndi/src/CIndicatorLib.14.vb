@@ -7,7 +7,6 @@ Partial Public Class CIndicatorLib
 	Inherits EldeLin.CIndicatorLibBase
 	
 	' ---- CONSTANTS ----
-	Private Const FLT_FLOOR As Single = -3.4028234663852886E+38
 	
 	' ---- Variables ----
 	

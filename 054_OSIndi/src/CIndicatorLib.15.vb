@@ -15,16 +15,14 @@ Partial Public Class CIndicatorLib
 	''' </summary>
 	Private Shared Function GetSeasonalityFloatingPeriod(ByVal nPeriod As enuSeasonalityFloatingPeriod) As EldeLin.enuPeriodicity
 		Select Case nPeriod
-			Case enuSeasonalityFloatingPeriod.SAME_DAY_NEXT_MONTH
-				Return EldeLin.enuPeriodicity.MONTHLY
-			Case enuSeasonalityFloatingPeriod.SAME_DAY_NEXT_YEAR
-				Return EldeLin.enuPeriodicity.YEARLY
-			Case enuSeasonalityFloatingPeriod.SAME_DAY_NEXT_WEEK
-				Return EldeLin.enuPeriodicity.WEEKLY
-			Case enuSeasonalityFloatingPeriod.NEXT_DAY
-				Return EldeLin.enuPeriodicity.DAILY
-			Case enuSeasonalityFloatingPeriod.NEXT_HOUR
-				Return EldeLin.enuPeriodicity.HOURLY
+			Case enuSeasonalityFloatingPeriod.enuMonthly
+				Return EldeLin.enuPeriodicity.enuPeriodMonthly
+			Case enuSeasonalityFloatingPeriod.enuYearly
+				Return EldeLin.enuPeriodicity.enuPeriodYearly
+			Case enuSeasonalityFloatingPeriod.enuWeekly
+				Return EldeLin.enuPeriodicity.enuPeriodWeekly
+			Case enuSeasonalityFloatingPeriod.enuDaily
+				Return EldeLin.enuPeriodicity.enuPeriodDaily
 			Case Else
 				' Any unlisted value throws, including numbers cast into the enum; CStr gives the
 				' numeric value, not the member name.

@@ -4,11 +4,6 @@ Imports System.Math
 Partial Public Class CIndicatorLib
     Inherits CIndicatorLibBase
 
-    ''' <summary>
-    ''' This is the most negative finite Single. It marks records that have no value, and
-    ''' indMovingSum treats inputs equal to it as missing.
-    ''' </summary>
-    Private Const FLT_FLOOR As Single = -3.4028235E+38
 
     Public Overrides Function indCommoditySelectionIndex(ByVal nStartRec As Integer, ByVal nNumRec As Integer, ByRef afHigh() As Single, ByRef afLow() As Single, ByRef afClose() As Single, ByVal dMargin As Double, ByVal dPriceFactor As Double, ByVal nPeriods As Integer, ByVal fCommission As Single, ByRef afCommSelIndex() As Single) As Boolean
         Dim sngClearingMargin As Single, sngPriceFactor As Single

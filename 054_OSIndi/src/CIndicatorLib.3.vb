@@ -234,7 +234,7 @@ Partial Public Class CIndicatorLib
 				' eSingle smooths the per-bar ratio target/reference with an EMA. Other units
 				' compare nPeriods-bar growth. For example, target 100 to 110 and reference 100 to
 				' 105 give 1.1/1.05 ≈ 1.048.
-				If nUnitType = enuUnitType.eSingle Then
+				If nUnitType = enuUnitType.enuUnitPrice Then
 					' Starts at index 0 rather than nStartRec, so the closes must be populated
 					' from 0.
 					For i = 0 To nStartRec + nNumRec - 1

@@ -9,11 +9,6 @@ Partial Public Class CIndicatorLib
 #Region "Interface module for all indicators (v 1.1.22.0)"
 
 #Region "Private constants"
-    ''' <summary>
-    ''' This is the lowest finite Single, equal to -Single.MaxValue. It marks bars before the first
-    ''' full window in the variance and covariance output.
-    ''' </summary>
-    Private Const FLT_FLOOR As Single = -3.4028235E+38F
 #End Region
 
 #Region "Overrides"

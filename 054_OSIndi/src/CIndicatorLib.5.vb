@@ -9,7 +9,6 @@ Partial Public Class CIndicatorLib
 #Region "The Original Custom Indicators"
 
 
-	Private Const FLT_FLOOR As Single = -3.4028235E+38 ' Smaller float numbers designate an error
 	''' <summary>
 	''' Tracks the most recent confirmed peak and valley for each record. anPeaks(i) and
 	''' anValleys(i) receive that extreme's index, or -1 while none is known. A candidate at k is

@@ -13,12 +13,6 @@ Imports System.Collections.Generic
 Partial Public Class CIndicatorLib
     Inherits EldeLin.CIndicatorLibBase
 
-    ''' <summary>
-    ''' Lowest finite Single value, equal to Single.MinValue. Output slots that hold no computed
-    ''' value are filled with it, and indForceIndex treats a close equal to it as a bar with no
-    ''' price. These are exact comparisons, so the constant must keep exactly this value.
-    ''' </summary>
-    Private Const FLT_FLOOR As Single = -3.4028235E+38
 
 
     ''''''''''''
@@ -865,8 +859,8 @@ Function_Exit:
                         ' this test. A value that matches no Case below leaves every abGap flag
                         ' False, so all counts are 0. Any failed check in this nested chain leaves
                         ' bRetVal False and afCount untouched.
-                        If enuUnits >= EldeLin.enuPriceUnit.enuPoints And _
-                            enuUnits <= EldeLin.enuPriceUnit.enuAbsolute Then
+                        If enuUnits >= EldeLin.enuPriceUnit.enuPriceUnitATR And _
+                            enuUnits <= EldeLin.enuPriceUnit.enuPriceUnitPoints Then
                             If nPeriod >= 1 And nATRPeriod >= 1 Then
 
                                 'Make sure that the afCount array is large enough
@@ -892,7 +886,7 @@ Function_Exit:
                                 'Loop that calculates the gap ups and downs for
                                 'the given units
                                 Select Case enuUnits
-                                    Case EldeLin.enuPriceUnit.enuPoints
+                                    Case EldeLin.enuPriceUnit.enuPriceUnitATR
                                         'Calculation of the Average True Range
                                         If indWildersVolatility(nStartRec, nNumRec, _
                                              afHigh, afLow, afClose, nATRPeriod, afATR) Then
@@ -918,7 +912,7 @@ Function_Exit:
                                             bRetVal = False
                                             GoTo Function_Exit
                                         End If
-                                    Case EldeLin.enuPriceUnit.enuPercentage
+                                    Case EldeLin.enuPriceUnit.enuPriceUnitPercent
                                         'Calculation of the percentage value as used
                                         fGap = fValue / 100
 
@@ -931,7 +925,7 @@ Function_Exit:
                                             ' 102 and a close above 100 for a gap up.
                                             abGap(i) = (bCountGapUp And (afOpen(i) - afHigh(i - 1)) > (afHigh(i - 1) * fGap)) And (afClose(i) > afHigh(i - 1)) Or (bCountGapDown And (afLow(i - 1) - afOpen(i)) > (afLow(i - 1) * fGap)) And (afClose(i) < afLow(i - 1))
                                         Next
-                                    Case EldeLin.enuPriceUnit.enuAbsolute
+                                    Case EldeLin.enuPriceUnit.enuPriceUnitPoints
                                         fGap = fValue
 
                                         'Check for gap up

@@ -5,10 +5,6 @@ Imports System.Runtime.InteropServices
 Partial Public Class CIndicatorLib
     Inherits CIndicatorLibBase
 
-    ''' <summary>
-    ''' Marks "no value" in output arrays. Single.MinValue keeps it below any real price.
-    ''' </summary>
-    Private Const FLT_FLOOR As Single = Single.MinValue
 
     Public Overrides Function indKeltnerChannel _
         (ByVal lStartRec As Integer, _

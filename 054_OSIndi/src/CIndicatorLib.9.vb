@@ -14,7 +14,6 @@ Partial Public Class CIndicatorLib
 
     'Technical indicators
 
-    Private Const FLT_FLOOR As Single = -3.4028235E+38F
 #End Region '  Class Constants
 
 #Region " Support Indicators "

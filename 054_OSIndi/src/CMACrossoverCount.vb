@@ -79,7 +79,7 @@ Public NotInheritable Class CMACrossoverCount
             Next nPos
             ' The indicator is passed as the bounds, so the 100 line is placed on the indicator's
             ' scale.
-            Call oPlot.PlotFullIndicator(CInt(Me.ParameterValue(0)), oDP.NumRec - 1, afIndicatorTraverse, Color.Gray.ToArgb, enuLineStyle.Solid, 1, afIndicator, afIndicator)
+            Call oPlot.PlotFullIndicator(CInt(Me.ParameterValue(0)), oDP.NumRec - 1, afIndicatorTraverse, Color.Gray.ToArgb, enuLineStyle.enuLineStyleSolid, 1, afIndicator, afIndicator)
 
         Catch eError As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeError)
             LogError(eError, Err.Number, Err.Description, eError.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeError, False)

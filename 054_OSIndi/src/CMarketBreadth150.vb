@@ -18,7 +18,7 @@ Public Class CMarketBreadth150
         Try
 
             ' The tick count 3 must match the lengths of the value and label arrays.
-            Call oPlot.PlotFullScaleCustom(3, New Single() {0, 50, 100}, New String() {"0", "50", "100"}, afMinIndicator, afMaxIndicator, False, oPlot.Palette(enuPCDPalette.IndicatorScaleOnly))
+            Call oPlot.PlotFullScaleCustom(3, New Single() {0, 50, 100}, New String() {"0", "50", "100"}, afMinIndicator, afMaxIndicator, False, oPlot.Palette(enuPCDPalette.enuPalScale))
 
         Catch eError As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeError)
             LogError(eError, Err.Number, Err.Description, eError.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeError, False)

@@ -19,7 +19,7 @@ Public Class CMarketBreadth200
 		Try
 
 			'# Added possible plot values: 0, 50, 100.
-			oPlot.PlotFullScaleCustom(3, New Single() {0.0F, 50.0F, 100.0F}, New String() {"0", "50", "100"}, afMinIndicator, afMaxIndicator, False, oPlot.Palette(enuPCDPalette.Default2))
+			oPlot.PlotFullScaleCustom(3, New Single() {0.0F, 50.0F, 100.0F}, New String() {"0", "50", "100"}, afMinIndicator, afMaxIndicator, False, oPlot.Palette(enuPCDPalette.enuPalScale))
 
 		Catch oEx As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sERROR_SOURCE)
 			LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sERROR_SOURCE, False)

@@ -21,7 +21,7 @@ Public Class CMarketBreadthARMS
 		Try
 
 			'# Added possible plot value: 1.
-			oPlot.PlotFullScaleCustom(1, New Single() {1.0F}, New String() {"1"}, afMinIndicator, afMaxIndicator, True, oPlot.Palette(enuPCDPalette.Default2))
+			oPlot.PlotFullScaleCustom(1, New Single() {1.0F}, New String() {"1"}, afMinIndicator, afMaxIndicator, True, oPlot.Palette(enuPCDPalette.enuPalScale))
 
 		Catch oEx As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sERROR_SOURCE)
 			LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sERROR_SOURCE, False)

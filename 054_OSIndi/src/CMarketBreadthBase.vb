@@ -110,7 +110,7 @@ Public MustInherit Class CMarketBreadthBase
 			enuExchange = mafParamValue(0)
 			If mbSmoothIt = True Then nPeriods = mafParamValue(1)
 		Else
-			enuExchange = enuMarketBreadthExchange.eNone
+			enuExchange = enuMarketBreadthExchange.enuGlobal
 			If mbSmoothIt = True Then nPeriods = mafParamValue(0)
 		End If
 

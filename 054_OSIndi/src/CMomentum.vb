@@ -33,7 +33,7 @@ Public NotInheritable Class CMomentum
 
                     ' The count, the values and the labels must agree: one split at 100, labelled
                     ' "100".
-                    oPlot.PlotFullScaleCustom(CType(1, Short), afSplitIrd, asSplitLabel, afIrd, afIrd, True, oPlot.Palette(EldeLin.enuPCDPalette.ScaleLine))
+                    oPlot.PlotFullScaleCustom(CType(1, Short), afSplitIrd, asSplitLabel, afIrd, afIrd, True, oPlot.Palette(EldeLin.enuPCDPalette.enuPalScale))
 
                 End If
 

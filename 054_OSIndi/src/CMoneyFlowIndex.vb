@@ -41,7 +41,7 @@ Public NotInheritable Class CMoneyFlowIndex
                     asSplitLabel(1) = "20"
                     asSplitLabel(0) = "0"
 
-                    oPlot.PlotFullScaleCustom(CType(4, Short), afSplitIrd, asSplitLabel, afIrd, afIrd, False, oPlot.Palette(EldeLin.enuPCDPalette.ScaleLine))
+                    oPlot.PlotFullScaleCustom(CType(4, Short), afSplitIrd, asSplitLabel, afIrd, afIrd, False, oPlot.Palette(EldeLin.enuPCDPalette.enuPalScale))
 
                 End If
 

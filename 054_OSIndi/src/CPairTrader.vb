@@ -116,10 +116,10 @@ Public Class CPairTrader
             oPlot.PlotFullScaleAuto(afValueLo, afValueHi)
 
             ' Now we need to add the name of the stock
-            Call oPlot.PlotFullText(1, fMin, "-" & moDP.PairDP1.Symbol, afValueLo, afValueHi, oGM.TextWidth("-" & moDP.PairDP1.Symbol), oGM.TextHeight("-" & moDP.PairDP1.Symbol), manLineColor(0), Nothing, EldeLin.enuTextFormat.Left)
+            Call oPlot.PlotFullText(1, fMin, "-" & moDP.PairDP1.Symbol, afValueLo, afValueHi, oGM.TextWidth("-" & moDP.PairDP1.Symbol), oGM.TextHeight("-" & moDP.PairDP1.Symbol), manLineColor(0), Nothing, EldeLin.enuTextFormat.enuTextFormatLeft)
 
             'Now the second symbol
-            Call oPlot.PlotFullText(CInt(1 + oGM.TextWidth("-" & moDP.PairDP1.Symbol)), fMin, "-" & moDP.PairDP2.Symbol, afValueLo, afValueHi, oGM.TextWidth("-" & moDP.PairDP2.Symbol), oGM.TextHeight("-" & moDP.PairDP2.Symbol), manLineColor(1), Nothing, EldeLin.enuTextFormat.Left)
+            Call oPlot.PlotFullText(CInt(1 + oGM.TextWidth("-" & moDP.PairDP1.Symbol)), fMin, "-" & moDP.PairDP2.Symbol, afValueLo, afValueHi, oGM.TextWidth("-" & moDP.PairDP2.Symbol), oGM.TextHeight("-" & moDP.PairDP2.Symbol), manLineColor(1), Nothing, EldeLin.enuTextFormat.enuTextFormatLeft)
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)

@@ -77,7 +77,7 @@ Partial Public NotInheritable Class CPointAndFigure
             asIndiParam = New Single() {ParameterValue(0), ParameterValue(1), ParameterValue(2), -1}
             ' The parameter array holds price type, box size, reversal and a fixed -1. The
             ' calculation is requested for the short term.
-            oCalc = CType(oDP, COTDPBase).GetDPCalculation(enuDPCalculationType.PointAndFigure, enuTerm.tShort, asIndiParam)
+            oCalc = CType(oDP, COTDPBase).GetDPCalculation(enuDPCalculationType.enuDPCalculationTypePointAndFigure, enuTerm.enuTermShort, asIndiParam)
             oCalc.PointAndFigureData(atPNF, nNumPNF, atPNFBox, nNumBox, aPNFGrid)
 
             ' This stops only when both counts are zero. Data with columns but no boxes, or boxes
@@ -177,6 +177,38 @@ Partial Public NotInheritable Class CPointAndFigure
         End Get
 
     End Property
+
+    '--------------------------------------------------------------------------------------------------------------------------
+    ' Draws each column as a vertical run of boxes in its slot of the chart, X columns in the long-signal colour and O
+    ' columns in the short-signal colour, on the box-number scale PlotPNFScale sets up.
+    Private Sub PlotPNF(ByVal nStartRec As Integer, ByVal nNumRec As Integer, ByVal oDP As CNSDPBase, ByVal oPlot As CSystemPlotBase,
+                        ByVal nAlignPriceNdx As Integer, ByVal nAlignPNFNdx As Integer,
+                        ByVal atColumns() As CPNFColumn, ByVal nNumColumns As Integer, ByVal atBoxes() As CPNFBox, ByVal nNumBoxes As Integer,
+                        ByVal aGrid()() As Single, ByVal ePlotType As enuSystemPlotType)
+
+        If oPlot Is Nothing Or nNumColumns <= 0 Or ePlotType = enuSystemPlotType.enuSystemPlotTypeNone Then Exit Sub
+
+        Dim anMinMaxBox(1) As Integer
+        Dim nColumn As Integer
+        anMinMaxBox(mnLOW) = atColumns(0).anBox(mnLOW)
+        anMinMaxBox(mnHIGH) = atColumns(0).anBox(mnHIGH)
+        For nColumn = 1 To nNumColumns - 1
+            anMinMaxBox(mnLOW) = Math.Min(anMinMaxBox(mnLOW), atColumns(nColumn).anBox(mnLOW))
+            anMinMaxBox(mnHIGH) = Math.Max(anMinMaxBox(mnHIGH), atColumns(nColumn).anBox(mnHIGH))
+        Next
+
+        Dim nPNFColWidth, nPNFOffset As Integer
+        Dim afMin() As Single = Nothing, afMax() As Single = Nothing
+        PNFWidthAndOffset(nNumColumns, nAlignPriceNdx, nAlignPNFNdx, nNumRec, nPNFColWidth, nPNFOffset)
+        PlotPNFScale(nStartRec, nNumRec, oPlot, atColumns, nNumColumns, anMinMaxBox, afMin, afMax, nPNFColWidth, nPNFOffset, False, ParameterValue(1))
+
+        For nColumn = 0 To nNumColumns - 1
+            Dim nX As Integer = nStartRec + nPNFOffset + nColumn * nPNFColWidth + nPNFColWidth \ 2
+            Dim lColor As Integer = oPlot.Palette(If(atColumns(nColumn).nDirection = enuDirection.enuDirectionUp, enuPCDPalette.enuPalSigLong, enuPCDPalette.enuPalSigShort))
+            oPlot.PlotFullLine(nX, atColumns(nColumn).anBox(mnLOW), nX, atColumns(nColumn).anBox(mnHIGH) + 1, lColor, enuLineStyle.enuLineStyleSolid, CShort(Math.Max(1, nPNFColWidth - 1)), afMin, afMax)
+        Next
+
+    End Sub
 
     '--------------------------------------------------------------------------------------------------------------------------
     ' Meant for static chart
@@ -300,7 +332,7 @@ Partial Public NotInheritable Class CPointAndFigure
                                   afMin,
                                   afMax,
                                   False,
-                                  oPlot.Palette(enuPCDPalette.yCOLORIND_LIGHT_GRAY))
+                                  oPlot.Palette(enuPCDPalette.enuPalGridlines))
 
     End Sub
     '--------------------------------------------------------------------------------------------------------------------------

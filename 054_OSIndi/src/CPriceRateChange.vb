@@ -87,8 +87,8 @@ Public NotInheritable Class CPriceRateChange
                         asBandValue, _
                         aszBandLineName, _
                         afPriceRateOfChange, _
-                        afPriceRateOfChange, , _
-                        oPlot.Palette(enuPCDPalette.lpRED))
+                        afPriceRateOfChange, False, _
+                        oPlot.Palette(enuPCDPalette.enuPalSigShort))
 
             End If
 

@@ -119,8 +119,8 @@ Public NotInheritable Class CRelStrengthIndex
                         asBandValue, _
                         aszBandLineName, _
                         afLineLow, _
-                        afLineHigh, , _
-                        oPlot.Palette(enuPCDPalette.lpRED))
+                        afLineHigh, False, _
+                        oPlot.Palette(enuPCDPalette.enuPalSigShort))
 
             End If
 

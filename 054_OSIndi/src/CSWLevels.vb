@@ -23,6 +23,14 @@ Public Class CSWLevels
     ''' </summary>
     Private mbLeaveDBOpen As Boolean
 
+    ''' <summary>
+    ''' The store reads the Jet database at sDatabasePath; symbols are loaded as they are asked for.
+    ''' </summary>
+    Public Sub New(ByVal sDatabasePath As String)
+        moSWLevelData = New SortedList
+        moSWLevelsConn = New CADOConnection(CADOConnection.FormatDSNJET(sDatabasePath))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Const sPROC As String = "CSWLevels.Dispose"
 

@@ -155,8 +155,8 @@ Public NotInheritable Class CScanCount
             ' Get start and end dates - these are the dates only...in terms
             ' of the requested time periods
             '
-            dStartDate = oDP.TradePeriod(enuPeriodicity.teDaily, 1).DateBarsAfter(oDP.Date(oDP.NumRec - 1), -nPeriods).Date
-            dEndDate = oDP.TradePeriod(enuPeriodicity.teDaily, 1).MakeTradeDate(oDP.Date(oDP.NumRec - 1)).Date
+            dStartDate = oDP.TradePeriod(enuPeriodicity.enuPeriodDaily, 1).DateBarsAfter(oDP.Date(oDP.NumRec - 1), -nPeriods).Date
+            dEndDate = oDP.TradePeriod(enuPeriodicity.enuPeriodDaily, 1).MakeTradeDate(oDP.Date(oDP.NumRec - 1)).Date
             
             '
             ' Get the scan data from the DB. If all necessary data
@@ -179,7 +179,7 @@ Public NotInheritable Class CScanCount
                     '
                     sSQL = String.Format("SELECT MIN(Date) AS MinDate, MAX(Date) AS MaxDate FROM [DynamicScanCounts] WHERE [List]='{0}'", SQLFixup(sListId))
 
-                    Using oRS As OleDbDataReader = oDB.GetDataReader(sSQL)
+                    Using oRS As Common.DbDataReader = oDB.GetDataReader(sSQL)
                         ' An aggregate query always returns one row. MinDate is DBNull only when
                         ' the list has no rows, and then MaxDate is DBNull too.
                         oRS.Read()
@@ -259,7 +259,7 @@ Public NotInheritable Class CScanCount
                 "ORDER BY [Date]",
             SQLFixup(sScanId), DateFormatToUS(dStartDate.Date), DateFormatToUS(dEndDate.Date))
 
-        Using oRS As OleDbDataReader = oDB.GetDataReader(sSQL)
+        Using oRS As Common.DbDataReader = oDB.GetDataReader(sSQL)
             Do While (oRS.Read)
                 dDate = CDate(oRS("Date"))
 

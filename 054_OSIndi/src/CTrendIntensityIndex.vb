@@ -53,14 +53,14 @@ Public NotInheritable Class CTrendIntensityIndex
                     astrIncrement(1) = "20"
                     oPlot.PlotFullScaleCustom(2, afMinMaxData, _
                                               astrIncrement, afLowerScale, afUpperScale, _
-                                           False, oPlot.Palette(enuPCDPalette.enuPCDPScales))
+                                           False, oPlot.Palette(enuPCDPalette.enuPalScale))
                 End If
             End With
         Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sMsg)
             ' Reached only when FilterNativeException accepts the exception; any other exception
             ' propagates out of the method.
             modOTError.LogError(ex, Err.Number, Err.Description, _
-                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg))
+                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg), False)
         End Try
     End Sub
 
@@ -93,7 +93,7 @@ Public NotInheritable Class CTrendIntensityIndex
             ValidParameters = True
         Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sMsg)
             modOTError.LogError(ex, Err.Number, Err.Description, _
-                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg))
+                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg), False)
         End Try
     End Function
 
@@ -117,7 +117,7 @@ Public NotInheritable Class CTrendIntensityIndex
             End With
         Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sMsg)
             modOTError.LogError(ex, Err.Number, Err.Description, _
-                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg))
+                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg), False)
         End Try
     End Function
 
@@ -138,7 +138,7 @@ Public NotInheritable Class CTrendIntensityIndex
             GetCustomScale = True
         Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sMsg)
             modOTError.LogError(ex, Err.Number, Err.Description, _
-                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg))
+                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg), False)
         End Try
     End Function
 End Class

@@ -35,7 +35,7 @@ Public NotInheritable Class CTriangularMovingAverage
             End With
         Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sMsg)
             modOTError.LogError(ex, Err.Number, Err.Description, _
-                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg))
+                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg), False)
         End Try
     End Sub
 
@@ -54,7 +54,7 @@ Public NotInheritable Class CTriangularMovingAverage
             ValidParameters = True
         Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sMsg)
             modOTError.LogError(ex, Err.Number, Err.Description, _
-                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg))
+                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg), False)
         End Try
     End Function
 
@@ -76,7 +76,7 @@ Public NotInheritable Class CTriangularMovingAverage
             End With
         Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sMsg)
             modOTError.LogError(ex, Err.Number, Err.Description, _
-                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg))
+                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg), False)
         End Try
     End Function
 End Class

@@ -40,7 +40,7 @@ Public NotInheritable Class CTrix
             End With
         Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sMsg)
             modOTError.LogError(ex, Err.Number, Err.Description, _
-                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg))
+                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg), False)
         End Try
     End Sub
 
@@ -59,7 +59,7 @@ Public NotInheritable Class CTrix
             ValidParameters = True
         Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sMsg)
             modOTError.LogError(ex, Err.Number, Err.Description, _
-                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg))
+                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg), False)
         End Try
     End Function
 
@@ -84,7 +84,7 @@ Public NotInheritable Class CTrix
             ' The function then returns whatever GetEntryFilterData already held, which is False
             ' if the calculation call itself threw.
             modOTError.LogError(ex, Err.Number, Err.Description, _
-                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg))
+                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg), False)
         End Try
     End Function
 End Class

@@ -36,7 +36,7 @@ Public NotInheritable Class CTrixMomentum
             End With
         Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sMsg)
             modOTError.LogError(ex, Err.Number, Err.Description, _
-                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg))
+                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg), False)
         End Try
     End Sub
 
@@ -54,7 +54,7 @@ Public NotInheritable Class CTrixMomentum
             ValidParameters = True
         Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sMsg)
             modOTError.LogError(ex, Err.Number, Err.Description, _
-                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg))
+                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg), False)
         End Try
     End Function
 
@@ -79,7 +79,7 @@ Public NotInheritable Class CTrixMomentum
             ' The function then returns whatever GetEntryFilterData already held, which is False
             ' if the calculation call itself threw.
             modOTError.LogError(ex, Err.Number, Err.Description, _
-                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg))
+                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg), False)
         End Try
     End Function
 End Class

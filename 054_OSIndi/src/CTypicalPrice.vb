@@ -33,7 +33,7 @@ Public NotInheritable Class CTypicalPrice
             End With
         Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sMsg)
             modOTError.LogError(ex, Err.Number, Err.Description, _
-                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg))
+                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg), False)
         End Try
     End Sub
 
@@ -47,7 +47,7 @@ Public NotInheritable Class CTypicalPrice
             ValidParameters = True
         Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sMsg)
             modOTError.LogError(ex, Err.Number, Err.Description, _
-                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg))
+                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg), False)
         End Try
     End Function
 
@@ -72,7 +72,7 @@ Public NotInheritable Class CTypicalPrice
             ' The function then returns whatever GetEntryFilterData already held, which is False
             ' if the calculation call itself threw.
             modOTError.LogError(ex, Err.Number, Err.Description, _
-                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg))
+                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg), False)
         End Try
     End Function
 End Class

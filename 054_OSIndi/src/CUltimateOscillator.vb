@@ -45,12 +45,12 @@ Public NotInheritable Class CUltimateOscillator
 
                     ' Plot the custom scale
                     oPlot.PlotFullScaleCustom(1, afIncrements, _
-                                              strIncrements, afData, afData, True, oPlot.Palette(enuPCDPalette.enuPCDPScales))
+                                              strIncrements, afData, afData, True, oPlot.Palette(enuPCDPalette.enuPalScale))
                 End If
             End With
         Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sMsg)
             modOTError.LogError(ex, Err.Number, Err.Description, _
-                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg))
+                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg), False)
         End Try
     End Sub
 
@@ -77,7 +77,7 @@ Public NotInheritable Class CUltimateOscillator
             ValidParameters = True
         Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sMsg)
             modOTError.LogError(ex, Err.Number, Err.Description, _
-                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg))
+                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg), False)
         End Try
     End Function
 
@@ -103,7 +103,7 @@ Public NotInheritable Class CUltimateOscillator
             ' The function then returns whatever GetEntryFilterData already held, which is False
             ' if the calculation call itself threw.
             modOTError.LogError(ex, Err.Number, Err.Description, _
-                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg))
+                (ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg), False)
         End Try
     End Function
 End Class

@@ -43,7 +43,7 @@ Public NotInheritable Class CVolatilityBreakout : Inherits EldeLin.CIndicatorBas
                     sScaleText(1) = CStr(0.5)
                     sScaleText(2) = CStr(0)
                     sScaleText(3) = CStr(-0.5)
-                    Call oPlot.PlotFullScaleCustom(5, afScaleValues, sScaleText, afAvgDiff, afAvgDiff, False, oPlot.Palette(EldeLin.enuPCDPalette.Neutral))
+                    Call oPlot.PlotFullScaleCustom(5, afScaleValues, sScaleText, afAvgDiff, afAvgDiff, False, oPlot.Palette(EldeLin.enuPCDPalette.enuPalScale))
                 End If
 
             End With

@@ -60,9 +60,6 @@ Public NotInheritable Class CVotedSignalsInd
             ' Without a vote source there are no markers to draw.
             If oSignals Is Nothing Then Exit Sub
 
-            ' Nothing is plotted in TRANSLATOR mode.
-            If goGlobals.Mode = enuMode.TRANSLATOR Then Exit Sub
-
             ' A fresh collection is made on each call, so markers from an earlier plot are not
             ' carried over.
             Dim fisigVotedSignals As New CSignals
@@ -149,16 +146,16 @@ Public NotInheritable Class CVotedSignalsInd
                 ' Signal codes that map to neither BUY nor SELL are skipped without a marker.
                 SiDir = modSignals.SignalEnum(anSignal(nCount))
 
-                If SiDir = enuSignals.BUY Then '   -- look for buy signals
+                If SiDir = enuSignals.enuSignalsLong Then '   -- look for buy signals
 
                     ' Buy markers sit at the bar low and sell markers at the bar high, both at
                     ' the signal date. The price arrays are read at the vote index nCount, so
                     ' they need at least nVotes entries.
-                    oPlotSignals.AddSignalToPlot(enuSignals.BUY, anDateNum(nCount), afLow(nCount), enuPCDChartZone.ctzPRICE)
+                    oPlotSignals.AddSignalToPlot(enuSignals.enuSignalsLong, anDateNum(nCount), afLow(nCount), enuPCDChartZone.enuChartZonePricePlot)
 
-                ElseIf SiDir = enuSignals.SELL Then '   -- look for sell signals
+                ElseIf SiDir = enuSignals.enuSignalsShort Then '   -- look for sell signals
 
-                    oPlotSignals.AddSignalToPlot(enuSignals.SELL, anDateNum(nCount), afHigh(nCount), enuPCDChartZone.ctzPRICE)
+                    oPlotSignals.AddSignalToPlot(enuSignals.enuSignalsShort, anDateNum(nCount), afHigh(nCount), enuPCDChartZone.enuChartZonePricePlot)
 
                 End If
 

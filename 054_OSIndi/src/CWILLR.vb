@@ -46,7 +46,7 @@ Public NotInheritable Class CWILLR
 
                     ' If a scale line is added, the count, both array bounds and the matching
                     ' titles must all change together.
-                    oPlot.PlotFullScaleCustom(CShort(2), afScaleValues, asScaleTitles, fIndicator, fIndicator, False, oPlot.Palette(EldeLin.enuPCDPalette.pcdPlotSecondary))
+                    oPlot.PlotFullScaleCustom(CShort(2), afScaleValues, asScaleTitles, fIndicator, fIndicator, False, oPlot.Palette(EldeLin.enuPCDPalette.enuPalSysplot2))
                 End If
 			End With
 

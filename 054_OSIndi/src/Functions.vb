@@ -466,7 +466,7 @@ ExitProc:
         Dim afParams() As Single = {mafParamValue(0)}
 
         With oDP
-            oCalc = .GetDPCalculation(enuDPCalculationType.PeaksAndValleys, enuTerm.ZigZagTerm, afParams)
+            oCalc = .GetDPCalculation(enuDPCalculationType.enuDPCalculationTypePivotPoints, enuTerm.enuTermShort, afParams)
             With oCalc
                 ' Index 0 holds peak bar numbers and index 1 holds valley bar numbers, each with
                 ' its own count.

@@ -44,7 +44,7 @@ Public NotInheritable Class CStochastics
 					asScaleLabels(2) = "80"
 					asScaleLabels(1) = "20"
 					asScaleLabels(0) = "0"
-					oPlot.PlotFullScaleCustom(4, afScaleValues, asScaleLabels, afMinArray, afMaxArray, False, oPlot.Palette(EldeLin.enuPCDPalette.Main))
+					oPlot.PlotFullScaleCustom(4, afScaleValues, asScaleLabels, afMinArray, afMaxArray, False, oPlot.Palette(EldeLin.enuPCDPalette.enuPalScale))
 				End If
 			End With
 

@@ -195,8 +195,8 @@ Public NotInheritable Class CCalc_DynamicTarget
         Dim sNativeStack As String = String.Empty
         Try
             Select Case nArrayIndex
-            Case 0 : ArrayType = enumCalculationArrayType.Single
-            Case 1 : ArrayType = enumCalculationArrayType.Single
+            Case 0 : ArrayType = enumCalculationArrayType.cat_Single
+            Case 1 : ArrayType = enumCalculationArrayType.cat_Single
             Case Else
                 Throw New System.ArgumentOutOfRangeException("nArrayIndex", nArrayIndex, "Invalid argument value to ArrayType()")
             End Select
@@ -398,7 +398,7 @@ Public NotInheritable Class CCalc_DynamicTarget
             ' Sensitivity, so All Cycles changes the parameters passed. It is recalculated only
             ' when its record count differs from the data, and this study stops if it still does
             ' not match.
-            oATR = oDP.GetDPCalculation(enuDPCalculationType.dpcATR, enuTerm.dpBest, New Single() {mnATRPeriods, lPivotsPerCycle, _
+            oATR = oDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationWildersPivots, enuTerm.enuTermNone, New Single() {mnATRPeriods, lPivotsPerCycle, _
               mfPivotSense})
             If oATR.ArrayNumRec(0) <> oDP.NumRec Then
                 Call oATR.Calculate(oDP, 0)

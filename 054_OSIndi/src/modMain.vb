@@ -504,7 +504,7 @@ Friend Module modMain
     ''' valley, a valley once the high rises fPercent above the lowest low since the last peak.
     ''' </summary>
     Friend Function indZigZagOldCPP(ByRef fHigh As Single, ByRef fLow As Single, ByVal fPercent As Single, ByRef nPeaks As Integer, ByRef nValleys As Integer, ByVal nNumRec As Integer) As Integer
-        If nNumRec <= 0 Or fPercent <= 0 Then Return 0
+        If nNumRec <= 0 Or fPercent < 0 Then Return 0
         Dim afH() As Single = Slice(fHigh, nNumRec), afL() As Single = Slice(fLow, nNumRec)
         Dim nPeak As Integer = -1, nValley As Integer = -1
         Dim nHi As Integer = 0, nLo As Integer = 0, nDir As Integer = 0

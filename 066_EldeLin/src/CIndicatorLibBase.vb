@@ -18,6 +18,10 @@ Public MustInherit Class CIndicatorLibBase
   enuNYSE
   enuNASDAQ
   enuAMEX
+  enuCBOE
+  enuCBOEMidCap
+  enuCBOENASDAQ
+  enuCBOERussell2000
  End Enum
 
  ''' <summary>

@@ -15,8 +15,18 @@ Public MustInherit Class CVoteLineBase
    ''' The five arrays are ByRef, so an implementation can replace them with arrays of its own
    ''' size.
    ''' </summary>
-   Public MustOverride Function VotedSignals(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short,
+   Public Overloads MustOverride Function VotedSignals(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short,
                                           ByRef anSig() As Integer, ByRef anRec() As Integer, ByRef atPatternInfo() As TypePatternSystemInfo, ByRef anLongScore() As Short, ByRef anShortScore() As Short) As Integer Implements INSVoteLine.VotedSignals
+
+   ''' <summary>
+   ''' The signals and their records alone; the pattern information and scores are dropped.
+   ''' </summary>
+   Public Overloads Function VotedSignals(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByRef anSig() As Integer, ByRef anRec() As Integer) As Integer
+      Dim atPatternInfo() As TypePatternSystemInfo = Nothing
+      Dim anLongScore() As Short = Nothing
+      Dim anShortScore() As Short = Nothing
+      Return VotedSignals(nPeriodicity, nCompression, anSig, anRec, atPatternInfo, anLongScore, anShortScore)
+   End Function
 
    Public MustOverride Sub VotedStatistics(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByRef TSTATS As TSTATS) Implements INSVoteLine.VotedStatistics
 End Class

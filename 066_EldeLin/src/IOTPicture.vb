@@ -30,7 +30,7 @@ Public Interface IOTPicture
     Function TextHeight(ByVal sText As String) As Single
     Function TextHeightEx(ByVal sText As String, ByVal oFont As Object) As Single
 
-    Sub DrawSignal(ByVal nSignal As enuSignals, ByVal fX As Single, ByVal fY As Single, ByVal fMultiplier As Single)
+    Sub DrawSignal(ByVal nSignal As enuSignals, ByVal fX As Single, ByVal fY As Single)
 
     Sub DrawBitmap(ByVal oPicture As Object, ByVal fX As Single, ByVal fY As Single, ByVal Width As Single, ByVal Height As Single, ByVal TransparentColor As Object)
 
@@ -151,6 +151,10 @@ Public Interface IOTPicture
 
     ' font
     Function GetGraphFont() As Object
+    ''' <summary>
+    ''' Releases a font taken from GetGraphFont; the two calls are paired.
+    ''' </summary>
+    Sub ResetGraphFont(ByVal oFont As Object)
 
     Sub SetGraphFont(ByVal oFont As Object)
 

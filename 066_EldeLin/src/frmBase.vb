@@ -61,7 +61,7 @@ Public Class frmBase
             ' A missing or bad resource is swallowed, so the form keeps its default icon.
             Try
                 ' Icon stream is found in the Commons, here in the same namespaces so that we can always find it
-                oStream = oCommonLib.GetType.Assembly.GetManifestResourceStream("DorbeTor.Form.ico")
+                oStream = oCommonLib.GetType.Assembly.GetManifestResourceStream("EldeLin.Form.ico")
                 Me.Icon = New System.Drawing.Icon(oStream)
             Catch ex As Exception
 

@@ -17,7 +17,6 @@ Public Module modOTError
   Private mbSilentReport As Boolean
   Private mbGlobalHandlersInitialized As Boolean
 
-  Private Declare Function GetCurrentThreadId Lib "kernel32" () As Integer
 
   '**************************************************************************************************************
 
@@ -446,7 +445,7 @@ Public Module modOTError
 
         sLogText = String.Format("{0} Error {1}: {2}." & vbCrLf & "Occured in routine - {3} .{4}" & vbCrLf & vbCrLf & "Process Sequence (" & msProductName & "): " & vbCrLf & "-----------------" & vbCrLf & "{5}" & _
                                  vbCrLf & "CurrentThreadId: Managed={6}, Non-managed={7}" & vbCrLf, Now.ToString, nError, sErrorDescription, sModule, sRoutine, sCallStack, _
-                                 sCurrentThreadId, GetCurrentThreadId())
+                                 sCurrentThreadId, AppDomain.GetCurrentThreadId())
         moLogFile.WriteLine(sLogText)
         If bTopRoutine And bSilent = False Then
           Report(sErrorDescription)
@@ -489,7 +488,7 @@ Public Module modOTError
     LogErrorInternal(ErrorData(System.Reflection.Assembly.GetCallingAssembly.FullName), oException, nError, sErrorDescription, oException.StackTrace, bTopRoutine, bSilent)
   End Sub
 
-  Public Sub LogError(ByVal oException As Exception, ByVal nError As Integer, ByVal sErrorDescription As String, ByVal sStack As String, ByVal bTopRoutine As Boolean)
+  Public Sub LogError(ByVal oException As Exception, ByVal nError As Integer, ByVal sErrorDescription As String, ByVal sStack As String, Optional ByVal bTopRoutine As Boolean = False)
     LogErrorInternal(ErrorData(System.Reflection.Assembly.GetCallingAssembly.FullName), oException, nError, sErrorDescription, sStack, bTopRoutine, mbSilentReport)
   End Sub
 

@@ -22,6 +22,7 @@ Public Class CHostMouse
     Public Property Pointer() As enuMousePointers Implements INSMouse.Pointer
     Public Property Dragging() As Boolean Implements INSMouse.Dragging
     Public Property DropSupported() As Boolean Implements INSMouse.DropSupported
+    Public Property Locked() As Boolean Implements INSMouse.Locked
 End Class
 
 ''' <summary>

@@ -43,6 +43,10 @@ Public Module Program
         Catch ex As HostException
             Console.Error.WriteLine("error: " & ex.Message)
             Return 2
+        Catch ex As Exception
+            ' A fault inside the plug-in or the libraries it calls.
+            Console.Error.WriteLine("failed: " & ex.ToString())
+            Return 3
         End Try
     End Function
 
@@ -110,6 +114,8 @@ Public Module Program
         End If
 
         Dim oPlottable As CPlottableBase = CType(oObject, CPlottableBase)
+        ' No symbol of its own: the plug-in works on the chart's bars.
+        oPlottable.SetSymbol("", "", "", enuSymbolType.enuSymbolTypeNotSet)
         SetParameters(oPlottable, asParams)
 
         Console.WriteLine("{0} ""{1}"" ({2}) on {3}: {4} bars {5:yyyy-MM-dd}..{6:yyyy-MM-dd}", sKind, oPlottable.Name, oType.FullName,

@@ -1,9 +1,5 @@
 ' Stands in for DAO (the Jet/Access COM data objects): DBEngine, Database and the enums, with the Jet SQL the suite
 ' passes translated for SQLite. An .mdb/.otd/.otp path is an SQLite file at that path. Only the members the suite calls.
-Imports System.Globalization
-Imports System.IO
-Imports System.Runtime.InteropServices
-Imports System.Linq
 
 Public Enum RecordsetTypeEnum
     dbOpenTable = 1
@@ -70,8 +66,8 @@ Public Class DBEngine
     End Sub
 End Class
 
-''' <summary>Jet's Left(text, n), which SQLite lacks.</summary>
-<SqliteFunction(Name:="LEFT", Arguments:=2, FuncType:=FunctionType.Scalar)>
+''' <summary>Jet's Left(text, n), which SQLite lacks (and where LEFT is a keyword).</summary>
+<SqliteFunction(Name:="JETLEFT", Arguments:=2, FuncType:=FunctionType.Scalar)>
 Friend Class JetLeft
     Inherits SqliteFunction
     Public Overrides Function Invoke(ByVal args() As Object) As Object
@@ -223,6 +219,8 @@ Public Class Database
         If oValue Is Nothing Then Return DBNull.Value
         If TypeOf oValue Is Boolean Then Return CInt(IIf(CBool(oValue), -1, 0))
         If TypeOf oValue Is Date Then Return FormatDate(CDate(oValue))
+        If TypeOf oValue Is [Enum] Then Return Convert.ToInt64(oValue)
+        If TypeOf oValue Is Char Then Return CStr(oValue)
         Return oValue
     End Function
 
@@ -291,7 +289,7 @@ Public Class Database
     End Function
 
 #Region "Jet SQL"
-    Private Shared ReadOnly masFunctions As String() = {"UCASE", "UPPER", "LCASE", "LOWER", "MID", "SUBSTR", "LEN", "LENGTH", "NZ", "IFNULL", "FIX", "TRUNC"}
+    Private Shared ReadOnly masFunctions As String() = {"UCASE", "UPPER", "LCASE", "LOWER", "MID", "SUBSTR", "LEN", "LENGTH", "NZ", "IFNULL", "FIX", "TRUNC", "LEFT", "JETLEFT"}
 
     ''' <summary>
     ''' Jet SQL to SQLite: drops a PARAMETERS clause, turns the named parameters into @pN (in the order of asParams),
@@ -380,7 +378,11 @@ Public Class Database
         Dim oIndex As Match = Regex.Match(sSQL, "^(\s*CREATE\s+(UNIQUE\s+)?INDEX\b.*?\))\s*WITH\b.*$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
         If oIndex.Success Then Return oIndex.Groups(1).Value
         Dim oAdd As Match = Regex.Match(sSQL, "^(\s*ALTER\s+TABLE\s+(?:\[[^\]]+\]|\w+)\s+ADD\s+(?:COLUMN\s+)?)(?!CONSTRAINT|PRIMARY)(.*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
-        If oAdd.Success Then Return oAdd.Groups(1).Value & ColumnDef(oAdd.Groups(2).Value, Nothing)
+        If oAdd.Success Then ' SQLite adds a NOT NULL column only with a default
+            Return oAdd.Groups(1).Value & ColumnDef(CStr(IIf(oAdd.Groups(2).Value.ToUpperInvariant().Contains("DEFAULT"), oAdd.Groups(2).Value, Regex.Replace(oAdd.Groups(2).Value, "\bNOT\s+NULL\b", "", RegexOptions.IgnoreCase))), Nothing)
+        End If
+        ' A column's type binds no values in SQLite, so changing it (as TEXT to MEMO) has nothing to do.
+        If Regex.IsMatch(sSQL, "^\s*ALTER\s+TABLE\s+(\[[^\]]+\]|\w+)\s+ALTER\s+COLUMN\b", RegexOptions.IgnoreCase) Then Return "SELECT 0"
         Dim oCreate As Match = Regex.Match(sSQL, "^\s*CREATE\s+TABLE\s+(\[[^\]]+\]|\w+)\s*\((.*)\)\s*$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
         If Not oCreate.Success Then Return sSQL
         Dim asParts As New List(Of String)

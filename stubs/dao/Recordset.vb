@@ -1,7 +1,5 @@
 ' Stands in for DAO (the Jet/Access COM data objects): Recordset and Field. A recordset reads its rows when opened; rows
 ' of a single-table query carry their SQLite rowid, so Edit, AddNew, Update and Delete write back to the table.
-Imports System.Globalization
-Imports System.Linq
 
 ''' <summary>A column: of a table definition or index, or of a recordset, whose current record's value Value reads.</summary>
 Public Class Field

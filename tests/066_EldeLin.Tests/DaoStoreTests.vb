@@ -1,5 +1,3 @@
-Imports System.IO
-
 ''' <summary>
 ''' The results and settings stores the suite keeps through DAO, on real files: tables made with Jet SQL and through
 ''' table definitions, a stored parameter query, Seek on an index and dynaset edits read back after reopening the file.
@@ -7,7 +5,7 @@ Imports System.IO
 Public Class DaoStoreTests
 
     Private Shared Function NewPath(ByVal sExtension As String) As String
-        Return Path.Combine(Path.GetTempPath(), "dao_" & Guid.NewGuid().ToString("N") & sExtension)
+        Return IO.Path.Combine(IO.Path.GetTempPath(), "dao_" & Guid.NewGuid().ToString("N") & sExtension)
     End Function
 
     <Fact>
@@ -46,7 +44,7 @@ Public Class DaoStoreTests
         Assert.Equal("RSI < 30", oRS.Fields("Condition").Value)
         oRS.Close()
         oDB.Close()
-        File.Delete(sPath)
+        IO.File.Delete(sPath)
     End Sub
 
     <Fact>
@@ -89,7 +87,7 @@ Public Class DaoStoreTests
         oRS.Close()
         Assert.Equal(1, oDB.OpenRecordset("Ini").RecordCount)
         oDB.Close()
-        File.Delete(sPath)
+        IO.File.Delete(sPath)
     End Sub
 
     <Fact>
@@ -127,7 +125,7 @@ Public Class DaoStoreTests
         oDB.TableDefs.Delete("ProfileLists")
         Assert.Equal(0, oDB.TableDefs.Count)
         oDB.Close()
-        File.Delete(sPath)
+        IO.File.Delete(sPath)
     End Sub
 
 End Class

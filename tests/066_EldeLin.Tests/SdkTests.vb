@@ -13,13 +13,11 @@ Public Class SdkTests
         Inherits CSignalsExBase
 
         Public Added As New List(Of Integer)
-        Public ThrowOnWalk As Boolean
         Private mnLast As enuSignals
 
         Public Overrides Property AcceptableSignals() As enumAcceptableSignals
 
         Public Overrides Function GetNextTradeEx(ByVal nStartRec As Integer, ByRef nEntryRec As Integer, ByRef nExitRec As Integer, ByRef nNextEntryRec As Integer, ByRef nLastExitRec As Integer, ByRef fEntryValue As Single, ByRef bLong As Boolean) As Boolean
-            If ThrowOnWalk Then Throw New InvalidOperationException("walk failed")
             If nStartRec >= Added.Count Then Return False
             nEntryRec = Added(nStartRec)
             nExitRec = nEntryRec + 1
@@ -134,20 +132,24 @@ Public Class SdkTests
     End Sub
 
     <Fact>
-    Public Sub AFailingTradeWalkIsLoggedAndPassedOnToTheCaller()
+    Public Sub LogErrorWritesTheErrorAndPassesItOnUnlessTopRoutine()
         Dim sDir As String = NewLogFolder()
-        InitError(sDir, "signals.log")
-        Dim oSignals As New CRecordingSignals With {.ThrowOnWalk = True}
-        Dim nEntry, nExit, nNext, nLast As Integer
-        Dim fEntry As Single
-        Dim bLong As Boolean
+        InitError(sDir, "errors.log")
+        Dim oWalk As New InvalidOperationException("walk failed")
+        Try
+            Throw oWalk
+        Catch ex As Exception
+            ' A top routine logs and stops the error (silently here: no message box).
+            LogError(ex, 91, "walk failed", True, True)
+        End Try
+        Assert.Contains("Error 91: walk failed.", ReadLog(sDir, "errors.log"))
 
-        ' GetNextTrade logs through FilterNativeException/LogError(..., False), which passes the
-        ' exception on, as a stop calling it expects.
-        Dim oEx As Exception = Assert.Throws(Of InvalidOperationException)(
-            Function() oSignals.GetNextTrade(0, nEntry, nExit, nNext, nLast, fEntry, bLong))
-        Assert.Equal("walk failed", oEx.Message)
-        Assert.Contains("walk failed", ReadLog(sDir, "signals.log"))
+        ' Any other routine logs it and hands the same exception on to its caller; the form with
+        ' the stack text last, as the indicator library calls it, is such a routine.
+        Dim oPassed As Exception = Assert.Throws(Of InvalidOperationException)(
+            Sub() LogError(oWalk, 92, "walk failed again", oWalk.StackTrace & vbCrLf & "NATIVE EXCEPTION INFO/STACK:"))
+        Assert.Same(oWalk, oPassed)
+        Assert.Contains("Error 92: walk failed again.", ReadLog(sDir, "errors.log"))
     End Sub
 
     <Fact>

@@ -29,7 +29,7 @@ Public NotInheritable Class CAroonOscillator
 
 				' The three ticks are parallel arrays of value and label, with a count of 3. The
 				' oscillator runs from -100 to 100, so 50 and -50 mark the halfway levels.
-				oPlot.PlotFullScaleCustom(3, afPrevious, sPrevious, afAroonOsc, afAroonOsc, False, oPlot.Palette(enuPCDPalette.enuForeground))
+				oPlot.PlotFullScaleCustom(3, afPrevious, sPrevious, afAroonOsc, afAroonOsc, False, oPlot.Palette(enuPCDPalette.enuPalScaleText))
 
 			End If
 		Catch ex As Exception When EldeLin.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrorDescription) = True

@@ -97,7 +97,7 @@ Public NotInheritable Class CBeta
 		End If
 
 		'Find the data to reference for the beta.
-		oOTDPMarketData = oDP.GetDPEx(ParameterValueString(1), "US", "", enuSymbolType.enuPrimaryData, oDP.Periodicity, oDP.Compression)
+		oOTDPMarketData = oDP.GetDPEx(ParameterValueString(1), "US", "", enuSymbolType.enuSymbolTypeNotSet, oDP.Periodicity, oDP.Compression)
 		If IsNothing(oOTDPMarketData) OrElse oOTDPMarketData.NumRec <= 0 Then
 			Return False
 		End If

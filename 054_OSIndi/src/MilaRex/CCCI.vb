@@ -21,17 +21,17 @@ Public NotInheritable Class CCCI
 			With oDP
 				' CInt rounds to the nearest whole number and sends halves to the even one, so a
 				' period of 2.5 becomes 2.
-				If oIndicators.indCCI(0, .NumRec, ArrHigh:=.ArrHigh, ArrLow:=.ArrLow, ArrClose:=.ArrClose, _
-				  nPeriod:=CInt(Me.ParameterValue(0)), afIndicator:=afIndicator) Then
+				If oIndicators.indCCI(0, .NumRec, afHigh:=.ArrHigh, afLow:=.ArrLow, afClose:=.ArrClose, _
+				  lPeriods:=CInt(Me.ParameterValue(0)), afCCI:=afIndicator) Then
 					' The same array is passed as the low and high bounds, so the drawn range
 					' comes only from the indicator values.
 					oPlot.PlotFullIndicator( _
-					  nStartIndex:=0, nStopIndex:=.NumRec - 1, afIndicator:=afIndicator, _
-					  nColor:=Me.LineColor(0), nStyle:=Me.LineStyle(0), nWidth:=Me.LineWidth(0), _
-					  afRTLow:=afIndicator, afRTHigh:=afIndicator)
-					oPlot.PlotFullScaleCustom(nElements:=ELEMENTS, afFullScaleValues:=afNoteValues, _
-					  asNotes:=sNote, afRTLow:=afIndicator, afRTHigh:=afIndicator, bPadTop:=False, _
-					  aePalette:=oPlot.Palette(EldeLin.enuPCDPalette.Indicator))
+					  nStartRecord:=0, nEndRecord:=.NumRec - 1, afValues:=afIndicator, _
+					  lLineColor:=manLineColor(0), nLineStyle:=Me.LineStyle(0), nLineWidth:=Me.LineWidth(0), _
+					  afScaleMinValue:=afIndicator, afScaleMaxValue:=afIndicator)
+					oPlot.PlotFullScaleCustom(nNumTicks:=ELEMENTS, afValues:=afNoteValues, _
+					  asText:=sNote, afMinScaleValue:=afIndicator, afMaxScaleValue:=afIndicator, bDefaultLabels:=False, _
+					  lColor:=oPlot.Palette(EldeLin.enuPCDPalette.enuPalScale))
 				End If
 			End With
 		Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
@@ -70,7 +70,7 @@ Public NotInheritable Class CCCI
 				' With a period of 0 or less, the result stays False and the ByRef arguments are
 				' left unchanged.
 				If Me.mafParamValue(0) > 0 Then
-					GetEntryFilterData = oIndicators.indCCI(0, .NumRec, ArrHigh:=.ArrHigh, ArrLow:=.ArrLow, ArrClose:=.ArrClose, nPeriod:=CInt(Me.mafParamValue(0)), afIndicator:=afLongIndicator)
+					GetEntryFilterData = oIndicators.indCCI(0, .NumRec, afHigh:=.ArrHigh, afLow:=.ArrLow, afClose:=.ArrClose, lPeriods:=CInt(Me.mafParamValue(0)), afCCI:=afLongIndicator)
 					If GetEntryFilterData Then
 						' Both outputs point to one array, and bSeperateArrays = False tells the
 						' caller so. This is set only when the calculation succeeded.

@@ -44,16 +44,16 @@ Public NotInheritable Class CChaikinMoneyFlow
 			Dim afIndicator() As Single
 
 			With oDP
-				If oIndicators.indChaikinMoneyFlow(0, .NumRec, nPeriod, ArrHigh:=afHigh, ArrLow:=afLow, _
-				  ArrClose:=afClose, ArrVolume:=afVolume, afIndicator:=afIndicator) Then
+				If oIndicators.indChaikinMoneyFlow(0, .NumRec, nPeriod, afHigh:=afHigh, afLow:=afLow, _
+				  afClose:=afClose, afVol:=afVolume, afChaikinMoney:=afIndicator) Then
 
 					' Drawing starts at index nPeriod, so with a period of 20 only bars 20 to
 					' NumRec - 1 are shown.
-					oPlot.PlotFullIndicator(nStartIndex:=nPeriod, nStopIndex:=.NumRec - 1, _
-					  afIndicator:=afIndicator, nColor:=manLineColor(0), nStyle:=Me.LineStyle(0), nWidth:=Me.LineWidth(0), afRTLow:=afIndicator, afRTHigh:=afIndicator)
+					oPlot.PlotFullIndicator(nStartRecord:=nPeriod, nEndRecord:=.NumRec - 1, _
+					  afValues:=afIndicator, lLineColor:=manLineColor(0), nLineStyle:=Me.LineStyle(0), nLineWidth:=Me.LineWidth(0), afScaleMinValue:=afIndicator, afScaleMaxValue:=afIndicator)
 
 					' The scale is fitted to the indicator values rather than to fixed marks.
-					oPlot.PlotFullScaleAuto(afRTLow:=afIndicator, afRTHigh:=afIndicator)
+					oPlot.PlotFullScaleAuto(afMinScaleValue:=afIndicator, afMaxScaleValue:=afIndicator)
 				End If
 			End With
 		Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
@@ -73,7 +73,7 @@ Public NotInheritable Class CChaikinMoneyFlow
 			Dim afVolume() As Single = oDP.ArrVolume
 			Dim nPeriod As Integer = CInt(Me.ParameterValue(0))
 			With oDP
-				GetEntryFilterData = oIndicators.indChaikinMoneyFlow(0, .NumRec, nPeriod, ArrHigh:=afHigh, ArrLow:=afLow, ArrClose:=afClose, ArrVolume:=afVolume, afIndicator:=afIndicator)
+				GetEntryFilterData = oIndicators.indChaikinMoneyFlow(0, .NumRec, nPeriod, afHigh:=afHigh, afLow:=afLow, afClose:=afClose, afVol:=afVolume, afChaikinMoney:=afIndicator)
 				' Clone gives the long and short sides separate copies, so changing one does not
 				' change the other. The copies are made whatever the library call returned.
 				afLongIndicator = afIndicator.Clone

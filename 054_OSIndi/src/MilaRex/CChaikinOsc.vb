@@ -14,14 +14,14 @@ Public NotInheritable Class CChaikinOsc
 		Try
 			With oDP
 				' It uses high, low, close and volume over the whole range of bars.
-				If oIndicators.indChaikinOsc(0, .NumRec, ArrHigh:=.ArrHigh, ArrLow:=.ArrLow, ArrClose:=.ArrClose, ArrVolume:=.ArrVolume, afIndicator:=afIndicator) Then
+				If oIndicators.indChaikinOsc(0, .NumRec, afHigh:=.ArrHigh, afLow:=.ArrLow, afClose:=.ArrClose, afVolume:=.ArrVolume, afChaikinOsc:=afIndicator) Then
 					oPlot.PlotFullIndicator( _
-					  nStartIndex:=0, nStopIndex:=.NumRec - 1, afIndicator:=afIndicator, _
-					  nColor:=manLineColor(0), nStyle:=manLineStyle(0), nWidth:=manLineWidth(0), _
-					  afRTLow:=afIndicator, afRTHigh:=afIndicator)
+					  nStartRecord:=0, nEndRecord:=.NumRec - 1, afValues:=afIndicator, _
+					  lLineColor:=manLineColor(0), nLineStyle:=manLineStyle(0), nLineWidth:=manLineWidth(0), _
+					  afScaleMinValue:=afIndicator, afScaleMaxValue:=afIndicator)
 					' The scale is fitted to the indicator values, because this oscillator has no
 					' fixed bounds here.
-					oPlot.PlotFullScaleAuto(afRTLow:=afIndicator, afRTHigh:=afIndicator)
+					oPlot.PlotFullScaleAuto(afMinScaleValue:=afIndicator, afMaxScaleValue:=afIndicator)
 				End If
 			End With
 		Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
@@ -50,7 +50,7 @@ Public NotInheritable Class CChaikinOsc
 			With oDP
 				' The result is False if the library call fails. In that case afShortIndicator
 				' keeps whatever the caller passed in.
-				GetEntryFilterData = oIndicators.indChaikinOsc(0, .NumRec, ArrHigh:=.ArrHigh, ArrLow:=.ArrLow, ArrClose:=.ArrClose, ArrVolume:=.ArrVolume, afIndicator:=afLongIndicator)
+				GetEntryFilterData = oIndicators.indChaikinOsc(0, .NumRec, afHigh:=.ArrHigh, afLow:=.ArrLow, afClose:=.ArrClose, afVolume:=.ArrVolume, afChaikinOsc:=afLongIndicator)
 				If GetEntryFilterData Then
 					' Long and short share one array reference, which matches bSeperateArrays =
 					' False.

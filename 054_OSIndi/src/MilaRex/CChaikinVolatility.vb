@@ -16,12 +16,12 @@ Public NotInheritable Class CChaikinVolatility
 			With oDP
 				' The period is not checked here. Values below 1 are refused only by
 				' ValidParameters.
-				If oIndicators.indChaikinVolatility(0, .NumRec, ArrHigh:=.ArrHigh, ArrLow:=.ArrLow, nPeriod:=CInt(Me.mafParamValue(0)), afIndicator:=afIndicator) Then
+				If oIndicators.indChaikinVolatility(0, .NumRec, afHigh:=.ArrHigh, afLow:=.ArrLow, lPeriod:=CInt(Me.mafParamValue(0)), afChaikinVolatility:=afIndicator) Then
 					oPlot.PlotFullIndicator( _
-					  nStartIndex:=0, nStopIndex:=.NumRec - 1, afIndicator:=afIndicator, _
-					  nColor:=manLineColor(0), nStyle:=manLineStyle(0), nWidth:=manLineWidth(0), _
-					  afRTLow:=afIndicator, afRTHigh:=afIndicator)
-					oPlot.PlotFullScaleAuto(afRTLow:=afIndicator, afRTHigh:=afIndicator)
+					  nStartRecord:=0, nEndRecord:=.NumRec - 1, afValues:=afIndicator, _
+					  lLineColor:=manLineColor(0), nLineStyle:=manLineStyle(0), nLineWidth:=manLineWidth(0), _
+					  afScaleMinValue:=afIndicator, afScaleMaxValue:=afIndicator)
+					oPlot.PlotFullScaleAuto(afMinScaleValue:=afIndicator, afMaxScaleValue:=afIndicator)
 				End If
 			End With
 		Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
@@ -52,7 +52,7 @@ Public NotInheritable Class CChaikinVolatility
 			With oDP
 				' The period has no guard here, unlike in CCCI. What the library does with 0 or a
 				' negative period decides the result.
-				GetEntryFilterData = oIndicators.indChaikinVolatility(0, .NumRec, ArrHigh:=.ArrHigh, ArrLow:=.ArrLow, nPeriod:=CInt(Me.mafParamValue(0)), afIndicator:=afLongIndicator)
+				GetEntryFilterData = oIndicators.indChaikinVolatility(0, .NumRec, afHigh:=.ArrHigh, afLow:=.ArrLow, lPeriod:=CInt(Me.mafParamValue(0)), afChaikinVolatility:=afLongIndicator)
 				If GetEntryFilterData Then
 					' This is set only on success. Both sides then share one array reference.
 					afShortIndicator = afLongIndicator

@@ -45,12 +45,12 @@ Public Class CChandeMomentum
 			With oDP
 				' The stop index passed here is NumRec - 1, while the other indicators pass
 				' NumRec. Only the close array goes to the library.
-				If oIndicators.indChandeMomentumOscillator(0, .NumRec - 1, nPeriod, ArrClose:=afClose, afIndicator:=afIndicator) Then
+				If oIndicators.indChandeMomentumOscillator(0, .NumRec - 1, nPeriod, afClose:=afClose, afChandeMomentumOscillator:=afIndicator) Then
 					' Drawing starts at index nPeriod, so with a period of 14 bars 0 to 13 are
 					' left blank.
-					oPlot.PlotFullIndicator(nStartIndex:=nPeriod, nStopIndex:=.NumRec - 1, _
-					  afIndicator:=afIndicator, nColor:=manLineColor(0), nStyle:=Me.LineStyle(0), nWidth:=Me.LineWidth(0), afRTLow:=afIndicator, afRTHigh:=afIndicator)
-					oPlot.PlotFullScaleAuto(afRTLow:=afIndicator, afRTHigh:=afIndicator)
+					oPlot.PlotFullIndicator(nStartRecord:=nPeriod, nEndRecord:=.NumRec - 1, _
+					  afValues:=afIndicator, lLineColor:=manLineColor(0), nLineStyle:=Me.LineStyle(0), nLineWidth:=Me.LineWidth(0), afScaleMinValue:=afIndicator, afScaleMaxValue:=afIndicator)
+					oPlot.PlotFullScaleAuto(afMinScaleValue:=afIndicator, afMaxScaleValue:=afIndicator)
 				End If
 			End With
 		Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
@@ -73,7 +73,7 @@ Public Class CChandeMomentum
 
 				' This uses the same stop index of NumRec - 1 as Plot, so filter values match the
 				' drawn line.
-				GetEntryFilterData = oIndicators.indChandeMomentumOscillator(0, .NumRec - 1, nPeriod, ArrClose:=afClose, afIndicator:=afIndicator)
+				GetEntryFilterData = oIndicators.indChandeMomentumOscillator(0, .NumRec - 1, nPeriod, afClose:=afClose, afChandeMomentumOscillator:=afIndicator)
 				' Separate copies for each side. They are made even when the library call returned
 				' False.
 				afLongIndicator = afIndicator.Clone

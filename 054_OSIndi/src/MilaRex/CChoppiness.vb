@@ -31,19 +31,19 @@ Public NotInheritable Class CChoppiness
 		End If
 
 		' The stop index is NumRec here, but drawing below stops at NumRec - 1.
-		If Not oIndicators.indChoppiness(nStartIndex:=0, nStopIndex:=oDP.NumRec, _
-		  ArrHigh:=oDP.ArrHigh, ArrLow:=oDP.ArrLow, ArrClose:=oDP.ArrClose, _
-		  nPeriod:=nPeriod, afIndicator:=afIndicator) Then
+		If Not oIndicators.indChoppiness(nStartRec:=0, nNumRec:=oDP.NumRec, _
+		  afHigh:=oDP.ArrHigh, afLow:=oDP.ArrLow, afClose:=oDP.ArrClose, _
+		  nPeriods:=nPeriod, afChoppiness:=afIndicator) Then
 
 			Return False
 		End If
 
 		If bShouldPlot Then
-			oPlot.PlotFullIndicator(nStartIndex:=0, nStopIndex:=oDP.NumRec - 1, _
-			  afIndicator:=afIndicator, nColor:=manLineColor(0), nStyle:=manLineStyle(0), nWidth:=manLineWidth(0), _
-			  afRTLow:=afIndicator, afRTHigh:=afIndicator)
+			oPlot.PlotFullIndicator(nStartRecord:=0, nEndRecord:=oDP.NumRec - 1, _
+			  afValues:=afIndicator, lLineColor:=manLineColor(0), nLineStyle:=manLineStyle(0), nLineWidth:=manLineWidth(0), _
+			  afScaleMinValue:=afIndicator, afScaleMaxValue:=afIndicator)
 
-			oPlot.PlotFullScaleAuto(afRTLow:=afIndicator, afRTHigh:=afIndicator)
+			oPlot.PlotFullScaleAuto(afMinScaleValue:=afIndicator, afMaxScaleValue:=afIndicator)
 		End If
 
 		Return True

@@ -2,7 +2,6 @@ Option Strict Off
 Option Explicit On
 
 Imports System.Runtime.InteropServices
-Imports DorbeTor.IOTListBoxOwnerDrawn
 Imports System.Windows.Forms
 
 ''' <summary>

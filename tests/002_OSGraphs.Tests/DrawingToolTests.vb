@@ -1,0 +1,86 @@
+Public Class DrawingToolTests
+
+    Private Shared ReadOnly START As Date = #1/1/2020#
+
+    Friend Shared Function NewDP(ByVal nBars As Integer) As CTestDP
+        Return New CTestDP(Enumerable.Range(0, nBars).Select(Function(i) 100.0F + i).ToArray())
+    End Function
+
+    ' Places a trend line the way the chart does: press at (2, 101), drag and release at (6, 105).
+    Friend Shared Function PlaceTrendline(ByVal oPicture As CTestPicture, ByVal oDP As CTestDP) As CDrawTrendline
+        Dim oLine As New CDrawTrendline()
+        oLine.Initialize(oPicture, Nothing, oDP)
+        oLine.MouseDown(enuMouseButtons.enuLeftButton, 0, 2, 101, 0, 0, 100, 200)
+        oLine.MouseMove(enuMouseButtons.enuLeftButton, 0, 6, 105, 0, 0, 100, 200)
+        oLine.MouseUp(enuMouseButtons.enuLeftButton, 0, 6, 105, 0, 0, 100, 200)
+        Return oLine
+    End Function
+
+    <Fact>
+    Public Sub Trendline_PlacedByMouse_SavesAndLoadsItsPointsAndLook()
+        Dim oPicture As New CTestPicture()
+        Dim oDP As CTestDP = NewDP(20)
+        Dim oLine As CDrawTrendline = PlaceTrendline(oPicture, oDP)
+        oLine.SetProperties(enuGraphPropId.lLineWidth, 3)
+        oLine.SetProperties(enuGraphPropId.lColor, &H123456)
+
+        Assert.False(oLine.IsEmpty)
+        Assert.Equal(START.AddDays(2), oLine.GetProperties(enuGraphPropId.dX1))
+        Assert.Equal(START.AddDays(6), oLine.GetProperties(enuGraphPropId.dX2))
+        Assert.Equal(105.0F, oLine.GetProperties(enuGraphPropId.fY2))
+
+        Dim oCopy As New CDrawTrendline()
+        oCopy.Initialize(oPicture, Nothing, oDP)
+        oCopy.SetSettings(oLine.GetSettings())
+
+        For Each nId As enuGraphPropId In {enuGraphPropId.dX1, enuGraphPropId.dX2, enuGraphPropId.fY1, enuGraphPropId.fY2, enuGraphPropId.lLineWidth, enuGraphPropId.lColor, enuGraphPropId.nGraphType}
+            Assert.Equal(oLine.GetProperties(nId), oCopy.GetProperties(nId))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub HorizontalTrendline_RunsFromThePressToThePlotEdge()
+        Dim oLine As New CDrawTrendline()
+        oLine.Initialize(New CTestPicture(), Nothing, NewDP(20))
+        oLine.SetProperties(enuGraphPropId.nGraphType, enuGraphType.enuGraphTypeSupport)
+
+        oLine.MouseDown(enuMouseButtons.enuLeftButton, 0, 2, 101, 0, 0, 15, 200)
+
+        Assert.Equal(START.AddDays(15), oLine.GetProperties(enuGraphPropId.dX2))
+        Assert.Equal(101.0F, oLine.GetProperties(enuGraphPropId.fY2))
+    End Sub
+
+    <Fact>
+    Public Sub Fulcrum_MovingTheEnd_KeepsEndAndMidPointOnTheLine()
+        Dim oFulcrum As New CDrawFulcrum()
+        oFulcrum.DataObject = NewDP(130)
+        oFulcrum.SetProperties(GRAPH_PROP.enuDateStart, START.AddDays(100))
+        oFulcrum.SetProperties(GRAPH_PROP.enuPriceStart, 50.0F)
+        oFulcrum.SetProperties(GRAPH_PROP.enuDateEnd, START.AddDays(120))
+        oFulcrum.SetProperties(GRAPH_PROP.enuPriceEnd, 60.0F)
+        oFulcrum.SetProperties(GRAPH_PROP.enuDateMid, START.AddDays(115))
+        oFulcrum.SetProperties(GRAPH_PROP.enuPriceMid, 57.5F)
+
+        oFulcrum.SetProperties(GRAPH_PROP.enuDateExpiredTBO, 110.0F)
+
+        Assert.Equal(55.0F, CSng(oFulcrum.GetProperties(GRAPH_PROP.enuPriceEnd)))
+        Assert.Equal(START.AddDays(108), oFulcrum.GetProperties(GRAPH_PROP.enuDateMid))
+        Assert.Equal(54.0F, CSng(oFulcrum.GetProperties(GRAPH_PROP.enuPriceMid)))
+    End Sub
+
+    <Fact>
+    Public Sub Fulcrum_ChartZonePeriodAndCompression_AreEachTheirOwnProperty()
+        Dim oFulcrum As New CDrawFulcrum()
+        oFulcrum.SetProperties(GRAPH_PROP.enuChartZone, CByte(enuPCDChartZone.enuChartZonePlot2))
+        oFulcrum.SetProperties(GRAPH_PROP.enuPeriod, enuPeriodicity.enuPeriodWeekly)
+        oFulcrum.SetProperties(GRAPH_PROP.enuCompression, 3S)
+
+        Dim oCopy As New CDrawFulcrum()
+        oCopy.SetSettings(oFulcrum.GetSettings())
+
+        Assert.Equal(CInt(enuPCDChartZone.enuChartZonePlot2), CInt(oCopy.GetProperties(GRAPH_PROP.enuChartZone)))
+        Assert.Equal(CInt(enuPeriodicity.enuPeriodWeekly), CInt(oCopy.GetProperties(GRAPH_PROP.enuPeriod)))
+        Assert.Equal(3, CInt(oCopy.GetProperties(GRAPH_PROP.enuCompression)))
+    End Sub
+
+End Class
