@@ -513,7 +513,7 @@ Public Class CDrawEquityCurve
         nScale = moPicture.GetScale(enuPCDChartZone.enuChartZonePricePlot)
         fX = moPicture.XUserToDev(fUserX, nScale)
         fY = moPicture.YUserToDev(fUserY, nScale)
-        ' An X mark spanning 3 pixels on each side of the point, coloured from the background
+        ' A box spanning 3 pixels on each side of the point (enuLineFlags.B), coloured from the background
         ' colour.
         moPicture.Line(enuLineFlags.B, fX - 3, fY - 3, fX + 3, fY + 3, 0, HighLightColor(moPicture.BackColor))
 

@@ -1120,6 +1120,9 @@ Option Explicit On
 
     Public Sub New()
         moSettings = New CDrawsettingsFibonacciArc
+        ' Fibonacci arc ratios, as parts of the distance from point 1 to point 2.
+        mafRatios = New Single() {0.382F, 0.5F, 0.618F}
+        ReDim mafDevArcs(mafRatios.Length - 1, 3)
     End Sub
 
 End Class

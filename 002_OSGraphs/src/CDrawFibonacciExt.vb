@@ -1068,6 +1068,9 @@ Public Class CDrawFibonacciExt
     End Function
     Public Sub New()
         moSettings = New CDrawSettingsFibonacciExt
+        ' Fibonacci extension levels, as parts of the move from point 1 to point 2.
+        mafRatios = New Single() {0.382F, 0.5F, 0.618F, 1, 1.382F, 1.618F}
+        ReDim mafY(mafRatios.Length - 1)
     End Sub
 
 End Class

@@ -1040,6 +1040,10 @@ Public Class CDrawGannFan
 
     Public Sub New()
         moSettings = New CDrawSettingsGannFan
+        ' The fan lines 1x8, 1x4, 1x3, 1x2, 1x1, 2x1, 3x1, 4x1 and 8x1 as parts of the rise from
+        ' point 1 to point 2; the fifth (1x1) is the main line through point 2.
+        mafSlopes = New Single() {0.125F, 0.25F, 1 / 3.0F, 0.5F, 1, 2, 3, 4, 8}
+        ReDim mafY(mafSlopes.Length - 1)
     End Sub
 
 End Class

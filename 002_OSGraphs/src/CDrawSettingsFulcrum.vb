@@ -55,6 +55,31 @@ Friend Class CDrawSettingsFulcrum
     ''' The layout differs from the other records. The midpoint date (OLE double) and price come
     ''' first, and periodicity is a raw Int16 without ByteToPeriodicity.
     ''' </summary>
+    ''' <summary>
+    ''' Writes the fields in the order FromBinary reads them.
+    ''' </summary>
+    Protected Overrides Sub ToBinary(ByVal oWriter As System.IO.BinaryWriter)
+        MyBase.ToBinary(oWriter)
+        oWriter.Write(Me.dDateMid.ToOADate)
+        oWriter.Write(Me.fPriceMid)
+        oWriter.Write(Me.nRealLine)
+        oWriter.Write(Me.nChartZone)
+        oWriter.Write(Me.lTag)
+        oWriter.Write(CShort(Me.nPeriod))
+        oWriter.Write(CShort(Me.bEnabled))
+        oWriter.Write(Me.nCompression)
+        oWriter.Write(Me.sTPExchange)
+        oWriter.Write(Me.nTradingCushionWidth)
+        oWriter.Write(Me.nTradingCushionColor)
+        oWriter.Write(CShort(Me.nTradingCushionStyle))
+        oWriter.Write(Me.nFulcrumCushionWidth)
+        oWriter.Write(Me.nFulcrumCushionColor)
+        oWriter.Write(CShort(Me.nFulcrumCushionStyle))
+        oWriter.Write(Me.nFulcrumWidth)
+        oWriter.Write(Me.nFulcrumColor)
+        oWriter.Write(CShort(Me.nFulcrumStyle))
+    End Sub
+
     Protected Overrides Sub FromBinary(ByVal oReader As System.IO.BinaryReader)
         MyBase.FromBinary(oReader)
         Me.dDateMid = Date.FromOADate(oReader.ReadDouble)

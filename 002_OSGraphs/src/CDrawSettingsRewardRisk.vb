@@ -41,6 +41,27 @@ Friend Class CDrawSettingsRewardRisk : Inherits CDrawSettingsLineBase
         Me.bShowAcrossTimeframes = True                     'ticket 1200 change to default true
     End Sub
 
+    ''' <summary>
+    ''' Writes the fields in the order FromBinary reads them.
+    ''' </summary>
+    Protected Overrides Sub ToBinary(ByVal oWriter As BinaryWriter)
+        MyBase.ToBinary(oWriter)
+
+        oWriter.Write(CShort(bExtendLines))
+        oWriter.Write(CShort(bPriceLabels))
+        oWriter.Write(fWidth)
+        oWriter.Write(CShort(nPeriod))
+        oWriter.Write(CShort(nRealLine))
+        oWriter.Write(lTag)
+        oWriter.Write(CInt(nChartZone))
+        oWriter.Write(nCompression)
+        oWriter.Write(sTPExchange)
+        oWriter.Write(nDecimals)
+        oWriter.Write(fRatio)
+        oWriter.Write(nScaleType)
+        oWriter.Write(CShort(bShowAcrossTimeframes))
+    End Sub
+
     Protected Overrides Sub FromBinary(ByVal oReader As BinaryReader)
         MyBase.FromBinary(oReader)
 

@@ -30,6 +30,25 @@ Friend Class CDrawSettingsSignal : Inherits CDrawSettingsBase
         Me.sTPExchange = ""
     End Sub
 
+    ''' <summary>
+    ''' Writes the fields in the order FromBinary reads them.
+    ''' </summary>
+    Protected Overrides Sub ToBinary(ByVal oWriter As BinaryWriter)
+        MyBase.ToBinary(oWriter)
+
+        oWriter.Write(CInt(nSignal))
+        oWriter.Write(dX1.ToOADate)
+        oWriter.Write(fY1)
+        oWriter.Write(fWidth)
+        oWriter.Write(CShort(nPeriod))
+        oWriter.Write(CShort(bNoClip))
+        oWriter.Write(lTag)
+        oWriter.Write(CInt(nChartZone))
+        oWriter.Write(nCompression)
+        oWriter.Write(sTPExchange)
+        oWriter.Write(CShort(bShowAcrossTimeframes))
+    End Sub
+
     Protected Overrides Sub FromBinary(ByVal oReader As BinaryReader)
         MyBase.FromBinary(oReader)
 

@@ -34,6 +34,24 @@ Friend Class CDrawSettingsTrendline : Inherits CDrawSettingsLineBase
         Me.sTemplate = ""
     End Sub
 
+    ''' <summary>
+    ''' Writes the fields in the order FromBinary reads them.
+    ''' </summary>
+    Protected Overrides Sub ToBinary(ByVal oWriter As BinaryWriter)
+        MyBase.ToBinary(oWriter)
+
+        oWriter.Write(nRealLine)
+        oWriter.Write(nChartZone)
+        oWriter.Write(lTag)
+        oWriter.Write(CShort(bAlert))
+        oWriter.Write(CShort(nPeriod))
+        oWriter.Write(CShort(bEnabled))
+        oWriter.Write(nCompression)
+        oWriter.Write(sTPExchange)
+        oWriter.Write(sTemplate)
+        oWriter.Write(CShort(bShowAcrossTimeframes))
+    End Sub
+
     Protected Overrides Sub FromBinary(ByVal oReader As BinaryReader)
         MyBase.FromBinary(oReader)
 

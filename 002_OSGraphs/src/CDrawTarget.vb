@@ -624,10 +624,10 @@ Public Class CDrawTarget
             moSettings.LoadFromBinary(oValue)
 
             mbRealLine = (moSettings.nRealLine <> 0)
-            ' Both dX1 and dX2 must be non-zero, otherwise mfX1 and mfY1 keep their current
-            ' values. If moDP is not set yet, mbRealLine is already restored here, so Initialize
-            ' performs the conversion later.
-            If mbRealLine And Not (moDP Is Nothing) And moSettings.dX1 <> Date.FromOADate(0) And moSettings.dX2 <> Date.FromOADate(0) Then
+            ' dX1 must be non-zero (a target has no second point), otherwise mfX1 and mfY1 keep
+            ' their current values. If moDP is not set yet, mbRealLine is already restored here, so
+            ' Initialize performs the conversion later.
+            If mbRealLine And Not (moDP Is Nothing) And moSettings.dX1 <> Date.FromOADate(0) Then
 
                 mfX1 = ConvertDateToTBO(moSettings.dX1, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                 mfY1 = moSettings.fY1

@@ -218,7 +218,7 @@ Public Class CBusy
 
             If Me.mnIndex < MAX_DEPTH Then
                 Me.mnIndex = Me.mnIndex + 1
-                ' The form and listeners receive only moMAX; the cursor object itself is reachable
+                ' The form and listeners receive only enuCustom; the cursor object itself is reachable
                 ' only through the MouseIcon getter.
                 Me.maMouse(mnIndex).nMousePointer = enuMousePointers.enuCustom
                 Me.maMouse(mnIndex).icMouseIcon = oIcon

@@ -280,24 +280,20 @@ Partial Public Class CADOConnection
     End Function
 
     ''' <summary>
-    ''' OLE DB schema rowsets; other providers answer the Tables and Columns collections, whose
-    ''' restrictions come in the same order (catalog, schema, table, type or column).
+    ''' OLE DB schema rowsets; other providers answer the same-named collection (Tables, Columns),
+    ''' whose restrictions come in the same order (catalog, schema, table, type or column).
     ''' </summary>
-    Private Function GetSchemaTable(ByVal oSchema As Guid, ByVal aosRestrictions() As Object) As DataTable
+    Private Function GetSchemaTable(ByVal oSchema As Guid, ByVal sCollection As String, ByVal aosRestrictions() As Object) As DataTable
         If TypeOf moConnection Is OleDb.OleDbConnection Then
             Return CType(moConnection, OleDb.OleDbConnection).GetOleDbSchemaTable(oSchema, aosRestrictions)
         End If
+        If sCollection Is Nothing Then Throw New NotSupportedException("This schema needs OLE DB.")
         Dim asRestrictions(aosRestrictions.Length - 1) As String
         For i As Integer = 0 To aosRestrictions.Length - 1
             If aosRestrictions(i) IsNot Nothing Then asRestrictions(i) = CStr(aosRestrictions(i))
         Next
-        If oSchema = OleDb.OleDbSchemaGuid.Tables Then
-            If asRestrictions(3) = "TABLE" Then asRestrictions(3) = "table"
-            Return moConnection.GetSchema("Tables", asRestrictions)
-        ElseIf oSchema = OleDb.OleDbSchemaGuid.Columns Then
-            Return moConnection.GetSchema("Columns", asRestrictions)
-        End If
-        Throw New NotSupportedException("Schema " & oSchema.ToString & " needs OLE DB.")
+        If sCollection = "Tables" AndAlso asRestrictions(3) = "TABLE" Then asRestrictions(3) = "table"
+        Return moConnection.GetSchema(sCollection, asRestrictions)
     End Function
 
     Private Shared Function HidePassword(ByVal sConnectionString As String) As String
@@ -1426,7 +1422,7 @@ Partial Public Class CADOConnection
                 'Open our query
                 Dim aosRestrictions() As Object = {Nothing, Nothing, sTable, "TABLE"}
 
-                oRst = GetSchemaTable(OleDb.OleDbSchemaGuid.Tables, aosRestrictions)
+                oRst = GetSchemaTable(OleDb.OleDbSchemaGuid.Tables, "Tables", aosRestrictions)
 
                 'Check if one table is returned.
                 Return oRst.Rows.Count > 0
@@ -1468,7 +1464,7 @@ Partial Public Class CADOConnection
                 'Open our query
                 Dim aosRestrictions() As Object = {Nothing, Nothing, sTable, sField}
 
-                oRst = GetSchemaTable(OleDb.OleDbSchemaGuid.Columns, aosRestrictions)
+                oRst = GetSchemaTable(OleDb.OleDbSchemaGuid.Columns, "Columns", aosRestrictions)
 
                 'Check if one table is returned.
                 Return oRst.Rows.Count > 0
@@ -1507,7 +1503,7 @@ Partial Public Class CADOConnection
                 'Open our query
                 Dim aosRestrictions() As Object = {Nothing, Nothing, Nothing, "TABLE"}
 
-                oRst = GetSchemaTable(OleDb.OleDbSchemaGuid.Tables, aosRestrictions)
+                oRst = GetSchemaTable(OleDb.OleDbSchemaGuid.Tables, "Tables", aosRestrictions)
 
                 'Check if one table is returned.
                 Return oRst.Rows.Count
@@ -1545,7 +1541,7 @@ Partial Public Class CADOConnection
                 'Open our query
                 Dim aosRestrictions() As Object = {Nothing, Nothing, sTable, Nothing}
 
-                oRst = GetSchemaTable(OleDb.OleDbSchemaGuid.Columns, aosRestrictions)
+                oRst = GetSchemaTable(OleDb.OleDbSchemaGuid.Columns, "Columns", aosRestrictions)
 
                 'Check if one table is returned.
                 If oRst.Rows.Count <> nNumFields Then
@@ -1583,7 +1579,7 @@ Partial Public Class CADOConnection
                 'Open our query
                 Dim aosRestrictions() As Object = {Nothing, Nothing, sTable, Nothing}
 
-                oRst = GetSchemaTable(OleDb.OleDbSchemaGuid.Columns, aosRestrictions)
+                oRst = GetSchemaTable(OleDb.OleDbSchemaGuid.Columns, "Columns", aosRestrictions)
 
                 'Check if one table is returned.
                 Return oRst.Rows.Count
@@ -1628,7 +1624,7 @@ Partial Public Class CADOConnection
                 Dim oRst As DataTable
                 Dim sErrorDetail As String = ""
 
-                oRst = GetSchemaTable(OleDb.OleDbSchemaGuid.Columns, aosRestrictions)
+                oRst = GetSchemaTable(OleDb.OleDbSchemaGuid.Columns, "Columns", aosRestrictions)
                 Dim bResult As Boolean = True
 
                 If bResult And oRst.Rows.Count = 0 Then
@@ -1726,7 +1722,7 @@ Partial Public Class CADOConnection
 
                 aosRestrictions = {Nothing, Nothing, sTable}
 
-                oRst = GetSchemaTable(OleDb.OleDbSchemaGuid.Primary_Keys, aosRestrictions)
+                oRst = GetSchemaTable(OleDb.OleDbSchemaGuid.Primary_Keys, Nothing, aosRestrictions)
                 If oRst.Rows.Count <> asColumns.Length Then
                     Log(TL("Primary key on table [%1] is missing, or has wrong number of fields (%2 vs %3).", sTable, _
                         oRst.Rows.Count, asColumns.Length))

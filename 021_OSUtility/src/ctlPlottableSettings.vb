@@ -153,13 +153,15 @@ Partial Public Class ctlPlottableSettings
     End Sub
 
     ''' <summary>
-    ''' Takes the place and size of oPlaceHolder, the hidden label the host form lays out for it,
-    ''' on the placeholder's form.
+    ''' Takes the place of oControl, the hidden label the host form lays out for it, as
+    ''' ctlCmbPC.SetControlSize does.
     ''' </summary>
-    Public Sub SetControlSize(ByVal oPlaceHolder As System.Windows.Forms.Control)
-        Me.Location = oPlaceHolder.Location
-        Me.Size = oPlaceHolder.Size
-        If Me.Parent Is Nothing AndAlso oPlaceHolder.Parent IsNot Nothing Then oPlaceHolder.Parent.Controls.Add(Me)
+    Public Sub SetControlSize(ByVal oControl As System.Windows.Forms.Control)
+        Parent = oControl.Parent
+        Anchor = oControl.Anchor
+        Size = oControl.Size
+        Location = oControl.Location
+        Dock = oControl.Dock
     End Sub
 
     ''' <summary>

@@ -355,15 +355,15 @@ Partial Public Class CIndicatorLib
 
             ReDim Preserve afWILLR(lStartRec + lNumRec - 1)
 
-            ' succeeded is kept rather than returned at once so the sign flip below still runs.
             succeeded = (modMain.indWILLRCPP(afHigh(lStartRec), afLow(lStartRec), afClose(lStartRec), _
                             nPeriods, afWILLR(lStartRec), lNumRec) <> 0)
 
             'Make it positive to match TASC definition
-            For i = lStartRec To lStartRec + lNumRec - 1
-                ' The flip covers the whole range whether or not the native call succeeded.
-                afWILLR(i) = -(afWILLR(i))
-            Next i
+            If succeeded Then
+                For i = lStartRec To lStartRec + lNumRec - 1
+                    afWILLR(i) = -(afWILLR(i))
+                Next i
+            End If
 
             Return succeeded
 

@@ -1,8 +1,5 @@
 Option Explicit On
 
-Imports System.Runtime.CompilerServices
-Imports EldeLin
-
 ''' <summary>
 ''' Shared state of the indicator library and the ind*CPP routines CIndicatorLib calls. Each
 ''' routine takes the first element of every series by reference, as the callers pass
@@ -41,14 +38,14 @@ Friend Module modMain
     Private Function Slice(ByRef fFirst As Single, ByVal nNumRec As Integer) As Single()
         Dim af(nNumRec - 1) As Single
         For i As Integer = 0 To nNumRec - 1
-            af(i) = Unsafe.Add(fFirst, i)
+            af(i) = System.Runtime.CompilerServices.Unsafe.Add(fFirst, i)
         Next
         Return af
     End Function
 
     Private Sub Store(ByVal af() As Single, ByRef fFirst As Single)
         For i As Integer = 0 To af.Length - 1
-            Unsafe.Add(fFirst, i) = af(i)
+            System.Runtime.CompilerServices.Unsafe.Add(fFirst, i) = af(i)
         Next
     End Sub
 
@@ -516,8 +513,8 @@ Friend Module modMain
             ElseIf nDir <= 0 AndAlso afH(i) - afL(nLo) >= Math.Abs(afL(nLo)) * fPercent / 100 AndAlso i > nLo Then
                 nValley = nLo : nDir = 1 : nHi = i
             End If
-            Unsafe.Add(nPeaks, i) = nPeak
-            Unsafe.Add(nValleys, i) = nValley
+            System.Runtime.CompilerServices.Unsafe.Add(nPeaks, i) = nPeak
+            System.Runtime.CompilerServices.Unsafe.Add(nValleys, i) = nValley
         Next
         Return 1
     End Function

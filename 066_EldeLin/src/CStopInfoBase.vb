@@ -23,6 +23,7 @@ Public MustInherit Class CStopInfoBase
     End Function
 
     Public MustOverride ReadOnly Property NumStops() As Integer Implements EldeLin.INSStopInfo.NumStops
+    Default Public MustOverride ReadOnly Property Name(ByVal nStop As Integer) As String
     Public MustOverride ReadOnly Property Unit(ByVal nStop As Integer) As enuPriceUnit Implements EldeLin.INSStopInfo.Unit
     Public MustOverride ReadOnly Property UsesClose(ByVal nStop As Integer) As Boolean Implements EldeLin.INSStopInfo.UsesClose
     Public MustOverride ReadOnly Property EntryCalcOption(ByVal nStop As Integer) As EldeLin.INSStops.enuEntryCalcOptions Implements INSStopInfo.EntryCalcOption

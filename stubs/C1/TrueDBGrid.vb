@@ -105,7 +105,6 @@ Namespace C1.Win.C1TrueDBGrid
 
         Private ReadOnly mdictColumns As New Dictionary(Of DataGridViewColumn, C1DataColumn)
         Private meMarquee As MarqueeEnum = MarqueeEnum.DottedCellBorder
-        Private meRowSizing As RowSizingEnum = RowSizingEnum.None
         Private mbExtendRight As Boolean
         Private mbColDirty As Boolean
         Private mbColCancelled As Boolean
@@ -168,6 +167,9 @@ Namespace C1.Win.C1TrueDBGrid
         Public Property AllowVerticalSplit As Boolean
         Public Property GroupByCaption As String
         Public Property ChildGrid As C1TrueDBGrid
+        ' Rows keep their height and columns their order: the grid is made so and no caller allows either.
+        Public Property AllowRowSizing As RowSizingEnum = RowSizingEnum.None
+        Public Property AllowColMove As Boolean
 
         Public Property MarqueeStyle As MarqueeEnum
             Get
@@ -201,31 +203,12 @@ Namespace C1.Win.C1TrueDBGrid
             End Set
         End Property
 
-        Public Property AllowRowSizing As RowSizingEnum
-            Get
-                Return meRowSizing
-            End Get
-            Set(value As RowSizingEnum)
-                meRowSizing = value
-                AllowUserToResizeRows = value <> RowSizingEnum.None
-            End Set
-        End Property
-
         Public Property AllowUpdate As Boolean
             Get
                 Return Not [ReadOnly]
             End Get
             Set(value As Boolean)
                 [ReadOnly] = Not value
-            End Set
-        End Property
-
-        Public Property AllowColMove As Boolean
-            Get
-                Return AllowUserToOrderColumns
-            End Get
-            Set(value As Boolean)
-                AllowUserToOrderColumns = value
             End Set
         End Property
 
@@ -442,6 +425,8 @@ Namespace C1.Win.C1TrueDBGrid
             If SelectedRows.Contains(e.RowIndex) Then
                 e.CellStyle.BackColor = SelectedStyle.BackColor
                 e.CellStyle.ForeColor = SelectedStyle.ForeColor
+                e.CellStyle.SelectionBackColor = SelectedStyle.BackColor
+                e.CellStyle.SelectionForeColor = SelectedStyle.ForeColor
             End If
         End Sub
 

@@ -47,7 +47,7 @@ Friend Class CTestDP
     End Property
     Public Overrides ReadOnly Property Period() As IPeriod
         Get
-            Throw New NotSupportedException()
+            Return New OSUtility.CPeriod(enuPeriodicity.enuPeriodDaily, 1)
         End Get
     End Property
     Public Overrides ReadOnly Property TickSize() As Double

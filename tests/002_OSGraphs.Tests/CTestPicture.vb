@@ -47,10 +47,10 @@ Friend Class CTestPicture
         Return fUserY
     End Function
     Public Function PointDevToUser(ByVal fDevX As Single, ByVal fDevY As Single, ByRef fUserX As Single, ByRef fUserY As Single, ByVal bPriceMagnet As Boolean, ByVal nScale As Int32) As Boolean Implements IOTPicture.PointDevToUser
-        Return Nothing
+        fUserX = fDevX : fUserY = fDevY : Return True
     End Function
     Public Function PointUserToDev(ByVal fUserX As Single, ByVal fUserY As Single, ByRef fDevX As Single, ByRef fDevY As Single, ByVal bPriceMagnet As Boolean, ByVal nScale As Int32) As Boolean Implements IOTPicture.PointUserToDev
-        Return Nothing
+        fDevX = fUserX : fDevY = fUserY : Return True
     End Function
     Public Function PointVisible(ByVal fX As Single, ByVal fY As Single, ByVal nScale As Int32) As Boolean Implements IOTPicture.PointVisible
         Return Nothing

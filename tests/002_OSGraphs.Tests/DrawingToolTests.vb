@@ -84,3 +84,48 @@ Public Class DrawingToolTests
     End Sub
 
 End Class
+
+Public Class DrawingToolBinaryTests
+
+    ' Each tool placed by mouse (a press and a drag down and right) writes its settings, and a new
+    ' tool that reads them writes the same bytes again: the record layouts of ToBinary and
+    ' FromBinary match. CDrawFulcrum (placing it reads the host's mode) and CDrawSignal (placed on
+    ' its first settings) have their own tests.
+    <Theory>
+    <InlineData(GetType(CDrawAlert))>
+    <InlineData(GetType(CDrawArrow))>
+    <InlineData(GetType(CDrawCycleLines))>
+    <InlineData(GetType(CDrawEights))>
+    <InlineData(GetType(CDrawEllipse))>
+    <InlineData(GetType(CDrawFibonacciArc))>
+    <InlineData(GetType(CDrawFibonacciExt))>
+    <InlineData(GetType(CDrawGannFan))>
+    <InlineData(GetType(CDrawOutsideRange))>
+    <InlineData(GetType(CDrawParallelLines))>
+    <InlineData(GetType(CDrawPitchfork))>
+    <InlineData(GetType(CDrawRectangle))>
+    <InlineData(GetType(CDrawRegressionChannel))>
+    <InlineData(GetType(CDrawRewardRisk))>
+    <InlineData(GetType(CDrawTarget))>
+    <InlineData(GetType(CDrawTironeLevels))>
+    <InlineData(GetType(CDrawTrendline))>
+    <InlineData(GetType(CDrawVLine))>
+    Public Sub PlacedTool_SettingsReadBackUnchanged(ByVal tTool As Type)
+        Dim oPicture As New CTestPicture()
+        Dim oDP As CTestDP = DrawingToolTests.NewDP(20)
+        Dim oTool As CGraphBase = CType(Activator.CreateInstance(tTool), CGraphBase)
+        oTool.Initialize(oPicture, Nothing, oDP)
+        oTool.MouseDown(enuMouseButtons.enuLeftButton, 0, 2, 101, 0, 0, 100, 200)
+        oTool.MouseMove(enuMouseButtons.enuLeftButton, 0, 6, 85, 0, 0, 100, 200)
+        oTool.MouseUp(enuMouseButtons.enuLeftButton, 0, 6, 85, 0, 0, 100, 200)
+        Dim abySaved() As Byte = oTool.GetSettings()
+        Assert.NotNull(abySaved)
+
+        Dim oCopy As CGraphBase = CType(Activator.CreateInstance(tTool), CGraphBase)
+        oCopy.Initialize(oPicture, Nothing, oDP)
+        oCopy.SetSettings(abySaved)
+
+        Assert.Equal(abySaved, oCopy.GetSettings())
+    End Sub
+
+End Class

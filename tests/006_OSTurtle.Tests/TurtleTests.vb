@@ -1,9 +1,9 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Each job of the Turtle library run as the host runs it (stubs/Host "run"), on bars made here:
-''' flat at 100 for 30 bars, up 1 a bar to 130 (bar 59), down 1 a bar to 90 (bar 99), up again to
-''' 120; every bar spans half a point either side of its close.
+''' Each job of the Turtle library run as the host runs it (stubs/Host), on bars made here: flat at
+''' 100 for 30 bars, up 1 a bar to 130 (rec 59), down 1 a bar to 90 (rec 99), up again to 120; every
+''' bar spans half a point either side of its close. Expected records were worked out by hand.
 ''' </summary>
 Public Class TurtleTests
 
@@ -21,23 +21,75 @@ Public Class TurtleTests
     End Function
 
     ''' <summary>
-    ''' Runs Host.exe run on this library and returns what it printed; the exit code must be nExpected.
+    ''' Runs Host.exe with these arguments and returns what it printed; the exit code must be nExpected.
     ''' </summary>
-    Friend Shared Function HostRun(ByVal sClass As String, ByVal nExpected As Integer, ByVal ParamArray asParams() As String) As String
+    Friend Shared Function Host(ByVal nExpected As Integer, ByVal ParamArray asArgs() As String) As String
         Dim oOut As New StringWriter()
         Dim oOld As TextWriter = Console.Out
         Dim oOldErr As TextWriter = Console.Error
-        Dim asArgs As New List(Of String) From {"run", GetType(CTurtleDualSMA).Assembly.Location, sClass, MakeBars()}
-        asArgs.AddRange(asParams)
         Console.SetOut(oOut)
         Console.SetError(oOut)
         Try
-            Assert.Equal(nExpected, Host.Program.Main(asArgs.ToArray()))
+            Assert.Equal(nExpected, Global.Host.Program.Main(asArgs))
         Finally
             Console.SetOut(oOld)
             Console.SetError(oOldErr)
         End Try
         Return oOut.ToString()
     End Function
+
+    ''' <summary>
+    ''' Host.exe run of one class of this library on the bars above; the exit code must be nExpected.
+    ''' </summary>
+    Friend Shared Function HostRun(ByVal sClass As String, ByVal nExpected As Integer, ByVal ParamArray asParams() As String) As String
+        Return Host(nExpected, {"run", GetType(CSystemsLib).Assembly.Location, sClass, MakeBars()}.Concat(asParams).ToArray())
+    End Function
+
+    Private Shared Function Run(ByVal sClass As String, ByVal ParamArray asParams() As String) As String
+        Return HostRun(sClass, 0, asParams)
+    End Function
+
+    <Fact>
+    Public Sub DualSmaSignalsWhereTheFastAverageCrossesTheSlow()
+        Dim sOut As String = Run("CTurtleDualSMA", "Fast Periods=5", "Slow Periods=20")
+        Assert.Contains("CreateSignals: 3 signals", sOut)
+        Assert.Contains("rec   30  enuSignalsLong", sOut)
+        Assert.Contains("rec   67  enuSignalsShort", sOut)
+        Assert.Contains("rec  107  enuSignalsLong", sOut)
+    End Sub
+
+    <Fact>
+    Public Sub AtrChannelSignalsWhereTheCloseLeavesTheBand()
+        Dim sOut As String = Run("CTurtleATRChannel", "Periods=20", "Upper Bandwidth=1", "Lower Bandwidth=1", "ATR Periods=5")
+        Assert.Contains("rec   31  enuSignalsLong", sOut)
+        Assert.Contains("rec   66  enuSignalsShort", sOut)
+        ' On the flat bars the upper band is the average plus one ATR of 1.
+        Assert.Contains("2020-01-22  101", sOut)
+    End Sub
+
+    <Fact>
+    Public Sub BollingerBreakoutSignalsWhereTheCloseLeavesTheBand()
+        Dim sOut As String = Run("CTurtleBollingerBreak", "Periods=20", "Bandwidth=1")
+        Assert.Contains("rec   30  enuSignalsLong", sOut)
+        Assert.Contains("rec   68  enuSignalsShort", sOut)
+        Assert.Contains("rec  108  enuSignalsLong", sOut)
+    End Sub
+
+    <Fact>
+    Public Sub StopExitsAtThePriorTenBarLowOrHigh()
+        Dim sOut As String = Run("CTurtleStop")
+        Assert.Contains("entry 2020-01-31 (rec 30) at 101: exit 2020-03-05 (rec 64) at level 124.5", sOut)
+        Assert.Contains("entry 2020-03-06 (rec 65) at 124: exit 2020-04-14 (rec 104) at level 95.5", sOut)
+        Assert.Contains("PlotPriceIndicator recs 30..64", sOut)
+    End Sub
+
+    <Fact>
+    Public Sub ShortIndicatorShowsTheProfitOfTheLastClosedShortBreakout()
+        ' Short at 119 on rec 70 (below the 20-bar low), covered at 96 on rec 105 (above the 10-bar high).
+        Dim sOut As String = Run("CShortTurtleInd")
+        Assert.Contains("one array for long and short", sOut)
+        Assert.Contains("2020-04-14  0" & vbLf, sOut.Replace(vbCrLf, vbLf))
+        Assert.Contains("2020-04-15  23" & vbLf, sOut.Replace(vbCrLf, vbLf))
+    End Sub
 
 End Class

@@ -41,18 +41,58 @@ Public Class FormTests
     End Sub
 
     <Fact>
+    Public Sub TimeframePickerListsPeriodsAndReportsTheChosenOne()
+        Using oForm As New Form()
+            Dim oCombo As New ctlCmbPC()
+            oForm.Controls.Add(oCombo)
+            oForm.Show()
+            oCombo.ResetCollection()
+            oCombo.AddALLPCs(New CPeriod() {New CPeriod(enuPeriodicity.enuPeriodTicks, 100), New CPeriod(enuPeriodicity.enuPeriodMinutes, 5), New CPeriod(enuPeriodicity.enuPeriodDaily, 1)})
+            oCombo.ShowAll = True
+            oCombo.Init(enuPeriodicity.enuPeriodDaily, 1)
+            Assert.Equal(3, oCombo.Items.Count)
+            Assert.Equal("DAILY", oCombo.Text)
+
+            Dim oChosen As ctlCmbPC.ClickEventArgs = Nothing
+            AddHandler oCombo.SelectedIndexChanged, Sub(sender, e) oChosen = e
+            oCombo.SelectedIndex = oCombo.Items.IndexOf("5 MINUTES")
+            Assert.Equal(enuPeriodicity.enuPeriodMinutes, oChosen.nPeriodicity)
+            Assert.Equal(5S, oChosen.nCompression)
+            Assert.Equal(enuPeriodicity.enuPeriodMinutes, oCombo.Periodicity)
+            oForm.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AboutBoxShowsTheEditionAndRelease()
+        If goGlobals Is Nothing Then goGlobals = New CGlobals()
+        Dim oAbout As New frmAbout()
+        Dim sEdition As String = Nothing, sRelease As String = Nothing
+        AddHandler oAbout.Shown, Sub()
+                                     sEdition = oAbout.Controls("lblEdition").Text
+                                     sRelease = oAbout.Controls("lblReleaseNum").Text
+                                     oAbout.Close()
+                                 End Sub
+        oAbout.Display("Professional")
+        Assert.Equal("Professional", sEdition)
+        Assert.StartsWith("Release ", sRelease)
+    End Sub
+
+    <Fact>
     Public Sub ControlsOpenInAForm()
         Using oForm As New Form()
             Dim oCombo As New ctlCmbPC()
             Dim oCommissions As New ctlCommissions()
             Dim oList As New ctlListBoxOwnerDrawn()
             Dim oHistogram As New ctlHistogramPlot()
-            oForm.Controls.AddRange(New Control() {oCombo, oCommissions, oList, oHistogram})
+            Dim oCurve As New ctlCurvePlot()
+            Dim oDropDown As New ctlDropDownButton()
+            oForm.Controls.AddRange(New Control() {oCombo, oCommissions, oList, oHistogram, oCurve, oDropDown})
             oForm.Show()
             Application.DoEvents()
             oList.Add("Symbol", "ABC")
             oList.Add(IOTListBoxOwnerDrawn.enuOwnerDrawn.enuLine)
-            Assert.True(oCombo.Visible And oCommissions.Visible And oList.Visible And oHistogram.Visible)
+            Assert.True(oCombo.Visible And oCommissions.Visible And oList.Visible And oHistogram.Visible And oCurve.Visible And oDropDown.Visible)
             oForm.Close()
         End Using
     End Sub

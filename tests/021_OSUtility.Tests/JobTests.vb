@@ -172,6 +172,8 @@ Public Class JobTests
             oConn.Open()
             Assert.True(oConn.TableExists("Ini"))
             Assert.False(oConn.TableExists("NoSuchTable"))
+            Assert.True(oConn.FieldExists("Ini", "DataString"))
+            Assert.False(oConn.FieldExists("Ini", "NoSuchField"))
             Assert.Equal(1, oConn.ExecuteNonQuery("UPDATE [Ini] SET [DataString] = 'XYZ' WHERE [Section] = 'Lists'"))
             Dim dtRows As DataTable = oConn.GetDataTable("SELECT [Item], [DataString] FROM [Ini] WHERE [Section] = 'Lists'", "Ini")
             Assert.Equal(1, dtRows.Rows.Count)
@@ -230,6 +232,25 @@ Public Class JobTests
             oServer.Join(5000)
             oListener.Stop()
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub BinaryDataTableTravelsAsBytesAndReadsBackThroughItsBinder()
+        Dim dtStops As New DataTable("Stops")
+        dtStops.Columns.Add("Name", GetType(String))
+        dtStops.Columns.Add("Value", GetType(Single))
+        dtStops.Rows.Add("Fixed Loss", 2.5F)
+        dtStops.Rows.Add("N-Bars", 10.0F)
+
+        Dim oStream As New MemoryStream()
+        Call New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Serialize(oStream, New CBinaryDataTable(dtStops))
+        oStream.Position = 0
+        Dim dtBack As DataTable = CBinaryDataTable.Deserialize(oStream).DataTable
+
+        Assert.Equal(2, dtBack.Rows.Count)
+        Assert.Equal(GetType(Single), dtBack.Columns("Value").DataType)
+        Assert.Equal("N-Bars", CStr(dtBack.Rows(1)("Name")))
+        Assert.Equal(2.5F, CSng(dtBack.Rows(0)("Value")))
     End Sub
 
     <Fact>
