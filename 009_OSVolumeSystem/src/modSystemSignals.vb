@@ -350,7 +350,7 @@ Module modSystemSignals
                         End If
                     End If
                 ElseIf CBool(afIndicator(lStart) < afPRV_LBound(lStart)) And CBool(afIndicator(lStart - 1) < afPRV_LBound(lStart - 1)) And _
-                    CBool(afIndicator(lStart - 2) < afPRV_UBound(lStart - 2)) Then
+                    CBool(afIndicator(lStart - 2) < afPRV_LBound(lStart - 2)) Then
                     If (afIndicator(lStart) > afIndicator(lStart - 1)) AndAlso (afIndicator(lStart - 1) < afIndicator(lStart - 2)) Then
                         lLastValley = anValleys(lStart)
                         Do While (lStart <= lEndRec) AndAlso (NextPeakValley(lLastValley, anValleys, lStart, lEndRec, alTBO, lMinDays))
