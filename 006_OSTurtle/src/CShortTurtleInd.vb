@@ -20,7 +20,7 @@ Public Class CShortTurtleInd : Inherits CIndicatorBase
         '-------------------------------------------------------------------------------
         '   Define Default Display Settings
         '-------------------------------------------------------------------------------
-        sDescription = "Detemines whether the last long turtle trade was profitable"
+        sDescription = "Detemines whether the last short turtle trade was profitable"
 
         ' There is one output line, which matches the count of 1 passed to
         ' InitializeDisplaySettings.

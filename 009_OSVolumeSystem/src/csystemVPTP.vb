@@ -157,8 +157,8 @@ Public Class CSystemVPTP
         If bPlot Then
             ' Scale series are built only when plotting; otherwise asngMin and asngMax stay
             ' Nothing when passed to PeakSignalsUsingZigZag.
-            asngMin = oIndicators.indMinArray(lStart, lEndRec - lStart, asngVPT, asngBoundDown)
-            asngMax = oIndicators.indMaxArray(lStart, lEndRec - lStart, asngVPT, asngBoundUp)
+            asngMin = oIndicators.indMinArray(lStart, lEndRec - lStart + 1, asngVPT, asngBoundDown)
+            asngMax = oIndicators.indMaxArray(lStart, lEndRec - lStart + 1, asngVPT, asngBoundUp)
 
             oPlot.PlotFullIndicator(lStart, lEndRec, asngVPT, manLineColor(0), _
                                     manLineStyle(0), manLineWidth(0), asngMin, asngMax)

@@ -3,10 +3,10 @@ Option Explicit On
 Partial Public Class CSystemRhinoSynapse
 
     '*******************************************************************************
-    ' The Synapse line leads the Filter cycle. A buy is signalled where Synapse crosses above
-    ' Filter while Filter sits in the low part of its swing, below -Trigger times the largest
-    ' |Filter| of the last Period bars; a sell where it crosses below while Filter is above
-    ' Trigger times that swing. Trigger 0 takes every cross.
+    ' Filter is the cycle of the price change, so it crosses zero where price turns, and Synapse,
+    ' its projection, crosses zero ahead of it. A buy is signalled where Synapse rises through
+    ' Trigger times its largest |value| of the last Period bars, a sell where it falls through
+    ' minus that level. Trigger 0 takes every zero cross.
     Private Sub RunSignals(ByVal nStartRec As Integer, ByVal nEndRec As Integer, _
                            ByVal oDP As CNSDPBase, _
                            ByVal oSignals As CSignalsBase, _
@@ -18,7 +18,7 @@ Partial Public Class CSystemRhinoSynapse
         Dim afFilter() As Single = Nothing
         Dim afMin() As Single
         Dim afMax() As Single
-        Dim fSwing As Single
+        Dim fSwing, fLevel As Single
         Dim n, i As Integer
         Dim nPeriod As Integer = CInt(ParameterValue(0))
         ' The indicator's lines start after Period and after Predict * 3 bars; one more bar is
@@ -34,12 +34,13 @@ Partial Public Class CSystemRhinoSynapse
         For n = nFirst To nEndRec
             fSwing = 0
             For i = Math.Max(0, n - nPeriod + 1) To n
-                fSwing = Math.Max(fSwing, Math.Abs(afFilter(i)))
+                fSwing = Math.Max(fSwing, Math.Abs(afSynapse(i)))
             Next i
-            If afSynapse(n) > afFilter(n) AndAlso afSynapse(n - 1) <= afFilter(n - 1) Then
-                If afFilter(n) <= -ParameterValue(3) * fSwing Then oSignals.AddSignal(enuSignals.enuSignalsLong, n)
-            ElseIf afSynapse(n) < afFilter(n) AndAlso afSynapse(n - 1) >= afFilter(n - 1) Then
-                If afFilter(n) >= ParameterValue(3) * fSwing Then oSignals.AddSignal(enuSignals.enuSignalsShort, n)
+            fLevel = ParameterValue(3) * fSwing
+            If afSynapse(n) > fLevel AndAlso afSynapse(n - 1) <= fLevel Then
+                oSignals.AddSignal(enuSignals.enuSignalsLong, n)
+            ElseIf afSynapse(n) < -fLevel AndAlso afSynapse(n - 1) >= -fLevel Then
+                oSignals.AddSignal(enuSignals.enuSignalsShort, n)
             End If
         Next n
 

@@ -293,7 +293,8 @@ Public Module Program
         If Not mbHostReady Then
             modMain.goMouse = New CHostMouse()
             modMain.goProcess = New CHostProcess()
-            ' A console host shows no error dialogs; errors go to the log and on to the caller.
+            ' The host's own error log; a console host shows no error dialogs.
+            modOTError.InitError(Path.GetTempPath(), "Host.log")
             modOTError.SilentReport = True
             mbHostReady = True
         End If

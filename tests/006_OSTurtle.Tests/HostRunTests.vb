@@ -41,8 +41,8 @@ Public Class HostRunTests
 
     <Fact>
     Public Sub ShowOpensAFormAndListsItsControls()
-        Dim sOut As String = HostMain(0, "show", GetType(EldeLin.frmMsgBox).Assembly.Location, "frmMsgBox", "1")
-        Assert.Contains("shown: EldeLin.frmMsgBox", sOut)
+        Dim sOut As String = HostMain(0, "show", GetType(EldeLin.frmBase).Assembly.Location, "frmBase", "1")
+        Assert.Contains("shown: EldeLin.frmBase", sOut)
     End Sub
 
 End Class
