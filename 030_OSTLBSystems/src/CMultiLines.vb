@@ -802,7 +802,7 @@ Public Class CMultiLines
 #Region "Plot - abstract base class"
     Public Sub PlotPriceMultiLine(ByVal anLineColor() As Integer, ByVal anLineStyle() As enuLineStyle, _
                                   ByVal anLineWidth() As Short, ByVal oPlot As CSystemPlotBase)
-        PlotMultiLine(enuPCDChartZone.ChartZone, anLineColor, anLineStyle, anLineWidth, oPlot, Nothing, Nothing)
+        PlotMultiLine(enuPCDChartZone.enuChartZonePricePlot, anLineColor, anLineStyle, anLineWidth, oPlot, Nothing, Nothing)
 
         Dim n As Integer
         'Strings
@@ -817,7 +817,7 @@ Public Class CMultiLines
                                   ByVal atFormat() As enuTextFormat, ByVal oPlot As CSystemPlotBase)
         'full item to be plotted taking up remaining space
 
-        PlotMultiLine(enuPCDChartZone.ChartZone, anLineColor, anLineStyle, anLineWidth, oPlot, Nothing, Nothing)
+        PlotMultiLine(enuPCDChartZone.enuChartZonePricePlot, anLineColor, anLineStyle, anLineWidth, oPlot, Nothing, Nothing)
 
         Dim n As Integer, nType As Integer
         'Strings
@@ -834,7 +834,7 @@ Public Class CMultiLines
                                ByVal anLineWidth() As Short, _
                                ByVal oPlot As CSystemPlotBase, ByVal afMin() As Single, ByVal afMax() As Single)
 
-        PlotMultiLine(enuPCDChartZone.FullChart, anLineColor, anLineStyle, anLineWidth, oPlot, afMin, afMax)
+        PlotMultiLine(enuPCDChartZone.enuChartZoneSystemPlot, anLineColor, anLineStyle, anLineWidth, oPlot, afMin, afMax)
     End Sub
     Public Sub PlotFullMultiLine(ByVal anLineColor() As Integer, ByVal anLineStyle() As enuLineStyle, _
                                ByVal anLineWidth() As Short, _
@@ -845,7 +845,7 @@ Public Class CMultiLines
         'full item to be plotted
         'plot long routine
 
-        PlotMultiLine(enuPCDChartZone.FullChart, anLineColor, anLineStyle, anLineWidth, oPlot, afMin, afMax)
+        PlotMultiLine(enuPCDChartZone.enuChartZoneSystemPlot, anLineColor, anLineStyle, anLineWidth, oPlot, afMin, afMax)
 
         Dim n As Integer, nType As Integer
         'Strings
@@ -924,13 +924,13 @@ Public Class CMultiLines
 
         Try
             Select Case enuChartZone
-                Case enuPCDChartZone.ChartZone
+                Case enuPCDChartZone.enuChartZonePricePlot
                     ' manBox, manNumPoints and manStyleIndex may be longer than the line count
                     ' because storage grows in blocks. mnNumLines tells the callee how many
                     ' entries are valid.
                     oPlot.PlotPriceMultiPolyLine(afX, afY, manBox, manNumPoints, manStyleIndex, mnNumLines, _
                         anLineColor, anLineStyle, anLineWidth)
-                Case enuPCDChartZone.FullChart
+                Case enuPCDChartZone.enuChartZoneSystemPlot
                     Debug.Assert(Not afMin Is Nothing And Not afMax Is Nothing)
                     oPlot.PlotFullMultiPolyLine(afX, afY, manBox, manNumPoints, manStyleIndex, mnNumLines, _
                         anLineColor, anLineStyle, anLineWidth, afMin, afMax)

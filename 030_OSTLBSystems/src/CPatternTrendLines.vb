@@ -144,7 +144,7 @@ Public Class CPatternTrendlines
         mabParmIsEditable = New Boolean() {True, True, True, True, True, True, True, True, True, False, True, False, False, False, False}
 
         Dim asPARMNAMES() As String = {"Pivots Term", "Break Type", "Min Pivots on Trendline", "Min Length", "Max Length", "Min Distance btw Points", "Max Distance btw Points", "Min Slope", "Max Slope", "Method", "Display Bands", "ATR Multiplier", "Distance Limit (x Length)", "Correlation Coefficient", "Patterns to Return"}
-        Dim aenuPARMTYPES() As enuParamType = {enuParamType.enumList, enuParamType.enumList, enuParamType.enumInteger, enuParamType.enumInteger, enuParamType.enumInteger, enuParamType.enumInteger, enuParamType.enumInteger, enuParamType.enumFloat, enuParamType.enumFloat, enuParamType.enumList, enuParamType.enumBool, enuParamType.enumFloat, enuParamType.enumFloat, enuParamType.enumFloat, enuParamType.enumList}
+        Dim aenuPARMTYPES() As enuParamType = {enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeBoolean, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeEnum}
 
         ' Defaults come from the fields' initial values, so changing a field default changes the
         ' parameter default.
@@ -162,7 +162,7 @@ Public Class CPatternTrendlines
         ' extension entries by 2.
         Dim asBANDNAMES() As String = {"Shorts", "Longs", "Short Extension", "Long Extension", "Forming Line", "Band"}
         Dim acolBAND() As Color = {Color.Red, Color.LimeGreen, Color.Red, Color.LimeGreen, Color.Gray, Color.Gray}
-        Dim aenumSTYLE() As enuLineStyle = {enuLineStyle.Solid, enuLineStyle.Solid, enuLineStyle.Dotted, enuLineStyle.Dotted, enuLineStyle.Solid, enuLineStyle.Solid}
+        Dim aenumSTYLE() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleDot, enuLineStyle.enuLineStyleDot, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
         Dim anWIDTH() As Short = {1, 1, 1, 1, 1, 1}
         Dim anBANDDEFAULT() As Integer = {1, 55, 60, 40, 30}
         Dim afBANDOPTLOOP() As Single = {0, 2, 3, 4, 5}
@@ -344,22 +344,22 @@ Public Class CPatternTrendlines
         If oBlob.bIsExtension Then
             nBandType = CShort(CTrendline.SignToData(nDirection) + 2)
         Else
-            If nType = enuPatternType.PatternLine Then
+            If nType = enuPatternType.enuPatternFormed Then
                 nBandType = CShort(CTrendline.SignToData(nDirection))
             Else
                 nBandType = nFORMINGLINE
             End If
         End If
 
-        oLines.AddNewLine(nIndex, fSave, oBlob.nIndexBreakRec, endvalue, nBandType, enuBoxStyle.bxOpen, oData.oDP)
+        oLines.AddNewLine(nIndex, fSave, oBlob.nIndexBreakRec, endvalue, nBandType, enuBoxStyle.enuBoxStyleNone, oData.oDP)
 
         ' Band lines use the Band display entry, index 5.
         If mbDrawATRBand Then
             ReDim anBandRecs(1)
             ReDim afBand(1)
             Call ATRBands(mfATRMultiplier, nStartRec, nEndRec, dSlope, dIntercept, anBandRecs(1), afBand(1), anBandRecs(0), afBand(0), oData, oIndicatorLib)
-            Call oLines.AddNewLine(anBandRecs(1), afBand(1), anBandRecs(1).Length, nATRBAND, enuBoxStyle.bxOpen)
-            Call oLines.AddNewLine(anBandRecs(0), afBand(0), anBandRecs(0).Length, nATRBAND, enuBoxStyle.bxOpen)
+            Call oLines.AddNewLine(anBandRecs(1), afBand(1), anBandRecs(1).Length, nATRBAND, enuBoxStyle.enuBoxStyleNone)
+            Call oLines.AddNewLine(anBandRecs(0), afBand(0), anBandRecs(0).Length, nATRBAND, enuBoxStyle.enuBoxStyleNone)
         End If
 
     End Sub
@@ -452,7 +452,7 @@ Public Class CPatternTrendlines
         nMeasurementIndex = 1
         ' mnPivotTerm is a bit mask over pivot terms: 1 for the first term, 2 for the second and 4
         ' for the third, matching the list values. So 3 means Short & Medium and 7 means all.
-        For nPivotTerm = CType(0, EldeLin.enuTerm) To enuTerm.nLONG
+        For nPivotTerm = CType(0, EldeLin.enuTerm) To enuTerm.enuTermLong
             If (mnPivotTerm And nMeasurementIndex) <> 0 Then
                 If oTLData.InitPivotPoints(nPivotTerm, oIndicatorLib) Then
                     Call PatternTrendlineBreaks(nStartRec, nEndRec, oTLData, slPatternData, slFormingData)
@@ -496,7 +496,7 @@ Public Class CPatternTrendlines
                 slFormingData.RemoveAt(nIndex)
 
                 If tPattern.tKey.nStartRec >= 0 AndAlso tPattern.tKey.nEndRec >= 0 Then
-                    oTL.Type = enuPatternType.ForminLine
+                    oTL.Type = enuPatternType.enuPatternForming
                     oTL.DataSelection = oBlob.nDataSelection
                     oTL.StepDir = 1
 
@@ -659,7 +659,7 @@ Public Class CPatternTrendlines
             '-- already dumped this pattern line
         Else
             ePatCode = Nothing
-            If oTL.Type = enuPatternType.PatternLine Then
+            If oTL.Type = enuPatternType.enuPatternFormed Then
                 If oTL.FoundBounce Then
                     ePatCode = "TLR"
                     ' A reversal signals against the line's data sign, and a break signals with
@@ -693,12 +693,12 @@ Public Class CPatternTrendlines
 
             Else
 
-                If oTL.Type = enuPatternType.Expired Then
+                If oTL.Type = enuPatternType.enuPatternExpired Then
                     ePatCode = "EXP"
-                    nDirection = enuSignalSign.None
+                    nDirection = enuSignalSign.enuNone
                 Else
                     ePatCode = "TLF"
-                    nDirection = enuSignalSign.None
+                    nDirection = enuSignalSign.enuNone
                     ' A forming line has no break, so it runs to the last record.
                     oTL.IndexBreakBounce = oTLData.NumRec - 1
                 End If
@@ -750,7 +750,7 @@ Public Class CPatternTrendlines
                     bEnds = SlopeTest(tKey, oBlob, oTLData)
 
                     If oBlob.bHasError = False And nMinPivotLength >= ParameterValue(enuPARMS.enuParmMinDistPnts) And nMaxPivotLength <= ParameterValue(enuPARMS.enuParmMaxDistPnts) And bEnds Then
-                        AddNewPattern(oPivot, ePatCode, sWhileWhat, sNumTouch, sKey, PatternDescription(sKey), msName, tKey.nStartRec, oTL.IndexFoundAt, tKey.nEndRec, enuPatternType.Expired, enuSignalSign.None, oBlob, abData, slPatternData, oTLData.oDP, fValues, mnPatternsToReturn, nMinPivotLength, nMaxPivotLength)
+                        AddNewPattern(oPivot, ePatCode, sWhileWhat, sNumTouch, sKey, PatternDescription(sKey), msName, tKey.nStartRec, oTL.IndexFoundAt, tKey.nEndRec, enuPatternType.enuPatternExpired, enuSignalSign.enuNone, oBlob, abData, slPatternData, oTLData.oDP, fValues, mnPatternsToReturn, nMinPivotLength, nMaxPivotLength)
 
                     End If
 
@@ -824,7 +824,7 @@ Public Class CPatternTrendlines
                 ' Forming lines are kept apart so that ProcessFormingPatterns can extend them
                 ' again; every other type goes straight into the finished list. On a duplicate key
                 ' the first entry stays.
-                If tPattern.tKey.nType = enuPatternType.ForminLine Then
+                If tPattern.tKey.nType = enuPatternType.enuPatternForming Then
                     If slFormingData.Contains(tPattern.tKey) = False Then
                         slFormingData.Add(tPattern.tKey, tPattern)
                     End If

@@ -136,7 +136,7 @@ Public Class CSystemMATLB
       ' Must also load the System Parameters
       asParamName(nNumParms - 1) = "Type"
       ' These run after LoadParameters, so they are the Type slot values handed to the base class.
-      aoParamType(nNumParms - 1) = enuParamType.enuComboBox
+      aoParamType(nNumParms - 1) = enuParamType.enuParamTypeEnum
       abUseLimits(nNumParms - 1) = False
       ' The enuMAType values 0 to 4 are used as parameter indexes here. These lines set parameter
       ' slots 0 to 4, replacing what LoadParameters wrote there. Reordering the enum moves them,
@@ -209,8 +209,8 @@ Public Class CSystemMATLB
 
       ' The slope settings sit right after the MA and trendline user parameters, at
       ' speSlope_Length and speSlope_Min within the system block.
-      fSlopeLength = ParameterValue(moInd.NumParameters + moTrendlines.NumUserParms + CTrendline.enuTrendUserParms.speSlope_Length)
-      fSlopeMin = ParameterValue(moInd.NumParameters + moTrendlines.NumUserParms + CTrendline.enuTrendUserParms.speSlope_Min)
+      fSlopeLength = ParameterValue(moInd.NumParameters + moTrendlines.NumUserParms + modTLBSystemUtils.enuPARMS.enuParmShortAbove)
+      fSlopeMin = ParameterValue(moInd.NumParameters + moTrendlines.NumUserParms + modTLBSystemUtils.enuPARMS.enuParmLongBelow)
 
       ' Create the Indicator with selected options
       Select Case nMAType
@@ -297,8 +297,8 @@ Public Class CSystemMATLB
       Dim fSlopeMin As Single
       Dim nMAType As enuMAType = CType(ParameterValue(mnNumParameters - 1), enuMAType)
 
-      fSlopeLength = ParameterValue(moInd.NumParameters + moTrendlines.NumUserParms + CTrendline.enuTrendUserParms.speSlope_Length)
-      fSlopeMin = ParameterValue(moInd.NumParameters + moTrendlines.NumUserParms + CTrendline.enuTrendUserParms.speSlope_Min)
+      fSlopeLength = ParameterValue(moInd.NumParameters + moTrendlines.NumUserParms + modTLBSystemUtils.enuPARMS.enuParmShortAbove)
+      fSlopeMin = ParameterValue(moInd.NumParameters + moTrendlines.NumUserParms + modTLBSystemUtils.enuPARMS.enuParmLongBelow)
 
       ' Error handling...
       If moInd.ParameterValue(CType(CSimpleMovAvg.enuParameters.eLength, Int32)) <= 0 Or _

@@ -111,7 +111,7 @@ Public Class CTrendline
     ReadOnly Property Dir() As enuDirection
         Get
             ' A zero slope counts as up.
-            Return CType(IIf(mfCoefB >= 0.0, enuDirection.nUp, enuDirection.nDown), enuDirection)
+            Return CType(IIf(mfCoefB >= 0.0, enuDirection.enuDirectionUp, enuDirection.enuDirectionDown), enuDirection)
         End Get
     End Property
     '
@@ -890,7 +890,7 @@ Public Class CTrendline
                         ' returned.
                         moTLClone = Clone()
                         moTLClone.IndexBreakBounce = lStop - lStep  'the break bounce is a bar before the close returns
-                        moTLClone.Type = enuPatternType.nTrendBounce
+                        moTLClone.Type = enuPatternType.enuPatternExpired
                         moTLClone.IsValid = True
                         mfCoefA = fHoldCoefA
                         mfCoefB = fHoldCoefB
@@ -987,16 +987,16 @@ ReportResults:
             ' Any early exit, including the bounce jump, arrives here with lStop still inside the
             ' range and is typed nTrendBreak. FoundBreak, FoundBounce and FoundReverseBreak tell
             ' which event it was.
-            mnType = enuPatternType.nTrendBreak
+            mnType = enuPatternType.enuPatternFormed
         Else
             If lStop >= oData.NumRec Then
                 ' The forward walk passed the last bar without an event.
-                mnType = enuPatternType.nTrendFoundNone ' ran out of data
+                mnType = enuPatternType.enuPatternForming ' ran out of data
                 mnNdxBreakBounce = oData.NumRec - 1
             Else
                 ' Also reached by every backward walk that finds nothing, since lStop cannot
                 ' exceed NumRec going down.
-                mnType = enuPatternType.nTrendBounce
+                mnType = enuPatternType.enuPatternExpired
                 mnNdxBreakBounce = mnNdxLastSearch
             End If
         End If
@@ -1223,20 +1223,20 @@ ReportResults:
             If oData.Pivots.PivotFoundAt(enuDataSelection.Low)(nPivotNdx) > nPivotRec And oData.Pivots.PivotFoundAt(enuDataSelection.High)(nPivotNdx) > nPivotRec Then
                 If oData.Pivots.PivotFoundAt(enuDataSelection.Low)(nPivotNdx) < oData.Pivots.PivotFoundAt(enuDataSelection.High)(nPivotNdx) Then
                     nPivotRec = oData.Pivots.PivotFoundAt(enuDataSelection.Low)(nPivotNdx)
-                    nPivotDataSelection = ToData(enuDirection.nDown)
+                    nPivotDataSelection = ToData(enuDirection.enuDirectionDown)
                     Return True
                 Else
                     nPivotRec = oData.Pivots.PivotFoundAt(enuDataSelection.High)(nPivotNdx)
-                    nPivotDataSelection = ToData(enuDirection.nUp)
+                    nPivotDataSelection = ToData(enuDirection.enuDirectionUp)
                     Return True
                 End If
             ElseIf oData.Pivots.PivotFoundAt(enuDataSelection.Low)(nPivotNdx) > nPivotRec Then
                 nPivotRec = oData.Pivots.PivotFoundAt(enuDataSelection.Low)(nPivotNdx)
-                nPivotDataSelection = ToData(enuDirection.nDown)
+                nPivotDataSelection = ToData(enuDirection.enuDirectionDown)
                 Return True
             ElseIf oData.Pivots.PivotFoundAt(enuDataSelection.High)(nPivotNdx) > nPivotRec Then
                 nPivotRec = oData.Pivots.PivotFoundAt(enuDataSelection.High)(nPivotNdx)
-                nPivotDataSelection = ToData(enuDirection.nUp)
+                nPivotDataSelection = ToData(enuDirection.enuDirectionUp)
                 Return True
             Else
                 ' The table index advances only when neither side has a pivot past nPivotRec.
@@ -1502,10 +1502,10 @@ ReportResults:
             ' Section to initialize the pivots tables before use.
             '
             Dim fMultiply() As Single = {1.0}
-            Dim inputIndicatorObject As COTDPBase = DirectCast(oDP, COTDPBase)
+            Dim inputIndicatorObject As COTDPBase = TryCast(oDP, COTDPBase)
             If Not bIsIndicator Then
                 inputIndicatorObject.UpdateCalculations(0)
-                oImmArray = inputIndicatorObject.GetDPCalculation(enuDPCalculationType.dpZigZag, nTerm, fMultiply)
+                oImmArray = inputIndicatorObject.GetDPCalculation(enuDPCalculationType.enuDPCalculationTypePivotPoints, nTerm, fMultiply)
                 With Pivots
                     ReDim .PivotFoundAt(1)
                     .PivotFoundAt(enuDataSelection.Low) = oImmArray.ArrayIntegerData(enuDataSelection.High)  ' filled from above
@@ -1514,11 +1514,11 @@ ReportResults:
                 nPivotTerm = nTerm
             Else
                 Select Case nTerm
-                    Case enuTerm.ShortTerm
+                    Case enuTerm.enuTermShort
                         nPivotDegree = 2
-                    Case enuTerm.MediumTerm
+                    Case enuTerm.enuTermMedium
                         nPivotDegree = 7
-                    Case enuTerm.LongTerm
+                    Case enuTerm.enuTermLong
                         nPivotDegree = 16
                 End Select
                 oIndicatorLib.indZigZag(0, NumRec, ArrData(CTrendline.enuDataSelection.High), ArrData(CTrendline.enuDataSelection.Low), _

@@ -217,11 +217,11 @@ Public Module modCommonPattern
 			' Any term code other than S, M or L leaves nTerm as it was.
 			Select Case sTerm
 				Case "S"
-					nTerm = enuTerm.enuTermS
+					nTerm = enuTerm.enuTermShort
 				Case "M"
-					nTerm = enuTerm.enuTermM
+					nTerm = enuTerm.enuTermMedium
 				Case "L"
-					nTerm = enuTerm.enuTermL
+					nTerm = enuTerm.enuTermLong
 			End Select
 			
 			' Shares the array with tResult.
@@ -244,6 +244,17 @@ Public Module modCommonPattern
 		Public Function CompareTo(ByVal y As Object) As Integer Implements System.IComparable.CompareTo
 			CompareTo = Compare(Me, y)
 		End Function
+		
+		''' <summary>
+		''' Orders keys by end record, then start record, then type.
+		''' </summary>
+		Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.IComparer.Compare
+			Dim tX As structPatternKey = CType(x, structPatternKey)
+			Dim tY As structPatternKey = CType(y, structPatternKey)
+			Compare = tX.nEndRec.CompareTo(tY.nEndRec)
+			If Compare = 0 Then Compare = tX.nStartRec.CompareTo(tY.nStartRec)
+			If Compare = 0 Then Compare = tX.nType.CompareTo(tY.nType)
+		End Function
 	End Structure
 #End Region
 #Region "General Patterns"
@@ -255,9 +266,9 @@ Public Module modCommonPattern
     ''' non-zero for minute data.
     ''' </summary>
     Public Function NormalizedSlope(ByVal oTLData As CTrendline.structData, ByVal fSlope As Single) As Single
-        If oTLData.oDP.Periodicity = EldeLin.enuPeriodicity.enuWeekly Then
+        If oTLData.oDP.Periodicity = EldeLin.enuPeriodicity.enuPeriodWeekly Then
             fSlope *= 5
-        ElseIf oTLData.oDP.Periodicity = EldeLin.enuPeriodicity.enuMinute Then
+        ElseIf oTLData.oDP.Periodicity = EldeLin.enuPeriodicity.enuPeriodMinutes Then
             fSlope = fSlope * (60 / oTLData.oDP.Compression) * 6.5
         End If
 
@@ -317,9 +328,9 @@ Public Module modCommonPattern
     ''' 16 or less, including zero and negatives, is S; 17 to 32 is M; over 32 is L.
     ''' </summary>
     Public Function TermDesc(ByVal nLength As Integer) As enuTerm
-        If nLength <= 16 Then TermDesc = enuTerm.enuTermS
-        If nLength > 16 And nLength <= 32 Then TermDesc = enuTerm.enuTermM
-        If nLength > 32 Then TermDesc = enuTerm.enuTermL
+        If nLength <= 16 Then TermDesc = enuTerm.enuTermShort
+        If nLength > 16 And nLength <= 32 Then TermDesc = enuTerm.enuTermMedium
+        If nLength > 32 Then TermDesc = enuTerm.enuTermLong
     End Function
 
     Public Function TermAsPivotTerm(ByVal nTerm As EldeLin.enuTerm) As EldeLin.enuTerm

@@ -125,7 +125,7 @@ Public Module modPatternUtils
         Dim sSignName As String
 
         ' Hammer
-        If anDir(nRec) = enuDirection.Bullish Then
+        If anDir(nRec) = enuDirection.enuDirectionUp Then
             ' Needs a lower shadow longer than twice the body and an upper shadow under 30% of
             ' it. Example: body 0.5, lower shadow 1.2 and upper shadow 0.1 qualify, since 1.2
             ' > 1.0 and 0.1 < 0.15. With a zero body the upper shadow would have to be
@@ -141,7 +141,7 @@ Public Module modPatternUtils
                 atPatternData(nNumPatterns).sPatternCode = "H" & CStr(IIf(bCPRM3, "L", ""))
                 ' AddPattern must run before AddResult, because AddResult builds the key from
                 ' the term, dates and codes that AddPattern writes into this slot.
-                AddPattern(atPatternData, nNumPatterns, oDP, nRec, 1, CPatternBase.enuSignalSign.Buy, bCPRM3)
+                AddPattern(atPatternData, nNumPatterns, oDP, nRec, 1, CPatternBase.enuSignalSign.enuLong, bCPRM3)
 
                 ' Grows atResults to the same index and returns the full key, e.g.
                 ' "M-HL1-7-237".
@@ -187,7 +187,7 @@ Public Module modPatternUtils
         Dim sSignName As String
 
         ' Hanging man
-        If anDir(nRec) = enuDirection.Bearish Then
+        If anDir(nRec) = enuDirection.enuDirectionDown Then
 
             If fLoShadowOne > 2 * Math.Abs(fBodyOne) And fUpShadowOne < 0.3 * Math.Abs(fBodyOne) Then
 
@@ -195,7 +195,7 @@ Public Module modPatternUtils
                 ' The S here (or "S1" from AddPattern) makes GetDescription report Hanging Man
                 ' for the shared H code.
                 atPatternData(nNumPatterns).sPatternCode = "H" & CStr(IIf(bCPRM3, "S", ""))
-                AddPattern(atPatternData, nNumPatterns, oDP, nRec, 1, CPatternBase.enuSignalSign.Sell, bCPRM3)
+                AddPattern(atPatternData, nNumPatterns, oDP, nRec, 1, CPatternBase.enuSignalSign.enuShort, bCPRM3)
 
                 sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -255,7 +255,7 @@ Public Module modPatternUtils
         fLow = oDP.ArrLow()
 
         ' Apply to down trends
-        If anDir(nRec) = enuDirection.Bullish Then
+        If anDir(nRec) = enuDirection.enuDirectionUp Then
 
             'Piercing pattern
             If nCandleType = enuCandleType.Piercing Or nCandleType = enuCandleType.All Then
@@ -277,7 +277,7 @@ Public Module modPatternUtils
                         ' Shares the letter P with dark cloud cover. The L or S in second
                         ' position separates them in GetDescription.
                         atPatternData(nNumPatterns).sPatternCode = "P" & CStr(IIf(bCPRM3, "L", ""))
-                        AddPattern(atPatternData, nNumPatterns, oDP, nRec, 2, CPatternBase.enuSignalSign.Buy, bCPRM3)
+                        AddPattern(atPatternData, nNumPatterns, oDP, nRec, 2, CPatternBase.enuSignalSign.enuLong, bCPRM3)
 
                         sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -309,7 +309,7 @@ Public Module modPatternUtils
                     ' same name either way.
                     ReDim Preserve atPatternData(nNumPatterns) ' Keep rest of the array the same
                     atPatternData(nNumPatterns).sPatternCode = "E"
-                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 2, CPatternBase.enuSignalSign.Buy, bCPRM3)
+                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 2, CPatternBase.enuSignalSign.enuLong, bCPRM3)
 
                     sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -338,7 +338,7 @@ Public Module modPatternUtils
 
                     ReDim Preserve atPatternData(nNumPatterns) ' Keep rest of the array the same
                     atPatternData(nNumPatterns).sPatternCode = "R"
-                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 2, CPatternBase.enuSignalSign.Buy, bCPRM3)
+                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 2, CPatternBase.enuSignalSign.enuLong, bCPRM3)
 
                     sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -371,7 +371,7 @@ Public Module modPatternUtils
                     atPatternData(nNumPatterns).sPatternCode = "I" & CStr(IIf(bCPRM3, "L", ""))
                     ' The hit is recorded with a span of one bar, so its start record and
                     ' start date are those of nRec.
-                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 1, CPatternBase.enuSignalSign.Buy, bCPRM3)
+                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 1, CPatternBase.enuSignalSign.enuLong, bCPRM3)
 
                     sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -400,7 +400,7 @@ Public Module modPatternUtils
                     ' times the current bar's total shadow length.
                     ReDim Preserve atPatternData(nNumPatterns) ' Keep rest of the array the same
                     atPatternData(nNumPatterns).sPatternCode = "J"
-                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 2, CPatternBase.enuSignalSign.Buy, bCPRM3)
+                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 2, CPatternBase.enuSignalSign.enuLong, bCPRM3)
 
                     sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -424,7 +424,7 @@ Public Module modPatternUtils
             ' previous bar and a white current bar with the longer body. The two closes must
             ' be within an eighth of the current body. Example: previous 20 to 16, current 12
             ' to 16.2: body 4.2 > 4, and the closes differ by 0.2, under 0.525.
-            If anDir(nRec - 1) = enuDirection.Bullish Then
+            If anDir(nRec - 1) = enuDirection.enuDirectionUp Then
                 'Counterattack lines consist of two candlesticks with different colors that close the same (or nearly the same) price.
                 If fBodyTwo < 0 And _
                         fBodyOne > 0 And _
@@ -433,7 +433,7 @@ Public Module modPatternUtils
 
                     ReDim Preserve atPatternData(nNumPatterns) ' Keep rest of the array the same
                     atPatternData(nNumPatterns).sPatternCode = "C"
-                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 2, CPatternBase.enuSignalSign.Buy, bCPRM3)
+                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 2, CPatternBase.enuSignalSign.enuLong, bCPRM3)
 
                     sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -466,7 +466,7 @@ Public Module modPatternUtils
                 ' direction gate applies.
                 ReDim Preserve atPatternData(nNumPatterns) ' Keep rest of the array the same
                 atPatternData(nNumPatterns).sPatternCode = "K"
-                AddPattern(atPatternData, nNumPatterns, oDP, nRec, 2, CPatternBase.enuSignalSign.Buy, bCPRM3)
+                AddPattern(atPatternData, nNumPatterns, oDP, nRec, 2, CPatternBase.enuSignalSign.enuLong, bCPRM3)
 
                 sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -528,7 +528,7 @@ Public Module modPatternUtils
         fHigh = oDP.ArrHigh()
 
         ' Apply to up trends
-        If anDir(nRec) = enuDirection.Bearish Then
+        If anDir(nRec) = enuDirection.enuDirectionDown Then
 
             ' Dark Cloud Cover
             If nCandleType = enuCandleType.DarkCloudCover Or nCandleType = enuCandleType.All Then
@@ -546,7 +546,7 @@ Public Module modPatternUtils
 
                         ReDim Preserve atPatternData(nNumPatterns) ' Keep rest of the array the same
                         atPatternData(nNumPatterns).sPatternCode = "P" & CStr(IIf(bCPRM3, "S", ""))
-                        AddPattern(atPatternData, nNumPatterns, oDP, nRec, 2, CPatternBase.enuSignalSign.Sell, bCPRM3)
+                        AddPattern(atPatternData, nNumPatterns, oDP, nRec, 2, CPatternBase.enuSignalSign.enuShort, bCPRM3)
 
                         sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -576,7 +576,7 @@ Public Module modPatternUtils
                     ' is below the previous open.
                     ReDim Preserve atPatternData(nNumPatterns) ' Keep rest of the array the same
                     atPatternData(nNumPatterns).sPatternCode = "E"
-                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 2, CPatternBase.enuSignalSign.Sell, bCPRM3)
+                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 2, CPatternBase.enuSignalSign.enuShort, bCPRM3)
 
                     sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -605,7 +605,7 @@ Public Module modPatternUtils
                     ' open and its top below the previous close.
                     ReDim Preserve atPatternData(nNumPatterns) ' Keep rest of the array the same
                     atPatternData(nNumPatterns).sPatternCode = "R"
-                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 2, CPatternBase.enuSignalSign.Sell, bCPRM3)
+                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 2, CPatternBase.enuSignalSign.enuShort, bCPRM3)
 
                     sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -632,7 +632,7 @@ Public Module modPatternUtils
 
                     ReDim Preserve atPatternData(nNumPatterns) ' Keep rest of the array the same
                     atPatternData(nNumPatterns).sPatternCode = "I" & CStr(IIf(bCPRM3, "S", ""))
-                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 1, CPatternBase.enuSignalSign.Sell, bCPRM3)
+                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 1, CPatternBase.enuSignalSign.enuShort, bCPRM3)
 
                     sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -660,7 +660,7 @@ Public Module modPatternUtils
                     ' body must be longer than three times the current total shadow.
                     ReDim Preserve atPatternData(nNumPatterns) ' Keep rest of the array the same
                     atPatternData(nNumPatterns).sPatternCode = "J"
-                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 2, CPatternBase.enuSignalSign.Sell, bCPRM3)
+                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 2, CPatternBase.enuSignalSign.enuShort, bCPRM3)
 
                     sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -683,7 +683,7 @@ Public Module modPatternUtils
             ' Gated on the previous bar's direction. Needs a white previous bar and a black
             ' current bar with the longer body. The two closes must be within an eighth of the
             ' current body.
-            If anDir(nRec - 1) = enuDirection.Bearish Then
+            If anDir(nRec - 1) = enuDirection.enuDirectionDown Then
                 'Counterattack lines consist of two candlesticks with different colors that close the same (or nearly the same) price.
                 If fBodyTwo > 0 And _
                         fBodyOne < 0 And _
@@ -692,7 +692,7 @@ Public Module modPatternUtils
 
                     ReDim Preserve atPatternData(nNumPatterns) ' Keep rest of the array the same
                     atPatternData(nNumPatterns).sPatternCode = "C"
-                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 2, CPatternBase.enuSignalSign.Sell, bCPRM3)
+                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 2, CPatternBase.enuSignalSign.enuShort, bCPRM3)
 
                     sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -724,7 +724,7 @@ Public Module modPatternUtils
                 ' previous open, each with shadows shorter than its own body.
                 ReDim Preserve atPatternData(nNumPatterns) ' Keep rest of the array the same
                 atPatternData(nNumPatterns).sPatternCode = "K"
-                AddPattern(atPatternData, nNumPatterns, oDP, nRec, 2, CPatternBase.enuSignalSign.Sell, bCPRM3)
+                AddPattern(atPatternData, nNumPatterns, oDP, nRec, 2, CPatternBase.enuSignalSign.enuShort, bCPRM3)
 
                 sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -788,7 +788,7 @@ Public Module modPatternUtils
         fLow = oDP.ArrLow()
 
         ' Apply to down trends
-        If anDir(nRec) = enuDirection.Bullish Then
+        If anDir(nRec) = enuDirection.enuDirectionUp Then
 
             'Bullish pattern
             If nCandleType = enuCandleType.MorningStar Or nCandleType = enuCandleType.All Then
@@ -807,7 +807,7 @@ Public Module modPatternUtils
                     ' body under 2 with its top below 14, and a newest close above 17.
                     ReDim Preserve atPatternData(nNumPatterns) ' Keep rest of the array the same
                     atPatternData(nNumPatterns).sPatternCode = "M" & CStr(IIf(bCPRM3, "L", ""))
-                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 3, CPatternBase.enuSignalSign.Buy, bCPRM3)
+                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 3, CPatternBase.enuSignalSign.enuLong, bCPRM3)
 
                     sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -826,7 +826,7 @@ Public Module modPatternUtils
         End If
 
         ' Three inside up pattern
-        If anDir(nRec - 2) = enuDirection.Bullish Then
+        If anDir(nRec - 2) = enuDirection.enuDirectionUp Then
             ' Gated on the direction at the oldest of the three bars.
             If nCandleType = enuCandleType.ThreeInsideUp Or nCandleType = enuCandleType.All Then
                 'The three inside up pattern is very similar to one created when a bullish harami is followed by a third candlestick that closes above the open of the first.
@@ -843,7 +843,7 @@ Public Module modPatternUtils
                     ' close.
                     ReDim Preserve atPatternData(nNumPatterns) ' Keep rest of the array the same
                     atPatternData(nNumPatterns).sPatternCode = "U" & CStr(IIf(bCPRM3, "L", ""))
-                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 3, CPatternBase.enuSignalSign.Buy, bCPRM3)
+                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 3, CPatternBase.enuSignalSign.enuLong, bCPRM3)
 
                     sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -875,7 +875,7 @@ Public Module modPatternUtils
                     ' close.
                     ReDim Preserve atPatternData(nNumPatterns) ' Keep rest of the array the same
                     atPatternData(nNumPatterns).sPatternCode = "O" & CStr(IIf(bCPRM3, "L", ""))
-                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 3, CPatternBase.enuSignalSign.Buy, bCPRM3)
+                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 3, CPatternBase.enuSignalSign.enuLong, bCPRM3)
 
                     sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -906,7 +906,7 @@ Public Module modPatternUtils
                     ' letter.
                     ReDim Preserve atPatternData(nNumPatterns)
                     atPatternData(nNumPatterns).sPatternCode = "B"
-                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 1, CPatternBase.enuSignalSign.Buy, bCPRM3)
+                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 1, CPatternBase.enuSignalSign.enuLong, bCPRM3)
 
                     sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -945,7 +945,7 @@ Public Module modPatternUtils
                 ' Example: 10 to 11.5, then 11 to 12.5, then 12 to 13.5.
                 ReDim Preserve atPatternData(nNumPatterns) ' Keep rest of the array the same
                 atPatternData(nNumPatterns).sPatternCode = "3" & CStr(IIf(bCPRM3, "L", ""))
-                AddPattern(atPatternData, nNumPatterns, oDP, nRec, 3, CPatternBase.enuSignalSign.Buy, bCPRM3)
+                AddPattern(atPatternData, nNumPatterns, oDP, nRec, 3, CPatternBase.enuSignalSign.enuLong, bCPRM3)
 
                 sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -980,7 +980,7 @@ Public Module modPatternUtils
                     ' middle body and close below the middle low.
                     ReDim Preserve atPatternData(nNumPatterns) ' Keep rest of the array the same
                     atPatternData(nNumPatterns).sPatternCode = "T"
-                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 3, CPatternBase.enuSignalSign.Buy, bCPRM3)
+                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 3, CPatternBase.enuSignalSign.enuLong, bCPRM3)
 
                     sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -1045,7 +1045,7 @@ Public Module modPatternUtils
         fLow = oDP.ArrLow()
 
         ' Apply to up trends
-        If anDir(nRec) = enuDirection.Bearish Then
+        If anDir(nRec) = enuDirection.enuDirectionDown Then
 
             ' Bearish pattern
             If nCandleType = enuCandleType.EveningStar Or nCandleType = enuCandleType.All Then
@@ -1063,7 +1063,7 @@ Public Module modPatternUtils
                     ' close below 17.
                     ReDim Preserve atPatternData(nNumPatterns) ' Keep rest of the array the same
                     atPatternData(nNumPatterns).sPatternCode = "M" & CStr(IIf(bCPRM3, "S", ""))
-                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 3, CPatternBase.enuSignalSign.Sell, bCPRM3)
+                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 3, CPatternBase.enuSignalSign.enuShort, bCPRM3)
 
                     sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -1082,7 +1082,7 @@ Public Module modPatternUtils
         End If
 
         ' Three inside down pattern
-        If anDir(nRec - 2) = enuDirection.Bearish Then
+        If anDir(nRec - 2) = enuDirection.enuDirectionDown Then
             ' Gated on the direction at the oldest of the three bars.
             If nCandleType = enuCandleType.ThreeInsideDown Or nCandleType = enuCandleType.All Then
                 'The three inside down pattern is very similar to one created when a bearish harami is followed by a third candlestick that closes below the open of the first.
@@ -1099,7 +1099,7 @@ Public Module modPatternUtils
                     ' close.
                     ReDim Preserve atPatternData(nNumPatterns) ' Keep rest of the array the same
                     atPatternData(nNumPatterns).sPatternCode = "U" & CStr(IIf(bCPRM3, "S", ""))
-                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 3, CPatternBase.enuSignalSign.Sell, bCPRM3)
+                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 3, CPatternBase.enuSignalSign.enuShort, bCPRM3)
 
                     sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -1129,7 +1129,7 @@ Public Module modPatternUtils
                     ' newest bar must be black and close below the middle close.
                     ReDim Preserve atPatternData(nNumPatterns) ' Keep rest of the array the same
                     atPatternData(nNumPatterns).sPatternCode = "O" & CStr(IIf(bCPRM3, "S", ""))
-                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 3, CPatternBase.enuSignalSign.Sell, bCPRM3)
+                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 3, CPatternBase.enuSignalSign.enuShort, bCPRM3)
 
                     sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -1158,7 +1158,7 @@ Public Module modPatternUtils
                     ' previous bodies combined. Recorded as one bar.
                     ReDim Preserve atPatternData(nNumPatterns) ' Keep rest of the array the same
                     atPatternData(nNumPatterns).sPatternCode = "B"
-                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 1, CPatternBase.enuSignalSign.Sell, bCPRM3)
+                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 1, CPatternBase.enuSignalSign.enuShort, bCPRM3)
 
                     sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -1196,7 +1196,7 @@ Public Module modPatternUtils
                 ' close, which puts it inside the previous body.
                 ReDim Preserve atPatternData(nNumPatterns) ' Keep rest of the array the same
                 atPatternData(nNumPatterns).sPatternCode = "3" & CStr(IIf(bCPRM3, "S", ""))
-                AddPattern(atPatternData, nNumPatterns, oDP, nRec, 3, CPatternBase.enuSignalSign.Sell, bCPRM3)
+                AddPattern(atPatternData, nNumPatterns, oDP, nRec, 3, CPatternBase.enuSignalSign.enuShort, bCPRM3)
 
                 sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -1232,7 +1232,7 @@ Public Module modPatternUtils
                     ' for the shared S code.
                     ReDim Preserve atPatternData(nNumPatterns) ' Keep rest of the array the same
                     atPatternData(nNumPatterns).sPatternCode = "S" & CStr(IIf(bCPRM3, "S", ""))
-                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 3, CPatternBase.enuSignalSign.Sell, bCPRM3)
+                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 3, CPatternBase.enuSignalSign.enuShort, bCPRM3)
 
                     sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -1265,7 +1265,7 @@ Public Module modPatternUtils
                     ' middle body and close above the middle high.
                     ReDim Preserve atPatternData(nNumPatterns) ' Keep rest of the array the same
                     atPatternData(nNumPatterns).sPatternCode = "T"
-                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 3, CPatternBase.enuSignalSign.Sell, bCPRM3)
+                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 3, CPatternBase.enuSignalSign.enuShort, bCPRM3)
 
                     sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -1327,7 +1327,7 @@ Public Module modPatternUtils
         ' Apply to down trends
         If nCandleType = enuCandleType.ThreeMethodsBull Or nCandleType = enuCandleType.All Then
             ' Gated on the direction at the second-oldest bar.
-            If anDir(nRec - 3) = enuDirection.Bearish Then
+            If anDir(nRec - 3) = enuDirection.enuDirectionDown Then
                 'The rising three method pattern is composed of five candlesticks. The first day is a long candlestick in the prevailing uptrend. The second, third and fourth days are small real bodies (black if possible) that move lower but are contained within the price range of the first day. The closing prices of the three small real bodies should be higher than the low of the long white candlestick. The fifth day is another long candlestick that moves higher and above the last of the three small real bodies and should also above the close of the first candlestick. This pattern shows that bulls are still in control of the market despite the current selling pressures.
                 If fBodyOne > 0 And _
                         fBodyTwo < 0 And _
@@ -1347,7 +1347,7 @@ Public Module modPatternUtils
                     ' under 3.
                     ReDim Preserve atPatternData(nNumPatterns) ' Keep rest of the array the same
                     atPatternData(nNumPatterns).sPatternCode = "D"
-                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 5, CPatternBase.enuSignalSign.Buy, bCPRM3)
+                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 5, CPatternBase.enuSignalSign.enuLong, bCPRM3)
 
                     sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -1383,7 +1383,7 @@ Public Module modPatternUtils
                     ' to differ by up to 0.5. Recorded over three bars.
                     ReDim Preserve atPatternData(nNumPatterns) ' Keep rest of the array the same
                     atPatternData(nNumPatterns).sPatternCode = "S" & CStr(IIf(bCPRM3, "L", ""))
-                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 3, CPatternBase.enuSignalSign.Buy, bCPRM3)
+                    AddPattern(atPatternData, nNumPatterns, oDP, nRec, 3, CPatternBase.enuSignalSign.enuLong, bCPRM3)
 
                     sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -1435,7 +1435,7 @@ Public Module modPatternUtils
         fOpen = oDP.ArrOpen()
 
         ' Apply to up trends
-        If anDir(nRec - 3) = enuDirection.Bullish Then
+        If anDir(nRec - 3) = enuDirection.enuDirectionUp Then
             'The falling three method pattern is composed of five candlesticks. The first day is a long black candlestick in the prevailing downtrend. The second, third and fourth days are small real bodies (white if possible) that move higher but are contained within the price range of the long black. The closing prices of the three small real bodies should be lower than the high of the first real body. The fifth day is another long black candlestick that moves lower and below the last of the three small bodies as well as the close of the first candlestick. This pattern shows that bears are still in control of the market in relation to the long black candlestick and are not able to push prices higher over the longer intervening period. They merely cause the pause of the downtrend, but ultimately cannot change the direction of the current trend.
             If fBodyOne < 0 And _
                     fBodyTwo > 0 And _
@@ -1453,7 +1453,7 @@ Public Module modPatternUtils
                 ' nRec-3. The newest bar must be black and close below the open of nRec-1.
                 ReDim Preserve atPatternData(nNumPatterns) ' Keep rest of the array the same
                 atPatternData(nNumPatterns).sPatternCode = "D"
-                AddPattern(atPatternData, nNumPatterns, oDP, nRec, 5, CPatternBase.enuSignalSign.Sell, bCPRM3)
+                AddPattern(atPatternData, nNumPatterns, oDP, nRec, 5, CPatternBase.enuSignalSign.enuShort, bCPRM3)
 
                 sSignName = AddResult(atPatternData, nNumPatterns, atResults, bCPRM3)
 
@@ -1492,11 +1492,11 @@ Public Module modPatternUtils
             .dStartDate = oDP.Date(.nStartRec)
             .nEndRec = nEndRec
             .dEndDate = oDP.Date(nEndRec)
-            .nTerm = enuTerm.Medium
+            .nTerm = enuTerm.enuTermMedium
             .nDirection = nDirection
 
             ' Slope code is simply the number of days of the pattern plus L for long, S for short
-            sTemp = CStr(IIf(.nDirection = CPatternBase.enuSignalSign.Buy, "L", "S")) & CStr(nBars)
+            sTemp = CStr(IIf(.nDirection = CPatternBase.enuSignalSign.enuLong, "L", "S")) & CStr(nBars)
 
             ' The length code is "L" or "S" plus the bar count, e.g. "L3" for a three-bar buy.
             ' In bCPRM3 mode it starts the slope code; otherwise it extends the pattern code.
@@ -1547,7 +1547,7 @@ Public Module modPatternUtils
                 Case Else
                     Debug.Assert(False, "Unknown pattern!")
             End Select
-            .nType = CPatternBase.enuPatternType.TypeCandle
+            .nType = CPatternBase.enuPatternType.enuPatternFormed
         End With
     End Sub
 
@@ -1909,7 +1909,7 @@ Public Module modPatternUtils
             ' The formation date and the end date are both the pattern's last bar.
             atResults(nNumPatterns).dEndDate = atPatternData(nNumPatterns).dEndDate
             atResults(nNumPatterns).nDirection = atPatternData(nNumPatterns).nDirection
-            atResults(nNumPatterns).nType = CPatternBase.enuPatternType.TypeCandle
+            atResults(nNumPatterns).nType = CPatternBase.enuPatternType.enuPatternFormed
             ' Hold off adding the measurement blob to this class, so references can be set after
             atResults(nNumPatterns).anBlobData = Nothing
             atResults(nNumPatterns).bCPRM3 = bCPRM3
@@ -1961,11 +1961,11 @@ Public Module modPatternUtils
     ''' </summary>
     Private Function TermToString(ByVal nTerm As enuTerm) As String
         Select Case nTerm
-            Case enuTerm.Long
+            Case enuTerm.enuTermLong
                 Return "L"
-            Case enuTerm.Medium
+            Case enuTerm.enuTermMedium
                 Return "M"
-            Case enuTerm.Short
+            Case enuTerm.enuTermShort
                 Return "S"
             Case Else
                 Debug.Assert(False, "Invalid system term given!")

@@ -53,16 +53,17 @@ Module modTLBSystemUtils
     ''' These trendline parameters become non-editable for this system.
     ''' </summary>
     Friend Sub OverrideEditableParameters(ByVal oTrendlines As CPatternTrendlines)
-        oTrendlines.mabParmIsEditable(CPatternTrendlines.enuParms.enuParmAllowedDeviation) = False
-        oTrendlines.mabParmIsEditable(CPatternTrendlines.enuParms.enuParmMaximumLineWidth) = False
-        oTrendlines.mabParmIsEditable(CPatternTrendlines.enuParms.enuParmMaxPeakDistance) = False
+        ' Pivots Term and Min Pivots on Trendline stay editable.
+        oTrendlines.mabParmIsEditable(CPatternTrendlines.enuParms.enuParmDrawATRBand) = False
+        oTrendlines.mabParmIsEditable(CPatternTrendlines.enuParms.enuParmMaxLength) = False
+        oTrendlines.mabParmIsEditable(CPatternTrendlines.enuParms.enuParmMaxDistPnts) = False
 
-        oTrendlines.mabParmIsEditable(CPatternTrendlines.enuParms.enuParmDowntrendEnabled) = False
-        oTrendlines.mabParmIsEditable(CPatternTrendlines.enuParms.enuParmDowntrend_1Line1) = False
-        oTrendlines.mabParmIsEditable(CPatternTrendlines.enuParms.enuParmDowntrend_1Line2) = False
-        oTrendlines.mabParmIsEditable(CPatternTrendlines.enuParms.enuParmDowntrend_1Line3) = False
-        oTrendlines.mabParmIsEditable(CPatternTrendlines.enuParms.enuParmDowntrend_1Line4) = False
-        oTrendlines.mabParmIsEditable(CPatternTrendlines.enuParms.enuParmDowntrend_1Line5) = False
+        oTrendlines.mabParmIsEditable(CPatternTrendlines.enuParms.enuParmFindReversals) = False
+        oTrendlines.mabParmIsEditable(CPatternTrendlines.enuParms.enuParmMinLength) = False
+        oTrendlines.mabParmIsEditable(CPatternTrendlines.enuParms.enuParmMinDistPnts) = False
+        oTrendlines.mabParmIsEditable(CPatternTrendlines.enuParms.enuParmMinAngle) = False
+        oTrendlines.mabParmIsEditable(CPatternTrendlines.enuParms.enuParmMaxAngle) = False
+        oTrendlines.mabParmIsEditable(CPatternTrendlines.enuParms.enuParmPatterns) = False
 
     End Sub
 
@@ -192,6 +193,7 @@ Module modTLBSystemUtils
         Dim dB As Single
         Dim nStartIndex, nEndIndex As Integer
         Dim fSlope As Single
+        Dim fCorrelationCoef As Single
 
         Dim tSdLn As modCommonPattern.structPatterns
 
@@ -212,7 +214,7 @@ Module modTLBSystemUtils
             ' second point of the line.
             fSlope = afInd(nEndIndex)
 
-            CLeastSquares.PointSlope(nStartIndex, dB, nEndIndex, fSlope, dLS_Slope, dLS_Intercept)
+            CLeastSquares.PointSlope(nStartIndex, dB, nEndIndex, fSlope, dLS_Slope, dLS_Intercept, fCorrelationCoef)
 
             Dim fVal As Single = CSng(CLeastSquares.Value(dLS_Slope, dLS_Intercept, nX3))
 
@@ -231,13 +233,13 @@ Module modTLBSystemUtils
         For i = 0 To UBound(atResults)
             nEndIndex = oDP.FindRecordByDate(atResults(i).dEndDate)
             If nEndIndex <> -1 Then
-                ' Direction 1 records a negative reversal and any other direction a positive
+                ' Direction 1 records a long signal and any other direction a short
                 ' one.
-                nSignal = CType(IIf(atResults(i).nDirection = 1, enuSignals.enuNegativeReversal, enuSignals.enuPositiveReversal), enuSignals)
+                nSignal = CType(IIf(atResults(i).nDirection = 1, enuSignals.enuSignalsLong, enuSignals.enuSignalsShort), enuSignals)
                 ' Only consecutive results ending on the same bar are collapsed into one
                 ' signal. A result whose date is not found leaves nLastIndex unchanged.
                 If nEndIndex <> nLastIndex Then
-                    oSignals.AddSignalToPlot(nSignal, nEndIndex, afInd(nEndIndex), enuPCDChartZone.enuNotDefined)
+                    oSignals.AddSignalToPlot(nSignal, nEndIndex, afInd(nEndIndex), enuPCDChartZone.enuChartZoneNone)
                     nLastIndex = nEndIndex
                 End If
             End If
@@ -303,7 +305,7 @@ Module modTLBSystemUtils
         ' nIndex is the bit for the current term: 1 for enuTermMinimum, then 2, 4 and so on. A
         ' mask of 5 selects the first and third terms.
         nIndex = 1
-        For eTerm = enuTerm.enuTermMinimum To enuTerm.enuTermMaximum
+        For eTerm = enuTerm.enuTermShort To enuTerm.enuTermLong
             If (nSelectedPivotTerms And nIndex) <> 0 Then
                 If oTLData.InitPivotPoints(eTerm, oIndicators) Then
                     GetPivotLines(nLineIndex, nExtensionIndex, False, oLines, oTLData)
@@ -337,10 +339,10 @@ Module modTLBSystemUtils
             ' passes False, so it never draws them.
             oLines.AddNewLine(nLastPivot, oTLData.ArrData(eLastTerm)(nLastPivot), _
                               nOldPivot, oTLData.ArrData(eLastTerm)(nLastPivot), _
-                              nExtensionLineIndex, enuBoxStyle.enuLine, oTLData.oDP)
+                              nExtensionLineIndex, enuBoxStyle.enuBoxStyleNone, oTLData.oDP)
             oLines.AddNewLine(nOldPivot, oTLData.ArrData(eLastTerm)(nLastPivot), _
                               nOldPivot, oTLData.ArrData(eLastTerm)(nOldPivot), _
-                              nExtensionLineIndex, enuBoxStyle.enuLine, oTLData.oDP)
+                              nExtensionLineIndex, enuBoxStyle.enuBoxStyleNone, oTLData.oDP)
         End If
 
         nPrevPivot = nLastPivot
@@ -351,15 +353,15 @@ Module modTLBSystemUtils
             ' can join points from different series.
             oLines.AddNewLine(nPrevPivot, oTLData.ArrData(ePrevTerm)(nPrevPivot), _
                               nLastPivot, oTLData.ArrData(eLastTerm)(nLastPivot), _
-                              nLineIndex, enuBoxStyle.enuLine, oTLData.oDP)
+                              nLineIndex, enuBoxStyle.enuBoxStyleNone, oTLData.oDP)
 
             If bShowExtensions Then
                 oLines.AddNewLine(nLastPivot, oTLData.ArrData(eLastTerm)(nLastPivot), _
                                   nOldPivot, oTLData.ArrData(eLastTerm)(nLastPivot), _
-                                  nExtensionLineIndex, enuBoxStyle.enuLine, oTLData.oDP)
+                                  nExtensionLineIndex, enuBoxStyle.enuBoxStyleNone, oTLData.oDP)
                 oLines.AddNewLine(nOldPivot, oTLData.ArrData(eLastTerm)(nLastPivot), _
                                   nOldPivot, oTLData.ArrData(eLastTerm)(nOldPivot), _
-                                  nExtensionLineIndex, enuBoxStyle.enuLine, oTLData.oDP)
+                                  nExtensionLineIndex, enuBoxStyle.enuBoxStyleNone, oTLData.oDP)
             End If
 
             nPrevPivot = nLastPivot
@@ -401,6 +403,84 @@ Module modTLBSystemUtils
 
     End Sub
 
+    ''' <summary>
+    ''' The output arrays are filled in this order: indicator parameters, then the editable
+    ''' trendline parameters, then the system parameters. Slots past those are left to the caller.
+    ''' </summary>
+    Friend Sub LoadParameters(ByVal oInd As CIndicatorBase, ByVal oTrendlines As CPatternTrendlines, ByVal nNumParms As Integer, _
+                              ByRef asParamName() As String, ByRef anParamType() As enuParamType, ByRef afDefault() As Single, _
+                              ByRef afMinimum() As Single, ByRef afMaximum() As Single, ByRef abUsesUnit() As Boolean, _
+                              ByRef abOptimize() As Boolean, ByRef afIncrement() As Single, ByRef asEnumNames()() As String, _
+                              ByRef anEnumValues()() As Integer, ByRef anEnumCount() As Integer, ByRef tSysParms As structParms)
+        Dim i, j As Integer
+
+        j = 0
+        For i = 0 To oInd.NumParameters - 1
+            LoadParameter(oInd, i, j, asParamName, anParamType, afDefault, afMinimum, afMaximum, abUsesUnit, abOptimize, afIncrement, asEnumNames, anEnumValues, anEnumCount)
+            j += 1
+        Next i
+
+        'oTrendline
+        For i = 0 To oTrendlines.NumParameters - 1
+            If oTrendlines.ParameterEditable(i) Then
+                LoadParameter(oTrendlines, i, j, asParamName, anParamType, afDefault, afMinimum, afMaximum, abUsesUnit, abOptimize, afIncrement, asEnumNames, anEnumValues, anEnumCount)
+                j += 1
+            End If
+        Next i
+
+        For i = 0 To tSysParms.NumParameters - 1
+            asParamName(j) = tSysParms.ParameterName(i)
+            anParamType(j) = tSysParms.ParameterType(i)
+            afDefault(j) = tSysParms.ParameterFixedValue(i)
+            afMinimum(j) = tSysParms.ParameterDisplayMin(i)
+            afMaximum(j) = tSysParms.ParameterDisplayMax(i)
+            abUsesUnit(j) = tSysParms.ParameterUsesUnit(i)
+            abOptimize(j) = tSysParms.ParameterOptimized(i)
+            afIncrement(j) = tSysParms.ParameterIncrementValue(i)
+            asEnumNames(j) = tSysParms.EnumNames(i)
+            anEnumValues(j) = tSysParms.EnumValues(i)
+            anEnumCount(j) = tSysParms.EnumCount(i)
+            j += 1
+        Next i
+
+    End Sub
+
+    Private Sub LoadParameter(ByVal oFrom As CPlottableBase, ByVal i As Integer, ByVal j As Integer, _
+                              ByRef asParamName() As String, ByRef anParamType() As enuParamType, ByRef afDefault() As Single, _
+                              ByRef afMinimum() As Single, ByRef afMaximum() As Single, ByRef abUsesUnit() As Boolean, _
+                              ByRef abOptimize() As Boolean, ByRef afIncrement() As Single, ByRef asEnumNames()() As String, _
+                              ByRef anEnumValues()() As Integer, ByRef anEnumCount() As Integer)
+        asParamName(j) = oFrom.ParameterName(i)
+        anParamType(j) = oFrom.ParameterType(i)
+        afDefault(j) = oFrom.ParameterFixedValue(i)
+        afMinimum(j) = oFrom.ParameterDisplayMin(i)
+        afMaximum(j) = oFrom.ParameterDisplayMax(i)
+        abUsesUnit(j) = oFrom.ParameterUsesUnit(i)
+        abOptimize(j) = oFrom.ParameterOptimized(i)
+        afIncrement(j) = oFrom.ParameterIncrementValue(i)
+        anEnumCount(j) = oFrom.ParameterDisplayEnum(i, anEnumValues(j), asEnumNames(j))
+    End Sub
+
+    '----------------------------------------------------
+    'WriteParametersBack 
+    Friend Sub WriteParametersBack(ByVal oMe As CSystemBase, ByVal oInd As CIndicatorBase, ByVal oTrendlines As CPatternTrendlines)
+        Dim i, j As Integer
+
+        j = 0
+        For i = 0 To oInd.NumParameters - 1
+            oInd.ParameterValue(i) = oMe.ParameterValue(j)
+            j += 1
+        Next i
+
+        'oTrendline
+        For i = 0 To oTrendlines.NumParameters - 1
+            If oTrendlines.ParameterEditable(i) Then
+                oTrendlines.ParameterValue(i) = oMe.ParameterValue(j)
+                j += 1
+            End If
+        Next i
+    End Sub
+
     '----------------------------------------------------
     'WriteLinesBack 
     Friend Sub WriteLinesBack(ByVal oMe As CSystemBase, ByVal oInd As CIndicatorBase, ByVal oTrendlines As CPatternTrendlines)
@@ -435,7 +515,7 @@ Module modTLBSystemUtils
             ' Element order must match enuPARMS: 0 is Short Above and 1 is Long Below. The
             ' asserts below check only the lengths, not the order.
             .ParameterName = New String() {"Short Above", "Long Below"}
-            .ParameterType = New enuParamType() {enuParamType.enuNumeric, enuParamType.enuNumeric}
+            .ParameterType = New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat}
             .ParameterFixedValue = New Single() {fShortAbove, fLongBelow}
             ' Short Above ranges from the centre up to the highest value, and Long Below from
             ' the lowest value up to the centre.
@@ -461,7 +541,7 @@ Module modTLBSystemUtils
         With tSysLines
             .LineName = New String() {"Pivots"}
             .LineColor = New System.Drawing.Color() {Drawing.Color.Black}
-            .LineStyle = New enuLineStyle() {enuLineStyle.enuSolid}
+            .LineStyle = New enuLineStyle() {enuLineStyle.enuLineStyleSolid}
             .NumLines = .LineName.Length
 
             mnNumSystemLines = .NumLines

@@ -10,6 +10,11 @@ Imports OSUtility
 Public NotInheritable Class CSimpleMovAvg
     Inherits EldeLin.CIndicatorBase
 
+    ''' <summary>Positions of the parameters in mafParamValue.</summary>
+    Public Enum enuParameters
+        eLength = 0
+    End Enum
+
     Public Overrides Sub Plot(ByVal oDP As EldeLin.CNSDPBase, _
                               ByVal oIndicators As EldeLin.CIndicatorLibBase, _
                               ByVal oPlot As EldeLin.CSystemPlotExBase, _

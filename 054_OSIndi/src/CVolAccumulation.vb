@@ -6,6 +6,11 @@ Imports EldeLin
 ''' </summary>
 Public NotInheritable Class CVolAccumulation : Inherits EldeLin.CIndicatorBase
 
+    ''' <summary>Positions of the parameters in mafParamValue.</summary>
+    Public Enum enuParameters
+        eLength = 0
+    End Enum
+
     Public Overrides Sub Plot(ByVal oDP As EldeLin.CNSDPBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByVal oPlot As EldeLin.CSystemPlotExBase, ByVal oSignals As EldeLin.CVoteLineBase)
         Const PROCNAME As String = "Plot"
 

@@ -698,6 +698,18 @@ ExitHere:
 
     Public Overridable Sub InitializeDisplaySettings(ByVal nNumLines As Integer, _
                                                      ByVal asLineName As String(), _
+                                                     ByVal anLineColorDefault() As Color, _
+                                                     ByVal anLineStyleDefault() As enuLineStyle)
+        Dim sNativeInfo As String = String.Empty
+        Try
+            InitializeDisplaySettings(nNumLines, asLineName, anLineColorDefault, anLineStyleDefault, Nothing, Nothing)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
+        End Try
+    End Sub
+
+    Public Overridable Sub InitializeDisplaySettings(ByVal nNumLines As Integer, _
+                                                     ByVal asLineName As String(), _
                                                      ByVal anLineColorDefault() As Color)
         Dim sNativeInfo As String = String.Empty
         Try

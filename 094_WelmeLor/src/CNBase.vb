@@ -11,6 +11,17 @@ Imports EldeLin.enuSignals
 Public Class CSystemCNIHM
     Inherits EldeLin.CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines (none) and its parameters (none) for the host, in the order the code reads
+    ''' nothing: the pattern has no settings.
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassPattern)
+        InitializeDescription("Inverted Hammer/Shooting Star", "CNIHM", "Inverted hammer and shooting star candle patterns")
+        InitializeDisplaySettings(0)
+        InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
+
     Public Overrides ReadOnly Property AdvisorText() As String
         Get
             Dim sNativeInfo As String = String.Empty
@@ -90,9 +101,9 @@ Public Class CSystemCNIHM
             If fPriorBody < 0 AndAlso (fCurUpperWick > (3 * Math.Abs(fCurBody))) AndAlso (fCurLowerWick < (Math.Abs(fCurBody) / 2)) AndAlso Math.Abs(fCurBody) < Math.Abs(fPriorBody) / 2 AndAlso aClose(i - 1) > CSng(IIf(fCurBody > 0, aClose(i), aOpen(i))) Then
                 ' If and ElseIf are exclusive because they need opposite prior-body signs, so a
                 ' bar gets at most one signal.
-                oSignals.AddSignal(SIG_BUY, i)
+                oSignals.AddSignal(enuSignalsLong, i)
             ElseIf fPriorBody > 0 AndAlso (fCurUpperWick > (3 * Math.Abs(fCurBody))) AndAlso (fCurLowerWick < (Math.Abs(fCurBody) / 2)) AndAlso Math.Abs(fCurBody) < Math.Abs(fPriorBody) / 2 AndAlso aClose(i - 1) < CSng(IIf(fCurBody < 0, aClose(i), aOpen(i))) Then
-                oSignals.AddSignal(SIG_SELL, i)
+                oSignals.AddSignal(enuSignalsShort, i)
             End If
         Next i
     End Sub
@@ -104,6 +115,17 @@ End Class
 ''' </summary>
 Public Class CSystemCNKCK
     Inherits EldeLin.CSystemBase
+
+    ''' <summary>
+    ''' Names the system, its lines (none) and its parameters (none) for the host, in the order the code reads
+    ''' nothing: the pattern has no settings.
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassPattern)
+        InitializeDescription("Kicking", "CNKCK", "Kicking candle pattern")
+        InitializeDisplaySettings(0)
+        InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
 
     Public Overrides ReadOnly Property AdvisorText() As String
         Get
@@ -171,9 +193,9 @@ Public Class CSystemCNKCK
             ' of 5 allows wicks up to just under 5. fCurBody is used without Math.Abs only where
             ' its sign has already been tested positive.
             If fPriorBody < 0 AndAlso fCurBody > 0 AndAlso fCurUpperWick < fCurBody AndAlso fCurLowerWick < fCurBody AndAlso (aOpen(i) - aOpen(i - 1)) > 0 AndAlso fPriorUpperWick < Math.Abs(fPriorBody) AndAlso fPriorLowerWick < Math.Abs(fPriorBody) Then
-                oSignals.AddSignal(SIG_BUY, i)
+                oSignals.AddSignal(enuSignalsLong, i)
             ElseIf fPriorBody > 0 AndAlso fCurBody < 0 AndAlso fPriorUpperWick < fPriorBody AndAlso fPriorLowerWick < fPriorBody AndAlso (aOpen(i) - aOpen(i - 1)) < 0 AndAlso fCurUpperWick < Math.Abs(fCurBody) AndAlso fCurLowerWick < Math.Abs(fCurBody) Then
-                oSignals.AddSignal(SIG_SELL, i)
+                oSignals.AddSignal(enuSignalsShort, i)
             End If
         Next i
     End Sub
@@ -185,6 +207,17 @@ End Class
 ''' </summary>
 Public Class CSystemCNMES
     Inherits EldeLin.CSystemBase
+
+    ''' <summary>
+    ''' Names the system, its lines (none) and its parameters (none) for the host, in the order the code reads
+    ''' nothing: the pattern has no settings.
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassPattern)
+        InitializeDescription("Morning/Evening Star", "CNMES", "Morning star and evening star candle patterns")
+        InitializeDisplaySettings(0)
+        InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
 
     Public Overrides ReadOnly Property AdvisorText() As String
         Get
@@ -257,9 +290,9 @@ Public Class CSystemCNMES
             ' third of the first body. Example: a first close of 100 with a body size of 9 allows
             ' a star body under 3 and needs a third close above 104.5.
             If (fPrior2Body < 0 AndAlso fCurBody > 0 AndAlso aClose(i - 2) > CSng(IIf(fPriorBody > 0, aClose(i - 1), aOpen(i - 1))) AndAlso Math.Abs(fPriorBody) < CSng(Math.Abs(fPrior2Body) / 3) AndAlso aClose(i) > (aClose(i - 2) + (Math.Abs(fPrior2Body) / 2))) Then 'bullish MES
-                oSignals.AddSignal(SIG_BUY, i)
+                oSignals.AddSignal(enuSignalsLong, i)
             ElseIf (fPrior2Body > 0 AndAlso fCurBody < 0 AndAlso aClose(i - 2) < CSng(IIf(fPriorBody < 0, aClose(i - 1), aOpen(i - 1))) AndAlso Math.Abs(fPriorBody) < CSng(Math.Abs(fPrior2Body) / 3) AndAlso aClose(i) < (aClose(i - 2) - (Math.Abs(fPrior2Body) / 2))) Then 'bearish MES
-                oSignals.AddSignal(SIG_SELL, i)
+                oSignals.AddSignal(enuSignalsShort, i)
             End If
         Next i
     End Sub
@@ -271,6 +304,17 @@ End Class
 ''' </summary>
 Public Class CSystemCNPL
     Inherits EldeLin.CSystemBase
+
+    ''' <summary>
+    ''' Names the system, its lines (none) and its parameters (none) for the host, in the order the code reads
+    ''' nothing: the pattern has no settings.
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassPattern)
+        InitializeDescription("Piercing Line/Dark Cloud", "CNPL", "Piercing line and dark cloud cover candle patterns")
+        InitializeDisplaySettings(0)
+        InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
 
     Public Overrides ReadOnly Property AdvisorText() As String
         Get
@@ -343,9 +387,9 @@ Public Class CSystemCNPL
             ' prior open of 110 with fPriorBody = -10 needs a close strictly between 105 and 110,
             ' and an open below the prior low. The upper wick must be under 30% of the body.
             If (fPriorBody < 0 AndAlso fCurBody > 0 AndAlso aOpen(i) < aLow(i - 1) AndAlso aClose(i) > (aOpen(i - 1) + (fPriorBody / 2)) AndAlso aClose(i) < aOpen(i - 1)) AndAlso fCurUpperWick < (0.3 * Math.Abs(fCurBody)) Then 'bullish PL
-                oSignals.AddSignal(SIG_BUY, i)
+                oSignals.AddSignal(enuSignalsLong, i)
             ElseIf (fPriorBody > 0 AndAlso fCurBody < 0 AndAlso aOpen(i) > aHigh(i - 1) AndAlso aClose(i) < (aOpen(i - 1) + (fPriorBody / 2)) AndAlso aClose(i) > aOpen(i - 1)) AndAlso fCurLowerWick < (0.3 * Math.Abs(fCurBody)) Then 'bearish DC
-                oSignals.AddSignal(SIG_SELL, i)
+                oSignals.AddSignal(enuSignalsShort, i)
             End If
         Next i
     End Sub
@@ -357,6 +401,17 @@ End Class
 ''' </summary>
 Public Class CSystemCNSSS
     Inherits EldeLin.CSystemBase
+
+    ''' <summary>
+    ''' Names the system, its lines (none) and its parameters (none) for the host, in the order the code reads
+    ''' nothing: the pattern has no settings.
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassPattern)
+        InitializeDescription("Stick Sandwich", "CNSSS", "Stick sandwich and side-by-side white lines candle patterns")
+        InitializeDisplaySettings(0)
+        InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
 
     Public Overrides ReadOnly Property AdvisorText() As String
         Get
@@ -429,9 +484,9 @@ Public Class CSystemCNSSS
             ' eighth of the larger of the two black bodies. Example: body sizes 8 and 6 require
             ' the two closes to differ by less than 1.
             If (fCurBody < 0 AndAlso fPriorBody > 0 AndAlso fPrior2Body < 0 AndAlso aClose(i - 3) < aClose(i - 4) AndAlso aLow(i - 1) > aClose(i - 2) AndAlso Math.Abs(aClose(i - 2) - aClose(i)) < (CSng(IIf(Math.Abs(fPrior2Body) > Math.Abs(fCurBody), Math.Abs(fPrior2Body), Math.Abs(fCurBody))) / 8)) Then 'bullish SSS
-                oSignals.AddSignal(SIG_BUY, i)
+                oSignals.AddSignal(enuSignalsLong, i)
             ElseIf (fCurBody > 0 AndAlso fPriorBody > 0 AndAlso aClose(i - 2) > aClose(i - 1) AndAlso Math.Abs(aClose(i) - aClose(i - 1)) < (CSng(IIf(fCurBody > fPriorBody, fCurBody, fPriorBody)) / 5)) AndAlso fCurBody < (2 * fPriorBody) AndAlso (fPriorBody < 2 * fCurBody) Then 'bearish SBSWL
-                oSignals.AddSignal(SIG_SELL, i)
+                oSignals.AddSignal(enuSignalsShort, i)
             End If
         Next i
     End Sub

@@ -12,6 +12,19 @@ Imports EldeLin
 Public Class CSystemBOLT
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..3) and mafParamValue(0..3).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassTrend)
+        InitializeDescription("ADX Pullback", "BOLT", "Enters on a pullback to the EMA after the ADX turns down from above its level; five exit rules")
+        InitializeDisplaySettings(4, New String() {"ADX", "EMA", "Upper Band", "Lower Band"})
+        InitializeParameters(4, New String() {"ADX Periods", "EMA Periods", "ADX Level", "Deviation Factor"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat}, _
+            New Single() {14, 20, 30, 2})
+    End Sub
+
     ''*************************************************************************************************
     ''* WarmupPeriod
     ''*
@@ -122,9 +135,9 @@ Public Class CSystemBOLT
         If lLen <= 0 Or (lStartRec < 0 Or lEndRec < 0) Then Exit Sub
 
         ' If any indicator call returns False, no signals are generated and nothing is drawn.
-        If oIndicators.indADX(lStart:=lStartRec, lLen:=lLen, afHigh:=oDP.ArrHigh, afLow:=oDP.ArrLow, afClose:=oDP.ArrClose, nPeriod:=CInt(nADXPer), afADX:=afADX, afADXR:=Nothing, afPDI:=Nothing, afNDI:=Nothing) Then
-            If oIndicators.indExpMovAvg(lStart:=lStartRec, lLen:=lLen, afInReal:=oDP.ArrClose, nPeriod:=CInt(nSTDPer), afExpMovAvg:=afEMA) Then
-                If oIndicators.indStdDev(lStart:=lStartRec, lLen:=lLen, afInReal:=oDP.ArrClose, nPeriod:=nSTDPer, afStdDev:=afSTD) Then
+        If oIndicators.indADX(lStartRec:=lStartRec, lNumRec:=lLen, afHigh:=oDP.ArrHigh, afLow:=oDP.ArrLow, afClose:=oDP.ArrClose, lPeriods:=CInt(nADXPer), afADX:=afADX, afADXR:=Nothing, afPlusDIp:=Nothing, afMinusDIp:=Nothing) Then
+            If oIndicators.indExpMovAvg(lStartRec:=lStartRec, lNumRec:=lLen, afValues:=oDP.ArrClose, lPeriods:=CInt(nSTDPer), afExpMovAvg:=afEMA) Then
+                If oIndicators.indStdDev(lStartRec:=lStartRec, lNumRec:=lLen, afValues:=oDP.ArrClose, lPeriods:=nSTDPer, afStdDev:=afSTD) Then
 
                     'Modify STD by STD factor
                     Dim lIndex As Integer
@@ -159,13 +172,13 @@ Public Class CSystemBOLT
                         Next lIndex
 
                         fMinLag = CSng(GetStartIndex(afADX))
-                        oPlot.PlotFullScaleCustom(1, afLevel, astrLevelText, afADX, afADX, True, oPlot.Palette(enuPCDPalette.nIndicator))
-                        oPlot.PlotFullIndicator(lStartRec:=CInt(lStartRec + fMinLag), lEndRec:=lEndRec, afIndi:=afADX, nColor:=manLineColor(0), nStyle:=manLineStyle(0), nWidth:=manLineWidth(0), afIndiMinVisible:=afADX, afIndiMaxVisible:=afADX)
-                        oPlot.PlotPricePolyLine(alDate:=alIdx, afValue:=afEMA, nPoints:=lEndRec + 1, nColor:=manLineColor(1), nStyle:=manLineStyle(1), nWidth:=manLineWidth(1))
-                        oPlot.PlotPricePolyLine(alDate:=alIdx, afValue:=afBU, nPoints:=lEndRec + 1, nColor:=manLineColor(2), nStyle:=manLineStyle(2), nWidth:=manLineWidth(2))
-                        oPlot.PlotPricePolyLine(alDate:=alIdx, afValue:=afBL, nPoints:=lEndRec + 1, nColor:=manLineColor(3), nStyle:=manLineStyle(3), nWidth:=manLineWidth(3))
+                        oPlot.PlotFullScaleCustom(1, afLevel, astrLevelText, afADX, afADX, True, oPlot.Palette(enuPCDPalette.enuPalScale))
+                        oPlot.PlotFullIndicator(nStartRecord:=CInt(lStartRec + fMinLag), nEndRecord:=lEndRec, afValues:=afADX, lLineColor:=manLineColor(0), nLineStyle:=manLineStyle(0), nLineWidth:=manLineWidth(0), afScaleMinValue:=afADX, afScaleMaxValue:=afADX)
+                        oPlot.PlotPricePolyLine(anRecords:=alIdx, afValues:=afEMA, nNumRec:=lEndRec + 1, lLineColor:=manLineColor(1), nLineStyle:=manLineStyle(1), nLineWidth:=manLineWidth(1))
+                        oPlot.PlotPricePolyLine(anRecords:=alIdx, afValues:=afBU, nNumRec:=lEndRec + 1, lLineColor:=manLineColor(2), nLineStyle:=manLineStyle(2), nLineWidth:=manLineWidth(2))
+                        oPlot.PlotPricePolyLine(anRecords:=alIdx, afValues:=afBL, nNumRec:=lEndRec + 1, lLineColor:=manLineColor(3), nLineStyle:=manLineStyle(3), nLineWidth:=manLineWidth(3))
                         ' When plotting, oSignals must be a CSignalsExBase or CType throws.
-                        oPlot.PlotFullSignals(oSignals:=CType(oSignals, CSignalsExBase), afMin:=afEMA, afMax:=afEMA)
+                        oPlot.PlotFullSignals(oSignals:=CType(oSignals, CSignalsExBase), afMinScaleValue:=afEMA, afMaxScaleValue:=afEMA)
                     End If 'plot
 
                 End If
@@ -205,7 +218,7 @@ Public Class CSystemBOLT
         Dim nFlag As enuFlag
         For lIndex0 = nStartRec To nEndRec
 
-            enuSigOut = enuSignals.None
+            enuSigOut = enuSignals.enuSignalsNone
 
             ' The comparison is strict. At or below the level while flat, the turn, touch and
             ' finished flags are cleared, which is the only way to leave nTrade_finished. nLooking
@@ -255,9 +268,9 @@ Public Class CSystemBOLT
                             nFlag = nFlag And Not enuFlag.nLooking
 
                             If nDir > 0 Then
-                                enuSigOut = enuSignals.Buy
+                                enuSigOut = enuSignals.enuSignalsLong
                             Else
-                                enuSigOut = enuSignals.Sell
+                                enuSigOut = enuSignals.enuSignalsShort
                             End If
 
                             nFlag = nFlag Or enuFlag.nIn_trade
@@ -354,7 +367,7 @@ Public Class CSystemBOLT
                         ' An exit on the entry bar replaces the Buy or Sell with Neutral. Zeroing
                         ' nDir makes the swing check below false on the exit bar.
                         If bSig_out Then
-                            enuSigOut = enuSignals.Neutral
+                            enuSigOut = enuSignals.enuSignalsExit
                             nDir = 0
                             nFlag = nFlag And Not enuFlag.nFirst_test
                             nFlag = nFlag And Not enuFlag.nIn_trade
@@ -373,8 +386,8 @@ Public Class CSystemBOLT
                 End If
             End If
 
-            If enuSigOut <> enuSignals.None Then
-                oSignals.AddSignal(enuSig:=enuSigOut, lRecNum:=lIndex0)
+            If enuSigOut <> enuSignals.enuSignalsNone Then
+                oSignals.AddSignal(nSignal:=enuSigOut, nRec:=lIndex0)
             End If
         Next lIndex0
     End Sub

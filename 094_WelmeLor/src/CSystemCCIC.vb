@@ -12,6 +12,19 @@ Imports EldeLin
 Public Class CSystemCCIC
     Inherits CSystemBase        ' IMPORTANT: You need this, or create your own implementation if inheriting from CSystemXBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..0) and mafParamValue(0..0).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
+        InitializeDescription("CCI Crossover", "CCIC", "Buys when the CCI crosses up through -100 and sells when it crosses down through +100")
+        InitializeDisplaySettings(1, New String() {"CCI"})
+        InitializeParameters(1, New String() {"Periods"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger}, _
+            New Single() {14})
+    End Sub
+
     Public Overrides ReadOnly Property AdvisorText() As String
 
         Get
@@ -181,7 +194,7 @@ Public Class CSystemCCIC
             afScale(2) = 0 : asScaleNames(2) = CStr(0)
 
             ' Draw scale and indicator
-            oPlot.PlotFullScaleCustom(3, afScale, asScaleNames, afCCI, afCCI, True, oPlot.Palette(enuPCDPalette.v5_Yellow))
+            oPlot.PlotFullScaleCustom(3, afScale, asScaleNames, afCCI, afCCI, True, oPlot.Palette(enuPCDPalette.enuPalScale))
             ' lStart is the first record whose CCI is not Single.MinValue, or 0 if there is none.
             ' CreatePlot always passes lStartRec = 0, so the line starts at that record.
             oPlot.PlotFullIndicator((lStartRec + lStart), lEndRec, afCCI, manLineColor(0), manLineStyle(0), manLineWidth(0), afCCI, afCCI)
@@ -217,7 +230,7 @@ Public Class CSystemCCIC
         bAllowShort = False
         bDidItA = False
         bDidItP = False
-        lLastSignal = DB_None
+        lLastSignal = enuSignals.enuSignalsNone
 
         lStartIndex = 0
         For lRec = lStartRec To lEndRec
@@ -248,27 +261,27 @@ Public Class CSystemCCIC
                 bDidItP = True
                 ' The marker sits on the band value, not the CCI value. The tests use <= on the
                 ' previous value, so -100 followed by -95 counts as a crossing.
-                oSignals.AddSignalToPlot(DB_BuySignal, lRec, CSng(fLevel1), DB_First)
-                lLastSignal = DB_BuySignal
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lRec, CSng(fLevel1), enuPCDChartZone.enuChartZoneSystemPlot)
+                lLastSignal = enuSignals.enuSignalsLong
                 bAllowLong = False
                 bAllowShort = True
 
             ElseIf bDidItA = False AndAlso bAllowShort = True AndAlso fLastRec >= flevel2 AndAlso afData(lRec) < flevel2 Then
                 ' SELL SIGNAL
                 bDidItP = True
-                oSignals.AddSignalToPlot(DB_SellSignal, lRec, CSng(flevel2), DB_First)
-                lLastSignal = DB_SellSignal
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lRec, CSng(flevel2), enuPCDChartZone.enuChartZoneSystemPlot)
+                lLastSignal = enuSignals.enuSignalsShort
                 bAllowLong = True
                 bAllowShort = False
 
             ElseIf fLastRec >= fLevel1 AndAlso afData(lRec) < fLevel1 Then
                 ' Allow SHORT SIGNAL is already locked BUT we need to unlock
                 ' Allow BUY signal ...
-                If lLastSignal = DB_BuySignal OrElse bIgnoreSignals = True Then
+                If lLastSignal = enuSignals.enuSignalsLong OrElse bIgnoreSignals = True Then
                     ' A downward crossing of fLevel1 re-arms buys only after a buy or on the first
                     ' crossing. DB_None then stops the other band's crossing from re-arming until
                     ' the next signal.
-                    lLastSignal = DB_None
+                    lLastSignal = enuSignals.enuSignalsNone
                     bAllowLong = True
                     bIgnoreSignals = False
                 End If
@@ -276,8 +289,8 @@ Public Class CSystemCCIC
             ElseIf fLastRec <= flevel2 AndAlso afData(lRec) > flevel2 Then
                 ' Allow BUY SIGNAL is already locked BUT we need to unlock
                 ' Allow SHORT signal ...
-                If lLastSignal = DB_SellSignal OrElse bIgnoreSignals = True Then
-                    lLastSignal = DB_None
+                If lLastSignal = enuSignals.enuSignalsShort OrElse bIgnoreSignals = True Then
+                    lLastSignal = enuSignals.enuSignalsNone
                     bAllowShort = True
                     bIgnoreSignals = False
                 End If

@@ -7,6 +7,19 @@ Imports EldeLin
 Public Class CSystemCCID
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..2) and mafParamValue(0..2).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassDivergence)
+        InitializeDescription("CCI Divergence", "CCID", "Divergences between the close and the CCI")
+        InitializeDisplaySettings(3, New String() {"CCI", "Connector", "Divergence"})
+        InitializeParameters(3, New String() {"Periods", "Low Level", "High Level"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat}, _
+            New Single() {14, 0, 0})
+    End Sub
+
     ''*************************************************************************************************
     ''* WarmupPeriod
     ''*
@@ -112,15 +125,15 @@ Public Class CSystemCCID
         'Check that we have enough data for at least one calculation
         If (lLen <= 0) Or (lLen < nPer) Or (nPer < 1) Then Exit Sub
 
-        If oIndicators.indCCI(lStart:=lStartRec, lLen:=lLen, afHigh:=oDP.ArrHigh, afLow:=oDP.ArrLow, afClose:=oDP.ArrClose, nPeriod:=nPer, afCCI:=afBltCCI) Then
+        If oIndicators.indCCI(lStartRec:=lStartRec, lNumRec:=lLen, afHigh:=oDP.ArrHigh, afLow:=oDP.ArrLow, afClose:=oDP.ArrClose, lPeriods:=nPer, afCCI:=afBltCCI) Then
             ' The zigzag runs over the CCI from record 0 through lEndRec, not from lStartRec, with
             ' the CCI used as both highs and lows. fZigZag is its minimum change percent.
-            If oIndicators.indZigZagOld(lStart:=0, lLen:=lEndRec + 1, afHigh:=afBltCCI, afLow:=afBltCCI, fMinChangePct:=fZigZag, alPeakPos:=alPkTrPosL, alTroughPos:=alPkTrPosS) Then
+            If oIndicators.indZigZagOld(lStartRec:=0, lNumRec:=lEndRec + 1, afHigh:=afBltCCI, afLow:=afBltCCI, fPercentAdjusted:=fZigZag, anPeaks:=alPkTrPosL, anValleys:=alPkTrPosS) Then
                 ' Closes are compared against the CCI peaks and troughs. The same CCI array serves
                 ' as base, full and trimmed series.
-                GenericDivergence(lStartRec:=lStartRec, lEndRec:=lEndRec, fLow:=nLev1, fHigh:=nLev2, alPeakPos:=alPkTrPosL, alTroughPos:=alPkTrPosS,
-                                  afPeaks:=oDP.ArrClose, afBaseCCI:=afBltCCI, bPlot:=bPlot, afFullCCI:=afBltCCI, afTrimCCI:=afBltCCI,
-                                  alColor:=manLineColor, anStyle:=manLineStyle, anWidth:=manLineWidth, nCCIDivergenceSign:=1,
+                GenericDivergence(lStartRec:=lStartRec, lEndRec:=lEndRec, fSlopeTolIndic:=nLev1, fSlopeTolClose:=nLev2, anPeaks:=alPkTrPosL, anValleys:=alPkTrPosS,
+                                  afPrice:=oDP.ArrClose, afIndicator:=afBltCCI, bPlot:=bPlot, afMin:=afBltCCI, afMax:=afBltCCI,
+                                  anLineColor:=manLineColor, anLineStyle:=manLineStyle, anLineWidth:=manLineWidth, nLineIndex:=1,
                                   oDP:=oDP, oSignals:=oSignals, oPlot:=oPlot)
 
                 If bPlot = True Then
@@ -128,9 +141,9 @@ Public Class CSystemCCID
 
                     ' The minimum starts lMinLag records after lStartRec, while the maximum starts
                     ' at lStartRec.
-                    fMin = oIndicators.indMin(lStartRec:=lStartRec + lMinLag, lEndRec:=lLen - lMinLag, afInMinMax:=afBltCCI)
+                    fMin = oIndicators.indMin(lStartRec:=lStartRec + lMinLag, lNumRec:=lLen - lMinLag, afValues:=afBltCCI)
 
-                    fMax = oIndicators.indMax(lStartRec:=lStartRec, lEndRec:=lLen, afInMinMax:=afBltCCI)
+                    fMax = oIndicators.indMax(lStartRec:=lStartRec, lNumRec:=lLen, afValues:=afBltCCI)
 
                     afMinMax(0) = fMin
                     astrMinMaxText(0) = ""
@@ -139,10 +152,10 @@ Public Class CSystemCCID
 
                     ' afMinMax has three entries, but only the first two are filled and the count
                     ' passed is 2.
-                    oPlot.PlotFullScaleCustom(2, afMinMax, astrMinMaxText, afBltCCI, afBltCCI, True, oPlot.Palette(enuPCDPalette.nIndicator))
-                    oPlot.PlotFullIndicator(lStartRec:=CInt(lStartRec + lMinLag), lEndRec:=lEndRec, afIndi:=afBltCCI, nColor:=manLineColor(0), nStyle:=manLineStyle(0), nWidth:=manLineWidth(0), afIndiMinVisible:=afBltCCI, afIndiMaxVisible:=afBltCCI)
+                    oPlot.PlotFullScaleCustom(2, afMinMax, astrMinMaxText, afBltCCI, afBltCCI, True, oPlot.Palette(enuPCDPalette.enuPalScale))
+                    oPlot.PlotFullIndicator(nStartRecord:=CInt(lStartRec + lMinLag), nEndRecord:=lEndRec, afValues:=afBltCCI, lLineColor:=manLineColor(0), nLineStyle:=manLineStyle(0), nLineWidth:=manLineWidth(0), afScaleMinValue:=afBltCCI, afScaleMaxValue:=afBltCCI)
                     ' When plotting, oSignals must be a CSignalsExBase or CType throws.
-                    oPlot.PlotFullSignals(oSignals:=CType(oSignals, CSignalsExBase), afMin:=afBltCCI, afMax:=afBltCCI)
+                    oPlot.PlotFullSignals(oSignals:=CType(oSignals, CSignalsExBase), afMinScaleValue:=afBltCCI, afMaxScaleValue:=afBltCCI)
 
                 End If 'plot
 

@@ -18,6 +18,19 @@ Imports EldeLin
 Public Class CSystemCCIFP
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..0) and mafParamValue(0..0).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
+        InitializeDescription("CCI Fibonacci Peak", "CCIFP", "Peaks of the average of Fibonacci-period CCIs beyond a level")
+        InitializeDisplaySettings(1, New String() {"Average CCI"})
+        InitializeParameters(1, New String() {"Level"}, _
+            New enuParamType() {enuParamType.enuParamTypeFloat}, _
+            New Single() {100})
+    End Sub
+
     ''*************************************************************************************************
     ''* Advisor
     ''*
@@ -179,7 +192,7 @@ Public Class CSystemCCIFP
                         aLines(4) = oIndicators.indMax(lStartRec, lLen, afAvg)
                         aLinesText(4) = ""
 
-                        oPlot.PlotFullScaleCustom(5, aLines, aLinesText, afAvg, afAvg, True, oPlot.Palette(enuPCDPalette.nIndicator))
+                        oPlot.PlotFullScaleCustom(5, aLines, aLinesText, afAvg, afAvg, True, oPlot.Palette(enuPCDPalette.enuPalScale))
                         oPlot.PlotFullIndicator(lStartRec + nMinLag, lEndRec, afAvg, manLineColor(0), manLineStyle(0), manLineWidth(0), afAvg, afAvg)
                         ' oSignals must be a CSignalsExBase or CType throws.
                         oPlot.PlotFullSignals(CType(oSignals, CSignalsExBase), afAvg, afAvg)
@@ -246,8 +259,8 @@ Public Class CSystemCCIFP
             ' disarms itself and arms the sell side.
             If Not (bPlot) AndAlso bState = True AndAlso (fYest < CSng(fLevel1) AndAlso afAvg(lIdx) > fYest) Then
                 bSignal = True
-                oSignals.AddSignalToPlot(enuSig:=enuSignals.Buy, lRecNum:=lIdx, fValueToPlot:=afAvg(lIdx),
-                                         nPlotOtherZonePosition:=Not (enuPCDChartZone.nTrimmedCCI Or enuPCDChartZone.nCCI))
+                oSignals.AddSignalToPlot(nSignal:=enuSignals.enuSignalsLong, nRec:=lIdx, fPlotAtValue:=afAvg(lIdx),
+                                         nZone:=enuPCDChartZone.enuChartZoneSystemPlot)
                 lTrend = 1 'Buy
                 bState = False
                 bStateOld = True
@@ -255,8 +268,8 @@ Public Class CSystemCCIFP
             ElseIf Not (bPlot) AndAlso bStateOld = True AndAlso (fYest > CSng(fLevel2) AndAlso afAvg(lIdx) < fYest) Then
                 ' A sell mirrors the buy above the high level, and it arms the buy side.
                 bSignal = True
-                oSignals.AddSignalToPlot(enuSig:=enuSignals.Sell, lRecNum:=lIdx, fValueToPlot:=afAvg(lIdx),
-                                         nPlotOtherZonePosition:=Not (enuPCDChartZone.nTrimmedCCI Or enuPCDChartZone.nCCI))
+                oSignals.AddSignalToPlot(nSignal:=enuSignals.enuSignalsShort, nRec:=lIdx, fPlotAtValue:=afAvg(lIdx),
+                                         nZone:=enuPCDChartZone.enuChartZoneSystemPlot)
                 lTrend = 2 'Sell
                 bState = True
                 bStateOld = False

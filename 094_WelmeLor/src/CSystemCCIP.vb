@@ -12,6 +12,19 @@ Imports EldeLin
 Public Class CSystemCCIP
     Inherits CSystemBase        ' IMPORTANT: You need this, or create your own implementation if inheriting from CSystemXBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..0) and mafParamValue(0..0).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
+        InitializeDescription("CCI Peak", "CCIP", "Buys when the CCI turns up from below -100 and sells when it turns down from above +100")
+        InitializeDisplaySettings(1, New String() {"CCI"})
+        InitializeParameters(1, New String() {"Periods"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger}, _
+            New Single() {14})
+    End Sub
+
     Public Overrides ReadOnly Property AdvisorText() As String
 
         Get
@@ -200,7 +213,7 @@ Public Class CSystemCCIP
             afScale(4) = fMax : asScaleNames(4) = ""
 
             ' Draw scale and indicator
-            oPlot.PlotFullScaleCustom(5, afScale, asScaleNames, afCCI, afCCI, True, oPlot.Palette(enuPCDPalette.v5_Yellow))
+            oPlot.PlotFullScaleCustom(5, afScale, asScaleNames, afCCI, afCCI, True, oPlot.Palette(enuPCDPalette.enuPalScale))
             oPlot.PlotFullIndicator((lStartRec + lStart), lEndRec, afCCI, manLineColor(0), manLineStyle(0), manLineWidth(0), afCCI, afCCI)
 
             ' Draw the indicators signals 
@@ -242,7 +255,7 @@ Public Class CSystemCCIP
         ' Both sides start disarmed. The first band crossing arms one side, and bIgnoreSignals
         ' lets that crossing arm it whatever lLastSignal holds.
         bAllowShort = False
-        lLastSignal = DB_None  ' Default is flat...
+        lLastSignal = enuSignals.enuSignalsNone  ' Default is flat...
 
         ' Initialize the fPrevTop also here. This would not normally be needed (always set to defined value)
         ' but it allows for initialing bALlowLong/Short to false and the short/long signals will never
@@ -263,8 +276,8 @@ Public Class CSystemCCIP
             If ((bDidIt = False) AndAlso (afDest(lRec) > fPrevTop) AndAlso (fPrevTop < lLevel1)) And bAllowLong Then
                 bDidItL = True
                 ' The marker is placed at this bar's CCI value.
-                oSignals.AddSignalToPlot(DB_BuySignal, lRec, afDest(lRec), DB_First)
-                lLastSignal = DB_BuySignal
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lRec, afDest(lRec), enuPCDChartZone.enuChartZoneSystemPlot)
+                lLastSignal = enuSignals.enuSignalsLong
                 bAllowLong = False
                 ' After a buy only a sell is armed. Another buy needs the index to cross down
                 ' through lLevel1 first.
@@ -272,8 +285,8 @@ Public Class CSystemCCIP
 
             ElseIf ((bDidIt = False) AndAlso (afDest(lRec) < fPrevTop) AndAlso (fPrevTop > lLevel2)) And bAllowShort Then
                 bDidItL = True
-                oSignals.AddSignalToPlot(DB_SellSignal, lRec, afDest(lRec), DB_First)
-                lLastSignal = DB_SellSignal
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lRec, afDest(lRec), enuPCDChartZone.enuChartZoneSystemPlot)
+                lLastSignal = enuSignals.enuSignalsShort
                 bAllowLong = True
                 bAllowShort = False
 
@@ -281,15 +294,15 @@ Public Class CSystemCCIP
                 ' A downward crossing re-arms buys only after a buy or on the first crossing. It
                 ' leaves lLastSignal at DB_None, so a crossing of the other band then changes
                 ' nothing until the next signal.
-                If lLastSignal = DB_BuySignal OrElse bIgnoreSignals Then
-                    lLastSignal = DB_None
+                If lLastSignal = enuSignals.enuSignalsLong OrElse bIgnoreSignals Then
+                    lLastSignal = enuSignals.enuSignalsNone
                     bAllowLong = True
                     bIgnoreSignals = False
                 End If
 
             ElseIf fPrevTop < lLevel2 AndAlso afDest(lRec) > lLevel2 Then
-                If lLastSignal = DB_SellSignal OrElse bIgnoreSignals Then
-                    lLastSignal = DB_None
+                If lLastSignal = enuSignals.enuSignalsShort OrElse bIgnoreSignals Then
+                    lLastSignal = enuSignals.enuSignalsNone
                     bAllowShort = True
                     bIgnoreSignals = False
                 End If

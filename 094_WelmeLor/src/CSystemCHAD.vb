@@ -11,6 +11,19 @@ Imports EldeLin
 Public Class CSystemCHAD
     Inherits CSystemBase        ' IMPORTANT: You need this, or create your own implementation if inheriting from CSystemXBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..2) and mafParamValue(0..1).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassDivergence)
+        InitializeDescription("Chaikin Divergence", "CHAD", "Divergences between the close and the Chaikin oscillator")
+        InitializeDisplaySettings(3, New String() {"Chaikin", "Connector", "Divergence"})
+        InitializeParameters(2, New String() {"Top", "Bottom"}, _
+            New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat}, _
+            New Single() {0, 0})
+    End Sub
+
     Public Overrides Function WarmupPeriod(ByRef afMaxParm() As Single) As Integer
 
         Dim sNativeInfo As String = String.Empty
@@ -149,7 +162,7 @@ Public Class CSystemCHAD
                     afScale(1) = fSMSlow : asScaleNames(1) = ""
 
                     ' Draw scale and indicator
-                    oPlot.PlotFullScaleCustom(2, afScale, asScaleNames, afChaik, afChaik, True, oPlot.Palette(enuPCDPalette.v5_Yellow))
+                    oPlot.PlotFullScaleCustom(2, afScale, asScaleNames, afChaik, afChaik, True, oPlot.Palette(enuPCDPalette.enuPalScale))
                     oPlot.PlotFullIndicator((lStartRec + lStart), lEndRec, afChaik, manLineColor(0), manLineStyle(0), manLineWidth(0), afChaik, afChaik)
 
                     ' Draw the indicators signals 

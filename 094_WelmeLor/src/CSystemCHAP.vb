@@ -12,6 +12,19 @@ Imports EldeLin
 Public Class CSystemCHAP
     Inherits CSystemBase        ' IMPORTANT: You need this, or create your own implementation if inheriting from CSystemXBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..0) and mafParamValue(0..0).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
+        InitializeDescription("Chaikin Level Peak", "CHAP", "Chaikin oscillator peaks outside a band around zero")
+        InitializeDisplaySettings(1, New String() {"Chaikin"})
+        InitializeParameters(1, New String() {"Level"}, _
+            New enuParamType() {enuParamType.enuParamTypeFloat}, _
+            New Single() {0})
+    End Sub
+
     Public Overrides ReadOnly Property AdvisorText() As String
 
         Get
@@ -178,7 +191,7 @@ Public Class CSystemCHAP
                 afScale(4) = fMax : asScaleNames(4) = ""
 
                 ' Draw scale and indicator
-                oPlot.PlotFullScaleCustom(5, afScale, asScaleNames, afChaikin, afChaikin, True, oPlot.Palette(enuPCDPalette.v5_Yellow))
+                oPlot.PlotFullScaleCustom(5, afScale, asScaleNames, afChaikin, afChaikin, True, oPlot.Palette(enuPCDPalette.enuPalScale))
                 ' The line is drawn over the full range from lStartRec.
                 oPlot.PlotFullIndicator(lStartRec, lEndRec, afChaikin, manLineColor(0), manLineStyle(0), manLineWidth(0), afChaikin, afChaikin)
 
@@ -222,7 +235,7 @@ Public Class CSystemCHAP
         ' Both sides start disarmed. The first crossing of either band arms that side, and
         ' bIgnoreSignals lets it do so whatever lLastSignal holds.
         bAllowShort = False
-        lLastSignal = DB_None ' Default is flat...
+        lLastSignal = enuSignals.enuSignalsNone ' Default is flat...
 
         ' Initialize the fPrevTop also here. This would not normally be needed (always set to defined value)
         ' but it allows for initialing bALlowLong/Short to false and the short/long signals will never
@@ -245,8 +258,8 @@ Public Class CSystemCHAP
                 ' nor re-arms buys.
                 bDidItL = True
                 ' The marker is placed at this bar's oscillator value.
-                oSignals.AddSignalToPlot(DB_BuySignal, lRec, afDest(lRec), DB_First)
-                lLastSignal = DB_BuySignal
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lRec, afDest(lRec), enuPCDChartZone.enuChartZoneSystemPlot)
+                lLastSignal = enuSignals.enuSignalsLong
                 bAllowLong = False
                 ' After a buy only sells are armed. A new buy needs a downward crossing of fLevel1
                 ' first.
@@ -254,8 +267,8 @@ Public Class CSystemCHAP
 
             ElseIf (bDidIt = False) AndAlso bAllowShort AndAlso (fprevtop > fLevel2) AndAlso (afDest(lRec) < fprevtop) Then
                 bDidItL = True
-                oSignals.AddSignalToPlot(DB_SellSignal, lRec, afDest(lRec), DB_First)
-                lLastSignal = DB_SellSignal
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lRec, afDest(lRec), enuPCDChartZone.enuChartZoneSystemPlot)
+                lLastSignal = enuSignals.enuSignalsShort
                 bAllowLong = True
                 bAllowShort = False
 
@@ -263,19 +276,19 @@ Public Class CSystemCHAP
                 ' Allow BUY SIGNAL can become allowed again ...
                 ' IMPORTANT: Regardless if long signals are allowed, that state MUST BE RESET, and that
                 ' determines now the system behaves after an initial, often false pre-mature signal !!!
-                If lLastSignal = DB_BuySignal OrElse bIgnoreSignals = True Then
+                If lLastSignal = enuSignals.enuSignalsLong OrElse bIgnoreSignals = True Then
                     ' Re-arming needs a buy as the last signal, or the first crossing. lLastSignal
                     ' then becomes DB_None, so the other band's crossing does nothing until the
                     ' next signal.
-                    lLastSignal = DB_None
+                    lLastSignal = enuSignals.enuSignalsNone
                     bAllowLong = True
                     bIgnoreSignals = False
                 End If
 
             ElseIf fprevtop < fLevel2 AndAlso afDest(lRec) > fLevel2 Then
                 ' Allow SHORT SIGNAL can become allowed again ...
-                 If lLastSignal = DB_SellSignal OrElse bIgnoreSignals = True Then
-                    lLastSignal = DB_None
+                 If lLastSignal = enuSignals.enuSignalsShort OrElse bIgnoreSignals = True Then
+                    lLastSignal = enuSignals.enuSignalsNone
                     bAllowShort = True
                     bIgnoreSignals = False
                 End If

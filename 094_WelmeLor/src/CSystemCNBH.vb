@@ -11,6 +11,17 @@ Public Class CSystemCNBH
     Inherits CSystemBase
 
     ''' <summary>
+    ''' Names the system, its lines and its parameters (none) for the host, in the order the code reads
+    ''' manLine*(0..0).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassPattern)
+        InitializeDescription("Belt Hold", "CNBH", "Belt hold candle pattern")
+        InitializeDisplaySettings(1, New String() {"Pattern"})
+        InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
+
+    ''' <summary>
     ''' Both the text and the exception handling repeat across the candle classes; only the pattern
     ''' name differs.
     ''' </summary>

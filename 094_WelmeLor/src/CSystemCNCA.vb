@@ -10,6 +10,17 @@ Imports EldeLin
 Public Class CSystemCNCA
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines (none) and its parameters (none) for the host, in the order the code reads
+    ''' nothing: the pattern has no settings.
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassPattern)
+        InitializeDescription("Counter Attack", "CNCA", "Counter attack candle pattern")
+        InitializeDisplaySettings(0)
+        InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
+
     Public Overrides ReadOnly Property AdvisorText As String
         Get
             Dim sRet As String
@@ -132,7 +143,7 @@ Public Class CSystemCNCA
                         ' differ by 0.1, so the check passes.
                         If (System.Math.Abs(arrC(i) - arrC(i - 1)) < fBodyLngthCurrent / 8) Then
                             If (fBodyLngthCurrent > System.Math.Abs(fBuySellClose)) Then
-                                Call oSignals.AddSignal(enuSignals.enuBuy, i)
+                                Call oSignals.AddSignal(enuSignals.enuSignalsLong, i)
                             End If
                         End If
                     End If
@@ -144,7 +155,7 @@ Public Class CSystemCNCA
                             ' Example: a body of -3.0 and fBuySellClose of 2.5 give 3.0 > 2.5, so
                             ' a short is added.
                             If (System.Math.Abs(fBodyLngthCurrent) > fBuySellClose) Then
-                                Call oSignals.AddSignal(enuSignals.enuShort, i)
+                                Call oSignals.AddSignal(enuSignals.enuSignalsShort, i)
                             End If
                         End If
                     End If

@@ -10,6 +10,17 @@ Imports EldeLin
 Public Class CSystemCNDS
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters (none) for the host, in the order the code reads
+    ''' manLine*(0..0).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassPattern)
+        InitializeDescription("Doji Star", "CNDS", "Doji star candle pattern")
+        InitializeDisplaySettings(1, New String() {"Pattern"})
+        InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
+
     Public Overrides ReadOnly Property AdvisorText As String
         Get
             Dim sRet As String

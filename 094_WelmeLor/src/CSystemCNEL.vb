@@ -10,6 +10,17 @@ Imports EldeLin
 Public Class CSystemCNEL
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines (none) and its parameters (none) for the host, in the order the code reads
+    ''' nothing: the pattern has no settings.
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassPattern)
+        InitializeDescription("Engulfing Lines", "CNEL", "Engulfing lines candle pattern")
+        InitializeDisplaySettings(0)
+        InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
+
     Public Overrides ReadOnly Property AdvisorText As String
         Get
             Dim sRet As String
@@ -109,13 +120,13 @@ Public Class CSystemCNEL
                     ' and close of 10.5. Since 10 < 10.5 and 9 > 8.5, a buy is added.
                     If (((arrO(i - 1) > arrC(i - 1)) AndAlso (arrO(i - 1) < arrC(i))) AndAlso (arrC(i - 1) > arrO(i))) Then
                         'Prev Down Day and the prev Open < Curr Close and Prev Close > Curr Open
-                        Call oSignals.AddSignal(enuSignals.enuBuy, i)
+                        Call oSignals.AddSignal(enuSignals.enuSignalsLong, i)
                     End If
 
                 ElseIf (arrC(i) < arrO(i)) Then 'Down Day
                     If (((arrO(i - 1) < arrC(i - 1)) AndAlso (arrO(i - 1) > arrC(i))) AndAlso (arrC(i - 1) < arrO(i))) Then
                         'Prev Up Day and the prev Open > Curr Close and Prev Close < Curr Open
-                        Call oSignals.AddSignal(enuSignals.enuShort, i)
+                        Call oSignals.AddSignal(enuSignals.enuSignalsShort, i)
                     End If
                 End If
             Next i

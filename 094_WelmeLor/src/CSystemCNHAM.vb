@@ -10,6 +10,17 @@ Imports EldeLin
 Public Class CSystemCNHAM
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines (none) and its parameters (none) for the host, in the order the code reads
+    ''' nothing: the pattern has no settings.
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassPattern)
+        InitializeDescription("Harami", "CNHAM", "Harami candle pattern")
+        InitializeDisplaySettings(0)
+        InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
+
     Public Overrides ReadOnly Property AdvisorText As String
         Get
             Dim sRet As String
@@ -143,7 +154,7 @@ Public Class CSystemCNHAM
                     ' Example: fBuySellClose of -4 gives a limit of 0.5. A body of 0.3 with open
                     ' 9.8 and close 10.1, after a previous open of 12 and close of 8, gives 12 >
                     ' 10.1 and 8 < 9.8, so a buy.
-                    Call oSignals.AddSignal(enuSignals.enuBuy, i)
+                    Call oSignals.AddSignal(enuSignals.enuSignalsLong, i)
 
                     'Look for a short
                 ElseIf _
@@ -161,7 +172,7 @@ Public Class CSystemCNHAM
 
                     ' Mirror of the buy case: fBuySellClose must be positive, and the previous
                     ' open must lie below the current body with the previous close above it.
-                    Call oSignals.AddSignal(enuSignals.enuShort, i)
+                    Call oSignals.AddSignal(enuSignals.enuSignalsShort, i)
 
                 End If
 

@@ -11,6 +11,17 @@ Imports EldeLin
 Public Class CSystemCNTAS
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines (none) and its parameters (none) for the host, in the order the code reads
+    ''' nothing: the pattern has no settings.
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassPattern)
+        InitializeDescription("Tasuki Gap", "CNTAS", "Tasuki gap candle pattern")
+        InitializeDisplaySettings(0)
+        InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
+
 
     '* FUNC: PROPERTY SystemAdvisorText
     '* PARM: 
@@ -169,7 +180,7 @@ Public Class CSystemCNTAS
             ' close under the l-1 low. Example: l-2 high 10.0; l-1 low 10.5, open 10.6, close
             ' 11.4; l opens 11.0, closes 10.3. Plain And evaluates every operand, and each index
             ' here is already in range.
-            oSignals.AddSignal(enuSignals.Buy, l)
+            oSignals.AddSignal(enuSignals.enuSignalsLong, l)
             
         'Short: Two black candles with a gap down between them, 3rd candle is white, opens within the
         '       body of the 2nd candle and closes above the high of the 2nd candle
@@ -184,7 +195,7 @@ Public Class CSystemCNTAS
             ' Because this is ElseIf, a bar that passed the Buy test is never also marked Short.
             ' This branch mirrors Buy: the low of l-2 is above the high of l-1, and bar l opens
             ' inside the l-1 body and closes above its high.
-            oSignals.AddSignal(enuSignals.Short, l)
+            oSignals.AddSignal(enuSignals.enuSignalsShort, l)
             
             End If
           

@@ -10,6 +10,17 @@ Imports EldeLin
 Public Class CSystemCNTI
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines (none) and its parameters (none) for the host, in the order the code reads
+    ''' nothing: the pattern has no settings.
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassPattern)
+        InitializeDescription("Three Inside", "CNTI", "Three inside up/down candle pattern")
+        InitializeDisplaySettings(0)
+        InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
+
 
     '* FUNC: PROPERTY SystemAdvisorText
     '* PARM: 
@@ -166,7 +177,7 @@ Public Class CSystemCNTI
             ' the l-1 close. The limits are strict, so an l-1 close equal to the l-2 open fails.
             ' Example: l-2 open 12.0, close 10.0; l-1 open 10.5, close 11.5; l close 12.0. AndAlso
             ' stops at the first false sign test.
-            oSignals.AddSignal(enuSignals.Buy, l)
+            oSignals.AddSignal(enuSignals.enuSignalsLong, l)
         
         'Short: A white candle followed by a black candle within its body to form a bearish harami,
         '       then a black candle that closes lower as the bears are taking control.
@@ -177,7 +188,7 @@ Public Class CSystemCNTI
             ' This is reached only when Buy failed, so each bar gets at most one mark. Short
             ' mirrors the harami test with the signs reversed and needs the bar l close under the
             ' l-1 close.
-            oSignals.AddSignal(enuSignals.Short, l)
+            oSignals.AddSignal(enuSignals.enuSignalsShort, l)
         End If
         
         

@@ -10,6 +10,17 @@ Imports EldeLin
 Public Class CSystemCNTM
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines (none) and its parameters (none) for the host, in the order the code reads
+    ''' nothing: the pattern has no settings.
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassPattern)
+        InitializeDescription("Three Methods", "CNTM", "Rising/falling three methods candle pattern")
+        InitializeDisplaySettings(0)
+        InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
+
 
     '* FUNC: PROPERTY SystemAdvisorText
     '* PARM: 
@@ -166,7 +177,7 @@ Public Class CSystemCNTM
             ' a limit of 1.0, so 0.8 passes and 1.0 fails. Only the close of l-1 is compared with
             ' the close of l-3, not each step. Bar l must close above the l-1 open. The sign tests
             ' come first under AndAlso.
-            oSignals.AddSignal(enuSignals.Buy, l)
+            oSignals.AddSignal(enuSignals.enuSignalsLong, l)
         
         'Short: Open with a long black candle, next 3 have small white bodies with higher closes,
         '       then a black candle closes below the open of the previous candle.
@@ -179,7 +190,7 @@ Public Class CSystemCNTM
             ' Short keeps the same layout. Here sngBody1 to sngBody3 are positive and compared
             ' directly, while sngBody4 is negative, so Math.Abs makes the half-size limit
             ' positive. ElseIf keeps a bar from getting both marks.
-            oSignals.AddSignal(enuSignals.Short, l)
+            oSignals.AddSignal(enuSignals.enuSignalsShort, l)
         End If
           
         Next l

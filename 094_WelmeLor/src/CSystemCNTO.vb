@@ -10,6 +10,17 @@ Imports EldeLin
 Public Class CSystemCNTO
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines (none) and its parameters (none) for the host, in the order the code reads
+    ''' nothing: the pattern has no settings.
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassPattern)
+        InitializeDescription("Three Outside", "CNTO", "Three outside up/down candle pattern")
+        InitializeDisplaySettings(0)
+        InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
+
 
     '* FUNC: PROPERTY SystemAdvisorText
     '* PARM: 
@@ -164,7 +175,7 @@ Public Class CSystemCNTO
             ' under the l-2 close, and the l-1 close above the l-2 open, so the l-1 body strictly
             ' covers the l-2 body. Bar l must then close above the l-1 close. Example: l-2 open
             ' 11.0, close 10.5; l-1 open 10.2, close 11.3; l close 11.6.
-            oSignals.AddSignal(enuSignals.Buy, l)
+            oSignals.AddSignal(enuSignals.enuSignalsLong, l)
         
         'Short: A white candle engulfed by a black candle, then a black candle that closes lower,
         '       signifying a downwart trend
@@ -175,7 +186,7 @@ Public Class CSystemCNTO
             
             ' This is tested only after Buy fails, so a bar carries one mark at most. Short
             ' reverses every sign and inequality and needs the bar l close under the l-1 close.
-            oSignals.AddSignal(enuSignals.Short, l)
+            oSignals.AddSignal(enuSignals.enuSignalsShort, l)
         End If
           
         Next l

@@ -10,6 +10,17 @@ Imports EldeLin
 Public Class CSystemCNTSC
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines (none) and its parameters (none) for the host, in the order the code reads
+    ''' nothing: the pattern has no settings.
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassPattern)
+        InitializeDescription("Three Soldiers/Crows", "CNTSC", "Three white soldiers and three black crows candle patterns")
+        InitializeDisplaySettings(0)
+        InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
+
 
     '* FUNC: PROPERTY SystemAdvisorText
     '* PARM: 
@@ -169,7 +180,7 @@ Public Class CSystemCNTSC
             ' previous close. Example: a body of 0.9 allows an upper shadow under 0.3. Bars l-2
             ' open 10.0, close 11.0; l-1 open 10.5, close 11.6; l open 11.2, close 12.1. The sign
             ' tests run first under AndAlso.
-            oSignals.AddSignal(enuSignals.Buy, l)
+            oSignals.AddSignal(enuSignals.enuSignalsLong, l)
         
         'Short: 3 Consecutive black crows, each one opening within the previous body and with small
         '       or no lower shadows.  Must have decresing closes.
@@ -185,7 +196,7 @@ Public Class CSystemCNTSC
             ' Short is reached only if Buy failed. The bodies here are negative, so Math.Abs turns
             ' the third-of-body limit on lower shadows into a positive number. Closes and opens
             ' must fall strictly, and each open must sit above the previous close.
-            oSignals.AddSignal(enuSignals.Short, l)
+            oSignals.AddSignal(enuSignals.enuSignalsShort, l)
         End If
           
         Next l

@@ -7,6 +7,19 @@ Imports EldeLin
 Public Class CSystemDMI
     Inherits EldeLin.CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..1) and mafParamValue(0..0).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
+        InitializeDescription("DMI Crossover", "DMI", "Buys where +DI rises above -DI and sells where it falls below")
+        InitializeDisplaySettings(2, New String() {"+DI", "-DI"})
+        InitializeParameters(1, New String() {"Periods"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger}, _
+            New Single() {14})
+    End Sub
+
     Public Overrides ReadOnly Property AdvisorText() As String
         Get
 
@@ -128,7 +141,7 @@ Public Class CSystemDMI
                     asGridCaptions(0) = ""
                     asGridCaptions(1) = ""
 
-                    Call oPlot.PlotFullScaleCustom(2, afGrids, asGridCaptions, afTempArray, afMaxArray, True, oPlot.Palette(enuPCDPalette.PCD_PALETTE_CHART))
+                    Call oPlot.PlotFullScaleCustom(2, afGrids, asGridCaptions, afTempArray, afMaxArray, True, oPlot.Palette(enuPCDPalette.enuPalScale))
 
                     ' +DI uses line settings at index 0 and -DI uses index 1.
                     nStartIndex = WelmeLor.GetStartIndex(afPlusDIP)
@@ -169,9 +182,9 @@ Public Class CSystemDMI
             'Overall code logic step 3
             If (fPrevPlusDI < fPrevMinusDI) And (afPlusDIP(lRec) > afMinusDIP(lRec)) Then  'Overall system - 1 of 3 signals
                 ' A buy is placed at the +DI value and a sell at the -DI value.
-                oSignals.AddSignalToPlot(enuSignals.SIGNAL_BUY, lRec, afPlusDIP(lRec), enuPCDChartZone.PCD_ZONE_DEFAULT)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lRec, afPlusDIP(lRec), enuPCDChartZone.enuChartZoneSystemPlot)
             ElseIf (fPrevPlusDI > fPrevMinusDI) And (afPlusDIP(lRec) < afMinusDIP(lRec)) Then  'Overall system - 1 of 3 signals
-                oSignals.AddSignalToPlot(enuSignals.SIGNAL_SELL, lRec, afMinusDIP(lRec), enuPCDChartZone.PCD_ZONE_DEFAULT)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lRec, afMinusDIP(lRec), enuPCDChartZone.enuChartZoneSystemPlot)
             End If
 
             ' Ties do not replace the previous values, so a cross that passes through equality is

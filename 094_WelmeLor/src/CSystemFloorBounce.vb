@@ -6,6 +6,17 @@ Imports EldeLin
 ''' </summary>
 Public Class CSystemFloorBounce
     Inherits EldeLin.CSystemBase
+
+    ''' <summary>
+    ''' Names the system, its lines and its parameters (none) for the host, in the order the code reads
+    ''' manLine*(0..7).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassTrend)
+        InitializeDescription("Floor Pivot Bounce", "FPB", "Bounces off the floor pivot levels of the previous session")
+        InitializeDisplaySettings(8, New String() {"S1", "S2", "S3", "S4", "R1", "R2", "R3", "R4"})
+        InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
     ''' <summary>
     ''' First bar of the previous session. It stays -1 until one session has been walked, so the
     ''' first session gets no levels and no signals.
@@ -66,7 +77,7 @@ Public Class CSystemFloorBounce
         Dim nRecNum As Integer
 
         ' Yearly data and non-time-based periods produce nothing.
-        If oDP.Periodicity = enuPeriodicity.PERIODICITY_YEARLY Then Return
+        If oDP.Periodicity = enuPeriodicity.enuPeriodYearly Then Return
         If oDP.Period.TimeBased = False Then Return
 
         mnPrevOpenBar = -1
@@ -92,14 +103,14 @@ Public Class CSystemFloorBounce
                     ' Lines span the whole session even where it lies outside nStartRec..nEndRec;
                     ' only the signal scan below is clamped. Colours 0-3 are S1-S4 and colours 4-7
                     ' are R1-R4.
-                    oPlot.PlotPriceLineEx((nRec), f_S1, enuBarPos.BAR_POS_LEFT, (nSessionClose), f_S1, enuBarPos.BAR_POS_RIGHT, anColor(0), anStyle(0), anWidth(0))
-                    oPlot.PlotPriceLineEx((nRec), f_S2, enuBarPos.BAR_POS_LEFT, (nSessionClose), f_S2, enuBarPos.BAR_POS_RIGHT, anColor(1), anStyle(1), anWidth(1))
-                    oPlot.PlotPriceLineEx((nRec), f_S3, enuBarPos.BAR_POS_LEFT, (nSessionClose), f_S3, enuBarPos.BAR_POS_RIGHT, anColor(2), anStyle(2), anWidth(2))
-                    oPlot.PlotPriceLineEx((nRec), f_S4, enuBarPos.BAR_POS_LEFT, (nSessionClose), f_S4, enuBarPos.BAR_POS_RIGHT, anColor(3), anStyle(3), anWidth(3))
-                    oPlot.PlotPriceLineEx((nRec), f_R1, enuBarPos.BAR_POS_LEFT, (nSessionClose), f_R1, enuBarPos.BAR_POS_RIGHT, anColor(4), anStyle(4), anWidth(4))
-                    oPlot.PlotPriceLineEx((nRec), f_R2, enuBarPos.BAR_POS_LEFT, (nSessionClose), f_R2, enuBarPos.BAR_POS_RIGHT, anColor(5), anStyle(5), anWidth(5))
-                    oPlot.PlotPriceLineEx((nRec), f_R3, enuBarPos.BAR_POS_LEFT, (nSessionClose), f_R3, enuBarPos.BAR_POS_RIGHT, anColor(6), anStyle(6), anWidth(6))
-                    oPlot.PlotPriceLineEx((nRec), f_R4, enuBarPos.BAR_POS_LEFT, (nSessionClose), f_R4, enuBarPos.BAR_POS_RIGHT, anColor(7), anStyle(7), anWidth(7))
+                    oPlot.PlotPriceLineEx((nRec), f_S1, enuBarPos.enuBarPosLeft, (nSessionClose), f_S1, enuBarPos.enuBarPosRight, anColor(0), anStyle(0), anWidth(0))
+                    oPlot.PlotPriceLineEx((nRec), f_S2, enuBarPos.enuBarPosLeft, (nSessionClose), f_S2, enuBarPos.enuBarPosRight, anColor(1), anStyle(1), anWidth(1))
+                    oPlot.PlotPriceLineEx((nRec), f_S3, enuBarPos.enuBarPosLeft, (nSessionClose), f_S3, enuBarPos.enuBarPosRight, anColor(2), anStyle(2), anWidth(2))
+                    oPlot.PlotPriceLineEx((nRec), f_S4, enuBarPos.enuBarPosLeft, (nSessionClose), f_S4, enuBarPos.enuBarPosRight, anColor(3), anStyle(3), anWidth(3))
+                    oPlot.PlotPriceLineEx((nRec), f_R1, enuBarPos.enuBarPosLeft, (nSessionClose), f_R1, enuBarPos.enuBarPosRight, anColor(4), anStyle(4), anWidth(4))
+                    oPlot.PlotPriceLineEx((nRec), f_R2, enuBarPos.enuBarPosLeft, (nSessionClose), f_R2, enuBarPos.enuBarPosRight, anColor(5), anStyle(5), anWidth(5))
+                    oPlot.PlotPriceLineEx((nRec), f_R3, enuBarPos.enuBarPosLeft, (nSessionClose), f_R3, enuBarPos.enuBarPosRight, anColor(6), anStyle(6), anWidth(6))
+                    oPlot.PlotPriceLineEx((nRec), f_R4, enuBarPos.enuBarPosLeft, (nSessionClose), f_R4, enuBarPos.enuBarPosRight, anColor(7), anStyle(7), anWidth(7))
                 End If
 
                 If nRec < nStartRec Then nRec = nStartRec
@@ -110,24 +121,24 @@ Public Class CSystemFloorBounce
                     ' and the first level the bar pierces and closes back across wins. A sell test
                     ' therefore takes precedence over a buy on the same bar.
                     If oDP.High(nRecNum) > f_R1 And oDP.Close(nRecNum) < f_R1 Then 'Overall system - sell
-                        oSignals.AddSignal(enuSignals.SIGNAL_SELL, nRecNum)
+                        oSignals.AddSignal(enuSignals.enuSignalsShort, nRecNum)
                     ElseIf oDP.High(nRecNum) > f_R2 And oDP.Close(nRecNum) < f_R2 Then  'Overall system - sell
-                        oSignals.AddSignal(enuSignals.SIGNAL_SELL, nRecNum)
+                        oSignals.AddSignal(enuSignals.enuSignalsShort, nRecNum)
                     ElseIf oDP.High(nRecNum) > f_R3 And oDP.Close(nRecNum) < f_R3 Then  'Overall system - sell
-                        oSignals.AddSignal(enuSignals.SIGNAL_SELL, nRecNum)
+                        oSignals.AddSignal(enuSignals.enuSignalsShort, nRecNum)
                     ElseIf oDP.High(nRecNum) > f_R4 And oDP.Close(nRecNum) < f_R4 Then  'Overall system - sell
-                        oSignals.AddSignal(enuSignals.SIGNAL_SELL, nRecNum)
+                        oSignals.AddSignal(enuSignals.enuSignalsShort, nRecNum)
                     ElseIf oDP.Low(nRecNum) < f_S1 And oDP.Close(nRecNum) > f_S1 Then  'Overall system - buy
 
-                        oSignals.AddSignal(enuSignals.SIGNAL_BUY, nRecNum)
+                        oSignals.AddSignal(enuSignals.enuSignalsLong, nRecNum)
                     ElseIf oDP.Low(nRecNum) < f_S2 And oDP.Close(nRecNum) > f_S2 Then  'Overall system - buy
 
-                        oSignals.AddSignal(enuSignals.SIGNAL_BUY, nRecNum)
+                        oSignals.AddSignal(enuSignals.enuSignalsLong, nRecNum)
                     ElseIf oDP.Low(nRecNum) < f_S3 And oDP.Close(nRecNum) > f_S3 Then  'Overall system - buy
-                        oSignals.AddSignal(enuSignals.SIGNAL_BUY, nRecNum)
+                        oSignals.AddSignal(enuSignals.enuSignalsLong, nRecNum)
                     ElseIf oDP.Low(nRecNum) < f_S4 And oDP.Close(nRecNum) > f_S4 Then  'Overall system - buy
 
-                        oSignals.AddSignal(enuSignals.SIGNAL_BUY, nRecNum)
+                        oSignals.AddSignal(enuSignals.enuSignalsLong, nRecNum)
                     End If
                 Next nRecNum
             End If
@@ -170,19 +181,19 @@ Public Class CSystemFloorBounce
 
         'Overall code logic step 2
         Select Case oDP.Periodicity
-            Case enuPeriodicity.PERIODICITY_INTRADAY
+            Case enuPeriodicity.enuPeriodMinutes
                 dtTime = oDP.TradePeriod(oDP.Periodicity, oDP.Compression).MakeCloseDate(dtTime) 'Overall system - at beginning just find max start point so it is always the current days open session whether it is the first session or not.
 
             ' The date is moved to the last second of its month. A bar on the 17th goes to the
             ' 1st, then to the 1st of the next month, then one second earlier.
-            Case enuPeriodicity.PERIODICITY_MONTHLY
+            Case enuPeriodicity.enuPeriodMonthly
                 dtTime = dtTime.Date
                 dtTime = dtTime.AddDays(-(dtTime.Day - 1))
                 dtTime = dtTime.AddMonths(1)
                 dtTime = dtTime.AddSeconds(-1)
 
             ' The same is done for the year. Other periodicities keep the bar's own timestamp.
-            Case enuPeriodicity.PERIODICITY_YEARLY
+            Case enuPeriodicity.enuPeriodYearly
                 dtTime = dtTime.Date
                 dtTime = dtTime.AddDays(-(dtTime.DayOfYear - 1))
                 dtTime = dtTime.AddYears(1)
@@ -236,9 +247,9 @@ Public Class CSystemFloorBounce
 
             ' Monthly and yearly dates are moved back to the first day of their period before
             ' MakeOpenDate.
-            Case enuPeriodicity.PERIODICITY_MONTHLY
+            Case enuPeriodicity.enuPeriodMonthly
                 dtTime = dtTime.AddDays(-(dtTime.Day - 1))
-            Case enuPeriodicity.PERIODICITY_YEARLY
+            Case enuPeriodicity.enuPeriodYearly
                 dtTime = dtTime.AddDays(-(dtTime.DayOfYear - 1))
         End Select
 

@@ -3,6 +3,17 @@ Imports EldeLin
 Public Class CSystemFloorBounceDaily
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters (none) for the host, in the order the code reads
+    ''' manLine*(0..7).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassTrend)
+        InitializeDescription("Floor Pivot Bounce Daily", "FPBD", "Bounces off the floor pivot levels of the previous month")
+        InitializeDisplaySettings(8, New String() {"S1", "S2", "S3", "S4", "R1", "R2", "R3", "R4"})
+        InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
+
     Protected mnPrevOpenBar As Integer
     Private mnPrevOpenBarDaily As Integer
 
@@ -58,7 +69,7 @@ Public Class CSystemFloorBounceDaily
 
 
         ' Levels come from the prior month, so yearly bars and non time-based periods get nothing.
-        If oDP.Periodicity = enuPeriodicity.Yearly Then
+        If oDP.Periodicity = enuPeriodicity.enuPeriodYearly Then
             Exit Sub
         End If
 
@@ -93,15 +104,15 @@ Public Class CSystemFloorBounceDaily
 
                 ' anColor, anStyle and anWidth need at least eight entries: 0 to 3 for S1 to S4,
                 ' and 4 to 7 for R1 to R4.
-                oPlot.PlotPriceLineEx(nBarStart, fS1, enuBarPos.Closed, nBarEnd, fS1, enuBarPos.Open, anColor(0), anStyle(0), anWidth(0))
-                oPlot.PlotPriceLineEx(nBarStart, fS2, enuBarPos.Closed, nBarEnd, fS2, enuBarPos.Open, anColor(1), anStyle(1), anWidth(1))
-                oPlot.PlotPriceLineEx(nBarStart, fS3, enuBarPos.Closed, nBarEnd, fS3, enuBarPos.Open, anColor(2), anStyle(2), anWidth(2))
-                oPlot.PlotPriceLineEx(nBarStart, fS4, enuBarPos.Closed, nBarEnd, fS4, enuBarPos.Open, anColor(3), anStyle(3), anWidth(3))
+                oPlot.PlotPriceLineEx(nBarStart, fS1, enuBarPos.enuBarPosRight, nBarEnd, fS1, enuBarPos.enuBarPosLeft, anColor(0), anStyle(0), anWidth(0))
+                oPlot.PlotPriceLineEx(nBarStart, fS2, enuBarPos.enuBarPosRight, nBarEnd, fS2, enuBarPos.enuBarPosLeft, anColor(1), anStyle(1), anWidth(1))
+                oPlot.PlotPriceLineEx(nBarStart, fS3, enuBarPos.enuBarPosRight, nBarEnd, fS3, enuBarPos.enuBarPosLeft, anColor(2), anStyle(2), anWidth(2))
+                oPlot.PlotPriceLineEx(nBarStart, fS4, enuBarPos.enuBarPosRight, nBarEnd, fS4, enuBarPos.enuBarPosLeft, anColor(3), anStyle(3), anWidth(3))
 
-                oPlot.PlotPriceLineEx(nBarStart, fR1, enuBarPos.Closed, nBarEnd, fR1, enuBarPos.Open, anColor(4), anStyle(4), anWidth(4))
-                oPlot.PlotPriceLineEx(nBarStart, fR2, enuBarPos.Closed, nBarEnd, fR2, enuBarPos.Open, anColor(5), anStyle(5), anWidth(5))
-                oPlot.PlotPriceLineEx(nBarStart, fR3, enuBarPos.Closed, nBarEnd, fR3, enuBarPos.Open, anColor(6), anStyle(6), anWidth(6))
-                oPlot.PlotPriceLineEx(nBarStart, fR4, enuBarPos.Closed, nBarEnd, fR4, enuBarPos.Open, anColor(7), anStyle(7), anWidth(7))
+                oPlot.PlotPriceLineEx(nBarStart, fR1, enuBarPos.enuBarPosRight, nBarEnd, fR1, enuBarPos.enuBarPosLeft, anColor(4), anStyle(4), anWidth(4))
+                oPlot.PlotPriceLineEx(nBarStart, fR2, enuBarPos.enuBarPosRight, nBarEnd, fR2, enuBarPos.enuBarPosLeft, anColor(5), anStyle(5), anWidth(5))
+                oPlot.PlotPriceLineEx(nBarStart, fR3, enuBarPos.enuBarPosRight, nBarEnd, fR3, enuBarPos.enuBarPosLeft, anColor(6), anStyle(6), anWidth(6))
+                oPlot.PlotPriceLineEx(nBarStart, fR4, enuBarPos.enuBarPosRight, nBarEnd, fR4, enuBarPos.enuBarPosLeft, anColor(7), anStyle(7), anWidth(7))
 
             End If
 
@@ -118,23 +129,23 @@ Public Class CSystemFloorBounceDaily
 
                 ' short
                 If oDP.High(nBar) > fR1 And oDP.Close(nBar) < fR1 Then
-                    oSignals.AddSignal(enuSignals.Short, nBar)
+                    oSignals.AddSignal(enuSignals.enuSignalsShort, nBar)
                 ElseIf oDP.High(nBar) > fR2 And oDP.Close(nBar) < fR2 Then
-                    oSignals.AddSignal(enuSignals.Short, nBar)
+                    oSignals.AddSignal(enuSignals.enuSignalsShort, nBar)
                 ElseIf oDP.High(nBar) > fR3 And oDP.Close(nBar) < fR3 Then
-                    oSignals.AddSignal(enuSignals.Short, nBar)
+                    oSignals.AddSignal(enuSignals.enuSignalsShort, nBar)
                 ElseIf oDP.High(nBar) > fR4 And oDP.Close(nBar) < fR4 Then
-                    oSignals.AddSignal(enuSignals.Short, nBar)
+                    oSignals.AddSignal(enuSignals.enuSignalsShort, nBar)
 
                     ' buy
                 ElseIf oDP.Low(nBar) < fS1 And oDP.Close(nBar) > fS1 Then
-                    oSignals.AddSignal(enuSignals.Buy, nBar)
+                    oSignals.AddSignal(enuSignals.enuSignalsLong, nBar)
                 ElseIf oDP.Low(nBar) < fS2 And oDP.Close(nBar) > fS2 Then
-                    oSignals.AddSignal(enuSignals.Buy, nBar)
+                    oSignals.AddSignal(enuSignals.enuSignalsLong, nBar)
                 ElseIf oDP.Low(nBar) < fS3 And oDP.Close(nBar) > fS3 Then
-                    oSignals.AddSignal(enuSignals.Buy, nBar)
+                    oSignals.AddSignal(enuSignals.enuSignalsLong, nBar)
                 ElseIf oDP.Low(nBar) < fS4 And oDP.Close(nBar) > fS4 Then
-                    oSignals.AddSignal(enuSignals.Buy, nBar)
+                    oSignals.AddSignal(enuSignals.enuSignalsLong, nBar)
                 End If
 
             Next nBar
@@ -172,18 +183,18 @@ NextSession:
 
 
         Select Case oDP.Periodicity
-            Case enuPeriodicity.Intraday
+            Case enuPeriodicity.enuPeriodMinutes
                 dt = oDP.TradePeriod(oDP.Periodicity, oDP.Compression).MakeCloseDate(dt)
             ' Gives the last second of the bar's month. Day 17 goes to day 1, then to day 1 of the
             ' next month, then back one second.
-            Case enuPeriodicity.Monthly
+            Case enuPeriodicity.enuPeriodMonthly
                 dt = dt.Date
                 dt = dt.AddDays(-(dt.Day - 1))
                 dt = dt.AddMonths(1)
                 ' make sure thius always goes to end of previous session
                 dt = dt.AddSeconds(-1)
 
-            Case enuPeriodicity.Yearly
+            Case enuPeriodicity.enuPeriodYearly
                 dt = dt.Date
                 dt = dt.AddDays(-(dt.DayOfYear - 1))
                 dt = dt.AddYears(1)
@@ -228,10 +239,10 @@ NextSession:
 
         Select Case oDP.Periodicity
 
-            Case enuPeriodicity.Monthly
+            Case enuPeriodicity.enuPeriodMonthly
                 dt = dt.AddDays(-(dt.Day - 1))
 
-            Case enuPeriodicity.Yearly
+            Case enuPeriodicity.enuPeriodYearly
                 dt = dt.AddDays(-(dt.DayOfYear - 1))
 
         End Select
@@ -338,16 +349,16 @@ NextSession:
 
 
             Select Case oDP.Periodicity
-                Case enuPeriodicity.Intraday
+                Case enuPeriodicity.enuPeriodMinutes
                     dt = oDP.TradePeriod(oDP.Periodicity, oDP.Compression).MakeCloseDate(dt)
-                Case enuPeriodicity.Monthly
+                Case enuPeriodicity.enuPeriodMonthly
                     dt = dt.Date
                     dt = dt.AddDays(-(dt.Day - 1))
                     dt = dt.AddMonths(1)
                     ' make sure thius always goes to end of previous session
                     dt = dt.AddSeconds(-1)
 
-                Case enuPeriodicity.Yearly
+                Case enuPeriodicity.enuPeriodYearly
                     dt = dt.Date
                     dt = dt.AddDays(-(dt.DayOfYear - 1))
                     dt = dt.AddYears(1)
@@ -390,10 +401,10 @@ NextSession:
 
         Select Case oDP.Periodicity
 
-            Case enuPeriodicity.Monthly
+            Case enuPeriodicity.enuPeriodMonthly
                 dt = dt.AddDays(-(dt.Day - 1))
 
-            Case enuPeriodicity.Yearly
+            Case enuPeriodicity.enuPeriodYearly
                 dt = dt.AddDays(-(dt.DayOfYear - 1))
 
         End Select
@@ -452,7 +463,7 @@ NextSession:
             Dim dtLastPeriod As DateTime
             Dim dtPriorStart As DateTime
 
-            Dim dpLastMonth As CNSDPBase = oDP.GetDP(enuDPConfirmation.Intraday, enuPeriodicity.Monthly, 1)
+            Dim dpLastMonth As CNSDPBase = oDP.GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, enuPeriodicity.enuPeriodMonthly, 1)
             Dim nPositionStart As DateTime = oDP.Date(nStartBar)
 
             dtLastPeriod = nPositionStart.Date

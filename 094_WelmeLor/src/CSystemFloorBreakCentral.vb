@@ -1,5 +1,18 @@
 Public Class CSystemFloorBreakCentral
     Inherits EldeLin.CSystemBase
+
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..6) and mafParamValue(0..1).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassTrend)
+        InitializeDescription("Floor Pivot Central Break", "FPBC", "Breaks of the central pivot range of the previous session")
+        InitializeDisplaySettings(7, New String() {"S1", "S2", "R1", "R2", "P", "B", "T"})
+        InitializeParameters(2, New String() {"Percent", "Use Percent"}, _
+            New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeBoolean}, _
+            New Single() {0, 0})
+    End Sub
     Private mnPrevOpenBar As Integer
 
     Public Overrides Sub CreatePlot(ByVal oDP As EldeLin.CNSDPBase, ByVal oSignals As EldeLin.CSignalsBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByVal oPlot As EldeLin.CSystemPlotBase)
@@ -50,7 +63,7 @@ Public Class CSystemFloorBreakCentral
         Dim fHighestHigh As Single, fLowestLow As Single, fClose As Single, nSessionOpen As Integer, nSessionEnd As Integer
 
         ' If a yearly periodicity or nonTime based data periodicity, can't do PivotPoint Central
-        If oDP.Periodicity = EldeLin.enuPeriodicity.Yearly OrElse oDP.Period.TimeBased = False Then Exit Sub
+        If oDP.Periodicity = EldeLin.enuPeriodicity.enuPeriodYearly OrElse oDP.Period.TimeBased = False Then Exit Sub
 
         ' Need to get the highest high and lowest low during the previous open period to determine
         ' today's pivot
@@ -69,9 +82,9 @@ Public Class CSystemFloorBreakCentral
                 ' gives P=101.667, B=100, T=103.333 and a spread of 3.333.
                 FloorPivotLevels(fHighestHigh, fLowestLow, fClose, fR1, fR2, fS1, fS2, fP, fB, fT)
                 If bPlot Then
-                    oPlot.PlotPriceLineEx(nSessionOpen, fP, EldeLin.enuBarPos.Low, nSessionEnd, fP, EldeLin.enuBarPos.High, anColor(4), anStyle(4), anWidth(4))
-                    oPlot.PlotPriceLineEx(nSessionOpen, fB, EldeLin.enuBarPos.Low, nSessionEnd, fB, EldeLin.enuBarPos.High, anColor(5), anStyle(5), anWidth(5))
-                    oPlot.PlotPriceLineEx(nSessionOpen, fT, EldeLin.enuBarPos.Low, nSessionEnd, fT, EldeLin.enuBarPos.High, anColor(6), anStyle(6), anWidth(6))
+                    oPlot.PlotPriceLineEx(nSessionOpen, fP, EldeLin.enuBarPos.enuBarPosLeft, nSessionEnd, fP, EldeLin.enuBarPos.enuBarPosRight, anColor(4), anStyle(4), anWidth(4))
+                    oPlot.PlotPriceLineEx(nSessionOpen, fB, EldeLin.enuBarPos.enuBarPosLeft, nSessionEnd, fB, EldeLin.enuBarPos.enuBarPosRight, anColor(5), anStyle(5), anWidth(5))
+                    oPlot.PlotPriceLineEx(nSessionOpen, fT, EldeLin.enuBarPos.enuBarPosLeft, nSessionEnd, fT, EldeLin.enuBarPos.enuBarPosRight, anColor(6), anStyle(6), anWidth(6))
                 End If
                 ' Lines are plotted over the whole session before clamping. Signals are only added
                 ' inside nStartRec..nEndRec.
@@ -98,13 +111,13 @@ Public Class CSystemFloorBreakCentral
                             ' The bar dipped below the pivot but closed above the top of the
                             ' range.
                             If oDP.Low(i) < fP And oDP.Close(i) > fT Then
-                                oSignals.AddSignal(EldeLin.enuSignals.BuyAtMarket2, i)
+                                oSignals.AddSignal(EldeLin.enuSignals.enuSignalsLong, i)
                             ElseIf oDP.High(i) > fP And oDP.Close(i) < fB Then
-                                oSignals.AddSignal(EldeLin.enuSignals.ShortAtMarket2, i)
+                                oSignals.AddSignal(EldeLin.enuSignals.enuSignalsShort, i)
                             ElseIf (i > nSessionOpen) And (oDP.Close(i - 1) < fB And oDP.Close(i) > fT) Then
-                                oSignals.AddSignal(EldeLin.enuSignals.BuyAtMarket2, i)
+                                oSignals.AddSignal(EldeLin.enuSignals.enuSignalsLong, i)
                             ElseIf (i > nSessionOpen) And (oDP.Close(i - 1) > fT And oDP.Close(i) < fB) Then
-                                oSignals.AddSignal(EldeLin.enuSignals.ShortAtMarket2, i)
+                                oSignals.AddSignal(EldeLin.enuSignals.enuSignalsShort, i)
                             End If
                         Next
                     End If
@@ -138,16 +151,16 @@ Public Class CSystemFloorBreakCentral
 
         ' Get end of whatever period the record is located in.
         Select Case oDP.Periodicity
-            Case EldeLin.enuPeriodicity.Intraday        ' Intraday
+            Case EldeLin.enuPeriodicity.enuPeriodMinutes        ' Intraday
                 dStart = oDP.TradePeriod(oDP.Periodicity, oDP.Compression).MakeCloseDate(dStart)
-            Case EldeLin.enuPeriodicity.Monthly
+            Case EldeLin.enuPeriodicity.enuPeriodMonthly
                 ' This finds the last second of the month. For example, 15 Mar becomes 1 Mar, then
                 ' 1 Apr, then 31 Mar 23:59:59.
                 dStart = dStart.Date
                 dStart = dStart.AddDays(-(dStart.Day - 1))
                 dStart = dStart.AddMonths(1)
                 dStart = dStart.AddSeconds(-1)
-            Case EldeLin.enuPeriodicity.Yearly
+            Case EldeLin.enuPeriodicity.enuPeriodYearly
                 dStart = dStart.Date
                 dStart = dStart.AddDays(-(dStart.DayOfYear - 1))
                 dStart = dStart.AddYears(1)
@@ -185,9 +198,9 @@ Public Class CSystemFloorBreakCentral
         dtEndDate = oDP.Date(nStartRec)
 
         Select Case oDP.Periodicity
-            Case EldeLin.enuPeriodicity.Monthly        ' Monthly
+            Case EldeLin.enuPeriodicity.enuPeriodMonthly        ' Monthly
                 dtEndDate = dtEndDate.AddDays(-(dtEndDate.Day - 1))
-            Case EldeLin.enuPeriodicity.Yearly        ' Yearly
+            Case EldeLin.enuPeriodicity.enuPeriodYearly        ' Yearly
                 dtEndDate = dtEndDate.AddDays(-(dtEndDate.DayOfYear - 1))
         End Select
 

@@ -5,6 +5,19 @@ Imports EldeLin
 Public Class CSystemFloorBreakCentralDaily
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..6) and mafParamValue(0..1).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassTrend)
+        InitializeDescription("Floor Pivot Central Break Daily", "FPBCD", "Breaks of the central pivot range of the previous month")
+        InitializeDisplaySettings(7, New String() {"S1", "S2", "R1", "R2", "P", "B", "T"})
+        InitializeParameters(2, New String() {"Percent", "Use Percent"}, _
+            New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeBoolean}, _
+            New Single() {0, 0})
+    End Sub
+
     Protected mnPrevOpenBar As Integer
     Private mnPrevOpenBarDaily As Integer
 
@@ -74,7 +87,7 @@ ByVal anColor() As Integer, ByVal anStyle() As EldeLin.enuLineStyle, ByVal anWid
 
         ' Yearly data and bars that are not time based are skipped, because the session
         ' lookups work on calendar dates.
-        If oDP.Periodicity = EldeLin.enuPeriodicity.Yearly_4 OrElse oDP.Period.TimeBased = False Then
+        If oDP.Periodicity = EldeLin.enuPeriodicity.enuPeriodYearly OrElse oDP.Period.TimeBased = False Then
             Exit Sub
         End If
 
@@ -95,9 +108,9 @@ ByVal anColor() As Integer, ByVal anStyle() As EldeLin.enuLineStyle, ByVal anWid
                 FloorPivotLevels(fHighestHigh, fLowestLow, fClose, fR1, fR2, fS1, fS2, fPivot, fBC, fTC)
 
                 If bPlot Then
-                    oPlot.PlotPriceLineEx(nOpenBar, fPivot, EldeLin.enuBarPos.Start, nCloseBar, fPivot, EldeLin.enuBarPos.End, anColor(4), anStyle(4), anWidth(4))
-                    oPlot.PlotPriceLineEx(nOpenBar, fBC, EldeLin.enuBarPos.Start, nCloseBar, fBC, EldeLin.enuBarPos.End, anColor(5), anStyle(5), anWidth(5))
-                    oPlot.PlotPriceLineEx(nOpenBar, fTC, EldeLin.enuBarPos.Start, nCloseBar, fTC, EldeLin.enuBarPos.End, anColor(6), anStyle(6), anWidth(6))
+                    oPlot.PlotPriceLineEx(nOpenBar, fPivot, EldeLin.enuBarPos.enuBarPosLeft, nCloseBar, fPivot, EldeLin.enuBarPos.enuBarPosRight, anColor(4), anStyle(4), anWidth(4))
+                    oPlot.PlotPriceLineEx(nOpenBar, fBC, EldeLin.enuBarPos.enuBarPosLeft, nCloseBar, fBC, EldeLin.enuBarPos.enuBarPosRight, anColor(5), anStyle(5), anWidth(5))
+                    oPlot.PlotPriceLineEx(nOpenBar, fTC, EldeLin.enuBarPos.enuBarPosLeft, nCloseBar, fTC, EldeLin.enuBarPos.enuBarPosRight, anColor(6), anStyle(6), anWidth(6))
                 End If
 
                 ' Clamping comes after plotting, so the lines cover the full session while
@@ -129,13 +142,13 @@ ByVal anColor() As Integer, ByVal anStyle() As EldeLin.enuLineStyle, ByVal anWid
                             ' buys. A bar that reaches above the pivot but closes below the
                             ' bottom line sells.
                             If oDP.Low(i) < fPivot And oDP.Close(i) > fTC Then
-                                oSignals.AddSignal(EldeLin.enuSignals.Buy, i)
+                                oSignals.AddSignal(EldeLin.enuSignals.enuSignalsLong, i)
                             ElseIf oDP.High(i) > fPivot And oDP.Close(i) < fBC Then
-                                oSignals.AddSignal(EldeLin.enuSignals.Sell, i)
+                                oSignals.AddSignal(EldeLin.enuSignals.enuSignalsShort, i)
                             ElseIf i > nOpenBar And (oDP.Close(i - 1) < fBC And oDP.Close(i) > fTC) Then
-                                oSignals.AddSignal(EldeLin.enuSignals.Buy, i)
+                                oSignals.AddSignal(EldeLin.enuSignals.enuSignalsLong, i)
                             ElseIf i > nOpenBar And (oDP.Close(i - 1) > fTC And oDP.Close(i) < fBC) Then
-                                oSignals.AddSignal(EldeLin.enuSignals.Sell, i)
+                                oSignals.AddSignal(EldeLin.enuSignals.enuSignalsShort, i)
                             End If
                         Next i
                     End If
@@ -169,12 +182,12 @@ ByVal anColor() As Integer, ByVal anStyle() As EldeLin.enuLineStyle, ByVal anWid
         Dim dtCurrentDate As Date = oDP.Date(nStartRec)
 
         Select Case oDP.Periodicity
-            Case EldeLin.enuPeriodicity.Intraday
+            Case EldeLin.enuPeriodicity.enuPeriodMinutes
                 ' Intraday bars move to the close of their trade period, so NextTradeDate
                 ' steps past that period.
                 dtCurrentDate = oDP.TradePeriod(oDP.Periodicity, oDP.Compression).MakeCloseDate(dtCurrentDate)
 
-            Case EldeLin.enuPeriodicity.Monthly_3
+            Case EldeLin.enuPeriodicity.enuPeriodMonthly
 
                 dtCurrentDate = dtCurrentDate.Date()
                 ' Back to the first of the month, then one month forward less one second. A
@@ -184,7 +197,7 @@ ByVal anColor() As Integer, ByVal anStyle() As EldeLin.enuLineStyle, ByVal anWid
                 dtCurrentDate = dtCurrentDate.AddMonths(1)
                 dtCurrentDate = dtCurrentDate.AddSeconds(-1)
 
-            Case EldeLin.enuPeriodicity.Yearly_4
+            Case EldeLin.enuPeriodicity.enuPeriodYearly
 
                 dtCurrentDate = dtCurrentDate.Date()
                 dtCurrentDate = dtCurrentDate.AddDays(-(dtCurrentDate.DayOfYear - 1))
@@ -227,9 +240,9 @@ ByVal anColor() As Integer, ByVal anStyle() As EldeLin.enuLineStyle, ByVal anWid
         Dim dtCurrentDate As Date = oDP.Date(nStartRec)
 
         Select Case oDP.Periodicity
-            Case EldeLin.enuPeriodicity.Monthly_3
+            Case EldeLin.enuPeriodicity.enuPeriodMonthly
                 dtCurrentDate = dtCurrentDate.AddDays(-(dtCurrentDate.Day - 1))
-            Case EldeLin.enuPeriodicity.Yearly_4
+            Case EldeLin.enuPeriodicity.enuPeriodYearly
                 dtCurrentDate = dtCurrentDate.AddDays(-(dtCurrentDate.DayOfYear - 1))
         End Select
 
@@ -304,17 +317,17 @@ ByVal anColor() As Integer, ByVal anStyle() As EldeLin.enuLineStyle, ByVal anWid
             Dim dtCurrentDate As Date = oDP.Date(nStartRec)
 
             Select Case oDP.Periodicity
-                Case EldeLin.enuPeriodicity.Intraday
+                Case EldeLin.enuPeriodicity.enuPeriodMinutes
                     dtCurrentDate = oDP.TradePeriod(oDP.Periodicity, oDP.Compression).MakeCloseDate(dtCurrentDate)
 
-                Case EldeLin.enuPeriodicity.Monthly_3
+                Case EldeLin.enuPeriodicity.enuPeriodMonthly
 
                     dtCurrentDate = dtCurrentDate.Date()
                     dtCurrentDate = dtCurrentDate.AddDays(-(dtCurrentDate.Day - 1))
                     dtCurrentDate = dtCurrentDate.AddMonths(1)
                     dtCurrentDate = dtCurrentDate.AddSeconds(-1)
 
-                Case EldeLin.enuPeriodicity.Yearly_4
+                Case EldeLin.enuPeriodicity.enuPeriodYearly
 
                     dtCurrentDate = dtCurrentDate.Date()
                     dtCurrentDate = dtCurrentDate.AddDays(-(dtCurrentDate.DayOfYear - 1))
@@ -354,9 +367,9 @@ ByVal anColor() As Integer, ByVal anStyle() As EldeLin.enuLineStyle, ByVal anWid
         Dim dtCurrentDate As Date = oDP.Date(nStartRec)
 
         Select Case oDP.Periodicity
-            Case EldeLin.enuPeriodicity.Monthly_3
+            Case EldeLin.enuPeriodicity.enuPeriodMonthly
                 dtCurrentDate = dtCurrentDate.AddDays(-(dtCurrentDate.Day - 1))
-            Case EldeLin.enuPeriodicity.Yearly_4
+            Case EldeLin.enuPeriodicity.enuPeriodYearly
                 dtCurrentDate = dtCurrentDate.AddDays(-(dtCurrentDate.DayOfYear - 1))
         End Select
 
@@ -397,7 +410,7 @@ ByVal anColor() As Integer, ByVal anStyle() As EldeLin.enuLineStyle, ByVal anWid
             ' The previous period's high, low and close come from a second series that oDP
             ' returns for Monthly_3 periodicity and compression 1. They do not come from the
             ' intraday bars.
-            oDailyDP = oDP.GetDP(EldeLin.enuDPConfirmation.CurrentOnly, EldeLin.enuPeriodicity.Monthly_3, 1)
+            oDailyDP = oDP.GetDP(EldeLin.enuDPConfirmation.enuDPConfirmationTimeFrame, EldeLin.enuPeriodicity.enuPeriodMonthly, 1)
 
             Dim nOpenBarDaily As Integer
 

@@ -9,6 +9,19 @@ Imports EldeLin
 Public Class CSystemFloorBreakFirst
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..6) and mafParamValue(0..1).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassTrend)
+        InitializeDescription("Floor Pivot First Break", "FPB1", "Breaks of the first support and resistance of the previous session")
+        InitializeDisplaySettings(7, New String() {"S1", "S2", "R1", "R2", "P", "B", "T"})
+        InitializeParameters(2, New String() {"Percent", "Use Percent"}, _
+            New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeBoolean}, _
+            New Single() {0, 0})
+    End Sub
+
 #Region " Member Variables "
     ''' <summary>
     ''' Bar index where the previous session opened, or -1 before any session has been seen;
@@ -104,7 +117,7 @@ Public Class CSystemFloorBreakFirst
         Dim fRange As Single
 
         ' Monthly or non-time-based data produces no signals at all.
-        If oDP.Periodicity <> enuPeriodicity.Monthly AndAlso _
+        If oDP.Periodicity <> enuPeriodicity.enuPeriodMonthly AndAlso _
                oDP.Period.TimeBased = True Then
 
             ' Reset so the first session found only records its open bar; GetRange needs a
@@ -133,11 +146,11 @@ Public Class CSystemFloorBreakFirst
                     If bPlot = True Then
                         ' Drawn before clamping, so the lines span the whole session even when
                         ' only part of it is being scanned.
-                        oPlot.PlotPriceLineEx(nBar, fS1, enuBarPos.manBabOpen, _
-                            nEnd, fS1, enuBarPos.manBabClose, _
+                        oPlot.PlotPriceLineEx(nBar, fS1, enuBarPos.enuBarPosLeft, _
+                            nEnd, fS1, enuBarPos.enuBarPosRight, _
                             anColor(0), anStyle(0), anWidth(0))
-                        oPlot.PlotPriceLineEx(nBar, fR1, enuBarPos.manBabOpen, _
-                            nEnd, fR1, enuBarPos.manBabClose,
+                        oPlot.PlotPriceLineEx(nBar, fR1, enuBarPos.enuBarPosLeft, _
+                            nEnd, fR1, enuBarPos.enuBarPosRight,
                             anColor(2), anStyle(2), anWidth(2))
                     End If
 
@@ -174,11 +187,11 @@ Public Class CSystemFloorBreakFirst
                                 ' signal per bar.
                                 If (oDP.Close(nIndex - 1) >= fS1 And _
                                         oDP.Close(nIndex) < fS1) Then
-                                    oSignals.AddSignal(enuSignals.manShortAtMarket, _
+                                    oSignals.AddSignal(enuSignals.enuSignalsShort, _
                                         nIndex)
                                 ElseIf (oDP.Close(nIndex - 1) <= fR1 And _
                                         oDP.Close(nIndex) > fR1) Then
-                                    oSignals.AddSignal(enuSignals.manBuy, nIndex)
+                                    oSignals.AddSignal(enuSignals.enuSignalsLong, nIndex)
                                 End If
                             Next
                         End If
@@ -215,15 +228,15 @@ Public Class CSystemFloorBreakFirst
         ' and then search for the end of the session for the day
         dtTemp = oDP.Date(nStartRec)
         Select Case oDP.Periodicity
-            Case enuPeriodicity.Minute
+            Case enuPeriodicity.enuPeriodMinutes
                 dtTemp = oDP.TradePeriod(oDP.Periodicity, oDP.Compression).MakeCloseDate(dtTemp)
             ' Example: 15 Mar 10:00 becomes 31 Mar 23:59:59, the last moment of that month.
-            Case enuPeriodicity.Daily
+            Case enuPeriodicity.enuPeriodDaily
                 dtTemp = dtTemp.Date
                 dtTemp = dtTemp.AddDays(-(dtTemp.Day - 1))
                 dtTemp = dtTemp.AddMonths(1)
                 dtTemp = dtTemp.AddSeconds(-1)
-            Case enuPeriodicity.Monthly
+            Case enuPeriodicity.enuPeriodMonthly
                 dtTemp = dtTemp.Date
                 dtTemp = dtTemp.AddDays(-(dtTemp.DayOfYear - 1))
                 dtTemp = dtTemp.AddYears(1)
@@ -269,9 +282,9 @@ Public Class CSystemFloorBreakFirst
         dtTemp = oDP.Date(nStartRec)
 
         Select Case oDP.Periodicity
-            Case enuPeriodicity.Daily
+            Case enuPeriodicity.enuPeriodDaily
                 dtTemp = dtTemp.AddDays(-(dtTemp.Day - 1))
-            Case enuPeriodicity.Monthly
+            Case enuPeriodicity.enuPeriodMonthly
                 dtTemp = dtTemp.AddDays(-(dtTemp.DayOfYear - 1))
         End Select
 

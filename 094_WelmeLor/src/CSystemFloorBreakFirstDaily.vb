@@ -24,6 +24,19 @@ Imports System.Runtime.InteropServices
 Public Class CSystemFloorBreakFirstDaily
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..6) and mafParamValue(0..1).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassTrend)
+        InitializeDescription("Floor Pivot First Break Daily", "FPB1D", "Breaks of the first support and resistance of the previous day")
+        InitializeDisplaySettings(7, New String() {"S1", "S2", "R1", "R2", "P", "B", "T"})
+        InitializeParameters(2, New String() {"Percent", "Use Percent"}, _
+            New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeBoolean}, _
+            New Single() {0, 0})
+    End Sub
+
     ' ----- DECLARATIONS FOR STRATEGY CFloorBreak -------
     Protected mnPrevOpenBar As Integer     ' hold the previous session open date
     ''' <summary>
@@ -112,7 +125,7 @@ Public Class CSystemFloorBreakFirstDaily
 
         ' Weekly data produces nothing, and periods that are not time-based exit before any
         ' work.
-        If oDP.Periodicity <> enuPeriodicity.Weekly Then
+        If oDP.Periodicity <> enuPeriodicity.enuPeriodWeekly Then
             If oDP.Period.TimeBased = False Then Exit Sub
 
             '// reset variable
@@ -142,9 +155,9 @@ Public Class CSystemFloorBreakFirstDaily
                     ' arrays need at least three entries.
                     If bPlot Then
                         ' plot lines
-                        oPlot.PlotPriceLineEx(nOpenBar, fS1, enuBarPos.Left, nEndBar, fS1, enuBarPos.Right, anColor(0), anStyle(0), anWidth(0))
+                        oPlot.PlotPriceLineEx(nOpenBar, fS1, enuBarPos.enuBarPosLeft, nEndBar, fS1, enuBarPos.enuBarPosRight, anColor(0), anStyle(0), anWidth(0))
 
-                        oPlot.PlotPriceLineEx(nOpenBar, fR1, enuBarPos.Left, nEndBar, fR1, enuBarPos.Right, anColor(2), anStyle(2), anWidth(2))
+                        oPlot.PlotPriceLineEx(nOpenBar, fR1, enuBarPos.enuBarPosLeft, nEndBar, fR1, enuBarPos.enuBarPosRight, anColor(2), anStyle(2), anWidth(2))
                     End If
 
                     ' Make sure the nOpenBar and nEndBar variables are within the bounds of nStartRec and nEndRec
@@ -186,10 +199,10 @@ Public Class CSystemFloorBreakFirstDaily
                                 ' close cannot trigger both branches.
                                 If oDP.Close(J - 1) >= fS1 And oDP.Close(J) < fS1 Then
                                     '' sell short on this day by issuing a short signal at the end of this day
-                                    oSignals.AddSignal(enuSignals.Short, J)
+                                    oSignals.AddSignal(enuSignals.enuSignalsShort, J)
                                 ElseIf oDP.Close(J - 1) <= fR1 And oDP.Close(J) > fR1 Then
                                     '' buy on this day by issuing a buy signal at the end of this day
-                                    oSignals.AddSignal(enuSignals.Buy, J)
+                                    oSignals.AddSignal(enuSignals.enuSignalsLong, J)
                                 End If
                             Next
                         End If
@@ -205,7 +218,7 @@ Public Class CSystemFloorBreakFirstDaily
                 nOpenBar = nEndBar + 1
             Loop While nOpenBar < nEndRec
 
-        End If ' If oDP.Periodicity <> enuPeriodicity.Weekly Then
+        End If ' If oDP.Periodicity <> enuPeriodicity.enuPeriodWeekly Then
     End Sub
 
 #Region " Session Open/End Routines "
@@ -234,9 +247,9 @@ Public Class CSystemFloorBreakFirstDaily
         ' find the datetime of the bar open for nStartRec
         dt = oDP.Date(nStartRec)
         Select Case oDP.Periodicity
-            Case enuPeriodicity.Intraday
+            Case enuPeriodicity.enuPeriodMinutes
                 dt = oDP.TradePeriod(oDP.Periodicity, oDP.Compression).MakeCloseDate(dt)
-            Case enuPeriodicity.Daily
+            Case enuPeriodicity.enuPeriodDaily
                 dt = dt.Date
                 ' Daily data: this becomes the last second of the month holding the bar, so
                 ' the next trade date after it is the first session of the following month.
@@ -245,7 +258,7 @@ Public Class CSystemFloorBreakFirstDaily
                 dt = dt.AddDays(-(dt.Day - 1))
                 dt = dt.AddMonths(1)
                 dt = dt.AddSeconds(-1)
-            Case enuPeriodicity.Weekly
+            Case enuPeriodicity.enuPeriodWeekly
                 dt = dt.Date
                 ' Weekly data: this becomes the last second of the year holding the bar.
                 dt = dt.AddDays(-(dt.DayOfYear - 1))
@@ -298,10 +311,10 @@ Public Class CSystemFloorBreakFirstDaily
         ' find the datetime of the bar open for nStartRec
         dt = oDP.Date(nStartRec)
         Select Case oDP.Periodicity
-            Case enuPeriodicity.Daily
+            Case enuPeriodicity.enuPeriodDaily
                 ' Moves to the first day of the month and keeps the time of day.
                 dt = dt.AddDays(-(dt.Day - 1))
-            Case enuPeriodicity.Weekly
+            Case enuPeriodicity.enuPeriodWeekly
                 dt = dt.AddDays(-(dt.DayOfYear - 1))
         End Select
 
@@ -412,14 +425,14 @@ Public Class CSystemFloorBreakFirstDaily
             ' find the datetime of the bar open for nStartRec
             dt = oDP.Date(nStartRec)
             Select Case oDP.Periodicity
-                Case enuPeriodicity.Intraday
+                Case enuPeriodicity.enuPeriodMinutes
                     dt = oDP.TradePeriod(oDP.Periodicity, oDP.Compression).MakeCloseDate(dt)
-                Case enuPeriodicity.Daily
+                Case enuPeriodicity.enuPeriodDaily
                     dt = dt.Date
                     dt = dt.AddDays(-(dt.Day - 1))
                     dt = dt.AddMonths(1)
                     dt = dt.AddSeconds(-1)
-                Case enuPeriodicity.Weekly
+                Case enuPeriodicity.enuPeriodWeekly
                     dt = dt.Date
                     dt = dt.AddDays(-(dt.DayOfYear - 1))
                     dt = dt.AddYears(1)
@@ -472,9 +485,9 @@ Public Class CSystemFloorBreakFirstDaily
         ' find the datetime of the bar open for nStartRec
         dt = oDP.Date(nStartRec)
         Select Case oDP.Periodicity
-            Case enuPeriodicity.Daily
+            Case enuPeriodicity.enuPeriodDaily
                 dt = dt.AddDays(-(dt.Day - 1))
-            Case enuPeriodicity.Weekly
+            Case enuPeriodicity.enuPeriodWeekly
                 dt = dt.AddDays(-(dt.DayOfYear - 1))
         End Select
 
@@ -533,7 +546,7 @@ Public Class CSystemFloorBreakFirstDaily
             Dim dtMonthStart As Date
             Dim dtOneMonthBack As Date
             ' Get the daily dataset for the current symbol
-            oDPDaily = oDP.GetDP(enuDPConfirmation.None, enuPeriodicity.Daily, 1)
+            oDPDaily = oDP.GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, enuPeriodicity.enuPeriodDaily, 1)
             dt = oDP.Date(nStartBar)
             dtMonthStart = dt.Date
             ' A default Date is rejected before the month arithmetic, which would otherwise

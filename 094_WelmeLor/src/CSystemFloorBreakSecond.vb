@@ -14,6 +14,19 @@ Imports System
 
 Public Class CSystemFloorBreakSecond : Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..6) and mafParamValue(0..1).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassTrend)
+        InitializeDescription("Floor Pivot Second Break", "FPB2", "Breaks of the second support and resistance of the previous session")
+        InitializeDisplaySettings(7, New String() {"S1", "S2", "R1", "R2", "P", "B", "T"})
+        InitializeParameters(2, New String() {"Percent", "Use Percent"}, _
+            New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeBoolean}, _
+            New Single() {0, 0})
+    End Sub
+
     Private mnPrevOpenBar As Integer
     Public Overrides Sub CreatePlot(ByVal oDP As EldeLin.CNSDPBase, ByVal oSignals As EldeLin.CSignalsBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByVal oPlot As EldeLin.CSystemPlotBase)
 
@@ -84,7 +97,7 @@ Public Class CSystemFloorBreakSecond : Inherits CSystemBase
 
 
         'no trades on a yearly basis
-        If oDP.Periodicity = enuPeriodicity.Year Then Exit Sub
+        If oDP.Periodicity = enuPeriodicity.enuPeriodYearly Then Exit Sub
 
         'No time based periods
         If Not oDP.Period.TimeBased Then Exit Sub
@@ -122,12 +135,12 @@ Public Class CSystemFloorBreakSecond : Inherits CSystemBase
                     ' Only S2 and R2 are drawn, with style slots 1 and 3. Plotting comes before
                     ' the clamping below, so a line covers the whole session even when part of it
                     ' lies outside nStartRec..nEndRec.
-                    Call oPlot.PlotPriceLineEx(nCurBar, fS2, enuBarPos.open, _
-                                          nEndBar, fS2, enuBarPos.close, _
+                    Call oPlot.PlotPriceLineEx(nCurBar, fS2, enuBarPos.enuBarPosLeft, _
+                                          nEndBar, fS2, enuBarPos.enuBarPosRight, _
                                           anColor(1), anStyle(1), anWidth(1))
 
-                    Call oPlot.PlotPriceLineEx(nCurBar, fR2, enuBarPos.open, _
-                                          nEndBar, fR2, enuBarPos.close, _
+                    Call oPlot.PlotPriceLineEx(nCurBar, fR2, enuBarPos.enuBarPosLeft, _
+                                          nEndBar, fR2, enuBarPos.enuBarPosRight, _
                       anColor(3), anStyle(3), anWidth(3))
 
                 End If
@@ -174,12 +187,12 @@ Public Class CSystemFloorBreakSecond : Inherits CSystemBase
                             If oDP.Close(i - 1) >= fS2 And oDP.Close(i) < fS2 Then
 
                                 'Bearedness
-                                oSignals.AddSignal(enuSignals.Bear, i)
+                                oSignals.AddSignal(enuSignals.enuSignalsShort, i)
 
                             ElseIf oDP.Close(i - 1) <= fR2 And oDP.Close(i) > fR2 Then
 
                                 'Bullishness
-                                oSignals.AddSignal(enuSignals.Bull, i)
+                                oSignals.AddSignal(enuSignals.enuSignalsLong, i)
                             End If
 
                         Next
@@ -227,14 +240,14 @@ Public Class CSystemFloorBreakSecond : Inherits CSystemBase
 
         Select Case oDP.Periodicity
 
-            Case enuPeriodicity.Minute
+            Case enuPeriodicity.enuPeriodMinutes
 
                 ' Move to the close of the bar's period so NextTradeDate steps past the current
                 ' period.
                 dtLast = oDP.TradePeriod(oDP.Periodicity, oDP.Compression).MakeCloseDate(dtLast)
 
 
-            Case enuPeriodicity.Month
+            Case enuPeriodicity.enuPeriodMonthly
 
                 ' These steps give the last second of the record's month. Example: day 17 goes to
                 ' day 1, then to the next month's first day, then back one second.
@@ -244,7 +257,7 @@ Public Class CSystemFloorBreakSecond : Inherits CSystemBase
                 dtLast = dtLast.AddSeconds(-1)
 
 
-            Case enuPeriodicity.Year
+            Case enuPeriodicity.enuPeriodYearly
 
                 dtLast = dtLast.Date
                 dtLast = dtLast.AddDays(-(dtLast.DayOfYear - 1))
@@ -282,10 +295,10 @@ Public Class CSystemFloorBreakSecond : Inherits CSystemBase
 
         Select Case oDP.Periodicity
 
-            Case enuPeriodicity.Month
+            Case enuPeriodicity.enuPeriodMonthly
                 dt = dt.AddDays(-(dt.Day - 1))
 
-            Case enuPeriodicity.Year
+            Case enuPeriodicity.enuPeriodYearly
                 dt = dt.AddDays(-(dt.DayOfYear - 1))
 
         End Select

@@ -10,6 +10,19 @@ Imports System.Runtime.InteropServices
 Public Class CSystemGRPOP
   Inherits EldeLin.CSystemBase
 
+  ''' <summary>
+  ''' Names the system, its lines and its parameters for the host, in the order the code reads
+  ''' manLine*(0..3) and mafParamValue(0..1).
+  ''' </summary>
+  Public Sub New()
+    InitializeSystem(enuSystemClass.enuSystemClassTrend)
+    InitializeDescription("Relative Performance", "GRPOP", "Percent change against that of the index $SPX, outside a threshold band")
+    InitializeDisplaySettings(4, New String() {"Upper Threshold", "Index Change", "Symbol Change", "Lower Threshold"})
+    InitializeParameters(2, New String() {"Periods", "Threshold %"}, _
+        New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat}, _
+        New Single() {20, 5})
+  End Sub
+
 #Region " Private Const "
   ' Create a const for each parameter 
   Private Const mnPARAM_PERIOD As Integer = 0
@@ -140,7 +153,7 @@ Public Class CSystemGRPOP
       ReDim afTempfMax(lEndRec)
 
       ' load the secondary symbol DP
-      oDPRel = oDP.GetDPEx(sRelativeSymbol, "US", "", enuSymbolType.enuSymIndex, oDP.Periodicity, oDP.Compression)
+      oDPRel = oDP.GetDPEx(sRelativeSymbol, "US", "", enuSymbolType.enuSymbolTypeIndex, oDP.Periodicity, oDP.Compression)
 
       If IsNothing(oDPRel) Then
 
@@ -205,14 +218,14 @@ Public Class CSystemGRPOP
               If (afPriceChange(lIndex - 1) < afThresholdPos(lIndex - 1)) Then
                 ' The signal value is the price change, which places the marker on this
                 ' indicator's scale.
-                oSignals.AddSignalToPlot(enuSignals.Buy, lIndex, afPriceChange(lIndex))
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lIndex, afPriceChange(lIndex), enuPCDChartZone.enuChartZoneSystemPlot)
               End If
 
             ElseIf ((afPriceChange(lIndex) < afThresholdNeg(lIndex)) And afRelStrength(lIndex) < 0) Then
               ' Strict comparison, so a previous bar sitting exactly on the lower band does not
               ' allow a sell.
               If (afPriceChange(lIndex - 1) > afThresholdNeg(lIndex - 1)) Then
-                oSignals.AddSignalToPlot(enuSignals.Sell, lIndex, afPriceChange(lIndex))
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lIndex, afPriceChange(lIndex), enuPCDChartZone.enuChartZoneSystemPlot)
               End If
 
 

@@ -9,6 +9,19 @@ Imports System.Runtime.InteropServices
 Public Class CSystemKBAND
   Inherits EldeLin.CSystemBase
 
+  ''' <summary>
+  ''' Names the system, its lines and its parameters for the host, in the order the code reads
+  ''' manLine*(0..2) and mafParamValue(0..2).
+  ''' </summary>
+  Public Sub New()
+    InitializeSystem(enuSystemClass.enuSystemClassTrend)
+    InitializeDescription("Kirshenbaum Band", "KBAND", "Re-entry into a band of standard errors around an EMA")
+    InitializeDisplaySettings(3, New String() {"EMA", "Upper Band", "Lower Band"})
+    InitializeParameters(3, New String() {"MA Periods", "Deviations", "Standard Error Periods"}, _
+        New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger}, _
+        New Single() {20, 2, 20})
+  End Sub
+
 #Region " Private Const "
 
 #End Region ' Private Const
@@ -226,11 +239,11 @@ Public Class CSystemKBAND
       ' later bar. ElseIf allows at most one signal per bar, with buy checked first.
       If bLookBuy = True And afLow(lIndex) > afDest4(lIndex) Then
         ' Reversal - this is the buy
-        oSignals.AddSignalToPlot(enuSignals.Buy, lIndex, afDest2(lIndex), enuPCDChartZone.Price)
+        oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lIndex, afDest2(lIndex), enuPCDChartZone.enuChartZonePricePlot)
         bLookBuy = False
       ElseIf bLookSell = True And afHigh(lIndex) < afDest3(lIndex) Then
         ' Reversal - this is the sell
-        oSignals.AddSignalToPlot(enuSignals.Sell, lIndex, afDest2(lIndex), enuPCDChartZone.Price)
+        oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lIndex, afDest2(lIndex), enuPCDChartZone.enuChartZonePricePlot)
         bLookSell = False
       End If
     Next

@@ -9,6 +9,19 @@ Imports System.Runtime.InteropServices
 Public Class CSystemMACD
   Inherits EldeLin.CSystemBase
 
+  ''' <summary>
+  ''' Names the system, its lines and its parameters for the host, in the order the code reads
+  ''' manLine*(0..2) and mafParamValue(0..3).
+  ''' </summary>
+  Public Sub New()
+    InitializeSystem(enuSystemClass.enuSystemClassDivergence)
+    InitializeDescription("MACD Divergence", "MACD", "Divergences between the close and the MACD")
+    InitializeDisplaySettings(3, New String() {"MACD", "Connector", "Divergence"})
+    InitializeParameters(4, New String() {"Fast Periods", "Slow Periods", "EMA Periods", "Strength"}, _
+        New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat}, _
+        New Single() {12, 26, 9, 1})
+  End Sub
+
 #Region " System Parameters "
 
 
@@ -152,7 +165,7 @@ Public Class CSystemMACD
             afTempfTS(0) = ""
             afTempf(1) = fMAX
             afTempfTS(1) = ""
-            oPlot.PlotFullScaleCustom(enuPCDTickStyle.Trim, afTempf, afTempfTS, afTempMACD, afTempMACD, True, oPlot.Palette(enuPCDPalette.LightBlue))
+            oPlot.PlotFullScaleCustom(2, afTempf, afTempfTS, afTempMACD, afTempMACD, True, oPlot.Palette(enuPCDPalette.enuPalScale))
 
             oPlot.PlotFullIndicator(lStartRec + lStart, lEndRec, afTempMACD, manLineColor(0), manLineStyle(0), manLineWidth(0), afTempMACD, afTempMACD)
 

@@ -8,6 +8,19 @@ Imports System.Runtime.InteropServices
 Public Class CSystemMACM
 	Inherits EldeLin.CSystemBase
 
+	''' <summary>
+	''' Names the system, its lines and its parameters for the host, in the order the code reads
+	''' manLine*(0..1) and mafParamValue(0..2).
+	''' </summary>
+	Public Sub New()
+		InitializeSystem(enuSystemClass.enuSystemClassOscillator)
+		InitializeDescription("MACD Moving Average Crossover", "MACM", "MACD against an EMA of itself")
+		InitializeDisplaySettings(2, New String() {"MACD", "Signal"})
+		InitializeParameters(3, New String() {"EMA Periods", "Fast Periods", "Slow Periods"}, _
+		    New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, _
+		    New Single() {9, 12, 26})
+	End Sub
+
 #Region " System Parameters "
 
 
@@ -130,9 +143,9 @@ Public Class CSystemMACM
 
             ' Both last values start at 0, so the first bar of the loop never signals.
             If ((afMACD(lIndex) > afEMA(lIndex)) And (fMACDLast < fEMALast)) Then
-              oSignals.AddSignalToPlot(enuSignals.Buy, lIndex, afMACD(lIndex))
+              oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lIndex, afMACD(lIndex), enuPCDChartZone.enuChartZoneSystemPlot)
             ElseIf ((afMACD(lIndex) < afEMA(lIndex)) And (fMACDLast > fEMALast)) Then
-              oSignals.AddSignalToPlot(enuSignals.Sell, lIndex, afMACD(lIndex))
+              oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lIndex, afMACD(lIndex), enuPCDChartZone.enuChartZoneSystemPlot)
             End If
 
             ' Update Last Value
@@ -166,7 +179,7 @@ Public Class CSystemMACM
 
               afTempf(0) = fMIN
               afTempf(1) = fMAX
-              oPlot.PlotFullScaleCustom(enuPCDTickStyle.Trim, afTempf, afTempfTS, afTempMin, afTempMax, True, oPlot.Palette(enuPCDPalette.LightBlue))
+              oPlot.PlotFullScaleCustom(2, afTempf, afTempfTS, afTempMin, afTempMax, True, oPlot.Palette(enuPCDPalette.enuPalScale))
 
               ' Plot Macd
               oPlot.PlotFullIndicator(lStartRec + lIndex, lEndRec, afMACD, manLineColor(0), manLineStyle(0), manLineWidth(0), afTempMin, afTempMax)

@@ -13,6 +13,19 @@ Public Class CSystemMFRB
     Inherits CSystemBase
 
     ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..0) and mafParamValue(0..0).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
+        InitializeDescription("MFI Midpoint Cross", "MFRB", "Money Flow Index crossing its midpoint")
+        InitializeDisplaySettings(1, New String() {"MFI"})
+        InitializeParameters(1, New String() {"Periods"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger}, _
+            New Single() {14})
+    End Sub
+
+    ''' <summary>
     ''' Midpoint of the 0 to 100 Money Flow Index range. Crossings of this level are the only
     ''' signals, and it is also drawn as the middle scale line.
     ''' </summary>
@@ -138,10 +151,10 @@ Public Class CSystemMFRB
             For lRec = lStartRec + lPeriodMFI To lEndRec
                 If afMFData(lRec - 1) < MFI_MIDPOINT AndAlso afMFData(lRec) >= MFI_MIDPOINT Then
                     'Add new up cross signal
-                    oSignals.AddSignalToPlot(enuSignals.sigNewUp, lRec, 45, enuPCDChartZone.pcdChartZoneFloating)
+                    oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lRec, 45, enuPCDChartZone.enuChartZoneSystemPlot)
                 ElseIf afMFData(lRec - 1) > MFI_MIDPOINT AndAlso afMFData(lRec) <= MFI_MIDPOINT Then
                     'Add new down cross signal
-                    oSignals.AddSignalToPlot(enuSignals.sigNewDown, lRec, 55, enuPCDChartZone.pcdChartZoneFloating)
+                    oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lRec, 55, enuPCDChartZone.enuChartZoneSystemPlot)
                 End If
             Next lRec
 
@@ -171,7 +184,7 @@ Public Class CSystemMFRB
                 ' indicator value are not drawn.
                 lRec = GetStartIndex(afMFData)      ' Set start rec to first non "-1" value
                 ' Only the first three of the four slots are used: 0, 50 and 100.
-                oPlot.PlotFullScaleCustom(3, alScaleLines, asScaleLabels, aModuleData, aMajTickVals, False, oPlot.Palette(enuPCDPalette.pcdPaletteExtillery1))
+                oPlot.PlotFullScaleCustom(3, alScaleLines, asScaleLabels, aModuleData, aMajTickVals, False, oPlot.Palette(enuPCDPalette.enuPalScale))
 
                 ' Layer 2 - Plot Indicator Full-scale custom
                 oPlot.PlotFullIndicator(lStartRec + lRec, lEndRec, afMFData, manLineColor(0), manLineStyle(0), manLineWidth(0), aModuleData, aMajTickVals)

@@ -12,6 +12,19 @@ Public Class CSystemMFRC
     Inherits CSystemBase
 
     ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..0) and mafParamValue(0..2).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
+        InitializeDescription("MFI Box Cross", "MFRC", "Money Flow Index crossing a low and a high level")
+        InitializeDisplaySettings(1, New String() {"MFI"})
+        InitializeParameters(3, New String() {"Periods", "Up Cross Level", "Down Cross Level"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, _
+            New Single() {14, 20, 80})
+    End Sub
+
+    ''' <summary>
     ''' Only the middle scale line uses this; the signal levels come from parameters 1 and 2.
     ''' </summary>
     Private Const MFI_MIDPOINT As Single = 50
@@ -143,13 +156,13 @@ Public Class CSystemMFRC
                     ' Check for New Up Cross
                     If afMFData(lRec - 1) < lCenter AndAlso afMFData(lRec) >= lCenter Then
                         'Add new up cross signal
-                        oSignals.AddSignalToPlot(enuSignals.sigNewUp, lRec, (lCenter - 5), enuPCDChartZone.pcdChartZoneFloating)
+                        oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lRec, (lCenter - 5), enuPCDChartZone.enuChartZoneSystemPlot)
                     End If
 
                     ' New Down Cross
                     If afMFData(lRec - 1) > lOffset AndAlso afMFData(lRec) <= lOffset Then
                         'Add new down cross signal
-                        oSignals.AddSignalToPlot(enuSignals.sigNewDown, lRec, (lOffset + 5), enuPCDChartZone.pcdChartZoneFloating)
+                        oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lRec, (lOffset + 5), enuPCDChartZone.enuChartZoneSystemPlot)
                     End If
                 Next lRec
                 ' Plot the system (overlay)
@@ -182,7 +195,7 @@ Public Class CSystemMFRC
                     lRec = GetStartIndex(afMFData)                  ' Set start rec to first non "-1" value
                     ' Five lines: the two parameter levels, the midpoint, 0 and 100. The sixth
                     ' slot is left unused.
-                    oPlot.PlotFullScaleCustom(5, alScaleLines, asScaleLabels, aModuleData, aMajTickVals, False, oPlot.Palette(enuPCDPalette.pcdPaletteExtillery1))
+                    oPlot.PlotFullScaleCustom(5, alScaleLines, asScaleLabels, aModuleData, aMajTickVals, False, oPlot.Palette(enuPCDPalette.enuPalScale))
 
                     ' Layer 2 - Plot Indicator Full-scale custom
                     oPlot.PlotFullIndicator(lStartRec + lRec, lEndRec, afMFData, manLineColor(0), manLineStyle(0), manLineWidth(0), aModuleData, aMajTickVals)

@@ -8,6 +8,19 @@ Imports EldeLin.AppEnums
 ''' </summary>
 Public Class CSystemMFRD
     Inherits CSystemBase
+
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..2) and mafParamValue(0..2).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassDivergence)
+        InitializeDescription("MFI Divergence", "MFRD", "Divergences between the close and the Money Flow Index")
+        InitializeDisplaySettings(3, New String() {"MFI", "Connector", "Divergence"})
+        InitializeParameters(3, New String() {"Periods", "Positive Pivot Lookback", "Negative Pivot Lookback"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, _
+            New Single() {14, 0, 0})
+    End Sub
     ''' <summary>
     ''' Used only for the middle scale line.
     ''' </summary>
@@ -184,7 +197,7 @@ Public Class CSystemMFRD
                             ' Offset from lStartRec to the first drawn MFI record.
                             lLoop = GetStartIndex(afMFData)          ' Set start rec to first non "-1" value
                             ' Three lines at 0, 50 and 100; the fourth slot is unused.
-                            oPlot.PlotFullScaleCustom(3, alScaleLines, asScaleLabels, aModuleData, aMajTickVals, False, oPlot.Palette(enuPCDPalette.pcdPaletteExtillery1))
+                            oPlot.PlotFullScaleCustom(3, alScaleLines, asScaleLabels, aModuleData, aMajTickVals, False, oPlot.Palette(enuPCDPalette.enuPalScale))
 
                             ' Layer 2 - Plot Indicator Full-scale custom
                             oPlot.PlotFullIndicator(lStartRec + lLoop, lEndRec, afMFData, manLineColor(0), manLineStyle(0), manLineWidth(0), aModuleData, aMajTickVals)

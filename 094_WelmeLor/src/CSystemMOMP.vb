@@ -8,6 +8,19 @@ Imports EldeLin.AppEnums
 Public Class CSystemMOMP
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..0) and mafParamValue(0..0).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
+        InitializeDescription("Momentum Peak", "MOMP", "Momentum turning back toward 100")
+        InitializeDisplaySettings(1, New String() {"Momentum"})
+        InitializeParameters(1, New String() {"Periods"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger}, _
+            New Single() {10})
+    End Sub
+
     Public Overrides ReadOnly Property AdvisorText() As String
         Get
             Dim sText As String
@@ -158,7 +171,7 @@ Public Class CSystemMOMP
                 asScaleLabels(1) = 100                 ' MCL label
                 alScaleLines(2) = afMax              ' Upper bound
                 asScaleLabels(2) = ""                ' Upper bound label
-                oPlot.PlotFullScaleCustom(3, alScaleLines, asScaleLabels, afROCData, afROCData, True, oPlot.Palette(enuPCDPalette.pcdPaletteExtillery1))
+                oPlot.PlotFullScaleCustom(3, alScaleLines, asScaleLabels, afROCData, afROCData, True, oPlot.Palette(enuPCDPalette.enuPalScale))
 
                 ' Layer 2 - Plot Indicator Full-scale custom
                 oPlot.PlotFullIndicator(lStartRec + lIndex, lEndRec, afROCData, manLineColor(0), manLineStyle(0), manLineWidth(0), afROCData, afROCData)
@@ -204,7 +217,7 @@ Public Class CSystemMOMP
             ' Buy signal condition is met
             If blNoFirstSignalYet = 0 AndAlso afDest(lRec) > afPrevVal AndAlso afPrevVal < 100 AndAlso blPeakTopSig <> 0 Then
                 ' Adds New Up Crossover signal
-                oSignals.AddSignalToPlot(enuSignals.sigNewUp, lRec, afDest(lRec), enuPCDChartZone.pcdChartZoneFloating)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lRec, afDest(lRec), enuPCDChartZone.enuChartZoneSystemPlot)
                 ' Markers are placed at the momentum value of the signal bar.
                 iHoldDir = 1
                 blPeakTopSig = False
@@ -213,7 +226,7 @@ Public Class CSystemMOMP
                 ' Sell signal condition is met
             ElseIf blNoFirstSignalYet = 0 AndAlso afDest(lRec) < afPrevVal AndAlso afPrevVal > 100 AndAlso blPeakBotSig <> 0 Then
                 ' Adds New Down Crossover signal
-                oSignals.AddSignalToPlot(enuSignals.sigNewDown, lRec, afDest(lRec), enuPCDChartZone.pcdChartZoneFloating)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lRec, afDest(lRec), enuPCDChartZone.enuChartZoneSystemPlot)
                 iHoldDir = 2
                 blPeakTopSig = True
                 blPeakBotSig = False

@@ -11,6 +11,19 @@ Imports EldeLin.AppEnums
 Public Class CSystemMV2C
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..1) and mafParamValue(0..1).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassMovingAverage)
+        InitializeDescription("Two EMA Crossover", "MV2C", "Crossover of two exponential moving averages of the close")
+        InitializeDisplaySettings(2, New String() {"EMA 1", "EMA 2"})
+        InitializeParameters(2, New String() {"Periods 1", "Periods 2"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, _
+            New Single() {10, 30})
+    End Sub
+
 
     ''' ************************************************************************************
     ''' <summary>
@@ -145,9 +158,9 @@ Public Class CSystemMV2C
                         ' last unequal bar and strictly above it now. Its marker goes at the first
                         ' average's value; a down marker goes at the second's.
                         If iLast1 < iLast2 AndAlso afTemp1(lLoop) > afTemp2(lLoop) Then
-                            oSignals.AddSignalToPlot(enuSignals.sigNewUp, lLoop, afTemp1(lLoop), enuPCDChartZone.pcdChartZonePrice)
+                            oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lLoop, afTemp1(lLoop), enuPCDChartZone.enuChartZonePricePlot)
                         ElseIf iLast1 > iLast2 AndAlso afTemp1(lLoop) < afTemp2(lLoop) Then
-                            oSignals.AddSignalToPlot(enuSignals.sigNewDown, lLoop, afTemp2(lLoop), enuPCDChartZone.pcdChartZonePrice)
+                            oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lLoop, afTemp2(lLoop), enuPCDChartZone.enuChartZonePricePlot)
                         End If
                         ' Bars where the averages are equal leave the last values unchanged, so a
                         ' cross through equality still signals. Below, equal, then above gives an

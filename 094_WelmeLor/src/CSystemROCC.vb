@@ -12,6 +12,19 @@ Imports EldeLin
 Public Class CSystemROCC
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..0) and mafParamValue(0..1).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
+        InitializeDescription("ROC Turn", "ROCC", "Rate of change turning beyond a symmetric band")
+        InitializeDisplaySettings(1, New String() {"ROC"})
+        InitializeParameters(2, New String() {"Periods", "Level"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat}, _
+            New Single() {10, 5})
+    End Sub
+
     Public Overrides Function WarmupPeriod(ByRef afMaxParm() As Single) As Integer
 
         Dim sNativeInfo As String = String.Empty
@@ -138,7 +151,7 @@ Public Class CSystemROCC
                 asPlotLabel(2) = fLevel2.ToString
                 afPlotLevel(3) = fChartMin
                 afPlotLevel(4) = fChartMax
-                oPlot.PlotFullScaleCustom(5, afPlotLevel, asPlotLabel, Nothing, Nothing, True, oPlot.Palette(enuPCDPalette.Noname))
+                oPlot.PlotFullScaleCustom(5, afPlotLevel, asPlotLabel, Nothing, Nothing, True, oPlot.Palette(enuPCDPalette.enuPalScale))
 
                 ' draw the indicator
                 oPlot.PlotFullIndicator(lStartRec + lStartIndex, lEndRec, ROC, manLineColor(0), manLineStyle(0), manLineWidth(0), Nothing, Nothing)
@@ -206,8 +219,8 @@ Public Class CSystemROCC
             If bNewRecord AndAlso fPrevROC < fLevel1 AndAlso _
                 afDest(lPos) > fPrevROC Then
                 ' new record buy (mark peak) 
-                oSignals.AddSignalToPlot(enuSignals.Buy, lPos, afDest(lPos))
-                lPrevSignal = enuSignals.Buy
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lPos, afDest(lPos), enuPCDChartZone.enuChartZoneSystemPlot)
+                lPrevSignal = enuSignals.enuSignalsLong
                 ' After a buy only a sell can fire next, until ROC crosses down through the
                 ' lower level again.
                 bNewRecord = False
@@ -216,15 +229,15 @@ Public Class CSystemROCC
             ElseIf bNewValley AndAlso fPrevROC > fLevel2 AndAlso _
                 afDest(lPos) < fPrevROC Then
                 ' new record sell (mark valley) 
-                oSignals.AddSignalToPlot(enuSignals.Sell, lPos, afDest(lPos))
-                lPrevSignal = enuSignals.Sell
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lPos, afDest(lPos), enuPCDChartZone.enuChartZoneSystemPlot)
+                lPrevSignal = enuSignals.enuSignalsShort
                 bNewRecord = True
                 bNewValley = False
 
             ElseIf (fPrevROC > fLevel1 AndAlso _
                 afDest(lPos) < fLevel1) Then
                 ' expires new record buy 
-                If lPrevSignal = enuSignals.Buy OrElse bFirstSignal Then
+                If lPrevSignal = enuSignals.enuSignalsLong OrElse bFirstSignal Then
                     ' Crossing down through the lower level arms buying only right after a buy
                     ' or on the first crossing. After a sell, bNewRecord is already set.
                     lPrevSignal = 0
@@ -235,7 +248,7 @@ Public Class CSystemROCC
             ElseIf (fPrevROC < fLevel2 AndAlso _
                 afDest(lPos) > fLevel2) Then
                 ' expires new record sell 
-                If lPrevSignal = enuSignals.Sell OrElse bFirstSignal Then
+                If lPrevSignal = enuSignals.enuSignalsShort OrElse bFirstSignal Then
                     ' Mirror of the buy case: arms selling only right after a sell or on the
                     ' first crossing.
                     lPrevSignal = 0

@@ -11,6 +11,19 @@ Imports EldeLin
 Public Class CSystemROCD
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..2) and mafParamValue(0..2).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassDivergence)
+        InitializeDescription("ROC Divergence", "ROCD", "Divergences between the close and its rate of change")
+        InitializeDisplaySettings(3, New String() {"ROC", "Connector", "Divergence"})
+        InitializeParameters(3, New String() {"Periods", "Threshold", "Expires"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, _
+            New Single() {10, 0, 0})
+    End Sub
+
     Public Overrides Function WarmupPeriod(ByRef afMaxParm() As Single) As Integer
 
         Dim sNativeInfo As String = String.Empty
@@ -135,7 +148,7 @@ Public Class CSystemROCD
                     afDivPlotData(1) = oIndicators.indMax(lStartRec, lNumRec, afROCD)
                     asDivPlotLabel(1) = ""
                     ' Only two of the three slots are passed, both with empty-string labels.
-                    oPlot.PlotFullScaleCustom(2, afDivPlotData, asDivPlotLabel, Nothing, Nothing, True, oPlot.Palette(enuPCDPalette.Noname))
+                    oPlot.PlotFullScaleCustom(2, afDivPlotData, asDivPlotLabel, Nothing, Nothing, True, oPlot.Palette(enuPCDPalette.enuPalScale))
 
                     ' draw the indicator
                     oPlot.PlotFullIndicator(lStartRec + lStartIndex, lEndRec, afROCD, manLineColor(0), manLineStyle(0), manLineWidth(0), Nothing, Nothing)

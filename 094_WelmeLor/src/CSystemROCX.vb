@@ -12,6 +12,19 @@ Imports EldeLin
 Public Class CSystemROCX
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..0) and mafParamValue(0..1).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
+        InitializeDescription("ROC Band Cross", "ROCX", "Rate of change crossing back inside a symmetric band")
+        InitializeDisplaySettings(1, New String() {"ROC"})
+        InitializeParameters(2, New String() {"Periods", "Level"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat}, _
+            New Single() {10, 5})
+    End Sub
+
     Public Overrides Function WarmupPeriod(ByRef afMaxParm() As Single) As Integer
 
         Dim sNativeInfo As String = String.Empty
@@ -119,7 +132,7 @@ Public Class CSystemROCX
                 asPlotLabel(1) = flevel2.ToString
                 afPlotLevel(2) = 0
                 asPlotLabel(2) = 0.ToString
-                oPlot.PlotFullScaleCustom(3, afPlotLevel, asPlotLabel, Nothing, Nothing, True, oPlot.Palette(enuPCDPalette.Noname))
+                oPlot.PlotFullScaleCustom(3, afPlotLevel, asPlotLabel, Nothing, Nothing, True, oPlot.Palette(enuPCDPalette.enuPalScale))
 
                 ' draw the indicator
                 oPlot.PlotFullIndicator(lStartRec + lExpires, lEndRec, afROC, manLineColor(0), manLineStyle(0), manLineWidth(0), Nothing, Nothing)
@@ -170,7 +183,7 @@ Public Class CSystemROCX
             If afData(lPos - 1) < fLevel1 AndAlso _
                     afData(lPos) >= fLevel1 Then
                 ' Add signal
-                oSignals.AddSignalToPlot(enuSignals.Buy, lPos, fLevel1)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lPos, fLevel1, enuPCDChartZone.enuChartZoneSystemPlot)
 
             End If
 
@@ -180,7 +193,7 @@ Public Class CSystemROCX
             If afData(lPos - 1) > flevel2 AndAlso _
                     afData(lPos) <= flevel2 Then
                 ' Add signal 
-                oSignals.AddSignalToPlot(enuSignals.Sell, lPos, flevel2)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lPos, flevel2, enuPCDChartZone.enuChartZoneSystemPlot)
 
             End If
             lPos += 1

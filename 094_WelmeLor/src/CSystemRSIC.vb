@@ -6,6 +6,19 @@ Imports EldeLin
 Public Class CSystemRSIC
     Inherits EldeLin.CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..0) and mafParamValue(0..2).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
+        InitializeDescription("RSI Crossover", "RSIC", "Buys when the RSI rises back above the lower level and shorts when it falls back below the upper level")
+        InitializeDisplaySettings(1, New String() {"RSI"})
+        InitializeParameters(3, New String() {"Periods", "Lower Level", "Upper Level"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat}, _
+            New Single() {14, 30, 70})
+    End Sub
+
 #Region " Configuration "
 
 #Region " AdvisorText "
@@ -114,7 +127,7 @@ Public Class CSystemRSIC
                     alngLevels(1) = lLevel2
                     astrLevelText(1) = lLevel2.ToString()
                     '* Plot the Scale  *
-                    oPlot.PlotFullScaleCustom(2, alngLevels, astrLevelText, afDestMin, afDestMax, False, oPlot.Palette(enuPCDPalette.primary))
+                    oPlot.PlotFullScaleCustom(2, alngLevels, astrLevelText, afDestMin, afDestMax, False, oPlot.Palette(enuPCDPalette.enuPalScale))
                     '* Plot the Indicator  *
                     oPlot.PlotFullIndicator(lStartRec + lStartIdxForSig, lEndRec, afDest, manLineColor(0), manLineStyle(0), manLineWidth(0), afDestMin, afDestMax)
                     '* Plot the Signals  *
@@ -190,7 +203,7 @@ Public Class CSystemRSIC
                lRSI > lLevel1 And lPrevRSI <= lLevel1 And bMarketWasShort Then
                 '* Exit Short Position and Enter Long
                 bSignal = True
-                oSignals.AddSignalToPlot(enuSignals.symBuy, i, lLevel1, enuPCDChartZone.TradePanel)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, i, lLevel1, enuPCDChartZone.enuChartZoneSystemPlot)
                 lWasSig = 1
                 bMarketWasShort = False
                 bMarketWasLong = True
@@ -199,7 +212,7 @@ Public Class CSystemRSIC
                lRSI < lLevel2 And lPrevRSI >= lLevel2 And bMarketWasLong Then
                 '* Exit Long Position and Enter Short
                 bSignal = True
-                oSignals.AddSignalToPlot(enuSignals.symShort, i, lLevel2, enuPCDChartZone.TradePanel)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, i, lLevel2, enuPCDChartZone.enuChartZoneSystemPlot)
                 lWasSig = 2
                 bMarketWasLong = False
                 bMarketWasShort = True

@@ -12,6 +12,19 @@ Imports EldeLin
 Public Class CSystemRSID
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..2) and mafParamValue(0..2).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassDivergence)
+        InitializeDescription("RSI Divergence", "RSID", "Divergences between the close and the RSI")
+        InitializeDisplaySettings(3, New String() {"RSI", "Connector", "Divergence"})
+        InitializeParameters(3, New String() {"Periods", "Threshold", "Expires"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, _
+            New Single() {14, 0, 0})
+    End Sub
+
     Public Overrides ReadOnly Property AdvisorText() As String
         Get
             Dim sNativeInfo As String = String.Empty
@@ -167,7 +180,7 @@ Public Class CSystemRSID
                     afDivPlotData(1) = cMax
                     asDivPlotLabel(1) = ""
                     ' Only two of the three slots are passed, both with empty-string labels.
-                    oPlot.PlotFullScaleCustom(2, afDivPlotData, asDivPlotLabel, Nothing, Nothing, True, oPlot.Palette(enuPCDPalette.Noname))
+                    oPlot.PlotFullScaleCustom(2, afDivPlotData, asDivPlotLabel, Nothing, Nothing, True, oPlot.Palette(enuPCDPalette.enuPalScale))
 
                     ' draw the indicator
                     oPlot.PlotFullIndicator(lStartRec + lStartIndex, lEndRec, afRSI, manLineColor(0), manLineStyle(0), manLineWidth(0), cMinMaxArray, cRSIMinMaxArray)

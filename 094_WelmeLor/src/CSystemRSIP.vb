@@ -6,6 +6,19 @@
 Public Class CSystemRSIP
     Inherits EldeLin.CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..0) and mafParamValue(0..2).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
+        InitializeDescription("RSI Peak", "RSIP", "RSI turning up below the lower level or down above the upper level")
+        InitializeDisplaySettings(1, New String() {"RSI"})
+        InitializeParameters(3, New String() {"Periods", "Lower Level", "Upper Level"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat}, _
+            New Single() {14, 30, 70})
+    End Sub
+
 #Region " Configuration "
 
 #Region " AdvisorText "
@@ -138,7 +151,7 @@ Public Class CSystemRSIP
                     astrLevelText(1) = CStr(maxParm)
                     ' Only the first two level entries are drawn because the count passed is
                     ' 2.
-                    oPlot.PlotFullScaleCustom(2, afLevel, astrLevelText, afDestMin, afDestMax, False, oPlot.Palette(EldeLin.enuPCDPalette.primary))
+                    oPlot.PlotFullScaleCustom(2, afLevel, astrLevelText, afDestMin, afDestMax, False, oPlot.Palette(EldeLin.enuPCDPalette.enuPalScale))
                     oPlot.PlotFullIndicator(lStartRec + lMinMaxWin, lEndRec, afDest, manLineColor(0), manLineStyle(0), manLineWidth(0), afDestMin, afDestMax)
                     oPlot.PlotFullSignals(oSignals, afDestMin, afDestMax)
                 End If
@@ -181,14 +194,14 @@ Public Class CSystemRSIP
             If Not bWasSig AndAlso bShortSig AndAlso sLevel1 < fLevel1 AndAlso afDest(lStep) > sLevel1 Then
                 '* Turn up below the Buy Level
                 bSignal = True
-                oSignals.AddSignalToPlot(EldeLin.enuSignals.symBuy, lStep, afDest(lStep), EldeLin.enuPCDChartZone.TradePanel)
+                oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, lStep, afDest(lStep), EldeLin.enuPCDChartZone.enuChartZoneSystemPlot)
                 lInitSig = 1
                 bShortSig = False
                 bLongSig = True
             ElseIf Not bWasSig AndAlso bLongSig AndAlso sLevel1 > fLevel2 AndAlso afDest(lStep) < sLevel1 Then
                 '* Turn down above the Sell Level
                 bSignal = True
-                oSignals.AddSignalToPlot(EldeLin.enuSignals.symShort, lStep, afDest(lStep), EldeLin.enuPCDChartZone.TradePanel)
+                oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsShort, lStep, afDest(lStep), EldeLin.enuPCDChartZone.enuChartZoneSystemPlot)
                 lInitSig = 2
                 bShortSig = True
                 bLongSig = False

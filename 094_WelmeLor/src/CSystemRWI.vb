@@ -7,6 +7,19 @@ Imports EldeLin
 Public Class CSystemRWI
     Inherits EldeLin.CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..1) and mafParamValue(0..1).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
+        InitializeDescription("Random Walk Breakout", "RWI", "Random walk index breaking out above 1")
+        InitializeDisplaySettings(2, New String() {"RWI High", "RWI Low"})
+        InitializeParameters(2, New String() {"Minimum Window", "Maximum Window"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, _
+            New Single() {2, 20})
+    End Sub
+
 #Region " Configuration "
 
 #Region " AdvisorText "
@@ -100,9 +113,9 @@ Public Class CSystemRWI
                 If bWithinLong Then                                         'Buy Breakout exists
                     ' Buy markers are placed at -1 and short markers at 1, not at the indicator
                     ' value.
-                    oSignals.AddSignalToPlot(enuSignals.symBuy, lStartIdxForSig, -1, enuPCDChartZone.TradePanel)
+                    oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lStartIdxForSig, -1, enuPCDChartZone.enuChartZoneSystemPlot)
                 ElseIf bWithinShort Then                                    'Sell Breakout exists
-                    oSignals.AddSignalToPlot(enuSignals.symShort, lStartIdxForSig, 1, enuPCDChartZone.TradePanel)
+                    oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lStartIdxForSig, 1, enuPCDChartZone.enuChartZoneSystemPlot)
                 End If
             End If
         Next lStartIdxForSig
@@ -128,7 +141,7 @@ Public Class CSystemRWI
             astrLevelText(2) = ""
             astrLevelText(3) = CStr(1)
             astrLevelText(4) = CStr(-1)
-            oPlot.PlotFullScaleCustom(5, afArrLevel, astrLevelText, afDestMin, afDestMax, True, oPlot.Palette(enuPCDPalette.primary))
+            oPlot.PlotFullScaleCustom(5, afArrLevel, astrLevelText, afDestMin, afDestMax, True, oPlot.Palette(enuPCDPalette.enuPalScale))
             lStartIdxForSig = GetStartIndex(afRWIHi)
             oPlot.PlotFullIndicator(lStartIdxForSig, lEndRec, afRWIHi, manLineColor(0), manLineStyle(0), manLineWidth(0), afDestMin, afDestMax)
 

@@ -11,6 +11,19 @@ Imports EldeLin.cIndicators
 Public Class CSystemSAR
     Inherits EldeLin.CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..1) and mafParamValue(0..1).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassTrend)
+        InitializeDescription("Parabolic SAR", "SAR", "Parabolic stop and reverse")
+        InitializeDisplaySettings(2, New String() {"SAR Short", "SAR Long"})
+        InitializeParameters(2, New String() {"Step", "Maximum"}, _
+            New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat}, _
+            New Single() {0.02, 0.2})
+    End Sub
+
 #Region "Standard Methods"
     ''' <summary>
     ''' No warmup is needed because the SAR is seeded from the first record, so processing starts at
@@ -162,7 +175,7 @@ Public Class CSystemSAR
                     nHighLow = -1
                     nCOunt = -1
                     If Not bFirstSignal Then
-                        oSignals.AddSignalToPlot(EldeLin.enuSignals.OS_SELL, i, afSAR(i), EldeLin.enuPCDChartZone.OS_CHART_MAIN_ZONE)
+                        oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsShort, i, afSAR(i), EldeLin.enuPCDChartZone.enuChartZonePricePlot)
                         If bPlot Then
                             ' A segment starts one bar after the previous reversal. Style index 0
                             ' is used for segments that end in a sell.
@@ -200,7 +213,7 @@ Public Class CSystemSAR
                     nHighLow = 1
                     nCOunt = -1
                     If Not bFirstSignal Then
-                        oSignals.AddSignalToPlot(EldeLin.enuSignals.OS_BUY, i, afSAR(i), EldeLin.enuPCDChartZone.OS_CHART_MAIN_ZONE)
+                        oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, i, afSAR(i), EldeLin.enuPCDChartZone.enuChartZonePricePlot)
                         If bPlot Then
                             ' Style index 1 is used for segments that end in a buy.
                             oPlot.PlotPriceIndicator(nInd + 1, i, afSAR, anLineColor(1), anLineStyle(1), anLineWidth(1))

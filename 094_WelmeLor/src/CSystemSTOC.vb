@@ -11,6 +11,19 @@ Imports System.Math
 Public Class CSystemSTOC
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..1) and mafParamValue(0..4).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
+        InitializeDescription("Stochastic Zone Cross", "STOC", "Fast stochastic entering the zone above the upper or below the lower level")
+        InitializeDisplaySettings(2, New String() {"%K", "%D"})
+        InitializeParameters(5, New String() {"%K Periods", "%D Periods", "Slowing Periods", "Upper Level", "Lower Level"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat}, _
+            New Single() {14, 3, 3, 80, 20})
+    End Sub
+
     Public Overrides Function WarmupPeriod(ByRef afMaxParm() As Single) As Integer
         Dim sPrevSource As String = String.Empty
         Try
@@ -108,7 +121,7 @@ Public Class CSystemSTOC
                 afLevels(1) = flevel2
                 asLevels(1) = Format(flevel2, "0")
                 oPlot.PlotFullScaleCustom(2, afLevels, asLevels, afPlotStoch, _
-                        afPlotFast, True, oPlot.Palette(enuPCDPalette.dogIndicators))
+                        afPlotFast, True, oPlot.Palette(enuPCDPalette.enuPalScale))
                 oPlot.PlotFullIndicator(lStartRec + lSStart, lEndRec, afFast, _
                         manLineColor(0), manLineStyle(0), manLineWidth(0), afPlotStoch, afPlotFast)
                 oPlot.PlotFullIndicator(lStartRec + lSStart, lEndRec, afSlow, _
@@ -160,8 +173,8 @@ Public Class CSystemSTOC
                     And (fAcctLevel <= fLevel1) Then
                 If bSellsig Then
                     oSignals.AddSignalToPlot( _
-                            enuSignals.sigOverBought, i, fLevel1, _
-                            enuPCDChartZone.pcdChartZone1)
+                            enuSignals.enuSignalsShort, i, fLevel1, _
+                            enuPCDChartZone.enuChartZoneSystemPlot)
                     iAcctStatus = 1
                     bBuysig = True
                 End If
@@ -172,8 +185,8 @@ Public Class CSystemSTOC
             ElseIf (Not bBetween) And (afData(i) < flevel2) _
                     And (fAcctLevel >= flevel2) Then
                 If bBuysig Then
-                    oSignals.AddSignalToPlot(enuSignals.sigOverSold, i, flevel2, _
-                        enuPCDChartZone.pcdChartZone1)
+                    oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, i, flevel2, _
+                        enuPCDChartZone.enuChartZoneSystemPlot)
                     iAcctStatus = 2
                     bSellsig = True
                 End If

@@ -13,6 +13,19 @@ Public Class CSystemSTOD
     Inherits CSystemBase
 
     ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..3) and mafParamValue(0..4).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassDivergence)
+        InitializeDescription("Stochastic Divergence", "STOD", "Divergences between the close and the slow stochastic")
+        InitializeDisplaySettings(4, New String() {"%K", "%D", "Connector", "Divergence"})
+        InitializeParameters(5, New String() {"%K Periods", "%D Periods", "Slowing Periods", "Line 1", "Line 2"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, _
+            New Single() {14, 3, 3, 0, 0})
+    End Sub
+
+    ''' <summary>
     ''' Sums the first three afMaxParm entries, in RunSignals' order of K, D and S periods. This is
     ''' the same total RunSignals requires as a minimum record count, e.g. 14 + 3 + 3 = 20. If the
     ''' exception is caught, the result stays 0.
@@ -143,7 +156,7 @@ Public Class CSystemSTOD
             afLevels(1) = fMax
             asLevels(1) = ""
             oPlot.PlotFullScaleCustom(2, afLevels, asLevels, afPlotStoch, _
-                    afPlotOversold, True, oPlot.Palette(enuPCDPalette.dogIndicators))
+                    afPlotOversold, True, oPlot.Palette(enuPCDPalette.enuPalScale))
             oPlot.PlotFullIndicator(lStartRec + iIndex, lEndRec, afSlow, _
                         manLineColor(0), manLineStyle(0), manLineWidth(0), afPlotStoch, afPlotOversold)
             oPlot.PlotFullIndicator(lStartRec + iIndex, lEndRec, afFast, _

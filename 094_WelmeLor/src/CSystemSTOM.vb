@@ -11,6 +11,19 @@ Imports EldeLin.cIndicators
 Public Class CSystemSTOM
     Inherits EldeLin.CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..1) and mafParamValue(0..4).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
+        InitializeDescription("Stochastic %D Crossover", "STOM", "%K crossing %D below the lower or above the upper level")
+        InitializeDisplaySettings(2, New String() {"%K", "%D"})
+        InitializeParameters(5, New String() {"%K Periods", "%D Periods", "Slowing Periods", "Lower Level", "Upper Level"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat}, _
+            New Single() {14, 3, 3, 20, 80})
+    End Sub
+
 #Region "Standard Methods"
     Public Overrides ReadOnly Property AdvisorText() As String
         Get
@@ -113,12 +126,12 @@ Public Class CSystemSTOM
                                     asLevelDescriptions(1) = Format(fLevel2, "0")
 
                                     oPlot.PlotFullScaleCustom( _
-                                                           EldeLin.enuPCDScaleType.OS_BOTTOMSCALE_ZONE, _
+                                                           2, _
                                                            afLevels, _
                                                            asLevelDescriptions, _
                                                            myfSignal, _
                                                            myfWeakSignal, True, _
-                                                           oPlot.Palette(EldeLin.enuPCDPalette.OS_CONTRAST_PALETTE))
+                                                           oPlot.Palette(EldeLin.enuPCDPalette.enuPalScale))
                                     ' CreatePlot always passes lStartRec = 0, so the lines start
                                     ' at the first defined %K. %K uses style index 0 and %D uses
                                     ' index 1.
@@ -188,14 +201,14 @@ Public Class CSystemSTOM
             If afDataK(i - 1) < fLevel1 And afDataK(i) >= afDataD(i) And afDataK(i - 1) < afDataD(i - 1) Then
                 fCrossLevel = CalcCrossLevel(afDataK, afDataD, i)
                 If fCrossLevel < fLevel1 Then
-                    oSignals.AddSignalToPlot(EldeLin.enuSignals.OS_BUY, i, afDataK(i), EldeLin.enuPCDChartZone.OS_CHART_CURRENT_ZONE)
+                    oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, i, afDataK(i), EldeLin.enuPCDChartZone.enuChartZoneSystemPlot)
                 End If
             ElseIf afDataK(i - 1) > flevel2 And afDataK(i) <= afDataD(i) And afDataK(i - 1) > afDataD(i - 1) Then
                 ' Sells mirror this: previous %K above flevel2, %K crossing from above %D, and a
                 ' cross level above flevel2.
                 fCrossLevel = CalcCrossLevel(afDataK, afDataD, i)
                 If fCrossLevel > flevel2 Then
-                    oSignals.AddSignalToPlot(EldeLin.enuSignals.OS_SELL, i, afDataK(i), EldeLin.enuPCDChartZone.OS_CHART_CURRENT_ZONE)
+                    oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsShort, i, afDataK(i), EldeLin.enuPCDChartZone.enuChartZoneSystemPlot)
                 End If
             End If
             i = i + 1

@@ -11,6 +11,19 @@ Imports System.Math
 Public Class CSystemSTOP
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..1) and mafParamValue(0..4).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
+        InitializeDescription("Stochastic Peak", "STOP", "Stochastic turning beyond its levels")
+        InitializeDisplaySettings(2, New String() {"%K", "%D"})
+        InitializeParameters(5, New String() {"%K Periods", "%D Periods", "Slowing Periods", "Lower Level", "Upper Level"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat}, _
+            New Single() {14, 3, 3, 20, 80})
+    End Sub
+
     Public Overrides ReadOnly Property AdvisorText() As String
         Get
             Dim sPrevSource As String = String.Empty
@@ -142,7 +155,7 @@ Public Class CSystemSTOP
             afLevels(1) = fOverSoldLevel
             asLevels(1) = fOverSoldLevel
             oPlot.PlotFullScaleCustom(2, afLevels, asLevels, fPlotStoch, _
-                    fPlotOversold, True, oPlot.Palette(enuPCDPalette.dogIndicators))
+                    fPlotOversold, True, oPlot.Palette(enuPCDPalette.enuPalScale))
             oPlot.PlotFullIndicator(lStartRec + iHigh, lEndRec, afStoch, _
                         manLineColor(0), manLineStyle(0), manLineWidth(0), fPlotStoch, fPlotOversold)
             ' The second line starts at afOversold's own GetStartIndex, not the offset found for

@@ -10,6 +10,19 @@ Imports System.Math
 Public Class CSystemTLNBL
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..2) and mafParamValue(0..0).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassTrend)
+        InitializeDescription("Trend Line Break Long Term", "TLNBL", "Breaks of long-term trend lines")
+        InitializeDisplaySettings(3, New String() {"Lower Band", "Trend Line", "Upper Band"})
+        InitializeParameters(1, New String() {"Band %"}, _
+            New enuParamType() {enuParamType.enuParamTypeFloat}, _
+            New Single() {2})
+    End Sub
+
     Public Overrides ReadOnly Property AdvisorText() As String
         Get
             Dim sPrevSource As String = String.Empty
@@ -68,7 +81,7 @@ Public Class CSystemTLNBL
         ' here.
         Dim fUserAtrTerm As Single = mafParamValue(0)
         Dim bATRTermFromUser As Boolean = True
-        Dim eTerm As enuTerm = enuTerm.sterMedium
+        Dim eTerm As enuTerm = enuTerm.enuTermMedium
 
         ' Signals start 64 bars after lStartRec, so at least 65 records are needed. Shorter ranges
         ' produce neither signals nor plot.

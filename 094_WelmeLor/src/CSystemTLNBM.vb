@@ -10,6 +10,19 @@ Imports System.Math
 Public Class CSystemTLNBM
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..2) and mafParamValue(0..0).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassTrend)
+        InitializeDescription("Trend Line Break Medium Term", "TLNBM", "Breaks of medium-term trend lines")
+        InitializeDisplaySettings(3, New String() {"Lower Band", "Trend Line", "Upper Band"})
+        InitializeParameters(1, New String() {"Band %"}, _
+            New enuParamType() {enuParamType.enuParamTypeFloat}, _
+            New Single() {2})
+    End Sub
+
     Public Overrides ReadOnly Property AdvisorText() As String
         Get
             Dim sPrevSource As String = String.Empty
@@ -68,7 +81,7 @@ Public Class CSystemTLNBM
         ' here.
         Dim fUserAtrTerm As Single = mafParamValue(0)
         Dim bATRTermFromUser As Boolean = True
-        Dim eTerm As enuTerm = enuTerm.sterShort
+        Dim eTerm As enuTerm = enuTerm.enuTermShort
 
         ' Signals start 32 bars after lStartRec, so at least 33 records are needed. Shorter ranges
         ' produce neither signals nor plot.

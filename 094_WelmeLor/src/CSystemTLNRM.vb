@@ -9,6 +9,19 @@ Imports System.Runtime.InteropServices
 Public Class CSystemTLNRM
     Inherits EldeLin.CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..2) and mafParamValue(0..0).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassTrend)
+        InitializeDescription("Trend Line Reversal Medium Term", "TLNRM", "Reversals at medium-term trend lines")
+        InitializeDisplaySettings(3, New String() {"Lower Band", "Trend Line", "Upper Band"})
+        InitializeParameters(1, New String() {"Band %"}, _
+            New enuParamType() {enuParamType.enuParamTypeFloat}, _
+            New Single() {2})
+    End Sub
+
 #Region "Properties"
     Public Overrides ReadOnly Property AdvisorText() As String
         Get
@@ -75,7 +88,7 @@ Public Class CSystemTLNRM
     Private Sub RunSignals(ByVal lStartRec As Integer, ByVal lEndRec As Integer, ByVal oDP As EldeLin.CNSDPBase, ByVal oSignals As EldeLin.CSignalsBase, ByVal oPlot As EldeLin.CSystemPlotBase, ByVal bPlot As Boolean)
         Dim fTLinePeriod As Single = mafParamValue(0)
         Dim bUseHLB As Boolean = False
-        Dim enuTerm As EldeLin.enuTerm = EldeLin.enuTerm.MEDIUM_TERM
+        Dim enuTerm As EldeLin.enuTerm = EldeLin.enuTerm.enuTermMedium
 
         ' The first 32 bars of the range are skipped: with lStartRec 100 and lEndRec 150,
         ' signals cover 132 to 150, and a range shorter than 33 bars produces nothing.

@@ -8,6 +8,19 @@ Imports System.Runtime.InteropServices
 Public Class CSystemTLNRS
     Inherits EldeLin.CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..2) and mafParamValue(0..0).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassTrend)
+        InitializeDescription("Trend Line Reversal Short Term", "TLNRS", "Reversals at short-term trend lines")
+        InitializeDisplaySettings(3, New String() {"Lower Band", "Trend Line", "Upper Band"})
+        InitializeParameters(1, New String() {"Band %"}, _
+            New enuParamType() {enuParamType.enuParamTypeFloat}, _
+            New Single() {2})
+    End Sub
+
 #Region "Properties"
     Public Overrides ReadOnly Property AdvisorText() As String
         Get
@@ -74,7 +87,7 @@ Public Class CSystemTLNRS
     Private Sub RunSignals(ByVal lStartRec As Integer, ByVal lEndRec As Integer, ByVal oDP As EldeLin.CNSDPBase, ByVal oSignals As EldeLin.CSignalsBase, ByVal oPlot As EldeLin.CSystemPlotBase, ByVal bPlot As Boolean)
         Dim fTLinePeriod As Single = mafParamValue(0)
         Dim bUseHLB As Boolean = False
-        Dim enuTerm As EldeLin.enuTerm = EldeLin.enuTerm.SHORT_TERM
+        Dim enuTerm As EldeLin.enuTerm = EldeLin.enuTerm.enuTermShort
 
         ' The first 16 bars of the range are skipped: with lStartRec 100 and lEndRec 120,
         ' signals cover 116 to 120, and a range shorter than 17 bars produces nothing.

@@ -10,6 +10,19 @@ Imports EldeLin
 Public Class CSystemTRXD
     Inherits EldeLin.CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..2) and mafParamValue(0..2).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassDivergence)
+        InitializeDescription("Trix Divergence", "TRXD", "Divergences between the close and the Trix")
+        InitializeDisplaySettings(3, New String() {"Trix", "Connector", "Divergence"})
+        InitializeParameters(3, New String() {"Smoothing Periods", "Trade Length", "Zigzag Days"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, _
+            New Single() {9, 0, 0})
+    End Sub
+
 #Region "Defaults"
     Public Overrides Function WarmupPeriod(ByRef afMaxParm() As Single) As Integer
 
@@ -62,7 +75,7 @@ Public Class CSystemTRXD
         Dim alPeak() As Integer, alValley() As Integer 'Significant turning points
         Dim fZZ_Days As Single 'Zigzag Period
         Dim fIndMax As Single, fIndMin As Single
-        Dim lPlotType() As Integer, fUp() As Single 'Used to plot PriceClone bars
+        Dim lPlotType() As Single, fUp() As Single 'Used to plot PriceClone bars
         Dim asParams(2) As String 'Indicator values
         Dim afParams(2) As Single 'Indicator values
         Dim lStart As Integer 'Stores the first valid x value (this is to set the movingaverages using the gaps provided from smoothing the movingaverages)
@@ -110,7 +123,7 @@ Public Class CSystemTRXD
                 asParams(1) = ""
                 ' The scale is set before the indicator and the signals are drawn, and all
                 ' three calls share the same lPlotType and fUp arrays.
-                oPlot.PlotFullScaleCustom(TChartAxis.PointCount, afParams, asParams, lPlotType, fUp, True, oPlot.Palette(2))
+                oPlot.PlotFullScaleCustom(2, afParams, asParams, lPlotType, fUp, True, oPlot.Palette(2))
 
                 'PLOT THE SIGNALS
                 oPlot.PlotFullIndicator(lStartRec + lStart, lEndRec, afTrix, manLineColor(0), manLineStyle(0), manLineWidth(0), lPlotType, fUp)

@@ -7,6 +7,17 @@ Imports EldeLin
 Public Class CSystemTXMFP
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters (none) for the host, in the order the code reads
+    ''' manLine*(0..0).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
+        InitializeDescription("Trix-Momentum Fibonacci Peak", "TXMFP", "Average of Trix-Momentum 8, 13 and 21 turning back toward zero")
+        InitializeDisplaySettings(1, New String() {"Average Trix-Momentum"})
+        InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
+
     Public Overrides ReadOnly Property AdvisorText() As String
         Get
             Dim exceptionText As String = String.Empty
@@ -107,7 +118,7 @@ Public Class CSystemTXMFP
                                 aiPlotOffset(0) = 0 : atxLabels(0) = CStr(0)
                                 aiPlotOffset(1) = fScaleMin : atxLabels(1) = ""
                                 aiPlotOffset(2) = fScaleMax : atxLabels(2) = ""
-                                oPlot.PlotFullScaleCustom(3, aiPlotOffset, atxLabels, afAvg, afAvg, True, oPlot.Palette(enuPCDPalette.DarkBg))
+                                oPlot.PlotFullScaleCustom(3, aiPlotOffset, atxLabels, afAvg, afAvg, True, oPlot.Palette(enuPCDPalette.enuPalScale))
                                 oPlot.PlotFullIndicator(lStartRec + i, lEndRec, afAvg, manLineColor(0), manLineStyle(0) _
                                   , manLineWidth(0), afAvg, afAvg)
 
@@ -142,14 +153,14 @@ Public Class CSystemTXMFP
             ' go either way.
             If (lLastPosition <> 1) AndAlso (afAvg(i - 1) < 0) AndAlso (afAvg(i) > afAvg(i - 1)) Then 'then turn long
                 bSkipNextSignal = True
-                oSignals.AddSignalToPlot(enuSignals.OpenNewLongBuy, i, afAvg(i), enuPCDChartZone.Zone_The_Graph)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, i, afAvg(i), enuPCDChartZone.enuChartZoneSystemPlot)
                 lLastPosition = 1
                 GoTo NextCycle
             End If
 
             If (lLastPosition <> -1) AndAlso (afAvg(i - 1) > 0) AndAlso (afAvg(i) < afAvg(i - 1)) Then 'then turn short
                 bSkipNextSignal = True
-                oSignals.AddSignalToPlot(enuSignals.OpenNewShortSell, i, afAvg(i), enuPCDChartZone.Zone_The_Graph)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, i, afAvg(i), enuPCDChartZone.enuChartZoneSystemPlot)
                 lLastPosition = -1
                 GoTo NextCycle
             End If

@@ -6,6 +6,19 @@ Imports EldeLin
 Public Class CSystemTXMP
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..0) and mafParamValue(0..0).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
+        InitializeDescription("Trix-Momentum Peak", "TXMP", "Trix-Momentum turning back toward zero")
+        InitializeDisplaySettings(1, New String() {"Trix-Momentum"})
+        InitializeParameters(1, New String() {"Periods"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger}, _
+            New Single() {13})
+    End Sub
+
     Public Overrides ReadOnly Property AdvisorText() As String
         Get
             Dim exceptionText As String = String.Empty
@@ -87,7 +100,7 @@ Public Class CSystemTXMP
                             ' The skip is set only when a signal is added. A repeated
                             ' same-direction setup neither signals nor skips a bar.
                             bSkipNextSignal = True
-                            oSignals.AddSignalToPlot(enuSignals.OpenNewLongBuy, i, afTrixMomentum(i), enuPCDChartZone.Zone_The_Graph)
+                            oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, i, afTrixMomentum(i), enuPCDChartZone.enuChartZoneSystemPlot)
                             lSignal = 1
                         End If
                     End If
@@ -99,7 +112,7 @@ Public Class CSystemTXMP
                             'Then ENTER SHORT SELL
                             If lSignal <> -1 Then
                                 bSkipNextSignal = True
-                                oSignals.AddSignalToPlot(enuSignals.OpenNewShortSell, i, afTrixMomentum(i), enuPCDChartZone.Zone_The_Graph)
+                                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, i, afTrixMomentum(i), enuPCDChartZone.enuChartZoneSystemPlot)
                                 lSignal = -1
                             End If
                         End If
@@ -131,7 +144,7 @@ NextCycle:
                 aiPlotOffset(0) = 0 : atxLabels(0) = CStr(0)
                 aiPlotOffset(1) = dMinimum : atxLabels(1) = ""
                 aiPlotOffset(2) = dMaximum : atxLabels(2) = ""
-                oPlot.PlotFullScaleCustom(3, aiPlotOffset, atxLabels, afTrixMomentum, afTrixMomentum, True, oPlot.Palette(enuPCDPalette.DarkBg))
+                oPlot.PlotFullScaleCustom(3, aiPlotOffset, atxLabels, afTrixMomentum, afTrixMomentum, True, oPlot.Palette(enuPCDPalette.enuPalScale))
                 oPlot.PlotFullIndicator(lStartRec + lStartIndex, lEndRec, afTrixMomentum, manLineColor(0), manLineStyle(0) _
                   , manLineWidth(0), afTrixMomentum, afTrixMomentum)
 

@@ -7,6 +7,19 @@ Imports EldeLin
 Public Class CSystemVAPB
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..0) and mafParamValue(0..1).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
+        InitializeDescription("Volume Accumulation Breakout", "VAPB", "Volume accumulation above 50 or below -50")
+        InitializeDisplaySettings(1, New String() {"Volume Accumulation"})
+        InitializeParameters(2, New String() {"Periods", "Days"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, _
+            New Single() {14, 5})
+    End Sub
+
     Public Overrides Function WarmupPeriod(ByRef afMaxParm() As Single) As Integer
         Dim exceptionText As String = String.Empty
         Try
@@ -94,7 +107,7 @@ Public Class CSystemVAPB
                 ' marks have no label.
                 If dMinimum > -BONANZA_VAL Then aiPlotOffset(3) = -BONANZA_VAL Else aiPlotOffset(3) = dMinimum
                 If dMaximum < BONANZA_VAL Then aiPlotOffset(4) = BONANZA_VAL Else aiPlotOffset(4) = dMaximum
-                oPlot.PlotFullScaleCustom(5, aiPlotOffset, atxLabels, fVAPBMin, fVAPBMax, True, oPlot.Palette(enuPCDPalette.DarkBg))
+                oPlot.PlotFullScaleCustom(5, aiPlotOffset, atxLabels, fVAPBMin, fVAPBMax, True, oPlot.Palette(enuPCDPalette.enuPalScale))
                 oPlot.PlotFullIndicator(lStartRec + lPeriods, lEndRec, afVAPB, manLineColor(0), manLineStyle(0) _
                   , manLineWidth(0), fVAPBMin, fVAPBMax)
 
@@ -120,7 +133,7 @@ Public Class CSystemVAPB
             If afVAPB(i) > 50 Then
                 If lLastBuy > lDays Then
                     'add to plot collection
-                    oSignals.AddSignalToPlot(enuSignals.OpenNewLongBuy, i, afVAPB(i), enuPCDChartZone.Zone_The_Graph)
+                    oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, i, afVAPB(i), enuPCDChartZone.enuChartZoneSystemPlot)
                 End If
                 ' The counter resets on every bar above 50, signal or not, so a run of such bars
                 ' gives at most one buy. Example: with lDays 3 and a bar above 50 at bar 10, the
@@ -133,7 +146,7 @@ Public Class CSystemVAPB
             If afVAPB(i) < -50 Then
                 If lLastSell > lDays Then
                     'add to plot collection
-                    oSignals.AddSignalToPlot(enuSignals.OpenNewShortSell, i, afVAPB(i), enuPCDChartZone.Zone_The_Graph)
+                    oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, i, afVAPB(i), enuPCDChartZone.enuChartZoneSystemPlot)
                 End If
                 ' Same spacing rule for sells below -50.
                 lLastSell = 0

@@ -8,6 +8,19 @@ Public Class CSystemVAPD2
     Inherits CSystemBase
 
     ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..2) and mafParamValue(0..2).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassDivergence)
+        InitializeDescription("Volume Accumulation Divergence", "VAPD2", "Divergences between the close and volume accumulation")
+        InitializeDisplaySettings(3, New String() {"Volume Accumulation", "Connector", "Divergence"})
+        InitializeParameters(3, New String() {"Periods", "Deviation At Top", "Deviation At Bottom"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, _
+            New Single() {14, 0, 0})
+    End Sub
+
+    ''' <summary>
     ''' Parameter 0 only. If the filter accepts an exception, it is logged and 0 is returned.
     ''' </summary>
     Public Overrides Function WarmupPeriod(ByRef afMaxParm() As Single) As Integer
@@ -86,7 +99,7 @@ Public Class CSystemVAPD2
                             ' and no zero line.
                             iPlotOffset(0) = fScaleMin : atxLabels(0) = ""
                             iPlotOffset(1) = fScaleMax : atxLabels(1) = ""
-                            oPlot.PlotFullScaleCustom(2, iPlotOffset, atxLabels, afVAPB, afVAPB, True, oPlot.Palette(enuPCDPalette.DarkBg))
+                            oPlot.PlotFullScaleCustom(2, iPlotOffset, atxLabels, afVAPB, afVAPB, True, oPlot.Palette(enuPCDPalette.enuPalScale))
                             oPlot.PlotFullIndicator(lStartRec + lStartIndexShort, lEndRec, afVAPB, manLineColor(0), manLineStyle(0) _
                               , manLineWidth(0), afVAPB, afVAPB)
 

@@ -6,6 +6,19 @@
 Public Class CSystemVAPTB2
     Inherits EldeLin.CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..3) and mafParamValue(0..2).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassTrend)
+        InitializeDescription("Volume Accumulation Band", "VAPTB2", "Volume accumulation changing sign on a bar that straddles a deviation band")
+        InitializeDisplaySettings(4, New String() {"Average", "Upper Band", "Lower Band", "Volume Accumulation"})
+        InitializeParameters(3, New String() {"Periods", "Deviations", "VSA Periods"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger}, _
+            New Single() {20, 2, 14})
+    End Sub
+
 
     Public Overrides Function WarmupPeriod(ByRef afMaxParm() As Single) As Integer
         Const cTheModuleName As String = "CSystemVAPTB2.WarmupPeriod"
@@ -138,7 +151,7 @@ Public Class CSystemVAPTB2
             oPlot.PlotPriceIndicator(lStartRec + lStartIndex, lEndRec, afLowerThermo, manLineColor(2), manLineStyle(2), manLineWidth(2))
 
             'call plotting routine for condition plot
-            oPlot.PlotFullScaleCustom(cNumPanes, afPrice, asPaneLabels, afVAPDest, afVAPDest, True, oPlot.Palette(EldeLin.enuPCDPalette.PCDBasePalette))
+            oPlot.PlotFullScaleCustom(cNumPanes, afPrice, asPaneLabels, afVAPDest, afVAPDest, True, oPlot.Palette(EldeLin.enuPCDPalette.enuPalScale))
 
             'get starting index to zero value in arrays
             lStartIndex = modSystemSignals.GetStartIndex(afVAPDest)
@@ -208,12 +221,12 @@ Public Class CSystemVAPTB2
             ' high strictly straddle the lower band; a sell mirrors this against the upper band.
             If afVAPDest(i) > 0 AndAlso afVAPDest(i - 1) <= 0 AndAlso afLow(i) < afDest4(i) AndAlso afHigh(i) > afDest4(i) Then
                 'up signal
-                oSignals.AddSignalToPlot(EldeLin.enuSignals.BuySignal1, i, afVAPDest(i), EldeLin.enuPCDChartZone.PCDNoPane)
-                oSignals.AddSignal(EldeLin.enuSignals.BuySignal1, i)
+                oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, i, afVAPDest(i), EldeLin.enuPCDChartZone.enuChartZoneSystemPlot)
+                oSignals.AddSignal(EldeLin.enuSignals.enuSignalsLong, i)
             ElseIf afVAPDest(i) < 0 AndAlso afVAPDest(i - 1) >= 0 AndAlso afLow(i) < afDest3(i) AndAlso afHigh(i) > afDest3(i) Then
                 'down signal
-                oSignals.AddSignalToPlot(EldeLin.enuSignals.SellSignal2, i, afVAPDest(i), EldeLin.enuPCDChartZone.PCDNoPane)
-                oSignals.AddSignal(EldeLin.enuSignals.SellSignal2, i)
+                oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsShort, i, afVAPDest(i), EldeLin.enuPCDChartZone.enuChartZoneSystemPlot)
+                oSignals.AddSignal(EldeLin.enuSignals.enuSignalsShort, i)
             End If
             i = i + 1
         Loop

@@ -5,6 +5,19 @@
 Public Class CSystemVOLC
     Inherits EldeLin.CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..0) and mafParamValue(0..2).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassTrend)
+        InitializeDescription("Volume Capitulation", "VOLC", "Capitulation bar, reversal bar and falling volume")
+        InitializeDisplaySettings(1, New String() {"Volume"})
+        InitializeParameters(3, New String() {"Tolerance %", "Bars", "Volume Periods"}, _
+            New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, _
+            New Single() {50, 3, 10})
+    End Sub
+
     Public Overrides Function WarmupPeriod(ByRef afMaxParm() As Single) As Integer
         Const cTheModuleName As String = "CSystemVOLC.WarmupPeriod"
         Dim lPeriods As Integer
@@ -149,10 +162,10 @@ Public Class CSystemVOLC
                         ' bar of the run at the average's value.
                         If iDir = 1 Then
                             'gone through the loop and the divergence condition was met
-                            oSignals.AddSignalToPlot(EldeLin.enuSignals.SellSignal2, lLoop - 1, afAverage(lLoop - 1), EldeLin.enuPCDChartZone.PCDLowerPane)
+                            oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsShort, lLoop - 1, afAverage(lLoop - 1), EldeLin.enuPCDChartZone.enuChartZoneVolumePlot)
                         Else
                             'gone through the loop and the divergence condition was met
-                            oSignals.AddSignalToPlot(EldeLin.enuSignals.BuySignal1, lLoop - 1, afAverage(lLoop - 1), EldeLin.enuPCDChartZone.PCDLowerPane)
+                            oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, lLoop - 1, afAverage(lLoop - 1), EldeLin.enuPCDChartZone.enuChartZoneVolumePlot)
                         End If
 
                         'plot divergences

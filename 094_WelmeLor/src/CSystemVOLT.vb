@@ -5,6 +5,19 @@
 Public Class CSystemVOLT
     Inherits EldeLin.CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..0) and mafParamValue(0..2).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassTrend)
+        InitializeDescription("Volume Thrust", "VOLT", "Price thrust with volume rising faster than the tolerance")
+        InitializeDisplaySettings(1, New String() {"Volume"})
+        InitializeParameters(3, New String() {"Tolerance %", "Bars", "Volume Periods"}, _
+            New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, _
+            New Single() {10, 3, 10})
+    End Sub
+
     Public Overrides Function WarmupPeriod(ByRef afMaxParm() As Single) As Integer
         Const cTheModuleName As String = "CSystemVOLT.WarmupPeriod"
         Dim lPeriods As Integer
@@ -133,7 +146,7 @@ Public Class CSystemVOLT
                         'moving average
                         If lGreaterCount >= lTSB Then
                             'gotta a sell item!
-                            oSignals.AddSignalToPlot(EldeLin.enuSignals.SellSignal2, lLoop, afAverage(lLoop), EldeLin.enuPCDChartZone.PCDLowerPane)
+                            oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsShort, lLoop, afAverage(lLoop), EldeLin.enuPCDChartZone.enuChartZoneVolumePlot)
 
                             'reset connt
                             bDown = False
@@ -164,7 +177,7 @@ Public Class CSystemVOLT
                         'moving average
                         If lGreaterCount > lTSB Then
                             'gotta a buy item!
-                            oSignals.AddSignalToPlot(EldeLin.enuSignals.BuySignal1, lLoop, afAverage(lLoop), EldeLin.enuPCDChartZone.PCDLowerPane)
+                            oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, lLoop, afAverage(lLoop), EldeLin.enuPCDChartZone.enuChartZoneVolumePlot)
 
                             'reset connt
                             bUp = False

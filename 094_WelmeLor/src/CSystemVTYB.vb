@@ -4,6 +4,19 @@
 Public Class CSystemVTYB
     Inherits EldeLin.CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..1) and mafParamValue(0..1).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassTrend)
+        InitializeDescription("Volatility Breakout", "VTYB", "Close reaching a band of the volatility breakout range")
+        InitializeDisplaySettings(2, New String() {"Upper Band", "Lower Band"})
+        InitializeParameters(2, New String() {"Periods", "Range"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat}, _
+            New Single() {10, 1})
+    End Sub
+
     Public Overrides Function WarmupPeriod(ByRef afMaxParm() As Single) As Integer
         Const cTheModuleName As String = "CSystemVTYB.WarmupPeriod"
         Dim lPeriods As Integer
@@ -97,10 +110,10 @@ Public Class CSystemVTYB
             'sniff for up break
             If afClose(i) >= afDest1(i) Then
                 ' Signals are placed at the band's level in the price pane.
-                oSignals.AddSignalToPlot(EldeLin.enuSignals.BuySignal1, i, afDest1(i), EldeLin.enuPCDChartZone.PCDPricePane)
+                oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, i, afDest1(i), EldeLin.enuPCDChartZone.enuChartZonePricePlot)
             ElseIf afClose(i) <= afDest2(i) Then
                 'sniff for down break out
-                oSignals.AddSignalToPlot(EldeLin.enuSignals.SellSignal2, i, afDest2(i), EldeLin.enuPCDChartZone.PCDPricePane)
+                oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsShort, i, afDest2(i), EldeLin.enuPCDChartZone.enuChartZonePricePlot)
             End If
         Next
 

@@ -5,6 +5,19 @@ Imports System.Math
 Public Class CSystemWLRC
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..0) and mafParamValue(0..2).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
+        InitializeDescription("Williams %R Crossover", "WLRC", "Williams %R leaving its extreme zones")
+        InitializeDisplaySettings(1, New String() {"%R"})
+        InitializeParameters(3, New String() {"Periods", "Upper Band", "Lower Band"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat}, _
+            New Single() {14, 20, 80})
+    End Sub
+
     Public Overrides Function WarmupPeriod(ByRef afMaxParm() As Single) As Integer
         Dim lRetVal As Integer
         Dim sNativeExceptionData As String = String.Empty
@@ -61,12 +74,12 @@ Public Class CSystemWLRC
                     If (afOscVal(i - 1) > fupperBand) AndAlso (afOscVal(i) <= fupperBand) Then
                         ' A short fires when the value drops from above the upper band to at or
                         ' below it. With a band of 20, -15 then -22 fires.
-                        oSignals.AddSignalToPlot(ENU_SIG_SHORT, i, afOscVal(i - 1))
+                        oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, i, afOscVal(i - 1), enuPCDChartZone.enuChartZoneSystemPlot)
                         'WillRs below the lowerBand and then going back into an extreme
                     ElseIf (afOscVal(i - 1) < flowerBand) AndAlso (afOscVal(i) >= flowerBand) Then
                         ' A long fires on the mirror move up through the lower band. With a band
                         ' of 80, -85 then -78 fires. The value stored is the raw previous reading.
-                        oSignals.AddSignalToPlot(ENU_SIG_LONG, i, (afOscVal(i - 1)))
+                        oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, i, (afOscVal(i - 1)), enuPCDChartZone.enuChartZoneSystemPlot)
                     End If
                 Next
 
@@ -77,7 +90,7 @@ Public Class CSystemWLRC
                     farrZoneValues(1) = -20
                     sarrZoneText(1) = "-80"
 
-                    oPlot.PlotFullScaleCustom(PCD_COORD_Y2, farrZoneValues, sarrZoneText, afOscVal, afOscVal, False, oPlot.Palette(PCD_PALETTE_SECONDARY))
+                    oPlot.PlotFullScaleCustom(2, farrZoneValues, sarrZoneText, afOscVal, afOscVal, False, oPlot.Palette(enuPCDPalette.enuPalScale))
 
                     ' The line starts one bar before the first bar that can carry a signal.
                     oPlot.PlotFullIndicator(lStartRec + lWRdays - 1, lEndRec, afOscVal, manLineColor(0), manLineStyle(0), manLineWidth(0), afOscVal, afOscVal)

@@ -6,6 +6,19 @@ Public Class CSystemWLRD
     Inherits CSystemBase
 
     ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..2) and mafParamValue(0..2).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassDivergence)
+        InitializeDescription("Williams %R Divergence", "WLRD", "Divergences between the close and Williams %R")
+        InitializeDisplaySettings(3, New String() {"%R", "Connector", "Divergence"})
+        InitializeParameters(3, New String() {"Periods", "Upper Band", "Lower Band"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat}, _
+            New Single() {14, 0, 0})
+    End Sub
+
+    ''' <summary>
     ''' Warmup is the lookback parameter rounded by CInt. If reading it fails, the error is logged
     ''' and 0 is returned.
     ''' </summary>
@@ -98,7 +111,7 @@ Public Class CSystemWLRD
                         farrZoneValues(1) = lll
                         sarrZoneText(1) = ""
 
-                        oPlot.PlotFullScaleCustom(PCD_COORD_Y2, farrZoneValues, sarrZoneText, afPlotVal, afIndArray, True, oPlot.Palette(PCD_PALETTE_SECONDARY))
+                        oPlot.PlotFullScaleCustom(2, farrZoneValues, sarrZoneText, afPlotVal, afIndArray, True, oPlot.Palette(enuPCDPalette.enuPalScale))
 
                         oPlot.PlotFullIndicator(lStartRec + lWRdays, lEndRec, afOscVal, manLineColor(0), manLineStyle(0), manLineWidth(0), afPlotVal, afIndArray)
                         oPlot.PlotFullSignals(oSignals, afPlotVal, afIndArray)

@@ -3,6 +3,19 @@ Imports EldeLin
 
 Public Class CSystemWLRP
     Inherits CSystemBase
+
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..0) and mafParamValue(0..2).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
+        InitializeDescription("Williams %R Peak", "WLRP", "Williams %R peaks in its extreme zones")
+        InitializeDisplaySettings(1, New String() {"%R"})
+        InitializeParameters(3, New String() {"Periods", "Upper Band", "Lower Band"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat}, _
+            New Single() {14, 20, 80})
+    End Sub
 #Region "  DERIVED PROPERTIES"
     Public Overrides ReadOnly Property AdvisorText() As String
         Get
@@ -78,10 +91,10 @@ Public Class CSystemWLRP
                     If (afOscVal(i - 1) < flowerBand) AndAlso (afOscVal(i) > afOscVal(i - 1)) AndAlso (afOscVal(i - 1) <= afOscVal(i - 2)) Then
                         ' The plotted value is 100 plus the previous reading, so -85 plots at 15.
                         ' This matches the shifted line drawn below.
-                        oSignals.AddSignalToPlot(ENU_SIG_LONG, i, (100 + afOscVal(i - 1)))
+                        oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, i, (100 + afOscVal(i - 1)), enuPCDChartZone.enuChartZoneSystemPlot)
                         'WillRs below 30 and then troughing
                     ElseIf (afOscVal(i - 1) > fupperBand) AndAlso (afOscVal(i) < afOscVal(i - 1)) AndAlso (afOscVal(i - 1) >= afOscVal(i - 2)) Then
-                        oSignals.AddSignalToPlot(ENU_SIG_SHORT, i, (100 + afOscVal(i - 1)))
+                        oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, i, (100 + afOscVal(i - 1)), enuPCDChartZone.enuChartZoneSystemPlot)
                     End If
                 Next
 
@@ -101,7 +114,7 @@ Public Class CSystemWLRP
                         afOscVal(l) = 100 + afOscVal(l)
                     Next
 
-                    oPlot.PlotFullScaleCustom(PCD_COORD_Y2, farrZoneValues, sarrZoneText, afOscVal, afOscVal, True, oPlot.Palette(PCD_PALETTE_SECONDARY))
+                    oPlot.PlotFullScaleCustom(2, farrZoneValues, sarrZoneText, afOscVal, afOscVal, True, oPlot.Palette(enuPCDPalette.enuPalScale))
 
                     ' The line starts at lStartRec + lStartIndex, not at the end of the lookback.
                     oPlot.PlotFullIndicator(lStartRec + lStartIndex, lEndRec, afOscVal, manLineColor(0), manLineStyle(0), manLineWidth(0), afOscVal, afOscVal)

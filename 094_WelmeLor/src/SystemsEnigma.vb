@@ -16,6 +16,19 @@ Imports System
 Public Class CSystemFloorBreakSecondDaily
     Inherits CSystemBase
 
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..6) and mafParamValue(0..1).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassTrend)
+        InitializeDescription("Floor Pivot Second Break Daily", "FPB2D", "Breaks of the second support and resistance of the previous month")
+        InitializeDisplaySettings(7, New String() {"S1", "S2", "R1", "R2", "P", "B", "T"})
+        InitializeParameters(2, New String() {"Percent", "Use Percent"}, _
+            New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeBoolean}, _
+            New Single() {0, 0})
+    End Sub
+
     Protected mnPrevOpenBar As Integer
     Private mnPrevOpenBarDaily As Integer
 
@@ -65,7 +78,7 @@ Public Class CSystemFloorBreakSecondDaily
         Dim nLastStartBar, nSessionEnd As Integer
 
 
-        If oDP.Periodicity <> enuPeriodicity.Yearly AndAlso oDP.Period.TimeBased Then
+        If oDP.Periodicity <> enuPeriodicity.enuPeriodYearly AndAlso oDP.Period.TimeBased Then
             Dim nStartBar As Integer
             Dim nYesterdayHigh, nYesterdayLow, nYesterdayClose As Single
             Dim nPivot, nPivotLow, nPivotHigh As Single
@@ -95,8 +108,8 @@ Public Class CSystemFloorBreakSecondDaily
                     ' They always span the whole session, while signals stay inside the
                     ' requested records.
                     If bPlot = True Then
-                        oPlot.PlotPriceLineEx(nLastStartBar, nS2, enuBarPos.Open, nSessionEnd, nS2, enuBarPos.Close, anColor(1), anStyle(1), anWidth(1))
-                        oPlot.PlotPriceLineEx(nLastStartBar, nR2, enuBarPos.Open, nSessionEnd, nR2, enuBarPos.Close, anColor(3), anStyle(3), anWidth(3))
+                        oPlot.PlotPriceLineEx(nLastStartBar, nS2, enuBarPos.enuBarPosLeft, nSessionEnd, nS2, enuBarPos.enuBarPosRight, anColor(1), anStyle(1), anWidth(1))
+                        oPlot.PlotPriceLineEx(nLastStartBar, nR2, enuBarPos.enuBarPosLeft, nSessionEnd, nR2, enuBarPos.enuBarPosRight, anColor(3), anStyle(3), anWidth(3))
                     End If
 
                     If nLastStartBar < nStartRec Then
@@ -136,9 +149,9 @@ Public Class CSystemFloorBreakSecondDaily
                             ' signal.
                             For nStartBar = nLastStartBar + 1 To nSessionEnd
                                 If oDP.Close(nStartBar - 1) >= nS2 And oDP.Close(nStartBar) < nS2 Then
-                                    oSignals.AddSignal(enuSignals.PossibleShortOpen, nStartBar)
+                                    oSignals.AddSignal(enuSignals.enuSignalsShort, nStartBar)
                                 ElseIf oDP.Close(nStartBar - 1) <= nR2 And oDP.Close(nStartBar) > nR2 Then
-                                    oSignals.AddSignal(enuSignals.PossibleBuyOpen, nStartBar)
+                                    oSignals.AddSignal(enuSignals.enuSignalsLong, nStartBar)
                                 End If
                             Next
                         End If
@@ -176,14 +189,14 @@ Public Class CSystemFloorBreakSecondDaily
             ' and weekly dates to the period close. NextTradeDate then lands in the following
             ' session. Other periodicities search from the bar's own date.
             Select Case oDP.Periodicity
-                Case enuPeriodicity.Weekly
+                Case enuPeriodicity.enuPeriodWeekly
                     dtFindDate = oDP.TradePeriod(oDP.Periodicity, oDP.Compression).MakeCloseDate(dtFindDate)
-                Case enuPeriodicity.Monthly
+                Case enuPeriodicity.enuPeriodMonthly
                     dtFindDate = dtFindDate.Date
                     dtFindDate = dtFindDate.AddDays(-(dtFindDate.Day - 1))
                     dtFindDate = dtFindDate.AddMonths(1)
                     dtFindDate = dtFindDate.AddSeconds(-1)
-                Case enuPeriodicity.Yearly
+                Case enuPeriodicity.enuPeriodYearly
                     dtFindDate = dtFindDate.Date
                     dtFindDate = dtFindDate.AddDays(-(dtFindDate.DayOfYear - 1))
                     dtFindDate = dtFindDate.AddYears(1)
@@ -230,9 +243,9 @@ Public Class CSystemFloorBreakSecondDaily
 
             'Date should be on the first day of the month or year
             Select Case oDP.Periodicity
-                Case enuPeriodicity.Monthly
+                Case enuPeriodicity.enuPeriodMonthly
                     dtOpen = dtOpen.AddDays(-(dtOpen.Day - 1))
-                Case enuPeriodicity.Yearly
+                Case enuPeriodicity.enuPeriodYearly
                     dtOpen = dtOpen.AddDays(-(dtOpen.DayOfYear - 1))
             End Select
 
@@ -318,14 +331,14 @@ Public Class CSystemFloorBreakSecondDaily
             'The next session open must be after all bars in the current session
             dtFindDate = oDP.Date(nStartRec)
             Select Case oDP.Periodicity
-                Case enuPeriodicity.Weekly
+                Case enuPeriodicity.enuPeriodWeekly
                     dtFindDate = oDP.TradePeriod(oDP.Periodicity, oDP.Compression).MakeCloseDate(dtFindDate)
-                Case enuPeriodicity.Monthly
+                Case enuPeriodicity.enuPeriodMonthly
                     dtFindDate = dtFindDate.Date
                     dtFindDate = dtFindDate.AddDays(-(dtFindDate.Day - 1))
                     dtFindDate = dtFindDate.AddMonths(1)
                     dtFindDate = dtFindDate.AddSeconds(-1)
-                Case enuPeriodicity.Yearly
+                Case enuPeriodicity.enuPeriodYearly
                     dtFindDate = dtFindDate.Date
                     dtFindDate = dtFindDate.AddDays(-(dtFindDate.DayOfYear - 1))
                     dtFindDate = dtFindDate.AddYears(1)
@@ -372,9 +385,9 @@ Public Class CSystemFloorBreakSecondDaily
 
             'Date should be on the first day of the month or year
             Select Case oDP.Periodicity
-                Case enuPeriodicity.Monthly
+                Case enuPeriodicity.enuPeriodMonthly
                     dtOpen = dtOpen.AddDays(CDbl(-(dtOpen.Day - 1)))
-                Case enuPeriodicity.Yearly
+                Case enuPeriodicity.enuPeriodYearly
                     dtOpen = dtOpen.AddDays(CDbl(-(dtOpen.DayOfYear - 1)))
             End Select
 
@@ -435,7 +448,7 @@ Public Class CSystemFloorBreakSecondDaily
 
             ' Range and close always come from the monthly series, whatever the chart's own
             ' periodicity.
-            oDP2 = oDP.GetDP(enuDPConfirmation.None, enuPeriodicity.Monthly, 1)
+            oDP2 = oDP.GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, enuPeriodicity.enuPeriodMonthly, 1)
             dtYesterday = oDP.Date(nStartBar)
             dtStart = dtYesterday.Date
 
@@ -615,6 +628,19 @@ End Class
 ''' </summary>
 Public Class CSystemGAPB
     Inherits CSystemBase
+
+    ''' <summary>
+    ''' Names the system, its lines and its parameters for the host, in the order the code reads
+    ''' manLine*(0..0) and mafParamValue(0..2).
+    ''' </summary>
+    Public Sub New()
+        InitializeSystem(enuSystemClass.enuSystemClassTrend)
+        InitializeDescription("Gap Breakout", "GAPB", "Gaps measured against the average true range")
+        InitializeDisplaySettings(1, New String() {"Gap"})
+        InitializeParameters(3, New String() {"Percent", "ATR Multiple", "Average Days"}, _
+            New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger}, _
+            New Single() {1, 1, 14})
+    End Sub
     Public Overrides Function WarmupPeriod(ByRef afMaxParm() As Single) As Integer
         Dim sStackInfo As String = String.Empty
         Try
@@ -670,7 +696,7 @@ Public Class CSystemGAPB
             ' Percentage tests come before volatility tests and up gaps before down gaps, so a
             ' bar gets at most one signal.
             If (afArrLow(nCnt) - afArrHigh(nCnt - 1) >= (fPercent * afArrHigh(nCnt - 1))) = True Then
-                oSignals.AddSignal(enuSignals.PossibleBuyOpen, nCnt)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, nCnt)
                 If bPlot Then
                     ' The rectangle spans both bars, from the gap bar's high down to the prior
                     ' bar's low.
@@ -678,19 +704,19 @@ Public Class CSystemGAPB
                 End If
 
             ElseIf ((afArrLow(nCnt) - afArrHigh(nCnt - 1)) >= (fATRMult * afAvgTR(nCnt))) = True Then
-                oSignals.AddSignal(enuSignals.PossibleBuyOpen, nCnt)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, nCnt)
                 If bPlot = True Then
                     oPlot.PlotPriceEngulfRect(nCnt - 1, nCnt, afArrHigh(nCnt), afArrLow(nCnt - 1), anLineColor(0), anLineStyle(0), anLineWidth(0))
                 End If
 
             ElseIf (afArrLow(nCnt - 1) - afArrHigh(nCnt) >= (fPercent * afArrLow(nCnt - 1))) = True Then
-                oSignals.AddSignal(enuSignals.PossibleShortOpen, nCnt)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, nCnt)
                 If bPlot Then
                     ' Here it spans from the prior bar's high down to the gap bar's low.
                     oPlot.PlotPriceEngulfRect(nCnt - 1, nCnt, afArrHigh(nCnt - 1), afArrLow(nCnt), anLineColor(0), anLineStyle(0), anLineWidth(0))
                 End If
             ElseIf ((afArrLow(nCnt - 1) - afArrHigh(nCnt)) >= (fATRMult * afAvgTR(nCnt))) = True Then
-                oSignals.AddSignal(enuSignals.PossibleShortOpen, nCnt)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, nCnt)
                 If bPlot = True Then
                     oPlot.PlotPriceEngulfRect(nCnt - 1, nCnt, afArrHigh(nCnt - 1), afArrLow(nCnt), anLineColor(0), anLineStyle(0), anLineWidth(0))
                 End If

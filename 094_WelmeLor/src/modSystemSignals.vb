@@ -31,13 +31,13 @@ Module modSystemSignals
             ' the previous value is still below fLevelLow. bMadeTrade blocks a second signal on
             ' the bar right after a signal; any bar that takes another branch clears it.
             If Not bMadeTrade AndAlso bBuy AndAlso fPointMax < fLevelLow AndAlso afIndicator(Ind) > fPointMax Then
-                oSignals.AddSignalToPlot(enuSignals.Buy, Ind, afIndicator(Ind), enuPCDChartZone.ZoneAuto)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, Ind, afIndicator(Ind), enuPCDChartZone.enuChartZoneSystemPlot)
                 nState = 1
                 bBuy = False
                 bSell = True
                 bMadeTrade = True
             ElseIf Not bMadeTrade AndAlso bSell AndAlso fPointMax > fLevelHigh AndAlso afIndicator(Ind) < fPointMax Then
-                oSignals.AddSignalToPlot(enuSignals.Sell, Ind, afIndicator(Ind), enuPCDChartZone.ZoneAuto)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, Ind, afIndicator(Ind), enuPCDChartZone.enuChartZoneSystemPlot)
                 nState = 2
                 bBuy = True
                 bSell = False
@@ -187,9 +187,9 @@ Module modSystemSignals
                             If fSlopeIndic < -fSlopeTolIndic AndAlso fSlopeClose > fSlopeTolClose Then
                                 'Hidden Divergence
                                 If bHiddenDivergence Then
-                                    oSignals.AddSignalToPlot(enuSignals.Buy, j, afIndicator(lCEDate2), enuPCDChartZone.ZoneAuto)
+                                    oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, j, afIndicator(lCEDate2), enuPCDChartZone.enuChartZoneSystemPlot)
                                 Else
-                                    oSignals.AddSignalToPlot(enuSignals.Sell, j, afIndicator(lCEDate2), enuPCDChartZone.ZoneAuto)
+                                    oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, j, afIndicator(lCEDate2), enuPCDChartZone.enuChartZoneSystemPlot)
                                 End If
                                 If bPlot Then
                                     aafXIndic2(0)(contaLine2) = lCEDate2Prev
@@ -247,9 +247,9 @@ Module modSystemSignals
                             If fSlopeIndic > fSlopeTolIndic AndAlso fSlopeClose < -fSlopeTolClose Then
                                 'Hidden Divergence
                                 If bHiddenDivergence Then
-                                    oSignals.AddSignalToPlot(enuSignals.Sell, j, afIndicator(lCVDate2), enuPCDChartZone.ZoneAuto)
+                                    oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, j, afIndicator(lCVDate2), enuPCDChartZone.enuChartZoneSystemPlot)
                                 Else
-                                    oSignals.AddSignalToPlot(enuSignals.Buy, j, afIndicator(lCVDate2), enuPCDChartZone.ZoneAuto)
+                                    oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, j, afIndicator(lCVDate2), enuPCDChartZone.enuChartZoneSystemPlot)
                                 End If
                                 If bPlot Then
                                     aafXIndic2(0)(contaLine2) = lCVDate2Prev
@@ -336,7 +336,7 @@ Module modSystemSignals
 
         alTBO = oDP.ArrTBO
 
-        trackData = oDP.GetDPCalculation(enuDPCalculationType.enuTrackTT, enuTerm, afExpected)
+        trackData = oDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationTypeTrendLines, enuTerm, afExpected)
         alCEBO = trackData.ArrayIntegerData(0)
         alFEBO = trackData.ArrayIntegerData(1)
         afHigh = DirectCast(oDP, CNSDPBase).ArrHigh
@@ -402,11 +402,11 @@ Module modSystemSignals
                         fBand = (fTrendDPValue * fTBand) / 100
                         fTrackPrice = afLow(i) - fTrendDPValue
                         If Not bBreak AndAlso fTrackPrice > fBand Then
-                            oSignals.AddSignalToPlot(enuSignals.Buy, i, afLow(i) - fBand, enuPCDChartZone.Zone1)
+                            oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, i, afLow(i) - fBand, enuPCDChartZone.enuChartZonePricePlot)
                             lCursorDOWN = i
                             bPlotDown = True
                         ElseIf bBreak AndAlso fTrackPrice < -fBand Then
-                            oSignals.AddSignalToPlot(enuSignals.Sell, i, afHigh(i) + fBand, enuPCDChartZone.Zone1)
+                            oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, i, afHigh(i) + fBand, enuPCDChartZone.enuChartZonePricePlot)
                             lCursor = i
                             abPlot = True
                         End If
@@ -429,11 +429,11 @@ Module modSystemSignals
                         fBand = (fTrendDPValue * fTBand) / 100
                         fTrackPrice = afLow(i) - fTrendDPValue
                         If Not bBreak AndAlso fTrackPrice < -fBand Then
-                            oSignals.AddSignalToPlot(enuSignals.Sell, i, afHigh(i) + fBand, enuPCDChartZone.Zone1)
+                            oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, i, afHigh(i) + fBand, enuPCDChartZone.enuChartZonePricePlot)
                             lCursor = i
                             abPlot = True
                         ElseIf bBreak AndAlso fTrackPrice > fBand Then
-                            oSignals.AddSignalToPlot(enuSignals.Buy, i, afLow(i) - fBand, enuPCDChartZone.Zone1)
+                            oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, i, afLow(i) - fBand, enuPCDChartZone.enuChartZonePricePlot)
                             lCursorDOWN = i
                             bPlotDown = True
                         End If
@@ -521,7 +521,7 @@ Module modSystemSignals
                     ' failing bar sets nCount to lNHam + 1, Next then raises it past the bound,
                     ' and it leaves as lNHam + 2.
                     If (nCount = lNHam) Then
-                        oSignals.AddSignal(enuSignals.Sell, lInd)
+                        oSignals.AddSignal(enuSignals.enuSignalsShort, lInd)
                         If bPlot Then Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
                     End If
 
@@ -533,7 +533,7 @@ Module modSystemSignals
                         End If
                     Next
                     If (nCount = lNHam) Then
-                        oSignals.AddSignal(enuSignals.Buy, lInd)
+                        oSignals.AddSignal(enuSignals.enuSignalsLong, lInd)
                         If bPlot Then Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
                     End If
                 End If
@@ -558,14 +558,14 @@ Module modSystemSignals
             If (afClose(lInd) > afOpen(lInd)) And (fBodySize > fAvgBody) And (afClose(lInd - 1) < afOpen(lInd - 1)) And (afClose(lInd) >= (afOpen(lInd - 1))) And _
             (afOpen(lInd) <= afClose(lInd - 1)) Then
 
-                oSignals.AddSignal(enuSignals.Buy, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, lInd)
                 If bPlot Then Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
 
                 'Bearish Engulfing
             ElseIf (afClose(lInd) < afOpen(lInd)) And (fBodySize > fAvgBody) And (afClose(lInd - 1) > afOpen(lInd - 1)) And (afClose(lInd) <= (afOpen(lInd - 1))) And _
             (afOpen(lInd) >= (afClose(lInd - 1))) Then
 
-                oSignals.AddSignal(enuSignals.Sell, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, lInd)
                 If bPlot Then Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
             End If
         End If
@@ -589,7 +589,7 @@ Module modSystemSignals
             And (afClose(lInd - 1) < afClose(lInd - 2)) And (afClose(lInd - 1) < afOpen(lInd - 2)) And (afOpen(lInd - 1) < afClose(lInd - 2)) _
             And (afOpen(lInd - 1) < afOpen(lInd - 2)) And (afClose(lInd) > ((afClose(lInd - 2) + afOpen(lInd - 2)) / 2)) Then
 
-                oSignals.AddSignal(enuSignals.Buy, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, lInd)
                 If bPlot Then Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
 
                 'Evening Star
@@ -597,7 +597,7 @@ Module modSystemSignals
             And (afClose(lInd - 1) > afClose(lInd - 2)) And (afClose(lInd - 1) > afOpen(lInd - 2)) And (afOpen(lInd - 1) > afClose(lInd - 2)) _
             And (afOpen(lInd - 1) > afOpen(lInd - 2)) And (afClose(lInd) < ((afClose(lInd - 2) + afOpen(lInd - 2)) / 2)) Then
 
-                oSignals.AddSignal(enuSignals.Sell, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, lInd)
                 If bPlot Then Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
             End If
         End If
@@ -621,7 +621,7 @@ Module modSystemSignals
             (afOpen(lInd - 1) < afClose(lInd - 2)) AndAlso (afOpen(lInd - 1) < afOpen(lInd - 2)) AndAlso (afClose(lInd) > afClose(lInd - 1)) AndAlso _
             (afClose(lInd) > afOpen(lInd - 1)) AndAlso (afOpen(lInd) > afClose(lInd - 1)) AndAlso (afOpen(lInd) > afOpen(lInd - 1)) Then
 
-                oSignals.AddSignal(enuSignals.Buy, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, lInd)
                 If bPlot Then Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
 
                 'Bearish DojiStar and Evening Doji Star
@@ -630,7 +630,7 @@ Module modSystemSignals
             (afOpen(lInd - 1) > afClose(lInd - 2)) AndAlso (afOpen(lInd - 1) > afOpen(lInd - 2)) AndAlso (afClose(lInd) < afClose(lInd - 1)) AndAlso _
             (afClose(lInd) < afOpen(lInd - 1)) AndAlso (afOpen(lInd) < afClose(lInd - 1)) AndAlso (afOpen(lInd) < afOpen(lInd - 1)) Then
 
-                oSignals.AddSignal(enuSignals.Sell, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, lInd)
                 If bPlot Then Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
             End If
         End If
@@ -651,13 +651,13 @@ Module modSystemSignals
             'Bullish BearishHarami
             If (afClose(lInd) > afOpen(lInd) AndAlso Not fBodySize < (fAvgBody / 5) AndAlso afOpen(lInd) = afLow(lInd) AndAlso (afHigh(lInd) - afClose(lInd)) > (fAvgBody / 5)) Then
 
-                oSignals.AddSignal(enuSignals.Buy, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, lInd)
                 If bPlot Then Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
 
                 'Bearish BearishHarami
             ElseIf afClose(lInd) < afOpen(lInd) AndAlso fBodySize >= fAvgBody / 5 AndAlso afOpen(lInd) = afHigh(lInd) AndAlso (afClose(lInd) - afLow(lInd)) > (fAvgBody / 5) Then
 
-                oSignals.AddSignal(enuSignals.Sell, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, lInd)
                 If bPlot Then Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
             End If
 
@@ -680,14 +680,14 @@ Module modSystemSignals
             If (afClose(lInd) > afOpen(lInd)) And (fBodySize > fAvgBody) And (afClose(lInd - 1) < afOpen(lInd - 1)) And (fPBodySize > fPAvgBody) And _
             (afClose(lInd) >= (afClose(lInd - 1) - (fPBodySize / 20))) And (afClose(lInd) <= (afClose(lInd - 1) + (fPBodySize / 20))) Then
 
-                oSignals.AddSignal(enuSignals.Buy, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, lInd)
                 If bPlot Then Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
 
                 'Bearish Counterattack
             ElseIf (afClose(lInd) < afOpen(lInd)) And (fBodySize > fAvgBody) And (afClose(lInd - 1) > afOpen(lInd - 1)) And (fPBodySize > fPAvgBody) And _
             (afClose(lInd) >= (afClose(lInd - 1) - (fPBodySize / 20))) And (afClose(lInd) <= (afClose(lInd - 1) + (fPBodySize / 20))) Then
 
-                oSignals.AddSignal(enuSignals.Sell, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, lInd)
                 If bPlot Then Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
             End If
         End If
@@ -709,14 +709,14 @@ Module modSystemSignals
             If (afClose(lInd) > afOpen(lInd)) AndAlso (fBodySize > fAvgBody) AndAlso (afClose(lInd - 1) < afOpen(lInd - 1)) AndAlso (fPBodySize > fPAvgBody) AndAlso _
             (afClose(lInd) < afOpen(lInd - 1)) AndAlso (afClose(lInd) > afClose(lInd - 1)) AndAlso (afOpen(lInd) < afClose(lInd - 1)) Then
 
-                oSignals.AddSignal(enuSignals.Buy, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, lInd)
                 If bPlot Then Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
 
                 'Bearish Plugle
             ElseIf (afClose(lInd) < afOpen(lInd)) AndAlso (fBodySize > fAvgBody) AndAlso (afClose(lInd - 1) > afOpen(lInd - 1)) AndAlso (fPBodySize > fPAvgBody) AndAlso _
             (afOpen(lInd) > afClose(lInd - 1)) AndAlso (afClose(lInd) > afOpen(lInd - 1)) AndAlso (afClose(lInd) < afClose(lInd - 1)) Then
 
-                oSignals.AddSignal(enuSignals.Sell, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, lInd)
                 If bPlot Then Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
             End If
         End If
@@ -736,13 +736,13 @@ Module modSystemSignals
             'Bullish InvertedHammer
             If (Not fBodySize < (fAvgBody / 5)) And (afOpen(lInd) < (afLow(lInd) + (fDif / 3))) And (afClose(lInd) < (afLow(lInd) + (fDif / 3))) Then
 
-                oSignals.AddSignal(enuSignals.Buy, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, lInd)
                 If bPlot Then Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
 
                 'Bearish InvertedHammer
             ElseIf (fBodySize < (fAvgBody / 5)) And (afOpen(lInd) < (afLow(lInd) + (fDif / 3))) And (afClose(lInd) < (afLow(lInd) + (fDif / 3))) Then
 
-                oSignals.AddSignal(enuSignals.Sell, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, lInd)
                 If bPlot Then Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
             End If
         End If
@@ -765,7 +765,7 @@ Module modSystemSignals
             (afClose(lInd - 1) < afOpen(lInd - 1)) And (fPBodySize > fPAvgBody) And (afClose(lInd) <= (afOpen(lInd - 1))) And _
             (afOpen(lInd) >= (afClose(lInd - 1))) Then
 
-                oSignals.AddSignal(enuSignals.Buy, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, lInd)
                 If bPlot Then Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
 
                 'Bearish HangingMan
@@ -773,7 +773,7 @@ Module modSystemSignals
             (afClose(lInd - 1) > afOpen(lInd - 1)) And (fPBodySize > fPAvgBody) And (afClose(lInd) >= (afOpen(lInd - 1))) And _
             (afOpen(lInd) <= (afClose(lInd - 1))) Then
 
-                oSignals.AddSignal(enuSignals.Sell, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, lInd)
                 If bPlot Then Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
             End If
         End If

@@ -1,11 +1,12 @@
 ''' <summary>
 ''' The host's data provider for one symbol: daily bars read from a CSV file with the columns
 ''' Date,Open,High,Low,Close,Volume[,OpenInt] (a header line is allowed). The symbol is the file
-''' name. Other symbols, periods and data the file does not hold are not found (Nothing) or not
-''' supplied (NotSupportedException).
+''' name. Like the host's own provider it is a COTDPBase, which plug-ins may cast to. Other
+''' symbols, periods and data the file does not hold are not found (Nothing) or not supplied
+''' (NotSupportedException); the bars are read-only.
 ''' </summary>
 Public Class CBarsDP
-    Inherits CNSDPBase
+    Inherits COTDPBase
 
     Private msSymbol As String
     Private madDate() As Date
@@ -18,6 +19,7 @@ Public Class CBarsDP
     Private manTBO() As Integer
     Private moPeriod As IPeriod = New OSUtility.CPeriod(enuPeriodicity.enuPeriodDaily, 1)
     Private ReadOnly moATR As New Dictionary(Of Integer, Single())
+    Private moTradePeriod As CBarsTradePeriod
 
     Public Shared Function FromCsv(ByVal sPath As String) As CBarsDP
         If Not File.Exists(sPath) Then Throw New HostException("bars file not found: " & sPath)
@@ -56,6 +58,8 @@ Public Class CBarsDP
         Next
         oDP.msSymbol = Path.GetFileNameWithoutExtension(sPath)
         oDP.MarketDate = oDP.madDate(nNum - 1)
+        oDP.InitialSize = nNum
+        oDP.moTradePeriod = New CBarsTradePeriod(oDP)
         Return oDP
     End Function
 
@@ -251,12 +255,16 @@ Public Class CBarsDP
 
     Public Overrides ReadOnly Property TradePeriodPC() As INSTradePeriodPC
         Get
-            Throw New NotSupportedException("the host stand-in supplies no trade periods")
+            Return moTradePeriod
         End Get
     End Property
+    ''' <summary>
+    ''' The trade calendar of the bars' own period; other periods are not supplied.
+    ''' </summary>
     Public Overrides ReadOnly Property TradePeriod(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As INSTradePeriodPC
         Get
-            Throw New NotSupportedException("the host stand-in supplies no trade periods")
+            If nPeriodicity <> Periodicity OrElse nCompression <> Compression Then Throw New NotSupportedException("the host stand-in holds daily bars only")
+            Return moTradePeriod
         End Get
     End Property
 
@@ -300,5 +308,122 @@ Public Class CBarsDP
     Public Overrides Function ArrFundamentalsDate(ByVal nFundamental As enuFundamentalHistoricalField) As Date()
         Throw New NotSupportedException("a bars file holds no fundamentals")
     End Function
+
+#Region "COTDPBase"
+    Public Overrides ReadOnly Property Dirty() As Boolean
+        Get
+            Return False
+        End Get
+    End Property
+    Public Overrides Property InitialSize() As Integer
+    Public Overrides Function FindRecordByTBO(ByVal lTBO As Integer) As Integer
+        Return If(lTBO >= 0 AndAlso lTBO < NumRec, lTBO, -1)
+    End Function
+    Public Overrides Function ConvertDateToTBO(ByVal dDate As Date, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As Integer
+        Return moTradePeriod.ConvertDateToTBO(dDate)
+    End Function
+    Public Overrides Function ConvertTBOToDate(ByVal lTBO As Integer, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As Date
+        Return moTradePeriod.ConvertTBOToDate(lTBO)
+    End Function
+
+    ''' <summary>
+    ''' No calculations are attached to the bars, so there is none to find or update.
+    ''' </summary>
+    Public Overrides Function CalculationExist(ByVal sIdentifier As String) As Boolean
+        Return False
+    End Function
+    Public Overrides Function GetCalculation(ByVal sIdentifier As String) As CCalculationsBase
+        Return Nothing
+    End Function
+    Public Overrides Sub UpdateCalculations(ByVal lStartRec As Integer)
+    End Sub
+    Public Overrides Function GetDPCalculation(ByVal nType As enuDPCalculationType, ByVal nTerm As enuTerm, ByRef afParam() As Single) As CCalculationsBase
+        Throw New NotSupportedException("the host stand-in attaches no calculations to the bars")
+    End Function
+    Public Overrides Sub AddCalculation(ByVal oCalculation As CCalculationsBase)
+        Throw New NotSupportedException("the host stand-in attaches no calculations to the bars")
+    End Sub
+    Public Overrides Sub RemoveCalculation(ByVal oCalculation As CCalculationsBase)
+    End Sub
+    Public Overrides Sub RemoveCalculations(ByVal bIncludeNative As Boolean)
+    End Sub
+
+    ''' <summary>
+    ''' A bars file holds no COT or seasonality data.
+    ''' </summary>
+    Public Overrides Function COTCmdtyData() As CCOTCommodityDataBase
+        Return Nothing
+    End Function
+    Public Overrides Function SeasonalityData() As CSeasonalityBase
+        Return Nothing
+    End Function
+
+    Public Overrides Function GetSymbolObject() As INSSymbol
+        Throw New NotSupportedException("the host stand-in has no symbol database")
+    End Function
+    Public Overrides Function GetDPMgr() As IOTDPMgr
+        Throw New NotSupportedException("the host stand-in has no data provider manager")
+    End Function
+    Public Overrides Function GetPivotPointForDate(ByVal dMarketDate As Date, ByVal nPivotPointType As enuPivotPointType) As Integer
+        Throw New NotSupportedException("the host stand-in supplies no pivot points")
+    End Function
+    Public Overrides Function CreateChildDP(ByVal nUpperPeriodicity As enuPeriodicity, ByVal nUpperCompression As Short, ByVal nUpperBasePeriodicity As enuPeriodicity, ByVal nUpperBaseCompression As Short, ByVal nOffset As Integer, ByVal bDatesToUpperInterval As Boolean) As CNSDPBase
+        Throw New NotSupportedException("the host stand-in holds daily bars only")
+    End Function
+    Public Overrides Function CreateAlignedDP(ByVal nUpperPeriodicity As enuPeriodicity, ByVal nUpperCompression As Short, ByVal nUpperBasePeriodicity As enuPeriodicity, ByVal nUpperBaseCompression As Short, ByVal nTimeframeMode As enuHigherTimeframesMethod) As CNSDPBase
+        Throw New NotSupportedException("the host stand-in holds daily bars only")
+    End Function
+
+    ' The bars are read from the file and not changed afterwards.
+    Public Overrides Sub Initialize(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, ByVal dTickSize As Double, ByVal oTimeframe As IPeriod, ByVal oTradePeriod As INSTradePeriodPC, ByVal oDPMgr As IOTDPMgr, ByVal oCOTCmdtyData As CCOTCommodityDataBase, ByVal oSeasonalityData As CSeasonalityBase, ByVal bSetTradePeriodDP As Boolean)
+        Throw New NotSupportedException(READ_ONLY)
+    End Sub
+    Public Overrides Sub AddBar(ByVal dDate As Date, ByVal lTBO As Integer, ByVal fOpen As Single, ByVal fHigh As Single, ByVal fLow As Single, ByVal fClose As Single, ByVal fVolume As Single, ByVal fOpenInt As Single, ByVal bLastBar As Boolean)
+        Throw New NotSupportedException(READ_ONLY)
+    End Sub
+    Public Overrides Function AddBarsToDP(ByVal nNumBars As Integer, ByRef afOpen() As Single, ByRef afHigh() As Single, ByRef afLow() As Single, ByRef afClose() As Single, ByRef afVolume() As Single, ByRef adDate() As Date, ByRef afOpenInt() As Single, ByVal bAdjustDailyData As Boolean, ByVal bUseRawData As Boolean) As Integer
+        Throw New NotSupportedException(READ_ONLY)
+    End Function
+    Public Overrides Function Copy() As IOTDP
+        Throw New NotSupportedException(READ_ONLY)
+    End Function
+    Public Overrides Function Copy(ByVal nNumRec As Integer) As IOTDP
+        Throw New NotSupportedException(READ_ONLY)
+    End Function
+    Public Overrides Sub SetArrTBO(ByRef alTBO() As Integer)
+        Throw New NotSupportedException(READ_ONLY)
+    End Sub
+    Public Overrides Sub SetDate(ByVal nRec As Integer, ByRef dDate As Date)
+        Throw New NotSupportedException(READ_ONLY)
+    End Sub
+    Public Overrides Sub SetPrice(ByVal nRec As Integer, ByVal fOpen As Single, ByVal fHigh As Single, ByVal fLow As Single, ByVal fClose As Single, ByVal fVolume As Single, ByVal fOpenInt As Single)
+        Throw New NotSupportedException(READ_ONLY)
+    End Sub
+    Public Overrides Sub SetPriceArr(ByVal lNumRec As Integer, ByRef afOpen() As Single, ByRef afHigh() As Single, ByRef afLow() As Single, ByRef afClose() As Single, ByRef afVolume() As Single, ByRef adDate() As Date, ByRef afOpenInt() As Single)
+        Throw New NotSupportedException(READ_ONLY)
+    End Sub
+    Public Overrides Sub SetNumRec(ByVal lNumRec As Integer)
+        Throw New NotSupportedException(READ_ONLY)
+    End Sub
+    Public Overrides Sub ProcessDP(ByVal bCalcTBO As Boolean, ByVal bValidate As Boolean, ByVal lStartRec As Integer, ByVal bTraceData As Boolean)
+        Throw New NotSupportedException(READ_ONLY)
+    End Sub
+    Public Overrides Sub SetSymbol(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType)
+        Throw New NotSupportedException(READ_ONLY)
+    End Sub
+    Public Overrides Sub UpdateCOTData(ByVal oCOTData As CCOTCommodityDataBase)
+        Throw New NotSupportedException(READ_ONLY)
+    End Sub
+    Public Overrides Sub AdjustDPDataWithPriceModifier(ByVal fPriceModifier As Single)
+        Throw New NotSupportedException(READ_ONLY)
+    End Sub
+    Public Overrides Function ReduceDataByEndDate(ByVal dEndDate As Date) As Boolean
+        Throw New NotSupportedException(READ_ONLY)
+    End Function
+    Public Overrides Function ReduceDataByStartDate(ByVal dStartDate As Date) As Boolean
+        Throw New NotSupportedException(READ_ONLY)
+    End Function
+    Private Const READ_ONLY As String = "the host stand-in's bars are read from the file only"
+#End Region
 
 End Class

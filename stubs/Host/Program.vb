@@ -80,7 +80,7 @@ Public Module Program
                 Dim nItem As Integer
                 Console.WriteLine("               ""{0}"" ({1})", oPlottable.Name, oPlottable.ShortName)
                 For nItem = 0 To oPlottable.NumParameters - 1
-                    Console.WriteLine("               {0} = {1}", oPlottable.ParameterName(nItem), Num(oPlottable.ParameterValue(nItem)))
+                    Console.WriteLine("               {0} = {1}", oPlottable.ParameterName(nItem), ParamText(oPlottable, nItem))
                 Next
                 For nItem = 0 To oPlottable.NumLines - 1
                     Console.WriteLine("               line {0}: {1}", nItem + 1, oPlottable.LineName(nItem))
@@ -99,19 +99,13 @@ Public Module Program
         Dim oType As Type = FindClass(oAssembly, sClass)
         Dim sKind As String = KindOf(oType)
         If sKind = "form" OrElse sKind = "control" Then Throw New HostException(oType.Name & " is a " & sKind & "; use show")
+        If sKind = "library" Then Throw New HostException(oType.Name & " is the library; list shows its classes")
+        ' A strategy block's Analyze needs the voting signals and results of a strategy run, which this host does not hold.
+        If sKind = "strategy block" Then Throw New HostException(oType.Name & " is a strategy block; this host runs systems, indicators and stops")
 
         Dim oDP As CBarsDP = CBarsDP.FromCsv(sBars)
         InitLibraries(oAssembly)
         Dim oObject As Object = Activator.CreateInstance(oType)
-
-        If sKind = "library" Then
-            Console.WriteLine("library {0}: nothing to run; list its classes", oType.Name)
-            Return 0
-        End If
-        If sKind = "strategy block" Then
-            ' Analyze needs the voting-signals and results objects of a strategy run, which this host does not hold.
-            Throw New HostException(oType.Name & " is a strategy block; this host runs systems, indicators and stops")
-        End If
 
         Dim oPlottable As CPlottableBase = CType(oObject, CPlottableBase)
         ' No symbol of its own: the plug-in works on the chart's bars.
@@ -121,7 +115,7 @@ Public Module Program
         Console.WriteLine("{0} ""{1}"" ({2}) on {3}: {4} bars {5:yyyy-MM-dd}..{6:yyyy-MM-dd}", sKind, oPlottable.Name, oType.FullName,
                           Path.GetFileName(sBars), oDP.NumRec, oDP.Date(0), oDP.Date(oDP.NumRec - 1))
         Console.WriteLine("parameters: " & String.Join(", ", Enumerable.Range(0, oPlottable.NumParameters).Select(
-                          Function(i) oPlottable.ParameterName(i) & "=" & Num(oPlottable.ParameterValue(i)))))
+                          Function(i) oPlottable.ParameterName(i) & "=" & ParamText(oPlottable, i))))
 
         Dim oIndicators As CIndicatorLibBase = New OSIndi.CIndicatorLib()
         Select Case sKind
@@ -226,6 +220,10 @@ Public Module Program
             Dim nIndex As Integer = Array.FindIndex(asNames, Function(s) String.Compare(s, sName, True) = 0)
             If nIndex < 0 Then
                 Throw New HostException("no parameter '" & sName & "' in " & oPlottable.Name & "; its parameters are: " & String.Join(", ", asNames))
+            End If
+            If oPlottable.ParameterType(nIndex) = enuParamType.enuParamTypeString Then
+                oPlottable.ParameterValueString(nIndex) = sValue
+                Continue For
             End If
             Dim fValue As Single
             If Not Single.TryParse(sValue, NumberStyles.Float, CultureInfo.InvariantCulture, fValue) Then
@@ -351,6 +349,11 @@ Public Module Program
     End Function
 
 #End Region
+
+    Private Function ParamText(ByVal oPlottable As CPlottableBase, ByVal nIndex As Integer) As String
+        If oPlottable.ParameterType(nIndex) = enuParamType.enuParamTypeString Then Return oPlottable.ParameterValueString(nIndex)
+        Return Num(oPlottable.ParameterValue(nIndex))
+    End Function
 
     Friend Function Num(ByVal fValue As Single) As String
         Return fValue.ToString("0.####", CultureInfo.InvariantCulture)
