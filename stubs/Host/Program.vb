@@ -3,8 +3,8 @@
 ' (systems, indicators, stops, strategy blocks, forms). It does the host's part and no more:
 ' it supplies the bars (CBarsDP, read from a CSV file) and the no-op goMouse/goProcess, and
 ' drives each plug-in through the interface the host calls (IOTSystem, INSIndicator,
-' INSStops) with OSIndi's CIndicatorLib, OSUtility's CSignals and a recorder of the Plot*
-' calls. It authorizes no product and leaves CSecurity as it is.
+' INSStops) with OSIndi's CIndicatorLib, OSUtility's CSignals and OSGraphs' CSystemPlot, whose
+' graphs it keeps in place of a chart. It authorizes no product and leaves CSecurity as it is.
 '
 '   Host.exe list <assembly>
 '   Host.exe run <assembly> <class> <bars.csv> [name=value ...]
@@ -117,21 +117,27 @@ Public Module Program
         Console.WriteLine("parameters: " & String.Join(", ", Enumerable.Range(0, oPlottable.NumParameters).Select(
                           Function(i) oPlottable.ParameterName(i) & "=" & ParamText(oPlottable, i))))
 
+        ' The plot is OSGraphs' CSystemPlot over the bars, on the price panel or, for an indicator,
+        ' the first panel below it; the graphs it makes are kept by the host's graph manager.
         Dim oIndicators As CIndicatorLibBase = New OSIndi.CIndicatorLib()
+        Dim oGraphs As New CHostGraphManager()
+        Dim oPlot As New OSGraphs.CSystemPlot()
+        oPlot.Initialize(oGraphs, oDP, oDP.Periodicity, oDP.Compression, oPlottable.Name, oPlottable.PlotType,
+                         If(sKind = "indicator", enuPCDChartZone.enuChartZonePlot1, enuPCDChartZone.enuChartZonePricePlot))
         Select Case sKind
             Case "system"
-                RunSystem(CType(oObject, IOTSystem), oDP, oIndicators)
+                RunSystem(CType(oObject, IOTSystem), oDP, oIndicators, oPlot)
             Case "indicator"
-                RunIndicator(CType(oObject, INSIndicator), oDP, oIndicators)
+                RunIndicator(CType(oObject, INSIndicator), oDP, oIndicators, oPlot)
             Case "stop"
-                RunStop(CType(oObject, INSStops), oDP, oIndicators)
+                RunStop(CType(oObject, INSStops), oDP, oIndicators, oPlot)
         End Select
+        oGraphs.Print(oDP)
         Return 0
     End Function
 
-    Private Sub RunSystem(ByVal oSystem As IOTSystem, ByVal oDP As CBarsDP, ByVal oIndicators As CIndicatorLibBase)
+    Private Sub RunSystem(ByVal oSystem As IOTSystem, ByVal oDP As CBarsDP, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotExBase)
         Dim oSignals As New OSUtility.CSignals()
-        Dim oPlot As New CPlotRecorder()
 
         oSystem.CreateSignals(0, oDP.NumRec - 1, oDP, oSignals, oIndicators)
         Console.WriteLine("CreateSignals: {0} signals", oSignals.NumberOfSignals)
@@ -139,14 +145,12 @@ Public Module Program
 
         oSystem.CreatePlot(oDP, New OSUtility.CSignals(), oIndicators, oPlot)
         Console.WriteLine("CreatePlot:")
-        oPlot.Print(oDP)
     End Sub
 
-    Private Sub RunIndicator(ByVal oIndicator As INSIndicator, ByVal oDP As CBarsDP, ByVal oIndicators As CIndicatorLibBase)
+    Private Sub RunIndicator(ByVal oIndicator As INSIndicator, ByVal oDP As CBarsDP, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotExBase)
         Dim afLong() As Single = Nothing
         Dim afShort() As Single = Nothing
         Dim bSeparate As Boolean
-        Dim oPlot As New CPlotRecorder()
 
         If oIndicator.GetEntryFilterData(oDP, oIndicators, afLong, afShort, bSeparate) Then
             Console.WriteLine("GetEntryFilterData: " & If(bSeparate, "long, short", "one array for long and short"))
@@ -159,7 +163,6 @@ Public Module Program
 
         oIndicator.Plot(oDP, oIndicators, oPlot, Nothing)
         Console.WriteLine("Plot:")
-        oPlot.Print(oDP)
     End Sub
 
     ''' <summary>
@@ -167,11 +170,10 @@ Public Module Program
     ''' finds opens a trade the other way on the next bar. Each entry gets one CalculateExit that may
     ''' run to the last bar; the trades then go to CSignals for the stop's Plot.
     ''' </summary>
-    Private Sub RunStop(ByVal oStop As INSStops, ByVal oDP As CBarsDP, ByVal oIndicators As CIndicatorLibBase)
+    Private Sub RunStop(ByVal oStop As INSStops, ByVal oDP As CBarsDP, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotExBase)
         Dim anLongAdvisor(oDP.NumRec - 1) As Short
         Dim anShortAdvisor(oDP.NumRec - 1) As Short
         Dim oSignals As New OSUtility.CSignals()
-        Dim oPlot As New CPlotRecorder()
         Dim nEntry As Integer = STOP_FIRST_ENTRY
         Dim bLong As Boolean = True
 
@@ -195,7 +197,6 @@ Public Module Program
 
         oStop.Plot(oDP, oSignals, oIndicators, oPlot, anLongAdvisor, anShortAdvisor)
         Console.WriteLine("Plot:")
-        oPlot.Print(oDP)
     End Sub
 
     Private Sub PrintSignals(ByVal oSignals As CSignalsExBase, ByVal oDP As CBarsDP)
