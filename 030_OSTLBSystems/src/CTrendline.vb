@@ -1502,7 +1502,7 @@ ReportResults:
             ' Section to initialize the pivots tables before use.
             '
             Dim fMultiply() As Single = {1.0}
-            Dim inputIndicatorObject As COTDPBase = TryCast(oDP, COTDPBase)
+            Dim inputIndicatorObject As COTDPBase = DirectCast(oDP, COTDPBase)
             If Not bIsIndicator Then
                 inputIndicatorObject.UpdateCalculations(0)
                 oImmArray = inputIndicatorObject.GetDPCalculation(enuDPCalculationType.enuDPCalculationTypePivotPoints, nTerm, fMultiply)

@@ -9,6 +9,16 @@ Imports System.Windows.Forms
 Public NotInheritable Class CBollingerBands
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceEnvelope)
+        Call InitializeDescription("Bollinger Bands", "BOL", "Bollinger bands: moving average with bands at a number of standard deviations")
+        Call InitializeDisplaySettings(3, New String() {"Upper", "Middle", "Lower"}, New Color() {Color.Red, Color.Blue, Color.Green})
+        Call InitializeParameters(2, New String() {"Periods", "Std. Dev."}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat}, New Single() {20, 1.96F})
+        Call InitializeParameterDisplaySettings(New Single() {2, 0.5F}, New Single() {200, 5})
+        Call InitializeOptimization(New Single() {2, 0.5F}, New Single() {200, 5}, New Single() {1, 0.25F}, New Boolean() {True, False})
+    End Sub
+
     '-------------------------------------------------------------------------------
     'Bollinger Bands
     'Input Parameters:

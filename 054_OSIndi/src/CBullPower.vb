@@ -10,6 +10,16 @@ Imports System.Windows.Forms
 Public NotInheritable Class CBullPower
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
+        Call InitializeDescription("Bull Power", "BULL", "High minus an exponential moving average")
+        Call InitializeDisplaySettings(1, New String() {"Bull"}, New Color() {Color.Blue})
+        Call InitializeParameters(1, New String() {"Number of Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {13})
+        Call InitializeParameterDisplaySettings(New Single() {1}, New Single() {200})
+        Call InitializeOptimization(New Single() {1}, New Single() {200}, New Single() {1}, New Boolean() {True})
+    End Sub
+
     '-------------------------------------------------------------------------------
     'Bull Power
     ' Detailed description of Bull Power can be found in the

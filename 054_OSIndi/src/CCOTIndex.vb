@@ -11,6 +11,16 @@ Imports EldeLin
 Public NotInheritable Class CCOTIndex
     Inherits EldeLin.CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeOscillator)
+        Call InitializeDescription("COT Index", "COT_INDEX", "Commitments of traders basis scaled to 0-100 over the periods")
+        Call InitializeDisplaySettings(1, New String() {"COT Index"}, New Color() {Color.Blue})
+        Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {26})
+        Call InitializeParameterDisplaySettings(New Single() {1}, New Single() {200})
+        Call InitializeOptimization(New Single() {1}, New Single() {200}, New Single() {1}, New Boolean() {True})
+    End Sub
+
     ''' <summary>
     ''' Sentinels that start the minimum high and the maximum low, so the first real basis
     ''' replaces both.

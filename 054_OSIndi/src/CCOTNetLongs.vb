@@ -8,6 +8,14 @@ Imports EldeLin
 Public NotInheritable Class CCOTNetLongs
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeCustomFilter)
+        Call InitializeDescription("COT Net Longs", "COT_NET", "Commitments of traders net longs")
+        Call InitializeDisplaySettings(3, New String() {"Commercial", "Non-Commercial", "Unreportable"}, New Color() {Color.Blue, Color.Red, Color.Green})
+        Call InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
+
     ''' <summary>
     ''' Only the commercial series becomes the entry filter. The other two series and the scale
     ''' arrays are fetched and then dropped.

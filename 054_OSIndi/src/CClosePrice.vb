@@ -11,6 +11,14 @@ Imports OSUtility
 Public NotInheritable Class CClosePrice
     Inherits EldeLin.CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
+        Call InitializeDescription("Close Price", "CLOSE", "Closing price of each bar")
+        Call InitializeDisplaySettings(1, New String() {"Close"}, New Color() {Color.Blue})
+        Call InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
+
     Public Overrides Sub Plot(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotExBase, ByVal oSignals As CVoteLineBase)
         Dim sNativeInfo As String = String.Empty
 

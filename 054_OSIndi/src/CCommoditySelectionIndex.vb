@@ -12,6 +12,16 @@ Imports EldeLin
 Public NotInheritable Class CCommoditySelectionIndex
     Inherits EldeLin.CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeLevel)
+        Call InitializeDescription("Commodity Selection Index", "CSI", "Commodity selection index from margin and price factor")
+        Call InitializeDisplaySettings(1, New String() {"CSI"}, New Color() {Color.Blue})
+        Call InitializeParameters(2, New String() {"Periods", "Commission"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat}, New Single() {14, 0})
+        Call InitializeParameterDisplaySettings(New Single() {1, 0}, New Single() {200, 100})
+        Call InitializeOptimization(New Single() {1, 0}, New Single() {200, 100}, New Single() {1, 5}, New Boolean() {True, False})
+    End Sub
+
     ''' <summary>
     ''' Indexes into mafParamValue. Periods is stored as a Single and converted with CInt only
     ''' when it is passed to the calculation.

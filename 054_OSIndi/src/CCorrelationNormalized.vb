@@ -12,6 +12,17 @@ Imports OSUtility
 Public NotInheritable Class CCorrelationNormalized
     Inherits EldeLin.CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeOscillator)
+        Call InitializeDescription("Normalized Correlation", "CORRNORM", "Normalized correlation of the closes with a reference symbol")
+        Call InitializeDisplaySettings(1, New String() {"CORRNORM"}, New Color() {Color.Blue})
+        Call InitializeParameters(2, New String() {"Periods", "Reference Symbol"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeString}, New Single() {20, 0})
+        Call InitializeParametersString(1, New Integer() {1}, New String() {"SPY"})
+        Call InitializeParameterDisplaySettings(New Single() {2, 0}, New Single() {200, 0})
+        Call InitializeOptimization(New Single() {2, 0}, New Single() {200, 0}, New Single() {1, 0}, New Boolean() {True, False})
+    End Sub
+
     Public Overrides Function ValidParameters(ByRef sErrorDescription As String) As Boolean
         Dim sNativeInfo As String = String.Empty
 

@@ -6,6 +6,16 @@ Imports EldeLin
 Public NotInheritable Class CDetrendedPriceOscillator
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
+        Call InitializeDescription("Detrended Price Oscillator", "DPO", "Detrended price oscillator of closing prices")
+        Call InitializeDisplaySettings(1, New String() {"DPO"}, New Color() {Color.Blue})
+        Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {20})
+        Call InitializeParameterDisplaySettings(New Single() {1}, New Single() {200})
+        Call InitializeOptimization(New Single() {1}, New Single() {200}, New Single() {1}, New Boolean() {True})
+    End Sub
+
     Public Overrides Sub Plot(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotExBase, ByVal oSignals As CVoteLineBase)
         Dim sNativeStackInfo As String = String.Empty
 

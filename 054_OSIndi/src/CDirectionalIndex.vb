@@ -7,6 +7,16 @@ Imports EldeLin
 Public Class CDirectionalIndexMinus
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeOscillator)
+        Call InitializeDescription("Directional Index Minus", "DI_MINUS", "Minus directional index")
+        Call InitializeDisplaySettings(1, New String() {"-DI"}, New Color() {Color.Red})
+        Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {14})
+        Call InitializeParameterDisplaySettings(New Single() {2}, New Single() {200})
+        Call InitializeOptimization(New Single() {2}, New Single() {200}, New Single() {1}, New Boolean() {True})
+    End Sub
+
     Public Overrides Function ValidParameters(ByRef sErrorDescription As String) As Boolean
         Dim sNativeStackInfo As String = String.Empty
 
@@ -86,6 +96,16 @@ End Class
 ''' </summary>
 Public Class CDirectionalIndexPlus
     Inherits CIndicatorBase
+
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeOscillator)
+        Call InitializeDescription("Directional Index Plus", "DI_PLUS", "Plus directional index")
+        Call InitializeDisplaySettings(1, New String() {"+DI"}, New Color() {Color.Green})
+        Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {14})
+        Call InitializeParameterDisplaySettings(New Single() {2}, New Single() {200})
+        Call InitializeOptimization(New Single() {2}, New Single() {200}, New Single() {1}, New Boolean() {True})
+    End Sub
 
     Public Overrides Function ValidParameters(ByRef sErrorDescription As String) As Boolean
         Dim sNativeStackInfo As String = String.Empty

@@ -11,6 +11,16 @@ Imports System.Runtime.InteropServices
 ''' </summary>
 Public NotInheritable Class CDonchianChannels
     Inherits EldeLin.CIndicatorBase
+
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceEnvelope)
+        Call InitializeDescription("Donchian Channels", "DC", "Highest high and lowest low channel")
+        Call InitializeDisplaySettings(2, New String() {"Upper", "Lower"}, New Color() {Color.Red, Color.Green})
+        Call InitializeParameters(2, New String() {"Periods", "Offset"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, New Single() {20, 0})
+        Call InitializeParameterDisplaySettings(New Single() {2, 0}, New Single() {200, 20})
+        Call InitializeOptimization(New Single() {2, 0}, New Single() {200, 20}, New Single() {1, 1}, New Boolean() {True, False})
+    End Sub
 #Region "class constants"
     ''' <summary>
     ''' Indexes into mafParamValue: 0 is the period count, 1 is the offset passed through to the

@@ -12,6 +12,16 @@ Imports System.Runtime.InteropServices
 ''' </summary>
 Public NotInheritable Class CEaseofMovement
     Inherits EldeLin.CIndicatorBase
+
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
+        Call InitializeDescription("Ease of Movement", "EMV", "Ease of movement from high, low and volume")
+        Call InitializeDisplaySettings(1, New String() {"EMV"}, New Color() {Color.Blue})
+        Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {14})
+        Call InitializeParameterDisplaySettings(New Single() {1}, New Single() {200})
+        Call InitializeOptimization(New Single() {1}, New Single() {200}, New Single() {1}, New Boolean() {True})
+    End Sub
 #Region "Functions override"
     Public Overrides Sub Plot(ByVal oDP As EldeLin.CNSDPBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByVal oPlot As EldeLin.CSystemPlotExBase, ByVal oSignals As EldeLin.CVoteLineBase)
         Dim sSource As String = String.Empty

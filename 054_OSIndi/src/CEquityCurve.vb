@@ -10,6 +10,16 @@ Imports System.Runtime.InteropServices
 ''' </summary>
 Public NotInheritable Class CEquityCurve
     Inherits EldeLin.CIndicatorBase
+
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeLevel)
+        Call InitializeDescription("Equity Curve", "EQ", "Equity curve of the strategy orders")
+        Call InitializeDisplaySettings(1, New String() {"Equity"}, New Color() {Color.Blue})
+        Call InitializeParameters(4, New String() {"Opening Balance", "Commission", "Exit Slippage", "Entry Slippage"}, New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat}, New Single() {10000, 0, 0, 0})
+        Call InitializeParameterDisplaySettings(New Single() {1, 0, 0, 0}, New Single() {1000000, 100, 100, 100})
+        Call InitializeOptimization(New Single() {1, 0, 0, 0}, New Single() {1000000, 100, 100, 100}, New Single() {50000, 5, 5, 5}, New Boolean() {False, False, False, False})
+    End Sub
 #Region "Constants"
     Public Const FLT_FLOOR As Single = -1.0E+38F
     Public Const FLT_CEILING As Single = 1.0E+38F

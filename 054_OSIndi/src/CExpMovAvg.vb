@@ -10,6 +10,16 @@ Imports System.Runtime.InteropServices
 Public NotInheritable Class CExpMovAvg
     Inherits EldeLin.CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
+        Call InitializeDescription("Exponential Moving Average", "EMA", "Exponential moving average of closing prices")
+        Call InitializeDisplaySettings(1, New String() {"EMA"}, New Color() {Color.Blue})
+        Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {20})
+        Call InitializeParameterDisplaySettings(New Single() {1}, New Single() {200})
+        Call InitializeOptimization(New Single() {1}, New Single() {200}, New Single() {1}, New Boolean() {True})
+    End Sub
+
 #Region "Functions override"
     Public Overrides Sub Plot(ByVal oDP As EldeLin.CNSDPBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByVal oPlot As EldeLin.CSystemPlotExBase, ByVal oSignals As EldeLin.CVoteLineBase)
         Dim sSource As String = String.Empty

@@ -8,6 +8,16 @@ Imports OSUtility
 Public Class CFloorPivot
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
+        Call InitializeDescription("Floor Pivot", "FLOOR_PIV", "Floor trader pivot, resistance and support levels of the previous session")
+        Call InitializeDisplaySettings(11, New String() {"R1", "R2", "R3", "R4", "S1", "S2", "S3", "S4", "Pivot", "Bottom", "Top"}, New Color() {Color.Red, Color.Red, Color.Red, Color.Red, Color.Green, Color.Green, Color.Green, Color.Green, Color.Blue, Color.Gray, Color.Gray})
+        Call InitializeParameters(2, New String() {"Show Level", "Lagging"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, New Single() {6, 0})
+        Call InitializeParameterDisplaySettings(New Single() {-5, -1}, New Single() {6, 0})
+        Call InitializeOptimization(New Single() {-5, -1}, New Single() {6, 0}, New Single() {1, 1}, New Boolean() {False, False})
+    End Sub
+
     ''' <summary>
     ''' Open bar of the session before the one being processed, or -1 when none is known yet.
     ''' GetRange reads it, so Plot and GetEntryFilterData reset it before each pass and advance it

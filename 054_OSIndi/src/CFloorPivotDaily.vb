@@ -11,6 +11,16 @@ Imports EldeLin
 Public Class CFloorPivotDaily
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
+        Call InitializeDescription("Floor Pivot Daily", "FLOOR_PIVD", "Floor trader pivot, resistance and support levels of the previous period")
+        Call InitializeDisplaySettings(11, New String() {"R1", "R2", "R3", "R4", "S1", "S2", "S3", "S4", "Pivot", "Bottom", "Top"}, New Color() {Color.Red, Color.Red, Color.Red, Color.Red, Color.Green, Color.Green, Color.Green, Color.Green, Color.Blue, Color.Gray, Color.Gray})
+        Call InitializeParameters(3, New String() {"Show Level", "Lagging", "Period"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, New Single() {6, 0, 0})
+        Call InitializeParameterDisplaySettings(New Single() {-5, -1, 0}, New Single() {6, 0, 5})
+        Call InitializeOptimization(New Single() {-5, -1, 0}, New Single() {6, 0, 5}, New Single() {1, 1, 1}, New Boolean() {False, False, True})
+    End Sub
+
     ' 1.0.1 Totally rewrote the API (Added DP confirmation logic, Supports dynamic vs. stepwise data, and can support weekly/monthly/quarterly/yearly pivots)
 
     Protected mnPrevOpenBar As Integer

@@ -10,6 +10,14 @@ Public NotInheritable Class CForceIndex
 
   Inherits CIndicatorBase
 
+  Public Sub New()
+      MyBase.New()
+      Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
+      Call InitializeDescription("Force Index", "FORCE", "Force index of closing prices and volume")
+      Call InitializeDisplaySettings(1, New String() {"Force"}, New Color() {Color.Blue})
+      Call InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+  End Sub
+
   Public Overrides Sub Plot(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotExBase, ByVal oSignals As CVoteLineBase)
 
     Dim sNativeStack As String = String.Empty

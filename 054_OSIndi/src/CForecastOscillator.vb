@@ -10,6 +10,16 @@ Public Class CForecastOscillator
 
   Inherits CIndicatorBase
 
+  Public Sub New()
+      MyBase.New()
+      Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
+      Call InitializeDescription("Forecast Oscillator", "FOSC", "Forecast oscillator and time series forecast")
+      Call InitializeDisplaySettings(2, New String() {"FOSC", "TSF"}, New Color() {Color.Blue, Color.Red})
+      Call InitializeParameters(2, New String() {"Periods", "Weight"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, New Single() {14, 3})
+      Call InitializeParameterDisplaySettings(New Single() {2, 1}, New Single() {200, 50})
+      Call InitializeOptimization(New Single() {2, 1}, New Single() {200, 50}, New Single() {1, 1}, New Boolean() {True, True})
+  End Sub
+
   ''' <summary>
   ''' This is the lowest finite Single value.
   ''' </summary>

@@ -10,6 +10,16 @@ Public NotInheritable Class CGapCounter
 
   Inherits CIndicatorBase
 
+  Public Sub New()
+      MyBase.New()
+      Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeLevel)
+      Call InitializeDescription("Gap Counter", "GAPS", "Number of price gaps over the periods")
+      Call InitializeDisplaySettings(1, New String() {"Gaps"}, New Color() {Color.Blue})
+      Call InitializeParameters(5, New String() {"Periods", "Gap Size", "Price Unit", "ATR Periods", "Gap Method"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, New Single() {20, 1, 2, 14, 2})
+      Call InitializeParameterDisplaySettings(New Single() {1, 0, 1, 1, 0}, New Single() {200, 10, 3, 200, 2})
+      Call InitializeOptimization(New Single() {1, 0, 1, 1, 0}, New Single() {200, 10, 3, 200, 2}, New Single() {1, 0.5F, 1, 1, 1}, New Boolean() {True, False, False, True, False})
+  End Sub
+
   ''' <summary>
   ''' These values match the 0 to 2 range that ValidParameters enforces on parameter 4.
   ''' </summary>

@@ -9,6 +9,14 @@ Public NotInheritable Class CHighPrice
 
   Inherits CIndicatorBase
 
+  Public Sub New()
+      MyBase.New()
+      Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
+      Call InitializeDescription("High Price", "HIGH", "High price of each bar")
+      Call InitializeDisplaySettings(1, New String() {"High"}, New Color() {Color.Blue})
+      Call InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+  End Sub
+
   Public Overrides Sub Plot(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotExBase, ByVal oSignals As CVoteLineBase)
 
     Dim sNativeStack As String = String.Empty

@@ -10,6 +10,16 @@ Public NotInheritable Class CHighestVolume
 
   Inherits CIndicatorBase
 
+  Public Sub New()
+      MyBase.New()
+      Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeVolumeBased)
+      Call InitializeDescription("Highest Volume", "HVV", "Highest volume over the periods")
+      Call InitializeDisplaySettings(1, New String() {"HVV"}, New Color() {Color.Blue})
+      Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {20})
+      Call InitializeParameterDisplaySettings(New Single() {1}, New Single() {200})
+      Call InitializeOptimization(New Single() {1}, New Single() {200}, New Single() {1}, New Boolean() {True})
+  End Sub
+
   Public Overrides Sub Plot(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotExBase, ByVal oSignals As CVoteLineBase)
 
     Dim sNativeStack As String = String.Empty

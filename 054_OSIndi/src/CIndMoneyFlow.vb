@@ -7,6 +7,16 @@ Imports EldeLin
 Public Class CIndMoneyFlow
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeAccumulation)
+        Call InitializeDescription("Money Flow", "MF", "Money flow of closing prices and volume")
+        Call InitializeDisplaySettings(1, New String() {"MF"}, New Color() {Color.Blue})
+        Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {14})
+        Call InitializeParameterDisplaySettings(New Single() {1}, New Single() {200})
+        Call InitializeOptimization(New Single() {1}, New Single() {200}, New Single() {1}, New Boolean() {True})
+    End Sub
+
     ''' <summary>
     ''' Periods (parameter 0) must be above 0. The message is set only on rejection. When a filtered
     ''' exception is logged, the function returns its default of False.

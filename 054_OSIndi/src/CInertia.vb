@@ -14,6 +14,16 @@ Option Explicit On
 Public NotInheritable Class CInertia
     Inherits EldeLin.CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeOscillator)
+        Call InitializeDescription("Inertia", "INERTIA", "Relative volatility index smoothed by a moving average")
+        Call InitializeDisplaySettings(1, New String() {"Inertia"}, New Color() {Color.Blue})
+        Call InitializeParameters(3, New String() {"RVI Periods", "Standard Deviation Periods", "MovingAverage Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, New Single() {14, 10, 20})
+        Call InitializeParameterDisplaySettings(New Single() {2, 2, 1}, New Single() {100, 100, 200})
+        Call InitializeOptimization(New Single() {2, 2, 1}, New Single() {100, 100, 200}, New Single() {1, 1, 1}, New Boolean() {True, True, True})
+    End Sub
+
     ''' <summary>
     ''' Called to validate any parameters that have been changed by the user.
     ''' </summary>

@@ -5,6 +5,16 @@
 Public NotInheritable Class CKeltnerChannel
 	Inherits EldeLin.CIndicatorBase
 
+	Public Sub New()
+		MyBase.New()
+		Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceEnvelope)
+		Call InitializeDescription("Keltner Channel", "KLT", "Keltner channel upper and lower bands")
+		Call InitializeDisplaySettings(2, New String() {"Upper", "Lower"}, New Color() {Color.Red, Color.Green})
+		Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {20})
+		Call InitializeParameterDisplaySettings(New Single() {1}, New Single() {200})
+		Call InitializeOptimization(New Single() {1}, New Single() {200}, New Single() {1}, New Boolean() {True})
+	End Sub
+
 	Public Overrides Sub Plot(oDP As EldeLin.CNSDPBase, oIndicators As EldeLin.CIndicatorLibBase, oPlot As EldeLin.CSystemPlotExBase, oSignals As EldeLin.CVoteLineBase)
 		Dim strStackInfo As String = String.Empty
 		Try

@@ -12,6 +12,16 @@ Option Strict On
 Public NotInheritable Class CKeltnerChannelClassic
     Inherits EldeLin.CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceEnvelope)
+        Call InitializeDescription("Keltner Channel Classic", "KLTC", "Keltner channel from a moving average and an ATR width")
+        Call InitializeDisplaySettings(2, New String() {"Upper", "Lower"}, New Color() {Color.Red, Color.Green})
+        Call InitializeParameters(3, New String() {"Periods", "ATR Periods", "Width"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat}, New Single() {20, 10, 2})
+        Call InitializeParameterDisplaySettings(New Single() {1, 1, 0.5F}, New Single() {200, 200, 5})
+        Call InitializeOptimization(New Single() {1, 1, 0.5F}, New Single() {200, 200, 5}, New Single() {1, 1, 0.25F}, New Boolean() {True, True, False})
+    End Sub
+
 #Region " properties and methods "
     Public Overrides Sub Plot(ByVal oDP As EldeLin.CNSDPBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByVal oPlot As EldeLin.CSystemPlotExBase, ByVal oSignals As EldeLin.CVoteLineBase)
         Dim sNativeInfo As String = String.Empty

@@ -3,6 +3,16 @@
 ''' </summary>
 Public Class CKlingerOscillator
 	Inherits EldeLin.CIndicatorBase
+
+	Public Sub New()
+		MyBase.New()
+		Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
+		Call InitializeDescription("Klinger Oscillator", "KVO", "Klinger volume oscillator and its signal line")
+		Call InitializeDisplaySettings(2, New String() {"KVO", "Signal"}, New Color() {Color.Blue, Color.Red})
+		Call InitializeParameters(1, New String() {"Signal Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {13})
+		Call InitializeParameterDisplaySettings(New Single() {2}, New Single() {100})
+		Call InitializeOptimization(New Single() {2}, New Single() {100}, New Single() {1}, New Boolean() {True})
+	End Sub
 	''' <summary>
 	''' This value equals Single.MinValue.
 	''' </summary>

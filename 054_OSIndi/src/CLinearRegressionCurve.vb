@@ -3,6 +3,16 @@
 ''' </summary>
 Public NotInheritable Class CLinearRegressionCurve
 	Inherits EldeLin.CIndicatorBase
+
+	Public Sub New()
+		MyBase.New()
+		Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
+		Call InitializeDescription("Linear Regression Curve", "LNREG", "Linear regression curve of closing prices")
+		Call InitializeDisplaySettings(1, New String() {"LNREG"}, New Color() {Color.Blue})
+		Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {20})
+		Call InitializeParameterDisplaySettings(New Single() {2}, New Single() {200})
+		Call InitializeOptimization(New Single() {2}, New Single() {200}, New Single() {1}, New Boolean() {True})
+	End Sub
 	''' <summary>
 	''' This index names the same slot that mafParamValue(0) reads below.
 	''' </summary>

@@ -4,6 +4,16 @@
 Public NotInheritable Class CLinearRegressionLine
 	Inherits EldeLin.CIndicatorBase
 
+	Public Sub New()
+		MyBase.New()
+		Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeLevel)
+		Call InitializeDescription("Linear Regression Line", "LNREGL", "Linear regression line of closing prices")
+		Call InitializeDisplaySettings(1, New String() {"LNREGL"}, New Color() {Color.Blue})
+		Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {14})
+		Call InitializeParameterDisplaySettings(New Single() {2}, New Single() {200})
+		Call InitializeOptimization(New Single() {2}, New Single() {200}, New Single() {1}, New Boolean() {True})
+	End Sub
+
 	Public Overrides Function ValidParameters(ByRef sErrorDescription As String) As Boolean
 		Dim strStackInfo As String = String.Empty
 		Try

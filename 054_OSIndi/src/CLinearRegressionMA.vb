@@ -3,6 +3,16 @@
 ''' </summary>
 Public NotInheritable Class CLinearRegressionMA
 	Inherits EldeLin.CIndicatorBase
+
+	Public Sub New()
+		MyBase.New()
+		Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
+		Call InitializeDescription("Linear Regression Moving Average", "LRMA", "Moving average of a linear regression of closing prices")
+		Call InitializeDisplaySettings(1, New String() {"LRMA"}, New Color() {Color.Blue})
+		Call InitializeParameters(2, New String() {"Linear Regression Periods", "Moving Average Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, New Single() {14, 5})
+		Call InitializeParameterDisplaySettings(New Single() {2, 1}, New Single() {200, 200})
+		Call InitializeOptimization(New Single() {2, 1}, New Single() {200, 200}, New Single() {1, 1}, New Boolean() {True, True})
+	End Sub
 	''' <summary>
 	''' These indices name the two slots that mafParamValue(0) and mafParamValue(1) read below.
 	''' </summary>

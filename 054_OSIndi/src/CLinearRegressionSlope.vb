@@ -3,6 +3,16 @@
 ''' </summary>
 Public Class CLinearRegressionSlope
 	Inherits EldeLin.CIndicatorBase
+
+	Public Sub New()
+		MyBase.New()
+		Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
+		Call InitializeDescription("Linear Regression Slope", "LNREGS", "Slope of the linear regression of closing prices")
+		Call InitializeDisplaySettings(1, New String() {"Slope"}, New Color() {Color.Blue})
+		Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {14})
+		Call InitializeParameterDisplaySettings(New Single() {2}, New Single() {200})
+		Call InitializeOptimization(New Single() {2}, New Single() {200}, New Single() {1}, New Boolean() {True})
+	End Sub
 	Public Overrides Function ValidParameters(ByRef sErrorDescription As String) As Boolean
 		Dim strStackInfo As String = String.Empty
 		Try

@@ -10,6 +10,16 @@ Imports System.Runtime.InteropServices
 Public NotInheritable Class CLinearRegressionSlopeHist
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
+        Call InitializeDescription("Linear Regression Slope Histogram", "LNREGH", "Histogram of the linear regression slope against its moving averages")
+        Call InitializeDisplaySettings(1, New String() {"Histogram"}, New Color() {Color.Blue})
+        Call InitializeParameters(3, New String() {"Linear Regression Periods", "Moving Average Periods 1", "Moving Average Periods 2"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, New Single() {14, 1, 9})
+        Call InitializeParameterDisplaySettings(New Single() {2, 1, 2}, New Single() {200, 200, 200})
+        Call InitializeOptimization(New Single() {2, 1, 2}, New Single() {200, 200, 200}, New Single() {1, 1, 1}, New Boolean() {True, True, True})
+    End Sub
+
     ''' <summary>
     ''' These index mafParamValue; each check in ValidParameters and the calculation call read the
     ''' same slot.

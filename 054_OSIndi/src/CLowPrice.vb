@@ -10,6 +10,14 @@ Imports System.Runtime.InteropServices
 Public NotInheritable Class CLowPrice
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
+        Call InitializeDescription("Low Price", "LOW", "Low price of each bar")
+        Call InitializeDisplaySettings(1, New String() {"Low"}, New Color() {Color.Blue})
+        Call InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
+
 
 #Region "Exposed Methods"
 

@@ -11,6 +11,16 @@ Imports System.Runtime.InteropServices
 Public NotInheritable Class CLowestLow
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
+        Call InitializeDescription("Lowest Low", "LLV", "Lowest low over the periods")
+        Call InitializeDisplaySettings(1, New String() {"LLV"}, New Color() {Color.Blue})
+        Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {20})
+        Call InitializeParameterDisplaySettings(New Single() {1}, New Single() {200})
+        Call InitializeOptimization(New Single() {1}, New Single() {200}, New Single() {1}, New Boolean() {True})
+    End Sub
+
 
 #Region "Exposed Methods"
 

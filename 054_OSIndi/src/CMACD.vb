@@ -10,6 +10,16 @@ Imports System.Runtime.InteropServices
 Public NotInheritable Class CMACD
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
+        Call InitializeDescription("MACD", "MACD", "Moving average convergence divergence with a 9 period trigger line")
+        Call InitializeDisplaySettings(2, New String() {"MACD", "Trigger"}, New Color() {Color.Blue, Color.Red})
+        Call InitializeParameters(2, New String() {"Short Periods", "Long Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, New Single() {12, 26})
+        Call InitializeParameterDisplaySettings(New Single() {1, 2}, New Single() {100, 200})
+        Call InitializeOptimization(New Single() {1, 2}, New Single() {100, 200}, New Single() {1, 1}, New Boolean() {True, True})
+    End Sub
+
 
 #Region "Exposed Methods"
 

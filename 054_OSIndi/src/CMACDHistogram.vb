@@ -10,6 +10,16 @@ Imports System.Runtime.InteropServices
 Public NotInheritable Class CMACDHistogram
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
+        Call InitializeDescription("MACD Histogram", "MACDH", "MACD minus its trigger line")
+        Call InitializeDisplaySettings(1, New String() {"Histogram"}, New Color() {Color.Blue})
+        Call InitializeParameters(3, New String() {"Short Periods", "Long Periods", "Trigger Line Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, New Single() {12, 26, 9})
+        Call InitializeParameterDisplaySettings(New Single() {2, 2, 2}, New Single() {100, 200, 50})
+        Call InitializeOptimization(New Single() {2, 2, 2}, New Single() {100, 200, 50}, New Single() {1, 1, 1}, New Boolean() {True, True, True})
+    End Sub
+
 
 #Region "Exposed Methods"
 

@@ -9,6 +9,16 @@ Imports System.Runtime.InteropServices
 Public NotInheritable Class CMACrossoverCount
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeLevel)
+        Call InitializeDescription("Moving Average Crossover Count", "MACC", "Number of price crossings of a moving average within the lookback")
+        Call InitializeDisplaySettings(1, New String() {"MACC"}, New Color() {Color.Blue})
+        Call InitializeParameters(2, New String() {"Periods", "Lookback"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, New Single() {20, 20})
+        Call InitializeParameterDisplaySettings(New Single() {2, 2}, New Single() {200, 200})
+        Call InitializeOptimization(New Single() {2, 2}, New Single() {200, 200}, New Single() {1, 1}, New Boolean() {True, True})
+    End Sub
+
 
 #Region "Exposed Methods"
 

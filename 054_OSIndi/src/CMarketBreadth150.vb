@@ -7,6 +7,10 @@ Imports System.Runtime.InteropServices
 Public Class CMarketBreadth150
     Inherits CMarketBreadthBase
 
+    Public Sub New()
+        MyBase.New(CIndicatorLibBase.enuMarketBreadthIndicator.enuAbove150MA, "Market Breadth Above 150 MA", "MB_150MA")
+    End Sub
+
 #Region "Exposed Methods"
 
     Public Overrides Sub PlotScale(ByVal oPlot As CSystemPlotBase, afMinIndicator() As Single, afMaxIndicator() As Single)

@@ -8,6 +8,10 @@ Imports EldeLin.CIndicatorLibBase
 Public Class CMarketBreadth200
 	Inherits CMarketBreadthBase
 
+	Public Sub New()
+		MyBase.New(CIndicatorLibBase.enuMarketBreadthIndicator.enuAbove200MA, "Market Breadth Above 200 MA", "MB_200MA")
+	End Sub
+
 #Region "Plot"
 	''' <summary>
 	''' False as the sixth argument, as in the other 0 to 100 classes.

@@ -8,6 +8,10 @@ Imports EldeLin.CIndicatorLibBase
 Public Class CMarketBreadth50
 	Inherits CMarketBreadthBase
 
+	Public Sub New()
+		MyBase.New(CIndicatorLibBase.enuMarketBreadthIndicator.enuAbove50MA, "Market Breadth Above 50 MA", "MB_50MA")
+	End Sub
+
 #Region "Plot"
 	''' <summary>
 	''' False as the sixth argument, as in the other 0 to 100 classes.

@@ -9,6 +9,10 @@ Imports EldeLin.CIndicatorLibBase
 Public Class CMarketBreadthARMS
 	Inherits CMarketBreadthBase
 
+	Public Sub New()
+		MyBase.New(CIndicatorLibBase.enuMarketBreadthIndicator.enuTRIN, "Market Breadth ARMS Index", "MB_TRIN")
+	End Sub
+
 #Region "Plot"
 	''' <summary>
 	''' Unlike the 0 to 100 breadth classes, which pass False as the sixth argument, this passes

@@ -8,6 +8,10 @@ Imports EldeLin.CIndicatorLibBase
 Public Class CMarketBreadthBPI
 	Inherits CMarketBreadthBase
 
+	Public Sub New()
+		MyBase.New(CIndicatorLibBase.enuMarketBreadthIndicator.enuBullishPercentIndex, "Bullish Percent Index", "MB_BPI")
+	End Sub
+
 #Region "Plot"
 	''' <summary>
 	''' False as the sixth argument, as in the other 0 to 100 classes.

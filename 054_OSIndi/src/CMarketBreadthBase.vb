@@ -17,6 +17,22 @@ Public MustInherit Class CMarketBreadthBase
 
 #End Region
 
+	''' <summary>
+	''' Every breadth indicator takes the exchange (slot 0) and the smoothing periods (slot 1).
+	''' </summary>
+	Protected Sub New(ByVal nIndicator As CIndicatorLibBase.enuMarketBreadthIndicator, ByVal sName As String, ByVal sShortName As String)
+		MyBase.New()
+		mnMarketBreadthIndicator = nIndicator
+		mbAllExchanges = True
+		mbSmoothIt = True
+		Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeCustomFilter)
+		Call InitializeDescription(sName, sShortName, sName)
+		Call InitializeDisplaySettings(1, New String() {sShortName}, New Color() {Color.Blue})
+		Call InitializeParameters(2, New String() {"Exchange", "Periods"}, New enuParamType() {enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeInteger}, New Single() {0, 1})
+		Call InitializeParameterDisplaySettings(New Single() {0, 1}, New Single() {3, 200}, Nothing, New Integer() {4, 0}, New Integer()() {New Integer() {0, 1, 2, 3}, Nothing}, New String()() {New String() {"Global", "NYSE", "NASDAQ", "AMEX"}, Nothing})
+		Call InitializeOptimization(New Single() {0, 1}, New Single() {3, 200}, New Single() {1, 1}, New Boolean() {False, True})
+	End Sub
+
 #Region "Options"
 	''' <summary>
 	''' Periods are checked only when smoothing is on, and the slot read here must match the one

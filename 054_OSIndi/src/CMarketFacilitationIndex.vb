@@ -15,6 +15,14 @@ Imports EldeLin.modGlobals
 Public NotInheritable Class CMarketFacilitationIndex
 	Inherits CIndicatorBase
 
+	Public Sub New()
+		MyBase.New()
+		Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeLevel)
+		Call InitializeDescription("Market Facilitation Index", "MAFI", "Range per unit of volume")
+		Call InitializeDisplaySettings(1, New String() {"MAFI"}, New Color() {Color.Blue})
+		Call InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+	End Sub
+
 #Region "Options"
 	''' <summary>
 	''' No parameter is read, so every setting passes.

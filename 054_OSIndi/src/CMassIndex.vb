@@ -7,6 +7,16 @@ Imports EldeLin
 Public NotInheritable Class CMassIndex
     Inherits EldeLin.CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeOscillator)
+        Call InitializeDescription("Mass Index", "MASSI", "Mass index of high and low prices")
+        Call InitializeDisplaySettings(1, New String() {"MASSI"}, New Color() {Color.Blue})
+        Call InitializeParameters(2, New String() {"Moving Average Periods", "Mass Index Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, New Single() {9, 25})
+        Call InitializeParameterDisplaySettings(New Single() {2, 2}, New Single() {100, 200})
+        Call InitializeOptimization(New Single() {2, 2}, New Single() {100, 200}, New Single() {1, 1}, New Boolean() {True, True})
+    End Sub
+
     Private Const mnPARAM_MA_PERIODS As Integer = 0
     Private Const mnPARAM_MI_PERIODS As Integer = 1
 

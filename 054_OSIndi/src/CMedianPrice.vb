@@ -7,6 +7,14 @@ Imports EldeLin
 Public NotInheritable Class CMedianPrice
     Inherits EldeLin.CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
+        Call InitializeDescription("Median Price", "MP", "Median of high and low")
+        Call InitializeDisplaySettings(1, New String() {"MP"}, New Color() {Color.Blue})
+        Call InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
+
     Public Overrides Sub Plot(ByVal oDP As EldeLin.CNSDPBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByVal oPlot As EldeLin.CSystemPlotExBase, ByVal oSignals As EldeLin.CVoteLineBase)
 
         Const sPROCEDURE As String = "CMedianPrice.Plot"

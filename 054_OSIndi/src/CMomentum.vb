@@ -6,6 +6,16 @@ Imports EldeLin
 Public NotInheritable Class CMomentum
     Inherits EldeLin.CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeOscillator)
+        Call InitializeDescription("Momentum", "MOM", "Momentum of closing prices")
+        Call InitializeDisplaySettings(1, New String() {"MOM"}, New Color() {Color.Blue})
+        Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {10})
+        Call InitializeParameterDisplaySettings(New Single() {2}, New Single() {200})
+        Call InitializeOptimization(New Single() {2}, New Single() {200}, New Single() {1}, New Boolean() {True})
+    End Sub
+
     Private Const mnPARAM_PERIODS As Integer = 0
 
     Public Overrides Sub Plot(ByVal oDP As EldeLin.CNSDPBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByVal oPlot As EldeLin.CSystemPlotExBase, ByVal oSignals As EldeLin.CVoteLineBase)

@@ -7,6 +7,16 @@ Imports EldeLin
 Public NotInheritable Class CMovingAverageAdaptive
     Inherits EldeLin.CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
+        Call InitializeDescription("Adaptive Moving Average", "AMA", "Adaptive moving average tuned by efficiency, fast and slow periods")
+        Call InitializeDisplaySettings(1, New String() {"AMA"}, New Color() {Color.Blue})
+        Call InitializeParameters(4, New String() {"Price Field", "Efficiency Periods", "Fast Periods", "Slow Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, New Single() {3, 10, 2, 30})
+        Call InitializeParameterDisplaySettings(New Single() {0, 2, 2, 2}, New Single() {3, 100, 50, 200})
+        Call InitializeOptimization(New Single() {0, 2, 2, 2}, New Single() {3, 100, 50, 200}, New Single() {1, 1, 1, 1}, New Boolean() {False, True, True, True})
+    End Sub
+
     ''' <summary>
     ''' These are parameter positions. The library call takes fast, slow, efficiency, which is not
     ''' this index order.

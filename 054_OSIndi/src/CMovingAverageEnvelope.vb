@@ -10,6 +10,16 @@ Imports EldeLin.modOTError
 Public NotInheritable Class CMovingAverageEnvelope
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceEnvelope)
+        Call InitializeDescription("Moving Average Envelope", "MAENV", "Envelope a percentage above and below moving averages of two price fields")
+        Call InitializeDisplaySettings(2, New String() {"Upper", "Lower"}, New Color() {Color.Red, Color.Green})
+        Call InitializeParameters(6, New String() {"High Field", "Low Field", "Periods", "Percent Above", "Percent Below", "Offset"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger}, New Single() {1, 2, 20, 2.5F, 2.5F, 0})
+        Call InitializeParameterDisplaySettings(New Single() {0, 0, 2, 0, 0, -22}, New Single() {3, 3, 200, 20, 20, 22})
+        Call InitializeOptimization(New Single() {0, 0, 2, 0, 0, -22}, New Single() {3, 3, 200, 20, 20, 22}, New Single() {1, 1, 1, 1, 1, 1}, New Boolean() {False, False, True, False, False, False})
+    End Sub
+
     ''' <summary>
     ''' These values match the numbers ValidParameters accepts for the high and low field
     ''' parameters.

@@ -7,6 +7,14 @@ Imports EldeLin.modOTError
 Public NotInheritable Class CNegVolIndex
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeAccumulation)
+        Call InitializeDescription("Negative Volume Index", "NVI", "Negative volume index")
+        Call InitializeDisplaySettings(1, New String() {"NVI"}, New Color() {Color.Blue})
+        Call InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
+
     Public Overrides Sub Plot(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotExBase, ByVal oSignals As CVoteLineBase)
 
         Const sPROCEDURE_NAME As String = "CNegVolIndex.Plot"

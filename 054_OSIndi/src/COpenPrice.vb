@@ -8,6 +8,14 @@ Imports EldeLin.modOTError
 Public NotInheritable Class COpenPrice
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
+        Call InitializeDescription("Open Price", "OPEN", "Opening price of each bar")
+        Call InitializeDisplaySettings(1, New String() {"Open"}, New Color() {Color.Blue})
+        Call InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
+
     Public Overrides Sub Plot(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotExBase, ByVal oSignals As CVoteLineBase)
 
         Const sPROCEDURE_NAME As String = "COpenPrice.Plot"

@@ -8,6 +8,14 @@ Imports EldeLin
 ''' </summary>
 Public Class CPairTrader
     Inherits CIndicatorBase
+
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeCustomFilter)
+        Call InitializeDescription("Pair Trader", "PAIR", "Both legs of a pair trading series")
+        Call InitializeDisplaySettings(2, New String() {"Leg 1", "Leg 2"}, New Color() {Color.Blue, Color.Red})
+        Call InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
     ''' <summary>
     ''' Plot stores the provider here and PlotEx reads it, so PlotEx depends on Plot having set it
     ''' first.

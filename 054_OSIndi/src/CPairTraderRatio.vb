@@ -12,6 +12,14 @@ Imports EldeLin.CIndicatorBase
 Public Class CPairTraderRatio
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeCustomFilter)
+        Call InitializeDescription("Pair Trader Ratio", "PAIRRATIO", "Ratio of the legs of a pair trading series")
+        Call InitializeDisplaySettings(1, New String() {"Ratio"}, New Color() {Color.Blue})
+        Call InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
+
     Private moDp1 As IOTDP
     Private moDp2 As IOTDP
     Private moDP As IOTDP

@@ -6,6 +6,16 @@ Imports OSUtility
 Partial Public NotInheritable Class CPointAndFigure
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeCustomFilter)
+        Call InitializeDescription("Point and Figure", "PNF", "Point and figure columns")
+        Call InitializeDisplaySettings(1, New String() {"P&F"}, New Color() {Color.Blue})
+        Call InitializeParameters(4, New String() {"Price Type", "Box Size", "Reversal", "Plot Type"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, New Single() {1, 1, 3, 0})
+        Call InitializeParameterDisplaySettings(New Single() {1, 0.25F, 1, 0}, New Single() {3, 5, 10, 2})
+        Call InitializeOptimization(New Single() {1, 0.25F, 1, 0}, New Single() {3, 5, 10, 2}, New Single() {1, 0.25F, 1, 1}, New Boolean() {False, False, False, False})
+    End Sub
+
     ''' <summary>
     ''' Indexes into CPNFColumn.anBox: element 1 holds the column's highest box number, element 0
     ''' its lowest.

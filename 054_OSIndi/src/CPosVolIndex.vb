@@ -6,6 +6,14 @@ Imports OSUtility
 Public NotInheritable Class CPosVolIndex
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeAccumulation)
+        Call InitializeDescription("Positive Volume Index", "PVI", "Positive volume index")
+        Call InitializeDisplaySettings(1, New String() {"PVI"}, New Color() {Color.Blue})
+        Call InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
+
     Public Overrides Sub Plot(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotExBase, ByVal oSignals As CVoteLineBase)
 
         Const sPROCEDURE As String = "Plot()"

@@ -6,6 +6,16 @@ Imports OSUtility
 Public NotInheritable Class CPriceEnvelopes
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceEnvelope)
+        Call InitializeDescription("Price Envelopes", "TB", "Envelopes a percentage above and below the moving average")
+        Call InitializeDisplaySettings(2, New String() {"Upper", "Lower"}, New Color() {Color.Red, Color.Green})
+        Call InitializeParameters(2, New String() {"Periods", "Percent"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat}, New Single() {20, 2.5F})
+        Call InitializeParameterDisplaySettings(New Single() {2, 0.1F}, New Single() {200, 20})
+        Call InitializeOptimization(New Single() {2, 0.1F}, New Single() {200, 20}, New Single() {1, 1}, New Boolean() {True, False})
+    End Sub
+
     'PARAMETER CONSTANTS
     Private Const mnPARAM_PERIODS As Integer = 0
     Private Const mnPARAM_PERCENT As Integer = 1

@@ -6,6 +6,16 @@ Imports OSUtility
 Public NotInheritable Class CPriceOscillator
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
+        Call InitializeDescription("Price Oscillator", "PRO", "Difference of a short and a long moving average")
+        Call InitializeDisplaySettings(1, New String() {"PRO"}, New Color() {Color.Blue})
+        Call InitializeParameters(2, New String() {"Short Periods", "Long Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, New Single() {12, 26})
+        Call InitializeParameterDisplaySettings(New Single() {1, 1}, New Single() {100, 200})
+        Call InitializeOptimization(New Single() {1, 1}, New Single() {100, 200}, New Single() {1, 1}, New Boolean() {True, True})
+    End Sub
+
     Public Overrides Sub Plot(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotExBase, ByVal oSignals As CVoteLineBase)
 
         Const sPROCEDURE As String = "Plot()"

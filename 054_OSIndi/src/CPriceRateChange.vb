@@ -16,6 +16,16 @@ Public NotInheritable Class CPriceRateChange
 
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
+        Call InitializeDescription("Price Rate of Change", "ROC", "Percentage change of closing prices")
+        Call InitializeDisplaySettings(1, New String() {"ROC"}, New Color() {Color.Blue})
+        Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {12})
+        Call InitializeParameterDisplaySettings(New Single() {1}, New Single() {200})
+        Call InitializeOptimization(New Single() {1}, New Single() {200}, New Single() {1}, New Boolean() {True})
+    End Sub
+
 #Region " Methods "
 
 #Region " Public "

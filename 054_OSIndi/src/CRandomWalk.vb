@@ -19,6 +19,16 @@ Public NotInheritable Class CRandomWalk
 
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
+        Call InitializeDescription("Random Walk Index", "RWI", "Random walk index of highs and lows")
+        Call InitializeDisplaySettings(2, New String() {"RWI High", "RWI Low"}, New Color() {Color.Green, Color.Red})
+        Call InitializeParameters(2, New String() {"Min Periods", "Max Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, New Single() {2, 14})
+        Call InitializeParameterDisplaySettings(New Single() {2, 2}, New Single() {50, 200})
+        Call InitializeOptimization(New Single() {2, 2}, New Single() {50, 200}, New Single() {1, 1}, New Boolean() {True, True})
+    End Sub
+
 #Region "Constants"
 
     'Parameter enumerations.

@@ -16,6 +16,16 @@ Public NotInheritable Class CRelStrengthIndex
 
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeOscillator)
+        Call InitializeDescription("Relative Strength Index", "RSI", "Relative strength index of closing prices")
+        Call InitializeDisplaySettings(1, New String() {"RSI"}, New Color() {Color.Blue})
+        Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {14})
+        Call InitializeParameterDisplaySettings(New Single() {2}, New Single() {200})
+        Call InitializeOptimization(New Single() {2}, New Single() {200}, New Single() {1}, New Boolean() {True})
+    End Sub
+
 #Region " Methods "
 
 #Region " Public "

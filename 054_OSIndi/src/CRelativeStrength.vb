@@ -18,6 +18,17 @@ Public NotInheritable Class CRelativeStrength
 
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
+        Call InitializeDescription("Relative Strength", "RS", "Relative strength of the symbol compared with another symbol")
+        Call InitializeDisplaySettings(1, New String() {"RS"}, New Color() {Color.Blue})
+        Call InitializeParameters(3, New String() {"Period", "Symbol", "Unit"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeString, enuParamType.enuParamTypeInteger}, New Single() {20, 0, 1})
+        Call InitializeParametersString(1, New Integer() {1}, New String() {"SPY"})
+        Call InitializeParameterDisplaySettings(New Single() {3, 0, 1}, New Single() {100, 0, 2})
+        Call InitializeOptimization(New Single() {3, 0, 1}, New Single() {100, 0, 2}, New Single() {1, 0, 1}, New Boolean() {True, False, False})
+    End Sub
+
 #Region "Constants"
 
     'Parameter enumerations.

@@ -16,6 +16,16 @@ Public NotInheritable Class CRelativeVolatilityIndex
 
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeOscillator)
+        Call InitializeDescription("Relative Volatility Index", "RVI", "Relative volatility index of closing prices")
+        Call InitializeDisplaySettings(1, New String() {"RVI"}, New Color() {Color.Blue})
+        Call InitializeParameters(2, New String() {"Periods", "Standard Deviation Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, New Single() {14, 10})
+        Call InitializeParameterDisplaySettings(New Single() {2, 2}, New Single() {200, 100})
+        Call InitializeOptimization(New Single() {2, 2}, New Single() {200, 100}, New Single() {1, 1}, New Boolean() {True, True})
+    End Sub
+
 #Region " Methods "
 
 #Region " Public "

@@ -10,6 +10,14 @@ Imports EldeLin
 ''' </summary>
 Public NotInheritable Class CRunningAveragePrice
     Inherits CIndicatorBase
+
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeLevel)
+        Call InitializeDescription("Running Average Price", "RAP", "Running average of closing prices")
+        Call InitializeDisplaySettings(1, New String() {"RAP"}, New Color() {Color.Blue})
+        Call InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
     '
     ' ValidParameters: Return true if we have a valid setup, false otherwise
     '

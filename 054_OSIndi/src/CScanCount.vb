@@ -13,6 +13,17 @@ Imports OSUtility
 ''' </summary>
 Public NotInheritable Class CScanCount
     Inherits CIndicatorBase
+
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeCustomFilter)
+        Call InitializeDescription("Scan Count", "SCAN_COUNT", "Number of symbols the saved scan matched per day")
+        Call InitializeDisplaySettings(1, New String() {"Count"}, New Color() {Color.Blue})
+        Call InitializeParameters(2, New String() {"Scan", "Period"}, New enuParamType() {enuParamType.enuParamTypeString, enuParamType.enuParamTypeInteger}, New Single() {0, 20})
+        Call InitializeParametersString(1, New Integer() {0}, New String() {""})
+        Call InitializeParameterDisplaySettings(New Single() {0, 1}, New Single() {0, 200})
+        Call InitializeOptimization(New Single() {0, 1}, New Single() {0, 200}, New Single() {0, 1}, New Boolean() {False, True})
+    End Sub
     ''' <summary>
     ''' Index into the parameter list for the scan name. The period index follows.
     ''' </summary>

@@ -11,6 +11,14 @@ Imports OSUtility
 ''' </summary>
 Public NotInheritable Class CSeasonalityIndicator
     Inherits CIndicatorBase
+
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeCustomFilter)
+        Call InitializeDescription("Seasonality", "SEAFUT", "Seasonal curve value at each bar")
+        Call InitializeDisplaySettings(1, New String() {"Seasonality"}, New Color() {Color.Blue})
+        Call InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
     Public Const FLT_FLOOR As Single = -1.0E+38F
     Public Const FLT_CEILING As Single = 1.0E+38F
 

@@ -10,6 +10,16 @@ Imports OSUtility
 Public NotInheritable Class CSimpleMovAvg
     Inherits EldeLin.CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
+        Call InitializeDescription("Simple Moving Average", "SMA", "Simple moving average of closing prices")
+        Call InitializeDisplaySettings(1, New String() {"SMA"}, New Color() {Color.Blue})
+        Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {20})
+        Call InitializeParameterDisplaySettings(New Single() {1}, New Single() {200})
+        Call InitializeOptimization(New Single() {1}, New Single() {200}, New Single() {1}, New Boolean() {True})
+    End Sub
+
     ''' <summary>Positions of the parameters in mafParamValue.</summary>
     Public Enum enuParameters
         eLength = 0

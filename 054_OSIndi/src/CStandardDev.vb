@@ -10,6 +10,16 @@ Imports OSUtility
 Public NotInheritable Class CStandardDev
     Inherits EldeLin.CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeLevel)
+        Call InitializeDescription("Standard Deviation", "STD", "Standard deviation of closing prices")
+        Call InitializeDisplaySettings(1, New String() {"STD"}, New Color() {Color.Blue})
+        Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {20})
+        Call InitializeParameterDisplaySettings(New Single() {2}, New Single() {200})
+        Call InitializeOptimization(New Single() {2}, New Single() {200}, New Single() {1}, New Boolean() {True})
+    End Sub
+
     Public Overrides Sub Plot(ByVal oDP As EldeLin.CNSDPBase, _
                               ByVal oIndicators As EldeLin.CIndicatorLibBase, _
                               ByVal oPlot As EldeLin.CSystemPlotExBase, _

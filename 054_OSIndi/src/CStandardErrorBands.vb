@@ -9,6 +9,16 @@ Imports OSUtility
 Public NotInheritable Class CStandardErrorBands
     Inherits EldeLin.CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceEnvelope)
+        Call InitializeDescription("Standard Error Bands", "SEB", "Standard error bands around a linear regression")
+        Call InitializeDisplaySettings(3, New String() {"Top", "Mid", "Bottom"}, New Color() {Color.Red, Color.Blue, Color.Green})
+        Call InitializeParameters(4, New String() {"Price Field", "Regression Periods", "Smoothing Periods", "Displacement"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, New Single() {3, 21, 3, 0})
+        Call InitializeParameterDisplaySettings(New Single() {0, 2, 2, 0}, New Single() {3, 200, 50, 20})
+        Call InitializeOptimization(New Single() {0, 2, 2, 0}, New Single() {3, 200, 50, 20}, New Single() {1, 1, 1, 1}, New Boolean() {False, True, True, False})
+    End Sub
+
     ''' <summary>
     ''' These values are stored in the Price Field parameter. ValidParameters rejects anything
     ''' outside 0 to 3.

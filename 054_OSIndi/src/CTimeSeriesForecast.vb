@@ -9,6 +9,16 @@ Imports EldeLin.modOTError
 Public Class CTimeSeriesForecast
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeLevel)
+        Call InitializeDescription("Time Series Forecast", "TSF", "Time series forecast of closing prices")
+        Call InitializeDisplaySettings(1, New String() {"TSF"}, New Color() {Color.Blue})
+        Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {14})
+        Call InitializeParameterDisplaySettings(New Single() {2}, New Single() {200})
+        Call InitializeOptimization(New Single() {2}, New Single() {200}, New Single() {1}, New Boolean() {True})
+    End Sub
+
     Public Overloads Overrides Function ValidParameters(ByRef sErrorDescription As String) As Boolean
         Const sPROC As String = "CTimeSeriesForecast.ValidParameters"
 

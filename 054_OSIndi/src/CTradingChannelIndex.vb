@@ -8,6 +8,16 @@ Imports EldeLin.modOTError
 Public NotInheritable Class CTradingChannelIndex
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeOscillator)
+        Call InitializeDescription("Trading Channel Index", "TRCI", "Trading channel index over short and long periods")
+        Call InitializeDisplaySettings(1, New String() {"TRCI"}, New Color() {Color.Blue})
+        Call InitializeParameters(2, New String() {"Short Periods", "Long Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, New Single() {10, 21})
+        Call InitializeParameterDisplaySettings(New Single() {1, 1}, New Single() {100, 200})
+        Call InitializeOptimization(New Single() {1, 1}, New Single() {100, 200}, New Single() {1, 1}, New Boolean() {True, True})
+    End Sub
+
     Public Overloads Overrides Sub Plot(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotExBase, ByVal oSignals As CVoteLineBase)
         Const sPROC As String = "CTradingChannelIndex.Plot"
 

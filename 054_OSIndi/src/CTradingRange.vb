@@ -9,6 +9,14 @@ Imports EldeLin.modOTError
 Public NotInheritable Class CTradingRange
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeLevel)
+        Call InitializeDescription("Trading Range", "TRA", "High minus low of each bar")
+        Call InitializeDisplaySettings(1, New String() {"TRA"}, New Color() {Color.Blue})
+        Call InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
+
     ''' <summary>
     ''' There are no parameters to check, so every setting passes.
     ''' </summary>

@@ -8,6 +8,14 @@ Imports EldeLin.modOTError
 Public NotInheritable Class CTradingRangeToClose
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeLevel)
+        Call InitializeDescription("Trading Range to Close", "TRC", "Trading range relative to the close")
+        Call InitializeDisplaySettings(1, New String() {"TRC"}, New Color() {Color.Blue})
+        Call InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
+
     ''' <summary>
     ''' Nothing is configurable here, so validation always succeeds.
     ''' </summary>

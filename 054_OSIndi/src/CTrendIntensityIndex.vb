@@ -19,6 +19,16 @@ Imports EldeLin.modOTMath
 Public NotInheritable Class CTrendIntensityIndex
     Inherits EldeLin.CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeOscillator)
+        Call InitializeDescription("Trend Intensity Index", "TRII", "Trend intensity index of closing prices")
+        Call InitializeDisplaySettings(1, New String() {"TRII"}, New Color() {Color.Blue})
+        Call InitializeParameters(2, New String() {"Major Periods", "Minor Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, New Single() {60, 30})
+        Call InitializeParameterDisplaySettings(New Single() {2, 2}, New Single() {200, 200})
+        Call InitializeOptimization(New Single() {2, 2}, New Single() {200, 200}, New Single() {1, 1}, New Boolean() {True, True})
+    End Sub
+
     Public Overrides Sub Plot(ByVal oDP As EldeLin.CNSDPBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByVal oPlot As EldeLin.CSystemPlotExBase, ByVal oSignals As EldeLin.CVoteLineBase)
         Dim sMsg As String = String.Empty
         Dim l As Integer

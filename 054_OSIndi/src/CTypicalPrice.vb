@@ -18,6 +18,14 @@ Imports EldeLin.modOTMath
 Public NotInheritable Class CTypicalPrice
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
+        Call InitializeDescription("Typical Price", "TYPICAL", "Typical price of high, low and close")
+        Call InitializeDisplaySettings(1, New String() {"Typical"}, New Color() {Color.Blue})
+        Call InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
+
     Public Overrides Sub Plot(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotExBase, ByVal oSignals As CVoteLineBase)
         Dim sMsg As String = String.Empty
         Dim afData() As Single

@@ -19,6 +19,16 @@ Imports EldeLin.enuPCDChartZone
 Public NotInheritable Class CUltimateOscillator
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeOscillator)
+        Call InitializeDescription("Ultimate Oscillator", "ULTO", "Ultimate oscillator over short, medium and long periods")
+        Call InitializeDisplaySettings(1, New String() {"ULTO"}, New Color() {Color.Blue})
+        Call InitializeParameters(3, New String() {"Short Periods", "Medium Periods", "Long Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, New Single() {7, 14, 28})
+        Call InitializeParameterDisplaySettings(New Single() {2, 2, 2}, New Single() {100, 100, 200})
+        Call InitializeOptimization(New Single() {2, 2, 2}, New Single() {100, 100, 200}, New Single() {1, 1, 1}, New Boolean() {True, True, True})
+    End Sub
+
     Public Overrides Sub Plot(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotExBase, ByVal oSignals As CVoteLineBase)
         Dim sMsg As String = String.Empty
         Dim afData() As Single

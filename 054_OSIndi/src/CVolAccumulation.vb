@@ -6,6 +6,16 @@ Imports EldeLin
 ''' </summary>
 Public NotInheritable Class CVolAccumulation : Inherits EldeLin.CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeAccumulation)
+        Call InitializeDescription("Volume Accumulation", "VACC", "Volume accumulation")
+        Call InitializeDisplaySettings(1, New String() {"VACC"}, New Color() {Color.Blue})
+        Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {14})
+        Call InitializeParameterDisplaySettings(New Single() {2}, New Single() {200})
+        Call InitializeOptimization(New Single() {2}, New Single() {200}, New Single() {1}, New Boolean() {True})
+    End Sub
+
     ''' <summary>Positions of the parameters in mafParamValue.</summary>
     Public Enum enuParameters
         eLength = 0

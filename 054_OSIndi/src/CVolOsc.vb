@@ -18,6 +18,16 @@ Imports System.Runtime.InteropServices.Marshal
 Public NotInheritable Class CVolOsc
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
+        Call InitializeDescription("Volume Oscillator", "VOSC", "Difference of a short and a long volume average")
+        Call InitializeDisplaySettings(1, New String() {"VOSC"}, New Color() {Color.Blue})
+        Call InitializeParameters(2, New String() {"Short Periods", "Long Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, New Single() {12, 26})
+        Call InitializeParameterDisplaySettings(New Single() {1, 1}, New Single() {100, 200})
+        Call InitializeOptimization(New Single() {1, 1}, New Single() {100, 200}, New Single() {1, 1}, New Boolean() {True, True})
+    End Sub
+
     ''' <summary>
     ''' Draws the oscillator of a short and a long volume average. Parameter 0 is the short
     ''' period and parameter 1 is the long period, the same order ValidParameters checks.

@@ -20,6 +20,16 @@ Imports System.Runtime.InteropServices.Marshal
 Public NotInheritable Class CVolPriceTrend
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeAccumulation)
+        Call InitializeDescription("Volume Price Trend", "VPTR", "Volume price trend")
+        Call InitializeDisplaySettings(1, New String() {"VPT"}, New Color() {Color.Blue})
+        Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {14})
+        Call InitializeParameterDisplaySettings(New Single() {2}, New Single() {200})
+        Call InitializeOptimization(New Single() {2}, New Single() {200}, New Single() {1}, New Boolean() {True})
+    End Sub
+
     ''' <summary>
     ''' Draws the volume-price trend from closes and volumes. The period comes from
     ''' mafParamValue(0), rounded by CInt. Nothing is drawn when the calculation returns False.

@@ -5,6 +5,16 @@ Imports EldeLin
 ''' </summary>
 Public NotInheritable Class CVolatilityBreakout : Inherits EldeLin.CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeLevel)
+        Call InitializeDescription("Volatility Breakout", "VTY_BREAK", "Volatility breakout from ATR and median periods")
+        Call InitializeDisplaySettings(1, New String() {"VB"}, New Color() {Color.Blue})
+        Call InitializeParameters(2, New String() {"ATR Periods", "Median Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, New Single() {14, 20})
+        Call InitializeParameterDisplaySettings(New Single() {2, 2}, New Single() {200, 200})
+        Call InitializeOptimization(New Single() {2, 2}, New Single() {200, 200}, New Single() {1, 1}, New Boolean() {True, True})
+    End Sub
+
     Public Overrides Sub Plot(ByVal oDP As EldeLin.CNSDPBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByVal oPlot As EldeLin.CSystemPlotExBase, ByVal oSignals As EldeLin.CVoteLineBase)
         Const PROCNAME As String = "Plot"
 

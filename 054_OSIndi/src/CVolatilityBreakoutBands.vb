@@ -6,6 +6,16 @@ Imports EldeLin
 ''' </summary>
 Public NotInheritable Class CVolatilityBreakoutBands : Inherits EldeLin.CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceEnvelope)
+        Call InitializeDescription("Volatility Breakout Bands", "VTYB", "Long and short breakout bands an ATR range from price")
+        Call InitializeDisplaySettings(2, New String() {"Long", "Short"}, New Color() {Color.Green, Color.Red})
+        Call InitializeParameters(2, New String() {"ATR Periods", "Range"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat}, New Single() {14, 2})
+        Call InitializeParameterDisplaySettings(New Single() {2, 0}, New Single() {200, 10})
+        Call InitializeOptimization(New Single() {2, 0}, New Single() {200, 10}, New Single() {1, 0.5F}, New Boolean() {True, False})
+    End Sub
+
     Public Overrides Sub Plot(ByVal oDP As EldeLin.CNSDPBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByVal oPlot As EldeLin.CSystemPlotExBase, ByVal oSignals As EldeLin.CVoteLineBase)
         Const PROCNAME As String = "Plot"
 

@@ -6,6 +6,16 @@ Imports EldeLin
 ''' </summary>
 Public NotInheritable Class CVolatilityPriceRatio : Inherits EldeLin.CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeLevel)
+        Call InitializeDescription("Volatility Price Ratio", "VPR", "Volatility to price ratio")
+        Call InitializeDisplaySettings(1, New String() {"VPR"}, New Color() {Color.Blue})
+        Call InitializeParameters(2, New String() {"Volatility Periods", "Smoothing Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, New Single() {14, 10})
+        Call InitializeParameterDisplaySettings(New Single() {2, 2}, New Single() {200, 100})
+        Call InitializeOptimization(New Single() {2, 2}, New Single() {200, 100}, New Single() {1, 1}, New Boolean() {True, True})
+    End Sub
+
     Public Overrides Sub Plot(ByVal oDP As EldeLin.CNSDPBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByVal oPlot As EldeLin.CSystemPlotExBase, ByVal oSignals As EldeLin.CVoteLineBase)
         Const PROCNAME As String = "Plot"
 

@@ -10,6 +10,14 @@ Imports System.Runtime.InteropServices.Marshal
 Public NotInheritable Class CVolume
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeVolumeBased)
+        Call InitializeDescription("Volume", "VOL", "Volume of each bar")
+        Call InitializeDisplaySettings(1, New String() {"Volume"}, New Color() {Color.Blue})
+        Call InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
+
     ''' <summary>
     ''' Raw volume needs no calculation. It goes straight to PlotVolumeIndicator over bars 0 to
     ''' NumRec - 1, without the auto-scale call the other indicators make.

@@ -18,6 +18,16 @@ Imports System.Runtime.InteropServices.Marshal
 Public NotInheritable Class CVolumeMA
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeVolumeBased)
+        Call InitializeDescription("Volume Moving Average", "VMA", "Moving average of volume")
+        Call InitializeDisplaySettings(1, New String() {"VMA"}, New Color() {Color.Blue})
+        Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {20})
+        Call InitializeParameterDisplaySettings(New Single() {2}, New Single() {200})
+        Call InitializeOptimization(New Single() {2}, New Single() {200}, New Single() {1}, New Boolean() {True})
+    End Sub
+
     '** Array Index Contstants for Parameter Array
     Private Const mnPARAM_PERIODS As Integer = 0
 

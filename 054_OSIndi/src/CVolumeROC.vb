@@ -19,6 +19,16 @@ Imports System.Runtime.InteropServices.Marshal
 Public NotInheritable Class CVolumeROC
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
+        Call InitializeDescription("Volume Rate of Change", "VROC", "Percentage change of volume")
+        Call InitializeDisplaySettings(1, New String() {"VROC"}, New Color() {Color.Blue})
+        Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {12})
+        Call InitializeParameterDisplaySettings(New Single() {2}, New Single() {200})
+        Call InitializeOptimization(New Single() {2}, New Single() {200}, New Single() {1}, New Boolean() {True})
+    End Sub
+
     '** Array Index Contstants for Parameter Array
     Private Const mnPARAM_PERIODS As Integer = 0
 

@@ -18,6 +18,14 @@ Imports System.Runtime.InteropServices.Marshal
 Public NotInheritable Class CVotedSignalsInd
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeCustomFilter)
+        Call InitializeDescription("Voted Signals", "VOTED", "Signals of the voting engine")
+        Call InitializeDisplaySettings(0)
+        Call InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
+
     '
     ' GetEntryFilterData
     '

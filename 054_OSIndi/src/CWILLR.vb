@@ -12,6 +12,16 @@ Imports EldeLin.modOTString
 Public NotInheritable Class CWILLR
 	Inherits EldeLin.CIndicatorBase
 
+	Public Sub New()
+		MyBase.New()
+		Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeOscillator)
+		Call InitializeDescription("Williams %R", "WILR", "Williams percent R")
+		Call InitializeDisplaySettings(1, New String() {"%R"}, New Color() {Color.Blue})
+		Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {14})
+		Call InitializeParameterDisplaySettings(New Single() {2}, New Single() {200})
+		Call InitializeOptimization(New Single() {2}, New Single() {200}, New Single() {1}, New Boolean() {True})
+	End Sub
+
 	'********************************************************************************************
 	'Description: Plot the indicator
 	'

@@ -12,6 +12,14 @@ Imports EldeLin.modOTString
 Public NotInheritable Class CWeightedClose
 	Inherits EldeLin.CIndicatorBase
 
+	Public Sub New()
+		MyBase.New()
+		Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
+		Call InitializeDescription("Weighted Close", "WCLOSE", "Weighted close of high, low and close")
+		Call InitializeDisplaySettings(1, New String() {"WClose"}, New Color() {Color.Blue})
+		Call InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+	End Sub
+
 	'********************************************************************************************
 	'Description: See if the given parameters are legeal
 	'

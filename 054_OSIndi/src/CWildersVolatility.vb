@@ -12,6 +12,16 @@ Imports EldeLin.modOTString
 Public NotInheritable Class CWildersVolatility
 	Inherits EldeLin.CIndicatorBase
 
+	Public Sub New()
+		MyBase.New()
+		Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeLevel)
+		Call InitializeDescription("Average True Range", "ATR", "Wilders volatility (average true range)")
+		Call InitializeDisplaySettings(1, New String() {"ATR"}, New Color() {Color.Blue})
+		Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {14})
+		Call InitializeParameterDisplaySettings(New Single() {2}, New Single() {200})
+		Call InitializeOptimization(New Single() {2}, New Single() {200}, New Single() {1}, New Boolean() {True})
+	End Sub
+
 
 	'********************************************************************************************
 	'Description: Plot the indicator

@@ -12,6 +12,16 @@ Imports EldeLin.modOTString
 Public NotInheritable Class CZeroLagExpMovAvg
 	Inherits EldeLin.CIndicatorBase
 
+	Public Sub New()
+		MyBase.New()
+		Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
+		Call InitializeDescription("Zero Lag Exponential Moving Average", "ZMA", "Zero lag exponential moving average of closing prices")
+		Call InitializeDisplaySettings(1, New String() {"ZMA"}, New Color() {Color.Blue})
+		Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {20})
+		Call InitializeParameterDisplaySettings(New Single() {1}, New Single() {200})
+		Call InitializeOptimization(New Single() {1}, New Single() {200}, New Single() {1}, New Boolean() {True})
+	End Sub
+
 	'********************************************************************************************
 	'Description: Plot the indicator
 	'

@@ -27,6 +27,16 @@ Imports System.Collections.Generic
 Public NotInheritable Class CParabolicSAR
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
+        Call InitializeDescription("Parabolic SAR", "SAR", "Parabolic stop and reverse")
+        Call InitializeDisplaySettings(2, New String() {"Long SAR", "Short SAR"}, New Color() {Color.Green, Color.Red})
+        Call InitializeParameters(2, New String() {"Step", "Maximum"}, New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat}, New Single() {0.02F, 0.2F})
+        Call InitializeParameterDisplaySettings(New Single() {0.01F, 0.1F}, New Single() {0.1F, 1})
+        Call InitializeOptimization(New Single() {0.01F, 0.1F}, New Single() {0.1F, 1}, New Single() {0.005F, 0.05F}, New Boolean() {False, False})
+    End Sub
+
     '*** Indicator Specific Constants
     Private Const mnSAR_PARAM_STEP As Integer = 0
     ''' <summary>
@@ -224,6 +234,16 @@ End Class
 Public NotInheritable Class CPercVolOscillator
     Inherits CIndicatorBase
 
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
+        Call InitializeDescription("Percentage Volume Oscillator", "PCTVOL", "Percentage difference of a short and a long volume average")
+        Call InitializeDisplaySettings(1, New String() {"PCTVOL"}, New Color() {Color.Blue})
+        Call InitializeParameters(2, New String() {"Short Periods", "Long Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, New Single() {12, 26})
+        Call InitializeParameterDisplaySettings(New Single() {1, 1}, New Single() {100, 200})
+        Call InitializeOptimization(New Single() {1, 1}, New Single() {100, 200}, New Single() {1, 1}, New Boolean() {True, True})
+    End Sub
+
     '*** System Event Methods Supported
     '1) Plot                        - Method invoked when the indicator should be plotted to the price chart.
     ': GetEntryFilterData          - Method invoked to retrieve a filter array that is used to determine the percentage of all vote line signals that fall within the filter threshold.
@@ -324,6 +344,16 @@ End Class
 '--- CPivotPoints implementation
 Public NotInheritable Class CPivotPoints
     Inherits CIndicatorBase
+
+    Public Sub New()
+        MyBase.New()
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
+        Call InitializeDescription("Pivot Points", "PIVOTS", "Line through the price peaks and valleys")
+        Call InitializeDisplaySettings(1, New String() {"Pivots"}, New Color() {Color.Blue})
+        Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {5})
+        Call InitializeParameterDisplaySettings(New Single() {1}, New Single() {100})
+        Call InitializeOptimization(New Single() {1}, New Single() {100}, New Single() {1}, New Boolean() {True})
+    End Sub
 
     '*** System Event Methods Supported
     '1) Plot                        - Method invoked when the indicator should be plotted to the price chart.

@@ -1,6 +1,16 @@
 Public NotInheritable Class CStochastics
 	Inherits EldeLin.CIndicatorBase
 
+	Public Sub New()
+		MyBase.New()
+		Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeOscillator)
+		Call InitializeDescription("Stochastics", "STO", "Stochastic oscillator %K and %D")
+		Call InitializeDisplaySettings(2, New String() {"%K", "%D"}, New Color() {Color.Blue, Color.Red})
+		Call InitializeParameters(3, New String() {"KPeriods", "KSPeriods", "DPeriods"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, New Single() {14, 3, 3})
+		Call InitializeParameterDisplaySettings(New Single() {2, 2, 2}, New Single() {200, 50, 50})
+		Call InitializeOptimization(New Single() {2, 2, 2}, New Single() {200, 50, 50}, New Single() {1, 1, 1}, New Boolean() {True, True, True})
+	End Sub
+
 	Public Overrides Sub Plot(ByVal oDP As EldeLin.CNSDPBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByVal oPlot As EldeLin.CSystemPlotExBase, ByVal oSignals As EldeLin.CVoteLineBase)
 		Dim sNATStackTrace As String = String.Empty
 		Dim afHigh() As Single

@@ -327,25 +327,64 @@ Public Class CBarsDP
     End Function
 
     ''' <summary>
-    ''' No calculations are attached to the bars, so there is none to find or update.
+    ''' Calculations attached to the bars, by UniqueID, as the host's provider keeps them; each is
+    ''' calculated over all bars when it is attached.
     ''' </summary>
+    Private ReadOnly moCalculations As New Dictionary(Of String, CCalculationsBase)
+
     Public Overrides Function CalculationExist(ByVal sIdentifier As String) As Boolean
-        Return False
+        Return moCalculations.ContainsKey(sIdentifier)
     End Function
     Public Overrides Function GetCalculation(ByVal sIdentifier As String) As CCalculationsBase
-        Return Nothing
+        Dim oCalculation As CCalculationsBase = Nothing
+        moCalculations.TryGetValue(sIdentifier, oCalculation)
+        Return oCalculation
     End Function
+    ''' <summary>
+    ''' The bars never change after they are read, so there is nothing to update.
+    ''' </summary>
     Public Overrides Sub UpdateCalculations(ByVal lStartRec As Integer)
     End Sub
+    ''' <summary>
+    ''' OSIndi's calculation of that type, term and parameters (its defaults where afParam is
+    ''' Nothing); made and attached on first use, the attached one afterwards. Nothing for a type
+    ''' with no calculation.
+    ''' </summary>
     Public Overrides Function GetDPCalculation(ByVal nType As enuDPCalculationType, ByVal nTerm As enuTerm, ByRef afParam() As Single) As CCalculationsBase
-        Throw New NotSupportedException("the host stand-in attaches no calculations to the bars")
+        Dim oCalculation As CCalculationsBase
+        Select Case nType
+            Case enuDPCalculationType.enuDPCalculationTypeVolatility : oCalculation = New OSIndi.CCalc_DPVolatility()
+            Case enuDPCalculationType.enuDPCalculationTypeTrendLines : oCalculation = New OSIndi.CCalc_DPTrendLines()
+            Case enuDPCalculationType.enuDPCalculationTypePivotPoints : oCalculation = New OSIndi.CCalc_DPZigZags()
+            Case enuDPCalculationType.enuDPCalculationTypeMedian : oCalculation = New OSIndi.CCalc_DPMedian()
+            Case enuDPCalculationType.enuDPCalculationTypeSimpleMovAvg : oCalculation = New OSIndi.CCalc_SimpleMovAvg()
+            Case enuDPCalculationType.enuDPCalculationTypeCOTNetLongData : oCalculation = New OSIndi.CCalc_DPCOTData()
+            Case enuDPCalculationType.enuDPCalculationTypePointAndFigure : oCalculation = New OSIndi.CCalc_PointAndFigure()
+            Case enuDPCalculationType.enuDPCalculationSWLevels : oCalculation = New OSIndi.CCalc_DPSWLevels()
+            Case enuDPCalculationType.enuDPCalculationEquityCurve : oCalculation = New OSIndi.CCalc_EquityCurve()
+            Case enuDPCalculationType.enuDPCalculationOptionPLCurve : oCalculation = New OSIndi.CCalc_OptionP_LCurves()
+            Case enuDPCalculationType.enuDPCalculationWildersPivots : oCalculation = New OSIndi.CCalc_WildersPivots()
+            Case enuDPCalculationType.enuDPCalculationDynamicTarget : oCalculation = New OSIndi.CCalc_DynamicTarget()
+            Case Else : Return Nothing
+        End Select
+        oCalculation.Term = nTerm
+        If afParam IsNot Nothing Then
+            For nParam As Integer = 0 To oCalculation.NumParameters - 1
+                oCalculation.ParameterValue(nParam) = afParam(nParam)
+            Next
+        End If
+        If Not moCalculations.ContainsKey(oCalculation.UniqueID) Then AddCalculation(oCalculation)
+        Return moCalculations(oCalculation.UniqueID)
     End Function
     Public Overrides Sub AddCalculation(ByVal oCalculation As CCalculationsBase)
-        Throw New NotSupportedException("the host stand-in attaches no calculations to the bars")
+        moCalculations.Add(oCalculation.UniqueID, oCalculation)
+        oCalculation.Calculate(Me, 0)
     End Sub
     Public Overrides Sub RemoveCalculation(ByVal oCalculation As CCalculationsBase)
+        moCalculations.Remove(oCalculation.UniqueID)
     End Sub
     Public Overrides Sub RemoveCalculations(ByVal bIncludeNative As Boolean)
+        moCalculations.Clear()
     End Sub
 
     ''' <summary>

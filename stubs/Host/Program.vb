@@ -4,7 +4,8 @@
 ' it supplies the bars (CBarsDP, read from a CSV file) and the no-op goMouse/goProcess, and
 ' drives each plug-in through the interface the host calls (IOTSystem, INSIndicator,
 ' INSStops) with OSIndi's CIndicatorLib, OSUtility's CSignals and OSGraphs' CSystemPlot, whose
-' graphs it keeps in place of a chart. It authorizes no product and leaves CSecurity as it is.
+' drawing calls it records in place of a chart (CPlotRecorder). It authorizes no product and
+' leaves CSecurity as it is.
 '
 '   Host.exe list <assembly>
 '   Host.exe run <assembly> <class> <bars.csv> [name=value ...]
@@ -117,13 +118,8 @@ Public Module Program
         Console.WriteLine("parameters: " & String.Join(", ", Enumerable.Range(0, oPlottable.NumParameters).Select(
                           Function(i) oPlottable.ParameterName(i) & "=" & ParamText(oPlottable, i))))
 
-        ' The plot is OSGraphs' CSystemPlot over the bars, on the price panel or, for an indicator,
-        ' the first panel below it; the graphs it makes are kept by the host's graph manager.
         Dim oIndicators As CIndicatorLibBase = New OSIndi.CIndicatorLib()
-        Dim oGraphs As New CHostGraphManager()
-        Dim oPlot As New OSGraphs.CSystemPlot()
-        oPlot.Initialize(oGraphs, oDP, oDP.Periodicity, oDP.Compression, oPlottable.Name, oPlottable.PlotType,
-                         If(sKind = "indicator", enuPCDChartZone.enuChartZonePlot1, enuPCDChartZone.enuChartZonePricePlot))
+        Dim oPlot As New CPlotRecorder()
         Select Case sKind
             Case "system"
                 RunSystem(CType(oObject, IOTSystem), oDP, oIndicators, oPlot)
@@ -132,7 +128,7 @@ Public Module Program
             Case "stop"
                 RunStop(CType(oObject, INSStops), oDP, oIndicators, oPlot)
         End Select
-        oGraphs.Print(oDP)
+        oPlot.Print(oDP)
         Return 0
     End Function
 

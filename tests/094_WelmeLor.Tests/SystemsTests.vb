@@ -78,14 +78,32 @@ Public Class SystemsTests
         Assert.Contains("rec  102  enuSignalsLong", sOut)
     End Sub
 
+    <Fact>
+    Public Sub FloorBreakFirstBuysWhereTheCloseCrossesR1OfThePreviousMonth()
+        ' Sessions are months; February only opens, March only sets the range. April (H 111.5, L
+        ' 89.5, C 111) gives P 104 and R1 2P - L = 118.5, crossed by May's close 119 at rec 128.
+        Dim sOut As String = Run("CSystemFloorBreakFirst")
+        Assert.Contains("CreateSignals: 1 signals", sOut)
+        Assert.Contains("rec  128  enuSignalsLong", sOut)
+    End Sub
+
+    <Fact>
+    Public Sub FloorBreakFirstWithUsePercentNeedsTheCentralRangeToNarrowEnough()
+        ' The central range (T - B) is 10 from March and 7 from April: 40% narrowing asks below 6.
+        Assert.Contains("CreateSignals: 0 signals", Run("CSystemFloorBreakFirst", "Use Percent=1", "Percent=40"))
+        Assert.Contains("rec  128  enuSignalsLong", Run("CSystemFloorBreakFirst", "Use Percent=1", "Percent=20"))
+    End Sub
+
     ''' <summary>
     ''' Every other system the host can run on these bars gets through CreateSignals and CreatePlot.
     ''' </summary>
     <Theory>
     <InlineData("CSystemBOLT")>
     <InlineData("CSystemCCIC")>
+    <InlineData("CSystemCCID")>
     <InlineData("CSystemCCIFP")>
     <InlineData("CSystemCCIP")>
+    <InlineData("CSystemCHAD")>
     <InlineData("CSystemCHAP")>
     <InlineData("CSystemCNBH")>
     <InlineData("CSystemCNCA")>
@@ -104,29 +122,45 @@ Public Class SystemsTests
     <InlineData("CSystemCNTO")>
     <InlineData("CSystemCNTSC")>
     <InlineData("CSystemDMI")>
+    <InlineData("CSystemFloorBounce")>
+    <InlineData("CSystemFloorBounceDaily")>
+    <InlineData("CSystemFloorBreakCentral")>
+    <InlineData("CSystemFloorBreakCentralDaily")>
+    <InlineData("CSystemFloorBreakFirst")>
+    <InlineData("CSystemFloorBreakFirstDaily")>
+    <InlineData("CSystemFloorBreakSecond")>
+    <InlineData("CSystemFloorBreakSecondDaily")>
     <InlineData("CSystemGAPB")>
     <InlineData("CSystemGRPOP")>
     <InlineData("CSystemKBAND")>
+    <InlineData("CSystemMACD")>
     <InlineData("CSystemMACM")>
     <InlineData("CSystemMFRB")>
     <InlineData("CSystemMFRC")>
+    <InlineData("CSystemMFRD")>
     <InlineData("CSystemMOMP")>
     <InlineData("CSystemMV2C")>
     <InlineData("CSystemROCC")>
+    <InlineData("CSystemROCD")>
+    <InlineData("CSystemRSID")>
     <InlineData("CSystemRSIP")>
     <InlineData("CSystemRWI")>
     <InlineData("CSystemSAR")>
     <InlineData("CSystemSTOC")>
+    <InlineData("CSystemSTOD")>
     <InlineData("CSystemSTOM")>
     <InlineData("CSystemSTOP")>
+    <InlineData("CSystemTRXD")>
     <InlineData("CSystemTXMFP")>
     <InlineData("CSystemTXMP")>
     <InlineData("CSystemVAPB")>
+    <InlineData("CSystemVAPD2")>
     <InlineData("CSystemVAPTB2")>
     <InlineData("CSystemVOLC")>
     <InlineData("CSystemVOLT")>
     <InlineData("CSystemVTYB")>
     <InlineData("CSystemWLRC")>
+    <InlineData("CSystemWLRD")>
     <InlineData("CSystemWLRP")>
     Public Sub SystemRunsUnderTheHost(ByVal sClass As String)
         Dim sOut As String = Run(sClass)

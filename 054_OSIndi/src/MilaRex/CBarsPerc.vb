@@ -5,6 +5,16 @@ Namespace Global.MilaRex
 Public Class CBarsPerc
 	Inherits EldeLin.CIndicatorBase
 
+	Public Sub New()
+		MyBase.New()
+		Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeOscillator)
+		Call InitializeDescription("Bars Percentage", "BARSPERC", "Percentage of bars without movement over the periods")
+		Call InitializeDisplaySettings(1, New String() {"BarsPerc"}, New Color() {Color.Blue})
+		Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {20})
+		Call InitializeParameterDisplaySettings(New Single() {1}, New Single() {200})
+		Call InitializeOptimization(New Single() {1}, New Single() {200}, New Single() {1}, New Boolean() {True})
+	End Sub
+
 
 	Public Overrides Sub Plot(ByVal oDP As EldeLin.CNSDPBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByVal oPlot As EldeLin.CSystemPlotExBase, oSignals As CVoteLineBase)
 		Dim sErrorDescription As String = ""

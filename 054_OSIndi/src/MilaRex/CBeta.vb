@@ -5,6 +5,17 @@ Namespace Global.MilaRex
 Public NotInheritable Class CBeta
 	Inherits EldeLin.CIndicatorBase
 
+	Public Sub New()
+		MyBase.New()
+		Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
+		Call InitializeDescription("Beta", "BETA", "Beta of the closes against a reference symbol")
+		Call InitializeDisplaySettings(1, New String() {"Beta"}, New Color() {Color.Blue})
+		Call InitializeParameters(2, New String() {"Periods", "Reference Symbol"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeString}, New Single() {20, 0})
+		Call InitializeParametersString(1, New Integer() {1}, New String() {"SPY"})
+		Call InitializeParameterDisplaySettings(New Single() {3, 0}, New Single() {99, 0})
+		Call InitializeOptimization(New Single() {3, 0}, New Single() {99, 0}, New Single() {1, 0}, New Boolean() {True, False})
+	End Sub
+
 	Const FLT_FLOOR As Single = -3.402823466E+38F 'Single.MinValue
 	Const mnPARAM_PERIOD As Integer = 0
 	Const mnPARAM_SYMBOL As Integer = 1

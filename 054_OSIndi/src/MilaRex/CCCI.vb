@@ -7,6 +7,16 @@ Namespace Global.MilaRex
 Public NotInheritable Class CCCI
 	Inherits EldeLin.CIndicatorBase
 
+	Public Sub New()
+		MyBase.New()
+		Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeOscillator)
+		Call InitializeDescription("Commodity Channel Index", "CCI", "Commodity channel index")
+		Call InitializeDisplaySettings(1, New String() {"CCI"}, New Color() {Color.Blue})
+		Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {14})
+		Call InitializeParameterDisplaySettings(New Single() {2}, New Single() {200})
+		Call InitializeOptimization(New Single() {2}, New Single() {200}, New Single() {1}, New Boolean() {True})
+	End Sub
+
 	Public Overloads Overrides Sub Plot(ByVal oDP As EldeLin.CNSDPBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByVal oPlot As EldeLin.CSystemPlotExBase, ByVal oSignals As EldeLin.CVoteLineBase)
 		Const ELEMENTS As Short = 3
 		' Each label goes with the value at the same position in afNoteValues. Both arrays must

@@ -6,6 +6,16 @@ Namespace Global.MilaRex
 ''' </summary>
 Public NotInheritable Class CChaikinMoneyFlow
 	Inherits EldeLin.CIndicatorBase
+
+	Public Sub New()
+		MyBase.New()
+		Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
+		Call InitializeDescription("Chaikin Money Flow", "CHMF", "Chaikin money flow")
+		Call InitializeDisplaySettings(1, New String() {"CHMF"}, New Color() {Color.Blue})
+		Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {21})
+		Call InitializeParameterDisplaySettings(New Single() {2}, New Single() {200})
+		Call InitializeOptimization(New Single() {2}, New Single() {200}, New Single() {1}, New Boolean() {True})
+	End Sub
 	''' <summary>
 	''' The most negative finite Single value.
 	''' </summary>

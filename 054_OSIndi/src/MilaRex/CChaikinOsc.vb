@@ -6,6 +6,14 @@ Namespace Global.MilaRex
 Public NotInheritable Class CChaikinOsc
 	Inherits EldeLin.CIndicatorBase
 
+	Public Sub New()
+		MyBase.New()
+		Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
+		Call InitializeDescription("Chaikin Oscillator", "CHOSC", "Chaikin oscillator of the accumulation distribution line")
+		Call InitializeDisplaySettings(1, New String() {"CHOSC"}, New Color() {Color.Blue})
+		Call InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+	End Sub
+
 	Public Overloads Overrides Sub Plot(ByVal oDP As EldeLin.CNSDPBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByVal oPlot As EldeLin.CSystemPlotExBase, ByVal oSignals As EldeLin.CVoteLineBase)
 		Const sFUNCTION_NAME As String = "Plot"
 		Dim sNativeStack As String = String.Empty

@@ -7,6 +7,16 @@ Namespace Global.MilaRex
 Public NotInheritable Class CChaikinVolatility
 	Inherits EldeLin.CIndicatorBase
 
+	Public Sub New()
+		MyBase.New()
+		Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
+		Call InitializeDescription("Chaikin Volatility", "CHVTY", "Chaikin volatility of high and low")
+		Call InitializeDisplaySettings(1, New String() {"CHVTY"}, New Color() {Color.Blue})
+		Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {10})
+		Call InitializeParameterDisplaySettings(New Single() {1}, New Single() {200})
+		Call InitializeOptimization(New Single() {1}, New Single() {200}, New Single() {1}, New Boolean() {True})
+	End Sub
+
 	Public Overloads Overrides Sub Plot(ByVal oDP As EldeLin.CNSDPBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByVal oPlot As EldeLin.CSystemPlotExBase, ByVal oSignals As EldeLin.CVoteLineBase)
 		Const sFUNCTION_NAME As String = "Plot"
 		Dim sNativeStack As String = String.Empty

@@ -6,6 +6,16 @@ Namespace Global.MilaRex
 ''' </summary>
 Public Class CChandeMomentum
 	Inherits EldeLin.CIndicatorBase
+
+	Public Sub New()
+		MyBase.New()
+		Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeOscillator)
+		Call InitializeDescription("Chande Momentum Oscillator", "CMO", "Chande momentum oscillator of closing prices")
+		Call InitializeDisplaySettings(1, New String() {"CMO"}, New Color() {Color.Blue})
+		Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {14})
+		Call InitializeParameterDisplaySettings(New Single() {2}, New Single() {200})
+		Call InitializeOptimization(New Single() {2}, New Single() {200}, New Single() {1}, New Boolean() {True})
+	End Sub
 	''' <summary>
 	''' The most negative finite Single value.
 	''' </summary>

@@ -6,6 +6,16 @@ Namespace Global.MilaRex
 ''' </summary>
 Public NotInheritable Class CChoppiness
 	Inherits EldeLin.CIndicatorBase
+
+	Public Sub New()
+		MyBase.New()
+		Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeOscillator)
+		Call InitializeDescription("Choppiness Index", "CHP", "Choppiness index")
+		Call InitializeDisplaySettings(1, New String() {"CHP"}, New Color() {Color.Blue})
+		Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {14})
+		Call InitializeParameterDisplaySettings(New Single() {1}, New Single() {200})
+		Call InitializeOptimization(New Single() {1}, New Single() {200}, New Single() {1}, New Boolean() {True})
+	End Sub
 	''' <summary>
 	''' This returns False without calling the library when the period is below 1, there are no
 	''' bars, or there are fewer than period + 1 bars. It has no Try of its own, so exceptions reach

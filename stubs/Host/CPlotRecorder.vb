@@ -1,0 +1,75 @@
+''' <summary>
+''' The plot handed to plug-ins: OSGraphs' CSystemPlot, with the Plot* calls that draw values and
+''' lines recorded instead of drawn, because CSystemPlot draws on the chart window (its graph
+''' manager and picture: palette, panels, scales), which a console host does not have. Its other
+''' members stay CSystemPlot's; with no chart, Palette gives 0 and the other drawing calls draw
+''' nothing. Print writes what was recorded.
+''' </summary>
+Public Class CPlotRecorder
+    Inherits OSGraphs.CSystemPlot
+
+    Private Class CPlotCall
+        Public Name As String
+        Public StartRec As Integer
+        Public EndRec As Integer
+        Public Values() As Single
+        Public EndValue As Single
+    End Class
+
+    Private ReadOnly moCalls As New List(Of CPlotCall)
+
+    Private Sub Record(ByVal sName As String, ByVal nStartRec As Integer, ByVal nEndRec As Integer, ByVal afValues() As Single)
+        moCalls.Add(New CPlotCall With {.Name = sName, .StartRec = nStartRec, .EndRec = nEndRec, .Values = CType(afValues.Clone(), Single())})
+    End Sub
+
+    Private Sub RecordLine(ByVal sName As String, ByVal nX1 As Integer, ByVal fY1 As Single, ByVal nX2 As Integer, ByVal fY2 As Single)
+        moCalls.Add(New CPlotCall With {.Name = sName, .StartRec = nX1, .EndRec = nX2, .Values = {fY1}, .EndValue = fY2})
+    End Sub
+
+    Public Overrides Sub PlotPriceIndicator(ByVal nStartRecord As Integer, ByVal nEndRecord As Integer, ByRef afValues() As Single, ByVal lLineColor As Integer, ByVal nLineStyle As enuLineStyle, ByVal nLineWidth As Short)
+        Record("PlotPriceIndicator", nStartRecord, nEndRecord, afValues)
+    End Sub
+    Public Overrides Sub PlotPriceIndicatorWithColors(ByVal nStartRecord As Integer, ByVal nEndRecord As Integer, ByRef afValues() As Single, ByVal alLineColor() As Integer, ByVal nLineStyle As enuLineStyle, ByVal nLineWidth As Short)
+        Record("PlotPriceIndicatorWithColors", nStartRecord, nEndRecord, afValues)
+    End Sub
+    Public Overrides Sub PlotVolumeIndicator(ByVal nStartRecord As Integer, ByVal nEndRecord As Integer, ByRef afValues() As Single, ByVal lLineColor As Integer, ByVal nLineStyle As enuLineStyle, ByVal nLineWidth As Short)
+        Record("PlotVolumeIndicator", nStartRecord, nEndRecord, afValues)
+    End Sub
+    Public Overrides Sub PlotFullIndicator(ByVal nStartRecord As Integer, ByVal nEndRecord As Integer, ByRef afValues() As Single, ByVal lLineColor As Integer, ByVal nLineStyle As enuLineStyle, ByVal nLineWidth As Short, ByRef afScaleMinValue() As Single, ByRef afScaleMaxValue() As Single)
+        Record("PlotFullIndicator", nStartRecord, nEndRecord, afValues)
+    End Sub
+    Public Overrides Sub PlotFullIndicatorWithColors(ByVal nStartRecord As Integer, ByVal nEndRecord As Integer, ByVal afValues() As Single, ByVal alLineColor() As Integer, ByVal nLineStyle As enuLineStyle, ByVal nLineWidth As Short, ByVal afScaleMinValue() As Single, ByVal afScaleMaxValue() As Single)
+        Record("PlotFullIndicatorWithColors", nStartRecord, nEndRecord, afValues)
+    End Sub
+    Public Overrides Sub PlotFullHistogram(ByVal lStartRecord As Integer, ByVal lEndRecord As Integer, ByVal fLevel As Single, ByRef afValues() As Single, ByVal lLineColor As Integer, ByVal nLineStyle As enuLineStyle, ByVal nLineWidth As Short, ByRef afScaleMinValue() As Single, ByRef afScaleMaxValue() As Single)
+        Record("PlotFullHistogram", lStartRecord, lEndRecord, afValues)
+    End Sub
+    Public Overrides Sub PlotFullHistogramWithColors(ByVal lStartRecord As Integer, ByVal lEndRecord As Integer, ByVal fLevel As Single, ByVal afValues() As Single, ByVal alLineColor() As Integer, ByVal nLineStyle As enuLineStyle, ByVal nLineWidth As Short, ByVal afScaleMinValue() As Single, ByVal afScaleMaxValue() As Single)
+        Record("PlotFullHistogramWithColors", lStartRecord, lEndRecord, afValues)
+    End Sub
+    Public Overrides Sub PlotPriceLine(ByVal nX1 As Integer, ByVal fY1 As Single, ByVal nX2 As Integer, ByVal fY2 As Single, ByVal lLineColor As Integer, ByVal nLineStyle As enuLineStyle, ByVal nLineWidth As Short)
+        RecordLine("PlotPriceLine", nX1, fY1, nX2, fY2)
+    End Sub
+    Public Overrides Sub PlotFullLine(ByVal nX1 As Integer, ByVal fY1 As Single, ByVal nX2 As Integer, ByVal fY2 As Single, ByVal lLineColor As Integer, ByVal nLineStyle As enuLineStyle, ByVal nLineWidth As Short, ByRef afScaleMinValue() As Single, ByRef afScaleMaxValue() As Single)
+        RecordLine("PlotFullLine", nX1, fY1, nX2, fY2)
+    End Sub
+
+    ''' <summary>
+    ''' Each recorded call in order: a series as one line per record with its date and value, a
+    ''' line as its two end points.
+    ''' </summary>
+    Public Sub Print(ByVal oDP As CNSDPBase)
+        If moCalls.Count = 0 Then Console.WriteLine("  (nothing plotted)")
+        For Each oCall As CPlotCall In moCalls
+            If oCall.Name.EndsWith("Line") Then
+                Console.WriteLine("  {0} rec {1} at {2} to rec {3} at {4}", oCall.Name, oCall.StartRec, Num(oCall.Values(0)), oCall.EndRec, Num(oCall.EndValue))
+                Continue For
+            End If
+            Console.WriteLine("  {0} recs {1}..{2}", oCall.Name, oCall.StartRec, oCall.EndRec)
+            For nRec As Integer = Math.Max(0, oCall.StartRec) To Math.Min(oCall.EndRec, Math.Min(oCall.Values.Length, oDP.NumRec) - 1)
+                Console.WriteLine("    {0:yyyy-MM-dd}  {1}", oDP.Date(nRec), Num(oCall.Values(nRec)))
+            Next
+        Next
+    End Sub
+
+End Class
