@@ -25,11 +25,11 @@ namespace OSRisingStop
 
             string sDescription = "This stop initially sets a stop value at a predetermined (or highest high) over a set number of periods level below current close. On each bar thereafter a fractionof an ATR is added to the stop level on the previous bar.";
             arrColors = new[] { System.Drawing.Color.Red };
-            arrLineStyles = new[] { EldeLin.enuLineStyle.Solid };
+            arrLineStyles = new[] { EldeLin.enuLineStyle.enuLineStyleSolid };
             arrParamNames = new[] { "Level", "Step Size", "ATR Periods" };
-            arrParamTypes = new[] { EldeLin.enuParamType.WholeNumber, EldeLin.enuParamType.Decimal, EldeLin.enuParamType.WholeNumber };
+            arrParamTypes = new[] { EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeFloat, EldeLin.enuParamType.enuParamTypeInteger };
 
-            InitializeStop(true, true, EldeLin.enuPriceUnit.Dollar, false, true, false, EldeLin.INSStops.enuEntryCalcOptions.Both, false);
+            InitializeStop(true, true, EldeLin.enuPriceUnit.enuPriceUnitPoints, false, true, false, EldeLin.INSStops.enuEntryCalcOptions.enuHighLow, false);
             InitializeDescription("RisingStop", "RisingStop", sDescription);
             InitializeDisplaySettings(1, null, arrColors, arrLineStyles, null);
             InitializeParameters(3, arrParamNames, arrParamTypes, new float[] { 1, 0.25f, 14 });
@@ -54,7 +54,7 @@ namespace OSRisingStop
             float[] farrStop = default;
             // A percent-unit stop with zero or negative ATR periods does nothing and leaves
             // tExitInfo untouched.
-            if ((mafParamValue[2] <= 0) && (mnUnit == EldeLin.enuPriceUnit.Percent))
+            if ((mafParamValue[2] <= 0) && (mnUnit == EldeLin.enuPriceUnit.enuPriceUnitPercent))
                 return;
             var arrClose = oDP.ArrClose();
             var arrHigh = oDP.ArrHigh();
@@ -83,13 +83,13 @@ namespace OSRisingStop
                 if (bLong & arrLow[i] < farrStop[i - 1] & farrStop[i - 1] > 0 & lEntryRec > 0)
                 {
                     tExitInfo.nExitBar = i;
-                    tExitInfo.nSigExit = EldeLin.enuStops.RISING_STOP;
+                    tExitInfo.nSigExit = EldeLin.enuStops.enuStopUserDefined;
                     return;
                 }
                 else if (!bLong & arrHigh[i] > farrStop[i - 1] & farrStop[i - 1] > 0 & lEntryRec > 0)
                 {
                     tExitInfo.nExitBar = i;
-                    tExitInfo.nSigExit = EldeLin.enuStops.RISING_STOP;
+                    tExitInfo.nSigExit = EldeLin.enuStops.enuStopUserDefined;
                     break;
                 }
             }
@@ -108,7 +108,7 @@ namespace OSRisingStop
             bool bRtn = default;
             if (oDP.NumRec <= 0)
                 return;
-            if ((mafParamValue[2] <= 0) && (mnUnit == EldeLin.enuPriceUnit.Percent))
+            if ((mafParamValue[2] <= 0) && (mnUnit == EldeLin.enuPriceUnit.enuPriceUnitPercent))
                 return;
             bRtn = oSignals.GetNextTrade(0, ref lEntryRec, ref lExitRec, ref lTradeIndex, ref lExitTradeIndex, ref fEntryValue, ref bLong);
             while (bRtn)
