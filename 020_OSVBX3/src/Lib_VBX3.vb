@@ -24,14 +24,14 @@ Public Class CSystemVBX3
         ' abOptVals(0) stays at its default of False.
         ReDim abOptVals(0)
         astrParmsLbl(0) = "Distance"
-        aenuParmTypes(0) = enuParamType.typFloat
+        aenuParmTypes(0) = enuParamType.enuParamTypeFloat
         afParmDefaults(0) = 2.5
         afParmMin(0) = 0
         afParmMax(0) = 10
         afParmStep(0) = 0.5
 
         ' Initialize the system
-        InitializeSystem(enuSystemClass.clsVsX)
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
 
         ' Initialize the system descriptions and parameters
         InitializeDescription("VBX-3", "VBX-3", strSummary)
@@ -49,11 +49,11 @@ Public Class CSystemVBX3
 
 
     ''' <summary>
-    ''' Fixed at 60 whatever afMaxParm holds; it equals the first value passed to
-    ''' indTrendIntensityIndex.
+    ''' Fixed whatever afMaxParm holds: indTrendIntensityIndex(60, 30) gives its first value 60 + 30
+    ''' records after the start, and before that its 0 would pass the TII &lt; 20 test.
     ''' </summary>
     Public Overrides Function WarmupPeriod(ByRef afMaxParm() As Single) As Integer
-        Return 60
+        Return 90
     End Function
 
 
@@ -121,12 +121,12 @@ Public Class CSystemVBX3
             ' 80; signal2 needs the top 20% with TII below 20.
             If (fNormClose1 < fLowerLine And fNormClose2 < fLowerLine And fNormClose3 < fLowerLine And _
                 afTII(lRec) > 80) Then
-                oSignals.AddSignalToPlot(enuSignals.signal1, lRec, _
-                                         afClose(lRec), enuPCDChartZone.ChartZone1)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lRec, _
+                                         afClose(lRec), enuPCDChartZone.enuChartZonePricePlot)
             ElseIf (fNormClose1 > fUpperLine And fNormClose2 > fUpperLine And fNormClose3 > fUpperLine And _
                     afTII(lRec) < 20) Then
-                oSignals.AddSignalToPlot(enuSignals.signal2, lRec, _
-                                         afClose(lRec), enuPCDChartZone.ChartZone1)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lRec, _
+                                         afClose(lRec), enuPCDChartZone.enuChartZonePricePlot)
             End If
         Next
     End Sub
@@ -142,8 +142,8 @@ Public Class CStopVBX3
 
         strSummary = "Signals an exit for the VBX-3 strategy"
 
-        InitializeStop(False, True, enuPriceUnit.Points, False, False, _
-                        False, INSStops.enuEntryCalcOptions.EntryPriceLastFill, False)
+        InitializeStop(False, True, enuPriceUnit.enuPriceUnitPoints, False, False, _
+                        False, INSStops.enuEntryCalcOptions.enuEntry, False)
         InitializeDescription("VBX-3 Stop", "VBX-3 Stop", strSummary, "VBX-3")
         InitializeDisplaySettings(0, New String() {}, New Color() {}, New enuLineStyle() {}, New Short() {})
         InitializeParameters(0, New String() {}, _
@@ -189,7 +189,7 @@ Public Class CStopVBX3
                 If afClose(lBarCnt) > afMovAvg(lBarCnt) Then
                     ' We want to close long so close is > MA
                     tExitInfo.nExitBar = lBarCnt
-                    tExitInfo.nSigExit = enuStops.signalVBX3
+                    tExitInfo.nSigExit = enuStops.enuStopMovAvgXOver
                     Exit Sub
                 End If
             Next
@@ -199,7 +199,7 @@ Public Class CStopVBX3
                 If afClose(lBarCnt) < afMovAvg(lBarCnt) Then
                     ' We want to close short so close < MA
                     tExitInfo.nExitBar = lBarCnt
-                    tExitInfo.nSigExit = enuStops.signalVBX3
+                    tExitInfo.nSigExit = enuStops.enuStopMovAvgXOver
                     Exit Sub
                 End If
             Next
@@ -213,8 +213,8 @@ Public Class CStopVBX3
         Dim oOTDP As COTDPBase
         ' Implicit cast; throws InvalidCastException when oDP is not a COTDPBase.
         oOTDP = oDP
-        oCalc = oOTDP.GetDPCalculation(enuDPCalculationType.dpcMovingAvg, _
-                                       enuTerm.termRaw, _
+        oCalc = oOTDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationTypeSimpleMovAvg, _
+                                       enuTerm.enuTermNone, _
                                        New Single() {nParam, 4})
 
         afMovAvg = oCalc.ArraySingleData(0)

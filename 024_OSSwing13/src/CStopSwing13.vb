@@ -24,7 +24,7 @@ Public Class CStopSwing13
     Dim pbShowFlashing() As Boolean = {}
     Dim pbVisible() As Boolean = {}
 
-    InitializeStop(False, True, enuPriceUnit.Points, False, False, False, INSStops.enuEntryCalcOptions.ClosePosition, False)
+    InitializeStop(False, True, enuPriceUnit.enuPriceUnitPoints, False, False, False, INSStops.enuEntryCalcOptions.enuClose, False)
     InitializeDescription("Swing-13 Stop", "Swing-13 Stop", sDesc, "Swing-13")
     InitializeDisplaySettings(sDispStrings.Length, sDispStrings, pcolColor, peStyle, pnWidth)
     InitializeParameters(sInputNames.Length, sInputNames, pInputTypes, pfltInputs)
@@ -64,7 +64,7 @@ Public Class CStopSwing13
       For i = lEntryRec To tExitInfo.nExitBar
         If afClose(i) > afMovAvg(i) Then
           tExitInfo.nExitBar = i
-          tExitInfo.nSigExit = enuStops.CloseThroughExitLong
+          tExitInfo.nSigExit = enuStops.enuStopMovAvgXOver
           Exit Sub
         End If
       Next
@@ -73,7 +73,7 @@ Public Class CStopSwing13
       For i = lEntryRec To tExitInfo.nExitBar
         If afClose(i) < afMovAvg(i) Then
           tExitInfo.nExitBar = i
-          tExitInfo.nSigExit = enuStops.CloseThroughExitLong
+          tExitInfo.nSigExit = enuStops.enuStopMovAvgXOver
           Exit Sub
         End If
       Next
@@ -85,7 +85,7 @@ Public Class CStopSwing13
     Dim oMA As CCalculationsBase = Nothing
 
     ' DirectCast throws if oDP is not a COTDPBase. The first parameter is the period.
-    oMA = DirectCast(oDP, COTDPBase).GetDPCalculation(enuDPCalculationType.SimpleMovingAvg, enuTerm.Medium, New Single() {nParam, 4})
+    oMA = DirectCast(oDP, COTDPBase).GetDPCalculation(enuDPCalculationType.enuDPCalculationTypeSimpleMovAvg, enuTerm.enuTermMedium, New Single() {nParam, 4})
     ' Only the first series of the calculation is used as the average.
     afMovAvg = oMA.ArraySingleData(0)
   End Sub

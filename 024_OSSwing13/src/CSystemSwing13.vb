@@ -2,7 +2,6 @@ Option Explicit On
 Option Strict On
 
 Imports EldeLin
-Imports EldeLin.INSStops
 
 Public Class CSystemSwing13
   Inherits CSystemBase
@@ -12,9 +11,9 @@ Public Class CSystemSwing13
   Public Sub New()
     Dim sDescription As String = "Swing-13 system."
     Dim pcolColor() As Color = {Color.DarkGray}
-    Dim peStyle() As enuLineStyle = {enuLineStyle.Solid}
+    Dim peStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid}
 
-    InitializeSystem(enuSystemClass.Reversing)
+    InitializeSystem(enuSystemClass.enuSystemClassOscillator)
     InitializeDescription("Swing-13", "SWING-13", sDescription)
     InitializeDisplaySettings(1, Nothing, pcolColor, peStyle, Nothing)
   End Sub
@@ -96,7 +95,7 @@ Public Class CSystemSwing13
     fLevels(4) = fMax
 
     ' The count 5 must match the array bounds. Min and max carry no label.
-    oPlot.PlotFullScaleCustom(5, fLevels, sNames, Nothing, Nothing, True, oPlot.Palette(enuPCDPalette.Combined))
+    oPlot.PlotFullScaleCustom(5, fLevels, sNames, Nothing, Nothing, True, oPlot.Palette(enuPCDPalette.enuPalScale))
     oPlot.PlotFullIndicator(lStartRec + lStart, lEndRec, afROCC, manLineColor(0), manLineStyle(0), manLineWidth(0), Nothing, Nothing)
     oPlot.PlotFullSignals(DirectCast(oSignals, CSignalsExBase), Nothing, Nothing)
   End Sub
@@ -142,7 +141,7 @@ Public Class CSystemSwing13
       ' Example: armed, previous -10, current -8 gives a buy at the current bar.
       If sCrossedDown = True AndAlso fPrevious < fLevel1 AndAlso _
           afDest(lFor) > fPrevious Then
-        oSignals.AddSignalToPlot(enuSignals.BuySignal, lFor, afDest(lFor), enuPCDChartZone.RightSide)
+        oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lFor, afDest(lFor), enuPCDChartZone.enuChartZonePlot1)
         lPos = 1
         sCrossedDown = False
         sCrossedUp = True
@@ -152,7 +151,7 @@ Public Class CSystemSwing13
 
       If sCrossedUp = True AndAlso fPrevious > fLevel2 AndAlso _
           afDest(lFor) < fPrevious Then
-        oSignals.AddSignalToPlot(enuSignals.SellSignal, lFor, afDest(lFor), enuPCDChartZone.RightSide)
+        oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lFor, afDest(lFor), enuPCDChartZone.enuChartZonePlot1)
         lPos = 2
         sCrossedDown = True
         sCrossedUp = False

@@ -30,9 +30,9 @@ namespace OSTrendBreak
             float[] optlow = new float[] { 1f };
             float[] opthigh = new float[] { 100f };
             float[] optstep = new float[] { 1f };
-            enuParamType[] parmtype = new enuParamType[] { enuParamType.Long };
+            enuParamType[] parmtype = new enuParamType[] { enuParamType.enuParamTypeInteger };
             string[] parmNames = new string[] { "Periods" };
-            this.InitializeIndicator(enuIndicatorType.Studies);
+            this.InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased);
             this.InitializeDescription("TB Indicator", "TB", string.Empty);
             this.InitializeDisplaySettings(1);
             float[] parmDefault = new float[] { 10f };
@@ -51,6 +51,7 @@ namespace OSTrendBreak
             }
             else
             {
+                sErrorDescription = "Periods cannot be less than one.";
                 return false;
             }
         }
@@ -75,7 +76,7 @@ namespace OSTrendBreak
                 int nStartRec = 0;
                 int nEndRec = checked(oDP.NumRec - 1);
                 float[] afIndicator = afTB;
-                Color color = manLineColor[0];
+                int color = manLineColor[0];
                 enuLineStyle style = manLineStyle[0];
                 specificSubroutine.PlotPriceIndicator(nStartRec, nEndRec, ref afIndicator, color, style, manLineWidth[0]);
             }
@@ -128,10 +129,10 @@ namespace OSTrendBreak
                 afIndicator[lStart - 1] = (float)oDP.get_Open(lStart - 1);
                 maOplfX[lStart - 1] = (float)oDP.get_Low(lStart - 1);
                 maOphfX[lStart - 1] = (float)oDP.get_High(lStart - 1);
-                mfHigh = oDP.ArrHigh();
-                mfLow = oDP.ArrLow();
+                mfHigh = (float[])oDP.ArrHigh().Clone();
+                mfLow = (float[])oDP.ArrLow().Clone();
                 mfClose = oDP.ArrClose();
-                mfOpen = oDP.ArrOpen();
+                mfOpen = (float[])oDP.ArrOpen().Clone();
                 // The loop starts after lStart, so the first bar of the window is never treated as
                 // inside. The i == mlStart branch therefore never runs.
                 for (int i = lStart + 1; i <= lEnd; i = checked(i + 1))
@@ -151,8 +152,9 @@ namespace OSTrendBreak
                     {
                         mfHigh[i] = mfHigh[checked(i - 1)];
                         mfLow[i] = mfLow[checked(i - 1)];
-                        // This writes into the arrays returned by ArrHigh, ArrLow and ArrOpen.
-                        // Lowest and Highest then read these adjusted values.
+                        // This writes into copies of the bars' highs, lows and opens, so the
+                        // host's bars stay as they are. Lowest and Highest read these adjusted
+                        // values.
                         mfOpen[i] = mfOpen[checked(i - 1)];
                     }
                 }

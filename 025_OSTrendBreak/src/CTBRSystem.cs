@@ -31,20 +31,20 @@ namespace OSTrendBreak
             };
             enuParamType[] parmtype = new enuParamType[]
             {
-                enuParamType.Long
+                enuParamType.enuParamTypeInteger
             };
             string[] parmNames = new string[]
             {
                 "Look back Period"
             };
-            this.InitializeSystem(enuSystemClass.Spread);
+            this.InitializeSystem(enuSystemClass.enuSystemClassTrend);
             this.InitializeDescription("TBR system", "TBR", "The Trend Break Reversal system genrates signals, if the price is above/below the trend line determined by a specified look back period when trending down/up");
             this.InitializeDisplaySettings(1, null, new Color[]
             {
                 Color.DarkRed
             }, new enuLineStyle[]
             {
-                enuLineStyle.Solid
+                enuLineStyle.enuLineStyleSolid
             }, null);
             float[] parmDefault = new float[]
             {
@@ -107,19 +107,19 @@ namespace OSTrendBreak
                     // LastSignal is read once per bar. After a long entry is added, the short test
                     // on the same bar still sees the old signal, but the close cannot be both
                     // above and below the line.
-                    enuSignals signal = oSignals.LastSignal;
-                    if (((signal == enuSignals.NoOpenPosition) | (signal == enuSignals.EnterShort)) && (double)oDP.get_Close(lRec) > (double)afTBi[lRec])
+                    enuSignals signal = ((IOTSignalsEx)oSignals).LastSignal;
+                    if (((signal == enuSignals.enuSignalsNone) | (signal == enuSignals.enuSignalsShort)) && (double)oDP.get_Close(lRec) > (double)afTBi[lRec])
                     {
                         checked
                         {
-                            oSignals.AddSignal(enuSignals.EnterLong, lRec);
+                            oSignals.AddSignal(enuSignals.enuSignalsLong, lRec);
                         }
                     }
-                    if (((signal == enuSignals.NoOpenPosition) | (signal == enuSignals.EnterLong)) && (double)oDP.get_Close(lRec) < (double)afTBi[lRec])
+                    if (((signal == enuSignals.enuSignalsNone) | (signal == enuSignals.enuSignalsLong)) && (double)oDP.get_Close(lRec) < (double)afTBi[lRec])
                     {
                         checked
                         {
-                            oSignals.AddSignal(enuSignals.EnterShort, lRec);
+                            oSignals.AddSignal(enuSignals.enuSignalsShort, lRec);
                         }
                     }
                 }

@@ -12,8 +12,7 @@ Public Class CSystemCNIHM
     Inherits EldeLin.CSystemBase
 
     ''' <summary>
-    ''' Names the system, its lines (none) and its parameters (none) for the host, in the order the code reads
-    ''' nothing: the pattern has no settings.
+    ''' Names the system for the host; the pattern has no lines and no parameters.
     ''' </summary>
     Public Sub New()
         InitializeSystem(enuSystemClass.enuSystemClassPattern)
@@ -117,8 +116,7 @@ Public Class CSystemCNKCK
     Inherits EldeLin.CSystemBase
 
     ''' <summary>
-    ''' Names the system, its lines (none) and its parameters (none) for the host, in the order the code reads
-    ''' nothing: the pattern has no settings.
+    ''' Names the system for the host; the pattern has no lines and no parameters.
     ''' </summary>
     Public Sub New()
         InitializeSystem(enuSystemClass.enuSystemClassPattern)
@@ -209,8 +207,7 @@ Public Class CSystemCNMES
     Inherits EldeLin.CSystemBase
 
     ''' <summary>
-    ''' Names the system, its lines (none) and its parameters (none) for the host, in the order the code reads
-    ''' nothing: the pattern has no settings.
+    ''' Names the system for the host; the pattern has no lines and no parameters.
     ''' </summary>
     Public Sub New()
         InitializeSystem(enuSystemClass.enuSystemClassPattern)
@@ -306,8 +303,7 @@ Public Class CSystemCNPL
     Inherits EldeLin.CSystemBase
 
     ''' <summary>
-    ''' Names the system, its lines (none) and its parameters (none) for the host, in the order the code reads
-    ''' nothing: the pattern has no settings.
+    ''' Names the system for the host; the pattern has no lines and no parameters.
     ''' </summary>
     Public Sub New()
         InitializeSystem(enuSystemClass.enuSystemClassPattern)
@@ -403,8 +399,7 @@ Public Class CSystemCNSSS
     Inherits EldeLin.CSystemBase
 
     ''' <summary>
-    ''' Names the system, its lines (none) and its parameters (none) for the host, in the order the code reads
-    ''' nothing: the pattern has no settings.
+    ''' Names the system for the host; the pattern has no lines and no parameters.
     ''' </summary>
     Public Sub New()
         InitializeSystem(enuSystemClass.enuSystemClassPattern)

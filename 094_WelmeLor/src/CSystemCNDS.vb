@@ -11,8 +11,7 @@ Public Class CSystemCNDS
     Inherits CSystemBase
 
     ''' <summary>
-    ''' Names the system, its lines and its parameters (none) for the host, in the order the code reads
-    ''' manLine*(0..0).
+    ''' Names the system and its lines for the host, in the order the code reads manLine*(0..0); it has no parameters.
     ''' </summary>
     Public Sub New()
         InitializeSystem(enuSystemClass.enuSystemClassPattern)

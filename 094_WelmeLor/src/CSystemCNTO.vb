@@ -11,8 +11,7 @@ Public Class CSystemCNTO
     Inherits CSystemBase
 
     ''' <summary>
-    ''' Names the system, its lines (none) and its parameters (none) for the host, in the order the code reads
-    ''' nothing: the pattern has no settings.
+    ''' Names the system for the host; the pattern has no lines and no parameters.
     ''' </summary>
     Public Sub New()
         InitializeSystem(enuSystemClass.enuSystemClassPattern)

@@ -8,8 +8,7 @@ Public Class CSystemFloorBounce
     Inherits EldeLin.CSystemBase
 
     ''' <summary>
-    ''' Names the system, its lines and its parameters (none) for the host, in the order the code reads
-    ''' manLine*(0..7).
+    ''' Names the system and its lines for the host, in the order the code reads manLine*(0..7); it has no parameters.
     ''' </summary>
     Public Sub New()
         InitializeSystem(enuSystemClass.enuSystemClassTrend)

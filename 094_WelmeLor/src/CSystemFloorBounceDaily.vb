@@ -4,8 +4,7 @@ Public Class CSystemFloorBounceDaily
     Inherits CSystemBase
 
     ''' <summary>
-    ''' Names the system, its lines and its parameters (none) for the host, in the order the code reads
-    ''' manLine*(0..7).
+    ''' Names the system and its lines for the host, in the order the code reads manLine*(0..7); it has no parameters.
     ''' </summary>
     Public Sub New()
         InitializeSystem(enuSystemClass.enuSystemClassTrend)

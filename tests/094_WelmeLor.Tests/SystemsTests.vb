@@ -94,6 +94,17 @@ Public Class SystemsTests
         Assert.Contains("rec  128  enuSignalsLong", Run("CSystemFloorBreakFirst", "Use Percent=1", "Percent=20"))
     End Sub
 
+    <Fact>
+    Public Sub RsiDivergenceBuysOnAHigherRsiValleyAgainstALowerClose()
+        ' The 25% zigzag of the RSI confirms the valley at rec 99 (RSI 4.6, close 90) on rec 100;
+        ' the valley before it is rec 13 (RSI 0, close 100): RSI slope 4.6 / 86 = 0.05 up against a
+        ' close slope of -0.12. The Threshold parameter is the RSI slope tolerance.
+        Dim sOut As String = Run("CSystemRSID")
+        Assert.Contains("CreateSignals: 1 signals", sOut)
+        Assert.Contains("rec  100  enuSignalsLong", sOut)
+        Assert.Contains("CreateSignals: 0 signals", Run("CSystemRSID", "Threshold=1"))
+    End Sub
+
     ''' <summary>
     ''' Every other system the host can run on these bars gets through CreateSignals and CreatePlot.
     ''' </summary>
@@ -126,7 +137,6 @@ Public Class SystemsTests
     <InlineData("CSystemFloorBounceDaily")>
     <InlineData("CSystemFloorBreakCentral")>
     <InlineData("CSystemFloorBreakCentralDaily")>
-    <InlineData("CSystemFloorBreakFirst")>
     <InlineData("CSystemFloorBreakFirstDaily")>
     <InlineData("CSystemFloorBreakSecond")>
     <InlineData("CSystemFloorBreakSecondDaily")>
@@ -142,7 +152,6 @@ Public Class SystemsTests
     <InlineData("CSystemMV2C")>
     <InlineData("CSystemROCC")>
     <InlineData("CSystemROCD")>
-    <InlineData("CSystemRSID")>
     <InlineData("CSystemRSIP")>
     <InlineData("CSystemRWI")>
     <InlineData("CSystemSAR")>
@@ -150,6 +159,12 @@ Public Class SystemsTests
     <InlineData("CSystemSTOD")>
     <InlineData("CSystemSTOM")>
     <InlineData("CSystemSTOP")>
+    <InlineData("CSystemTLNBL")>
+    <InlineData("CSystemTLNBM")>
+    <InlineData("CSystemTLNBS")>
+    <InlineData("CSystemTLNRL")>
+    <InlineData("CSystemTLNRM")>
+    <InlineData("CSystemTLNRS")>
     <InlineData("CSystemTRXD")>
     <InlineData("CSystemTXMFP")>
     <InlineData("CSystemTXMP")>
