@@ -17,12 +17,12 @@ Public Class CSystemROCDS
         Dim sDescriptions() As String = {"ROC-DS", "Divergence", "Pivot Points"}
         Dim laLineColor() As System.Drawing.Color = {Color.Orange, _
             Color.Cyan, Color.DarkGray}
-        Dim laLineStyle() As enuLineStyle = {enuLineStyle.SingleDot, _
-            enuLineStyle.SingleDot, enuLineStyle.SingleDot}
+        Dim laLineStyle() As enuLineStyle = {enuLineStyle.enuLineStyleDot, _
+            enuLineStyle.enuLineStyleDot, enuLineStyle.enuLineStyleDot}
         Dim sParamLabels() As String = {"Periods", "Sensitivity", "ATR Periods", _
             "Price Sensitivity", "Price ATR Periods", "Pivot Tolerance"}
-        Dim eParamTypes() As enuParamType = {enuParamType.Integer_Renamed, enuParamType.Float, _
-            enuParamType.Integer_Renamed, enuParamType.Float, enuParamType.Integer_Renamed, enuParamType.Integer_Renamed}
+        Dim eParamTypes() As enuParamType = {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, _
+            enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}
         ' The parameter arrays are parallel: entry i in each one describes the same parameter.
         ' RunSignals reads mafParamValue(0) to (5) by these positions, so keep the order.
         Dim afParamDefaults() As Single = {14, 1, 20, 1, 20, 5}
@@ -32,7 +32,7 @@ Public Class CSystemROCDS
         Dim afParamOptMaxRange() As Single = {250, 10, 250, 10, 250, 30}
         Dim afParamOptStep() As Single = {20, 1, 10, 1, 10, 1}
         Dim abOptParam() As Boolean = {False, False, False, False, False, False}
-        InitializeSystem(enuSystemClass.SubsystemVolumeInverse)
+        InitializeSystem(enuSystemClass.enuSystemClassDivergence)
         InitializeDescription("Price Rate of Change - Divergence", "ROC-DS", sDESCRIPTION)
         ' Display slots are 0 for the ROC line, 1 for divergence lines and 2 for pivot points.
         ' RunSignals uses 0 and 2 directly and passes all three arrays on.
