@@ -53,6 +53,19 @@ Public Class CPlotRecorder
     Public Overrides Sub PlotFullLine(ByVal nX1 As Integer, ByVal fY1 As Single, ByVal nX2 As Integer, ByVal fY2 As Single, ByVal lLineColor As Integer, ByVal nLineStyle As enuLineStyle, ByVal nLineWidth As Short, ByRef afScaleMinValue() As Single, ByRef afScaleMaxValue() As Single)
         RecordLine("PlotFullLine", nX1, fY1, nX2, fY2)
     End Sub
+    Public Overrides Sub PlotPricePolyLine(ByRef anRecords() As Integer, ByRef afValues() As Single, ByVal nNumRec As Integer, ByVal lLineColor As Integer, ByVal nLineStyle As enuLineStyle, ByVal nLineWidth As Short)
+        For i As Integer = 0 To nNumRec - 2
+            RecordLine("PlotPricePolyLine", anRecords(i), afValues(i), anRecords(i + 1), afValues(i + 1))
+        Next
+    End Sub
+    ''' <summary>Line i runs through the points (afX(i, k), afY(i, k)), k below anNumPoints(i).</summary>
+    Public Overrides Sub PlotPriceMultiPolyLine(ByRef afX(,) As Single, ByRef afY(,) As Single, ByRef anBox() As Integer, ByRef anNumPoints() As Integer, ByRef anStyleIndex() As Short, ByVal nNumLines As Integer, ByRef alLineColor() As Integer, ByRef anLineStyle() As enuLineStyle, ByRef anLineWidth() As Short)
+        For i As Integer = 0 To nNumLines - 1
+            For k As Integer = 0 To anNumPoints(i) - 2
+                RecordLine("PlotPriceMultiPolyLine", CInt(afX(i, k)), afY(i, k), CInt(afX(i, k + 1)), afY(i, k + 1))
+            Next
+        Next
+    End Sub
 
     ''' <summary>
     ''' Each recorded call in order: a series as one line per record with its date and value, a
