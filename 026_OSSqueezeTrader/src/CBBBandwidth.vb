@@ -14,10 +14,10 @@ Public Class CBBBandwidth
         Dim sName As String = "BB Bandwidth indicator"
         Dim asLineNames() As String = {"BB Bandwidth"}
         Dim acolLineColors() As Color = {Color.Violet}
-        Dim aenuLineStyle() As enuLineStyle = {enuLineStyle.Line}
+        Dim aenuLineStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid}
         Dim aiLineWidth() As Int16 = {1}
         Dim asParamNames() As String = {"Periods", "Deviations"}
-        Dim aenuParamTypes() As enuParamType = {enuParamType.Period, enuParamType.Multiplier}
+        Dim aenuParamTypes() As enuParamType = {enuParamType.enuParamTypePeriod, enuParamType.enuParamTypeFloat}
         ' The parameter arrays are parallel: index 0 is Periods and index 1 is Deviations, so the
         ' defaults are 20 periods and 2 deviations.
         Dim afParamDefaults() As Single = {20, 2.0F}
@@ -29,7 +29,7 @@ Public Class CBBBandwidth
         Dim abDefaultOpt() As Boolean = {False, False}
 
         SeparateArrays = False
-        Call InitializeIndicator(enuIndicatorType.Neutral)
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeLevel)
         Call InitializeDescription("BB Bandwidth", "BB Bandwidth", sName)
         Call InitializeDisplaySettings(asLineNames.Length, asLineNames, acolLineColors, aenuLineStyle, aiLineWidth)
         Call InitializeParameters(asParamNames.Length, asParamNames, aenuParamTypes, afParamDefaults)
@@ -87,8 +87,8 @@ Public Class CBBBandwidth
         Dim afLowerBand() As Single
 
         If Not oIndicators.indBollingerBands(0, oDP.NumRec, oDP.ArrClose, Me.ParameterValue(0), _
-                                            Me.ParameterValue(1), afUpperBand, afLowerBand, _
-                                            Nothing, afHistoricalIndicator) Then Return False
+                                            Me.ParameterValue(1), afUpperBand, afHistoricalIndicator, _
+                                            Nothing, afLowerBand) Then Return False
 
         ReDim afBandwidth(0 To oDP.NumRec - 1)
 

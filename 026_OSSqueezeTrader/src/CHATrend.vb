@@ -13,10 +13,10 @@ Public Class CHATrend
         Dim sName As String = "Heiken Ashi Trend indicator"
         Dim asLineNames() As String = {"HA Trend"}
         Dim acolLineColors() As Color = {Color.Black}
-        Dim aenuLineStyle() As enuLineStyle = {enuLineStyle.Line}
+        Dim aenuLineStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid}
         Dim aiLineWidth() As Int16 = {1}
         Dim asParamNames() As String = {"Periods"}
-        Dim aenuParamTypes() As enuParamType = {enuParamType.Period}
+        Dim aenuParamTypes() As enuParamType = {enuParamType.enuParamTypePeriod}
         Dim afParamDefaults() As Single = {14}
         Dim afParamMins() As Single = {2}
         Dim afParamMaxs() As Single = {36}
@@ -27,7 +27,7 @@ Public Class CHATrend
         Dim abDefaultPaint() As Boolean = {False}
 
         SeparateArrays = False
-        Call InitializeIndicator(enuIndicatorType.Trend)
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeOscillator)
         Call InitializeDescription("HA Trend", "HA Trend", sName)
         Call InitializeDisplaySettings(1, asLineNames, acolLineColors, aenuLineStyle, aiLineWidth)
         Call InitializeParameters(1, asParamNames, aenuParamTypes, afParamDefaults)

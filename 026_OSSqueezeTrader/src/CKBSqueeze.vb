@@ -17,11 +17,11 @@ Public Class CKBSqueeze
         ' (5) color the momentum bars, so reordering changes the plot.
         Dim serChartNames() As String = {"Squeeze On", "Squeeze Off", "MomPosRising", "MomPosDeclining", "MomNegRising", "MomNegDeclining"}
         Dim serColors() As Color = {Color.Red, Color.Green, Color.Turquoise, Color.Blue, Color.Yellow, Color.Red}
-        Dim serLineStyles() As enuLineStyle = {enuLineStyle.Histogram, enuLineStyle.Histogram, enuLineStyle.Histogram, enuLineStyle.Histogram, enuLineStyle.Histogram, enuLineStyle.Histogram}
+        Dim serLineStyles() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
         Dim serLineWidths() As Short = {1, 1, 3, 3, 3, 3}
 
         Dim sParamNames() As String = {"BB Periods", "BB Width", "KC Periods", "KC ATR Periods", "KC Width", "Momentum Periods", "Momentum SMA"}
-        Dim nParamTypes() As enuParamType = {enuParamType.W2W, enuParamType.Custom, enuParamType.W2W, enuParamType.W2W, enuParamType.Custom, enuParamType.W2W, enuParamType.W2W}
+        Dim nParamTypes() As enuParamType = {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}
         ' KBSqueeze reads ParameterValue(0..6) by position, and CSystemKBSqueeze copies them by
         ' index, so the order must stay fixed.
         Dim serParmDefaults() As Single = {20.0, 2.0, 20.0, 10.0, 2.0, 20.0, 1.0}
@@ -33,7 +33,7 @@ Public Class CKBSqueeze
         Dim anOptimizeParmSteps() As Boolean = {False, False, False, False, False, False, False}
 
         MyBase.SeparateArrays = False
-        Call MyBase.InitializeIndicator(enuIndicatorType.INDICATOR_XX)
+        Call MyBase.InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
         Call MyBase.InitializeDescription("KB Squeeze", "KB Squeeze", sSource)
         Call MyBase.InitializeDisplaySettings(serChartNames.Length, serChartNames, serColors, serLineStyles, serLineWidths)
         Call MyBase.InitializeParameters(sParamNames.Length, sParamNames, nParamTypes, serParmDefaults)
@@ -125,6 +125,11 @@ Public Class CKBSqueeze
         lMomSMA = ParameterValue(6)
         ' Averaging starts at lMomPer and covers NumRec - lMomPer records.
         If oIndicators.indSimpleMovAvg(lMomPer, oDP.NumRec - lMomPer, afMomentum, lMomSMA, afMomentumSMA) = False Then Return False
+        ' Recenters momentum on zero in place on the bars the average covers, for example 102.5
+        ' becomes 2.5. Callers receiving afMomentumSMA get the shifted values.
+        For i = lMomPer + lMomSMA - 1 To oDP.NumRec - 1
+            afMomentumSMA(i) = afMomentumSMA(i) - 100
+        Next i
 
         ReDim alColorMom(oDP.NumRec - 1)
         ReDim alColorMomSq(oDP.NumRec - 1)
@@ -132,11 +137,8 @@ Public Class CKBSqueeze
         ReDim afMomH(oDP.NumRec - 1)
 
         ' The start must be at least 1 for the afMomentumSMA(i - 1) read, which ValidParameters
-        ' enforces. Bars before KC Periods are not shifted and keep color 0.
+        ' enforces. Bars before KC Periods keep color 0.
         For i = ParameterValue(2) To oDP.NumRec - 1
-            ' Recenters momentum on zero in place, for example 102.5 becomes 2.5. Callers
-            ' receiving afMomentumSMA get the shifted values.
-            afMomentumSMA(i) = afMomentumSMA(i) - 100
             ' Squeeze is on (color 0) when either Bollinger band lies inside the Keltner channel.
             ' Otherwise it is off (color 1).
             If (afBolUp(i) < afKCUp(i) Or afBolDown(i) > afKCDown(i)) Then

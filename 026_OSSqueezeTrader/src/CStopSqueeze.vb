@@ -18,7 +18,7 @@ Public Class CStopSqueeze
         ' To exit on the same line the indicator plots, set Momentum Periods and Momentum SMA the
         ' same as in KB Squeeze.
         Dim sParamNames() As String = {"Momentum Periods", "Momentum SMA", "Check momentum Sign", "Bars"}
-        Dim nParamTypes() As enuParamType = {enuParamType.W2W, enuParamType.W2W, enuParamType.BOOLEAN, enuParamType.W2W}
+        Dim nParamTypes() As enuParamType = {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeBoolean, enuParamType.enuParamTypeInteger}
         Dim serParmDefaults() As Single = {20.0, 1.0, 0.0, 2.0}
         Dim serMinParms() As Single = {2.0, 1.0, -1, 1.0}
         Dim serMaxParms() As Single = {100.0, 100.0, 0.0, 10.0}
@@ -28,7 +28,7 @@ Public Class CStopSqueeze
         Dim anOptimizeParmSteps() As Boolean = {False, False, False, False}
         Dim anExitCheatOnClose() As Boolean = {False, False, False, False}
 
-        Call MyBase.InitializeStop(False, True, enuPriceUnit.currency, False, False, False, INSStops.enuEntryCalcOptions.FromEntryBar, False)
+        Call MyBase.InitializeStop(False, True, enuPriceUnit.enuPriceUnitPoints, False, False, False, INSStops.enuEntryCalcOptions.enuEntry, False)
         Call MyBase.InitializeDescription("KB Squeeze Stop", "KB Squeeze Stop", sSource, "KB Squeeze")
         Call MyBase.InitializeDisplaySettings(serChartNames.Length, serChartNames, serColors, serLineStyles, serLineWidths)
         Call MyBase.InitializeParameters(sParamNames.Length, sParamNames, nParamTypes, serParmDefaults)
@@ -73,7 +73,7 @@ Public Class CStopSqueeze
                     nZCount = nZCount + 1
                     If nZCount >= nNumZero Then
                         .nExitBar = lBar
-                        .nSigExit = enuStops.SQZ_KBExit
+                        .nSigExit = enuStops.enuStopUserDefined
                         Exit Sub
                     End If
                 Else

@@ -13,11 +13,11 @@ Public Class CSystemClassicSqueeze
 
         Dim serChartNames() As String = {"BB Bandwidth"}
         Dim serColors() As Color = {Color.Purple}
-        Dim serLineStyles() As enuLineStyle = {enuLineStyle.Histogram}
+        Dim serLineStyles() As enuLineStyle = {enuLineStyle.enuLineStyleSolid}
         Dim serLineWidths() As Short = {1}
 
         Dim sParamNames() As String = {"BB Periods", "BB Deviations", "ATR Periods", "ATR Lookback", "ATR Multiplier", "Breakout Lookback"}
-        Dim nParamTypes() As enuParamType = {enuParamType.W2W, enuParamType.Custom, enuParamType.W2W, enuParamType.W2W, enuParamType.Custom, enuParamType.W2W}
+        Dim nParamTypes() As enuParamType = {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger}
         Dim serParmDefaults() As Single = {20, 2.0, 120, 20, 5.0, 20.0}
         Dim serMinParms() As Single = {2.0, 0, 10, 5.0, 0.0, 2.0}
         Dim serMaxParms() As Single = {100.0, 10.0, 250.0, 100.0, 20.0, 100.0}
@@ -26,7 +26,7 @@ Public Class CSystemClassicSqueeze
         Dim serOptimizeEnds() As Single = {10.0, 1.0, 10.0, 10.0, 1.0, 10.0}
         Dim anOptimizeParmSteps() As Boolean = {False, False, False, False, False, False}
 
-        Call MyBase.InitializeSystem(enuSystemClass.Filter)
+        Call MyBase.InitializeSystem(enuSystemClass.enuSystemClassTrend)
         Call MyBase.InitializeDescription("SqueezeClassic", "SQZ-C", sSource)
         Call MyBase.InitializeDisplaySettings(serChartNames.Length, serChartNames, serColors, serLineStyles, serLineWidths)
         Call MyBase.InitializeParameters(sParamNames.Length, sParamNames, nParamTypes, serParmDefaults)
@@ -81,9 +81,9 @@ Public Class CSystemClassicSqueeze
                 ' Breakout levels come from the channel ending the bar before, so the current
                 ' bar's high or low is not part of the level it must clear.
                 If afClose(lBar) > afHiHi(lBar - 1) Then
-                    Call oSignals.AddSignalToPlot(enuSignals.Buy, lBar, afClose(lBar), enuPCDChartZone.Price)
+                    Call oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lBar, afClose(lBar), enuPCDChartZone.enuChartZonePricePlot)
                 ElseIf afClose(lBar) < afLoLo(lBar - 1) Then
-                    Call oSignals.AddSignalToPlot(enuSignals.Sell, lBar, afClose(lBar), enuPCDChartZone.Price)
+                    Call oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lBar, afClose(lBar), enuPCDChartZone.enuChartZonePricePlot)
                 End If
 
             End If

@@ -12,11 +12,11 @@ Public Class CSystemKBSqueeze
 
         Dim serChartNames() As String = {"Squeeze On", "Squeeze Off", "MomPosRising", "MomPosDeclining", "MomNegRising", "MomNegDeclining"}
         Dim serColors() As Color = {Color.Red, Color.Green, Color.Turquoise, Color.Blue, Color.Yellow, Color.Red}
-        Dim serLineStyles() As enuLineStyle = {enuLineStyle.Histogram, enuLineStyle.Histogram, enuLineStyle.Histogram, enuLineStyle.Histogram, enuLineStyle.Histogram, enuLineStyle.Histogram}
+        Dim serLineStyles() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
         Dim serLineWidths() As Short = {1, 1, 1, 1, 1, 1}
 
         Dim sParamNames() As String = {"BB Periods", "BB Width", "KC Periods", "KC ATR Periods", "KC Width", "Momentum Periods", "Momentum SMA"}
-        Dim nParamTypes() As enuParamType = {enuParamType.W2W, enuParamType.Custom, enuParamType.W2W, enuParamType.W2W, enuParamType.Custom, enuParamType.W2W, enuParamType.W2W}
+        Dim nParamTypes() As enuParamType = {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}
         Dim serParmDefaults() As Single = {20.0, 2.0, 20.0, 10.0, 2.0, 20.0, 1.0}
         Dim serMinParms() As Single = {2.0, 0.0, 2.0, 2.0, 0.0, 2.0, 1.0}
         Dim serMaxParms() As Single = {100.0, 10.0, 100.0, 100.0, 10.0, 100.0, 100.0}
@@ -25,7 +25,7 @@ Public Class CSystemKBSqueeze
         Dim serOptimizeEnds() As Single = {10.0, 1.0, 10.0, 10.0, 1.0, 10.0, 10.0}
         Dim anOptimizeParmSteps() As Boolean = {False, False, False, False, False, False, False}
 
-        Call MyBase.InitializeSystem(enuSystemClass.Filter)
+        Call MyBase.InitializeSystem(enuSystemClass.enuSystemClassTrend)
         Call MyBase.InitializeDescription("KBSqueeze", "SQZ-KB", sSource)
         Call MyBase.InitializeDisplaySettings(serChartNames.Length, serChartNames, serColors, serLineStyles, serLineWidths)
         Call MyBase.InitializeParameters(sParamNames.Length, sParamNames, nParamTypes, serParmDefaults)
@@ -84,9 +84,9 @@ Public Class CSystemKBSqueeze
                 ' KBSqueeze has already shifted momentum by 100, so 0 is neutral. A momentum of
                 ' exactly 0 gives a Sell.
                 If afMomentum(i) > 0.0 Then
-                    Call oSignals.AddSignalToPlot(enuSignals.Buy, i, afClose(i), enuPCDChartZone.Price)
+                    Call oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, i, afClose(i), enuPCDChartZone.enuChartZonePricePlot)
                 Else
-                    Call oSignals.AddSignalToPlot(enuSignals.Sell, i, afClose(i), enuPCDChartZone.Price)
+                    Call oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, i, afClose(i), enuPCDChartZone.enuChartZonePricePlot)
                 End If
             End If
             bPrevSqueeze = bSqueeze

@@ -25,7 +25,7 @@ Public MustInherit Class CSystemPlotBase
     Public MustOverride Sub PlotPriceIndicator(ByVal nStartRecord As Integer, ByVal nEndRecord As Integer, ByRef afValues() As Single, ByVal lLineColor As Integer, ByVal nLineStyle As enuLineStyle, ByVal nLineWidth As Short) Implements IOTSystemPlot.PlotPriceIndicator
     Public MustOverride Sub PlotPriceMultiPolyLine(ByRef afX(,) As Single, ByRef afY(,) As Single, ByRef anBox() As Integer, ByRef anNumPoints() As Integer, ByRef anStyleIndex() As Short, ByVal nNumLines As Integer, ByRef alLineColor() As Integer, ByRef anLineStyle() As enuLineStyle, ByRef anLineWidth() As Short) Implements IOTSystemPlot.PlotPriceMultiPolyLine
     Public MustOverride Sub PlotVolumeIndicator(ByVal nStartRecord As Integer, ByVal nEndRecord As Integer, ByRef afValues() As Single, ByVal lLineColor As Integer, ByVal nLineStyle As enuLineStyle, ByVal nLineWidth As Short)
-    Public MustOverride Sub PlotFullIndicator(ByVal nStartRecord As Integer, ByVal nEndRecord As Integer, ByRef afValues() As Single, ByVal lLineColor As Integer, ByVal nLineStyle As enuLineStyle, ByVal nLineWidth As Short, ByRef afScaleMinValue() As Single, ByRef afScaleMaxValue() As Single) Implements IOTSystemPlot.PlotFullIndicator
+    Public Overloads MustOverride Sub PlotFullIndicator(ByVal nStartRecord As Integer, ByVal nEndRecord As Integer, ByRef afValues() As Single, ByVal lLineColor As Integer, ByVal nLineStyle As enuLineStyle, ByVal nLineWidth As Short, ByRef afScaleMinValue() As Single, ByRef afScaleMaxValue() As Single) Implements IOTSystemPlot.PlotFullIndicator
     Public MustOverride Sub PlotFullIndicatorWithColors(ByVal nStartRecord As Integer, ByVal nEndRecord As Integer, ByVal afValues() As Single, ByVal alLineColor() As Integer, ByVal nLineStyle As enuLineStyle, ByVal nLineWidth As Short, ByVal afScaleMinValue() As Single, ByVal afScaleMaxValue() As Single)
     Public MustOverride Sub PlotFullMultiPolyLine(ByRef afX(,) As Single, ByRef afY(,) As Single, ByRef anBox() As Integer, ByRef anNumPoints() As Integer, ByRef anStyleIndex() As Short, ByVal nNumLines As Integer, ByRef alLineColor() As Integer, ByRef anLineStyle() As enuLineStyle, ByRef anLineWidth() As Short, ByRef afMinScaleValue() As Single, ByRef afMaxScaleValue() As Single)
     Public MustOverride Sub PlotPricePolyLine(ByRef anRecords() As Integer, ByRef afValues() As Single, ByVal nNumRec As Integer, ByVal lLineColor As Integer, ByVal nLineStyle As enuLineStyle, ByVal nLineWidth As Short)
@@ -35,10 +35,10 @@ Public MustInherit Class CSystemPlotBase
     Public MustOverride Sub PlotFullPolyLineWithColors(ByVal anRecords() As Integer, ByVal afValues() As Single, ByVal nNumRec As Integer, ByVal alLineColor() As Integer, ByVal nLineStyle As enuLineStyle, ByVal nLineWidth As Short, ByVal afScaleMinValue() As Single, ByVal afScaleMaxValue() As Single)
     Public MustOverride Sub PlotFullHeatmap(ByVal fValue As Single, ByVal fMinValue As Single, ByVal fMaxValue As Single, ByVal nNumLines As Integer, ByVal lStartRecord As Integer, ByVal lEndRecord As Integer, ByRef alLineColor() As Integer)
     Public MustOverride Sub PlotFullScaleCustom(ByVal nNumTicks As Short, ByRef afValues() As Single, ByRef asText() As String, ByRef afMinScaleValue() As Single, ByRef afMaxScaleValue() As Single, ByVal bDefaultLabels As Boolean, ByVal lColor As Integer) Implements IOTSystemPlot.PlotFullScaleCustom
-    Public MustOverride Sub PlotFullScaleAuto(ByRef afMinScaleValue() As Single, ByRef afMaxScaleValue() As Single) Implements IOTSystemPlot.PlotFullScaleAuto
+    Public Overloads MustOverride Sub PlotFullScaleAuto(ByRef afMinScaleValue() As Single, ByRef afMaxScaleValue() As Single) Implements IOTSystemPlot.PlotFullScaleAuto
     Public MustOverride Sub PlotPriceSignals(ByVal oSignals As CSignalsExBase)
     Public MustOverride Sub PlotVolumeSignals(ByVal oSignals As CSignalsExBase)
-    Public MustOverride Sub PlotFullSignals(ByVal oSignals As CSignalsExBase, ByRef afMinScaleValue() As Single, ByRef afMaxScaleValue() As Single) Implements IOTSystemPlot.PlotFullSignals
+    Public Overloads MustOverride Sub PlotFullSignals(ByVal oSignals As CSignalsExBase, ByRef afMinScaleValue() As Single, ByRef afMaxScaleValue() As Single) Implements IOTSystemPlot.PlotFullSignals
     Public MustOverride Overloads Sub PlotPriceText(ByVal lRecord As Integer, ByVal fValue As Single, ByVal sText As String, ByVal fWidth As Single, ByVal fHeight As Single, ByVal lColor As Object, ByRef oFont As Object, ByVal nFormat As enuTextFormat) Implements IOTSystemPlot.PlotPriceText
     Public MustOverride Overloads Sub PlotPriceText(ByVal lRecord As Integer, ByVal fValue As Single, ByVal sText As String) Implements IOTSystemPlot.PlotPriceText
     Public MustOverride Overloads Sub PlotVolumeText(ByVal lRecord As Integer, ByVal fValue As Single, ByVal sText As String, ByVal fWidth As Single, ByVal fHeight As Single, ByVal lColor As Object, ByRef oFont As Object, ByVal nFormat As enuTextFormat)
@@ -51,5 +51,18 @@ Public MustInherit Class CSystemPlotBase
     Public MustOverride Sub PlotPriceIndicatorWithColors(ByVal nStartRecord As Integer, ByVal nEndRecord As Integer, ByRef afValues() As Single, ByVal alLineColor() As Integer, ByVal nLineStyle As enuLineStyle, ByVal nLineWidth As Short)
     Public MustOverride Sub PlotVolumeIndicatorWithColors(ByVal nStartRecord As Integer, ByVal nEndRecord As Integer, ByRef afValues() As Single, ByVal alLineColor() As Integer, ByVal nLineStyle As enuLineStyle, ByVal nLineWidth As Short)
     Public MustOverride Sub PlotVolumePolyLineWithColors(ByRef anRecords() As Integer, ByRef afValues() As Single, ByVal nNumRec As Integer, ByVal alLineColor() As Integer, ByVal nLineStyle As enuLineStyle, ByVal nLineWidth As Short)
+
+    ' The short forms pass no scale arrays (Nothing) to the full forms.
+    Public Overloads Sub PlotFullIndicator(ByVal nStartRecord As Integer, ByVal nEndRecord As Integer, ByRef afValues() As Single, ByVal lLineColor As Integer, ByVal nLineStyle As enuLineStyle, ByVal nLineWidth As Short) Implements IOTSystemPlot.PlotFullIndicator
+        PlotFullIndicator(nStartRecord, nEndRecord, afValues, lLineColor, nLineStyle, nLineWidth, Nothing, Nothing)
+    End Sub
+
+    Public Overloads Sub PlotFullScaleAuto() Implements IOTSystemPlot.PlotFullScaleAuto
+        PlotFullScaleAuto(Nothing, Nothing)
+    End Sub
+
+    Public Overloads Sub PlotFullSignals(ByVal oSignals As CSignalsExBase) Implements IOTSystemPlot.PlotFullSignals
+        PlotFullSignals(oSignals, Nothing, Nothing)
+    End Sub
 
 End Class
