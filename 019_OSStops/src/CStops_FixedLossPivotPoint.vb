@@ -1,5 +1,4 @@
 Imports EldeLin
-Imports EldeLin.INSStops
 Imports System.Runtime.InteropServices
 
 

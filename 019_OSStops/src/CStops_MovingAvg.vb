@@ -1,6 +1,5 @@
 #Region " Imports "
 Imports System.Math
-Imports EldeLin.INSStops
 #End Region
 
 ' ----------------------------------------------------------------------
@@ -41,7 +40,7 @@ Public Class CStops_MovingAvg
 	' ----------------------------------------------------------------------
 	' Calculate Exit during Analyze() or Backtest() (REQUIRED)
 	' ----------------------------------------------------------------------
-	Public Overrides Sub CalculateExit(ByVal bLong As Boolean, ByVal oDP As EldeLin.CNSDPBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByVal lEntryRec As Integer, ByVal fEntryValue As Single, ByVal bCloseThruStop As Boolean, ByVal anLongAdvisor() As Short, ByVal anShortAdvisor() As Short, ByRef tExitInfo As TypeExitInfo)
+	Public Overrides Sub CalculateExit(ByVal bLong As Boolean, ByVal oDP As EldeLin.CNSDPBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByVal lEntryRec As Integer, ByVal fEntryValue As Single, ByVal bCloseThruStop As Boolean, ByVal anLongAdvisor() As Short, ByVal anShortAdvisor() As Short, ByRef tExitInfo As INSStops.TypeExitInfo)
 		Dim sMsg As String = String.Empty
 
 		Try

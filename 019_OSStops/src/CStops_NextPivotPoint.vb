@@ -1,4 +1,3 @@
-Imports EldeLin.INSStops
 
 ''' <summary>
 ''' Next pivot point stop system.
@@ -38,7 +37,7 @@ Public Class CStops_NextPivotPoint
 	' ----------------------------------------------------------------------
 	' ExecuteExit() Calculate Exit during Analyze() or Backtest() (REQUIRED)
 	' ----------------------------------------------------------------------
-	Public Overrides Sub CalculateExit(ByVal bLong As Boolean, ByVal oDP As EldeLin.CNSDPBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByVal lEntryRec As Integer, ByVal fEntryValue As Single, ByVal bCloseThruStop As Boolean, ByVal anLongAdvisor() As Short, ByVal anShortAdvisor() As Short, ByRef tExitInfo As TypeExitInfo)
+	Public Overrides Sub CalculateExit(ByVal bLong As Boolean, ByVal oDP As EldeLin.CNSDPBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByVal lEntryRec As Integer, ByVal fEntryValue As Single, ByVal bCloseThruStop As Boolean, ByVal anLongAdvisor() As Short, ByVal anShortAdvisor() As Short, ByRef tExitInfo As INSStops.TypeExitInfo)
 		Dim sMsg As String = String.Empty
 		Try
 			Dim anHighPivot(), _

@@ -1,5 +1,4 @@
 Imports EldeLin.modOTError
-Imports EldeLin.INSStops
 Imports System.Runtime.InteropServices
 Imports EldeLin
 Imports System.Math
@@ -98,7 +97,7 @@ Public Class CStops_TrailingProfit
                                        ByVal bCloseThruStop As Boolean, _
                                        ByVal anLongAdvisor() As Short, _
                                        ByVal anShortAdvisor() As Short, _
-                                       ByRef tExitInfo As TypeExitInfo)
+                                       ByRef tExitInfo As INSStops.TypeExitInfo)
 
         Dim strAuxInfo As String = String.Empty
 

@@ -9,7 +9,7 @@ Imports EldeLin.enuSymbolType
 Imports System.Drawing.Drawing2D
 Imports System.Drawing
 
-Module modStops
+Public Module modStops
 #Region "CONSTANTS"
 
 #Region "Colors"

@@ -122,7 +122,7 @@ Public Class CSystemSwing13
 
     sCrossedDown = False
     sCrossedUp = False
-    For lFor = lStartRec To lPeriods - 1
+    For lFor = lStartRec To lStartRec + lPeriods - 1
       afDest(lFor) = Single.MinValue
     Next
     ' The first non-sentinel value seeds fPrevious. If none exists, lFor ends past lEndRec and

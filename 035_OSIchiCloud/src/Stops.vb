@@ -4,7 +4,6 @@ Imports EldeLin
 Imports EldeLin.CIndicatorLibBase
 Imports EldeLin.Constants
 Imports EldeLin.Signals
-Imports EldeLin.INSStops
 Imports EldeLin.modMain
 Imports EldeLin.modStops
 Imports EldeLin.OTModule

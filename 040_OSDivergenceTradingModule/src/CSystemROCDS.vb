@@ -78,7 +78,7 @@ Public Class CSystemROCDS
         Dim afLowerDivLine(oDP.NumRec - 1) As Single
         'plot the indicator
         If bPlot Then
-            oPlot.PlotFullIndicator(lStartRec, lEndRec, afROC, manLineColor(0), manLineStyle(0), manLineWidth(0), , )
+            oPlot.PlotFullIndicator(lStartRec, lEndRec, afROC, manLineColor(0), manLineStyle(0), manLineWidth(0))
         End If
         'get the pivots
         If Not modVolumeSystemSignals.GetWTPivots(oDP, afROC, oIndicators, mafParamValue(1), mafParamValue(2), _

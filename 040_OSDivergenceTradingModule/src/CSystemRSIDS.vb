@@ -75,7 +75,7 @@ Public Class CSystemRSIDS
         Dim afLowerDivLine(oDP.NumRec - 1) As Single
         'plot the indicator
         If bPlot Then
-            Call oPlot.PlotFullIndicator(lStartRec, lEndRec, afRSI, manLineColor(0), manLineStyle(0), manLineWidth(0), , )
+            Call oPlot.PlotFullIndicator(lStartRec, lEndRec, afRSI, manLineColor(0), manLineStyle(0), manLineWidth(0))
         End If
         'get the pivots
         If Not modVolumeSystemSignals.GetWTPivots(oDP, afRSI, oIndicators, mafParamValue(1), mafParamValue(2), _

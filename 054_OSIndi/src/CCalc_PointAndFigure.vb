@@ -52,11 +52,11 @@ Public NotInheritable Class CCalc_PointAndFigure
     ''' Array capacity can exceed mnNumColumns and mnNumBoxes between growth and the final trim in
     ''' CalculatePNF.
     ''' </summary>
-    Private matColumns() As CPNFColumn
+    Private matColumns() As CPNFColumn = {}
     Private mnNumColumns As Integer
-    Private matBoxes() As CPNFBox
+    Private matBoxes() As CPNFBox = {}
     Private mnNumBoxes As Integer
-    Private mafData()() As Single
+    Private mafData(1)() As Single
 
     Const MAX_BOXES As Integer = 100000
 

@@ -53,6 +53,9 @@ Public Class CPlotRecorder
     Public Overrides Sub PlotFullLine(ByVal nX1 As Integer, ByVal fY1 As Single, ByVal nX2 As Integer, ByVal fY2 As Single, ByVal lLineColor As Integer, ByVal nLineStyle As enuLineStyle, ByVal nLineWidth As Short, ByRef afScaleMinValue() As Single, ByRef afScaleMaxValue() As Single)
         RecordLine("PlotFullLine", nX1, fY1, nX2, fY2)
     End Sub
+    Public Overrides Sub PlotPriceLineEx(ByVal lStartRecord As Integer, ByVal fStartValue As Single, ByVal nStartBarPos As enuBarPos, ByVal lEndRecord As Integer, ByVal fEndValue As Single, ByVal nEndBarPos As enuBarPos, ByVal lLineColor As Integer, ByVal nLineStyle As enuLineStyle, ByVal nLineWidth As Short)
+        RecordLine("PlotPriceLineEx", lStartRecord, fStartValue, lEndRecord, fEndValue)
+    End Sub
     Public Overrides Sub PlotPricePolyLine(ByRef anRecords() As Integer, ByRef afValues() As Single, ByVal nNumRec As Integer, ByVal lLineColor As Integer, ByVal nLineStyle As enuLineStyle, ByVal nLineWidth As Short)
         For i As Integer = 0 To nNumRec - 2
             RecordLine("PlotPricePolyLine", anRecords(i), afValues(i), anRecords(i + 1), afValues(i + 1))
