@@ -15,16 +15,16 @@ Public Class CStops_2MovingAvg
                 ' In release builds the assert does nothing, and the summary ends with a plain
                 ' period.
                 Select Case mnUnit
-                    Case enuPriceUnit.PipUnit
+                    Case enuPriceUnit.enuPriceUnitPip
                         sUnitText = " PIPs."
 
-                    Case enuPriceUnit.PercentUnit
+                    Case enuPriceUnit.enuPriceUnitPercent
                         sUnitText = " percent."
 
-                    Case enuPriceUnit.AtrUnit
+                    Case enuPriceUnit.enuPriceUnitATR
                         sUnitText = " ATR."
 
-                    Case enuPriceUnit.TickUnit
+                    Case enuPriceUnit.enuPriceUnitPoints
                         sUnitText = " points."
 
                     Case Else
@@ -52,7 +52,7 @@ Public Class CStops_2MovingAvg
             ' The bar before entry is read below, so the entry must be bar 1 or later.
             If lEntryRec <= 0 Then Exit Sub
             ' An ATR cushion needs a positive ATR period.
-            If mafParamValue(4) <= 0 AndAlso mnUnit = enuPriceUnit.AtrUnit Then Exit Sub
+            If mafParamValue(4) <= 0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR Then Exit Sub
 
             Dim afHigh() As Single, afLow() As Single
             Dim bActive As Boolean = mbActive
@@ -81,17 +81,17 @@ Public Class CStops_2MovingAvg
             ' SignalPrice keeps the price passed in; the other options replace it with a bar
             ' price.
             Select Case mnEntryCalcOption
-                Case INSStops.enuEntryCalcOptions.EntryBarOpen
+                Case INSStops.enuEntryCalcOptions.enuOpen
                     fEntryValue = oDP.Open(lEntryRec)
-                Case INSStops.enuEntryCalcOptions.PrevBarClose
+                Case INSStops.enuEntryCalcOptions.enuClose
                     fEntryValue = oDP.Close(lEntryRec - 1)
-                Case INSStops.enuEntryCalcOptions.PrevBarLowHigh
+                Case INSStops.enuEntryCalcOptions.enuHighLow
                     If bLong Then
                         fEntryValue = oDP.Low(lEntryRec - 1)
                     Else
                         fEntryValue = oDP.High(lEntryRec - 1)
                     End If
-                Case INSStops.enuEntryCalcOptions.SignalPrice
+                Case INSStops.enuEntryCalcOptions.enuEntry
                 Case Else
                     Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")
             End Select
@@ -148,7 +148,7 @@ Public Class CStops_2MovingAvg
                         If tExitInfo.bActive Then
                             If afExitLow(lRec) <= tExitInfo.fCurrentLossLevel Then
                                 tExitInfo.nExitBar = lRec
-                                tExitInfo.nSigExit = enuStops.Stop2MovingAvg
+                                tExitInfo.nSigExit = enuStops.enuStop2MovAvgXOver
                                 Exit Sub
                             End If
                         Else
@@ -173,7 +173,7 @@ Public Class CStops_2MovingAvg
                         If tExitInfo.bActive Then
                             If afExitHigh(lRec) >= tExitInfo.fCurrentLossLevel Then
                                 tExitInfo.nExitBar = lRec
-                                tExitInfo.nSigExit = enuStops.Stop2MovingAvg
+                                tExitInfo.nSigExit = enuStops.enuStop2MovAvgXOver
                                 Exit Sub
                             End If
                         Else
@@ -204,12 +204,12 @@ Public Class CStops_2MovingAvg
 
         afParams(0) = mafParamValue(0)
         afParams(1) = 4
-        oCalc = oOTDP.GetDPCalculation(enuDPCalculationType.MovingAverage, enuTerm.ShortTerm, afParams)
+        oCalc = oOTDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationTypeSimpleMovAvg, enuTerm.enuTermShort, afParams)
         afMovAvgLong = oCalc.ArraySingleData(0)
 
         afParams(0) = mafParamValue(1)
         afParams(1) = 4
-        oCalc = oOTDP.GetDPCalculation(enuDPCalculationType.MovingAverage, enuTerm.ShortTerm, afParams)
+        oCalc = oOTDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationTypeSimpleMovAvg, enuTerm.enuTermShort, afParams)
         afMovAvgShort = oCalc.ArraySingleData(0)
     End Sub
 
@@ -226,7 +226,7 @@ Public Class CStops_2MovingAvg
         Dim afHigh() As Single, afLow() As Single
         Try
             If lEntryRec <= 0 Then Exit Sub
-            If mafParamValue(4) <= 0 AndAlso mnUnit = enuPriceUnit.AtrUnit Then Exit Sub
+            If mafParamValue(4) <= 0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR Then Exit Sub
 
             If mbUseClosePrice Then
                 afHigh = oDP.ArrClose()
@@ -237,17 +237,17 @@ Public Class CStops_2MovingAvg
             End If
 
             Select Case mnEntryCalcOption
-                Case INSStops.enuEntryCalcOptions.EntryBarOpen
+                Case INSStops.enuEntryCalcOptions.enuOpen
                     fEntryValue = oDP.Open(lEntryRec)
-                Case INSStops.enuEntryCalcOptions.PrevBarClose
+                Case INSStops.enuEntryCalcOptions.enuClose
                     fEntryValue = oDP.Close(lEntryRec - 1)
-                Case INSStops.enuEntryCalcOptions.PrevBarLowHigh
+                Case INSStops.enuEntryCalcOptions.enuHighLow
                     If bLong Then
                         fEntryValue = oDP.Low(lEntryRec - 1)
                     Else
                         fEntryValue = oDP.High(lEntryRec - 1)
                     End If
-                Case INSStops.enuEntryCalcOptions.SignalPrice
+                Case INSStops.enuEntryCalcOptions.enuEntry
                 Case Else
                     Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")
             End Select
@@ -265,7 +265,7 @@ Public Class CStops_2MovingAvg
 
             fCushion = GetCushion(lEntryRec, lEndRec, afMovAvgShort, afMovAvgLong, fStopLevel, oDP, bLong, bActive)
 
-            If mnUnit = enuPriceUnit.AtrUnit Then
+            If mnUnit = enuPriceUnit.enuPriceUnitATR Then
                 ' The ATR is taken on the bar before entry, the same bar GetStop uses for the
                 ' starting stop. If it is not a usable positive number, the cushion is left as it
                 ' was.
@@ -273,12 +273,12 @@ Public Class CStops_2MovingAvg
                 If fATR > -1.0E+38 And fATR < 1.0E+38 And fATR > 0 Then
                     mafParamValue(3) = fCushion / fATR
                 End If
-            ElseIf mnUnit = enuPriceUnit.PercentUnit Then
+            ElseIf mnUnit = enuPriceUnit.enuPriceUnitPercent Then
                 ' Example: a cushion of 1 on an entry of 50 gives 2 percent. A zero entry value
                 ' gives an infinite or undefined result rather than an exception, since this is
                 ' Single division.
                 mafParamValue(3) = 100 * fCushion / fEntryValue
-            ElseIf mnUnit = enuPriceUnit.PipUnit AndAlso oDP.SymbolType = enuSymbolType.Forex Then
+            ElseIf mnUnit = enuPriceUnit.enuPriceUnitPip AndAlso oDP.SymbolType = enuSymbolType.enuSymbolTypeForex Then
                 ' Pip units apply only to forex symbols; other symbols take the cushion as a raw
                 ' price.
                 mafParamValue(3) = fCushion / CSng(oDP.ProfitData.Pip)
@@ -348,16 +348,16 @@ Public Class CStops_2MovingAvg
     Private Function GetStop(ByVal oDP As CNSDPBase, ByVal lEntryRec As Integer, ByVal fEntryValue As Single, ByVal fValue As Single, ByVal bLong As Boolean) As Single
         Dim fATR As Single, fCushion As Single
 
-        If mnUnit = enuPriceUnit.AtrUnit Then
+        If mnUnit = enuPriceUnit.enuPriceUnitATR Then
             fATR = oDP.ATREx(lEntryRec - 1, CInt(mafParamValue(4)))
             If fATR > -1.0E+38 And fATR < 1.0E+38 And fATR > 0 Then
                 fCushion = mafParamValue(3) * fATR
             Else
                 fCushion = fEntryValue * 0.01F
             End If
-        ElseIf mnUnit = enuPriceUnit.PercentUnit Then
+        ElseIf mnUnit = enuPriceUnit.enuPriceUnitPercent Then
             fCushion = fEntryValue * mafParamValue(3) / 100
-        ElseIf mnUnit = enuPriceUnit.PipUnit AndAlso oDP.SymbolType = enuSymbolType.Forex Then
+        ElseIf mnUnit = enuPriceUnit.enuPriceUnitPip AndAlso oDP.SymbolType = enuSymbolType.enuSymbolTypeForex Then
             fCushion = mafParamValue(3) * CSng(oDP.ProfitData.Pip)
         Else
             fCushion = mafParamValue(3)
@@ -380,7 +380,7 @@ Public Class CStops_2MovingAvg
         Dim lLineCount As Integer
         Try
             If oDP.NumRec <= 0 Then Exit Sub
-            If mafParamValue(4) <= 0 AndAlso mnUnit = enuPriceUnit.AtrUnit Then Exit Sub
+            If mafParamValue(4) <= 0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR Then Exit Sub
 
             If mbUseClosePrice Then
                 afHigh = oDP.ArrClose()
@@ -405,17 +405,17 @@ Public Class CStops_2MovingAvg
                 ' Trades that exit within the first averaging periods are not drawn.
                 If lExitRec > mafParamValue(1) And lExitRec > mafParamValue(0) Then
                     Select Case mnEntryCalcOption
-                        Case INSStops.enuEntryCalcOptions.EntryBarOpen
+                        Case INSStops.enuEntryCalcOptions.enuOpen
                             fEntryValue = oDP.Open(lEntryRec)
-                        Case INSStops.enuEntryCalcOptions.PrevBarClose
+                        Case INSStops.enuEntryCalcOptions.enuClose
                             fEntryValue = oDP.Close(lEntryRec - 1)
-                        Case INSStops.enuEntryCalcOptions.PrevBarLowHigh
+                        Case INSStops.enuEntryCalcOptions.enuHighLow
                             If bLong Then
                                 fEntryValue = oDP.Low(lEntryRec - 1)
                             Else
                                 fEntryValue = oDP.High(lEntryRec - 1)
                             End If
-                        Case INSStops.enuEntryCalcOptions.SignalPrice
+                        Case INSStops.enuEntryCalcOptions.enuEntry
                         Case Else
                             Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")
                     End Select
@@ -488,6 +488,10 @@ Public Class CStops_2MovingAvg
 
     Sub New()
         MyBase.New()
+        MyBase.InitializeStop(True, True, enuPriceUnit.enuPriceUnitATR, True, True, True, INSStops.enuEntryCalcOptions.enuEntry, False)
+        MyBase.InitializeDescription("Two Moving Average Stop", "2MA", "Exits when the close crosses the second of two moving averages less a cushion.")
+        MyBase.InitializeDisplaySettings(3, New String() {"Stop Level", "Inactive", "Moving Average"}, New System.Drawing.Color() {System.Drawing.Color.Red, System.Drawing.Color.DarkGray, System.Drawing.Color.Blue}, New enuLineStyle() {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleDot, enuLineStyle.enuLineStyleSolid}, New Short() {1, 1, 1})
+        MyBase.InitializeParameters(5, New String() {"Fast Periods", "Slow Periods", "Max Bars", "Cushion", "ATR Periods"}, New enuParamType() {enuParamType.enuParamTypePeriod, enuParamType.enuParamTypePeriod, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypePeriod}, New Single() {10, 30, 0, 0, 14})
     End Sub
 
 

@@ -6,6 +6,13 @@ Imports EldeLin
 Public Class CStops_BreakEven
     Inherits CStopBase
 
+    Public Sub New()
+        MyBase.InitializeStop(False, True, enuPriceUnit.enuPriceUnitATR, True, True, True, INSStops.enuEntryCalcOptions.enuEntry, True)
+        MyBase.InitializeDescription("Break Even Stop", "BE", "Exits when price has moved a threshold in the trade's favour and then comes back to a stop level relative to the entry price.")
+        MyBase.InitializeDisplaySettings(2, New String() {"Stop Level", "Threshold"}, New System.Drawing.Color() {System.Drawing.Color.Purple, System.Drawing.Color.DarkGray}, New enuLineStyle() {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleDot}, New Short() {1, 1})
+        MyBase.InitializeParameters(4, New String() {"Threshold", "Stop Level", "ATR Periods", "Max Bars"}, New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypePeriod, enuParamType.enuParamTypeInteger}, New Single() {2, 1, 14, 0})
+    End Sub
+
     Public Overrides ReadOnly Property Summary() As String
         Get
             Const SUB_NAME As String = "Summary"
@@ -16,13 +23,13 @@ Public Class CStops_BreakEven
                 Dim sToRet As String
 
                 Select Case mnUnit
-                    Case enuPriceUnit.optPOINTS
+                    Case enuPriceUnit.enuPriceUnitPoints
                         sToRet = "Break Even Stop with a threshold of " & mafParamValue(0).ToString & " points, and a stop of " & mafParamValue(1).ToString & " points."
-                    Case enuPriceUnit.optPERCENTCHANGE
+                    Case enuPriceUnit.enuPriceUnitPercent
                         sToRet = "Break Even Stop with a threshold of " & mafParamValue(0).ToString & " percent, and a stop of " & mafParamValue(1).ToString & " percent."
-                    Case enuPriceUnit.optATRMULTIPLE
+                    Case enuPriceUnit.enuPriceUnitATR
                         sToRet = "Break Even Stop with a threshold of " & mafParamValue(0).ToString & " ATR, and a stop of " & mafParamValue(1).ToString & " ATR."
-                    Case enuPriceUnit.optPIPS
+                    Case enuPriceUnit.enuPriceUnitPip
                         sToRet = "Break Even Stop with a threshold of " & mafParamValue(0).ToString() & " PIPs, and a stop of " & mafParamValue(1).ToString() & " PIPs."
                     Case Else
                         Debug.Assert(False, "")
@@ -48,7 +55,7 @@ Public Class CStops_BreakEven
             If lEntryRec <= 0 Then Exit Sub
             ' In ATR mode parameter 2 is the ATR period. A period of zero or less makes the stop
             ' unusable.
-            If (mafParamValue(2) <= 0 AndAlso mnUnit = enuPriceUnit.optATRMULTIPLE) Then Exit Sub
+            If (mafParamValue(2) <= 0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR) Then Exit Sub
             ' If mbActive is set, the stop counts as armed from the entry bar, and the loop checks
             ' only for a stop exit.
             tExitInfo.bActive = mbActive
@@ -96,17 +103,17 @@ Public Class CStops_BreakEven
             'What is the entry value for this bar?
             'We know the entry rec; the parameter tells us what price to use.
             Select Case mnEntryCalcOption
-                Case INSStops.enuEntryCalcOptions.optCURRENTBAROPEN
+                Case INSStops.enuEntryCalcOptions.enuOpen
                     fEntryValue = oDP.Open(lEntryRec)
-                Case INSStops.enuEntryCalcOptions.optPREVBARCLOSE
+                Case INSStops.enuEntryCalcOptions.enuClose
                     fEntryValue = oDP.Close(lEntryRec - 1)
-                Case INSStops.enuEntryCalcOptions.optPREVBARHIGHLOW
+                Case INSStops.enuEntryCalcOptions.enuHighLow
                     If bLong Then
                         fEntryValue = oDP.High(lEntryRec - 1)
                     Else
                         fEntryValue = oDP.Low(lEntryRec - 1)
                     End If
-                Case INSStops.enuEntryCalcOptions.optSIGNALPRICE
+                Case INSStops.enuEntryCalcOptions.enuEntry
                     'Do nothing; we use the price passed in.
                 Case Else
                     ' An unknown option asserts only in debug builds. Otherwise the passed-in
@@ -142,7 +149,7 @@ Public Class CStops_BreakEven
                             ' nExitBar and nSigExit change only when the stop is hit. Otherwise
                             ' the caller's exit bar and signal stay as they were.
                             tExitInfo.nExitBar = lIndex
-                            tExitInfo.nSigExit = CStopBase.enuStops.OTSP_STOP
+                            tExitInfo.nSigExit = enuStops.enuStopBreakEven
                             Exit For
                         End If
                     End If
@@ -161,7 +168,7 @@ Public Class CStops_BreakEven
                         'So, now we have to worry about a stop exit.
                         If fHArr(lIndex) >= tExitInfo.fCurrentLossLevel Then
                             tExitInfo.nExitBar = lIndex
-                            tExitInfo.nSigExit = CStopBase.enuStops.OTSP_STOP
+                            tExitInfo.nSigExit = enuStops.enuStopBreakEven
                             Exit For
                         End If
                     End If
@@ -184,22 +191,22 @@ Public Class CStops_BreakEven
 
         Try
             If lEntryRec <= 0 Then Exit Sub
-            If (mafParamValue(2) <= 0 AndAlso mnUnit = enuPriceUnit.optATRMULTIPLE) Then Exit Sub
+            If (mafParamValue(2) <= 0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR) Then Exit Sub
 
             'What is the entry value for this bar?
             'We know the entry rec; the parameter tells us what price to use.
             Select Case mnEntryCalcOption
-                Case INSStops.enuEntryCalcOptions.optCURRENTBAROPEN
+                Case INSStops.enuEntryCalcOptions.enuOpen
                     fEntryValue = oDP.Open(lEntryRec)
-                Case INSStops.enuEntryCalcOptions.optPREVBARCLOSE
+                Case INSStops.enuEntryCalcOptions.enuClose
                     fEntryValue = oDP.Close(lEntryRec - 1)
-                Case INSStops.enuEntryCalcOptions.optPREVBARHIGHLOW
+                Case INSStops.enuEntryCalcOptions.enuHighLow
                     If bLong Then
                         fEntryValue = oDP.High(lEntryRec - 1)
                     Else
                         fEntryValue = oDP.Low(lEntryRec - 1)
                     End If
-                Case INSStops.enuEntryCalcOptions.optSIGNALPRICE
+                Case INSStops.enuEntryCalcOptions.enuEntry
                     'Do nothing; we use the price passed in.
                 Case Else
                     Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")
@@ -214,7 +221,7 @@ Public Class CStops_BreakEven
                 fPrice = fEntryValue - fStopLevel
             End If
 
-            If mnUnit = enuPriceUnit.optATRMULTIPLE Then
+            If mnUnit = enuPriceUnit.enuPriceUnitATR Then
                 ' ATR is taken on the bar before entry, matching GetStop, so the derived value
                 ' reproduces the same level.
                 fATR = oDP.ATREx(lEntryRec - 1, CInt(mafParamValue(2)))
@@ -222,10 +229,10 @@ Public Class CStops_BreakEven
                 If fATR > -1.0E+38 And fATR < 1.0E+38 And fATR > 0 Then
                     mafParamValue(1) = fPrice / fATR
                 End If
-            ElseIf mnUnit = enuPriceUnit.optPERCENTCHANGE Then
+            ElseIf mnUnit = enuPriceUnit.enuPriceUnitPercent Then
                 ' Example: long entry 200, stop 201 gives 0.5 percent.
                 mafParamValue(1) = (100 * fPrice / fEntryValue)
-            ElseIf mnUnit = enuPriceUnit.optPIPS AndAlso oDP.SymbolType = enuSymbolType.FX Then
+            ElseIf mnUnit = enuPriceUnit.enuPriceUnitPip AndAlso oDP.SymbolType = enuSymbolType.enuSymbolTypeForex Then
                 ' Pips apply only to FX symbols. Any other symbol falls through to plain points.
                 mafParamValue(1) = fPrice / CSng(oDP.ProfitData.Pip)
             Else
@@ -250,22 +257,22 @@ Public Class CStops_BreakEven
             If lEntryRec <= 0 Then Exit Sub
             ' A missing or non-positive stop level leaves the threshold parameter unchanged.
             If fStopLevel <= 0 Then Exit Sub
-            If (mafParamValue(2) <= 0 AndAlso mnUnit = enuPriceUnit.optATRMULTIPLE) Then Exit Sub
+            If (mafParamValue(2) <= 0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR) Then Exit Sub
 
             'What is the entry value for this bar?
             'We know the entry rec; the parameter tells us what price to use.
             Select Case mnEntryCalcOption
-                Case INSStops.enuEntryCalcOptions.optCURRENTBAROPEN
+                Case INSStops.enuEntryCalcOptions.enuOpen
                     fEntryValue = oDP.Open(lEntryRec)
-                Case INSStops.enuEntryCalcOptions.optPREVBARCLOSE
+                Case INSStops.enuEntryCalcOptions.enuClose
                     fEntryValue = oDP.Close(lEntryRec - 1)
-                Case INSStops.enuEntryCalcOptions.optPREVBARHIGHLOW
+                Case INSStops.enuEntryCalcOptions.enuHighLow
                     If bLong Then
                         fEntryValue = oDP.High(lEntryRec - 1)
                     Else
                         fEntryValue = oDP.Low(lEntryRec - 1)
                     End If
-                Case INSStops.enuEntryCalcOptions.optSIGNALPRICE
+                Case INSStops.enuEntryCalcOptions.enuEntry
                     'Do nothing; we use the price passed in.
                 Case Else
                     Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")
@@ -274,14 +281,14 @@ Public Class CStops_BreakEven
             Dim fATR, fPrice As Single
             fPrice = IIf(bLong, (fStopLevel - fEntryValue), (fEntryValue - fStopLevel))
 
-            If mnUnit = enuPriceUnit.optATRMULTIPLE Then
+            If mnUnit = enuPriceUnit.enuPriceUnitATR Then
                 fATR = oDP.ATREx(lEntryRec - 1, CInt(mafParamValue(2)))
                 If fATR > -1.0E+38 And fATR < 1.0E+38 And fATR > 0 Then
                     mafParamValue(0) = (fPrice / fATR)
                 End If
-            ElseIf mnUnit = enuPriceUnit.optPERCENTCHANGE Then
+            ElseIf mnUnit = enuPriceUnit.enuPriceUnitPercent Then
                 mafParamValue(0) = (100 * fPrice / fEntryValue)
-            ElseIf mnUnit = enuPriceUnit.optPIPS AndAlso oDP.SymbolType = enuSymbolType.FX Then
+            ElseIf mnUnit = enuPriceUnit.enuPriceUnitPip AndAlso oDP.SymbolType = enuSymbolType.enuSymbolTypeForex Then
                 mafParamValue(0) = fPrice / CSng(oDP.ProfitData.Pip)
             Else
                 mafParamValue(0) = fPrice
@@ -302,7 +309,7 @@ Public Class CStops_BreakEven
         Dim fLossAmt As Single
 
         Dim fATR As Single
-        If (mnUnit = enuPriceUnit.optATRMULTIPLE) Then
+        If (mnUnit = enuPriceUnit.enuPriceUnitATR) Then
 
             fATR = oDP.ATREx(lEntryRec - 1, CInt(mafParamValue(2)))
             If fATR > -1.0E+38 And fATR < 1.0E+38 And fATR > 0 Then
@@ -316,12 +323,12 @@ Public Class CStops_BreakEven
                 fLossAmt = fEntryValue * 0.01F
             End If
 
-        ElseIf (mnUnit = enuPriceUnit.optPERCENTCHANGE) Then
+        ElseIf (mnUnit = enuPriceUnit.enuPriceUnitPercent) Then
 
             fThresHold = fEntryValue * mafParamValue(0) / 100.0F
             fLossAmt = fEntryValue * mafParamValue(1) / 100.0F
 
-        ElseIf mnUnit = enuPriceUnit.optPIPS AndAlso oDP.SymbolType = enuSymbolType.FX Then
+        ElseIf mnUnit = enuPriceUnit.enuPriceUnitPip AndAlso oDP.SymbolType = enuSymbolType.enuSymbolTypeForex Then
             ' For non-FX symbols the pips setting is treated as points by the Else branch.
             fThresHold = mafParamValue(0) * CSng(oDP.ProfitData.Pip)
             fLossAmt = mafParamValue(1) * CSng(oDP.ProfitData.Pip)
@@ -374,7 +381,7 @@ Public Class CStops_BreakEven
 
         Try
             If (oDP.NumRec <= 0) Then Return 0
-            If (mafParamValue(2) <= 0 AndAlso mnUnit = enuPriceUnit.optATRMULTIPLE) Then Return 0
+            If (mafParamValue(2) <= 0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR) Then Return 0
 
             Dim fHArr As Single()
             Dim fLArr As Single()
@@ -403,17 +410,17 @@ Public Class CStops_BreakEven
                 'What is the entry value for this bar?
                 'We know the entry rec; the parameter tells us what price to use.
                 Select Case mnEntryCalcOption
-                    Case INSStops.enuEntryCalcOptions.optCURRENTBAROPEN
+                    Case INSStops.enuEntryCalcOptions.enuOpen
                         fEntryValue = oDP.Open(nEntryRec)
-                    Case INSStops.enuEntryCalcOptions.optPREVBARCLOSE
+                    Case INSStops.enuEntryCalcOptions.enuClose
                         fEntryValue = oDP.Close(nEntryRec - 1)
-                    Case INSStops.enuEntryCalcOptions.optPREVBARHIGHLOW
+                    Case INSStops.enuEntryCalcOptions.enuHighLow
                         If bIsLong Then
                             fEntryValue = oDP.High(nEntryRec - 1)
                         Else
                             fEntryValue = oDP.Low(nEntryRec - 1)
                         End If
-                    Case INSStops.enuEntryCalcOptions.optSIGNALPRICE
+                    Case INSStops.enuEntryCalcOptions.enuEntry
                         'Do nothing; we use the price passed in.
                     Case Else
                         Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")

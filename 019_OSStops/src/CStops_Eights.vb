@@ -14,6 +14,13 @@ Public Class CStops_Eights
 
 	Inherits EldeLin.CStopBase
 
+    Public Sub New()
+        MyBase.InitializeStop(False, True, enuPriceUnit.enuPriceUnitATR, True, True, False, INSStops.enuEntryCalcOptions.enuEntry, False)
+        MyBase.InitializeDescription("Rule of Eights exit", "R8", "Exits when price leaves a band around the entry price.")
+        MyBase.InitializeDisplaySettings(2, New String() {"Stop Level", "Band"}, New System.Drawing.Color() {System.Drawing.Color.Red, System.Drawing.Color.DarkGray}, New enuLineStyle() {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleDot}, New Short() {1, 1})
+        MyBase.InitializeParameters(4, New String() {"Band Width", "ATR Periods", "Max Bars", "Adjustment"}, New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypePeriod, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat}, New Single() {1, 14, 0, 0})
+    End Sub
+
 #Region "Instance Variables"
 #End Region
 
@@ -23,13 +30,13 @@ Public Class CStops_Eights
 			Try
 				' Get a summary of the stop
 				Select Case mnUnit
-					Case EldeLin.enuPriceUnit.ATR
+					Case EldeLin.enuPriceUnit.enuPriceUnitATR
 						Return "Rule of Eights exit with bands of " & mafParamValue(0).ToString & " ATR."
-					Case EldeLin.enuPriceUnit.PRICEPERCENT
+					Case EldeLin.enuPriceUnit.enuPriceUnitPercent
 						Return "Rule of Eights exit with bands of " & mafParamValue(0).ToString & " percent."
-					Case EldeLin.enuPriceUnit.POINTS
+					Case EldeLin.enuPriceUnit.enuPriceUnitPoints
 						Return "Rule of Eights exit with bands of " & mafParamValue(0).ToString & " points."
-					Case EldeLin.enuPriceUnit.PIPS
+					Case EldeLin.enuPriceUnit.enuPriceUnitPip
 						Return "Rule of Eights exit with bands of " & mafParamValue(0).ToString & " PIPs."
 					Case Else
 						Debug.Assert(False, "")
@@ -66,21 +73,21 @@ Public Class CStops_Eights
 		' be the first bar.
 		If lEntryRec <= 0 Then Exit Sub
 		' Exit if invalid ATR period
-		If (mafParamValue(1) <= 0) And (mnUnit = EldeLin.enuPriceUnit.ATR) Then Exit Sub
+		If (mafParamValue(1) <= 0) And (mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR) Then Exit Sub
 
 		Select Case mnEntryCalcOption
-			Case EldeLin.INSStops.enuEntryCalcOptions.NEXTOPEN
+			Case EldeLin.INSStops.enuEntryCalcOptions.enuOpen
 				fEntryValue = oDP.Open(lEntryRec)
-			Case EldeLin.INSStops.enuEntryCalcOptions.STOPNOW
+			Case EldeLin.INSStops.enuEntryCalcOptions.enuEntry
 				' The current call to CalculateExit has the correct entry value
-			Case EldeLin.INSStops.enuEntryCalcOptions.MODIFIED
+			Case EldeLin.INSStops.enuEntryCalcOptions.enuHighLow
 				' The entry value is the low (long) or high (short) of the previous bar
 				If bLong Then
 					fEntryValue = oDP.Low(lEntryRec - 1)
 				Else
 					fEntryValue = oDP.High(lEntryRec - 1)
 				End If
-			Case EldeLin.INSStops.enuEntryCalcOptions.SAMEBAR
+			Case EldeLin.INSStops.enuEntryCalcOptions.enuClose
 				' The value of fEntryValue needs to be the close of the previous bar
 				fEntryValue = oDP.Close(lEntryRec - 1)
 			Case Else
@@ -139,7 +146,7 @@ Public Class CStops_Eights
 				' stop is never tested as an exit.
 				If tExitInfo.bActive = True And fExtremeLow(lRecNum) <= tExitInfo.fCurrentLossLevel Then
 					tExitInfo.nExitBar = lRecNum
-					tExitInfo.nSigExit = EldeLin.enuStops.EIGHTS
+					tExitInfo.nSigExit = EldeLin.enuStops.enuStopEights
 					Exit Sub
 				End If
 				If fPriceLow(lRecNum) > fBandBoundary Then
@@ -166,7 +173,7 @@ Public Class CStops_Eights
 				tExitInfo.fCurrentLossLevel = tExitInfo.fNextLossLevel
 				If tExitInfo.bActive = True And fExtremeHigh(lRecNum) >= tExitInfo.fCurrentLossLevel Then
 					tExitInfo.nExitBar = lRecNum
-					tExitInfo.nSigExit = EldeLin.enuStops.EIGHTS
+					tExitInfo.nSigExit = EldeLin.enuStops.enuStopEights
 					Exit Sub
 				End If
 				' This mirrors the long side. The whole bar (its high, or its close) must reach
@@ -219,7 +226,7 @@ Public Class CStops_Eights
 
 		If lEntryRec <= 0 Then Exit Sub
 		' Exit if invalid ATR period
-		If (mafParamValue(1) <= 0) And (mnUnit = EldeLin.enuPriceUnit.ATR) Then Exit Sub
+		If (mafParamValue(1) <= 0) And (mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR) Then Exit Sub
 
 
 		'----------------
@@ -232,18 +239,18 @@ Public Class CStops_Eights
 		End If
 
 		Select Case mnEntryCalcOption
-			Case EldeLin.INSStops.enuEntryCalcOptions.NEXTOPEN
+			Case EldeLin.INSStops.enuEntryCalcOptions.enuOpen
 				fEntryValue = oDP.Open(lEntryRec)
-			Case EldeLin.INSStops.enuEntryCalcOptions.STOPNOW
+			Case EldeLin.INSStops.enuEntryCalcOptions.enuEntry
 				' The current call to CalculateExit has the correct entry value
-			Case EldeLin.INSStops.enuEntryCalcOptions.MODIFIED
+			Case EldeLin.INSStops.enuEntryCalcOptions.enuHighLow
 				' The entry value is the low (long) or high (short) of the previous bar
 				If bLong Then
 					fEntryValue = oDP.Low(lEntryRec - 1)
 				Else
 					fEntryValue = oDP.High(lEntryRec - 1)
 				End If
-			Case EldeLin.INSStops.enuEntryCalcOptions.SAMEBAR
+			Case EldeLin.INSStops.enuEntryCalcOptions.enuClose
 				' The value of fEntryValue needs to be the close of the previous bar
 				fEntryValue = oDP.Close(lEntryRec - 1)
 			Case Else
@@ -294,7 +301,7 @@ Public Class CStops_Eights
 		Dim fThisATR As Single
 		Dim fStop As Single
 
-		If mnUnit = EldeLin.enuPriceUnit.ATR Then
+		If mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR Then
 			' Static. The entry price and rmultiple don't change, they are set at entry.
 			fThisATR = oDP.ATREx(lEntryRec - 1, CInt(mafParamValue(1)))
 			' The range test rejects ATR values too large to be real prices. A missing ATR or a
@@ -305,9 +312,9 @@ Public Class CStops_Eights
 			Else
 				fStop = fEntryValue * 0.01!  '1%
 			End If
-		ElseIf mnUnit = EldeLin.enuPriceUnit.PRICEPERCENT Then
+		ElseIf mnUnit = EldeLin.enuPriceUnit.enuPriceUnitPercent Then
 			fStop = fEntryValue * (mafParamValue(0) / 100.0!)
-		ElseIf (mnUnit = EldeLin.enuPriceUnit.PIPS) AndAlso (oDP.SymbolType = EldeLin.enuSymbolType.FUTURES_IB) Then
+		ElseIf (mnUnit = EldeLin.enuPriceUnit.enuPriceUnitPip) AndAlso (oDP.SymbolType = EldeLin.enuSymbolType.enuSymbolTypeForex) Then
 			fStop = mafParamValue(0) * CSng(oDP.ProfitData.Pip)
 		Else
 			' assume mnUnit=POINTS
@@ -375,7 +382,7 @@ Public Class CStops_Eights
 		lNumRec = oDP.NumRec - 1
 		If lNumRec <= 0 Then Return 0
 		' Exit if invalid ATR period
-		If (mafParamValue(1) <= 0) And (mnUnit = EldeLin.enuPriceUnit.ATR) Then Return 0
+		If (mafParamValue(1) <= 0) And (mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR) Then Return 0
 
 		'----------------
 		If mbUseClosePrice Then
@@ -403,18 +410,18 @@ Public Class CStops_Eights
 			End If
 
 			Select Case mnEntryCalcOption
-				Case EldeLin.INSStops.enuEntryCalcOptions.NEXTOPEN
+				Case EldeLin.INSStops.enuEntryCalcOptions.enuOpen
 					fEntryValue = oDP.Open(lEntryRec)
-				Case EldeLin.INSStops.enuEntryCalcOptions.STOPNOW
+				Case EldeLin.INSStops.enuEntryCalcOptions.enuEntry
 					' The current call to CalculateExit has the correct entry value
-				Case EldeLin.INSStops.enuEntryCalcOptions.MODIFIED
+				Case EldeLin.INSStops.enuEntryCalcOptions.enuHighLow
 					' The entry value is the low (long) or high (short) of the previous bar
 					If bLong Then
 						fEntryValue = oDP.Low(lEntryRec - 1)
 					Else
 						fEntryValue = oDP.High(lEntryRec - 1)
 					End If
-				Case EldeLin.INSStops.enuEntryCalcOptions.SAMEBAR
+				Case EldeLin.INSStops.enuEntryCalcOptions.enuClose
 					' The value of fEntryValue needs to be the close of the previous bar
 					fEntryValue = oDP.Close(lEntryRec - 1)
 				Case Else

@@ -10,6 +10,13 @@ Imports EldeLin
 Public Class CStops_FixedLoss
     Inherits CStopBase
 
+    Public Sub New()
+        MyBase.InitializeStop(False, True, enuPriceUnit.enuPriceUnitATR, True, True, False, INSStops.enuEntryCalcOptions.enuEntry, False)
+        MyBase.InitializeDescription("Fixed Loss Stop", "FL", "Exits when price moves against the trade by a fixed distance from the entry price.")
+        MyBase.InitializeDisplaySettings(1, New String() {"Stop Level"}, New System.Drawing.Color() {System.Drawing.Color.Red}, New enuLineStyle() {enuLineStyle.enuLineStyleSolid}, New Short() {1})
+        MyBase.InitializeParameters(3, New String() {"Stop", "ATR Periods", "Max Bars"}, New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypePeriod, enuParamType.enuParamTypeInteger}, New Single() {2, 14, 0})
+    End Sub
+
     Public Overrides ReadOnly Property Summary() As String
         Get
             Const cFncName As String = "CStops_FixedLoss.Summary"
@@ -19,13 +26,13 @@ Public Class CStops_FixedLoss
             Try
                 'Make readable description
                 Select Case mnUnit
-                    Case enuPriceUnit.Points
+                    Case enuPriceUnit.enuPriceUnitPoints
                         sSummary = "Fixed Loss Stop with a stop of " & mafParamValue(0).ToString & " points."
-                    Case enuPriceUnit.Percent
+                    Case enuPriceUnit.enuPriceUnitPercent
                         sSummary = "Fixed Loss Stop with a stop of " & mafParamValue(0).ToString & " percent."
-                    Case enuPriceUnit.ATR
+                    Case enuPriceUnit.enuPriceUnitATR
                         sSummary = "Fixed Loss Stop with a stop of " & mafParamValue(0).ToString & " ATR."
-                    Case enuPriceUnit.Pip
+                    Case enuPriceUnit.enuPriceUnitPip
                         sSummary = "Fixed Loss Stop with a stop of " & mafParamValue(0).ToString & " PIPs."
                     Case Else
                         ' An unknown unit still yields a summary, just without a unit name.
@@ -90,7 +97,7 @@ Public Class CStops_FixedLoss
 
         ' The ATR is taken at the bar before entry, with its period in mafParamValue(1).
         ' Callers skip the ATR unit when that period is zero or less.
-        If mnUnit = enuPriceUnit.ATR Then
+        If mnUnit = enuPriceUnit.enuPriceUnitATR Then
             'Get ATR
             fATR = oDP.ATREx(lEntryRec - 1, CInt(mafParamValue(1)))
             ' An ATR counts as usable only if it is positive and below 1.0E+38 in size.
@@ -101,11 +108,11 @@ Public Class CStops_FixedLoss
             Else
                 fStopSize = fEntryValue * 0.01F
             End If
-        ElseIf mnUnit = enuPriceUnit.Percent Then
+        ElseIf mnUnit = enuPriceUnit.enuPriceUnitPercent Then
             ' For example, entry 200 with a parameter of 2 gives a stop size of 4.
             fStopSize = fEntryValue * mafParamValue(0) / 100
-        ElseIf mnUnit = enuPriceUnit.Pip Then
-            If oDP.SymbolType = enuSymbolType.Currency Then
+        ElseIf mnUnit = enuPriceUnit.enuPriceUnitPip Then
+            If oDP.SymbolType = enuSymbolType.enuSymbolTypeForex Then
                 ' For example, 50 pips with a pip of 0.0001 gives a stop size of 0.005.
                 fStopSize = mafParamValue(0) * CSng(oDP.ProfitData.Pip)
             Else
@@ -201,25 +208,25 @@ Public Class CStops_FixedLoss
 
             'If invalid parameters, exit. These can happen if DP used has fewer 
             'records than the original optimization DP, so returns are not normal in this case.
-            If mafParamValue(1) <= 0 And mnUnit = enuPriceUnit.ATR Then GoTo NormalExit
+            If mafParamValue(1) <= 0 And mnUnit = enuPriceUnit.enuPriceUnitATR Then GoTo NormalExit
 
 
             'Set entry value
             Select Case mnEntryCalcOption
-                Case INSStops.enuEntryCalcOptions.EntryOpen
+                Case INSStops.enuEntryCalcOptions.enuOpen
                     fEntryValue = oDP.Open(lEntryRec)
                 ' YdayClose and YdayHighLow read bar lEntryRec - 1, and so does the ATR
                 ' lookup. This is why lEntryRec must be at least 1 before this point.
-                Case INSStops.enuEntryCalcOptions.YdayClose
+                Case INSStops.enuEntryCalcOptions.enuClose
                     fEntryValue = oDP.Close(lEntryRec - 1)
-                Case INSStops.enuEntryCalcOptions.YdayHighLow
+                Case INSStops.enuEntryCalcOptions.enuHighLow
                     ' A long measures from the prior bar's low and a short from its high.
                     If bLong Then
                         fEntryValue = oDP.Low(lEntryRec - 1)
                     Else
                         fEntryValue = oDP.High(lEntryRec - 1)
                     End If
-                Case INSStops.enuEntryCalcOptions.EntryPrice
+                Case INSStops.enuEntryCalcOptions.enuEntry
                     'Do nothing, entry price will be used
                 Case Else
                     Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")
@@ -265,7 +272,7 @@ Public Class CStops_FixedLoss
                 For i = lEntryRec To nMaxExitBar
                     If afLow(i) <= tExitInfo.fCurrentLossLevel Then
                         tExitInfo.nExitBar = i
-                        tExitInfo.nSigExit = enuStops.STPFixedLoss
+                        tExitInfo.nSigExit = enuStops.enuStopFixedLoss
                         GoTo NormalExit
                     End If
                 Next
@@ -273,7 +280,7 @@ Public Class CStops_FixedLoss
                 For i = lEntryRec To nMaxExitBar
                     If afHigh(i) >= tExitInfo.fCurrentLossLevel Then
                         tExitInfo.nExitBar = i
-                        tExitInfo.nSigExit = enuStops.STPFixedLoss
+                        tExitInfo.nSigExit = enuStops.enuStopFixedLoss
                         GoTo NormalExit
                     End If
                 Next
@@ -302,21 +309,21 @@ NormalExit:
             If lEntryRec <= 0 Then GoTo NormalExit
 
             'Check bad parameters
-            If mafParamValue(1) <= 0 And mnUnit = enuPriceUnit.ATR Then GoTo NormalExit
+            If mafParamValue(1) <= 0 And mnUnit = enuPriceUnit.enuPriceUnitATR Then GoTo NormalExit
 
             'Modify the entry value based on entry calculation options
             Select Case mnEntryCalcOption
-                Case INSStops.enuEntryCalcOptions.EntryOpen
+                Case INSStops.enuEntryCalcOptions.enuOpen
                     fEntryValue = oDP.Open(lEntryRec)
-                Case INSStops.enuEntryCalcOptions.YdayClose
+                Case INSStops.enuEntryCalcOptions.enuClose
                     fEntryValue = oDP.Close(lEntryRec - 1)
-                Case INSStops.enuEntryCalcOptions.YdayHighLow
+                Case INSStops.enuEntryCalcOptions.enuHighLow
                     If bLong Then
                         fEntryValue = oDP.Low(lEntryRec - 1)
                     Else
                         fEntryValue = oDP.High(lEntryRec - 1)
                     End If
-                Case INSStops.enuEntryCalcOptions.EntryPrice
+                Case INSStops.enuEntryCalcOptions.enuEntry
                     'Do nothing, entry price will be used
                 Case Else
                     Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")
@@ -326,7 +333,7 @@ NormalExit:
             fStopSize = CSng(IIf(bLong, fEntryValue - fStopLevel, fStopLevel - fEntryValue))
 
             'Calculate Parameter
-            If mnUnit = enuPriceUnit.ATR Then
+            If mnUnit = enuPriceUnit.enuPriceUnitATR Then
                 'Get ATR
                 fATR = oDP.ATREx(lEntryRec - 1, CInt(mafParamValue(1)))
                 ' When the ATR is unusable, mafParamValue(0) keeps its previous value. There
@@ -335,12 +342,12 @@ NormalExit:
                     ' For example, a stop size of 3 with an ATR of 1.5 stores 2 ATR.
                     mafParamValue(0) = fStopSize / fATR
                 End If
-            ElseIf mnUnit = enuPriceUnit.Percent Then
+            ElseIf mnUnit = enuPriceUnit.enuPriceUnitPercent Then
                 ' For example, a long entry of 200 with a stop at 196 gives a size of 4, which
                 ' is stored as 2 percent.
                 mafParamValue(0) = 100 * fStopSize / fEntryValue
-            ElseIf mnUnit = enuPriceUnit.Pip Then
-                If oDP.SymbolType = enuSymbolType.Currency Then
+            ElseIf mnUnit = enuPriceUnit.enuPriceUnitPip Then
+                If oDP.SymbolType = enuSymbolType.enuSymbolTypeForex Then
                     mafParamValue(0) = fStopSize / CSng(oDP.ProfitData.Pip)
                 Else
                     Debug.Assert(False, "How did PIPs get to be a price unit for a non FX pair?")
@@ -385,7 +392,7 @@ NormalExit:
             End If
 
             'Exit if invalid parameters
-            If mafParamValue(1) <= 0 And mnUnit = enuPriceUnit.ATR Then
+            If mafParamValue(1) <= 0 And mnUnit = enuPriceUnit.enuPriceUnitATR Then
                 PlotEx = 0
                 Exit Function
             End If
@@ -413,17 +420,17 @@ NormalExit:
 
                 'Set entry value
                 Select Case mnEntryCalcOption
-                    Case INSStops.enuEntryCalcOptions.EntryOpen
+                    Case INSStops.enuEntryCalcOptions.enuOpen
                         fEntryValue = oDP.Open(lEntryRec)
-                    Case INSStops.enuEntryCalcOptions.YdayClose
+                    Case INSStops.enuEntryCalcOptions.enuClose
                         fEntryValue = oDP.Close(lEntryRec - 1)
-                    Case INSStops.enuEntryCalcOptions.YdayHighLow
+                    Case INSStops.enuEntryCalcOptions.enuHighLow
                         If bLong Then
                             fEntryValue = oDP.Low(lEntryRec - 1)
                         Else
                             fEntryValue = oDP.High(lEntryRec - 1)
                         End If
-                    Case INSStops.enuEntryCalcOptions.EntryPrice
+                    Case INSStops.enuEntryCalcOptions.enuEntry
                         'Do nothing, entry price will be used
                     Case Else
                         Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")

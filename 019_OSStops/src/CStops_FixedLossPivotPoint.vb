@@ -5,6 +5,13 @@ Imports System.Runtime.InteropServices
 Public Class CStops_FixedLossPivotPoint
   Inherits CStopBase
 
+    Public Sub New()
+        MyBase.InitializeStop(False, True, enuPriceUnit.enuPriceUnitATR, enuTerm.enuTermMedium, True, True, False, INSStops.enuEntryCalcOptions.enuEntry, False)
+        MyBase.InitializeDescription("Fixed Loss Pivot Point", "FLPP", "Exits when price falls through the last pivot point before entry less a cushion.")
+        MyBase.InitializeDisplaySettings(2, New String() {"Stop Level", "Pivot"}, New System.Drawing.Color() {System.Drawing.Color.Red, System.Drawing.Color.DarkGray}, New enuLineStyle() {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleDot}, New Short() {1, 1})
+        MyBase.InitializeParameters(3, New String() {"Cushion", "ATR Periods", "Max Bars"}, New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypePeriod, enuParamType.enuParamTypeInteger}, New Single() {0.5F, 14, 0})
+    End Sub
+
   Public Overrides ReadOnly Property Summary() As String
     Get
       Dim sNativeInfo As String = String.Empty
@@ -14,25 +21,25 @@ Public Class CStops_FixedLossPivotPoint
 
         Dim sMRT As String
         Select Case mnTerm
-          Case enuTerm.Short
+          Case enuTerm.enuTermShort
             sMRT = "short Term"
-          Case enuTerm.Medium
+          Case enuTerm.enuTermMedium
             sMRT = "medium Term"
-          Case enuTerm.Long
+          Case enuTerm.enuTermLong
             sMRT = "long Term"
           Case Else
             sMRT = "? term"
         End Select
 
         Select Case mnUnit
-          Case enuPriceUnit.Points
+          Case enuPriceUnit.enuPriceUnitPoints
             ' Parameter 0 is the cushion, shown in the current unit.
             sSummary = "Fixed Loss Pivot Point (" & sMRT & ") with a cushion of " & mafParamValue(0).ToString & " points."
-          Case enuPriceUnit.Percent
+          Case enuPriceUnit.enuPriceUnitPercent
             sSummary = "Fixed Loss Pivot Point (" & sMRT & ") with a cushion of " & mafParamValue(0).ToString & " percent."
-          Case enuPriceUnit.ATR
+          Case enuPriceUnit.enuPriceUnitATR
             sSummary = "Fixed Loss Pivot Point (" & sMRT & ") with a cushion of " & mafParamValue(0).ToString & " ATR."
-          Case enuPriceUnit.Pips
+          Case enuPriceUnit.enuPriceUnitPip
             sSummary = "Fixed Loss Pivot Point (" & sMRT & ") with a cushion of " & mafParamValue(0).ToString & " PIPs."
           Case Else
             Debug.Assert(False, "")
@@ -67,27 +74,27 @@ Public Class CStops_FixedLossPivotPoint
       If mafParamValue(1) <= 0 Then
         Exit Sub
       End If
-      If mafParamValue(1) <= 0 And mnUnit = enuPriceUnit.ATR Then
+      If mafParamValue(1) <= 0 And mnUnit = enuPriceUnit.enuPriceUnitATR Then
         Exit Sub
       End If
 
       'the stop value in case of "next bar open" is the open!!!
       Select Case mnEntryCalcOption
-        Case enuEntryCalcOptions.NextBarOpen
+        Case INSStops.enuEntryCalcOptions.enuOpen
           fEntryValue = oDP.Open(lEntryRec)
 
-        Case enuEntryCalcOptions.SameBarClose
+        Case INSStops.enuEntryCalcOptions.enuClose
           ' Same-bar entries are priced from the signal bar, one record before lEntryRec.
           fEntryValue = oDP.Close(lEntryRec - 1)
 
-        Case enuEntryCalcOptions.SameBarLimit
+        Case INSStops.enuEntryCalcOptions.enuHighLow
           If bLong Then
             fEntryValue = oDP.Low(lEntryRec - 1)
           Else
             fEntryValue = oDP.High(lEntryRec - 1)
           End If
 
-        Case enuEntryCalcOptions.SameBarStop
+        Case INSStops.enuEntryCalcOptions.enuEntry
           'no need to do anything it's given
 
         Case Else
@@ -148,7 +155,7 @@ Public Class CStops_FixedLossPivotPoint
           If afLowArray(lBar) <= tExitInfo.fCurrentLossLevel Then
             ' nExitBar and nSigExit change only on a hit; otherwise the incoming exit stands.
             tExitInfo.nExitBar = lBar
-            tExitInfo.nSigExit = enuStops.CTS_GENERICLOSS
+            tExitInfo.nSigExit = enuStops.enuStopLossPivot
             Exit For
           End If
         Next lBar
@@ -160,7 +167,7 @@ Public Class CStops_FixedLossPivotPoint
           '******************************************
           If afHighArray(lBar) >= tExitInfo.fCurrentLossLevel Then
             tExitInfo.nExitBar = lBar
-            tExitInfo.nSigExit = enuStops.CTS_GENERICLOSS
+            tExitInfo.nSigExit = enuStops.enuStopLossPivot
             Exit For
           End If
 
@@ -200,7 +207,7 @@ Public Class CStops_FixedLossPivotPoint
 
       Dim afTmp(0) As Single
 
-      oCalc = CType(oDP, COTDPBase).GetDPCalculation(enuDPCalculationType.PivotPoint, mnTerm, afTmp)
+      oCalc = CType(oDP, COTDPBase).GetDPCalculation(enuDPCalculationType.enuDPCalculationTypePivotPoints, mnTerm, afTmp)
 
       lTmp = lEntryRec
       ' Each pass steps back to the pivot before lTmp, so the search walks from the entry towards
@@ -238,11 +245,11 @@ Public Class CStops_FixedLossPivotPoint
 
       'change the unit in case we are at the early bars
       If (lEntryRec - CInt(mafParamValue(1))) < 0 Then
-        mnUnit = enuPriceUnit.Points
+        mnUnit = enuPriceUnit.enuPriceUnitPoints
       End If
 
       Dim fATR As Single
-      If mnUnit = enuPriceUnit.ATR And (lEntryRec - CInt(mafParamValue(1))) >= 0 Then
+      If mnUnit = enuPriceUnit.enuPriceUnitATR And (lEntryRec - CInt(mafParamValue(1))) >= 0 Then
         fATR = oDP.ATREx(lEntryRec, mafParamValue(1))
         ' Rejects out-of-range sentinels and zero or negative ATR, so no division by zero; the
         ' cushion keeps its old value then.
@@ -250,10 +257,10 @@ Public Class CStops_FixedLossPivotPoint
           ' Example: long, pivot low 97, stop 95, so fDiff = 2; with ATR 4 the cushion is 0.5 ATR.
           mafParamValue(0) = Math.Round(fDiff / fATR, 2)
         End If
-      ElseIf mnUnit = enuPriceUnit.Percent Then
+      ElseIf mnUnit = enuPriceUnit.enuPriceUnitPercent Then
         ' Example: fDiff 2 on entry 100 gives 2.00 percent.
         mafParamValue(0) = Math.Round(100 * fDiff / fEntryValue, 2)
-      ElseIf mnUnit = enuPriceUnit.Pips AndAlso oDP.SymbolType = enuSymbolType.Forex Then
+      ElseIf mnUnit = enuPriceUnit.enuPriceUnitPip AndAlso oDP.SymbolType = enuSymbolType.enuSymbolTypeForex Then
         ' Converts the price distance into pips, only for Forex symbols; others fall through to
         ' points.
         mafParamValue(0) = CSng(Math.Round(fDiff, 2)) / CSng(oDP.ProfitData.Pip)
@@ -289,7 +296,7 @@ Public Class CStops_FixedLossPivotPoint
 
     Dim afTmp(0) As Single
 
-    oCalc = CType(oDP, COTDPBase).GetDPCalculation(enuDPCalculationType.PivotPoint, mnTerm, afTmp)
+    oCalc = CType(oDP, COTDPBase).GetDPCalculation(enuDPCalculationType.enuDPCalculationTypePivotPoints, mnTerm, afTmp)
 
     'we use the last entry
     nPP = oCalc.IntegerData(IIf(bLong, 1, 0), lEntryRec - 1)
@@ -299,7 +306,7 @@ Public Class CStops_FixedLossPivotPoint
       Dim fATR As Single
       Dim fCushion As Single
 
-      If mnUnit = enuPriceUnit.ATR Then
+      If mnUnit = enuPriceUnit.enuPriceUnitATR Then
         fATR = oDP.ATREx(lEntryRec - 1, mafParamValue(1))
         If fATR > -1.0E+38 And fATR < 1.0E+38 And fATR > 0 Then
           fCushion = mafParamValue(0) * fATR
@@ -307,9 +314,9 @@ Public Class CStops_FixedLossPivotPoint
           ' Without a valid ATR the cushion falls back to 1% of the entry value.
           fCushion = fEntryValue * 0.01F
         End If
-      ElseIf mnUnit = enuPriceUnit.Percent Then
+      ElseIf mnUnit = enuPriceUnit.enuPriceUnitPercent Then
         fCushion = fEntryValue * mafParamValue(0) / 100
-      ElseIf mnUnit = enuPriceUnit.Pips AndAlso oDP.SymbolType = enuSymbolType.Forex Then
+      ElseIf mnUnit = enuPriceUnit.enuPriceUnitPip AndAlso oDP.SymbolType = enuSymbolType.enuSymbolTypeForex Then
         fCushion = mafParamValue(0) * CSng(oDP.ProfitData.Pip)
       Else
         fCushion = mafParamValue(0)
@@ -346,7 +353,7 @@ Public Class CStops_FixedLossPivotPoint
         Exit Sub
       End If
 
-      If mafParamValue(1) <= 0 And mnUnit = enuPriceUnit.ATR Then
+      If mafParamValue(1) <= 0 And mnUnit = enuPriceUnit.enuPriceUnitATR Then
         Exit Sub
       End If
 
@@ -379,20 +386,20 @@ Public Class CStops_FixedLossPivotPoint
         End If
 
         Select Case mnEntryCalcOption
-          Case enuEntryCalcOptions.NextBarOpen
+          Case INSStops.enuEntryCalcOptions.enuOpen
             fEntryValue = oDP.Open(lTradeEntryRec)
 
-          Case enuEntryCalcOptions.SameBarClose
+          Case INSStops.enuEntryCalcOptions.enuClose
             fEntryValue = oDP.Close(lTradeEntryRec - 1)
 
-          Case enuEntryCalcOptions.SameBarLimit
+          Case INSStops.enuEntryCalcOptions.enuHighLow
             If bIsLong Then
               fEntryValue = oDP.Low(lTradeEntryRec - 1)
             Else
               fEntryValue = oDP.High(lTradeEntryRec - 1)
             End If
 
-          Case enuEntryCalcOptions.SameBarStop
+          Case INSStops.enuEntryCalcOptions.enuEntry
             'no need to do anything it's given
 
           Case Else

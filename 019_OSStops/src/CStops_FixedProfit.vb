@@ -12,6 +12,13 @@ Imports EldeLin
 Public Class CStops_FixedProfit
 	Inherits CStopBase
 
+    Public Sub New()
+        MyBase.InitializeStop(False, False, enuPriceUnit.enuPriceUnitATR, True, True, False, INSStops.enuEntryCalcOptions.enuEntry, False)
+        MyBase.InitializeDescription("Fixed Profit Stop", "FP", "Exits when price reaches a fixed profit target from the entry price.")
+        MyBase.InitializeDisplaySettings(1, New String() {"Target Level"}, New System.Drawing.Color() {System.Drawing.Color.Green}, New enuLineStyle() {enuLineStyle.enuLineStyleSolid}, New Short() {1})
+        MyBase.InitializeParameters(3, New String() {"Target", "ATR Periods", "Max Bars"}, New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypePeriod, enuParamType.enuParamTypeInteger}, New Single() {4, 14, 0})
+    End Sub
+
 #Region "Public Properties"
 
 	'MUST have a meaningful summary so users in the studies and strategies dialog get info about the exit method
@@ -21,16 +28,16 @@ Public Class CStops_FixedProfit
 			Try
 				Dim sSummary As String
 				Select Case mnUnit
-					Case enuPriceUnit.PT_Points
+					Case enuPriceUnit.enuPriceUnitPoints
 						sSummary = "Fixed Profit Stop with a target of " & mafParamValue(0).ToString & " points."
 
-					Case enuPriceUnit.PT_Pcnt
+					Case enuPriceUnit.enuPriceUnitPercent
 						sSummary = "Fixed Profit Stop with a target of " & mafParamValue(0).ToString & " percent."
 
-					Case enuPriceUnit.PT_ATR
+					Case enuPriceUnit.enuPriceUnitATR
 						sSummary = "Fixed Profit Stop with a target of " & mafParamValue(0).ToString() & " ATR."
 
-					Case enuPriceUnit.PT_Pips
+					Case enuPriceUnit.enuPriceUnitPip
 						sSummary = "Fixed Profit Stop with a target of " & mafParamValue(0).ToString & " PIPs."
 
 					Case Else
@@ -64,20 +71,20 @@ Public Class CStops_FixedProfit
 
 			' In ATR mode a non-positive ATREx argument leaves tExitInfo untouched, so this
 			' exit stays inactive.
-			If mafParamValue(1) <= 0 AndAlso mnUnit = enuPriceUnit.PT_ATR Then Exit Sub
+			If mafParamValue(1) <= 0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR Then Exit Sub
 
 			Select Case mnEntryCalcOption
-				Case INSStops.enuEntryCalcOptions.ENTER_AT_OPEN
+				Case INSStops.enuEntryCalcOptions.enuOpen
 					fEntryValue = oDP.Open(lEntryRec)
-				Case INSStops.enuEntryCalcOptions.ENTER_AT_PREV_CLOSE
+				Case INSStops.enuEntryCalcOptions.enuClose
 					fEntryValue = oDP.Close(lEntryRec - 1)
-				Case INSStops.enuEntryCalcOptions.ENTER_AT_STOP
+				Case INSStops.enuEntryCalcOptions.enuHighLow
 					If bLong Then
 						fEntryValue = oDP.High(lEntryRec - 1)
 					Else
 						fEntryValue = oDP.Low(lEntryRec - 1)
 					End If
-				Case INSStops.enuEntryCalcOptions.ENTER_AT_BBO
+				Case INSStops.enuEntryCalcOptions.enuEntry
 
 				Case Else
 					Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")
@@ -125,7 +132,7 @@ Public Class CStops_FixedProfit
 				For lBar = lEntryRec To lEndBar
 					If afExitCalc(lBar) >= tExitInfo.fCurrentProfitLevel Then
 						tExitInfo.nExitBar = lBar
-						tExitInfo.nSigExit = EldeLin.enuStops.PT_PROFIT
+						tExitInfo.nSigExit = EldeLin.enuStops.enuStopFixedProfit
 						Exit Sub
 					End If
 				Next
@@ -133,7 +140,7 @@ Public Class CStops_FixedProfit
 				For lBar = lEntryRec To lEndBar
 					If afDefaultlevel(lBar) <= tExitInfo.fCurrentProfitLevel Then
 						tExitInfo.nExitBar = lBar
-						tExitInfo.nSigExit = EldeLin.enuStops.PT_PROFIT
+						tExitInfo.nSigExit = EldeLin.enuStops.enuStopFixedProfit
 						Exit Sub
 					End If
 				Next
@@ -158,20 +165,20 @@ Public Class CStops_FixedProfit
 		Try
 			If lEntryRec <= 0 Then Exit Sub
 
-			If mafParamValue(1) <= 0 AndAlso mnUnit = enuPriceUnit.PT_ATR Then Exit Sub
+			If mafParamValue(1) <= 0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR Then Exit Sub
 
 			Select Case mnEntryCalcOption
-				Case INSStops.enuEntryCalcOptions.ENTER_AT_OPEN
+				Case INSStops.enuEntryCalcOptions.enuOpen
 					fEntryValue = oDP.Open(lEntryRec)
-				Case INSStops.enuEntryCalcOptions.ENTER_AT_PREV_CLOSE
+				Case INSStops.enuEntryCalcOptions.enuClose
 					fEntryValue = oDP.Close(lEntryRec - 1)
-				Case INSStops.enuEntryCalcOptions.ENTER_AT_STOP
+				Case INSStops.enuEntryCalcOptions.enuHighLow
 					If bLong Then
 						fEntryValue = oDP.High(lEntryRec - 1)
 					Else
 						fEntryValue = oDP.Low(lEntryRec - 1)
 					End If
-				Case INSStops.enuEntryCalcOptions.ENTER_AT_BBO
+				Case INSStops.enuEntryCalcOptions.enuEntry
 
 				Case Else
 					Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")
@@ -179,7 +186,7 @@ Public Class CStops_FixedProfit
 
 			Dim fDistance As Single = IIf(bLong, fStopLevel - fEntryValue, fEntryValue - fStopLevel)
 			Dim fATR As Single
-			If mnUnit = enuPriceUnit.PT_ATR Then
+			If mnUnit = enuPriceUnit.enuPriceUnitATR Then
 				fATR = oDP.ATREx(lEntryRec - 1, mafParamValue(1))
 
 				' ATR values of 1E+38 or more in size, or not above zero, are treated as
@@ -187,9 +194,9 @@ Public Class CStops_FixedProfit
 				If fATR > -1.0E+38 And fATR < 1.0E+38 And fATR > 0 Then
 					mafParamValue(0) = fDistance / fATR
 				End If
-			ElseIf mnUnit = enuPriceUnit.PT_Pcnt Then
+			ElseIf mnUnit = enuPriceUnit.enuPriceUnitPercent Then
 				mafParamValue(0) = 100 * fDistance / fEntryValue
-			ElseIf mnUnit = enuPriceUnit.PT_Pips AndAlso oDP.SymbolType = enuSymbolType.PT_FOREX Then
+			ElseIf mnUnit = enuPriceUnit.enuPriceUnitPip AndAlso oDP.SymbolType = enuSymbolType.enuSymbolTypeForex Then
 				mafParamValue(0) = fDistance / CSng(oDP.ProfitData.Pip)
 			Else
 				mafParamValue(0) = fDistance
@@ -214,7 +221,7 @@ Public Class CStops_FixedProfit
 		Dim fSpecialUnit As Single
 
 		'Check for ATR jump to pips if not ATR
-		If mnUnit = enuPriceUnit.PT_ATR Then
+		If mnUnit = enuPriceUnit.enuPriceUnitATR Then
 			fATR = oDP.ATREx(lEntryRec - 1, mafParamValue(1))
 
 			If fATR > -1.0E+38 And fATR < 1.0E+38 And fATR > 0 Then
@@ -224,10 +231,10 @@ Public Class CStops_FixedProfit
 				fSpecialUnit = fEntryValue * 0.01F
 			End If
 
-		ElseIf mnUnit = enuPriceUnit.PT_Pcnt Then
+		ElseIf mnUnit = enuPriceUnit.enuPriceUnitPercent Then
 			fSpecialUnit = fEntryValue * mafParamValue(0) / 100
 
-		ElseIf mnUnit = enuPriceUnit.PT_Pips AndAlso oDP.SymbolType = enuSymbolType.PT_FOREX Then
+		ElseIf mnUnit = enuPriceUnit.enuPriceUnitPip AndAlso oDP.SymbolType = enuSymbolType.enuSymbolTypeForex Then
 			fSpecialUnit = mafParamValue(0) * CSng(oDP.ProfitData.Pip)
 
 		Else
@@ -290,7 +297,7 @@ Public Class CStops_FixedProfit
 		Try
 			If oDP.NumRec <= 0 Then Return 0
 
-			If mafParamValue(1) <= 0 AndAlso mnUnit = enuPriceUnit.PT_ATR Then Return 0
+			If mafParamValue(1) <= 0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR Then Return 0
 
 			Dim afExitCalc() As Single
 			Dim afDefaultlevel() As Single
@@ -311,17 +318,17 @@ Public Class CStops_FixedProfit
 				End If
 
 				Select Case mnEntryCalcOption
-					Case INSStops.enuEntryCalcOptions.ENTER_AT_OPEN
+					Case INSStops.enuEntryCalcOptions.enuOpen
 						fEntryValue = oDP.Open(lEntryBar)
-					Case INSStops.enuEntryCalcOptions.ENTER_AT_PREV_CLOSE
+					Case INSStops.enuEntryCalcOptions.enuClose
 						fEntryValue = oDP.Close(lEntryBar - 1)
-					Case INSStops.enuEntryCalcOptions.ENTER_AT_STOP
+					Case INSStops.enuEntryCalcOptions.enuHighLow
 						If bLong Then
 							fEntryValue = oDP.High(lEntryBar - 1)
 						Else
 							fEntryValue = oDP.Low(lEntryBar - 1)
 						End If
-					Case INSStops.enuEntryCalcOptions.ENTER_AT_BBO
+					Case INSStops.enuEntryCalcOptions.enuEntry
 
 					Case Else
 						Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")

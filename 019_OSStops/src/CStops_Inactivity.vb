@@ -11,6 +11,13 @@ Imports EldeLin
 Public Class CStops_Inactivity
 	Inherits CStopBase
 
+    Public Sub New()
+        MyBase.InitializeStop(True, False, enuPriceUnit.enuPriceUnitATR, True, False, False, INSStops.enuEntryCalcOptions.enuEntry, False)
+        MyBase.InitializeDescription("Inactivity exit", "IA", "Exits when the trade has not gained a minimum amount within a number of bars.")
+        MyBase.InitializeDisplaySettings(1, New String() {"Minimum Gain"}, New System.Drawing.Color() {System.Drawing.Color.Orange}, New enuLineStyle() {enuLineStyle.enuLineStyleSolid}, New Short() {1})
+        MyBase.InitializeParameters(3, New String() {"Bars", "Minimum Gain", "ATR Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypePeriod}, New Single() {10, 1, 14})
+    End Sub
+
 #Region "Public Properties"
 
 	'MUST have a meaningful summary so users in the studies and strategies dialog get info about the exit method
@@ -20,16 +27,16 @@ Public Class CStops_Inactivity
 			Try
 				Dim sSummary As String
 				Select Case mnUnit
-					Case enuPriceUnit.PT_Points
+					Case enuPriceUnit.enuPriceUnitPoints
 						sSummary = "Inactivity exit with a minimum gain of " & mafParamValue(1).ToString & " points within " & mafParamValue(0).ToString & " bars."
 
-					Case enuPriceUnit.PT_Pcnt
+					Case enuPriceUnit.enuPriceUnitPercent
 						sSummary = "Inactivity exit with a minimum gain of " & mafParamValue(1).ToString & " percent within " & mafParamValue(0).ToString & " bars."
 
-					Case enuPriceUnit.PT_ATR
+					Case enuPriceUnit.enuPriceUnitATR
 						sSummary = "Inactivity exit with a minimum gain of " & mafParamValue(1).ToString() & " ATR within " & mafParamValue(0).ToString & " bars."
 
-					Case enuPriceUnit.PT_Pips
+					Case enuPriceUnit.enuPriceUnitPip
 						sSummary = "Inactivity exit with a minimum gain of " & mafParamValue(1).ToString & " PIPs within " & mafParamValue(0).ToString & " bars."
 
 					Case Else
@@ -63,24 +70,24 @@ Public Class CStops_Inactivity
 			If mafParamValue(0) < 0 Then Exit Sub
 
 			' In ATR mode a non-positive ATREx argument disables this exit.
-			If mafParamValue(2) <= 0 AndAlso mnUnit = enuPriceUnit.PT_ATR Then Exit Sub
+			If mafParamValue(2) <= 0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR Then Exit Sub
 
 			tExitInfo.bActive = True
 
 			Select Case mnEntryCalcOption
-				Case INSStops.enuEntryCalcOptions.ENTER_AT_OPEN
+				Case INSStops.enuEntryCalcOptions.enuOpen
 					fEntryValue = oDP.Open(lEntryRec)
-				Case INSStops.enuEntryCalcOptions.ENTER_AT_PREV_CLOSE
+				Case INSStops.enuEntryCalcOptions.enuClose
 					fEntryValue = oDP.Close(lEntryRec - 1)
 				' Unlike the fixed-profit exit, a long uses the prior bar's low and a short
 				' the prior bar's high.
-				Case INSStops.enuEntryCalcOptions.ENTER_AT_STOP
+				Case INSStops.enuEntryCalcOptions.enuHighLow
 					If bLong Then
 						fEntryValue = oDP.Low(lEntryRec - 1)
 					Else
 						fEntryValue = oDP.High(lEntryRec - 1)
 					End If
-				Case INSStops.enuEntryCalcOptions.ENTER_AT_BBO
+				Case INSStops.enuEntryCalcOptions.enuEntry
 
 				Case Else
 					Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")
@@ -117,7 +124,7 @@ Public Class CStops_Inactivity
 						' With mafParamValue(0) = 0 the exit lands on the entry bar unless the
 						' gain is reached on that bar.
 						tExitInfo.nExitBar = lEntryRec + CInt(mafParamValue(0))
-						tExitInfo.nSigExit = EldeLin.enuStops.PT_INACTIVITY
+						tExitInfo.nSigExit = EldeLin.enuStops.enuStopInactivity
 						Exit Sub
 					End If
 				Next
@@ -128,7 +135,7 @@ Public Class CStops_Inactivity
 
 					If lBar >= lEntryRec + mafParamValue(0) Then
 						tExitInfo.nExitBar = lEntryRec + CInt(mafParamValue(0))
-						tExitInfo.nSigExit = EldeLin.enuStops.PT_INACTIVITY
+						tExitInfo.nSigExit = EldeLin.enuStops.enuStopInactivity
 						Exit Sub
 					End If
 				Next
@@ -148,7 +155,7 @@ Public Class CStops_Inactivity
 		Dim fSpecialUnit As Single
 
 		'Check for ATR jump to pips if not ATR
-		If mnUnit = enuPriceUnit.PT_ATR Then
+		If mnUnit = enuPriceUnit.enuPriceUnitATR Then
 			fATR = oDP.ATREx(lEntryRec - 1, mafParamValue(2))
 
 			' ATR values of 1E+38 or more in size, or not above zero, count as unavailable,
@@ -159,10 +166,10 @@ Public Class CStops_Inactivity
 				fSpecialUnit = fEntryValue * 0.01F
 			End If
 
-		ElseIf mnUnit = enuPriceUnit.PT_Pcnt Then
+		ElseIf mnUnit = enuPriceUnit.enuPriceUnitPercent Then
 			fSpecialUnit = fEntryValue * mafParamValue(1) / 100
 
-		ElseIf mnUnit = enuPriceUnit.PT_Pips AndAlso oDP.SymbolType = enuSymbolType.PT_FOREX Then
+		ElseIf mnUnit = enuPriceUnit.enuPriceUnitPip AndAlso oDP.SymbolType = enuSymbolType.enuSymbolTypeForex Then
 			fSpecialUnit = mafParamValue(1) * CSng(oDP.ProfitData.Pip)
 
 		Else
@@ -213,23 +220,23 @@ Public Class CStops_Inactivity
 		Try
 			If oDP.NumRec <= 0 Then Exit Sub
 
-			If mafParamValue(2) <= 0 AndAlso mnUnit = enuPriceUnit.PT_ATR Then Exit Sub
+			If mafParamValue(2) <= 0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR Then Exit Sub
 
 			bDone = oSignals.GetNextTrade(0, lEntryBar, lExitBar, lNextBar, lVolume, fEntryValue, bLong)
 			While bDone And lEntryBar > 0
 
 				Select Case mnEntryCalcOption
-					Case INSStops.enuEntryCalcOptions.ENTER_AT_OPEN
+					Case INSStops.enuEntryCalcOptions.enuOpen
 						fEntryValue = oDP.Open(lEntryBar)
-					Case INSStops.enuEntryCalcOptions.ENTER_AT_PREV_CLOSE
+					Case INSStops.enuEntryCalcOptions.enuClose
 						fEntryValue = oDP.Close(lEntryBar - 1)
-					Case INSStops.enuEntryCalcOptions.ENTER_AT_STOP
+					Case INSStops.enuEntryCalcOptions.enuHighLow
 						If bLong Then
 							fEntryValue = oDP.Low(lEntryBar - 1)
 						Else
 							fEntryValue = oDP.High(lEntryBar - 1)
 						End If
-					Case INSStops.enuEntryCalcOptions.ENTER_AT_BBO
+					Case INSStops.enuEntryCalcOptions.enuEntry
 
 					Case Else
 						Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")
@@ -262,7 +269,7 @@ Public Class CStops_Inactivity
 			Dim bValidParams As Boolean = True
 			Dim nParamLoop As Integer
 			For nParamLoop = 0 To mafParamValue.Length - 1
-				If manParamType(nParamLoop) = enuParamType.PT_INTEGER Then
+				If manParamType(nParamLoop) = enuParamType.enuParamTypeInteger Then
 					' Integer parameters must be whole numbers from 0 to Int32.MaxValue, so
 					' 2.5 fails. All other parameters only need to be non-negative.
 					If mafParamValue(nParamLoop) < 0 Or mafParamValue(nParamLoop) > Int32.MaxValue Or Math.Abs(mafParamValue(nParamLoop) - CInt(mafParamValue(nParamLoop))) > 0 Then

@@ -8,6 +8,13 @@ Imports System.Math
 Public Class CStops_MovingAvg
 	Inherits EldeLin.CStopBase
 
+    Public Sub New()
+        MyBase.InitializeStop(True, True, enuPriceUnit.enuPriceUnitATR, True, True, True, INSStops.enuEntryCalcOptions.enuEntry, False)
+        MyBase.InitializeDescription("Moving Average CrossOver Stop", "MA", "Exits when the close crosses a moving average less a cushion.")
+        MyBase.InitializeDisplaySettings(3, New String() {"Stop Level", "Inactive", "Moving Average"}, New System.Drawing.Color() {System.Drawing.Color.Red, System.Drawing.Color.DarkGray, System.Drawing.Color.Blue}, New enuLineStyle() {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleDot, enuLineStyle.enuLineStyleSolid}, New Short() {1, 1, 1})
+        MyBase.InitializeParameters(4, New String() {"Periods", "Max Bars", "Cushion", "ATR Periods"}, New enuParamType() {enuParamType.enuParamTypePeriod, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypePeriod}, New Single() {20, 0, 0, 14})
+    End Sub
+
 	' ----------------------------------------------------------------------
 	' Summary
 	' ----------------------------------------------------------------------
@@ -19,13 +26,13 @@ Public Class CStops_MovingAvg
 
 			Try
 				Select Case mnUnit
-					Case EldeLin.enuPriceUnit.dollars
+					Case EldeLin.enuPriceUnit.enuPriceUnitPoints
 						Return "Moving Average CrossOver Stop using a " & mafParamValue(0).ToString() & " period moving average, and a cushion of " & mafParamValue(2).ToString() & " points."
-					Case EldeLin.enuPriceUnit.percent
+					Case EldeLin.enuPriceUnit.enuPriceUnitPercent
 						Return "Moving Average CrossOver Stop using a " & mafParamValue(0).ToString() & " period moving average, and a cushion of " & mafParamValue(2).ToString() & " percent."
-					Case EldeLin.enuPriceUnit.volatility
+					Case EldeLin.enuPriceUnit.enuPriceUnitATR
 						Return "Moving Average CrossOver Stop using a " & mafParamValue(0).ToString() & " period moving average, and a cushion of " & mafParamValue(2).ToString() & " ATR."
-					Case EldeLin.enuPriceUnit.pips
+					Case EldeLin.enuPriceUnit.enuPriceUnitPip
 						Return "Moving Average CrossOver Stop using a " & mafParamValue(0).ToString() & " period moving average, and a cushion of " & mafParamValue(2).ToString() & " PIP."
 					Case Else
 						Debug.Assert(False)
@@ -49,7 +56,7 @@ Public Class CStops_MovingAvg
 			If lEntryRec <= 0 Then Exit Sub
 			' Volatility cushions need a positive ATR period in parameter 3; otherwise
 			' tExitInfo is left as passed in.
-			If mafParamValue(3) <= 0 AndAlso mnUnit = EldeLin.enuPriceUnit.volatility Then Exit Sub ' Unable to calc ATR...
+			If mafParamValue(3) <= 0 AndAlso mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR Then Exit Sub ' Unable to calc ATR...
 
 			' With mbActive set, stop tests start on the first bar; otherwise they wait until
 			' price touches the average.
@@ -86,13 +93,13 @@ Public Class CStops_MovingAvg
 			' entryBarClose and extremeFromEntry read the bar before entry; entryPrice keeps
 			' the caller's value.
 			Select Case mnEntryCalcOption
-				Case EldeLin.INSStops.enuEntryCalcOptions.entryBarOpen
+				Case EldeLin.INSStops.enuEntryCalcOptions.enuOpen
 					fEntryValue = oDP.Open(lEntryRec)
-				Case EldeLin.INSStops.enuEntryCalcOptions.entryBarClose
+				Case EldeLin.INSStops.enuEntryCalcOptions.enuClose
 					fEntryValue = oDP.Close(lEntryRec - 1)
-				Case EldeLin.INSStops.enuEntryCalcOptions.extremeFromEntry
+				Case EldeLin.INSStops.enuEntryCalcOptions.enuHighLow
 					If bLong Then fEntryValue = oDP.Low(lEntryRec - 1) Else fEntryValue = oDP.High(lEntryRec - 1)
-				Case EldeLin.INSStops.enuEntryCalcOptions.entryPrice
+				Case EldeLin.INSStops.enuEntryCalcOptions.enuEntry
 					' DO NOTHING!
 				Case Else
 					Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")
@@ -147,7 +154,7 @@ Public Class CStops_MovingAvg
 						If afEntryLow(lTemp) <= tExitInfo.fCurrentLossLevel Then
 							' Without a hit up to lGEnd, nExitBar keeps its incoming value.
 							tExitInfo.nExitBar = lTemp
-							tExitInfo.nSigExit = EldeLin.enuStops.movingAverage
+							tExitInfo.nSigExit = EldeLin.enuStops.enuStopMovAvgXOver
 							Exit Sub
 						End If
 					ElseIf Not tExitInfo.bActive Then
@@ -168,7 +175,7 @@ Public Class CStops_MovingAvg
 						' Test for exit
 						If afEntryHigh(lTemp) >= tExitInfo.fCurrentLossLevel Then
 							tExitInfo.nExitBar = lTemp
-							tExitInfo.nSigExit = EldeLin.enuStops.movingAverage
+							tExitInfo.nSigExit = EldeLin.enuStops.enuStopMovAvgXOver
 							Exit Sub
 						End If
 					ElseIf Not tExitInfo.bActive Then
@@ -198,7 +205,7 @@ Public Class CStops_MovingAvg
 			Dim afX(1) As Single
 			afX(0) = mafParamValue(0)
 			afX(1) = EldeLin.enuMovingAvgType.exponential
-			Dim oX As EldeLin.CCalculationsBase = CType(oDP, EldeLin.COTDPBase).GetDPCalculation(EldeLin.enuDPCalculationType.calcMovingAvg, EldeLin.enuTerm.mediumTerm, afX)
+			Dim oX As EldeLin.CCalculationsBase = CType(oDP, EldeLin.COTDPBase).GetDPCalculation(EldeLin.enuDPCalculationType.enuDPCalculationTypeSimpleMovAvg, EldeLin.enuTerm.enuTermMedium, afX)
 			afMovAvg = oX.ArraySingleData(0)
 		Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sMsg)
 			EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMsg, False)
@@ -214,20 +221,20 @@ Public Class CStops_MovingAvg
 			' The crossing test in GetCushion reads bar lEntry - 1, so entry must be at least
 			' 1.
 			If lEntryRec <= 0 Then Exit Sub
-			If mafParamValue(3) <= 0 AndAlso mnUnit = EldeLin.enuPriceUnit.volatility Then Exit Sub ' Unable to calc ATR...
+			If mafParamValue(3) <= 0 AndAlso mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR Then Exit Sub ' Unable to calc ATR...
 
 			Dim fCushion As Single
 			Dim fATR As Single
 
 			' Use the exit calculation for entry price
 			Select Case mnEntryCalcOption
-				Case EldeLin.INSStops.enuEntryCalcOptions.entryBarOpen
+				Case EldeLin.INSStops.enuEntryCalcOptions.enuOpen
 					fEntryValue = oDP.Open(lEntryRec)
-				Case EldeLin.INSStops.enuEntryCalcOptions.entryBarClose
+				Case EldeLin.INSStops.enuEntryCalcOptions.enuClose
 					fEntryValue = oDP.Close(lEntryRec - 1)
-				Case EldeLin.INSStops.enuEntryCalcOptions.extremeFromEntry
+				Case EldeLin.INSStops.enuEntryCalcOptions.enuHighLow
 					If bLong Then fEntryValue = oDP.Low(lEntryRec - 1) Else fEntryValue = oDP.High(lEntryRec - 1)
-				Case EldeLin.INSStops.enuEntryCalcOptions.entryPrice
+				Case EldeLin.INSStops.enuEntryCalcOptions.enuEntry
 					' DO NOTHING!
 				Case Else
 					Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")
@@ -253,17 +260,17 @@ Public Class CStops_MovingAvg
 			' parameter 2.
 			fCushion = GetCushion(lEntryRec, lEndRec, afMov, fStopLevel, oDP, bLong)
 
-			If mnUnit = EldeLin.enuPriceUnit.volatility Then
+			If mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR Then
 				' Cushion is in points need to convert to ATR's
 				fATR = oDP.ATREx(lEntryRec - 1, mafParamValue(3))
 				' With an unusable ATR, parameter 2 keeps its previous value.
 				If fATR > -1.0E+38 And fATR < 1.0E+38 And fATR > 0 Then
 					mafParamValue(2) = fCushion / fATR
 				End If
-			ElseIf mnUnit = EldeLin.enuPriceUnit.percent Then
+			ElseIf mnUnit = EldeLin.enuPriceUnit.enuPriceUnitPercent Then
 				' Cushion is in points need to convert to percent
 				mafParamValue(2) = 100.0F * fCushion / fEntryValue
-			ElseIf mnUnit = EldeLin.enuPriceUnit.pips AndAlso oDP.SymbolType = EldeLin.enuSymbolType.Forex Then
+			ElseIf mnUnit = EldeLin.enuPriceUnit.enuPriceUnitPip AndAlso oDP.SymbolType = EldeLin.enuSymbolType.enuSymbolTypeForex Then
 				' Pips are converted only for Forex, matching GetStop; other symbols store
 				' points.
 				mafParamValue(2) = fCushion / CSng(oDP.ProfitData.Pip)
@@ -346,7 +353,7 @@ Public Class CStops_MovingAvg
 		Dim fATR As Single
 
 		' Calculate cushion
-		If mnUnit = EldeLin.enuPriceUnit.volatility Then
+		If mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR Then
 			' ATR is sampled once at lEntryRec - 1 with period parameter 3, so callers fix it
 			' for the whole trade.
 			fATR = oDP.ATREx(lEntryRec - 1, mafParamValue(3))
@@ -356,12 +363,12 @@ Public Class CStops_MovingAvg
 				' An unusable ATR falls back to a 1% cushion of the entry value.
 				fCushion = fEntryValue * 0.01F
 			End If
-		ElseIf mnUnit = EldeLin.enuPriceUnit.percent Then
+		ElseIf mnUnit = EldeLin.enuPriceUnit.enuPriceUnitPercent Then
 			' e.g. entry 50 and 2 percent gives a 1-point cushion; average 100 then puts a
 			' long stop at 99.
 			fCushion = fEntryValue * mafParamValue(2) / 100.0F
-		ElseIf mnUnit = EldeLin.enuPriceUnit.pips AndAlso _
-			oDP.SymbolType = EldeLin.enuSymbolType.Forex Then
+		ElseIf mnUnit = EldeLin.enuPriceUnit.enuPriceUnitPip AndAlso _
+			oDP.SymbolType = EldeLin.enuSymbolType.enuSymbolTypeForex Then
 			fCushion = mafParamValue(2) * CSng(oDP.ProfitData.Pip)
 		Else
 			fCushion = mafParamValue(2)
@@ -378,7 +385,7 @@ Public Class CStops_MovingAvg
 
 		Try
 			If oDP.NumRec <= 0 Then Exit Sub
-			If mafParamValue(3) <= 0 AndAlso mnUnit = EldeLin.enuPriceUnit.volatility Then Exit Sub ' Unable to calc ATR...
+			If mafParamValue(3) <= 0 AndAlso mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR Then Exit Sub ' Unable to calc ATR...
 
 			Dim afHigh() As Single
 			Dim afLow() As Single
@@ -431,13 +438,13 @@ Public Class CStops_MovingAvg
 
 					' Determine Entry Level for this Trade
 					Select Case mnEntryCalcOption
-						Case EldeLin.INSStops.enuEntryCalcOptions.entryBarOpen
+						Case EldeLin.INSStops.enuEntryCalcOptions.enuOpen
 							fEntryValue = oDP.Open(lGStart)
-						Case EldeLin.INSStops.enuEntryCalcOptions.entryBarClose
+						Case EldeLin.INSStops.enuEntryCalcOptions.enuClose
 							fEntryValue = oDP.Close(lGStart - 1)
-						Case EldeLin.INSStops.enuEntryCalcOptions.extremeFromEntry
+						Case EldeLin.INSStops.enuEntryCalcOptions.enuHighLow
 							If bLong Then fEntryValue = oDP.Low(lGStart - 1) Else fEntryValue = oDP.High(lGStart - 1)
-						Case EldeLin.INSStops.enuEntryCalcOptions.entryPrice
+						Case EldeLin.INSStops.enuEntryCalcOptions.enuEntry
 							' DO NOTHING!
 						Case Else
 							Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")

@@ -8,6 +8,13 @@ Imports System.Math
 Public Class CStops_NBar
 	Inherits EldeLin.CStopBase
 
+    Public Sub New()
+        MyBase.InitializeStop(False, False, enuPriceUnit.enuPriceUnitNone, False, False, False, INSStops.enuEntryCalcOptions.enuEntry, False)
+        MyBase.InitializeDescription("N-Bar stop", "NB", "Exits a fixed number of bars after entry.")
+        MyBase.InitializeDisplaySettings(0)
+        MyBase.InitializeParameters(1, New String() {"Bars"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {10})
+    End Sub
+
 	' ----------------------------------------------------------------------
 	' Summary
 	' ----------------------------------------------------------------------
@@ -44,7 +51,7 @@ Public Class CStops_NBar
 				' on the entry bar.
 				If lTemp >= lEntryRec + mafParamValue(0) Then
 					tExitInfo.nExitBar = lEntryRec + CInt(mafParamValue(0))
-					tExitInfo.nSigExit = EldeLin.enuStops.timeStop
+					tExitInfo.nSigExit = EldeLin.enuStops.enuStopNBar
 					Exit Sub
 				End If
 			Next

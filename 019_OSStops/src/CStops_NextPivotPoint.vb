@@ -5,6 +5,13 @@
 Public Class CStops_NextPivotPoint
 	Inherits EldeLin.CStopBase
 
+    Public Sub New()
+        MyBase.InitializeStop(False, False, enuPriceUnit.enuPriceUnitPoints, enuTerm.enuTermMedium, True, False, False, INSStops.enuEntryCalcOptions.enuEntry, False)
+        MyBase.InitializeDescription("Next Pivot Point exit", "NPP", "Exits at the first pivot point after entry.")
+        MyBase.InitializeDisplaySettings(1, New String() {"Zig Zag"}, New System.Drawing.Color() {System.Drawing.Color.Blue}, New enuLineStyle() {enuLineStyle.enuLineStyleSolid}, New Short() {1})
+        MyBase.InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
+
 	' ----------------------------------------------------------------------
 	' Summary
 	' ----------------------------------------------------------------------
@@ -15,17 +22,17 @@ Public Class CStops_NextPivotPoint
 			Try
 				Dim sSubType As String
 				Select Case mnTerm
-					Case EldeLin.enuTerm.shortTerm : sSubType = "short Term"
-					Case EldeLin.enuTerm.mediumTerm : sSubType = "medium Term"
-					Case EldeLin.enuTerm.longTerm : sSubType = "long Term"
+					Case EldeLin.enuTerm.enuTermShort : sSubType = "short Term"
+					Case EldeLin.enuTerm.enuTermMedium : sSubType = "medium Term"
+					Case EldeLin.enuTerm.enuTermLong : sSubType = "long Term"
 					Case Else : sSubType = "? Term"
 				End Select
 
 				' Every unit gives the same text; only the term label varies.
 				Select Case mnUnit
-					Case EldeLin.enuPriceUnit.dollars : Return "Next Pivot Point exit (" & sSubType & ")."
-					Case EldeLin.enuPriceUnit.percent : Return "Next Pivot Point exit (" & sSubType & ")."
-					Case EldeLin.enuPriceUnit.volatility : Return "Next Pivot Point exit (" & sSubType & ")."
+					Case EldeLin.enuPriceUnit.enuPriceUnitPoints : Return "Next Pivot Point exit (" & sSubType & ")."
+					Case EldeLin.enuPriceUnit.enuPriceUnitPercent : Return "Next Pivot Point exit (" & sSubType & ")."
+					Case EldeLin.enuPriceUnit.enuPriceUnitATR : Return "Next Pivot Point exit (" & sSubType & ")."
 					Case Else : Debug.Assert(False) : Return "Next Pivot Point exit (" & sSubType & ")."
 				End Select
 			Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sMsg)
@@ -49,7 +56,7 @@ Public Class CStops_NextPivotPoint
 			fParam(0) = 1
 
 			With CType(oDP, EldeLin.COTDPBase)
-				Dim oX As EldeLin.CCalculationsBase = .GetDPCalculation(EldeLin.enuDPCalculationType.calcPivotPoints, CType(mnTerm, EldeLin.enuTerm), fParam)
+				Dim oX As EldeLin.CCalculationsBase = .GetDPCalculation(EldeLin.enuDPCalculationType.enuDPCalculationTypePivotPoints, CType(mnTerm, EldeLin.enuTerm), fParam)
 
 				' Entries are bar indexes, compared with entry and exit bars below.
 				anHighPivot = oX.ArrayIntegerData(0)
@@ -79,14 +86,14 @@ Public Class CStops_NextPivotPoint
 				If nPH > lEntryRec OrElse nPL > lEntryRec Then
 					If nPH > lEntryRec And nPH < tExitInfo.nExitBar Then
 						tExitInfo.nExitBar = nPH
-						tExitInfo.nSigExit = EldeLin.enuStops.pivotPoint
+						tExitInfo.nSigExit = EldeLin.enuStops.enuStopNextPivot
 					End If
 
 					' Checked after the high pivot against the updated exit, so the earlier
 					' pivot wins: entry 10, high 14, low 12, exit 30 gives 12.
 					If nPL > lEntryRec And nPL < tExitInfo.nExitBar Then
 						tExitInfo.nExitBar = nPL
-						tExitInfo.nSigExit = EldeLin.enuStops.pivotPoint
+						tExitInfo.nSigExit = EldeLin.enuStops.enuStopNextPivot
 					End If
 
 					Exit Sub

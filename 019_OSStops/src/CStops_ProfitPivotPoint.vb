@@ -4,6 +4,13 @@
 Public Class CStops_ProfitPivotPoint
 	Inherits EldeLin.CStopBase
 
+    Public Sub New()
+        MyBase.InitializeStop(False, False, enuPriceUnit.enuPriceUnitATR, enuTerm.enuTermMedium, True, True, False, INSStops.enuEntryCalcOptions.enuEntry, False)
+        MyBase.InitializeDescription("Profit Pivot Point", "PPP", "Exits at a profit target set from the pivot points before entry.")
+        MyBase.InitializeDisplaySettings(2, New String() {"Target Level", "Pivot"}, New System.Drawing.Color() {System.Drawing.Color.Green, System.Drawing.Color.DarkGray}, New enuLineStyle() {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleDot}, New Short() {1, 1})
+        MyBase.InitializeParameters(3, New String() {"Cushion", "ATR Periods", "Max Bars"}, New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypePeriod, enuParamType.enuParamTypeInteger}, New Single() {0.5F, 14, 0})
+    End Sub
+
 	''' <summary>
 	''' Builds the one-line description from the term and the cushion in parameter 0. The unit word
 	''' follows mnUnit.
@@ -18,24 +25,24 @@ Public Class CStops_ProfitPivotPoint
 				' A term outside the three known values still yields a summary, marked with a
 				' question mark.
 				Select Case mnTerm
-				Case EldeLin.enuTerm.term0
+				Case EldeLin.enuTerm.enuTermShort
 					sTermDescription = "short Term"
-				Case EldeLin.enuTerm.term1
+				Case EldeLin.enuTerm.enuTermMedium
 					sTermDescription = "medium Term"
-				Case EldeLin.enuTerm.term2
+				Case EldeLin.enuTerm.enuTermLong
 					sTermDescription = "long Term"
 				Case Else
 					sTermDescription = "? term"
 				End Select
 
 				Select Case mnUnit
-				Case EldeLin.enuPriceUnit.eupPoints
+				Case EldeLin.enuPriceUnit.enuPriceUnitPoints
 					sSummary = "Profit Pivot Point (" & sTermDescription & ") with a cushion of " & mafParamValue(0).ToString & " points."
-				Case EldeLin.enuPriceUnit.eupPercent
+				Case EldeLin.enuPriceUnit.enuPriceUnitPercent
 					sSummary = "Profit Pivot Point (" & sTermDescription & ") with a cushion of " & mafParamValue(0).ToString & " percent."
-				Case EldeLin.enuPriceUnit.eupATR
+				Case EldeLin.enuPriceUnit.enuPriceUnitATR
 					sSummary = "Profit Pivot Point (" & sTermDescription & ") with a cushion of " & mafParamValue(0).ToString & " ATR."
-				Case EldeLin.enuPriceUnit.eupPips
+				Case EldeLin.enuPriceUnit.enuPriceUnitPip
 					sSummary = "Profit Pivot Point (" & sTermDescription & ") with a cushion of " & mafParamValue(0).ToString & " PIPs."
 				Case Else
 					' An unknown unit trips the assertion in debug builds. Release builds still
@@ -74,23 +81,23 @@ Public Class CStops_ProfitPivotPoint
 			If ParameterValue(1) <= 0 Then Exit Sub
 			' In ATR units parameter 1 is passed to ATREx, so a non-positive value leaves the exit
 			' unchanged.
-			If mafParamValue(1) <= 0 AndAlso mnUnit = EldeLin.enuPriceUnit.eupATR Then Exit Sub
+			If mafParamValue(1) <= 0 AndAlso mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR Then Exit Sub
 
 			' The entry option overrides fEntryValue, except with eceSameLevel, which keeps the
 			' caller's value. The value only matters for percent cushions and for the ATR
 			' fallback.
 			Select Case mnEntryCalcOption
-				Case EldeLin.INSStops.enuEntryCalcOptions.eceSameBarOpen
+				Case EldeLin.INSStops.enuEntryCalcOptions.enuOpen
 					fEntryValue = oDP.Open(lEntryRec)
-				Case EldeLin.INSStops.enuEntryCalcOptions.eceCloseLastBar
+				Case EldeLin.INSStops.enuEntryCalcOptions.enuClose
 					fEntryValue = oDP.Close(lEntryRec - 1)
-				Case EldeLin.INSStops.enuEntryCalcOptions.eceExtremePrevBar
+				Case EldeLin.INSStops.enuEntryCalcOptions.enuHighLow
 					If (bLong) Then
 						fEntryValue = oDP.High(lEntryRec - 1)
 					Else
 						fEntryValue = oDP.Low(lEntryRec - 1)
 					End If
-				Case EldeLin.INSStops.enuEntryCalcOptions.eceSameLevel
+				Case EldeLin.INSStops.enuEntryCalcOptions.enuEntry
 					'Do nothing
 				Case Else
 					Debug.Assert(False, "Invalid entry calculation option in " & PROCNAME & "!")
@@ -130,7 +137,7 @@ Public Class CStops_ProfitPivotPoint
 				For lRec = lEntryRec To lLastStop
 					If (afThru(lRec) >= tExitInfo.fCurrentProfitLevel) Then
 						tExitInfo.nExitBar = lRec
-						tExitInfo.nSigExit = EldeLin.enuStops.keProfitPivotPoint
+						tExitInfo.nSigExit = EldeLin.enuStops.enuStopProfitPivot
 						Exit For
 					End If
 				Next lRec
@@ -138,7 +145,7 @@ Public Class CStops_ProfitPivotPoint
 				For lRec = lEntryRec To lLastStop
 					If (afOtherThru(lRec) <= tExitInfo.fCurrentProfitLevel) Then
 						tExitInfo.nExitBar = lRec
-						tExitInfo.nSigExit = EldeLin.enuStops.keProfitPivotPoint
+						tExitInfo.nSigExit = EldeLin.enuStops.enuStopProfitPivot
 						Exit For
 					End If
 				Next lRec
@@ -163,20 +170,20 @@ Public Class CStops_ProfitPivotPoint
 
 		Try
 			If lEntryRec <= 0 Then Exit Sub
-			If mafParamValue(1) <= 0 AndAlso mnUnit = EldeLin.enuPriceUnit.eupATR Then Exit Sub
+			If mafParamValue(1) <= 0 AndAlso mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR Then Exit Sub
 
 			Select Case mnEntryCalcOption
-				Case EldeLin.INSStops.enuEntryCalcOptions.eceSameBarOpen
+				Case EldeLin.INSStops.enuEntryCalcOptions.enuOpen
 					fEntryValue = oDP.Open(lEntryRec)
-				Case EldeLin.INSStops.enuEntryCalcOptions.eceCloseLastBar
+				Case EldeLin.INSStops.enuEntryCalcOptions.enuClose
 					fEntryValue = oDP.Close(lEntryRec - 1)
-				Case EldeLin.INSStops.enuEntryCalcOptions.eceExtremePrevBar
+				Case EldeLin.INSStops.enuEntryCalcOptions.enuHighLow
 					If (bLong) Then
 						fEntryValue = oDP.High(lEntryRec - 1)
 					Else
 						fEntryValue = oDP.Low(lEntryRec - 1)
 					End If
-				Case EldeLin.INSStops.enuEntryCalcOptions.eceSameLevel
+				Case EldeLin.INSStops.enuEntryCalcOptions.enuEntry
 					'Do nothing
 				Case Else
 					Debug.Assert(False, "Invalid entry calculation option in " & PROCNAME & "!")
@@ -184,7 +191,7 @@ Public Class CStops_ProfitPivotPoint
 
 			' Forcing points makes GetStop skip the percent, ATR and pip scaling. The unit stays
 			' points after this call.
-			mnUnit = EldeLin.enuPriceUnit.eupPoints
+			mnUnit = EldeLin.enuPriceUnit.enuPriceUnitPoints
 			GetStop(oDP, oIndicators, bLong, lEntryRec, fEntryValue, nPP, fAboveBelow, fPPAvgMove, bValid)
 			' With no pivot the cushion is left unchanged.
 			If nPP < 0 Then Exit Sub
@@ -216,14 +223,14 @@ Public Class CStops_ProfitPivotPoint
 
 		'Get the Profit Pivot Point
 		bOK = False
-		oZZ = CType(oDP, EldeLin.COTDPBase).GetDPCalculation(EldeLin.enuDPCalculationType.ecaProfitPivotPoint, mnTerm, vParams)
+		oZZ = CType(oDP, EldeLin.COTDPBase).GetDPCalculation(EldeLin.enuDPCalculationType.enuDPCalculationTypePivotPoints, mnTerm, vParams)
 		' Series 0 holds pivot-high bars and series 1 holds pivot-low bars. Both are read at the
 		' bar before entry, and a negative index means there is none.
 		nPP = oZZ.IntegerData(CShort(IIf(bLong, 0, 1)), lEntryRec - 1)
 		If nPP >= 0 Then
 			bOK = True
 
-			If mnUnit = EldeLin.enuPriceUnit.eupATR Then
+			If mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR Then
 				fBuf = oDP.ATREx(lEntryRec - 1, mafParamValue(1))
 				' An ATR that is not a positive finite value falls back to 1% of the entry value:
 				' an entry of 50 gives a cushion of 0.5.
@@ -233,13 +240,13 @@ Public Class CStops_ProfitPivotPoint
 					fClip = fEntryValue * 0.01F
 				End If
 			Else
-				If mnUnit = EldeLin.enuPriceUnit.eupPercent Then
+				If mnUnit = EldeLin.enuPriceUnit.enuPriceUnitPercent Then
 					' Example: an entry of 200 with parameter 0 at 2 gives a cushion of 4.
 					fClip = fEntryValue * mafParamValue(0) / 100.0F
 				Else
 					' Pips are scaled by the pip size only for forex cash symbols. Any other
 					' symbol takes parameter 0 as points.
-					If mnUnit = EldeLin.enuPriceUnit.eupPips AndAlso oDP.SymbolType = EldeLin.enuSymbolType.estForexCash Then
+					If mnUnit = EldeLin.enuPriceUnit.enuPriceUnitPip AndAlso oDP.SymbolType = EldeLin.enuSymbolType.enuSymbolTypeForex Then
 						fClip = mafParamValue(0) * CSng(oDP.ProfitData.Pip)
 					Else
 						fClip = mafParamValue(0)
@@ -332,7 +339,7 @@ Public Class CStops_ProfitPivotPoint
 
 		Try
 			If (oDP.NumRec <= 0) Then Exit Sub
-			If mafParamValue(1) <= 0 AndAlso mnUnit = EldeLin.enuPriceUnit.eupATR Then Exit Sub
+			If mafParamValue(1) <= 0 AndAlso mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR Then Exit Sub
 
 			bGot = oSignals.GetNextTrade(0, lTradeEnterRec, lTradeExitRec, lTradeVersion, nEntryBar, fEntryLevel, bLong)
 			While (bGot) And (lTradeEnterRec > 0)
@@ -343,17 +350,17 @@ Public Class CStops_ProfitPivotPoint
 				End If
 
 				Select Case mnEntryCalcOption
-					Case EldeLin.INSStops.enuEntryCalcOptions.eceSameBarOpen
+					Case EldeLin.INSStops.enuEntryCalcOptions.enuOpen
 						fEntryLevel = oDP.Open(lTradeEnterRec)
-					Case EldeLin.INSStops.enuEntryCalcOptions.eceCloseLastBar
+					Case EldeLin.INSStops.enuEntryCalcOptions.enuClose
 						fEntryLevel = oDP.Close(lTradeEnterRec - 1)
-					Case EldeLin.INSStops.enuEntryCalcOptions.eceExtremePrevBar
+					Case EldeLin.INSStops.enuEntryCalcOptions.enuHighLow
 						If (bLong) Then
 							fEntryLevel = oDP.High(lTradeEnterRec - 1)
 						Else
 							fEntryLevel = oDP.Low(lTradeEnterRec - 1)
 						End If
-					Case EldeLin.INSStops.enuEntryCalcOptions.eceSameLevel
+					Case EldeLin.INSStops.enuEntryCalcOptions.enuEntry
 						'Do nothing
 					Case Else
 						Debug.Assert(False, "Invalid entry calculation option in " & PROCNAME & "!")

@@ -4,6 +4,13 @@
 Public Class CStops_ReversingSignals
 	Inherits EldeLin.CStopBase
 
+    Public Sub New()
+        MyBase.InitializeStop(False, False, enuPriceUnit.enuPriceUnitNone, False, False, False, INSStops.enuEntryCalcOptions.enuEntry, False)
+        MyBase.InitializeDescription("Reversing Signals Exit", "RS", "Exits when the system gives a signal the other way.")
+        MyBase.InitializeDisplaySettings(0)
+        MyBase.InitializeParameters(0, New String() {}, New enuParamType() {}, New Single() {})
+    End Sub
+
 	Public Overrides ReadOnly Property Summary() As String
 		Get
 			Dim sNativeErrorInfo As String = String.Empty

@@ -4,6 +4,13 @@
 Public Class CStops_TimeBoundary
 	Inherits EldeLin.CStopBase
 
+    Public Sub New()
+        MyBase.InitializeStop(False, False, enuPriceUnit.enuPriceUnitNone, False, False, False, INSStops.enuEntryCalcOptions.enuEntry, False)
+        MyBase.InitializeDescription("Trade Session Boundary Stop", "TB", "Exits intraday trades a number of minutes before the session closes.")
+        MyBase.InitializeDisplaySettings(1, New String() {"Exit"}, New System.Drawing.Color() {System.Drawing.Color.Red}, New enuLineStyle() {enuLineStyle.enuLineStyleSolid}, New Short() {1})
+        MyBase.InitializeParameters(1, New String() {"Minutes"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {5})
+    End Sub
+
 	Public Overrides ReadOnly Property Summary() As String
 		Get
 			Dim sNativeErrorInfo As String = String.Empty
@@ -36,7 +43,7 @@ Public Class CStops_TimeBoundary
 
 		Try
 			' Any other base periodicity leaves tExitInfo untouched, and not even marked active.
-			If oDP.Period.BasePeriodicity <> EldeLin.enuPeriodicity.epdMinute Then Exit Sub
+			If oDP.Period.BasePeriodicity <> EldeLin.enuPeriodicity.enuPeriodMinutes Then Exit Sub
 			If oDP.NumRec <= 0 Then Exit Sub
 
 			'Boundaries are only implemented (effective) for intra-day data.
@@ -84,7 +91,7 @@ Public Class CStops_TimeBoundary
 					End If
 
 					tExitInfo.nExitBar = nBoundaryRec
-					tExitInfo.nSigExit = EldeLin.enuStops.keTimeBoundary
+					tExitInfo.nSigExit = EldeLin.enuStops.enuStopTimeBoundary
 					Exit For
 				End If
 			Next nRec
@@ -115,7 +122,7 @@ Public Class CStops_TimeBoundary
 		Try
 			anPlotStyle(0) = CShort(manLineStyle(0))
 
-			If (oDP.Periodicity <> EldeLin.enuPeriodicity.epdMinute) Then Exit Sub
+			If (oDP.Periodicity <> EldeLin.enuPeriodicity.enuPeriodMinutes) Then Exit Sub
 			If (oDP.NumRec <= 0) Then Exit Sub
 			bGot = oSignals.GetNextTrade(0, lTradeEnterRec, lTradeExitRec, lTradeVersion, nEntryBar, 0.0F, bLong)
 			While (bGot)

@@ -5,6 +5,13 @@ Public Class CStops_TrailingPivotPoint
 
     Inherits EldeLin.CStopBase
 
+    Public Sub New()
+        MyBase.InitializeStop(False, True, enuPriceUnit.enuPriceUnitATR, enuTerm.enuTermMedium, True, True, False, INSStops.enuEntryCalcOptions.enuEntry, False)
+        MyBase.InitializeDescription("Trailing Pivot Point", "TPP", "Trails the stop to each new pivot point less a cushion.")
+        MyBase.InitializeDisplaySettings(3, New String() {"Stop Level", "Next Level", "Zig Zag"}, New System.Drawing.Color() {System.Drawing.Color.Red, System.Drawing.Color.DarkGray, System.Drawing.Color.Blue}, New enuLineStyle() {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleDot, enuLineStyle.enuLineStyleSolid}, New Short() {1, 1, 1})
+        MyBase.InitializeParameters(3, New String() {"Cushion", "ATR Periods", "Max Bars"}, New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypePeriod, enuParamType.enuParamTypeInteger}, New Single() {0.5F, 14, 0})
+    End Sub
+
     Public Overrides ReadOnly Property Summary() As String
         Get
             Dim strError As String = String.Empty
@@ -15,24 +22,24 @@ Public Class CStops_TrailingPivotPoint
                 Dim strTerm As String
 
                 Select Case mnTerm
-                    Case EldeLin.enuTerm.eShortTerm
+                    Case EldeLin.enuTerm.enuTermShort
                         strTerm = "short Term"
-                    Case EldeLin.enuTerm.eMediumTerm
+                    Case EldeLin.enuTerm.enuTermMedium
                         strTerm = "medium Term"
-                    Case EldeLin.enuTerm.eLongTerm
+                    Case EldeLin.enuTerm.enuTermLong
                         strTerm = "long Term"
                     Case Else
                         strTerm = "? Term"
                 End Select
 
                 Select Case mnUnit
-                    Case EldeLin.enuPriceUnit.ePoints
+                    Case EldeLin.enuPriceUnit.enuPriceUnitPoints
                         strRetVal = "Trailing Pivot Point (" & strTerm & ") with a cushion of " & mafParamValue(0).ToString & " points."
-                    Case EldeLin.enuPriceUnit.ePercent
+                    Case EldeLin.enuPriceUnit.enuPriceUnitPercent
                         strRetVal = "Trailing Pivot Point (" & strTerm & ") with a cushion of " & mafParamValue(0).ToString & " percent."
-                    Case EldeLin.enuPriceUnit.eATR
+                    Case EldeLin.enuPriceUnit.enuPriceUnitATR
                         strRetVal = "Trailing Pivot Point (" & strTerm & ") with a cushion of " & mafParamValue(0).ToString & " ATR."
-                    Case EldeLin.enuPriceUnit.ePips
+                    Case EldeLin.enuPriceUnit.enuPriceUnitPip
                         strRetVal = "Trailing Pivot Point (" & strTerm & ") with a cushion of " & mafParamValue(0).ToString & " PIPs."
                     Case Else
                         Debug.Assert(False)
@@ -76,22 +83,22 @@ Public Class CStops_TrailingPivotPoint
             ' lEntryRec - 1 is read below, so an entry on bar 0 has no prior bar and is skipped.
             If lEntryRec <= 0 Then Exit Sub
             ' The ATR unit needs a positive mafParamValue(1) for ATREx.
-            If mafParamValue(1) <= 0.0F AndAlso mnUnit = EldeLin.enuPriceUnit.eATR Then Exit Sub
+            If mafParamValue(1) <= 0.0F AndAlso mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR Then Exit Sub
 
             Select Case mnEntryCalcOption
-                Case EldeLin.INSStops.enuEntryCalcOptions.eOpen
+                Case EldeLin.INSStops.enuEntryCalcOptions.enuOpen
                     fEntryValue = oDP.Open(lEntryRec)
-                Case EldeLin.INSStops.enuEntryCalcOptions.eClose
+                Case EldeLin.INSStops.enuEntryCalcOptions.enuClose
                     ' eClose and eCloseLow take the bar before entry, while eOpen takes the entry
                     ' bar itself.
                     fEntryValue = oDP.Close(lEntryRec - 1)
-                Case EldeLin.INSStops.enuEntryCalcOptions.eCloseLow
+                Case EldeLin.INSStops.enuEntryCalcOptions.enuHighLow
                     If bLong Then
                         fEntryValue = oDP.Low(lEntryRec - 1)
                     Else
                         fEntryValue = oDP.High(lEntryRec - 1)
                     End If
-                Case EldeLin.INSStops.enuEntryCalcOptions.eCurrent
+                Case EldeLin.INSStops.enuEntryCalcOptions.enuEntry
                     'no action necessary
                 Case Else
                     Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")
@@ -172,7 +179,7 @@ Public Class CStops_TrailingPivotPoint
                         If afLow(lCushion) <= tExitInfo.fCurrentLossLevel Then
                             'exit
                             tExitInfo.nExitBar = lCushion
-                            tExitInfo.nSigExit = EldeLin.enuStops.eTrailPivotPoint
+                            tExitInfo.nSigExit = EldeLin.enuStops.enuStopTrailPivot
                             Exit Sub
                         ElseIf nZZ(lCushion) > nZZOld Then
                             'else is the pivot low higher than the entry low?
@@ -192,7 +199,7 @@ Public Class CStops_TrailingPivotPoint
                         If afLow(lCushion) <= tExitInfo.fCurrentLossLevel Then
                             'exit
                             tExitInfo.nExitBar = lCushion
-                            tExitInfo.nSigExit = EldeLin.enuStops.eTrailPivotPoint
+                            tExitInfo.nSigExit = EldeLin.enuStops.enuStopTrailPivot
                             Exit Sub
                         End If
                     End If
@@ -217,7 +224,7 @@ Public Class CStops_TrailingPivotPoint
                         If afHigh(lCushion) >= tExitInfo.fCurrentLossLevel Then
                             'exit
                             tExitInfo.nExitBar = lCushion
-                            tExitInfo.nSigExit = EldeLin.enuStops.eTrailPivotPoint
+                            tExitInfo.nSigExit = EldeLin.enuStops.enuStopTrailPivot
                             Exit Sub
                         ElseIf nZZ(lCushion) > nZZOld Then
                             'else is the pivot high lower than the entry High?
@@ -234,7 +241,7 @@ Public Class CStops_TrailingPivotPoint
                         If afHigh(lCushion) >= tExitInfo.fCurrentLossLevel Then
                             'exit
                             tExitInfo.nExitBar = lCushion
-                            tExitInfo.nSigExit = EldeLin.enuStops.eTrailPivotPoint
+                            tExitInfo.nSigExit = EldeLin.enuStops.enuStopTrailPivot
                             Exit Sub
                         End If
                     End If
@@ -263,7 +270,7 @@ Public Class CStops_TrailingPivotPoint
 
         oTempDP = CType(oDP, EldeLin.COTDPBase)
         With oTempDP
-            oCalc = .GetDPCalculation(EldeLin.enuDPCalculationType.eZigZag, mnTerm, afParams)
+            oCalc = .GetDPCalculation(EldeLin.enuDPCalculationType.enuDPCalculationTypePivotPoints, mnTerm, afParams)
             anZZ = oCalc.ArrayIntegerData(CShort(IIf(bLong, 1, 0)))
         End With
     End Sub
@@ -317,31 +324,31 @@ Public Class CStops_TrailingPivotPoint
         Try
 
             If lEntryRec <= 0 Then Exit Sub
-            If mafParamValue(1) <= 0.0F AndAlso mnUnit = EldeLin.enuPriceUnit.eATR Then Exit Sub
+            If mafParamValue(1) <= 0.0F AndAlso mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR Then Exit Sub
 
             Call GetPivot(oDP, nZZ, bLong)
             ' Without a pivot before entry there is nothing to measure from, so the cushion is
             ' left as it was.
             If nZZ(lEntryRec - 1) < 0 Then Exit Sub
             Select Case mnEntryCalcOption
-                Case EldeLin.INSStops.enuEntryCalcOptions.eOpen
+                Case EldeLin.INSStops.enuEntryCalcOptions.enuOpen
                     fEntryValue = oDP.Open(lEntryRec)
-                Case EldeLin.INSStops.enuEntryCalcOptions.eClose
+                Case EldeLin.INSStops.enuEntryCalcOptions.enuClose
                     fEntryValue = oDP.Close(lEntryRec - 1)
-                Case EldeLin.INSStops.enuEntryCalcOptions.eCloseLow
+                Case EldeLin.INSStops.enuEntryCalcOptions.enuHighLow
                     If bLong Then
                         fEntryValue = oDP.Low(lEntryRec - 1)
                     Else
                         fEntryValue = oDP.High(lEntryRec - 1)
                     End If
-                Case EldeLin.INSStops.enuEntryCalcOptions.eCurrent
+                Case EldeLin.INSStops.enuEntryCalcOptions.enuEntry
                     'no action necessary
                 Case Else
                     Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")
             End Select
 
             fCushion = GetCushion(oDP, nZZ, fStopLevel, lEntryRec, lEndRec, bLong)
-            If mnUnit = EldeLin.enuPriceUnit.eATR Then
+            If mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR Then
                 fATR = oDP.ATREx(lEntryRec - 1, mafParamValue(1))
                 ' Only a finite, positive ATR is used. Otherwise mafParamValue(0) keeps its
                 ' previous value.
@@ -349,10 +356,10 @@ Public Class CStops_TrailingPivotPoint
                     mafParamValue(0) = fCushion / fATR
                 End If
                 'Do not overwrite the original value if the ATR is not set
-            ElseIf mnUnit = EldeLin.enuPriceUnit.ePercent Then
+            ElseIf mnUnit = EldeLin.enuPriceUnit.enuPriceUnitPercent Then
                 ' For example, a cushion of 2 on an entry of 50 gives 4 percent.
                 mafParamValue(0) = 100 * fCushion / fEntryValue
-            ElseIf mnUnit = EldeLin.enuPriceUnit.ePips AndAlso oDP.SymbolType = EldeLin.enuSymbolType.eForex Then
+            ElseIf mnUnit = EldeLin.enuPriceUnit.enuPriceUnitPip AndAlso oDP.SymbolType = EldeLin.enuSymbolType.enuSymbolTypeForex Then
                 ' Pips apply only to forex symbols. Other symbol types fall through to points,
                 ' matching GetStop.
                 mafParamValue(0) = (fCushion / oDP.ProfitData.Pip)
@@ -415,7 +422,7 @@ Public Class CStops_TrailingPivotPoint
 
         Dim fATR As Single
 
-        If mnUnit = EldeLin.enuPriceUnit.eATR Then
+        If mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR Then
             fATR = oDP.ATREx(lEntryRec - 1, mafParamValue(1))
             If fATR > -1.0E+38 And fATR < 1.0E+38 And fATR > 0.0 Then
                 Return (mafParamValue(0) * fATR)
@@ -423,9 +430,9 @@ Public Class CStops_TrailingPivotPoint
                 ' An ATR that is not finite and positive falls back to 1% of the entry value.
                 Return (fEntryValue * 0.01F) 'Default to 1% of the entry value
             End If
-        ElseIf mnUnit = EldeLin.enuPriceUnit.ePercent Then
+        ElseIf mnUnit = EldeLin.enuPriceUnit.enuPriceUnitPercent Then
             Return (fEntryValue * mafParamValue(0) / 100)
-        ElseIf mnUnit = EldeLin.enuPriceUnit.ePips AndAlso oDP.SymbolType = EldeLin.enuSymbolType.eForex Then
+        ElseIf mnUnit = EldeLin.enuPriceUnit.enuPriceUnitPip AndAlso oDP.SymbolType = EldeLin.enuSymbolType.enuSymbolTypeForex Then
             Return (mafParamValue(0) * oDP.ProfitData.Pip)
         Else
             Return (mafParamValue(0))
@@ -462,11 +469,11 @@ Public Class CStops_TrailingPivotPoint
             ReDim afVal(0)
 
             If oDP.NumRec <= 0 Then Exit Sub
-            If mafParamValue(1) <= 0.0F AndAlso mnUnit = EldeLin.enuPriceUnit.eATR Then Exit Sub
+            If mafParamValue(1) <= 0.0F AndAlso mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR Then Exit Sub
 
             'get single measurements
             With CType(oDP, EldeLin.COTDPBase) 'get_DPCalculation is exposed (public function), GetDPXXX functions are not.
-                With .GetDPCalculation(EldeLin.enuDPCalculationType.eZigZag, mnTerm, afVal)
+                With .GetDPCalculation(EldeLin.enuDPCalculationType.enuDPCalculationTypePivotPoints, mnTerm, afVal)
                     nZZLong = .ArrayIntegerData(1)
                     nZZShort = .ArrayIntegerData(0)
                 End With
@@ -503,17 +510,17 @@ Public Class CStops_TrailingPivotPoint
                 ' The entry price follows the same rule as CalculateExit, so the drawn steps match
                 ' the computed stop.
                 Select Case mnEntryCalcOption
-                    Case EldeLin.INSStops.enuEntryCalcOptions.eOpen
+                    Case EldeLin.INSStops.enuEntryCalcOptions.enuOpen
                         fEntryPrice = oDP.Open(lEntryRec)
-                    Case EldeLin.INSStops.enuEntryCalcOptions.eClose
+                    Case EldeLin.INSStops.enuEntryCalcOptions.enuClose
                         fEntryPrice = oDP.Close(lEntryRec - 1)
-                    Case EldeLin.INSStops.enuEntryCalcOptions.eCloseLow
+                    Case EldeLin.INSStops.enuEntryCalcOptions.enuHighLow
                         If bLong Then
                             fEntryPrice = oDP.Low(lEntryRec - 1)
                         Else
                             fEntryPrice = oDP.High(lEntryRec - 1)
                         End If
-                    Case EldeLin.INSStops.enuEntryCalcOptions.eCurrent
+                    Case EldeLin.INSStops.enuEntryCalcOptions.enuEntry
                         'no action necessary
                     Case Else
                         Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")

@@ -11,6 +11,13 @@ Imports System.Math
 Public Class CStops_TrailingProfit
     Inherits EldeLin.CStopBase
 
+    Public Sub New()
+        MyBase.InitializeStop(False, True, enuPriceUnit.enuPriceUnitATR, True, True, True, INSStops.enuEntryCalcOptions.enuEntry, True)
+        MyBase.InitializeDescription("Trailing Profit Stop", "TP", "Trails the best price by a fixed distance once the trade has gained a threshold.")
+        MyBase.InitializeDisplaySettings(2, New String() {"Stop Level", "Threshold"}, New System.Drawing.Color() {System.Drawing.Color.Blue, System.Drawing.Color.DarkGray}, New enuLineStyle() {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleDot}, New Short() {1, 1})
+        MyBase.InitializeParameters(4, New String() {"Threshold", "Trail", "ATR Periods", "Max Bars"}, New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypePeriod, enuParamType.enuParamTypeInteger}, New Single() {4, 2, 14, 0})
+    End Sub
+
 
 #Region "Properties"
     ''' <summary>
@@ -42,22 +49,22 @@ Public Class CStops_TrailingProfit
             Try
                 Dim strSummary As String
                 Select Case mnUnit
-                    Case enuPriceUnit.PriceUnits
+                    Case enuPriceUnit.enuPriceUnitPoints
                         strSummary = "Trailing Profit Stop with a threshold of " & _
                             mafParamValue(0).ToString & _
                             " points, and a stop of " & _
                             mafParamValue(1).ToString & " points."
-                    Case enuPriceUnit.Percents
+                    Case enuPriceUnit.enuPriceUnitPercent
                         strSummary = "Trailing Profit Stop with a threshold of " & _
                             mafParamValue(0).ToString & _
                             " percent, and a stop of " & _
                             mafParamValue(1).ToString & " percent."
-                    Case enuPriceUnit.ATRs
+                    Case enuPriceUnit.enuPriceUnitATR
                         strSummary = "Trailing Profit Stop with a threshold of " & _
                             mafParamValue(0).ToString & _
                             " ATR, and a stop of " & _
                             mafParamValue(1).ToString & " ATR."
-                    Case enuPriceUnit.PIPs
+                    Case enuPriceUnit.enuPriceUnitPip
                         strSummary = "Trailing Profit Stop with a threshold of " & _
                             mafParamValue(0).ToString & _
                             " PIPs, and a stop of " & _
@@ -110,7 +117,7 @@ Public Class CStops_TrailingProfit
             ' Like the entry-bar check above, this returns before tExitInfo is touched, so bActive
             ' and nExitBar keep their incoming values. The entry-bar check is needed because the
             ' entry options and ATREx read bar lEntryRec - 1.
-            If mafParamValue(2) <= 0 AndAlso mnUnit = enuPriceUnit.ATRs Then Exit Sub
+            If mafParamValue(2) <= 0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR Then Exit Sub
 
             'INITIALIZE EXIT VALUES
             tExitInfo.bActive = mbActive
@@ -153,17 +160,17 @@ Public Class CStops_TrailingProfit
             ' SIGNAL_BAR keeps the passed fEntryValue. PREV_HL takes the prior low for longs and
             ' the prior high for shorts.
             Select Case mnEntryCalcOption
-                Case enuEntryCalcOptions.OPEN_PRICE
+                Case INSStops.enuEntryCalcOptions.enuOpen
                     fEntryValue = oDP.Open(lEntryRec)
-                Case enuEntryCalcOptions.PREV_CLOSE
+                Case INSStops.enuEntryCalcOptions.enuClose
                     fEntryValue = oDP.Close(lEntryRec - 1)
-                Case enuEntryCalcOptions.PREV_HL
+                Case INSStops.enuEntryCalcOptions.enuHighLow
                     If bLong Then
                         fEntryValue = oDP.Low(lEntryRec - 1)
                     Else
                         fEntryValue = oDP.High(lEntryRec - 1)
                     End If
-                Case enuEntryCalcOptions.SIGNAL_BAR
+                Case INSStops.enuEntryCalcOptions.enuEntry
                 Case Else
                     Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")
             End Select
@@ -212,7 +219,7 @@ Public Class CStops_TrailingProfit
                             ' nExitBar keeps its incoming value. On the bar that crosses the
                             ' threshold no exit is checked, so the earliest exit is the next bar.
                             tExitInfo.nExitBar = nRec
-                            tExitInfo.nSigExit = enuStops.TRAILING_PROFIT_EXIT
+                            tExitInfo.nSigExit = enuStops.enuStopProfitTrail
                             Exit Sub
                         End If
 
@@ -273,7 +280,7 @@ Public Class CStops_TrailingProfit
 
                         If anHigh(nRec) >= tExitInfo.fCurrentLossLevel Then
                             tExitInfo.nExitBar = nRec
-                            tExitInfo.nSigExit = enuStops.TRAILING_PROFIT_EXIT
+                            tExitInfo.nSigExit = enuStops.enuStopProfitTrail
                             Exit Sub
                         End If
 
@@ -335,22 +342,22 @@ Public Class CStops_TrailingProfit
 
             If lEntryRec <= 0 Then Exit Sub
 
-            If mafParamValue(2) <= 0 AndAlso mnUnit = enuPriceUnit.ATRs Then Exit Sub
+            If mafParamValue(2) <= 0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR Then Exit Sub
 
 
             'ADJUST ENTRY VALUE
             Select Case mnEntryCalcOption
-                Case enuEntryCalcOptions.OPEN_PRICE
+                Case INSStops.enuEntryCalcOptions.enuOpen
                     fEntryValue = oDP.Open(lEntryRec)
-                Case enuEntryCalcOptions.PREV_CLOSE
+                Case INSStops.enuEntryCalcOptions.enuClose
                     fEntryValue = oDP.Close(lEntryRec - 1)
-                Case enuEntryCalcOptions.PREV_HL
+                Case INSStops.enuEntryCalcOptions.enuHighLow
                     If bLong Then
                         fEntryValue = oDP.Low(lEntryRec - 1)
                     Else
                         fEntryValue = oDP.High(lEntryRec - 1)
                     End If
-                Case enuEntryCalcOptions.SIGNAL_BAR
+                Case INSStops.enuEntryCalcOptions.enuEntry
                 Case Else
                     Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")
             End Select
@@ -364,7 +371,7 @@ Public Class CStops_TrailingProfit
             End If
 
             'STORE NEW STOP PERCENTAGE VALUE
-            If mnUnit = enuPriceUnit.ATRs Then
+            If mnUnit = enuPriceUnit.enuPriceUnitATR Then
                 Dim fATR As Single
                 fATR = oDP.ATREx(lEntryRec - 1, mafParamValue(2))
                 ' With an unusable ATR, param 1 is left as it was, whereas GetStop falls back to
@@ -372,11 +379,11 @@ Public Class CStops_TrailingProfit
                 If fATR > -1.0E+38 And fATR < 1.0E+38 And fATR > 0 Then
                     mafParamValue(1) = fStop / fATR
                 End If
-            ElseIf mnUnit = enuPriceUnit.Percents Then
+            ElseIf mnUnit = enuPriceUnit.enuPriceUnitPercent Then
                 ' Single division does not throw, so a zero entry value stores an infinite or NaN
                 ' value.
                 mafParamValue(1) = 100 * fStop / fEntryValue
-            ElseIf mnUnit = enuPriceUnit.PIPs AndAlso oDP.SymbolType = enuSymbolType.FOREX Then
+            ElseIf mnUnit = enuPriceUnit.enuPriceUnitPip AndAlso oDP.SymbolType = enuSymbolType.enuSymbolTypeForex Then
                 mafParamValue(1) = fStop / CSng(oDP.ProfitData.Pip)
             Else
                 mafParamValue(1) = fStop
@@ -411,22 +418,22 @@ Public Class CStops_TrailingProfit
 
             If lEntryRec <= 0 Then Exit Sub
             If fStopLevel <= 0 Then Exit Sub
-            If mafParamValue(2) <= 0 AndAlso mnUnit = enuPriceUnit.ATRs Then Exit Sub
+            If mafParamValue(2) <= 0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR Then Exit Sub
 
 
             'ADJUST ENTRY VALUE
             Select Case mnEntryCalcOption
-                Case enuEntryCalcOptions.OPEN_PRICE
+                Case INSStops.enuEntryCalcOptions.enuOpen
                     fEntryValue = oDP.Open(lEntryRec)
-                Case enuEntryCalcOptions.PREV_CLOSE
+                Case INSStops.enuEntryCalcOptions.enuClose
                     fEntryValue = oDP.Close(lEntryRec - 1)
-                Case enuEntryCalcOptions.PREV_HL
+                Case INSStops.enuEntryCalcOptions.enuHighLow
                     If bLong Then
                         fEntryValue = oDP.Low(lEntryRec - 1)
                     Else
                         fEntryValue = oDP.High(lEntryRec - 1)
                     End If
-                Case enuEntryCalcOptions.SIGNAL_BAR
+                Case INSStops.enuEntryCalcOptions.enuEntry
                 Case Else
                     Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")
             End Select
@@ -440,15 +447,15 @@ Public Class CStops_TrailingProfit
                             fEntryValue - fStopLevel)
 
             'STORE NEW STOP VALUE AND CALCULATE NEW STOP PERCENTAGE VALUE
-            If mnUnit = enuPriceUnit.ATRs Then
+            If mnUnit = enuPriceUnit.enuPriceUnitATR Then
                 Dim fATR As Single
                 fATR = oDP.ATREx(lEntryRec - 1, mafParamValue(2))
                 If fATR > -1.0E+38 And fATR < 1.0E+38 And fATR > 0 Then
                     mafParamValue(0) = fCurrentCushion / fATR
                 End If
-            ElseIf mnUnit = enuPriceUnit.Percents Then
+            ElseIf mnUnit = enuPriceUnit.enuPriceUnitPercent Then
                 mafParamValue(0) = 100 * fCurrentCushion / fEntryValue
-            ElseIf mnUnit = enuPriceUnit.PIPs AndAlso oDP.SymbolType = enuSymbolType.FOREX Then
+            ElseIf mnUnit = enuPriceUnit.enuPriceUnitPip AndAlso oDP.SymbolType = enuSymbolType.enuSymbolTypeForex Then
                 mafParamValue(0) = fCurrentCushion / CSng(oDP.ProfitData.Pip)
             Else
                 'ELSE STORE NEW STOP VALUE
@@ -497,7 +504,7 @@ Public Class CStops_TrailingProfit
                              ByVal fEntryValue As Single, _
                              ByVal fValue As Single) As Single
         Dim fStopValue As Single
-        If mnUnit = enuPriceUnit.ATRs Then
+        If mnUnit = enuPriceUnit.enuPriceUnitATR Then
             Dim fATR As Single
             fATR = oDP.ATREx(lEntryRec - 1, mafParamValue(2))
             ' An ATR that is not positive or lies beyond 1.0E+38 falls back to 1% of entry
@@ -507,10 +514,10 @@ Public Class CStops_TrailingProfit
             Else
                 fStopValue = fEntryValue * 0.01F
             End If
-        ElseIf mnUnit = enuPriceUnit.Percents Then
+        ElseIf mnUnit = enuPriceUnit.enuPriceUnitPercent Then
             ' Example: an entry of 200 and 1.5 percent give 3.
             fStopValue = fEntryValue * fValue / 100
-        ElseIf mnUnit = enuPriceUnit.PIPs AndAlso oDP.SymbolType = enuSymbolType.FOREX Then
+        ElseIf mnUnit = enuPriceUnit.enuPriceUnitPip AndAlso oDP.SymbolType = enuSymbolType.enuSymbolTypeForex Then
             fStopValue = fValue * CSng(oDP.ProfitData.Pip)
         Else
             fStopValue = fValue
@@ -589,7 +596,7 @@ Public Class CStops_TrailingProfit
             Dim nNumPoints As Integer
 
             If oDP.NumRec <= 0 Then Return 0
-            If mafParamValue(2) <= 0 AndAlso mnUnit = enuPriceUnit.ATRs Then Return 0
+            If mafParamValue(2) <= 0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR Then Return 0
 
             'Get arrays for indicators
 
@@ -633,17 +640,17 @@ Public Class CStops_TrailingProfit
 
 
                 Select Case mnEntryCalcOption
-                    Case enuEntryCalcOptions.OPEN_PRICE
+                    Case INSStops.enuEntryCalcOptions.enuOpen
                         fEntry = oDP.Open(nEntryBar)
-                    Case enuEntryCalcOptions.PREV_CLOSE
+                    Case INSStops.enuEntryCalcOptions.enuClose
                         fEntry = oDP.Close(nEntryBar - 1)
-                    Case enuEntryCalcOptions.PREV_HL
+                    Case INSStops.enuEntryCalcOptions.enuHighLow
                         If bLong Then
                             fEntry = oDP.Low(nEntryBar - 1)
                         Else
                             fEntry = oDP.High(nEntryBar - 1)
                         End If
-                    Case enuEntryCalcOptions.SIGNAL_BAR
+                    Case INSStops.enuEntryCalcOptions.enuEntry
                     Case Else
                         Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")
                 End Select

@@ -43,7 +43,7 @@ Public Module modStops
         Dim nRecs As Integer
         ' Index 0 is read as peak record numbers (priced with High), index 1 as trough record
         ' numbers (priced with Low).
-        Dim oCal As EldeLin.CCalculationsBase = CType(oDP, EldeLin.COTDPBase).GetDPCalculation(enuDP_ZIGZAG, nTerm, afParams)
+        Dim oCal As EldeLin.CCalculationsBase = CType(oDP, EldeLin.COTDPBase).GetDPCalculation(enuDPCalculationTypePivotPoints, nTerm, afParams)
         anZPrices = oCal.ArrayIntegerData(0)
         anZFlag = oCal.ArrayIntegerData(1)
 
@@ -265,7 +265,7 @@ Public Module modStops
         Dim fATR As Single
         Dim fProfit As Single
 
-        If nUnit = enuPriceUnit_ATR Then
+        If nUnit = enuPriceUnitATR Then
             'ATR value
             fATR = oDP.ATREx(nEntryRec - 1, nATRPeriods)
             ' Only a finite, positive ATR is used. Anything else falls back to 1% of entry; for
@@ -275,10 +275,10 @@ Public Module modStops
             Else
                 fProfit = fEntryValue * 0.01!
             End If
-        ElseIf nUnit = enuPriceUnit_PERCENT Then
+        ElseIf nUnit = enuPriceUnitPercent Then
             'percent value
             fProfit = (fEntryValue * fLevel) / 100!
-        ElseIf nUnit = enuPriceUnit_POINTS AndAlso oDP.SymbolType = enuSymbolType_FXPAIR Then
+        ElseIf nUnit = enuPriceUnitPoints AndAlso oDP.SymbolType = enuSymbolTypeForex Then
             'pip value
             fProfit = fLevel * CSng(oDP.ProfitData.Pip)
         Else

@@ -17,8 +17,8 @@ Public Class CDBTrailingStop
     Public Sub New()
 
         InitializeStop(True, True, _
-            enuPriceUnit.Pips, False, True, False, _
-            INSStops.enuEntryCalcOptions.Midpoint, False)
+            enuPriceUnit.enuPriceUnitPip, False, True, False, _
+            INSStops.enuEntryCalcOptions.enuHighLow, False)
 
         InitializeDescription( _
             "Darvas Box Classic Trailing Stop", _
@@ -29,14 +29,14 @@ Public Class CDBTrailingStop
         InitializeDisplaySettings( _
             2, Nothing, _
             New Color() {Color.Red, Color.White}, _
-            New EldeLin.enuLineStyle() {enuLineStyle.Solid, enuLineStyle.Dash}, Nothing)
+            New EldeLin.enuLineStyle() {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleDash}, Nothing)
 
         ' The single parameter is the offset as a percentage of box height. The default of 50 puts
         ' the stop at mid-box.
         InitializeParameters( _
             1, _
             New String() {"Percent Offset"}, _
-            New enuParamType() {enuParamType.Float}, _
+            New enuParamType() {enuParamType.enuParamTypeFloat}, _
             New Single() {50.0F})
         ' Optimization sweeps the offset from 0 to 100 in steps of 1.
         InitializeOptimization( _
@@ -67,13 +67,13 @@ Public Class CDBTrailingStop
         Get
             Dim sSummary As String
             Select Case mnUnit
-                Case enuPriceUnit.Pips
+                Case enuPriceUnit.enuPriceUnitPip
                     sSummary = "Darvas Box Trailing Stop with " & CStr(mafParamValue(0)) & " points offset."
-                Case enuPriceUnit.PointsPercent
+                Case enuPriceUnit.enuPriceUnitPercent
                     sSummary = "Darvas Box Trailing Stop with " & CStr(mafParamValue(0)) & "% offset."
-                Case enuPriceUnit.ATR
+                Case enuPriceUnit.enuPriceUnitATR
                     sSummary = "Darvas Box Trailing Stop with " & CStr(mafParamValue(0)) & " ATR."
-                Case enuPriceUnit.DollarPerShare
+                Case enuPriceUnit.enuPriceUnitPoints
                     sSummary = "Darvas Box Trailing Stop with " & CStr(mafParamValue(0)) & " PIP."
 
                 Case Else
@@ -144,7 +144,7 @@ Public Class CDBTrailingStop
                 ' For longs, a low that only touches the level still counts as a hit.
                 If afLow(x) <= tExitInfo.fCurrentLossLevel Then
                     tExitInfo.nExitBar = x
-                    tExitInfo.nSigExit = enuStops.PipStopExit
+                    tExitInfo.nSigExit = enuStops.enuStopTrailPivot
                     Exit Sub
                 End If
                 tExitInfo.fNextLossLevel = GetStop(oDP, bLong, x)
@@ -158,7 +158,7 @@ Public Class CDBTrailingStop
                 ' For shorts, a high at or above the level exits.
                 If afHigh(x) >= tExitInfo.fCurrentLossLevel Then
                     tExitInfo.nExitBar = x
-                    tExitInfo.nSigExit = enuStops.PipStopExit
+                    tExitInfo.nSigExit = enuStops.enuStopTrailPivot
                     Exit Sub
                 End If
 

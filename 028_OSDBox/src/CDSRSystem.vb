@@ -20,14 +20,14 @@ Public Class CDSRSystem
         ' manLineColor(0..2) in RunSignals.
         Dim astrPlotNames() As String = {"Darvas", "Warning Line Top", "Warning Line Bottom"}
         Dim acolPlotColors() As System.Drawing.Color = {Color.DarkGoldenrod, Color.Green, Color.Red}
-        Dim alinePlotStyle() As enuLineStyle = {enuLineStyle.lstSolid, enuLineStyle.lstDashed, enuLineStyle.lstDashed}
+        Dim alinePlotStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleDash, enuLineStyle.enuLineStyleDash}
 
         Const cNumParams As Integer = 4
         ' RunSignals reads parameters by position: 0 and 1 choose close or high/low tests, 2 is
         ' the confirm count, and 3 is the warning percent.
         Dim astrParamNames() As String = {"Close Above", "Close Below", "Top Based Box Confirms", "Warning Line Percent"}
-        Dim atypParamTypes() As enuParamType = {enuParamType.prmtLogic, enuParamType.prmtLogic, _
-                                                enuParamType.prmtInteger, enuParamType.prmtInteger}
+        Dim atypParamTypes() As enuParamType = {enuParamType.enuParamTypeBoolean, enuParamType.enuParamTypeBoolean, _
+                                                enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}
         ' A warning percent of 0 turns the warning lines off. Confirms default to 3, the same as
         ' CONFIRM_DEFAULT.
         Dim afDarvasParmValue() As Single = {1, 1, 3, 0}
@@ -37,7 +37,7 @@ Public Class CDSRSystem
         Dim abDarvasActive() As Boolean = {True, True, True, False}
 
 
-        Call InitializeSystem(enuSystemClass.sysclRegular)
+        Call InitializeSystem(enuSystemClass.enuSystemClassTrend)
         Call InitializeDescription("Darvas Support/Resistance Breakout System", "DSR-B", strDarvasDesc)
         Call InitializeDisplaySettings(cNumPlots, astrPlotNames, acolPlotColors, alinePlotStyle, Nothing)
         Call InitializeParameters(cNumParams, astrParamNames, atypParamTypes, afDarvasParmValue)
@@ -100,10 +100,10 @@ Public Class CDSRSystem
             ' crossing its own box. A buy wins over a sell on the same bar.
             If (bCloseAbove AndAlso (afClose(lIndex - 1) <= afDarvasTops(lIndex - 1)) AndAlso (afClose(lIndex) > afDarvasTops(lIndex))) OrElse _
                (Not bCloseAbove AndAlso (afHigh(lIndex - 1) <= afDarvasTops(lIndex - 1)) AndAlso (afHigh(lIndex) > afDarvasTops(lIndex))) Then
-                Call oSignals.AddSignal(enuSignals.sigBuy, lIndex)
+                Call oSignals.AddSignal(enuSignals.enuSignalsLong, lIndex)
             ElseIf (bCloseBelow AndAlso (afClose(lIndex - 1) >= afDarvasBottoms(lIndex - 1)) AndAlso (afClose(lIndex) < afDarvasBottoms(lIndex))) OrElse _
                    (Not bCloseBelow AndAlso (afLow(lIndex - 1) >= afDarvasBottoms(lIndex - 1)) AndAlso (afLow(lIndex) < afDarvasBottoms(lIndex))) Then
-                Call oSignals.AddSignal(enuSignals.sigSell, lIndex)
+                Call oSignals.AddSignal(enuSignals.enuSignalsShort, lIndex)
             End If
         Next
 

@@ -10,7 +10,7 @@ Public Class CDSRInd
 
     Public Sub New()
 
-        InitializeIndicator(enuIndicatorType.Technical)
+        InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceEnvelope)
 
         InitializeDescription( _
             "Darvas Box Classic Support\Resistance", _
@@ -20,13 +20,13 @@ Public Class CDSRInd
         InitializeDisplaySettings( _
             2, Nothing, _
             New Color() {Color.DarkGoldenrod, Color.DarkGoldenrod}, _
-            New enuLineStyle() {enuLineStyle.Solid, enuLineStyle.Solid}, Nothing)
+            New enuLineStyle() {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}, Nothing)
 
         ' The one parameter places the warning lines, and the default of 0 draws none.
         InitializeParameters( _
             1, _
             New String() {"Warning Line Percent"}, _
-            New enuParamType() {enuParamType.Float}, _
+            New enuParamType() {enuParamType.enuParamTypeFloat}, _
             New Single() {0.0!})
 
         InitializeParameterDisplaySettings( _
@@ -109,8 +109,8 @@ Public Class CDSRInd
 
             ' Warning lines use fixed green and red dashes at width 1, not the user display
             ' settings, passed as OLE colour values.
-            oPlot.PlotPriceIndicator(0, oDP.NumRec - 1, afTopWarning, ColorTranslator.ToOle(Color.Green), enuLineStyle.Dash, 1)
-            oPlot.PlotPriceIndicator(0, oDP.NumRec - 1, afBottomsWarning, ColorTranslator.ToOle(Color.Red), enuLineStyle.Dash, 1)
+            oPlot.PlotPriceIndicator(0, oDP.NumRec - 1, afTopWarning, ColorTranslator.ToOle(Color.Green), enuLineStyle.enuLineStyleDash, 1)
+            oPlot.PlotPriceIndicator(0, oDP.NumRec - 1, afBottomsWarning, ColorTranslator.ToOle(Color.Red), enuLineStyle.enuLineStyleDash, 1)
         End If
     End Sub
 
@@ -138,7 +138,7 @@ Public Class CDSRIndResistance
 
     Public Sub New()
 
-        InitializeIndicator(enuIndicatorType.Technical)
+        InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
 
         InitializeDescription( _
             "Darvas Box Classic Resistance", _
@@ -148,12 +148,12 @@ Public Class CDSRIndResistance
         InitializeDisplaySettings( _
             1, Nothing, _
             New Color() {Color.DarkGoldenrod}, _
-            New enuLineStyle() {enuLineStyle.Solid}, Nothing)
+            New enuLineStyle() {enuLineStyle.enuLineStyleSolid}, Nothing)
 
         InitializeParameters( _
             1, _
             New String() {"Warning Line Percent"}, _
-            New enuParamType() {enuParamType.Float}, _
+            New enuParamType() {enuParamType.enuParamTypeFloat}, _
             New Single() {0.0!})
 
         InitializeParameterDisplaySettings( _
@@ -226,7 +226,7 @@ Public Class CDSRIndResistance
                 afTopWarning(x) = afTops(x) - (afTops(x) - afBottoms(x)) * (mafParamValue(0) / 100)
             Next x
 
-            oPlot.PlotPriceIndicator(0, oDP.NumRec - 1, afTopWarning, ColorTranslator.ToOle(Color.Green), enuLineStyle.Dash, 1)
+            oPlot.PlotPriceIndicator(0, oDP.NumRec - 1, afTopWarning, ColorTranslator.ToOle(Color.Green), enuLineStyle.enuLineStyleDash, 1)
         End If
     End Sub
 
@@ -263,7 +263,7 @@ Public Class CDSRIndSupport
 
     Public Sub New()
 
-        InitializeIndicator(enuIndicatorType.Technical)
+        InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
 
         InitializeDescription( _
             "Darvas Box Classic Support", _
@@ -273,12 +273,12 @@ Public Class CDSRIndSupport
         InitializeDisplaySettings( _
             1, Nothing, _
             New Color() {Color.DarkGoldenrod}, _
-            New enuLineStyle() {enuLineStyle.Solid}, Nothing)
+            New enuLineStyle() {enuLineStyle.enuLineStyleSolid}, Nothing)
 
         InitializeParameters( _
             1, _
             New String() {"Warning Line Percent"}, _
-            New enuParamType() {enuParamType.Float}, _
+            New enuParamType() {enuParamType.enuParamTypeFloat}, _
             New Single() {0.0!})
 
         InitializeParameterDisplaySettings( _
@@ -349,7 +349,7 @@ Public Class CDSRIndSupport
                 afBottomWarning(x) = afBottoms(x) + (afTops(x) - afBottoms(x)) * (mafParamValue(0) / 100)
             Next x
 
-            oPlot.PlotPriceIndicator(0, oDP.NumRec - 1, afBottomWarning, ColorTranslator.ToOle(Color.Red), enuLineStyle.Dash, 1)
+            oPlot.PlotPriceIndicator(0, oDP.NumRec - 1, afBottomWarning, ColorTranslator.ToOle(Color.Red), enuLineStyle.enuLineStyleDash, 1)
         End If
     End Sub
 

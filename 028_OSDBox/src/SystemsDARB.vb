@@ -34,10 +34,10 @@ Public Class CDARSystem
         aclrDisp(1) = Color.DarkGoldenrod
         aclrDisp(2) = Color.Green
         aclrDisp(3) = Color.Red
-        alnDisp(0) = enuLineStyle.Solid
-        alnDisp(1) = enuLineStyle.Dot
-        alnDisp(2) = enuLineStyle.Dot
-        alnDisp(3) = enuLineStyle.Dot
+        alnDisp(0) = enuLineStyle.enuLineStyleSolid
+        alnDisp(1) = enuLineStyle.enuLineStyleDot
+        alnDisp(2) = enuLineStyle.enuLineStyleDot
+        alnDisp(3) = enuLineStyle.enuLineStyleDot
         anDispWidth(0) = 2
         anDispWidth(1) = 1
         anDispWidth(2) = 1
@@ -46,10 +46,10 @@ Public Class CDARSystem
         asParamDesc(1) = "Close Below"
         asParamDesc(2) = "Top Based Box Confirms"
         asParamDesc(3) = "Warning Line Percent"
-        anParType(0) = enuParamType.YesNo
-        anParType(1) = enuParamType.YesNo
-        anParType(2) = enuParamType.Value
-        anParType(3) = enuParamType.Value
+        anParType(0) = enuParamType.enuParamTypeBoolean
+        anParType(1) = enuParamType.enuParamTypeBoolean
+        anParType(2) = enuParamType.enuParamTypeFloat
+        anParType(3) = enuParamType.enuParamTypeFloat
         afDefault(0) = 1
         afDefault(1) = 1
         ' The top-based box confirmation count defaults to 3, and its optimisation range is 3
@@ -77,7 +77,7 @@ Public Class CDARSystem
         abDisp(3) = False
 
         'System settings
-        InitializeSystem(EldeLin.enuSystemClass.Trend)
+        InitializeSystem(EldeLin.enuSystemClass.enuSystemClassTrend)
         InitializeDescription("Darvas Classic Breakout System", "DAR-B", sDispToolTip)
 
         'Parameters
@@ -188,11 +188,11 @@ Public Class CDARSystem
                 If ((bCloseThruTop = True) AndAlso (oDP.Close(lBar) > afTops(lBar))) OrElse _
                     ((bCloseThruTop = False) AndAlso (oDP.High(lBar) > afTops(lBar))) Then
                     'Add long breakout
-                    oSignals.AddSignal(enuSignals.LBreakout, lBar)
+                    oSignals.AddSignal(enuSignals.enuSignalsLong, lBar)
                 ElseIf ((bCloseThruBottom = True) AndAlso (oDP.Close(lBar) < afBottoms(lBar))) OrElse _
                     ((bCloseThruBottom = False) AndAlso (oDP.Low(lBar) < afBottoms(lBar))) Then
                     'Add short breakout
-                    oSignals.AddSignal(enuSignals.SBreakout, lBar)
+                    oSignals.AddSignal(enuSignals.enuSignalsShort, lBar)
                 End If
             End If
         Next lBar
@@ -267,15 +267,15 @@ Public Class CDBStop
         ReDim aclrDisp(0)
         aclrDisp(0) = Color.Red
         ReDim alnDisp(0)
-        alnDisp(0) = enuLineStyle.Solid
+        alnDisp(0) = enuLineStyle.enuLineStyleSolid
         ' Parameter 0 is the cushion and parameter 1 the ATR period count. ATR periods matter
         ' only when the unit is ATR.
         ReDim asParamDesc(1)
         asParamDesc(0) = "Cushion"
         asParamDesc(1) = "ATR Periods "
         ReDim anParamType(1)
-        anParamType(0) = enuParamType.Value
-        anParamType(1) = enuParamType.WholeNumber
+        anParamType(0) = enuParamType.enuParamTypeFloat
+        anParamType(1) = enuParamType.enuParamTypeInteger
         ReDim afDefault(1)
         afDefault(0) = 0
         afDefault(1) = 14
@@ -301,7 +301,7 @@ Public Class CDBStop
         abParamAdj(0) = True
         abParamAdj(1) = False
         'Initialize common stop properties
-        InitializeStop(True, True, enuPriceUnit.PureValue, False, True, False, INSStops.enuEntryCalcOptions.Custom, False)
+        InitializeStop(True, True, enuPriceUnit.enuPriceUnitPoints, False, True, False, INSStops.enuEntryCalcOptions.enuEntry, False)
 
         'Set descriptions
         InitializeDescription("Darvas Box Classic Stop", "Darvas Box Classic Stop", sToolTip, "DC")
@@ -325,13 +325,13 @@ Public Class CDBStop
 
             ' Any other unit only asserts, and the property then returns Nothing.
             Select Case mnUnit
-                Case enuPriceUnit.PureValue
+                Case enuPriceUnit.enuPriceUnitPoints
                     Summary = "Darvas Box Classic Stop with " & mafParamValue(0) & " points cushion."
-                Case enuPriceUnit.Percent
+                Case enuPriceUnit.enuPriceUnitPercent
                     Summary = "Darvas Box Classic Stop with " & mafParamValue(0) & "% cushion."
-                Case enuPriceUnit.ATR
+                Case enuPriceUnit.enuPriceUnitATR
                     Summary = "Darvas Box Classic Stop with " & mafParamValue(0) & " ATR cushion."
-                Case enuPriceUnit.PIPs
+                Case enuPriceUnit.enuPriceUnitPip
                     Summary = "Darvas Box Classic Stop with " & mafParamValue(0) & " PIP cushion."
                 Case Else
                     Debug.Assert(False)
@@ -373,19 +373,19 @@ Public Class CDBStop
         If lEntryRec <= 0 Then Exit Sub
 
         ' Cushion must be in ATRs
-        If (mafParamValue(1) <= 0) AndAlso (mnUnit = enuPriceUnit.ATR) Then Exit Sub
+        If (mafParamValue(1) <= 0) AndAlso (mnUnit = enuPriceUnit.enuPriceUnitATR) Then Exit Sub
 
         ' Which prices to use for exit
         Select Case mnEntryCalcOption
-            Case INSStops.enuEntryCalcOptions.Custom
+            Case INSStops.enuEntryCalcOptions.enuEntry
                 'Use custom entry value for calculations
-            Case INSStops.enuEntryCalcOptions.NextOpen
+            Case INSStops.enuEntryCalcOptions.enuOpen
                 ' NextOpen uses the entry bar itself. Close and HighLow use the bar before
                 ' entry, taking the low for longs and the high for shorts.
                 fEntryValue = oDP.Open(lEntryRec)
-            Case INSStops.enuEntryCalcOptions.Close
+            Case INSStops.enuEntryCalcOptions.enuClose
                 fEntryValue = oDP.Close(lEntryRec - 1)
-            Case INSStops.enuEntryCalcOptions.HighLow
+            Case INSStops.enuEntryCalcOptions.enuHighLow
                 If bLong = True Then fEntryValue = oDP.Low(lEntryRec - 1) Else fEntryValue = oDP.High(lEntryRec - 1)
             Case Else
                 Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")
@@ -418,7 +418,7 @@ Public Class CDBStop
                 'Check if market closed below lowest low
                 If (afLow(lExit - 1) > tExitInfo.fCurrentLossLevel) And (afLow(lExit) <= tExitInfo.fCurrentLossLevel) Then
                     tExitInfo.nExitBar = lExit
-                    tExitInfo.nSigExit = enuStops.PriceTrailingStop
+                    tExitInfo.nSigExit = enuStops.enuStopTrailPivot
                     Exit Sub
                 End If
                 ' GetStop reads the box at lExit - 1, so this level applies to the following
@@ -432,7 +432,7 @@ Public Class CDBStop
                 'Check if market closed above highest high
                 If (afHigh(lExit - 1) < tExitInfo.fCurrentLossLevel) And (afHigh(lExit) >= tExitInfo.fCurrentLossLevel) Then
                     tExitInfo.nExitBar = lExit
-                    tExitInfo.nSigExit = enuStops.PriceTrailingStop
+                    tExitInfo.nSigExit = enuStops.enuStopTrailPivot
                     Exit Sub
                 End If
                 tExitInfo.fNextLossLevel = GetStop(oDP, bLong, lExit, fEntryValue)
@@ -466,7 +466,7 @@ Public Class CDBStop
         ' entry.
         If oDP.NumRec <= 0 Then Exit Sub
         ' Cushion must be in ATRs
-        If (mafParamValue(1) <= 0) AndAlso (mnUnit = enuPriceUnit.ATR) Then Exit Sub
+        If (mafParamValue(1) <= 0) AndAlso (mnUnit = enuPriceUnit.enuPriceUnitATR) Then Exit Sub
 
         'Get the first set of signals
         bFound = oSignals.GetNextTrade(0, lEntry, lExit, lLastExit, lSignal, fEntryValue, bLong)
@@ -476,13 +476,13 @@ Public Class CDBStop
         Do While bFound And (lEntry > 0)
             ' Which prices to use for exit
             Select Case mnEntryCalcOption
-                Case INSStops.enuEntryCalcOptions.Custom
+                Case INSStops.enuEntryCalcOptions.enuEntry
                     'Use custom entry value for calculations
-                Case INSStops.enuEntryCalcOptions.NextOpen
+                Case INSStops.enuEntryCalcOptions.enuOpen
                     fEntryValue = oDP.Open(lEntry)
-                Case INSStops.enuEntryCalcOptions.Close
+                Case INSStops.enuEntryCalcOptions.enuClose
                     fEntryValue = oDP.Close(lEntry - 1)
-                Case INSStops.enuEntryCalcOptions.HighLow
+                Case INSStops.enuEntryCalcOptions.enuHighLow
                     If bLong = True Then fEntryValue = oDP.Low(lEntry - 1) Else fEntryValue = oDP.High(lEntry - 1)
                 Case Else
                     Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")
@@ -522,7 +522,7 @@ Public Class CDBStop
 
         If lEntryRec <= 0 Then Exit Sub
         ' Cushion must be in ATRs
-        If (mafParamValue(1) <= 0) AndAlso (mnUnit = enuPriceUnit.ATR) Then Exit Sub
+        If (mafParamValue(1) <= 0) AndAlso (mnUnit = enuPriceUnit.enuPriceUnitATR) Then Exit Sub
 
         ' Recalculate if we have new data
         If (StrComp(msSymbol, oDP.Symbol, CompareMethod.Text) <> 0) Or (mafTops.Length - 1 < lEntryRec) Then
@@ -542,15 +542,15 @@ Public Class CDBStop
             fDiff = CSng(IIf(bLong = True, mafBottoms(lEntryRec - 1) - fStopLevel, fStopLevel - mafTops(lEntryRec - 1)))
 
             'convert the difference to the stop unit and record
-            If (mnUnit = enuPriceUnit.ATR) Then
+            If (mnUnit = enuPriceUnit.enuPriceUnitATR) Then
                 ' If the ATR is not a positive finite value, the cushion is left unchanged.
                 fATR = oDP.ATREx(lEntryRec - 1, CInt(mafParamValue(1)))      ' Return ATR based off previous day
                 If (fATR > -1.0E+38) And (fATR < 1.0E+38) And (fATR > 0) Then
                     mafParamValue(0) = fDiff / fATR
                 End If
-            ElseIf (mnUnit = enuPriceUnit.Percent) Then
+            ElseIf (mnUnit = enuPriceUnit.enuPriceUnitPercent) Then
                 mafParamValue(0) = 100.0! * fDiff / fEntryValue
-            ElseIf (mnUnit = enuPriceUnit.PIPs) And (oDP.SymbolType = enuSymbolType.Forex) Then
+            ElseIf (mnUnit = enuPriceUnit.enuPriceUnitPip) And (oDP.SymbolType = enuSymbolType.enuSymbolTypeForex) Then
                 ' Pips apply only to Forex symbols. Every other unit or symbol type stores the
                 ' raw point distance.
                 mafParamValue(0) = fDiff / CSng(oDP.ProfitData.Pip)
@@ -573,7 +573,7 @@ Public Class CDBStop
         Dim fCheck As Single, fATR As Single, alBarType() As Integer
 
         'if with ATR convert to points
-        If (mnUnit = enuPriceUnit.ATR) Then
+        If (mnUnit = enuPriceUnit.enuPriceUnitATR) Then
             fATR = oDP.ATREx(lEntryRec - 1, CInt(mafParamValue(1)))      ' Return ATR based off previous day
             If (fATR > -1.0E+38) And (fATR < 1.0E+38) And (fATR > 0) Then
                 fCheck = mafParamValue(0) * fATR
@@ -582,10 +582,10 @@ Public Class CDBStop
                 ' entry 50 gives 0.5.
                 fCheck = fEntryValue * 0.01!                ' Arbitrary small number, if ATR not valid
             End If
-        ElseIf (mnUnit = enuPriceUnit.Percent) Then       ' Point filter is a % of Price and reversal amount is a %
+        ElseIf (mnUnit = enuPriceUnit.enuPriceUnitPercent) Then       ' Point filter is a % of Price and reversal amount is a %
             ' For example, entry 200 and a cushion of 1.5 give 3 points.
             fCheck = fEntryValue * mafParamValue(0) / 100.0!
-        ElseIf (mnUnit = enuPriceUnit.PIPs) And (oDP.SymbolType = enuSymbolType.Forex) Then
+        ElseIf (mnUnit = enuPriceUnit.enuPriceUnitPip) And (oDP.SymbolType = enuSymbolType.enuSymbolTypeForex) Then
             fCheck = mafParamValue(0) * CSng(oDP.ProfitData.Pip)
         Else
             fCheck = mafParamValue(0)

@@ -10,13 +10,13 @@ Public Class CWTPivotStop
         Const nPIVOTSTOP_PARAMCOUNT As Short = 3
         Dim asOutputNames() As String = {"Stop Level"}
         Dim aclrLine() As System.Drawing.Color = {System.Drawing.Color.Red}
-        Dim aenuStyleLine() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.Solid}
+        Dim aenuStyleLine() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid}
         Dim anWidthLine() As Short = {1}
 
         ' These parameter arrays are parallel and indexed 0 Sensitivity, 1 ATR Periods, 2 Cushion;
         ' each must have nPIVOTSTOP_PARAMCOUNT entries.
         Dim asParamNames() As String = {"Sensitivity", "ATR Periods", "Cushion"}
-        Dim aenuParamTypes() As EldeLin.enuParamType = {EldeLin.enuParamType.Number, EldeLin.enuParamType.Periods, EldeLin.enuParamType.Number}
+        Dim aenuParamTypes() As EldeLin.enuParamType = {EldeLin.enuParamType.enuParamTypeFloat, EldeLin.enuParamType.enuParamTypePeriod, EldeLin.enuParamType.enuParamTypeFloat}
         Dim afDefaultValues() As Single = {1, 14, 1}
         Dim afMinValues() As Single = {0, 1, 0}
         Dim afMaxValues() As Single = {5, 500, 10}
@@ -33,12 +33,12 @@ Public Class CWTPivotStop
         Call InitializeStop( _
                 False, _
                 True, _
-                EldeLin.enuPriceUnit.ATRMultiple, _
-                EldeLin.enuTerm.ShortTerm, _
+                EldeLin.enuPriceUnit.enuPriceUnitATR, _
+                EldeLin.enuTerm.enuTermShort, _
                 False, _
                 True, _
                 False, _
-                EldeLin.INSStops.enuEntryCalcOptions.EntryAndBar0Price, _
+                EldeLin.INSStops.enuEntryCalcOptions.enuEntry, _
                 False)
         Call InitializeDescription("WaveTrader Pivot Stop", "WT-Stop", sDesc, "WTP")
         Call InitializeDisplaySettings(1, asOutputNames, aclrLine, _
@@ -93,15 +93,15 @@ Public Class CWTPivotStop
         End If
 
         'get buffer in dollars
-        If mnUnit = EldeLin.enuPriceUnit.ATRMultiple Then
+        If mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR Then
             ' ATR is taken at the bar before entry. Example: cushion 1.5 with ATR 2 gives a buffer
             ' of 3.00.
             fBuffer = mafParamValue(2) * oDP.ATREx(lEntryRec - 1, CInt(mafParamValue(1)))
-        ElseIf mnUnit = EldeLin.enuPriceUnit.Percent Then
+        ElseIf mnUnit = EldeLin.enuPriceUnit.enuPriceUnitPercent Then
             ' Percent of the pivot level, not of entry: pivot 50 with cushion 2 gives a buffer of
             ' 1.00.
             fBuffer = fStopLevel * (mafParamValue(2) / 100)
-        ElseIf mnUnit = EldeLin.enuPriceUnit.Pips AndAlso oDP.SymbolType = EldeLin.enuSymbolType.Forex Then
+        ElseIf mnUnit = EldeLin.enuPriceUnit.enuPriceUnitPip AndAlso oDP.SymbolType = EldeLin.enuSymbolType.enuSymbolTypeForex Then
             ' Pips count only for Forex symbols; a pip cushion on any other symbol falls through
             ' to the plain dollar branch.
             fBuffer = mafParamValue(2) * CSng(oDP.ProfitData.Pip)
@@ -140,7 +140,7 @@ Public Class CWTPivotStop
             For k = lEntryRec To tExitInfo.nExitBar
                 If afLowData(k) <= tExitInfo.fCurrentLossLevel Then
                     tExitInfo.nExitBar = k
-                    tExitInfo.nSigExit = EldeLin.enuStops.PercentStop 'WaveTrader Stop
+                    tExitInfo.nSigExit = EldeLin.enuStops.enuStopFixedLoss 'WaveTrader Stop
                     Exit Sub
                 End If
             Next
@@ -148,7 +148,7 @@ Public Class CWTPivotStop
             For k = lEntryRec To tExitInfo.nExitBar
                 If afHighData(k) >= tExitInfo.fCurrentLossLevel Then
                     tExitInfo.nExitBar = k
-                    tExitInfo.nSigExit = EldeLin.enuStops.PercentStop 'WaveTrader Stop
+                    tExitInfo.nSigExit = EldeLin.enuStops.enuStopFixedLoss 'WaveTrader Stop
                     Exit Sub
                 End If
             Next
@@ -193,13 +193,13 @@ Public Class CWTPivotStop
                     fStopLevel = 0.98 * fEntryPrice
 
                 'get buffer in dollars
-                If mnUnit = EldeLin.enuPriceUnit.ATRMultiple Then
+                If mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR Then
                     ' Same buffer rules as CalculateExit; the plotted line matches the exit level
                     ' only while the two stay in step.
                     fBuffer = mafParamValue(2) * oDP.ATREx(nEntry - 1, CInt(mafParamValue(1)))
-                ElseIf mnUnit = EldeLin.enuPriceUnit.Percent Then
+                ElseIf mnUnit = EldeLin.enuPriceUnit.enuPriceUnitPercent Then
                     fBuffer = fStopLevel * (mafParamValue(2) / 100)
-                ElseIf mnUnit = EldeLin.enuPriceUnit.Pips AndAlso oDP.SymbolType = EldeLin.enuSymbolType.Forex Then
+                ElseIf mnUnit = EldeLin.enuPriceUnit.enuPriceUnitPip AndAlso oDP.SymbolType = EldeLin.enuSymbolType.enuSymbolTypeForex Then
                     fBuffer = mafParamValue(2) * CSng(oDP.ProfitData.Pip)
                 Else
                     fBuffer = mafParamValue(2)
@@ -214,11 +214,11 @@ Public Class CWTPivotStop
                     fStopLevel = 1.02 * fEntryPrice
 
                 'get buffer in dollars
-                If mnUnit = EldeLin.enuPriceUnit.ATRMultiple Then
+                If mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR Then
                     fBuffer = mafParamValue(2) * oDP.ATREx(nEntry - 1, CInt(mafParamValue(1)))
-                ElseIf mnUnit = EldeLin.enuPriceUnit.Percent Then
+                ElseIf mnUnit = EldeLin.enuPriceUnit.enuPriceUnitPercent Then
                     fBuffer = fStopLevel * (mafParamValue(2) / 100)
-                ElseIf mnUnit = EldeLin.enuPriceUnit.Pips AndAlso oDP.SymbolType = EldeLin.enuSymbolType.Forex Then
+                ElseIf mnUnit = EldeLin.enuPriceUnit.enuPriceUnitPip AndAlso oDP.SymbolType = EldeLin.enuSymbolType.enuSymbolTypeForex Then
                     fBuffer = mafParamValue(2) * CSng(oDP.ProfitData.Pip)
                 Else
                     fBuffer = mafParamValue(2)
@@ -281,7 +281,7 @@ Public Class CWTPivotStop
         ' of 50 with a stop at 47 gives 3.
         fDollarAmount = CSng(IIf(bLong, fPivotStop - fStopLevel, fStopLevel - fPivotStop))
 
-        If mnUnit = EldeLin.enuPriceUnit.ATRMultiple Then
+        If mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR Then
             fATR = oDP.ATREx(lEntryRec - 1, CInt(mafParamValue(1)))
 
             ' Only a finite, positive ATR is used; otherwise the cushion keeps its previous value.
@@ -289,10 +289,10 @@ Public Class CWTPivotStop
             If fATR > -1.0E+38 And fATR < 1.0E+38 And fATR > 0 Then
                 mafParamValue(2) = fDollarAmount / fATR
             End If
-        ElseIf mnUnit = EldeLin.enuPriceUnit.Percent Then
+        ElseIf mnUnit = EldeLin.enuPriceUnit.enuPriceUnitPercent Then
             ' Percent of the pivot: 3 / 50 gives 6.
             mafParamValue(2) = CSng(100 * fDollarAmount / fPivotStop)
-        ElseIf mnUnit = EldeLin.enuPriceUnit.Pips AndAlso oDP.SymbolType = EldeLin.enuSymbolType.Forex Then
+        ElseIf mnUnit = EldeLin.enuPriceUnit.enuPriceUnitPip AndAlso oDP.SymbolType = EldeLin.enuSymbolType.enuSymbolTypeForex Then
             mafParamValue(2) = CSng(fDollarAmount / CSng(oDP.ProfitData.Pip))
         Else
             mafParamValue(2) = fDollarAmount

@@ -34,17 +34,17 @@ Public Class CIndMovingAverageOfRSIIndicator
 
     Public Sub New()
 
-        InitializeIndicator(enuIndicatorType.itRelativeStrengthIndexMA)
+        InitializeIndicator(enuIndicatorType.enuIndicatorTypeOscillator)
         InitializeDescription("Relative Strength Index MA", "RSI-MA", "")
         InitializeDisplaySettings(1, Nothing, _
                                   New Color() {Color.CadetBlue}, _
-                                  New enuLineStyle() {enuLineStyle.lsSolid}, _
+                                  New enuLineStyle() {enuLineStyle.enuLineStyleSolid}, _
                                   Nothing)
         ' Parameter order must match the mnPARAM constants: index 0 is the RSI periods (default
         ' 14), index 1 the MA periods (default 20).
         InitializeParameters(2, _
                              New String() {"Relative Strength Periods", "Moving Average Periods"}, _
-                             New enuParamType() {enuParamType.ptWholeNumber, enuParamType.ptWholeNumber}, _
+                             New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, _
                              New Single() {14, 20})
 
         'Set database parameters display format

@@ -30,27 +30,27 @@ Public Class CSystemKST_C
 
     Public Sub New()
 
-        InitializeSystem(enuSystemClass.stSingleSeries)
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
         InitializeDescription("KST Moving Average Crossover", "KST-C", "Signals fire when KST Crosses Moving Average of KST")
 
         InitializeDisplaySettings(2, Nothing, _
                                   New Color() {Color.Orange, _
                                                Color.White}, _
-                                  New enuLineStyle() {enuLineStyle.lsSolid, _
-                                                      enuLineStyle.lsSolid}, _
+                                  New enuLineStyle() {enuLineStyle.enuLineStyleSolid, _
+                                                      enuLineStyle.enuLineStyleSolid}, _
                                   Nothing)
 
         ' Index 0 is the MA period, 1 to 4 are the ROC periods, and 5 and 6 are the two SMAs. The
-        ' SMAs are typed ptSingle but read into Integer, so fractional values are rounded.
+        ' SMAs are typed Float but read into Integer, so fractional values are rounded.
         InitializeParameters(7, _
                              New String() {"Moving Average Period", "Rate of Change Periods 1", "Rate of Change Periods 2", "Rate of Change Periods 3", "Rate of Change Periods 4", "Simple Moving Average 1", "Simple Moving Average 2"}, _
-             New enuParamType() {enuParamType.ptWholeNumber, _
-                                 enuParamType.ptWholeNumber, _
-                                 enuParamType.ptWholeNumber, _
-                                 enuParamType.ptWholeNumber, _
-                                 enuParamType.ptWholeNumber, _
-                                 enuParamType.ptSingle, _
-                                 enuParamType.ptSingle}, _
+             New enuParamType() {enuParamType.enuParamTypeInteger, _
+                                 enuParamType.enuParamTypeInteger, _
+                                 enuParamType.enuParamTypeInteger, _
+                                 enuParamType.enuParamTypeInteger, _
+                                 enuParamType.enuParamTypeInteger, _
+                                 enuParamType.enuParamTypeFloat, _
+                                 enuParamType.enuParamTypeFloat}, _
                              New Single() {10, 10, 15, 20, 30, 10, 15})
 
         InitializeOptimization(New Single() {3, 3, 3, 3, 3, 3, 3}, _

@@ -27,22 +27,22 @@ Public Class CSystemKST_R
 
     Public Sub New()
 
-        InitializeSystem(enuSystemClass.stSingleSeries)
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
         InitializeDescription("KST Trend Reversal", "KST-R", "Signals fire when KST is above yesterday's KST and below zero.")
 
         InitializeDisplaySettings(1, Nothing, _
                                   New Color() {Color.Orange}, _
-                                  New enuLineStyle() {enuLineStyle.lsSolid}, _
+                                  New enuLineStyle() {enuLineStyle.enuLineStyleSolid}, _
                                   Nothing)
 
         InitializeParameters(6, _
                              New String() {"Rate of Change Periods 1", "Rate of Change Periods 2", "Rate of Change Periods 3", "Rate of Change Periods 4", "Simple Moving Average 1", "Simple Moving Average 2"}, _
-             New enuParamType() {enuParamType.ptWholeNumber, _
-                                 enuParamType.ptWholeNumber, _
-                                 enuParamType.ptWholeNumber, _
-                                 enuParamType.ptWholeNumber, _
-                                 enuParamType.ptSingle, _
-                                 enuParamType.ptSingle}, _
+             New enuParamType() {enuParamType.enuParamTypeInteger, _
+                                 enuParamType.enuParamTypeInteger, _
+                                 enuParamType.enuParamTypeInteger, _
+                                 enuParamType.enuParamTypeInteger, _
+                                 enuParamType.enuParamTypeFloat, _
+                                 enuParamType.enuParamTypeFloat}, _
                              New Single() {10, 15, 20, 30, 10, 15})
 
         InitializeOptimization(New Single() {3, 3, 3, 3, 3, 3}, _
@@ -140,9 +140,9 @@ Public Class CSystemKST_R
             ' No state is kept between bars, so every bar that meets a condition signals, not just
             ' the first. A KST of exactly 0, or one unchanged from the prior bar, never signals.
             If afKST(lRec) > afKST(lRec - 1) And afKST(lRec) < 0 Then
-                oSignals.AddSignalToPlot(enuSignals.LongSignal, lRec, afKST(lRec), enuPCDChartZone.PCDUNDEFINED)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lRec, afKST(lRec), enuPCDChartZone.enuChartZoneNone)
             ElseIf afKST(lRec) < afKST(lRec - 1) And afKST(lRec) > 0 Then
-                oSignals.AddSignalToPlot(enuSignals.ShortSignal, lRec, afKST(lRec), enuPCDChartZone.PCDUNDEFINED)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lRec, afKST(lRec), enuPCDChartZone.enuChartZoneNone)
             End If
         Next lRec
 

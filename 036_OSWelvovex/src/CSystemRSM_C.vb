@@ -26,16 +26,16 @@ Public Class CSystemRSM_C
 
     Public Sub New()
 
-        InitializeSystem(enuSystemClass.stSingleSeries)
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
         InitializeDescription("RSI Moving Average Crossover", "RSM-C", "Signals fire when RSI Crosses Moving Average of RSI")
 
         InitializeDisplaySettings(2, Nothing, _
                                   New Color() {Color.Orange, Color.White}, _
-                                  New enuLineStyle() {enuLineStyle.lsSolid, enuLineStyle.lsSolid}, _
+                                  New enuLineStyle() {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}, _
                                   Nothing)
 
         InitializeParameters(3, New String() {"RSI Periods", "Moving Average Periods", "Crossover Periods"}, _
-                             New enuParamType() {enuParamType.ptWholeNumber, enuParamType.ptWholeNumber, enuParamType.ptWholeNumber}, _
+                             New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, _
                              New Single() {10, 12, 14})
 
         InitializeOptimization(New Single() {3, 3, 3}, _

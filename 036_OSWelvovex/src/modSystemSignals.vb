@@ -74,7 +74,7 @@ Module modSystemSignals
             If bCurrSigY = False And afDest(lRec) > fPrevRSI And fPrevRSI < fLevel1 And bPrevOverSold Then
 
                 bPrevSigY = True
-                oSignals.AddSignalToPlot(enuSignals.LongSignal, lRec, afDest(lRec), enuPCDChartZone.PCDUNDEFINED)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lRec, afDest(lRec), enuPCDChartZone.enuChartZoneNone)
 
                 nPrevSignal = SIG_LONG
                 bPrevOverSold = False
@@ -83,7 +83,7 @@ Module modSystemSignals
             ElseIf bCurrSigY = False And afDest(lRec) < fPrevRSI And fPrevRSI > fLevel2 And bPrevOverBought Then    'sell
 
                 bPrevSigY = True
-                oSignals.AddSignalToPlot(enuSignals.ShortSignal, lRec, afDest(lRec), enuPCDChartZone.PCDUNDEFINED)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lRec, afDest(lRec), enuPCDChartZone.enuChartZoneNone)
 
                 nPrevSignal = SIG_SHORT
                 bPrevOverSold = True
@@ -176,13 +176,13 @@ Module modSystemSignals
                 ' afData2 5 then 5 gives a buy on the second bar, and so does 5 then 6.
                 bCondition = afData1(lRec) > afData2(lRec) And afData1(lRec - 1) <= afData2(lRec - 1)
                 If bCondition Then      'buy
-                    oSignals.AddSignalToPlot(enuSignals.LongSignal, lRec, afData1(lRec), enuPCDChartZone.PCDUNDEFINED)
+                    oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lRec, afData1(lRec), enuPCDChartZone.enuChartZoneNone)
                 Else
                     ' Checked only when no buy fired on this bar, so a bar yields at most one
                     ' signal.
                     bCondition = afData1(lRec) < afData2(lRec) And afData1(lRec - 1) >= afData2(lRec - 1)
                     If bCondition Then      'sell
-                        oSignals.AddSignalToPlot(enuSignals.ShortSignal, lRec, afData1(lRec), enuPCDChartZone.PCDUNDEFINED)
+                        oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lRec, afData1(lRec), enuPCDChartZone.enuChartZoneNone)
                     End If
                 End If
 

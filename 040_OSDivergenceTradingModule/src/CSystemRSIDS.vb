@@ -43,8 +43,9 @@ Public Class CSystemRSIDS
         InitializeOptimization(afParamMinRange, afParamOptMaxRange, afParamOptStep, abOptParam)
     End Sub
     Public Overrides Function WarmupPeriod(ByRef afMaxParm() As Single) As Integer
-        ' Warmup equals RSI Periods, 14 by default, converted from Single to Integer.
-        Return mafParamValue(0)
+        ' Warmup is the largest Periods the caller may use (afMaxParm(0)), converted from Single to
+        ' Integer.
+        Return afMaxParm(0)
     End Function
     Public Overrides Sub CreateSignals(ByVal lStartRec As Integer, ByVal lEndRec As Integer, ByVal oDP As CNSDPBase, ByVal oSignals As CSignalsBase, ByVal oIndicators As CIndicatorLibBase)
         ' oPlot is Nothing, so every plot call must stay behind bPlot.

@@ -9,16 +9,16 @@ Public MustInherit Class CNSDPBase
     Private moProfitData As IProfitData
 
 #Region "Methods you must implement in your subclass"
-    Public MustOverride ReadOnly Property Symbol() As String
+    Public MustOverride ReadOnly Property Symbol() As String Implements INSDP.Symbol
     Public MustOverride ReadOnly Property Country() As String
     Public MustOverride ReadOnly Property Exchange() As String
-    Public MustOverride ReadOnly Property SymbolType() As enuSymbolType
+    Public MustOverride ReadOnly Property SymbolType() As enuSymbolType Implements INSDP.SymbolType
     Public MustOverride ReadOnly Property Periodicity() As enuPeriodicity
     Public MustOverride ReadOnly Property Compression() As Short
     Public MustOverride ReadOnly Property Period() As IPeriod Implements INSDP.Period
-    Public MustOverride ReadOnly Property TickSize() As Double
+    Public MustOverride ReadOnly Property TickSize() As Double Implements INSDP.TickSize
     Public MustOverride ReadOnly Property OHLC() As Boolean
-    Public MustOverride ReadOnly Property NumRec() As Integer
+    Public MustOverride ReadOnly Property NumRec() As Integer Implements INSDP.NumRec
     Public MustOverride ReadOnly Property Open(ByVal nRec As Integer) As Single
     Public MustOverride ReadOnly Property High(ByVal nRec As Integer) As Single Implements INSDP.High
     Public MustOverride ReadOnly Property Low(ByVal nRec As Integer) As Single Implements INSDP.Low
@@ -63,7 +63,7 @@ Public MustInherit Class CNSDPBase
 #End Region
 
     ' Overridable, not MustOverride: COTDPBase reads and sets it through MyBase.
-    Public Overridable Property ProfitData() As IProfitData
+    Public Overridable Property ProfitData() As IProfitData Implements INSDP.ProfitData
         Get
             Return moProfitData
         End Get

@@ -98,4 +98,9 @@ Public Interface INSDP
     '                 Done - End Of Interface
     ' ----------------------------------------------------------
 
+    ReadOnly Property NumRec() As Integer
+    ReadOnly Property Symbol() As String
+    ReadOnly Property SymbolType() As enuSymbolType
+    ReadOnly Property TickSize() As Double
+    Property ProfitData() As IProfitData
 End Interface
