@@ -14,12 +14,12 @@ namespace OSPositionTrader
 				"Lower Channel"};
             Color[] arrLineColor = {Color.Green, 
 				Color.Red};
-            enuLineStyle[] arrLineStyle = {enuLineStyle.Line, 
-				enuLineStyle.Line};
+            enuLineStyle[] arrLineStyle = {enuLineStyle.enuLineStyleSolid, 
+				enuLineStyle.enuLineStyleSolid};
             short[] arrLineWidth = {1, 
 				1};
             string[] arrParam = {"Periods"};
-            enuParamType[] arrParamTypes = {enuParamType.Int};
+            enuParamType[] arrParamTypes = {enuParamType.enuParamTypeInteger};
             // Periods starts at 20 and may range from 1 to 500.
             float[] arrInitialValues = {20};
             float[] arrStepValues = {1};
@@ -29,7 +29,7 @@ namespace OSPositionTrader
             float[] arrOptStepValues = {2};
             bool[] arrOptimizeFlag = {false};
 
-            InitializeSystem(enuSystemClass.PositionTradingSystem);
+            InitializeSystem(enuSystemClass.enuSystemClassTrend);
             InitializeDescription("Position Trader Donchian Breakout", "PT-DB", strDescription);
             InitializeDisplaySettings(2, arrLine, arrLineColor, arrLineStyle, arrLineWidth);
             InitializeParameters(1, arrParam, arrParamTypes, arrInitialValues);
@@ -87,9 +87,9 @@ namespace OSPositionTrader
                 // must be above the upper channel of the bar before, after the previous close was
                 // not. A close that stays outside adds no new signal.
                 if (oDP.ArrClose()[checked(nRecord)] > afUpper[checked(nRecord - 1)] && oDP.ArrClose()[nRecord - 1] <= afUpper[checked(nRecord - 2)])
-                    oSignals.AddSignal(enuSignals.LE, nRecord);
+                    oSignals.AddSignal(enuSignals.enuSignalsLong, nRecord);
                 else if (oDP.ArrClose()[nRecord] < afLower[checked(nRecord - 1)] && oDP.ArrClose()[nRecord - 1] >= afLower[checked(nRecord - 2)])
-                    oSignals.AddSignal(enuSignals.SE, nRecord);
+                    oSignals.AddSignal(enuSignals.enuSignalsShort, nRecord);
             }
 
             // Only CreatePlot passes true; CreateSignals passes a null plot, so the plot calls

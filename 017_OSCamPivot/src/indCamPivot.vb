@@ -14,7 +14,7 @@ Public Class indCamPivot : Inherits CIndicatorBase
 
         With Me
             'Initialize Indicator
-            .InitializeIndicator(enuIndicatorType.Absolute)
+            .InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
             ' ============ Put Label name in here ============
             .InitializeDescription("CamPivotDaily", "CamPivotDaily", strDescription)
 
@@ -54,16 +54,16 @@ Public Class indCamPivot : Inherits CIndicatorBase
             Dim anLStyle(9) As enuLineStyle
 
             ' ============ Put DEFAULT line styles in here ============
-            anLStyle(0) = enuLineStyle.Solid
-            anLStyle(1) = enuLineStyle.Solid
-            anLStyle(2) = enuLineStyle.Solid
-            anLStyle(3) = enuLineStyle.Solid
-            anLStyle(4) = enuLineStyle.Solid
-            anLStyle(5) = enuLineStyle.Solid
-            anLStyle(6) = enuLineStyle.Solid
-            anLStyle(7) = enuLineStyle.Solid
-            anLStyle(8) = enuLineStyle.Solid
-            anLStyle(9) = enuLineStyle.Solid
+            anLStyle(0) = enuLineStyle.enuLineStyleSolid
+            anLStyle(1) = enuLineStyle.enuLineStyleSolid
+            anLStyle(2) = enuLineStyle.enuLineStyleSolid
+            anLStyle(3) = enuLineStyle.enuLineStyleSolid
+            anLStyle(4) = enuLineStyle.enuLineStyleSolid
+            anLStyle(5) = enuLineStyle.enuLineStyleSolid
+            anLStyle(6) = enuLineStyle.enuLineStyleSolid
+            anLStyle(7) = enuLineStyle.enuLineStyleSolid
+            anLStyle(8) = enuLineStyle.enuLineStyleSolid
+            anLStyle(9) = enuLineStyle.enuLineStyleSolid
 
             Dim anLWidth(9) As Short
 
@@ -99,9 +99,9 @@ Public Class indCamPivot : Inherits CIndicatorBase
 
             ' ============ Put Entry Filter Defaults Names in here ============
             Dim aEntryFiltDefaults(2) As enuParamType
-            aEntryFiltDefaults(0) = enuParamType.Range
-            aEntryFiltDefaults(1) = enuParamType.OnOff
-            aEntryFiltDefaults(2) = enuParamType.OnOff
+            aEntryFiltDefaults(0) = enuParamType.enuParamTypeInteger
+            aEntryFiltDefaults(1) = enuParamType.enuParamTypeBoolean
+            aEntryFiltDefaults(2) = enuParamType.enuParamTypeBoolean
 
             ' ============ Put Parameter Default Value in here ============
             Dim afParamDefault(2) As Single
@@ -213,16 +213,16 @@ Public Class indCamPivot : Inherits CIndicatorBase
         Dim anLStyle() As enuLineStyle
         Dim anLWidth() As Short
 
-        ' Room for 5001 segments, and each drawn level of each session takes one. With all ten
-        ' levels shown, 500 sessions fill 5000 slots.
-        ReDim afEntryFiltData(5000, 1)
-        ReDim afExitFiltData(5000, 1)
-        ReDim anExitFiltCode(5000)
-        ReDim anEntryFiltCode(5000)
-        ReDim asEntryFiltLabel(5000)
-        ReDim anLColor(5000)
-        ReDim anLStyle(5000)
-        ReDim anLWidth(5000)
+        ' Room for ten segments per bar: each drawn level of each session takes one, and a session
+        ' holds at least one bar.
+        ReDim afEntryFiltData(10 * oDP.NumRec, 1)
+        ReDim afExitFiltData(10 * oDP.NumRec, 1)
+        ReDim anExitFiltCode(10 * oDP.NumRec)
+        ReDim anEntryFiltCode(10 * oDP.NumRec)
+        ReDim asEntryFiltLabel(10 * oDP.NumRec)
+        ReDim anLColor(10 * oDP.NumRec)
+        ReDim anLStyle(10 * oDP.NumRec)
+        ReDim anLWidth(10 * oDP.NumRec)
 
         ' Runs at least once. Each pass handles one session, then moves to the bar after its
         ' close.

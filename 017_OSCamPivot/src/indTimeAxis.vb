@@ -16,7 +16,7 @@ Public Class indTimeAxis : Inherits CIndicatorBase
 
         With Me
             'Initialize Indicator
-            .InitializeIndicator(enuIndicatorType.Relative)
+            .InitializeIndicator(enuIndicatorType.enuIndicatorTypeLevel)
             ' ============ Put Label name in here ============
             .InitializeDescription("Time Axis", "Time Axis", strDescription)
 
@@ -35,7 +35,7 @@ Public Class indTimeAxis : Inherits CIndicatorBase
             Dim anLStyle(0) As enuLineStyle
 
             ' ============ Put DEFAULT line styles in here ============
-            anLStyle(0) = enuLineStyle.Solid
+            anLStyle(0) = enuLineStyle.enuLineStyleSolid
 
             Dim anLWidth(0) As Short
 
@@ -54,8 +54,8 @@ Public Class indTimeAxis : Inherits CIndicatorBase
 
             ' ============ Put Entry Filter Defaults Names in here ============
             Dim aEntryFiltDefaults(1) As enuParamType
-            aEntryFiltDefaults(0) = enuParamType.Range
-            aEntryFiltDefaults(1) = enuParamType.OnOff
+            aEntryFiltDefaults(0) = enuParamType.enuParamTypeInteger
+            aEntryFiltDefaults(1) = enuParamType.enuParamTypeBoolean
 
             ' ============ Put Parameter Default Value in here ============
             Dim afParamDefault(1) As Single
@@ -109,7 +109,7 @@ Public Class indTimeAxis : Inherits CIndicatorBase
     Public Overrides Sub Plot(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotExBase, ByVal oSignals As CVoteLineBase)
 
 
-        If oDP.Periodicity <> enuPeriodicity.Intraday Then Return
+        If oDP.Periodicity <> enuPeriodicity.enuPeriodMinutes Then Return
         If oDP.NumRec = 0 Then Return
         'No need to plot unless within a session but the indicator should still be used for signal generation
         If Not oDP.Period.TimeBased Then Return
@@ -147,9 +147,9 @@ Public Class indTimeAxis : Inherits CIndicatorBase
             ' calculate the number of trade bar divisions for the day in question
             nTBDiv = CInt(Int(nClosingNumTBDiv / Me.ParameterValue(0)))
 
-            ' A session needs at least divisions × divisions bars. With 8 divisions, a 60-bar
-            ' session (7 bars per section) gets no separators.
-            If (nTBDiv > 0) And (Me.ParameterValue(0) <= nTBDiv) Then
+            ' A session needs at least one bar per division. With 8 divisions, a 60-bar session
+            ' gets a separator every 7 bars.
+            If (nTBDiv > 0) And (Me.ParameterValue(0) <= nClosingNumTBDiv) Then
 
                 j = nSessionOpenBar
 
@@ -180,7 +180,7 @@ Public Class indTimeAxis : Inherits CIndicatorBase
 
         ' Returns before the ReDim, so for non-intraday data the arrays come back as they were
         ' passed in.
-        If oDP.Periodicity <> enuPeriodicity.Intraday Then Return False
+        If oDP.Periodicity <> enuPeriodicity.enuPeriodMinutes Then Return False
 
         'For each record in the NSDP object, assign a value to the 
         'afIndicatorData array corresponding to the record number.  
@@ -222,7 +222,7 @@ Public Class indTimeAxis : Inherits CIndicatorBase
             ' calculate the number of trade bar divisions for the day in question
             nTBDiv = CInt(Int(nClosingNumTBDiv / Me.ParameterValue(0)))
 
-            If (nTBDiv > 0) And (Me.ParameterValue(0) <= nTBDiv) Then
+            If (nTBDiv > 0) And (Me.ParameterValue(0) <= nClosingNumTBDiv) Then
 
                 j = nSessionOpenBar
 

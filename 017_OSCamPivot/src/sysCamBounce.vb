@@ -39,10 +39,10 @@ Public Class sysCamBounce : Inherits CSystemBase
         ' alter these values to change style of plot lines
         Dim anLStyle(3) As enuLineStyle
         'Put the default style the lines should be plotted in
-        anLStyle(0) = enuLineStyle.Solid
-        anLStyle(1) = enuLineStyle.Solid
-        anLStyle(2) = enuLineStyle.Solid
-        anLStyle(3) = enuLineStyle.Solid
+        anLStyle(0) = enuLineStyle.enuLineStyleSolid
+        anLStyle(1) = enuLineStyle.enuLineStyleSolid
+        anLStyle(2) = enuLineStyle.enuLineStyleSolid
+        anLStyle(3) = enuLineStyle.enuLineStyleSolid
 
         ' alter these values to change width of plot lines
         Dim anLWidth(3) As Short
@@ -83,7 +83,7 @@ Public Class sysCamBounce : Inherits CSystemBase
         With Me
 
             'Initialize system values
-            .InitializeSystem(enuSystemClass.ReversalEntryWithStop)
+            .InitializeSystem(enuSystemClass.enuSystemClassPattern)
             .InitializeDescription("CamPivot Bounce", "Cam-Bounce", strDescription)
 
             'Initialize plot values
@@ -133,7 +133,7 @@ Public Class sysCamBounce : Inherits CSystemBase
                         ByVal anWidth() As Short)
 
         ' prevents from being run on daily data
-        If oDP.Periodicity = enuPeriodicity.EndOfDay Then Return
+        If oDP.Periodicity = enuPeriodicity.enuPeriodDaily Then Return
 
         ' Declare variables
         Dim nLineNum As Integer
@@ -152,16 +152,16 @@ Public Class sysCamBounce : Inherits CSystemBase
 
         ' preps line plot arrays
         If bPlot = True Then
-            ' Room for 5001 segments at four per session, so 1250 sessions. The arrays stay
+            ' Room for four segments per bar, one per line of each session. The arrays stay
             ' Nothing when not plotting.
-            ReDim afRecNum(5000, 1)
-            ReDim afLineValue(5000, 1)
-            ReDim anPointer(5000)
-            ReDim anNumPoints(5000)
-            ReDim asPointer(5000)
-            ReDim anRecColor(5000)
-            ReDim anRecLineStyle(5000)
-            ReDim anRecLineWidth(5000)
+            ReDim afRecNum(4 * oDP.NumRec, 1)
+            ReDim afLineValue(4 * oDP.NumRec, 1)
+            ReDim anPointer(4 * oDP.NumRec)
+            ReDim anNumPoints(4 * oDP.NumRec)
+            ReDim asPointer(4 * oDP.NumRec)
+            ReDim anRecColor(4 * oDP.NumRec)
+            ReDim anRecLineStyle(4 * oDP.NumRec)
+            ReDim anRecLineWidth(4 * oDP.NumRec)
 
         End If
 
@@ -264,15 +264,15 @@ Public Class sysCamBounce : Inherits CSystemBase
 
                     ' check for the high falling back below a resistance level
                     If ((oDP.High(j - 1) >= fH3) And (oDP.High(j) < fH3)) Then
-                        oSignals.AddSignal(enuSignals.ExitShort, j)
+                        oSignals.AddSignal(enuSignals.enuSignalsExit, j)
                     ElseIf ((oDP.High(j - 1) >= fH4) And (oDP.High(j) < fH4)) Then
-                        oSignals.AddSignal(enuSignals.ExitShort, j)
+                        oSignals.AddSignal(enuSignals.enuSignalsExit, j)
 
                         ' check for the low rising back above a support level
                     ElseIf ((oDP.Low(j - 1) <= fL3) And (oDP.Low(j) > fL3)) Then
-                        oSignals.AddSignal(enuSignals.ExitLong, j)
+                        oSignals.AddSignal(enuSignals.enuSignalsExit, j)
                     ElseIf ((oDP.Low(j - 1) <= fL4) And (oDP.Low(j) > fL4)) Then
-                        oSignals.AddSignal(enuSignals.ExitLong, j)
+                        oSignals.AddSignal(enuSignals.enuSignalsExit, j)
 
                     End If
 

@@ -394,9 +394,10 @@ Public Class CWTPivotStop
 
         Next
 
-        ' If the prior close is already below the carried pivot, the current fSupp is used
-        ' instead. A stop still above that close is rejected, so the caller uses its fallback.
-        fStop = CSng(IIf(fCloses(nEntry - 1) < arrStops(nEntry - 1), fSupp, arrStops(nEntry - 1)))
+        ' If no low pivot has formed yet (0 carried) or the prior close is already below the carried
+        ' pivot, the current fSupp is used instead, as the short side does. A stop still above that
+        ' close is rejected, so the caller uses its fallback.
+        fStop = CSng(IIf(arrStops(nEntry - 1) = 0 OrElse fCloses(nEntry - 1) < arrStops(nEntry - 1), fSupp, arrStops(nEntry - 1)))
         If fCloses(nEntry - 1) < fStop Then Exit Function
 
         Return True

@@ -45,8 +45,8 @@ Public Class CGuppyCBL
         anPlotColor(1) = System.Drawing.Color.Green
 
         ReDim anPlotStyle(1)
-        anPlotStyle(0) = EldeLin.enuLineStyle.Solid
-        anPlotStyle(1) = EldeLin.enuLineStyle.Solid
+        anPlotStyle(0) = EldeLin.enuLineStyle.enuLineStyleSolid
+        anPlotStyle(1) = EldeLin.enuLineStyle.enuLineStyleSolid
 
         ReDim anPlotWidth(1)
         anPlotWidth(0) = 1
@@ -57,7 +57,7 @@ Public Class CGuppyCBL
         sParamLabels(0) = "Count"
 
         ReDim anParamType(0)
-        anParamType(0) = EldeLin.enuParamType.Integer
+        anParamType(0) = EldeLin.enuParamType.enuParamTypeInteger
 
         ReDim afDefaults(0)
         ' Count defaults to 3, is limited to 1..4, is hidden, and is never optimized.
@@ -93,7 +93,7 @@ Public Class CGuppyCBL
 
         SeparateArrays = abSeparate
 
-        InitializeIndicator(EldeLin.enuIndicatorType.Clarity)
+        InitializeIndicator(EldeLin.enuIndicatorType.enuIndicatorTypePriceBased)
         InitializeDescription("Guppy CBL", "G-CBL", sHelpText)
         InitializeDisplaySettings(2, sPlotLabels, anPlotColor, anPlotStyle, anPlotWidth)
         InitializeParameters(1, sParamLabels, anParamType, afDefaults)
@@ -188,14 +188,14 @@ Public Class CGuppyCBL
                             oPlot.PlotPriceLine(nCurrentLongPivotLoc, fLastLongPivotVal, nCurrentLongPivotLoc, _
                                                 fCurrentLongPivotVal, manLineColor(0), manLineStyle(0), manLineWidth(0))
                             oPlot.PlotPriceLine(nAnchorLongPivotLoc, fCurrentLongPivotVal, nCurrentLongPivotLoc, _
-                                                fCurrentLongPivotVal, manLineColor(0), EldeLin.enuLineStyle.Dash, manLineWidth(0))
+                                                fCurrentLongPivotVal, manLineColor(0), EldeLin.enuLineStyle.enuLineStyleDash, manLineWidth(0))
                         ElseIf anPivotDir(nLastLongPivotLoc) = -1 Then
                             oPlot.PlotPriceLine(nLastLongPivotLoc, fLastLongPivotVal, nCurrentLongPivotLoc, fLastLongPivotVal, _
                                                 manLineColor(1), manLineStyle(1), manLineWidth(1))
                             oPlot.PlotPriceLine(nCurrentLongPivotLoc, fLastLongPivotVal, nCurrentLongPivotLoc, _
                                                 fCurrentLongPivotVal, manLineColor(1), manLineStyle(1), manLineWidth(1))
                             oPlot.PlotPriceLine(nAnchorLongPivotLoc, fCurrentLongPivotVal, nCurrentLongPivotLoc, _
-                                                fCurrentLongPivotVal, manLineColor(1), EldeLin.enuLineStyle.Dash, manLineWidth(1))
+                                                fCurrentLongPivotVal, manLineColor(1), EldeLin.enuLineStyle.enuLineStyleDash, manLineWidth(1))
                         End If
                         fLastLongPivotVal = fCurrentLongPivotVal
                         nLastLongPivotLoc = nCurrentLongPivotLoc

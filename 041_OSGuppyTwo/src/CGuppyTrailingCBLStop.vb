@@ -8,10 +8,10 @@ Imports EldeLin
 Public Class CGuppyTrailingCBLStop : Inherits CStopBase
 
     Public Sub New()
-        MyBase.InitializeStop(bColorCoded:=False, bPlotOnChart:=True, enuPriceUnit:=enuPriceUnit.Percent, enuTerm:=enuTerm.Both, _
-                    bUsePriceInCalculations:=True, _
-                    bAllowParamOptimization:=True, bEndOfTrade:=False, enuEntryCalc:=INSStops.enuEntryCalcOptions.AddEntryLevel, _
-                    bSetTrailingStop:=False)
+        MyBase.InitializeStop(bUseClosePrice:=False, bStopLossType:=True, nUnit:=enuPriceUnit.enuPriceUnitPercent, nTerm:=enuTerm.enuTermNone, _
+                    bUseCalcOption:=True, _
+                    bPriceBased:=True, bUseActiveOption:=False, nEntryCalcOption:=INSStops.enuEntryCalcOptions.enuEntry, _
+                    bHasThreshold:=False)
 
 
         Const sDESC As String = "After the stop level is violated we 'sleep' for a period of time and check the stop again."
@@ -20,14 +20,14 @@ Public Class CGuppyTrailingCBLStop : Inherits CStopBase
 
         Dim sCaptions() As String = {"Stop Level"}
         Dim anLineColors() As Color = {Color.Red}
-        Dim aenuLineStyle() As enuLineStyle = {enuLineStyle.Solid}
+        Dim aenuLineStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid}
         Dim anLineWidths() As Short = {1}
         MyBase.InitializeDisplaySettings(1, sCaptions, anLineColors, aenuLineStyle, anLineWidths)
 
         ' Count is passed to the countback as an integer. It defaults to 3, with a display and
         ' optimization range of 1 to 4, and optimization is off by default.
         Dim sParamNames() As String = {"Count"}
-        Dim aenuParamTypes() As enuParamType = {enuParamType.Integer}
+        Dim aenuParamTypes() As enuParamType = {enuParamType.enuParamTypeInteger}
         Dim afParamValues() As Single = {3}
         MyBase.InitializeParameters(1, sParamNames, aenuParamTypes, afParamValues)
 
@@ -119,8 +119,9 @@ Public Class CGuppyTrailingCBLStop : Inherits CStopBase
                 ' one tested.
                 If (afStopS(i) <= fOldStop) Then
 
+                    tExitInfo.fCurrentLossLevel = fOldStop
                     tExitInfo.nExitBar = i
-                    tExitInfo.nSigExit = enuStops.Guppy_TrailingCBLStop
+                    tExitInfo.nSigExit = enuStops.enuStopLossPivot
                     tExitInfo.bActive = True
                     Exit Sub
 
@@ -152,8 +153,9 @@ Public Class CGuppyTrailingCBLStop : Inherits CStopBase
                 fOldStop = fStop
 
                 If (afStopL(i) >= fOldStop) Then
+                    tExitInfo.fCurrentLossLevel = fOldStop
                     tExitInfo.nExitBar = i
-                    tExitInfo.nSigExit = enuStops.Guppy_TrailingCBLStop
+                    tExitInfo.nSigExit = enuStops.enuStopLossPivot
                     tExitInfo.bActive = True
                     Exit Sub
                 End If

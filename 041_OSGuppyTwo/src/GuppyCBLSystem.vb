@@ -25,7 +25,7 @@ Public Class CGuppyCBLSystem
         Dim abDefault(1) As Boolean
         Dim abHide(1) As Boolean
 
-        InitializeSystem(enuSystemClass.scReversal)
+        InitializeSystem(enuSystemClass.enuSystemClassTrend)
         InitializeDescription(232, "Guppy CBL System", "GCBL", sMyDescription)
 
         asLineDescriptions(0) = "CBL Long"
@@ -34,9 +34,9 @@ Public Class CGuppyCBLSystem
         anLineColor(0) = Color.Green
         anLineColor(1) = Color.Red
         anLineColor(2) = Color.Gray
-        alStyles(0) = enuLineStyle.lsSolid
-        alStyles(1) = enuLineStyle.lsSolid
-        alStyles(2) = enuLineStyle.lsSolid
+        alStyles(0) = enuLineStyle.enuLineStyleSolid
+        alStyles(1) = enuLineStyle.enuLineStyleSolid
+        alStyles(2) = enuLineStyle.enuLineStyleSolid
         anLineWidth(0) = 1
         anLineWidth(1) = 1
         anLineWidth(2) = 1
@@ -47,8 +47,8 @@ Public Class CGuppyCBLSystem
 
         asParamDescriptions(0) = "Count"
         asParamDescriptions(1) = "Enforce Safe Line"
-        alParamTypes(0) = enuParamType.ntpInteger
-        alParamTypes(1) = enuParamType.ntpBool
+        alParamTypes(0) = enuParamType.enuParamTypeInteger
+        alParamTypes(1) = enuParamType.enuParamTypeBoolean
         afParams(0) = 3
         ' -1 is the VB value of True, so Enforce Safe Line starts on. The logic treats any nonzero
         ' value as on.
@@ -95,8 +95,8 @@ Public Class CGuppyCBLSystem
         If Not bPivotBars(oDP, oIndicators, afPivots, True, oPlot) Then Exit Sub
 
         For i As Integer = 0 To n
-            If afPivots(i) > 0 Then oSignals.AddSignal(enuSignals.BuyAtClose, i)
-            If afPivots(i) < 0 Then oSignals.AddSignal(enuSignals.SellShortAtClose, i)
+            If afPivots(i) > 0 Then oSignals.AddSignal(enuSignals.enuSignalsLong, i)
+            If afPivots(i) < 0 Then oSignals.AddSignal(enuSignals.enuSignalsShort, i)
         Next
 
     End Sub
@@ -114,8 +114,8 @@ Public Class CGuppyCBLSystem
         If Not bPivotBars(oDP, oIndicators, afPivots, False, CType(Nothing, CSystemPlotBase)) Then Exit Sub
 
         For i As Integer = lStart To n
-            If (afPivots(i) > 0 And i >= nStartRec And i <= nEndRec) Then oSignals.AddSignal(enuSignals.BuyAtClose, i)
-            If (afPivots(i) < 0 And i >= nStartRec And i <= nEndRec) Then oSignals.AddSignal(enuSignals.SellShortAtClose, i)
+            If (afPivots(i) > 0 And i >= nStartRec And i <= nEndRec) Then oSignals.AddSignal(enuSignals.enuSignalsLong, i)
+            If (afPivots(i) < 0 And i >= nStartRec And i <= nEndRec) Then oSignals.AddSignal(enuSignals.enuSignalsShort, i)
         Next
 
     End Sub
@@ -254,25 +254,25 @@ Public Class CGuppyFixedCBLStop
 
         InitializeStop(False, _
             True, _
-            enuPriceUnit.utDollars, _
-            enuTerm.tmDAILY, _
+            enuPriceUnit.enuPriceUnitPoints, _
+            enuTerm.enuTermShort, _
             True, _
             True, _
             False, _
-            INSStops.enuEntryCalcOptions.NextOpen, _
+            INSStops.enuEntryCalcOptions.enuOpen, _
             False)
 
         InitializeDescription("Guppy Fixed CBL Stop", "G-FCBL", sMyDescription)
 
         sLineDescriptions(0) = "Active Stop Level"
         anLineColor(0) = Color.Red
-        alLineStyle(0) = enuLineStyle.lsSolid
+        alLineStyle(0) = enuLineStyle.enuLineStyleSolid
         anLineWidth(0) = 1
 
         InitializeDisplaySettings(1, sLineDescriptions, anLineColor, alLineStyle, anLineWidth)
 
         sParamDescriptions(0) = "Count"
-        alParamTypes(0) = enuParamType.ntpInteger
+        alParamTypes(0) = enuParamType.enuParamTypeInteger
         afParams(0) = 3
         afIncrement(0) = 1
         afStop(0) = 4
@@ -353,7 +353,7 @@ Public Class CGuppyFixedCBLStop
                 ' A touch of the level counts as a breach, not only a move through it.
                 If afL(nCurRec) <= tExitInfo.fCurrentLossLevel Then
                     tExitInfo.nExitBar = nCurRec
-                    tExitInfo.nSigExit = enuStops._GuppyFixedCountBackLineTooFar
+                    tExitInfo.nSigExit = enuStops.enuStopFixedLoss
                     Exit Sub
                 End If
             Next
@@ -368,7 +368,7 @@ Public Class CGuppyFixedCBLStop
             For nCurRec = lEntryRec + 1 To nEndRec
                 If afH(nCurRec) >= tExitInfo.fCurrentLossLevel Then
                     tExitInfo.nExitBar = nCurRec
-                    tExitInfo.nSigExit = enuStops._GuppyFixedCountBackLineTooFar
+                    tExitInfo.nSigExit = enuStops.enuStopFixedLoss
                     Exit Sub
                 End If
             Next
@@ -455,33 +455,33 @@ Public Class CGuppyTVLStop
 
         InitializeStop(False, _
            True, _
-           enuPriceUnit.utDollars, _
-           enuTerm.tmDAILY, _
+           enuPriceUnit.enuPriceUnitPoints, _
+           enuTerm.enuTermShort, _
            True, _
            True, _
            False, _
-           INSStops.enuEntryCalcOptions.NextOpen, _
+           INSStops.enuEntryCalcOptions.enuOpen, _
            False)
 
         InitializeDescription("Guppy Trend Volatility Line Stop", "G-TVLS", sMyDescription)
 
         sLineDescriptions(0) = "Active Stop Level"
         anLineColor(0) = Color.Red
-        alLineStyle(0) = enuLineStyle.lsSolid
+        alLineStyle(0) = enuLineStyle.enuLineStyleSolid
         anLineWidth(0) = 1
 
         sLineDescriptions(1) = "Inactive Stop Level"
         anLineColor(1) = Color.Gray
-        alLineStyle(1) = enuLineStyle.lsDash
+        alLineStyle(1) = enuLineStyle.enuLineStyleDash
         anLineWidth(1) = 1
 
         InitializeDisplaySettings(2, sLineDescriptions, anLineColor, alLineStyle, anLineWidth)
 
         sParamDescriptions(0) = "Short Periods"
         sParamDescriptions(1) = "Long Periods"
-        alParamTypes(0) = enuParamType.ntpInteger
-        alParamTypes(1) = enuParamType.ntpInteger
-        alParamTypes(2) = enuParamType.ntpInteger
+        alParamTypes(0) = enuParamType.enuParamTypeInteger
+        alParamTypes(1) = enuParamType.enuParamTypeInteger
+        alParamTypes(2) = enuParamType.enuParamTypeInteger
         afParams(0) = 30
         afParams(1) = 60
         afIncrement(0) = 1
@@ -575,7 +575,7 @@ Public Class CGuppyTVLStop
                 tExitInfo.fCurrentLossLevel = tExitInfo.fNextLossLevel
                 If afL(nCurRec) <= tExitInfo.fCurrentLossLevel And tExitInfo.bActive Then
                     tExitInfo.nExitBar = nCurRec
-                    tExitInfo.nSigExit = enuStops._GuppyFixedCountBackLineTooFar
+                    tExitInfo.nSigExit = enuStops.enuStopFixedLoss
                     Exit Sub
                 End If
                 ' Arms and trails the long stop only while fast EMA > slow EMA > current level, so
@@ -590,7 +590,7 @@ Public Class CGuppyTVLStop
                 tExitInfo.fCurrentLossLevel = tExitInfo.fNextLossLevel
                 If afH(nCurRec) >= tExitInfo.fCurrentLossLevel And tExitInfo.bActive Then
                     tExitInfo.nExitBar = nCurRec
-                    tExitInfo.nSigExit = enuStops._GuppyFixedCountBackLineTooFar
+                    tExitInfo.nSigExit = enuStops.enuStopFixedLoss
                     Exit Sub
                 End If
                 ' Short mirror: arms and trails only while fast EMA < slow EMA < current level, so

@@ -4,6 +4,7 @@ namespace OSHurstCycleTrader
     using Microsoft.VisualBasic.CompilerServices;
 
     using EldeLin;
+    using OSTLBSystems;
 
     using System;
     using System.Diagnostics;
@@ -69,17 +70,17 @@ namespace OSHurstCycleTrader
             // Two plotted arrays, upper and lower, drawn on the price pane rather than in a
             // separate panel.
             SeparateArrays = true;
-            InitializeIndicator(enuIndicatorType.enuNoSeparate);
+            InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceEnvelope);
             asID = new string[] { "Upper Shifted Moving Average", "Lower Shifted Moving Average" };
             alLineColor = new Color[] { Color.Blue, Color.Blue };
-            aiLineStyle = new enuLineStyle[] { enuLineStyle.enuSolid, enuLineStyle.enuSolid };
+            aiLineStyle = new enuLineStyle[] { enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid };
             aiLineWidth = new short[] { 1, 1 };
             InitializeDescription(sName, "MAS", sName);
             InitializeDisplaySettings(asID.Length, asID, alLineColor, aiLineStyle, aiLineWidth);
             asParamDesc = new string[] { "Periods", "Shift (%)", "Offset", "Interpolation Bars", "Type", "Show Projection" };
             asCmbDPList = new string[] { "Exponential", "Simple", "Triangular", "Weighted", "Zero Lag Exponential" };
             aiCmbDPValueList = new int[] { (int)Conversion.Int(0), (int)Conversion.Int(1), (int)Conversion.Int(2), 3, 4 };
-            aiParamType = new enuParamType[] { enuParamType.enuInteger, enuParamType.enuPercent, enuParamType.enuFloat, enuParamType.enuInteger, enuParamType.enuCombo, enuParamType.enuBoolean };
+            aiParamType = new enuParamType[] { enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeBoolean };
             // Type defaults to 1, the simple average. Show Projection defaults to 0, which selects
             // the plain shifted envelope.
             afDefault = new float[] { 14, 50, 5, 15, 1, (float)Conversion.Fix(0) };

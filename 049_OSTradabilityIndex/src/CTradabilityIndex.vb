@@ -18,7 +18,7 @@ Public Class CTradabilityIndex
 
     '   Constructor for the class.
     Public Sub New()
-        Call InitializeIndicator(enuIndicatorType.SingleLine)
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeLevel)
         '   System descriptors.
         Call InitializeDescription("Tradability Index Filter", "TI", "")
 
@@ -30,9 +30,9 @@ Public Class CTradabilityIndex
         ColorsList(1) = Color.DarkGray
         ColorsList(2) = Color.DarkRed
 
-        LineStyleList(0) = enuLineStyle.Solid
-        LineStyleList(1) = enuLineStyle.Solid
-        LineStyleList(2) = enuLineStyle.Solid
+        LineStyleList(0) = enuLineStyle.enuLineStyleSolid
+        LineStyleList(1) = enuLineStyle.enuLineStyleSolid
+        LineStyleList(2) = enuLineStyle.enuLineStyleSolid
 
         ' Three display slots, used by index in Plot: 0 is the index line, 1 the histogram, 2
         ' the threshold line.
@@ -50,10 +50,10 @@ Public Class CTradabilityIndex
         ParamNames(2) = "Long Periods"
         ParamNames(3) = "TI Level"
 
-        ParamTypes(0) = enuParamType.Int
-        ParamTypes(1) = enuParamType.Int
-        ParamTypes(2) = enuParamType.Int
-        ParamTypes(3) = enuParamType.Float
+        ParamTypes(0) = enuParamType.enuParamTypeInteger
+        ParamTypes(1) = enuParamType.enuParamTypeInteger
+        ParamTypes(2) = enuParamType.enuParamTypeInteger
+        ParamTypes(3) = enuParamType.enuParamTypeFloat
 
         ParamDefaultValues(0) = 250
         ParamDefaultValues(1) = 10
@@ -275,7 +275,7 @@ Public Class CTradabilityIndex
         Dim afPercent(0) As Single
         afPercent(0) = 1
 
-        oCalcs = CType(oOTDP.GetDPCalculation(enuDPCalculationType.PeakValleyPercent, enuTerm.Intermediate, afPercent), CCalculationsBase)
+        oCalcs = CType(oOTDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationTypePivotPoints, enuTerm.enuTermMedium, afPercent), CCalculationsBase)
 
         If oCalcs Is Nothing Then
             Return False
@@ -493,9 +493,8 @@ Public Class CTradabilityIndex
     Private Sub SetupHistogram(ByVal lStartRec As Integer, ByVal lEndRec As Integer, ByRef afValues() As Single, ByRef afHistValues() As Single)
         ReDim afHistValues(lEndRec)
         For i As Integer = 0 To lEndRec
-            ' The <= test also fills bar lookback itself with the level, one bar past the
-            ' first computed index.
-            If i <= mafParamValue(0) Then
+            ' Bars before the lookback bar, where the index line starts, stay at the level.
+            If i < mafParamValue(0) Then
                 afHistValues(i) = mafParamValue(3)
             ElseIf afValues(i) <= mafParamValue(3) Then
                 afHistValues(i) = mafParamValue(3)

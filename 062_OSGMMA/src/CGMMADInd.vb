@@ -12,11 +12,11 @@ Public Class CGMMADInd : Inherits CIndicatorBase
     Public Sub New()
 
         Dim aColor() As Drawing.Color = {Drawing.Color.Blue, Drawing.Color.Red}
-        Dim aeStyle() As enuLineStyle = {enuLineStyle.solid, enuLineStyle.solid}
+        Dim aeStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
 
         ' Two display lines, matching the Plot calls: index 0 is the short-group difference
         ' (blue) and index 1 is the long-group difference (red).
-        MyBase.InitializeIndicator(enuIndicatorType.NewWindow)
+        MyBase.InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
         MyBase.InitializeDescription("GMMAD Indicator", "GMMAD Ind", "")
         MyBase.InitializeDisplaySettings(2, Nothing, aColor, aeStyle, Nothing)
     End Sub
@@ -33,11 +33,13 @@ Public Class CGMMADInd : Inherits CIndicatorBase
 
         With oDP
             If indGMMADIndicator(oIndicators, 0, .NumRec, .ArrClose, afGMMADIndS, afGMMADIndL) = True Then
-                oPlot.PlotFullIndicator(0, .NumRec - 1, afGMMADIndS, manLineColor(0), manLineStyle(0), manLineWidth(0), afGMMADIndS, afGMMADIndS)
-                oPlot.PlotFullIndicator(0, .NumRec - 1, afGMMADIndL, manLineColor(1), manLineStyle(1), manLineWidth(1), afGMMADIndS, afGMMADIndS)
-                ' Both lines and the auto scale take their range from the short-group array
-                ' only.
-                oPlot.PlotFullScaleAuto(afGMMADIndS, afGMMADIndS)
+                ' Both lines and the auto scale take their range from both groups, so neither line
+                ' falls off the scale.
+                Dim afMin() As Single = oIndicators.indMinArray(0, .NumRec, afGMMADIndS, afGMMADIndL)
+                Dim afMax() As Single = oIndicators.indMaxArray(0, .NumRec, afGMMADIndS, afGMMADIndL)
+                oPlot.PlotFullIndicator(0, .NumRec - 1, afGMMADIndS, manLineColor(0), manLineStyle(0), manLineWidth(0), afMin, afMax)
+                oPlot.PlotFullIndicator(0, .NumRec - 1, afGMMADIndL, manLineColor(1), manLineStyle(1), manLineWidth(1), afMin, afMax)
+                oPlot.PlotFullScaleAuto(afMin, afMax)
             End If
         End With
     End Sub

@@ -26,18 +26,18 @@ Public Class CGMMAInd : Inherits CIndicatorBase
                                             Drawing.Color.Red, _
                                             Drawing.Color.Red, _
                                             Drawing.Color.Red}
-        Dim aeStyle() As enuLineStyle = {enuLineStyle.solid, _
-                                            enuLineStyle.solid, _
-                                            enuLineStyle.solid, _
-                                            enuLineStyle.solid, _
-                                            enuLineStyle.solid, _
-                                            enuLineStyle.solid, _
-                                            enuLineStyle.solid, _
-                                            enuLineStyle.solid, _
-                                            enuLineStyle.solid, _
-                                            enuLineStyle.solid, _
-                                            enuLineStyle.solid, _
-                                            enuLineStyle.solid}
+        Dim aeStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, _
+                                            enuLineStyle.enuLineStyleSolid, _
+                                            enuLineStyle.enuLineStyleSolid, _
+                                            enuLineStyle.enuLineStyleSolid, _
+                                            enuLineStyle.enuLineStyleSolid, _
+                                            enuLineStyle.enuLineStyleSolid, _
+                                            enuLineStyle.enuLineStyleSolid, _
+                                            enuLineStyle.enuLineStyleSolid, _
+                                            enuLineStyle.enuLineStyleSolid, _
+                                            enuLineStyle.enuLineStyleSolid, _
+                                            enuLineStyle.enuLineStyleSolid, _
+                                            enuLineStyle.enuLineStyleSolid}
         Dim asLabel() As String = {"Exp-3", _
                                     "Exp-5", _
                                     "Exp-8", _
@@ -52,7 +52,7 @@ Public Class CGMMAInd : Inherits CIndicatorBase
                                     "Exp-60"}
 
 
-        MyBase.InitializeIndicator(enuIndicatorType.ChartOverlay)
+        MyBase.InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
         MyBase.InitializeDescription("GMMA Indicator", "GMMA", "")
         ' The count of 12 sizes the display settings. Adding or removing a line needs a
         ' matching colour, style, label and Plot call.

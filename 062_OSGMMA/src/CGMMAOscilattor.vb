@@ -13,12 +13,12 @@ Public Class CGMMAOscilattor : Inherits CIndicatorBase
     Public Sub New()
 
         Dim aColor() As Drawing.Color = {Drawing.Color.Blue, Drawing.Color.Red}
-        Dim aeStyle() As enuLineStyle = {enuLineStyle.solid, enuLineStyle.solid}
+        Dim aeStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
         Dim asName(0) As String
         Dim aeType(0) As enuParamType
 
         asName(0) = "Period"
-        aeType(0) = enuParamType.PeriodSetting
+        aeType(0) = enuParamType.enuParamTypePeriod
         ' There is one period parameter with a default of 9, settable from 3 to 100.
         ' Optimisation tries 3, 6, 9, 12 and 15.
         Dim afDefault() As Single = {9}
@@ -29,7 +29,7 @@ Public Class CGMMAOscilattor : Inherits CIndicatorBase
         Dim afMin() As Single = {3}
         Dim afMax() As Single = {100}
 
-        MyBase.InitializeIndicator(enuIndicatorType.NewWindow)
+        MyBase.InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
         MyBase.InitializeDescription("GMMA Oscillator", "GMMAOsc", "")
         MyBase.InitializeDisplaySettings(2, Nothing, aColor, aeStyle, Nothing)
         MyBase.InitializeParameters(1, asName, aeType, afDefault)
@@ -50,9 +50,9 @@ Public Class CGMMAOscilattor : Inherits CIndicatorBase
 
         With oDP
             If indGMMAOscillator(oIndicators, 0, .NumRec, .ArrClose, afGMMAOsc) Then
-                ' CInt rounds the period to an Integer before use. The average runs over the
-                ' whole oscillator array, including the zero entries before record 60.
-                If oIndicators.indExpMovAvg(0, .NumRec, afGMMAOsc, CInt(mafParamValue(0)), afGMMAOscMA) Then
+                ' CInt rounds the period to an Integer before use. The average starts at record
+                ' 60, the oscillator's first value, so the zeros before it do not pull it to 0.
+                If oIndicators.indExpMovAvg(60, .NumRec - 60, afGMMAOsc, CInt(mafParamValue(0)), afGMMAOscMA) Then
                     oPlot.PlotFullIndicator(0, .NumRec - 1, afGMMAOsc, manLineColor(0), manLineStyle(0), manLineWidth(0), afGMMAOsc, afGMMAOsc)
                     oPlot.PlotFullIndicator(0, .NumRec - 1, afGMMAOscMA, manLineColor(1), manLineStyle(1), manLineWidth(1), afGMMAOsc, afGMMAOsc)
                     oPlot.PlotFullScaleAuto(afGMMAOsc, afGMMAOsc)

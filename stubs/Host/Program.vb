@@ -204,13 +204,13 @@ Public Module Program
     End Sub
 
     ''' <summary>
-    ''' Sets parameters by display name (any letter case) and asks the plug-in whether they are valid.
+    ''' Sets parameters by display name (any letter case; a name may hold "=", so the value follows the last one) and asks the plug-in whether they are valid.
     ''' </summary>
     Private Sub SetParameters(ByVal oPlottable As CPlottableBase, ByVal asParams() As String)
         Dim asNames() As String = Enumerable.Range(0, oPlottable.NumParameters).Select(Function(i) oPlottable.ParameterName(i)).ToArray()
 
         For Each sPair As String In asParams
-            Dim nEquals As Integer = sPair.IndexOf("="c)
+            Dim nEquals As Integer = sPair.LastIndexOf("="c)
             If nEquals <= 0 Then Throw New HostException("'" & sPair & "' is not name=value")
             Dim sName As String = sPair.Substring(0, nEquals).Trim()
             Dim sValue As String = sPair.Substring(nEquals + 1).Trim()
