@@ -1,5 +1,4 @@
 Imports EldeLin.CStopBase
-Imports EldeLin.INSStops
 Imports EldeLin.CStringParam
 Imports EldeLin.CSingleParam
 Imports EldeLin.CIntegerParam
@@ -62,8 +61,8 @@ Public Class CStopCTX1
         ReDim abOptParameter(-1)
 
         'Initialize properties
-        Call InitializeStop(False, True, enuPriceUnit.DollarPerContract, False, _
-            False, False, enuEntryCalcOptions.ExitAsNewPosition, False)
+        Call InitializeStop(False, True, enuPriceUnit.enuPriceUnitPoints, False, _
+            False, False, INSStops.enuEntryCalcOptions.enuEntry, False)
         Call InitializeDescription("CTX-1 Stop", "CTX-1 Stop", sSummary, "CTX-1")
         Call InitializeDisplaySettings(asDispLabels.Length, asDispLabels, _
             aclrLineColors, aeLineStyles, anLineSizes)
@@ -122,10 +121,10 @@ Public Class CStopCTX1
             For lBar = lEntryRec To tExitInfo.nExitBar
 
                 'We have a long position and RSI crosses above 70, exit on the close
-                If afRSI(lBar) > 100 - fZone And oDP.ArrDate()(lBar).Date <> Now.Date Or Now.TimeOfDay > New TimeSpan(15, 20, 0) Or Now.TimeOfDay < New TimeSpan(8, 30, 0) Then
+                If afRSI(lBar) > 100 - fZone And (oDP.ArrDate()(lBar).Date <> Now.Date Or Now.TimeOfDay > New TimeSpan(15, 20, 0) Or Now.TimeOfDay < New TimeSpan(8, 30, 0)) Then
 
                     tExitInfo.nExitBar = lBar
-                    tExitInfo.nSigExit = enuStops.CTX1_Exit
+                    tExitInfo.nSigExit = enuStops.enuStopUserDefined
                     Exit Sub
 
                 End If
@@ -135,10 +134,10 @@ Public Class CStopCTX1
             For lBar = lEntryRec To tExitInfo.nExitBar
 
                 'We have a short position and RSI crosses below 30, exit on the close
-                If afRSI(lBar) < fZone And oDP.ArrDate()(lBar).Date <> Now.Date Or Now.TimeOfDay > New TimeSpan(15, 20, 0) Or Now.TimeOfDay < New TimeSpan(8, 30, 0) Then
+                If afRSI(lBar) < fZone And (oDP.ArrDate()(lBar).Date <> Now.Date Or Now.TimeOfDay > New TimeSpan(15, 20, 0) Or Now.TimeOfDay < New TimeSpan(8, 30, 0)) Then
 
                     tExitInfo.nExitBar = lBar
-                    tExitInfo.nSigExit = enuStops.CTX1_Exit
+                    tExitInfo.nSigExit = enuStops.enuStopUserDefined
                     Exit Sub
 
                 End If

@@ -1,4 +1,3 @@
-Imports EldeLin.INSStops
 Imports EldeLin.CEnumParam
 Imports EldeLin.CSingleParam
 Imports EldeLin.CIntegerParam
@@ -66,7 +65,7 @@ Public Class CSystemCTX1
 
         ReDim abOptParameter(-1)
 
-        Call InitializeSystem(enuSystemClass.SignalSystem)
+        Call InitializeSystem(enuSystemClass.enuSystemClassOscillator)
         Call InitializeDescription("CTX-1", "CTX-1", sSummary)
         Call InitializeDisplaySettings(asDispLabels.Length, asDispLabels, _
             aclrLineColors, alLineStyles, anLineSizes)
@@ -159,7 +158,7 @@ Public Class CSystemCTX1
             oDP.ArrOpen, afHigh, _
             afLow, afClose, _
             nShortPeriod, 1, _
-            enuPriceUnit.Points, nBreakoutPeriod, True, False, _
+            enuPriceUnit.enuPriceUnitPoints, nBreakoutPeriod, True, False, _
             afGapCounter) Then Exit Sub
 
         If Not oIndicators.indWildersVolatility(lStartRec, lEndRec - lStartRec + 1, _
@@ -248,7 +247,7 @@ Public Class CSystemCTX1
                 ' 2-bar volatility under the high: with high 100 and volatility 8, the close must
                 ' be under 98.
                 If (afLow(lBar) < (afHighestHigh(lBar) - afVolatility1(lBar))) AndAlso (afTII(lBar) > 95) AndAlso afGapCounter(lBar) < 1 AndAlso afClose(lBar) < afHigh(lBar) - afVolatility2(lBar) * 0.25 Then
-                    oSignals.AddSignalToPlot(enuSignals.RangeBreakoutLongPlot, lBar, afDest(lBar), enuPCDChartZone.Top)
+                    oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lBar, afDest(lBar), enuPCDChartZone.enuChartZoneSystemPlot)
                 End If
             End If
         Next lBar

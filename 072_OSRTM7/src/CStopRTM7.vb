@@ -1,7 +1,6 @@
 Imports System.Drawing
 Imports EldeLin
 Imports EldeLin.enuPriceUnit
-Imports EldeLin.INSStops
 Imports EldeLin.INSStops.enuEntryCalcOptions
 Imports EldeLin.enuStops
 

@@ -30,7 +30,7 @@ Public Class CRS1IntelligentStop
         If lEntryRec <= 0 Then Exit Sub
         ' ATR units need a positive ATR period count in slot 3; otherwise the stop is left
         ' inactive.
-        If mafParamValue(3) <= 0 And mnUnit = enuPriceUnit.ATR Then Exit Sub
+        If mafParamValue(3) <= 0 And mnUnit = enuPriceUnit.enuPriceUnitATR Then Exit Sub
         tExitInfo.bActive = True
         ' An exit bar already set by the caller caps the scan, so this stop can only signal on or
         ' before it.
@@ -53,15 +53,15 @@ Public Class CRS1IntelligentStop
             For lRec = lEntryRec To lEnd
                 If bTriggerReached = False Then
                     Select Case mnEntryCalcOption
-                        Case INSStops.enuEntryCalcOptions.SignalBarAndStopOnStart
+                        Case INSStops.enuEntryCalcOptions.enuEntry
                             ' With this option the passed entry value is kept on the entry bar,
                             ' while a re-armed bar rebuilds the stops from its own close.
                             If lRec <> lEntryRec Then fEntryValue = oDP.Close(lRec)
-                        Case INSStops.enuEntryCalcOptions.Open
+                        Case INSStops.enuEntryCalcOptions.enuOpen
                             fEntryValue = oDP.Open(lRec)
-                        Case INSStops.enuEntryCalcOptions.Close
+                        Case INSStops.enuEntryCalcOptions.enuClose
                             fEntryValue = oDP.Close(lRec)
-                        Case INSStops.enuEntryCalcOptions.HighLow
+                        Case INSStops.enuEntryCalcOptions.enuHighLow
                             fEntryValue = oDP.Low(lRec)
                         Case Else
                             Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")
@@ -111,13 +111,13 @@ Public Class CRS1IntelligentStop
             For lRec = lEntryRec To lEnd
                 If bTriggerReached = False Then
                     Select Case mnEntryCalcOption
-                        Case INSStops.enuEntryCalcOptions.SignalBarAndStopOnStart
+                        Case INSStops.enuEntryCalcOptions.enuEntry
                             If lRec <> lEntryRec Then fEntryValue = oDP.Close(lRec)
-                        Case INSStops.enuEntryCalcOptions.Open
+                        Case INSStops.enuEntryCalcOptions.enuOpen
                             fEntryValue = oDP.Open(lRec)
-                        Case INSStops.enuEntryCalcOptions.Close
+                        Case INSStops.enuEntryCalcOptions.enuClose
                             fEntryValue = oDP.Close(lRec)
-                        Case INSStops.enuEntryCalcOptions.HighLow
+                        Case INSStops.enuEntryCalcOptions.enuHighLow
                             fEntryValue = oDP.High(lRec)
                         Case Else
                             Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")
@@ -163,15 +163,15 @@ Public Class CRS1IntelligentStop
     ''' </summary>
     Private Function GetStop(ByVal oDP As EldeLin.CNSDPBase, ByVal lEntryRec As Integer, ByVal fEntryValue As Single, ByVal fValue As Single) As Single
         Dim fStop As Single, fATR As Single
-        If mnUnit = enuPriceUnit.ATR Then
+        If mnUnit = enuPriceUnit.enuPriceUnitATR Then
             fATR = oDP.ATREx(lEntryRec - 1, CInt(mafParamValue(3)))
             ' An ATR that is non-positive or beyond ±1E38 falls back to 1% of the entry value,
             ' e.g. 1.00 on an entry of 100.
             If fATR > -1.0E+38 And fATR < 1.0E+38 And fATR > 0 Then fStop = fValue * fATR Else fStop = fEntryValue * 0.01F
-        ElseIf mnUnit = enuPriceUnit.Percent Then
+        ElseIf mnUnit = enuPriceUnit.enuPriceUnitPercent Then
             ' Percent of the entry value: 2 on an entry of 150 gives 3.
             fStop = fEntryValue * fValue / 100
-        ElseIf mnUnit = enuPriceUnit.Pip And oDP.SymbolType = enuSymbolType.Commodity Then
+        ElseIf mnUnit = enuPriceUnit.enuPriceUnitPip And oDP.SymbolType = enuSymbolType.enuSymbolTypeCommodity Then
             fStop = fValue * CSng(oDP.ProfitData.Pip)
         Else
             ' Points, and any other unit, use the parameter directly as a price distance.
@@ -212,7 +212,7 @@ Public Class CRS1IntelligentStop
         Dim fValue() As Single
         '-- Bomb out if there's no data.
         If oDP.NumRec <= 0 Then Exit Sub
-        If mafParamValue(3) <= 0 And mnUnit = enuPriceUnit.ATR Then Exit Sub
+        If mafParamValue(3) <= 0 And mnUnit = enuPriceUnit.enuPriceUnitATR Then Exit Sub
         If mbUseClosePrice = True Then
             afHigh = oDP.ArrClose
             afLow = oDP.ArrClose
@@ -236,13 +236,13 @@ Public Class CRS1IntelligentStop
                 For lRec = lEntryBar To lExitBar
                     If bTriggerReached = False Then
                         Select Case mnEntryCalcOption
-                            Case INSStops.enuEntryCalcOptions.SignalBarAndStopOnStart
+                            Case INSStops.enuEntryCalcOptions.enuEntry
                                 If lRec <> lEntryBar Then fEntryValue = oDP.Close(lRec)
-                            Case INSStops.enuEntryCalcOptions.Open
+                            Case INSStops.enuEntryCalcOptions.enuOpen
                                 fEntryValue = oDP.Open(lRec)
-                            Case INSStops.enuEntryCalcOptions.Close
+                            Case INSStops.enuEntryCalcOptions.enuClose
                                 fEntryValue = oDP.Close(lRec)
-                            Case INSStops.enuEntryCalcOptions.HighLow
+                            Case INSStops.enuEntryCalcOptions.enuHighLow
                                 fEntryValue = oDP.Low(lRec)
                             Case Else
                                 Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")
@@ -284,10 +284,10 @@ Public Class CRS1IntelligentStop
                             ' bar before drawing.
                             If lThresholdBar = 0 Then lThresholdBar = lExitBar
                             If bThresholdCrossed = True Then
-                                modStops.PlotPolyLine(lEndBar, lThresholdBar, fValue, enuLineStyle.Dotted, aafXCoord, aafYCoord, alUBound, anLineStyle, lLastPlotLine)
+                                modStops.PlotPolyLine(lEndBar, lThresholdBar, fValue, enuLineStyle.enuLineStyleDot, aafXCoord, aafYCoord, alUBound, anLineStyle, lLastPlotLine)
                             End If
                             If lThresholdBar > 0 Then
-                                modStops.PlotPolyLine(lThresholdBar, lRec, fValue, enuLineStyle.Solid, aafXCoord, aafYCoord, alUBound, anLineStyle, lLastPlotLine)
+                                modStops.PlotPolyLine(lThresholdBar, lRec, fValue, enuLineStyle.enuLineStyleSolid, aafXCoord, aafYCoord, alUBound, anLineStyle, lLastPlotLine)
                             End If
                             ' The fixed stop is drawn with display slot 2, from the armed bar to
                             ' the current bar.
@@ -299,13 +299,13 @@ Public Class CRS1IntelligentStop
                 For lRec = lEntryBar To lExitBar
                     If bTriggerReached = False Then
                         Select Case mnEntryCalcOption
-                            Case INSStops.enuEntryCalcOptions.SignalBarAndStopOnStart
+                            Case INSStops.enuEntryCalcOptions.enuEntry
                                 If lRec <> lEntryBar Then fEntryValue = oDP.Close(lRec)
-                            Case INSStops.enuEntryCalcOptions.Open
+                            Case INSStops.enuEntryCalcOptions.enuOpen
                                 fEntryValue = oDP.Open(lRec)
-                            Case INSStops.enuEntryCalcOptions.Close
+                            Case INSStops.enuEntryCalcOptions.enuClose
                                 fEntryValue = oDP.Close(lRec)
-                            Case INSStops.enuEntryCalcOptions.HighLow
+                            Case INSStops.enuEntryCalcOptions.enuHighLow
                                 fEntryValue = oDP.High(lRec)
                             Case Else
                                 Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")
@@ -336,10 +336,10 @@ Public Class CRS1IntelligentStop
                             End If
                             If lThresholdBar = 0 Then lThresholdBar = lExitBar
                             If bThresholdCrossed = True Then
-                                modStops.PlotPolyLine(lEndBar, lThresholdBar, fValue, enuLineStyle.Dotted, aafXCoord, aafYCoord, alUBound, anLineStyle, lLastPlotLine)
+                                modStops.PlotPolyLine(lEndBar, lThresholdBar, fValue, enuLineStyle.enuLineStyleDot, aafXCoord, aafYCoord, alUBound, anLineStyle, lLastPlotLine)
                             End If
                             If lThresholdBar > 0 Then
-                                modStops.PlotPolyLine(lThresholdBar, lRec, fValue, enuLineStyle.Solid, aafXCoord, aafYCoord, alUBound, anLineStyle, lLastPlotLine)
+                                modStops.PlotPolyLine(lThresholdBar, lRec, fValue, enuLineStyle.enuLineStyleSolid, aafXCoord, aafYCoord, alUBound, anLineStyle, lLastPlotLine)
                             End If
                             oPlot.PlotPriceLine(lEndBar, fFixedStop, lRec, fFixedStop, manLineColor(2), manLineStyle(2), manLineWidth(2))
                         End If
@@ -362,13 +362,13 @@ Public Class CRS1IntelligentStop
     Public Overrides ReadOnly Property Summary() As String
         Get
             Select Case mnUnit
-                Case enuPriceUnit.Points
+                Case enuPriceUnit.enuPriceUnitPoints
                     Return "RS1I Stop with a threshold of " & mafParamValue(0).ToString & " points, a Trailing stop of " & mafParamValue(1).ToString & " points, and a Fixed stop of " & mafParamValue(2).ToString & " points."
-                Case enuPriceUnit.Percent
+                Case enuPriceUnit.enuPriceUnitPercent
                     Return "RS1I Stop with a threshold of " & mafParamValue(0).ToString & " percent, a Trailing  stop of " & mafParamValue(1).ToString & " percent, and a Fixed stop of " & mafParamValue(2).ToString & " percent."
-                Case enuPriceUnit.ATR
+                Case enuPriceUnit.enuPriceUnitATR
                     Return "RS1I Stop with a threshold of " & mafParamValue(0).ToString & " ATR, a Trailing stop of " & mafParamValue(1).ToString & " ATR,  and a Fixed stop of " & mafParamValue(2).ToString & " ATR."
-                Case enuPriceUnit.Pip
+                Case enuPriceUnit.enuPriceUnitPip
                     Return "RS1I Stop with a threshold of " & mafParamValue(0).ToString & " ATR, a Trailing stop of " & mafParamValue(1).ToString & " PIP,  and a Fixed stop of " & mafParamValue(2).ToString & " PIP."
                 Case Else
                     Debug.Assert(False, "")
@@ -382,7 +382,7 @@ Public Class CRS1IntelligentStop
         ' Label order must match the slots used by CalculateExit and GetStop: 0 threshold, 1
         ' trailing, 2 fixed, 3 ATR periods.
         Dim asLineLabels() As String = {"Threshold", "Trailing Cushion", "FL Cushion", "ATR Periods"}
-        Dim anParamTypes() As enuParamType = {enuParamType.Percent, enuParamType.Percent, enuParamType.Percent, enuParamType.Int}
+        Dim anParamTypes() As enuParamType = {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger}
         ' Defaults give a threshold of 2, a trailing cushion of 1, a fixed cushion of 4 and 14 ATR
         ' periods.
         Dim afValues() As Single = {2, 1, 4, 14}
@@ -396,10 +396,10 @@ Public Class CRS1IntelligentStop
         ' Three display lines. Plot draws the fixed stop with slot 2, whose default is red and
         ' solid.
         Dim alDefaultLineColors() As System.Drawing.Color = {Color.Purple, Color.DarkGray, Color.Red}
-        Dim anDefaultLineStyle() As enuLineStyle = {enuLineStyle.Solid, enuLineStyle.Dotted, enuLineStyle.Solid}
+        Dim anDefaultLineStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleDot, enuLineStyle.enuLineStyleSolid}
 
         '-- Initialize object based on values above.
-        MyBase.InitializeStop(True, True, EldeLin.enuPriceUnit.ATR, True, False, False, 2, False)
+        MyBase.InitializeStop(True, True, EldeLin.enuPriceUnit.enuPriceUnitATR, True, False, False, 2, False)
         MyBase.InitializeDescription("RS1 Intelligent Stop", "RS1I Stop", sDesc, "RS1I")
         MyBase.InitializeDisplaySettings(3, Nothing, alDefaultLineColors, anDefaultLineStyle, Nothing)
         MyBase.InitializeParameters(4, asLineLabels, anParamTypes, afValues)

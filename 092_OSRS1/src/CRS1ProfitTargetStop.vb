@@ -59,7 +59,7 @@ Public Class CRS1ProfitTargetStop
     ''' </summary>
     Private Shared Sub GetMovingAvg(ByVal oDP As EldeLin.CNSDPBase, ByVal nParam As Integer, ByRef afMovAvg() As Single)
         Dim objCalculations As CCalculationsBase
-        objCalculations = CType(oDP, EldeLin.COTDPBase).GetDPCalculation(enuDPCalculationType.idpEMA, enuTerm.Medium, New Single() {nParam, 4})
+        objCalculations = CType(oDP, EldeLin.COTDPBase).GetDPCalculation(enuDPCalculationType.enuDPCalculationTypeSimpleMovAvg, enuTerm.enuTermMedium, New Single() {nParam, 4})
         afMovAvg = objCalculations.ArraySingleData(0)
     End Sub
 #End Region
@@ -106,7 +106,7 @@ Public Class CRS1ProfitTargetStop
         ReDim asLineLabels(0)
         asLineLabels(0) = "Periods"
         ReDim anParamTypes(0)
-        anParamTypes(0) = enuParamType.Int
+        anParamTypes(0) = enuParamType.enuParamTypeInteger
         ReDim afValues(0)
         ' Default EMA period is 5, limited to 2..34 for display and 2..100 in steps of 4 for
         ' optimisation.
@@ -125,7 +125,7 @@ Public Class CRS1ProfitTargetStop
         abUseParam(0) = False
         ReDim abDefaultUseParam(0)
         abDefaultUseParam(0) = False
-        InitializeStop(False, True, enuPriceUnit.ATR, False, False, False, 2, False)
+        InitializeStop(False, True, enuPriceUnit.enuPriceUnitATR, False, False, False, 2, False)
         InitializeDescription("RS1 Profit Target Stop", "RS1PT Stop", sDesc, "RS1PT")
         ' Zero display lines, since Plot draws nothing.
         InitializeDisplaySettings(asDisplayLabels.Length, asDisplayLabels, alDefaultLineColors, anDefaultLineStyle, anDefaultLineWidth)

@@ -29,7 +29,7 @@ Public NotInheritable Class CRS1SmoothStrength
         MyBase.New()
 
 
-        Call InitializeIndicator(enuIndicatorType.itOscillator)
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeOscillator)
 
         Call InitializeDescription("RS1 Smooth Strength", "RSS", "")
 
@@ -37,14 +37,14 @@ Public NotInheritable Class CRS1SmoothStrength
         'display settings
         Dim asPlot() As String = New String() {"Indicator"}
         Dim anPlotColor() As System.Drawing.Color = New System.Drawing.Color() {System.Drawing.Color.Orange}
-        Dim anPlotStyle() As enuLineStyle = New enuLineStyle() {enuLineStyle.ls_Line}
+        Dim anPlotStyle() As enuLineStyle = New enuLineStyle() {enuLineStyle.enuLineStyleSolid}
 
         Call InitializeDisplaySettings(anPlotColor.Length, asPlot, anPlotColor, anPlotStyle, Nothing)
 
 
         'parameter settings
         Dim asParamNames() As String = New String() {"Periods", "Smoothing Periods", "Units", "Reference Symbol"}
-        Dim anParamTypes() As enuParamType = New enuParamType() {enuParamType.ptNumber, enuParamType.ptNumber, enuParamType.ptList, enuParamType.ptString}
+        Dim anParamTypes() As enuParamType = New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeString}
         ' Defaults: 20 periods, 10 smoothing periods, unit 2, and a symbol slot whose text comes
         ' from the string settings below.
         Dim afParam() As Single = New Single() {20, 10, 2, 0}
@@ -147,7 +147,7 @@ Public NotInheritable Class CRS1SmoothStrength
         Dim oNSDP As CNSDPBase = oDP
         ' The reference series is requested with this chart's periodicity and compression so its
         ' bars line up with the chart's bars.
-        Dim oDPEx As CNSDPBase = oNSDP.GetDPEx(sSymbol, "US", "", enuSymbolType.stStock, oDP.Periodicity, oDP.Compression)
+        Dim oDPEx As CNSDPBase = oNSDP.GetDPEx(sSymbol, "US", "", enuSymbolType.enuSymbolTypeStock, oDP.Periodicity, oDP.Compression)
 
         If IsNothing(oDPEx) Then Return False
         If oDPEx.NumRec <= 0 Then Return False

@@ -12,7 +12,7 @@ Public Class CRS1System
         Call MyBase.New()
 
 
-        Call InitializeSystem(enuSystemClass.sysTrading)
+        Call InitializeSystem(enuSystemClass.enuSystemClassTrend)
 
 
         '--- PC user-defined code here
@@ -85,10 +85,10 @@ Public Class CRS1System
         For i = Math.Max(nValidBegin, 1) To nEndRec
             'long signals
             If afIndicator(i) > 80 And afIndicator(i) >= afIndicator(i - 1) Then
-                Call oSignals.AddSignal(enuSignals.CoverShort, i)
+                Call oSignals.AddSignal(enuSignals.enuSignalsExit, i)
                 'short signals
             ElseIf afIndicator(i) < 20 And afIndicator(i) <= afIndicator(i - 1) Then
-                Call oSignals.AddSignal(enuSignals.Short, i)
+                Call oSignals.AddSignal(enuSignals.enuSignalsShort, i)
             End If
         Next i
 

@@ -21,7 +21,7 @@ Module modStops
     ''' </summary>
     Public Sub PlotPriceZigZag(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotBase, ByVal nTerm As enuTerm, ByVal fParam As Single, ByVal lStartRecord As Integer, ByVal lEndRecord As Integer, ByVal lLineColor As Integer, ByVal nLineStyle As enuLineStyle, ByVal nLineWidth As Short)
         Dim afParam() As Single = {fParam}
-        Dim oDPCalc As CCalculationsBase = CType(oDP, COTDPBase).GetDPCalculation(enuDPCalculationType.ZIGZAG, nTerm, afParam)
+        Dim oDPCalc As CCalculationsBase = CType(oDP, COTDPBase).GetDPCalculation(enuDPCalculationType.enuDPCalculationTypePivotPoints, nTerm, afParam)
         Dim anPSHigh() As Integer = oDPCalc.ArrayIntegerData(0)
         Dim anPSLow() As Integer = oDPCalc.ArrayIntegerData(1)
         ' The point buffer is sized from the longer pivot array. A pivot index is taken only when
@@ -218,7 +218,7 @@ Module modStops
     ''' </summary>
     Public Function GetContingencyLevel(ByVal nEntryRec As Integer, ByVal bLong As Boolean, ByVal nUnit As enuPriceUnit, ByVal fLevel As Single, ByVal fEntryValue As Single, ByVal nATRPeriods As Integer, ByVal bLossStop As Boolean, ByVal oDP As CNSDPBase) As Single
         Dim fDistance As Single
-        If nUnit = enuPriceUnit.ATR Then
+        If nUnit = enuPriceUnit.enuPriceUnitATR Then
             ' ATR comes from the record before entry. If it is not a finite positive value, 1% of
             ' entry is used instead. Example: entry 100, ATR 2 and fLevel 1.5 give a distance of
             ' 3. That puts a long stop at 97 and a long target at 103, before rounding.
@@ -228,11 +228,11 @@ Module modStops
             Else
                 fDistance = fEntryValue * 0.01F
             End If
-        ElseIf nUnit = enuPriceUnit.PERCENT Then
+        ElseIf nUnit = enuPriceUnit.enuPriceUnitPercent Then
             ' Example: entry 50 and fLevel 2 give a distance of 1.
             fDistance = fEntryValue * fLevel / 100
-        ElseIf (nUnit = enuPriceUnit.PIPS) AndAlso _
-         (oDP.SymbolType = enuSymbolType.CURRENCY) Then
+        ElseIf (nUnit = enuPriceUnit.enuPriceUnitPip) AndAlso _
+         (oDP.SymbolType = enuSymbolType.enuSymbolTypeForex) Then
             fDistance = fEntryValue * CSng(oDP.ProfitData.Pip)
         Else
             ' Any other unit, including pips on a non-currency symbol, treats fLevel as a plain
