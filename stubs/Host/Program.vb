@@ -179,7 +179,7 @@ Public Module Program
             tExit.nExitBar = oDP.NumRec - 1
             oStop.CalculateExit(bLong, oDP, oIndicators, nEntry, oDP.Close(nEntry), oStop.UseClosePrice, anLongAdvisor, anShortAdvisor, tExit)
 
-            oSignals.AddSignal(If(bLong, enuSignals.enuSignalsLong, enuSignals.enuSignalsShort), nEntry)
+            oSignals.AddSignal(If(bLong, enuSignals.enuSignalsLong, enuSignals.enuSignalsShort), oDP.Close(nEntry), nEntry)
             Console.Write("  {0,-5} entry {1:yyyy-MM-dd} (rec {2}) at {3}: ", If(bLong, "long", "short"), oDP.Date(nEntry), nEntry, Num(oDP.Close(nEntry)))
             If tExit.nSigExit = 0 Then
                 Console.WriteLine("no exit up to the last bar, level {0}", Num(tExit.fCurrentLossLevel))
