@@ -16,13 +16,13 @@ Public Class CRMStop
     Public Overrides ReadOnly Property Summary() As String
         Get
             Select Case mnUnit
-                Case enuPriceUnit.ATR
+                Case enuPriceUnit.enuPriceUnitATR
                     Return "Relative Minimum Stop with a look back of " & Format(mafParamValue(c_nPeriods)) & " periods, and a cushion of " & mafParamValue(c_nCushion).ToString & " ATR."
-                Case enuPriceUnit.Percent
+                Case enuPriceUnit.enuPriceUnitPercent
                     Return "Relative Minimum Stop with a look back of " & Format(mafParamValue(c_nPeriods)) & " periods, and a cushion of " & mafParamValue(c_nCushion).ToString & " percent."
-                Case enuPriceUnit.PIP
+                Case enuPriceUnit.enuPriceUnitPip
                     Return "Relative Minimum Stop with a look back of " & Format(mafParamValue(c_nPeriods)) & " periods, and a cushion of " & mafParamValue(c_nCushion).ToString & " PIP."
-                Case enuPriceUnit.Value
+                Case enuPriceUnit.enuPriceUnitPoints
                     Return "Relative Minimum Stop with a look back of " & Format(mafParamValue(c_nPeriods)) & " periods, and a cushion of " & mafParamValue(c_nCushion).ToString & " points."
                 Case Else
                     Debug.Assert(False)
@@ -41,14 +41,14 @@ Public Class CRMStop
                                      " of periods back."
 
         ' Stop Name and base parameter type initialization
-        InitializeStop(False, True, enuPriceUnit.Value, True, True, False, INSStops.enuEntryCalcOptions.Price, False)
+        InitializeStop(False, True, enuPriceUnit.enuPriceUnitPoints, True, True, False, INSStops.enuEntryCalcOptions.enuEntry, False)
         ' Signal Name and chart indicator type initialization
         InitializeDescription("Relative Minimum Stop", "Relative Minimum Stop", sDescription, "RM")
 
         ' possible line color initialization
         Dim anColor() As System.Drawing.Color = {System.Drawing.Color.Red, System.Drawing.Color.DarkGray}
         ' possible line style initialization
-        Dim anStyle() As enuLineStyle = {enuLineStyle.Solid, enuLineStyle.Dotted}
+        Dim anStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleDot}
 
         ' Signal Plotting initialization
         InitializeDisplaySettings(2, Nothing, anColor, anStyle, Nothing)
@@ -61,17 +61,17 @@ Public Class CRMStop
 
         ' Number of periods
         asParamName(c_nPeriods) = "Periods"
-        aenuParamType(c_nPeriods) = enuParamType.Integer
+        aenuParamType(c_nPeriods) = enuParamType.enuParamTypeInteger
         afParamDefault(c_nPeriods) = 7
 
         ' Cushion off the minimum currency value
         asParamName(c_nCushion) = "Cushion"
         ' No default is set, so the cushion starts at 0.
-        aenuParamType(c_nCushion) = enuParamType.Price
+        aenuParamType(c_nCushion) = enuParamType.enuParamTypeFloat
 
         ' Number of bars ATR
         asParamName(c_nATRBars) = "ATR Periods"
-        aenuParamType(c_nATRBars) = enuParamType.Integer
+        aenuParamType(c_nATRBars) = enuParamType.enuParamTypeInteger
         afParamDefault(c_nATRBars) = 14
 
         ' Parameter types initialization
@@ -120,20 +120,20 @@ Public Class CRMStop
 
         ' The ATR unit needs a positive ATR period count; without one, tExitInfo is left
         ' untouched.
-        If mafParamValue(c_nATRBars) <= 0 And mnUnit = enuPriceUnit.ATR Then
+        If mafParamValue(c_nATRBars) <= 0 And mnUnit = enuPriceUnit.enuPriceUnitATR Then
             Exit Sub
         End If
 
         ' The previous-bar options read record lEntryRec - 1, which the guard above keeps at 0 or
         ' more.
         Select Case mnEntryCalcOption
-            Case INSStops.enuEntryCalcOptions.Price
+            Case INSStops.enuEntryCalcOptions.enuEntry
                 ' Do nothing, fEntryValue has already been set by the calling program
-            Case INSStops.enuEntryCalcOptions.OpenPrice
+            Case INSStops.enuEntryCalcOptions.enuOpen
                 fEntryValue = oDP.Open(lEntryRec)
-            Case INSStops.enuEntryCalcOptions.PrevClosePrice
+            Case INSStops.enuEntryCalcOptions.enuClose
                 fEntryValue = oDP.Close(lEntryRec - 1)
-            Case INSStops.enuEntryCalcOptions.PrevExtremePrice
+            Case INSStops.enuEntryCalcOptions.enuHighLow
                 If bLong Then
                     fEntryValue = oDP.Low(lEntryRec - 1)
                 Else
@@ -186,7 +186,7 @@ Public Class CRMStop
 
                     ' Touching the level counts as an exit, and the first such bar ends the scan.
                     tExitInfo.nExitBar = lRec
-                    tExitInfo.nSigExit = enuStops.m_csFixedStop
+                    tExitInfo.nSigExit = enuStops.enuStopFixedLoss
                     Exit For
 
                 End If
@@ -207,7 +207,7 @@ Public Class CRMStop
                 If farrHigh(lRec) >= tExitInfo.fCurrentLossLevel Then
 
                     tExitInfo.nExitBar = lRec
-                    tExitInfo.nSigExit = enuStops.m_csFixedStop
+                    tExitInfo.nSigExit = enuStops.enuStopFixedLoss
                     Exit For
 
                 End If
@@ -238,7 +238,7 @@ Public Class CRMStop
                                                afX, afY, anStyleIndex, anNumPoints)
 
         ' Call the library's function to plot the lines on the data panel provided
-        modStopsUtils.PlotPriceMultiLine(oPlot, 0, oDP.NumRec - 1, afX, afY, anNumPoints, anStyleIndex, nLines, _
+        modStops.PlotPriceMultiLine(oPlot, 0, oDP.NumRec - 1, afX, afY, anNumPoints, anStyleIndex, nLines, _
                                         manLineColor, manLineStyle, manLineWidth)
 
     End Sub
@@ -276,7 +276,7 @@ Public Class CRMStop
             Return 0
         End If
 
-        If mafParamValue(c_nATRBars) <= 0 And mnUnit = enuPriceUnit.ATR Then
+        If mafParamValue(c_nATRBars) <= 0 And mnUnit = enuPriceUnit.enuPriceUnitATR Then
             Return 0
         End If
 
@@ -289,13 +289,13 @@ Public Class CRMStop
         Do While bMoreData And lEntryRec > 0
 
             Select Case mnEntryCalcOption
-                Case INSStops.enuEntryCalcOptions.Price
+                Case INSStops.enuEntryCalcOptions.enuEntry
                     ' Do nothing, fEntryValue has already been set by the calling program
-                Case INSStops.enuEntryCalcOptions.OpenPrice
+                Case INSStops.enuEntryCalcOptions.enuOpen
                     fEntryValue = oDP.Open(lEntryRec)
-                Case INSStops.enuEntryCalcOptions.PrevClosePrice
+                Case INSStops.enuEntryCalcOptions.enuClose
                     fEntryValue = oDP.Close(lEntryRec - 1)
-                Case INSStops.enuEntryCalcOptions.PrevExtremePrice
+                Case INSStops.enuEntryCalcOptions.enuHighLow
                     If bLong Then
                         fEntryValue = oDP.Low(lEntryRec - 1)
                     Else
@@ -322,7 +322,7 @@ Public Class CRMStop
                 If fOldStopLevel <> fStopLevel Then
                     ' GetPlotInfo is the function's own result. It starts at 0 and serves as the
                     ' running line count for every PlotLine call.
-                    modStopsUtils.PlotLine(lStartRec, fOldStopLevel, lEndRec, fOldStopLevel, _
+                    modStops.PlotLine(lStartRec, fOldStopLevel, lEndRec, fOldStopLevel, _
                                           0, _
                                           afX, afY, anNumPoints, anStyleIndex, GetPlotInfo)
 
@@ -331,7 +331,7 @@ Public Class CRMStop
 
                         ' Vertical step at the change bar, and the next horizontal stretch starts
                         ' here.
-                        modStopsUtils.PlotLine(lEndRec, fOldStopLevel, lEndRec, fStopLevel, _
+                        modStops.PlotLine(lEndRec, fOldStopLevel, lEndRec, fStopLevel, _
                                               1, _
                                               afX, afY, anNumPoints, anStyleIndex, GetPlotInfo)
 
@@ -350,7 +350,7 @@ Public Class CRMStop
 
             ' Make sure we plot the last horizontal line always
             If fOldStopLevel = fStopLevel Then
-                modStopsUtils.PlotLine(lStartRec, fStopLevel, lEndOfTrade, fStopLevel, _
+                modStops.PlotLine(lStartRec, fStopLevel, lEndOfTrade, fStopLevel, _
                                       0, _
                                       afX, afY, anNumPoints, anStyleIndex, GetPlotInfo)
             End If
@@ -388,20 +388,20 @@ Public Class CRMStop
         End If
 
         ' Same ATR-period guard as in CalculateExit.
-        If mafParamValue(c_nATRBars) <= 0 And mnUnit = enuPriceUnit.ATR Then
+        If mafParamValue(c_nATRBars) <= 0 And mnUnit = enuPriceUnit.enuPriceUnitATR Then
             Exit Sub
         End If
 
         ' Same entry value override as in CalculateExit. The percent conversion below divides by
         ' this value.
         Select Case mnEntryCalcOption
-            Case INSStops.enuEntryCalcOptions.Price
+            Case INSStops.enuEntryCalcOptions.enuEntry
                 ' Do nothing, fEntryValue has already been set by the calling program
-            Case INSStops.enuEntryCalcOptions.OpenPrice
+            Case INSStops.enuEntryCalcOptions.enuOpen
                 fEntryValue = oDP.Open(lEntryRec)
-            Case INSStops.enuEntryCalcOptions.PrevClosePrice
+            Case INSStops.enuEntryCalcOptions.enuClose
                 fEntryValue = oDP.Close(lEntryRec - 1)
-            Case INSStops.enuEntryCalcOptions.PrevExtremePrice
+            Case INSStops.enuEntryCalcOptions.enuHighLow
                 If bLong Then
                     fEntryValue = oDP.Low(lEntryRec - 1)
                 Else
@@ -426,7 +426,7 @@ Public Class CRMStop
         ' long gives a negative cushion, which nothing clamps. A zero entry value in percent
         ' yields infinity or NaN rather than an exception. Non-Forex symbols with the PIP unit
         ' fall through to points, as in GetStop.
-        If mnUnit = enuPriceUnit.ATR Then
+        If mnUnit = enuPriceUnit.enuPriceUnitATR Then
 
             ' Calculate the correspondign cushion parameter
             fATREx = oDP.ATREx(lEntryRec - 1, CInt(mafParamValue(c_nATRBars)))
@@ -435,12 +435,12 @@ Public Class CRMStop
                 mafParamValue(c_nCushion) = fDiff / fATREx
             End If
 
-        ElseIf mnUnit = enuPriceUnit.Percent Then
+        ElseIf mnUnit = enuPriceUnit.enuPriceUnitPercent Then
 
             ' In this case the parameter is the percentage cushion
             mafParamValue(c_nCushion) = 100 * fDiff / fEntryValue
 
-        ElseIf mnUnit = enuPriceUnit.PIP And oDP.SymbolType = enuSymbolType.Forex Then
+        ElseIf mnUnit = enuPriceUnit.enuPriceUnitPip And oDP.SymbolType = enuSymbolType.enuSymbolTypeForex Then
 
             ' In this case the parameter is the pip amount
             mafParamValue(c_nCushion) = fDiff / CSng(oDP.ProfitData.Pip)
@@ -552,7 +552,7 @@ Public Class CRMStop
         Next
 
         ' If using ATR multiplied it by the current ATR
-        If mnUnit = enuPriceUnit.ATR Then
+        If mnUnit = enuPriceUnit.enuPriceUnitATR Then
             ' ATR is read at the bar before lEntryRec. An ATR outside plus or minus 1e38, or not
             ' above zero, falls back to 1 percent of the entry value; entry 50 gives a cushion of
             ' 0.5.
@@ -562,10 +562,10 @@ Public Class CRMStop
             Else
                 fCushion = fEntryValue * 0.01F
             End If
-        ElseIf mnUnit = enuPriceUnit.Percent Then
+        ElseIf mnUnit = enuPriceUnit.enuPriceUnitPercent Then
             ' Entry 200 with a cushion of 1.5 gives 3.
             fCushion = fEntryValue * mafParamValue(c_nCushion) / 100.0F
-        ElseIf mnUnit = enuPriceUnit.PIP And oDP.SymbolType = enuSymbolType.Forex Then
+        ElseIf mnUnit = enuPriceUnit.enuPriceUnitPip And oDP.SymbolType = enuSymbolType.enuSymbolTypeForex Then
             ' Pips apply only to Forex symbols, and any other symbol takes the cushion as points.
             fCushion = mafParamValue(c_nCushion) * CType(oDP.ProfitData.Pip, Single)
         Else

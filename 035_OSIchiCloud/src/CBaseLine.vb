@@ -11,14 +11,14 @@ Public Class CBaseLine
     Public Sub New()
         Dim sDescription As String = "Ichi Base Line"
         Dim asPlotDataSeries() As String = {"Base Line"}
-        Dim anPlotType() As enuLineStyle = {enuLineStyle.enuLSLine}
+        Dim anPlotType() As enuLineStyle = {enuLineStyle.enuLineStyleSolid}
         Dim anPlotWidth() As Short = {1}
         Dim acSeriesColor() As Color = {Color.DarkRed}
 
         Dim asInpName() As String = {"Periods"}
         ' Index 0 is the only parameter, and ParameterValue(0) reads it as Periods.
         Dim afInpDefault() As Single = {26}
-        Dim anInpType() As enuParamType = {enuParamType.enuNTInt}
+        Dim anInpType() As enuParamType = {enuParamType.enuParamTypeInteger}
 
         ' Used for Optimization
         Dim afMinimum() As Single = {2}
@@ -28,7 +28,7 @@ Public Class CBaseLine
         Dim afStep() As Single = {1}
         Dim abSelected() As Boolean = {False}
 
-        Call InitializeIndicator(enuIndicatorType.enuFullMidLines)
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
 
         Call InitializeDescription("Ichi Base Line", "IBL", sDescription)
 

@@ -11,13 +11,13 @@ Public Class CConversionLine
     Public Sub New()
         Dim sDescription As String = "Ichi Conversion Line"
         Dim asPlotDataSeries() As String = {"Conversion Line"}
-        Dim anPlotType() As enuLineStyle = {enuLineStyle.enuLSLine}
+        Dim anPlotType() As enuLineStyle = {enuLineStyle.enuLineStyleSolid}
         Dim anPlotWidth() As Short = {1}
         Dim acSeriesColor() As Color = {Color.Blue}
 
         Dim asInpName() As String = {"Periods"}
         Dim afInpDefault() As Single = {9}
-        Dim anInpType() As enuParamType = {enuParamType.enuNTInt}
+        Dim anInpType() As enuParamType = {enuParamType.enuParamTypeInteger}
 
         ' Used for Optimization
         Dim afMinimum() As Single = {2}
@@ -27,7 +27,7 @@ Public Class CConversionLine
         Dim afStep() As Single = {1}
         Dim abSelected() As Boolean = {False}
 
-        Call InitializeIndicator(enuIndicatorType.enuFullMidLines)
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
 
         Call InitializeDescription("Ichi Conversion Line", "ICL", sDescription)
 

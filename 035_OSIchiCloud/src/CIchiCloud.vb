@@ -10,8 +10,8 @@ Public Class CIchiCloud
     Public Sub New()
         Dim sDescription As String = "Ichi Cloud"
         Dim asPlotDataSeries() As String = {"Leading Span A", "Leading Span B", "Light Cloud", "Dark Cloud"}
-        Dim anPlotType() As enuLineStyle = {enuLineStyle.enuLSLine, enuLineStyle.enuLSLine, _
-                                            enuLineStyle.enuLSLine, enuLineStyle.enuLSLine}
+        Dim anPlotType() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, _
+                                            enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
         Dim anPlotWidth() As Short = {1, 1, 1, 1}
         Dim acSeriesColor() As Color = {Color.Green, Color.Red, Color.LightGreen, Color.PaleVioletRed}
 
@@ -19,7 +19,7 @@ Public Class CIchiCloud
         ' Defaults by index: 0 is conversion periods, 1 is base periods, 2 is Span B periods, and
         ' 3 is lead shift.
         Dim afInpDefault() As Single = {9, 26, 52, 26}
-        Dim anInpType() As enuParamType = {enuParamType.enuNTInt, enuParamType.enuNTInt, enuParamType.enuNTInt, enuParamType.enuNTInt}
+        Dim anInpType() As enuParamType = {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}
 
         ' Used for Optimization
         Dim afMinimum() As Single = {1, 2, 2, 0}
@@ -31,7 +31,7 @@ Public Class CIchiCloud
 
         Call MakeCloud()
 
-        Call InitializeIndicator(enuIndicatorType.enuFullMidLines)
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
 
         Call InitializeDescription("Ichi Cloud", "IC", sDescription)
 

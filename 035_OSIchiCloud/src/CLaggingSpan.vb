@@ -10,13 +10,13 @@ Public Class CLaggingSpan
     Public Sub New()
         Dim sDescription As String = "Ichi Lagging Span"
         Dim asPlotDataSeries() As String = {"Lagging Span"}
-        Dim anPlotType() As enuLineStyle = {enuLineStyle.enuLSLine}
+        Dim anPlotType() As enuLineStyle = {enuLineStyle.enuLineStyleSolid}
         Dim anPlotWidth() As Short = {1}
         Dim acSeriesColor() As Color = {Color.Black}
 
         Dim asInpName() As String = {"Lag"}
         Dim afInpDefault() As Single = {26}
-        Dim anInpType() As enuParamType = {enuParamType.enuNTInt}
+        Dim anInpType() As enuParamType = {enuParamType.enuParamTypeInteger}
 
         ' Used for Optimization
         Dim afMinimum() As Single = {0}
@@ -26,7 +26,7 @@ Public Class CLaggingSpan
         Dim afStep() As Single = {1}
         Dim abSelected() As Boolean = {False}
 
-        Call InitializeIndicator(enuIndicatorType.enuFullMidLines)
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
 
         Call InitializeDescription("Ichi Lagging Span", "ILS", sDescription)
 

@@ -37,10 +37,10 @@ Public Class CSystemCouldBounce: Inherits EldeLin.CSystemBase
         idColors(1) = Color.PaleVioletRed
         idColors(2) = Color.Green
         idColors(3) = Color.Red
-        lpStyles(0) = enuLineStyle.Solid
-        lpStyles(1) = enuLineStyle.Solid
-        lpStyles(2) = enuLineStyle.Solid
-        lpStyles(3) = enuLineStyle.Solid
+        lpStyles(0) = enuLineStyle.enuLineStyleSolid
+        lpStyles(1) = enuLineStyle.enuLineStyleSolid
+        lpStyles(2) = enuLineStyle.enuLineStyleSolid
+        lpStyles(3) = enuLineStyle.enuLineStyleSolid
         iWidths(0) = 1
         iWidths(1) = 1
         iWidths(2) = 1
@@ -53,12 +53,12 @@ Public Class CSystemCouldBounce: Inherits EldeLin.CSystemBase
         sParams(3) = "Lead Shift"
         sParams(4) = "Buffer Size"
         sParams(5) = "Bounce Periods"
-        pTypes(0) = enuParamType.OptimizePeriod
-        pTypes(1) = enuParamType.OptimizePeriod
-        pTypes(2) = enuParamType.OptimizePeriod
-        pTypes(3) = enuParamType.OptimizePeriod
-        pTypes(4) = enuParamType.OptimizeSingle
-        pTypes(5) = enuParamType.OptimizePeriod
+        pTypes(0) = enuParamType.enuParamTypePeriod
+        pTypes(1) = enuParamType.enuParamTypePeriod
+        pTypes(2) = enuParamType.enuParamTypePeriod
+        pTypes(3) = enuParamType.enuParamTypePeriod
+        pTypes(4) = enuParamType.enuParamTypeFloat
+        pTypes(5) = enuParamType.enuParamTypePeriod
         
         pDefault(0) = 9
         pDefault(1) = 26
@@ -90,7 +90,7 @@ Public Class CSystemCouldBounce: Inherits EldeLin.CSystemBase
         pUseOpt(3) = False
         pUseOpt(4) = False
         pUseOpt(5) = False
-        Initializesystem (EldeLin.enuSystemClass.Filter)
+        Initializesystem (EldeLin.enuSystemClass.enuSystemClassTrend)
         InitializeDescription ("ICM - Cloud Bounce", "IC-B", sDescription)
         InitializeDisplaySettings (sP.Length, sP, idColors, lpStyles, iWidths)
         InitializeParameters (sParams.Length, sParams, pTypes, pDefault )
@@ -201,7 +201,7 @@ Public Class CSystemCouldBounce: Inherits EldeLin.CSystemBase
                                 And afLow(lLoop) <= fUpperBuffer(lLoop) _
                                 And afClose(lLoop) > fUpperBuffer(lLoop)) Then
                             'bullish entry
-                    oSignals.AddSignalToPlot (EldeLin.enuSignals.BUY , lLoop ,afEntryFilterShort(lLoop) ,enuPCDChartZone.ChartZone1) 
+                    oSignals.AddSignalToPlot (EldeLin.enuSignals.enuSignalsLong , lLoop ,afEntryFilterShort(lLoop) ,enuPCDChartZone.enuChartZonePricePlot) 
                 End If               
             ElseIf afEntryFilterLong(lLoop) < afEntryFilterShort(lLoop) Then
                 'red cloud
@@ -211,7 +211,7 @@ Public Class CSystemCouldBounce: Inherits EldeLin.CSystemBase
                                 And (afHigh(lLoop) >= fLowerBuffer(lLoop)) _
                                 And (afClose(lLoop) < fLowerBuffer(lLoop))) Then
                                 'red Cloud bearish entry
-                    oSignals.AddSignalToPlot (EldeLin.enuSignals.SELL  , lLoop , afEntryFilterLong(lLoop) , enuPCDChartZone.ChartZone1)
+                    oSignals.AddSignalToPlot (EldeLin.enuSignals.enuSignalsShort  , lLoop , afEntryFilterLong(lLoop) , enuPCDChartZone.enuChartZonePricePlot)
                 End If             
             End if
         Next

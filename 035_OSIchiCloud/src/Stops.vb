@@ -20,10 +20,10 @@ Public Class CStopIchiCloud
     Public Sub New()
         Dim sDesc As String = "Signals an exit based on the Ichimoku cloud"
         Dim anLineColor() As Color = {Color.Red}
-        Dim anLineStyle() As enuLineStyle = {enuLineStyle.eSolid}
+        Dim anLineStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid}
         Dim asParamName() As String = {"Cushion", "ATR Periods"}
-        Dim aeParamType() As enuParamType = {enuParamType.eFloat, _
-            enuParamType.eInteger}
+        Dim aeParamType() As enuParamType = {enuParamType.enuParamTypeFloat, _
+            enuParamType.enuParamTypeInteger}
         ' Default cushion is 1 unit, and the default ATR period is 14 bars.
         Dim afParamDef() As Single = {1, 14}
         Dim afParamStep() As Single = {0.25, 2}
@@ -34,7 +34,7 @@ Public Class CStopIchiCloud
         Dim afPPMax() As Single = {10, 100, 0}
         Dim abPPUseDecim() As Boolean = {False, False}
 
-        MyBase.InitializeStop(True, True, enuPriceUnit.eATR, True, True, False, enuEntryCalcOptions.eExacltyAtEntry, False)
+        MyBase.InitializeStop(True, True, enuPriceUnit.enuPriceUnitATR, True, True, False, INSStops.enuEntryCalcOptions.enuEntry, False)
         MyBase.InitializeDescription("ICM Trailing Stop", "ICMT", sDesc)
         MyBase.InitializeDisplaySettings(1, Nothing, anLineColor, anLineStyle, Nothing)
         MyBase.InitializeParameters(asParamName.Length, asParamName, aeParamType, _
@@ -55,13 +55,13 @@ Public Class CStopIchiCloud
     Public Overrides ReadOnly Property Summary() As String
         Get
             Select Case mnUnit
-                Case enuPriceUnit.eATR
+                Case enuPriceUnit.enuPriceUnitATR
                     Return msName & " with a stop of " & mafParamValue(0).ToString & " ATR."
-                Case enuPriceUnit.ePercent
+                Case enuPriceUnit.enuPriceUnitPercent
                     Return msName & " with a stop of " & mafParamValue(0).ToString & " percent."
-                Case enuPriceUnit.ePoint
+                Case enuPriceUnit.enuPriceUnitPoints
                     Return msName & " with a stop of " & mafParamValue(0).ToString & " points."
-                Case enuPriceUnit.ePIP
+                Case enuPriceUnit.enuPriceUnitPip
                     Return msName & " with a stop of " & mafParamValue(0).ToString & " PIP."
                 Case Else
                     Debug.Assert(False, "")
@@ -79,7 +79,7 @@ Public Class CStopIchiCloud
                                        ByVal bCloseThruStop As Boolean, _
                                        ByVal anLongAdvisor() As Short, _
                                        ByVal anShortAdvisor() As Short, _
-                                       ByRef tExitInfo As TypeExitInfo)
+                                       ByRef tExitInfo As INSStops.TypeExitInfo)
         CalculateExitEx(bLong, oDP, oIndicators, lEntryRec, fEntryValue, bCloseThruStop, anLongAdvisor, anShortAdvisor, tExitInfo)
     End Sub 'CalculateExit
 
@@ -108,7 +108,7 @@ Public Class CStopIchiCloud
         ByVal fEntryValue As Single, _
         ByVal fValue As Single) As Single
 
-        If mnUnit = enuPriceUnit.eATR Then
+        If mnUnit = enuPriceUnit.enuPriceUnitATR Then
             ' The ATR comes from the bar before lEntryRec, so callers must pass lEntryRec of
             ' at least 1.
             Dim fATR As Single = oDP.ATREx(lEntryRec - 1, CInt(mafParamValue(1)))
@@ -122,12 +122,12 @@ Public Class CStopIchiCloud
                 Return fEntryValue * 0.01F
             End If
 
-        ElseIf mnUnit = enuPriceUnit.ePercent Then
+        ElseIf mnUnit = enuPriceUnit.enuPriceUnitPercent Then
             ' Example: a price of 200 with a value of 2 gives a distance of 4.
             Return fEntryValue * fValue / 100
 
-        ElseIf mnUnit = enuPriceUnit.ePIP AndAlso _
-            oDP.SymbolType = enuSymbolType.ForexSymbol Then
+        ElseIf mnUnit = enuPriceUnit.enuPriceUnitPip AndAlso _
+            oDP.SymbolType = enuSymbolType.enuSymbolTypeForex Then
             Return fEntryValue * CSng(oDP.ProfitData.Pip)
         Else
             ' The point unit lands here, and so does the PIP unit on a non-forex symbol, with
@@ -167,7 +167,7 @@ Public Class CStopIchiCloud
             ByVal bCloseThruStop As Boolean, _
             ByVal anLongAdvisor() As Short, _
             ByVal anShortAdvisor() As Short, _
-            ByRef tExitInfo As TypeExitInfo)
+            ByRef tExitInfo As INSStops.TypeExitInfo)
 
         Dim l As Integer = lEntryRec
         Dim fStop As Single
@@ -184,7 +184,7 @@ Public Class CStopIchiCloud
         ' Later steps read bar lEntryRec - 1, and ATR mode needs a positive period, so either
         ' condition leaves tExitInfo untouched.
         If lEntryRec <= 0 OrElse _
-            (mafParamValue(1) <= 0 AndAlso mnUnit = enuPriceUnit.eATR) _
+            (mafParamValue(1) <= 0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR) _
             Then Exit Sub
 
         'Initialize the exit as not active.
@@ -222,12 +222,12 @@ Public Class CStopIchiCloud
         ' eExacltyAtEntry keeps the passed fEntryValue. The previous-bar options read bar
         ' lEntryRec - 1.
         Select Case mnEntryCalcOption
-            Case enuEntryCalcOptions.eExacltyAtEntry
-            Case enuEntryCalcOptions.eOpenCurrentBar
+            Case INSStops.enuEntryCalcOptions.enuEntry
+            Case INSStops.enuEntryCalcOptions.enuOpen
                 fEntryValue = oDP.Open(lEntryRec)
-            Case enuEntryCalcOptions.eClosePrevBar
+            Case INSStops.enuEntryCalcOptions.enuClose
                 fEntryValue = oDP.Close(lEntryRec - 1)
-            Case enuEntryCalcOptions.eWorstPrevBar
+            Case INSStops.enuEntryCalcOptions.enuHighLow
                 If bLong Then
                     fEntryValue = oDP.Low(lEntryRec - 1)
                 Else
@@ -260,7 +260,7 @@ Public Class CStopIchiCloud
                     ' Until the first down bar sets bActive, no bar is tested at all, so the
                     ' entry-based level alone never causes an exit.
                     tExitInfo.nExitBar = l
-                    tExitInfo.nSigExit = enuStops.eIchiCloud
+                    tExitInfo.nSigExit = enuStops.enuStopUserDefined
                     Exit For
                 End If
 
@@ -305,7 +305,7 @@ Public Class CStopIchiCloud
                 ' stop exit at the loss level.
                 If tExitInfo.bActive AndAlso afPeriodHigh(l) >= tExitInfo.fCurrentLossLevel Then
                     tExitInfo.nExitBar = l
-                    tExitInfo.nSigExit = enuStops.eIchiCloud
+                    tExitInfo.nSigExit = enuStops.enuStopUserDefined
                     Exit For
                 End If
 
@@ -350,16 +350,16 @@ Public Class CStopIchiCloud
         Dim fATR As Single
 
         If lEntryRec <= 0 OrElse _
-            (mafParamValue(1) <= 0 AndAlso mnUnit = enuPriceUnit.eATR) _
+            (mafParamValue(1) <= 0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR) _
             Then Exit Sub
 
         Select Case mnEntryCalcOption
-            Case enuEntryCalcOptions.eExacltyAtEntry
-            Case enuEntryCalcOptions.eOpenCurrentBar
+            Case INSStops.enuEntryCalcOptions.enuEntry
+            Case INSStops.enuEntryCalcOptions.enuOpen
                 fEntryValue = oDP.Open(lEntryRec)
-            Case enuEntryCalcOptions.eClosePrevBar
+            Case INSStops.enuEntryCalcOptions.enuClose
                 fEntryValue = oDP.Close(lEntryRec - 1)
-            Case enuEntryCalcOptions.eWorstPrevBar
+            Case INSStops.enuEntryCalcOptions.enuHighLow
                 If bLong Then
                     fEntryValue = oDP.Low(lEntryRec - 1)
                 Else
@@ -378,7 +378,7 @@ Public Class CStopIchiCloud
         End If
 
 
-        If mnUnit = enuPriceUnit.eATR Then
+        If mnUnit = enuPriceUnit.enuPriceUnitATR Then
             fATR = oDP.ATREx(lEntryRec - 1, CInt(mafParamValue(1)))
             ' With an ATR that is out of range or not positive, parameter 0 keeps its previous
             ' value.
@@ -386,12 +386,12 @@ Public Class CStopIchiCloud
                 mafParamValue(0) = fCushion / fATR
             End If
 
-        ElseIf mnUnit = enuPriceUnit.ePercent Then
+        ElseIf mnUnit = enuPriceUnit.enuPriceUnitPercent Then
             ' Example: a cushion of 3 on an entry of 100 gives 3 percent.
             mafParamValue(0) = 100 * fCushion / fEntryValue
 
-        ElseIf mnUnit = enuPriceUnit.ePIP AndAlso _
-            oDP.SymbolType = enuSymbolType.ForexSymbol Then
+        ElseIf mnUnit = enuPriceUnit.enuPriceUnitPip AndAlso _
+            oDP.SymbolType = enuSymbolType.enuSymbolTypeForex Then
             mafParamValue(0) = fCushion / CSng(oDP.ProfitData.Pip)
 
         Else
@@ -433,7 +433,7 @@ Public Class CStopIchiCloud
         Dim anPoints(lArraySize - 1) As Integer
         Dim anPointType(lArraySize - 1) As Short
         Dim aafLine(lArraySize - 1)() As Single
-        Dim aanPointRange(lArraySize - 1)() As Integer
+        Dim aanPointRange(lArraySize - 1)() As Single
 
         Dim lLine As Integer
 
@@ -445,7 +445,7 @@ Public Class CStopIchiCloud
 
         'Skip if less than 1 record
         If oDP.NumRec <= 0 OrElse (mafParamValue(1) <= 0 AndAlso _
-            mnUnit = enuPriceUnit.eATR) Then Exit Sub
+            mnUnit = enuPriceUnit.enuPriceUnitATR) Then Exit Sub
 
         'Get price data
         afOpen = oDP.ArrOpen
@@ -474,12 +474,12 @@ Public Class CStopIchiCloud
         ' before entry.
         While bValidNextTrade And lEntryRec > 0
             Select Case mnEntryCalcOption
-                Case enuEntryCalcOptions.eExacltyAtEntry
-                Case enuEntryCalcOptions.eOpenCurrentBar
+                Case INSStops.enuEntryCalcOptions.enuEntry
+                Case INSStops.enuEntryCalcOptions.enuOpen
                     fEntry = oDP.Open(lEntryRec)
-                Case enuEntryCalcOptions.eClosePrevBar
+                Case INSStops.enuEntryCalcOptions.enuClose
                     fEntry = oDP.Close(lEntryRec - 1)
-                Case enuEntryCalcOptions.eWorstPrevBar
+                Case INSStops.enuEntryCalcOptions.enuHighLow
                     If bLong Then
                         fEntry = oDP.Low(lEntryRec - 1)
                     Else
@@ -580,12 +580,12 @@ Public Class CSystemCBCross : Inherits CSystemBase
             "Conversion Line Crosses the Base Line."
         Dim asLineNames() As String = {"Conversion Line", "Base Line"}
         Dim anLineColor() As Color = {Color.Blue, Color.DarkRed}
-        Dim anLineStyle() As enuLineStyle = {enuLineStyle.eSolid, _
-            enuLineStyle.eSolid}
+        Dim anLineStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, _
+            enuLineStyle.enuLineStyleSolid}
         Dim anLineWidth() As Short = {1, 1}
         Dim asParamName() As String = {"Conversion Periods", "Base Periods"}
-        Dim aeParamType() As enuParamType = {enuParamType.eInteger, _
-            enuParamType.eInteger}
+        Dim aeParamType() As enuParamType = {enuParamType.enuParamTypeInteger, _
+            enuParamType.enuParamTypeInteger}
         Dim afParamDef() As Single = {9, 26}
 
         Dim afOptStep() As Single = {1, 2}
@@ -593,7 +593,7 @@ Public Class CSystemCBCross : Inherits CSystemBase
         Dim afOptMin() As Single = {1, 1}
         Dim abOptimize() As Boolean = {False, False}
 
-        MyBase.InitializeSystem(enuSystemClass.eIsPureSignalSystem)
+        MyBase.InitializeSystem(enuSystemClass.enuSystemClassMovingAverage)
         MyBase.InitializeDescription("ICM - CB Cross", "IC-X", sDesc)
         MyBase.InitializeDisplaySettings(asLineNames.Length, asLineNames, _
             anLineColor, anLineStyle, anLineWidth)
@@ -676,11 +676,11 @@ Public Class CSystemCBCross : Inherits CSystemBase
 
                 ' The long marker is placed at the previous bar's base value, and the short
                 ' marker at the previous bar's conversion value.
-                oSignals.AddSignalToPlot(enuSignals.eLongSignal, l, afBase(l - 1), enuPCDChartZone.ePriceZone)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, l, afBase(l - 1), enuPCDChartZone.enuChartZonePricePlot)
 
             ElseIf afConversion(l) < afBase(l) AndAlso afConversion(l - 1) >= afBase(l - 1) Then
 
-                oSignals.AddSignalToPlot(enuSignals.eShortSignal, l, afConversion(l - 1), enuPCDChartZone.ePriceZone)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, l, afConversion(l - 1), enuPCDChartZone.enuChartZonePricePlot)
             End If
         Next
 

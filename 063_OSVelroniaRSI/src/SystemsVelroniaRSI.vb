@@ -39,7 +39,7 @@ Partial Public Class CSystemVelroniaRSI
         ' One entry each, because saDisplayNames names a single line.
         sacDisplayColors = {Color.Orange}
 
-        staDisplayStyle = {enuLineStyle.enuHistogram}
+        staDisplayStyle = {enuLineStyle.enuLineStyleSolid}
 
         saDisplayWidth = {1}
 
@@ -50,7 +50,7 @@ Partial Public Class CSystemVelroniaRSI
         sParameterNames = {"Periods", "Streak Periods", "Percentile Periods", "Low Level", "High Level"}
         ' Same order as sParameterNames. Every parameter array in this constructor needs one
         ' entry per name, five here.
-        satParameterType = {enuParamType.enuLong, enuParamType.enuLong, enuParamType.enuLong, enuParamType.enuSingle, enuParamType.enuSingle}
+        satParameterType = {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat}
 
         'These are the default values for the parameters
         safParameterValue = {3, 2, 100, 20, 80}
@@ -76,7 +76,7 @@ Partial Public Class CSystemVelroniaRSI
 
         'Call all the initialization routines to set up the system and allow it to actually
         'work with the OmniTrader software.
-        MyBase.InitializeSystem(enuSystemClass.enuGeneral)
+        MyBase.InitializeSystem(enuSystemClass.enuSystemClassOscillator)
         MyBase.InitializeDescription("Velronia RSI System", "C-RSI", sDescription)
         ' The count comes from saDisplayNames.Length, so the color, style and width arrays
         ' must hold at least that many entries.
@@ -198,7 +198,7 @@ Partial Public Class CSystemVelroniaStoch
 
         sacDisplayColors = {Color.Green}
 
-        staDisplayStyle = {enuLineStyle.enuHistogram}
+        staDisplayStyle = {enuLineStyle.enuLineStyleSolid}
 
         saDisplayWidth = {1}
 
@@ -209,7 +209,7 @@ Partial Public Class CSystemVelroniaStoch
         sParameterNames = {"%K Periods", "%K Long Periods", "Streak Periods", "Percentile Periods", "Low Level", "High Level"}
         ' Six entries, matching sParameterNames. The four periods are whole numbers and the
         ' two levels are Single.
-        satParameterType = {enuParamType.enuLong, enuParamType.enuLong, enuParamType.enuLong, enuParamType.enuLong, enuParamType.enuSingle, enuParamType.enuSingle}
+        satParameterType = {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat}
 
         'These are the default values for the parameters
         safParameterValue = {5, 3, 3, 100, 20, 80}
@@ -236,7 +236,7 @@ Partial Public Class CSystemVelroniaStoch
 
         'Call all the initialization routines to set up the system and allow it to actually
         'work with the OmniTrader software.
-        MyBase.InitializeSystem(enuSystemClass.enuGeneral)
+        MyBase.InitializeSystem(enuSystemClass.enuSystemClassOscillator)
         MyBase.InitializeDescription("Velronia Stochastics System", "C-STO", sDescription)
         ' The count comes from saDisplayNames.Length, so the color, style and width arrays
         ' must hold at least that many entries.
@@ -356,7 +356,7 @@ Partial Public Class CSystemVelroniaWilliamsR
 
         sacDisplayColors = {Color.Brown}
 
-        staDisplayStyle = {enuLineStyle.enuHistogram}
+        staDisplayStyle = {enuLineStyle.enuLineStyleSolid}
 
         saDisplayWidth = {1}
 
@@ -367,7 +367,7 @@ Partial Public Class CSystemVelroniaWilliamsR
         sParameterNames = {"Periods", "Streak Periods", "Percentile Periods", "Low Level", "High Level"}
         ' Five entries, matching sParameterNames. The three periods are whole numbers and the
         ' two levels are Single.
-        satParameterType = {enuParamType.enuLong, enuParamType.enuLong, enuParamType.enuLong, enuParamType.enuSingle, enuParamType.enuSingle}
+        satParameterType = {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat}
 
         'These are the default values for the parameters
         safParameterValue = {3, 2, 100, 20, 80}
@@ -392,7 +392,7 @@ Partial Public Class CSystemVelroniaWilliamsR
 
         'Call all the initialization routines to set up the system and allow it to actually
         'work with the OmniTrader software.
-        MyBase.InitializeSystem(enuSystemClass.enuGeneral)
+        MyBase.InitializeSystem(enuSystemClass.enuSystemClassOscillator)
         MyBase.InitializeDescription("Velronia WillR System", "C-WillR", sDescription)
         ' The count comes from saDisplayNames.Length, so the color, style and width arrays
         ' must hold at least that many entries.

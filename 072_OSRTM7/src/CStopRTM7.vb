@@ -30,7 +30,7 @@ Public Class CStopRTM7
         Dim abOptimize() As Boolean = {}
         Dim abOptimizable() As Boolean = {}
 
-        InitializeStop(False, True, PriceUnit, False, False, False, Advanced, False)
+        InitializeStop(False, True, enuPriceUnitNone, False, False, False, enuEntry, False)
         InitializeDescription("RTM7 Stop", "RTM7 Stop", sDesc, PROJECT_NAME_SHORT)
         InitializeDisplaySettings(asDispParmNames.Length, asDispParmNames, _
               aoLongDispStyle, aeLongDispLineStyle, aeLongDispThickness)
@@ -75,7 +75,7 @@ Public Class CStopRTM7
             For lRec As Integer = lEntryRec To tExitInfo.nExitBar
                 If fClose(lRec) > afMovAvg(lRec) Then
                     tExitInfo.nExitBar = lRec
-                    tExitInfo.nSigExit = enuStops.RTM7_SH
+                    tExitInfo.nSigExit = enuStops.enuStopMovAvgXOver
                     Exit Sub
                 End If
             Next
@@ -83,8 +83,8 @@ Public Class CStopRTM7
             For lRec As Integer = lEntryRec To tExitInfo.nExitBar
                 If fClose(lRec) < afMovAvg(lRec) Then
                     tExitInfo.nExitBar = lRec
-                    ' Both directions report the exit with the same RTM7_SH code.
-                    tExitInfo.nSigExit = enuStops.RTM7_SH
+                    ' Both directions report the exit with the same moving-average-cross code.
+                    tExitInfo.nSigExit = enuStops.enuStopMovAvgXOver
                     Exit Sub
                 End If
             Next
@@ -100,7 +100,7 @@ Public Class CStopRTM7
                                 ByVal nParam As Integer, _
                                 ByRef afMovAvg() As Single)
         Dim oCalc As CCalculationsBase
-        oCalc = CType(oDP, COTDPBase).GetDPCalculation(enuDPCalculationType.MA, enuTerm.Long, New Single() {nParam, 4})
+        oCalc = CType(oDP, COTDPBase).GetDPCalculation(enuDPCalculationType.enuDPCalculationTypeSimpleMovAvg, enuTerm.enuTermLong, New Single() {nParam, 4})
         afMovAvg = oCalc.ArraySingleData(0)
     End Sub
 

@@ -33,7 +33,7 @@ Public Class CSystemRTM7
         Dim afOptMax() As Single = {}
         Dim abOptimize() As Boolean = {}
 
-        InitializeSystem(enuSystemClass.BothLongShort)
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
         InitializeDescription("RTM7", "RTM7", sDescription)
         InitializeDisplaySettings(asDispFunctionNames.Length, asDispFunctionNames, _
                aoFunctionDispStyle, aeFunctionDispLineStyle, aeFunctionDispThickness)
@@ -46,8 +46,9 @@ Public Class CSystemRTM7
 #Region "Libraries Initialization Methods"
 
     Public Overrides Function WarmupPeriod(ByRef afMaxParm() As Single) As Integer
-        ' This returns 5 whatever afMaxParm holds.
-        Return mnPeriods
+        ' RSI(6) and then TII(60, 30) started after it: TII, read by both filters, has its first
+        ' value on record 96 and is 0 before it, which the short filter (TII < 5) would pass.
+        Return 6 + 60 + 30
     End Function
 
 #End Region
@@ -122,10 +123,10 @@ Public Class CSystemRTM7
         ' These two calls differ only in their last two flags. The first feeds the long filter and
         ' the second feeds the short filter.
         If Not oIndicators.indGapCounter(lStartRec, lEndRec - lStartRec + 1, oDP.ArrOpen, _
-            afHigh, afLow, afClose, 2, 1.0, enuPriceUnit.Fixed, 14, True, False, afGAP3Bars2) Then Exit Sub
+            afHigh, afLow, afClose, 2, 1.0, enuPriceUnit.enuPriceUnitPoints, 14, True, False, afGAP3Bars2) Then Exit Sub
         Dim afGAP3Bars4() As Single
         If Not oIndicators.indGapCounter(lStartRec, lEndRec - lStartRec + 1, oDP.ArrOpen, _
-            afHigh, afLow, afClose, 2, 1.0, enuPriceUnit.Fixed, 14, False, True, afGAP3Bars4) Then Exit Sub
+            afHigh, afLow, afClose, 2, 1.0, enuPriceUnit.enuPriceUnitPoints, 14, False, True, afGAP3Bars4) Then Exit Sub
         Dim afWildersVolHigh() As Single
         If Not oIndicators.indWildersVolatility(lStartRec, lEndRec - lStartRec + 1, afHigh, afLow, afClose, 14, afWildersVolHigh) Then Exit Sub
         Dim afWildersVolLow() As Single
@@ -194,7 +195,7 @@ Public Class CSystemRTM7
                      afTII(lRec) > 95 AndAlso _
                      afGAP3Bars2(lRec) < 1 AndAlso _
                      afClose(lRec) < afHigh(lRec) - afWildersVolLow(lRec) * 0.25 Then
-                    oSignals.AddSignalToPlot(enuSignals.RTM7_BUY, lRec, afDest(lRec), enuPCDChartZone.BelowChart)
+                    oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lRec, afDest(lRec), enuPCDChartZone.enuChartZonePlot1)
                 End If
             ElseIf bIsFilteredShort(lRec) Then
                 ' This is the short mirror of the long filter, using the 3-bar lowest low and TII
@@ -204,7 +205,7 @@ Public Class CSystemRTM7
                      afGAP3Bars4(lRec) < 1 AndAlso _
                      afClose(lRec) > afLow(lRec) + afWildersVolLow(lRec) * 0.25 Then
                     ' Both buys and shorts are plotted below the chart at the bar's RSI value.
-                    oSignals.AddSignalToPlot(enuSignals.RTM7_SH, lRec, afDest(lRec), enuPCDChartZone.BelowChart)
+                    oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lRec, afDest(lRec), enuPCDChartZone.enuChartZonePlot1)
                 End If
             End If
         Next

@@ -148,12 +148,13 @@ Public Class CPivots
 
         Do While n < nPivotCount - 1 And Not bDone
             ' Bounds are strict, so level 50 with cushion 1.5 accepts pivots only inside 48.5 to
-            ' 51.5. At each index the high pivot is tested before the low.
-            If afHighPivot(n) < fLevel + fCushion And afHighPivot(n) > fLevel - fCushion Then
+            ' 51.5. At each index the high pivot is tested before the low, each only while it is
+            ' within the lookback (the high and low at one index can be far apart in time).
+            If afHighPivot(n) < fLevel + fCushion And afHighPivot(n) > fLevel - fCushion And anHighBar(n) >= nRec - nLookback Then
                 nFindPivots = anHighBar(n)
                 fFoundPivot = afHighPivot(n)
                 bDone = True
-            ElseIf afLowPivot(n) < fLevel + fCushion And afLowPivot(n) > fLevel - fCushion Then
+            ElseIf afLowPivot(n) < fLevel + fCushion And afLowPivot(n) > fLevel - fCushion And anLowBar(n) >= nRec - nLookback Then
                 nFindPivots = anLowBar(n)
                 fFoundPivot = afLowPivot(n)
                 bDone = True

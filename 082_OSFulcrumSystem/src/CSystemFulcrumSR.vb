@@ -13,7 +13,7 @@ Public Class CSystemFulcrumSR
             "designed to engage a fulcrum."
         Dim sLineNames() As String = {"Level"}
         Dim anLineColor() As Color = {Color.Black}
-        Dim aeLineStyle() As enuLineStyle = {enuLineStyle.Solid}
+        Dim aeLineStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid}
         Dim anLineWidth() As Short = {1}
 
         ' This order fixes the ParameterValue indices: 0 pivot sense, 1 cushion, 2 lookback, 3 ATR
@@ -21,8 +21,8 @@ Public Class CSystemFulcrumSR
         Dim asParamNames() As String = _
            {"Pivot Sense", "Cushion", "Lookback", "ATR Periods"}
         Dim aeParamType() As enuParamType = _
-           {enuParamType.P_SINGLE, enuParamType.P_SINGLE, _
-            enuParamType.P_INTEGER, enuParamType.P_INTEGER}
+           {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat, _
+            enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}
 
         Dim afDefaultParams() As Single = {2, 1.0, 100.0, 14.0}
 
@@ -33,7 +33,7 @@ Public Class CSystemFulcrumSR
         Dim afStepParams() As Single = {0.05, 0.05, 1.0, 1.0}
         Dim abUseForOpt() As Boolean = {False, False, False, False}
 
-        Me.InitializeSystem(enuSystemClass.SystemFulcrumSR)
+        Me.InitializeSystem(enuSystemClass.enuSystemClassPattern)
         Me.InitializeDescription("Fulcrum System", "FUL-SR", sDescription)
         Me.InitializeDisplaySettings(1, sLineNames, anLineColor, aeLineStyle, anLineWidth)
         ' The count 4 must match the length of the parameter arrays.
@@ -106,7 +106,7 @@ Public Class CSystemFulcrumSR
             ' depend on the requested window. Only the signals are limited to it.
             If nPivot >= 0 And nRec >= nStartRec And nRec <= nEndRec Then
                 If nRec > nLookBack Then
-                    Call oSignals.AddSignal(enuSignals.FulcrumSR, nRec)
+                    Call oSignals.AddSignal(enuSignals.enuSignalsLong, nRec)
                     ' Draws a flat line at the pivot price from the pivot bar to the signal bar.
                     If bPlot Then Call oPlot.PlotPriceLine(nPivot, fPivotValue, nRec, fPivotValue, ArrLineColor(0), ArrLineStyle(0), ArrLineWidth(0))
                 End If
