@@ -2315,15 +2315,16 @@ Public Module modPatternUtils
     ''' only when the determinant is exactly zero. Example: a = 2, e = 3, i = 4, the other
     ''' coefficients 0, and j = 4, k = 9, l = 8 give x = 2, y = 3, z = 2.
     ''' </summary>
-    Public Function Cramer(ByVal fA As Single, ByVal fB As Single, ByVal fC As Single, _
-       ByVal fD As Single, ByVal fE As Single, ByVal fF As Single, _
-       ByVal fG As Single, ByVal fH As Single, ByVal fI As Single, _
-       ByVal fJ As Single, ByVal fK As Single, ByVal fL As Single, _
+    Public Function Cramer(ByVal fA As Double, ByVal fB As Double, ByVal fC As Double, _
+       ByVal fD As Double, ByVal fE As Double, ByVal fF As Double, _
+       ByVal fG As Double, ByVal fH As Double, ByVal fI As Double, _
+       ByVal fJ As Double, ByVal fK As Double, ByVal fL As Double, _
        ByRef fX As Single, ByRef fY As Single, ByRef fZ As Single) As Boolean
 
-        ' 3 x 4 eqns in 3 unknowns.  Solve for the first three.
+        ' 3 x 4 eqns in 3 unknowns.  Solve for the first three. Worked in Double: with bar numbers
+        ' in the hundreds as x, the squared terms leave Single too few digits.
 
-        Dim fDelta As Single
+        Dim fDelta As Double
         ' The determinant of rows (a b c), (d e f) and (g h i).
         fDelta = fA * fE * fI + fB * fF * fG + fC * fD * fH - fC * fE * fG - fA * fF * fH - fB * fD * fI
 

@@ -65,4 +65,8 @@ Public MustInherit Class CSystemPlotBase
         PlotFullSignals(oSignals, Nothing, Nothing)
     End Sub
 
+    Public Overloads Sub PlotPriceText(ByVal lRecord As Integer, ByVal fValue As Single, ByVal sText As String, Optional ByVal fWidth As Single = 0, Optional ByVal fHeight As Single = 0, Optional ByVal lColor As Object = Nothing)
+        PlotPriceText(lRecord, fValue, sText, fWidth, fHeight, lColor, Nothing, enuTextFormat.enuTextFormatLeftTop)
+    End Sub
+
 End Class

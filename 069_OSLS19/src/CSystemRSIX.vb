@@ -8,12 +8,12 @@ Public Class CSystemRSIX : Inherits CSystemBase
 
 		'---- Display Settings
 		Dim ColorLines() As Color = {Drawing.Color.DarkOrchid}
-		Dim LineStyle() As enuLineStyle = {enuLineStyle.Solid}
+		Dim LineStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid}
 
 		'---- Parameters
 		Dim ParamNames() As String = {"Periods", "Low Level", "High Level"}
 		' The arrays below are index-aligned: slot 0 is periods, 1 is low level, 2 is high level.
-		Dim ParamTypes() As enuParamType = {enuParamType.Periods, enuParamType.Escalation, enuParamType.Escalation}
+		Dim ParamTypes() As enuParamType = {enuParamType.enuParamTypePeriod, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat}
 		Dim ParamDefaults() As Single = {3, 10, 90}
 
 		'----- Optimization Settings
@@ -27,7 +27,7 @@ Public Class CSystemRSIX : Inherits CSystemBase
 		Dim MaxParamVals() As Single = {100, 100, 100}
 
 		'---- Call Initialize Methods ----
-		MyBase.InitializeSystem(enuSystemClass.Indicator)
+		MyBase.InitializeSystem(enuSystemClass.enuSystemClassOscillator)
 		MyBase.InitializeDescription("Relative Strength Index Extreme", "RSI-X", Description)
 		MyBase.InitializeDisplaySettings(1, Nothing, ColorLines, LineStyle, Nothing)
 		' The count of 3 must match the length of each parameter array.
@@ -106,15 +106,15 @@ Public Class CSystemRSIX : Inherits CSystemBase
 		'---- Create the bounds and trading signals ----
 		Dim AfHigherBound(lEndRec) As Single
 		Dim AfLowerBound(lEndRec) As Single
-		' First record with a full period window; with 3 periods and start 0, the loop begins at
-		' 2.
-		For lRec As Integer = (lStartRec + lRSIPeriods - 1) To lEndRec
+		' First record the RSI has a value on (Periods, 3 by default; it is 0 before), or the first
+		' requested record after it, as the RSI is computed from record 0.
+		For lRec As Integer = Math.Max(lStartRec, lRSIPeriods) To lEndRec
 			' A value at or below the low level never tests the high level.
 			If (afRSI(lRec) <= fLowLevel) Then
 				' Marker sits 10 points off the RSI value; RSI 8 places it at 18.
-				oSignals.AddSignalToPlot(enuSignals.SignalLE, lRec, (afRSI(lRec) + 10), enuPCDChartZone.indclow)
+				oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lRec, (afRSI(lRec) + 10), enuPCDChartZone.enuChartZonePlot1)
 			ElseIf (afRSI(lRec) >= fHighLevel) Then
-				oSignals.AddSignalToPlot(enuSignals.SignalSE, lRec, (afRSI(lRec) - 10), enuPCDChartZone.indclow)
+				oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lRec, (afRSI(lRec) - 10), enuPCDChartZone.enuChartZonePlot1)
 			End If
 
 			' Fixed 0 to 100 bounds match the RSI scale and drive the auto scale.

@@ -22,10 +22,10 @@ Public Class CIndHarmonicRetracement : Inherits EldeLin.CIndicatorBase
         Dim asLineNames() As String = {"Pivot", "Major Fib", "Minor Fib", "Ratio"}
 
         Dim acolLineColors() As Color = {Color.Blue, Color.Blue, Color.Blue, Color.Black}
-        Dim aenuLineStyle() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.SolidLine, EldeLin.enuLineStyle.SolidLine, EldeLin.enuLineStyle.DashedLine, EldeLin.enuLineStyle.SolidLine}
+        Dim aenuLineStyle() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid, EldeLin.enuLineStyle.enuLineStyleSolid, EldeLin.enuLineStyle.enuLineStyleDash, EldeLin.enuLineStyle.enuLineStyleSolid}
         Dim asLineWidth() As Int16 = {1, 2, 1, 1}
         Dim asParams() As String = {"Sensitivity", "ATR Periods", "Use Minor Levels", "Plot Right Hand Levels"}
-        Dim aenuParamTypes() As EldeLin.enuParamType = {EldeLin.enuParamType.Numeric, EldeLin.enuParamType.Periods, EldeLin.enuParamType.BooleanYesNo, EldeLin.enuParamType.BooleanYesNo}
+        Dim aenuParamTypes() As EldeLin.enuParamType = {EldeLin.enuParamType.enuParamTypeFloat, EldeLin.enuParamType.enuParamTypePeriod, EldeLin.enuParamType.enuParamTypeBoolean, EldeLin.enuParamType.enuParamTypeBoolean}
         ' Boolean parameters use -1 for Yes and 0 for No, hence their range of -1 to 0.
         Dim afDefaultParam() As Single = {2, 14, -1, -1}
         Dim afDefaultParamMin() As Single = {0, 2, -1, -1}
@@ -36,7 +36,7 @@ Public Class CIndHarmonicRetracement : Inherits EldeLin.CIndicatorBase
         Dim abDefaultOptimize() As Boolean = {True, False, False, False}
 
         'Call Base class procedures to setup the object
-        MyBase.InitializeIndicator(EldeLin.enuIndicatorType.Custom)
+        MyBase.InitializeIndicator(EldeLin.enuIndicatorType.enuIndicatorTypeCustomFilter)
         MyBase.InitializeDescription("Harmonic Retracement", "HRI", asBaseDescription)
         MyBase.InitializeDisplaySettings(4, asLineNames, acolLineColors, aenuLineStyle, asLineWidth)
 

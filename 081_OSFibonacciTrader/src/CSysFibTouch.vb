@@ -9,10 +9,10 @@ Public Class CSysFibTouch : Inherits EldeLin.CSystemBase
         Dim asLineNames() As String = {"Long Fib Level", "Short Fib Level"}
 
         Dim anSignalColours() As Color = {Color.Green, Color.Red}
-        Dim aenuLineStyle() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.SolidLine, EldeLin.enuLineStyle.SolidLine}
+        Dim aenuLineStyle() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid, EldeLin.enuLineStyle.enuLineStyleSolid}
         Dim asLineWidth() As Int16 = {1, 1}
         Dim asParams() As String = {"Pivot Sense", "ATR Periods", "Level", "Confirm Size"}
-        Dim aenuParamTypes() As EldeLin.enuParamType = {EldeLin.enuParamType.Numeric, EldeLin.enuParamType.Periods, EldeLin.enuParamType.Numeric, EldeLin.enuParamType.Numeric}
+        Dim aenuParamTypes() As EldeLin.enuParamType = {EldeLin.enuParamType.enuParamTypeFloat, EldeLin.enuParamType.enuParamTypePeriod, EldeLin.enuParamType.enuParamTypeFloat, EldeLin.enuParamType.enuParamTypeFloat}
         Dim afDefaultParam() As Single = {2, 50, 1.618, 0.5}
         Dim afDefaultParamMin() As Single = {0, 2, 0.38, 0}
         Dim afDefaultParamMax() As Single = {10, 100, 3.618, 5}
@@ -21,7 +21,7 @@ Public Class CSysFibTouch : Inherits EldeLin.CSystemBase
         Dim afDefaultParamStep() As Single = {1, 1, 1, 0.25}
         Dim abParamsUsed() As Boolean = {False, False, False, False}
 
-        MyBase.InitializeSystem(EldeLin.enuSystemClass.Signals)
+        MyBase.InitializeSystem(EldeLin.enuSystemClass.enuSystemClassPattern)
         MyBase.InitializeDescription("Fibonacci Level Touch", "Fib-T", asBaseDescription)
         MyBase.InitializeDisplaySettings(2, asLineNames, anSignalColours, aenuLineStyle, asLineWidth)
         MyBase.InitializeParameters(4, asParams, aenuParamTypes, afDefaultParam)
@@ -134,7 +134,7 @@ Public Class CSysFibTouch : Inherits EldeLin.CSystemBase
                         ' high is more than fConfirmPercent * ATR above it. Example: entry 87.64,
                         ' confirm 0.5 and ATR 4 need a high above 89.64. Every qualifying bar adds
                         ' a signal, including repeats.
-                        oSignals.AddSignal(EldeLin.enuSignals.ENTER_SHORT, nBar)
+                        oSignals.AddSignal(EldeLin.enuSignals.enuSignalsShort, nBar)
 
                         If bPlot Then
                             ' Draws the open leg from the latest high to the current candidate
@@ -151,7 +151,7 @@ Public Class CSysFibTouch : Inherits EldeLin.CSystemBase
                     If afl(nBar) < (nEntryValue - (fConfirmPercent * atr(nBar))) And afh(nBar) >= nEntryValue Then
                         ' Long mirrors short: the two-bar low must be more than fConfirmPercent *
                         ' ATR below the entry, and the two-bar high at or above it.
-                        oSignals.AddSignal(EldeLin.enuSignals.ENTER_LONG, nBar)
+                        oSignals.AddSignal(EldeLin.enuSignals.enuSignalsLong, nBar)
                         If bPlot Then
                             oPlot.PlotPriceLine(apiv.anLowBar(0), apiv.afLowPivot(0), apiv.nNewPivotBar, apiv.fNewPivot, manLineColor(1), manLineStyle(1), manLineWidth(1))
                             oPlot.PlotPriceLine(apiv.anHighBar(0), apiv.afHighPivot(0), apiv.anLowBar(0), apiv.afLowPivot(0), manLineColor(1), manLineStyle(1), manLineWidth(1))

@@ -73,9 +73,9 @@ Public Class CSysHarmonicPatterns
         aclrLine(2) = System.Drawing.Color.Black
 
         Dim aenuLineStyle(2) As EldeLin.enuLineStyle
-        aenuLineStyle(0) = EldeLin.enuLineStyle.Solid
-        aenuLineStyle(1) = EldeLin.enuLineStyle.Solid
-        aenuLineStyle(2) = EldeLin.enuLineStyle.Solid
+        aenuLineStyle(0) = EldeLin.enuLineStyle.enuLineStyleSolid
+        aenuLineStyle(1) = EldeLin.enuLineStyle.enuLineStyleSolid
+        aenuLineStyle(2) = EldeLin.enuLineStyle.enuLineStyleSolid
 
         Dim anLineWidth(2) As Short
         anLineWidth(0) = 1
@@ -86,9 +86,9 @@ Public Class CSysHarmonicPatterns
         ' and indexes 3 to 8 through mafParamValue as the pattern switches, so the order must stay
         ' in step with both.
         Dim asParamName As String() = {"Pivot Sense", "ATR Periods", "Bounce Size", "AB=CD", "Bat", "Butterfly", "Crab", "Gartley", "5-0"}
-        Dim aenuParamType As EldeLin.enuParamType() = {EldeLin.enuParamType.Double, EldeLin.enuParamType.Period, EldeLin.enuParamType.Double, EldeLin.enuParamType.YesNo, _
-                                                      EldeLin.enuParamType.YesNo, EldeLin.enuParamType.YesNo, EldeLin.enuParamType.YesNo, EldeLin.enuParamType.YesNo, _
-                                                      EldeLin.enuParamType.YesNo}
+        Dim aenuParamType As EldeLin.enuParamType() = {EldeLin.enuParamType.enuParamTypeFloat, EldeLin.enuParamType.enuParamTypePeriod, EldeLin.enuParamType.enuParamTypeFloat, EldeLin.enuParamType.enuParamTypeBoolean, _
+                                                      EldeLin.enuParamType.enuParamTypeBoolean, EldeLin.enuParamType.enuParamTypeBoolean, EldeLin.enuParamType.enuParamTypeBoolean, EldeLin.enuParamType.enuParamTypeBoolean, _
+                                                      EldeLin.enuParamType.enuParamTypeBoolean}
         Dim afMaxParam() As Single = {2, 50, 0.5, -1, -1, -1, -1, -1, -1}
         Dim afDisplayMinParam() As Single = {0, 2, 0, -1, -1, -1, -1, -1, -1}
         Dim afDisplayMaxParam() As Single = {10, 100, 5, 0, 0, 0, 0, 0, 0}
@@ -98,7 +98,7 @@ Public Class CSysHarmonicPatterns
         Dim abOptimize() As Boolean = {False, False, False, False, False, False, False, False, False}
 
 
-        InitializeSystem(EldeLin.enuSystemClass.Patterns)
+        InitializeSystem(EldeLin.enuSystemClass.enuSystemClassPattern)
 
         InitializeDescription("Harmonic Patterns", "HP", sComment)
 
@@ -201,10 +201,10 @@ Public Class CSysHarmonicPatterns
 
         Dim oPivots As New CPivots(afHigh, afLow, afClose, 0, fSense)
         With oPivots
-            .bCalculatePivots(afHigh, afLow, afClose, afATR)
+            .bCalculatePivots(afHigh, afLow, afClose, afATR, 0)
             ' The scan covers records 1 to NumRec - 1 on every call.
             For i As Integer = 1 To oDP.NumRec - 1
-                If .bCalculatePivots(afHigh, afLow, afClose, afATR, i) Then
+                If .bCalculatePivots(afHigh, afLow, afClose, afATR, i) <> 0 Then
                     ' nCount counts bars on which a pivot was reported. The ratio checks below
                     ' wait until it exceeds 4, so that index 1 of the pivot arrays is in use.
                     nCount += 1
@@ -230,7 +230,7 @@ Public Class CSysHarmonicPatterns
 
                             If CheckPattern(enuPivot1, enuPivot2, enuPivot3, enuPivot4, sMsg) Then
                                 ' The signal goes on the bounce bar i, not on the bar of point D.
-                                oSignals.AddSignal(EldeLin.enuSignals.PivotLowHP, i)
+                                oSignals.AddSignal(EldeLin.enuSignals.enuSignalsLong, i)
                                 If bPlot Then
                                     ' Draws D-C, C-B, B-A and A-X, then the name one ATR below B.
                                     oPlot.PlotPriceLine(.anHighBar(0), .afHighPivot(0), .nNewPivotBar, .fNewPivot, manLineColor(0), manLineStyle(0), manLineWidth(0))
@@ -266,7 +266,7 @@ Public Class CSysHarmonicPatterns
 
 
                             If CheckPattern(enuPivot1, enuPivot2, enuPivot3, enuPivot4, sMsg) Then
-                                oSignals.AddSignal(EldeLin.enuSignals.PivotHighHP, i)
+                                oSignals.AddSignal(EldeLin.enuSignals.enuSignalsShort, i)
                                 abBotOK = False
                                 If bPlot Then
                                     ' Draws D-C, C-B, B-A and A-X in the short colour, then the

@@ -34,7 +34,7 @@ Public Class CNSP33NNLongFilterSystem
 
         Dim asDisplayName() As String = {"Indicator"}
         Dim acolLineColors() As Color = {Color.Blue}
-        Dim aenuLineStyle() As enuLineStyle = {enuLineStyle.LINE_STYLE_SOLID}
+        Dim aenuLineStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid}
         Dim anLineWidth() As Int16 = {3}
 
         Dim asParamName() As String = {}
@@ -50,7 +50,7 @@ Public Class CNSP33NNLongFilterSystem
 
         MakeProperietary()
 
-        InitializeSystem(enuSystemClass.SIGNAL)
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
 
         ' 220 must match LibraryID in CSystemsLib.
         InitializeDescription(220, _
@@ -173,7 +173,7 @@ Public Class CNSP33NNLongFilterSystem
             ' Signal:
             ' (1) Volatility/Price index between 10 and 100 days < 1.25.
             If (afVolPrice10(nRec) < 1.25 * afVolPrice100(nRec)) Then
-                oSignals.AddSignal(enuSignals.SIGNAL_LONG_OPEN, nRec)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, nRec)
             End If
 
         Next nRec

@@ -34,7 +34,7 @@ Public Class CNSP33System
 
         Dim asDisplayName() As String = {"Indicator"}
         Dim acolLineColors() As Color = {Color.Blue}
-        Dim aenuLineStyle() As enuLineStyle = {enuLineStyle.LINE_STYLE_SOLID}
+        Dim aenuLineStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid}
         Dim anLineWidth() As Int16 = {3}
 
         Dim asParamName() As String = {}
@@ -50,7 +50,7 @@ Public Class CNSP33System
 
         MakeProperietary()
 
-        InitializeSystem(enuSystemClass.SIGNAL)
+        InitializeSystem(enuSystemClass.enuSystemClassPattern)
 
         InitializeDescription(220, _
           "NSP33 System", _
@@ -156,7 +156,7 @@ Public Class CNSP33System
             If ((afLongIndicator(nRec) > 0) AndAlso (nRec >= nStartRec + nWarmupPeriod) AndAlso (nRec <= nEndRec)) Then
                 ' Only positive values open a long, and only once nRec is at least 100 records
                 ' past nStartRec.
-                oSignals.AddSignal(enuSignals.SIGNAL_LONG_OPEN, nRec)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, nRec)
             End If
 
         Next nRec

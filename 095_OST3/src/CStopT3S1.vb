@@ -20,9 +20,9 @@ Public Class CStopT3S1
     sDescript = "Signals an exit for the S1 strategy"
 
     Call InitializeStop(False, True, _
-                     EldeLin.enuPriceUnit.PercentUnit, False, _
+                     EldeLin.enuPriceUnit.enuPriceUnitPercent, False, _
                      False, False, _
-                     EldeLin.INSStops.enuEntryCalcOptions.CalculatedEntry, _
+                     EldeLin.INSStops.enuEntryCalcOptions.enuEntry, _
                      False)
 
     Call InitializeDescription("T3 S1-Stop", "T3 S1-Stop", sDescript, _
@@ -76,7 +76,7 @@ Public Class CStopT3S1
       For lIndex = lEntryRec To lLastRec
         If afClose(lIndex) > afMovAvgLen(lIndex) Then
           tExitInfo.nExitBar = lIndex
-          tExitInfo.nSigExit = EldeLin.enuStops.T3S1_Exit
+          tExitInfo.nSigExit = EldeLin.enuStops.enuStopMovAvgXOver
           Exit Sub
         End If
       Next
@@ -85,7 +85,7 @@ Public Class CStopT3S1
       For lIndex = lEntryRec To lLastRec
         If afClose(lIndex) < afMovAvgLen(lIndex) Then
           tExitInfo.nExitBar = lIndex
-          tExitInfo.nSigExit = EldeLin.enuStops.T3S1_Exit
+          tExitInfo.nSigExit = EldeLin.enuStops.enuStopMovAvgXOver
           Exit Sub
         End If
       Next
@@ -97,7 +97,7 @@ Public Class CStopT3S1
     Dim oCalc As EldeLin.CCalculationsBase
     Dim afCalcParams As Single() = {nParam _
                            , 4}
-    oCalc = CType(oDP, EldeLin.COTDPBase).GetDPCalculation(EldeLin.enuDPCalculationType.MovingAverage, EldeLin.enuTerm.ShortTerm, _
+    oCalc = CType(oDP, EldeLin.COTDPBase).GetDPCalculation(EldeLin.enuDPCalculationType.enuDPCalculationTypeSimpleMovAvg, EldeLin.enuTerm.enuTermShort, _
                                                           afCalcParams)
     afMovAvg = oCalc.ArraySingleData(0)
 

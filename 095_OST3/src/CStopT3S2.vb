@@ -20,9 +20,9 @@ Public Class CStopT3S2
     sDescript = "Signals an exit for the S2 strategy"
 
     Call InitializeStop(False, True, _
-                     EldeLin.enuPriceUnit.PercentUnit, False, _
+                     EldeLin.enuPriceUnit.enuPriceUnitPercent, False, _
                      False, False, _
-                     EldeLin.INSStops.enuEntryCalcOptions.CalculatedEntry, _
+                     EldeLin.INSStops.enuEntryCalcOptions.enuEntry, _
                      False)
 
     Call InitializeDescription("T3 S2-Stop", "T3 S2-Stop", sDescript, _
@@ -32,7 +32,7 @@ Public Class CStopT3S2
        aeObjectStyle, abObjectShow)
 
     asParamNames = New String() {"Periods", "Offset"}
-    aeParamTypes = New EldeLin.enuParamType() {EldeLin.enuParamType.Integer, EldeLin.enuParamType.Float}
+    aeParamTypes = New EldeLin.enuParamType() {EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeFloat}
     afParamValue = New Single() {2, 30}
 
     afDefaultValue = New Single() {1, 0}
@@ -93,7 +93,7 @@ Public Class CStopT3S2
         ' With Offset 30 a long trade exits once the index rises above 70.
         If afRSI(lIndex) > (100 - fOffset) Then
           tExitInfo.nExitBar = lIndex
-          tExitInfo.nSigExit = EldeLin.enuStops.T3S1_Exit
+          tExitInfo.nSigExit = EldeLin.enuStops.enuStopUserDefined
           Exit Sub
         End If
       Next lIndex
@@ -103,7 +103,7 @@ Public Class CStopT3S2
         ' With Offset 30 a short trade exits once the index falls below 30.
         If afRSI(lIndex) < fOffset Then
           tExitInfo.nExitBar = lIndex
-          tExitInfo.nSigExit = EldeLin.enuStops.T3S1_Exit
+          tExitInfo.nSigExit = EldeLin.enuStops.enuStopUserDefined
           Exit Sub
         End If
       Next lIndex

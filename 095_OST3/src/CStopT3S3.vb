@@ -1,5 +1,6 @@
 ''' <summary>
-''' Exit stop with no parameters, using a 2-bar relative strength index and a level of 65.
+''' Exit stop with no parameters, using a 2-bar relative strength index: a long exits above 65, a
+''' short below 35.
 ''' </summary>
 Public Class CStopT3S3
   Inherits EldeLin.CStopBase
@@ -19,9 +20,9 @@ Public Class CStopT3S3
     sDescript = "Signals an exit for the S3 strategy"
 
     Call InitializeStop(False, True, _
-                     EldeLin.enuPriceUnit.PercentUnit, False, _
+                     EldeLin.enuPriceUnit.enuPriceUnitPercent, False, _
                      False, False, _
-                     EldeLin.INSStops.enuEntryCalcOptions.CalculatedEntry, _
+                     EldeLin.INSStops.enuEntryCalcOptions.enuEntry, _
                      False)
 
     Call InitializeDescription("T3 S3-Stop", "T3 S3-Stop", sDescript, _
@@ -77,16 +78,16 @@ Public Class CStopT3S3
       For lIndex = lEntryRec To lLastBar
         If afRSI(lIndex) > 65 Then
           tExitInfo.nExitBar = lIndex
-          tExitInfo.nSigExit = EldeLin.enuStops.T3S1_Exit
+          tExitInfo.nSigExit = EldeLin.enuStops.enuStopUserDefined
           Exit Sub
         End If
       Next lIndex
     Else
       lLastBar = tExitInfo.nExitBar
       For lIndex = lEntryRec To lLastBar
-        If afRSI(lIndex) > 65 Then
+        If afRSI(lIndex) < 100 - 65 Then
           tExitInfo.nExitBar = lIndex
-          tExitInfo.nSigExit = EldeLin.enuStops.T3S1_Exit
+          tExitInfo.nSigExit = EldeLin.enuStops.enuStopUserDefined
           Exit Sub
         End If
       Next lIndex

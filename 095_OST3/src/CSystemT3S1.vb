@@ -25,7 +25,7 @@ Public Class CSystemT3S1
 
     sDescript = "System generates T3S1 signals"
 
-    Call InitializeSystem(EldeLin.enuSystemClass.SignalGenerator)
+    Call InitializeSystem(EldeLin.enuSystemClass.enuSystemClassOscillator)
 
     Call InitializeDescription("T3 S1", "T3S1", sDescript)
 
@@ -78,12 +78,13 @@ Public Class CSystemT3S1
     ' lStartRec + lNumRec equals lEndRec + 1, so the index is computed from bar 0 through lEndRec.
     If Not oIndicators.indRelStrengthIndex(0, lStartRec + lNumRec, afClose, mnPeriods, afRSI) Then Exit Sub
 
-    ' The first bar tested is lStartRec + 4; with lStartRec 0 the scan starts at bar 4.
-    lLastRec = lStartRec + mnPeriods - 1
+    ' The first bar tested is lStartRec + 5, the first bar the index has a value on (it is 0
+    ' before).
+    lLastRec = lStartRec + mnPeriods
     For lIndex = lLastRec To lEndRec
       If afRSI(lIndex) < 10 Then
         'go long at market
-        Call oSignals.AddSignalToPlot(EldeLin.enuSignals.Fixed_Entry, lIndex, afClose(lIndex), EldeLin.enuPCDChartZone.lower_third)
+        Call oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, lIndex, afClose(lIndex), EldeLin.enuPCDChartZone.enuChartZonePricePlot)
       End If
     Next
 

@@ -52,7 +52,7 @@ Public Class CSystemT3S2
 
         ' Every setup array is zero-length, so the system registers no display lines, parameters
         ' or optimization ranges.
-        Call InitializeSystem(enuSystemClass.STANDARD)
+        Call InitializeSystem(enuSystemClass.enuSystemClassOscillator)
         Call InitializeDescription("T3 S2", "T3S2", sDescription)
         'Call the base class's methods to complete the initialization
         Call InitializeDisplaySettings(asLineDescriptions.Length, asLineDescriptions, acolColors, aOSLineStyles, anDisplaySettingDecimalPlaces)
@@ -129,7 +129,7 @@ Public Class CSystemT3S2
                 afRSI(lCurRec) < 10 AndAlso afRSI(lCurRec - 1) >= 10 Then
 
                 ' The signal is placed at this record's close in the price zone.
-                Call oSignals.AddSignalToPlot(enuSignals.LONG, lCurRec, afClose(lCurRec), enuPCDChartZone.PRICE_ZONE)
+                Call oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lCurRec, afClose(lCurRec), enuPCDChartZone.enuChartZonePricePlot)
             End If
         Next
 

@@ -54,7 +54,7 @@ Public Class CSystemT3S3
 
         ' Every setup array is zero-length, so the system registers no display lines, parameters
         ' or optimization ranges.
-        Call InitializeSystem(enuSystemClass.STANDARD)
+        Call InitializeSystem(enuSystemClass.enuSystemClassOscillator)
         Call InitializeDescription("T3 S3", "T3S3", sDescription)
         'Call the base class's methods to complete the initialization
         Call InitializeDisplaySettings(asLineDescriptions.Length, asLineDescriptions, acolColors, aOSLineStyles, anDisplaySettingDecimalPlaces)
@@ -129,7 +129,7 @@ Public Class CSystemT3S3
         For lCurRec = lStartRec + Me.WarmupPeriod(Me.ArrParameterValue) - 1 To lEndRec
             ' Goes long when the summed RSI is below 15 and the close is under its EMA. With two
             ' periods, RSI values of 6 and 8 sum to 14 and qualify.
-            If afCumRSI(lCurRec) < 15 And afClose(lCurRec) < afEMA(lCurRec) Then Call oSignals.AddSignalToPlot(enuSignals.LONG, lCurRec, afClose(lCurRec), enuPCDChartZone.PRICE_ZONE)
+            If afCumRSI(lCurRec) < 15 And afClose(lCurRec) < afEMA(lCurRec) Then Call oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lCurRec, afClose(lCurRec), enuPCDChartZone.enuChartZonePricePlot)
 
 
         Next
