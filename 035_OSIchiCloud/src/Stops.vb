@@ -41,7 +41,7 @@ Public Class CStopIchiCloud
             afParamDef)
         MyBase.InitializeParameterDisplaySettings(afPPStep, afPPMax, _
             Nothing, Nothing, Nothing, Nothing)
-        MyBase.InitializeOptimization(afParamStep, afParamMax, afParamMin, _
+        MyBase.InitializeOptimization(afParamMin, afParamMax, afParamStep, _
             abParamOptimize)
     End Sub
 #End Region 'Constructor
@@ -599,7 +599,7 @@ Public Class CSystemCBCross : Inherits CSystemBase
             anLineColor, anLineStyle, anLineWidth)
         MyBase.InitializeParameters(asParamName.Length, asParamName, _
             aeParamType, afParamDef)
-        MyBase.InitializeOptimization(afOptStep, afOptMax, afOptMin, abOptimize)
+        MyBase.InitializeOptimization(afOptMin, afOptMax, afOptStep, abOptimize)
     End Sub 'New
 
 #End Region 'Constructor

@@ -21,7 +21,7 @@ Public Class CIntrinsicTrendSysBandBounce
         Dim alsLineStyle() As enuLineStyle = {0, 0, 0}
         Dim anLineWidth() As Short = {1, 1, 1}
         Dim astrParameterNames() As String = {"Major Pivot Sense", "Bandwidth", "Warmup"}
-        Dim aptParameterTypes() As enuParamType = {0, 0, enuParamType.ptInteger}
+        Dim aptParameterTypes() As enuParamType = {0, 0, enuParamType.enuParamTypeInteger}
         ' Defaults follow the parameter order. The first two go to CalculateIndicator and the
         ' third becomes the bar gap in RunSignals.
         Dim afDefaultParameterValues() As Single = {5.0#, 2.0#, 50.0#}
@@ -33,7 +33,7 @@ Public Class CIntrinsicTrendSysBandBounce
         Dim afDelayStepVal() As Single = {1.0#, 1.0#, 1.0#}
         Dim abParamChecked() As Boolean = {False, False, False}
 
-        MyBase.InitializeSystem(enuSystemClass.scLine)
+        MyBase.InitializeSystem(enuSystemClass.enuSystemClassTrend)
         MyBase.InitializeDescription("Intrinsic Trend Band Bounce", "IT-BB", cstrDescription)
         MyBase.InitializeDisplaySettings(3, astrDisplayOptions, acolColors, alsLineStyle, anLineWidth)
         MyBase.InitializeParameters(3, astrParameterNames, aptParameterTypes, afDefaultParameterValues)
@@ -92,7 +92,7 @@ Public Class CIntrinsicTrendSysBandBounce
                             ' A bounce needs either a close below the band on the previous bar or
                             ' an intrabar low below it on this bar.
                             If (afCloseArray(lTemp - 1) < afBandBottom(lTemp - 1) OrElse (lTemp < afBandBottom.Length AndAlso afLowArray(lTemp) < afBandBottom(lTemp))) Then
-                                oSignals.AddSignal(enuSignals.BuyAtMarket, lTemp)
+                                oSignals.AddSignal(enuSignals.enuSignalsLong, lTemp)
                             End If
 
                         End If
@@ -106,7 +106,7 @@ Public Class CIntrinsicTrendSysBandBounce
                         ' Short bounce mirrors the long case against the upper band.
                         If (afCloseArray(lTemp) <= afBandTop(lTemp)) Then
                             If (afCloseArray(lTemp - 1) > afBandTop(lTemp - 1) OrElse (lTemp < afBandTop.Length AndAlso afHighArray(lTemp) > afBandTop(lTemp))) Then
-                                oSignals.AddSignal(enuSignals.ShortAtMarket, lTemp)
+                                oSignals.AddSignal(enuSignals.enuSignalsShort, lTemp)
                             End If
 
                         End If
@@ -182,7 +182,7 @@ Public Class CIntrinsicTrendSysTrendLineBounce
         Dim alsLineStyle() As enuLineStyle = {0, 0, 0}
         Dim anLineWidth() As Short = {1, 1, 1}
         Dim astrParameterNames() As String = {"Major Pivot Sense", "Warmup"}
-        Dim aptParameterTypes() As enuParamType = {0, enuParamType.ptInteger}
+        Dim aptParameterTypes() As enuParamType = {0, enuParamType.enuParamTypeInteger}
         Dim afDefaultParameterValues() As Single = {5.0#, 50.0#}
 
         Dim afMinParam() As Single = {0.0#, 0.0#}
@@ -192,7 +192,7 @@ Public Class CIntrinsicTrendSysTrendLineBounce
         Dim afDelayStepVal() As Single = {1.0#, 1.0#}
         Dim abParamChecked() As Boolean = {False, False}
 
-        MyBase.InitializeSystem(enuSystemClass.scLine)
+        MyBase.InitializeSystem(enuSystemClass.enuSystemClassTrend)
         MyBase.InitializeDescription("Intrinsic Trend Line Bounce", "IT-B", cstrDescription)
         MyBase.InitializeDisplaySettings(3, astrDisplayOptions, acolColors, alsLineStyle, anLineWidth)
         MyBase.InitializeParameters(2, astrParameterNames, aptParameterTypes, afDefaultParameterValues)
@@ -241,7 +241,7 @@ Public Class CIntrinsicTrendSysTrendLineBounce
                     If lTemp < afTrendLine.Length Then
                         If afCloseArray(lTemp) >= afTrendLine(lTemp) Then
                             If (afCloseArray(lTemp - 1) < afTrendLine(lTemp - 1) OrElse (lTemp < afTrendLine.Length AndAlso afLowArray(lTemp) < afTrendLine(lTemp))) Then
-                                oSignals.AddSignal(enuSignals.BuyAtMarket, lTemp)
+                                oSignals.AddSignal(enuSignals.enuSignalsLong, lTemp)
                             End If
 
                         End If
@@ -254,7 +254,7 @@ Public Class CIntrinsicTrendSysTrendLineBounce
                     If lTemp < afTrendLine.Length Then
                         If (afCloseArray(lTemp) <= afTrendLine(lTemp)) Then
                             If (afCloseArray(lTemp - 1) > afTrendLine(lTemp - 1) OrElse (lTemp < afTrendLine.Length AndAlso afHighArray(lTemp) > afTrendLine(lTemp))) Then
-                                oSignals.AddSignal(enuSignals.ShortAtMarket, lTemp)
+                                oSignals.AddSignal(enuSignals.enuSignalsShort, lTemp)
                             End If
 
                         End If

@@ -20,14 +20,14 @@ Public Class CIntrinsicTrendIndSmoothness
         Const nNUM_PLOTS As Integer = 2
         Dim asPlotNames() As String = New String() {"Long Line", "Short Line"}
         Dim aclrPlotColors() As Color = New Color() {Color.Green, Color.Red}
-        Dim aenuPlotLineStyles() As enuLineStyle = New enuLineStyle() {enuLineStyle.Solid, enuLineStyle.Solid}
+        Dim aenuPlotLineStyles() As enuLineStyle = New enuLineStyle() {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
         Dim anPlotLineWidths() As Short = New Short() {1, 1}
 
         Const sPARAM_1 As String = "Major Pivot Sense"
         ' This indicator has a single parameter, so ParameterValue(0) is the major pivot sense.
         Const nNUM_PARAMETERS As Integer = 1
         Dim asParameterNames() As String = New String() {sPARAM_1}
-        Dim aenuParameterTypes() As enuParamType = New enuParamType() {enuParamType.single_type}
+        Dim aenuParameterTypes() As enuParamType = New enuParamType() {enuParamType.enuParamTypeFloat}
         Dim afParameterDefaults() As Single = New Single() {5}
 
         Dim afSuggestedMin() As Single = New Single() {0}
@@ -37,7 +37,7 @@ Public Class CIntrinsicTrendIndSmoothness
         Dim afOptimStep() As Single = New Single() {1}
         Dim abParameterOptim() As Boolean = New Boolean() {False}
 
-        InitializeIndicator(enuIndicatorType.EntryFilter)
+        InitializeIndicator(enuIndicatorType.enuIndicatorTypeCustomFilter)
         InitializeDescription(sINDICATOR_NAME, sINDICATOR_SHORT_NAME, sINDICATOR_DESCRIPTION)
         InitializeDisplaySettings(nNUM_PLOTS, asPlotNames, aclrPlotColors, aenuPlotLineStyles, anPlotLineWidths)
         InitializeParameters(nNUM_PARAMETERS, asParameterNames, aenuParameterTypes, afParameterDefaults)
@@ -130,7 +130,7 @@ Public Class CIntrinsicTrendIndSmoothness
         Next i
 
         ' Plot separator line
-        oPlot.PlotFullIndicator(0, oDP.NumRec - 1, afZeroSeperator, Color.Black.ToArgb, enuLineStyle.Solid, 1, afLongSeperatorZone, afShortSeperatorZone)
+        oPlot.PlotFullIndicator(0, oDP.NumRec - 1, afZeroSeperator, Color.Black.ToArgb, enuLineStyle.enuLineStyleSolid, 1, afLongSeperatorZone, afShortSeperatorZone)
     End Sub
 
     Public Overrides Function GetEntryFilterData(ByVal oDP As EldeLin.CNSDPBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByRef afLongIndicator() As Single, ByRef afShortIndicator() As Single, ByRef bSeperateArrays As Boolean) As Boolean

@@ -20,7 +20,7 @@ Public Class CIntrinsicTrendIndStrength
         Const nNUM_PLOTS As Integer = 2
         Dim asPlotNames() As String = New String() {"Long Line", "Short Line"}
         Dim aclrPlotColors() As Color = New Color() {Color.Green, Color.Red}
-        Dim aenuPlotLineStyles() As enuLineStyle = New enuLineStyle() {enuLineStyle.Solid, enuLineStyle.Solid}
+        Dim aenuPlotLineStyles() As enuLineStyle = New enuLineStyle() {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
         Dim anPlotLineWidths() As Short = New Short() {1, 1}
 
         Const sPARAM_1 As String = "Major Pivot Sense"
@@ -28,7 +28,7 @@ Public Class CIntrinsicTrendIndStrength
         Const sPARAM_3 As String = "Periods"
         Const nNUM_PARAMETERS As Integer = 2
         Dim asParameterNames() As String = New String() {sPARAM_1, sPARAM_3}
-        Dim aenuParameterTypes() As enuParamType = New enuParamType() {enuParamType.single_type, enuParamType.integer_type}
+        Dim aenuParameterTypes() As enuParamType = New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger}
         Dim afParameterDefaults() As Single = New Single() {5, 14}
 
         Dim afSuggestedMin() As Single = New Single() {0, 0}
@@ -38,7 +38,7 @@ Public Class CIntrinsicTrendIndStrength
         Dim afOptimStep() As Single = New Single() {1, 1}
         Dim abParameterOptim() As Boolean = New Boolean() {False, False}
 
-        InitializeIndicator(enuIndicatorType.EntryFilter)
+        InitializeIndicator(enuIndicatorType.enuIndicatorTypeCustomFilter)
         InitializeDescription(sINDICATOR_NAME, sINDICATOR_SHORT_NAME, sINDICATOR_DESCRIPTION)
         InitializeDisplaySettings(nNUM_PLOTS, asPlotNames, aclrPlotColors, aenuPlotLineStyles, anPlotLineWidths)
         InitializeParameters(nNUM_PARAMETERS, asParameterNames, aenuParameterTypes, afParameterDefaults)
@@ -130,7 +130,7 @@ Public Class CIntrinsicTrendIndStrength
         Next i
 
         ' Plot separator line
-        oPlot.PlotFullIndicator(0, oDP.NumRec - 1, afZeroSeperator, Color.Black.ToArgb, enuLineStyle.Solid, 1, afLongSeperatorZone, afShortSeperatorZone)
+        oPlot.PlotFullIndicator(0, oDP.NumRec - 1, afZeroSeperator, Color.Black.ToArgb, enuLineStyle.enuLineStyleSolid, 1, afLongSeperatorZone, afShortSeperatorZone)
     End Sub
 
     Public Overrides Function GetEntryFilterData(ByVal oDP As EldeLin.CNSDPBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByRef afLongIndicator() As Single, ByRef afShortIndicator() As Single, ByRef bSeperateArrays As Boolean) As Boolean

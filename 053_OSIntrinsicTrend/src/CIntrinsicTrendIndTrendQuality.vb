@@ -20,7 +20,7 @@ Public Class CIntrinsicTrendIndTrendQuality
         Const nNUM_PLOTS As Integer = 2
         Dim asPlotNames() As String = New String() {"Long Line", "Short Line"}
         Dim aclrPlotColors() As Color = New Color() {Color.Green, Color.Red}
-        Dim aenuPlotLineStyles() As enuLineStyle = New enuLineStyle() {enuLineStyle.Solid, enuLineStyle.Solid}
+        Dim aenuPlotLineStyles() As enuLineStyle = New enuLineStyle() {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
         Dim anPlotLineWidths() As Short = New Short() {1, 1}
 
         ' The parameter arrays below are index-aligned. ParameterValue(n) reads position n, so
@@ -30,7 +30,7 @@ Public Class CIntrinsicTrendIndTrendQuality
         Const sPARAM_3 As String = "Periods"
         Const nNUM_PARAMETERS As Integer = 3
         Dim asParameterNames() As String = New String() {sPARAM_1, sPARAM_2, sPARAM_3}
-        Dim aenuParameterTypes() As enuParamType = New enuParamType() {enuParamType.single_type, enuParamType.single_type, enuParamType.integer_type}
+        Dim aenuParameterTypes() As enuParamType = New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger}
         ' Defaults are 5 for the major pivot sense, 2 for the bandwidth and 14 periods.
         Dim afParameterDefaults() As Single = New Single() {5, 2, 14}
 
@@ -41,7 +41,7 @@ Public Class CIntrinsicTrendIndTrendQuality
         Dim afOptimStep() As Single = New Single() {1, 1, 1}
         Dim abParameterOptim() As Boolean = New Boolean() {False, False, False}
 
-        InitializeIndicator(enuIndicatorType.EntryFilter)
+        InitializeIndicator(enuIndicatorType.enuIndicatorTypeCustomFilter)
         InitializeDescription(sINDICATOR_NAME, sINDICATOR_SHORT_NAME, sINDICATOR_DESCRIPTION)
         InitializeDisplaySettings(nNUM_PLOTS, asPlotNames, aclrPlotColors, aenuPlotLineStyles, anPlotLineWidths)
         InitializeParameters(nNUM_PARAMETERS, asParameterNames, aenuParameterTypes, afParameterDefaults)
@@ -133,7 +133,7 @@ Public Class CIntrinsicTrendIndTrendQuality
         Next i
 
         ' Plot separator line
-        oPlot.PlotFullIndicator(0, oDP.NumRec - 1, afZeroSeperator, Color.Black.ToArgb, enuLineStyle.Solid, 1, afLongSeperatorZone, afShortSeperatorZone)
+        oPlot.PlotFullIndicator(0, oDP.NumRec - 1, afZeroSeperator, Color.Black.ToArgb, enuLineStyle.enuLineStyleSolid, 1, afLongSeperatorZone, afShortSeperatorZone)
     End Sub
 
     Public Overrides Function GetEntryFilterData(ByVal oDP As EldeLin.CNSDPBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByRef afLongIndicator() As Single, ByRef afShortIndicator() As Single, ByRef bSeperateArrays As Boolean) As Boolean

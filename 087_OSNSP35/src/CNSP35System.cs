@@ -26,7 +26,7 @@ namespace OSNSP35
 
             // Display properties: Line style for each of the above indicators.
             EldeLin.enuLineStyle[] aenuLineStyle = {  
-                    EldeLin.enuLineStyle.Bar };
+                    EldeLin.enuLineStyle.enuLineStyleSolid };
 
             // Display properties: Relative Line thickness for each of the above indicators.
             short[] aLineThickness = { 3 };
@@ -65,7 +65,7 @@ namespace OSNSP35
             this.MakeProperietary();
 
             // Initialize type of system class.
-            this.InitializeSystem(enuSystemClass.SingleExchange);
+            this.InitializeSystem(enuSystemClass.enuSystemClassPattern);
 
             // Initialize the description of this library.
             this.InitializeDescription(225, "NSP35 System", "NSP35", sYourDescription);
@@ -191,9 +191,9 @@ namespace OSNSP35
                 // bars, after a recent strong 50-bar rise and a money flow peak above 60. Because
                 // of the else, a bar gets at most one signal, and buy is checked first.
                 if ((afLocation5DaysAgo[nCurrent2] < 0.1) && (afEMA200OverEMA[nCurrent2] > 1.1) && (afCloseOver50MaxOver10[nCurrent2] > 1.1) && (afMFIMax10[nCurrent2] > 60) && (afClose5DaysAgo[nCurrent2] < 0.985) && (afLocationToday[nCurrent2] < 0.19))
-                    oSignals.AddSignal(enuSignals.BuySignal, nCurrent2);
+                    oSignals.AddSignal(enuSignals.enuSignalsLong, nCurrent2);
                 else if ((afCloseOver50[nCurrent2] > 1.08) && (afCCI9[nCurrent2] > 105) && (afLocation10DaysAgo[nCurrent2] > 0.85) && (afMassIndex[nCurrent2] < 24.2246) && (afClosePrevious[nCurrent2] > 1.02) && (afClose5DaysAgo[nCurrent2] > 1.03) && (afSlowness3[nCurrent2] > 80))
-                    oSignals.AddSignal(enuSignals.ShortSellSignal, nCurrent2);
+                    oSignals.AddSignal(enuSignals.enuSignalsShort, nCurrent2);
                 nCurrent2 += 1;
             }
         }

@@ -46,7 +46,7 @@ namespace OSNSP35
             string[] asParamDesc = { "Percentage per Trade", "Positions per Bar" };
 
             // Param Type
-            EldeLin.enuParamType[] aenumParamType = { EldeLin.enuParamType.Percent, EldeLin.enuParamType.Positions };
+            EldeLin.enuParamType[] aenumParamType = { EldeLin.enuParamType.enuParamTypeFloat, EldeLin.enuParamType.enuParamTypeInteger };
             
             // LibraryID - NSP-35
             int nLibraryID = 225;
@@ -120,7 +120,7 @@ namespace OSNSP35
         {
             get
             {
-                return EldeLin.enuPositionUnit.Dollars;
+                return EldeLin.enuPositionUnit.enuDollars;
             }
         }
     }

@@ -65,6 +65,7 @@ Public Class CRS1System
     End Sub
 
     Public Overrides Function WarmupPeriod(ByRef afMaxParam() As Single) As Integer
+        Return 60 + 30 + 1
 
     End Function
 
@@ -78,9 +79,9 @@ Public Class CRS1System
         If Not oIndicators.indTrendIntensityIndex(nStartRec, nArraySize, oDP.ArrClose, 60, 30, afIndicator) Then
             Return
         End If
-        ' Skips the first nPeriods - 1 bars; with nStartRec 0 and 30 periods the first checked bar
-        ' is 29.
-        nValidBegin = nStartRec + nPeriods - 1
+        ' The index has its first value 60 + nPeriods bars after nStartRec; the first checked bar
+        ' is the one after it, so both bars compared hold values (with nStartRec 0 and 30 periods, 91).
+        nValidBegin = nStartRec + 60 + nPeriods + 1
         ' Starting at 1 or later keeps the i - 1 lookup inside the array.
         For i = Math.Max(nValidBegin, 1) To nEndRec
             'long signals
