@@ -147,9 +147,9 @@ Public Class CIntrinsicTrendSysBandBounce
                         ' CreatePlot passes NumRec - 1 here.
                         If lTemp = nEndRec Then
                             'Market is not flipping and this is the end of plotting.   Print the line segment.
-                            oPlot.PlotPriceIndicatorWithColors(lStartPlot, lTemp, afCentralPrice, anLineColorTop, manLineStyle(2), manLineWidth(2))
-                            oPlot.PlotPriceIndicatorWithColors(lStartPlot, lTemp, afBandTop, anLineColorBottom, manLineStyle(2), manLineWidth(2))
-                            oPlot.PlotPriceIndicatorWithColors(lStartPlot, lTemp, afBandBottom, anLineColorBottom, manLineStyle(2), manLineWidth(2))
+                            oPlot.PlotPriceIndicatorWithColors(lStartPlot, lTemp, afCentralPrice, anLineColorTop, manLineStyle(0), manLineWidth(0))
+                            oPlot.PlotPriceIndicatorWithColors(lStartPlot, lTemp, afBandTop, anLineColorBottom, manLineStyle(1), manLineWidth(1))
+                            oPlot.PlotPriceIndicatorWithColors(lStartPlot, lTemp, afBandBottom, anLineColorBottom, manLineStyle(1), manLineWidth(1))
                         End If
                     End If
                 End If

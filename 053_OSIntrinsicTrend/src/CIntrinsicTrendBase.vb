@@ -46,9 +46,10 @@ Friend Class CIntrinsicTrendBase
         ReDim anPivotBar(nLast)
         ReDim afR(nLast)
 
-        oPivots = New CPivots(afHigh, afLow, afClose, 0, fMajorPivotSense)
+        ' The pivots start where the ATR does (bar ATR_PERIODS - 1); the trend before that runs from bar 0.
+        oPivots = New CPivots(afHigh, afLow, afClose, ATR_PERIODS - 1, fMajorPivotSense)
         For i = 0 To nLast
-            If i > 1 Then
+            If i > ATR_PERIODS Then
                 Select Case oPivots.bCalculatePivots(afHigh, afLow, afClose, afATR, i)
                     Case 1
                         nAnchor = oPivots.anLowBar(0)

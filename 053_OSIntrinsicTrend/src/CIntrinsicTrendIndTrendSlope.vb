@@ -105,15 +105,15 @@ Public Class CIntrinsicTrendIndTrendSlope
 
         ' Calculate upper threshold value
         fMedian = 0
-        ' Accumulates the absolute slope over all bars. The total is then scaled by the bar count
-        ' to set the zone.
+        ' Accumulates the absolute slope over all bars. The total is then divided by the NumRec - 1
+        ' bars that carry a slope (bar 0 has none), so the zone is 5 times the mean slope.
         For i = 0 To oDP.NumRec - 1
 
             fMedian += Math.Abs(afSlope(i))
         Next i
 
         ' Set zone data
-        fUpperPlot = 5 * fMedian / oDP.NumRec - 1
+        fUpperPlot = 5 * fMedian / (oDP.NumRec - 1)
         ' The zone is symmetric around zero.
         fLowerPlot = -fUpperPlot
         For i = 0 To oDP.NumRec - 1

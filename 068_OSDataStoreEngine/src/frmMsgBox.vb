@@ -111,7 +111,7 @@ Friend Class frmMsgBox
             mnTimeoutNumSec = nTimeout
             mfTimer = DateAndTime.Timer
             tmrElapsed.Enabled = True
-            If Not goMouse Is Nothing Then goMouse.Pointer = enuMousePointers.enuNormal
+            If Not goMouse Is Nothing Then goMouse.Pointer = enuMousePointers.enuDefault
             Me.TopMost = True
             ' Blocks until OK or the timer closes the form, so the pointer is only restored
             ' afterwards.

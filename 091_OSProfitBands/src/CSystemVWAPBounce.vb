@@ -21,7 +21,7 @@ Public Class CSystemVWAPBounce
 
         '------------------------------------------------------------------------
         'Initialize the system description
-        InitializeSystem(enuSystemClass.OS_CRB_ASK)
+        InitializeSystem(enuSystemClass.enuSystemClassMovingAverage)
 
         InitializeDescription("VWAP Bounce", strDescriptionShort, strDescriptionLong)
 
@@ -48,13 +48,13 @@ Public Class CSystemVWAPBounce
         arrForeColors(6) = Color.Red
 
         Dim arrLineStyles(6) As enuLineStyle
-        arrLineStyles(0) = enuLineStyle.Default_Style
-        arrLineStyles(1) = enuLineStyle.Default_Style
-        arrLineStyles(2) = enuLineStyle.Default_Style
-        arrLineStyles(3) = enuLineStyle.Default_Style
-        arrLineStyles(4) = enuLineStyle.Default_Style
-        arrLineStyles(5) = enuLineStyle.Default_Style
-        arrLineStyles(6) = enuLineStyle.Default_Style
+        arrLineStyles(0) = enuLineStyle.enuLineStyleSolid
+        arrLineStyles(1) = enuLineStyle.enuLineStyleSolid
+        arrLineStyles(2) = enuLineStyle.enuLineStyleSolid
+        arrLineStyles(3) = enuLineStyle.enuLineStyleSolid
+        arrLineStyles(4) = enuLineStyle.enuLineStyleSolid
+        arrLineStyles(5) = enuLineStyle.enuLineStyleSolid
+        arrLineStyles(6) = enuLineStyle.enuLineStyleSolid
 
         Dim nLineWidths(6) As Int16
         nLineWidths(0) = 1
@@ -87,20 +87,20 @@ Public Class CSystemVWAPBounce
         sParamNames(13) = "Plot Bands"
 
         Dim enuParamTypes(13) As enuParamType
-        enuParamTypes(0) = enuParamType.PERIODICITY
-        enuParamTypes(1) = enuParamType.INTEGER
-        enuParamTypes(2) = enuParamType.PERIODICITY
-        enuParamTypes(3) = enuParamType.PERIODICITY
-        enuParamTypes(4) = enuParamType.PERIODS
-        enuParamTypes(5) = enuParamType.SINGLE
-        enuParamTypes(6) = enuParamType.INTEGER
-        enuParamTypes(7) = enuParamType.SINGLE
-        enuParamTypes(8) = enuParamType.SINGLE
-        enuParamTypes(9) = enuParamType.INTEGER
-        enuParamTypes(10) = enuParamType.INTEGER
-        enuParamTypes(11) = enuParamType.PERIODS
-        enuParamTypes(12) = enuParamType.SINGLE
-        enuParamTypes(13) = enuParamType.BOOLEAN
+        enuParamTypes(0) = enuParamType.enuParamTypeEnum
+        enuParamTypes(1) = enuParamType.enuParamTypeInteger
+        enuParamTypes(2) = enuParamType.enuParamTypeEnum
+        enuParamTypes(3) = enuParamType.enuParamTypeEnum
+        enuParamTypes(4) = enuParamType.enuParamTypePeriod
+        enuParamTypes(5) = enuParamType.enuParamTypeFloat
+        enuParamTypes(6) = enuParamType.enuParamTypeInteger
+        enuParamTypes(7) = enuParamType.enuParamTypeFloat
+        enuParamTypes(8) = enuParamType.enuParamTypeFloat
+        enuParamTypes(9) = enuParamType.enuParamTypeInteger
+        enuParamTypes(10) = enuParamType.enuParamTypeInteger
+        enuParamTypes(11) = enuParamType.enuParamTypePeriod
+        enuParamTypes(12) = enuParamType.enuParamTypeFloat
+        enuParamTypes(13) = enuParamType.enuParamTypeBoolean
 
         Dim fDefaults(13) As Single
         Dim fIncrements(13) As Single
@@ -476,9 +476,9 @@ Public Class CSystemVWAPBounce
                         If bNewCrossDetected Then
                             For nBandCounter2 = 0 To anARMBar.Length - 1
                                 If bLong Then
-                                    oSignals.AddSignalToPlot(enuSignals.Long, anSignalBar(nBandCounter2), oDP.Close(anSignalBar(nBandCounter2)), enuPCDChartZone.Chart)
+                                    oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, anSignalBar(nBandCounter2), oDP.Close(anSignalBar(nBandCounter2)), enuPCDChartZone.enuChartZonePricePlot)
                                 Else
-                                    oSignals.AddSignalToPlot(enuSignals.Short, anSignalBar(nBandCounter2), oDP.Close(anSignalBar(nBandCounter2)), enuPCDChartZone.Chart)
+                                    oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, anSignalBar(nBandCounter2), oDP.Close(anSignalBar(nBandCounter2)), enuPCDChartZone.enuChartZonePricePlot)
                                 End If
                             Next
                         End If
@@ -496,9 +496,9 @@ Public Class CSystemVWAPBounce
         If bNewCrossDetected Then
             For nBandCounter2 = 0 To anARMBar.Length - 1
                 If bLong Then
-                    oSignals.AddSignalToPlot(enuSignals.Long, anSignalBar(nBandCounter2), oDP.Close(anSignalBar(nBandCounter2)), enuPCDChartZone.Chart)
+                    oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, anSignalBar(nBandCounter2), oDP.Close(anSignalBar(nBandCounter2)), enuPCDChartZone.enuChartZonePricePlot)
                 Else
-                    oSignals.AddSignalToPlot(enuSignals.Short, anSignalBar(nBandCounter2), oDP.Close(anSignalBar(nBandCounter2)), enuPCDChartZone.Chart)
+                    oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, anSignalBar(nBandCounter2), oDP.Close(anSignalBar(nBandCounter2)), enuPCDChartZone.enuChartZonePricePlot)
                 End If
             Next
         End If

@@ -29,7 +29,7 @@ Public Class CSystemVWAPMaxReversal
 
 
         ' set some information about the system
-        InitializeSystem(enuSystemClass.ENTRY)
+        InitializeSystem(enuSystemClass.enuSystemClassMovingAverage)
 
         ' initialize system descriptions
         szDescription = "Uses the VWAP Bands indicator to fire bounce signals in the direction of short term trend."
@@ -44,10 +44,10 @@ Public Class CSystemVWAPMaxReversal
                        System.Drawing.Color.Green, System.Drawing.Color.Green, _
                        System.Drawing.Color.Red, System.Drawing.Color.Red, _
                        System.Drawing.Color.Red}
-        aenuLineStyle = {enuLineStyle.SOLID, enuLineStyle.SOLID, _
-                         enuLineStyle.SOLID, enuLineStyle.SOLID, _
-                         enuLineStyle.SOLID, enuLineStyle.SOLID, _
-                         enuLineStyle.SOLID}
+        aenuLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, _
+                         enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, _
+                         enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, _
+                         enuLineStyle.enuLineStyleSolid}
         aiLineWidth = {1, 1, 1, 1, 1, 1, 1}
 
         InitializeDisplaySettings(aszPlotNames.Length, aszPlotNames, acLineColor, aenuLineStyle, Nothing)
@@ -57,9 +57,9 @@ Public Class CSystemVWAPMaxReversal
                         "Method", "Periods", _
                         "Deviations (Bands)", "Plot Bands"}
 
-        alParamType = {enuParamType.Numeric_List, enuParamType.Int, _
-                       enuParamType.Numeric_List, enuParamType.Int, _
-                       enuParamType.Float, enuParamType.Boolean}
+        alParamType = {enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeInteger, _
+                       enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeInteger, _
+                       enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeBoolean}
 
         adfParamDefault = {1, 1, 1, 100, 1, 1}
         adfParamMax = {3, 100, 3, 300, 3, 1}
@@ -138,9 +138,9 @@ Public Class CSystemVWAPMaxReversal
             ' Both comparisons are strict, so a close exactly on the band neither arms nor
             ' fires a cross.
             If CSng(oDP.Close(I - 1)) < afLower3(I) AndAlso CSng(oDP.Close(I)) > afLower3(I) Then
-                oSignals.AddSignal(enuSignals.BUY, I)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, I)
             ElseIf CSng(oDP.Close(I - 1)) > afUpper3(I) AndAlso CSng(oDP.Close(I)) < afUpper3(I) Then
-                oSignals.AddSignal(enuSignals.SELL, I)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, I)
             End If
         Next I
 

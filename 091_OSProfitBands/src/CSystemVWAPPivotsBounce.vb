@@ -21,7 +21,7 @@ Public Class CSystemVWAPPivotsBounce
         Dim acolPlotVariablesColorDefault() As Color = {
             Color.Green, Color.Blue, Color.Red}
         Dim aenuPlotVariablesLineStyleDefault() As enuLineStyle = {
-            enuLineStyle.Thin_Solid, enuLineStyle.Thin_Solid, enuLineStyle.Thin_Solid}
+            enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
         Dim anPlotVariablesWidthDefault() As Short = {1, 1, 1}
 
         'Section 1.3: Parameters default values
@@ -70,20 +70,20 @@ Public Class CSystemVWAPPivotsBounce
         }
         'Section 1.3(b): Parameter Types
         aenu14_ParamTypes = {
-            enuParamType.BoundedFixed,
-            enuParamType.BoundedInteger,
-            enuParamType.BoundedFixed,
-            enuParamType.BoundedFixed,
-            enuParamType.Periods,
-            enuParamType.BoundedFloat,
-            enuParamType.BoundedInteger,
-            enuParamType.BoundedFloat,
-            enuParamType.BoundedFloat,
-            enuParamType.BoundedInteger,
-            enuParamType.BoundedInteger,
-            enuParamType.Periods,
-            enuParamType.BoundedFloat,
-            enuParamType.Switch
+            enuParamType.enuParamTypeEnum,
+            enuParamType.enuParamTypeInteger,
+            enuParamType.enuParamTypeEnum,
+            enuParamType.enuParamTypeEnum,
+            enuParamType.enuParamTypePeriod,
+            enuParamType.enuParamTypeFloat,
+            enuParamType.enuParamTypeInteger,
+            enuParamType.enuParamTypeFloat,
+            enuParamType.enuParamTypeFloat,
+            enuParamType.enuParamTypeInteger,
+            enuParamType.enuParamTypeInteger,
+            enuParamType.enuParamTypePeriod,
+            enuParamType.enuParamTypeFloat,
+            enuParamType.enuParamTypeBoolean
         }
         'Section 1.3(c): Parameter Default Values
         afl14_ParamDefaultValues = {
@@ -108,7 +108,7 @@ Public Class CSystemVWAPPivotsBounce
         Dim abl14_ParamDisplaySwitches() As Boolean = {
             False, False, False, True, False, False, False, False, False, False, False, False, False, False}
 
-        MyBase.InitializeSystem(enuSystemClass.Standard)
+        MyBase.InitializeSystem(enuSystemClass.enuSystemClassMovingAverage)
         MyBase.InitializeDescription("VWAP Pivots Bounce", "VWAP-PVB", strDescription)
         MyBase.InitializeDisplaySettings(astrPlotVariablesText.Length, astrPlotVariablesText, acolPlotVariablesColorDefault, aenuPlotVariablesLineStyleDefault, Nothing)
         MyBase.InitializeParameters(astr14_ParamNames.Length, astr14_ParamNames, aenu14_ParamTypes, afl14_ParamDefaultValues)
@@ -276,21 +276,21 @@ Public Class CSystemVWAPPivotsBounce
                     For i = 0 To anARMRec.Length - 1
                         If bLong Then
                             ' The signal is placed at the close of the trigger bar.
-                            oSignals.AddSignalToPlot(enuSignals.BuyAtStopToday, anSignalRec(i), oDP.Close(anSignalRec(i)), enuPCDChartZone.Price_Section)
+                            oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, anSignalRec(i), oDP.Close(anSignalRec(i)), enuPCDChartZone.enuChartZonePricePlot)
                         Else
-                            oSignals.AddSignalToPlot(enuSignals.ShortAtStopToday, anSignalRec(i), oDP.Close(anSignalRec(i)), enuPCDChartZone.Price_Section)
+                            oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, anSignalRec(i), oDP.Close(anSignalRec(i)), enuPCDChartZone.enuChartZonePricePlot)
                         End If
                         If bPlot Then  'We have a valid plot
                             'Add the Cushion Line
-                            AddPlotLine(anARMRec(i), anSignalRec(i), afCushionValue(i), afCushionX, afCushionY, anBox, anCushionNumPoints, anStyleIndex, anLineColor, aenuLineStyle, anLineWidth, nCushionLineIndex, nLineColor, enuLineStyle.Thick_Solid, 1, nNumLevels)
+                            AddPlotLine(anARMRec(i), anSignalRec(i), afCushionValue(i), afCushionX, afCushionY, anBox, anCushionNumPoints, anStyleIndex, anLineColor, aenuLineStyle, anLineWidth, nCushionLineIndex, nLineColor, enuLineStyle.enuLineStyleSolid, 1, nNumLevels)
                             'Add the Trigger Line
-                            AddPlotLine(anARMRec(i), anSignalRec(i), afTrigger(i), afTriggerX, afTriggerY, anTriggerBox, anTriggerNumPoints, anTriggerStyleIndex, anTriggerLineColor, aenuTriggerLineStyle, anTriggerLineWidth, nTriggerLineIndex, nLineColor, enuLineStyle.Invisible, 1, nNumLevels)
+                            AddPlotLine(anARMRec(i), anSignalRec(i), afTrigger(i), afTriggerX, afTriggerY, anTriggerBox, anTriggerNumPoints, anTriggerStyleIndex, anTriggerLineColor, aenuTriggerLineStyle, anTriggerLineWidth, nTriggerLineIndex, nLineColor, enuLineStyle.enuLineStyleDot, 1, nNumLevels)
                         End If
                     Next i
                 End If
                 ' The pivot line starts one record before the run's first record. It is drawn
                 ' at fARMValue, the ARM level, not at the band value.
-                If bPlot Then AddPlotLine(nVWAPAnchor - 1, nBandEndRec, fARMValue, afPivotX, afPivotY, anBox, anPivotNumPoints, anStyleIndex, anLineColor, aenuLineStyle, anLineWidth, nPivotLineIndex, nLineColor, enuLineStyle.Thick_Solid, 1, nNumLevels)
+                If bPlot Then AddPlotLine(nVWAPAnchor - 1, nBandEndRec, fARMValue, afPivotX, afPivotY, anBox, anPivotNumPoints, anStyleIndex, anLineColor, aenuLineStyle, anLineWidth, nPivotLineIndex, nLineColor, enuLineStyle.enuLineStyleSolid, 1, nNumLevels)
                 nTestBandPoint = afBandLevel(nEndRec)
                 nVWAPAnchor = nEndRec
             End If
@@ -303,20 +303,20 @@ Public Class CSystemVWAPPivotsBounce
             Dim i As Integer
             For i = 0 To anARMRec.Length - 1
                 If bLong Then
-                    oSignals.AddSignalToPlot(enuSignals.BuyAtStopToday, anSignalRec(i), oDP.Close(anSignalRec(i)), enuPCDChartZone.Price_Section)
+                    oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, anSignalRec(i), oDP.Close(anSignalRec(i)), enuPCDChartZone.enuChartZonePricePlot)
                 Else
-                    oSignals.AddSignalToPlot(enuSignals.ShortAtStopToday, anSignalRec(i), oDP.Close(anSignalRec(i)), enuPCDChartZone.Price_Section)
+                    oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, anSignalRec(i), oDP.Close(anSignalRec(i)), enuPCDChartZone.enuChartZonePricePlot)
                 End If
                 If bPlot Then  'We have a valid plot
                     'Add the Cushion Line
-                    AddPlotLine(anARMRec(i), anSignalRec(i), afCushionValue(i), afCushionX, afCushionY, anBox, anCushionNumPoints, anStyleIndex, anLineColor, aenuLineStyle, anLineWidth, nCushionLineIndex, nLineColor, enuLineStyle.Thick_Solid, 1, nNumLevels)
+                    AddPlotLine(anARMRec(i), anSignalRec(i), afCushionValue(i), afCushionX, afCushionY, anBox, anCushionNumPoints, anStyleIndex, anLineColor, aenuLineStyle, anLineWidth, nCushionLineIndex, nLineColor, enuLineStyle.enuLineStyleSolid, 1, nNumLevels)
                     'Add the Trigger Line
-                    AddPlotLine(anARMRec(i), anSignalRec(i), afTrigger(i), afTriggerX, afTriggerY, anTriggerBox, anTriggerNumPoints, anTriggerStyleIndex, anTriggerLineColor, aenuTriggerLineStyle, anTriggerLineWidth, nTriggerLineIndex, nLineColor, enuLineStyle.Invisible, 1, nNumLevels)
+                    AddPlotLine(anARMRec(i), anSignalRec(i), afTrigger(i), afTriggerX, afTriggerY, anTriggerBox, anTriggerNumPoints, anTriggerStyleIndex, anTriggerLineColor, aenuTriggerLineStyle, anTriggerLineWidth, nTriggerLineIndex, nLineColor, enuLineStyle.enuLineStyleDot, 1, nNumLevels)
                 End If
             Next i
         End If
         If bPlot Then
-            AddPlotLine(nVWAPAnchor - 1, nBandEndRec, fARMValue, afPivotX, afPivotY, anBox, anPivotNumPoints, anStyleIndex, anLineColor, aenuLineStyle, anLineWidth, nPivotLineIndex, nLineColor, enuLineStyle.Thick_Solid, 1, nNumLevels)
+            AddPlotLine(nVWAPAnchor - 1, nBandEndRec, fARMValue, afPivotX, afPivotY, anBox, anPivotNumPoints, anStyleIndex, anLineColor, aenuLineStyle, anLineWidth, nPivotLineIndex, nLineColor, enuLineStyle.enuLineStyleSolid, 1, nNumLevels)
 
             'Plot The Pivot Lines
             oPlot.PlotPriceMultiPolyLine(afPivotX, afPivotY, anBox, anPivotNumPoints, anStyleIndex, nPivotLineIndex, anLineColor, aenuLineStyle, anLineWidth)

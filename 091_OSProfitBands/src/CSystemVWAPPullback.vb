@@ -50,17 +50,17 @@ Public Class CSystemVWAPPullBack
 
         anColors = {Color.Blue, Color.Green, Color.Green, Color.Green, Color.Red, Color.Red, Color.Red}
 
-        anLineStyles = {enuLineStyle.Solid, enuLineStyle.Solid, enuLineStyle.Solid, enuLineStyle.Solid, enuLineStyle.Solid, enuLineStyle.Solid, enuLineStyle.Solid}
+        anLineStyles = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
         asLineWidths = {1, 1, 1, 1, 1, 1, 1}
 
-        InitializeSystem(enuSystemClass.STRATEGY)
+        InitializeSystem(enuSystemClass.enuSystemClassMovingAverage)
         InitializeDescription("VWAP PullBack", "VWAP-PB", sDescription)
         InitializeDisplaySettings(sDisplayNames.Length, sDisplayNames, anColors, anLineStyles, Nothing)
 
         ' RunSignals reads mafParamValue by position, so reordering these names means changing
         ' every index there.
         asNames = {"Boundary", "Boundary Periods", "Method", "Periods", "VWMA Periods", "Deviations (Bands)", "Plot Bands"}
-        aenParamType = {enuParamType.Options2, enuParamType.Integer, enuParamType.Options2, enuParamType.Integer, enuParamType.Integer, enuParamType.SingleOptimizable, enuParamType.Boolean}
+        aenParamType = {enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeBoolean}
         afValue = {1.0F, 1.0F, 1.0F, 100.0F, 34.0F, 1.0F, 1.0F}
         InitializeParameters(asNames.Length, asNames, aenParamType, afValue)
 
@@ -144,10 +144,10 @@ Public Class CSystemVWAPPullBack
                 ' the upper side. Because of ElseIf, a bar gets at most one signal and a buy wins.
                 If (afValue(i) < afLowerInner(i) AndAlso oDP.Low(i) < afLowerCenter(i) AndAlso oDP.Close(i) > afLowerCenter(i)) Or _
                         (afValue(i) < afLowerInner(i) AndAlso oDP.Low(i) < afVWAP(i) AndAlso oDP.Close(i) > afVWAP(i)) Then
-                    oSignals.AddSignal(enuSignals.BUY, i)
+                    oSignals.AddSignal(enuSignals.enuSignalsLong, i)
                 ElseIf (afValue(i) > afUpperInner(i) AndAlso oDP.High(i) > afUpperCenter(i) AndAlso oDP.Close(i) < afUpperCenter(i)) Or _
                         (afValue(i) > afUpperInner(i) AndAlso oDP.High(i) > afVWAP(i) AndAlso oDP.Close(i) < afVWAP(i)) Then
-                    oSignals.AddSignal(enuSignals.SHORT, i)
+                    oSignals.AddSignal(enuSignals.enuSignalsShort, i)
                 End If
             Else
                 afValue(i) = 0.0F

@@ -63,13 +63,13 @@ Public Class CSystemVWAPReversal
         anColors = {Color.Blue, Color.Green, Color.Green, Color.Green, Color.Red, Color.Red, Color.Red}
 
         'Line styles for each series
-        anLineStyles = {enuLineStyle.Solid, enuLineStyle.Solid, enuLineStyle.Solid, enuLineStyle.Solid, enuLineStyle.Solid, enuLineStyle.Solid, enuLineStyle.Solid}
+        anLineStyles = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
 
         'How thick should the lines be for each series 
         asLineWidths = {1, 1, 1, 1, 1, 1, 1}
 
         'Initialize the system and set the long and short descriptions
-        InitializeSystem(enuSystemClass.STRATEGY)
+        InitializeSystem(enuSystemClass.enuSystemClassMovingAverage)
         InitializeDescription("VWAP Reversal", "VWAP-R", sDescription)
 
         'Initialize the information needed to describe the results
@@ -77,7 +77,7 @@ Public Class CSystemVWAPReversal
 
         'Name the parameters and provide their attributes
         asNames = {"Boundary", "Boundary Periods", "Method", "Use Band", "Periods", "Deviations (Bands)", "Plot Bands"}
-        aenParamType = {enuParamType.Options2, enuParamType.Integer, enuParamType.Options2, enuParamType.Options2, enuParamType.Integer, enuParamType.SingleOptimizable, enuParamType.Boolean}
+        aenParamType = {enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeBoolean}
         ' Use Band defaults to 2, the inner pair.
         afValue = {1.0F, 1.0F, 1.0F, 2.0F, 100.0F, 1.0F, 1.0F}
         InitializeParameters(asNames.Length, asNames, aenParamType, afValue)   'Initialize the params
@@ -142,21 +142,21 @@ Public Class CSystemVWAPReversal
                 ' the band does not count. Because of ElseIf, a bar that qualifies both ways gets
                 ' only the buy.
                 If oDP.Low(i) < afLowerCenter(i) AndAlso oDP.Close(i) > afLowerCenter(i) Then
-                    oSignals.AddSignal(enuSignals.BUY, i)
+                    oSignals.AddSignal(enuSignals.enuSignalsLong, i)
                 ElseIf oDP.High(i) > afUpperCenter(i) AndAlso oDP.Close(i) < afUpperCenter(i) Then
-                    oSignals.AddSignal(enuSignals.SHORT, i)
+                    oSignals.AddSignal(enuSignals.enuSignalsShort, i)
                 End If
             ElseIf nBand = 2 Then
                 If oDP.Low(i) < afLowerInner(i) AndAlso oDP.Close(i) > afLowerInner(i) Then
-                    oSignals.AddSignal(enuSignals.BUY, i)
+                    oSignals.AddSignal(enuSignals.enuSignalsLong, i)
                 ElseIf oDP.High(i) > afUpperInner(i) AndAlso oDP.Close(i) < afUpperInner(i) Then
-                    oSignals.AddSignal(enuSignals.SHORT, i)
+                    oSignals.AddSignal(enuSignals.enuSignalsShort, i)
                 End If
             ElseIf nBand = 3 Then
                 If oDP.Low(i) < afLowerOuter(i) AndAlso oDP.Close(i) > afLowerOuter(i) Then
-                    oSignals.AddSignal(enuSignals.BUY, i)
+                    oSignals.AddSignal(enuSignals.enuSignalsLong, i)
                 ElseIf oDP.High(i) > afUpperOuter(i) AndAlso oDP.Close(i) < afUpperOuter(i) Then
-                    oSignals.AddSignal(enuSignals.SHORT, i)
+                    oSignals.AddSignal(enuSignals.enuSignalsShort, i)
                 End If
             Else
                 ' Debug.Assert does nothing in release builds, so an out-of-range Use Band simply

@@ -31,7 +31,7 @@ Public Class CVWAPBandsIndicator
         ' bands, 4 to 6 are the high bands.
         asPlotName = {"VWAP Indicator", "Low1", "Low2", "Low3", "High1", "High2", "High3"}
         anLineColor = {Color.Blue, Color.Green, Color.Green, Color.Green, Color.Red, Color.Red, Color.Red}
-        astrLineStyle = {enuLineStyle.Solid, enuLineStyle.Solid, enuLineStyle.Solid, enuLineStyle.Solid, enuLineStyle.Solid, enuLineStyle.Solid, enuLineStyle.Solid}
+        astrLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
         anLineWidth = {1, 2, 2, 2, 2, 2, 2}
 
         anPeriodicityFilter = {4, 0, 3, 0, 0, 4}
@@ -53,7 +53,7 @@ Public Class CVWAPBandsIndicator
         ' These arrays are parallel and indexed by parameter position. mafParamValue(0) through
         ' mafParamValue(5) rely on this order.
         asParamName = {"Boundary", "Boundary Periods", "Method", "Periods", "Deviations", "Plot Band"}
-        anParamType = {enuParamType.Choice, enuParamType.Integer, enuParamType.Choice, enuParamType.Integer, enuParamType.Float, enuParamType.Choice}
+        anParamType = {enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeEnum}
         afDefaultParam = {1, 1, 1, 100, 1, 0}
         afMinParam = {1, 1, 1, 1, 0, 0}
         afMaxParam = {3, 100, 3, 300, 3, 3}
@@ -63,7 +63,7 @@ Public Class CVWAPBandsIndicator
         abOptimize = {False, False, False, False, False, False}
         abLogScale = {False, False, False, False, False, False}
 
-        InitializeIndicator(enuIndicatorType.AnalysisTechnique)
+        InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceEnvelope)
         InitializeDescription(sName, sName, sDescription)
         InitializeParameters(asParamName.Length, asParamName, anParamType, afDefaultParam)
         InitializeParameterDisplaySettings(afMinParam, afMaxParam, abLogScale, anPeriodicityFilter, anParamValues, astrParamValueDescriptions)

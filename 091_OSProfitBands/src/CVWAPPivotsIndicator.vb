@@ -32,7 +32,7 @@ Public Class CVWAPPivotsIndicator
         Const cfDeviationsDefault As Single = 0.0!
         Const cnBandsDefault As Integer = 4 'All
 
-        InitializeIndicator(enuIndicatorType.PLOTSONPRICEDATA)
+        InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
 
         MyBase.InitializeDescription(ccsIndicatorName, ccsIndicatorShortName, ccsIndicatorDescriptiveName)
 
@@ -40,10 +40,10 @@ Public Class CVWAPPivotsIndicator
 
         Dim asParamNames As String() = {"Boundary", "Boundary Periods", "Method", "Periods", "Deviations (Bands)", "Show Pivots", "Levels to Plot"}
 
-        Dim aenParamTypes As enuParamType() = {enuParamType.ENUM, enuParamType.INTEGER, enuParamType.ENUM, enuParamType.PERIOD, enuParamType.SINGLE, enuParamType.ENUM, enuParamType.INTEGER}
+        Dim aenParamTypes As enuParamType() = {enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeEnum, enuParamType.enuParamTypePeriod, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeInteger}
 
         Dim acolPlotLineColor As Color() = {Color.Blue, Color.Green, Color.Red}
-        Dim anPlotLineStyle As enuLineStyle() = {enuLineStyle.SOLID, enuLineStyle.SOLID, enuLineStyle.SOLID}
+        Dim anPlotLineStyle As enuLineStyle() = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
         Dim anPlotLineWeight As Short() = {cnPlot1LineWidthDefault, cnPlot2LineWidthDefault, cnPlot3LineWidthDefault}
 
         MyBase.InitializeDisplaySettings(asPlotNames.Length, asPlotNames, acolPlotLineColor, anPlotLineStyle, anPlotLineWeight)

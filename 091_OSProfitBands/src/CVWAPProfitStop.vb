@@ -16,14 +16,14 @@ Public Class CVWAPProfitStop
 	Public Sub New()
 		' Parameters are InLine, OnClose, Unit, Continuous
 		' Parameters are LongExec, ShortExec, UseStopMAE, TickSizesOnStops, MAEIncludesCurrentBar
-		InitializeStop(False, True, enuPriceUnit.Percent, False, True, False, enuEntryCalcOptions.OtherExit, False)
+		InitializeStop(False, True, enuPriceUnit.enuPriceUnitPercent, False, True, False, INSStops.enuEntryCalcOptions.enuEntry, False)
 		InitializeDescription("VWAP Profit Target Stop", "VWAP Profit Target Stop", _
 		 "Uses the VWAP bands to identify profit target levels", "VWAP-PT")
 		' Number of, names of, colors of,
 		'  line styles, widths for Ratio
 		Dim asLineNames() As String = {"Profit Target Level"}
 		Dim anLineColors() As Color = {Color.Green}
-		Dim anLineStyles() As enuLineStyle = {enuLineStyle.Line}
+		Dim anLineStyles() As enuLineStyle = {enuLineStyle.enuLineStyleSolid}
 		Dim anLineWidths() As Short = {1}
 		InitializeDisplaySettings(asLineNames.Length, asLineNames, anLineColors, _
 		 anLineStyles, anLineWidths)
@@ -35,14 +35,14 @@ Public Class CVWAPProfitStop
 											   "Periods (Bands)", _
 											   "Deviations (Bands)", _
 											   "Cushion (ATRs)", "ATR Period"}, _
-											   New enuParamType() {enuParamType.MAType, _
-															   enuParamType.Numeric, _
-															   enuParamType.MAType, _
-															   enuParamType.MAType, _
-															   enuParamType.Numeric, _
-															   enuParamType.Float, _
-															   enuParamType.Float, _
-															   enuParamType.Numeric}, _
+											   New enuParamType() {enuParamType.enuParamTypeEnum, _
+															   enuParamType.enuParamTypeInteger, _
+															   enuParamType.enuParamTypeEnum, _
+															   enuParamType.enuParamTypeEnum, _
+															   enuParamType.enuParamTypeInteger, _
+															   enuParamType.enuParamTypeFloat, _
+															   enuParamType.enuParamTypeFloat, _
+															   enuParamType.enuParamTypeInteger}, _
             New Single() {1, 1, 1, 0, 100, 1, 0.1, 14})
 		InitializeParameterDisplaySettings(New Single() {1, 1, 1, 0, 1, 0, 0.1, 1}, _
 			New Single() {3, 100, 3, 3, 300, 3, 10, 100}, _
@@ -83,7 +83,7 @@ Public Class CVWAPProfitStop
 		If lEntryRec <= 0 Then Exit Sub
 
 		' Avoid Empty Input On PowerUserStops. VWAP Lib: Use Unit=Percent for real-time results.
-		If mafParamValue(7) <= 0 AndAlso mnUnit = enuPriceUnit.Percent Then Exit Sub
+		If mafParamValue(7) <= 0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitPercent Then Exit Sub
 
         ' Seven band arrays come back. Index 3 is VWAP, long trades read 4 to 6 and short trades
         ' read 0 to 2. On False nothing is set and no exit is reported.
@@ -117,7 +117,7 @@ Public Class CVWAPProfitStop
         If oDP.NumRec <= 0 Then Exit Sub
 
         ' Avoid Empty Input On PowerUserStops. VWAP Library: Use Unit=Percent for real-time results.
-        If mafParamValue(7) <= 0 AndAlso mnUnit = enuPriceUnit.Percent Then Exit Sub
+        If mafParamValue(7) <= 0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitPercent Then Exit Sub
 
         If Not CVWAPBandsIndicator.indVWAPBands(oDP, oIndicators, 0, oDP.NumRec, _
             mafParamValue(0) + 1, _
@@ -169,7 +169,7 @@ Public Class CVWAPProfitStop
             If Not GetVWAPBand(bLong, lEntryRec, oDP, afBands, nBandToUse, afStopBand) Then
                 ' With no band array the trade is closed on its entry bar as a profit target.
                 tExitInfo.nExitBar = lEntryRec
-                tExitInfo.nSigExit = enuStops.ProfitTarget
+                tExitInfo.nSigExit = enuStops.enuStopFixedProfit
                 Exit Sub
             End If
         End If
@@ -215,7 +215,7 @@ Public Class CVWAPProfitStop
                         oPlot.PlotPricePolyLine(anRecsForPlot, _
                          afValsForPlot, m, manLineColor(0), manLineStyle(0), manLineWidth(0))
                     tExitInfo.nExitBar = nStartRec
-                    tExitInfo.nSigExit = enuStops.ProfitTarget
+                    tExitInfo.nSigExit = enuStops.enuStopFixedProfit
                     m = 0
                     Exit Sub
                 End If
@@ -244,7 +244,7 @@ Public Class CVWAPProfitStop
                         oPlot.PlotPricePolyLine(anRecsForPlot, _
                          afValsForPlot, m, manLineColor(0), manLineStyle(0), manLineWidth(0))
                     tExitInfo.nExitBar = nStartRec
-                    tExitInfo.nSigExit = enuStops.ProfitTarget
+                    tExitInfo.nSigExit = enuStops.enuStopFixedProfit
                     m = 0
                     Exit Sub
                 End If
@@ -257,7 +257,7 @@ Public Class CVWAPProfitStop
     Public Overrides ReadOnly Property Summary() As String
         Get
             Select Case mnUnit
-                Case enuPriceUnit.Ticks, enuPriceUnit.Percent, enuPriceUnit.Currency, enuPriceUnit.ATR
+                Case enuPriceUnit.enuPriceUnitPip, enuPriceUnit.enuPriceUnitPercent, enuPriceUnit.enuPriceUnitPoints, enuPriceUnit.enuPriceUnitATR
                     Summary = SUMMARY_BASE
                 Case Else
                     ' Unexpected units assert in debug builds only, and the same summary is

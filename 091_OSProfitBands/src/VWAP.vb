@@ -12,14 +12,14 @@ Public Class CVWAPIndicator
         'STEP 1: Specify Line Series Display Settings
         Dim asLineSeries() As String = New String() {"VWAP"}
         Dim aclrLineColor() As System.Drawing.Color = New System.Drawing.Color() {System.Drawing.Color.Blue}
-        Dim anLineStyle() As enuLineStyle = New enuLineStyle() {enuLineStyle.Solid}
+        Dim anLineStyle() As enuLineStyle = New enuLineStyle() {enuLineStyle.enuLineStyleSolid}
         Dim anLineSize() As Int16 = New Int16() {1}
 #End Region
 
 #Region "Parameter Setup"
         'STEP 2: Specify Parameters
         Dim asParamName() As String = New String() {"Boundary", "Boundary Periods"}
-        Dim anParamType() As enuParamType = New enuParamType() {enuParamType.Combo, enuParamType.Numeric}
+        Dim anParamType() As enuParamType = New enuParamType() {enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeInteger}
 #End Region
 
 #Region "Parameter Display Settings"
@@ -46,7 +46,7 @@ Public Class CVWAPIndicator
 
 #End Region
 
-        Call Me.InitializeIndicator(enuIndicatorType.LimitToMainStudy)
+        Call Me.InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
 
         Call InitializeDescription("VWAP", "VWAP", sDescription)
         Call InitializeDisplaySettings(asLineSeries.Length, asLineSeries, aclrLineColor, anLineStyle, anLineSize)
@@ -315,7 +315,7 @@ Public Class CVWAPFixedLossStop
 
         Dim asLineSeries() As String = New String() {"Stop Loss Level"}
         Dim aclrLineColor() As System.Drawing.Color = New System.Drawing.Color() {System.Drawing.Color.Red}
-        Dim anLineStyle() As enuLineStyle = New enuLineStyle() {enuLineStyle.Solid}
+        Dim anLineStyle() As enuLineStyle = New enuLineStyle() {enuLineStyle.enuLineStyleSolid}
         Dim anLineSize() As Int16 = New Int16() {1}
 
 #End Region
@@ -323,8 +323,8 @@ Public Class CVWAPFixedLossStop
 #Region "Parameter Setup"
         'STEP 2: Specify Parameters
         Dim asParamName() As String = New String() {"Boundary", "Boundary Periods", "Method", "Periods (Bands)", "Cushion (ATRs)", "ATR Period", "Deviations (Bands)"}
-        Dim anParamType() As enuParamType = New enuParamType() {enuParamType.Combo, enuParamType.Numeric, enuParamType.Combo, _
-                                                                    enuParamType.Numeric, enuParamType.Float, enuParamType.Numeric, enuParamType.Float}
+        Dim anParamType() As enuParamType = New enuParamType() {enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeEnum, _
+                                                                    enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat}
 #End Region
 
 #Region "Parameter Display Settings"
@@ -353,7 +353,7 @@ Public Class CVWAPFixedLossStop
                                             New String() {"1 - First", "2 - Second", "3 - Third"}}
 #End Region
 
-        MyBase.InitializeStop(False, True, enuPriceUnit.PriceUnitDollar, False, True, False, INSStops.enuEntryCalcOptions.AllowAll, False)
+        MyBase.InitializeStop(False, True, enuPriceUnit.enuPriceUnitPoints, False, True, False, INSStops.enuEntryCalcOptions.enuEntry, False)
 
         Call InitializeDescription("VWAP Fixed Loss Stop", "VWAP Fixed Loss Stop", sDescription, "VWAP-FL")
         Call InitializeDisplaySettings(asLineSeries.Length, asLineSeries, aclrLineColor, anLineStyle, anLineSize)
@@ -378,7 +378,7 @@ Public Class CVWAPFixedLossStop
             Exit Sub
         End If
 
-        If mafParamValue(5) > 0 OrElse mnUnit <> enuPriceUnit.PriceUnitDollar Then
+        If mafParamValue(5) > 0 OrElse mnUnit <> enuPriceUnit.enuPriceUnitPoints Then
             Exit Sub
         End If
 
@@ -397,7 +397,7 @@ Public Class CVWAPFixedLossStop
         If Not GetVWAPBands(bLong, lEntryRec, oDP, afVWAPBands, fBandForEntry, fBandForStop) Then
             With tExitInfo
                 .nExitBar = lEntryRec
-                .nSigExit = enuStops.MANUAL_CLOSEONSIGNAL
+                .nSigExit = enuStops.enuStopSystemDefined
             End With
             Exit Sub        'Should have been stopped out earliera
         End If
@@ -438,7 +438,7 @@ Public Class CVWAPFixedLossStop
                 ' Touching the level counts as a hit.
                 If afPrice2(nExitRec) <= tExitInfo.fCurrentLossLevel Then
                     tExitInfo.nExitBar = nExitRec
-                    tExitInfo.nSigExit = enuStops.MANUAL_CLOSEONSIGNAL
+                    tExitInfo.nSigExit = enuStops.enuStopSystemDefined
                     Exit Sub
                 End If
             Next
@@ -447,7 +447,7 @@ Public Class CVWAPFixedLossStop
             For nExitRec = lEntryRec To nLastExit
                 If afPrice(nExitRec) >= tExitInfo.fCurrentLossLevel Then
                     tExitInfo.nExitBar = nExitRec
-                    tExitInfo.nSigExit = enuStops.MANUAL_CLOSEONSIGNAL
+                    tExitInfo.nSigExit = enuStops.enuStopSystemDefined
                     Exit Sub
                 End If
             Next
@@ -476,7 +476,7 @@ Public Class CVWAPFixedLossStop
             Exit Sub
         End If
 
-        If mafParamValue(5) > 0 OrElse mnUnit <> enuPriceUnit.PriceUnitDollar Then
+        If mafParamValue(5) > 0 OrElse mnUnit <> enuPriceUnit.enuPriceUnitPoints Then
             Exit Sub
         End If
 
@@ -521,16 +521,16 @@ Public Class CVWAPFixedLossStop
     Public Overrides ReadOnly Property Summary() As String
         Get
             Select Case mnUnit
-                Case enuPriceUnit.PriceUnitPercent
+                Case enuPriceUnit.enuPriceUnitPercent
                     Return "Fixed Loss Stop based on VWAP bands"
 
-                Case enuPriceUnit.PriceUnitPoint
+                Case enuPriceUnit.enuPriceUnitPoints
                     Return "Fixed Loss Stop based on VWAP bands"
 
-                Case enuPriceUnit.PriceUnitDollar
+                Case enuPriceUnit.enuPriceUnitPoints
                     Return "Fixed Loss Stop based on VWAP bands"
 
-                Case enuPriceUnit.PriceUnitCustom
+                Case enuPriceUnit.enuPriceUnitNone
                     Return "Fixed Loss Stop based on VWAP bands"
 
                 Case Else

@@ -90,13 +90,13 @@ Public NotInheritable Class CRS1SmoothStrength
 
 
     ''' <summary>
-    ''' Accepts periods 2 to 100, smoothing of zero or more, and unit 1 or 2; any other case leaves
+    ''' Accepts periods 2 to 100, smoothing of one or more, and unit 1 or 2; any other case leaves
     ''' the result False.
     ''' </summary>
     Public Overrides Function ValidParameters(ByRef sErrorDescription As String) As Boolean
         If ParameterValue(mnPARAM_PERIOD) < 2 Then
             sErrorDescription = "Period must be greater than two (2)."
-        ElseIf ParameterValue(mnPARAM_SMOOTH) < 0 Then
+        ElseIf ParameterValue(mnPARAM_SMOOTH) <= 0 Then
             sErrorDescription = "Smoothing Period must be positive."
         ElseIf ParameterValue(mnPARAM_PERIOD) > 100 Then
             sErrorDescription = "Period must be less than one hundred (100)."

@@ -38,8 +38,8 @@ Public Class CSystemTSFTR
         aclrColors(0) = Color.Green
         aclrColors(1) = Color.Gray
 
-        alnStyles(0) = enuLineStyle.Solid
-        alnStyles(1) = enuLineStyle.Solid
+        alnStyles(0) = enuLineStyle.enuLineStyleSolid
+        alnStyles(1) = enuLineStyle.enuLineStyleSolid
 
         ' In RunSignals, index 1 sets the signal-line average and indexes 2 and 3 are the two
         ' MACD periods. Index 4 is the minimum gap between reversals.
@@ -49,11 +49,11 @@ Public Class CSystemTSFTR
         asParamNames(3) = "2nd Moving Avg. Periods"
         asParamNames(4) = "Min. Bars Between Reversals"
 
-        anParamTypes(0) = enuParamType.Period
-        anParamTypes(1) = enuParamType.Period
-        anParamTypes(2) = enuParamType.Period
-        anParamTypes(3) = enuParamType.Period
-        anParamTypes(4) = enuParamType.Number
+        anParamTypes(0) = enuParamType.enuParamTypePeriod
+        anParamTypes(1) = enuParamType.enuParamTypePeriod
+        anParamTypes(2) = enuParamType.enuParamTypePeriod
+        anParamTypes(3) = enuParamType.enuParamTypePeriod
+        anParamTypes(4) = enuParamType.enuParamTypeInteger
 
         afDPValues(0) = 14.0#
         afDPValues(1) = 3.0#
@@ -99,7 +99,7 @@ Public Class CSystemTSFTR
         afMaxValues(3) = 50.0#
         afMaxValues(4) = 50.0#
 
-        Call InitializeSystem(enuSystemClass.Signals)
+        Call InitializeSystem(enuSystemClass.enuSystemClassTrend)
         Call InitializeDescription("Time Series Forecast Trend Reversal", "TSF-TR", sDescription)
         Call InitializeDisplaySettings(2, Nothing, aclrColors, alnStyles, Nothing)
         Call InitializeParameters(5, asParamNames, anParamTypes, afDPValues)
@@ -215,7 +215,7 @@ Public Class CSystemTSFTR
                     ' more than the minimum gap back, and the forecast now exceeds the
                     ' valley's value. For example, a valley at 40 with gap 15 allows a signal
                     ' from 56.
-                    Call oSignals.AddSignalToPlot(enuSignals.Long, lIndex, afTSF(lIndex), enuPCDChartZone.Auto)
+                    Call oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lIndex, afTSF(lIndex), enuPCDChartZone.enuChartZoneSystemPlot)
                 End If
 
                 'Find lowest value
@@ -236,7 +236,7 @@ Public Class CSystemTSFTR
 
                 'Short entry
                 If lIndex > lShortPeak + lPeriodBetweenRev And lShortPeak > 0 And afTSF(lIndex) < fShortIndicator Then
-                    Call oSignals.AddSignalToPlot(enuSignals.Short, lIndex, afTSF(lIndex), enuPCDChartZone.Auto)
+                    Call oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lIndex, afTSF(lIndex), enuPCDChartZone.enuChartZoneSystemPlot)
                 End If
 
                 'Find highest value
@@ -276,7 +276,7 @@ Public Class CSystemTSFTR
                 afWork(0) = oIndicators.indMin(nStartRec + lIndex, nNumRecs - lIndex, afTSF)
                 afWork(1) = oIndicators.indMax(nStartRec, nNumRecs, afTSF)
                 Call oPlot.PlotFullScaleCustom(enuPCDWindow.Window1, afWork, asTypes, afTSF, afTSF, True, _
-                oPlot.Palette(enuPCDPalette.PricePrimary))
+                oPlot.Palette(enuPCDPalette.enuPalPrice))
 
                 Call oPlot.PlotFullIndicator(nStartRec + lIndex, nEndRec, afTSF, _
                 manLineColor(0), manLineStyle(0), manLineWidth(0), afTSF, afTSF)

@@ -221,7 +221,7 @@ Public Class CSystemULTOTLB
 
             modTLBSystemUtils.RecordSignals(pb_Signal, oDP, oSignals, sngIndicator)
 
-            Call moInd.Plot(oDP, oIndicators, oPlot)
+            Call moInd.Plot(oDP, oIndicators, oPlot, Nothing)
 
             modTLBSystemUtils.PlotSignals(pb_Signal, oDP, oSignals, oIndicators, oPlot, bPlot, moTrendlines, moInd, sngIndicator, sngChartHigh, sngChartLow, False)
 

@@ -217,7 +217,7 @@ Public Class CSystemWILLRTLB
             modTLBSystemUtils.RecordSignals(pb_Signal, oDP, oSignals, sngIndicator)
 
 
-            Call moInd.Plot(oDP, oIndicators, oPlot)
+            Call moInd.Plot(oDP, oIndicators, oPlot, Nothing)
 
             modTLBSystemUtils.PlotSignals(pb_Signal, oDP, oSignals, oIndicators, oPlot, bPlot, moTrendlines, moInd, sngIndicator, sngChartHigh, sngChartLow, False)
 

@@ -11,11 +11,11 @@ Public Class CSystemDVFC
         'Display settings
         Dim manLineColor As Color() = {Color.Green, Color.Orange}
         Dim manLineNames As String() = {"Short-period VFO", "Long-Period VFO"}
-        Dim manLineStyle As enuLineStyle() = {enuLineStyle.Solid, enuLineStyle.Solid}
+        Dim manLineStyle As enuLineStyle() = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
 
         'Parameter settings
         Dim sParamNames As String() = {"Raw VFO Periods", "1st Moving Avg. Periods", "2nd Moving Avg. Periods"}
-        Dim alParamTypes As enuParamType() = {enuParamType.PERIOD, enuParamType.PERIOD, enuParamType.PERIOD}
+        Dim alParamTypes As enuParamType() = {enuParamType.enuParamTypePeriod, enuParamType.enuParamTypePeriod, enuParamType.enuParamTypePeriod}
         ' The defaults 10 and 20 keep the first moving average shorter than the second, as
         ' RunSignals requires.
         Dim afParamDefaultValues As Single() = {20, 10, 20}    'Periods
@@ -28,7 +28,7 @@ Public Class CSystemDVFC
         Dim afOptMaxStepValues As Single() = {1, 1, 2}
         Dim afOptMaxStartValues As Single() = {250, 250, 250}
 
-        Call InitializeSystem(enuSystemClass.CROSSOVER)
+        Call InitializeSystem(enuSystemClass.enuSystemClassMovingAverage)
 
         Call InitializeDescription("Dual Volume Flow - Crossover", "DVF-C", sDESC)
 

@@ -15,11 +15,11 @@ Public Class CSystemVMACDC
         'Display settings
         Dim manLineColor As Color() = {Color.Green, Color.DarkGray}
         Dim manLineNames As String() = {"Volume Weighted MACD", "Trigger line"}
-        Dim manLineStyle As enuLineStyle() = {enuLineStyle.Solid, enuLineStyle.Dotted}
+        Dim manLineStyle As enuLineStyle() = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleDot}
 
         'Parameter settings
         Dim sParamNames As String() = {"Trigger Periods", "1st Moving Avg. Periods", "2nd Moving Avg. Periods"}
-        Dim alParamTypes As enuParamType() = {enuParamType.PERIOD, enuParamType.PERIOD, enuParamType.PERIOD}
+        Dim alParamTypes As enuParamType() = {enuParamType.enuParamTypePeriod, enuParamType.enuParamTypePeriod, enuParamType.enuParamTypePeriod}
         Dim afParamDefaultValues As Single() = {9, 12, 26}    'Periods
 
         'Optimization settings
@@ -30,7 +30,7 @@ Public Class CSystemVMACDC
         Dim afOptMaxStepValues As Single() = {3, 1, 10}
         Dim afOptMaxStartValues As Single() = {50, 25, 50}
 
-        Call InitializeSystem(enuSystemClass.CROSSOVER)
+        Call InitializeSystem(enuSystemClass.enuSystemClassMovingAverage)
 
         Call InitializeDescription("Volume Weighted MACD - Crossover", "VMACD-C", sDESC)
 

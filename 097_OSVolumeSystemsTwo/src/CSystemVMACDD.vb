@@ -13,13 +13,13 @@ Public Class CSystemVMACDD
         'Display settings
         Dim sLineNames As String() = {"VMACD", "Divergence", "Pivot Points"}
         Dim manLineColor As Color() = {Color.Orange, Color.Cyan, Color.DarkGray}
-        Dim manLineStyle As enuLineStyle() = {enuLineStyle.Solid, enuLineStyle.Solid, enuLineStyle.Solid}
+        Dim manLineStyle As enuLineStyle() = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
 
         'Parameter settings
         Dim sParamNames As String() = {"Short Periods", "Long Periods", "Sensitivity", "ATR Periods", "Price Sensitivity", "Price ATR Periods", "Pivot Tolerance"}
         ' RunSignals reads parameters by position, so names, types and defaults must stay in the
         ' same order.
-        Dim alParamTypes As enuParamType() = {enuParamType.PERIOD, enuParamType.PERIOD, enuParamType.CONSTANT, enuParamType.PERIOD, enuParamType.CONSTANT, enuParamType.PERIOD, enuParamType.PERIOD}
+        Dim alParamTypes As enuParamType() = {enuParamType.enuParamTypePeriod, enuParamType.enuParamTypePeriod, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypePeriod, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypePeriod, enuParamType.enuParamTypePeriod}
         Dim afParamDefaultValues As Single() = {14, 21, 1, 20, 1, 20, 5}
 
         'Optimization settings
@@ -30,7 +30,7 @@ Public Class CSystemVMACDD
         Dim afOptStoppValues As Single() = {20, 20, 1, 10, 1, 10, 1}
         Dim abOptRunFlags As Boolean() = {False, False, False, False, False, False, False}
 
-        Call InitializeSystem(enuSystemClass.DIVERGENCE)
+        Call InitializeSystem(enuSystemClass.enuSystemClassDivergence)
         Call InitializeDescription("Volume Weighted MACD - Divergence", "VMACD-D", sDESC)
         Call InitializeDisplaySettings(sLineNames.Length, sLineNames, manLineColor, manLineStyle, Nothing)
         Call InitializeParameters(sParamNames.Length, sParamNames, alParamTypes, afParamDefaultValues)

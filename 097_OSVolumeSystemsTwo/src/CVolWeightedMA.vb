@@ -20,11 +20,11 @@ Public Class CVolWeightedMA
         Dim sName As String = "Volume Weighted Moving Average"
         asPlotNames = New String() {"VWMA"}
         sDefaultLineColor = New Color() {Color.Blue}
-        eDefaultLineStyle = New EldeLin.enuLineStyle() {EldeLin.enuLineStyle.SOLID}
+        eDefaultLineStyle = New EldeLin.enuLineStyle() {EldeLin.enuLineStyle.enuLineStyleSolid}
         nDefaultLineWidth = New Short() {1}
 
         asParamNames = New String() {"Periods"}
-        eParamTypes = New EldeLin.enuParamType() {EldeLin.enuParamType.INT_TYPE}
+        eParamTypes = New EldeLin.enuParamType() {EldeLin.enuParamType.enuParamTypeInteger}
         afDefaultParamValue = New Single() {14}
         afMinParamValue = New Single() {2}
         afMaxParamValue = New Single() {100}
@@ -36,7 +36,7 @@ Public Class CVolWeightedMA
         bCheckedParameterList = New Boolean() {False}
 
 
-        InitializeIndicator(EldeLin.enuIndicatorType.OSCILLATOR_NOCONTROL)
+        InitializeIndicator(EldeLin.enuIndicatorType.enuIndicatorTypePriceBased)
         InitializeDescription("Volume Weighted Moving Average", "VWMA", sName)
         ' The count 1 must match the length of the plot arrays above.
         InitializeDisplaySettings(1, asPlotNames, sDefaultLineColor, eDefaultLineStyle, nDefaultLineWidth)

@@ -21,11 +21,11 @@ Public Class CVolWeightedMACD
         Dim sName As String = "Volume Weighted MACD"
         asPlotNames = New String() {sName}
         sDefaultLineColor = New Color() {Color.Orange}
-        eDefaultLineStyle = New EldeLin.enuLineStyle() {EldeLin.enuLineStyle.SOLID}
+        eDefaultLineStyle = New EldeLin.enuLineStyle() {EldeLin.enuLineStyle.enuLineStyleSolid}
         nDefaultLineWidth = New Short() {1}
 
         asParamNames = New String() {"Short Periods", "Long Periods"}
-        eParamTypes = New EldeLin.enuParamType() {EldeLin.enuParamType.INT_TYPE, EldeLin.enuParamType.INT_TYPE}
+        eParamTypes = New EldeLin.enuParamType() {EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeInteger}
         afDefaultParamValue = New Single() {14, 21}
         afMinParamValue = New Single() {1, 2}
         afMaxParamValue = New Single() {250, 250}
@@ -36,7 +36,7 @@ Public Class CVolWeightedMACD
 
         SeparateArrays = False
 
-        InitializeIndicator(EldeLin.enuIndicatorType.OSCILLATOR_ZERO_CENTERED)
+        InitializeIndicator(EldeLin.enuIndicatorType.enuIndicatorTypeZeroBased)
         InitializeDescription(sName, "VWMACD", sName)
 
         InitializeDisplaySettings(asPlotNames.Length, asPlotNames, sDefaultLineColor, eDefaultLineStyle, nDefaultLineWidth)

@@ -26,14 +26,14 @@ Public Class CVolumeFlowOscillator
                                     "Smoothed", _
                                     "Bands"}
         sDefaultLineColor = New Color() {Color.Blue, Color.Aqua, Color.Chocolate}
-        eDefaultLineStyle = New EldeLin.enuLineStyle() {EldeLin.enuLineStyle.SOLID, EldeLin.enuLineStyle.SOLID, EldeLin.enuLineStyle.DASH}
+        eDefaultLineStyle = New EldeLin.enuLineStyle() {EldeLin.enuLineStyle.enuLineStyleSolid, EldeLin.enuLineStyle.enuLineStyleSolid, EldeLin.enuLineStyle.enuLineStyleDash}
         nDefaultLineWidth = New Short() {1, 1, 1}
 
         ' The parameter arrays are parallel by index. Periods is ParameterValue(0) and Smoothing
         ' is ParameterValue(1) everywhere below.
         asParamNames = New String() {"Periods", _
                                      "Smoothing"}
-        eParamTypes = New EldeLin.enuParamType() {EldeLin.enuParamType.INT_TYPE, EldeLin.enuParamType.INT_TYPE}
+        eParamTypes = New EldeLin.enuParamType() {EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeInteger}
         afDefaultParamValue = New Single() {20, 10}
         afMinParamValue = New Single() {2, 0}
         afMaxParamValue = New Single() {100, 100}
@@ -44,7 +44,7 @@ Public Class CVolumeFlowOscillator
 
         bCheckedParameterList = New Boolean() {False, False}
 
-        InitializeIndicator(EldeLin.enuIndicatorType.OSCILLATOR_NOCONTROL)
+        InitializeIndicator(EldeLin.enuIndicatorType.enuIndicatorTypeOscillator)
         InitializeDescription(sName, "VFO", sName)
         InitializeDisplaySettings(asPlotNames.Length, asPlotNames, sDefaultLineColor, eDefaultLineStyle, nDefaultLineWidth)
         InitializeParameters(asParamNames.Length, asParamNames, eParamTypes, afDefaultParamValue)
@@ -71,7 +71,7 @@ Public Class CVolumeFlowOscillator
         oPlot.PlotFullIndicator(0, oDP.NumRec - 1, afSmooth, ArrLineColor(0), ArrLineStyle(0), ArrLineWidth(0), afSmooth, afSmooth)
         oPlot.PlotFullIndicator(0, oDP.NumRec - 1, afVFO, ArrLineColor(1), ArrLineStyle(1), ArrLineWidth(1), afSmooth, afSmooth)
         ' Draws a horizontal line at value 0 across every bar, using the Bands colour and width.
-        oPlot.PlotFullLine(0, 0, oDP.NumRec - 1, 0, ArrLineColor(2), EldeLin.enuLineStyle.SOLID, ArrLineWidth(2), afSmooth, afSmooth)
+        oPlot.PlotFullLine(0, 0, oDP.NumRec - 1, 0, ArrLineColor(2), EldeLin.enuLineStyle.enuLineStyleSolid, ArrLineWidth(2), afSmooth, afSmooth)
         ' Every plot call passes afSmooth as its range arrays, so the scale is taken from
         ' afSmooth.
         oPlot.PlotFullScaleAuto(afSmooth, afSmooth)

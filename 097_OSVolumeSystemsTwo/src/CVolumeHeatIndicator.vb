@@ -22,13 +22,13 @@ Public Class CVolumeHeatIndicator
         sName = "Volume Heat Indicator"
         asPlotNames = New String() {sName}
         sDefaultLineColor = New Color() {Color.Black}
-        eDefaultLineStyle = New EldeLin.enuLineStyle() {EldeLin.enuLineStyle.SOLID}
+        eDefaultLineStyle = New EldeLin.enuLineStyle() {EldeLin.enuLineStyle.enuLineStyleSolid}
         nDefaultLineWidth = New Short() {1}
 
         ' Bandwidth divides the strength before clamping. Contrast, from 0 to 255, is the grey
         ' level shown at zero strength.
         asParamNames = New String() {"Periods", "Smoothing", "Bandwidth", "Contrast"}
-        eParamTypes = New EldeLin.enuParamType() {EldeLin.enuParamType.INT_TYPE, EldeLin.enuParamType.INT_TYPE, EldeLin.enuParamType.NUMERIC_TYPE, EldeLin.enuParamType.BYTE_TYPE}
+        eParamTypes = New EldeLin.enuParamType() {EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeFloat, EldeLin.enuParamType.enuParamTypeInteger}
         afDefaultParamValue = New Single() {20, 10, 2, 64}
         afMinParamValue = New Single() {2, 0, 0.1, 0}
         afMaxParamValue = New Single() {100, 100, 5, 255}
@@ -39,7 +39,7 @@ Public Class CVolumeHeatIndicator
 
         bCheckedParameterList = New Boolean() {False, False, False, False}
 
-        InitializeIndicator(EldeLin.enuIndicatorType.OSCILLATOR_NOCONTROL)
+        InitializeIndicator(EldeLin.enuIndicatorType.enuIndicatorTypeVolumeBased)
         InitializeDescription(sName, "VHI", sName)
         InitializeDisplaySettings(asPlotNames.Length, asPlotNames, sDefaultLineColor, eDefaultLineStyle, nDefaultLineWidth)
         InitializeParameters(asParamNames.Length, asParamNames, eParamTypes, afDefaultParamValue)

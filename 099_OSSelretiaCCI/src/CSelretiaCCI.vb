@@ -16,15 +16,15 @@ Public Class CSelretiaCCI : Inherits CIndicatorBase
         Dim afCCILower() As Single = {2, 2, 2, 2}
         Dim afCCIStepDefault() As Single = {100, 100, 100, 100}
         Dim afCCIStepMin() As Single = {10, 10, 10, 10}
-        Dim aenuCCIParam() As enuParamType = {enuParamType.ptINT, enuParamType.ptINT, enuParamType.ptINT, enuParamType.ptINT}
-        InitializeIndicator(enuIndicatorType.itLineal)
+        Dim aenuCCIParam() As enuParamType = {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}
+        InitializeIndicator(enuIndicatorType.enuIndicatorTypeOscillator)
         InitializeDescription("Selretia CCI", "SelretiaCCI", "Selretia CCI Charting Indicator")
         ' Plot style indexes double as trend codes. SelretiaTrend returns 2, 3, 4 or 5, which
         ' are looked up as CCI Histogram, Time Bar, CCI Up and CCI Down, so reordering this
         ' list changes the histogram colors.
         Dim sPlotStyles() As String = {"Zero-Line Up", "Zero-Line Down", "CCI Histogram", "Time Bar", "CCI Up", "CCI Down", "CCI Line", "Turbo CCI"}
         Dim aclrPlotColors() As Color = {Color.Green, Color.Red, Color.Gray, Color.Yellow, Color.Green, Color.Red, Color.Black, Color.Yellow}
-        Dim anlineStyles() As enuLineStyle = {enuLineStyle.lsDash, enuLineStyle.lsNormal, enuLineStyle.lsNormal, enuLineStyle.lsNormal, enuLineStyle.lsNormal, enuLineStyle.lsNormal, enuLineStyle.lsNormal, enuLineStyle.lsNormal}
+        Dim anlineStyles() As enuLineStyle = {enuLineStyle.enuLineStyleDash, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
         Dim anLineWidths() As Short = {2, 0, 3, 0, 0, 0, 2, 1}
         InitializeDisplaySettings(sPlotStyles.Length, sPlotStyles, aclrPlotColors, anlineStyles, anLineWidths)
         InitializeParameters(sCCIParams.Length, sCCIParams, aenuCCIParam, afCCIDefaults)
@@ -118,7 +118,7 @@ Public Class CSelretiaCCI : Inherits CIndicatorBase
         afScaleValues(2) = -100 : asLabels(2) = "-100"
         afScaleValues(3) = 200 : asLabels(3) = "200"
         afScaleValues(4) = -200 : asLabels(4) = "-200"
-        oPlot.PlotFullScaleCustom(5, afScaleValues, asLabels, afHistTop, afHistBottom, False, oPlot.Palette(enuPCDPalette.clBlackGrayPalette))
+        oPlot.PlotFullScaleCustom(5, afScaleValues, asLabels, afHistTop, afHistBottom, False, oPlot.Palette(enuPCDPalette.enuPalGridlines))
     End Sub
 
     Public Overrides Function GetEntryFilterData(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByRef afLongIndicator() As Single, ByRef afShortIndicator() As Single, ByRef bSeperateArrays As Boolean) As Boolean

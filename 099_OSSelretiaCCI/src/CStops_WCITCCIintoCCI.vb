@@ -38,7 +38,7 @@ Public Class CStops_WCITCCIintoCCI
         ReDim aLineColor(0)
         aLineColor(0) = Color.Red
         ReDim aLineStyle(0)
-        aLineStyle(0) = enuLineStyle.Solid
+        aLineStyle(0) = enuLineStyle.enuLineStyleSolid
         ReDim aLineWidth(0)
         aLineWidth(0) = 1
 
@@ -57,8 +57,8 @@ Public Class CStops_WCITCCIintoCCI
         asParamNames(0) = "CCI Periods"
         asParamNames(1) = "TCCI Periods"
         ' Please set parameter types here
-        aeParamTypes(0) = enuParamType.WholeNumber
-        aeParamTypes(1) = enuParamType.WholeNumber
+        aeParamTypes(0) = enuParamType.enuParamTypeInteger
+        aeParamTypes(1) = enuParamType.enuParamTypeInteger
         ' Please set parameter default values here. 
         aParamDefault(0) = 14
         ' TCCI defaults to fewer periods than the CCI. CalculateExit does nothing when CCI
@@ -84,7 +84,7 @@ Public Class CStops_WCITCCIintoCCI
         '/* End of entering Parameter Values */
 
         ' Do not change the following calls!
-        InitializeStop(False, True, enuPriceUnit.PriceUnitATR, False, True, False, INSStops.enuEntryCalcOptions.ApproximateEntry, False)
+        InitializeStop(False, True, enuPriceUnit.enuPriceUnitATR, False, True, False, INSStops.enuEntryCalcOptions.enuEntry, False)
         InitializeDescription("CCI TCCI crossing into CCI", "TCCI into CCI", sDescription)
         InitializeDisplaySettings(1, asPlotNames, aLineColor, aLineStyle, aLineWidth)
         InitializeParameters(2, asParamNames, aeParamTypes, aParamDefault)
@@ -165,7 +165,7 @@ Public Class CStops_WCITCCIintoCCI
                 ' previous bar. The first such bar wins.
                 If afCCI2(lCount) <= afCCI1(lCount) And afCCI2(lCount - 1) > afCCI1(lCount - 1) And afCCI1(lCount - 1) > 0 Then
                     tExitInfo.nExitBar = lCount
-                    tExitInfo.nSigExit = enuStops.TCCICrossIntoCCI
+                    tExitInfo.nSigExit = enuStops.enuStopUserDefined
                     Exit Sub
                 End If
             Next lCount
@@ -175,7 +175,7 @@ Public Class CStops_WCITCCIintoCCI
                 ' CCI, and the CCI was negative on the previous bar.
                 If afCCI2(lCount) >= afCCI1(lCount) And afCCI2(lCount - 1) < afCCI1(lCount - 1) And afCCI1(lCount - 1) < 0 Then
                     tExitInfo.nExitBar = lCount
-                    tExitInfo.nSigExit = enuStops.TCCICrossIntoCCI
+                    tExitInfo.nSigExit = enuStops.enuStopUserDefined
                     Exit Sub
                 End If
             Next lCount
@@ -204,13 +204,13 @@ Public Class CStops_WCITCCIintoCCI
             fStop = Me.ParameterValue(0)
             ' Generate text here
             Select Case Unit
-                Case enuPriceUnit.PriceUnitATR
+                Case enuPriceUnit.enuPriceUnitATR
                     sSummary = "Sample Stop with a stop of " & Format(fStop, "") & " ATR."
-                Case enuPriceUnit.PriceUnitPercent
+                Case enuPriceUnit.enuPriceUnitPercent
                     sSummary = "Sample Stop with a stop of " & Format(fStop, "") & " percent."
-                Case enuPriceUnit.PriceUnitPoint
+                Case enuPriceUnit.enuPriceUnitPoints
                     sSummary = "Sample stop with a stop of " & Format(fStop, "") & " points."
-                Case enuPriceUnit.PriceUnitPIP
+                Case enuPriceUnit.enuPriceUnitPip
                     sSummary = "Sample Stop with a stop of " & Format(fStop, "") & " PIP."
                 Case Else
                     ' Debug.Assert is dropped from release builds, so there any other unit

@@ -37,7 +37,7 @@ Public Class CSystemCCIZLC
         ReDim aLineColor(0)
         aLineColor(0) = Color.Black
         ReDim aLineStyle(0)
-        aLineStyle(0) = enuLineStyle.Solid
+        aLineStyle(0) = enuLineStyle.enuLineStyleSolid
         ReDim aLineWidth(0)
         aLineWidth(0) = 1
 
@@ -54,7 +54,7 @@ Public Class CSystemCCIZLC
         ' Please add description of parameters here
         asParamNames(0) = "CCI Periods"
         ' Please set parameter types here
-        aeParamTypes(0) = enuParamType.WholeNumber
+        aeParamTypes(0) = enuParamType.enuParamTypeInteger
         ' Please set parameter default values here. 
         aParamDefault(0) = 14
         ' Please set minimum allowed values for parameters here
@@ -70,7 +70,7 @@ Public Class CSystemCCIZLC
         '/* End of entering Parameter Values */
 
         ' Do not change the following calls!
-        InitializeSystem(enuSystemClass.SystemBase)
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
         InitializeDescription("CCI Zero Line Crossover", "CCI-ZLC", sDescription)
         InitializeDisplaySettings(1, asPlotNames, aLineColor, aLineStyle, aLineWidth)
         InitializeParameters(1, asParamNames, aeParamTypes, aParamDefault)
@@ -242,14 +242,14 @@ Public Class CSystemCCIZLC
             If afCCI(nCount - 1) > 0 And afCCI(nCount) < 0 Then ' Crossing below the ZLC
                 ' To keep compatibility with WealthLab 4, I will use this procedure instead of the object itself
                 ' The first parameter specifies the type. In our case a sell signal. To insert a buy you can either call
-                ' .AddSignal(BaseLibrary.enuSignals.BuySignal, nCount), or:
-                oSignals.AddSignal(EldeLin.enuSignals.ShortEntry, nCount)
+                ' .AddSignal(BaseLibrary.enuSignals.enuSignalsLong, nCount), or:
+                oSignals.AddSignal(EldeLin.enuSignals.enuSignalsShort, nCount)
 
                 ' Everything so far does not change between a backtest and a real time run. 
                 ' Checking if we are actually running this as a system and not on a history
                 If bPlot Then
                     ' Next we need to add the signals to the plot
-                    oSignals.AddSignalToPlot(EldeLin.enuSignals.ShortEntry, nCount, afCCI(nCount) + 20, EldeLin.enuPCDChartZone.PaneB)
+                    oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsShort, nCount, afCCI(nCount) + 20, EldeLin.enuPCDChartZone.enuChartZonePlot1)
                 End If
 
                 ' This is pretty straitforward, isn't it? The "bug" goes here: This does not take care of consecutive signals.
@@ -258,12 +258,12 @@ Public Class CSystemCCIZLC
             ElseIf afCCI(nCount - 1) < 0 And afCCI(nCount) > 0 Then ' Crossing above the ZLC
 
                 ' Adding the signal
-                oSignals.AddSignal(EldeLin.enuSignals.LongEntry, nCount)
+                oSignals.AddSignal(EldeLin.enuSignals.enuSignalsLong, nCount)
 
                 ' Checking if we are actually running this as a system and not on a history
                 If bPlot Then
                     ' Next we need to add the signals to the plot
-                    oSignals.AddSignalToPlot(EldeLin.enuSignals.LongEntry, nCount, afCCI(nCount) - 20, EldeLin.enuPCDChartZone.PaneB)
+                    oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, nCount, afCCI(nCount) - 20, EldeLin.enuPCDChartZone.enuChartZonePlot1)
                 End If
 
             End If

@@ -42,9 +42,9 @@ Public Class CSystemWCIGhost
         aLineColor(1) = Color.Green
         aLineColor(2) = Color.Red
         ReDim aLineStyle(2)
-        aLineStyle(0) = enuLineStyle.Solid
-        aLineStyle(1) = enuLineStyle.Solid
-        aLineStyle(2) = enuLineStyle.Solid
+        aLineStyle(0) = enuLineStyle.enuLineStyleSolid
+        aLineStyle(1) = enuLineStyle.enuLineStyleSolid
+        aLineStyle(2) = enuLineStyle.enuLineStyleSolid
         ReDim aLineWidth(2)
         aLineWidth(0) = 1
         aLineWidth(1) = 2
@@ -70,10 +70,10 @@ Public Class CSystemWCIGhost
         ' for the last two lows for short signals.
         asParamNames(3) = "Inner Threshold"
         ' Please set parameter types here
-        aeParamTypes(0) = enuParamType.WholeNumber
-        aeParamTypes(1) = enuParamType.Float
-        aeParamTypes(2) = enuParamType.WholeNumber
-        aeParamTypes(3) = enuParamType.WholeNumber
+        aeParamTypes(0) = enuParamType.enuParamTypeInteger
+        aeParamTypes(1) = enuParamType.enuParamTypeFloat
+        aeParamTypes(2) = enuParamType.enuParamTypeInteger
+        aeParamTypes(3) = enuParamType.enuParamTypeInteger
         ' Please set parameter default values here. 
         aParamDefault(0) = 14
         aParamDefault(1) = 10
@@ -107,7 +107,7 @@ Public Class CSystemWCIGhost
         '/* End of entering Parameter Values */
 
         ' Do not change the following calls!
-        InitializeSystem(enuSystemClass.SystemBase)
+        InitializeSystem(enuSystemClass.enuSystemClassPattern)
         InitializeDescription("Selretia Ghost", "WCI-Ghost", sDescription)
         InitializeDisplaySettings(3, asPlotNames, aLineColor, aLineStyle, aLineWidth)
         InitializeParameters(4, asParamNames, aeParamTypes, aParamDefault)
@@ -375,9 +375,9 @@ Public Class CSystemWCIGhost
 
                 ' Both long branches add the same signal. They differ only in the lines drawn,
                 ' because in a downtrend the running low is the newest point of the pattern.
-                oSignals.AddSignal(EldeLin.enuSignals.LongEntry, nCount)
+                oSignals.AddSignal(EldeLin.enuSignals.enuSignalsLong, nCount)
                 If bPlot Then
-                    oSignals.AddSignalToPlot(EldeLin.enuSignals.LongEntry, nCount, afCCI(nCount) - 20, EldeLin.enuPCDChartZone.PaneB)
+                    oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, nCount, afCCI(nCount) - 20, EldeLin.enuPCDChartZone.enuChartZonePlot1)
                     ' Plot also the following lines
                     oPlot.PlotFullLine(nLowPivot1Bar, fLowPivot1, nCount, afCCI(nCount), anColor(1), anStyle(1), anWidth(1), afStart, afEnd)
                     oPlot.PlotFullLine(nHighPivot1Bar, fHighPivot1, nLowPivot1Bar, fLowPivot1, anColor(1), anStyle(1), anWidth(1), afStart, afEnd)
@@ -390,10 +390,10 @@ Public Class CSystemWCIGhost
             ElseIf bBuydish And nTrend = -1 Then
                 bInnerDown = False
 
-                oSignals.AddSignal(EldeLin.enuSignals.LongEntry, nCount)
+                oSignals.AddSignal(EldeLin.enuSignals.enuSignalsLong, nCount)
                 If bPlot Then
                     ' Add the signal to the plot
-                    oSignals.AddSignalToPlot(EldeLin.enuSignals.LongEntry, nCount, afCCI(nCount) - 20, EldeLin.enuPCDChartZone.PaneB)
+                    oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, nCount, afCCI(nCount) - 20, EldeLin.enuPCDChartZone.enuChartZonePlot1)
 
                     oPlot.PlotFullLine(nCurrentPivot, fCurrentPivot, nCount, afCCI(nCount), anColor(1), anStyle(1), anWidth(1), afStart, afEnd)
                     ' Plot also the following lines
@@ -409,10 +409,10 @@ Public Class CSystemWCIGhost
 
                 ' This is a short entry; the two short branches again differ only in the lines
                 ' drawn.
-                oSignals.AddSignal(EldeLin.enuSignals.ShortEntry, nCount)
+                oSignals.AddSignal(EldeLin.enuSignals.enuSignalsShort, nCount)
                 If bPlot Then
                     ' Add the signal to the plot
-                    oSignals.AddSignalToPlot(EldeLin.enuSignals.ShortEntry, nCount, afCCI(nCount) + 20, EldeLin.enuPCDChartZone.PaneB)
+                    oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsShort, nCount, afCCI(nCount) + 20, EldeLin.enuPCDChartZone.enuChartZonePlot1)
 
                     ' Plot also the following lines
                     oPlot.PlotFullLine(nHighPivot1Bar, fHighPivot1, nCount, afCCI(nCount), anColor(2), anStyle(2), anWidth(2), afStart, afEnd)
@@ -426,10 +426,10 @@ Public Class CSystemWCIGhost
             ElseIf bExitLong And nTrend = 1 Then
                 bInnerUp = False
 
-                oSignals.AddSignal(EldeLin.enuSignals.ShortEntry, nCount)
+                oSignals.AddSignal(EldeLin.enuSignals.enuSignalsShort, nCount)
                 If bPlot Then
                     ' Add the signal to the plot
-                    oSignals.AddSignalToPlot(EldeLin.enuSignals.ShortEntry, nCount, afCCI(nCount) + 20, EldeLin.enuPCDChartZone.PaneB)
+                    oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsShort, nCount, afCCI(nCount) + 20, EldeLin.enuPCDChartZone.enuChartZonePlot1)
 
                     ' Plot also the following lines
                     oPlot.PlotFullLine(nCurrentPivot, fCurrentPivot, nCount, afCCI(nCount), anColor(2), anStyle(2), anWidth(2), afStart, afEnd)

@@ -22,10 +22,10 @@ Public Class CSystemWCIHFE
         ' picks anColor, anStyle and anWidth by these indexes.
         Dim astrDisplayNames() As String = New String() {"CCI", "Bullish HFE", "Bearish HFE"}
         Dim aclrDisplayColors() As Color = New Color() {Color.Black, Color.Green, Color.Red}
-        Dim aenuDisplayStyles() As enuLineStyle = New enuLineStyle() {enuLineStyle.Solid, enuLineStyle.Solid, enuLineStyle.Solid}
+        Dim aenuDisplayStyles() As enuLineStyle = New enuLineStyle() {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
         Dim anDisplayWidths() As Short = New Short() {1, 1, 1}
         Dim astrParameterTitle() As String = New String() {"CCI Periods", "Extreme Threshold", "Hook Magnitude"}
-        Dim aenuParamTypes() As enuParamType = New enuParamType() {enuParamType.UnsignedInteger, enuParamType.Float, enuParamType.Float}
+        Dim aenuParamTypes() As enuParamType = New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat}
 
         Dim afDefaults() As Single = New Single() {14, 200, 10}
         Dim afStart() As Single = New Single() {2, 50, 2}
@@ -35,7 +35,7 @@ Public Class CSystemWCIHFE
         Dim afRelativeIncrement() As Single = New Single() {1, 1, 1}
         Dim abReversed() As Boolean = New Boolean() {False, False, False}
 
-        Call InitializeSystem(enuSystemClass.Signal)
+        Call InitializeSystem(enuSystemClass.enuSystemClassOscillator)
         Call InitializeDescription("Selretia HFE", "WCI-HFE", strSystemDescription)
         Call InitializeDisplaySettings(3, astrDisplayNames, aclrDisplayColors, aenuDisplayStyles, anDisplayWidths)
         ' The count of 3 must match the length of every parameter array above.
@@ -125,9 +125,9 @@ Public Class CSystemWCIHFE
                 ' Sell when the previous CCI was above the extreme, this bar fell by more than
                 ' the hook magnitude, and a rise has been seen since the last sell. With 200
                 ' and 10, a move from 230 to 215 is a drop of 15 and signals.
-                Call oSignals.AddSignal(enuSignals.Sell, i)
+                Call oSignals.AddSignal(enuSignals.enuSignalsShort, i)
                 If bPlot = True Then
-                    Call oSignals.AddSignalToPlot(enuSignals.Sell, i, afCCI(i) + 20, enuPCDChartZone.PCD_CHARTZONE_OSCILLATOR_PRIMARY)
+                    Call oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, i, afCCI(i) + 20, enuPCDChartZone.enuChartZonePlot1)
                     Call oPlot.PlotFullLine(i - 1, afCCI(i - 1) + 20, i, afCCI(i - 1), anColor(2), anStyle(2), anWidth(2), DownSignalLine, UpSignalLine)
                 End If
                 ' Sells stay disarmed until a later bar rises again.
@@ -138,10 +138,10 @@ Public Class CSystemWCIHFE
             ElseIf afCCI(i - 1) < -fExtreme And afCCI(i) - afCCI(i - 1) > fHookMagnitude And bCCIDirDown = True Then
                 ' Buy mirrors the sell: the previous CCI was below the negative extreme and
                 ' this bar rose by more than the hook magnitude, for example -230 then -215.
-                Call oSignals.AddSignal(enuSignals.Buy, i)
+                Call oSignals.AddSignal(enuSignals.enuSignalsLong, i)
                 If bPlot = True Then
                     Call oPlot.PlotFullLine(i - 1, afCCI(i - 1) - 20, i, afCCI(i - 1), anColor(1), anStyle(1), anWidth(1), DownSignalLine, UpSignalLine)
-                    Call oSignals.AddSignalToPlot(enuSignals.Buy, i, afCCI(i) - 20, enuPCDChartZone.PCD_CHARTZONE_OSCILLATOR_PRIMARY)
+                    Call oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, i, afCCI(i) - 20, enuPCDChartZone.enuChartZonePlot1)
                 End If
                 bCCIDirDown = False
             End If

@@ -20,10 +20,10 @@ Public Class CSystemWCIHTLB
         Dim strSystemDescription As String = "The HTLB system generates signals( long) when the CCI crosses a Horizontal Trendline. "
         Dim astrDisplayNames() As String = New String() {"CCI", "Bullish HTLB", "Bearish HTLB"}
         Dim aclrDisplayColors() As Color = New Color() {Color.Black, Color.Green, Color.Red}
-        Dim aenuDisplayStyles() As enuLineStyle = New enuLineStyle() {enuLineStyle.Solid, enuLineStyle.Solid, enuLineStyle.Solid}
+        Dim aenuDisplayStyles() As enuLineStyle = New enuLineStyle() {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
         Dim anDisplayWidths() As Short = New Short() {1, 1, 1}
         Dim astrParameterTitle() As String = New String() {"CCI Periods", "Pivot Sensitivity", "Cushion", "Inner Threshold", "Pivots on Line"}
-        Dim aenuParamTypes() As enuParamType = New enuParamType() {enuParamType.UnsignedInteger, enuParamType.Integer, enuParamType.UnsignedInteger, enuParamType.UnsignedInteger, enuParamType.Integer}
+        Dim aenuParamTypes() As enuParamType = New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}
 
         Dim afDefaults() As Single = New Single() {14, 30, 10, 50, 2}
         Dim afStart() As Single = New Single() {2, 10, 2, 0, 2}
@@ -33,7 +33,7 @@ Public Class CSystemWCIHTLB
         Dim afRelativeIncrement() As Single = New Single() {1, 1, 1, 1, 1}
         Dim abReversed() As Boolean = New Boolean() {False, False, False, False, False}
 
-        Call InitializeSystem(enuSystemClass.Signal)
+        Call InitializeSystem(enuSystemClass.enuSystemClassPattern)
         Call InitializeDescription("Selretia Horizontal Trendline Break", "WCI-HTLB", strSystemDescription)
         Call InitializeDisplaySettings(3, astrDisplayNames, aclrDisplayColors, aenuDisplayStyles, anDisplayWidths)
         ' The count of 5 must match the length of each parameter array.
@@ -260,9 +260,9 @@ Public Class CSystemWCIHTLB
                 ' Clearing this flag blocks another buy until a new low is recorded in a down
                 ' leg.
                 bCCIDirDown = False
-                Call oSignals.AddSignal(enuSignals.Buy, i)
+                Call oSignals.AddSignal(enuSignals.enuSignalsLong, i)
                 If bPlot = True Then
-                    Call oSignals.AddSignalToPlot(enuSignals.Buy, i, afCCI(i) - 20, enuPCDChartZone.PCD_CHARTZONE_OSCILLATOR_PRIMARY)
+                    Call oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, i, afCCI(i) - 20, enuPCDChartZone.enuChartZonePlot1)
                     ' The line runs from the record of the last counted peak to this bar, at
                     ' the drawn level. nLastHTLB comes from this bar's branch, since both
                     ' flags were cleared at the top of the loop.
@@ -274,9 +274,9 @@ Public Class CSystemWCIHTLB
             ElseIf bLtoLSignal = True Then
                 ' This blocks another sell until a new high is recorded in an up leg.
                 bCCIDirUp = False
-                Call oSignals.AddSignal(enuSignals.Sell, i)
+                Call oSignals.AddSignal(enuSignals.enuSignalsShort, i)
                 If bPlot = True Then
-                    Call oSignals.AddSignalToPlot(enuSignals.Sell, i, afCCI(i) + 20, enuPCDChartZone.PCD_CHARTZONE_OSCILLATOR_PRIMARY)
+                    Call oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, i, afCCI(i) + 20, enuPCDChartZone.enuChartZonePlot1)
                     Call oPlot.PlotFullLine(anBumpLHtoH(nLastHTLB - 1), fInnerSpread, i, fInnerSpread, anColor(2), anStyle(2), anWidth(2), DownSignalLine, UpSignalLine)
                 End If
             End If

@@ -19,7 +19,7 @@ Public Class CSystemWCIRD
         ' system type, system name, system description
         '**********************************************************************************
         InitializeSystem( _
-                enuSystemClass.Both _
+                enuSystemClass.enuSystemClassDivergence _
             )
 
         InitializeDescription( _
@@ -34,7 +34,7 @@ Public Class CSystemWCIRD
             3, _
             New String() {"CCI", "Bullish RD", "Bearish RD"}, _
             New Color() {Color.Black, Color.Green, Color.Red}, _
-            New enuLineStyle() {enuLineStyle.enuSolid, enuLineStyle.enuSolid, enuLineStyle.enuSolid}, _
+            New enuLineStyle() {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}, _
             New Int16() {1, 1, 1} _
         )
 
@@ -44,7 +44,7 @@ Public Class CSystemWCIRD
         InitializeParameters( _
             6, _
             New String() {"CCI Periods", "Pivot Sensitivity", "Exit Magnitude", "Inner Threshold", "Origin Threshold", "Lookback"}, _
-            New enuParamType() {enuParamType.nsInt32, enuParamType.nsSingle, enuParamType.nsInt32, enuParamType.nsInt32, enuParamType.nsInt32, enuParamType.nsInt32}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, _
             New Single() {14, 30, 10, 50, 120, 15} _
         )
 
@@ -335,9 +335,9 @@ Public Class CSystemWCIRD
                 ' The ElseIf chain allows at most one signal per bar, with the earlier
                 ' branches taking priority.
                 bArmedBull = False
-                oSignals.AddSignal(enuSignals.enuBullish, j)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, j)
                 If (bPlot) Then
-                    oSignals.AddSignalToPlot(enuSignals.enuBullish, j, fCCI(j) - 20, enuPCDChartZone.enuLowerChartZone)
+                    oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, j, fCCI(j) - 20, enuPCDChartZone.enuChartZonePlot1)
                     ' Redraws the pattern from the current bar back through the four pivots,
                     ' newest first.
                     oPlot.PlotFullLine(nZigZagLowSlot0, fLowSlot0, j, fCCI(j), anColor(1), anStyle(1), anWidth(1), afYClip, afNaN)
@@ -347,9 +347,9 @@ Public Class CSystemWCIRD
                 End If
             ElseIf (bBearSignal) Then
                 bArmedBull = False
-                oSignals.AddSignal(enuSignals.enuBullish, j)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, j)
                 If (bPlot) Then
-                    oSignals.AddSignalToPlot(enuSignals.enuBullish, j, fCCI(j) - 20, enuPCDChartZone.enuLowerChartZone)
+                    oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, j, fCCI(j) - 20, enuPCDChartZone.enuChartZonePlot1)
                     oPlot.PlotFullLine(nZigZag, fZigZagValue, j, fCCI(j), anColor(1), anStyle(1), anWidth(1), afYClip, afNaN)
                     oPlot.PlotFullLine(nZigZagHighSlot0, fHighSlot0, nZigZag, fZigZagValue, anColor(1), anStyle(1), anWidth(1), afYClip, afNaN)
                     oPlot.PlotFullLine(nZigZagLowSlot0, fLowSlot0, nZigZagHighSlot0, fHighSlot0, anColor(1), anStyle(1), anWidth(1), afYClip, afNaN)
@@ -359,9 +359,9 @@ Public Class CSystemWCIRD
             ElseIf (bFirstBullCCI) Then
                 ' Disarmed until a new higher high in an up swing rearms it.
                 bArmedBear = False
-                oSignals.AddSignal(enuSignals.enuBearish, j)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, j)
                 If (bPlot) Then
-                    oSignals.AddSignalToPlot(enuSignals.enuBearish, j, fCCI(j) + 20, enuPCDChartZone.enuLowerChartZone)
+                    oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, j, fCCI(j) + 20, enuPCDChartZone.enuChartZonePlot1)
                     oPlot.PlotFullLine(nZigZagHighSlot0, fHighSlot0, j, fCCI(j), anColor(2), anStyle(2), anWidth(2), afYClip, afNaN)
                     oPlot.PlotFullLine(nZigZagLowSlot0, fLowSlot0, nZigZagHighSlot0, fHighSlot0, anColor(2), anStyle(2), anWidth(2), afYClip, afNaN)
                     oPlot.PlotFullLine(nZigZagHighSlot1, fHighSlot1, nZigZagLowSlot0, fLowSlot0, anColor(2), anStyle(2), anWidth(2), afYClip, afNaN)
@@ -369,9 +369,9 @@ Public Class CSystemWCIRD
                 End If
             ElseIf (bFirstBearCCI) Then
                 bArmedBear = False
-                oSignals.AddSignal(enuSignals.enuBearish, j)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, j)
                 If (bPlot) Then
-                    oSignals.AddSignalToPlot(enuSignals.enuBearish, j, fCCI(j) + 20, enuPCDChartZone.enuLowerChartZone)
+                    oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, j, fCCI(j) + 20, enuPCDChartZone.enuChartZonePlot1)
                     oPlot.PlotFullLine(nZigZag, fZigZagValue, j, fCCI(j), anColor(2), anStyle(2), anWidth(2), afYClip, afNaN)
                     oPlot.PlotFullLine(nZigZagLowSlot0, fLowSlot0, nZigZag, fZigZagValue, anColor(2), anStyle(2), anWidth(2), afYClip, afNaN)
                     oPlot.PlotFullLine(nZigZagHighSlot0, fHighSlot0, nZigZagLowSlot0, fLowSlot0, anColor(2), anStyle(2), anWidth(2), afYClip, afNaN)

@@ -18,7 +18,7 @@ Public Class CSystemWCIShamu
         ' system type, system name, system description
         '**********************************************************************************
         InitializeSystem( _
-            enuSystemClass.Both _
+            enuSystemClass.enuSystemClassOscillator _
             )
 
         InitializeDescription( _
@@ -32,7 +32,7 @@ Public Class CSystemWCIShamu
             3, _
             New String() {"CCI", "Bullish Shamu", "Bearish Shamu"}, _
             New Color() {Color.Black, Color.Green, Color.Red}, _
-            New enuLineStyle() {enuLineStyle.enuSolid, enuLineStyle.enuSolid, enuLineStyle.enuSolid}, _
+            New enuLineStyle() {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}, _
             New Int16() {1, 1, 1} _
         )
 
@@ -42,7 +42,7 @@ Public Class CSystemWCIShamu
         InitializeParameters( _
             6, _
             New String() {"CCI Periods", "Inner Threshold", "Reject Magnitude", "Exit Magnitude", "Lookback", "Origin Threshold"}, _
-            New enuParamType() {enuParamType.nsInt32, enuParamType.nsDouble, enuParamType.nsDouble, enuParamType.nsDouble, enuParamType.nsInt32, enuParamType.nsDouble}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat}, _
             New Single() {14, 50, 10, 10, 15, 120} _
         )
 
@@ -279,18 +279,18 @@ Public Class CSystemWCIShamu
             ' set signal
             '**************************************************************************************
             If (bBullSignal) Then
-                oSignals.AddSignal(enuSignals.enuBearish, j)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, j)
                 If (bPlot) Then
-                    oSignals.AddSignalToPlot(enuSignals.enuBearish, j, 0, enuPCDChartZone.enuLowerChartZone)
+                    oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, j, 0, enuPCDChartZone.enuChartZonePlot1)
                     oPlot.PlotFullLine(nZigZagLowSlot0, fZigPivotSlot0, nZigZagLowSlot1, fZigPivotSlot1, anColor(2), anStyle(2), anWidth(2), afYClip, afNaN)
                 End If
                 ' Closing the window also clears the pivots at the end of this pass, so each
                 ' window yields at most one signal.
                 nBooleanTriggerCount = 0
             ElseIf (bBearSignal) Then
-                oSignals.AddSignal(enuSignals.enuBullish, j)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, j)
                 If (bPlot) Then
-                    oSignals.AddSignalToPlot(enuSignals.enuBullish, j, 0, enuPCDChartZone.enuLowerChartZone)
+                    oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, j, 0, enuPCDChartZone.enuChartZonePlot1)
                     oPlot.PlotFullLine(nZigZagLowSlot0, fZigPivotSlot0, nZigZagLowSlot1, fZigPivotSlot1, anColor(1), anStyle(1), anWidth(1), afYClip, afNaN)
                 End If
                 nBooleanTriggerCount = 0

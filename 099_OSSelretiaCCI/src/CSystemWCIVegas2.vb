@@ -67,9 +67,9 @@ Public Class CSystemWCIVegas2
         anLineColor(1) = Color.Green
         anLineColor(2) = Color.Red
 
-        aenLineStyle(0) = enuLineStyle.SolidLine
-        aenLineStyle(1) = enuLineStyle.SolidLine
-        aenLineStyle(2) = enuLineStyle.SolidLine
+        aenLineStyle(0) = enuLineStyle.enuLineStyleSolid
+        aenLineStyle(1) = enuLineStyle.enuLineStyleSolid
+        aenLineStyle(2) = enuLineStyle.enuLineStyleSolid
 
         anLineWidth(0) = 1
         anLineWidth(1) = 1
@@ -83,10 +83,10 @@ Public Class CSystemWCIVegas2
         asParamLabel(3) = "Lookback"
 
 
-        aenParamType(0) = enuParamType.ParamNormal
-        aenParamType(1) = enuParamType.ParamOverbought
-        aenParamType(2) = enuParamType.ParamNormal
-        aenParamType(3) = enuParamType.ParamNormal
+        aenParamType(0) = enuParamType.enuParamTypeInteger
+        aenParamType(1) = enuParamType.enuParamTypeFloat
+        aenParamType(2) = enuParamType.enuParamTypeInteger
+        aenParamType(3) = enuParamType.enuParamTypeInteger
 
 
         'Define the default values of the parameters
@@ -139,7 +139,7 @@ Public Class CSystemWCIVegas2
 
 
         'Initialize system variables
-        MyBase.InitializeSystem(enuSystemClass.MultiSignal)
+        MyBase.InitializeSystem(enuSystemClass.enuSystemClassOscillator)
         MyBase.InitializeDescription("Selretia Vegas", "WCI-Vegas", sSystemDescription)
         MyBase.InitializeDisplaySettings(nNumLines, asLineLabel, anLineColor, aenLineStyle, anLineWidth)
         MyBase.InitializeParameters(nNumParams, asParamLabel, aenParamType, afParamDefaultValue)
@@ -278,18 +278,18 @@ Public Class CSystemWCIVegas2
                 bBuySignal = bPlateau And nLastPos > nRoundBars And adCCI(nLoop) > fLastTrendBar And nTrendBar < 0
 
                 If bSellSignal Then
-                    oSignals.AddSignal(enuSignals.SellSignal, nLoop)
+                    oSignals.AddSignal(enuSignals.enuSignalsShort, nLoop)
                     If bPlot Then
-                        oSignals.AddSignalToPlot(enuSignals.SellSignal, nLoop, 0, enuPCDChartZone.BCZPrice)
+                        oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, nLoop, 0, enuPCDChartZone.enuChartZonePricePlot)
                         Call oPlot.PlotFullLine(nTempLast - 1, fLastTrendBar, nLoop, fLastTrendBar, anColor(2), anStyle(2), anWidth(2), afMinY, afMaxY)
                     End If
                     ' Clearing the setup allows only one signal per setup, unless the same bar
                     ' makes a fresh threshold crossing and re-arms it.
                     nTrendBar = 0
                 ElseIf bBuySignal Then
-                    oSignals.AddSignal(enuSignals.BuySignal, nLoop)
+                    oSignals.AddSignal(enuSignals.enuSignalsLong, nLoop)
                     If bPlot Then
-                        oSignals.AddSignalToPlot(enuSignals.BuySignal, nLoop, 0, enuPCDChartZone.BCZPrice)
+                        oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, nLoop, 0, enuPCDChartZone.enuChartZonePricePlot)
                         Call oPlot.PlotFullLine(nTempLast - 1, fLastTrendBar, nLoop, fLastTrendBar, anColor(1), anStyle(1), anWidth(1), afMinY, afMaxY)
                     End If
                     nTrendBar = 0

@@ -67,9 +67,9 @@ Public Class CSystemWCIZLR
         anLineColor(1) = Color.Green
         anLineColor(2) = Color.Red
 
-        aenLineStyle(0) = enuLineStyle.SolidLine
-        aenLineStyle(1) = enuLineStyle.SolidLine
-        aenLineStyle(2) = enuLineStyle.SolidLine
+        aenLineStyle(0) = enuLineStyle.enuLineStyleSolid
+        aenLineStyle(1) = enuLineStyle.enuLineStyleSolid
+        aenLineStyle(2) = enuLineStyle.enuLineStyleSolid
 
         anLineWidth(0) = 1
         anLineWidth(1) = 1
@@ -85,11 +85,11 @@ Public Class CSystemWCIZLR
         asParamLabel(4) = "Origin Threshold"
 
 
-        aenParamType(0) = enuParamType.ParamNormal
-        aenParamType(1) = enuParamType.ParamOverbought
-        aenParamType(2) = enuParamType.ParamOverbought
-        aenParamType(3) = enuParamType.ParamNormal
-        aenParamType(4) = enuParamType.ParamOverbought
+        aenParamType(0) = enuParamType.enuParamTypeInteger
+        aenParamType(1) = enuParamType.enuParamTypeFloat
+        aenParamType(2) = enuParamType.enuParamTypeFloat
+        aenParamType(3) = enuParamType.enuParamTypeInteger
+        aenParamType(4) = enuParamType.enuParamTypeFloat
 
         'Define the default values of the parameters
         afParamDefaultValue(0) = 14
@@ -144,7 +144,7 @@ Public Class CSystemWCIZLR
 
 
         'Initialize system variables
-        MyBase.InitializeSystem(enuSystemClass.MultiSignal)
+        MyBase.InitializeSystem(enuSystemClass.enuSystemClassOscillator)
         MyBase.InitializeDescription("Selretia Zero Line Reject", "WCI-ZLR", sSystemDescription)
         MyBase.InitializeDisplaySettings(nNumLines, asLineLabel, anLineColor, aenLineStyle, anLineWidth)
         MyBase.InitializeParameters(nNumParams, asParamLabel, aenParamType, afParamDefaultValue)
@@ -301,9 +301,9 @@ Public Class CSystemWCIZLR
                     'executed
 
                     'Add signal
-                    oSignals.AddSignal(enuSignals.BuySignal, nCount)
+                    oSignals.AddSignal(enuSignals.enuSignalsLong, nCount)
                     If bPlot Then
-                        oSignals.AddSignalToPlot(enuSignals.BuySignal, nCount, 0, enuPCDChartZone.BCZPrice)
+                        oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, nCount, 0, enuPCDChartZone.enuChartZonePricePlot)
                     End If
                     If bPlot Then
                         ' The marker is drawn 10 points below the extreme and spans one bar on
@@ -327,9 +327,9 @@ Public Class CSystemWCIZLR
                 ElseIf nBarCount < 0 And abInnerThreshold(nCount - 1) = True And fLastExtreme - adCCI(nCount) > fRejectMagnitude Then
 
                     'Add signal
-                    oSignals.AddSignal(enuSignals.SellSignal, nCount)
+                    oSignals.AddSignal(enuSignals.enuSignalsShort, nCount)
                     If bPlot Then
-                        oSignals.AddSignalToPlot(enuSignals.SellSignal, nCount, 0, enuPCDChartZone.BCZPrice)
+                        oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, nCount, 0, enuPCDChartZone.enuChartZonePricePlot)
                     End If
                     If bPlot Then
                         Call oPlot.PlotFullLine(nLastExtremeIndex - 1, fLastExtreme + 10, nLastExtremeIndex + 1, fLastExtreme + 10, anColor(2), anStyle(2), anWidth(2), afMin, afMax)

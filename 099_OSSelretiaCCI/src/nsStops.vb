@@ -20,18 +20,18 @@ Public Class CStops_WCIZLCross
 		Dim bOptSwitches() As Boolean = {False}
 
 
-		MyBase.InitializeStop(False, True, EldeLin.enuPriceUnit.VOLATILITY_ATR, False, True, False, EldeLin.INSStops.enuEntryCalcOptions.SUBSEQUENT_BAR_EXIT_EACH_BAR, False)
+		MyBase.InitializeStop(False, True, EldeLin.enuPriceUnit.enuPriceUnitATR, False, True, False, EldeLin.INSStops.enuEntryCalcOptions.enuClose, False)
 		MyBase.InitializeDescription("CCI Crossing ZL", "CCI Crossing ZL", "Signals an exit when price moves to the loss side of a fixed stop level.")
 		Dim sStopLevelNames() As String = {"Stop Level"}
 		Dim clStopLevelColors() As Color = {Color.Red}
-		Dim nStopLevel_LineStyles() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.SOLID}
+		Dim nStopLevel_LineStyles() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid}
 		Dim nStopLevel_LineWidths() As Short = {1}
 
 		MyBase.InitializeDisplaySettings(1, sStopLevelNames, clStopLevelColors, nStopLevel_LineStyles, nStopLevel_LineWidths)
 
 
 		Dim sParamNames() As String = {"CCI Periods"}
-		Dim nParamTypes() As EldeLin.enuParamType = {EldeLin.enuParamType.INTEGER}
+		Dim nParamTypes() As EldeLin.enuParamType = {EldeLin.enuParamType.enuParamTypeInteger}
 
 		MyBase.InitializeParameters(1, sParamNames, nParamTypes, flDefaultValues)
 		MyBase.InitializeParameterDisplaySettings(flStartValues, flStopValues, bDefaultSwitches)
@@ -81,7 +81,7 @@ Public Class CStops_WCIZLCross
 					' The exit is reported by pulling nExitBar back to the signal bar. If no bar
 					' qualifies, the incoming nExitBar is left unchanged.
 					tExitInfo.nExitBar = i
-					tExitInfo.nSigExit = EldeLin.enuStops.STOP_NAME_INITIAL_STOP
+					tExitInfo.nSigExit = EldeLin.enuStops.enuStopFixedLoss
 					Exit Sub
 				End If
 			Next i
@@ -89,7 +89,7 @@ Public Class CStops_WCIZLCross
 			For i As Integer = nFirstBar To tExitInfo.nExitBar
 				If cci(i) >= 0 And cci(i - 1) < 0 Then
 					tExitInfo.nExitBar = i
-					tExitInfo.nSigExit = EldeLin.enuStops.STOP_NAME_INITIAL_STOP
+					tExitInfo.nSigExit = EldeLin.enuStops.enuStopFixedLoss
 					Exit Sub
 				End If
 			Next i
@@ -103,13 +103,13 @@ Public Class CStops_WCIZLCross
 			Dim flStopLevel As Single = MyBase.ParameterValue(0)
 			Dim sSummary As String
 			Select Case MyBase.Unit
-				Case EldeLin.enuPriceUnit.POINTS
+				Case EldeLin.enuPriceUnit.enuPriceUnitPoints
 					sSummary = "Sample stop with a stop of " & Format(flStopLevel) & " points."
-				Case EldeLin.enuPriceUnit.PERCENT
+				Case EldeLin.enuPriceUnit.enuPriceUnitPercent
 					sSummary = "Sample Stop with a stop of " & Format(flStopLevel) & " percent."
-				Case EldeLin.enuPriceUnit.VOLATILITY_ATR
+				Case EldeLin.enuPriceUnit.enuPriceUnitATR
 					sSummary = "Sample Stop with a stop of " & Format(flStopLevel) & " ATR."
-				Case EldeLin.enuPriceUnit.PIP
+				Case EldeLin.enuPriceUnit.enuPriceUnitPip
 					sSummary = "Sample Stop with a stop of " & Format(flStopLevel) & " PIP."
 				Case Else
 					Debug.Assert(False)
@@ -138,18 +138,18 @@ Public Class CStops_WCIFlat
 		Dim bOptSwitches() As Boolean = {False, False, False}
 
 
-		MyBase.InitializeStop(False, True, EldeLin.enuPriceUnit.VOLATILITY_ATR, False, True, False, EldeLin.INSStops.enuEntryCalcOptions.SUBSEQUENT_BAR_EXIT_EACH_BAR, False)
+		MyBase.InitializeStop(False, True, EldeLin.enuPriceUnit.enuPriceUnitATR, False, True, False, EldeLin.INSStops.enuEntryCalcOptions.enuClose, False)
 		MyBase.InitializeDescription("CCI Flat", "CCI Flat", "Signals an exit when price moves to the loss side of a fixed stop level.")
 		Dim sStopLevelNames() As String = {"Stop Level"}
 		Dim clStopLevelColors() As Color = {Color.Red}
-		Dim nStopLevel_LineStyles() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.SOLID}
+		Dim nStopLevel_LineStyles() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid}
 		Dim nStopLevel_LineWidths() As Short = {1}
 
 		MyBase.InitializeDisplaySettings(1, sStopLevelNames, clStopLevelColors, nStopLevel_LineStyles, nStopLevel_LineWidths)
 
 
 		Dim sParamNames() As String = {"CCI Periods", "Duration", "Cushion"}
-		Dim nParamTypes() As EldeLin.enuParamType = {EldeLin.enuParamType.INTEGER, EldeLin.enuParamType.FLOAT, EldeLin.enuParamType.FLOAT}
+		Dim nParamTypes() As EldeLin.enuParamType = {EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeFloat, EldeLin.enuParamType.enuParamTypeFloat}
 
 		MyBase.InitializeParameters(3, sParamNames, nParamTypes, flDefaultValues)
 		MyBase.InitializeParameterDisplaySettings(flStartValues, flStopValues, bDefaultSwitches)
@@ -215,7 +215,7 @@ Public Class CStops_WCIFlat
 			' give 3, which exits at Cushion 5. A range of exactly 5 does not exit.
 			If fltHigh(i) - fltLow(i) < flCushion Then
 				tExitInfo.nExitBar = i
-				tExitInfo.nSigExit = EldeLin.enuStops.STOP_NAME_INITIAL_STOP
+				tExitInfo.nSigExit = EldeLin.enuStops.enuStopFixedLoss
 				Exit Sub
 			End If
 		Next i
@@ -228,13 +228,13 @@ Public Class CStops_WCIFlat
 			Dim flStopLevel As Single = MyBase.ParameterValue(0)
 			Dim sSummary As String
 			Select Case MyBase.Unit
-				Case EldeLin.enuPriceUnit.POINTS
+				Case EldeLin.enuPriceUnit.enuPriceUnitPoints
 					sSummary = "Sample stop with a stop of " & Format(flStopLevel) & " points."
-				Case EldeLin.enuPriceUnit.PERCENT
+				Case EldeLin.enuPriceUnit.enuPriceUnitPercent
 					sSummary = "Sample Stop with a stop of " & Format(flStopLevel) & " percent."
-				Case EldeLin.enuPriceUnit.VOLATILITY_ATR
+				Case EldeLin.enuPriceUnit.enuPriceUnitATR
 					sSummary = "Sample Stop with a stop of " & Format(flStopLevel) & " ATR."
-				Case EldeLin.enuPriceUnit.PIP
+				Case EldeLin.enuPriceUnit.enuPriceUnitPip
 					sSummary = "Sample Stop with a stop of " & Format(flStopLevel) & " PIP."
 				Case Else
 					Debug.Assert(False)
@@ -263,18 +263,18 @@ Public Class CStops_WCIHFEStop
 		Dim bOptSwitches() As Boolean = {False, False, False}
 
 
-		MyBase.InitializeStop(False, True, EldeLin.enuPriceUnit.VOLATILITY_ATR, False, True, False, EldeLin.INSStops.enuEntryCalcOptions.SUBSEQUENT_BAR_EXIT_EACH_BAR, False)
+		MyBase.InitializeStop(False, True, EldeLin.enuPriceUnit.enuPriceUnitATR, False, True, False, EldeLin.INSStops.enuEntryCalcOptions.enuClose, False)
 		MyBase.InitializeDescription("CCI HFE Stop", "CCI Hook from Extreme", "Signals an exit when price moves to the loss side of a fixed stop level.")
 		Dim sStopLevelNames() As String = {"Stop Level"}
 		Dim clStopLevelColors() As Color = {Color.Red}
-		Dim nStopLevel_LineStyles() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.SOLID}
+		Dim nStopLevel_LineStyles() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid}
 		Dim nStopLevel_LineWidths() As Short = {1}
 
 		MyBase.InitializeDisplaySettings(1, sStopLevelNames, clStopLevelColors, nStopLevel_LineStyles, nStopLevel_LineWidths)
 
 
 		Dim sParamNames() As String = {"CCI Periods", "Extreme", "Magnitude"}
-		Dim nParamTypes() As EldeLin.enuParamType = {EldeLin.enuParamType.INTEGER, EldeLin.enuParamType.FLOAT, EldeLin.enuParamType.FLOAT}
+		Dim nParamTypes() As EldeLin.enuParamType = {EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeFloat, EldeLin.enuParamType.enuParamTypeFloat}
 
 		MyBase.InitializeParameters(3, sParamNames, nParamTypes, flDefaultValues)
 		MyBase.InitializeParameterDisplaySettings(flStartValues, flStopValues, bDefaultSwitches)
@@ -316,7 +316,7 @@ Public Class CStops_WCIHFEStop
 				' 206 does not.
 				If cci(i) <= cci(i - 1) - flMagnitude And cci(i - 1) > flExtreme Then
 					tExitInfo.nExitBar = i
-					tExitInfo.nSigExit = EldeLin.enuStops.STOP_NAME_INITIAL_STOP
+					tExitInfo.nSigExit = EldeLin.enuStops.enuStopFixedLoss
 					Exit Sub
 				End If
 			Next i
@@ -326,7 +326,7 @@ Public Class CStops_WCIHFEStop
 				' at least Magnitude.
 				If cci(i) >= cci(i - 1) + flMagnitude And cci(i - 1) < -flExtreme Then
 					tExitInfo.nExitBar = i
-					tExitInfo.nSigExit = EldeLin.enuStops.STOP_NAME_INITIAL_STOP
+					tExitInfo.nSigExit = EldeLin.enuStops.enuStopFixedLoss
 					Exit Sub
 				End If
 			Next i
@@ -340,13 +340,13 @@ Public Class CStops_WCIHFEStop
 			Dim flStopLevel As Single = MyBase.ParameterValue(0)
 			Dim sSummary As String
 			Select Case MyBase.Unit
-				Case EldeLin.enuPriceUnit.POINTS
+				Case EldeLin.enuPriceUnit.enuPriceUnitPoints
 					sSummary = "Sample stop with a stop of " & Format(flStopLevel) & " points."
-				Case EldeLin.enuPriceUnit.PERCENT
+				Case EldeLin.enuPriceUnit.enuPriceUnitPercent
 					sSummary = "Sample Stop with a stop of " & Format(flStopLevel) & " percent."
-				Case EldeLin.enuPriceUnit.VOLATILITY_ATR
+				Case EldeLin.enuPriceUnit.enuPriceUnitATR
 					sSummary = "Sample Stop with a stop of " & Format(flStopLevel) & " ATR."
-				Case EldeLin.enuPriceUnit.PIP
+				Case EldeLin.enuPriceUnit.enuPriceUnitPip
 					sSummary = "Sample Stop with a stop of " & Format(flStopLevel) & " PIP."
 				Case Else
 					Debug.Assert(False)
@@ -374,18 +374,18 @@ Public Class CStops_WCIHook
 		Dim bOptSwitches() As Boolean = {False, False}
 
 
-		MyBase.InitializeStop(False, True, EldeLin.enuPriceUnit.VOLATILITY_ATR, False, True, False, EldeLin.INSStops.enuEntryCalcOptions.SUBSEQUENT_BAR_EXIT_EACH_BAR, False)
+		MyBase.InitializeStop(False, True, EldeLin.enuPriceUnit.enuPriceUnitATR, False, True, False, EldeLin.INSStops.enuEntryCalcOptions.enuClose, False)
 		MyBase.InitializeDescription("CCI Hook", "CCI Hook", "Signals an exit when price moves to the loss side of a fixed stop level.")
 		Dim sStopLevelNames() As String = {"Stop Level"}
 		Dim clStopLevelColors() As Color = {Color.Red}
-		Dim nStopLevel_LineStyles() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.SOLID}
+		Dim nStopLevel_LineStyles() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid}
 		Dim nStopLevel_LineWidths() As Short = {1}
 
 		MyBase.InitializeDisplaySettings(1, sStopLevelNames, clStopLevelColors, nStopLevel_LineStyles, nStopLevel_LineWidths)
 
 
 		Dim sParamNames() As String = {"CCI Periods", "Magnitude"}
-		Dim nParamTypes() As EldeLin.enuParamType = {EldeLin.enuParamType.INTEGER, EldeLin.enuParamType.FLOAT}
+		Dim nParamTypes() As EldeLin.enuParamType = {EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeFloat}
 
 		MyBase.InitializeParameters(2, sParamNames, nParamTypes, flDefaultValues)
 		MyBase.InitializeParameterDisplaySettings(flStartValues, flStopValues, bDefaultSwitches)
@@ -427,7 +427,7 @@ Public Class CStops_WCIHook
 				' lower exits.
 				If cci(i) <= flHighest - flMagnitude Then
 					tExitInfo.nExitBar = i
-					tExitInfo.nSigExit = EldeLin.enuStops.STOP_NAME_INITIAL_STOP
+					tExitInfo.nSigExit = EldeLin.enuStops.enuStopFixedLoss
 					Exit Sub
 				End If
 				If cci(i) > flHighest Then flHighest = cci(i)
@@ -438,7 +438,7 @@ Public Class CStops_WCIHook
 				' above the lowest value seen since entry.
 				If cci(i) >= flLowest + flMagnitude Then
 					tExitInfo.nExitBar = i
-					tExitInfo.nSigExit = EldeLin.enuStops.STOP_NAME_INITIAL_STOP
+					tExitInfo.nSigExit = EldeLin.enuStops.enuStopFixedLoss
 					Exit Sub
 				End If
 				If cci(i) < flLowest Then flLowest = cci(i)
@@ -453,13 +453,13 @@ Public Class CStops_WCIHook
 			Dim flStopLevel As Single = MyBase.ParameterValue(0)
 			Dim sSummary As String
 			Select Case MyBase.Unit
-				Case EldeLin.enuPriceUnit.POINTS
+				Case EldeLin.enuPriceUnit.enuPriceUnitPoints
 					sSummary = "Sample stop with a stop of " & Format(flStopLevel) & " points."
-				Case EldeLin.enuPriceUnit.PERCENT
+				Case EldeLin.enuPriceUnit.enuPriceUnitPercent
 					sSummary = "Sample Stop with a stop of " & Format(flStopLevel) & " percent."
-				Case EldeLin.enuPriceUnit.VOLATILITY_ATR
+				Case EldeLin.enuPriceUnit.enuPriceUnitATR
 					sSummary = "Sample Stop with a stop of " & Format(flStopLevel) & " ATR."
-				Case EldeLin.enuPriceUnit.PIP
+				Case EldeLin.enuPriceUnit.enuPriceUnitPip
 					sSummary = "Sample Stop with a stop of " & Format(flStopLevel) & " PIP."
 				Case Else
 					Debug.Assert(False)
@@ -486,18 +486,18 @@ Public Class CStops_WCILSMA
 		Dim bOptSwitches() As Boolean = {False}
 
 
-		MyBase.InitializeStop(False, True, EldeLin.enuPriceUnit.VOLATILITY_ATR, False, True, False, EldeLin.INSStops.enuEntryCalcOptions.SUBSEQUENT_BAR_EXIT_EACH_BAR, False)
+		MyBase.InitializeStop(False, True, EldeLin.enuPriceUnit.enuPriceUnitATR, False, True, False, EldeLin.INSStops.enuEntryCalcOptions.enuClose, False)
 		MyBase.InitializeDescription("CCI LSMA Stop", "CCI LSMA Stop", "Signals an exit when the Least Squares Moving Average moves against the direction of the trade.")
 		Dim sStopLevelNames() As String = {"Stop Level"}
 		Dim clStopLevelColors() As Color = {Color.Red}
-		Dim nStopLevel_LineStyles() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.SOLID}
+		Dim nStopLevel_LineStyles() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid}
 		Dim nStopLevel_LineWidths() As Short = {1}
 
 		MyBase.InitializeDisplaySettings(1, sStopLevelNames, clStopLevelColors, nStopLevel_LineStyles, nStopLevel_LineWidths)
 
 
 		Dim sParamNames() As String = {"LSMA Periods"}
-		Dim nParamTypes() As EldeLin.enuParamType = {EldeLin.enuParamType.INTEGER}
+		Dim nParamTypes() As EldeLin.enuParamType = {EldeLin.enuParamType.enuParamTypeInteger}
 
 		MyBase.InitializeParameters(1, sParamNames, nParamTypes, flDefaultValues)
 		MyBase.InitializeParameterDisplaySettings(flStartValues, flStopValues, bDefaultSwitches)
@@ -528,7 +528,7 @@ Public Class CStops_WCILSMA
 				' below treats touching the same way.
 				If cl(i) <= flLSMAs(i) Then
 					tExitInfo.nExitBar = i
-					tExitInfo.nSigExit = EldeLin.enuStops.STOP_NAME_INITIAL_STOP
+					tExitInfo.nSigExit = EldeLin.enuStops.enuStopFixedLoss
 					Exit Sub
 				End If
 			Next i
@@ -536,7 +536,7 @@ Public Class CStops_WCILSMA
 			For i As Integer = nFirstBar To tExitInfo.nExitBar
 				If cl(i) >= flLSMAs(i) Then
 					tExitInfo.nExitBar = i
-					tExitInfo.nSigExit = EldeLin.enuStops.STOP_NAME_INITIAL_STOP
+					tExitInfo.nSigExit = EldeLin.enuStops.enuStopFixedLoss
 					Exit Sub
 				End If
 			Next i
@@ -550,13 +550,13 @@ Public Class CStops_WCILSMA
 			Dim flStopLevel As Single = MyBase.ParameterValue(0)
 			Dim sSummary As String
 			Select Case MyBase.Unit
-				Case EldeLin.enuPriceUnit.POINTS
+				Case EldeLin.enuPriceUnit.enuPriceUnitPoints
 					sSummary = "Sample stop with a stop of " & Format(flStopLevel) & " points."
-				Case EldeLin.enuPriceUnit.PERCENT
+				Case EldeLin.enuPriceUnit.enuPriceUnitPercent
 					sSummary = "Sample Stop with a stop of " & Format(flStopLevel) & " percent."
-				Case EldeLin.enuPriceUnit.VOLATILITY_ATR
+				Case EldeLin.enuPriceUnit.enuPriceUnitATR
 					sSummary = "Sample Stop with a stop of " & Format(flStopLevel) & " ATR."
-				Case EldeLin.enuPriceUnit.PIP
+				Case EldeLin.enuPriceUnit.enuPriceUnitPip
 					sSummary = "Sample Stop with a stop of " & Format(flStopLevel) & " PIP."
 				Case Else
 					Debug.Assert(False)
