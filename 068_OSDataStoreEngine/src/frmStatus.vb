@@ -82,7 +82,8 @@ Public Class frmStatus
     End Sub
 
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
-        If m.Msg = &H16 Then
+        ' WM_ENDSESSION carries a zero wParam when the session does not end (a cancelled logoff).
+        If m.Msg = &H16 AndAlso m.WParam <> IntPtr.Zero Then
             ' The flag is set before Close, otherwise frmStatus_Closing would cancel and the
             ' window would veto this shutdown.
             mbClosing = True
@@ -163,7 +164,8 @@ Public Class frmStatus
 
         Try
 
-            If Me.WindowState = FormWindowState.Minimized Then
+            ' A window hidden by Closing keeps its Normal state, and Show must bring it back too.
+            If Me.WindowState = FormWindowState.Minimized OrElse Not Me.Visible Then
                 Me.WindowState = FormWindowState.Normal
                 Me.Activate()
                 Me.CenterToScreen()

@@ -7,18 +7,18 @@ Public Class CPivotDirection
 
     Public Sub New()
 
-        MyBase.InitializeIndicator(EldeLin.enuIndicatorType.Both)
+        MyBase.InitializeIndicator(EldeLin.enuIndicatorType.enuIndicatorTypeZeroBased)
 
         MyBase.InitializeDescription("Pivot Direction Indicator", "PD", "Pivot Direction Indicator")
 
         Dim sDisplayNames() As String = {"Pivot Direction"}
         Dim aclrLineColor() As Drawing.Color = {Drawing.Color.Gray}
-        Dim aeLineStyle() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.Solid}
+        Dim aeLineStyle() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid}
         Dim anLineWidth() As Short = {1}
         MyBase.InitializeDisplaySettings(sDisplayNames.Length, sDisplayNames, aclrLineColor, aeLineStyle, anLineWidth)
 
         Dim sParamNames() As String = {"Sensitivity", "ATR Period"}
-        Dim aeParamType() As EldeLin.enuParamType = {EldeLin.enuParamType.Float, EldeLin.enuParamType.Int}
+        Dim aeParamType() As EldeLin.enuParamType = {EldeLin.enuParamType.enuParamTypeFloat, EldeLin.enuParamType.enuParamTypeInteger}
         Dim afParamValue() As Single = {1.0!, 14}
         MyBase.InitializeParameters(sParamNames.Length, sParamNames, aeParamType, afParamValue)
 

@@ -9,18 +9,18 @@ Public Class CPivotTarget
 
         MyBase.SeparateArrays = True
 
-        MyBase.InitializeIndicator(EldeLin.enuIndicatorType.Both)
+        MyBase.InitializeIndicator(EldeLin.enuIndicatorType.enuIndicatorTypePriceBased)
 
         MyBase.InitializeDescription("Pivot Target Indicator", "PT", "Pivot Target Indicator")
 
         Dim sDisplayNames() As String = {"Upper Target", "Lower Target"}
         Dim aclrLineColor() As Drawing.Color = {Drawing.Color.Green, Drawing.Color.Red}
-        Dim aeLineStyle() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.Solid, EldeLin.enuLineStyle.Solid}
+        Dim aeLineStyle() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid, EldeLin.enuLineStyle.enuLineStyleSolid}
         Dim anLineWidth() As Short = {1, 1}
         MyBase.InitializeDisplaySettings(sDisplayNames.Length, sDisplayNames, aclrLineColor, aeLineStyle, anLineWidth)
 
         Dim sParamNames() As String = {"Sensitivity", "ATR Period", "Cycles", "All Cycles", "Target %"}
-        Dim aeParamType() As EldeLin.enuParamType = {EldeLin.enuParamType.Float, EldeLin.enuParamType.Int, EldeLin.enuParamType.Int, EldeLin.enuParamType.Boolean, EldeLin.enuParamType.Float}
+        Dim aeParamType() As EldeLin.enuParamType = {EldeLin.enuParamType.enuParamTypeFloat, EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeBoolean, EldeLin.enuParamType.enuParamTypeFloat}
         Dim afParamValue() As Single = {1.0!, 14, 5, 1, 75.0!}
         MyBase.InitializeParameters(sParamNames.Length, sParamNames, aeParamType, afParamValue)
 

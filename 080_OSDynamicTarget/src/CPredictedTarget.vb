@@ -13,14 +13,14 @@ Public Class CPredictedTarget
     Public Sub New()
         MyBase.New()
 
-        InitializeStop(False, False, EldeLin.enuPriceUnit.BasePricePercent, False, True, False, EldeLin.INSStops.enuEntryCalcOptions.IntrabarOHLC, False)
+        InitializeStop(False, False, EldeLin.enuPriceUnit.enuPriceUnitPercent, False, True, False, EldeLin.INSStops.enuEntryCalcOptions.enuEntry, False)
 
         Dim sDescription As String = "Signals an exit when price moves to the profit side of a specified target level."
         InitializeDescription("Predicted Target", "Predicted Target", sDescription, "PT")
 
         Dim aLineNames As String() = {"Stop Level"}
         Dim aLineColors As System.Drawing.Color() = {System.Drawing.Color.Green}
-        Dim aLineStyles As EldeLin.enuLineStyle() = {EldeLin.enuLineStyle.Solid}
+        Dim aLineStyles As EldeLin.enuLineStyle() = {EldeLin.enuLineStyle.enuLineStyleSolid}
         Dim aLineWidths As Short() = {1}
         InitializeDisplaySettings(aLineNames.Length, aLineNames, aLineColors, aLineStyles, aLineWidths)
 
@@ -28,7 +28,7 @@ Public Class CPredictedTarget
         ' Extension), index 5 the level within it, and index 6 the contingency level. Summary,
         ' CalculateExit and Plot all read them by index.
         Dim aParamNames As String() = {"Pivot Sensitivity", "ATR Periods", "Cycles", "All Cycles", "Target Method", "Target Number", "Contingency Level"}
-        Dim aParamTypes As EldeLin.enuParamType() = {EldeLin.enuParamType.Double, EldeLin.enuParamType.WholeNumber, EldeLin.enuParamType.Whole_1_2_3, EldeLin.enuParamType.TrueFalse, EldeLin.enuParamType.Whole_1_2_3, EldeLin.enuParamType.Whole_1_2_3, EldeLin.enuParamType.Double}
+        Dim aParamTypes As EldeLin.enuParamType() = {EldeLin.enuParamType.enuParamTypeFloat, EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeBoolean, EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeFloat}
         Dim aParamDefaults As Single() = {1, 14, 5, 1, 1, 1, 3}
         InitializeParameters(aParamNames.Length, aParamNames, aParamTypes, aParamDefaults)
 
@@ -68,13 +68,13 @@ Public Class CPredictedTarget
 
         '// Set Entry level
         Select Case mnEntryCalcOption
-            Case EldeLin.INSStops.enuEntryCalcOptions.Close
+            Case EldeLin.INSStops.enuEntryCalcOptions.enuClose
                 fEntryValue = oDP.Close(lEntryRec - 1)
-            Case EldeLin.INSStops.enuEntryCalcOptions.IntrabarOHLC
+            Case EldeLin.INSStops.enuEntryCalcOptions.enuEntry
                 '// Do nothing. Already have intrabar entry
-            Case EldeLin.INSStops.enuEntryCalcOptions.FixAtOpenEntryBar
+            Case EldeLin.INSStops.enuEntryCalcOptions.enuOpen
                 fEntryValue = oDP.Open(lEntryRec)
-            Case EldeLin.INSStops.enuEntryCalcOptions.LowPriorBarOrHighPrior
+            Case EldeLin.INSStops.enuEntryCalcOptions.enuHighLow
                 If bLong = True Then
                     ' For a long this takes the prior bar's high and for a short its low, the
                     ' reverse of the Dynamic Eights stop.
@@ -138,7 +138,7 @@ Public Class CPredictedTarget
             For nBar = lEntryRec To tExitInfo.nExitBar
                 If oClose(nBar) >= tExitInfo.fCurrentProfitLevel Then
                     tExitInfo.nExitBar = nBar
-                    tExitInfo.nSigExit = EldeLin.enuStops.PredictedTarget '// Return the appropriate signal name
+                    tExitInfo.nSigExit = EldeLin.enuStops.enuStopProfitPivot '// Return the appropriate signal name
                     Return
                 End If
             Next
@@ -152,7 +152,7 @@ Public Class CPredictedTarget
             For nBar = lEntryRec To tExitInfo.nExitBar
                 If oClosePercent(nBar) <= tExitInfo.fCurrentProfitLevel Then
                     tExitInfo.nExitBar = nBar
-                    tExitInfo.nSigExit = EldeLin.enuStops.PredictedTarget '// Return the appropriate signal name
+                    tExitInfo.nSigExit = EldeLin.enuStops.enuStopProfitPivot '// Return the appropriate signal name
                     Return
                 End If
             Next
@@ -221,13 +221,13 @@ Public Class CPredictedTarget
         Do While bFound
             '// Set Entry level
             Select Case mnEntryCalcOption
-                Case EldeLin.INSStops.enuEntryCalcOptions.Close
+                Case EldeLin.INSStops.enuEntryCalcOptions.enuClose
                     fEntryPrice = oDP.Close(nEntryBar - 1)
-                Case EldeLin.INSStops.enuEntryCalcOptions.IntrabarOHLC
+                Case EldeLin.INSStops.enuEntryCalcOptions.enuEntry
                     '// Do nothing. Already have intrabar entry
-                Case EldeLin.INSStops.enuEntryCalcOptions.FixAtOpenEntryBar
+                Case EldeLin.INSStops.enuEntryCalcOptions.enuOpen
                     fEntryPrice = oDP.Open(nEntryBar)
-                Case EldeLin.INSStops.enuEntryCalcOptions.LowPriorBarOrHighPrior
+                Case EldeLin.INSStops.enuEntryCalcOptions.enuHighLow
                     If bSignalLong = True Then
                         fEntryPrice = oDP.High(nEntryBar - 1)
                     Else

@@ -10,17 +10,17 @@ Public Class CStopCustomTarget
 
         sDescription = "Signals an exit when price moves to the profit side " & _
             "of a custom target level."
-        MyBase.InitializeStop(False, False, EldeLin.enuPriceUnit.PercentValue, False, True, False, EldeLin.INSStops.enuEntryCalcOptions.EntryPrice, False)
+        MyBase.InitializeStop(False, False, EldeLin.enuPriceUnit.enuPriceUnitPercent, False, True, False, EldeLin.INSStops.enuEntryCalcOptions.enuEntry, False)
         MyBase.InitializeDescription("Custom Target", "Custom Target", sDescription, "CT")
 
         Dim sDisplayNames() As String = {"Stop Level", "Pivots"}
         Dim aclrLineColor() As Drawing.Color = {Drawing.Color.Green, Drawing.Color.Gray}
-        Dim aeLineStyle() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.Solid, EldeLin.enuLineStyle.Solid}
+        Dim aeLineStyle() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid, EldeLin.enuLineStyle.enuLineStyleSolid}
         Dim anLineWidth() As Short = {1, 1}
         MyBase.InitializeDisplaySettings(sDisplayNames.Length, sDisplayNames, aclrLineColor, aeLineStyle, anLineWidth)
 
         Dim sParamNames() As String = {"Pivot Sensitivity", "ATR Periods", "Cycles", "All Cycles", "Target %", "Contingency Level"}
-        Dim aeParamType() As EldeLin.enuParamType = {EldeLin.enuParamType.Float, EldeLin.enuParamType.Int, EldeLin.enuParamType.Long, EldeLin.enuParamType.Boolean, EldeLin.enuParamType.Float, EldeLin.enuParamType.Float}
+        Dim aeParamType() As EldeLin.enuParamType = {EldeLin.enuParamType.enuParamTypeFloat, EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeBoolean, EldeLin.enuParamType.enuParamTypeFloat, EldeLin.enuParamType.enuParamTypeFloat}
         Dim afParamValue() As Single = {1.0!, 14, 5, 1, 75.0!, 3.0!}
         MyBase.InitializeParameters(sParamNames.Length, sParamNames, aeParamType, afParamValue)
 
@@ -66,14 +66,14 @@ Public Class CStopCustomTarget
 
         ' Calculate the entry price if required
         Select Case mnEntryCalcOption
-            Case EldeLin.INSStops.enuEntryCalcOptions.EntryPrice
+            Case EldeLin.INSStops.enuEntryCalcOptions.enuEntry
                 '-- All set now...
-            Case EldeLin.INSStops.enuEntryCalcOptions.OpenDay
+            Case EldeLin.INSStops.enuEntryCalcOptions.enuOpen
                 '-- Get the day's open
                 fEntryValue = oDP.Open(lEntryRec)
-            Case EldeLin.INSStops.enuEntryCalcOptions.CloseDayBefore
+            Case EldeLin.INSStops.enuEntryCalcOptions.enuClose
                 fEntryValue = oDP.Close(lEntryRec - 1)
-            Case EldeLin.INSStops.enuEntryCalcOptions.HighLowDayBefore
+            Case EldeLin.INSStops.enuEntryCalcOptions.enuHighLow
                 If bLong = True Then
                     fEntryValue = oDP.High(lEntryRec - 1)
                 Else
@@ -131,7 +131,7 @@ Public Class CStopCustomTarget
                 ' Touching the level counts as reaching it.
                 If afHighArray(nLoopCnt) >= tExitInfo.fCurrentProfitLevel Then
                     tExitInfo.nExitBar = nLoopCnt
-                    tExitInfo.nSigExit = EldeLin.enuStops.TargetExit
+                    tExitInfo.nSigExit = EldeLin.enuStops.enuStopProfitPivot
                     Exit Sub
                 End If
 
@@ -150,7 +150,7 @@ Public Class CStopCustomTarget
                 ' Touching the level counts as reaching it.
                 If afLowArray(nLoopCnt) <= tExitInfo.fCurrentProfitLevel Then
                     tExitInfo.nExitBar = nLoopCnt
-                    tExitInfo.nSigExit = EldeLin.enuStops.TargetExit
+                    tExitInfo.nSigExit = EldeLin.enuStops.enuStopProfitPivot
                     Exit Sub
                 End If
 
@@ -213,14 +213,14 @@ Public Class CStopCustomTarget
             ' Calculate the entry price if required
             Select Case mnEntryCalcOption
 
-                Case EldeLin.INSStops.enuEntryCalcOptions.EntryPrice
+                Case EldeLin.INSStops.enuEntryCalcOptions.enuEntry
                     '-- All set now...
-                Case EldeLin.INSStops.enuEntryCalcOptions.OpenDay
+                Case EldeLin.INSStops.enuEntryCalcOptions.enuOpen
                     '-- Get the day's open
                     fEntryPrice = oDP.Open(lEntryRec)
-                Case EldeLin.INSStops.enuEntryCalcOptions.CloseDayBefore
+                Case EldeLin.INSStops.enuEntryCalcOptions.enuClose
                     fEntryPrice = oDP.Close(lEntryRec - 1)
-                Case EldeLin.INSStops.enuEntryCalcOptions.HighLowDayBefore
+                Case EldeLin.INSStops.enuEntryCalcOptions.enuHighLow
                     If bLong = True Then
                         fEntryPrice = oDP.High(lEntryRec - 1)
                     Else

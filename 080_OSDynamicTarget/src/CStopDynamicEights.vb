@@ -14,18 +14,18 @@ Public Class CStopDynamicEights
     Public Sub New()
         MyBase.New()
 
-        InitializeStop(False, True, EldeLin.enuPriceUnit.BasePricePercent, True, True, False, EldeLin.INSStops.enuEntryCalcOptions.IntrabarOHLC, False)
+        InitializeStop(False, True, EldeLin.enuPriceUnit.enuPriceUnitPercent, True, True, False, EldeLin.INSStops.enuEntryCalcOptions.enuEntry, False)
 
         InitializeDescription("Dynamic Eights Stop", "Dynamic Eights Stop", EldeLin.modLocalize.TL("Signals an exit when price moves to the loss side of the dynamic target band. The band is adjusted when price reaches the next level."), "DES")
 
         Dim aLineColors As System.Drawing.Color() = {System.Drawing.Color.Purple, System.Drawing.Color.DarkGray}
-        Dim aLineStyles As EldeLin.enuLineStyle() = {EldeLin.enuLineStyle.Solid, EldeLin.enuLineStyle.Dashed}
+        Dim aLineStyles As EldeLin.enuLineStyle() = {EldeLin.enuLineStyle.enuLineStyleSolid, EldeLin.enuLineStyle.enuLineStyleDash}
         InitializeDisplaySettings(2, Nothing, aLineColors, aLineStyles, Nothing, modStops.gofrmPictures.picEights.Image)
 
         ' Parameter order is fixed. CalculateExit and Plot read these by index 0 to 4, so
         ' inserting or reordering a name shifts every ParameterValue call.
         Dim aParamNames As String() = {"Pivot Sensitivity", "ATR Periods", "Cycles", "All Cycles", "Contingency Level"}
-        Dim aParamTypes As EldeLin.enuParamType() = {EldeLin.enuParamType.Double, EldeLin.enuParamType.WholeNumber, EldeLin.enuParamType.WholeNumber, EldeLin.enuParamType.TrueFalse, EldeLin.enuParamType.Double}
+        Dim aParamTypes As EldeLin.enuParamType() = {EldeLin.enuParamType.enuParamTypeFloat, EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeBoolean, EldeLin.enuParamType.enuParamTypeFloat}
         Dim aParamDefaults As Single() = {1, 14, 5, 1, 3}
         InitializeParameters(aParamNames.Length, aParamNames, aParamTypes, aParamDefaults)
 
@@ -71,14 +71,14 @@ Public Class CStopDynamicEights
 
         '// Set Entry level
         Select Case mnEntryCalcOption
-            Case EldeLin.INSStops.enuEntryCalcOptions.Close
+            Case EldeLin.INSStops.enuEntryCalcOptions.enuClose
                 ' Reads bar lEntryRec - 1, which is why an entry at bar 0 is rejected above.
                 fEntryValue = oDP.Close(lEntryRec - 1)
-            Case EldeLin.INSStops.enuEntryCalcOptions.IntrabarOHLC
+            Case EldeLin.INSStops.enuEntryCalcOptions.enuEntry
                 '// Do nothing. Already have intrabar entry
-            Case EldeLin.INSStops.enuEntryCalcOptions.FixAtOpenEntryBar
+            Case EldeLin.INSStops.enuEntryCalcOptions.enuOpen
                 fEntryValue = oDP.Open(lEntryRec)
-            Case EldeLin.INSStops.enuEntryCalcOptions.LowPriorBarOrHighPrior
+            Case EldeLin.INSStops.enuEntryCalcOptions.enuHighLow
                 If bLong = True Then
                     ' For a long this takes the prior bar's low and for a short its high. The
                     ' Predicted Target stop takes the opposite pair.
@@ -171,7 +171,7 @@ Public Class CStopDynamicEights
                 If tExitInfo.bActive = True And (oLows(nBar) <= tExitInfo.fCurrentLossLevel) Then
                     '// Exit on this bar
                     tExitInfo.nExitBar = nBar
-                    tExitInfo.nSigExit = EldeLin.enuStops.DynamicEights '// Return the appropriate signal name
+                    tExitInfo.nSigExit = EldeLin.enuStops.enuStopEights '// Return the appropriate signal name
                     Return
                 End If
 
@@ -212,7 +212,7 @@ Public Class CStopDynamicEights
                 If tExitInfo.bActive = True And (oHighs(nBar) >= tExitInfo.fCurrentLossLevel) Then
                     '// Exit on this bar
                     tExitInfo.nExitBar = nBar
-                    tExitInfo.nSigExit = EldeLin.enuStops.DynamicEights '// Return the appropriate signal name
+                    tExitInfo.nSigExit = EldeLin.enuStops.enuStopEights '// Return the appropriate signal name
                     Return
                 End If
 
@@ -308,13 +308,13 @@ Public Class CStopDynamicEights
 
             '// Set Entry level
             Select Case mnEntryCalcOption
-                Case EldeLin.INSStops.enuEntryCalcOptions.Close
+                Case EldeLin.INSStops.enuEntryCalcOptions.enuClose
                     fEntryPrice = oDP.Close(lEntryBar - 1)
-                Case EldeLin.INSStops.enuEntryCalcOptions.IntrabarOHLC
+                Case EldeLin.INSStops.enuEntryCalcOptions.enuEntry
                     '// Do nothing. Already have intrabar entry
-                Case EldeLin.INSStops.enuEntryCalcOptions.FixAtOpenEntryBar
+                Case EldeLin.INSStops.enuEntryCalcOptions.enuOpen
                     fEntryPrice = oDP.Open(lEntryBar)
-                Case EldeLin.INSStops.enuEntryCalcOptions.LowPriorBarOrHighPrior
+                Case EldeLin.INSStops.enuEntryCalcOptions.enuHighLow
                     If bSignalLong = True Then
                         fEntryPrice = oDP.Low(lEntryBar - 1)
                     Else

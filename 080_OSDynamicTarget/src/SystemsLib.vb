@@ -13,13 +13,13 @@ Public Class CStopRatioLoss
                                 " determined as a ratio of the predicted pivot profit target."
         Dim asDisplayNames() As String = {"Stop Level", "Pivots"}
         Dim acolDefaults() As Color = {Color.Red, Color.Gray}
-        Dim aenuLineStyles() As enuLineStyle = {enuLineStyle.Solid, enuLineStyle.Solid}
+        Dim aenuLineStyles() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
         Dim anWidths() As Int16 = {1, 1}
 
         ' ParameterValue(n) reads these by position, 0 to 8. Reordering the names means changing
         ' every index used below and all the parallel arrays.
         Dim asParamNames() As String = {"Pivot Sensitivity", "ATR Periods", "Cycles", "All Cycles", "Target Method", "Target Number", "Ratio", "Contingency Level", "Custom Level"}
-        Dim aenuParamTypes() As enuParamType = {enuParamType.Single, enuParamType.Periods, enuParamType.Integer, enuParamType.Boolean, enuParamType.Integer, enuParamType.Integer, enuParamType.Single, enuParamType.Single, enuParamType.Single}
+        Dim aenuParamTypes() As enuParamType = {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypePeriod, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeBoolean, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat}
 
         Dim afParamStarts() As Single = {1, 14, 5, 1, 1, 1, 2, 3, 0}
         Dim afParamSteps() As Single = {1, 2, 1, 0, 1, 1, 0, 3, 0}
@@ -31,8 +31,8 @@ Public Class CStopRatioLoss
         ' Only Contingency Level is displayed.
         Dim abDisplayed() As Boolean = {False, False, False, False, False, False, False, True, False}
 
-        Call InitializeStop(False, True, enuPriceUnit.Percent, False, True, False, _
-                    INSStops.enuEntryCalcOptions.CurrentBarEntry, False)
+        Call InitializeStop(False, True, enuPriceUnit.enuPriceUnitPercent, False, True, False, _
+                    INSStops.enuEntryCalcOptions.enuEntry, False)
         Call InitializeDescription("Ratio Loss Stop", "Ratio Loss Stop", sDescription, "RLS")
         Call InitializeDisplaySettings(asDisplayNames.Length, asDisplayNames, acolDefaults, aenuLineStyles, anWidths)
         Call InitializeParameters(asParamNames.Length, asParamNames, aenuParamTypes, afParamStarts)
@@ -60,12 +60,12 @@ Public Class CStopRatioLoss
         Dim fStopLevel As Single
 
         Select Case mnEntryCalcOption
-            Case INSStops.enuEntryCalcOptions.CurrentBarEntry
-            Case INSStops.enuEntryCalcOptions.NextBarAtOpen
+            Case INSStops.enuEntryCalcOptions.enuEntry
+            Case INSStops.enuEntryCalcOptions.enuOpen
                 fEntryValue = oDP.Open(lEntryRec)
-            Case INSStops.enuEntryCalcOptions.NextBarAtClose
+            Case INSStops.enuEntryCalcOptions.enuClose
                 fEntryValue = oDP.Close(lEntryRec - 1)
-            Case INSStops.enuEntryCalcOptions.NextBarStop
+            Case INSStops.enuEntryCalcOptions.enuHighLow
                 If bLong Then
                     fEntryValue = oDP.Low(lEntryRec - 1)
                 Else
@@ -143,7 +143,7 @@ Public Class CStopRatioLoss
                 ' A touch counts as a break, because the test uses <= rather than <.
                 If afClose(nn) <= tExitInfo.fCurrentLossLevel Then
                     tExitInfo.nExitBar = nn
-                    tExitInfo.nSigExit = enuStops.RatioLossStop
+                    tExitInfo.nSigExit = enuStops.enuStopFixedLoss
                     Return
                 End If
             Next
@@ -159,7 +159,7 @@ Public Class CStopRatioLoss
                 ' A touch counts here too, because the test uses >=.
                 If afPriceData(nn) >= tExitInfo.fCurrentLossLevel Then
                     tExitInfo.nExitBar = nn
-                    tExitInfo.nSigExit = enuStops.RatioLossStop
+                    tExitInfo.nSigExit = enuStops.enuStopFixedLoss
                     Return
                 End If
             Next
@@ -236,12 +236,12 @@ Public Class CStopRatioLoss
 
         Do While bFound
             Select Case mnEntryCalcOption
-                Case INSStops.enuEntryCalcOptions.CurrentBarEntry
-                Case INSStops.enuEntryCalcOptions.NextBarAtOpen
+                Case INSStops.enuEntryCalcOptions.enuEntry
+                Case INSStops.enuEntryCalcOptions.enuOpen
                     fEntryValue = oDP.Open(lEntryRec)
-                Case INSStops.enuEntryCalcOptions.NextBarAtClose
+                Case INSStops.enuEntryCalcOptions.enuClose
                     fEntryValue = oDP.Close(lEntryRec - 1)
-                Case INSStops.enuEntryCalcOptions.NextBarStop
+                Case INSStops.enuEntryCalcOptions.enuHighLow
                     If bLong Then
                         fEntryValue = oDP.Low(lEntryRec - 1)
                     Else

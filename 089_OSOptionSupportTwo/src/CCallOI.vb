@@ -28,14 +28,14 @@ Public Class CCallOI
         astrColors(0) = Color.Silver
 
         ReDim styles(0)
-        styles(0) = enuLineStyle.Solid
+        styles(0) = enuLineStyle.enuLineStyleSolid
 
         ReDim widths(0)
         widths(0) = 1
 
         MyBase.SeparateArrays = False
 
-        MyBase.InitializeIndicator(enuIndicatorType.OptionVol)
+        MyBase.InitializeIndicator(enuIndicatorType.enuIndicatorTypeVolumeBased)
 
         MyBase.InitializeDescription("Call Open Interest", "CallOI", sDescription)
 

@@ -30,7 +30,7 @@ Public Class CCallValue
         astrColors(0) = Color.DarkGray
 
         ReDim styles(0)
-        styles(0) = enuLineStyle.Solid
+        styles(0) = enuLineStyle.enuLineStyleSolid
 
         ReDim widths(0)
         widths(0) = 1
@@ -44,10 +44,10 @@ Public Class CCallValue
         asparameters(3) = "Roll"
 
         ReDim aenuTypes(3)
-        aenuTypes(0) = enuParamType.YesNo
-        aenuTypes(1) = enuParamType.Integer
-        aenuTypes(2) = enuParamType.Integer
-        aenuTypes(3) = enuParamType.EODDelay
+        aenuTypes(0) = enuParamType.enuParamTypeBoolean
+        aenuTypes(1) = enuParamType.enuParamTypeInteger
+        aenuTypes(2) = enuParamType.enuParamTypeInteger
+        aenuTypes(3) = enuParamType.enuParamTypeInteger
 
         ReDim afDefault(3)
         ' In the Money is a YesNo value in the range -1 to 0. Any non-zero value is read as True,
@@ -101,7 +101,7 @@ Public Class CCallValue
 
         MyBase.SeparateArrays = False
 
-        MyBase.InitializeIndicator(enuIndicatorType.PureTrend)
+        MyBase.InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
 
         MyBase.InitializeDescription("Call Value", "CallVal", sDescription)
 
@@ -170,8 +170,8 @@ Public Class CCallValue
             ' The lookup runs once per bar with that bar's close and date, so the chosen contract
             ' can change from bar to bar.
             oResults = oDP.OptionData.GetContractsByInTheMoney(fStrike, bInTheMoney, _
-                IOptionable.enuMoneyOffset.Default, nEODDelay, _
-                nRoll, True, oDP.Close(i), oDP.Date(i), oDP.Symbol)
+                IOptionable.enuMoneyOffset.enuStrike, nEODDelay, _
+                nRoll, True, oDP.Close(i), oDP.Date(i), oDP.Symbol, False, False, False)
             If Not oResults Is Nothing Then
                 afLongIndicator(i) = oResults.HistClose(oDP, i)
             End If

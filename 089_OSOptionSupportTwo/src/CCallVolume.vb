@@ -26,14 +26,14 @@ Public Class CCallVolume
         astrColors(0) = Color.Silver
 
         ReDim styles(0)
-        styles(0) = enuLineStyle.Solid
+        styles(0) = enuLineStyle.enuLineStyleSolid
 
         ReDim widths(0)
         widths(0) = 1
 
         MyBase.SeparateArrays = False
 
-        MyBase.InitializeIndicator(enuIndicatorType.Volume)
+        MyBase.InitializeIndicator(enuIndicatorType.enuIndicatorTypeVolumeBased)
 
         MyBase.InitializeDescription("Call Volume", "CallV", sDescription)
 

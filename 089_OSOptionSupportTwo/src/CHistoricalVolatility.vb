@@ -30,7 +30,7 @@ Public Class CHistoricalVolatility
         astrColors(0) = Color.Blue
 
         ReDim styles(0)
-        styles(0) = enuLineStyle.Solid
+        styles(0) = enuLineStyle.enuLineStyleSolid
 
         ReDim widths(0)
         widths(0) = 1
@@ -40,8 +40,8 @@ Public Class CHistoricalVolatility
         asparameters(1) = "ATR Periods"
 
         ReDim aenuTypes(1)
-        aenuTypes(0) = enuParamType.Number
-        aenuTypes(1) = enuParamType.EODDelay
+        aenuTypes(0) = enuParamType.enuParamTypeFloat
+        aenuTypes(1) = enuParamType.enuParamTypeInteger
 
         ReDim afDefault(1)
         afDefault(0) = 10.0!
@@ -77,7 +77,7 @@ Public Class CHistoricalVolatility
 
         MyBase.SeparateArrays = False
 
-        MyBase.InitializeIndicator(enuIndicatorType.PureTrend)
+        MyBase.InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
 
         MyBase.InitializeDescription("Historical Volatility", "HistVol", sDescription)
 

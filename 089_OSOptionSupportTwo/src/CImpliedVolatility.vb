@@ -19,13 +19,13 @@ Public Class CImpliedVolatility
 
         SeparateArrays = False
 
-        InitializeIndicator(enuIndicatorType.Indicator)
+        InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
 
         InitializeDescription("Implied Volatility", "ImpVol", sDescription)
 
         InitializeDisplaySettings(1, New String() {"Implied Volatility"}, _
                                              New Color() {Color.DarkBlue}, _
-                                             New enuLineStyle() {enuLineStyle.enuLSSolid}, _
+                                             New enuLineStyle() {enuLineStyle.enuLineStyleSolid}, _
                                              New Short() {1})
 
     End Sub

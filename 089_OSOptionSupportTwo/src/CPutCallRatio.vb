@@ -19,13 +19,13 @@ Public Class CPutCallRatio
 
         SeparateArrays = False
 
-        InitializeIndicator(enuIndicatorType.Indicator)
+        InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
 
         InitializeDescription("Put Call Ratio", "PutCallRatio", sDescription)
 
         InitializeDisplaySettings(1, New String() {"Put Call Ratio"}, _
                                              New Color() {Color.MediumSlateBlue}, _
-                                             New enuLineStyle() {enuLineStyle.enuLSSolid}, _
+                                             New enuLineStyle() {enuLineStyle.enuLineStyleSolid}, _
                                              New Short() {1})
 
     End Sub

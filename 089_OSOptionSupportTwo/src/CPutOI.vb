@@ -19,13 +19,13 @@ Public Class CPutOI
 
         SeparateArrays = False
 
-        InitializeIndicator(enuIndicatorType.Volume)
+        InitializeIndicator(enuIndicatorType.enuIndicatorTypeVolumeBased)
 
         InitializeDescription("Put Open Interest", "PutOI", sDescription)
 
         InitializeDisplaySettings(1, New String() {"Put Open Interest"}, _
                                              New Color() {Color.SandyBrown}, _
-                                             New enuLineStyle() {enuLineStyle.enuLSSolid}, _
+                                             New enuLineStyle() {enuLineStyle.enuLineStyleSolid}, _
                                              New Short() {1})
 
     End Sub

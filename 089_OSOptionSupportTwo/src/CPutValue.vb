@@ -20,19 +20,19 @@ Public Class CPutValue
 
         SeparateArrays = False
 
-        InitializeIndicator(enuIndicatorType.Indicator)
+        InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
 
         InitializeDescription("Put Value", "PutVal", sDescription)
 
         InitializeDisplaySettings(1, New String() {"Put Value"}, _
                                   New Color() {Color.Brown}, _
-                                  New enuLineStyle() {enuLineStyle.enuLSSolid}, _
+                                  New enuLineStyle() {enuLineStyle.enuLineStyleSolid}, _
                                   New Short() {1})
 
         ' Parameters by index: 0 In the Money (default 0, meaning no), 1 Strike (0), 2 Expiration
         ' (1), 3 Roll (20).
         InitializeParameters(4, New String() {"In the Money", "Strike", "Expiration", "Roll"}, _
-                             New enuParamType() {enuParamType.YesNo, enuParamType.Strike, enuParamType.Strike, enuParamType.Period}, _
+                             New enuParamType() {enuParamType.enuParamTypeBoolean, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypePeriod}, _
                              New Single() {0.0F, 0.0F, 1.0F, 20.0F})
 
         ' Each array has one entry per parameter, in the order given above.
@@ -115,7 +115,7 @@ Public Class CPutValue
 
             ' The contract is looked up again on every bar using that bar's close and date, so
             ' different bars can use different contracts.
-            oContract = oDP.OptionData.GetContractsByInTheMoney(sStrike, bInMoney, IOptionable.enuMoneyOffset.None, iRoll, sExp, False, oDP.Close(pIndex), oDP.Date(pIndex), oDP.Symbol, False, False, False)
+            oContract = oDP.OptionData.GetContractsByInTheMoney(sStrike, bInMoney, IOptionable.enuMoneyOffset.enuStrike, iRoll, sExp, False, oDP.Close(pIndex), oDP.Date(pIndex), oDP.Symbol, False, False, False)
 
             ' A bar with no matching contract keeps the 0 it got from ReDim.
             If Not oContract Is Nothing Then

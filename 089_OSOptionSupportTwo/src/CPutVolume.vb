@@ -19,13 +19,13 @@ Public Class CPutVolume
 
         SeparateArrays = False
 
-        InitializeIndicator(enuIndicatorType.Candle)
+        InitializeIndicator(enuIndicatorType.enuIndicatorTypeVolumeBased)
 
         InitializeDescription("Put Volume", "PutV", sDescription)
 
         InitializeDisplaySettings(1, New String() {"Put Volume"}, _
                                              New Color() {Color.SandyBrown}, _
-                                             New enuLineStyle() {enuLineStyle.enuLSSolid}, _
+                                             New enuLineStyle() {enuLineStyle.enuLineStyleSolid}, _
                                              New Short() {1})
 
     End Sub

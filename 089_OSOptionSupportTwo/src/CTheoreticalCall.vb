@@ -20,7 +20,7 @@ Public Class CTheoreticalCall
 
         SeparateArrays = False
 
-        InitializeIndicator(enuIndicatorType.Indicator)
+        InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
 
         InitializeDescription("Theoretical Call", "CallTh", sDescription)
 
@@ -29,14 +29,14 @@ Public Class CTheoreticalCall
         'line style and line width)
         InitializeDisplaySettings(1, New String() {"Theoretical Call"}, _
                              New Color() {Color.Silver}, _
-                             New enuLineStyle() {enuLineStyle.enuLSSolid}, _
+                             New enuLineStyle() {enuLineStyle.enuLineStyleSolid}, _
                              New Short() {1})
 
         'Parameters array ParamArray sParamNames as String
         'sometimes followed by ParamArray ParamTypes as enuParamType
         'and then ParamArray ParamDefaults as Single
         InitializeParameters(1, New String() {"Days to Expiration"}, _
-                             New enuParamType() {enuParamType.Period}, _
+                             New enuParamType() {enuParamType.enuParamTypePeriod}, _
                              New Single() {10.0F})
 
         ' One entry each for the single Days to Expiration parameter.

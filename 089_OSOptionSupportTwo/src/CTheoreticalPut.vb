@@ -20,7 +20,7 @@ Public Class CTheoreticalPut
 
         SeparateArrays = False
 
-        InitializeIndicator(enuIndicatorType.Indicator)
+        InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
 
         InitializeDescription("Theoretical Put", "PutTh", sDescription)
 
@@ -29,14 +29,14 @@ Public Class CTheoreticalPut
         'line style and line width)
         InitializeDisplaySettings(1, New String() {"Theoretical Put"}, _
                              New Color() {Color.SandyBrown}, _
-                             New enuLineStyle() {enuLineStyle.enuLSSolid}, _
+                             New enuLineStyle() {enuLineStyle.enuLineStyleSolid}, _
                              New Short() {1})
 
         'Parameters array ParamArray sParamNames as String
         'sometimes followed by ParamArray ParamTypes as enuParamType
         'and then ParamArray ParamDefaults as Single
         InitializeParameters(1, New String() {"Days to Expiration"}, _
-                             New enuParamType() {enuParamType.Period}, _
+                             New enuParamType() {enuParamType.enuParamTypePeriod}, _
                              New Single() {10.0F})
 
         ' One entry each for the single Days to Expiration parameter.

@@ -39,13 +39,13 @@ Public Class CStopsFixedLossOnClose
         Dim asPlotTitle() As String = New String() {"Fixed Loss"}
         Dim alLineWidth() As Int16 = New Int16() {1}
         Dim alPlotColor() As Color = New Color() {Color.Red}
-        Dim aenLineStyle() As enuLineStyle = New enuLineStyle() {enuLineStyle.Solid}
+        Dim aenLineStyle() As enuLineStyle = New enuLineStyle() {enuLineStyle.enuLineStyleSolid}
 
         ' parameter values
         Dim asParamName() As String = New String() {"Stop Level", "ATR Periods", "Time Limit"}
         ' Entries line up by index with the constants: 0 stop level, 1 ATR periods, 2 time
         ' limit.
-        Dim aenParamType() As enuParamType = New enuParamType() {enuParamType.Percent, enuParamType.Integer, enuParamType.Integer}
+        Dim aenParamType() As enuParamType = New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}
         Dim afParamStart() As Single = New Single() {1, 14, 0}
 
         ' optimization values
@@ -61,7 +61,7 @@ Public Class CStopsFixedLossOnClose
         Dim abParamAdjust() As Boolean = New Boolean() {True, False, False}
 
         ' Description of the system
-        MyBase.InitializeStop(True, True, enuPriceUnit.ATR, False, True, False, INSStops.enuEntryCalcOptions.One_Bar_Ago, False)
+        MyBase.InitializeStop(True, True, enuPriceUnit.enuPriceUnitATR, False, True, False, INSStops.enuEntryCalcOptions.enuEntry, False)
         MyBase.InitializeDescription("Fixed Loss Stop On Close", "Fixed Loss Stop On Close", _
                                      sDescription, "FLC")
 
@@ -83,13 +83,13 @@ Public Class CStopsFixedLossOnClose
         Get
             ' mafParamValue(0) is the stop level, shown in whatever unit is selected.
             Select Case mnUnit
-                Case enuPriceUnit.point
+                Case enuPriceUnit.enuPriceUnitPoints
                     Return "Fixed Loss Stop on Close with a stop of " & mafParamValue(0).ToString & " points."
-                Case enuPriceUnit.percent
+                Case enuPriceUnit.enuPriceUnitPercent
                     Return "Fixed Loss Stop on Close with a stop of " & mafParamValue(0).ToString & " percent."
-                Case enuPriceUnit.ATR
+                Case enuPriceUnit.enuPriceUnitATR
                     Return "Fixed Loss Stop on Close with a stop of " & mafParamValue(0).ToString & " ATR."
-                Case enuPriceUnit.PIP
+                Case enuPriceUnit.enuPriceUnitPip
                     Return "Fixed Loss Stop on Close with a stop of " & mafParamValue(0).ToString & " PIP."
                 Case Else
                     Debug.Assert(False, "")
@@ -115,19 +115,19 @@ Public Class CStopsFixedLossOnClose
         If lEntryRec <= 0 Then Exit Sub
         ' In ATR mode ATREx needs a positive period count, so no exit is signalled without
         ' one.
-        If mafParamValue(ATR_PERIODS) <= 0.0 AndAlso mnUnit = enuPriceUnit.ATR Then Exit Sub
+        If mafParamValue(ATR_PERIODS) <= 0.0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR Then Exit Sub
 
         ' The entry value must be derived the same way here, in CalculateParam and in Plot, or
         ' the plotted line and the tested level differ.
         Select Case mnEntryCalcOption
             ' One_Bar_Ago keeps the entry value passed in by the caller.
-            Case INSStops.enuEntryCalcOptions.One_Bar_Ago
-            Case INSStops.enuEntryCalcOptions.Current_Bar
+            Case INSStops.enuEntryCalcOptions.enuEntry
+            Case INSStops.enuEntryCalcOptions.enuOpen
                 fEntryValue = oDP.Open(lEntryRec)
-            Case INSStops.enuEntryCalcOptions.Prev_Bar_Close
+            Case INSStops.enuEntryCalcOptions.enuClose
                 fEntryValue = oDP.Close(lEntryRec - 1)
             ' Long trades measure from the previous bar's low and short trades from its high.
-            Case INSStops.enuEntryCalcOptions.Prev_Bar_Extreme
+            Case INSStops.enuEntryCalcOptions.enuHighLow
                 If bLong = True Then
                     fEntryValue = oDP.Low(lEntryRec - 1)
                 Else
@@ -171,7 +171,7 @@ Public Class CStopsFixedLossOnClose
             For nCount = lEntryRec To lExitBar
                 If afClose(nCount) <= fStopLevel Then
                     tExitInfo.nExitBar = nCount
-                    tExitInfo.nSigExit = enuStops.FixedLossClose
+                    tExitInfo.nSigExit = enuStops.enuStopFixedLoss
                     Exit Sub
                 End If
             Next
@@ -180,7 +180,7 @@ Public Class CStopsFixedLossOnClose
             For nCount = lEntryRec To lExitBar
                 If afClose(nCount) >= fStopLevel Then
                     tExitInfo.nExitBar = nCount
-                    tExitInfo.nSigExit = enuStops.FixedLossClose
+                    tExitInfo.nSigExit = enuStops.enuStopFixedLoss
                     Exit Sub
                 End If
             Next
@@ -203,15 +203,15 @@ Public Class CStopsFixedLossOnClose
         Dim fATR As Single
 
         If lEntryRec <= 0.0 Then Exit Sub
-        If mafParamValue(ATR_PERIODS) <= 0.0 AndAlso mnUnit = enuPriceUnit.ATR Then Exit Sub
+        If mafParamValue(ATR_PERIODS) <= 0.0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR Then Exit Sub
 
         Select Case mnEntryCalcOption
-            Case INSStops.enuEntryCalcOptions.One_Bar_Ago
-            Case INSStops.enuEntryCalcOptions.Current_Bar
+            Case INSStops.enuEntryCalcOptions.enuEntry
+            Case INSStops.enuEntryCalcOptions.enuOpen
                 fEntryValue = oDP.Open(lEntryRec)
-            Case INSStops.enuEntryCalcOptions.Prev_Bar_Close
+            Case INSStops.enuEntryCalcOptions.enuClose
                 fEntryValue = oDP.Close(lEntryRec - 1)
-            Case INSStops.enuEntryCalcOptions.Prev_Bar_Extreme
+            Case INSStops.enuEntryCalcOptions.enuHighLow
                 If bLong = True Then
                     fEntryValue = oDP.Low(lEntryRec - 1)
                 Else
@@ -223,7 +223,7 @@ Public Class CStopsFixedLossOnClose
 
         ' The distance is positive when the level sits on the losing side of the entry.
         fAbsStopLevel = CType(IIf(bLong, fEntryValue - fStopLevel, fStopLevel - fEntryValue), Single)
-        If mnUnit = enuPriceUnit.ATR Then
+        If mnUnit = enuPriceUnit.enuPriceUnitATR Then
             fATR = oDP.ATREx(lEntryRec - 1, CType(mafParamValue(ATR_PERIODS), Integer))
             ' The bounds reject infinity, and NaN fails every comparison. With no usable ATR
             ' the parameter keeps its old value.
@@ -231,10 +231,10 @@ Public Class CStopsFixedLossOnClose
                 mafParamValue(FIXED_STOP_LEVEL) = fAbsStopLevel / fATR
             End If
 
-        ElseIf mnUnit = enuPriceUnit.percent Then
+        ElseIf mnUnit = enuPriceUnit.enuPriceUnitPercent Then
             ' An entry value of 0 gives an infinite or NaN result in Single arithmetic.
             mafParamValue(FIXED_STOP_LEVEL) = 100 * fAbsStopLevel / fEntryValue
-        ElseIf (mnUnit = enuPriceUnit.PIP) AndAlso (oDP.SymbolType = enuSymbolType.Forex) Then
+        ElseIf (mnUnit = enuPriceUnit.enuPriceUnitPip) AndAlso (oDP.SymbolType = enuSymbolType.enuSymbolTypeForex) Then
             mafParamValue(FIXED_STOP_LEVEL) = fAbsStopLevel / CSng(oDP.ProfitData.Pip)
         Else
             mafParamValue(FIXED_STOP_LEVEL) = fAbsStopLevel
@@ -251,7 +251,7 @@ Public Class CStopsFixedLossOnClose
         Dim fStopLevel As Single
         Dim fATR As Single
 
-        If mnUnit = enuPriceUnit.ATR Then
+        If mnUnit = enuPriceUnit.enuPriceUnitATR Then
             fATR = oDP.ATREx(lEntryRec - 1, CType(mafParamValue(ATR_PERIODS), Integer))
             ' If ATR is unusable, the distance falls back to 1% of the entry value.
             If fATR > -1.0E+38 And fATR < 1.0E+38 And fATR > 0.0 Then
@@ -259,10 +259,10 @@ Public Class CStopsFixedLossOnClose
             Else
                 fStopLevel = fEntryValue * 0.01F
             End If
-        ElseIf mnUnit = enuPriceUnit.percent Then
+        ElseIf mnUnit = enuPriceUnit.enuPriceUnitPercent Then
             ' Example: 1 percent on an entry of 50 gives 0.5, so a long stop sits at 49.5.
             fStopLevel = fEntryValue * mafParamValue(FIXED_STOP_LEVEL) / 100.0F
-        ElseIf (mnUnit = enuPriceUnit.PIP) AndAlso (oDP.SymbolType = enuSymbolType.Forex) Then
+        ElseIf (mnUnit = enuPriceUnit.enuPriceUnitPip) AndAlso (oDP.SymbolType = enuSymbolType.enuSymbolTypeForex) Then
             fStopLevel = mafParamValue(FIXED_STOP_LEVEL) * CSng(oDP.ProfitData.Pip)
         Else
             fStopLevel = mafParamValue(FIXED_STOP_LEVEL)
@@ -297,7 +297,7 @@ Public Class CStopsFixedLossOnClose
         Dim bTradeValid As Boolean
 
         If oDP.NumRec <= 0 Then Exit Sub
-        If mafParamValue(ATR_PERIODS) <= 0.0 AndAlso mnUnit = enuPriceUnit.ATR Then Exit Sub    'can't calculate avg true range
+        If mafParamValue(ATR_PERIODS) <= 0.0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR Then Exit Sub    'can't calculate avg true range
 
         ' The search starts from record 0. Each later call resumes from lNextRec.
         bTradeValid = oSignals.GetNextTrade(0, lEntryRec, lExitRec, lNextRec, lEndRec, fEntryValue, bLongTrade)
@@ -309,12 +309,12 @@ Public Class CStopsFixedLossOnClose
 
             'Calculate Entry Value depending on entry calculation option
             Select Case mnEntryCalcOption
-                Case INSStops.enuEntryCalcOptions.One_Bar_Ago
-                Case INSStops.enuEntryCalcOptions.Current_Bar
+                Case INSStops.enuEntryCalcOptions.enuEntry
+                Case INSStops.enuEntryCalcOptions.enuOpen
                     fEntryValue = oDP.Open(lEntryRec)
-                Case INSStops.enuEntryCalcOptions.Prev_Bar_Close
+                Case INSStops.enuEntryCalcOptions.enuClose
                     fEntryValue = oDP.Close(lEntryRec - 1)
-                Case INSStops.enuEntryCalcOptions.Prev_Bar_Extreme
+                Case INSStops.enuEntryCalcOptions.enuHighLow
                     If bLongTrade = True Then
                         fEntryValue = oDP.Low(lEntryRec - 1)
                     Else

@@ -38,13 +38,13 @@ Public Class CStops_FixedProfitOnClose
         Dim asPlotTitle() As String = New String() {"Fixed Profit"}
         Dim alLineWidth() As Int16 = New Int16() {1}
         Dim alPlotColor() As Color = New Color() {Color.Green}
-        Dim aenLineStyle() As enuLineStyle = New enuLineStyle() {enuLineStyle.Solid}
+        Dim aenLineStyle() As enuLineStyle = New enuLineStyle() {enuLineStyle.enuLineStyleSolid}
 
         ' parameter values
         Dim asParamName() As String = New String() {"Profit Level", "ATR Periods", "Time Limit"}
         ' Entries line up by index with the constants: 0 profit level, 1 ATR periods, 2 time
         ' limit.
-        Dim aenParamType() As enuParamType = New enuParamType() {enuParamType.Percent, enuParamType.Integer, enuParamType.Integer}
+        Dim aenParamType() As enuParamType = New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}
         Dim afParamStart() As Single = New Single() {1, 14, 0}
 
         ' optimization values
@@ -60,7 +60,7 @@ Public Class CStops_FixedProfitOnClose
         Dim abParamAdjust() As Boolean = New Boolean() {True, False, False}
 
         ' Description of the system
-        MyBase.InitializeStop(True, False, enuPriceUnit.ATR, False, True, False, INSStops.enuEntryCalcOptions.One_Bar_Ago, False)
+        MyBase.InitializeStop(True, False, enuPriceUnit.enuPriceUnitATR, False, True, False, INSStops.enuEntryCalcOptions.enuEntry, False)
         MyBase.InitializeDescription("Fixed Profit Stop On Close", "Fixed Profit Stop On Close", _
                                      sDescription, "FPC")
 
@@ -82,13 +82,13 @@ Public Class CStops_FixedProfitOnClose
         Get
             ' mafParamValue(0) is the profit target, shown in whatever unit is selected.
             Select Case mnUnit
-                Case enuPriceUnit.point
+                Case enuPriceUnit.enuPriceUnitPoints
                     Return "Fixed Profit Stop On Close with a target of " & mafParamValue(0).ToString & " points."
-                Case enuPriceUnit.percent
+                Case enuPriceUnit.enuPriceUnitPercent
                     Return "Fixed Profit Stop On Close with a target of " & mafParamValue(0).ToString & " percent."
-                Case enuPriceUnit.ATR
+                Case enuPriceUnit.enuPriceUnitATR
                     Return "Fixed Profit Stop On Close with a target of " & mafParamValue(0).ToString & " ATR."
-                Case enuPriceUnit.PIP
+                Case enuPriceUnit.enuPriceUnitPip
                     Return "Fixed Profit Stop On Close with a target of " & mafParamValue(0).ToString & " PIP."
                 Case Else
                     Debug.Assert(False, "")
@@ -115,19 +115,19 @@ Public Class CStops_FixedProfitOnClose
         If lEntryRec <= 0 Then Exit Sub
         ' In ATR mode ATREx needs a positive period count, so no exit is signalled without
         ' one.
-        If mafParamValue(ATR_PERIODS) <= 0.0 AndAlso mnUnit = enuPriceUnit.ATR Then Exit Sub
+        If mafParamValue(ATR_PERIODS) <= 0.0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR Then Exit Sub
 
         ' The entry value must be derived the same way here, in CalculateParam and in Plot, or
         ' the plotted target and the tested one differ.
         Select Case mnEntryCalcOption
             ' One_Bar_Ago keeps the entry value passed in by the caller.
-            Case INSStops.enuEntryCalcOptions.One_Bar_Ago
-            Case INSStops.enuEntryCalcOptions.Current_Bar
+            Case INSStops.enuEntryCalcOptions.enuEntry
+            Case INSStops.enuEntryCalcOptions.enuOpen
                 fEntryValue = oDP.Open(lEntryRec)
-            Case INSStops.enuEntryCalcOptions.Prev_Bar_Close
+            Case INSStops.enuEntryCalcOptions.enuClose
                 fEntryValue = oDP.Close(lEntryRec - 1)
             ' Long trades measure from the previous bar's high and short trades from its low.
-            Case INSStops.enuEntryCalcOptions.Prev_Bar_Extreme
+            Case INSStops.enuEntryCalcOptions.enuHighLow
                 If bLong = True Then
                     fEntryValue = oDP.High(lEntryRec - 1)
                 Else
@@ -171,7 +171,7 @@ Public Class CStops_FixedProfitOnClose
             For nCount = lEntryRec To lExitBar
                 If afClose(nCount) >= fStopLevel Then
                     tExitInfo.nExitBar = nCount
-                    tExitInfo.nSigExit = enuStops.FixedProfitClose
+                    tExitInfo.nSigExit = enuStops.enuStopFixedProfit
                     Exit Sub
                 End If
             Next
@@ -180,7 +180,7 @@ Public Class CStops_FixedProfitOnClose
             For nCount = lEntryRec To lExitBar
                 If afClose(nCount) <= fStopLevel Then
                     tExitInfo.nExitBar = nCount
-                    tExitInfo.nSigExit = enuStops.FixedProfitClose
+                    tExitInfo.nSigExit = enuStops.enuStopFixedProfit
                     Exit Sub
                 End If
             Next
@@ -203,15 +203,15 @@ Public Class CStops_FixedProfitOnClose
         Dim fATR As Single
 
         If lEntryRec <= 0.0 Then Exit Sub
-        If mafParamValue(ATR_PERIODS) <= 0.0 AndAlso mnUnit = enuPriceUnit.ATR Then Exit Sub
+        If mafParamValue(ATR_PERIODS) <= 0.0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR Then Exit Sub
 
         Select Case mnEntryCalcOption
-            Case INSStops.enuEntryCalcOptions.One_Bar_Ago
-            Case INSStops.enuEntryCalcOptions.Current_Bar
+            Case INSStops.enuEntryCalcOptions.enuEntry
+            Case INSStops.enuEntryCalcOptions.enuOpen
                 fEntryValue = oDP.Open(lEntryRec)
-            Case INSStops.enuEntryCalcOptions.Prev_Bar_Close
+            Case INSStops.enuEntryCalcOptions.enuClose
                 fEntryValue = oDP.Close(lEntryRec - 1)
-            Case INSStops.enuEntryCalcOptions.Prev_Bar_Extreme
+            Case INSStops.enuEntryCalcOptions.enuHighLow
                 If bLong = True Then
                     fEntryValue = oDP.High(lEntryRec - 1)
                 Else
@@ -224,7 +224,7 @@ Public Class CStops_FixedProfitOnClose
         ' The distance is positive when the target sits on the winning side of the entry.
         fAbsStopLevel = CType(IIf(bLong, fStopLevel - fEntryValue, fEntryValue - fStopLevel), Single)
 
-        If mnUnit = enuPriceUnit.ATR Then
+        If mnUnit = enuPriceUnit.enuPriceUnitATR Then
             fATR = oDP.ATREx(lEntryRec - 1, CType(mafParamValue(ATR_PERIODS), Integer))
             ' The bounds reject infinity, and NaN fails every comparison. With no usable ATR
             ' the parameter keeps its old value.
@@ -232,10 +232,10 @@ Public Class CStops_FixedProfitOnClose
                 mafParamValue(PROFIT_LEVEL) = fAbsStopLevel / fATR
             End If
 
-        ElseIf mnUnit = enuPriceUnit.percent Then
+        ElseIf mnUnit = enuPriceUnit.enuPriceUnitPercent Then
             ' An entry value of 0 gives an infinite or NaN result in Single arithmetic.
             mafParamValue(PROFIT_LEVEL) = 100 * fAbsStopLevel / fEntryValue
-        ElseIf (mnUnit = enuPriceUnit.PIP) AndAlso (oDP.SymbolType = enuSymbolType.Forex) Then
+        ElseIf (mnUnit = enuPriceUnit.enuPriceUnitPip) AndAlso (oDP.SymbolType = enuSymbolType.enuSymbolTypeForex) Then
             mafParamValue(PROFIT_LEVEL) = fAbsStopLevel / CSng(oDP.ProfitData.Pip)
         Else
             mafParamValue(PROFIT_LEVEL) = fAbsStopLevel
@@ -252,7 +252,7 @@ Public Class CStops_FixedProfitOnClose
         Dim fStopLevel As Single
         Dim fATR As Single
 
-        If mnUnit = enuPriceUnit.ATR Then
+        If mnUnit = enuPriceUnit.enuPriceUnitATR Then
             fATR = oDP.ATREx(lEntryRec - 1, CType(mafParamValue(ATR_PERIODS), Integer))
             ' If ATR is unusable, the distance falls back to 1% of the entry value.
             If fATR > -1.0E+38 And fATR < 1.0E+38 And fATR > 0.0 Then
@@ -260,10 +260,10 @@ Public Class CStops_FixedProfitOnClose
             Else
                 fStopLevel = fEntryValue * 0.01F
             End If
-        ElseIf mnUnit = enuPriceUnit.percent Then
+        ElseIf mnUnit = enuPriceUnit.enuPriceUnitPercent Then
             ' Example: 2 percent on an entry of 50 gives 1, so a long target sits at 51.
             fStopLevel = fEntryValue * mafParamValue(PROFIT_LEVEL) / 100.0F
-        ElseIf (mnUnit = enuPriceUnit.PIP) AndAlso (oDP.SymbolType = enuSymbolType.Forex) Then
+        ElseIf (mnUnit = enuPriceUnit.enuPriceUnitPip) AndAlso (oDP.SymbolType = enuSymbolType.enuSymbolTypeForex) Then
             fStopLevel = mafParamValue(PROFIT_LEVEL) * CSng(oDP.ProfitData.Pip)
         Else
             fStopLevel = mafParamValue(PROFIT_LEVEL)
@@ -298,7 +298,7 @@ Public Class CStops_FixedProfitOnClose
         Dim afPrice2() As Single
 
         If oDP.NumRec <= 0 Then Exit Sub
-        If mafParamValue(ATR_PERIODS) <= 0.0 AndAlso mnUnit = enuPriceUnit.ATR Then Exit Sub    'can't calculate avg true range
+        If mafParamValue(ATR_PERIODS) <= 0.0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR Then Exit Sub    'can't calculate avg true range
 
         If mbUseClosePrice Then
             afPrice = oDP.ArrClose()
@@ -318,12 +318,12 @@ Public Class CStops_FixedProfitOnClose
 
             'Calculate Entry Value depending on entry calculation option
             Select Case mnEntryCalcOption
-                Case INSStops.enuEntryCalcOptions.One_Bar_Ago
-                Case INSStops.enuEntryCalcOptions.Current_Bar
+                Case INSStops.enuEntryCalcOptions.enuEntry
+                Case INSStops.enuEntryCalcOptions.enuOpen
                     fEntryValue = oDP.Open(lEntryRec)
-                Case INSStops.enuEntryCalcOptions.Prev_Bar_Close
+                Case INSStops.enuEntryCalcOptions.enuClose
                     fEntryValue = oDP.Close(lEntryRec - 1)
-                Case INSStops.enuEntryCalcOptions.Prev_Bar_Extreme
+                Case INSStops.enuEntryCalcOptions.enuHighLow
                     If bLongTrade = True Then
                         fEntryValue = oDP.High(lEntryRec - 1)
                     Else

@@ -16,13 +16,13 @@ Public Class CSystemBOLOnClose
         ' Indicator Display
         Dim asPlotTitle() As String = New String() {"Upper Band", "Lower Band"}
         Dim alPlotColor() As Color = New Color() {Color.Beige, Color.Beige}
-        Dim aenLineStyle() As enuLineStyle = New enuLineStyle() {enuLineStyle.Solid, enuLineStyle.Solid}
+        Dim aenLineStyle() As enuLineStyle = New enuLineStyle() {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
         Dim alLineWidth() As Int16 = New Int16() {1, 1}
 
         'Parameters
         Dim asParamName() As String = New String() {"Periods", "Bandwidth"}
         ' Index 0 is PTBOL_BANDS_PERIOD and index 1 is PTBOL_BANDWIDTH.
-        Dim aenParamType() As enuParamType = New enuParamType() {enuParamType.Integer, enuParamType.Percent}
+        Dim aenParamType() As enuParamType = New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat}
 
         'Optimization
         Dim afOptimStep() As Single = New Single() {1, 0}
@@ -34,7 +34,7 @@ Public Class CSystemBOLOnClose
         Dim afParamMin() As Single = New Single() {250, 10}
         Dim afParamStart() As Single = New Single() {14, 2}
 
-        MyBase.InitializeSystem(EldeLin.enuSystemClass.PriceTransition)
+        MyBase.InitializeSystem(EldeLin.enuSystemClass.enuSystemClassMovingAverage)
         MyBase.InitializeDescription("Bollinger Bands on Close", "BOLC", "Bollinger Bands on Close")
 
         ' Descriptions of signal lines
@@ -123,13 +123,13 @@ Public Class CSystemBOLOnClose
             If (afClose(nCount - 1) >= afUpperBand(nCount - 1)) AndAlso (afClose(nCount) < afUpperBand(nCount)) Then
                 ' Each signal is added twice: a marker at the bar's extreme in the price zone,
                 ' and a point on the band with no zone.
-                oSignals.AddSignalToPlot(enuSignals.SellToClose, nCount, afHighs(nCount), enuPCDChartZone.PriceTop)
-                oSignals.AddSignalToPlot(enuSignals.SellToClose, nCount, afUpperBand(nCount), enuPCDChartZone.None)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsExit, nCount, afHighs(nCount), enuPCDChartZone.enuChartZonePricePlot)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsExit, nCount, afUpperBand(nCount), enuPCDChartZone.enuChartZoneNone)
             ElseIf (afClose(nCount - 1) <= afLowerBand(nCount - 1)) AndAlso (afClose(nCount) > afLowerBand(nCount)) Then
                 ' Mirror case: the close leaves the lower band upward, so short positions are
                 ' closed. The marker is placed at the bar low.
-                oSignals.AddSignalToPlot(enuSignals.BuyToClose, nCount, afLows(nCount), enuPCDChartZone.PriceTop)
-                oSignals.AddSignalToPlot(enuSignals.BuyToClose, nCount, afLowerBand(nCount), enuPCDChartZone.None)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsExit, nCount, afLows(nCount), enuPCDChartZone.enuChartZonePricePlot)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsExit, nCount, afLowerBand(nCount), enuPCDChartZone.enuChartZoneNone)
             End If
         Next nCount
 

@@ -119,7 +119,7 @@ Public NotInheritable Class CPairCorrelation
         Dim asParamNames() As String
 
         asParamNames = {"Periods", "Normalized"}
-        aeParamTypes = {enuParamType.Int, enuParamType.Bool}
+        aeParamTypes = {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeBoolean}
         ' Defaults are 14 periods with Normalized off (0).
         afDefaults = {14, 0}
         afOptMin = {2, -1}
@@ -131,7 +131,7 @@ Public NotInheritable Class CPairCorrelation
         asLineNames = {"Correlation"}
         aoLineColors = {Color.Green}
 
-        Call InitializeIndicator(enuIndicatorType.Price)
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
         Call Me.InitializeDescription("Pair Correlation", "PT-CORR", "Calculate correlation between pair symbols")
         Call Me.InitializeDisplaySettings(asLineNames.Length, asLineNames, aoLineColors)
         Call Me.InitializeParameters(asParamNames.Length, asParamNames, aeParamTypes, afDefaults)
@@ -183,8 +183,8 @@ Public Class CPairTrader
         dtEndDate = oDP.Date(iNumRecs - 1)
         ' This mode covers pair symbols at intraday periodicities. Daily and unknown periodicities
         ' use the plain date range.
-        bIntraDayPairTraderV1 = (oDP.SymbolType = enuSymbolType.Pair AndAlso oDP.Periodicity <> enuPeriodicity.Day AndAlso _
-                                 oDP.Periodicity <> enuPeriodicity.Unknown)
+        bIntraDayPairTraderV1 = (oDP.SymbolType = enuSymbolType.enuSymbolTypeStockSpread AndAlso oDP.Periodicity <> enuPeriodicity.enuPeriodDaily AndAlso _
+                                 oDP.Periodicity <> enuPeriodicity.enuPeriodInvalid)
 
         If bIntraDayPairTraderV1 Then
             dtPDP1 = oDP.PairDP1.Date(0)
@@ -260,22 +260,22 @@ Public Class CPairTrader
             Call .PlotFullIndicator(0, iNumRecs - 1, afStock2, Me.manLineColor(1), Me.manLineStyle(1), Me.manLineWidth(1), afMin, afMax)
             Call .PlotFullScaleAuto(afMin, afMax)
             Call .PlotFullText(1, fMin, "-" & oDP.PairDP1.Symbol, afMin, afMax, oPic.TextWidth("-" & oDP.PairDP1.Symbol), _
-                               oPic.TextHeight("-" & oDP.PairDP1.Symbol), Me.manLineColor(0), Nothing, enuTextFormat.Bottom)
+                               oPic.TextHeight("-" & oDP.PairDP1.Symbol), Me.manLineColor(0), Nothing, enuTextFormat.enuTextFormatBottom)
             ' The second label goes after the first. First the raw text width is tried as a bar
             ' offset.
             If CInt(1 + oPic.TextWidth("-" & oDP.PairDP1.Symbol)) < iNumRecs - 1 Then
                 Call .PlotFullText(CInt(1 + oPic.TextWidth("-" & oDP.PairDP1.Symbol)), fMin, "-" & oDP.PairDP2.Symbol, _
                                    afMin, afMax, oPic.TextWidth("-" & oDP.PairDP2.Symbol), _
-                                   oPic.TextHeight("-" & oDP.PairDP2.Symbol), Me.manLineColor(1), Nothing, enuTextFormat.Bottom)
+                                   oPic.TextHeight("-" & oDP.PairDP2.Symbol), Me.manLineColor(1), Nothing, enuTextFormat.enuTextFormatBottom)
             Else
                 ' Failing that, the label width is converted into chart x units on the price-zone
                 ' scale. If even that runs past the last bar, the second label is skipped.
-                fOffset = oPic.XDevToUser(oPic.TextWidth("-" & oDP.PairDP1.Symbol), oPic.GetScale(enuPCDChartZone.Price)) - _
-                          oPic.XDevToUser(1, oPic.GetScale(enuPCDChartZone.Price)) + 1
+                fOffset = oPic.XDevToUser(oPic.TextWidth("-" & oDP.PairDP1.Symbol), oPic.GetScale(enuPCDChartZone.enuChartZonePricePlot)) - _
+                          oPic.XDevToUser(1, oPic.GetScale(enuPCDChartZone.enuChartZonePricePlot)) + 1
                 If CInt(1 + fOffset) > iNumRecs - 1 Then Exit Sub
                 Call .PlotFullText(CInt(1 + fOffset), fMin, "-" & oDP.PairDP2.Symbol, _
                                    afMin, afMax, oPic.TextWidth("-" & oDP.PairDP2.Symbol), _
-                                   oPic.TextHeight("-" & oDP.PairDP2.Symbol), Me.manLineColor(1), Nothing, enuTextFormat.Bottom)
+                                   oPic.TextHeight("-" & oDP.PairDP2.Symbol), Me.manLineColor(1), Nothing, enuTextFormat.enuTextFormatBottom)
             End If
         End With
     End Sub
@@ -287,7 +287,7 @@ Public Class CPairTrader
         asLineNames = {"Stock1", "Stock2"}
         aoLineColors = {Color.Green, Color.Red}
 
-        Call InitializeIndicator(enuIndicatorType.Price)
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
         Call Me.InitializeDescription("Pairs", "Pairs", "")
         Call Me.InitializeDisplaySettings(2, asLineNames, aoLineColors)
     End Sub
@@ -350,7 +350,7 @@ Public Class CPairTraderRatio
         asLineNames = {"Price Ratio"}
         aoLineColors = {Color.Green}
 
-        Call InitializeIndicator(enuIndicatorType.Price)
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
         Call Me.InitializeDescription("Price Ratio", "Price Ratio", "")
         Call Me.InitializeDisplaySettings(1, asLineNames, aoLineColors)
     End Sub

@@ -14,6 +14,7 @@ Public Class CPlotRecorder
         Public EndRec As Integer
         Public Values() As Single
         Public EndValue As Single
+        Public Text As String
     End Class
 
     Private ReadOnly moCalls As New List(Of CPlotCall)
@@ -53,6 +54,12 @@ Public Class CPlotRecorder
     Public Overrides Sub PlotFullLine(ByVal nX1 As Integer, ByVal fY1 As Single, ByVal nX2 As Integer, ByVal fY2 As Single, ByVal lLineColor As Integer, ByVal nLineStyle As enuLineStyle, ByVal nLineWidth As Short, ByRef afScaleMinValue() As Single, ByRef afScaleMaxValue() As Single)
         RecordLine("PlotFullLine", nX1, fY1, nX2, fY2)
     End Sub
+    Public Overrides Sub PlotPriceText(ByVal lRecord As Integer, ByVal fValue As Single, ByVal sText As String, ByVal fWidth As Single, ByVal fHeight As Single, ByVal lColor As Object, ByRef oFont As Object, ByVal nFormat As enuTextFormat)
+        PlotPriceText(lRecord, fValue, sText)
+    End Sub
+    Public Overrides Sub PlotPriceText(ByVal lRecord As Integer, ByVal fValue As Single, ByVal sText As String)
+        moCalls.Add(New CPlotCall With {.Name = "PlotPriceText", .StartRec = lRecord, .Values = {fValue}, .Text = sText})
+    End Sub
     Public Overrides Sub PlotPriceLineEx(ByVal lStartRecord As Integer, ByVal fStartValue As Single, ByVal nStartBarPos As enuBarPos, ByVal lEndRecord As Integer, ByVal fEndValue As Single, ByVal nEndBarPos As enuBarPos, ByVal lLineColor As Integer, ByVal nLineStyle As enuLineStyle, ByVal nLineWidth As Short)
         RecordLine("PlotPriceLineEx", lStartRecord, fStartValue, lEndRecord, fEndValue)
     End Sub
@@ -77,6 +84,10 @@ Public Class CPlotRecorder
     Public Sub Print(ByVal oDP As CNSDPBase)
         If moCalls.Count = 0 Then Console.WriteLine("  (nothing plotted)")
         For Each oCall As CPlotCall In moCalls
+            If oCall.Text IsNot Nothing Then
+                Console.WriteLine("  {0} rec {1} at {2}: {3}", oCall.Name, oCall.StartRec, Num(oCall.Values(0)), oCall.Text)
+                Continue For
+            End If
             If oCall.Name.EndsWith("Line") Then
                 Console.WriteLine("  {0} rec {1} at {2} to rec {3} at {4}", oCall.Name, oCall.StartRec, Num(oCall.Values(0)), oCall.EndRec, Num(oCall.EndValue))
                 Continue For
