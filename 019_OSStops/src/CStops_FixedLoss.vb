@@ -215,7 +215,7 @@ Public Class CStops_FixedLoss
             Select Case mnEntryCalcOption
                 Case INSStops.enuEntryCalcOptions.enuOpen
                     fEntryValue = oDP.Open(lEntryRec)
-                ' YdayClose and YdayHighLow read bar lEntryRec - 1, and so does the ATR
+                ' enuClose and enuHighLow read bar lEntryRec - 1, and so does the ATR
                 ' lookup. This is why lEntryRec must be at least 1 before this point.
                 Case INSStops.enuEntryCalcOptions.enuClose
                     fEntryValue = oDP.Close(lEntryRec - 1)

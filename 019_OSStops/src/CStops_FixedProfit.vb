@@ -65,7 +65,7 @@ Public Class CStops_FixedProfit
 		Dim sSummary As String = String.Empty
 
 		Try
-			' Every entry option except ENTER_AT_OPEN reads bar lEntryRec - 1, so bar 0 cannot
+			' Every entry option except enuOpen reads bar lEntryRec - 1, so bar 0 cannot
 			' be an entry.
 			If lEntryRec <= 0 Then Exit Sub
 

@@ -83,7 +83,7 @@ Public Class CStops_ProfitPivotPoint
 			' unchanged.
 			If mafParamValue(1) <= 0 AndAlso mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR Then Exit Sub
 
-			' The entry option overrides fEntryValue, except with eceSameLevel, which keeps the
+			' The entry option overrides fEntryValue, except with enuEntry, which keeps the
 			' caller's value. The value only matters for percent cushions and for the ATR
 			' fallback.
 			Select Case mnEntryCalcOption

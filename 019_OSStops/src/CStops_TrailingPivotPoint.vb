@@ -89,7 +89,7 @@ Public Class CStops_TrailingPivotPoint
                 Case EldeLin.INSStops.enuEntryCalcOptions.enuOpen
                     fEntryValue = oDP.Open(lEntryRec)
                 Case EldeLin.INSStops.enuEntryCalcOptions.enuClose
-                    ' eClose and eCloseLow take the bar before entry, while eOpen takes the entry
+                    ' enuClose and enuHighLow take the bar before entry, while enuOpen takes the entry
                     ' bar itself.
                     fEntryValue = oDP.Close(lEntryRec - 1)
                 Case EldeLin.INSStops.enuEntryCalcOptions.enuHighLow

@@ -157,7 +157,7 @@ Public Class CStops_TrailingProfit
                 anClose = oDP.ArrLow
             End If
 
-            ' SIGNAL_BAR keeps the passed fEntryValue. PREV_HL takes the prior low for longs and
+            ' enuEntry keeps the passed fEntryValue. enuHighLow takes the prior low for longs and
             ' the prior high for shorts.
             Select Case mnEntryCalcOption
                 Case INSStops.enuEntryCalcOptions.enuOpen

@@ -278,7 +278,7 @@ Public Module modStops
         ElseIf nUnit = enuPriceUnitPercent Then
             'percent value
             fProfit = (fEntryValue * fLevel) / 100!
-        ElseIf nUnit = enuPriceUnitPoints AndAlso oDP.SymbolType = enuSymbolTypeForex Then
+        ElseIf nUnit = enuPriceUnitPip AndAlso oDP.SymbolType = enuSymbolTypeForex Then
             'pip value
             fProfit = fLevel * CSng(oDP.ProfitData.Pip)
         Else

@@ -219,7 +219,7 @@ Public Class CStopIchiCloud
             afLow = oDP.ArrLow
         End If
 
-        ' eExacltyAtEntry keeps the passed fEntryValue. The previous-bar options read bar
+        ' enuEntry keeps the passed fEntryValue. The previous-bar options read bar
         ' lEntryRec - 1.
         Select Case mnEntryCalcOption
             Case INSStops.enuEntryCalcOptions.enuEntry

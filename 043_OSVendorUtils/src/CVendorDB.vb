@@ -28,6 +28,10 @@ Public Class CVendorDB
     '**********************************************************************************
     'METHODS:
     '**********************************************************************************
+    Public Sub New(ByVal sDbFullName As String)
+        msDbFullName = sDbFullName
+    End Sub
+
     Public Sub Open()
         Dim sStack As String = String.Empty
         Try
@@ -199,32 +203,24 @@ Public Class CVendorDB
             ' Untranslated symbols still come back with True and sVendorSymbol equal to sOTSymbol.
             ' False is returned only for symbol types not listed here.
             Select Case nSymbolType
-                Case enuSymbolType.enuIndex
+                Case enuSymbolType.enuSymbolTypeIndex
                     sVendorSymbol = GetVendorSymbolIndexes(mdtIndexes, sOTSymbol, nVendorID, sVendorID)
-                Case enuSymbolType.enuFuture
+                Case enuSymbolType.enuSymbolTypeFuture
                     sVendorSymbol = GetVendorSymbol(mdtVendors, sOTSymbol, nVendorID, sVendorID, nSymbolType, sVendorBaseSymbol)
-                Case enuSymbolType.enuForex
+                Case enuSymbolType.enuSymbolTypeForex
                     sVendorSymbol = GetVendorSymbolForex(mdtVendors, sOTSymbol, nVendorID, sVendorID)
-                Case enuSymbolType.enuStock
+                Case enuSymbolType.enuSymbolTypeStock
                     'we get the classformat for the stock
                     sVendorSymbol = GetVendorSymbolStock(mdtVendors, sOTSymbol, sCountry, sOTExchange, nVendorID, sVendorID)
-                Case enuSymbolType.enuOption
+                Case enuSymbolType.enuSymbolTypeOption
                     sVendorSymbol = GetVendorSymbolOption(mdtVendors, sOTSymbol, nVendorID, sVendorID)
-                Case enuSymbolType.enuMutualFund
+                Case enuSymbolType.enuSymbolTypeFund
                     sVendorSymbol = sOTSymbol
-                Case enuSymbolType.enuBill
+                Case enuSymbolType.enuSymbolTypeComposite
                     sVendorSymbol = sOTSymbol
-                Case enuSymbolType.enuNote
+                Case enuSymbolType.enuSymbolTypeForexBase
                     sVendorSymbol = sOTSymbol
-                Case enuSymbolType.enuBond
-                    sVendorSymbol = sOTSymbol
-                Case enuSymbolType.enuMuniBond
-                    sVendorSymbol = sOTSymbol
-                Case enuSymbolType.enuPrivateIndex
-                    sVendorSymbol = sOTSymbol
-                Case enuSymbolType.enuCurrency
-                    sVendorSymbol = sOTSymbol
-                Case enuSymbolType.enuETF
+                Case enuSymbolType.enuSymbolTypeFund
                     sVendorSymbol = sOTSymbol
                 Case Else
                     Return False
@@ -569,13 +565,13 @@ Public Class CVendorDB
             ' Indexes, futures, forex and stocks are translated back; every other type is returned
             ' unchanged.
             Select Case nSymbolType
-                Case enuSymbolType.enuIndex
+                Case enuSymbolType.enuSymbolTypeIndex
                     sGalvevanSymbol = GetGalvevanSymbol(mdtIndexes, nVendorID, sVendorID, sVendorSymbol)
-                Case enuSymbolType.enuFuture
+                Case enuSymbolType.enuSymbolTypeFuture
                     sGalvevanSymbol = GetGalvevanSymbolFuture(mdtVendors, nVendorID, sVendorID, sVendorSymbol)
-                Case enuSymbolType.enuForex
+                Case enuSymbolType.enuSymbolTypeForex
                     sGalvevanSymbol = GalvevanSymbol_Forex(nVendorID, sVendorID, sVendorSymbol, "", "")
-                Case enuSymbolType.enuStock
+                Case enuSymbolType.enuSymbolTypeStock
                     sGalvevanSymbol = GalvevanSymbol_Stock(nVendorID, sVendorID, sVendorSymbol)
                 Case Else
                     sGalvevanSymbol = sVendorSymbol
@@ -673,7 +669,7 @@ Public Class CVendorDB
 
         ' The base is mapped back through SymbolTranslation; an unmatched base keeps the vendor
         ' spelling.
-        Me.GetDalrizaSpecificSymbolFromTranslation(nVendorId, sVendorBase, enuSymbolType.enuFuture, sGalvevanFutueBase, bIsTranslated)
+        Me.GetDalrizaSpecificSymbolFromTranslation(nVendorId, sVendorBase, enuSymbolType.enuSymbolTypeFuture, sGalvevanFutueBase, bIsTranslated)
         ' OT futures are the base, a month letter and a one-digit year, e.g. ESH9. The symbol is
         ' built with an empty suffix.
         sGalvevanFormat = "[B],[M],[Y1]"
@@ -801,7 +797,7 @@ Public Class CVendorDB
 
             'this checks for a currency separator, it is possible to have two currencies without the separator.
             'This is done to be backward compatible. We should not suggest in the future to use no separator.
-            GetDalrizaSpecificSymbolFromTranslation(nVendorID, sGalvevanSymbol, enuSymbolType.enuForex, sVendorSym, bIsTranslated)  'sVendorSym is ByRef and is filled by the call.
+            GetDalrizaSpecificSymbolFromTranslation(nVendorID, sGalvevanSymbol, enuSymbolType.enuSymbolTypeForex, sVendorSym, bIsTranslated)  'sVendorSym is ByRef and is filled by the call.
 
             If Not bIsTranslated Then
                 sVendorSym = sCurrFirst & sCurrSecond
@@ -1120,7 +1116,7 @@ Public Class CVendorDB
 
         'Pass by ref, get the vendor base at the contributor:
         sTranslateThis = sOTFirstCurr + sOTSecondCurr 'EURUSD
-        Me.GetVendorSpecificSymbolFromTranslation(nVendorID, sVendorId, sTranslateThis, enuSymbolType.enuForex, sTranslateThis, bIsTranslated)
+        Me.GetVendorSpecificSymbolFromTranslation(nVendorID, sVendorId, sTranslateThis, enuSymbolType.enuSymbolTypeForex, sTranslateThis, bIsTranslated)
 
         'depending on the translation we get, the first and second currancy codes and the currancy separators are all combined into one,
         'so the two variables sOTFirstCurr and sOTSecondCurr should combine keep their values.

@@ -5,7 +5,6 @@ Imports System.Runtime.InteropServices
 Imports System.ComponentModel
 Imports System.ComponentModel.Design
 Imports dao
-Imports OSUtility.CUtility
 Imports OSUtility.modAppUtils
 Imports EldeLin.modOTError
 
@@ -235,12 +234,12 @@ Friend Class frmVALLELIO
             ' reported, only a thank-you is shown.
             If Not mbCancelled Then
                 If bFixed Then
-                    If MsgBox("Thank you for your feedback!" & Chr$(13) & Chr$(10) & Chr$(13) & Chr$(10) & "Our database indicates that this issue has been solved. It is available in '" & sVersion & "'" & Chr$(13) & Chr$(10) & "and later versions.  You can get the latest release of " + MyProductName() + " by running the Updater.  Would you like to do so now?", MsgBoxStyle.YesNo, "Thank you") = MsgBoxResult.Yes Then
+                    If MsgBox("Thank you for your feedback!" & Chr(13) & Chr(10) & Chr(13) & Chr(10) & "Our database indicates that this issue has been solved. It is available in '" & sVersion & "'" & Chr(13) & Chr(10) & "and later versions.  You can get the latest release of " + MyProductName() + " by running the Updater.  Would you like to do so now?", MsgBoxStyle.YesNo, "Thank you") = MsgBoxResult.Yes Then
                         Call JumpToWeb(Format(Result, ""), AppPath & "\Database\OSWeb.ini", "OT_URLs", "UpdaterPickVersion", "http://www.vendor.example/support/updater/passthru.asp?custsys=")
                     End If
                 ElseIf bKBArticle Then
                     sLink = OSUtility.CIni.LoadStringFromIni(AppPath & "\Database\OSWeb.ini", "OT_URLs", "KBURL", "http://www.vendor.example/KB/") & sKBPage
-                    If MsgBox("Thank you for your feedback!" & Chr$(13) & Chr$(10) & Chr$(13) & Chr$(10) & "Our database indicates that a knowledge base article exists for this item. " & Chr$(13) & Chr$(10) & "It is available at '" & sLink & "'." & Chr$(13) & Chr$(10) & "Would you like to view this knowledge base article now?", MsgBoxStyle.YesNo, "") = MsgBoxResult.Yes Then
+                    If MsgBox("Thank you for your feedback!" & Chr(13) & Chr(10) & Chr(13) & Chr(10) & "Our database indicates that a knowledge base article exists for this item. " & Chr(13) & Chr(10) & "It is available at '" & sLink & "'." & Chr(13) & Chr(10) & "Would you like to view this knowledge base article now?", MsgBoxStyle.YesNo, "") = MsgBoxResult.Yes Then
                         Call JumpToWebEx(sKBPage, AppPath & "\Database\OSWeb.ini", "OT_URLs", "KBURL", "http://www.vendor.example/support/updater/passthru.asp?custsys=")
                     End If
                 Else
@@ -287,7 +286,8 @@ Friend Class frmVALLELIO
                 bFixed = Len(sVersion) > 0
                 sKBPage = ExtractData("KBArticle;", vbNewLine, sResult)
                 bKBArticle = Len(sKBPage) > 0
-                If StrComp(Mid$(sResult, 1, 5), "False", 1) <> 0 Then
+                ' The service answers "False" when it did not take the log; an empty reply means the post failed.
+                If Len(sResult) = 0 OrElse StrComp(Mid$(sResult, 1, 5), "False", 1) = 0 Then
                     EldeLin.modOTError.Log("Unable to send log. Result: " & sResult)
                 End If
             Else

@@ -3,7 +3,6 @@ Option Explicit On
 
 Imports EldeLin
 Imports EldeLin.modLocalize
-Imports EldeLin.INSStops
 Imports System.Xml.Serialization
 Imports System.Drawing
 
@@ -15,14 +14,14 @@ Public Class CStopsNSP_BreakEven
         Dim s As String = TL("Signals an exit when price moves to the gain side a specified threshold, and then retraces to a specified stop level relative to the entry price.")
 
 
-        InitializeStop(False, True, enuPriceUnit.ATR, True, True, True, enuEntryCalcOptions.CurrentClose, True)
+        InitializeStop(False, True, enuPriceUnit.enuPriceUnitATR, True, True, True, INSStops.enuEntryCalcOptions.enuEntry, True)
         InitializeDescription("NSP Break even stop", "NSP Break even stop", s, "NSPBE") ' This name will be shown in strategy properties - stops tab.  Dont use these reserved words/characters in the short name: [;,\|]
 
         'Initialize UI
-        InitializeDisplaySettings(2, Nothing, {Color.Purple, Color.DarkGray}, {enuLineStyle.Solid, enuLineStyle.DashDot}, Nothing, modStops.gofrmPictures.picBreakEven.Image)
+        InitializeDisplaySettings(2, Nothing, {Color.Purple, Color.DarkGray}, {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleDashDot}, Nothing, modStops.gofrmPictures.picBreakEven.Image)
 
         Dim lblParams() As String = {"Threshold", "Stop Level", "ATR Periods", "Time Limit"}
-        Dim eParamTypes() As enuParamType = {enuParamType.Float, enuParamType.Float, enuParamType.Int, enuParamType.Int}
+        Dim eParamTypes() As enuParamType = {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}
 
 
         ' Parameter order is fixed: 0 Threshold, 1 Stop Level, 2 ATR Periods, 3 Time Limit. All
@@ -39,14 +38,13 @@ Public Class CStopsNSP_BreakEven
     Public Overrides ReadOnly Property Summary() As String
         Get
             Select Case mnUnit
-                Case enuPriceUnit.ATR
+                Case enuPriceUnit.enuPriceUnitATR
                     Return "Break even stop with a threshold of " & mafParamValue(0).ToString & " ATR, and a stop of " & mafParamValue(1).ToString & " ATR."
-                Case enuPriceUnit.Percent
+                Case enuPriceUnit.enuPriceUnitPercent
                     Return "Break even stop with a threshold of " & mafParamValue(0).ToString & " percent, and a stop of " & mafParamValue(1).ToString & " percent."
-                Case enuPriceUnit.Pips
-                    ' The Pips unit is shown to the user as points.
+                Case enuPriceUnit.enuPriceUnitPoints
                     Return "Break even stop with a threshold of " & mafParamValue(0).ToString & " points, and a stop of " & mafParamValue(1).ToString & " points."
-                Case enuPriceUnit.PIP
+                Case enuPriceUnit.enuPriceUnitPip
                     Return "Break even stop with a threshold of " & mafParamValue(0).ToString & " PIP, and a stop of " & mafParamValue(1).ToString & " PIP."
                 ' An unknown unit returns Nothing.
                 Case Else
@@ -56,12 +54,12 @@ Public Class CStopsNSP_BreakEven
         End Get
     End Property
 
-    Public Overrides Sub CalculateExit(ByVal bLong As Boolean, ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal lEntryRec As Integer, ByVal fEntryValue As Single, ByVal bCloseThruStop As Boolean, ByVal anLongAdvisor() As Short, ByVal anShortAdvisor() As Short, ByRef tExitInfo As TypeExitInfo)
+    Public Overrides Sub CalculateExit(ByVal bLong As Boolean, ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal lEntryRec As Integer, ByVal fEntryValue As Single, ByVal bCloseThruStop As Boolean, ByVal anLongAdvisor() As Short, ByVal anShortAdvisor() As Short, ByRef tExitInfo As INSStops.TypeExitInfo)
         ' Entry options can read bar lEntryRec - 1, so entry must be past bar 0.
         If lEntryRec <= 0 Then Return
         ' ATREx needs a positive period, so with ATR units and a zero ATR Periods there is no stop
         ' to compute and tExitInfo is left untouched.
-        If mafParamValue(2) <= 0.0F And mnUnit = enuPriceUnit.ATR Then Return
+        If mafParamValue(2) <= 0.0F And mnUnit = enuPriceUnit.enuPriceUnitATR Then Return
 
         ' The stop may start armed. Otherwise it arms only when the threshold is crossed.
         tExitInfo.bActive = mbActive
@@ -99,14 +97,14 @@ Public Class CStopsNSP_BreakEven
         End If
 
         Select Case mnEntryCalcOption
-            Case enuEntryCalcOptions.CurrentClose
+            Case INSStops.enuEntryCalcOptions.enuEntry
                 'do nothing 
-            Case enuEntryCalcOptions.CurrentOpen
+            Case INSStops.enuEntryCalcOptions.enuOpen
                 fEntryValue = oDP.Open(lEntryRec)
-            Case enuEntryCalcOptions.PrevClose
+            Case INSStops.enuEntryCalcOptions.enuClose
                 fEntryValue = oDP.Close(lEntryRec - 1)
-            Case enuEntryCalcOptions.PrevHiLo
-                If bLong Then fEntryValue = oDP.High(lEntryRec - 1) Else fEntryValue = oDP.Low(lEntryRec - 1)
+            Case INSStops.enuEntryCalcOptions.enuHighLow
+                If bLong Then fEntryValue = oDP.Low(lEntryRec - 1) Else fEntryValue = oDP.High(lEntryRec - 1)
             Case Else
                 Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")
         End Select
@@ -124,7 +122,7 @@ Public Class CStopsNSP_BreakEven
                         ' Overwrites the caller's exit only when this stop fires before the
                         ' existing exit bar.
                         tExitInfo.nExitBar = lRec
-                        tExitInfo.nSigExit = enuStops.x_NSPBreakEven
+                        tExitInfo.nSigExit = enuStops.enuStopBreakEven
                         Exit Sub
                     End If
                 ElseIf Not tExitInfo.bActive Then
@@ -142,7 +140,7 @@ Public Class CStopsNSP_BreakEven
                     'Check for stop
                     If arHigh(lRec) >= tExitInfo.fCurrentLossLevel Then
                         tExitInfo.nExitBar = lRec
-                        tExitInfo.nSigExit = enuStops.x_NSPBreakEven
+                        tExitInfo.nSigExit = enuStops.enuStopBreakEven
                         Exit Sub
                     End If
                 ElseIf Not tExitInfo.bActive Then
@@ -158,17 +156,17 @@ Public Class CStopsNSP_BreakEven
     Public Overrides Sub CalculateParam(ByVal fEntryValue As Single, ByRef fStopLevel As Single, ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal lEntryRec As Integer, ByVal lEndRec As Integer, ByVal bLong As Boolean)
         ' A zero or negative target means nothing to solve for, and the parameter keeps its value.
         If lEntryRec <= 0 OrElse fStopLevel <= 0 Then Return
-        If mafParamValue(2) <= 0.0F And mnUnit = enuPriceUnit.ATR Then Return
+        If mafParamValue(2) <= 0.0F And mnUnit = enuPriceUnit.enuPriceUnitATR Then Return
 
 
         Select Case mnEntryCalcOption
-            Case enuEntryCalcOptions.CurrentClose
+            Case INSStops.enuEntryCalcOptions.enuEntry
                 'do nothing 
-            Case enuEntryCalcOptions.CurrentOpen
+            Case INSStops.enuEntryCalcOptions.enuOpen
                 fEntryValue = oDP.Open(lEntryRec)
-            Case enuEntryCalcOptions.PrevClose
+            Case INSStops.enuEntryCalcOptions.enuClose
                 fEntryValue = oDP.Close(lEntryRec - 1)
-            Case enuEntryCalcOptions.PrevHiLo
+            Case INSStops.enuEntryCalcOptions.enuHighLow
                 If bLong Then fEntryValue = oDP.Low(lEntryRec - 1) Else fEntryValue = oDP.High(lEntryRec - 1)
             Case Else
                 Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")
@@ -183,15 +181,15 @@ Public Class CStopsNSP_BreakEven
             fDiff = fEntryValue - fStopLevel
         End If
 
-        If mnUnit = enuPriceUnit.ATR Then
+        If mnUnit = enuPriceUnit.enuPriceUnitATR Then
             Dim fATR As Single = oDP.ATREx(lEntryRec, CInt(mafParamValue(2)))
             ' Solves the Stop Level parameter back from a target price. For example, an entry of
             ' 100, a target of 102 and ATR 2 give 1. With an invalid ATR the parameter is left
             ' unchanged.
             If fATR > CSng(-10 ^ 38) And fATR < CSng(10 ^ 38) And fATR > 0 Then mafParamValue(1) = fDiff / fATR
-        ElseIf mnUnit = enuPriceUnit.Percent Then
+        ElseIf mnUnit = enuPriceUnit.enuPriceUnitPercent Then
             mafParamValue(1) = 100.0F * fDiff / fEntryValue
-        ElseIf mnUnit = enuPriceUnit.PIP AndAlso oDP.SymbolType = enuSymbolType.Forex Then
+        ElseIf mnUnit = enuPriceUnit.enuPriceUnitPip AndAlso oDP.SymbolType = enuSymbolType.enuSymbolTypeForex Then
             mafParamValue(1) = fDiff / CSng(oDP.ProfitData.Pip)
         Else
             mafParamValue(1) = fDiff
@@ -201,16 +199,16 @@ Public Class CStopsNSP_BreakEven
 
     Public Overrides Sub CalculateThreshold(ByVal fEntryValue As Single, ByRef fStopLevel As Single, ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal lEntryRec As Integer, ByVal lEndRec As Integer, ByVal bLong As Boolean) 'Calculate optimal parameter, and insert it into mafParamValue(nThresholdParamIndex)
         If lEntryRec <= 0 OrElse fStopLevel <= 0 Then Return
-        If mafParamValue(2) <= 0.0F And mnUnit = enuPriceUnit.ATR Then Return
+        If mafParamValue(2) <= 0.0F And mnUnit = enuPriceUnit.enuPriceUnitATR Then Return
 
         Select Case mnEntryCalcOption
-            Case enuEntryCalcOptions.CurrentClose
+            Case INSStops.enuEntryCalcOptions.enuEntry
                 'do nothing 
-            Case enuEntryCalcOptions.CurrentOpen
+            Case INSStops.enuEntryCalcOptions.enuOpen
                 fEntryValue = oDP.Open(lEntryRec)
-            Case enuEntryCalcOptions.PrevClose
+            Case INSStops.enuEntryCalcOptions.enuClose
                 fEntryValue = oDP.Close(lEntryRec - 1)
-            Case enuEntryCalcOptions.PrevHiLo
+            Case INSStops.enuEntryCalcOptions.enuHighLow
                 If bLong Then fEntryValue = oDP.Low(lEntryRec - 1) Else fEntryValue = oDP.High(lEntryRec - 1)
             Case Else
                 Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")
@@ -218,15 +216,15 @@ Public Class CStopsNSP_BreakEven
 
         Dim fDiff As Single = CSng(IIf(bLong, fStopLevel - fEntryValue, fEntryValue - fStopLevel))
 
-        If mnUnit = enuPriceUnit.ATR Then
+        If mnUnit = enuPriceUnit.enuPriceUnitATR Then
             Dim fATR As Single = oDP.ATREx(lEntryRec - 1, CInt(mafParamValue(2)))
 
             If fATR > CSng(-10 ^ 38) And fATR < CSng(10 ^ 38) And fATR > 0 Then mafParamValue(0) = fDiff / fATR
-        ElseIf mnUnit = enuPriceUnit.Percent Then
+        ElseIf mnUnit = enuPriceUnit.enuPriceUnitPercent Then
             ' Percent is relative to the resolved entry value. For example, an entry of 100 with a
             ' target of 103 gives 3.
             mafParamValue(0) = 100.0F * fDiff / fEntryValue
-        ElseIf mnUnit = enuPriceUnit.PIP AndAlso oDP.SymbolType = enuSymbolType.Forex Then
+        ElseIf mnUnit = enuPriceUnit.enuPriceUnitPip AndAlso oDP.SymbolType = enuSymbolType.enuSymbolTypeForex Then
             mafParamValue(0) = fDiff / CSng(oDP.ProfitData.Pip)
         Else
             mafParamValue(0) = fDiff
@@ -237,7 +235,7 @@ Public Class CStopsNSP_BreakEven
 
         Dim fATR As Single, fStopLoss As Single
 
-        If mnUnit = enuPriceUnit.ATR Then
+        If mnUnit = enuPriceUnit.enuPriceUnitATR Then
             fATR = oDP.ATREx(lEntryRec, CInt(mafParamValue(2)))
             ' Values at or beyond ±1e38 are treated as invalid ATR readings. In that case fixed
             ' fallbacks apply: 20% of entry for the threshold and 1% for the stop.
@@ -248,12 +246,12 @@ Public Class CStopsNSP_BreakEven
                 fThresHold = fEntryValue * 0.2F
                 fStopLoss = fEntryValue * 0.01F
             End If
-        ElseIf mnUnit = enuPriceUnit.Percent Then
+        ElseIf mnUnit = enuPriceUnit.enuPriceUnitPercent Then
             ' Percent of entry price. For example, an entry of 50 with 2 and 1 percent gives
             ' distances of 1 and 0.5.
             fThresHold = fEntryValue * mafParamValue(0) / 100.0F
             fStopLoss = fEntryValue * mafParamValue(1) / 100.0F
-        ElseIf mnUnit = enuPriceUnit.PIP AndAlso oDP.SymbolType = enuSymbolType.Forex Then
+        ElseIf mnUnit = enuPriceUnit.enuPriceUnitPip AndAlso oDP.SymbolType = enuSymbolType.enuSymbolTypeForex Then
             fThresHold = mafParamValue(0) * CSng(oDP.ProfitData.Pip)
             fStopLoss = mafParamValue(1) * CSng(oDP.ProfitData.Pip)
         Else
@@ -265,14 +263,14 @@ Public Class CStopsNSP_BreakEven
         ' Both levels are turned from distances into absolute prices and rounded to the tick. For
         ' example, a long entry at 100 with ATR 2, threshold 2 and stop 1 gives a threshold of 104
         ' and a stop of 102. A short trade subtracts instead, giving 96 and 98.
-        fThresHold = RoundLevel(Of Single)(fEntryValue + CSng(IIf(bLong, fThresHold, -fThresHold)), oDP.TickSize)
+        fThresHold = RoundLevel(fEntryValue + CSng(IIf(bLong, fThresHold, -fThresHold)), oDP.TickSize)
 
-        Return RoundLevel(Of Single)(fEntryValue + CSng(IIf(bLong, fStopLoss, -fStopLoss)), oDP.TickSize)
+        Return RoundLevel(fEntryValue + CSng(IIf(bLong, fStopLoss, -fStopLoss)), oDP.TickSize)
     End Function
 
     Public Overrides Sub Plot(ByVal oDP As CNSDPBase, ByVal oSignals As CSignalsBase, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotBase, ByVal anLongAdvisor() As Short, ByVal anShortAdvisor() As Short)
         If oDP.NumRec <= 0 Then Return
-        If mafParamValue(2) <= 0.0F And mnUnit = enuPriceUnit.ATR Then Return
+        If mafParamValue(2) <= 0.0F And mnUnit = enuPriceUnit.enuPriceUnitATR Then Return
 
 
         Dim arClose, arOpen As Single()
@@ -297,13 +295,13 @@ Public Class CStopsNSP_BreakEven
             End If
 
             Select Case mnEntryCalcOption
-                Case enuEntryCalcOptions.CurrentClose
+                Case INSStops.enuEntryCalcOptions.enuEntry
                     'do nothing 
-                Case enuEntryCalcOptions.CurrentOpen
+                Case INSStops.enuEntryCalcOptions.enuOpen
                     fEntryPrice = oDP.Open(lEntryRec)
-                Case enuEntryCalcOptions.PrevClose
+                Case INSStops.enuEntryCalcOptions.enuClose
                     fEntryPrice = oDP.Close(lEntryRec - 1)
-                Case enuEntryCalcOptions.PrevHiLo
+                Case INSStops.enuEntryCalcOptions.enuHighLow
                     If bLongTrade Then fEntryPrice = oDP.Low(lEntryRec - 1) Else fEntryPrice = oDP.High(lEntryRec - 1)
                 Case Else
                     Debug.Assert(False, "Invalid entry calculation option in CalculateExit!")

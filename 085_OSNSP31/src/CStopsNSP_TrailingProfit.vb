@@ -18,8 +18,8 @@ Public Class CStopsNSP_TrailingProfit
     ''' </summary>
     Public Sub New()
         ' Initialize base class
-        Call InitializeStop(True, True, EldeLin.enuPriceUnit.ATR, True, True, True, _
-                            EldeLin.INSStops.enuEntryCalcOptions.Midpoint, True)
+        Call InitializeStop(True, True, EldeLin.enuPriceUnit.enuPriceUnitATR, True, True, True, _
+                            EldeLin.INSStops.enuEntryCalcOptions.enuEntry, True)
 
         ' Description
         Call InitializeDescription("NSP Trailing Profit Stop", _
@@ -41,8 +41,8 @@ Public Class CStopsNSP_TrailingProfit
         Call InitializeDisplaySettings(2, Nothing, _
                                        New System.Drawing.Color() {System.Drawing.Color.Purple, _
                                                                    System.Drawing.Color.DarkGray}, _
-                                       New EldeLin.enuLineStyle() {EldeLin.enuLineStyle.Solid, _
-                                                                  EldeLin.enuLineStyle.Dash}, _
+                                       New EldeLin.enuLineStyle() {EldeLin.enuLineStyle.enuLineStyleSolid, _
+                                                                  EldeLin.enuLineStyle.enuLineStyleDash}, _
                                        Nothing, _
                                        gofrmPictures.picTrailingProfit.Image)
 
@@ -52,10 +52,10 @@ Public Class CStopsNSP_TrailingProfit
                                                 "Cushion", _
                                                 "ATR Periods", _
                                                 "Time Limit"}, _
-                                  New EldeLin.enuParamType() {EldeLin.enuParamType.Numeric, _
-                                                             EldeLin.enuParamType.Numeric, _
-                                                             EldeLin.enuParamType.Integer, _
-                                                             EldeLin.enuParamType.Integer}, _
+                                  New EldeLin.enuParamType() {EldeLin.enuParamType.enuParamTypeFloat, _
+                                                             EldeLin.enuParamType.enuParamTypeFloat, _
+                                                             EldeLin.enuParamType.enuParamTypeInteger, _
+                                                             EldeLin.enuParamType.enuParamTypeInteger}, _
                                   New Single() {4, _
                                                 2, _
                                                 14, _
@@ -96,22 +96,22 @@ Public Class CStopsNSP_TrailingProfit
     Public Overrides ReadOnly Property Summary() As String
         Get
             Select Case mnUnit
-                Case EldeLin.enuPriceUnit.Points
+                Case EldeLin.enuPriceUnit.enuPriceUnitPoints
                     Return "Trailing Profit Stop with a threshold of " & _
                            mafParamValue(0).ToString & " points, and a " & _
                            "stop of " & _
                            mafParamValue(1).ToString & " points."
-                Case EldeLin.enuPriceUnit.Percent
+                Case EldeLin.enuPriceUnit.enuPriceUnitPercent
                     Return "Trailing Profit Stop with a threshold of " & _
                            mafParamValue(0).ToString & " percent, and a " & _
                            "stop of " & _
                            mafParamValue(1).ToString & " percent."
-                Case EldeLin.enuPriceUnit.ATR
+                Case EldeLin.enuPriceUnit.enuPriceUnitATR
                     Return "Trailing Profit Stop with a threshold of " & _
                            mafParamValue(0).ToString & " ATR, and a " & _
                            "stop of " & _
                            mafParamValue(1).ToString & " ATR."
-                Case EldeLin.enuPriceUnit.PIP
+                Case EldeLin.enuPriceUnit.enuPriceUnitPip
                     Return "Trailing Profit Stop with a threshold of " & _
                            mafParamValue(0).ToString & " PIP, and a " & _
                            "stop of " & _
@@ -159,7 +159,7 @@ Public Class CStopsNSP_TrailingProfit
         If lEntryRec <= 0 Then Exit Sub
         ' The ATR unit needs a positive period. Otherwise this returns before tExitInfo is
         ' touched.
-        If mafParamValue(2) <= 0 And Me.mnUnit = EldeLin.enuPriceUnit.ATR Then Exit Sub
+        If mafParamValue(2) <= 0 And Me.mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR Then Exit Sub
 
         ' If the stop is already triggered, return immediately
         tExitInfo.bActive = mbActive
@@ -205,15 +205,15 @@ Public Class CStopsNSP_TrailingProfit
         ' The adjusted entry price only changes stop distances through GetStop: in Percent units
         ' and in the ATR fallback.
         Select Case mnEntryCalcOption
-            Case EldeLin.INSStops.enuEntryCalcOptions.Midpoint
+            Case EldeLin.INSStops.enuEntryCalcOptions.enuEntry
                 ' No adjustment to entry price required
-            Case EldeLin.INSStops.enuEntryCalcOptions.OpenPlusOne
+            Case EldeLin.INSStops.enuEntryCalcOptions.enuOpen
                 ' Objective:   Adjust fEntryValue to be the open price of the bar following entry
                 fEntryValue = oDP.Open(lEntryRec)
-            Case EldeLin.INSStops.enuEntryCalcOptions.PreviousClose
+            Case EldeLin.INSStops.enuEntryCalcOptions.enuClose
                 ' Objective:   Adjust fEntryValue to be the close of the previous close from entry
                 fEntryValue = oDP.Close(lEntryRec - 1)
-            Case EldeLin.INSStops.enuEntryCalcOptions.PreviousExtreme
+            Case EldeLin.INSStops.enuEntryCalcOptions.enuHighLow
                 ' Objective: Adjust fEntryValue to be the prior bar's extreme
                 If bLong = True Then
                     fEntryValue = oDP.Low(lEntryRec - 1)
@@ -261,7 +261,7 @@ Public Class CStopsNSP_TrailingProfit
                     ' Check for exits
                     If afLowCheck(nCheck) <= tExitInfo.fCurrentLossLevel Then
                         tExitInfo.nExitBar = nCheck
-                        tExitInfo.nSigExit = EldeLin.enuStops.eTrailingPorfit
+                        tExitInfo.nSigExit = EldeLin.enuStops.enuStopProfitTrail
                         Exit Sub
                     End If
                 ElseIf tExitInfo.bActive = False Then
@@ -307,7 +307,7 @@ Public Class CStopsNSP_TrailingProfit
                     ' Check for exits
                     If afHighCheck(nCheck) >= tExitInfo.fCurrentLossLevel Then
                         tExitInfo.nExitBar = nCheck
-                        tExitInfo.nSigExit = EldeLin.enuStops.eTrailingPorfit
+                        tExitInfo.nSigExit = EldeLin.enuStops.enuStopProfitTrail
                         Exit Sub
                     End If
                 ElseIf tExitInfo.bActive = False Then
@@ -357,7 +357,7 @@ Public Class CStopsNSP_TrailingProfit
         If lEntryRec <= 0 Then Exit Sub
         ' Param 1 is left unchanged for a non-positive stop level.
         If fStopLevel <= 0 Then Exit Sub
-        If mafParamValue(2) <= 0 And Me.mnUnit = EldeLin.enuPriceUnit.ATR Then Exit Sub
+        If mafParamValue(2) <= 0 And Me.mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR Then Exit Sub
 
         ' Get trigger and exit prices - note that clear requires special handling
         '   as the record aligments change with analysis type.
@@ -370,15 +370,15 @@ Public Class CStopsNSP_TrailingProfit
         End If
 
         Select Case mnEntryCalcOption
-            Case EldeLin.INSStops.enuEntryCalcOptions.Midpoint
+            Case EldeLin.INSStops.enuEntryCalcOptions.enuEntry
                 ' No adjustment to entry price required
-            Case EldeLin.INSStops.enuEntryCalcOptions.OpenPlusOne
+            Case EldeLin.INSStops.enuEntryCalcOptions.enuOpen
                 ' Objective:   Adjust fEntryValue to be the open price of the bar following entry
                 fEntryValue = oDP.Open(lEntryRec)
-            Case EldeLin.INSStops.enuEntryCalcOptions.PreviousClose
+            Case EldeLin.INSStops.enuEntryCalcOptions.enuClose
                 ' Objective:   Adjust fEntryValue to be the close of the previous close from entry
                 fEntryValue = oDP.Close(lEntryRec - 1)
-            Case EldeLin.INSStops.enuEntryCalcOptions.PreviousExtreme
+            Case EldeLin.INSStops.enuEntryCalcOptions.enuHighLow
                 ' Objective: Adjust fEntryValue to be the prior bar's extreme
                 If bLong = True Then
                     fEntryValue = oDP.Low(lEntryRec - 1)
@@ -399,7 +399,7 @@ Public Class CStopsNSP_TrailingProfit
         End If
 
         ' Convert the cushion back to the appropriate unit
-        If mnUnit = EldeLin.enuPriceUnit.ATR Then
+        If mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR Then
             ' ATR is taken at lEntryRec, the same bar GetStop uses, so this conversion inverts it.
             fATR = oDP.ATREx(lEntryRec, CInt(mafParamValue(2)))
             If fATR > -1.0E+38 And _
@@ -409,11 +409,11 @@ Public Class CStopsNSP_TrailingProfit
                 ' divided by.
                 mafParamValue(1) = fCushion / fATR
             End If
-        ElseIf mnUnit = EldeLin.enuPriceUnit.Percent Then
+        ElseIf mnUnit = EldeLin.enuPriceUnit.enuPriceUnitPercent Then
             ' Example: a 2 point cushion on an entry of 50 becomes 4 percent.
             mafParamValue(1) = 100 * fCushion / fEntryValue
-        ElseIf mnUnit = EldeLin.enuPriceUnit.PIP AndAlso _
-               oDP.SymbolType = EldeLin.enuSymbolType.eForex Then
+        ElseIf mnUnit = EldeLin.enuPriceUnit.enuPriceUnitPip AndAlso _
+               oDP.SymbolType = EldeLin.enuSymbolType.enuSymbolTypeForex Then
             ' The pip conversion applies only to forex. Other symbols take the points branch, as
             ' in GetStop.
             mafParamValue(1) = fCushion / CType(oDP.ProfitData.Pip, Single)
@@ -445,18 +445,18 @@ Public Class CStopsNSP_TrailingProfit
 
         If lEntryRec <= 0 Then Exit Sub
         If fStopLevel <= 0 Then Exit Sub
-        If mafParamValue(2) <= 0 And Me.mnUnit = EldeLin.enuPriceUnit.ATR Then Exit Sub
+        If mafParamValue(2) <= 0 And Me.mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR Then Exit Sub
 
         Select Case mnEntryCalcOption
-            Case EldeLin.INSStops.enuEntryCalcOptions.Midpoint
+            Case EldeLin.INSStops.enuEntryCalcOptions.enuEntry
                 ' No adjustment to entry price required
-            Case EldeLin.INSStops.enuEntryCalcOptions.OpenPlusOne
+            Case EldeLin.INSStops.enuEntryCalcOptions.enuOpen
                 ' Objective:   Adjust fEntryValue to be the open price of the bar following entry
                 fEntryValue = oDP.Open(lEntryRec)
-            Case EldeLin.INSStops.enuEntryCalcOptions.PreviousClose
+            Case EldeLin.INSStops.enuEntryCalcOptions.enuClose
                 ' Objective:   Adjust fEntryValue to be the close of the previous close from entry
                 fEntryValue = oDP.Close(lEntryRec - 1)
-            Case EldeLin.INSStops.enuEntryCalcOptions.PreviousExtreme
+            Case EldeLin.INSStops.enuEntryCalcOptions.enuHighLow
                 ' Objective: Adjust fEntryValue to be the prior bar's extreme
                 If bLong = True Then
                     fEntryValue = oDP.Low(lEntryRec - 1)
@@ -472,7 +472,7 @@ Public Class CStopsNSP_TrailingProfit
                                (fEntryValue - fStopLevel)), Single)
 
         ' Convert the threshold back to the appropriate unit
-        If mnUnit = EldeLin.enuPriceUnit.ATR Then
+        If mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR Then
             ' ATR here is taken at lEntryRec - 1, one bar earlier than in GetStop and
             ' CalculateParam.
             fATR = oDP.ATREx(lEntryRec - 1, CInt(mafParamValue(2)))
@@ -481,10 +481,10 @@ Public Class CStopsNSP_TrailingProfit
                fATR > 0 Then
                 mafParamValue(0) = fThreshold / fATR
             End If
-        ElseIf mnUnit = EldeLin.enuPriceUnit.Percent Then
+        ElseIf mnUnit = EldeLin.enuPriceUnit.enuPriceUnitPercent Then
             mafParamValue(0) = 100 * fThreshold / fEntryValue
-        ElseIf mnUnit = EldeLin.enuPriceUnit.PIP AndAlso _
-               oDP.SymbolType = EldeLin.enuSymbolType.eForex Then
+        ElseIf mnUnit = EldeLin.enuPriceUnit.enuPriceUnitPip AndAlso _
+               oDP.SymbolType = EldeLin.enuSymbolType.enuSymbolTypeForex Then
             mafParamValue(0) = fThreshold / CType(oDP.ProfitData.Pip, Single)
         Else
             mafParamValue(0) = fThreshold
@@ -524,7 +524,7 @@ Public Class CStopsNSP_TrailingProfit
         Dim fATR As Single
 
         ' Calculate the stop
-        If Me.mnUnit = EldeLin.enuPriceUnit.ATR Then
+        If Me.mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR Then
             fATR = oDP.ATREx(lEntryRec, CInt(Me.mafParamValue(2)))
             ' An unusable ATR falls back to 1% of the entry price, and fValue is then ignored.
             If fATR > -1.0E+38 And _
@@ -532,10 +532,10 @@ Public Class CStopsNSP_TrailingProfit
                fATR > 0 _
                     Then GetStop = fValue * fATR _
             Else GetStop = fEntryValue * 0.01F
-        ElseIf mnUnit = EldeLin.enuPriceUnit.Percent Then
+        ElseIf mnUnit = EldeLin.enuPriceUnit.enuPriceUnitPercent Then
             GetStop = fEntryValue * fValue / 100
-        ElseIf mnUnit = EldeLin.enuPriceUnit.PIP AndAlso _
-               oDP.SymbolType = EldeLin.enuSymbolType.eForex Then
+        ElseIf mnUnit = EldeLin.enuPriceUnit.enuPriceUnitPip AndAlso _
+               oDP.SymbolType = EldeLin.enuSymbolType.enuSymbolTypeForex Then
             ' Pips apply only to forex. Other symbols use fValue as points.
             GetStop = fValue * CType(oDP.ProfitData.Pip, Single)
         Else
@@ -587,7 +587,7 @@ Public Class CStopsNSP_TrailingProfit
         Dim fNewStopLevel As Single
 
         If oDP.NumRec <= 0 Then Exit Sub
-        If mafParamValue(2) <= 0 And Me.mnUnit = EldeLin.enuPriceUnit.ATR _
+        If mafParamValue(2) <= 0 And Me.mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR _
             Then Exit Sub
 
         ' Get trigger and exit prices - note that clear requires special handling
@@ -619,15 +619,15 @@ Public Class CStopsNSP_TrailingProfit
             End If
 
             Select Case mnEntryCalcOption
-                Case EldeLin.INSStops.enuEntryCalcOptions.Midpoint
+                Case EldeLin.INSStops.enuEntryCalcOptions.enuEntry
                     ' No adjustment to entry price required
-                Case EldeLin.INSStops.enuEntryCalcOptions.OpenPlusOne
+                Case EldeLin.INSStops.enuEntryCalcOptions.enuOpen
                     ' Objective:   Adjust fEntryValue to be the open price of the bar following entry
                     fEntryPrice = oDP.Open(lStartExit)
-                Case EldeLin.INSStops.enuEntryCalcOptions.PreviousClose
+                Case EldeLin.INSStops.enuEntryCalcOptions.enuClose
                     ' Objective:   Adjust fEntryValue to be the close of the previous close from entry
                     fEntryPrice = oDP.Close(lStartExit - 1)
-                Case EldeLin.INSStops.enuEntryCalcOptions.PreviousExtreme
+                Case EldeLin.INSStops.enuEntryCalcOptions.enuHighLow
                     ' Objective: Adjust fEntryValue to be the prior bar's extreme
                     If bLong = True Then
                         fEntryPrice = oDP.Low(lStartExit - 1)

@@ -50,7 +50,7 @@ Public Class CSystemNSP31
     '   Below is an example for a trendline & pivot system with
     '   veto overrides.
     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
-    Private moInd As New OSIndi.CCCI
+    Private moInd As New MilaRex.CCCI
     Private moTrendlines As New CPatternTrendlines
 
 #End Region

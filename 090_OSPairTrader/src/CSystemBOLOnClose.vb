@@ -89,7 +89,7 @@ Public Class CSystemBOLOnClose
         Dim nPlotCount As Integer
 
         nLookbackPeriod = CType(ParameterValue(PTBOL_BANDS_PERIOD), Integer)
-        fDistance = CType(ParameterValue(PTBOL_BANDWIDTH), Integer)
+        fDistance = ParameterValue(PTBOL_BANDWIDTH)
 
         nPlotCount = nEndRec - nStartRec + 1
         ' An empty or reversed range produces no bands and no signals.
@@ -115,21 +115,21 @@ Public Class CSystemBOLOnClose
                                     (afLowerBand), (afUpperBand))
         End If
 
-        ' Starts at bar 1 or later because each test reads the previous bar.
-        nCount = System.Math.Max(1, nStartRec)
+        ' Starts at the second bar with bands because each test reads the previous bar.
+        nCount = nStartRec + nLookbackPeriod
         For nCount = nCount To nEndRec
             ' The close was at or above the upper band on the previous bar and is now below
             ' it, so long positions are closed.
             If (afClose(nCount - 1) >= afUpperBand(nCount - 1)) AndAlso (afClose(nCount) < afUpperBand(nCount)) Then
                 ' Each signal is added twice: a marker at the bar's extreme in the price zone,
                 ' and a point on the band with no zone.
-                oSignals.AddSignalToPlot(enuSignals.enuSignalsExit, nCount, afHighs(nCount), enuPCDChartZone.enuChartZonePricePlot)
-                oSignals.AddSignalToPlot(enuSignals.enuSignalsExit, nCount, afUpperBand(nCount), enuPCDChartZone.enuChartZoneNone)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, nCount, afHighs(nCount), enuPCDChartZone.enuChartZonePricePlot)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, nCount, afUpperBand(nCount), enuPCDChartZone.enuChartZoneNone)
             ElseIf (afClose(nCount - 1) <= afLowerBand(nCount - 1)) AndAlso (afClose(nCount) > afLowerBand(nCount)) Then
                 ' Mirror case: the close leaves the lower band upward, so short positions are
                 ' closed. The marker is placed at the bar low.
-                oSignals.AddSignalToPlot(enuSignals.enuSignalsExit, nCount, afLows(nCount), enuPCDChartZone.enuChartZonePricePlot)
-                oSignals.AddSignalToPlot(enuSignals.enuSignalsExit, nCount, afLowerBand(nCount), enuPCDChartZone.enuChartZoneNone)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, nCount, afLows(nCount), enuPCDChartZone.enuChartZonePricePlot)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, nCount, afLowerBand(nCount), enuPCDChartZone.enuChartZoneNone)
             End If
         Next nCount
 

@@ -148,7 +148,7 @@ Public Class CPairTrader
         Call Me.Calculate(oDP, oIndicators, Nothing, afLongIndicator, afShortIndicator)
         ' Long uses leg 1 and short uses the ratio-scaled leg 2.
         bSeperateArrays = True
-        Return True
+        Return afLongIndicator IsNot Nothing AndAlso afShortIndicator IsNot Nothing
     End Function
 
     Public Overrides Sub Plot(ByVal oDP As EldeLin.CNSDPBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByVal oPlot As EldeLin.CSystemPlotExBase, ByVal oSignals As EldeLin.CVoteLineBase)

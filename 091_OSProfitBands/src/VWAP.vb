@@ -378,7 +378,7 @@ Public Class CVWAPFixedLossStop
             Exit Sub
         End If
 
-        If mafParamValue(5) > 0 OrElse mnUnit <> enuPriceUnit.enuPriceUnitPoints Then
+        If mafParamValue(5) <= 0 OrElse mnUnit <> enuPriceUnit.enuPriceUnitPoints Then
             Exit Sub
         End If
 
@@ -476,7 +476,7 @@ Public Class CVWAPFixedLossStop
             Exit Sub
         End If
 
-        If mafParamValue(5) > 0 OrElse mnUnit <> enuPriceUnit.enuPriceUnitPoints Then
+        If mafParamValue(5) <= 0 OrElse mnUnit <> enuPriceUnit.enuPriceUnitPoints Then
             Exit Sub
         End If
 

@@ -32,7 +32,7 @@ Public Class CStops_WCITCCIintoCCI
         Dim afDefaultPerformanceWeight() As Single ' Array of default weight of dependent variables
         Dim anStartRec() As Boolean
         Dim anStartExit() As Boolean
-        sDescription = "Signals an exit when price moves to the loss side of a fixed stop level."
+        sDescription = "Signals an exit when the turbo CCI crosses back into the CCI against the trade."
         ReDim asPlotNames(0)
         asPlotNames(0) = "Stop Level"
         ReDim aLineColor(0)

@@ -21,7 +21,7 @@ Public Class CStops_WCIZLCross
 
 
 		MyBase.InitializeStop(False, True, EldeLin.enuPriceUnit.enuPriceUnitATR, False, True, False, EldeLin.INSStops.enuEntryCalcOptions.enuClose, False)
-		MyBase.InitializeDescription("CCI Crossing ZL", "CCI Crossing ZL", "Signals an exit when price moves to the loss side of a fixed stop level.")
+		MyBase.InitializeDescription("CCI Crossing ZL", "CCI Crossing ZL", "Signals an exit when the CCI crosses the zero line against the trade.")
 		Dim sStopLevelNames() As String = {"Stop Level"}
 		Dim clStopLevelColors() As Color = {Color.Red}
 		Dim nStopLevel_LineStyles() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid}
@@ -139,7 +139,7 @@ Public Class CStops_WCIFlat
 
 
 		MyBase.InitializeStop(False, True, EldeLin.enuPriceUnit.enuPriceUnitATR, False, True, False, EldeLin.INSStops.enuEntryCalcOptions.enuClose, False)
-		MyBase.InitializeDescription("CCI Flat", "CCI Flat", "Signals an exit when price moves to the loss side of a fixed stop level.")
+		MyBase.InitializeDescription("CCI Flat", "CCI Flat", "Signals an exit when the CCI goes flat: its range over Duration bars is less than Cushion.")
 		Dim sStopLevelNames() As String = {"Stop Level"}
 		Dim clStopLevelColors() As Color = {Color.Red}
 		Dim nStopLevel_LineStyles() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid}
@@ -264,7 +264,7 @@ Public Class CStops_WCIHFEStop
 
 
 		MyBase.InitializeStop(False, True, EldeLin.enuPriceUnit.enuPriceUnitATR, False, True, False, EldeLin.INSStops.enuEntryCalcOptions.enuClose, False)
-		MyBase.InitializeDescription("CCI HFE Stop", "CCI Hook from Extreme", "Signals an exit when price moves to the loss side of a fixed stop level.")
+		MyBase.InitializeDescription("CCI HFE Stop", "CCI Hook from Extreme", "Signals an exit when the CCI hooks back by Magnitude from beyond the Extreme level in the trade's direction.")
 		Dim sStopLevelNames() As String = {"Stop Level"}
 		Dim clStopLevelColors() As Color = {Color.Red}
 		Dim nStopLevel_LineStyles() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid}
@@ -375,7 +375,7 @@ Public Class CStops_WCIHook
 
 
 		MyBase.InitializeStop(False, True, EldeLin.enuPriceUnit.enuPriceUnitATR, False, True, False, EldeLin.INSStops.enuEntryCalcOptions.enuClose, False)
-		MyBase.InitializeDescription("CCI Hook", "CCI Hook", "Signals an exit when price moves to the loss side of a fixed stop level.")
+		MyBase.InitializeDescription("CCI Hook", "CCI Hook", "Signals an exit when the CCI falls back by Magnitude from its best value since entry.")
 		Dim sStopLevelNames() As String = {"Stop Level"}
 		Dim clStopLevelColors() As Color = {Color.Red}
 		Dim nStopLevel_LineStyles() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid}

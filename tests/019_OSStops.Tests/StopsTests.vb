@@ -50,6 +50,8 @@ Public Class StopsTests
     ''' after the first bar's range of 1) under the entry close of 124 is 119.14, first touched by the
     ''' low of 117.5 on rec 26. NBar: 10 bars after entry. NextPivotPoint: the peak at rec 22.
     ''' Inactivity: the 1 ATR gain comes on rec 22, so the trade is never closed for inactivity.
+    ''' BreakEven: the 2 ATR threshold (128.86) is first reached on rec 41; the stop then sits 1 ATR
+    ''' over the entry (126.43), hit by the low of 125.5 on rec 45.
     ''' </summary>
     <Theory>
     <InlineData("CStops_FixedLoss", "long  entry 2020-01-21 (rec 20) at 124: exit 2020-01-27 (rec 26) at level 119.14 [enuStopFixedLoss]")>
