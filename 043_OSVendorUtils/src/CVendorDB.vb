@@ -1144,7 +1144,7 @@ Public Class CVendorDB
             ' For IQFEED_VENDOR_ID, the format switches to %C%B%F so that the contributor leads
             ' the pair. This happens for an explicit B or T contributor, or for no contributor
             ' with a default of B or T.
-            If sOTContributor.ToUpper = "B" OrElse sOTContributor = "T" OrElse (sOTContributor = "" And (sDefaultContributor = "B" Or sDefaultContributor = "T")) Then
+            If sOTContributor.ToUpper = "B" OrElse sOTContributor.ToUpper = "T" OrElse (sOTContributor = "" And (sDefaultContributor = "B" Or sDefaultContributor = "T")) Then
                 sVendorformat = "%C%B%F"
             End If
         End If

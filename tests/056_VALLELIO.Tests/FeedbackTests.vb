@@ -9,10 +9,23 @@ Imports System.Text
 ''' service on 127.0.0.1 reached as the HTTP proxy, and its buttons driven through their handlers.
 ''' </summary>
 Public Class FeedbackTests
+    Implements IDisposable
+
+    Private ReadOnly masDirs As New List(Of String)
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each sDir As String In masDirs
+            Try
+                Directory.Delete(sDir, True)
+            Catch ex As IOException
+            End Try
+        Next
+    End Sub
 
     ' A folder holding the program and its libraries, as installed; AppPath is the program's folder.
-    Private Shared Function MakeAppFolder() As String
+    Private Function MakeAppFolder() As String
         Dim sDir As String = Path.Combine(Path.GetTempPath(), "vallelio_" & Guid.NewGuid().ToString("N"))
+        masDirs.Add(sDir)
         Directory.CreateDirectory(Path.Combine(sDir, "Logs"))
         Dim sBin As String = Path.GetDirectoryName(GetType(FeedbackTests).Assembly.Location)
         For Each sFile As String In Directory.GetFiles(sBin)
@@ -21,7 +34,7 @@ Public Class FeedbackTests
         Return sDir
     End Function
 
-    ' Runs the program; a listener on 127.0.0.1 answers one POST with sReply and hands back what was posted.
+    ' Runs the program; a listener on 127.0.0.1 answers one POST with sReply and hands back its request line and body.
     Private Shared Function RunProgram(ByVal sDir As String, ByVal sArgs As String, ByVal sReply As String) As String
         Dim oListener As New TcpListener(IPAddress.Loopback, 0)
         oListener.Start()
@@ -31,10 +44,9 @@ Public Class FeedbackTests
                 Try
                     Using oClient As TcpClient = oListener.AcceptTcpClient(), oStream As NetworkStream = oClient.GetStream()
                         Dim oReader As New StreamReader(oStream, Encoding.ASCII)
-                        Dim sHead As New StringBuilder, sLine As String, nLength As Integer
+                        Dim sFirst As String = oReader.ReadLine(), sLine As String, nLength As Integer
                         Do
                             sLine = oReader.ReadLine()
-                            sHead.AppendLine(sLine)
                             If sLine.StartsWith("Content-Length:", StringComparison.OrdinalIgnoreCase) Then nLength = CInt(sLine.Substring(15).Trim())
                         Loop Until sLine.Length = 0
                         Dim acBody(nLength - 1) As Char
@@ -42,7 +54,7 @@ Public Class FeedbackTests
                         While nRead < nLength
                             nRead += oReader.Read(acBody, nRead, nLength - nRead)
                         End While
-                        sRequest = sHead.ToString() & New String(acBody)
+                        sRequest = sFirst & vbLf & New String(acBody)
                         Dim abReply() As Byte = Encoding.ASCII.GetBytes("HTTP/1.1 200 OK" & vbCrLf & "Content-Type: text/plain" & vbCrLf & "Content-Length: " & sReply.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf & sReply)
                         oStream.Write(abReply, 0, abReply.Length)
                     End Using
@@ -76,8 +88,7 @@ Public Class FeedbackTests
 
         Dim sRequest As String = RunProgram(sDir, "/AutoSubmit", "True;5.2" & vbCrLf)
 
-        Assert.StartsWith("POST http://www.logservice.example/bin_Logging/QAOTLog.asp", sRequest)
-        Assert.EndsWith(vbCrLf & vbCrLf & "Error 91 in frmMain.Load" & vbCrLf & "Version 2026.1" & vbCrLf, sRequest)
+        Assert.Equal("POST http://www.logservice.example/bin_Logging/QAOTLog.asp HTTP/1.1" & vbLf & "Error 91 in frmMain.Load" & vbCrLf & "Version 2026.1" & vbCrLf, sRequest)
         Assert.True(File.Exists(Path.Combine(sDir, "QALogDone")))
         ' An answer naming the fixed version is a delivered log, not a failure.
         Assert.DoesNotContain("Unable to send log", ProgramLog(sDir))
@@ -101,7 +112,7 @@ Public Class FeedbackTests
 
         Dim sRequest As String = RunProgram(sDir, "/LogFile:OmniPilot.log /AutoSubmit", "False" & vbCrLf)
 
-        Assert.EndsWith(vbCrLf & vbCrLf & "named log" & vbCrLf, sRequest)
+        Assert.EndsWith(vbLf & "named log" & vbCrLf, sRequest)
     End Sub
 
     <Fact>
@@ -112,12 +123,15 @@ Public Class FeedbackTests
         Assert.False(File.Exists(Path.Combine(sDir, "QALogDone")))
     End Sub
 
+    ' The handlers run on the form as made, with AppPath, the engine and the log name that Load sets
+    ' for a plain start: showing it here would take the test runner's folder as AppPath.
     Private Shared Function NewFeedbackForm(ByVal sDir As String) As Form
         Call New CUtility().SetDBEngine(New dao.DBEngine)
         modAppUtils.AppPath = sDir
-        ' The handlers run on the form as made; showing it would reset AppPath to the test runner's folder.
         Dim oType As Type = Assembly.Load("VALLELIO").GetType("VALLELIO.frmVALLELIO")
-        Return CType(Activator.CreateInstance(oType, True), Form)
+        Dim oForm As Form = CType(Activator.CreateInstance(oType, True), Form)
+        oType.GetField("msLogFileName", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(oForm, "CysaTro.log")
+        Return oForm
     End Function
 
     Private Shared Sub Click(ByVal oForm As Form, ByVal sHandler As String)

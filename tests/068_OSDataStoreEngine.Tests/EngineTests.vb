@@ -65,9 +65,18 @@ Public Class EngineTests
     End Sub
 
     <Fact>
-    Public Sub StoreEngineInitializesAndDisposesWithoutAChannel()
+    Public Sub StoreEngineTestShowsTheProcessIdAndDisposesWithoutAChannel()
         Dim oEngine As New CStoreEngine()
         oEngine.Initialize()
+        oEngine.Test()
+        Dim oBox As Form = Nothing
+        For i As Integer = 1 To 100
+            oBox = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Controls.Cast(Of Control)().Any(Function(c) c.Text.StartsWith("StoreEngine Process Id:")))
+            If oBox IsNot Nothing Then Exit For
+            Thread.Sleep(50)
+        Next
+        Assert.NotNull(oBox)
+        oBox.Invoke(New Action(AddressOf oBox.Close))
         oEngine.Dispose1()
     End Sub
 

@@ -11,17 +11,23 @@ Public Class ProfitBandsTests
     ''' <summary>
     ''' Close 100, low 99.5; the high is 100.5 on even records and 103.5 on odd ones, so the typical
     ''' price is 100 / 101 and |VWAP - close| alternates 0 / 1: over Periods 2 its deviation is 0.5.
-    ''' Rec 30 closes at 97 (97.5 / 96.5) and rec 31 is back at 100. bFlat: every bar 100 ± 0.5.
+    ''' Rec 30 closes at 97 (97.5 / 96.5); rec 31 is back at 100 on a 100.5 / 97.5 bar (typical 99.33,
+    ''' so its deviation with rec 30 is 0.33). bFlat: every bar 100 ± 0.5.
     ''' </summary>
     Private Shared Function MakeBars(ByVal bFlat As Boolean) As String
         Dim sPath As String = Path.Combine(Path.GetTempPath(), "OSProfitBandsTests.bars.csv")
         Dim oLines As New List(Of String) From {"Date,Open,High,Low,Close,Volume"}
-        Dim fClose, fUp As Single
+        Dim fClose, fUp, fDown As Single
         For i As Integer = 0 To 39
             fClose = If(i = 30 AndAlso Not bFlat, 97, 100)
             fUp = If(i Mod 2 = 1 AndAlso Not bFlat, 3.5F, 0.5F)
+            fDown = 0.5F
+            If i = 31 AndAlso Not bFlat Then
+                fUp = 0.5F
+                fDown = 2.5F
+            End If
             oLines.Add(String.Format(Globalization.CultureInfo.InvariantCulture, "{0:yyyy-MM-dd},{1},{2},{3},{1},1000",
-                                     New Date(2020, 1, 1).AddDays(i), fClose, fClose + fUp, fClose - 0.5F))
+                                     New Date(2020, 1, 1).AddDays(i), fClose, fClose + fUp, fClose - fDown))
         Next
         File.WriteAllLines(sPath, oLines)
         Return sPath
@@ -60,9 +66,9 @@ Public Class ProfitBandsTests
     End Sub
 
     ''' <summary>
-    ''' Outer bands are 3 x 0.5 away. Rec 30: the close falls from 100 through the upper outer band
-    ''' 97 + 1.5 = 98.5 (short); rec 31: it climbs from 97 through the lower outer band 101 - 1.5 = 99.5
-    ''' (long). Elsewhere closes stay inside.
+    ''' Outer bands are 3 deviations away. Rec 30: the close falls from 100 through the upper outer
+    ''' band 97 + 1.5 = 98.5 (short); rec 31: it climbs from 97 through the lower outer band
+    ''' 99.33 - 1 = 98.33 (long). Elsewhere closes stay inside.
     ''' </summary>
     <Fact>
     Public Sub MaxReversalTradesACloseBackInsideTheOuterBand()
@@ -75,7 +81,8 @@ Public Class ProfitBandsTests
     ''' <summary>
     ''' Use Band 2 (two deviations, 101 + 1 = 102 on odd records): the 103.5 high pierces it and the
     ''' close of 100 is back below, a short on every odd record from 3 (rec 1 still has rec 0's
-    ''' VWAP of 0 in its deviation); even bars touch neither band.
+    ''' VWAP of 0 in its deviation) but 31, where the 97.5 low pierces 99.33 - 0.67 and the close is
+    ''' back above: a long. Even bars touch neither band.
     ''' </summary>
     <Fact>
     Public Sub ReversalShortsAHighThroughTheBandClosingBelowIt()
@@ -84,7 +91,20 @@ Public Class ProfitBandsTests
         Assert.Contains("rec    3  enuSignalsShort", sOut)
         Assert.Contains("rec   39  enuSignalsShort", sOut)
         Assert.DoesNotContain("rec    1  enuSignals", sOut)
-        Assert.DoesNotContain("enuSignalsLong", sOut)
+        Assert.Contains("rec   31  enuSignalsLong", sOut)
+        Assert.DoesNotContain("rec   31  enuSignalsShort", sOut)
+    End Sub
+
+    ''' <summary>
+    ''' VWMA(2) of the closes at rec 31, (97 + 100) / 2 = 98.5, is below the lower inner band
+    ''' 99.33 - 0.67 = 98.67, and the bar dips under VWAP (97.5) to close above it (100): a long.
+    ''' Nowhere else is the average below the inner band.
+    ''' </summary>
+    <Fact>
+    Public Sub PullBackBuysADipThroughVwapWhileTheAverageLagsBelowTheBands()
+        Dim sOut As String = Run("CSystemVWAPPullBack", False, "Periods=2", "VWMA Periods=2")
+        Assert.Contains("CreateSignals: 1 signals", sOut)
+        Assert.Contains("rec   31  enuSignalsLong", sOut)
     End Sub
 
     ''' <summary>
