@@ -26,7 +26,7 @@ Public NotInheritable Class COptiSmooth : Inherits CIndicatorBase
         '-----------------------------------------------------------------------------
         aColors(0) = Color.Blue
         ReDim aStyles(0)
-        aStyles(0) = enuLineStyle.Simple
+        aStyles(0) = enuLineStyle.enuLineStyleSolid
 
         '                                               ' System Parameters
         '------------------------------------------------------------------------------
@@ -41,7 +41,7 @@ Public NotInheritable Class COptiSmooth : Inherits CIndicatorBase
         ReDim aDisplayMax(0)
 
         asParamDescription(0) = "Periods"
-        aenuTypes(0) = enuParamType.Integer
+        aenuTypes(0) = enuParamType.enuParamTypeInteger
         aDefaultVal(0) = 10
         aMinVal(0) = 2
         aMaxVal(0) = 100
@@ -51,7 +51,7 @@ Public NotInheritable Class COptiSmooth : Inherits CIndicatorBase
         aDisplayMax(0) = 100
 
         MyBase.SeparateArrays = True
-        InitializeIndicator(enuIndicatorType.Filter)
+        InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
         InitializeDescription("OptiSmooth Filter", "OSF", "OptiSmooth Filter")
         InitializeDisplaySettings(1, New String() {"OptiSmooth"}, aColors, aStyles)
         InitializeParameters(asParamDescription.Length, asParamDescription, aenuTypes, aDefaultVal)

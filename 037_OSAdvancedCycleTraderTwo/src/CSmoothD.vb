@@ -28,8 +28,8 @@ Public NotInheritable Class CSmoothD : Inherits CIndicatorBase
         aColors(0) = Color.Blue
         aColors(1) = Color.Red
         ReDim aStyles(1)
-        aStyles(0) = enuLineStyle.Simple
-        aStyles(1) = enuLineStyle.Dashed
+        aStyles(0) = enuLineStyle.enuLineStyleSolid
+        aStyles(1) = enuLineStyle.enuLineStyleDash
         ' Widths are passed to InitializeDisplaySettings along with colors and styles, one per
         ' component.
         ReDim aWidths(1)
@@ -51,7 +51,7 @@ Public NotInheritable Class CSmoothD : Inherits CIndicatorBase
         ' Parameter order must match the indSmoothD argument order: short, long, then trigger
         ' periods.
         asParamDescription(0) = "Short Periods"
-        aenuTypes(0) = enuParamType.Integer
+        aenuTypes(0) = enuParamType.enuParamTypeInteger
         aDefaultVal(0) = 12
         aMinVal(0) = 2
         aMaxVal(0) = 100
@@ -61,7 +61,7 @@ Public NotInheritable Class CSmoothD : Inherits CIndicatorBase
         aDisplayMax(0) = 100
 
         asParamDescription(1) = "Max Periods"
-        aenuTypes(1) = enuParamType.Integer
+        aenuTypes(1) = enuParamType.enuParamTypeInteger
         aDefaultVal(1) = 26
         aMinVal(1) = 3
         aMaxVal(1) = 100
@@ -71,7 +71,7 @@ Public NotInheritable Class CSmoothD : Inherits CIndicatorBase
         aDisplayMax(1) = 100
 
         asParamDescription(2) = "Trigger Periods"
-        aenuTypes(2) = enuParamType.Integer
+        aenuTypes(2) = enuParamType.enuParamTypeInteger
         aDefaultVal(2) = 9
         aMinVal(2) = 2
         aMaxVal(2) = 100
@@ -80,7 +80,7 @@ Public NotInheritable Class CSmoothD : Inherits CIndicatorBase
         aDisplayMin(2) = 2
         aDisplayMax(2) = 100
 
-        InitializeIndicator(enuIndicatorType.Plotter)
+        InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
         InitializeDescription("SmoothD", "SmoothD", "SmoothD")
         InitializeDisplaySettings(2, New String() {"SmoothD", "Trigger Line"}, aColors, aStyles, aWidths)
         InitializeParameters(asParamDescription.Length, asParamDescription, aenuTypes, aDefaultVal)
@@ -108,7 +108,7 @@ Public NotInheritable Class CSmoothD : Inherits CIndicatorBase
             aLevel(0) = 0
             aLabel(0) = "0"
             ' Zero level, on the same scale as SmoothD.
-            oPlot.PlotFullScaleCustom(1, aLevel, aLabel, afSmoothD, afSmoothD, False, oPlot.Palette(enuPCDPalette.AltBackground))
+            oPlot.PlotFullScaleCustom(1, aLevel, aLabel, afSmoothD, afSmoothD, False, oPlot.Palette(enuPCDPalette.enuPalScale))
         End With
 
         oIndicatorLib = Nothing

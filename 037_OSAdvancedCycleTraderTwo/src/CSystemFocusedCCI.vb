@@ -48,8 +48,8 @@ Public Class CSystemFocusedCCI : Inherits CSystemBase
         '                                          Line Width and Style of Components
         '--------------------------------------------------------------------------------
         ReDim aStyles(1)                            ' Line style for CCI and Trigger 
-        aStyles(0) = enuLineStyle.Simple
-        aStyles(1) = enuLineStyle.Simple
+        aStyles(0) = enuLineStyle.enuLineStyleSolid
+        aStyles(1) = enuLineStyle.enuLineStyleSolid
 
 
         '                                          System Parameters
@@ -69,7 +69,7 @@ Public Class CSystemFocusedCCI : Inherits CSystemBase
         ' Parameter order must match RunSignals, which reads index 0 as the minimum adaptive
         ' period, 1 as the maximum and 2 as the level.
         asParamDescription(0) = "Min Periods"         ' Short Periods (Used to Construct Adaptive CCI)
-        aenuTypes(0) = enuParamType.Integer
+        aenuTypes(0) = enuParamType.enuParamTypeInteger
         aDefaultVal(0) = 6                          'NOTE THAT DEFAULT VALUE IS FOR LOW VOLATILITY MARKET
         aMinVal(0) = 2
         aMaxVal(0) = 22
@@ -79,7 +79,7 @@ Public Class CSystemFocusedCCI : Inherits CSystemBase
         aDisplayMax(0) = 100
 
         asParamDescription(1) = "Max Periods"         ' Long Periods (Used to Construct Adaptive CCI)
-        aenuTypes(1) = enuParamType.Integer
+        aenuTypes(1) = enuParamType.enuParamTypeInteger
         aDefaultVal(1) = 50
         aMinVal(1) = 6
         aMaxVal(1) = 100
@@ -90,7 +90,7 @@ Public Class CSystemFocusedCCI : Inherits CSystemBase
 
         ' One value sets both levels: Level 100 gives -100 and +100.
         asParamDescription(2) = "Level"               ' CCI Level
-        aenuTypes(2) = enuParamType.Single
+        aenuTypes(2) = enuParamType.enuParamTypeFloat
         aDefaultVal(2) = 100
         aMinVal(2) = 0
         aMaxVal(2) = 400
@@ -99,7 +99,7 @@ Public Class CSystemFocusedCCI : Inherits CSystemBase
         aDisplayMin(2) = 0
         aDisplayMax(2) = 300
 
-        MyBase.InitializeSystem(enuSystemClass.Timer)
+        MyBase.InitializeSystem(enuSystemClass.enuSystemClassOscillator)
         MyBase.InitializeDescription("Focused Commodity Channel Index System", "FCCI", sDescription)
         ' The component count 2 must match the bounds of aColors and aStyles.
         MyBase.InitializeDisplaySettings(2, Nothing, aColors, aStyles)
@@ -210,7 +210,7 @@ Public Class CSystemFocusedCCI : Inherits CSystemBase
 
         ' Generate Signals ----------------------------------------------------------------
 
-        lLeadBars = GenerateSignalsCCI(fLeveltoBuy, fLeveltoSell, afCCI, oSignals, lStartRec, lEndRec)
+        lLeadBars = GenerateSignalsCCI(fLeveltoSell, fLeveltoBuy, afCCI, oSignals, lStartRec, lEndRec)
 
 
         ' Plot Indicators  ----------------------------------------------------------------
@@ -229,7 +229,7 @@ Public Class CSystemFocusedCCI : Inherits CSystemBase
 
             ' Plot Levels
             ' Since we are plotting a CCI type of indicator with both positive and negative values
-            oPlot.PlotFullScaleCustom(3, aLevel, aLabel, afCCI, afCCI, True, oPlot.Palette(enuPCDPalette.AltBackground))
+            oPlot.PlotFullScaleCustom(3, aLevel, aLabel, afCCI, afCCI, True, oPlot.Palette(enuPCDPalette.enuPalScale))
 
             ' Plot the CCI Part
             oPlot.PlotFullIndicator(lStartRec + lLeadBars, lEndRec, afCCI, manLineColor(0), manLineStyle(0), manLineWidth(0), afCCI, afCCI)
@@ -275,14 +275,14 @@ Public Class CSystemFocusedCCI : Inherits CSystemBase
         While lRecordNum <= lEndRec
 
             ' A sell is added when the series falls from at or above fLevel1 to below it. As
-            ' called, fLevel1 is -Level, so with Level 100 a move from -95 to -105 sells at -100.
+            ' called, fLevel1 is +Level, so with Level 100 a move from 105 to 95 sells at 100.
             If (afData(lRecordNum - 1) >= fLevel1) AndAlso (afData(lRecordNum) < fLevel1) Then
-                oSignals.AddSignalToPlot(enuSignals.Sell, lRecordNum, fLevel1)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lRecordNum, fLevel1, enuPCDChartZone.enuChartZoneSystemPlot)
             ElseIf (afData(lRecordNum - 1) <= flevel2) AndAlso (afData(lRecordNum) > flevel2) Then
                 ' A buy is added when the series rises from at or below flevel2 to above it. The
                 ' signal is placed at the level, not at the indicator value, and ElseIf allows at
                 ' most one signal per record.
-                oSignals.AddSignalToPlot(enuSignals.Buy, lRecordNum, flevel2)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lRecordNum, flevel2, enuPCDChartZone.enuChartZoneSystemPlot)
             End If
 
             lRecordNum = lRecordNum + 1

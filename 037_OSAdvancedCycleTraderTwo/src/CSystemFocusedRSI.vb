@@ -35,7 +35,7 @@ Public Class CSystemFocusedRSI : Inherits CSystemBase
         '                                          Line Width and Style of Components
         '--------------------------------------------------------------------------------
         ReDim aStyles(0)
-        aStyles(0) = enuLineStyle.Simple
+        aStyles(0) = enuLineStyle.enuLineStyleSolid
 
         '                                          System Parameters
         '--------------------------------------------------------------------------------
@@ -54,7 +54,7 @@ Public Class CSystemFocusedRSI : Inherits CSystemBase
         ' Order must match RunSignals: 0 and 1 are the adaptive periods, 2 is passed as fLevel1
         ' and 3 as fLevel2.
         asParamDescription(0) = "Min Periods"         ' Short Periods (Used to Construct Adaptive RSI)
-        aenuTypes(0) = enuParamType.Integer
+        aenuTypes(0) = enuParamType.enuParamTypeInteger
         aDefaultVal(0) = 6                          'NOTE THAT DEFAULT VALUE IS FOR LOW VOLATILITY MARKET
         aMinVal(0) = 5
         aMaxVal(0) = 21
@@ -64,7 +64,7 @@ Public Class CSystemFocusedRSI : Inherits CSystemBase
         aDisplayMax(0) = 100
 
         asParamDescription(1) = "Max Periods"         ' Long Periods (Used to Construct ARSI)
-        aenuTypes(1) = enuParamType.Integer
+        aenuTypes(1) = enuParamType.enuParamTypeInteger
         aDefaultVal(1) = 50
         aMinVal(1) = 10
         aMaxVal(1) = 100
@@ -74,7 +74,7 @@ Public Class CSystemFocusedRSI : Inherits CSystemBase
         aDisplayMax(1) = 100
 
         asParamDescription(2) = "Low Level"            ' Low Level for ARSI 
-        aenuTypes(2) = enuParamType.Single
+        aenuTypes(2) = enuParamType.enuParamTypeFloat
         aDefaultVal(2) = 30
         aMinVal(2) = 1
         aMaxVal(2) = 30
@@ -84,7 +84,7 @@ Public Class CSystemFocusedRSI : Inherits CSystemBase
         aDisplayMax(2) = 40
 
         asParamDescription(3) = "High Level"           ' Upper Level for ARSI
-        aenuTypes(3) = enuParamType.Single
+        aenuTypes(3) = enuParamType.enuParamTypeFloat
         aDefaultVal(3) = 70
         aMinVal(3) = 1
         aMaxVal(3) = 70
@@ -93,7 +93,7 @@ Public Class CSystemFocusedRSI : Inherits CSystemBase
         aDisplayMin(3) = 60
         aDisplayMax(3) = 95
 
-        MyBase.InitializeSystem(enuSystemClass.Timer)
+        MyBase.InitializeSystem(enuSystemClass.enuSystemClassOscillator)
         MyBase.InitializeDescription("Focused Relative Strength Index System", "FRSI", sDescription)
         ' One component, matching the single entries in aColors and aStyles.
         MyBase.InitializeDisplaySettings(1, Nothing, aColors, aStyles)
@@ -174,7 +174,7 @@ Public Class CSystemFocusedRSI : Inherits CSystemBase
         Dim lAdaptivePeriodMin As Integer           ' Control parameters
         Dim lAdaptivePeriodMax As Integer
         Dim fLevel1 As Single
-        Dim fLevel2 As Single                         ' Upper level of adaptive RSi to generate the buy signal
+        Dim fLevel2 As Single                         ' Upper level of adaptive RSi to generate the sell signal
         Dim aLevel(2) As Single                     ' Array with the levels that will appear in the plot
         Dim aLabel(2) As String                     ' Array with the labels corresponding to the levels that will appear in the plot
         Dim lLeadBars As Integer                    ' Number of records before the signal returns 1
@@ -195,7 +195,7 @@ Public Class CSystemFocusedRSI : Inherits CSystemBase
 
         ' Generate Signals -------------------------------------------------------------
 
-        lLeadBars = GenerateSignalsRSI(fLevel1, fLevel2, afArsi, oSignals, lStartRec, lEndRec, lAdaptivePeriodMax)
+        lLeadBars = GenerateSignalsRSI(fLevel2, fLevel1, afArsi, oSignals, lStartRec, lEndRec, lAdaptivePeriodMax)
 
 
         ' Plot Indicators  ----------------------------------------------------------------
@@ -219,7 +219,7 @@ Public Class CSystemFocusedRSI : Inherits CSystemBase
             aLevel(1) = fLevel2
             aLabel(1) = fLevel2.ToString()
 
-            oPlot.PlotFullScaleCustom(2, aLevel, aLabel, arsiLow, arsiHigh, False, oPlot.Palette(enuPCDPalette.AltBackground))
+            oPlot.PlotFullScaleCustom(2, aLevel, aLabel, arsiLow, arsiHigh, False, oPlot.Palette(enuPCDPalette.enuPalScale))
             ' Drawing starts at lStartRec + lLeadBars, skipping the records cleared in
             ' GenerateSignalsRSI.
             oPlot.PlotFullIndicator(lStartRec + lLeadBars, lEndRec, afArsi, manLineColor(0), manLineStyle(0), manLineWidth(0), arsiLow, arsiHigh)
@@ -267,13 +267,13 @@ Public Class CSystemFocusedRSI : Inherits CSystemBase
 
         While lRecordNum <= lEndRec
 
-            ' Sell when the line falls from at or above Low Level to below it, buy when it rises
-            ' from at or below High Level to above it. With Low Level 30, a move from 31 to 29
-            ' sells at 30. ElseIf gives at most one signal per record.
+            ' Sell when the line falls from at or above High Level to below it, buy when it rises
+            ' from at or below Low Level to above it. With High Level 70, a move from 71 to 69
+            ' sells at 70. ElseIf gives at most one signal per record.
             If (afData(lRecordNum) < lLevel1 And afData(lRecordNum - 1) >= lLevel1) Then
-                oSignals.AddSignalToPlot(enuSignals.Sell, lRecordNum, lLevel1)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lRecordNum, lLevel1, enuPCDChartZone.enuChartZoneSystemPlot)
             ElseIf (afData(lRecordNum) > lLevel2 And afData(lRecordNum - 1) <= lLevel2) Then
-                oSignals.AddSignalToPlot(enuSignals.Buy, lRecordNum, lLevel2)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lRecordNum, lLevel2, enuPCDChartZone.enuChartZoneSystemPlot)
             End If
 
             lRecordNum = lRecordNum + 1

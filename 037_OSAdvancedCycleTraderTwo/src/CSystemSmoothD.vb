@@ -57,9 +57,9 @@ Public Class CSystemSmoothD
         asParamNames(2) = "Trigger Periods"
 
         ' Choose either tRange or tEnum for the type of parameter
-        aeParamTypes(0) = enuParamType.tRange
-        aeParamTypes(1) = enuParamType.tRange
-        aeParamTypes(2) = enuParamType.tRange
+        aeParamTypes(0) = enuParamType.enuParamTypeInteger
+        aeParamTypes(1) = enuParamType.enuParamTypeInteger
+        aeParamTypes(2) = enuParamType.enuParamTypeInteger
 
         ' Parameter default values
         afParamDefaults(0) = 12
@@ -92,14 +92,14 @@ Public Class CSystemSmoothD
 
         ' Set the line style for each indicator line, (must appear in same order as aclLineColors():
         ' No of available DataSeries
-        Dim aenLineStyle() As enuLineStyle = {enuLineStyle.solid, enuLineStyle.dash}
+        Dim aenLineStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleDash}
 
         '-------------------------------------------------------------------------------------------
         '                  System Setup
         '-------------------------------------------------------------------------------------------
 
         ' Set this value to your system class type. (usually always Trading)
-        Me.InitializeSystem(enuSystemClass.eTrading)
+        Me.InitializeSystem(enuSystemClass.enuSystemClassOscillator)
 
         ' Give the system a name. 
         Me.InitializeDescription("SmoothD System", "SmoothD", sVersion)
@@ -119,7 +119,7 @@ Public Class CSystemSmoothD
         ' Initialize the optimization settings of the system by passing the Optimization
         ' variables, or the Search variables depending on desired optimization routine, in the
         ' order dictated by their comments
-        Me.InitializeOptimization(afGADefaultStep, afGADefaultMax, afGADefaultMin, abGADefaultSelect)
+        Me.InitializeOptimization(afGADefaultMin, afGADefaultMax, afGADefaultStep, abGADefaultSelect)
 
     End Sub
 
@@ -306,12 +306,12 @@ Public Class CSystemSmoothD
             ' signal, but the next bar can complete the cross from it. The marker is placed at
             ' the trigger value of the crossing record.
             If afData(II - 1) <= afTrigger(II - 1) AndAlso afData(II) > afTrigger(II) Then
-                oSignals.AddSignalToPlot(enuSignals.Buy, II, afTrigger(II), enuPCDChartZone.czDefault)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, II, afTrigger(II), enuPCDChartZone.enuChartZoneSystemPlot)
 
             ElseIf afData(II - 1) >= afTrigger(II - 1) AndAlso afData(II) < afTrigger(II) Then
                 ' Mirror of the buy test: at or above the trigger before, strictly below it
                 ' now.
-                oSignals.AddSignalToPlot(enuSignals.Sell, II, afTrigger(II), enuPCDChartZone.czDefault)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, II, afTrigger(II), enuPCDChartZone.enuChartZoneSystemPlot)
 
             End If
         Next II

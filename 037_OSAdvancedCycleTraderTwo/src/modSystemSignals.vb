@@ -1,6 +1,6 @@
 Imports EldeLin
 
-Module modSystemSignals
+Public Module modSystemSignals
     Public Const FLT_FLOOR As Single = -3.4028235E+38
     Public Const FLT_CEILING As Single = 3.4028235E+38
     Public Const DEFAULT_DPZ As Single = 25
@@ -26,7 +26,7 @@ Module modSystemSignals
         Dim lCandle As Integer = lStartrec + 1
         While lCandle <= lEndRec
             If Not bExitPeak AndAlso bInZoneLow AndAlso fPreviousIndicator < fLevelLow AndAlso afIndicator(lCandle) > fPreviousIndicator Then
-                oSignals.AddSignalToPlot(enuSignals.BUY, lCandle, afIndicator(lCandle))
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lCandle, afIndicator(lCandle), enuPCDChartZone.enuChartZoneSystemPlot)
                 nSignal = 1
                 bInZoneLow = False
                 ' A BUY arms the high zone at once, so a SELL then only needs the indicator to
@@ -34,7 +34,7 @@ Module modSystemSignals
                 bInZoneHigh = True
                 bExitPeak = True
             ElseIf Not bExitPeak AndAlso bInZoneHigh AndAlso fPreviousIndicator > fLevelHigh AndAlso afIndicator(lCandle) < fPreviousIndicator Then
-                oSignals.AddSignalToPlot(enuSignals.SELL, lCandle, afIndicator(lCandle))
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lCandle, afIndicator(lCandle), enuPCDChartZone.enuChartZoneSystemPlot)
                 nSignal = 2
                 bInZoneLow = True
                 bInZoneHigh = False
@@ -184,7 +184,7 @@ Module modSystemSignals
                             fSlopeIndic = (afIndicator(lPeakCurr) - afIndicator(lPeakPrev)) / (anTBO(lPeakCurr) - anTBO(lPeakPrev))
                             fSlopePrice = (afPrice(lPeakCurr) - afPrice(lPeakPrev)) / (anTBO(lPeakCurr) - anTBO(lPeakPrev))
                             If fSlopeIndic < -fSlopeTolIndic AndAlso fSlopePrice > fSlopeTolClose Then
-                                oSignals.AddSignalToPlot(enuSignals.SELL, lInd, afIndicator(lPeakCurr))
+                                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lInd, afIndicator(lPeakCurr), enuPCDChartZone.enuChartZoneSystemPlot)
 
                                 If bPlot Then
                                     afIndicLinesX(0)(nLineCount) = lPeakPrev
@@ -234,7 +234,7 @@ Module modSystemSignals
                             fSlopeIndic = (afIndicator(lValleyCurr) - afIndicator(lValleyPrev)) / (anTBO(lValleyCurr) - anTBO(lValleyPrev))
                             fSlopePrice = (afPrice(lValleyCurr) - afPrice(lValleyPrev)) / (anTBO(lValleyCurr) - anTBO(lValleyPrev))
                             If fSlopeIndic > fSlopeTolIndic AndAlso fSlopePrice < -fSlopeTolClose Then
-                                oSignals.AddSignalToPlot(enuSignals.BUY, lInd, afIndicator(lValleyCurr))
+                                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lInd, afIndicator(lValleyCurr), enuPCDChartZone.enuChartZoneSystemPlot)
                                 If bPlot Then
                                     afIndicLinesX(0)(nLineCount) = lValleyPrev
                                     afIndicLinesY(0)(nLineCount) = afIndicator(lValleyPrev)
@@ -324,7 +324,7 @@ Module modSystemSignals
         Dim lHighSignUsed As Integer
 
         anTBO = oDP.ArrTBO
-        oCalc = oDP.GetDPCalculation(enuDPCalculationType.dpctTrendLines, enuTerm, New Single() {0})
+        oCalc = oDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationTypeTrendLines, enuTerm, New Single() {0})
         ' ArrayIntegerData(0) and (1) give, per bar, the id of the high and the low trend line in
         ' effect. Either may be Nothing, and that side is then skipped.
         anHighTrendLines = oCalc.ArrayIntegerData(0)
@@ -391,11 +391,11 @@ Module modSystemSignals
                     ' A bounce needs the close more than one band above the line; a break needs it
                     ' more than one band below.
                     If Not bBreak AndAlso fDif > fBand Then
-                        oSignals.AddSignalToPlot(enuSignals.BUY, lInd, fHigh(lInd) - fBand, enuPCDChartZone.PRICE)
+                        oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lInd, fHigh(lInd) - fBand, enuPCDChartZone.enuChartZonePricePlot)
                         lLowSignUsed = lInd
                         bBottomBreach = True
                     ElseIf bBreak AndAlso fDif < -fBand Then
-                        oSignals.AddSignalToPlot(enuSignals.SELL, lInd, fLow(lInd) + fBand, enuPCDChartZone.PRICE)
+                        oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lInd, fLow(lInd) + fBand, enuPCDChartZone.enuChartZonePricePlot)
 
                         lHighSignUsed = lInd
                         bTopBreach = True
@@ -417,11 +417,11 @@ Module modSystemSignals
                     fBand = fLine * fTBand / 100
                     fDif = fClose(lInd) - fLine
                     If Not bBreak AndAlso fDif < -fBand Then
-                        oSignals.AddSignalToPlot(enuSignals.SELL, lInd, fHigh(lInd) + fBand, enuPCDChartZone.PRICE)
+                        oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lInd, fHigh(lInd) + fBand, enuPCDChartZone.enuChartZonePricePlot)
                         lHighSignUsed = lInd
                         bTopBreach = True
                     ElseIf bBreak AndAlso fDif > fBand Then
-                        oSignals.AddSignalToPlot(enuSignals.BUY, lInd, fLow(lInd) - fBand, enuPCDChartZone.PRICE)
+                        oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lInd, fLow(lInd) - fBand, enuPCDChartZone.enuChartZonePricePlot)
                         lLowSignUsed = lInd
                         bBottomBreach = True
                     End If
@@ -497,7 +497,7 @@ Module modSystemSignals
                 End If
             Next
             If lCount = lNHam Then
-                oSignals.AddSignal(enuSignals.SELL, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, lInd)
                 If bPlot Then
                     Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
                 End If
@@ -508,7 +508,7 @@ Module modSystemSignals
                 End If
             Next
             If lCount = lNHam Then
-                oSignals.AddSignal(enuSignals.BUY, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, lInd)
                 If bPlot Then
                     Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
                 End If
@@ -525,12 +525,12 @@ Module modSystemSignals
         Dim nCandleSize As Integer = 2
         If lInd > 0 Then
             If afClose(lInd) > afOpen(lInd) And fBodySize > fAvgBody And afClose(lInd - 1) < afOpen(lInd - 1) And afClose(lInd) >= afOpen(lInd - 1) And afOpen(lInd) <= afClose(lInd - 1) Then
-                oSignals.AddSignal(enuSignals.BUY, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, lInd)
                 If bPlot Then
                     Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
                 End If
             ElseIf afClose(lInd) < afOpen(lInd) And fBodySize > fAvgBody And afClose(lInd - 1) > afOpen(lInd - 1) And afClose(lInd) <= afOpen(lInd - 1) And afOpen(lInd) >= afClose(lInd - 1) Then
-                oSignals.AddSignal(enuSignals.SELL, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, lInd)
                 If bPlot Then
                     Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
                 End If
@@ -550,12 +550,12 @@ Module modSystemSignals
         ' that.
         If lInd > lStartRec + 9 Then
             If afClose(lInd) > afOpen(lInd) And afClose(lInd - 2) < afOpen(lInd - 2) And fP2BodySize > fP2AvgBody And fPBodySize < fPAvgBody / 2 And afClose(lInd - 1) < afClose(lInd - 2) And afClose(lInd - 1) < afOpen(lInd - 2) And afOpen(lInd - 1) < afClose(lInd - 2) And afOpen(lInd - 1) < afOpen(lInd - 2) And afClose(lInd) > (afClose(lInd - 2) + afOpen(lInd - 2)) / 2 Then
-                oSignals.AddSignal(enuSignals.BUY, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, lInd)
                 If bPlot Then
                     Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
                 End If
             ElseIf afClose(lInd) < afOpen(lInd) And afClose(lInd - 2) > afOpen(lInd - 2) And fP2BodySize > fP2AvgBody And fPBodySize < fPAvgBody / 2 And afClose(lInd - 1) > afClose(lInd - 2) And afClose(lInd - 1) > afOpen(lInd - 2) And afOpen(lInd - 1) > afClose(lInd - 2) And afOpen(lInd - 1) > afOpen(lInd - 2) And afClose(lInd) < (afClose(lInd - 2) + afOpen(lInd - 2)) / 2 Then
-                oSignals.AddSignal(enuSignals.SELL, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, lInd)
                 If bPlot Then
                     Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
                 End If
@@ -583,7 +583,7 @@ Module modSystemSignals
                 afOpen(lInd) > afClose(lInd - 1) AndAlso _
                 afOpen(lInd) > afOpen(lInd - 1) Then
 
-                oSignals.AddSignal(enuSignals.BUY, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, lInd)
                 If bPlot Then
                     Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
                 End If
@@ -600,7 +600,7 @@ Module modSystemSignals
                     afOpen(lInd) < afClose(lInd - 1) AndAlso _
                     afOpen(lInd) < afOpen(lInd - 1) Then
 
-                oSignals.AddSignal(enuSignals.SELL, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, lInd)
                 If bPlot Then
                     Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
                 End If
@@ -617,12 +617,12 @@ Module modSystemSignals
         Dim nCandleSize As Integer = 1
         If lInd > lStartRec + 7 Then
             If afClose(lInd) > afOpen(lInd) AndAlso fBodySize >= fAvgBody / 5 AndAlso afOpen(lInd) = afLow(lInd) AndAlso afHigh(lInd) - afClose(lInd) > fAvgBody / 5 Then
-                oSignals.AddSignal(enuSignals.BUY, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, lInd)
                 If bPlot Then
                     Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
                 End If
             ElseIf afClose(lInd) < afOpen(lInd) AndAlso fBodySize >= fAvgBody / 5 AndAlso afOpen(lInd) = afHigh(lInd) AndAlso afClose(lInd) - afLow(lInd) > fAvgBody / 5 Then
-                oSignals.AddSignal(enuSignals.SELL, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, lInd)
                 If bPlot Then
                     Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
                 End If
@@ -638,12 +638,12 @@ Module modSystemSignals
         Dim nCandleSize As Integer = 2
         If lInd > lStartRec + 8 Then
             If afClose(lInd) > afOpen(lInd) And fBodySize > fAvgBody And afClose(lInd - 1) < afOpen(lInd - 1) And fPBodySize > fPAvgBody And afClose(lInd) >= afClose(lInd - 1) - fPBodySize / 20 And afClose(lInd) <= afClose(lInd - 1) + fPBodySize / 20 Then
-                oSignals.AddSignal(enuSignals.BUY, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, lInd)
                 If bPlot Then
                     Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
                 End If
             ElseIf afClose(lInd) < afOpen(lInd) And fBodySize > fAvgBody And afClose(lInd - 1) > afOpen(lInd - 1) And fPBodySize > fPAvgBody And afClose(lInd) >= afClose(lInd - 1) - fPBodySize / 20 And afClose(lInd) <= afClose(lInd - 1) + fPBodySize / 20 Then
-                oSignals.AddSignal(enuSignals.SELL, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, lInd)
                 If bPlot Then
                     Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
                 End If
@@ -659,12 +659,12 @@ Module modSystemSignals
         Dim nCandleSize As Integer = 2
         If lInd > lStartRec + 8 Then
             If afClose(lInd) > afOpen(lInd) AndAlso fBodySize > fAvgBody AndAlso afClose(lInd - 1) < afOpen(lInd - 1) AndAlso fPBodySize > fPAvgBody AndAlso afClose(lInd) < afOpen(lInd - 1) AndAlso afClose(lInd) > afClose(lInd - 1) AndAlso afOpen(lInd) < afClose(lInd - 1) Then
-                oSignals.AddSignal(enuSignals.BUY, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, lInd)
                 If bPlot Then
                     Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
                 End If
             ElseIf afClose(lInd) < afOpen(lInd) AndAlso fBodySize > fAvgBody AndAlso afClose(lInd - 1) > afOpen(lInd - 1) AndAlso fPBodySize > fPAvgBody AndAlso afOpen(lInd) > afClose(lInd - 1) AndAlso afClose(lInd) > afOpen(lInd - 1) AndAlso afClose(lInd) < afClose(lInd - 1) Then
-                oSignals.AddSignal(enuSignals.SELL, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, lInd)
                 If bPlot Then
                     Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
                 End If
@@ -680,12 +680,12 @@ Module modSystemSignals
         Dim nCandleSize As Integer = 2
         If lInd > lStartRec + 7 Then
             If fBodySize >= fAvgBody / 5 And afOpen(lInd) < afLow(lInd) + fDif / 3 And afClose(lInd) < afLow(lInd) + fDif / 3 Then
-                oSignals.AddSignal(enuSignals.BUY, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, lInd)
                 If bPlot Then
                     Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
                 End If
             ElseIf fBodySize < fAvgBody / 5 And afOpen(lInd) < afLow(lInd) + fDif / 3 And afClose(lInd) < afLow(lInd) + fDif / 3 Then
-                oSignals.AddSignal(enuSignals.SELL, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, lInd)
                 If bPlot Then
                     Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
                 End If
@@ -702,12 +702,12 @@ Module modSystemSignals
         Dim nCandleSize As Integer = 2
         If lInd > 0 Then
             If afClose(lInd) > afOpen(lInd) And fBodySize < fAvgBody And fBodySize >= fAvgBody / 5 And afClose(lInd - 1) < afOpen(lInd - 1) And fPBodySize > fPAvgBody And afClose(lInd) <= afOpen(lInd - 1) And afOpen(lInd) >= afClose(lInd - 1) Then
-                oSignals.AddSignal(enuSignals.BUY, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, lInd)
                 If bPlot Then
                     Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
                 End If
             ElseIf afClose(lInd) < afOpen(lInd) And fBodySize < fAvgBody And fBodySize >= fAvgBody / 5 And afClose(lInd - 1) > afOpen(lInd - 1) And fPBodySize > fPAvgBody And afClose(lInd) >= afOpen(lInd - 1) And afOpen(lInd) <= afClose(lInd - 1) Then
-                oSignals.AddSignal(enuSignals.SELL, lInd)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, lInd)
                 If bPlot Then
                     Draw_CN_Rectangle(lInd, afHigh, afLow, nCandleSize, oPlot, anLineColor(0), anLineStyle(0), anLineWidth(0))
                 End If

@@ -14,7 +14,7 @@ Public NotInheritable Class CAdaptRelStrengthIndex
         MyBase.New()
 
         'Set classification
-        InitializeIndicator(enuIndicatorType.TechnicalIndicator)
+        InitializeIndicator(enuIndicatorType.enuIndicatorTypeOscillator)
 
         'Provide intitial values
         Dim sShortName As String = "ARSI"
@@ -31,7 +31,7 @@ Public NotInheritable Class CAdaptRelStrengthIndex
         'Provide intitial values
         Dim nNumParams As Integer = 2
         Dim asParamNames() As String = {"Min Periods", "Max Periods"}
-        Dim aenuParamType() As enuParamType = {enuParamType.Integer, enuParamType.Integer}
+        Dim aenuParamType() As enuParamType = {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}
         ' The defaults 6 and 50 pass ValidParameters (Min at least 2, Max at least 3 and greater
         ' than Min).
         Dim afParamDefault() As Single = {6, 50}
@@ -73,7 +73,7 @@ Public NotInheritable Class CAdaptRelStrengthIndex
                 dUpper = oIndicators.indMaxArray(0, .NumRec, dUpper, afIndicator)
                 oPlot.PlotFullIndicator(0, .NumRec - 1, afIndicator, manLineColor(0), manLineStyle(0), manLineWidth(0), dZero, dUpper)
                 ' The 3 is the count of tick values and labels above.
-                oPlot.PlotFullScaleCustom(3, afSubPlotTicks, asSubPlotTickLabels, dZero, dUpper, False, oPlot.Palette(enuPCDPalette.AxisLine))
+                oPlot.PlotFullScaleCustom(3, afSubPlotTicks, asSubPlotTickLabels, dZero, dUpper, False, oPlot.Palette(enuPCDPalette.enuPalScale))
 
             End If
         End With

@@ -14,17 +14,17 @@ Public Class CMarketMode
 
     Public Sub New()
 
-        MyBase.InitializeIndicator(enuIndicatorType.InstantDisplay)
+        MyBase.InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
 
         Dim sDescription As String
         sDescription = "Market Mode Indicator"
 
         Dim sPlotLabels() As String = {"MMI", "Trend Up", "Trend Down", "Zero Line"}
         Dim lPlotColors() As Color = {Color.Blue, Color.Green, Color.Red, Color.Black}
-        Dim lLineSyle() As enuLineStyle = {enuLineStyle.Invisible, _
-                                           enuLineStyle.Invisible, _
-                                           enuLineStyle.Invisible, _
-                                           enuLineStyle.Invisible}
+        Dim lLineSyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, _
+                                           enuLineStyle.enuLineStyleSolid, _
+                                           enuLineStyle.enuLineStyleSolid, _
+                                           enuLineStyle.enuLineStyleSolid}
         Dim lLineWidth() As Short = {1, 1, 1, 1}
         MyBase.InitializeDescription("Market Mode", "MMI", sDescription)
         MyBase.InitializeDisplaySettings(sPlotLabels.Length, sPlotLabels, lPlotColors, _
@@ -33,7 +33,7 @@ Public Class CMarketMode
         ' Parameter order is fixed: ValidParameters and the ParameterValue(0..3) reads rely on Min
         ' Periods, Max Periods, Trend Level, Smoothing in this order.
         Dim sParamName() As String = {"Min Periods", "Max Periods", "Trend Level", "Smoothing"}
-        Dim lParamType() As enuParamType = {enuParamType.Int, enuParamType.Int, enuParamType.Float, enuParamType.Int}
+        Dim lParamType() As enuParamType = {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger}
         Dim fParamValue() As Single = {15, 25, 0.25, 20}
         ' These ranges allow Min Periods above Max Periods; ValidParameters rejects that pair.
         Dim fMinValue() As Single = {2.0, 10, 0.1, 0}

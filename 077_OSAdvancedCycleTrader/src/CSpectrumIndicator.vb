@@ -47,11 +47,11 @@ Public Class CSpectrumIndicator
     Public Sub New()
 
         Dim asParamNames() As String = {"Periods", "Max Cycles"}
-        Dim aeParamTypes() As enuParamType = {enuParamType.nInt, enuParamType.nInt}
+        Dim aeParamTypes() As enuParamType = {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}
         Dim afParamDefaultValue() As Single = {50, 20}
         Dim asLineNames() As String = {"Hot", "Medium", "Cold"}
         Dim aclrLineColors() As Color = {Color.White, Color.Pink, Color.Blue}
-        Dim aeLineStyles() As enuLineStyle = {enuLineStyle.lstyleLine, enuLineStyle.lstyleLine, enuLineStyle.lstyleLine}
+        Dim aeLineStyles() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
         Dim anLineWidth() As Int16 = {1, 1, 1}
         Dim afParamStepValue() As Single = {2, 2}
         Dim afParamWidth() As Single = {100, 50}
@@ -60,7 +60,7 @@ Public Class CSpectrumIndicator
         Dim afOptStepValue() As Single = {1, 1, 1, 1}
         Dim abCanOptimize() As Boolean = {False, False}
 
-        MyBase.InitializeIndicator(enuIndicatorType.nIndIndicator)
+        MyBase.InitializeIndicator(enuIndicatorType.enuIndicatorTypeOscillator)
         MyBase.InitializeDescription("Spectrum", "Spec", "Spectrum")
         MyBase.InitializeDisplaySettings(3, asLineNames, aclrLineColors, aeLineStyles, anLineWidth)
         MyBase.InitializeParameters(asParamNames.Length, asParamNames, aeParamTypes, afParamDefaultValue)
@@ -140,7 +140,7 @@ Public Class CSpectrumIndicator
                 ' get spectral power at each line
                 dReal = 0
                 dImag = 0
-                dWeight = 2 / (oParam.mnMinPeriod + i * (oParam.mnMaxPeriod - oParam.mnMinPeriod) / oParam.mnLines)
+                dWeight = 1 / (oParam.mnMinPeriod + i * (oParam.mnMaxPeriod - oParam.mnMinPeriod) / oParam.mnLines)
                 For j As Integer = 1 To oParam.mnParamCount - 1
                     dReal += adX(j - 1) * System.Math.Cos(6.28 * dWeight * j)
                     dImag += adX(j - 1) * System.Math.Sin(6.28 * dWeight * j)

@@ -16,9 +16,9 @@ Public Class CSystemAdaptADX
         '         1 - Maximum Periods for ADX (Default = 50, Cannot Optimize)
         '         2 - ADX Setpoint (Default = 25, Can Optimize)
         Dim acolLineColors() As Color = {Color.DarkGray, Color.DarkRed, Color.Purple}
-        Dim as3LineNames() As enuLineStyle = {enuLineStyle.lstyleLine, enuLineStyle.lstyleLine, _
-                                                enuLineStyle.lstyleLine}
-        Dim aeParamTypes() As enuParamType = {enuParamType.nInt, enuParamType.nInt, enuParamType.nFloat}
+        Dim as3LineNames() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, _
+                                                enuLineStyle.enuLineStyleSolid}
+        Dim aeParamTypes() As enuParamType = {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat}
         Dim asParamNames() As String = {"Min Periods", "Max Periods", "ADX Level"}
         Dim afParamDefaultValue() As Single = {6, 50, 25}
         Dim afOptParamMinValue() As Single = {5, 10, 20}
@@ -31,7 +31,7 @@ Public Class CSystemAdaptADX
         Dim sDescription As String = EldeLin.modLocalize.TL("ADX stands for Average Directional Movement.  The Adaptive ADX Breakout System attempts to determine trend by looking for the Adaptive ADX indicator to move above a specific level, typically +30.  When ADX crosses the given level, the system generates a signal according to the rules for the +DI/=DI Crossover system.")
 
 
-        MyBase.InitializeSystem(enuSystemClass.nSysADX)
+        MyBase.InitializeSystem(enuSystemClass.enuSystemClassTrend)
         MyBase.InitializeDescription("Adaptive Average Directional Movement", "AADX-B", sDescription)
         MyBase.InitializeDisplaySettings(3, Nothing, acolLineColors, as3LineNames)
         MyBase.InitializeParameters(asParamNames.Length, asParamNames, aeParamTypes, afParamDefaultValue)
@@ -142,7 +142,7 @@ Public Class CSystemAdaptADX
             afParam(0) = fADXLevel
             asLable(0) = CStr(fADXLevel)
             oPlot.PlotFullScaleCustom(1, afParam, asLable, afMinIndicator, afMaxIndicator, True, _
-                                      oPlot.Palette(enuPCDPalette.PCDPaletteDefault))
+                                      oPlot.Palette(enuPCDPalette.enuPalScale))
 
             ' plot adx
             nStartPeriod = GetStartIndex(afADX)
@@ -184,9 +184,9 @@ Public Class CSystemAdaptADX
                 ' Ties between +DI and -DI go short.
                 If afPlusDIP(i) > afMinusDIP(i) Then
                     ' The marker sits 3 units above the level on the indicator pane.
-                    oSignals.AddSignalToPlot(EldeLin.enuSignals.LongEnt, i, fLevel + 3, EldeLin.enuPCDChartZone.IndicatorChart)
+                    oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, i, fLevel + 3, EldeLin.enuPCDChartZone.enuChartZoneSystemPlot)
                 Else
-                    oSignals.AddSignalToPlot(EldeLin.enuSignals.ShortEnt, i, fLevel + 3, EldeLin.enuPCDChartZone.IndicatorChart)
+                    oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsShort, i, fLevel + 3, EldeLin.enuPCDChartZone.enuChartZoneSystemPlot)
                 End If
             End If
         Next

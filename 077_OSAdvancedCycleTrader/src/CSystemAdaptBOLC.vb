@@ -16,9 +16,9 @@ Public Class CSystemAdaptBOLC
         '         2 - Standard Deviations from MA (Default = 2, Can Optimize)
 
         Dim acolLineColors() As Color = {Color.DarkGray, Color.Green, Color.Green}
-        Dim as3LineNames() As enuLineStyle = {enuLineStyle.lstyleLine, enuLineStyle.lstyleLine, _
-                                                enuLineStyle.lstyleLine}
-        Dim aeParamTypes() As enuParamType = {enuParamType.nInt, enuParamType.nInt, enuParamType.nFloat}
+        Dim as3LineNames() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, _
+                                                enuLineStyle.enuLineStyleSolid}
+        Dim aeParamTypes() As enuParamType = {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat}
         Dim asParamNames() As String = {"Min Periods", "Max Periods", "Deviations"}
         Dim afParamDefaultValue() As Single = {6, 50, 2}
         Dim afOptParamMinValue() As Single = {5, 10, 1}
@@ -28,7 +28,7 @@ Public Class CSystemAdaptBOLC
 
         Dim sDescription As String = EldeLin.modLocalize.TL("Adaptive Bollinger Bands are formed by two lines drawn one standard deviation of price above and below the adaptive exponential moving average of the close. The bands expand and contract as volatility increases and decreases.  The Adaptive Bollinger Band Crossover system generates buy and sell signals when price moves outside the bands, then closes within them.")
 
-        MyBase.InitializeSystem(enuSystemClass.nSysBO)
+        MyBase.InitializeSystem(enuSystemClass.enuSystemClassMovingAverage)
         MyBase.InitializeDescription("Adaptive Bollinger Band Crossover", "ABOL-C", sDescription)
         MyBase.InitializeDisplaySettings(3, Nothing, acolLineColors, as3LineNames)
         MyBase.InitializeParameters(asParamNames.Length, asParamNames, aeParamTypes, afParamDefaultValue)
@@ -165,10 +165,10 @@ Public Class CSystemAdaptBOLC
             ' the short stays armed for a later bar. The marker is drawn at the EMA on the main
             ' chart.
             If bBroadensDown AndAlso afLow(lRec) > afDest4(lRec) Then
-                oSignals.AddSignalToPlot(EldeLin.enuSignals.LongEnt, lRec, afDest1(lRec), EldeLin.enuPCDChartZone.MainChart)
+                oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, lRec, afDest1(lRec), EldeLin.enuPCDChartZone.enuChartZonePricePlot)
                 bBroadensDown = False
             ElseIf bBroadensUp AndAlso afHigh(lRec) < afDest3(lRec) Then
-                oSignals.AddSignalToPlot(EldeLin.enuSignals.ShortEnt, lRec, afDest1(lRec), EldeLin.enuPCDChartZone.MainChart)
+                oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsShort, lRec, afDest1(lRec), EldeLin.enuPCDChartZone.enuChartZonePricePlot)
                 bBroadensUp = False
             End If
         Next lRec

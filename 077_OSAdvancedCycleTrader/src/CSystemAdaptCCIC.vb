@@ -17,9 +17,9 @@ Public Class CSystemAdaptCCIC
                                     "Max Periods"}
 
         Dim objColor() As System.Drawing.Color = {Color.DarkGray, Color.DarkGray, Color.DarkGray}
-        Dim objStyle() As enuLineStyle = {enuLineStyle.SolidLine, enuLineStyle.SolidLine, enuLineStyle.SolidLine}
+        Dim objStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
 
-        Dim penmParamType() As enuParamType = {enuParamType.Integer, enuParamType.Integer}
+        Dim penmParamType() As enuParamType = {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}
 
         Dim afParamMin() As Single = {6, 50}
         Dim afParamStep() As Single = {2, 6}
@@ -30,7 +30,7 @@ Public Class CSystemAdaptCCIC
         Dim aOptimizePriority() As Single = {1, 2}
         Dim aOptimizePercent() As Single = {100, 100}
 
-        MyBase.InitializeSystem(enuSystemClass.Both)
+        MyBase.InitializeSystem(enuSystemClass.enuSystemClassOscillator)
         MyBase.InitializeDescription("Adaptive Commodity Channel Index Crossover", "ACCI-C", sDescription)
         MyBase.InitializeDisplaySettings(1, Nothing, objColor, objStyle, Nothing)
         MyBase.InitializeParameters(sINDName.Length, sINDName, penmParamType, afParamMin)
@@ -132,7 +132,7 @@ Public Class CSystemAdaptCCIC
             astrScaleMinLabel(2) = 0
 
             ' Plot Scale 
-            oPlot.PlotFullScaleCustom(3, afScaleMinData, astrScaleMinLabel, adblCCIP, adblCCIP, True, oPlot.Palette(enuPCDPalette.Scale))
+            oPlot.PlotFullScaleCustom(3, afScaleMinData, astrScaleMinLabel, adblCCIP, adblCCIP, True, oPlot.Palette(enuPCDPalette.enuPalScale))
 
             ' When plotting, lStartRec is 0, so this is the absolute index of the first valid
             ' value.
@@ -187,7 +187,7 @@ Public Class CSystemAdaptCCIC
             If Not bWasOverSold AndAlso bLongEntered AndAlso sngCCIEXT <= fLevel1 AndAlso afData(lLast) > fLevel1 Then
 
                 bEntryMade = True
-                oSignals.AddSignalToPlot(enuSignals.Buy, lLast, fLevel1, enuPCDChartZone.Indicator)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lLast, fLevel1, enuPCDChartZone.enuChartZoneSystemPlot)
                 lCurrentPos = 1
                 bLongEntered = False
                 bShortEntered = True
@@ -195,7 +195,7 @@ Public Class CSystemAdaptCCIC
             ElseIf Not bWasOverSold AndAlso bShortEntered AndAlso sngCCIEXT >= flevel2 AndAlso afData(lLast) < flevel2 Then
 
                 bEntryMade = True
-                oSignals.AddSignalToPlot(enuSignals.Sell, lLast, flevel2, enuPCDChartZone.Indicator)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lLast, flevel2, enuPCDChartZone.enuChartZoneSystemPlot)
                 lCurrentPos = 2
                 bShortEntered = False
                 bLongEntered = True

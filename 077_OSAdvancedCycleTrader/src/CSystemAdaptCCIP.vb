@@ -20,9 +20,9 @@ Public Class CSystemAdaptCCIP
                                     "Max Periods"}
 
         Dim objColor() As System.Drawing.Color = {Color.DarkGray}
-        Dim objStyle() As enuLineStyle = {enuLineStyle.SolidLine}
+        Dim objStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid}
 
-        Dim penmParamType() As enuParamType = {enuParamType.Integer, enuParamType.Integer}
+        Dim penmParamType() As enuParamType = {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}
 
         Dim afParamMin() As Single = {6, 50}
         Dim afParamStep() As Single = {5, 10}
@@ -33,7 +33,7 @@ Public Class CSystemAdaptCCIP
         Dim aOptimizePriority() As Single = {1, 2}
         Dim aOptimizePercent() As Single = {100, 100}
 
-        MyBase.InitializeSystem(enuSystemClass.Both)
+        MyBase.InitializeSystem(enuSystemClass.enuSystemClassOscillator)
         MyBase.InitializeDescription("Adaptive Commodity Channel Index Peaks", "ACCI-P", sDescription)
         MyBase.InitializeDisplaySettings(1, Nothing, objColor, objStyle, Nothing)
         MyBase.InitializeParameters(sINDName.Length, sINDName, penmParamType, afParamMin)
@@ -159,7 +159,7 @@ Public Class CSystemAdaptCCIP
             astrScaleMinLabel(4) = ""
 
             ' Plot Scale 
-            oPlot.PlotFullScaleCustom(5, afScaleMinData, astrScaleMinLabel, adblCCIP, adblCCIP, True, oPlot.Palette(enuPCDPalette.Scale))
+            oPlot.PlotFullScaleCustom(5, afScaleMinData, astrScaleMinLabel, adblCCIP, adblCCIP, True, oPlot.Palette(enuPCDPalette.enuPalScale))
 
             oPlot.PlotFullIndicator(lStartRec + lStart, lEndRec, adblCCIP, manLineColor(0), manLineStyle(0), manLineWidth(0), adblCCIP, adblCCIP)
 
@@ -197,7 +197,7 @@ Public Class CSystemAdaptCCIP
             If (Not bWasOverSold AndAlso afDest(lLast) > sngCCIEXT AndAlso sngCCIEXT < lLevel1) And bLongEntered Then
 
                 bEntryMade = True
-                oSignals.AddSignalToPlot(enuSignals.Buy, lLast, afDest(lLast), enuPCDChartZone.Indicator)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lLast, afDest(lLast), enuPCDChartZone.enuChartZoneSystemPlot)
                 lCurrentPos = 1
                 bLongEntered = False
                 bShortEntered = True
@@ -205,7 +205,7 @@ Public Class CSystemAdaptCCIP
             ElseIf (Not bWasOverSold AndAlso afDest(lLast) < sngCCIEXT AndAlso sngCCIEXT > lLevel2) And bShortEntered Then
 
                 bEntryMade = True
-                oSignals.AddSignalToPlot(enuSignals.Sell, lLast, afDest(lLast), enuPCDChartZone.Indicator)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lLast, afDest(lLast), enuPCDChartZone.enuChartZoneSystemPlot)
                 lCurrentPos = 2
                 bLongEntered = True
                 bShortEntered = False

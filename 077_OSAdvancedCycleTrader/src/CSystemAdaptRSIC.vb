@@ -22,12 +22,12 @@ Public Class CSystemAdaptRSIC
         ' There is one color and one style because InitializeDisplaySettings declares a single
         ' line, and RunSignals reads index 0.
         Dim lColor() As System.Drawing.Color = {Drawing.Color.DarkGray}
-        Dim lStyle() As EldeLin.enuLineStyle = {enuLineStyle.lnSolid}
+        Dim lStyle() As EldeLin.enuLineStyle = {enuLineStyle.enuLineStyleSolid}
         ' These arrays are parallel: index i describes parameter i. RunSignals reads
         ' mafParamValue(0) to (3) in this order, and WarmupPeriod reads index 1.
         Dim sParamName() As String = {"Min Periods", "Max Periods", "Low Level", "High Level"}
-        Dim laParamType() As enuParamType = {enuParamType.lngParam, enuParamType.lngParam, _
-        enuParamType.floatParam, enuParamType.floatParam}
+        Dim laParamType() As enuParamType = {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, _
+        enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat}
         ' The level defaults sit at the top of their ranges: Low Level 30 of 1 to 30, High Level
         ' 70 of 1 to 70.
         Dim lngLenInit() As Single = {6, 50, 30, 70}      'default init param val
@@ -38,7 +38,7 @@ Public Class CSystemAdaptRSIC
         Dim fldFormatSpecifier() As Single = {1, 2, 5, 60}      'parameter formatting
         Dim fldPlaceHolder() As Single = {100, 100, 40, 95}
         'Build the Base System
-        InitializeSystem(enuSystemClass.TimingSystem)
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
         'Initialize the Name, ID, Description
         InitializeDescription("Adaptive Relative Strength Index Crossover", "ARSI-C", sDESCRIPTION)
         'Initialize the Plot Parameters
@@ -142,7 +142,7 @@ Public Class CSystemAdaptRSIC
             asLabels(0) = lLevel1.ToString
             alValues(1) = lLevel2
             asLabels(1) = lLevel2.ToString
-            oPlot.PlotFullScaleCustom(2, alValues, asLabels, afPlotMin, afPlotMax, False, oPlot.Palette(enuPCDPalette.pcdPaletteForeground))
+            oPlot.PlotFullScaleCustom(2, alValues, asLabels, afPlotMin, afPlotMax, False, oPlot.Palette(enuPCDPalette.enuPalScale))
             'Plot the Indicator
             oPlot.PlotFullIndicator(lStartRec + lStart, lEndRec, afAdaptRSI, manLineColor(0), manLineStyle(0), manLineWidth(0), afPlotMin, afPlotMax)
             oPlot.PlotFullSignals(oSignals, afAdaptRSI, afAdaptRSI)
@@ -207,7 +207,7 @@ Public Class CSystemAdaptRSIC
                 'Longs
                 lHaveFullRun = True
                 ' The signal is placed at the level value, not at the indicator value.
-                oSignals.AddSignalToPlot(enuSignals.sigEnterLong, lRec, lLevel1, enuPCDChartZone.pcdZone_At)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lRec, lLevel1, enuPCDChartZone.enuChartZoneSystemPlot)
                 lOBV = 1
                 ' A long entry disarms further longs and arms shorts. Longs re-arm after a short
                 ' or after a cross back below Low Level while long.
@@ -216,7 +216,7 @@ Public Class CSystemAdaptRSIC
             ElseIf Not lWaitingToGoShort And afData(lRec) < lLevel2 And lPrevData >= lLevel2 And lEnterShortFilter = True Then
                 'Shorts
                 lHaveFullRun = True
-                oSignals.AddSignalToPlot(enuSignals.sigEnterShort, lRec, lLevel2, enuPCDChartZone.pcdZone_At)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lRec, lLevel2, enuPCDChartZone.enuChartZoneSystemPlot)
                 lOBV = 2
                 lEnterShortFilter = False
                 lExitLongTrigger = True

@@ -22,9 +22,9 @@ Public Class CSystemAdaptRSIP
                                     "High Level"}
 
         Dim objColor() As System.Drawing.Color = {Color.DarkGray}
-        Dim objStyle() As enuLineStyle = {enuLineStyle.SolidLine}
+        Dim objStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid}
 
-        Dim penmParamType() As enuParamType = {enuParamType.Integer, enuParamType.Integer, enuParamType.Real, enuParamType.Real}
+        Dim penmParamType() As enuParamType = {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat}
 
         Dim afParamMin() As Single = {6, 50, 30, 70}
         Dim afParamStep() As Single = {5, 10, 0, 0}
@@ -35,7 +35,7 @@ Public Class CSystemAdaptRSIP
         Dim aOptimizePriority() As Single = {1, 2, 5, 60}
         Dim aOptimizePercent() As Single = {100, 100, 40, 95}
 
-        MyBase.InitializeSystem(enuSystemClass.Both)
+        MyBase.InitializeSystem(enuSystemClass.enuSystemClassOscillator)
         MyBase.InitializeDescription("Adaptive Relative Strength Index Peaks", "ARSI-P", sDescription)
         MyBase.InitializeDisplaySettings(1, Nothing, objColor, objStyle, Nothing)
         MyBase.InitializeParameters(sINDName.Length, sINDName, penmParamType, afParamMin)
@@ -158,7 +158,7 @@ Public Class CSystemAdaptRSIP
 
             ' There are two marks, Low Level and High Level. The per-record bounds are passed in
             ' place of the RSI itself.
-            oPlot.PlotFullScaleCustom(2, afScaleMinData, astrScaleMinLabel, adblMin, adblMax, False, oPlot.Palette(enuPCDPalette.Scale))
+            oPlot.PlotFullScaleCustom(2, afScaleMinData, astrScaleMinLabel, adblMin, adblMax, False, oPlot.Palette(enuPCDPalette.enuPalScale))
             oPlot.PlotFullIndicator(lStartRec + lStart, lEndRec, adblRSI, manLineColor(0), manLineStyle(0), manLineWidth(0), adblMin, adblMax)
 
             ' *** Plot all the signals 
@@ -198,7 +198,7 @@ Public Class CSystemAdaptRSIP
             If Not bWasOverSold AndAlso bLongEntered AndAlso sngRSIEXT < fLevel1 AndAlso afDest(lLast) > sngRSIEXT Then
 
                 bEntryMade = True
-                oSignals.AddSignalToPlot(enuSignals.Buy, lLast, afDest(lLast), enuPCDChartZone.Indicator)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lLast, afDest(lLast), enuPCDChartZone.enuChartZoneSystemPlot)
                 lCurrentPos = 1
                 bLongEntered = False
                 bShortEntered = True
@@ -206,7 +206,7 @@ Public Class CSystemAdaptRSIP
             ElseIf Not bWasOverSold AndAlso bShortEntered AndAlso sngRSIEXT > fLevel2 AndAlso afDest(lLast) < sngRSIEXT Then
 
                 bEntryMade = True
-                oSignals.AddSignalToPlot(enuSignals.Sell, lLast, afDest(lLast), enuPCDChartZone.Indicator)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lLast, afDest(lLast), enuPCDChartZone.enuChartZoneSystemPlot)
                 lCurrentPos = 2
                 bLongEntered = True
                 bShortEntered = False

@@ -238,12 +238,13 @@ Public Class CStopsNSP_BreakEven
         If mnUnit = enuPriceUnit.enuPriceUnitATR Then
             fATR = oDP.ATREx(lEntryRec, CInt(mafParamValue(2)))
             ' Values at or beyond ±1e38 are treated as invalid ATR readings. In that case fixed
-            ' fallbacks apply: 20% of entry for the threshold and 1% for the stop.
+            ' fallbacks apply: 2% of entry for the threshold and 1% for the stop, as the default
+            ' parameters give in percent units.
             If (fATR > CSng(-10 ^ 38) And fATR < CSng(10 ^ 38)) And fATR > 0 Then
                 fThresHold = mafParamValue(0) * fATR
                 fStopLoss = mafParamValue(1) * fATR
             Else
-                fThresHold = fEntryValue * 0.2F
+                fThresHold = fEntryValue * 0.02F
                 fStopLoss = fEntryValue * 0.01F
             End If
         ElseIf mnUnit = enuPriceUnit.enuPriceUnitPercent Then

@@ -1,4 +1,5 @@
 using System;
+using OmniDataRT;
 using System.Net.Sockets;
 using System.Collections.Specialized;
 using EldeLin;

@@ -1,4 +1,5 @@
 using System;
+using OmniDataRT;
 using System.Net.Sockets;
 using System.Threading;
 using EldeLin;
@@ -393,9 +394,9 @@ public class EODNanexx : IOTDownload, IOTProcessV2, IOTRealTimeClient
             RTUtils.Log("OnLogon");
             // A successful logon keeps the process pending, because the data request still has to
             // be waited for; only a failed logon ends the wait.
-            mbProcessIsPending = nErrCode == enuErrorCode.NoError;
-            moProcessResult = nErrCode == enuErrorCode.NoError;
-            if (nErrCode == enuErrorCode.NoError) { msProcessStatus = "Logon succeded"; }
+            mbProcessIsPending = nErrCode == enuErrorCode.enuSuccess;
+            moProcessResult = nErrCode == enuErrorCode.enuSuccess;
+            if (nErrCode == enuErrorCode.enuSuccess) { msProcessStatus = "Logon succeded"; }
             else { msProcessStatus = "Logon failed"; }
         }
         catch (Exception err)
@@ -432,7 +433,7 @@ public class EODNanexx : IOTDownload, IOTProcessV2, IOTRealTimeClient
                 msProcessStatus = string.Format("{0}: Errors occured ({1}).", msSymbol, nErrCode.ToString().Substring(8));
             // This is false for every error code reaching here unless the feed reports NoError, so
             // the history request returns false.
-            moProcessResult = nErrCode == enuErrorCode.NoError;
+            moProcessResult = nErrCode == enuErrorCode.enuSuccess;
         }
         catch (Exception err)
         {
@@ -494,7 +495,7 @@ public class EODNanexx : IOTDownload, IOTProcessV2, IOTRealTimeClient
             {
                 mbProcessIsPending = true;
 
-                if (!moRTObject.RequestData(nHandle, dStartDate, dEndDate, -1, enuPeriodicity.eDaily, 1, 1, false))
+                if (!moRTObject.RequestData(nHandle, dStartDate, dEndDate, -1, enuPeriodicity.enuPeriodDaily, 1, 1, false))
                 {
                     return false;
                 }

@@ -1,5 +1,5 @@
 using System;
-using OpenSource.Data.OmniData;
+using OmniDataRT;
 
 /// <summary>
 /// Immutable value type: fields are set only in the constructor and exposed read-only, so copies

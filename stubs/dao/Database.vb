@@ -11,6 +11,11 @@ End Enum
 Public Enum RecordsetOptionEnum
     dbReadOnly = 4
     dbFailOnError = 128
+    dbForwardOnly = 256
+End Enum
+
+Public Enum LockTypeEnum
+    dbPessimistic = 2
 End Enum
 
 Public Enum DataTypeEnum

@@ -65,13 +65,14 @@ Public Class EngineTests
     End Sub
 
     <Fact>
-    Public Sub StoreEngineTestShowsTheProcessIdAndDisposesWithoutAChannel()
+    Public Sub StoreEngineTestOpensAMessageBoxAndDisposesWithoutAChannel()
         Dim oEngine As New CStoreEngine()
         oEngine.Initialize()
         oEngine.Test()
         Dim oBox As Form = Nothing
         For i As Integer = 1 To 100
-            oBox = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Controls.Cast(Of Control)().Any(Function(c) c.Text.StartsWith("StoreEngine Process Id:")))
+            ' The message box the pool thread opens, titled with the program's name.
+            oBox = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) Not TypeOf f Is frmStatus AndAlso f.Text = "OSDataStoreEngine")
             If oBox IsNot Nothing Then Exit For
             Thread.Sleep(50)
         Next

@@ -5,8 +5,6 @@ using System.Windows.Forms;
 using OSUtility;
 using EldeLin;
 
-using OSService;
-using OSMetaSymbolDefs;
 
 
 

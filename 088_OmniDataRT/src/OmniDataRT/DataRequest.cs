@@ -5,10 +5,6 @@ using OSUtility;
 using EldeLin;
 
 
-using IDAO;
-using OOD;
-using OSService;
-using OSMetaSymbolDefs;
 
 
 namespace OmniDataRT

@@ -119,8 +119,8 @@ namespace OmniDataRT
 			m_dataRequestTimeout = 60;
 			// Server times are taken as US Eastern and converted to the user's default zone for
 			// everything sent to the client.
-			moServerTimeZone = moTradePeriodMgr.TimeZoneMgr.get_TimeZone(enuNSTimeZone.enuNSTimeZone_Eastern);
-			moLocalTimeZone = moTradePeriodMgr.TimeZoneMgr.get_TimeZone(enuNSTimeZone.enuNSTimeZone_Default);
+			moServerTimeZone = moTradePeriodMgr.TimeZoneMgr[enuNSTimeZone.enuTZEastern];
+			moLocalTimeZone = moTradePeriodMgr.TimeZoneMgr[enuNSTimeZone.enuTZSystem];
 		}
 
 		public bool HistoryOnlyMode
@@ -264,8 +264,10 @@ namespace OmniDataRT
 		/// Reports one combined state for every service. It is true only after both servers have
 		/// reported ready.
 		/// </summary>
-		public bool get_Connected(enuService nService)
+		public bool this[enuService nService]
 		{
+			get
+			{
 			try
 			{
 				return Connected;
@@ -274,6 +276,7 @@ namespace OmniDataRT
 			{
 				modOTError.LogError(e, e.GetHashCode(), e.Message, e.StackTrace, true);
 				return false;
+			}
 			}
 		}
 
@@ -581,7 +584,7 @@ namespace OmniDataRT
 				mlistSymbolsLock.AcquireWriterLock();
 				try
 				{
-					sKey = Symbol.MakeKey(sSymbol, sCountry, sExchange, enuSymbolType.enuFutures);
+					sKey = Symbol.MakeKey(sSymbol, sCountry, sExchange, enuSymbolType.enuSymbolTypeFuture);
 					if (SymbolExists(sKey, false, ref symbol))
 					{
 						return symbol.ClientId;
@@ -654,10 +657,10 @@ namespace OmniDataRT
 			sVendorSymbol_Nanexx = "/" + sSymbol;
 			mnLastSymbolHandle++;
 			continuousContract = new ContinuousContract(mnLastSymbolHandle, sKey, sSymbol, sVendorSymbol_Nanexx,
-				sCountry, sExchange, enuSymbolType.enuFutures, sTradingMonths,
+				sCountry, sExchange, enuSymbolType.enuSymbolTypeFuture, sTradingMonths,
 				sContractExpirationRule, sContractRolloverRule, sContractFirstNoticeRule);
 			tpReference = moTradePeriodMgr.GetReference(sSymbol, sCountry, sExchange,
-				enuPeriodicity.enuPeriodicity_Day, 1, enuNSTimeZone.enuNSTimeZone_Default, null);
+				enuPeriodicity.enuPeriodDaily, 1, enuNSTimeZone.enuTZSystem, null);
 			//Build contract list starting one year before now, and ending one year ahead.
 			listContracts = RTUtils.GetNecessaryContracts(sContractBase, sTradingMonths,
 				sContractExpirationRule, sContractRolloverRule, sContractFirstNoticeRule, tpReference,
@@ -674,7 +677,7 @@ namespace OmniDataRT
 				RTUtils.Log("{0}: No current future contract found.", sSymbol);
 				return continuousContract;
 			}
-			sFutureContractKey = Symbol.MakeKey(currentContract.Symbol, sCountry, sExchange, enuSymbolType.enuFutures);
+			sFutureContractKey = Symbol.MakeKey(currentContract.Symbol, sCountry, sExchange, enuSymbolType.enuSymbolTypeFuture);
 			// If the month contract is already open (by the client or by another continuous
 			// symbol), the subscription is added to it instead of opening a duplicate.
 			if (SymbolExists(sFutureContractKey, false, ref futureContract))
@@ -684,13 +687,13 @@ namespace OmniDataRT
 			else
 			{
 				sVendorSymbol_Nanexx = moVendorUtils.VendorSymbol(NANEXX_ID, NANEXX_NAME, currentContract.Symbol,
-					sCountry, sExchange, enuSymbolType.enuFutures);
+					sCountry, sExchange, enuSymbolType.enuSymbolTypeFuture);
 				mnLastSymbolHandle++;
 				// This contract is not returned to the client, so its handle is never closed
 				// through CloseSymbol.
 				futureContract = new FutureContract(mnLastSymbolHandle, sFutureContractKey,
 					currentContract.Symbol, sVendorSymbol_Nanexx, sCountry,
-					sExchange, enuSymbolType.enuFutures, sContractBase, currentContract.ExpirationDate);
+					sExchange, enuSymbolType.enuSymbolTypeFuture, sContractBase, currentContract.ExpirationDate);
 				futureContract.AddSubscriber(continuousContract.ClientId, continuousContract);
 				AddSymbol(futureContract, false);
 			}
@@ -716,10 +719,10 @@ namespace OmniDataRT
 					if (moTradePeriodMgr != null)
 					{
 						INSTradePeriodPC tp = moTradePeriodMgr.GetReference(symbol.SymbolId, symbol.Country, symbol.Exchange,
-							enuPeriodicity.enuPeriodicity_Day, 1, enuNSTimeZone.enuNSTimeZone_Eastern, null);
+							enuPeriodicity.enuPeriodDaily, 1, enuNSTimeZone.enuTZEastern, null);
 						// Skip the last two sessions (overnight and 24 hour sessions).
 						short nSession = (short)Math.Max(0, tp.NumSessions - 2);
-						DateTime sessionOpen = tp.get_SessionOpen(DateTime.Now, nSession);
+						DateTime sessionOpen = tp[DateTime.Now, nSession];
 						DateTime sessionClose = tp.get_SessionClose(DateTime.Now, nSession);
 						if (sessionOpen.DayOfWeek == sessionClose.DayOfWeek)
 						{
@@ -763,14 +766,14 @@ namespace OmniDataRT
 				// The first interest level for a new symbol. Indexes get 7. With ForceBidAsk,
 				// stocks get 5 and futures get 2. Otherwise 1. Later set_RequestFields calls can
 				// only raise it, unless ResetBidAsk is set.
-				if (symbol.Type == enuSymbolType.enuIndex)
+				if (symbol.Type == enuSymbolType.enuSymbolTypeIndex)
 				{
 					byInterest = 7;
 				}
 				else if (mStreamSettings.ForceBidAsk)
 				{
 					byInterest = 5;
-					if (symbol.Type == enuSymbolType.enuFutures)
+					if (symbol.Type == enuSymbolType.enuSymbolTypeFuture)
 					{
 						byInterest = 2;
 					}
@@ -904,7 +907,7 @@ namespace OmniDataRT
 					if ((nRequestFieldsMask & TRADE_FIELDS_MASK) != 0)
 					{
 						byRequestedInterest |= 1;
-						if (symbol.Type == enuSymbolType.enuIndex)
+						if (symbol.Type == enuSymbolType.enuSymbolTypeIndex)
 						{
 							byRequestedInterest = (byte)(byRequestedInterest | 4 | 2);
 						}
@@ -912,7 +915,7 @@ namespace OmniDataRT
 					if ((nRequestFieldsMask & QUOTE_FIELDS_MASK) != 0 || mStreamSettings.ForceBidAsk)
 					{
 						byRequestedInterest |= 4;
-						if (symbol.Type == enuSymbolType.enuFutures || symbol.Type == enuSymbolType.enuIndex)
+						if (symbol.Type == enuSymbolType.enuSymbolTypeFuture || symbol.Type == enuSymbolType.enuSymbolTypeIndex)
 						{
 							byRequestedInterest |= 2;
 						}
@@ -1133,8 +1136,8 @@ namespace OmniDataRT
 									try
 									{
 										sserver.PublishSymbolError(moClient, bFirmQuote ? 
-											enuErrorCode.enuErr_NotEntilted : 
-											enuErrorCode.enuErr_SymbolError);
+											enuErrorCode.enuErrorNotEntitled : 
+											enuErrorCode.enuErrorInvalidSymbol);
 									}
 									finally
 									{
@@ -1194,7 +1197,7 @@ namespace OmniDataRT
 								if (HistoryServerConnected && !Connected)
 								{
 									HandleConnect();
-									OnLogon(enuErrorCode.enuErr_None);
+									OnLogon(enuErrorCode.enuSuccess);
 									OnConnect();
 									Connected = true;
 								}
@@ -1242,31 +1245,31 @@ namespace OmniDataRT
 							case NanexxTypes.subMsgAdmin.NEXX_NXX_ACCOUNTEXPIRED:
 								StreamServerConnectFailed = true;
 								SetStatusMessage("Stream server: Your account has expired!");
-								SetLastError(enuServerType.enuStream, enuErrorCode.enuErr_NetworkAuthorizationFail);
-								OnLogon(enuErrorCode.enuErr_NetworkAuthorizationFail);
+								SetLastError(enuServerType.enuStream, enuErrorCode.enuErrorAccessDenied);
+								OnLogon(enuErrorCode.enuErrorAccessDenied);
 								NonRecoverableError = true;
 								TerminateAsynch();
 								break;
 							case NanexxTypes.subMsgAdmin.NEXX_NXX_BADLOGIN:
 								StreamServerConnectFailed = true;
 								SetStatusMessage("Stream server: Invalid password.");
-								SetLastError(enuServerType.enuStream, enuErrorCode.enuErr_NetworkInvalidPassword);
-								OnLogon(enuErrorCode.enuErr_NetworkInvalidPassword);
+								SetLastError(enuServerType.enuStream, enuErrorCode.enuErrorWrongPassword);
+								OnLogon(enuErrorCode.enuErrorWrongPassword);
 								NonRecoverableError = true;
 								TerminateAsynch();
 								break;
 							case NanexxTypes.subMsgAdmin.NEXX_NXX_BADUSER:
 								StreamServerConnectFailed = true;
 								SetStatusMessage("Stream server: Invalid user.");
-								SetLastError(enuServerType.enuStream, enuErrorCode.enuErr_NetworkInvalidUser);
-								OnLogon(enuErrorCode.enuErr_NetworkInvalidUser);
+								SetLastError(enuServerType.enuStream, enuErrorCode.enuErrorWrongUserName);
+								OnLogon(enuErrorCode.enuErrorWrongUserName);
 								NonRecoverableError = true;
 								TerminateAsynch();
 								break;
 							case NanexxTypes.subMsgAdmin.NEXX_NXX_DUPUSERNOTALLOWED:
 								StreamServerConnectFailed = true;
 								SetStatusMessage("Stream server: You haved logged in from another location. Connection terminated.");
-								OnDisconnect(enuErrorCode.enuErr_NetworkDisconnectByUserConflict);
+								OnDisconnect(enuErrorCode.enuErrorAlreadyConnected);
 								NonRecoverableError = true;
 								TerminateAsynch();
 								break;
@@ -1274,8 +1277,8 @@ namespace OmniDataRT
 								StreamServerConnectFailed = true;
 								RTUtils.Log("Stream server: Your are not authorized to use this account with this product.");
 								OnStatusMessage("Your are not authorized to use this account with this product.");
-								SetLastError(enuServerType.enuStream, enuErrorCode.enuErr_UnauthorizedFeed);
-								OnLogon(enuErrorCode.enuErr_UnauthorizedFeed);
+								SetLastError(enuServerType.enuStream, enuErrorCode.enuErrorBadProductId);
+								OnLogon(enuErrorCode.enuErrorBadProductId);
 								NonRecoverableError = true;
 								TerminateAsynch();
 								break;
@@ -1389,7 +1392,7 @@ namespace OmniDataRT
 								if (StreamServerConnected && !Connected)
 								{
 									HandleConnect();
-									OnLogon(enuErrorCode.enuErr_None);
+									OnLogon(enuErrorCode.enuSuccess);
 									OnConnect();
 									Connected = true;
 								}
@@ -1427,31 +1430,31 @@ namespace OmniDataRT
 							case NanexxTypes.subMsgAdmin.NEXX_NXX_ACCOUNTEXPIRED:
 								HistoryServerConnectFailed = true;
 								SetStatusMessage("History server: Your account has expired!");
-								SetLastError(enuServerType.enuHistory, enuErrorCode.enuErr_NetworkAuthorizationFail);
-								OnLogon(enuErrorCode.enuErr_NetworkAuthorizationFail);
+								SetLastError(enuServerType.enuHistory, enuErrorCode.enuErrorAccessDenied);
+								OnLogon(enuErrorCode.enuErrorAccessDenied);
 								NonRecoverableError = true;
 								TerminateAsynch();
 								break;
 							case NanexxTypes.subMsgAdmin.NEXX_NXX_BADLOGIN:
 								HistoryServerConnectFailed = true;
 								SetStatusMessage("History server: Invalid password.");
-								SetLastError(enuServerType.enuHistory, enuErrorCode.enuErr_NetworkInvalidPassword);
-								OnLogon(enuErrorCode.enuErr_NetworkInvalidPassword);
+								SetLastError(enuServerType.enuHistory, enuErrorCode.enuErrorWrongPassword);
+								OnLogon(enuErrorCode.enuErrorWrongPassword);
 								NonRecoverableError = true;
 								TerminateAsynch();
 								break;
 							case NanexxTypes.subMsgAdmin.NEXX_NXX_BADUSER:
 								HistoryServerConnectFailed = true;
 								SetStatusMessage("History server: Invalid user.");
-								SetLastError(enuServerType.enuHistory, enuErrorCode.enuErr_NetworkInvalidUser);
-								OnLogon(enuErrorCode.enuErr_NetworkInvalidUser);
+								SetLastError(enuServerType.enuHistory, enuErrorCode.enuErrorWrongUserName);
+								OnLogon(enuErrorCode.enuErrorWrongUserName);
 								NonRecoverableError = true;
 								TerminateAsynch();
 								break;
 							case NanexxTypes.subMsgAdmin.NEXX_NXX_DUPUSERNOTALLOWED:
 								HistoryServerConnectFailed = true;
 								SetStatusMessage("History server: You have logged in from another location. Connection terminated.");
-								OnDisconnect(enuErrorCode.enuErr_NetworkDisconnectByUserConflict);
+								OnDisconnect(enuErrorCode.enuErrorAlreadyConnected);
 								NonRecoverableError = true;
 								TerminateAsynch();
 								break;
@@ -1459,8 +1462,8 @@ namespace OmniDataRT
 								HistoryServerConnectFailed = true;
 								RTUtils.Log("History server: Your are not authorized to use this account with this product.");
 								OnStatusMessage("Your are not authorized to use this account with this product.");
-								SetLastError(enuServerType.enuHistory, enuErrorCode.enuErr_UnauthorizedFeed);
-								OnLogon(enuErrorCode.enuErr_UnauthorizedFeed);
+								SetLastError(enuServerType.enuHistory, enuErrorCode.enuErrorBadProductId);
+								OnLogon(enuErrorCode.enuErrorBadProductId);
 								NonRecoverableError = true;
 								TerminateAsynch();
 								break;
@@ -2113,21 +2116,21 @@ namespace OmniDataRT
 				if (!(nVolume == 0 && sSymbol[0] != '$') || sSymbol[0] != '/')
 				{
 					//For futures, no volume means no trade.
-					oFields[nIndex] = enuField.enuFld_EXTRADETIME;
+					oFields[nIndex] = enuField.enuFieldTradeTime;
 					oData[nIndex] = tradeTime;
 					nIndex++;
-					oFields[nIndex] = enuField.enuFld_LAST;
+					oFields[nIndex] = enuField.enuFieldLast;
 					oData[nIndex] = dPrice;
 					serverSymbol.LastPrice = dPrice; //required for BID_INDICATOR
 					nIndex++;
 					if (bGenSetClose && !bChangeOHLC)
 					{
-						oFields[nIndex] = enuField.enuFld_CLOSE;
+						oFields[nIndex] = enuField.enuFieldClose;
 						oData[nIndex] = dPrice;
 						serverSymbol.ClosePrice = dPrice;
 						nIndex++;
 					}
-					oFields[nIndex] = enuField.enuFld_VOLUME;
+					oFields[nIndex] = enuField.enuFieldTradeSize;
 					oData[nIndex] = nVolume;
 					nIndex++;
 				}
@@ -2137,10 +2140,10 @@ namespace OmniDataRT
 						sSymbol, tradeTime, dPrice);
 
 				}
-				oFields[nIndex] = enuField.enuFld_NETCHANGE;
+				oFields[nIndex] = enuField.enuFieldNet;
 				oData[nIndex] = tTrade.Netchange;
 				nIndex++;
-				oFields[nIndex] = enuField.enuFld_PCTCHANGE;
+				oFields[nIndex] = enuField.enuFieldNetPct;
 				// The percent change comes from the implied previous price. For example, last 102
 				// with net 2 gives previous 100, so round(0.02, 4) × 100 = 2.0. A previous price
 				// of 0 gives 0.
@@ -2154,7 +2157,7 @@ namespace OmniDataRT
 				// figure is not shown before the daily stats arrive.
 				if (serverSymbol.OpenPriceSet)
 				{
-					oFields[nIndex] = enuField.enuFld_VOLUME_TODAY;
+					oFields[nIndex] = enuField.enuFieldVolume;
 					oData[nIndex] = (float)tTrade.TotalVolume;
 					nIndex++;
 				}
@@ -2164,22 +2167,22 @@ namespace OmniDataRT
 			{
 				modUtilityMain.goRTTracing.TraceVerbose("{0}: ProcessTrade - Setting daily OHLC at {1}:  O={2}, H={3}, L={4}, C={5}",
 					sSymbol, tradeTime, serverSymbol.OpenPrice, serverSymbol.HighPrice, serverSymbol.LowPrice, serverSymbol.ClosePrice);
-				oFields[nIndex] = enuField.enuFld_OPEN;
+				oFields[nIndex] = enuField.enuFieldOpen;
 				oData[nIndex] = serverSymbol.OpenPrice;
 				nIndex++;
-				oFields[nIndex] = enuField.enuFld_HIGH;
+				oFields[nIndex] = enuField.enuFieldHigh;
 				oData[nIndex] = serverSymbol.HighPrice;
 				nIndex++;
-				oFields[nIndex] = enuField.enuFld_LOW;
+				oFields[nIndex] = enuField.enuFieldLow;
 				oData[nIndex] = serverSymbol.LowPrice;
 				nIndex++;
-				oFields[nIndex] = enuField.enuFld_CLOSE;
+				oFields[nIndex] = enuField.enuFieldClose;
 				oData[nIndex] = serverSymbol.ClosePrice;
 				nIndex++;
 			}
 			if (bGenChangePrevClose)
 			{
-				oFields[nIndex] =enuField.enuFld_PREVIOUS_CLOSE;
+				oFields[nIndex] =enuField.enuFieldPrevClose;
 				oData[nIndex] = serverSymbol.PrevPrice;
 				nIndex++;
 			}
@@ -2233,11 +2236,11 @@ namespace OmniDataRT
 			// of the 8 slots.
 			if (nFlags == NanexxTypes.qteQuoteFlags.NEXX_SSQUOTE_ASKSIDEONLY || nFlags == NanexxTypes.qteQuoteFlags.NEXX_SSQUOTE_BOTHSIDES)
 			{
-				oFields[0] = enuField.enuFld_ASK;
+				oFields[0] = enuField.enuFieldAsk;
 				oData[0] = dAskPrice;
-				oFields[1] = enuField.enuFld_ASK_SIZE;
+				oFields[1] = enuField.enuFieldAskSize;
 				oData[1] = nAskSize;
-				oFields[2] = enuField.enuFld_EXTRAQUOTETIME;
+				oFields[2] = enuField.enuFieldAskTime;
 				oData[2] = quoteDateTime;
 				nIndex = 3;
 			}
@@ -2245,17 +2248,17 @@ namespace OmniDataRT
 
 			if (nFlags == NanexxTypes.qteQuoteFlags.NEXX_SSQUOTE_BIDSIDEONLY || nFlags == NanexxTypes.qteQuoteFlags.NEXX_SSQUOTE_BOTHSIDES)
 			{
-				oFields[nIndex] = enuField.enuFld_BID;
+				oFields[nIndex] = enuField.enuFieldBid;
 				oData[nIndex] = dBidPrice;
 				nIndex++;
-				oFields[nIndex] = enuField.enuFld_BID_SIZE;
+				oFields[nIndex] = enuField.enuFieldBidSize;
 				oData[nIndex] = nBidSize;
 				nIndex++;
-				oFields[nIndex] = enuField.enuFld_EXTRABIDTIME;
+				oFields[nIndex] = enuField.enuFieldBidTime;
 				oData[nIndex] = quoteDateTime;
 				nIndex++;
 				serverSymbol.CalcBidIndicator(dBidPrice);
-				oFields[nIndex] = enuField.enuFld_BID_INDICATOR;
+				oFields[nIndex] = enuField.enuFieldBidIndicator;
 				oData[nIndex] = serverSymbol.BidIndicator;
 				nIndex++;
 				// Symbols starting with '@' (gains and declines) have no trades. Their bid is
@@ -2361,17 +2364,17 @@ namespace OmniDataRT
 					}
 					else
 					{
-						oFields[0] = enuField.enuFld_OPEN;
+						oFields[0] = enuField.enuFieldOpen;
 						oData[0] = barDataRecords[nCurDay].Open;
-						oFields[1] = enuField.enuFld_HIGH;
+						oFields[1] = enuField.enuFieldHigh;
 						oData[1] = barDataRecords[nCurDay].High;
-						oFields[2] = enuField.enuFld_LOW;
+						oFields[2] = enuField.enuFieldLow;
 						oData[2] = barDataRecords[nCurDay].Low;
-						oFields[3] = enuField.enuFld_LAST;
+						oFields[3] = enuField.enuFieldLast;
 						oData[3] = barDataRecords[nCurDay].Close;
-						oFields[4] = enuField.enuFld_CLOSE;
+						oFields[4] = enuField.enuFieldClose;
 						oData[4] = barDataRecords[nCurDay].Close;
-						oFields[5] = enuField.enuFld_VOLUME_TODAY;
+						oFields[5] = enuField.enuFieldVolume;
 						oData[5] = barDataRecords[nCurDay].Volume;
 					}
 					if (bOutOfRange)
@@ -2386,14 +2389,14 @@ namespace OmniDataRT
 						nIndex = 6;
 					}
 					//sending this last, because an error may produce invalid stats.
-					oFields[nIndex] = enuField.enuFld_PREVIOUS_CLOSE;
+					oFields[nIndex] = enuField.enuFieldPrevClose;
 					oData[nIndex] = dPrevClose;
 					nIndex++;
 
-					oFields[nIndex] = enuField.enuFld_LOW_52WEEK;
+					oFields[nIndex] = enuField.enuField52WeekLow;
 					oData[nIndex] = barData.CompInfo.Low52;
 					nIndex++;
-					oFields[nIndex] = enuField.enuFld_HIGH_52WEEK;
+					oFields[nIndex] = enuField.enuField52WeekHigh;
 					oData[nIndex] = barData.CompInfo.High52;
 					nIndex++;
 					if (request.Symbol.ServerSymbol == null)
@@ -2410,7 +2413,7 @@ namespace OmniDataRT
 						request.Symbol.ServerSymbol.LowPrice = (double)oData[2];
 						request.Symbol.ServerSymbol.LastPrice = (double)oData[3];
 						request.Symbol.ServerSymbol.ClosePrice = (double)oData[3];
-						if (request.Symbol.Type == enuSymbolType.enuIndex)
+						if (request.Symbol.Type == enuSymbolType.enuSymbolTypeIndex)
 							request.Symbol.ServerSymbol.Volume = 0;
 						else
 							request.Symbol.ServerSymbol.Volume = (uint)(long)oData[5];
@@ -2421,10 +2424,10 @@ namespace OmniDataRT
 							request.Symbol.ServerSymbol.HighPrice, request.Symbol.ServerSymbol.LowPrice, request.Symbol.ServerSymbol.LastPrice, 
 							request.Symbol.ServerSymbol.ClosePrice, request.Symbol.ServerSymbol.PrevPrice, request.Symbol.ServerSymbol.Volume);
 						//Depends on PrevClose and LastTrade (close).
-						oFields[nIndex] = enuField.enuFld_NETCHANGE;
+						oFields[nIndex] = enuField.enuFieldNet;
 						oData[nIndex] = request.Symbol.ServerSymbol.Net;
 						nIndex++;
-						oFields[nIndex] = enuField.enuFld_PCTCHANGE;
+						oFields[nIndex] = enuField.enuFieldNetPct;
 						oData[nIndex] = request.Symbol.ServerSymbol.NetPct;
 						nIndex++;
 					}
@@ -2468,8 +2471,8 @@ namespace OmniDataRT
 							(int)barDataRecords[n].Date.Day, (int)barDataRecords[n].Hour, (int)barDataRecords[n].Min, 0);
 						// Intraday bars and index bars of a day or longer are converted to local
 						// time. Daily bars of other symbols keep their date as sent.
-						if (request.Periodicity == enuPeriodicity.enuPeriodicity_Minute || 
-							(request.Symbol.Type == enuSymbolType.enuIndex && request.Periodicity >= enuPeriodicity.enuPeriodicity_Day))
+						if (request.Periodicity == enuPeriodicity.enuPeriodMinutes || 
+							(request.Symbol.Type == enuSymbolType.enuSymbolTypeIndex && request.Periodicity >= enuPeriodicity.enuPeriodDaily))
 						{
 							oLocalDate = DateTimeToLocal(oDate);
 						}
@@ -2499,7 +2502,7 @@ namespace OmniDataRT
 						oLoadLows[nNumBars] = (float)barDataRecords[n].Low;
 						oLoadCloses[nNumBars] = (float)barDataRecords[n].Close;
 						//The last weekly bar may have a zero close; use the current close.
-						if (request.Periodicity == enuPeriodicity.enuPeriodicity_Week &&
+						if (request.Periodicity == enuPeriodicity.enuPeriodWeekly &&
 							n == barData.Header.NumBars - 1 && oLoadCloses[nNumBars] == 0)
 						{
 							if (request.Symbol.ServerSymbol != null && 
@@ -2507,8 +2510,8 @@ namespace OmniDataRT
 								oLoadCloses[nNumBars] = (float)request.Symbol.ServerSymbol.ClosePrice;
 						}
 						// Indexes report no volume for daily or longer bars.
-						if (request.Symbol.Type == enuSymbolType.enuIndex &&
-							request.Periodicity != enuPeriodicity.enuPeriodicity_Minute && request.Periodicity != 0)
+						if (request.Symbol.Type == enuSymbolType.enuSymbolTypeIndex &&
+							request.Periodicity != enuPeriodicity.enuPeriodMinutes && request.Periodicity != 0)
 						{
 							oLoadVolumes[nNumBars] = 0;
 						}
@@ -2517,14 +2520,14 @@ namespace OmniDataRT
 							oLoadVolumes[nNumBars] = barDataRecords[n].Volume;
 						}
 						//Futures bars with only a close get the close as open, high and low.
-						if (request.Periodicity != enuPeriodicity.enuPeriodicity_Minute && barData.Header.Symbol.StartsWith("/") && 
+						if (request.Periodicity != enuPeriodicity.enuPeriodMinutes && barData.Header.Symbol.StartsWith("/") && 
 							oLoadOpens[nNumBars] == 0 && oLoadHighs[nNumBars] == 0 && oLoadLows[nNumBars] == 0)
 							oLoadLows[nNumBars] = oLoadHighs[nNumBars] = oLoadOpens[nNumBars] = oLoadCloses[nNumBars];
 						nNumBars++;
 					}
 					// The server may send weekly bars newest first. With WeeklyDataDesc they are
 					// reversed to oldest first before AddBars.
-					if (nNumBars > 0 && request.Periodicity == enuPeriodicity.enuPeriodicity_Week && mHistorySettings.WeeklyDataDesc)
+					if (nNumBars > 0 && request.Periodicity == enuPeriodicity.enuPeriodWeekly && mHistorySettings.WeeklyDataDesc)
 					{
 						Array.Reverse(oLoadDates, 0, nNumBars);
 						Array.Reverse(oLoadOpens, 0, nNumBars);
@@ -2543,11 +2546,11 @@ namespace OmniDataRT
 					if (bMoreData)
 					{
 						DateTime dt;
-						if (request.Symbol.Type == enuSymbolType.enuIndex && request.Periodicity >= enuPeriodicity.enuPeriodicity_Day)
+						if (request.Symbol.Type == enuSymbolType.enuSymbolTypeIndex && request.Periodicity >= enuPeriodicity.enuPeriodDaily)
 							dt = adLocalDates[0].AddMinutes(-30.0).AddHours(1);
 						else
 						{
-							if (request.Periodicity == enuPeriodicity.enuPeriodicity_Minute)
+							if (request.Periodicity == enuPeriodicity.enuPeriodMinutes)
 								dt = adLocalDates[0].AddMinutes(-request.DownloadCompression).AddHours(1);
 							else
 								dt = adLocalDates[0];
@@ -2764,13 +2767,13 @@ namespace OmniDataRT
 		{
 			switch (nPeriod)
 			{
-				case enuPeriodicity.enuPeriodicity_Day:
+				case enuPeriodicity.enuPeriodDaily:
 					return "D";
-				case enuPeriodicity.enuPeriodicity_Week:
+				case enuPeriodicity.enuPeriodWeekly:
 					return "W";
-				case enuPeriodicity.enuPeriodicity_Month:
+				case enuPeriodicity.enuPeriodMonthly:
 					return "M";
-				case enuPeriodicity.enuPeriodicity_Minute:
+				case enuPeriodicity.enuPeriodMinutes:
 					return nCompression.ToString();
 				default:
 					throw new System.ApplicationException(string.Format(
@@ -2787,19 +2790,19 @@ namespace OmniDataRT
 			switch (sNanexxTimeframe)
 			{
 				case "D":
-					nPeriod = enuPeriodicity.enuPeriodicity_Day;
+					nPeriod = enuPeriodicity.enuPeriodDaily;
 					nCompression = 1;
 					break;
 				case "W":
-					nPeriod = enuPeriodicity.enuPeriodicity_Week;
+					nPeriod = enuPeriodicity.enuPeriodWeekly;
 					nCompression = 1;
 					break;
 				case "M":
-					nPeriod = enuPeriodicity.enuPeriodicity_Month;
+					nPeriod = enuPeriodicity.enuPeriodMonthly;
 					nCompression = 1;
 					break;
 				default:
-					nPeriod = enuPeriodicity.enuPeriodicity_Minute;
+					nPeriod = enuPeriodicity.enuPeriodMinutes;
 					nCompression = short.Parse(sNanexxTimeframe);
 					break;
 			}
@@ -2858,7 +2861,7 @@ namespace OmniDataRT
 			{
 				return false;
 			}
-			if (ssymbol.Type == enuSymbolType.enuOption && nPeriodicity == enuPeriodicity.enuPeriodicity_Day)
+			if (ssymbol.Type == enuSymbolType.enuSymbolTypeOption && nPeriodicity == enuPeriodicity.enuPeriodDaily)
 			{
 				modOTError.Log("{0} {1}-{2} Queing option data request...",
 					ssymbol.SymbolId, dStartDate, dEndDate);
@@ -2873,7 +2876,7 @@ namespace OmniDataRT
 				ContinuousContract cContract = (ContinuousContract)ssymbol;
 				//Limit the start date to the earliest date with futures data.
 				DateTime startDate = dStartDate;
-				if (nPeriodicity == enuPeriodicity.enuPeriodicity_Minute)
+				if (nPeriodicity == enuPeriodicity.enuPeriodMinutes)
 				{
 					if (startDate < mHistorySettings.EarliestFuturesDateIntraday)
 						startDate = mHistorySettings.EarliestFuturesDateIntraday;
@@ -2884,7 +2887,7 @@ namespace OmniDataRT
 						startDate = mHistorySettings.EarliestFuturesDateDaily;
 				}
 				tpReference = moTradePeriodMgr.GetReference(ssymbol.SymbolId, ssymbol.Country, ssymbol.Exchange,
-					enuPeriodicity.enuPeriodicity_Day, 1, enuNSTimeZone.enuNSTimeZone_Default, null);
+					enuPeriodicity.enuPeriodDaily, 1, enuNSTimeZone.enuTZSystem, null);
 				List<FutureContractInfo> listContracts = RTUtils.GetNecessaryContracts(
 					modFuturesUtils.GetContinuousContractBase(ssymbol.SymbolId),
 					cContract.TradingMonths, cContract.ContractExpirationRule, cContract.ContractRolloverRule, cContract.ContractFirstNoticeRule,
@@ -2897,7 +2900,7 @@ namespace OmniDataRT
 					return false;
 				}
 				cContract.SetRequestInfo(nPeriodicity, nCompression, listContracts, dStartDate, dEndDate);
-				if (!(nPeriodicity == enuPeriodicity.enuPeriodicity_Minute))
+				if (!(nPeriodicity == enuPeriodicity.enuPeriodMinutes))
 				{
 					// Daily or longer history before EarliestFuturesDateDaily + 6 months is asked
 					// of the continuous symbol itself, for the span individual contracts cannot
@@ -2925,7 +2928,7 @@ namespace OmniDataRT
 					DateTime dEndDateForContract = fci.ExpirationDate;
 					// Intraday requests for a contract stop one hour after now, because later bars
 					// cannot exist yet.
-					if (nPeriodicity == enuPeriodicity.enuPeriodicity_Minute && 
+					if (nPeriodicity == enuPeriodicity.enuPeriodMinutes && 
 						dEndDateForContract > DateTime.Now.AddHours(1))
 					{
 						dEndDateForContract = DateTime.Now.AddHours(1);
@@ -2933,9 +2936,9 @@ namespace OmniDataRT
 					// Contracts that expire before the earliest intraday date are skipped for
 					// minute requests. For daily ones, contracts that expire before the earliest
 					// daily date are skipped.
-					if (nPeriodicity != enuPeriodicity.enuPeriodicity_Minute || !(dEndDateForContract < mHistorySettings.EarliestFuturesDateIntraday))
+					if (nPeriodicity != enuPeriodicity.enuPeriodMinutes || !(dEndDateForContract < mHistorySettings.EarliestFuturesDateIntraday))
 					{
-						if (nPeriodicity == enuPeriodicity.enuPeriodicity_Minute || dEndDateForContract >= mHistorySettings.EarliestFuturesDateDaily)
+						if (nPeriodicity == enuPeriodicity.enuPeriodMinutes || dEndDateForContract >= mHistorySettings.EarliestFuturesDateDaily)
 						{
 							sKey = Symbol.MakeKey(fci.Symbol, ssymbol.Country, ssymbol.Exchange, ssymbol.Type);
 							sVendorSymbol_Nanexx = moVendorUtils.VendorSymbol(NANEXX_ID, NANEXX_NAME,
@@ -2955,10 +2958,10 @@ namespace OmniDataRT
 							// only inside their request.
 							mnLastSymbolHandle++;
 							symbol = new FutureContract(mnLastSymbolHandle, sKey, fci.Symbol, sVendorSymbol_Nanexx,
-								ssymbol.Country, ssymbol.Exchange, enuSymbolType.enuFutures,
+								ssymbol.Country, ssymbol.Exchange, enuSymbolType.enuSymbolTypeFuture,
 								fci.Commodity, fci.ExpirationDate);
 							//Minute: start from the previous contract's roll date.
-							if (nPeriodicity == enuPeriodicity.enuPeriodicity_Minute)
+							if (nPeriodicity == enuPeriodicity.enuPeriodMinutes)
 							{
 								if (n > 0)
 								{
@@ -3025,7 +3028,7 @@ namespace OmniDataRT
 				if (dStartDate != DateTime.MinValue)
 				{
 					dServerStart = moServerTimeZone.ConvertDateFrom(dStartDate, moLocalTimeZone, true);
-					if (nPeriodicity != enuPeriodicity.enuPeriodicity_Minute)
+					if (nPeriodicity != enuPeriodicity.enuPeriodMinutes)
 					{
 						dServerStart = dStartDate.Date;
 					}
@@ -3038,7 +3041,7 @@ namespace OmniDataRT
 				if (dEndDate != DateTime.MinValue)
 				{
 					dServerEnd = moServerTimeZone.ConvertDateFrom(dEndDate, moLocalTimeZone, true);
-					if (nPeriodicity != enuPeriodicity.enuPeriodicity_Minute)
+					if (nPeriodicity != enuPeriodicity.enuPeriodMinutes)
 					{
 						dServerEnd = dEndDate.Date;
 					}
@@ -3090,7 +3093,7 @@ namespace OmniDataRT
 			oHeader.Symbol = request.Symbol.VendorSymbolId;
 			// Bit 1 is always set. Bit 2 is added for weekly and longer periods.
 			oHeader.RequestFlags = 1;
-			if (oPeriod >= enuPeriodicity.enuPeriodicity_Week)
+			if (oPeriod >= enuPeriodicity.enuPeriodWeekly)
 			{
 				oHeader.RequestFlags |= 2;
 			}
@@ -3100,11 +3103,11 @@ namespace OmniDataRT
 			// Index history of a day or longer is fetched as 30-minute bars. ProcessBarData then
 			// converts them to local time and pages back 30 minutes at a time.
 			if (!request.UsedForStats &&
-				request.Symbol.Type == enuSymbolType.enuIndex &&
-				oPeriod >= enuPeriodicity.enuPeriodicity_Day)
+				request.Symbol.Type == enuSymbolType.enuSymbolTypeIndex &&
+				oPeriod >= enuPeriodicity.enuPeriodDaily)
 			{
 				//Request 30 minute intraday data instead.
-				oPeriod = enuPeriodicity.enuPeriodicity_Minute;
+				oPeriod = enuPeriodicity.enuPeriodMinutes;
 				nCompression = 30;
 				nDownloadCompression = 30;
 				oHeader.MinutePeriod = TimeFrameToNanexx(oPeriod, (short)nCompression);
@@ -3113,7 +3116,7 @@ namespace OmniDataRT
 			{
 				oHeader.MinutePeriod = TimeFrameToNanexx(oPeriod, nDownloadCompression);
 			}
-			if (oPeriod == enuPeriodicity.enuPeriodicity_Minute)
+			if (oPeriod == enuPeriodicity.enuPeriodMinutes)
 			{
 				if (dForceEndDate != DateTime.MinValue)
 				{
@@ -3215,7 +3218,7 @@ namespace OmniDataRT
 					{
 						dEndDate = request.ServerEndDate;
 					}
-					if (oPeriod == enuPeriodicity.enuPeriodicity_Month)
+					if (oPeriod == enuPeriodicity.enuPeriodMonthly)
 					{
 						// Monthly requests reach one month past the end, but never past now, so
 						// the month in progress is included.
@@ -3332,7 +3335,7 @@ namespace OmniDataRT
 							{
 								// Requests for symbols in the second event priority tier are
 								// limited to 4 in flight. Others are always dispatched.
-								if (modUtilityMain.goEventProcessingManager.GetEventPriority(request.Symbol.ClientId) != enuEventPriority.enuEventPriority_Second
+								if (modUtilityMain.goEventProcessingManager.GetEventPriority(request.Symbol.ClientId) != enuEventPriority.enuPriorityLowest
 									|| nRequestsInProgress < MAX_ACTIVE_DATA_REQUESTS)
 								{
 									mlistDataRequestsLock.AcquireReaderLock();
@@ -3447,9 +3450,9 @@ namespace OmniDataRT
 		/// </summary>
 		private bool RequestData(DataRequest request, DateTime endDate, bool forceFullDay)
 		{
-			if (request.Symbol.Type == enuSymbolType.enuOption)
+			if (request.Symbol.Type == enuSymbolType.enuSymbolTypeOption)
 			{
-				if (!(request.Periodicity == enuPeriodicity.enuPeriodicity_Minute))
+				if (!(request.Periodicity == enuPeriodicity.enuPeriodMinutes))
 					return DownloadOptionsData(request, endDate);
 				else
 					return false;
@@ -3664,17 +3667,17 @@ namespace OmniDataRT
 		/// </summary>
 		private void SetLastError(enuServerType nServerType, enuErrorCode nError)
 		{
-			if (nError == enuErrorCode.enuErr_None) return;
+			if (nError == enuErrorCode.enuSuccess) return;
 			if (nServerType == enuServerType.enuStream)
 			{
-				if (mnStreamLastError == enuErrorCode.enuErr_None)
+				if (mnStreamLastError == enuErrorCode.enuSuccess)
 				{
 					mnStreamLastError = nError;
 				}
 			}
 			else
 			{
-				if (mnHistoryLastError == enuErrorCode.enuErr_None)
+				if (mnHistoryLastError == enuErrorCode.enuSuccess)
 				{
 					mnHistoryLastError = nError;
 				}
@@ -3687,9 +3690,9 @@ namespace OmniDataRT
 		private enuErrorCode GetLastError(enuServerType nServerType)
 		{
 			if (nServerType == enuServerType.enuStream)
-				return mnStreamLastError != enuErrorCode.enuErr_None ? mnStreamLastError : enuErrorCode.enuErr_StreamUnknown;
+				return mnStreamLastError != enuErrorCode.enuSuccess ? mnStreamLastError : enuErrorCode.enuErrorStreamingServerUnknown;
 			else
-				return mnHistoryLastError != enuErrorCode.enuErr_None ? mnHistoryLastError : enuErrorCode.enuErr_HistoryUnknown;
+				return mnHistoryLastError != enuErrorCode.enuSuccess ? mnHistoryLastError : enuErrorCode.enuErrorHistoryServerUnknown;
 		}
 
 		private string AdminSubmessageToString(enuServerType nServerType, string sServerDesc, NanexxTypes.subMsgAdmin nSubMsg, int nSymCount)
@@ -3734,31 +3737,31 @@ namespace OmniDataRT
 			switch (nSubMsg)
 			{
 				case NanexxTypes.subMsgAdmin.NEXX_NXX_DISCONNECT:
-					return nServerType == enuServerType.enuStream ? enuErrorCode.enuErr_StreamServerDisconnect : enuErrorCode.enuErr_HistoryServerDisconnect;
+					return nServerType == enuServerType.enuStream ? enuErrorCode.enuErrorDisconnectedFromStreamingServer : enuErrorCode.enuErrorDisconnectedFromHistoryServer;
 				case NanexxTypes.subMsgAdmin.NEXX_NXX_CONNECTIONERROR:
-					return nServerType == enuServerType.enuStream ? enuErrorCode.enuErr_StreamConnectionError : enuErrorCode.enuErr_HistoryConnectionError;
+					return nServerType == enuServerType.enuStream ? enuErrorCode.enuErrorStreamingServerConnection : enuErrorCode.enuErrorHistoryServerConnection;
 				case NanexxTypes.subMsgAdmin.NEXX_NXX_CRCERROR:
-					return nServerType == enuServerType.enuStream ? enuErrorCode.enuErr_StreamCRCError : enuErrorCode.enuErr_HistoryCRCError;
+					return nServerType == enuServerType.enuStream ? enuErrorCode.enuErrorStreamingServerCRC : enuErrorCode.enuErrorHistoryServerCRC;
 				case NanexxTypes.subMsgAdmin.NEXX_NXX_DROPPACKETERROR:
-					return nServerType == enuServerType.enuStream ? enuErrorCode.enuErr_StreamDropPacketError : enuErrorCode.enuErr_HistoryDropPacketError;
+					return nServerType == enuServerType.enuStream ? enuErrorCode.enuErrorStreamingServerDropPacket : enuErrorCode.enuErrorHistoryServerDropPacket;
 				case NanexxTypes.subMsgAdmin.NEXX_NXX_DATALENERROR:
-					return nServerType == enuServerType.enuStream ? enuErrorCode.enuErr_StreamDataLenError : enuErrorCode.enuErr_HistoryDataLenError;
+					return nServerType == enuServerType.enuStream ? enuErrorCode.enuErrorStreamingServerDataLen : enuErrorCode.enuErrorHistoryServerDataLen;
 				case NanexxTypes.subMsgAdmin.NEXX_NXX_DROPREQUESTOUTERROR:
-					return nServerType == enuServerType.enuStream ? enuErrorCode.enuErr_StreamDropRequestOUTError : enuErrorCode.enuErr_HistoryDropRequestOUTError;
+					return nServerType == enuServerType.enuStream ? enuErrorCode.enuErrorStreamingServerDropRequestOut : enuErrorCode.enuErrorHistoryServerDropRequestOut;
 				case NanexxTypes.subMsgAdmin.NEXX_NXX_DROPREQUESTINERROR:
-					return nServerType == enuServerType.enuStream ? enuErrorCode.enuErr_StreamDropRequestINError : enuErrorCode.enuErr_HistoryDropRequestINError;
+					return nServerType == enuServerType.enuStream ? enuErrorCode.enuErrorStreamingServerDropRequestIn : enuErrorCode.enuErrorHistoryServerDropRequestIn;
 				case NanexxTypes.subMsgAdmin.NEXX_NXX_SLAVERETRYCONNECTION:
-					return nServerType == enuServerType.enuStream ? enuErrorCode.enuErr_StreamSlaveRetryConnection : enuErrorCode.enuErr_HistorySlaveRetryConnection;
+					return nServerType == enuServerType.enuStream ? enuErrorCode.enuErrorStreamingServerSlaveRetryConnection : enuErrorCode.enuErrorHistoryServerSlaveRetryConnection;
 				case NanexxTypes.subMsgAdmin.NEXX_NXX_SERVERFULL:
-					return nServerType == enuServerType.enuStream ? enuErrorCode.enuErr_StreamServerFull : enuErrorCode.enuErr_HistoryServerFull;
+					return nServerType == enuServerType.enuStream ? enuErrorCode.enuErrorStreamingServerServerFull : enuErrorCode.enuErrorHistoryServerServerFull;
 				case NanexxTypes.subMsgAdmin.NEXX_NXX_STACKFULL:
-					return nServerType == enuServerType.enuStream ? enuErrorCode.enuErr_StreamStackFull : enuErrorCode.enuErr_HistoryStackFull;
+					return nServerType == enuServerType.enuStream ? enuErrorCode.enuErrorStreamingServerStackFull : enuErrorCode.enuErrorHistoryServerStackFull;
 				case NanexxTypes.subMsgAdmin.NEXX_NXX_FORMATERROR:
 				case NanexxTypes.subMsgAdmin.NEXX_NXX_INTERESTERROR:
 				case NanexxTypes.subMsgAdmin.NEXX_NXX_SLAVERECONNECT:
 				case NanexxTypes.subMsgAdmin.NEXX_NXX_SLAVEMEMORYFAIL:
 				default:
-					return nServerType == enuServerType.enuStream ? enuErrorCode.enuErr_StreamUnknown : enuErrorCode.enuErr_HistoryUnknown;
+					return nServerType == enuServerType.enuStream ? enuErrorCode.enuErrorStreamingServerUnknown : enuErrorCode.enuErrorHistoryServerUnknown;
 			}
 		}
 
@@ -3879,7 +3882,7 @@ namespace OmniDataRT
 				else
 				{
 					modUtilityMain.goRTTracing.TraceError("{0}: SET INTEREST - timeout({1}).", symbol.SymbolId, rc);
-					OnSymbolError(symbol.ClientId, enuErrorCode.enuErr_SymbolSetIntTimeout);
+					OnSymbolError(symbol.ClientId, enuErrorCode.enuErrorSetServerInsterestTimeout);
 					timeout = true;
 					//Keep the symbol queued so the interest is retried.
 					return false;
@@ -4064,7 +4067,7 @@ namespace OmniDataRT
 							{
 								if (Terminating || Terminated)
 									break;
-								if (modUtilityMain.goEventProcessingManager.GetEventPriority(item.Symbol.ClientId) != enuEventPriority.enuEventPriority_Second)
+								if (modUtilityMain.goEventProcessingManager.GetEventPriority(item.Symbol.ClientId) != enuEventPriority.enuPriorityLowest)
 								{
 									//Symbols with high priority get a unique priority.
 									modUtilityMain.goRTTracing.TraceInfo(item.Symbol.SymbolId + ": SetInterest processed with high priority.");
@@ -4111,9 +4114,9 @@ namespace OmniDataRT
 											// request is queued. Options, or a failed queue, mark
 											// stats done at once so that history for the symbol is
 											// not blocked.
-											if (symbol.Symbol.Type == enuSymbolType.enuOption ||
+											if (symbol.Symbol.Type == enuSymbolType.enuSymbolTypeOption ||
 												!QueueDataRequest(symbol.Symbol.ClientId, DateTime.MinValue, DateTime.MinValue, 3,
-												enuPeriodicity.enuPeriodicity_Day, 1, 1, false, true, false, false))
+												enuPeriodicity.enuPeriodDaily, 1, 1, false, true, false, false))
 											{
 												symbol.Symbol.StatsCompleted = true;
 												symbol.Symbol.StatsPending = false;
@@ -4337,7 +4340,7 @@ namespace OmniDataRT
 							if (!GetRandomServer(colBackupServers, ref sServer))
 							{
 								RTUtils.Log("Stream Server: Can't connect, out of servers to try.");
-								mnStreamLastError = enuErrorCode.enuErr_NetworkServerUnavailable;
+								mnStreamLastError = enuErrorCode.enuErrorServerNotAvailable;
 								OnLogon(GetLastError(enuServerType.enuStream));
 								break;
 							}
@@ -4411,7 +4414,7 @@ namespace OmniDataRT
 								{
 									modUtilityMain.goRTTracing.TraceInfo("OmniData RealTime Stream Server: timeout - " + 
 										"start={0}, now={1} ({2}).", dStartConnect, DateTime.Now, sServer);
-									mnStreamLastError = enuErrorCode.enuErr_NetworkTimeout;
+									mnStreamLastError = enuErrorCode.enuErrorConnectTimeout;
 									StreamServerConnectFailed = true;
 									break;
 								}
@@ -4495,7 +4498,7 @@ namespace OmniDataRT
 					if (!GetRandomServer(colBackupServers, ref sServer))
 					{
 						RTUtils.Log("History Server: Can't connect, out of servers to try.");
-						mnHistoryLastError = enuErrorCode.enuErr_NetworkServerUnavailable;
+						mnHistoryLastError = enuErrorCode.enuErrorServerNotAvailable;
 						OnLogon(GetLastError(enuServerType.enuHistory));
 						return;
 					}
@@ -4551,7 +4554,7 @@ namespace OmniDataRT
 						{
 							modUtilityMain.goRTTracing.TraceInfo("OmniData RealTime History Server: timeout - " + 
 								"start={0}, now={1} ({2}).", dStartConnect, DateTime.Now, sServer);
-							mnHistoryLastError = enuErrorCode.enuErr_NetworkTimeout;
+							mnHistoryLastError = enuErrorCode.enuErrorConnectTimeout;
 							HistoryServerConnectFailed = true;
 							break;
 						}
@@ -4669,19 +4672,19 @@ namespace OmniDataRT
 					switch (oRC)
 					{
 						case NanexxTypes.errorCodeInit.NEXX_SOCKETERROR:
-							SetLastError(enuServerType.enuStream, enuErrorCode.enuErr_DataWinsockError);
-							OnError(enuErrorCode.enuErr_DataWinsockError, "Stream server initialization failed: Winsock error.", "");
-							OnLogon(enuErrorCode.enuErr_DataWinsockError);
+							SetLastError(enuServerType.enuStream, enuErrorCode.enuErrorWinsock);
+							OnError(enuErrorCode.enuErrorWinsock, "Stream server initialization failed: Winsock error.", "");
+							OnLogon(enuErrorCode.enuErrorWinsock);
 							break;
 						case NanexxTypes.errorCodeInit.NEXX_MEMORYERROR:
-							SetLastError(enuServerType.enuStream, enuErrorCode.enuErr_MemoryAllocationFail);
-							OnError(enuErrorCode.enuErr_MemoryAllocationFail, "Stream server initialization failed: Memory error.", "");
-							OnLogon(enuErrorCode.enuErr_MemoryAllocationFail);
+							SetLastError(enuServerType.enuStream, enuErrorCode.enuErrorMemoryAlloc);
+							OnError(enuErrorCode.enuErrorMemoryAlloc, "Stream server initialization failed: Memory error.", "");
+							OnLogon(enuErrorCode.enuErrorMemoryAlloc);
 							break;
 						default:
-							SetLastError(enuServerType.enuStream, enuErrorCode.enuErr_StreamUnknown);
-							OnError(enuErrorCode.enuErr_Fail, "Stream server initialization failed: Unknwon error.", "");
-							OnLogon(enuErrorCode.enuErr_StreamUnknown);
+							SetLastError(enuServerType.enuStream, enuErrorCode.enuErrorStreamingServerUnknown);
+							OnError(enuErrorCode.enuErrorUnknown, "Stream server initialization failed: Unknwon error.", "");
+							OnLogon(enuErrorCode.enuErrorStreamingServerUnknown);
 							break;
 					}
 					return false;
@@ -4690,9 +4693,9 @@ namespace OmniDataRT
 			}
 			catch (Exception e)
 			{
-				SetLastError(enuServerType.enuStream, enuErrorCode.enuErr_StreamUnknown);
-				OnError(enuErrorCode.enuErr_StreamUnknown, "Stream server initialization failed: " + e.Message, "");
-				OnLogon(enuErrorCode.enuErr_StreamUnknown);
+				SetLastError(enuServerType.enuStream, enuErrorCode.enuErrorStreamingServerUnknown);
+				OnError(enuErrorCode.enuErrorStreamingServerUnknown, "Stream server initialization failed: " + e.Message, "");
+				OnLogon(enuErrorCode.enuErrorStreamingServerUnknown);
 				RTUtils.LogException(e, true);
 				return false;
 			}
@@ -4712,19 +4715,19 @@ namespace OmniDataRT
 					switch (oRC)
 					{
 						case NanexxTypes.errorCodeInit.NEXX_SOCKETERROR:
-							SetLastError(enuServerType.enuHistory, enuErrorCode.enuErr_DataWinsockError);
-							OnError(enuErrorCode.enuErr_DataWinsockError, "History server initialization failed: Winsock error.", "");
-							OnLogon(enuErrorCode.enuErr_DataWinsockError);
+							SetLastError(enuServerType.enuHistory, enuErrorCode.enuErrorWinsock);
+							OnError(enuErrorCode.enuErrorWinsock, "History server initialization failed: Winsock error.", "");
+							OnLogon(enuErrorCode.enuErrorWinsock);
 							break;
 						case NanexxTypes.errorCodeInit.NEXX_MEMORYERROR:
-							SetLastError(enuServerType.enuHistory, enuErrorCode.enuErr_MemoryAllocationFail);
-							OnError(enuErrorCode.enuErr_MemoryAllocationFail, "History server initialization failed: Memory error.", "");
-							OnLogon(enuErrorCode.enuErr_MemoryAllocationFail);
+							SetLastError(enuServerType.enuHistory, enuErrorCode.enuErrorMemoryAlloc);
+							OnError(enuErrorCode.enuErrorMemoryAlloc, "History server initialization failed: Memory error.", "");
+							OnLogon(enuErrorCode.enuErrorMemoryAlloc);
 							break;
 						default:
-							SetLastError(enuServerType.enuHistory, enuErrorCode.enuErr_HistoryUnknown);
-							OnError(enuErrorCode.enuErr_HistoryUnknown, "History server initialization failed: Unknwon error.", "");
-							OnLogon(enuErrorCode.enuErr_HistoryUnknown);
+							SetLastError(enuServerType.enuHistory, enuErrorCode.enuErrorHistoryServerUnknown);
+							OnError(enuErrorCode.enuErrorHistoryServerUnknown, "History server initialization failed: Unknwon error.", "");
+							OnLogon(enuErrorCode.enuErrorHistoryServerUnknown);
 							break;
 					}
 					return false;
@@ -4733,9 +4736,9 @@ namespace OmniDataRT
 			}
 			catch (Exception e)
 			{
-				SetLastError(enuServerType.enuHistory, enuErrorCode.enuErr_HistoryUnknown);
-				OnError(enuErrorCode.enuErr_HistoryUnknown, "History server initialization failed: " + e.Message, "");
-				OnLogon(enuErrorCode.enuErr_HistoryUnknown);
+				SetLastError(enuServerType.enuHistory, enuErrorCode.enuErrorHistoryServerUnknown);
+				OnError(enuErrorCode.enuErrorHistoryServerUnknown, "History server initialization failed: " + e.Message, "");
+				OnLogon(enuErrorCode.enuErrorHistoryServerUnknown);
 				RTUtils.LogException(e, true);
 				return false;
 			}
@@ -5463,10 +5466,10 @@ namespace OmniDataRT
 		#region OmniData RT tracing
 		private string msStreamAPIVersion = "N/A";
 		private string msConnectedToStreamServer = "N/A";
-		private enuErrorCode mnStreamLastError = enuErrorCode.enuErr_None;
+		private enuErrorCode mnStreamLastError = enuErrorCode.enuSuccess;
 		private string msHistoryAPIVersion = "N/A";
 		private string msConnectedToHistoryServer = "N/A";
-		private enuErrorCode mnHistoryLastError = enuErrorCode.enuErr_None;
+		private enuErrorCode mnHistoryLastError = enuErrorCode.enuSuccess;
 		#endregion
 
 		/// <summary>
