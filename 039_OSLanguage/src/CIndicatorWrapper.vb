@@ -38,6 +38,15 @@ Public Class CIndicatorWrapper
 #Region " Members "
 
     ''' <summary>
+    ''' The indicator every member forwards to (set once by New).
+    ''' </summary>
+    Private moIndicator As CIndicatorBase
+
+    Public Sub New(ByVal oIndicator As CIndicatorBase)
+        moIndicator = oIndicator
+    End Sub
+
+    ''' <summary>
     ''' When True, every path returns record indexes instead of indicator values, and the wrapped
     ''' indicator's GetEntryFilterData is not called.
     ''' </summary>
@@ -1626,15 +1635,15 @@ Public Class CIndicatorWrapper
                 ' Every zone whose value lies between eLPRatio and eVPRatio is treated as a lower
                 ' pane, so the order of those enum values matters.
                 If _
-                    CInt(oPlot.PlotArea) < CInt(enuPCDChartZone.eLPRatio) OrElse _
-                    CInt(oPlot.PlotArea) > CInt(enuPCDChartZone.eVPRatio) _
+                    CInt(oPlot.PlotArea) < CInt(enuPCDChartZone.enuChartZonePlot1) OrElse _
+                    CInt(oPlot.PlotArea) > CInt(enuPCDChartZone.enuChartZonePlot16) _
                     Then
                     ' if the Price Chart is NOT in a LowerPane or the actual chart is about a lowerpane indicator,
                     ' we just plot exactly what the code gave us.
                     If _
-                        oPlot.PlotArea = enuPCDChartZone.eChart OrElse _
-                        IndicatorType = enuIndicatorType.eMainUp OrElse _
-                        IndicatorType = enuIndicatorType.eMainDown _
+                        oPlot.PlotArea = enuPCDChartZone.enuChartZonePricePlot OrElse _
+                        IndicatorType = enuIndicatorType.enuIndicatorTypePriceBased OrElse _
+                        IndicatorType = enuIndicatorType.enuIndicatorTypePriceEnvelope _
                         Then
                         ' Drawn in price units over bars 0 to NumRec - 1, so the arrays must hold
                         ' at least NumRec values.
@@ -1820,7 +1829,7 @@ Public Class CIndicatorWrapper
                 Else
 
                     ' Else get the upper and lower periodicities specified by the user
-                    If Not goIDataServer.GetUpperLowerTimeframe(oDP.Periodicity, oDP.Compression, moIndicator.Timeframe, nUpperPeriodicity, nUpperCompression, nBasePeriodicity, nBaseCompression) Then
+                    If Not goIDataServer.GetUpperLowerTimeframe(oDP.Periodicity, oDP.Compression, moIndicator.Timeframe, nUpperPeriodicity, nUpperCompression, nBasePeriodicity, nBaseCompression, Nothing, False) Then
                         Return False
                     End If
 
@@ -1829,13 +1838,13 @@ Public Class CIndicatorWrapper
                 Dim bIsPeriodicityUpper, bIsPeriodicityLower As Boolean
                 ' ParseTimeframe returns eIntraday as the upper level for the H prefix, and an
                 ' eIntraday upper level marks a calculated timeframe.
-                Dim bIsCalculatedTimeFrame As Boolean = (nUpperPeriodicity = enuPeriodicity.eIntraday)
+                Dim bIsCalculatedTimeFrame As Boolean = (nUpperPeriodicity = enuPeriodicity.enuPeriodMinutes)
 
                 ' For a calculated timeframe the direction is judged on the base level, because
                 ' the upper level is only eIntraday. These tests treat a larger enuPeriodicity
                 ' value as a longer bar, so the enum's order is relied on; within the same
                 ' periodicity the compression decides.
-                If nUpperPeriodicity = enuPeriodicity.eIntraday Then
+                If nUpperPeriodicity = enuPeriodicity.enuPeriodMinutes Then
                     bIsPeriodicityUpper = (nBasePeriodicity > oDP.Periodicity OrElse nBasePeriodicity = oDP.Periodicity AndAlso nBaseCompression > oDP.Compression)
                     bIsPeriodicityLower = (nBasePeriodicity < oDP.Periodicity OrElse nBasePeriodicity = oDP.Periodicity AndAlso nBaseCompression < oDP.Compression)
                 Else
@@ -1848,12 +1857,12 @@ Public Class CIndicatorWrapper
                 ' GetEntryFilterDataCalculatedTimeFrame. A setting equal to oDP's level falls
                 ' through to the direct calculation at the end.
                 If bIsPeriodicityUpper Then
-                    If moIndicator.TimeframeMethod = enuHigherTimeframesMethod.eDynamic Then
+                    If moIndicator.TimeframeMethod = enuHigherTimeframesMethod.enuUseCurrentBar Then
                         Return GetEntryFilterDataDynamic(oDP, oIndicators, nUpperPeriodicity, nUpperCompression, nBasePeriodicity, nBaseCompression, afLongIndicator, afShortIndicator, bSeperateArrays)
                     Else
                         ' Every method other than eDynamic uses the previous-bar mapping. eNative
                         ' also moves the upper dates back to previous trade dates.
-                        Return GetEntryFilterDataPreviousBar(oDP, oIndicators, nUpperPeriodicity, nUpperCompression, nBasePeriodicity, nBaseCompression, moIndicator.TimeframeMethod = enuHigherTimeframesMethod.eNative, afLongIndicator, afShortIndicator, bSeperateArrays)
+                        Return GetEntryFilterDataPreviousBar(oDP, oIndicators, nUpperPeriodicity, nUpperCompression, nBasePeriodicity, nBaseCompression, moIndicator.TimeframeMethod = enuHigherTimeframesMethod.enuUsePreviousBarNative, afLongIndicator, afShortIndicator, bSeperateArrays)
                     End If
                 ElseIf bIsPeriodicityLower Then
                     Return GetEntryFilterDataLowerTimeframe(oDP, oIndicators, nUpperPeriodicity, nUpperCompression, nBasePeriodicity, nBaseCompression, afLongIndicator, afShortIndicator, bSeperateArrays)
@@ -1990,7 +1999,7 @@ Public Class CIndicatorWrapper
             ' from offset 0 with the upper base settings. It then moves each child date back to
             ' the previous trade date given by the chart's TradePeriodPC, before the dates are
             ' matched to chart bars.
-            dpUpper = DirectCast(DirectCast(DirectCast(oDP, COTDPBase).GetDP(enuDPConfirmation.None, nUpperPeriodicity, nUpperCompression), EldeLin.COTDPBase).CreateChildDP(nUpperPeriodicity, nUpperCompression, nUpperBasePeriodicity, nUpperBaseCompression, 0, True), COTDPBase)
+            dpUpper = DirectCast(DirectCast(DirectCast(oDP, COTDPBase).GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, nUpperPeriodicity, nUpperCompression), EldeLin.COTDPBase).CreateChildDP(nUpperPeriodicity, nUpperCompression, nUpperBasePeriodicity, nUpperBaseCompression, 0, True), COTDPBase)
             For nNumRecLoop As Integer = 0 To dpUpper.NumRec - 1
                 dpUpper.SetDate(nNumRecLoop, DirectCast(oDP, COTDPBase).TradePeriodPC.PrevTradeDate(dpUpper.Date(nNumRecLoop)))
             Next
@@ -1998,7 +2007,7 @@ Public Class CIndicatorWrapper
             ' Non-native path. The aligned data period uses the upper base periodicity and
             ' compression for both levels; nUpperPeriodicity and nUpperCompression are not used
             ' here.
-            dpUpper = DirectCast(DirectCast(oDP, COTDPBase).CreateAlignedDP(nUpperBasePeriodicity, nUpperBaseCompression, nUpperBasePeriodicity, nUpperBaseCompression, enuHigherTimeframesMethod.eAlign), COTDPBase)
+            dpUpper = DirectCast(DirectCast(oDP, COTDPBase).CreateAlignedDP(nUpperBasePeriodicity, nUpperBaseCompression, nUpperBasePeriodicity, nUpperBaseCompression, enuHigherTimeframesMethod.enuAlign), COTDPBase)
         End If
 
         ' With mbGetBarNum set, the wrapped indicator is not run. The mapping below then writes
@@ -2089,7 +2098,7 @@ Public Class CIndicatorWrapper
     Private Function GetEntryFilterDataPreviousBar_V1(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal nUpperPeriodicity As EldeLin.enuPeriodicity, ByVal nUpperCompression As Short, ByVal nUpperBasePeriodicity As EldeLin.enuPeriodicity, ByVal nUpperBaseCompression As Short, ByRef afLongIndicator() As Single, ByRef afShortIndicator() As Single, ByRef bSeperateArrays As Boolean) As Boolean
 
         Dim oBaseDP As EldeLin.COTDPBase = DirectCast(oDP, EldeLin.COTDPBase)
-        Dim oUpperDP As EldeLin.CNSDPBase = DirectCast(oDP, EldeLin.COTDPBase).CreateAlignedDP(nUpperBasePeriodicity, nUpperBaseCompression, nUpperBasePeriodicity, nUpperBaseCompression, EldeLin.enuHigherTimeframesMethod.eAlign)
+        Dim oUpperDP As EldeLin.CNSDPBase = DirectCast(oDP, EldeLin.COTDPBase).CreateAlignedDP(nUpperBasePeriodicity, nUpperBaseCompression, nUpperBasePeriodicity, nUpperBaseCompression, EldeLin.enuHigherTimeframesMethod.enuAlign)
 
         If Not mbGetBarNum AndAlso Not moIndicator.GetEntryFilterData(oUpperDP, oIndicators, afLongIndicator, afShortIndicator, bSeperateArrays) Then Return False
 
@@ -2148,7 +2157,7 @@ Public Class CIndicatorWrapper
     Private Function GetEntryFilterDataLowerTimeframe(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal nLowerPeriodicity As EldeLin.enuPeriodicity, ByVal nLowerCompression As Short, ByVal nLowerBasePeriodicity As EldeLin.enuPeriodicity, ByVal nLowerBaseCompression As Short, ByRef afLongIndicator() As Single, ByRef afShortIndicator() As Single, ByRef bSeperateArrays As Boolean) As Boolean
 
         Dim dpBase As COTDPBase = DirectCast(oDP, COTDPBase)
-        Dim dpLower As CNSDPBase = oDP.GetDP(enuDPConfirmation.None, nLowerPeriodicity, nLowerCompression)
+        Dim dpLower As CNSDPBase = oDP.GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, nLowerPeriodicity, nLowerCompression)
 
         ' Missing or empty lower data fails before the indicator runs.
         If dpLower Is Nothing OrElse dpLower.NumRec = 0 Then
@@ -2220,7 +2229,7 @@ Public Class CIndicatorWrapper
         If oDP.Periodicity <> nCalcBasePeriodicity OrElse oDP.Compression <> nCalcBaseCompression Then
             ' oDP is ByVal here, so replacing it stays local; dpBase still holds the chart's data
             ' period for the mapping.
-            oDP = oDP.GetDP(enuDPConfirmation.None, nCalcBasePeriodicity, nCalcCompression)
+            oDP = oDP.GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, nCalcBasePeriodicity, nCalcCompression)
             If oDP Is Nothing Then Return False
         End If
 
@@ -2294,7 +2303,7 @@ Public Class CIndicatorWrapper
 
         sTimeframe = sTimeframe.ToUpper
         If sTimeframe.StartsWith("H") Then
-            nPeriodicity = enuPeriodicity.eIntraday
+            nPeriodicity = enuPeriodicity.enuPeriodMinutes
             nCompression = 1
             sTimeframe = sTimeframe.Substring(1)
         Else
@@ -2340,29 +2349,29 @@ Public Class CIndicatorWrapper
         Select Case sPeriodicity
             Case "M"
                 If nPeriodicity = -100 Then
-                    nPeriodicity = enuPeriodicity.eMonthly
+                    nPeriodicity = enuPeriodicity.enuPeriodMonthly
                 End If
-                nBasePeriodicity = enuPeriodicity.eMonthly
+                nBasePeriodicity = enuPeriodicity.enuPeriodMonthly
             Case "D"
                 If nPeriodicity = -100 Then
-                    nPeriodicity = enuPeriodicity.eDaily
+                    nPeriodicity = enuPeriodicity.enuPeriodDaily
                 End If
-                nBasePeriodicity = enuPeriodicity.eDaily
+                nBasePeriodicity = enuPeriodicity.enuPeriodDaily
             Case "W"
                 If nPeriodicity = -100 Then
-                    nPeriodicity = enuPeriodicity.eWeekly
+                    nPeriodicity = enuPeriodicity.enuPeriodWeekly
                 End If
-                nBasePeriodicity = enuPeriodicity.eWeekly
+                nBasePeriodicity = enuPeriodicity.enuPeriodWeekly
             Case "Q"
                 If nPeriodicity = -100 Then
-                    nPeriodicity = enuPeriodicity.eQuarterly
+                    nPeriodicity = enuPeriodicity.enuPeriodQuarterly
                 End If
-                nBasePeriodicity = enuPeriodicity.eQuarterly
+                nBasePeriodicity = enuPeriodicity.enuPeriodQuarterly
             Case "Y"
                 If nPeriodicity = -100 Then
-                    nPeriodicity = enuPeriodicity.eYearly
+                    nPeriodicity = enuPeriodicity.enuPeriodYearly
                 End If
-                nBasePeriodicity = enuPeriodicity.eYearly
+                nBasePeriodicity = enuPeriodicity.enuPeriodYearly
             Case Else
                 Return False
         End Select

@@ -36,13 +36,13 @@ Public Class Signal
     'Exit Signals
     <COTLanguageFunctions()> _
     <CProperty("LongSignal", "", "Signals", "", "", "", CProperty.enuLongsShorts.Longs, "", Enums.ExcludedUserType.VBALight Or Enums.ExcludedUserType.PowerUser)> _
-    Public Const LongSignal As enuSignals = enuSignals.LongSignal
+    Public Const LongSignal As enuSignals = enuSignals.enuSignalsLong
     <COTLanguageFunctions()> _
     <CProperty("ShortSignal", "", "Signals", "", "", "", CProperty.enuLongsShorts.Longs, "", Enums.ExcludedUserType.VBALight Or Enums.ExcludedUserType.PowerUser)> _
-    Public Const ShortSignal As enuSignals = enuSignals.ShortSignal
+    Public Const ShortSignal As enuSignals = enuSignals.enuSignalsShort
     <COTLanguageFunctions()> _
     <CProperty("ExitSignal", "", "Signals", "", "", "", CProperty.enuLongsShorts.Longs, "", Enums.ExcludedUserType.VBALight Or Enums.ExcludedUserType.PowerUser)> _
-    Public Const ExitSignal As enuSignals = enuSignals.ExitSignal
+    Public Const ExitSignal As enuSignals = enuSignals.enuSignalsExit
 
     ''' ************************************************************************************************
     ''' TypeAdvisor
@@ -129,7 +129,7 @@ Public Class Signal
         ' ignore writes while an array is Nothing.
         tSignalData.tExitLevel = Nothing
         tSignalData.nExitRecord = -1
-        If nType = enumVBAScriptType.Exit Then
+        If nType = enumVBAScriptType.enuStop Then
             ' One slot per record up to one past the exit record: nTradeExitRec = 99 gives
             ' indices 0 to 100, which is 101 slots.
             ReDim tSignalData.tExitLevel.afStopLevel(0 To nTradeExitRec + 1)
@@ -138,7 +138,7 @@ Public Class Signal
         ' Only Strategy and Exit scripts keep scores. For any other type the arrays stay
         ' Nothing, and ConvertAdvisor later fills them with -1.
         tSignalData.tAdvisor = Nothing
-        If nType = enumVBAScriptType.Strategy Or nType = enumVBAScriptType.Exit Then
+        If nType = enumVBAScriptType.enuBoolFunc Or nType = enumVBAScriptType.enuStop Then
             tSignalData.tAdvisor.anLongAdvisor = anLongScore
             tSignalData.tAdvisor.anShortAdvisor = anShortScore
         End If
@@ -362,10 +362,10 @@ Public Class Signal
 
             ' only return type for EXIT functions else indicate this is a trade entry
             Try
-                If PeekSignalData.nType = enumVBAScriptType.Exit Then
+                If PeekSignalData.nType = enumVBAScriptType.enuStop Then
                     Return PeekSignalData.nSignal
                 Else
-                    Return enuSignals.None
+                    Return enuSignals.enuSignalsNone
                 End If
             Catch exc As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sStackTrace)
                 modOTError.LogError(exc, Err().Number, Err().Description, exc.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackTrace, False)
@@ -383,7 +383,7 @@ Public Class Signal
                 ' For Signals scripts, a signal is recorded only inside the trade, from entry
                 ' to exit record inclusive. Records outside that range are dropped without
                 ' error.
-                If tSignalData.nType = enumVBAScriptType.Signals Then
+                If tSignalData.nType = enumVBAScriptType.enuSystem Then
 
                     If tSignalData.oSignals Is Nothing = False Then
                         If nRec >= tSignalData.nTradeEntryRec And nRec <= tSignalData.nTradeExitRec Then
@@ -391,7 +391,7 @@ Public Class Signal
                         End If
                     End If
 
-                ElseIf tSignalData.nType = enumVBAScriptType.Exit AndAlso nSignalType = enuSignals.ExitSignal AndAlso _
+                ElseIf tSignalData.nType = enumVBAScriptType.enuStop AndAlso nSignalType = enuSignals.enuSignalsExit AndAlso _
                 tSignalData.bExitSet = False AndAlso nRec >= EntryRecord() Then
 
                     ' For Exit scripts, only the first ExitSignal at or after the entry record
@@ -433,10 +433,10 @@ Public Class Signal
 
             ' only return type for EXIT functions else indicate this is a trade entry
             Try
-                If PeekSignalData.nType = enumVBAScriptType.Exit Then
+                If PeekSignalData.nType = enumVBAScriptType.enuStop Then
                     Return PeekSignalData.nSignal
                 Else
-                    Return enuSignals.None
+                    Return enuSignals.enuSignalsNone
                 End If
             Catch exc As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sStackTrace)
                 modOTError.LogError(exc, Err().Number, Err().Description, exc.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackTrace, False)
@@ -451,15 +451,15 @@ Public Class Signal
 
                 tSignalData = PeekSignalData()
 
-                If tSignalData.nType = enumVBAScriptType.Signals Then
+                If tSignalData.nType = enumVBAScriptType.enuSystem Then
 
                     If tSignalData.oSignals Is Nothing = False Then
                         If nRec >= tSignalData.nTradeEntryRec And nRec <= tSignalData.nTradeExitRec Then
-                            tSignalData.oSignals.AddSignalToPlot(nSignalType, nRec, fPlotAtValue, enuPCDChartZone.Auto)
+                            tSignalData.oSignals.AddSignalToPlot(nSignalType, nRec, fPlotAtValue, enuPCDChartZone.enuChartZoneSystemPlot)
                         End If
                     End If
 
-                ElseIf tSignalData.nType = enumVBAScriptType.Exit AndAlso nSignalType = enuSignals.ExitSignal AndAlso _
+                ElseIf tSignalData.nType = enumVBAScriptType.enuStop AndAlso nSignalType = enuSignals.enuSignalsExit AndAlso _
                 tSignalData.bExitSet = False AndAlso nRec >= EntryRecord() Then
 
                     tSignalData = PopSignalData()

@@ -18,7 +18,7 @@ Partial Public Module _modIndicators
     <Editor.CProperty("TRIX_MOM", "OSIndi.CTrixMomentum", "Indicator",
        "TempTRIX = TRIX(Data, nPeriods)," & vbNewLine &
        "TRIXMom = 100*(TempTRIX - TempTRIX[1])/TempTRIX[1]",
-       "", "C", Editor.CProperty.enuLongsShorts.SHORTSLONGS)>
+       "", "C", Editor.CProperty.enuLongsShorts.Both)>
     Public Function TrixMomentum(afData() As Single,
                                  nPeriods As Integer) As Single()
 
@@ -84,7 +84,7 @@ Partial Public Module _modIndicators
     <Editor.COTLanguageFunctions>
     <Editor.CProperty("TYPICAL", "OSIndi.CTypicalPrice", "Indicator",
        "TypPrice = [Close + High + Low]/3",
-       "", "H,L,C", Editor.CProperty.enuLongsShorts.SHORTSLONGS)>
+       "", "H,L,C", Editor.CProperty.enuLongsShorts.Both)>
     Public Function TypicalPrice() As Single()
 
         ' This overload reads the current symbol's high, low and close series and delegates to the
@@ -119,7 +119,7 @@ Partial Public Module _modIndicators
     <Editor.COTLanguageFunctions>
     <Editor.CProperty("TYPICAL", "OSIndi.CTypicalPrice", "Indicator",
        "TypPrice = [Close + High + Low]/3",
-       "", "H,L,C", Editor.CProperty.enuLongsShorts.SHORTSLONGS)>
+       "", "H,L,C", Editor.CProperty.enuLongsShorts.Both)>
     Public Function TypicalPrice(afHigh() As Single,
                                  afLow() As Single,
                                  afClose() As Single) As Single()
@@ -182,7 +182,7 @@ Partial Public Module _modIndicators
        "Average14 = Sum (BP,Period2) / Sum (TR,Period2)" & vbNewLine &
        "Average28 = Sum (BP,Period3) / Sum (TR,Period3)" & vbNewLine &
        "UltOsc = 100* [(4* Average7) + (2*Average14) + Average28)] / (4 + 2 + 1)",
-       "", "H,L,C", Editor.CProperty.enuLongsShorts.SHORTSLONGS)>
+       "", "H,L,C", Editor.CProperty.enuLongsShorts.Both)>
     Public Function UltimateOscillator(nPeriods1 As Integer,
                                        nPeriods2 As Integer,
                                        nPeriods3 As Integer) As Single()
@@ -229,7 +229,7 @@ Partial Public Module _modIndicators
        "Average14 = Sum (BP,Period2) / Sum (TR,Period2)" & vbNewLine &
        "Average28 = Sum (BP,Period3) / Sum (TR,Period3)" & vbNewLine &
        "UltOsc = 100* [(4* Average7) + (2*Average14) + Average28)] / (4 + 2 + 1)",
-       "", "H,L,C", Editor.CProperty.enuLongsShorts.SHORTSLONGS)>
+       "", "H,L,C", Editor.CProperty.enuLongsShorts.Both)>
     Public Function UltimateOscillator(afHigh() As Single,
                                        afLow() As Single,
                                        afClose() As Single,
@@ -286,7 +286,7 @@ Partial Public Module _modIndicators
     <Editor.COTLanguageFunctions>
     <Editor.CProperty("VHF", "OSIndi.CVerticalHorizontalFilter", "Indicator",
        "VHF(nPeriods) = (HC(nPeriods)-LC(nPeriods)) / SUM(ABS(ROC(1))), nPeriods)",
-       "", "C", Editor.CProperty.enuLongsShorts.SHORTSLONGS)>
+       "", "C", Editor.CProperty.enuLongsShorts.Both)>
     Public Function VerticalHorizontalFilter(nPeriods As Integer) As Single()
 
         ' Only the close series is used. It is passed to the array overload together with the
@@ -322,7 +322,7 @@ Partial Public Module _modIndicators
     <Editor.COTLanguageFunctions>
     <Editor.CProperty("VHF", "OSIndi.CVerticalHorizontalFilter", "Indicator",
        "VHF(nPeriods) = (HC(nPeriods)-LC(nPeriods)) / SUM(ABS(ROC(1))), nPeriods)",
-       "", "C", Editor.CProperty.enuLongsShorts.SHORTSLONGS)>
+       "", "C", Editor.CProperty.enuLongsShorts.Both)>
     Public Function VerticalHorizontalFilter(afData() As Single,
                                              nPeriods As Integer) As Single()
         ' This runs over afData as a single range. Any series can be passed here, not only closes.
@@ -372,7 +372,7 @@ Partial Public Module _modIndicators
     <Editor.COTLanguageFunctions>
     <Editor.CProperty("VTY_BREAK", "OSIndi.CVolatilityBreakout", "Indicator",
        "VTY_BREAK(nPeriods1,nPeriods2) = Diff(nPeriods1) / CMA(nPeriods2)",
-       "", "O,H,L,C", Editor.CProperty.enuLongsShorts.SHORTSLONGS)>
+       "", "O,H,L,C", Editor.CProperty.enuLongsShorts.Both)>
     Public Function VolatilityBreakout(nPeriods1 As Integer,
                                        nPeriods2 As Integer) As Single()
 
@@ -410,7 +410,7 @@ Partial Public Module _modIndicators
     <Editor.COTLanguageFunctions>
     <Editor.CProperty("VTY_BREAK", "OSIndi.CVolatilityBreakout", "Indicator",
        "VTY_BREAK(nPeriods1,nPeriods2) = Diff(nPeriods1) / CMA(nPeriods2)",
-       "", "O,H,L,C", Editor.CProperty.enuLongsShorts.SHORTSLONGS)>
+       "", "O,H,L,C", Editor.CProperty.enuLongsShorts.Both)>
     Public Function VolatilityBreakout(afOpen() As Single,
                                        afHigh() As Single,
                                        afLow() As Single,
@@ -470,7 +470,7 @@ Partial Public Module _modIndicators
     <Editor.COTLanguageFunctions>
     <Editor.CProperty("VTYB_LOWER", "OSIndi.CVolatilityBreakoutBands", "Indicator",
        "VTY_BREAK_LOWER = AvgLow - (Percent*[HC(nPeriods)-LC(nPeriods)])",
-       "", "H,L,C", Editor.CProperty.enuLongsShorts.SHORTSONLY)>
+       "", "H,L,C", Editor.CProperty.enuLongsShorts.Shorts)>
     Public Function VolatilityBreakoutLower(nPeriods As Integer,
                                             fPercent As Single) As Single()
         ' fPercent is passed on as the overload's fRange argument. Arguments are matched by
@@ -512,7 +512,7 @@ Partial Public Module _modIndicators
     <Editor.COTLanguageFunctions>
     <Editor.CProperty("VTYB_LOWER", "OSIndi.CVolatilityBreakoutBands", "Indicator",
        "VTY_BREAK_LOWER = AvgLow - (Percent*[HC(nPeriods)-LC(nPeriods)])",
-       "", "H,L,C", Editor.CProperty.enuLongsShorts.SHORTSONLY)>
+       "", "H,L,C", Editor.CProperty.enuLongsShorts.Shorts)>
     Public Function VolatilityBreakoutLower(afHigh() As Single,
                                             afLow() As Single,
                                             afClose() As Single,
@@ -533,7 +533,7 @@ Partial Public Module _modIndicators
             ' The row count comes from afHigh. afLow and afClose are handed the same range.
             nEndRow = afHigh.Length()
 
-            If moIndicators.indVolatilityBreakoutRange(nStartRow, nEndRow, afHigh, afLow, afClose, nPeriods, fRange, adOutUpper, adOutLower) Then
+            If moIndicators.indVolatilityBreakoutRange(nStartRow, nEndRow, afHigh, afLow, afClose, nPeriods, fRange, adOutUpper, adOutLower, Nothing) Then
 
                 ' Only the lower band is cleaned and returned. adOutUpper is filled by the same
                 ' call but goes no further.
@@ -577,7 +577,7 @@ Partial Public Module _modIndicators
     <Editor.COTLanguageFunctions>
     <Editor.CProperty("VTYB_UPPER", "OSIndi.CVolatilityBreakoutBands", "Indicator",
        "VTY_BREAK_UPPER = AvgHigh + (Percent*[HC(nPeriods)-LC(nPeriods)])",
-       "", "H,L,C", Editor.CProperty.enuLongsShorts.LONGSONLY)>
+       "", "H,L,C", Editor.CProperty.enuLongsShorts.Longs)>
     Public Function VolatilityBreakoutUpper(nPeriods As Integer,
                                             fRange As Single) As Single()
         ' This delegates with the current symbol's high, low and close series, and nPeriods is
@@ -619,7 +619,7 @@ Partial Public Module _modIndicators
     <Editor.COTLanguageFunctions>
     <Editor.CProperty("VTYB_UPPER", "OSIndi.CVolatilityBreakoutBands", "Indicator",
        "VTY_BREAK_UPPER = AvgHigh + (Percent*[HC(nPeriods)-LC(nPeriods)])",
-       "", "H,L,C", Editor.CProperty.enuLongsShorts.LONGSONLY)>
+       "", "H,L,C", Editor.CProperty.enuLongsShorts.Longs)>
     Public Function VolatilityBreakoutUpper(afHigh() As Single,
                                             afLow() As Single,
                                             afClose() As Single,
@@ -639,7 +639,7 @@ Partial Public Module _modIndicators
             ' The row count comes from afHigh. afLow and afClose must cover the same rows.
             nEndRow = afHigh.Length()
 
-            If moIndicators.indVolatilityBreakoutRange(nStartRow, nEndRow, afHigh, afLow, afClose, nPeriods, fRange, adOutUpper, adOutLower) Then
+            If moIndicators.indVolatilityBreakoutRange(nStartRow, nEndRow, afHigh, afLow, afClose, nPeriods, fRange, adOutUpper, adOutLower, Nothing) Then
 
                 ' Only the upper band is cleaned and returned. The lower band from the same call
                 ' is dropped.
@@ -676,7 +676,7 @@ Partial Public Module _modIndicators
     <Editor.COTLanguageFunctions>
     <Editor.CProperty("VTY_PRICE", "OSIndi.CVolatilityPriceRatio", "Indicator",
        "VolPrice(nPeriods1,nPeriods2)  = ClassicVolatility(nPeriods2) / Price(nPeriods1)",
-       "", "H,L,C", Editor.CProperty.enuLongsShorts.SHORTSLONGS)>
+       "", "H,L,C", Editor.CProperty.enuLongsShorts.Both)>
     Public Function VolatilityPriceRatio(nPeriods1 As Integer,
                                          nPeriods2 As Integer) As Single()
 
@@ -714,7 +714,7 @@ Partial Public Module _modIndicators
     <Editor.COTLanguageFunctions>
     <Editor.CProperty("VTY_PRICE", "OSIndi.CVolatilityPriceRatio", "Indicator",
        "VolPrice(nPeriods1,nPeriods2)  = ClassicVolatility(nPeriods2) / Price(nPeriods1)",
-       "", "H,L,C", Editor.CProperty.enuLongsShorts.SHORTSLONGS)>
+       "", "H,L,C", Editor.CProperty.enuLongsShorts.Both)>
     Public Function VolatilityPriceRatio(afHigh() As Single,
                                          afLow() As Single,
                                          afClose() As Single,
@@ -764,7 +764,7 @@ Partial Public Module _modIndicators
     <Editor.COTLanguageFunctions>
     <Editor.CProperty("VTY_RATIO", "OSIndi.CVolatilityRatio", "Indicator",
        "VTY_RATIO(nPeriods) = MA(TRUERANGE,nPeriods) / MA(TRUERANGE,nPeriods)[1]",
-       "", "H,L,C", Editor.CProperty.enuLongsShorts.SHORTSLONGS)>
+       "", "H,L,C", Editor.CProperty.enuLongsShorts.Both)>
     Public Function VolatilityRatio(nPeriods As Integer) As Single()
 
         ' This delegates with the current symbol's high, low and close series and a single
@@ -798,7 +798,7 @@ Partial Public Module _modIndicators
     <Editor.COTLanguageFunctions>
     <Editor.CProperty("VTY_RATIO", "OSIndi.CVolatilityRatio", "Indicator",
        "VTY_RATIO(nPeriods) = MA(TRUERANGE,nPeriods) / MA(TRUERANGE,nPeriods)[1]",
-       "", "H,L,C", Editor.CProperty.enuLongsShorts.SHORTSLONGS)>
+       "", "H,L,C", Editor.CProperty.enuLongsShorts.Both)>
     Public Function VolatilityRatio(afHigh() As Single,
                                     afLow() As Single,
                                     afClose() As Single,
@@ -860,7 +860,7 @@ Partial Public Module _modIndicators
        vbNewLine & vbTab & vbTab & "b) Close and Open are the closing and opening prices, respectively" &
        vbNewLine & vbTab & vbTab & "c) Sum(VacData,nPeriods) is the summation of VacData over nPeriods" &
        vbNewLine & "VolumeAccumulation(RollOverFlag) = Sum(AccumData,nPeriods1)",
-       "", "O,H,L,C,V", Editor.CProperty.enuLongsShorts.SHORTSLONGS)>
+       "", "O,H,L,C,V", Editor.CProperty.enuLongsShorts.Both)>
     Public Function VolumeAccumulation(nPeriods As Integer) As Single()
 
         ' This passes all five series of the current symbol in the order open, high, low, close,
@@ -907,7 +907,7 @@ Partial Public Module _modIndicators
        vbNewLine & vbTab & vbTab & "b) Close and Open are the closing and opening prices, respectively" &
        vbNewLine & vbTab & vbTab & "c) Sum(VacData,nPeriods) is the summation of VacData over nPeriods" &
        vbNewLine & "VolumeAccumulation(RollOverFlag) = Sum(AccumData,nPeriods1)",
-       "", "O,H,L,C,V", Editor.CProperty.enuLongsShorts.SHORTSLONGS)>
+       "", "O,H,L,C,V", Editor.CProperty.enuLongsShorts.Both)>
     Public Function VolumeAccumulation(afOpen() As Single,
                                        afHigh() As Single,
                                        afLow() As Single,
@@ -967,7 +967,7 @@ Partial Public Module _modIndicators
     <Editor.COTLanguageFunctions>
     <Editor.CProperty("VOSC", "OSIndi.CVolOsc", "Indicator",
        "VOSC(nPeriods1,nPeriods2) = MA(volume,nPeriods1)-MA(volume,nPeriods2)",
-       "", "V", Editor.CProperty.enuLongsShorts.SHORTSLONGS)>
+       "", "V", Editor.CProperty.enuLongsShorts.Both)>
     Public Function VolumeOscillator(nPeriods1 As Integer,
                                      nPeriods2 As Integer) As Single()
         ' Only the volume series is used. It is passed with both periods in the same order.
@@ -1006,7 +1006,7 @@ Partial Public Module _modIndicators
     <Editor.COTLanguageFunctions>
     <Editor.CProperty("VOSC", "OSIndi.CVolOsc", "Indicator",
        "VOSC(nPeriods1,nPeriods2) = MA(volume,nPeriods1)-MA(volume,nPeriods2)",
-       "", "V", Editor.CProperty.enuLongsShorts.SHORTSLONGS)>
+       "", "V", Editor.CProperty.enuLongsShorts.Both)>
     Public Function VolumeOscillator(afData() As Single,
                                      nPeriods1 As Integer,
                                      nPeriods2 As Integer) As Single()

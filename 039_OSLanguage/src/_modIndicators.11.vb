@@ -350,7 +350,7 @@ Partial Public Module _modIndicators
     End Function
     
     
-    <COTLanguageFunctions(), CProperty("AVG", "OSIndi.CSimpleMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.Overlay)> _
+    <COTLanguageFunctions(), CProperty("AVG", "OSIndi.CSimpleMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.NONE)> _
     Public Function Average(ByVal nDaysBack As Integer) As Single()
     
         Const ksMODULENAME As String = "_modIndicators.Average"
@@ -369,7 +369,7 @@ Partial Public Module _modIndicators
     End Function
     
     
-    <COTLanguageFunctions(), CProperty("AVG", "OSIndi.CSimpleMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.Overlay)> _
+    <COTLanguageFunctions(), CProperty("AVG", "OSIndi.CSimpleMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.NONE)> _
     Public Function Average(ByVal afData() As Single, ByVal nDaysBack As Integer) As Single()
     
         Const ksMODULENAME As String = "_modIndicators.Average"
@@ -402,7 +402,7 @@ Partial Public Module _modIndicators
 
             ' OrElse short-circuits, so GetEntryFilterData is never called for a non-futures
             ' symbol. Its output arrays then stay unassigned until the ReDim below.
-            If (SymbolData.SymbolType <> enuSymbolType.satFutures OrElse _
+            If (SymbolData.SymbolType <> enuSymbolType.enuSymbolTypeFuture OrElse _
                         Not moSeasonality.GetEntryFilterData(SymbolData, moIndicators, afSeasonalityAvg, afSeasonalityStdDev, bTargetIsFastest)) _
             Then
                 _SetVBAFailure(True)
@@ -448,7 +448,7 @@ Partial Public Module _modIndicators
             ' This needs the same futures check and short-circuit as SeasonalityFutures. A
             ' non-futures symbol fails before the COT data is asked for, but only after the period
             ' has been written into moCOTIndex.
-            If (SymbolData.SymbolType <> enuSymbolType.satFutures OrElse _
+            If (SymbolData.SymbolType <> enuSymbolType.enuSymbolTypeFuture OrElse _
                         Not moCOTIndex.GetEntryFilterData(SymbolData, moIndicators, afCOTIndex, afSeasonalityStdDev, bTargetIsFastest)) _
             Then
                 _SetVBAFailure(True)
@@ -484,7 +484,7 @@ Partial Public Module _modIndicators
 
             ' Net longs have no parameters, so unlike COTIndex nothing on moNetLongs is set before
             ' the call.
-            If (SymbolData.SymbolType <> enuSymbolType.satFutures OrElse _
+            If (SymbolData.SymbolType <> enuSymbolType.enuSymbolTypeFuture OrElse _
                         Not moNetLongs.GetEntryFilterData(SymbolData, moIndicators, afNetLongs, afSeasonalityStdDev, bTargetIsFastest)) _
             Then
                 _SetVBAFailure(True)
@@ -523,7 +523,7 @@ Partial Public Module _modIndicators
             
             ' nOffset and nFailure are filled by the library but are not read here. Success is
             ' taken only from the Boolean result.
-            If (moIndicators.indMarketBreadth(enuMarketBreadthIndicator.indAdvanceDeclineLine, nExchange, SymbolData, afReturn, nOffset, nFailure)) Then
+            If (moIndicators.indMarketBreadth(enuMarketBreadthIndicator.enuAdvanceDecline, nExchange, SymbolData, afReturn, nOffset, nFailure)) Then
             
                 ' The CleanData result is ignored here, so cleaning alone never flags a failure
                 ' for breadth lines.
@@ -568,7 +568,7 @@ Partial Public Module _modIndicators
             Dim nOffset As Integer
             Dim nFailure As Integer
 
-            If (moIndicators.indMarketBreadth(enuMarketBreadthIndicator.indAbove50MA, nExchange, SymbolData, afReturn, nOffset, nFailure)) Then
+            If (moIndicators.indMarketBreadth(enuMarketBreadthIndicator.enuAbove50MA, nExchange, SymbolData, afReturn, nOffset, nFailure)) Then
             
                 CIndicatorLib.CleanData(afReturn)
                 
@@ -607,7 +607,7 @@ Partial Public Module _modIndicators
             Dim nOffset As Integer
             Dim nFailure As Integer
 
-            If (moIndicators.indMarketBreadth(enuMarketBreadthIndicator.indAbove150MA, nExchange, SymbolData, afReturn, nOffset, nFailure)) Then
+            If (moIndicators.indMarketBreadth(enuMarketBreadthIndicator.enuAbove150MA, nExchange, SymbolData, afReturn, nOffset, nFailure)) Then
             
                 CIndicatorLib.CleanData(afReturn)
                 
@@ -646,7 +646,7 @@ Partial Public Module _modIndicators
             Dim nOffset As Integer
             Dim nFailure As Integer
 
-            If (moIndicators.indMarketBreadth(enuMarketBreadthIndicator.indAbove200MA, nExchange, SymbolData, afReturn, nOffset, nFailure)) Then
+            If (moIndicators.indMarketBreadth(enuMarketBreadthIndicator.enuAbove200MA, nExchange, SymbolData, afReturn, nOffset, nFailure)) Then
             
                 CIndicatorLib.CleanData(afReturn)
                 

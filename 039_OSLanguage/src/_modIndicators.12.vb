@@ -31,7 +31,7 @@ Partial Public Module _modIndicators
     ''' all-zero array of NumRec elements is returned, so a script always gets one value per record.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("MB_HL2WK", "OSIndi.CMarketBreadth2W", "Market Breadth", , , , CProperty.enuLongsShorts.AcceptLongsOnly)> _
+    <CProperty("MB_HL2WK", "OSIndi.CMarketBreadth2W", "Market Breadth", , , , CProperty.enuLongsShorts.Longs)> _
     Public Function MB_HighLowRatio2Week(ByVal nExchange As enuMarketBreadthExchange) As Single()
         ' This is filled by FilterNativeException while the exception filter runs, so the native
         ' stack can be added to the log in the Catch block.
@@ -42,7 +42,7 @@ Partial Public Module _modIndicators
             ' nBegin and nEnd are outputs of the library call. They are not used here; only the
             ' functions that apply a moving average afterwards pass them on.
             If moIndicators.indMarketBreadth( _
-             enuMarketBreadthIndicator.eHighLowRatio2Week, _
+             enuMarketBreadthIndicator.enu2W, _
              nExchange, SymbolData, afResult, nBegin, nEnd) Then
                 ' The result of CleanData is ignored here, unlike in the Math functions, so a
                 ' cleaning failure does not raise the failure flag.
@@ -73,14 +73,14 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions()> _
-    <CProperty("MB_HL4WK", "OSIndi.CMarketBreadth4W", "Market Breadth", , , , CProperty.enuLongsShorts.AcceptLongsOnly)> _
+    <CProperty("MB_HL4WK", "OSIndi.CMarketBreadth4W", "Market Breadth", , , , CProperty.enuLongsShorts.Longs)> _
      Public Function MB_HighLowRatio4Week(ByVal nExchange As enuMarketBreadthExchange) As Single()
         Dim sNativeStack As String = String.Empty
         Try
             Dim afResult() As Single
             Dim nBegin, nEnd As Integer
             If moIndicators.indMarketBreadth( _
-             enuMarketBreadthIndicator.eHighLowRatio4Week, _
+             enuMarketBreadthIndicator.enu4W, _
              nExchange, SymbolData, afResult, nBegin, nEnd) Then
                 CleanData(afResult)
                 If afResult.Length < SymbolData.NumRec Then
@@ -104,7 +104,7 @@ Partial Public Module _modIndicators
     ''' returned.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("MB_TRIN", "OSIndi.CMarketBreadthARMS", "Market Breadth", , , , CProperty.enuLongsShorts.AcceptLongsOnly)> _
+    <CProperty("MB_TRIN", "OSIndi.CMarketBreadthARMS", "Market Breadth", , , , CProperty.enuLongsShorts.Longs)> _
         Public Function MB_TradersIndex(ByVal nExchange As enuMarketBreadthExchange, ByVal nPeriods As Integer) As Single()
         Dim sNativeStack As String = String.Empty
         Try
@@ -115,7 +115,7 @@ Partial Public Module _modIndicators
             ' The begin and end indexes from the first call bound the average. If either call
             ' fails, the result is the zero-filled fallback.
             If moIndicators.indMarketBreadth( _
-             enuMarketBreadthIndicator.eTradersIndex, _
+             enuMarketBreadthIndicator.enuTRIN, _
              nExchange, SymbolData, afIntermediate, nBegin, nEnd) AndAlso _
              moIndicators.indSimpleMovAvg( _
              nBegin, nEnd, afIntermediate, nPeriods, afResult) Then
@@ -138,14 +138,14 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions()> _
-    <CProperty("MB_BPI", "OSIndi.CMarketBreadthBPI", "Market Breadth", , , , CProperty.enuLongsShorts.AcceptLongsOnly)> _
+    <CProperty("MB_BPI", "OSIndi.CMarketBreadthBPI", "Market Breadth", , , , CProperty.enuLongsShorts.Longs)> _
     Public Function MB_BullishPercentIndex(ByVal nExchange As enuMarketBreadthExchange) As Single()
         Dim sNativeStack As String = String.Empty
         Try
             Dim afResult() As Single
             Dim nBegin, nEnd As Integer
             If moIndicators.indMarketBreadth( _
-             enuMarketBreadthIndicator.eBullishPercentIndex, _
+             enuMarketBreadthIndicator.enuBullishPercentIndex, _
              nExchange, SymbolData, afResult, nBegin, nEnd) Then
                 CleanData(afResult)
                 If afResult.Length < SymbolData.NumRec Then
@@ -165,14 +165,14 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions()> _
-    <CProperty("MB_MCO", "OSIndi.CMarketBreadthMCO", "Market Breadth", , , , CProperty.enuLongsShorts.AcceptLongsOnly)> _
+    <CProperty("MB_MCO", "OSIndi.CMarketBreadthMCO", "Market Breadth", , , , CProperty.enuLongsShorts.Longs)> _
     Public Function MB_McClellanOscillator(ByVal nExchange As enuMarketBreadthExchange) As Single()
         Dim sNativeStack As String = String.Empty
         Try
             Dim afResult() As Single
             Dim nBegin, nEnd As Integer
             If moIndicators.indMarketBreadth( _
-             enuMarketBreadthIndicator.eMcClellanOscillator, _
+             enuMarketBreadthIndicator.enuMcClellanOscillator, _
              nExchange, SymbolData, afResult, nBegin, nEnd) Then
                 CleanData(afResult)
                 If afResult.Length < SymbolData.NumRec Then
@@ -192,14 +192,14 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions()> _
-    <CProperty("MB_MSI", "OSIndi.CMarketBreadthMSI", "Market Breadth", , , , CProperty.enuLongsShorts.AcceptLongsOnly)> _
+    <CProperty("MB_MSI", "OSIndi.CMarketBreadthMSI", "Market Breadth", , , , CProperty.enuLongsShorts.Longs)> _
     Public Function MB_McClellanSummationIndex(ByVal nExchange As enuMarketBreadthExchange) As Single()
         Dim sNativeStack As String = String.Empty
         Try
             Dim afResult() As Single
             Dim nBegin, nEnd As Integer
             If moIndicators.indMarketBreadth( _
-             enuMarketBreadthIndicator.eMcClellanSummationIndex, _
+             enuMarketBreadthIndicator.enuMcClellanSummationIndex, _
              nExchange, SymbolData, afResult, nBegin, nEnd) Then
                 CleanData(afResult)
                 If afResult.Length < SymbolData.NumRec Then
@@ -223,7 +223,7 @@ Partial Public Module _modIndicators
     ''' the series is smoothed over nPeriods as in MB_TradersIndex.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("MB_PCRE", "OSIndi.CMarketBreadthPCRE", "Market Breadth", , , , CProperty.enuLongsShorts.AcceptLongsOnly)> _
+    <CProperty("MB_PCRE", "OSIndi.CMarketBreadthPCRE", "Market Breadth", , , , CProperty.enuLongsShorts.Longs)> _
     Public Function MB_PutCallRatioEquities(ByVal nPeriods As Integer) As Single()
         Dim sNativeStack As String = String.Empty
         Try
@@ -233,7 +233,7 @@ Partial Public Module _modIndicators
             ' Failure of either the breadth call or the moving average leads to the same
             ' zero-filled fallback.
             If moIndicators.indMarketBreadth( _
-             enuMarketBreadthIndicator.ePutCallRatioEquities, _
+             enuMarketBreadthIndicator.enuPutCallRatioEquities, _
              0, SymbolData, afIntermediate, nBegin, nEnd) AndAlso _
              moIndicators.indSimpleMovAvg( _
              nBegin, nEnd, afIntermediate, nPeriods, afResult) Then
@@ -255,7 +255,7 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions()> _
-    <CProperty("MB_PCRI", "OSIndi.CMarketBreadthPCRI", "Market Breadth", , , , CProperty.enuLongsShorts.AcceptLongsOnly)> _
+    <CProperty("MB_PCRI", "OSIndi.CMarketBreadthPCRI", "Market Breadth", , , , CProperty.enuLongsShorts.Longs)> _
     Public Function MB_PutCallRatioIndexes(ByVal nPeriods As Integer) As Single()
         Dim sNativeStack As String = String.Empty
         Try
@@ -263,7 +263,7 @@ Partial Public Module _modIndicators
             Dim afIntermediate() As Single
             Dim nBegin, nEnd As Integer
             If moIndicators.indMarketBreadth( _
-            enuMarketBreadthIndicator.ePutCallRatioIndexes, _
+            enuMarketBreadthIndicator.enuPutCallRatioIndexes, _
             0, SymbolData, afIntermediate, nBegin, nEnd) AndAlso _
             moIndicators.indSimpleMovAvg( _
              nBegin, nEnd, afIntermediate, nPeriods, afResult) Then
@@ -285,7 +285,7 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions()> _
-    <CProperty("MB_PCRT", "OSIndi.CMarketBreadthPCRT", "Market Breadth", , , , CProperty.enuLongsShorts.AcceptLongsOnly)> _
+    <CProperty("MB_PCRT", "OSIndi.CMarketBreadthPCRT", "Market Breadth", , , , CProperty.enuLongsShorts.Longs)> _
         Public Function MB_PutCallRatioTotal(ByVal nPeriods As Integer) As Single()
         Dim sNativeStack As String = String.Empty
         Try
@@ -293,7 +293,7 @@ Partial Public Module _modIndicators
             Dim afIntermediate() As Single
             Dim nBegin, nEnd As Integer
             If moIndicators.indMarketBreadth( _
-             enuMarketBreadthIndicator.ePutCallRatioTotal, _
+             enuMarketBreadthIndicator.enuPutCallRatioTotal, _
              0, SymbolData, afIntermediate, nBegin, nEnd) AndAlso _
              moIndicators.indSimpleMovAvg( _
              nBegin, nEnd, afIntermediate, nPeriods, afResult) Then
@@ -319,14 +319,14 @@ Partial Public Module _modIndicators
     ''' applied.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("MB_VIX", "OSIndi.CMarketBreadthVIX", "Market Breadth", , , , CProperty.enuLongsShorts.AcceptLongsOnly)> _
+    <CProperty("MB_VIX", "OSIndi.CMarketBreadthVIX", "Market Breadth", , , , CProperty.enuLongsShorts.Longs)> _
     Public Function MB_VolatilityIndex() As Single()
         Dim sNativeStack As String = String.Empty
         Try
             Dim afResult() As Single
             Dim nBegin, nEnd As Integer
             If moIndicators.indMarketBreadth( _
-             enuMarketBreadthIndicator.eVolatilityIndex, _
+             enuMarketBreadthIndicator.enuVIX, _
              0, SymbolData, afResult, nBegin, nEnd) Then
                 CleanData(afResult)
                 If afResult.Length < SymbolData.NumRec Then
@@ -355,7 +355,7 @@ Partial Public Module _modIndicators
     ''' return from CleanData also raises the failure flag, but the cleaned array is still returned.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("ABS", "", "Math", , , , CProperty.enuLongsShorts.AcceptLongsOnly)> _
+    <CProperty("ABS", "", "Math", , , , CProperty.enuLongsShorts.Longs)> _
     Public Function Absolute(ByVal afData() As Single) As Single()
         Dim sNativeStack As String = String.Empty
         Try
@@ -386,7 +386,7 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions()> _
-    <CProperty("ACOS", "", "Math", , , , CProperty.enuLongsShorts.AcceptLongsOnly)> _
+    <CProperty("ACOS", "", "Math", , , , CProperty.enuLongsShorts.Longs)> _
     Public Function Acosine(ByVal afData() As Single) As Single()
         Dim sNativeStack As String = String.Empty
         Try
@@ -411,7 +411,7 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions()> _
-    <CProperty("ASIN", "", "Math", , , , CProperty.enuLongsShorts.AcceptLongsOnly)> _
+    <CProperty("ASIN", "", "Math", , , , CProperty.enuLongsShorts.Longs)> _
     Public Function Asine(ByVal afData() As Single) As Single()
         Dim sNativeStack As String = String.Empty
         Try
@@ -436,7 +436,7 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions()> _
-    <CProperty("ATAN", "", "Math", , , , CProperty.enuLongsShorts.AcceptLongsOnly)> _
+    <CProperty("ATAN", "", "Math", , , , CProperty.enuLongsShorts.Longs)> _
     Public Function Atangent(ByVal afData() As Single) As Single()
         Dim sNativeStack As String = String.Empty
         Try
@@ -464,7 +464,7 @@ Partial Public Module _modIndicators
     ''' The range and the fallback size are both taken from afData1 alone.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("ATAN2", "", "Math", , , , CProperty.enuLongsShorts.AcceptLongsOnly)> _
+    <CProperty("ATAN2", "", "Math", , , , CProperty.enuLongsShorts.Longs)> _
     Public Function Atangent2(ByVal afData1() As Single, ByVal afData2() As Single) As Single()
         Dim sNativeStack As String = String.Empty
         Try
@@ -492,7 +492,7 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions()> _
-    <CProperty("COS", "", "Math", , , , CProperty.enuLongsShorts.AcceptLongsOnly)> _
+    <CProperty("COS", "", "Math", , , , CProperty.enuLongsShorts.Longs)> _
     Public Function CoSine(ByVal afData() As Single) As Single()
         Dim sNativeStack As String = String.Empty
         Try
@@ -517,7 +517,7 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions()> _
-    <CProperty("COSH", "", "Math", , , , CProperty.enuLongsShorts.AcceptLongsOnly)> _
+    <CProperty("COSH", "", "Math", , , , CProperty.enuLongsShorts.Longs)> _
     Public Function CoSineH(ByVal afData() As Single) As Single()
         Dim sNativeStack As String = String.Empty
         Try
@@ -546,7 +546,7 @@ Partial Public Module _modIndicators
     ''' prices. The result length and the failure handling are those of that overload.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("CUMSUM", "", "Math", , , , CProperty.enuLongsShorts.AcceptLongsOnly)> _
+    <CProperty("CUMSUM", "", "Math", , , , CProperty.enuLongsShorts.Longs)> _
     Public Function CumulativeSum() As Single()
         Dim sNativeStack As String = String.Empty
         Try

@@ -41,7 +41,7 @@ Partial Public Module _modIndicators
     'cumulative sum, return array with the cums.
     'This array has the same size as the input array
     <COTLanguageFunctions(), CProperty("CUMSUM", "", "Math", _
-      "", "", "", CProperty.enuLongsShorts.short)> Public Function CumulativeSum(ByVal afData() As Single) As Single()
+      "", "", "", CProperty.enuLongsShorts.Shorts)> Public Function CumulativeSum(ByVal afData() As Single) As Single()
         ' CUMSUM keeps a running total from the first bar, so 1, 2, 3 gives 1, 3, 6. Every math
         ' function below follows the same steps: a library call over the whole range, CleanData on
         ' success, a zero series on failure, and the failure flag in either bad case.
@@ -98,7 +98,7 @@ Partial Public Module _modIndicators
     'EXP, return the array with functions exp applied to the elements.
     'This array has the same size as the input array
     <COTLanguageFunctions(), CProperty("EXP", "", "Math", _
-      "", "", "", CProperty.enuLongsShorts.short)> Public Function Exponential(ByVal afData() As Single) As Single()
+      "", "", "", CProperty.enuLongsShorts.Shorts)> Public Function Exponential(ByVal afData() As Single) As Single()
         Dim sErr As String = String.Empty
         Dim nStartIndex As Integer
         Dim nEndIndex As Integer
@@ -133,7 +133,7 @@ Partial Public Module _modIndicators
     'Fraction Portion, return the array with the fractional part of the numbers (x-trunc(x)).
     'This array has the same size as the input array
     <COTLanguageFunctions(), CProperty("FRAC", "", "Math", _
-      "", "", "", CProperty.enuLongsShorts.short)> Public Function Fraction(ByVal afData() As Single) As Single()
+      "", "", "", CProperty.enuLongsShorts.Shorts)> Public Function Fraction(ByVal afData() As Single) As Single()
         ' Following the formula in the header, the sign of the input is kept: 2.75 gives 0.75 and
         ' -2.75 gives -0.75.
         Dim sErr As String = String.Empty
@@ -171,7 +171,7 @@ Partial Public Module _modIndicators
     'If the original array is Single, then array Integer is returned.
     'This array has the same size as the input array
     <COTLanguageFunctions(), CProperty("INT", "", "Math", _
-      "", "", "", CProperty.enuLongsShorts.short)> Public Function GetInt(ByVal afData() As Single) As Integer()
+      "", "", "", CProperty.enuLongsShorts.Shorts)> Public Function GetInt(ByVal afData() As Single) As Integer()
         Dim sErr As String = String.Empty
         Dim nStartIndex As Integer
         Dim nEndIndex As Integer
@@ -205,7 +205,7 @@ Partial Public Module _modIndicators
     'LOG, return the array with the natural logarithm of the array components
     'This array has the same size as the input array
     <COTLanguageFunctions(), CProperty("LOG", "", "Math", _
-      "", "", "", CProperty.enuLongsShorts.short)> Public Function Logarithm(ByVal afData() As Single) As Single()
+      "", "", "", CProperty.enuLongsShorts.Shorts)> Public Function Logarithm(ByVal afData() As Single) As Single()
         Dim sErr As String = String.Empty
         Dim nStartIndex As Integer
         Dim nEndIndex As Integer
@@ -240,7 +240,7 @@ Partial Public Module _modIndicators
     'LOG10, return the array with the logarithm in base 10 of the array components
     'This array has the same size as the input array
     <COTLanguageFunctions(), CProperty("LOG10", "", "Math", _
-      "", "", "", CProperty.enuLongsShorts.short)> Public Function Logarithm10(ByVal afData() As Single) As Single()
+      "", "", "", CProperty.enuLongsShorts.Shorts)> Public Function Logarithm10(ByVal afData() As Single) As Single()
         ' LOG10 of 1000 is 3. LOG above uses base e, so LOG of 1000 is about 6.91.
         Dim sErr As String = String.Empty
         Dim nStartIndex As Integer
@@ -277,7 +277,7 @@ Partial Public Module _modIndicators
     'The midpoint is exactly in the middle thanks to the addtion in the numerator.
     'This array has the same size as the input array
     <COTLanguageFunctions(), _
-      CProperty("MID", "", "Math", "", "", "", CProperty.enuLongsShorts.short)> Public Function MidPoint(ByVal nPeriods As Integer) As Single()
+      CProperty("MID", "", "Math", "", "", "", CProperty.enuLongsShorts.Shorts)> Public Function MidPoint(ByVal nPeriods As Integer) As Single()
         Dim sErr As String = String.Empty
 
         Try
@@ -297,7 +297,7 @@ Partial Public Module _modIndicators
     'The midpoint is exactly in the middle thanks to the addtion in the numerator.
     'This array has the same size as the input array
     <COTLanguageFunctions(), _
-      CProperty("MID", "", "Math", "", "", "", CProperty.enuLongsShorts.short)> Public Function MidPoint(ByVal afData() As Single, ByVal nPeriods As Integer) As Single()
+      CProperty("MID", "", "Math", "", "", "", CProperty.enuLongsShorts.Shorts)> Public Function MidPoint(ByVal afData() As Single, ByVal nPeriods As Integer) As Single()
         Dim sErr As String = String.Empty
         Dim nStartIndex As Integer
         Dim nEndIndex As Integer
@@ -333,7 +333,7 @@ Partial Public Module _modIndicators
     'of the last nPeriods values.
     'This array has the same size as the input array
     <COTLanguageFunctions(), CProperty("MODE", "", "Math", _
-      "", "", "", CProperty.enuLongsShorts.short)> Public Function Mode(ByVal nPeriods As Integer, ByVal nType As Integer) As Single()
+      "", "", "", CProperty.enuLongsShorts.Shorts)> Public Function Mode(ByVal nPeriods As Integer, ByVal nType As Integer) As Single()
         Dim sErr As String = String.Empty
 
         Try
@@ -353,7 +353,7 @@ Partial Public Module _modIndicators
     'of the last nPeriods values.
     'This array has the same size as the input array
     <COTLanguageFunctions(), CProperty("MODE", "", "Math", _
-      "", "", "", CProperty.enuLongsShorts.short)> Public Function Mode(ByVal afData() As Single, ByVal nPeriods As Integer,
+      "", "", "", CProperty.enuLongsShorts.Shorts)> Public Function Mode(ByVal afData() As Single, ByVal nPeriods As Integer,
                             ByVal nType As Integer) As Single()
         Dim sErr As String = String.Empty
         Dim nStartIndex As Integer
@@ -389,7 +389,7 @@ Partial Public Module _modIndicators
     'POWER, return the array each element of which has been raised to the power dblExp
     'This array has the same size as the input array
     <COTLanguageFunctions(), CProperty("POWER", "", "Math", _
-      "", "", "", CProperty.enuLongsShorts.short)> Public Function Power(ByVal afData() As Single, ByVal dblExponent As Double) As Single()
+      "", "", "", CProperty.enuLongsShorts.Shorts)> Public Function Power(ByVal afData() As Single, ByVal dblExponent As Double) As Single()
         Dim sErr As String = String.Empty
         Dim nStartIndex As Integer
         Dim nEndIndex As Integer
@@ -427,7 +427,7 @@ Partial Public Module _modIndicators
     'This array has the same size as the input array
     'If the original array is Single, then array Single is returned.
     <COTLanguageFunctions(), CProperty("ROUND", "", "Math", _
-      "", "", "", CProperty.enuLongsShorts.short)> Public Function Round(ByVal afData() As Single) As Single()
+      "", "", "", CProperty.enuLongsShorts.Shorts)> Public Function Round(ByVal afData() As Single) As Single()
         Dim sErr As String = String.Empty
         Dim nStartIndex As Integer
         Dim nEndIndex As Integer
@@ -462,7 +462,7 @@ Partial Public Module _modIndicators
     'SIN, return the array with the sine of the array components
     'This array has the same size as the input array
     <COTLanguageFunctions(), CProperty("SIN", "", "Math", _
-      "", "", "", CProperty.enuLongsShorts.short)> Public Function Sine(ByVal afData() As Single) As Single()
+      "", "", "", CProperty.enuLongsShorts.Shorts)> Public Function Sine(ByVal afData() As Single) As Single()
         Dim sErr As String = String.Empty
         Dim nStartIndex As Integer
         Dim nEndIndex As Integer
@@ -497,7 +497,7 @@ Partial Public Module _modIndicators
     'SINH, return the array with the hyperbolic sine of the array components
     'This array has the same size as the input array
     <COTLanguageFunctions(), CProperty("SINH", "", "Math", _
-      "", "", "", CProperty.enuLongsShorts.short)> Public Function SineH(ByVal afData() As Single) As Single()
+      "", "", "", CProperty.enuLongsShorts.Shorts)> Public Function SineH(ByVal afData() As Single) As Single()
         Dim sErr As String = String.Empty
         Dim nStartIndex As Integer
         Dim nEndIndex As Integer
@@ -532,7 +532,7 @@ Partial Public Module _modIndicators
     'SQRT, return the array with the square root of the array components
     'This array has the same size as the input array
     <COTLanguageFunctions(), CProperty("SQRT", "", "Math", _
-      "", "", "", CProperty.enuLongsShorts.short)> Public Function SquareRoot(ByVal afData() As Single) As Single()
+      "", "", "", CProperty.enuLongsShorts.Shorts)> Public Function SquareRoot(ByVal afData() As Single) As Single()
         Dim sErr As String = String.Empty
         Dim nStartIndex As Integer
         Dim nEndIndex As Integer
@@ -567,7 +567,7 @@ Partial Public Module _modIndicators
     'SUM, return the array each element of which is equal to the sum of the last nperiods values.
     'This array has the same size as the input array
     <COTLanguageFunctions(), _
-      CProperty("SUM", "", "Math", "", "", "", CProperty.enuLongsShorts.short)> Public Function Summation(ByVal nPeriods As Integer) As Single()
+      CProperty("SUM", "", "Math", "", "", "", CProperty.enuLongsShorts.Shorts)> Public Function Summation(ByVal nPeriods As Integer) As Single()
         Dim sErr As String = String.Empty
 
         Try
@@ -585,7 +585,7 @@ Partial Public Module _modIndicators
     'SUM, return the array each element of which is equal to the sum of the last nperiods values.
     'This array has the same size as the input array
     <COTLanguageFunctions(), _
-      CProperty("SUM", "", "Math", "", "", "", CProperty.enuLongsShorts.short)> Public Function Summation(ByVal afData() As Single, ByVal nPeriods As Integer) As Single()
+      CProperty("SUM", "", "Math", "", "", "", CProperty.enuLongsShorts.Shorts)> Public Function Summation(ByVal afData() As Single, ByVal nPeriods As Integer) As Single()
         Dim sErr As String = String.Empty
         Dim nStartIndex As Integer
         Dim nEndIndex As Integer
@@ -620,7 +620,7 @@ Partial Public Module _modIndicators
     'TAN, return the array with the tangent of the array components
     'This array has the same size as the input array
     <COTLanguageFunctions(), CProperty("TAN", "", "Math", _
-      "", "", "", CProperty.enuLongsShorts.short)> Public Function Tangent(ByVal afData() As Single) As Single()
+      "", "", "", CProperty.enuLongsShorts.Shorts)> Public Function Tangent(ByVal afData() As Single) As Single()
         Dim sErr As String = String.Empty
         Dim nStartIndex As Integer
         Dim nEndIndex As Integer
@@ -655,7 +655,7 @@ Partial Public Module _modIndicators
     'TANH, return the array with the hyperbolic tangent of the array components
     'This array has the same size as the input array
     <COTLanguageFunctions(), CProperty("TANH", "", "Math", _
-      "", "", "", CProperty.enuLongsShorts.short)> Public Function Tangenth(ByVal afData() As Single) As Single()
+      "", "", "", CProperty.enuLongsShorts.Shorts)> Public Function Tangenth(ByVal afData() As Single) As Single()
         Dim sErr As String = String.Empty
         Dim nStartIndex As Integer
         Dim nEndIndex As Integer
@@ -691,7 +691,7 @@ Partial Public Module _modIndicators
     'current trendline support and resistance projections.
     'The bullish and bearish trendline breaks are depicted by a BreakSetup pattern.
     <COTLanguageFunctions(), CProperty("TB", "OSTrendBreak.CTBIndicator", "Plugins", _
-      "", "", "", CProperty.enuLongsShorts.short)> _
+      "", "", "", CProperty.enuLongsShorts.Shorts)> _
       Public Function TrendBreak(ByVal nPeriod As Integer) As Single()
 
         Dim sErr As String = String.Empty
@@ -716,7 +716,7 @@ Partial Public Module _modIndicators
 
     'PRICERETRACE
     <COTLanguageFunctions(), CProperty("PRT", "TradabilityIndex.CPriceRetracement", "Plugins", _
-      "", "", "", CProperty.enuLongsShorts.short)> _
+      "", "", "", CProperty.enuLongsShorts.Shorts)> _
       Public Function PriceRetracement( _
       ByVal nPoint As Integer, _
       ByVal nPriceType As Integer _
@@ -747,7 +747,7 @@ Partial Public Module _modIndicators
 
     'RETRACE
     <COTLanguageFunctions(), _
-      CProperty("RET", "TradabilityIndex.CRetracement", "Plugins", "", "", "", CProperty.enuLongsShorts.short)> _
+      CProperty("RET", "TradabilityIndex.CRetracement", "Plugins", "", "", "", CProperty.enuLongsShorts.Shorts)> _
       Public Function Retracement(ByVal nTerm As Integer, _
       ByVal nPoint As Integer) As Single()
 
@@ -775,7 +775,7 @@ Partial Public Module _modIndicators
 
     'TRADABILITY INDEX
     <COTLanguageFunctions(), CProperty("TI", "TradabilityIndex.CTradabilityIndex", "Plugins", _
-      "", "", "", CProperty.enuLongsShorts.short)> _
+      "", "", "", CProperty.enuLongsShorts.Shorts)> _
       Public Function TradabilityIndex(ByVal nLookbackPeriod As Integer, _
       ByVal nShortPeriod As Integer, _
       ByVal nLongPeriod As Integer, _

@@ -488,7 +488,7 @@ Partial Public Module _modIndicators
     ''' both pairings consistent when editing either function.
     ''' </summary>
     <CProperty("DMZ_Upper", "BrisaNex.CDevelopingMoneyZone", "Plugins", , "Developing Money Zone", , _
-               CProperty.enuLongsShorts.slLongs)> _
+               CProperty.enuLongsShorts.Longs)> _
     <COTLanguageFunctions()> Public Function DevelopingMoneyZone_Upper(ByVal fSize As Single, ByVal nUnit As ELDELIN.enuMoneyZoneUnit, ByVal nLookbackEOD As Integer, ByVal nLookbackRT As Integer) As Single()
 
         Dim fData() As Single
@@ -507,7 +507,7 @@ Partial Public Module _modIndicators
     End Function
 
     <CProperty("DMZ_Lower", "BrisaNex.CDevelopingMoneyZone", "Plugins", , "Developing Money Zone", , _
-               CProperty.enuLongsShorts.slShorts)> _
+               CProperty.enuLongsShorts.Shorts)> _
     <COTLanguageFunctions()> Public Function DevelopingMoneyZone_Lower(ByVal fSize As Single, ByVal nUnit As ELDELIN.enuMoneyZoneUnit, ByVal nLookbackEOD As Integer, ByVal nLookbackRT As Integer) As Single()
 
         Dim fData() As Single

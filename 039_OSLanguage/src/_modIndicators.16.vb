@@ -16,7 +16,7 @@ Partial Public Module _modIndicators
     '
     '----------------------------------------------------------------------------------------------------------------
     <Editor.COTLanguageFunctions,
-    Editor.CProperty("VWAPLowPivot", "OSProfitBands.CVWAPPivotsIndicator", "Plugins", "", "VWAP Pivots Indicator", "", Editor.CProperty.enuLongsShorts.lsBoth)> _
+    Editor.CProperty("VWAPLowPivot", "OSProfitBands.CVWAPPivotsIndicator", "Plugins", "", "VWAP Pivots Indicator", "", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function VWAPLowPivot( _
     ByVal nBoundary As Integer, _
     ByVal nBoundaryPeriods As Integer, _
@@ -50,7 +50,7 @@ Partial Public Module _modIndicators
     ''' layout.
     ''' </summary>
     <Editor.COTLanguageFunctions,
-    Editor.CProperty("VWAPLowBand", "OSProfitBands.CVWAPBandsIndicator", "Plugins", "", "VWAP Bands Indicator", "", Editor.CProperty.enuLongsShorts.lsBoth)> _
+    Editor.CProperty("VWAPLowBand", "OSProfitBands.CVWAPBandsIndicator", "Plugins", "", "VWAP Bands Indicator", "", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function VWAPLowBand( _
     ByVal nBoundary As Integer, _
     ByVal nMethod As Integer, _
@@ -71,7 +71,7 @@ Partial Public Module _modIndicators
     End Function
 
     <Editor.COTLanguageFunctions,
-    Editor.CProperty("VWAPLowBand", "OSProfitBands.CVWAPBandsIndicator", "Plugins", "", "VWAP Bands Indicator", "", Editor.CProperty.enuLongsShorts.lsBoth)> _
+    Editor.CProperty("VWAPLowBand", "OSProfitBands.CVWAPBandsIndicator", "Plugins", "", "VWAP Bands Indicator", "", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function VWAPLowBand( _
     ByVal nBoundary As Integer, _
     ByVal nBoundaryPeriods As Integer, _
@@ -98,7 +98,7 @@ Partial Public Module _modIndicators
     ''' in all four band overloads.
     ''' </summary>
     <Editor.COTLanguageFunctions,
-    Editor.CProperty("VWAPHighBand", "OSProfitBands.CVWAPBandsIndicator", "Plugins", "", "VWAP Bands Indicator", "", Editor.CProperty.enuLongsShorts.lsBoth)> _
+    Editor.CProperty("VWAPHighBand", "OSProfitBands.CVWAPBandsIndicator", "Plugins", "", "VWAP Bands Indicator", "", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function VWAPHighBand( _
     ByVal nBoundary As Integer, _
     ByVal nMethod As Integer, _
@@ -117,7 +117,7 @@ Partial Public Module _modIndicators
     End Function
 
     <Editor.COTLanguageFunctions,
-    Editor.CProperty("VWAPHighBand", "OSProfitBands.CVWAPBandsIndicator", "Plugins", "", "VWAP Bands Indicator", "", Editor.CProperty.enuLongsShorts.lsBoth)> _
+    Editor.CProperty("VWAPHighBand", "OSProfitBands.CVWAPBandsIndicator", "Plugins", "", "VWAP Bands Indicator", "", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function VWAPHighBand( _
     ByVal nBoundary As Integer, _
     ByVal nBoundaryPeriods As Integer, _
@@ -147,7 +147,7 @@ Partial Public Module _modIndicators
     '----------------------------------------------------------------------------------------------------------------
     <Editor.COTLanguageFunctions, _
     Editor.CProperty("HSMA_Upper", "OSHurstCycleTrader.CShiftedMA", "Plugins", "", _
-    "", "", Editor.CProperty.enuLongsShorts.lsLongs)> _
+    "", "", Editor.CProperty.enuLongsShorts.Longs)> _
     Public Function HurstShiftedMA_Upper( _
     ByVal nPeriods As Integer, _
     ByVal fShift As Single, _
@@ -171,7 +171,7 @@ Partial Public Module _modIndicators
 
     <Editor.COTLanguageFunctions, _
     Editor.CProperty("HSMA_Lower", "OSHurstCycleTrader.CShiftedMA", "Plugins", "", _
-    "", "", Editor.CProperty.enuLongsShorts.lsShorts)> _
+    "", "", Editor.CProperty.enuLongsShorts.Shorts)> _
     Public Function HurstShiftedMA_Lower( _
     ByVal nPeriods As Integer, _
     ByVal fShift As Single, _
@@ -195,7 +195,7 @@ Partial Public Module _modIndicators
     ''' </summary>
     <Editor.COTLanguageFunctions, _
     Editor.CProperty("HSMA_Upper", "OSHurstCycleTrader.CShiftedMA", "Plugins", "", _
-    "", "", Editor.CProperty.enuLongsShorts.lsLongs)> _
+    "", "", Editor.CProperty.enuLongsShorts.Longs)> _
     Public Function HurstShiftedMA_Upper( _
     ByVal nPeriods As Integer, _
     ByVal fShift As Single, _
@@ -216,7 +216,7 @@ Partial Public Module _modIndicators
 
     <Editor.COTLanguageFunctions, _
     Editor.CProperty("HSMA_Lower", "OSHurstCycleTrader.CShiftedMA", "Plugins", "", _
-    "", "", Editor.CProperty.enuLongsShorts.lsShorts)> _
+    "", "", Editor.CProperty.enuLongsShorts.Shorts)> _
     Public Function HurstShiftedMA_Lower( _
     ByVal nPeriods As Integer, _
     ByVal fShift As Single, _
@@ -244,7 +244,7 @@ Partial Public Module _modIndicators
     '----------------------------------------------------------------------------------------------------------------
     <Editor.COTLanguageFunctions, _
     Editor.CProperty("BB", "OSARMSupport.CBadBar", "Plugins", "", _
-    "", "", Editor.CProperty.enuLongsShorts.lsBoth)> _
+    "", "", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function BadBar( _
     ByVal fMultiplier As Single, _
     ByVal nATRPeriods As Integer _
@@ -264,7 +264,7 @@ Partial Public Module _modIndicators
 
     <Editor.COTLanguageFunctions, _
     Editor.CProperty("MTI", "OSARMSupport.CMarketIndicator", "Plugins", "", _
-    "", "", Editor.CProperty.enuLongsShorts.lsBoth)> _
+    "", "", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function MarketTimingIndicator( _
     ) As Single()
 
@@ -285,7 +285,7 @@ Partial Public Module _modIndicators
     ''' </summary>
     <Editor.COTLanguageFunctions, _
     Editor.CProperty("HLLH_Long", "OSARMSupport.CHigherLow", "Plugins", "", _
-    "", "", Editor.CProperty.enuLongsShorts.lsLongs)> _
+    "", "", Editor.CProperty.enuLongsShorts.Longs)> _
     Public Function HigherLow_Long( _
     ByVal fSensitivity As Single, _
     ByVal nATRPeriods As Integer, _
@@ -306,7 +306,7 @@ Partial Public Module _modIndicators
 
     <Editor.COTLanguageFunctions, _
     Editor.CProperty("HLLH_Short", "OSARMSupport.CHigherLow", "Plugins", "", _
-    "", "", Editor.CProperty.enuLongsShorts.lsShorts)> _
+    "", "", Editor.CProperty.enuLongsShorts.Shorts)> _
     Public Function HigherLow_Short( _
     ByVal fSensitivity As Single, _
     ByVal nATRPeriods As Integer, _
@@ -327,7 +327,7 @@ Partial Public Module _modIndicators
 
     <Editor.COTLanguageFunctions, _
     Editor.CProperty("R2VRatio", "OSARMSupport.CR2VRatio", "Plugins", "", _
-    "", "", Editor.CProperty.enuLongsShorts.lsBoth)> _
+    "", "", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function R2V( _
     ByVal nPeriods As Integer _
     ) As Single()
@@ -352,7 +352,7 @@ Partial Public Module _modIndicators
     '----------------------------------------------------------------------------------------------------------------
     <Editor.COTLanguageFunctions, _
     Editor.CProperty("NNS_Long", "OSARMSupport.CIndicatorNNScore", "Plugins", "", _
-    "", "", Editor.CProperty.enuLongsShorts.lsLongs)> _
+    "", "", Editor.CProperty.enuLongsShorts.Longs)> _
     Public Function NNS_Long( _
     ByVal nNNScoreID As Integer, _
     ByVal sStrategy As String _
@@ -372,7 +372,7 @@ Partial Public Module _modIndicators
     End Function
     <Editor.COTLanguageFunctions, _
     Editor.CProperty("NNS_Short", "OSARMSupport.CIndicatorNNScore", "Plugins", "", _
-    "", "", Editor.CProperty.enuLongsShorts.lsShorts)> _
+    "", "", Editor.CProperty.enuLongsShorts.Shorts)> _
     Public Function NNS_Short( _
     ByVal nNNScoreID As Integer, _
     ByVal sStrategy As String _
@@ -395,7 +395,7 @@ Partial Public Module _modIndicators
     ''' </summary>
     <Editor.COTLanguageFunctions, _
     Editor.CProperty("CBS_Long", "OSARMSupport.CIndicatorCBScore", "Plugins", "", _
-    "", "", Editor.CProperty.enuLongsShorts.lsLongs)> _
+    "", "", Editor.CProperty.enuLongsShorts.Longs)> _
     Public Function CBS_Long( _
     ByVal nConsensusID As Integer, _
     ByVal sStrategy As String _
@@ -413,7 +413,7 @@ Partial Public Module _modIndicators
     End Function
     <Editor.COTLanguageFunctions, _
     Editor.CProperty("CBS_Short", "OSARMSupport.CIndicatorCBScore", "Plugins", "", _
-    "", "", Editor.CProperty.enuLongsShorts.lsShorts)> _
+    "", "", Editor.CProperty.enuLongsShorts.Shorts)> _
     Public Function CBS_Short( _
     ByVal nConsensusID As Integer, _
     ByVal sStrategy As String _
@@ -436,7 +436,7 @@ Partial Public Module _modIndicators
     ''' </summary>
     <Editor.COTLanguageFunctions, _
     Editor.CProperty("GAR_Long", "OSARMSupport.CIndicatorGARules", "Plugins", "", _
-    "", "", Editor.CProperty.enuLongsShorts.lsLongs)> _
+    "", "", Editor.CProperty.enuLongsShorts.Longs)> _
     Public Function GAR_Long( _
     ByVal nGASignalsID As Integer, _
     ByVal sStrategy As String _
@@ -454,7 +454,7 @@ Partial Public Module _modIndicators
     End Function
     <Editor.COTLanguageFunctions, _
     Editor.CProperty("GAR_Short", "OSARMSupport.CIndicatorGARules", "Plugins", "", _
-    "", "", Editor.CProperty.enuLongsShorts.lsShorts)> _
+    "", "", Editor.CProperty.enuLongsShorts.Shorts)> _
     Public Function GAR_Short( _
     ByVal nGASignalsID As Integer, _
     ByVal sStrategy As String _
@@ -473,7 +473,7 @@ Partial Public Module _modIndicators
 
     <Editor.COTLanguageFunctions, _
     Editor.CProperty("GAV_Long", "OSARMSupport.CIndicatorGAValue", "Plugins", "", _
-    "", "", Editor.CProperty.enuLongsShorts.lsLongs)> _
+    "", "", Editor.CProperty.enuLongsShorts.Longs)> _
     Public Function GAV_Long( _
     ByVal nStat As Integer, _
     ByVal nRule As Integer, _
@@ -497,7 +497,7 @@ Partial Public Module _modIndicators
     End Function
     <Editor.COTLanguageFunctions, _
     Editor.CProperty("GAV_Short", "OSARMSupport.CIndicatorGAValue", "Plugins", "", _
-    "", "", Editor.CProperty.enuLongsShorts.lsShorts)> _
+    "", "", Editor.CProperty.enuLongsShorts.Shorts)> _
     Public Function GAV_Short( _
     ByVal nStat As Integer, _
     ByVal nRule As Integer, _

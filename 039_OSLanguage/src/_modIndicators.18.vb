@@ -82,10 +82,10 @@ Partial Public Module _modIndicators
             If RSBoost.GetEntryFilterData(SymbolData, New OSIndi.CIndicatorLib, LongPartialData, ShortPartialData, bRefreshAlways) Then
                 ' nWhich picks the long series, the short series, or their per-bar sum.
                 Select Case nWhich
-                    Case CProperty.enuLongsShorts.longs
+                    Case CProperty.enuLongsShorts.Longs
                         OSIndi.CIndicatorLib.CleanData(LongPartialData)
                         Return LongPartialData
-                    Case CProperty.enuLongsShorts.shorts
+                    Case CProperty.enuLongsShorts.Shorts
                         OSIndi.CIndicatorLib.CleanData(ShortPartialData)
                         Return ShortPartialData
                     Case CProperty.enuLongsShorts.both
@@ -338,7 +338,7 @@ Partial Public Module _modIndicators
     ''' <seealso>ABOL_Lower, ACCI, ARSI</seealso>
     ''' <category>OS Adaptive Cycle Trader indicators</category>
     <COTLanguageFunctions()> <CProperty("ABOL_Upper", "OSAdvancedCycleTrader" & "." & _
-        "CAdaptBollingerBands", "Plugins", "", "", "", CProperty.enuLongsShorts.longs)> _
+        "CAdaptBollingerBands", "Plugins", "", "", "", CProperty.enuLongsShorts.Longs)> _
     Public Function ABOL_Upper(ByVal nMinPeriods As Integer, _
                             ByVal nMaxPeriods As Integer, _
                             ByVal fDeviation As Single) As Single()
@@ -363,7 +363,7 @@ Partial Public Module _modIndicators
     ''' <seealso>ABOL_Upper, ACCI, ARSI</seealso>
     ''' <category>OS Adaptive Cycle Trader indicators</category>
     <COTLanguageFunctions()> <CProperty("ABOL_Lower", "OSAdvancedCycleTrader" & "." & _
-        "CAdaptBollingerBands", "Plugins", "", "", "", CProperty.enuLongsShorts.shorts)> _
+        "CAdaptBollingerBands", "Plugins", "", "", "", CProperty.enuLongsShorts.Shorts)> _
     Public Function ABOL_Lower(ByVal nMinPeriods As Integer, _
                             ByVal nMaxPeriods As Integer, _
                             ByVal fDeviation As Single) As Single()

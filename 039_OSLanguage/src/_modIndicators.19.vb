@@ -16,7 +16,7 @@ Partial Public Module _modIndicators
     ''' a positional Single array, returns the result, and logs any exception its filter accepts.
     ''' The array order must match the plugin's parameter order.
     ''' </summary>
-    <Editor.CProperty("DStoch", "OSUltimateIndicatorSuite.CIndicatorDoubleStochastic", "Plugins",,,, Editor.CProperty.enuLongsShorts.eBuyLong)> _
+    <Editor.CProperty("DStoch", "OSUltimateIndicatorSuite.CIndicatorDoubleStochastic", "Plugins",,,, Editor.CProperty.enuLongsShorts.Longs)> _
     <Editor.COTLanguageFunctions()> _
     Function DStoch(ByVal nRangePeriods As Integer, _
                           ByVal nEMAPeriods As Integer) As Single()
@@ -42,7 +42,7 @@ Partial Public Module _modIndicators
 
     End Function
 
-    <Editor.CProperty("DSTrigger", "OSUltimateIndicatorSuite.CIndicatorDoubleStochastic", "Plugins",,,, Editor.CProperty.enuLongsShorts.eShortsSellingShort)> _
+    <Editor.CProperty("DSTrigger", "OSUltimateIndicatorSuite.CIndicatorDoubleStochastic", "Plugins",,,, Editor.CProperty.enuLongsShorts.Shorts)> _
     <Editor.COTLanguageFunctions()> _
     Function DSTrigger(ByVal nRangePeriods As Integer, _
                           ByVal nEMAPeriods As Integer) As Single()
@@ -63,7 +63,7 @@ Partial Public Module _modIndicators
         
     End Function
 
-    <Editor.CProperty("HullMA", "OSUltimateIndicatorSuite.CIndicatorHullMA", "Plugins",,,, Editor.CProperty.enuLongsShorts.eLongCoveringShort)> _
+    <Editor.CProperty("HullMA", "OSUltimateIndicatorSuite.CIndicatorHullMA", "Plugins",,,, Editor.CProperty.enuLongsShorts.Both)> _
     <Editor.COTLanguageFunctions()> _
     Function HullMA(ByVal nPeriods As Integer) As Single()
 
@@ -284,7 +284,7 @@ Partial Public Module _modIndicators
 
     End Function
 
-    <Editor.CProperty("iZD_Bottom", "OSiZones.CIndDemand", "Plugins",,,, Editor.CProperty.enuLongsShorts.eBuyLong)> _
+    <Editor.CProperty("iZD_Bottom", "OSiZones.CIndDemand", "Plugins",,,, Editor.CProperty.enuLongsShorts.Longs)> _
     <Editor.COTLanguageFunctions()> _
     Function iZD_Bottom(ByVal fSensitivity As Single, ByVal nATRPeriods As Integer, ByVal nPivotTolerance As Integer, ByVal nProjection As Integer, ByVal nExcursionTolerance As Integer) As Single()
 
@@ -305,7 +305,7 @@ Partial Public Module _modIndicators
 
     End Function
 
-    <Editor.CProperty("iZD_Top", "OSiZones.CIndDemand", "Plugins",,,, Editor.CProperty.enuLongsShorts.eShortsSellingShort)> _
+    <Editor.CProperty("iZD_Top", "OSiZones.CIndDemand", "Plugins",,,, Editor.CProperty.enuLongsShorts.Shorts)> _
     <Editor.COTLanguageFunctions()> _
     Function iZD_Top(ByVal fSensitivity As Single, ByVal nATRPeriods As Integer, ByVal nPivotTolerance As Integer, ByVal nProjection As Integer, ByVal nExcursionTolerance As Integer) As Single()
 
@@ -326,7 +326,7 @@ Partial Public Module _modIndicators
 
     End Function
 
-    <Editor.CProperty("iZS_Top", "OSiZones.CIndSupply", "Plugins",,,, Editor.CProperty.enuLongsShorts.eBuyLong)> _
+    <Editor.CProperty("iZS_Top", "OSiZones.CIndSupply", "Plugins",,,, Editor.CProperty.enuLongsShorts.Longs)> _
     <Editor.COTLanguageFunctions()> _
     Function iZS_Top(ByVal fSensitivity As Single, ByVal nATRPeriods As Integer, ByVal nPivotTolerance As Integer, ByVal nProjection As Integer, ByVal nExcursionTolerance As Integer) As Single()
 
@@ -348,7 +348,7 @@ Partial Public Module _modIndicators
 
     End Function
 
-    <Editor.CProperty("iZS_Bottom", "OSiZones.CIndSupply", "Plugins",,,, Editor.CProperty.enuLongsShorts.eShortsSellingShort)> _
+    <Editor.CProperty("iZS_Bottom", "OSiZones.CIndSupply", "Plugins",,,, Editor.CProperty.enuLongsShorts.Shorts)> _
     <Editor.COTLanguageFunctions()> _
     Function iZS_Bottom(ByVal fSensitivity As Single, ByVal nATRPeriods As Integer, ByVal nPivotTolerance As Integer, ByVal nProjection As Integer, ByVal nExcursionTolerance As Integer) As Single()
 
@@ -368,7 +368,7 @@ Partial Public Module _modIndicators
 
     End Function
 
-    <Editor.CProperty("Vortex_Plus", "OSVortex.CVortex", "Plugins",,,, Editor.CProperty.enuLongsShorts.eBuyLong)> _
+    <Editor.CProperty("Vortex_Plus", "OSVortex.CVortex", "Plugins",,,, Editor.CProperty.enuLongsShorts.Longs)> _
     <Editor.COTLanguageFunctions()> _
     Function Vortex_Plus(ByVal nPeriods As Integer) As Single()
 
@@ -389,7 +389,7 @@ Partial Public Module _modIndicators
 
     End Function
 
-    <Editor.CProperty("Vortex_Minus", "OSVortex.CVortex", "Plugins",,,, Editor.CProperty.enuLongsShorts.eShortsSellingShort)> _
+    <Editor.CProperty("Vortex_Minus", "OSVortex.CVortex", "Plugins",,,, Editor.CProperty.enuLongsShorts.Shorts)> _
     <Editor.COTLanguageFunctions()> _
     Function Vortex_Minus(ByVal nPeriods As Integer) As Single()
 

@@ -21,7 +21,7 @@ Partial Public Module _modIndicators
 	'#######################################################################################
 
 	<COTLanguageFunctions(), _
-	CProperty("T21_ZZ", "OST21.CT21ZigZag", "Plugins", , , , CProperty.enuLongsShorts.LongsShortsBoth)> _
+	CProperty("T21_ZZ", "OST21.CT21ZigZag", "Plugins", , , , CProperty.enuLongsShorts.Both)> _
 	Public Function T21_ZZ(ByVal fSensitivity As Single, ByVal nATRPeriods As Integer) As Single()
 		' T21_ZZ and every function below share one shape. Each builds a Single array from the
 		' script's parameters and passes it to PluginData with a plugin name and a side flag, then
@@ -50,7 +50,7 @@ Partial Public Module _modIndicators
 	End Function
 
 	<COTLanguageFunctions(), _
-	CProperty("MPAweOsc", "OSMarketPulse.CAwesomeOscillator", "Plugins", , , , CProperty.enuLongsShorts.LongsShortsBoth)> _
+	CProperty("MPAweOsc", "OSMarketPulse.CAwesomeOscillator", "Plugins", , , , CProperty.enuLongsShorts.Both)> _
 	Public Function MPAweOsc(ByVal nShortPeriods As Integer, ByVal nLongPeriods As Integer) As Single()
 		Dim strNativeException As String = String.Empty
 
@@ -63,7 +63,7 @@ Partial Public Module _modIndicators
 	End Function
 
 	<COTLanguageFunctions(), _
-	CProperty("MPAweOscNorm", "OSMarketPulse.CAwesomeOscillatorNorm", "Plugins", , , , CProperty.enuLongsShorts.LongsShortsBoth)> _
+	CProperty("MPAweOscNorm", "OSMarketPulse.CAwesomeOscillatorNorm", "Plugins", , , , CProperty.enuLongsShorts.Both)> _
 	Public Function MPAweOscNorm(ByVal nShortPeriods As Integer, ByVal nLongPeriods As Integer, ByVal fMultiplier As Single) As Single()
 		' fMultiplier travels in the same Single array as the two Integer periods. The plugin
 		' therefore receives three Single values in parameter order.
@@ -78,7 +78,7 @@ Partial Public Module _modIndicators
 	End Function
 
 	<COTLanguageFunctions(), _
-	CProperty("Gappiness", "OSMarketPulse.CGappiness", "Plugins", , , , CProperty.enuLongsShorts.LongsShortsBoth)> _
+	CProperty("Gappiness", "OSMarketPulse.CGappiness", "Plugins", , , , CProperty.enuLongsShorts.Both)> _
 	Public Function Gappiness(ByVal nPeriods As Integer, ByVal fAmplifier As Single) As Single()
 		Dim strNativeException As String = String.Empty
 
@@ -91,7 +91,7 @@ Partial Public Module _modIndicators
 	End Function
 
 	<COTLanguageFunctions(), _
-	CProperty("HLR", "OSMarketPulse.CHighLowRange", "Plugins", , , , CProperty.enuLongsShorts.LongsShortsBoth)> _
+	CProperty("HLR", "OSMarketPulse.CHighLowRange", "Plugins", , , , CProperty.enuLongsShorts.Both)> _
 	Public Function HLR(ByVal nPeriods As Integer) As Single()
 		Dim strNativeException As String = String.Empty
 
@@ -104,7 +104,7 @@ Partial Public Module _modIndicators
 	End Function
 
 	<COTLanguageFunctions(), _
-	CProperty("MPAcc", "OSMarketPulse.CMarketPulseAcceleration", "Plugins", , , , CProperty.enuLongsShorts.LongsShortsBoth)> _
+	CProperty("MPAcc", "OSMarketPulse.CMarketPulseAcceleration", "Plugins", , , , CProperty.enuLongsShorts.Both)> _
 	Public Function MPAcc(ByVal nShortPeriods As Integer, ByVal nLongPeriods As Integer, ByVal nTriggerLine As Integer) As Single()
 		' nTriggerLine is declared Integer and is sent as a Single, just like the two periods.
 		Dim strNativeException As String = String.Empty
@@ -118,7 +118,7 @@ Partial Public Module _modIndicators
 	End Function
 
 	<COTLanguageFunctions(), _
-	CProperty("MPAccNorm", "OSMarketPulse.CMarketPulseAccelNorm", "Plugins", , , , CProperty.enuLongsShorts.LongsShortsBoth)> _
+	CProperty("MPAccNorm", "OSMarketPulse.CMarketPulseAccelNorm", "Plugins", , , , CProperty.enuLongsShorts.Both)> _
 	Public Function MPAccNorm(ByVal nShortPeriods As Integer, ByVal nLongPeriods As Integer, ByVal nTriggerLine As Integer, _
 								ByVal fMultiplier As Single) As Single()
 		Dim strNativeException As String = String.Empty
@@ -135,7 +135,7 @@ Partial Public Module _modIndicators
 	'#######################################################################################
 
 	<COTLanguageFunctions(), _
-		CProperty("Coppock", "OSUltimateIndicatorSuiteTwo.CIndicatorCoppock", "Plugins", , , , CProperty.enuLongsShorts.LongsShortsBoth)> _
+		CProperty("Coppock", "OSUltimateIndicatorSuiteTwo.CIndicatorCoppock", "Plugins", , , , CProperty.enuLongsShorts.Both)> _
 		Public Function Coppock(ByVal nROC1Periods As Integer, ByVal nROC2Periods As Integer, ByVal nWMAPeriods As Integer) As Single()
 		Dim strNativeException As String = String.Empty
 
@@ -148,7 +148,7 @@ Partial Public Module _modIndicators
 	End Function
 
 	<COTLanguageFunctions(), _
-	CProperty("Derivative", "OSUltimateIndicatorSuiteTwo.CIndicatorDerivative", "Plugins", , , , CProperty.enuLongsShorts.LongsShortsBoth)> _
+	CProperty("Derivative", "OSUltimateIndicatorSuiteTwo.CIndicatorDerivative", "Plugins", , , , CProperty.enuLongsShorts.Both)> _
 	Public Function Derivative(ByVal nRSIPeriods As Integer, ByVal nEMA1Periods As Integer, ByVal nEMA2Periods As Integer, ByVal nSMAPeriods As Integer) As Single()
 		Dim strNativeException As String = String.Empty
 
@@ -167,7 +167,7 @@ Partial Public Module _modIndicators
 	''' ShortsOnly sides declared in their attributes.
 	''' </summary>
 	<COTLanguageFunctions(), _
-	CProperty("LRF_Upper", "OSUltimateIndicatorSuiteTwo.CIndicatorLinearRegressionForecast", "Plugins", , , , CProperty.enuLongsShorts.LongsOnly)> _
+	CProperty("LRF_Upper", "OSUltimateIndicatorSuiteTwo.CIndicatorLinearRegressionForecast", "Plugins", , , , CProperty.enuLongsShorts.Longs)> _
 	Public Function LRFUpper(ByVal nSMAPeriods As Integer, ByVal nRegressionPeriods As Integer, ByVal nForecastPeriods As Integer, ByVal fStDevMultiplier As Single) As Single()
 		Dim strNativeException As String = String.Empty
 
@@ -180,7 +180,7 @@ Partial Public Module _modIndicators
 	End Function
 
 	<COTLanguageFunctions(), _
-	CProperty("LRF_Lower", "OSUltimateIndicatorSuiteTwo.CIndicatorLinearRegressionForecast", "Plugins", , , , CProperty.enuLongsShorts.ShortsOnly)> _
+	CProperty("LRF_Lower", "OSUltimateIndicatorSuiteTwo.CIndicatorLinearRegressionForecast", "Plugins", , , , CProperty.enuLongsShorts.Shorts)> _
 	Public Function LRFLower(ByVal nSMAPeriods As Integer, ByVal nRegressionPeriods As Integer, ByVal nForecastPeriods As Integer, ByVal fStDevMultiplier As Single) As Single()
 		Dim strNativeException As String = String.Empty
 
@@ -194,7 +194,7 @@ Partial Public Module _modIndicators
 	End Function
 
 	<COTLanguageFunctions(), _
-	CProperty("LRF", "OSUltimateIndicatorSuiteTwo.CIndicatorLinearRegressionForecast", "Plugins", , , , CProperty.enuLongsShorts.LongsShortsBoth)> _
+	CProperty("LRF", "OSUltimateIndicatorSuiteTwo.CIndicatorLinearRegressionForecast", "Plugins", , , , CProperty.enuLongsShorts.Both)> _
 	Public Function LRF(ByVal nSMAPeriods As Integer, ByVal nRegressionPeriods As Integer, ByVal nForecastPeriods As Integer) As Single()
 		Dim strNativeException As String = String.Empty
 
@@ -209,7 +209,7 @@ Partial Public Module _modIndicators
 	End Function
 
 	<COTLanguageFunctions(), _
-	CProperty("LRO", "OSUltimateIndicatorSuiteTwo.CIndicatorLinearRegressionOscillator", "Plugins", , , , CProperty.enuLongsShorts.LongsShortsBoth)> _
+	CProperty("LRO", "OSUltimateIndicatorSuiteTwo.CIndicatorLinearRegressionOscillator", "Plugins", , , , CProperty.enuLongsShorts.Both)> _
 	Public Function LRO(ByVal nSMAPeriods As Integer, ByVal nRegressionPeriods As Integer) As Single()
 		Dim strNativeException As String = String.Empty
 
@@ -224,7 +224,7 @@ Partial Public Module _modIndicators
 	'#######################################################################################
 	'#######################################################################################
 	<COTLanguageFunctions(), _
-	   CProperty("RhinoFP", "OSRhinoSuite.CRhinoFirstPrint", "Plugins", , , , CProperty.enuLongsShorts.LongsShortsBoth)> _
+	   CProperty("RhinoFP", "OSRhinoSuite.CRhinoFirstPrint", "Plugins", , , , CProperty.enuLongsShorts.Both)> _
 	 Public Function RhinoFP(ByVal fPriceChange As Single) As Single()
 		Dim strNativeException As String = String.Empty
 
@@ -241,7 +241,7 @@ Partial Public Module _modIndicators
 	'#######################################################################################
 	'#######################################################################################
 	<COTLanguageFunctions(), _
-	   CProperty("RhinoHarmonic", "OSRhinoSuite.CRhinoHarmonic", "Plugins", , , , CProperty.enuLongsShorts.LongsShortsBoth)> _
+	   CProperty("RhinoHarmonic", "OSRhinoSuite.CRhinoHarmonic", "Plugins", , , , CProperty.enuLongsShorts.Both)> _
 	 Public Function RhinoHarmonic(ByVal nEODBOundary As Integer) As Single()
 		Dim strNativeException As String = String.Empty
 
@@ -257,7 +257,7 @@ Partial Public Module _modIndicators
 	'#######################################################################################
 	'#######################################################################################
 	<COTLanguageFunctions(), _
-	   CProperty("RhinoSScore", "OSRhinoSuite.CRhinoSummary", "Plugins", , , , CProperty.enuLongsShorts.LongsShortsBoth)> _
+	   CProperty("RhinoSScore", "OSRhinoSuite.CRhinoSummary", "Plugins", , , , CProperty.enuLongsShorts.Both)> _
 	 Public Function RhinoSScore() As Single()
 		Dim strNativeException As String = String.Empty
 
@@ -274,7 +274,7 @@ Partial Public Module _modIndicators
 	'#######################################################################################
 	'#######################################################################################
 	<COTLanguageFunctions(), _
-		   CProperty("RhinoHullMA", "OSRhinoSuite.CRhinoHMA", "Plugins", , , , CProperty.enuLongsShorts.LongsShortsBoth)> _
+		   CProperty("RhinoHullMA", "OSRhinoSuite.CRhinoHMA", "Plugins", , , , CProperty.enuLongsShorts.Both)> _
 		 Public Function RhinoHullMA(ByVal nPeriod As Integer) As Single()
 		Dim strNativeException As String = String.Empty
 
@@ -289,7 +289,7 @@ Partial Public Module _modIndicators
 	'#######################################################################################
 	'#######################################################################################
 	<COTLanguageFunctions(), _
-	   CProperty("RhinoFP2", "OSRhinoSuiteTwo.CRhinoFirstPrint2", "Plugins", , , , CProperty.enuLongsShorts.LongsShortsBoth)> _
+	   CProperty("RhinoFP2", "OSRhinoSuiteTwo.CRhinoFirstPrint2", "Plugins", , , , CProperty.enuLongsShorts.Both)> _
 	 Public Function RhinoFP2() As Single()
 		Dim strNativeException As String = String.Empty
 
@@ -306,7 +306,7 @@ Partial Public Module _modIndicators
 	'#######################################################################################
 	'#######################################################################################
 	<COTLanguageFunctions(), _
-	   CProperty("RhinoSummary2_Long", "OSRhinoSuiteTwo.CRhinoSummary2", "Plugins", , , , CProperty.enuLongsShorts.LongsOnly)> _
+	   CProperty("RhinoSummary2_Long", "OSRhinoSuiteTwo.CRhinoSummary2", "Plugins", , , , CProperty.enuLongsShorts.Longs)> _
 	 Public Function RhinoSummary2_Long() As Single()
 		Dim strNativeException As String = String.Empty
 
@@ -323,7 +323,7 @@ Partial Public Module _modIndicators
 	''' flag differs, matching the ShortsOnly side in the attribute.
 	''' </summary>
 	<COTLanguageFunctions(), _
-	   CProperty("RhinoSummary2_Short", "OSRhinoSuiteTwo.CRhinoSummary2", "Plugins", , , , CProperty.enuLongsShorts.ShortsOnly)> _
+	   CProperty("RhinoSummary2_Short", "OSRhinoSuiteTwo.CRhinoSummary2", "Plugins", , , , CProperty.enuLongsShorts.Shorts)> _
 	 Public Function RhinoSummary2_Short() As Single()
 		Dim strNativeException As String = String.Empty
 
@@ -338,7 +338,7 @@ Partial Public Module _modIndicators
 	'#######################################################################################
 	'#######################################################################################
 	<COTLanguageFunctions(), _
-	   CProperty("RhinoBands", "OSRhinoSuiteTwo.CRhinoBands", "Plugins", , , , CProperty.enuLongsShorts.LongsOnly)> _
+	   CProperty("RhinoBands", "OSRhinoSuiteTwo.CRhinoBands", "Plugins", , , , CProperty.enuLongsShorts.Longs)> _
 	 Public Function RhinoBands(ByVal nSlowPeriod As Integer, ByVal nFastPeriod As Integer) As Single()
 		Dim strNativeException As String = String.Empty
 
@@ -355,7 +355,7 @@ Partial Public Module _modIndicators
 	''' two script functions read the two sides of one plugin.
 	''' </summary>
 	<COTLanguageFunctions(), _
-	CProperty("RhinoBands_Trigger", "OSRhinoSuiteTwo.CRhinoBands", "Plugins", , , , CProperty.enuLongsShorts.ShortsOnly)> _
+	CProperty("RhinoBands_Trigger", "OSRhinoSuiteTwo.CRhinoBands", "Plugins", , , , CProperty.enuLongsShorts.Shorts)> _
 	Public Function RhinoBands_Trigger(ByVal nSlowPeriod As Integer, ByVal nFastPeriod As Integer) As Single()
 		Dim strNativeException As String = String.Empty
 
@@ -370,7 +370,7 @@ Partial Public Module _modIndicators
 	'#######################################################################################
 	'#######################################################################################
 	<COTLanguageFunctions(), _
-	   CProperty("RhinoSynapse", "OSRhinoSuiteTwo.CRhinoSynapse", "Plugins", , , , CProperty.enuLongsShorts.LongsOnly)> _
+	   CProperty("RhinoSynapse", "OSRhinoSuiteTwo.CRhinoSynapse", "Plugins", , , , CProperty.enuLongsShorts.Longs)> _
 	 Public Function RhinoSynapse(ByVal nPeriod As Integer, ByVal nPredict As Integer, ByVal fBandwidth As Single) As Single()
 		Dim strNativeException As String = String.Empty
 
@@ -387,7 +387,7 @@ Partial Public Module _modIndicators
 	''' matching ShortsOnly where RhinoSynapse is LongsOnly.
 	''' </summary>
 	<COTLanguageFunctions(), _
-	   CProperty("RhinoSynapseFilter", "OSRhinoSuiteTwo.CRhinoSynapse", "Plugins", , , , CProperty.enuLongsShorts.ShortsOnly)> _
+	   CProperty("RhinoSynapseFilter", "OSRhinoSuiteTwo.CRhinoSynapse", "Plugins", , , , CProperty.enuLongsShorts.Shorts)> _
 	 Public Function RhinoSynapseFilter(ByVal nPeriod As Integer, ByVal nPredict As Integer, ByVal fBandwidth As Single) As Single()
 		Dim strNativeException As String = String.Empty
 
@@ -402,7 +402,7 @@ Partial Public Module _modIndicators
 	'#######################################################################################
 	'#######################################################################################
 	<COTLanguageFunctions(), _
-	   CProperty("RhinoRelVolume", "OSRhinoSuiteTwo.CRhinoRelativeVolume", "Plugins", , , , CProperty.enuLongsShorts.LongsShortsBoth)> _
+	   CProperty("RhinoRelVolume", "OSRhinoSuiteTwo.CRhinoRelativeVolume", "Plugins", , , , CProperty.enuLongsShorts.Both)> _
 	 Public Function RhinoRelVolume(ByVal nPeriod As Integer) As Single()
 		Dim strNativeException As String = String.Empty
 
@@ -417,7 +417,7 @@ Partial Public Module _modIndicators
 	'#######################################################################################
 	'#######################################################################################
 	<COTLanguageFunctions(), _
-	   CProperty("AlligatorJaw", "OSGatorTrader.CAlligator", "Plugins", "13,8", , , CProperty.enuLongsShorts.LongsShortsBoth)> _
+	   CProperty("AlligatorJaw", "OSGatorTrader.CAlligator", "Plugins", "13,8", , , CProperty.enuLongsShorts.Both)> _
 	 Public Function AlligatorJaw(ByVal nPeriod As Integer, ByVal nShift As Integer) As Single()
 		Dim strNativeException As String = String.Empty
 

@@ -5,7 +5,7 @@ Imports OSIndi.CIndicatorLib
 Imports EldeLin.CPlottableBase
 Imports EldeLin.CNSDPBase
 Imports EldeLin.CIndicatorLibBase
-Imports OSEditor.CLanguageLib
+Imports OSLanguage.CLanguageLib
 Imports Editor
 Imports System.Collections.Generic
 Imports OSUtility
@@ -183,7 +183,7 @@ Partial Public Module _modIndicators
     ''' <summary>
     ''' Maps a script-level indicator name to the ProgID registered in mcolIndicators.
     ''' </summary>
-    Private Function PluginData(ByVal sIndicatorName As String, ByVal bLong As Boolean, ByVal afParam() As Single) As Single()
+    Private Function PluginData(ByVal sIndicatorName As String, ByVal bLong As Boolean, ByVal ParamArray afParam() As Single) As Single()
         If mcolIndicators.Contains(sIndicatorName) Then
             PluginData = _modIndicators.IndicatorData(CStr(mcolIndicators.Item(sIndicatorName)), bLong, afParam)
         Else
@@ -199,7 +199,7 @@ Partial Public Module _modIndicators
     ''' Creates the plugin by ProgID, applies afParam, and returns either its entry or its exit
     ''' array. When afParam is Nothing, no parameters are changed.
     ''' </summary>
-    Private Function IndicatorData(ByVal sProgID As String, ByVal bLong As Boolean, ByVal afParam() As Single) As Single()
+    Private Function IndicatorData(ByVal sProgID As String, ByVal bLong As Boolean, ByVal ParamArray afParam() As Single) As Single()
         Dim ind As EldeLin.CIndicatorBase
         Dim afEntry() As Single
         Dim afExit() As Single
@@ -269,9 +269,9 @@ Partial Public Module _modIndicators
                 ' ind.NumParameters entries or the loop throws. String and enum parameters take
                 ' sValue; every other type takes nValue.
                 For j As Integer = 0 To ind.NumParameters - 1
-                    If ind.ParameterType(j) = EldeLin.enuParamType.psString Then
+                    If ind.ParameterType(j) = EldeLin.enuParamType.enuParamTypeString Then
                         ind.ParameterValueString(j) = atParam(j).sValue
-                    ElseIf ind.ParameterType(j) = EldeLin.enuParamType.psEnum Then
+                    ElseIf ind.ParameterType(j) = EldeLin.enuParamType.enuParamTypeEnum Then
                         ind.ParameterValueEnum(j) = atParam(j).sValue
                     Else
                         ind.ParameterValue(j) = atParam(j).nValue
@@ -380,7 +380,7 @@ Partial Public Module _modIndicators
         Try
             ' The two-argument form uses the Default session, which keeps the symbol's own trade
             ' period.
-            Return AfterSessionOpen(nHourAfter, nMinutesAfter, enuTradingSessionEx.[Default])
+            Return AfterSessionOpen(nHourAfter, nMinutesAfter, enuTradingSessionEx.enuInvalid)
         Catch ex As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strStack)
         End Try
@@ -394,7 +394,7 @@ Partial Public Module _modIndicators
         Try
             ' The two-argument form uses the Default session, which keeps the symbol's own trade
             ' period.
-            Return BeforeSessionClose(nHourPrior, nMinutePrior, enuTradingSessionEx.[Default])
+            Return BeforeSessionClose(nHourPrior, nMinutePrior, enuTradingSessionEx.enuInvalid)
         Catch ex As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strStack)
         End Try
@@ -469,22 +469,22 @@ Partial Public Module _modIndicators
     ''' trade period unchanged.
     ''' </summary>
     Private Function GetTradePeriodForSession(ByVal oDP As EldeLin.COTDPBase, ByVal nSession As enuTradingSessionEx) As INSTradePeriodPC
-        Dim tp As INSTradePeriodPC = oDP.TradePeriod(EldeLin.enuPeriodicity.Daily)
+        Dim tp As INSTradePeriodPC = oDP.TradePeriod(EldeLin.enuPeriodicity.enuPeriodDaily, 1)
 
         ' Overnite switches to the exchange's "_ALL" trade period. For example, exchange "X"
         ' becomes "X_ALL". If the exchange already ends in "_ALL", the symbol's own daily period
         ' is kept.
-        If nSession = EldeLin.enuTradingSessionEx.Overnite Then
+        If nSession = EldeLin.enuTradingSessionEx.enuAllSessions Then
             If tp.Exchange.ToUpper.EndsWith("_ALL") Then
-                tp = oDP.TradePeriod(EldeLin.enuPeriodicity.Daily)
+                tp = oDP.TradePeriod(EldeLin.enuPeriodicity.enuPeriodDaily, 1)
             Else
-                tp = goTradePeriodMgr.GetReference(String.Empty, oDP.Country, tp.Exchange & "_ALL", EldeLin.enuPeriodicity.Daily, 1, EldeLin.enuNSTimeZone.None, Nothing)
+                tp = goTradePeriodMgr.GetReference(String.Empty, oDP.Country, tp.Exchange & "_ALL", EldeLin.enuPeriodicity.enuPeriodDaily, 1, EldeLin.enuNSTimeZone.enuTZInvalid, Nothing)
             End If
-        ElseIf nSession = EldeLin.enuTradingSessionEx.Regular Then
+        ElseIf nSession = EldeLin.enuTradingSessionEx.enuRegularTradingHours Then
             If tp.Exchange.ToUpper.EndsWith("_ALL") Then
-                tp = goTradePeriodMgr.GetReference(String.Empty, oDP.Country, tp.Exchange.Substring(0, tp.Exchange.Length - 4), EldeLin.enuPeriodicity.Daily, 1, EldeLin.enuNSTimeZone.None, Nothing)
+                tp = goTradePeriodMgr.GetReference(String.Empty, oDP.Country, tp.Exchange.Substring(0, tp.Exchange.Length - 4), EldeLin.enuPeriodicity.enuPeriodDaily, 1, EldeLin.enuNSTimeZone.enuTZInvalid, Nothing)
             Else
-                tp = oDP.TradePeriod(EldeLin.enuPeriodicity.Daily)
+                tp = oDP.TradePeriod(EldeLin.enuPeriodicity.enuPeriodDaily, 1)
             End If
         End If
 

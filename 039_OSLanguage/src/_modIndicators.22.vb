@@ -20,7 +20,7 @@ Partial Public Module _modIndicators
     ''' module returns Single arrays so formula results can be combined element by element.
     ''' </summary>
     <COTLanguageFunctions(), _
-    CProperty("BarDayOfMonth", "", "Time", "", "", "", CProperty.enuLongsShorts.Intraday_Static)> _
+    CProperty("BarDayOfMonth", "", "Time", "", "", "", CProperty.enuLongsShorts.NONE)> _
     Public Function BarDayOfMonth() As Single()
         ' Declared outside the Try so the When filter can fill it and the Catch block can log it.
         ' It stays empty if the filter adds nothing.
@@ -55,7 +55,7 @@ Partial Public Module _modIndicators
     ''' Same shape as BarDayOfMonth: one value per bar, indexed like ArrDate.
     ''' </summary>
     <COTLanguageFunctions(), _
-    CProperty("BarDayOfWeek", "", "Time", "", "", "", CProperty.enuLongsShorts.Intraday_Static)> _
+    CProperty("BarDayOfWeek", "", "Time", "", "", "", CProperty.enuLongsShorts.NONE)> _
     Public Function BarDayOfWeek() As Single()
         Dim strErrInfo As String = String.Empty
         Try
@@ -80,7 +80,7 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions(), _
-    CProperty("BarDayOfYear", "", "Time", "", "", "", CProperty.enuLongsShorts.Intraday_Static)> _
+    CProperty("BarDayOfYear", "", "Time", "", "", "", CProperty.enuLongsShorts.NONE)> _
     Public Function BarDayOfYear() As Single()
         Dim strErrInfo As String = String.Empty
         Try
@@ -104,7 +104,7 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions(), _
-    CProperty("BarHour", "", "Time", "", "", "", CProperty.enuLongsShorts.Intraday_Static)> _
+    CProperty("BarHour", "", "Time", "", "", "", CProperty.enuLongsShorts.NONE)> _
     Public Function BarHour() As Single()
         Dim strErrInfo As String = String.Empty
         Try
@@ -128,7 +128,7 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions(), _
-    CProperty("BarMinute", "", "Time", "", "", "", CProperty.enuLongsShorts.Intraday_Static)> _
+    CProperty("BarMinute", "", "Time", "", "", "", CProperty.enuLongsShorts.NONE)> _
     Public Function BarMinute() As Single()
         Dim strErrInfo As String = String.Empty
         Try
@@ -156,7 +156,7 @@ Partial Public Module _modIndicators
     ''' the trade-hours profile through MakeTradeDate, not from the calendar date.
     ''' </summary>
     <COTLanguageFunctions(), _
-    CProperty("NumBarsSinceOpen", "", "Time", "", "", "", CProperty.enuLongsShorts.Intraday_Static)> _
+    CProperty("NumBarsSinceOpen", "", "Time", "", "", "", CProperty.enuLongsShorts.NONE)> _
     Public Function NumBarsSinceOpen() As Single()
         Dim strErrInfo As String = String.Empty
         Try
@@ -173,7 +173,7 @@ Partial Public Module _modIndicators
                 Dim tpBar As INSTradePeriodPC = .TradePeriod(.Periodicity, .Compression)
                 ' Daily trade period with compression 1. Its MakeTradeDate maps any intraday
                 ' timestamp to the trade date of the session that bar belongs to.
-                Dim tp1 As INSTradePeriodPC = .TradePeriod(enuPeriodicity.Daily, 1)
+                Dim tp1 As INSTradePeriodPC = .TradePeriod(enuPeriodicity.enuPeriodDaily, 1)
 
                 Dim aryDate() As DateTime = .ArrDate
                 ' When NumRec is 0 this declares an empty array (upper bound -1), the loop never
@@ -211,7 +211,7 @@ Partial Public Module _modIndicators
 
     '''<summary>This property has to be here for Excel User Defines Functions to be able to resolve to MetaStock file data.</summary>
     <COTLanguageFunctions(), _
-     Editor.CProperty("EPS", "OSIndi.CFundamental", "Fundamentals", "", "Basic EPS", "", Editor.CProperty.enuLongsShorts.Intraday_Static)> _
+     Editor.CProperty("EPS", "OSIndi.CFundamental", "Fundamentals", "", "Basic EPS", "", Editor.CProperty.enuLongsShorts.NONE)> _
     Public Function BasicEPS() As Single()
         ' The parameterless form asks the plugin for quarter offset 0, the same request as
         ' BasicEPS(0).
@@ -233,7 +233,7 @@ Partial Public Module _modIndicators
     ''' expects, so changing one here silently returns a different figure.
     ''' </summary>
     <COTLanguageFunctions(), _
-     Editor.CProperty("EPS", "OSIndi.CFundamental", "Fundamentals", "", "Basic EPS", "", Editor.CProperty.enuLongsShorts.Intraday_Static)> _
+     Editor.CProperty("EPS", "OSIndi.CFundamental", "Fundamentals", "", "Basic EPS", "", Editor.CProperty.enuLongsShorts.NONE)> _
     Public Function BasicEPS(ByVal nQuartersAgo As Integer) As Single()
         Dim strErrInfo As String = String.Empty
         Try
@@ -247,7 +247,7 @@ Partial Public Module _modIndicators
 
     '''<summary>This property has to be here for Excel User Defines Functions to be able to resolve to MetaStock file data.</summary>
     <COTLanguageFunctions(), _
-     Editor.CProperty("NETINC", "OSIndi.CFundamental", "Fundamentals", "", "Net Income", "", Editor.CProperty.enuLongsShorts.Intraday_Static)> _
+     Editor.CProperty("NETINC", "OSIndi.CFundamental", "Fundamentals", "", "Net Income", "", Editor.CProperty.enuLongsShorts.NONE)> _
     Public Function NetIncome() As Single()
         ' Selector 2 with offset 0, the same as NetIncome(0).
         Dim strErrInfo As String = String.Empty
@@ -263,7 +263,7 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions(), _
-     Editor.CProperty("NETINC", "OSIndi.CFundamental", "Fundamentals", "", "Net Income", "", Editor.CProperty.enuLongsShorts.Intraday_Static)> _
+     Editor.CProperty("NETINC", "OSIndi.CFundamental", "Fundamentals", "", "Net Income", "", Editor.CProperty.enuLongsShorts.NONE)> _
     Public Function NetIncome(ByVal nQuartersAgo As Integer) As Single()
         Dim strErrInfo As String = String.Empty
         Try
@@ -276,7 +276,7 @@ Partial Public Module _modIndicators
 
     '''<summary>This property has to be here for Excel User Defines Functions to be able to resolve to MetaStock file data.</summary>
     <COTLanguageFunctions(), _
-     Editor.CProperty("OPINC", "OSIndi.CFundamental", "Fundamentals", "", "Operating Income", "", Editor.CProperty.enuLongsShorts.Intraday_Static)> _
+     Editor.CProperty("OPINC", "OSIndi.CFundamental", "Fundamentals", "", "Operating Income", "", Editor.CProperty.enuLongsShorts.NONE)> _
     Public Function OperatingIncome() As Single()
         ' Selector 3 with offset 0, the same as OperatingIncome(0).
         Dim strErrInfo As String = String.Empty
@@ -292,7 +292,7 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions(), _
-     Editor.CProperty("OPINC", "OSIndi.CFundamental", "Fundamentals", "", "Operating Income", "", Editor.CProperty.enuLongsShorts.Intraday_Static)> _
+     Editor.CProperty("OPINC", "OSIndi.CFundamental", "Fundamentals", "", "Operating Income", "", Editor.CProperty.enuLongsShorts.NONE)> _
     Public Function OperatingIncome(ByVal nQuartersAgo As Integer) As Single()
         Dim strErrInfo As String = String.Empty
         Try
@@ -305,7 +305,7 @@ Partial Public Module _modIndicators
 
     '''<summary>This property has to be here for Excel User Defines Functions to be able to resolve to MetaStock file data.</summary>
     <COTLanguageFunctions(), _
-     Editor.CProperty("CASHEQ", "OSIndi.CFundamental", "Fundamentals", "", "Cash And Equivalents", "", Editor.CProperty.enuLongsShorts.Intraday_Static)> _
+     Editor.CProperty("CASHEQ", "OSIndi.CFundamental", "Fundamentals", "", "Cash And Equivalents", "", Editor.CProperty.enuLongsShorts.NONE)> _
     Public Function CashAndEquivalents() As Single()
         ' Selector 4 with offset 0, the same as CashAndEquivalents(0).
         Dim strErrInfo As String = String.Empty
@@ -321,7 +321,7 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions(), _
-     Editor.CProperty("CASHEQ", "OSIndi.CFundamental", "Fundamentals", "", "Cash And Equivalents", "", Editor.CProperty.enuLongsShorts.Intraday_Static)> _
+     Editor.CProperty("CASHEQ", "OSIndi.CFundamental", "Fundamentals", "", "Cash And Equivalents", "", Editor.CProperty.enuLongsShorts.NONE)> _
     Public Function CashAndEquivalents(ByVal nQuartersAgo As Integer) As Single()
         Dim strErrInfo As String = String.Empty
         Try
@@ -334,7 +334,7 @@ Partial Public Module _modIndicators
 
     '''<summary>This property has to be here for Excel User Defines Functions to be able to resolve to MetaStock file data.</summary>
     <COTLanguageFunctions(), _
-     Editor.CProperty("CASHFLW", "OSIndi.CFundamental", "Fundamentals", "", "Free Cash Flow", "", Editor.CProperty.enuLongsShorts.Intraday_Static)> _
+     Editor.CProperty("CASHFLW", "OSIndi.CFundamental", "Fundamentals", "", "Free Cash Flow", "", Editor.CProperty.enuLongsShorts.NONE)> _
     Public Function FreeCashFlow() As Single()
         ' Selector 5 with offset 0, the same as FreeCashFlow(0).
         Dim strErrInfo As String = String.Empty
@@ -350,7 +350,7 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions(), _
-     Editor.CProperty("CASHFLW", "OSIndi.CFundamental", "Fundamentals", "", "Free Cash Flow", "", Editor.CProperty.enuLongsShorts.Intraday_Static)> _
+     Editor.CProperty("CASHFLW", "OSIndi.CFundamental", "Fundamentals", "", "Free Cash Flow", "", Editor.CProperty.enuLongsShorts.NONE)> _
     Public Function FreeCashFlow(ByVal nQuartersAgo As Integer) As Single()
         Dim strErrInfo As String = String.Empty
         Try
@@ -363,7 +363,7 @@ Partial Public Module _modIndicators
 
     '''<summary>This property has to be here for Excel User Defines Functions to be able to resolve to MetaStock file data.</summary>
     <COTLanguageFunctions(), _
-     Editor.CProperty("CASHOP", "OSIndi.CFundamental", "Fundamentals", "", "Net Cash From Operating Activities", "", Editor.CProperty.enuLongsShorts.Intraday_Static)> _
+     Editor.CProperty("CASHOP", "OSIndi.CFundamental", "Fundamentals", "", "Net Cash From Operating Activities", "", Editor.CProperty.enuLongsShorts.NONE)> _
     Public Function NetCashFromOperatingActivities() As Single()
         ' Selector 6 with offset 0, the same as NetCashFromOperatingActivities(0).
         Dim strErrInfo As String = String.Empty
@@ -379,7 +379,7 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions(), _
-     Editor.CProperty("CASHOP", "OSIndi.CFundamental", "Fundamentals", "", "Net Cash From Operating Activities", "", Editor.CProperty.enuLongsShorts.Intraday_Static)> _
+     Editor.CProperty("CASHOP", "OSIndi.CFundamental", "Fundamentals", "", "Net Cash From Operating Activities", "", Editor.CProperty.enuLongsShorts.NONE)> _
     Public Function NetCashFromOperatingActivities(ByVal nQuartersAgo As Integer) As Single()
         Dim strErrInfo As String = String.Empty
         Try
@@ -392,7 +392,7 @@ Partial Public Module _modIndicators
 
     '''<summary>This property has to be here for Excel User Defines Functions to be able to resolve to MetaStock file data.</summary>
     <COTLanguageFunctions(), _
-     Editor.CProperty("DEBTEQ", "OSIndi.CFundamental", "Fundamentals", "", "Total Debt Equity Ratio", "", Editor.CProperty.enuLongsShorts.Intraday_Static)> _
+     Editor.CProperty("DEBTEQ", "OSIndi.CFundamental", "Fundamentals", "", "Total Debt Equity Ratio", "", Editor.CProperty.enuLongsShorts.NONE)> _
     Public Function TotalDebtEquityRatio() As Single()
         ' Selector 7 with offset 0, the same as TotalDebtEquityRatio(0). This is a ratio, not a
         ' currency amount.
@@ -409,7 +409,7 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions(), _
-     Editor.CProperty("DEBTEQ", "OSIndi.CFundamental", "Fundamentals", "", "Total Debt Equity Ratio", "", Editor.CProperty.enuLongsShorts.Intraday_Static)> _
+     Editor.CProperty("DEBTEQ", "OSIndi.CFundamental", "Fundamentals", "", "Total Debt Equity Ratio", "", Editor.CProperty.enuLongsShorts.NONE)> _
     Public Function TotalDebtEquityRatio(ByVal nQuartersAgo As Integer) As Single()
         Dim strErrInfo As String = String.Empty
         Try
@@ -422,7 +422,7 @@ Partial Public Module _modIndicators
 
     '''<summary>This property has to be here for Excel User Defines Functions to be able to resolve to MetaStock file data.</summary>
     <COTLanguageFunctions(), _
-     Editor.CProperty("OPINCBD", "OSIndi.CFundamental", "Fundamentals", "", "Earnings Before Interest, Taxes, Depreciation,and Amortization (EBITDA)", "", Editor.CProperty.enuLongsShorts.Intraday_Static)> _
+     Editor.CProperty("OPINCBD", "OSIndi.CFundamental", "Fundamentals", "", "Earnings Before Interest, Taxes, Depreciation,and Amortization (EBITDA)", "", Editor.CProperty.enuLongsShorts.NONE)> _
     Public Function OperatingIncomeBeforeDepreciation() As Single()
         ' Selector 9, the same selector the EBITDA functions below pass, so OPINCBD and EBITDA
         ' return the same series for the same offset.
@@ -439,7 +439,7 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions(), _
-     Editor.CProperty("OPINCBD", "OSIndi.CFundamental", "Fundamentals", "", "Earnings Before Interest, Taxes, Depreciation,and Amortization (EBITDA)", "", Editor.CProperty.enuLongsShorts.Intraday_Static)> _
+     Editor.CProperty("OPINCBD", "OSIndi.CFundamental", "Fundamentals", "", "Earnings Before Interest, Taxes, Depreciation,and Amortization (EBITDA)", "", Editor.CProperty.enuLongsShorts.NONE)> _
     Public Function OperatingIncomeBeforeDepreciation(ByVal nQuartersAgo As Integer) As Single()
         Dim strErrInfo As String = String.Empty
         Try
@@ -453,7 +453,7 @@ Partial Public Module _modIndicators
 
     '''<summary>This property has to be here for Excel User Defines Functions to be able to resolve to MetaStock file data.</summary>
     <COTLanguageFunctions(), _
-     Editor.CProperty("EBITDA", "OSIndi.CFundamental", "Fundamentals", "", "Earnings Before Interest, Taxes, Depreciation,and Amortization (EBITDA)", "", Editor.CProperty.enuLongsShorts.Intraday_Static)> _
+     Editor.CProperty("EBITDA", "OSIndi.CFundamental", "Fundamentals", "", "Earnings Before Interest, Taxes, Depreciation,and Amortization (EBITDA)", "", Editor.CProperty.enuLongsShorts.NONE)> _
     Public Function EarningsBeforeInterestTaxesDepreciationAndAmortization() As Single()
         ' Selector 9 with offset 0, the same request as OperatingIncomeBeforeDepreciation().
         Dim strErrInfo As String = String.Empty
@@ -469,7 +469,7 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions(), _
-     Editor.CProperty("EBITDA", "OSIndi.CFundamental", "Fundamentals", "", "Earnings Before Interest, Taxes, Depreciation,and Amortization (EBITDA)", "", Editor.CProperty.enuLongsShorts.Intraday_Static)> _
+     Editor.CProperty("EBITDA", "OSIndi.CFundamental", "Fundamentals", "", "Earnings Before Interest, Taxes, Depreciation,and Amortization (EBITDA)", "", Editor.CProperty.enuLongsShorts.NONE)> _
     Public Function EarningsBeforeInterestTaxesDepreciationAndAmortization(ByVal nQuartersAgo As Integer) As Single()
         Dim strErrInfo As String = String.Empty
         Try
@@ -482,7 +482,7 @@ Partial Public Module _modIndicators
 
     '''<summary>This property has to be here for Excel User Defines Functions to be able to resolve to MetaStock file data.</summary>
     <COTLanguageFunctions(), _
-     Editor.CProperty("EBITDAM", "OSIndi.CFundamental", "Fundamentals", "", "EBITDA Margin", "", Editor.CProperty.enuLongsShorts.Intraday_Static)> _
+     Editor.CProperty("EBITDAM", "OSIndi.CFundamental", "Fundamentals", "", "EBITDA Margin", "", Editor.CProperty.enuLongsShorts.NONE)> _
     Public Function EBITDAMargin() As Single()
         ' The parameterless form requests offset 0. Unlike the other fundamentals here, this one
         ' has no overload taking a quarter offset.

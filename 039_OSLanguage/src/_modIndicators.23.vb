@@ -17,7 +17,7 @@ Partial Public Module _modIndicators
     ''' Single series. Exceptions the filter accepts are logged instead of reaching the script.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("EBITDAM", "OSIndi.CFundamental", "Fundamentals", , "EBITDA Margin", , CProperty.enuLongsShorts.Long)> _
+    <CProperty("EBITDAM", "OSIndi.CFundamental", "Fundamentals", , "EBITDA Margin", , CProperty.enuLongsShorts.Longs)> _
 Public Function EBITDAMargin(ByVal nQuartersAgo As Integer) As Single()
 
         ' dValues is assigned only when PluginData returns, so after a logged fault this function
@@ -52,7 +52,7 @@ Public Function EBITDAMargin(ByVal nQuartersAgo As Integer) As Single()
     ''' GrossMargin(0).
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("GRMRG", "OSIndi.CFundamental", "Fundamentals", , "Gross Margin", , CProperty.enuLongsShorts.Long)> _
+    <CProperty("GRMRG", "OSIndi.CFundamental", "Fundamentals", , "Gross Margin", , CProperty.enuLongsShorts.Longs)> _
 Public Function GrossMargin() As Single()
 
         Dim dValues() As Single
@@ -74,7 +74,7 @@ Public Function GrossMargin() As Single()
     ''' registered under GRMRG.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("GRMRG", "OSIndi.CFundamental", "Fundamentals", , "Gross Margin", , CProperty.enuLongsShorts.Long)> _
+    <CProperty("GRMRG", "OSIndi.CFundamental", "Fundamentals", , "Gross Margin", , CProperty.enuLongsShorts.Longs)> _
 Public Function GrossMargin(ByVal nQuartersAgo As Integer) As Single()
 
         Dim dValues() As Single
@@ -98,7 +98,7 @@ Public Function GrossMargin(ByVal nQuartersAgo As Integer) As Single()
     ''' Field 11 is used by both ProfitMargin overloads. Keep the two field numbers in step.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("PRMRG", "OSIndi.CFundamental", "Fundamentals", , "Profit Margin", , CProperty.enuLongsShorts.Long)> _
+    <CProperty("PRMRG", "OSIndi.CFundamental", "Fundamentals", , "Profit Margin", , CProperty.enuLongsShorts.Longs)> _
 Public Function ProfitMargin() As Single()
 
         Dim dValues() As Single
@@ -116,7 +116,7 @@ Public Function ProfitMargin() As Single()
     End Function
 
     <COTLanguageFunctions()> _
-    <CProperty("PRMRG", "OSIndi.CFundamental", "Fundamentals", , "Profit Margin", , CProperty.enuLongsShorts.Long)> _
+    <CProperty("PRMRG", "OSIndi.CFundamental", "Fundamentals", , "Profit Margin", , CProperty.enuLongsShorts.Longs)> _
 Public Function ProfitMargin(ByVal nQuartersAgo As Integer) As Single()
 
         Dim dValues() As Single
@@ -139,7 +139,7 @@ Public Function ProfitMargin(ByVal nQuartersAgo As Integer) As Single()
     ''' codes OPERPR and EBIT. A change to the field number belongs in all four functions.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("OPERPR", "OSIndi.CFundamental", "Fundamentals", , "Earnings before interest and taxes (EBIT)", , CProperty.enuLongsShorts.Long)> _
+    <CProperty("OPERPR", "OSIndi.CFundamental", "Fundamentals", , "Earnings before interest and taxes (EBIT)", , CProperty.enuLongsShorts.Longs)> _
 Public Function OperatingProfit() As Single()
 
         Dim dValues() As Single
@@ -157,7 +157,7 @@ Public Function OperatingProfit() As Single()
     End Function
 
     <COTLanguageFunctions()> _
-    <CProperty("OPERPR", "OSIndi.CFundamental", "Fundamentals", , "Earnings before interest and taxes (EBIT)", , CProperty.enuLongsShorts.Long)> _
+    <CProperty("OPERPR", "OSIndi.CFundamental", "Fundamentals", , "Earnings before interest and taxes (EBIT)", , CProperty.enuLongsShorts.Longs)> _
 Public Function OperatingProfit(ByVal nQuartersAgo As Integer) As Single()
 
         Dim dValues() As Single
@@ -179,7 +179,7 @@ Public Function OperatingProfit(ByVal nQuartersAgo As Integer) As Single()
     ''' This is the same field 8 request as OperatingProfit, exposed under its own code.
     ''' </summary>
     <COTLanguageFunctions()> _
-<CProperty("EBIT", "OSIndi.CFundamental", "Fundamentals", , "Earnings before interest and taxes (EBIT)", , CProperty.enuLongsShorts.Long)> _
+<CProperty("EBIT", "OSIndi.CFundamental", "Fundamentals", , "Earnings before interest and taxes (EBIT)", , CProperty.enuLongsShorts.Longs)> _
 Public Function EBIT() As Single()
 
         Dim dValues() As Single
@@ -197,7 +197,7 @@ Public Function EBIT() As Single()
     End Function
 
     <COTLanguageFunctions()> _
-        <CProperty("EBIT", "OSIndi.CFundamental", "Fundamentals", , "Earnings before interest and taxes (EBIT)", , CProperty.enuLongsShorts.Long)> _
+        <CProperty("EBIT", "OSIndi.CFundamental", "Fundamentals", , "Earnings before interest and taxes (EBIT)", , CProperty.enuLongsShorts.Longs)> _
     Public Function EBIT(ByVal nQuartersAgo As Integer) As Single()
 
         Dim dValues() As Single
@@ -219,7 +219,7 @@ Public Function EBIT() As Single()
     ''' Field 13 backs both EarningsEstimate overloads.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("EPSEST", "OSIndi.CFundamental", "Fundamentals", , "Earnings Estimate", , CProperty.enuLongsShorts.Long)> _
+    <CProperty("EPSEST", "OSIndi.CFundamental", "Fundamentals", , "Earnings Estimate", , CProperty.enuLongsShorts.Longs)> _
 Public Function EarningsEstimate() As Single()
 
         Dim dValues() As Single
@@ -237,7 +237,7 @@ Public Function EarningsEstimate() As Single()
     End Function
 
     <COTLanguageFunctions()> _
-        <CProperty("EPSEST", "OSIndi.CFundamental", "Fundamentals", , "Earnings Estimate", , CProperty.enuLongsShorts.Long)> _
+        <CProperty("EPSEST", "OSIndi.CFundamental", "Fundamentals", , "Earnings Estimate", , CProperty.enuLongsShorts.Longs)> _
     Public Function EarningsEstimate(ByVal nQuartersAgo As Integer) As Single()
 
         Dim dValues() As Single
@@ -259,7 +259,7 @@ Public Function EarningsEstimate() As Single()
     ''' plugin rather than Fundamental, and has no quarters-ago form here.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("DTOE", "OSIndi.CDaysToEarnings", "Fundamentals", , "Days to Earnings Report Date", , CProperty.enuLongsShorts.Long)> _
+    <CProperty("DTOE", "OSIndi.CDaysToEarnings", "Fundamentals", , "Days to Earnings Report Date", , CProperty.enuLongsShorts.Longs)> _
     Public Function DaysToEarnings() As Single()
 
         Dim dValues() As Single
@@ -280,7 +280,7 @@ Public Function EarningsEstimate() As Single()
     ''' Field 18 backs both WASOF overloads.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("WASOF", "OSIndi.CFundamental", "Fundamentals", , "Weighted Shares Outstanding (Diluted)", , CProperty.enuLongsShorts.Long)> _
+    <CProperty("WASOF", "OSIndi.CFundamental", "Fundamentals", , "Weighted Shares Outstanding (Diluted)", , CProperty.enuLongsShorts.Longs)> _
  Public Function WeightedSharesOutstandingDiluted() As Single()
 
         Dim dValues() As Single
@@ -298,7 +298,7 @@ Public Function EarningsEstimate() As Single()
     End Function
 
     <COTLanguageFunctions()> _
-    <CProperty("WASOF", "OSIndi.CFundamental", "Fundamentals", , "Weighted Shares Outstanding (Diluted)", , CProperty.enuLongsShorts.Long)> _
+    <CProperty("WASOF", "OSIndi.CFundamental", "Fundamentals", , "Weighted Shares Outstanding (Diluted)", , CProperty.enuLongsShorts.Longs)> _
     Public Function WeightedSharesOutstandingDiluted(ByVal nQuartersAgo As Integer) As Single()
 
         Dim dValues() As Single
@@ -320,7 +320,7 @@ Public Function EarningsEstimate() As Single()
     ''' in field 18.
     ''' </summary>
     <COTLanguageFunctions()> _
-        <CProperty("SHRSQ", "OSIndi.CFundamental", "Fundamentals", , "Shares Outstanding (QuarterlyReport)", , CProperty.enuLongsShorts.Long)> _
+        <CProperty("SHRSQ", "OSIndi.CFundamental", "Fundamentals", , "Shares Outstanding (QuarterlyReport)", , CProperty.enuLongsShorts.Longs)> _
      Public Function SharesOutstandingQuarterlyReport() As Single()
 
         Dim dValues() As Single
@@ -338,7 +338,7 @@ Public Function EarningsEstimate() As Single()
     End Function
 
     <COTLanguageFunctions()> _
-    <CProperty("SHRSQ", "OSIndi.CFundamental", "Fundamentals", , "Shares Outstanding (QuarterlyReport)", , CProperty.enuLongsShorts.Long)> _
+    <CProperty("SHRSQ", "OSIndi.CFundamental", "Fundamentals", , "Shares Outstanding (QuarterlyReport)", , CProperty.enuLongsShorts.Longs)> _
         Public Function SharesOutstandingQuarterlyReport(ByVal nQuartersAgo As Integer) As Single()
 
         Dim dValues() As Single
@@ -360,7 +360,7 @@ Public Function EarningsEstimate() As Single()
     ''' Field 20 backs both TOTREV overloads.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("TOTREV", "OSIndi.CFundamental", "Fundamentals", , "Total Revenues", , CProperty.enuLongsShorts.Long)> _
+    <CProperty("TOTREV", "OSIndi.CFundamental", "Fundamentals", , "Total Revenues", , CProperty.enuLongsShorts.Longs)> _
     Public Function TOTREV() As Single()
 
         Dim dValues() As Single
@@ -378,7 +378,7 @@ Public Function EarningsEstimate() As Single()
     End Function
 
     <COTLanguageFunctions()> _
-    <CProperty("TOTREV", "OSIndi.CFundamental", "Fundamentals", , "Total Revenues", , CProperty.enuLongsShorts.Long)> _
+    <CProperty("TOTREV", "OSIndi.CFundamental", "Fundamentals", , "Total Revenues", , CProperty.enuLongsShorts.Longs)> _
     Public Function TOTREV(ByVal nQuartersAgo As Integer) As Single()
 
         Dim dValues() As Single
@@ -400,7 +400,7 @@ Public Function EarningsEstimate() As Single()
     ''' Field 21 backs both NEPSD overloads.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("NEPSD", "OSIndi.CFundamental", "Fundamentals", , "Net Earnings Per Share (Diluted)", , CProperty.enuLongsShorts.Long)> _
+    <CProperty("NEPSD", "OSIndi.CFundamental", "Fundamentals", , "Net Earnings Per Share (Diluted)", , CProperty.enuLongsShorts.Longs)> _
     Public Function NetEarningsPerShareDiluted() As Single()
 
         Dim dValues() As Single
@@ -418,7 +418,7 @@ Public Function EarningsEstimate() As Single()
     End Function
 
     <COTLanguageFunctions()> _
-<CProperty("NEPSD", "OSIndi.CFundamental", "Fundamentals", , "Net Earnings Per Share (Diluted)", , CProperty.enuLongsShorts.Long)> _
+<CProperty("NEPSD", "OSIndi.CFundamental", "Fundamentals", , "Net Earnings Per Share (Diluted)", , CProperty.enuLongsShorts.Longs)> _
     Public Function NetEarningsPerShareDiluted(ByVal nQuartersAgo As Integer) As Single()
 
         Dim dValues() As Single
@@ -440,7 +440,7 @@ Public Function EarningsEstimate() As Single()
     ''' edit it only in the attribute.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("CURRATQ", "OSIndi.CFundamental", "Fundamentals", , "Current Ration (Quartely Report)", , CProperty.enuLongsShorts.Long)> _
+    <CProperty("CURRATQ", "OSIndi.CFundamental", "Fundamentals", , "Current Ration (Quartely Report)", , CProperty.enuLongsShorts.Longs)> _
         Public Function CurrentRatioQuarterlyReport() As Single()
 
         Dim dValues() As Single
@@ -458,7 +458,7 @@ Public Function EarningsEstimate() As Single()
     End Function
 
     <COTLanguageFunctions()> _
-    <CProperty("CURRATQ", "OSIndi.CFundamental", "Fundamentals", , "Current Ration (Quartely Report)", , CProperty.enuLongsShorts.Long)> _
+    <CProperty("CURRATQ", "OSIndi.CFundamental", "Fundamentals", , "Current Ration (Quartely Report)", , CProperty.enuLongsShorts.Longs)> _
         Public Function CurrentRatioQuarterlyReport(ByVal nQuartersAgo As Integer) As Single()
 
         Dim dValues() As Single
@@ -480,7 +480,7 @@ Public Function EarningsEstimate() As Single()
     ''' quarters-ago form.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("ZRANK", "OSIndi.CZacksRank", "Fundamentals", , "Zacks Rank Value", , CProperty.enuLongsShorts.Long)> _
+    <CProperty("ZRANK", "OSIndi.CZacksRank", "Fundamentals", , "Zacks Rank Value", , CProperty.enuLongsShorts.Longs)> _
     Public Function ZacksRank() As Single()
 
         Dim dValues() As Single
@@ -502,7 +502,7 @@ Public Function EarningsEstimate() As Single()
     ''' own class, separate from ZacksRank.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("ZINDRANK", "OSIndi.CZacksIndustryRank", "Fundamentals", , "Zacks Industry Rank Value", , CProperty.enuLongsShorts.Long)> _
+    <CProperty("ZINDRANK", "OSIndi.CZacksIndustryRank", "Fundamentals", , "Zacks Industry Rank Value", , CProperty.enuLongsShorts.Longs)> _
     Public Function ZacksIndustryRank() As Single()
 
         Dim dValues() As Single
@@ -525,7 +525,7 @@ Public Function EarningsEstimate() As Single()
     ''' exactly the parameters given, so the three overloads send 10, 9 and 8 values.
     ''' </summary>
     <COTLanguageFunctions()> _
-<CProperty("SYSIND", "OSIndi.CSystemIndicator", "Indicator", , "System As Indicator", , CProperty.enuLongsShorts.Long)> _
+<CProperty("SYSIND", "OSIndi.CSystemIndicator", "Indicator", , "System As Indicator", , CProperty.enuLongsShorts.Longs)> _
     Public Function SystemAsIndicator(ByVal sSystem As String, ByVal fParam1 As Single, ByVal fParam2 As Single, ByVal fParam3 As Single, ByVal fParam4 As Single, ByVal fParam5 As Single, ByVal fParam6 As Single, ByVal fParam7 As Single, ByVal fParam8 As Single, ByVal fParam9 As Single, ByVal fParam10 As Single) As Single()
 
         Dim dValues() As Single
@@ -549,7 +549,7 @@ Public Function EarningsEstimate() As Single()
     ''' element shorter, not padded.
     ''' </summary>
     <COTLanguageFunctions()> _
-<CProperty("SYSIND", "OSIndi.CSystemIndicator", "Indicator", , "System As Indicator", , CProperty.enuLongsShorts.Long)> _
+<CProperty("SYSIND", "OSIndi.CSystemIndicator", "Indicator", , "System As Indicator", , CProperty.enuLongsShorts.Longs)> _
 Public Function SystemAsIndicator(ByVal sSystem As String, ByVal fParam1 As Single, ByVal fParam2 As Single, ByVal fParam3 As Single, ByVal fParam4 As Single, ByVal fParam5 As Single, ByVal fParam6 As Single, ByVal fParam7 As Single, ByVal fParam8 As Single, ByVal fParam9 As Single) As Single()
 
         Dim dValues() As Single
@@ -572,7 +572,7 @@ Public Function SystemAsIndicator(ByVal sSystem As String, ByVal fParam1 As Sing
     ''' sees only eight values.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("SYSIND", "OSIndi.CSystemIndicator", "Indicator", , "System As Indicator", , CProperty.enuLongsShorts.Long)> _
+    <CProperty("SYSIND", "OSIndi.CSystemIndicator", "Indicator", , "System As Indicator", , CProperty.enuLongsShorts.Longs)> _
     Public Function SystemAsIndicator(ByVal sSystem As String, ByVal fParam1 As Single, ByVal fParam2 As Single, ByVal fParam3 As Single, ByVal fParam4 As Single, ByVal fParam5 As Single, ByVal fParam6 As Single, ByVal fParam7 As Single, ByVal fParam8 As Single) As Single()
 
         Dim dValues() As Single

@@ -13,7 +13,7 @@ Partial Public Module _modIndicators
 #Region " Pattern Support "
 
     <COTLanguageFunctions()> _
-    <CProperty("PATVOL", "OSPatternSystemsSeven.CSystemPATVOL7", "Patterns", "", "Volume Pattern", "", CProperty.enuLongsShorts.LongsOnly)> _
+    <CProperty("PATVOL", "OSPatternSystemsSeven.CSystemPATVOL7", "Patterns", "", "Volume Pattern", "", CProperty.enuLongsShorts.Longs)> _
     Public Function PatternVolume(ByVal nType As Integer, ByVal nMACDPeriod1 As Integer, ByVal nMACDPeriod2 As Integer, _
                                 ByVal nMACDPeriod3 As Integer, ByVal nClimaxBars As Integer, ByVal nTrendBars As Integer, _
                                 ByVal nConfirmBars As Integer, ByVal nVolMAPeriod As Integer, ByVal fMinVolumeSpikeFactor As Single, _
@@ -75,9 +75,9 @@ Partial Public Module _modIndicators
         ' share a record, the later one wins.
         For nIndex = 0 To signals.NumberOfSignals - 1
             Select Case signals.ArrSignals(nIndex)
-                Case enuSignals.BUYSIGNAL
+                Case enuSignals.enuSignalsLong
                     aResult(signals.ArrRecordNumbers(nIndex)) = 1
-                Case enuSignals.SELLSIGNAL
+                Case enuSignals.enuSignalsShort
                     aResult(signals.ArrRecordNumbers(nIndex)) = -1
             End Select
         Next
@@ -89,7 +89,7 @@ Partial Public Module _modIndicators
 #End Region
 
     <COTLanguageFunctions()> _
-    <CProperty("MTX", "OSIndi.CMTIndicatorFixed", "Indicator", "", "Multi Timeframe Indicator", "", CProperty.enuLongsShorts.LongsOnly)> _
+    <CProperty("MTX", "OSIndi.CMTIndicatorFixed", "Indicator", "", "Multi Timeframe Indicator", "", CProperty.enuLongsShorts.Longs)> _
     Public Function MultiTimeframeFixedX(ByVal sIndicatorFormula As String, ByVal nTimeframe As enuTimeframe, ByVal nTimeframeMethod As enuTimeframeMethod) As Single()
         Dim sTarg As String = String.Empty
         Dim sTF As String
@@ -101,25 +101,25 @@ Partial Public Module _modIndicators
                 ' throws, and the Catch below turns that into a logged failure with a
                 ' FLT_FLOOR array.
                 Select Case nTimeframe
-                    Case enuTimeframe.ONEMINUTE
+                    Case enuTimeframe.enu1Min
                         sTF = "1M"
-                    Case enuTimeframe.FIVEMINUTE
+                    Case enuTimeframe.enu5Min
                         sTF = "5M"
-                    Case enuTimeframe.FIFTEENMINUTE
+                    Case enuTimeframe.enu15Min
                         sTF = "15M"
-                    Case enuTimeframe.THIRTYMINUTE
+                    Case enuTimeframe.enu30Min
                         sTF = "30M"
-                    Case enuTimeframe.SIXTYMINUTE
+                    Case enuTimeframe.enu60Min
                         sTF = "60M"
-                    Case enuTimeframe.DAILY
+                    Case enuTimeframe.enuDaily
                         sTF = "D"
-                    Case enuTimeframe.WEEKLY
+                    Case enuTimeframe.enuWeekly
                         sTF = "W"
-                    Case enuTimeframe.MONTHLY
+                    Case enuTimeframe.enuMonthy
                         sTF = "M"
-                    Case enuTimeframe.QUARTERLY
+                    Case enuTimeframe.enuQuarterly
                         sTF = "Q"
-                    Case enuTimeframe.YEARLY
+                    Case enuTimeframe.enuYearly
                         sTF = "Y"
                     Case Else
                         Throw New Exception("MTX: Timeframe parameter " & nTimeframe.ToString & " is not supported.")
@@ -158,7 +158,7 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions()> _
-    <CProperty("MT", "OSIndi.CMTIndicatorFixed", "Indicator", "", "Multi Timeframe Indicator", "", CProperty.enuLongsShorts.LongsOnly)> _
+    <CProperty("MT", "OSIndi.CMTIndicatorFixed", "Indicator", "", "Multi Timeframe Indicator", "", CProperty.enuLongsShorts.Longs)> _
     Public Function MultiTimeframeFixed(ByVal sIndicatorFormula As String, ByVal sTimeframe As String, ByVal nTimeframeMethod As enuTimeframeMethod) As Single()
         Dim sTarg As String = String.Empty
 
@@ -193,7 +193,7 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions()> _
-    <CProperty("MTBAR", "OSIndi.CMTIndicatorFixed", "Indicator", "", "Multi Timeframe Indicator - Returns bar # in the alternate timeframe", "", CProperty.enuLongsShorts.LongsOnly)> _
+    <CProperty("MTBAR", "OSIndi.CMTIndicatorFixed", "Indicator", "", "Multi Timeframe Indicator - Returns bar # in the alternate timeframe", "", CProperty.enuLongsShorts.Longs)> _
     Public Function MultiTimeframeFixedBar(ByVal sIndicatorFormula As String, ByVal sTimeframe As String, ByVal nTimeframeMethod As enuTimeframeMethod) As Single()
         Dim sTarg As String = String.Empty
 
@@ -230,7 +230,7 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions()> _
-    <CProperty("MTR", "OSIndi.CMTIndicatorRelative", "Indicator", "", "Multi Timeframe Indicator", "", CProperty.enuLongsShorts.LongsOnly)> _
+    <CProperty("MTR", "OSIndi.CMTIndicatorRelative", "Indicator", "", "Multi Timeframe Indicator", "", CProperty.enuLongsShorts.Longs)> _
     Public Function MultiTimeframeRelative(ByVal sIndicatorFormula As String, ByVal nRelativeTimeframe As Integer, ByVal nTimeframeMethod As enuTimeframeMethod) As Single()
         Dim sTarg As String = String.Empty
 
@@ -267,7 +267,7 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions()> _
-    <CProperty("MTRBAR", "OSIndi.CMTIndicatorRelative", "Indicator", "", "Multi Timeframe Indicator - Returns bar # in the alternate timeframe", "", CProperty.enuLongsShorts.LongsOnly)> _
+    <CProperty("MTRBAR", "OSIndi.CMTIndicatorRelative", "Indicator", "", "Multi Timeframe Indicator - Returns bar # in the alternate timeframe", "", CProperty.enuLongsShorts.Longs)> _
     Public Function MultiTimeframeRelativeBar(ByVal sIndicatorFormula As String, ByVal nRelativeTimeframe As Integer, ByVal nTimeframeMethod As enuTimeframeMethod) As Single()
         Dim sTarg As String = String.Empty
 
@@ -382,9 +382,9 @@ Partial Public Module _modIndicators
 
             ' Interpolate and PartialBar map one to one. Every other method value becomes
             ' CompletedBar.
-            oInd.SetTimeframeMethod(If(nTimeframeMethod = enuTimeframeMethod.Interpolate, enuHigherTimeframesMethod.Interpolate, _
-                                    If(nTimeframeMethod = enuTimeframeMethod.PartialBar, enuHigherTimeframesMethod.PartialBar, _
-                                       enuHigherTimeframesMethod.CompletedBar)))
+            oInd.SetTimeframeMethod(If(nTimeframeMethod = enuTimeframeMethod.enuPrevBarNative, enuHigherTimeframesMethod.enuUsePreviousBarNative, _
+                                    If(nTimeframeMethod = enuTimeframeMethod.enuDynamic, enuHigherTimeframesMethod.enuUseCurrentBar, _
+                                       enuHigherTimeframesMethod.enuUsePreviousBar)))
 
             If Not oInd.AdjustDP(dpTargetNative) Then Return Nothing
 

@@ -15,7 +15,7 @@ Partial Public Module _modIndicators
     ''' below. The overload catches its own errors, so this handler mainly covers failures while
     ''' fetching the series.
     ''' </summary>
-    <COTLanguageFunctions()> <CProperty("CSI", "OSIndi.CCommoditySelectionIndex", "Indicator", "", "", "H,L,C", CProperty.enuLongsShorts.UseCurrentTradingMode)> Public Function CommoditySelectionIndex(ByVal nPeriods As Integer, ByVal fCommission As Single) As Single()
+    <COTLanguageFunctions()> <CProperty("CSI", "OSIndi.CCommoditySelectionIndex", "Indicator", "", "", "H,L,C", CProperty.enuLongsShorts.Both)> Public Function CommoditySelectionIndex(ByVal nPeriods As Integer, ByVal fCommission As Single) As Single()
         Dim sNativeInfo As String = String.Empty
         Try
             Return CommoditySelectionIndex(SymbolData.ArrHigh(), SymbolData.ArrLow(), SymbolData.ArrClose(), nPeriods, fCommission)
@@ -32,7 +32,7 @@ Partial Public Module _modIndicators
     ''' Computes the commodity selection index only for futures symbols. Any other symbol type takes
     ''' the failure branch and returns an all-zero series of the input length.
     ''' </summary>
-    <COTLanguageFunctions()> <CProperty("CSI", "OSIndi.CCommoditySelectionIndex", "Indicator", "", "", "H,L,C", CProperty.enuLongsShorts.UseCurrentTradingMode)> Public Function CommoditySelectionIndex(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer, ByVal fCommission As Single) As Single()
+    <COTLanguageFunctions()> <CProperty("CSI", "OSIndi.CCommoditySelectionIndex", "Indicator", "", "", "H,L,C", CProperty.enuLongsShorts.Both)> Public Function CommoditySelectionIndex(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer, ByVal fCommission As Single) As Single()
         Dim sNativeInfo As String = String.Empty
         Dim retvals() As Single
         Try
@@ -46,7 +46,7 @@ Partial Public Module _modIndicators
             ' before returning.
             msymbol = CType(SymbolData, IOTDP).GetSymbolObject()
             ' AndAlso short-circuits, so the library is never called for a non-futures symbol.
-            If SymbolData.SymbolType = enuSymbolType.Futures AndAlso moIndicators.indCommoditySelectionIndex(nFirst, nLast, afHigh, afLow, afClose, msymbol.Margin, msymbol.PriceFactor, nPeriods, fCommission, retvals) = True Then
+            If SymbolData.SymbolType = enuSymbolType.enuSymbolTypeFuture AndAlso moIndicators.indCommoditySelectionIndex(nFirst, nLast, afHigh, afLow, afClose, msymbol.Margin, msymbol.PriceFactor, nPeriods, fCommission, retvals) = True Then
                 ' Output that CleanData rejects is still returned, but the run is flagged as
                 ' failed.
                 If CIndicatorLib.CleanData(retvals) = False Then _SetVBAFailure(True)
@@ -68,7 +68,7 @@ Partial Public Module _modIndicators
     ''' <summary>
     ''' Uses the current symbol's closes as the single input series.
     ''' </summary>
-    <COTLanguageFunctions()> <CProperty("DPO", "OSIndi.CDetrendedPriceOscillator", "Indicator", "", "", "C", CProperty.enuLongsShorts.UseCurrentTradingMode)> Public Function DetrendedPriceOscillator(ByVal nPeriods As Integer) As Single()
+    <COTLanguageFunctions()> <CProperty("DPO", "OSIndi.CDetrendedPriceOscillator", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both)> Public Function DetrendedPriceOscillator(ByVal nPeriods As Integer) As Single()
         Dim sNativeInfo As String = String.Empty
         Try
             Return DetrendedPriceOscillator(SymbolData.ArrClose(), nPeriods)
@@ -81,7 +81,7 @@ Partial Public Module _modIndicators
     ''' Detrended price oscillator over any given series. On library failure it returns zeros of the
     ''' same length and sets the failure flag.
     ''' </summary>
-    <COTLanguageFunctions()> <CProperty("DPO", "OSIndi.CDetrendedPriceOscillator", "Indicator", "", "", "C", CProperty.enuLongsShorts.UseCurrentTradingMode)> Public Function DetrendedPriceOscillator(ByVal afData() As Single, ByVal nPeriods As Integer) As Single()
+    <COTLanguageFunctions()> <CProperty("DPO", "OSIndi.CDetrendedPriceOscillator", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both)> Public Function DetrendedPriceOscillator(ByVal afData() As Single, ByVal nPeriods As Integer) As Single()
         Dim sNativeInfo As String = String.Empty
         Dim retvals() As Single
         Try
@@ -100,7 +100,7 @@ Partial Public Module _modIndicators
         End Try
     End Function
 
-    <COTLanguageFunctions()> <CProperty("DI_MINUS", "OSIndi.CDirectionalIndexMinus", "Indicator", "", "", "H,L,C", CProperty.enuLongsShorts.UseCurrentTradingMode)> Public Function DirectionalIndexMinus(ByVal nPeriods As Integer) As Single()
+    <COTLanguageFunctions()> <CProperty("DI_MINUS", "OSIndi.CDirectionalIndexMinus", "Indicator", "", "", "H,L,C", CProperty.enuLongsShorts.Both)> Public Function DirectionalIndexMinus(ByVal nPeriods As Integer) As Single()
         Dim sNativeInfo As String = String.Empty
         Try
             Return DirectionalIndexMinus(SymbolData.ArrHigh(), SymbolData.ArrLow(), SymbolData.ArrClose(), nPeriods)
@@ -113,7 +113,7 @@ Partial Public Module _modIndicators
     ''' The high, low and close arrays are expected to have the same length. Both nLast and the
     ''' fallback size are taken from afHigh.
     ''' </summary>
-    <COTLanguageFunctions()> <CProperty("DI_MINUS", "OSIndi.CDirectionalIndexMinus", "Indicator", "", "", "H,L,C", CProperty.enuLongsShorts.UseCurrentTradingMode)> Public Function DirectionalIndexMinus(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer) As Single()
+    <COTLanguageFunctions()> <CProperty("DI_MINUS", "OSIndi.CDirectionalIndexMinus", "Indicator", "", "", "H,L,C", CProperty.enuLongsShorts.Both)> Public Function DirectionalIndexMinus(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer) As Single()
         Dim sNativeInfo As String = String.Empty
         Dim retvals() As Single
         Try
@@ -134,7 +134,7 @@ Partial Public Module _modIndicators
         End Try
     End Function
 
-    <COTLanguageFunctions()> <CProperty("DI_PLUS", "OSIndi.CDirectionalIndexPlus", "Indicator", "", "", "H,L,C", CProperty.enuLongsShorts.UseCurrentTradingMode)> Public Function DirectionalIndexPlus(ByVal nPeriods As Integer) As Single()
+    <COTLanguageFunctions()> <CProperty("DI_PLUS", "OSIndi.CDirectionalIndexPlus", "Indicator", "", "", "H,L,C", CProperty.enuLongsShorts.Both)> Public Function DirectionalIndexPlus(ByVal nPeriods As Integer) As Single()
         Dim sNativeInfo As String = String.Empty
         Try
             Return DirectionalIndexPlus(SymbolData.ArrHigh(), SymbolData.ArrLow(), SymbolData.ArrClose(), nPeriods)
@@ -146,7 +146,7 @@ Partial Public Module _modIndicators
     ''' <summary>
     ''' Mirrors DirectionalIndexMinus, with the same last-index nLast and the same fallback sizing.
     ''' </summary>
-    <COTLanguageFunctions()> <CProperty("DI_PLUS", "OSIndi.CDirectionalIndexPlus", "Indicator", "", "", "H,L,C", CProperty.enuLongsShorts.UseCurrentTradingMode)> Public Function DirectionalIndexPlus(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer) As Single()
+    <COTLanguageFunctions()> <CProperty("DI_PLUS", "OSIndi.CDirectionalIndexPlus", "Indicator", "", "", "H,L,C", CProperty.enuLongsShorts.Both)> Public Function DirectionalIndexPlus(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer) As Single()
         Dim sNativeInfo As String = String.Empty
         Dim retvals() As Single
         Try
@@ -168,7 +168,7 @@ Partial Public Module _modIndicators
     ''' Argument order here is close, high, low, unlike the high-first order of the other
     ''' indicators. Keep the wrapper and the overload in step.
     ''' </summary>
-    <COTLanguageFunctions()> <CProperty("DCD", "OSIndi.CDonchianChannelDirection", "Indicator", "", "", "C,H,L", CProperty.enuLongsShorts.UseCurrentTradingMode)> Public Function DonchianChannelDirection(ByVal nPeriods As Integer, ByVal nOffset As Integer) As Single()
+    <COTLanguageFunctions()> <CProperty("DCD", "OSIndi.CDonchianChannelDirection", "Indicator", "", "", "C,H,L", CProperty.enuLongsShorts.Both)> Public Function DonchianChannelDirection(ByVal nPeriods As Integer, ByVal nOffset As Integer) As Single()
         Dim sNativeInfo As String = String.Empty
         Try
             Return DonchianChannelDirection(SymbolData.ArrClose(), SymbolData.ArrHigh(), SymbolData.ArrLow(), nPeriods, nOffset)
@@ -177,7 +177,7 @@ Partial Public Module _modIndicators
         End Try
     End Function
 
-    <COTLanguageFunctions()> <CProperty("DCD", "OSIndi.CDonchianChannelDirection", "Indicator", "", "", "C,H,L", CProperty.enuLongsShorts.UseCurrentTradingMode)> Public Function DonchianChannelDirection(ByVal afClose() As Single, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal nPeriods As Integer, ByVal nOffset As Integer) As Single()
+    <COTLanguageFunctions()> <CProperty("DCD", "OSIndi.CDonchianChannelDirection", "Indicator", "", "", "C,H,L", CProperty.enuLongsShorts.Both)> Public Function DonchianChannelDirection(ByVal afClose() As Single, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal nPeriods As Integer, ByVal nOffset As Integer) As Single()
         Dim sNativeInfo As String = String.Empty
         Dim retvals() As Single
         Try
@@ -197,7 +197,7 @@ Partial Public Module _modIndicators
         End Try
     End Function
 
-    <COTLanguageFunctions()> <CProperty("DC_UPPER", "OSIndi.CDonchianChannels", "Indicator", "", "", "H,L", CProperty.enuLongsShorts.UseLongsOnly)> Public Function DonchianChannelUpper(ByVal nPeriods As Integer, ByVal nOffset As Integer) As Single()
+    <COTLanguageFunctions()> <CProperty("DC_UPPER", "OSIndi.CDonchianChannels", "Indicator", "", "", "H,L", CProperty.enuLongsShorts.Longs)> Public Function DonchianChannelUpper(ByVal nPeriods As Integer, ByVal nOffset As Integer) As Single()
         Dim sNativeInfo As String = String.Empty
         Try
             Return DonchianChannelUpper(SymbolData.ArrHigh(), SymbolData.ArrLow(), nPeriods, nOffset)
@@ -210,7 +210,7 @@ Partial Public Module _modIndicators
     ''' The library always computes both channels. Only the upper band is cleaned and returned, and
     ''' aLower is discarded.
     ''' </summary>
-    <COTLanguageFunctions()> <CProperty("DC_UPPER", "OSIndi.CDonchianChannels", "Indicator", "", "", "H,L", CProperty.enuLongsShorts.UseLongsOnly)> Public Function DonchianChannelUpper(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal nPeriods As Integer, ByVal nOffset As Integer) As Single()
+    <COTLanguageFunctions()> <CProperty("DC_UPPER", "OSIndi.CDonchianChannels", "Indicator", "", "", "H,L", CProperty.enuLongsShorts.Longs)> Public Function DonchianChannelUpper(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal nPeriods As Integer, ByVal nOffset As Integer) As Single()
         Dim sNativeInfo As String = String.Empty
         Dim aUpper() As Single, aLower() As Single
         Try
@@ -229,7 +229,7 @@ Partial Public Module _modIndicators
         End Try
     End Function
 
-    <COTLanguageFunctions()> <CProperty("DC_LOWER", "OSIndi.CDonchianChannels", "Indicator", "", "", "H,L", CProperty.enuLongsShorts.UseShortsOnly)> Public Function DonchianChannelLower(ByVal nPeriods As Integer, ByVal nOffset As Integer) As Single()
+    <COTLanguageFunctions()> <CProperty("DC_LOWER", "OSIndi.CDonchianChannels", "Indicator", "", "", "H,L", CProperty.enuLongsShorts.Shorts)> Public Function DonchianChannelLower(ByVal nPeriods As Integer, ByVal nOffset As Integer) As Single()
         Dim sNativeInfo As String = String.Empty
         Try
             Return DonchianChannelLower(SymbolData.ArrHigh(), SymbolData.ArrLow(), nPeriods, nOffset)
@@ -241,7 +241,7 @@ Partial Public Module _modIndicators
     ''' <summary>
     ''' Same calculation as DonchianChannelUpper, but only the lower band is cleaned and returned.
     ''' </summary>
-    <COTLanguageFunctions()> <CProperty("DC_LOWER", "OSIndi.CDonchianChannels", "Indicator", "", "", "H,L", CProperty.enuLongsShorts.UseShortsOnly)> Public Function DonchianChannelLower(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal nPeriods As Integer, ByVal nOffset As Integer) As Single()
+    <COTLanguageFunctions()> <CProperty("DC_LOWER", "OSIndi.CDonchianChannels", "Indicator", "", "", "H,L", CProperty.enuLongsShorts.Shorts)> Public Function DonchianChannelLower(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal nPeriods As Integer, ByVal nOffset As Integer) As Single()
         Dim sNativeInfo As String = String.Empty
         Dim aUpper() As Single, aLower() As Single
         Try
@@ -265,7 +265,7 @@ Partial Public Module _modIndicators
     ''' Ease of movement uses volume in place of close, so the current symbol's volume series must
     ''' be populated.
     ''' </summary>
-    <COTLanguageFunctions()> <CProperty("EOM", "OSIndi.CEaseofMovement", "Indicator", "", "", "H,L,V", CProperty.enuLongsShorts.UseCurrentTradingMode)> Public Function EaseOfMovement(ByVal nPeriods As Integer) As Single()
+    <COTLanguageFunctions()> <CProperty("EOM", "OSIndi.CEaseofMovement", "Indicator", "", "", "H,L,V", CProperty.enuLongsShorts.Both)> Public Function EaseOfMovement(ByVal nPeriods As Integer) As Single()
         Dim sNativeInfo As String = String.Empty
         Try
             Return EaseOfMovement(SymbolData.ArrHigh(), SymbolData.ArrLow(), SymbolData.ArrVolume(), nPeriods)
@@ -278,7 +278,7 @@ Partial Public Module _modIndicators
     ''' The high, low and volume arrays must have the same length. nLast and the fallback size both
     ''' come from afHigh.
     ''' </summary>
-    <COTLanguageFunctions()> <CProperty("EOM", "OSIndi.CEaseofMovement", "Indicator", "", "", "H,L,V", CProperty.enuLongsShorts.UseCurrentTradingMode)> Public Function EaseOfMovement(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afVolume() As Single, ByVal nPeriods As Integer) As Single()
+    <COTLanguageFunctions()> <CProperty("EOM", "OSIndi.CEaseofMovement", "Indicator", "", "", "H,L,V", CProperty.enuLongsShorts.Both)> Public Function EaseOfMovement(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afVolume() As Single, ByVal nPeriods As Integer) As Single()
         Dim sNativeInfo As String = String.Empty
         Dim retvals() As Single
         Try
@@ -299,7 +299,7 @@ Partial Public Module _modIndicators
     ''' <summary>
     ''' Force index takes no period argument, and the library call receives only the series.
     ''' </summary>
-    <COTLanguageFunctions()> <CProperty("FORCE", "OSIndi.CForceIndex", "Indicator", "", "", "C,V", CProperty.enuLongsShorts.UseCurrentTradingMode)> Public Function ForceIndex() As Single()
+    <COTLanguageFunctions()> <CProperty("FORCE", "OSIndi.CForceIndex", "Indicator", "", "", "C,V", CProperty.enuLongsShorts.Both)> Public Function ForceIndex() As Single()
         Dim sNativeInfo As String = String.Empty
         Try
             Return ForceIndex(SymbolData.ArrClose(), SymbolData.ArrVolume())
@@ -312,7 +312,7 @@ Partial Public Module _modIndicators
     ''' The close and volume arrays must have the same length. nLast and the fallback size come from
     ''' afClose.
     ''' </summary>
-    <COTLanguageFunctions()> <CProperty("FORCE", "OSIndi.CForceIndex", "Indicator", "", "", "C,V", CProperty.enuLongsShorts.UseCurrentTradingMode)> Public Function ForceIndex(ByVal afClose() As Single, ByVal afVolume() As Single) As Single()
+    <COTLanguageFunctions()> <CProperty("FORCE", "OSIndi.CForceIndex", "Indicator", "", "", "C,V", CProperty.enuLongsShorts.Both)> Public Function ForceIndex(ByVal afClose() As Single, ByVal afVolume() As Single) As Single()
         Dim sNativeInfo As String = String.Empty
         Dim retvals() As Single
         Try
@@ -330,7 +330,7 @@ Partial Public Module _modIndicators
         End Try
     End Function
 
-    <COTLanguageFunctions()> <CProperty("FOSC", "OSIndi.CForecastOscillator", "Indicator", "", "", "C", CProperty.enuLongsShorts.UseCurrentTradingMode)> Public Function ForecastOscillator(ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer) As Single()
+    <COTLanguageFunctions()> <CProperty("FOSC", "OSIndi.CForecastOscillator", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both)> Public Function ForecastOscillator(ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer) As Single()
         Dim sNativeInfo As String = String.Empty
         Try
             Return ForecastOscillator(SymbolData.ArrClose(), nPeriods1, nPeriods2)
@@ -343,7 +343,7 @@ Partial Public Module _modIndicators
     ''' The library fills both the oscillator and its trigger line. This function cleans and returns
     ''' only the oscillator values.
     ''' </summary>
-    <COTLanguageFunctions()> <CProperty("FOSC", "OSIndi.CForecastOscillator", "Indicator", "", "", "C", CProperty.enuLongsShorts.UseCurrentTradingMode)> Public Function ForecastOscillator(ByVal afData() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer) As Single()
+    <COTLanguageFunctions()> <CProperty("FOSC", "OSIndi.CForecastOscillator", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both)> Public Function ForecastOscillator(ByVal afData() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer) As Single()
         Dim sNativeInfo As String = String.Empty
         Dim FOSC_Values() As Single, FOSC_TriggerValues() As Single
         Try
@@ -365,7 +365,7 @@ Partial Public Module _modIndicators
         End Try
     End Function
 
-    <COTLanguageFunctions()> <CProperty("FOSC_TRIGGER", "OSIndi.CForecastOscillator", "Indicator", "", "", "C", CProperty.enuLongsShorts.UseSamesTradingMode)> Public Function ForecastOscillatorTrigger(ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer) As Single()
+    <COTLanguageFunctions()> <CProperty("FOSC_TRIGGER", "OSIndi.CForecastOscillator", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both)> Public Function ForecastOscillatorTrigger(ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer) As Single()
         Dim sNativeInfo As String = String.Empty
         Try
             Return ForecastOscillatorTrigger(SymbolData.ArrClose(), nPeriods1, nPeriods2)
@@ -378,7 +378,7 @@ Partial Public Module _modIndicators
     ''' Runs the same calculation as ForecastOscillator with the same periods, but cleans and
     ''' returns the trigger line. Calling both functions computes the oscillator twice.
     ''' </summary>
-    <COTLanguageFunctions()> <CProperty("FOSC_TRIGGER", "OSIndi.CForecastOscillator", "Indicator", "", "", "C", CProperty.enuLongsShorts.UseSamesTradingMode)> Public Function ForecastOscillatorTrigger(ByVal afData() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer) As Single()
+    <COTLanguageFunctions()> <CProperty("FOSC_TRIGGER", "OSIndi.CForecastOscillator", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both)> Public Function ForecastOscillatorTrigger(ByVal afData() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer) As Single()
         Dim sNativeInfo As String = String.Empty
         Dim FOSC_Values() As Single, FOSC_TriggerValues() As Single
         Try

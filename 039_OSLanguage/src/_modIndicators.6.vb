@@ -15,7 +15,7 @@ Partial Public Module _modIndicators
     ''' Symbol overload: passes the current symbol's highs and lows to the array overload. Flagging
     ''' and the zero fallback happen there.
     ''' </summary>
-    <CProperty("MASSI", "OSIndi.CMassIndex", "Indicator", "", "", "H,L", CProperty.enuLongsShorts.eLongsAndShorts)>
+    <CProperty("MASSI", "OSIndi.CMassIndex", "Indicator", "", "", "H,L", CProperty.enuLongsShorts.Both)>
     <COTLanguageFunctions()>
     Public Function MassIndex(nPeriods1 As Integer, nPeriods2 As Integer) As Single()
         Dim sStackDescription As String = String.Empty
@@ -45,7 +45,7 @@ Partial Public Module _modIndicators
     ''' Array overload of MassIndex. It returns one value per element of afHigh, or zeros of that
     ''' length when the library fails.
     ''' </summary>
-    <CProperty("MASSI", "OSIndi.CMassIndex", "Indicator", "", "", "H,L", CProperty.enuLongsShorts.eLongsAndShorts)>
+    <CProperty("MASSI", "OSIndi.CMassIndex", "Indicator", "", "", "H,L", CProperty.enuLongsShorts.Both)>
     <COTLanguageFunctions()>
     Public Function MassIndex(afHigh() As Single,
                afLow() As Single,
@@ -97,7 +97,7 @@ Partial Public Module _modIndicators
 
     End Function
 
-    <CProperty("MP", "OSIndi.CMedianPrice", "Indicator", "", "", "H,L", CProperty.enuLongsShorts.eLongsAndShorts)>
+    <CProperty("MP", "OSIndi.CMedianPrice", "Indicator", "", "", "H,L", CProperty.enuLongsShorts.Both)>
     <COTLanguageFunctions()>
     Public Function MedianPrice() As Single()
         Dim sStackDescription As String = String.Empty
@@ -116,7 +116,7 @@ Partial Public Module _modIndicators
 
     End Function
 
-    <CProperty("MP", "OSIndi.CMedianPrice", "Indicator", "", "", "H,L", CProperty.enuLongsShorts.eLongsAndShorts)>
+    <CProperty("MP", "OSIndi.CMedianPrice", "Indicator", "", "", "H,L", CProperty.enuLongsShorts.Both)>
     <COTLanguageFunctions()>
     Public Function MedianPrice(afHigh() As Single,
                afLow() As Single) As Single()
@@ -155,7 +155,7 @@ Partial Public Module _modIndicators
 
     End Function
 
-    <CProperty("MOM", "OSIndi.CMomentum", "Indicator", "", "", "C", CProperty.enuLongsShorts.eLongsAndShorts)>
+    <CProperty("MOM", "OSIndi.CMomentum", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both)>
     <COTLanguageFunctions()>
     Public Function Momentum(nPeriods As Integer) As Single()
         Dim sStackDescription As String = String.Empty
@@ -174,7 +174,7 @@ Partial Public Module _modIndicators
 
     End Function
 
-    <CProperty("MOM", "OSIndi.CMomentum", "Indicator", "", "", "C", CProperty.enuLongsShorts.eLongsAndShorts)>
+    <CProperty("MOM", "OSIndi.CMomentum", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both)>
     <COTLanguageFunctions()>
     Public Function Momentum(afClose() As Single,
                nPeriods As Integer) As Single()
@@ -216,7 +216,7 @@ Partial Public Module _modIndicators
     ''' Symbol overload: passes the symbol's high, low, close and volume series, in that order, to
     ''' the array overload.
     ''' </summary>
-    <CProperty("MFI", "OSIndi.CMoneyFlowIndex", "Indicator", "", "", "H,L,C,V", CProperty.enuLongsShorts.eLongsAndShorts)>
+    <CProperty("MFI", "OSIndi.CMoneyFlowIndex", "Indicator", "", "", "H,L,C,V", CProperty.enuLongsShorts.Both)>
     <COTLanguageFunctions()>
     Public Function MoneyFlowIndex(nPeriods As Integer) As Single()
         Dim sStackDescription As String = String.Empty
@@ -238,7 +238,7 @@ Partial Public Module _modIndicators
 
     End Function
 
-    <CProperty("MFI", "OSIndi.CMoneyFlowIndex", "Indicator", "", "", "H,L,C,V", CProperty.enuLongsShorts.eLongsAndShorts)>
+    <CProperty("MFI", "OSIndi.CMoneyFlowIndex", "Indicator", "", "", "H,L,C,V", CProperty.enuLongsShorts.Both)>
     <COTLanguageFunctions()>
     Public Function MoneyFlowIndex(afHigh() As Single,
                afLow() As Single,
@@ -287,7 +287,7 @@ Partial Public Module _modIndicators
     ''' Symbol overload: runs the chosen average on the symbol's closes. sType is interpreted only
     ''' by the array overload.
     ''' </summary>
-    <CProperty("MOV", "OSIndi.CSimpleMovAvg", "Indicator", """S""", "", "C", CProperty.enuLongsShorts.eNeither)> _
+    <CProperty("MOV", "OSIndi.CSimpleMovAvg", "Indicator", """S""", "", "C", CProperty.enuLongsShorts.NONE)> _
     <COTLanguageFunctions()> _
     Public Function MovingAverage(nPeriods As Integer,
                                   sType As String
@@ -311,7 +311,7 @@ Partial Public Module _modIndicators
     ''' Dispatcher for the averages. nPeriods is passed unchanged to the chosen average, and the
     ''' only check made here is on the type letter.
     ''' </summary>
-    <CProperty("MOV", "OSIndi.CSimpleMovAvg", "Indicator", """S""", "", "C", CProperty.enuLongsShorts.eNeither)> _
+    <CProperty("MOV", "OSIndi.CSimpleMovAvg", "Indicator", """S""", "", "C", CProperty.enuLongsShorts.NONE)> _
     <COTLanguageFunctions()> _
     Public Function MovingAverage(afData() As Single,
                                   nPeriods As Integer,
@@ -375,7 +375,7 @@ Partial Public Module _modIndicators
     ''' Symbol overload: runs the adaptive average on the symbol's closes. The period arguments keep
     ''' this function's order until the library call.
     ''' </summary>
-    <CProperty("AMA", "", "Indicator", "14, 14, 14", "", "C", CProperty.enuLongsShorts.eLongsAndShorts)> _
+    <CProperty("AMA", "", "Indicator", "14, 14, 14", "", "C", CProperty.enuLongsShorts.Both)> _
     <COTLanguageFunctions()> _
     Public Function MovingAverageAdaptive(nEffPeriods As Integer,
                                           nFastPeriods As Integer,
@@ -397,7 +397,7 @@ Partial Public Module _modIndicators
 
     End Function
 
-    <CProperty("AMA", "", "Indicator", "14, 14, 14", "", "C", CProperty.enuLongsShorts.eLongsAndShorts)> _
+    <CProperty("AMA", "", "Indicator", "14, 14, 14", "", "C", CProperty.enuLongsShorts.Both)> _
     <COTLanguageFunctions()> _
     Public Function MovingAverageAdaptive(afData() As Single,
                                           nEffPeriods As Integer,
@@ -451,7 +451,7 @@ Partial Public Module _modIndicators
     ''' Symbol overload: passes the symbol's highs and lows to the array overload, which returns the
     ''' lower band only.
     ''' </summary>
-    <CProperty("ENV_LOWER", "", "Indicator", "9,1,1,0", "", "H,L", CProperty.enuLongsShorts.eShortsOnly)> _
+    <CProperty("ENV_LOWER", "", "Indicator", "9,1,1,0", "", "H,L", CProperty.enuLongsShorts.Shorts)> _
     <COTLanguageFunctions()> _
     Public Function MovingAverageEnvelopeLower(nPeriods As Integer,
                                                nOffset As Integer,
@@ -476,7 +476,7 @@ Partial Public Module _modIndicators
 
     End Function
 
-    <CProperty("ENV_LOWER", "", "Indicator", "9,1,1,0", "", "H,L", CProperty.enuLongsShorts.eShortsOnly)> _
+    <CProperty("ENV_LOWER", "", "Indicator", "9,1,1,0", "", "H,L", CProperty.enuLongsShorts.Shorts)> _
     <COTLanguageFunctions()> _
     Public Function MovingAverageEnvelopeLower(afHigh() As Single,
                afLow() As Single,
@@ -533,7 +533,7 @@ Partial Public Module _modIndicators
     ''' Symbol overload: passes the symbol's highs and lows to the array overload, which returns the
     ''' upper band only.
     ''' </summary>
-    <CProperty("ENV_UPPER", "", "Indicator", "9,1,1,0", "", "H,L", CProperty.enuLongsShorts.eLongsOnly)> _
+    <CProperty("ENV_UPPER", "", "Indicator", "9,1,1,0", "", "H,L", CProperty.enuLongsShorts.Longs)> _
     <COTLanguageFunctions()> _
     Public Function MovingAverageEnvelopeUpper(nPeriods As Integer,
                                                nOffset As Integer,
@@ -558,7 +558,7 @@ Partial Public Module _modIndicators
 
     End Function
 
-    <CProperty("ENV_UPPER", "", "Indicator", "9,1,1,0", "", "H,L", CProperty.enuLongsShorts.eLongsOnly)> _
+    <CProperty("ENV_UPPER", "", "Indicator", "9,1,1,0", "", "H,L", CProperty.enuLongsShorts.Longs)> _
     <COTLanguageFunctions()> _
     Public Function MovingAverageEnvelopeUpper(afHigh() As Single,
                afLow() As Single,
@@ -610,7 +610,7 @@ Partial Public Module _modIndicators
 
     End Function
 
-    <CProperty("EMA", "OSIndi.CExpMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.eLongsAndShorts)> _
+    <CProperty("EMA", "OSIndi.CExpMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both)> _
     <COTLanguageFunctions()> _
     Public Function MovingAverageExponential(nPeriods As Integer) As Single()
         Dim sStackDescription As String = String.Empty
@@ -627,7 +627,7 @@ Partial Public Module _modIndicators
 
     End Function
 
-    <CProperty("EMA", "OSIndi.CExpMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.eLongsAndShorts)> _
+    <CProperty("EMA", "OSIndi.CExpMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both)> _
     <COTLanguageFunctions()> _
     Public Function MovingAverageExponential(afData() As Single,
                nPeriods As Integer) As Single()
@@ -665,7 +665,7 @@ Partial Public Module _modIndicators
 
     End Function
 
-    <CProperty("SMA", "OSIndi.CSimpleMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.eLongsAndShorts)> _
+    <CProperty("SMA", "OSIndi.CSimpleMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both)> _
     <COTLanguageFunctions()> _
     Public Function MovingAverageSimple(nPeriods As Integer) As Single()
         Dim sStackDescription As String = String.Empty
@@ -682,7 +682,7 @@ Partial Public Module _modIndicators
 
     End Function
 
-    <CProperty("SMA", "OSIndi.CSimpleMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.eLongsAndShorts)> _
+    <CProperty("SMA", "OSIndi.CSimpleMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both)> _
     <COTLanguageFunctions()> _
     Public Function MovingAverageSimple(afData() As Single,
                nPeriods As Integer) As Single()
@@ -720,7 +720,7 @@ Partial Public Module _modIndicators
 
     End Function
 
-    <CProperty("TMA", "OSIndi.CTriangularMovingAverage", "Indicator", "", "", "C", CProperty.enuLongsShorts.eLongsAndShorts)> _
+    <CProperty("TMA", "OSIndi.CTriangularMovingAverage", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both)> _
     <COTLanguageFunctions()> _
     Public Function MovingAverageTriangular(nPeriods As Integer) As Single()
         Dim sStackDescription As String = String.Empty

@@ -27,7 +27,7 @@ Partial Public Module _modIndicators
     ''' -----------------------------------------------------------------------------
     <COTLanguageFunctions()> _
     <CProperty("RWI_LOW", "OSIndi.CRandomWalk", _
-            "Indicator", "", "", "H,L,C", CProperty.enuLongsShorts.MultiLine)> _
+            "Indicator", "", "", "H,L,C", CProperty.enuLongsShorts.NONE)> _
     Public Function RandomWalkLow(ByVal afHigh() As Single, ByVal afLow() As Single, _
                                   ByVal afClose() As Single, ByVal nLBMin As Integer, _
                                   ByVal nLBMax As Integer) As Single()
@@ -101,7 +101,7 @@ Partial Public Module _modIndicators
     ''' -----------------------------------------------------------------------------
     <COTLanguageFunctions()> _
     <CProperty("RS", "OSIndi.CRelativeStrength", _
-            "Indicator", "", "", "", CProperty.enuLongsShorts.SingleLine)> _
+            "Indicator", "", "", "", CProperty.enuLongsShorts.NONE)> _
     Public Function RelativeStrength(ByVal nPeriods As Integer, _
                                      ByVal sRefSymbol As String) As Single()
 
@@ -135,7 +135,7 @@ Partial Public Module _modIndicators
     ''' -----------------------------------------------------------------------------
     <COTLanguageFunctions()> _
     <CProperty("RS", "OSIndi.CRelativeStrength", _
-            "Indicator", "", "", "", CProperty.enuLongsShorts.SingleLine)> _
+            "Indicator", "", "", "", CProperty.enuLongsShorts.NONE)> _
     Public Function RelativeStrength(ByVal afData() As Single, _
                                      ByVal nPeriods As Integer, _
                                      ByVal sRefSymbol As String) As Single()
@@ -152,7 +152,7 @@ Partial Public Module _modIndicators
             ' The unit is fixed to percentage here; the overload that takes nUnit lets the caller
             ' choose it. The reference closes are looked up by symbol on every call.
             If moIndicators.indRelativeStrength(lStartIdx, lEndIdx, nPeriods, _
-                                    enuUnitType.mint_PERCENTAGE, afData, _
+                                    enuUnitType.enuUnitReturn, afData, _
                                     GetClose(sRefSymbol), afRS) Then
                 ' If the clean fails, only the flag is raised and the array is still returned.
                 If Not CleanData(afRS) Then
@@ -191,7 +191,7 @@ Partial Public Module _modIndicators
     ''' -----------------------------------------------------------------------------
     <COTLanguageFunctions()> _
     <CProperty("RS", "OSIndi.CRelativeStrength", _
-            "Indicator", """$SPX""", "", "", CProperty.enuLongsShorts.SingleLine)> _
+            "Indicator", """$SPX""", "", "", CProperty.enuLongsShorts.NONE)> _
     Public Function RelativeStrength(ByVal nPeriods As Integer, _
                                      ByVal sRefSymbol As String, _
                                      ByVal nUnit As enuUnitType) As Single()
@@ -223,7 +223,7 @@ Partial Public Module _modIndicators
     ''' </history>
     ''' -----------------------------------------------------------------------------
     <COTLanguageFunctions()> _
-    <CProperty("RS", "OSIndi.CRelativeStrength", "Indicator", """$SPX""", "", "", CProperty.enuLongsShorts.SingleLine)> _
+    <CProperty("RS", "OSIndi.CRelativeStrength", "Indicator", """$SPX""", "", "", CProperty.enuLongsShorts.NONE)> _
     Public Function RelativeStrength(ByVal afData() As Single, _
                         ByVal nPeriods As Integer, ByVal sRefSymbol As String, _
                         ByVal nUnit As enuUnitType) As Single()
@@ -277,7 +277,7 @@ Partial Public Module _modIndicators
     ''' -----------------------------------------------------------------------------
     <COTLanguageFunctions()> _
     <CProperty("RSI", "OSIndi.CRelStrengthIndex", _
-            "Indicator", "", "", "C", CProperty.enuLongsShorts.SingleLine)> _
+            "Indicator", "", "", "C", CProperty.enuLongsShorts.NONE)> _
     Public Function RelativeStrengthIndex(ByVal nPeriods As Integer) As Single()
 
         Dim sError As String = String.Empty
@@ -295,7 +295,7 @@ Partial Public Module _modIndicators
 
     <COTLanguageFunctions()> _
         <CProperty("RSI", "OSIndi.CRelStrengthIndex", _
-          "Indicator", "", "", "C", CProperty.enuLongsShorts.SingleLine)> _
+          "Indicator", "", "", "C", CProperty.enuLongsShorts.NONE)> _
         Public Function RelativeStrengthIndex(ByVal afData() As Single, _
                                               ByVal nPeriods As Integer) As Single()
 
@@ -348,7 +348,7 @@ Partial Public Module _modIndicators
     ''' -----------------------------------------------------------------------------
     <COTLanguageFunctions()> _
      <CProperty("RVI", "OSIndi.CRelativeVolatilityIndex", _
-             "Indicator", "", "", "C", CProperty.enuLongsShorts.SingleLine)> _
+             "Indicator", "", "", "C", CProperty.enuLongsShorts.NONE)> _
     Public Function RelativeVolatilityIndex(ByVal nPeriods As Integer, _
                                 ByVal lStdDevPeriods As Integer) As Single()
 
@@ -367,7 +367,7 @@ Partial Public Module _modIndicators
 
     <COTLanguageFunctions()> _
     <CProperty("RVI", "OSIndi.CRelativeVolatilityIndex", _
-            "Indicator", "", "", "C", CProperty.enuLongsShorts.SingleLine)> _
+            "Indicator", "", "", "C", CProperty.enuLongsShorts.NONE)> _
     Public Function RelativeVolatilityIndex(ByVal afData() As Single, _
                         ByVal nPeriods As Integer, ByVal lStdDevPeriods As Integer) As Single()
 
@@ -420,7 +420,7 @@ Partial Public Module _modIndicators
     ''' -----------------------------------------------------------------------------
     <COTLanguageFunctions()> _
      <CProperty("RAP", "OSIndi.CRunningAveragePrice", _
-             "Indicator", "", "", "C", CProperty.enuLongsShorts.SingleLine)> _
+             "Indicator", "", "", "C", CProperty.enuLongsShorts.NONE)> _
     Public Function RunningAveragePrice() As Single()
 
         Dim sError As String = String.Empty
@@ -438,7 +438,7 @@ Partial Public Module _modIndicators
 
     <COTLanguageFunctions()> _
     <CProperty("RAP", "OSIndi.CRunningAveragePrice", _
-                "Indicator", "", "", "C", CProperty.enuLongsShorts.SingleLine)> _
+                "Indicator", "", "", "C", CProperty.enuLongsShorts.NONE)> _
     Public Function RunningAveragePrice(ByVal afData() As Single) As Single()
 
         Dim sError As String = String.Empty
@@ -490,7 +490,7 @@ Partial Public Module _modIndicators
     ''' -----------------------------------------------------------------------------
     <COTLanguageFunctions()> _
      <CProperty("CORRNORM", "OSIndi.CCorrelationNormalized", _
-             "Indicator", "", "", "", CProperty.enuLongsShorts.SingleLine)> _
+             "Indicator", "", "", "", CProperty.enuLongsShorts.NONE)> _
     Public Function CorrelationNormalized( _
                     ByVal nPeriods As Integer, ByVal sSymbol As String) As Single()
 
@@ -511,7 +511,7 @@ Partial Public Module _modIndicators
     
     <COTLanguageFunctions()> _
      <CProperty("CORRNORM", "OSIndi.CCorrelationNormalized", _
-       "Indicator", "", "", "", CProperty.enuLongsShorts.SingleLine)> _
+       "Indicator", "", "", "", CProperty.enuLongsShorts.NONE)> _
     Public Function CorrelationNormalized(ByVal afData1() As Single, _
                                           ByVal afData2() As Single, _
                                           ByVal nPeriods As Integer) As Single()
@@ -567,7 +567,7 @@ Partial Public Module _modIndicators
     ''' -----------------------------------------------------------------------------
     <COTLanguageFunctions()> _
      <CProperty("CORR", "", _
-             "Indicator", "C, GetClose(""$SPX""), 50", "", "", CProperty.enuLongsShorts.SingleLine)> _
+             "Indicator", "C, GetClose(""$SPX""), 50", "", "", CProperty.enuLongsShorts.NONE)> _
     Public Function Correlation(ByVal afData1() As Single, _
                                 ByVal afData2() As Single, _
                                 ByVal nPeriods As Integer) As Single()
@@ -621,7 +621,7 @@ Partial Public Module _modIndicators
     ''' </history>
     ''' -----------------------------------------------------------------------------
     <COTLanguageFunctions()> _
-     <CProperty("COV", "", "Indicator", "C, C, 50", "", "", CProperty.enuLongsShorts.SingleLine)> _
+     <CProperty("COV", "", "Indicator", "C, C, 50", "", "", CProperty.enuLongsShorts.NONE)> _
     Public Function CoVariance(ByVal afData1() As Single, _
                                ByVal afData2() As Single, _
                                ByVal nPeriods As Integer) As Single()
@@ -676,7 +676,7 @@ Partial Public Module _modIndicators
     ''' -----------------------------------------------------------------------------
     <COTLanguageFunctions()> _
      <CProperty("STD", "OSIndi.CStandardDev", _
-             "Indicator", "", "", "C", CProperty.enuLongsShorts.SingleLine)> _
+             "Indicator", "", "", "C", CProperty.enuLongsShorts.NONE)> _
     Public Function StandardDeviation(ByVal nPeriods As Integer) As Single()
 
         Dim sError As String = String.Empty
@@ -694,7 +694,7 @@ Partial Public Module _modIndicators
 
     <COTLanguageFunctions()> _
      <CProperty("STD", "OSIndi.CStandardDev", _
-             "Indicator", "", "", "C", CProperty.enuLongsShorts.SingleLine)> _
+             "Indicator", "", "", "C", CProperty.enuLongsShorts.NONE)> _
     Public Function StandardDeviation(ByVal afData() As Single, _
                                       ByVal nPeriods As Integer) As Single()
 
@@ -746,7 +746,7 @@ Partial Public Module _modIndicators
     ''' </history>
     ''' -----------------------------------------------------------------------------
     <COTLanguageFunctions()> _
-     <CProperty("SEB_LOWER", "", "Indicator", "14, 14, 0", "", "C", CProperty.enuLongsShorts.MultiLine)> _
+     <CProperty("SEB_LOWER", "", "Indicator", "14, 14, 0", "", "C", CProperty.enuLongsShorts.NONE)> _
     Public Function StandardErrorBandLower(ByVal nLRPeriods As Integer, _
                     ByVal nSmoothingPeriods As Integer, _
                     ByVal nOffset As Integer) As Single()
@@ -767,7 +767,7 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions()> _
-    <CProperty("SEB_LOWER", "", "Indicator", "14, 14, 0", "", "C", CProperty.enuLongsShorts.MultiLine)> _
+    <CProperty("SEB_LOWER", "", "Indicator", "14, 14, 0", "", "C", CProperty.enuLongsShorts.NONE)> _
     Public Function StandardErrorBandLower(ByVal afData() As Single, ByVal nLRPeriods As Integer, _
                         ByVal nSmoothingPeriods As Integer, _
                         ByVal nOffset As Integer) As Single()
@@ -824,7 +824,7 @@ Partial Public Module _modIndicators
     ''' </history>
     ''' -----------------------------------------------------------------------------
     <COTLanguageFunctions()> _
-     <CProperty("SEB_MIDDLE", "", "Indicator", "14, 14, 0", "", "C", CProperty.enuLongsShorts.SingleLine)> _
+     <CProperty("SEB_MIDDLE", "", "Indicator", "14, 14, 0", "", "C", CProperty.enuLongsShorts.NONE)> _
     Public Function StandardErrorBandMid(ByVal nLRPeriods As Integer, _
                     ByVal nSmoothingPeriods As Integer, _
                     ByVal nOffset As Integer) As Single()
@@ -845,7 +845,7 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions()> _
-     <CProperty("SEB_MIDDLE", "", "Indicator", "14, 14, 0", "", "C", CProperty.enuLongsShorts.SingleLine)> _
+     <CProperty("SEB_MIDDLE", "", "Indicator", "14, 14, 0", "", "C", CProperty.enuLongsShorts.NONE)> _
     Public Function StandardErrorBandMid(ByVal afData() As Single, ByVal nLRPeriods As Integer, _
                         ByVal nSmoothingPeriods As Integer, _
                         ByVal nOffset As Integer) As Single()

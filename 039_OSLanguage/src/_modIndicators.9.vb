@@ -60,7 +60,7 @@ Partial Public Module _modIndicators
     '//property object
 
     <Editor.COTLanguageFunctions()>
-    <Editor.CProperty("STO", "OSIndi.CStochastics", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.DontCare)> _
+    <Editor.CProperty("STO", "OSIndi.CStochastics", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function Stochastics(ByVal nPeriodK As Integer, ByVal nPeriodKslow As Integer, ByVal nPeriodD As Integer) As Single()
         Dim sStack As String = String.Empty
 
@@ -75,7 +75,7 @@ Partial Public Module _modIndicators
     End Function
     '//function
     <Editor.COTLanguageFunctions()>
-    <Editor.CProperty("STO", "OSIndi.CStochastics", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.DontCare)> _
+    <Editor.CProperty("STO", "OSIndi.CStochastics", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function Stochastics(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriodK As Integer, ByVal nPeriodKslow As Integer, ByVal nPeriodD As Integer) As Single()
         Dim sStack As String = String.Empty
 
@@ -108,7 +108,7 @@ Partial Public Module _modIndicators
     '//property object
 
     <Editor.COTLanguageFunctions()>
-    <Editor.CProperty("STO_D", "OSIndi.CStochastics", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.DontCare)> _
+    <Editor.CProperty("STO_D", "OSIndi.CStochastics", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function StochasticDPerc(ByVal lPeriodK As Integer, ByVal lPeriodKslow As Integer, ByVal lPeriodD As Integer) As Single()
         Dim sStack As String = String.Empty
 
@@ -121,7 +121,7 @@ Partial Public Module _modIndicators
     '//function
 
     <Editor.COTLanguageFunctions()>
-    <Editor.CProperty("STO_D", "OSIndi.CStochastics", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.DontCare)> _
+    <Editor.CProperty("STO_D", "OSIndi.CStochastics", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function StochasticDPerc(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal lPeriodK As Integer, ByVal lPeriodKslow As Integer, ByVal lPeriodD As Integer) As Single()
         Dim sStack As String = String.Empty
 
@@ -152,7 +152,7 @@ Partial Public Module _modIndicators
     '//property object
 
     <Editor.COTLanguageFunctions()>
-    <Editor.CProperty("TSF", "OSIndi.CTimeSeriesForecast", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.DontCare)> _
+    <Editor.CProperty("TSF", "OSIndi.CTimeSeriesForecast", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function TimeSeriesForecast(ByVal nPeriods As Integer) As Single()
         Dim sStack As String = String.Empty
 
@@ -167,7 +167,7 @@ Partial Public Module _modIndicators
     '//function
 
     <Editor.COTLanguageFunctions()>
-    <Editor.CProperty("TSF", "OSIndi.CTimeSeriesForecast", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.DontCare)> _
+    <Editor.CProperty("TSF", "OSIndi.CTimeSeriesForecast", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function TimeSeriesForecast(ByVal afData() As Single, ByVal nPeriods As Integer) As Single()
         Dim sStack As String = String.Empty
 
@@ -293,7 +293,7 @@ Partial Public Module _modIndicators
     '//property object
 
     <Editor.COTLanguageFunctions()>
-    <Editor.CProperty("TRCI", "OSIndi.CTradingChannelIndex", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.DontCare)> _
+    <Editor.CProperty("TRCI", "OSIndi.CTradingChannelIndex", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function TradingChannelIndex(ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer) As Single()
         Dim sStack As String = String.Empty
 
@@ -306,7 +306,7 @@ Partial Public Module _modIndicators
     '//function
 
     <Editor.COTLanguageFunctions()>
-    <Editor.CProperty("TRCI", "OSIndi.CTradingChannelIndex", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.DontCare)> _
+    <Editor.CProperty("TRCI", "OSIndi.CTradingChannelIndex", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function TradingChannelIndex(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer) As Single()
         Dim sStack As String = String.Empty
 
@@ -338,7 +338,7 @@ Partial Public Module _modIndicators
     '//property object
 
     <Editor.COTLanguageFunctions()>
-    <Editor.CProperty("TRA", "OSIndi.CTradingRange", "Indicator", "", "", "H,L", Editor.CProperty.enuLongsShorts.DontCare)> _
+    <Editor.CProperty("TRA", "OSIndi.CTradingRange", "Indicator", "", "", "H,L", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function TradingRange() As Single()
         Dim sStack As String = String.Empty
 
@@ -351,7 +351,7 @@ Partial Public Module _modIndicators
     '//function
 
     <Editor.COTLanguageFunctions()>
-    <Editor.CProperty("TRA", "OSIndi.CTradingRange", "Indicator", "", "", "H,L", Editor.CProperty.enuLongsShorts.DontCare)> _
+    <Editor.CProperty("TRA", "OSIndi.CTradingRange", "Indicator", "", "", "H,L", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function TradingRange(ByVal afHigh() As Single, ByVal afLow() As Single) As Single()
         Dim sStack As String = String.Empty
 
@@ -380,7 +380,7 @@ Partial Public Module _modIndicators
     '//property object
 
     <Editor.COTLanguageFunctions()>
-    <Editor.CProperty("TRC", "OSIndi.CTradingRangeToClose", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.DontCare)> _
+    <Editor.CProperty("TRC", "OSIndi.CTradingRangeToClose", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function TradingRangeToClose() As Single()
         Dim sStack As String = String.Empty
 
@@ -393,7 +393,7 @@ Partial Public Module _modIndicators
     '//function
 
     <Editor.COTLanguageFunctions()>
-    <Editor.CProperty("TRC", "OSIndi.CTradingRangeToClose", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.DontCare)> _
+    <Editor.CProperty("TRC", "OSIndi.CTradingRangeToClose", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function TradingRangeToClose(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single) As Single()
         Dim sStack As String = String.Empty
 
@@ -421,7 +421,7 @@ Partial Public Module _modIndicators
     '//property object
 
     <Editor.COTLanguageFunctions()>
-    <Editor.CProperty("TRII", "OSIndi.CTrendIntensityIndex", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.DontCare)> _
+    <Editor.CProperty("TRII", "OSIndi.CTrendIntensityIndex", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function TrendIntensityIndex(ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer) As Single()
         Dim sStack As String = String.Empty
 
@@ -434,7 +434,7 @@ Partial Public Module _modIndicators
     '//function
 
     <Editor.COTLanguageFunctions()>
-    <Editor.CProperty("TRII", "OSIndi.CTrendIntensityIndex", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.DontCare)> _
+    <Editor.CProperty("TRII", "OSIndi.CTrendIntensityIndex", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function TrendIntensityIndex(ByVal afData() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer) As Single()
         Dim sStack As String = String.Empty
 
@@ -463,7 +463,7 @@ Partial Public Module _modIndicators
     '//property object
 
     <Editor.COTLanguageFunctions()>
-    <Editor.CProperty("TRIX", "OSIndi.CTrix", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.DontCare)> _
+    <Editor.CProperty("TRIX", "OSIndi.CTrix", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function TripleExponentialAverage(ByVal nPeriods As Integer) As Single()
         Dim sStack As String = String.Empty
 
@@ -476,7 +476,7 @@ Partial Public Module _modIndicators
     '//function
 
     <Editor.COTLanguageFunctions()>
-    <Editor.CProperty("TRIX", "OSIndi.CTrix", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.DontCare)> _
+    <Editor.CProperty("TRIX", "OSIndi.CTrix", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function TripleExponentialAverage(ByVal afData() As Single, ByVal nPeriods As Integer) As Single()
         Dim sStack As String = String.Empty
 
@@ -505,7 +505,7 @@ Partial Public Module _modIndicators
     '//property object
 
     <Editor.COTLanguageFunctions()>
-    <Editor.CProperty("TRIX_MOM", "OSIndi.CTrixMomentum", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.DontCare)> _
+    <Editor.CProperty("TRIX_MOM", "OSIndi.CTrixMomentum", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function TrixMomentum(ByVal nPeriods As Integer) As Single()
         Dim sStack As String = String.Empty
 

@@ -68,7 +68,7 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions(), _
-     CProperty("IT_LOWER", "OSIntrinsicTrend.CIntrinsicTrendIndLine", "Plugins", "", "", "", CProperty.enuLongsShorts.Lower)> _
+     CProperty("IT_LOWER", "OSIntrinsicTrend.CIntrinsicTrendIndLine", "Plugins", "", "", "", CProperty.enuLongsShorts.NONE)> _
     Public Function IntrinsicTrendLower(ByVal fMajorPivotSense As Single, ByVal fBandwidth As Single) As Single()
         Dim fRet As Single()
         Dim sNativeErrInfo As String = String.Empty
@@ -203,7 +203,7 @@ Partial Public Module _modIndicators
     End Function
 
     <COTLanguageFunctions(), _
-     CProperty("IC_LSB", "OSIchiCloud.CIchiCloud", "Plugins", "", "", "", CProperty.enuLongsShorts.Lower)> _
+     CProperty("IC_LSB", "OSIchiCloud.CIchiCloud", "Plugins", "", "", "", CProperty.enuLongsShorts.NONE)> _
     Public Function LeadingSpanB(ByVal nConversionPeriods As Integer, ByVal nBasePeriods As Integer, ByVal nSpanBPeriods As Integer, ByVal nLeadShift As Integer) As Single()
         Dim fRet As Single()
         Dim sNativeErrInfo As String = String.Empty
@@ -410,7 +410,7 @@ Partial Public Module _modIndicators
         Try
             ' If this array's elements become numbers, VB turns True into -1, not 1, and False
             ' into 0.
-            fRet = PluginData("Harmonic Retracement", True, {fSensitivity, nATRPeriods, bUseMinorLevels, 0})
+            fRet = PluginData("Harmonic Retracement", True, {fSensitivity, nATRPeriods, CSng(bUseMinorLevels), 0})
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeErrInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeErrInfo, False)
         End Try

@@ -46,6 +46,11 @@ Imports System.Windows.Forms
     ''' </summary>
     Private DATA_CACHE_TIMEOUT As TimeSpan = TimeSpan.FromSeconds(5)
 
+    ''' <summary>
+    ''' The broker the position functions read; the host sets it.
+    ''' </summary>
+    Public goDefaultBroker As IBrokerClient
+
 #End Region
 
 
@@ -426,7 +431,7 @@ Imports System.Windows.Forms
     Public Function GetOpen(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String) As Single()
         Dim sNativeInfo As String = String.Empty
         Try
-            Return (GetData(sSymbol, sCountry, sExchange, -1, enuField.Open))
+            Return (GetData(sSymbol, sCountry, sExchange, -1, enuField.enuFieldOpen))
         Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeInfo, False)
         End Try
@@ -447,7 +452,7 @@ Imports System.Windows.Forms
     Public Function GetHigh(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String) As Single()
         Dim sNativeInfo As String = String.Empty
         Try
-            Return (GetData(sSymbol, sCountry, sExchange, -1, enuField.High))
+            Return (GetData(sSymbol, sCountry, sExchange, -1, enuField.enuFieldHigh))
         Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeInfo, False)
         End Try
@@ -468,7 +473,7 @@ Imports System.Windows.Forms
     Public Function GetLow(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String) As Single()
         Dim sNativeInfo As String = String.Empty
         Try
-            Return (GetData(sSymbol, sCountry, sExchange, -1, enuField.Low))
+            Return (GetData(sSymbol, sCountry, sExchange, -1, enuField.enuFieldLow))
         Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeInfo, False)
         End Try
@@ -489,7 +494,7 @@ Imports System.Windows.Forms
     Public Function GetClose(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String) As Single()
         Dim sNativeInfo As String = String.Empty
         Try
-            Return (GetData(sSymbol, sCountry, sExchange, -1, enuField.Close))
+            Return (GetData(sSymbol, sCountry, sExchange, -1, enuField.enuFieldClose))
         Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeInfo, False)
         End Try
@@ -510,7 +515,7 @@ Imports System.Windows.Forms
     Public Function GetVolume(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String) As Single()
         Dim sNativeInfo As String = String.Empty
         Try
-            Return (GetData(sSymbol, sCountry, sExchange, -1, enuField.Volume))
+            Return (GetData(sSymbol, sCountry, sExchange, -1, enuField.enuFieldVolume))
         Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeInfo, False)
         End Try
@@ -702,43 +707,43 @@ Imports System.Windows.Forms
         ''' </summary>
         Friend Function GetDataArray(ByVal nField As enuField) As Single()
             Select Case nField
-                Case enuField.Open
+                Case enuField.enuFieldOpen
                     Return (afOpen)
-                Case enuField.High
+                Case enuField.enuFieldHigh
                     Return (afHigh)
-                Case enuField.Low
+                Case enuField.enuFieldLow
                     Return (afLow)
-                Case enuField.Close
+                Case enuField.enuFieldClose
                     Return (afClose)
-                Case enuField.Volume
+                Case enuField.enuFieldVolume
                     Return (afVolume)
             End Select
         End Function
         Friend Function GetDataArrayLastUpdated(ByVal nField As enuField) As Date
             Select Case nField
-                Case enuField.Open
+                Case enuField.enuFieldOpen
                     Return (dOpenUpdated)
-                Case enuField.High
+                Case enuField.enuFieldHigh
                     Return (dHighUpdated)
-                Case enuField.Low
+                Case enuField.enuFieldLow
                     Return (dLowUpdated)
-                Case enuField.Close
+                Case enuField.enuFieldClose
                     Return (dCloseUpdated)
-                Case enuField.Volume
+                Case enuField.enuFieldVolume
                     Return (dVolumeUpdated)
             End Select
         End Function
         Friend Function GetDataArrayDPLastUpdated(ByVal nField As enuField) As Date
             Select Case nField
-                Case enuField.Open
+                Case enuField.enuFieldOpen
                     Return (dOpenDPUpdated)
-                Case enuField.High
+                Case enuField.enuFieldHigh
                     Return (dHighDPUpdated)
-                Case enuField.Low
+                Case enuField.enuFieldLow
                     Return (dLowDPUpdated)
-                Case enuField.Close
+                Case enuField.enuFieldClose
                     Return (dCloseDPUpdated)
-                Case enuField.Volume
+                Case enuField.enuFieldVolume
                     Return (dVolumeDPUpdated)
             End Select
         End Function
@@ -748,23 +753,23 @@ Imports System.Windows.Forms
         ''' </summary>
         Friend Sub SetDataArray(ByVal nField As enuField, ByRef afData() As Single, ByVal dDPUpdated As Date)
             Select Case nField
-                Case enuField.Open
+                Case enuField.enuFieldOpen
                     afOpen = afData
                     dOpenUpdated = Date.Now
                     dOpenDPUpdated = dDPUpdated
-                Case enuField.High
+                Case enuField.enuFieldHigh
                     afHigh = afData
                     dHighUpdated = Date.Now
                     dHighDPUpdated = dDPUpdated
-                Case enuField.Low
+                Case enuField.enuFieldLow
                     afLow = afData
                     dLowUpdated = Date.Now
                     dLowDPUpdated = dDPUpdated
-                Case enuField.Close
+                Case enuField.enuFieldClose
                     afClose = afData
                     dCloseUpdated = Date.Now
                     dCloseDPUpdated = dDPUpdated
-                Case enuField.Volume
+                Case enuField.enuFieldVolume
                     afVolume = afData
                     dVolumeUpdated = Date.Now
                     dVolumeDPUpdated = dDPUpdated
@@ -864,15 +869,15 @@ Imports System.Windows.Forms
                 If Not af Is Nothing AndAlso af.Length = oPeek.NumRec Then Return (af)
             End If
             Select Case nField
-                Case enuField.Open
+                Case enuField.enuFieldOpen
                     afData = oDPData.ArrOpen
-                Case enuField.High
+                Case enuField.enuFieldHigh
                     afData = oDPData.ArrHigh
-                Case enuField.Low
+                Case enuField.enuFieldLow
                     afData = oDPData.ArrLow
-                Case enuField.Close
+                Case enuField.enuFieldClose
                     afData = oDPData.ArrClose
-                Case enuField.Volume
+                Case enuField.enuFieldVolume
                     afData = oDPData.ArrVolume
                 ' Any other field yields a zero array of the chart's length, which AlignFloatData
                 ' then indexes in the other symbol's record space.

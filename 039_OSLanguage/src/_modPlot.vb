@@ -375,7 +375,7 @@ Public Module _modPlot
          ' With GivenProperty.None, the blue color and width 1 stand in only until the series
          ' is created. On creation, ResetInstanceOfPlotStruct takes color, width and style from
          ' the line's own settings.
-         HandlePlotInstanceNoBar(tPlotData.oPlottable, sName, afData, Nothing, 0, Color.Blue, 1, enuLineStyle.Solid, CPlottableBase.GivenProperty.None, False, enuPlotType.Plot, 0.0F, 0.0F, atPlots)
+         HandlePlotInstanceNoBar(tPlotData.oPlottable, sName, afData, Nothing, 0, Color.Blue, 1, enuLineStyle.enuLineStyleSolid, CPlottableBase.GivenProperty.None, False, enuPlotType.Plot, 0.0F, 0.0F, atPlots)
          ' The lock is held only for the write-back. HandlePlotInstanceNoBar above runs without
          ' it because it takes the writer lock itself inside _Plotted and CreateNewLine. Only
          ' this thread touches its own stack, so the frame cannot change between the Peek and
@@ -407,7 +407,7 @@ Public Module _modPlot
          If PeekPlotFlag() = False Then Exit Sub
          Dim tPlotData As TypePlotData = PeekPlotData()
          Dim atPlots As PlotStruct() = tPlotData.atPlotStructs
-         HandlePlotInstanceNoBar(tPlotData.oPlottable, sName, afData, Nothing, 0, ColorName, 1, enuLineStyle.Solid, CPlottableBase.GivenProperty.Color, False, enuPlotType.Plot, 0.0F, 0.0F, atPlots)
+         HandlePlotInstanceNoBar(tPlotData.oPlottable, sName, afData, Nothing, 0, ColorName, 1, enuLineStyle.enuLineStyleSolid, CPlottableBase.GivenProperty.Color, False, enuPlotType.Plot, 0.0F, 0.0F, atPlots)
          moDataLock.AcquireWriterLock(TIMEOUT)
 
          Try
@@ -430,7 +430,7 @@ Public Module _modPlot
          If PeekPlotFlag() = False Then Exit Sub
          Dim tPlotData As TypePlotData = PeekPlotData()
          Dim atPlots As PlotStruct() = tPlotData.atPlotStructs
-         HandlePlotInstanceNoBar(tPlotData.oPlottable, sName, afData, Nothing, 0, ColorName, nWidth, enuLineStyle.Solid, CPlottableBase.GivenProperty.Color_Width, False, enuPlotType.Plot, 0.0F, 0.0F, atPlots)
+         HandlePlotInstanceNoBar(tPlotData.oPlottable, sName, afData, Nothing, 0, ColorName, nWidth, enuLineStyle.enuLineStyleSolid, CPlottableBase.GivenProperty.ColorWidth, False, enuPlotType.Plot, 0.0F, 0.0F, atPlots)
          moDataLock.AcquireWriterLock(TIMEOUT)
 
          Try
@@ -456,7 +456,7 @@ Public Module _modPlot
          Dim atPlots As PlotStruct() = tPlotData.atPlotStructs
          ' Without a color, bColorArray is False, so the series keeps one color for all bars,
          ' set by the call that creates it.
-         HandlePlotInstanceWithbar(tPlotData.oPlottable, nBar, sName, ffData, Nothing, 0.0!, Color.Blue, 1, enuLineStyle.Solid, False, CPlottableBase.GivenProperty.None, False, enuPlotType.Plot, 0.0F, 0.0F, atPlots)
+         HandlePlotInstanceWithbar(tPlotData.oPlottable, nBar, sName, ffData, Nothing, 0.0!, Color.Blue, 1, enuLineStyle.enuLineStyleSolid, False, CPlottableBase.GivenProperty.None, False, enuPlotType.Plot, 0.0F, 0.0F, atPlots)
          moDataLock.AcquireWriterLock(TIMEOUT)
 
          Try
@@ -480,7 +480,7 @@ Public Module _modPlot
          Dim tPlotData As TypePlotData = PeekPlotData()
          Dim atPlots As PlotStruct() = tPlotData.atPlotStructs
          ' With a color, bColorArray is True, so every bar stores its own color in alLineColor.
-         HandlePlotInstanceWithbar(tPlotData.oPlottable, nBar, sName, ffData, Nothing, 0.0!, ColorName, 1, enuLineStyle.Solid, True, CPlottableBase.GivenProperty.Color, False, enuPlotType.Plot, 0.0F, 0.0F, atPlots)
+         HandlePlotInstanceWithbar(tPlotData.oPlottable, nBar, sName, ffData, Nothing, 0.0!, ColorName, 1, enuLineStyle.enuLineStyleSolid, True, CPlottableBase.GivenProperty.Color, False, enuPlotType.Plot, 0.0F, 0.0F, atPlots)
          moDataLock.AcquireWriterLock(TIMEOUT)
 
          Try
@@ -503,7 +503,7 @@ Public Module _modPlot
          If PeekPlotFlag() = False Then Exit Sub
          Dim tPlotData As TypePlotData = PeekPlotData()
          Dim atPlots As PlotStruct() = tPlotData.atPlotStructs
-         HandlePlotInstanceWithbar(tPlotData.oPlottable, nBar, sName, ffData, Nothing, 0.0!, ColorName, nWidth, enuLineStyle.Solid, True, CPlottableBase.GivenProperty.Color_Width, False, enuPlotType.Plot, 0.0F, 0.0F, atPlots)
+         HandlePlotInstanceWithbar(tPlotData.oPlottable, nBar, sName, ffData, Nothing, 0.0!, ColorName, nWidth, enuLineStyle.enuLineStyleSolid, True, CPlottableBase.GivenProperty.ColorWidth, False, enuPlotType.Plot, 0.0F, 0.0F, atPlots)
          moDataLock.AcquireWriterLock(TIMEOUT)
 
          Try
@@ -531,7 +531,7 @@ Public Module _modPlot
          If PeekPlotFlag() = False Then Exit Sub
          Dim tPlotData As TypePlotData = PeekPlotData()
          Dim atPlots As PlotStruct() = tPlotData.atPlotText
-         HandlePlotInstanceNoBar(tPlotData.oPlottable, sName, afData, asText, 0.0!, Color.Blue, 1, enuLineStyle.Solid, CPlottableBase.GivenProperty.None, False, enuPlotType.PlotText, 0.0F, 0.0F, atPlots)
+         HandlePlotInstanceNoBar(tPlotData.oPlottable, sName, afData, asText, 0.0!, Color.Blue, 1, enuLineStyle.enuLineStyleSolid, CPlottableBase.GivenProperty.None, False, enuPlotType.PlotText, 0.0F, 0.0F, atPlots)
          moDataLock.AcquireWriterLock(TIMEOUT)
 
          Try
@@ -554,7 +554,7 @@ Public Module _modPlot
          If PeekPlotFlag() = False Then Exit Sub
          Dim tPlotData As TypePlotData = PeekPlotData()
          Dim atPlots As PlotStruct() = tPlotData.atPlotText
-         HandlePlotInstanceWithbar(tPlotData.oPlottable, nBar, sName, ffData, sText, 0.0!, Color.Blue, 1, enuLineStyle.Solid, False, CPlottableBase.GivenProperty.None, False, enuPlotType.PlotText, 0.0F, 0.0F, atPlots)
+         HandlePlotInstanceWithbar(tPlotData.oPlottable, nBar, sName, ffData, sText, 0.0!, Color.Blue, 1, enuLineStyle.enuLineStyleSolid, False, CPlottableBase.GivenProperty.None, False, enuPlotType.PlotText, 0.0F, 0.0F, atPlots)
          moDataLock.AcquireWriterLock(TIMEOUT)
 
          Try
@@ -578,7 +578,7 @@ Public Module _modPlot
          If PeekPlotFlag() = False Then Exit Sub
          Dim tPlotData As TypePlotData = PeekPlotData()
          Dim atPlots As PlotStruct() = tPlotData.atPlotPriceStructs
-         HandlePlotInstanceNoBar(tPlotData.oPlottable, sName, afData, Nothing, 0.0!, Color.Blue, 1, enuLineStyle.Solid, CPlottableBase.GivenProperty.None, False, enuPlotType.PlotPrice, 0.0F, 0.0F, atPlots)
+         HandlePlotInstanceNoBar(tPlotData.oPlottable, sName, afData, Nothing, 0.0!, Color.Blue, 1, enuLineStyle.enuLineStyleSolid, CPlottableBase.GivenProperty.None, False, enuPlotType.PlotPrice, 0.0F, 0.0F, atPlots)
          moDataLock.AcquireWriterLock(TIMEOUT)
 
          Try
@@ -601,7 +601,7 @@ Public Module _modPlot
          If PeekPlotFlag() = False Then Exit Sub
          Dim tPlotData As TypePlotData = PeekPlotData()
          Dim atPlots As PlotStruct() = tPlotData.atPlotPriceStructs
-         HandlePlotInstanceNoBar(tPlotData.oPlottable, sName, afData, Nothing, 0.0!, ColorName, 1, enuLineStyle.Solid, CPlottableBase.GivenProperty.Color, False, enuPlotType.PlotPrice, 0.0F, 0.0F, atPlots)
+         HandlePlotInstanceNoBar(tPlotData.oPlottable, sName, afData, Nothing, 0.0!, ColorName, 1, enuLineStyle.enuLineStyleSolid, CPlottableBase.GivenProperty.Color, False, enuPlotType.PlotPrice, 0.0F, 0.0F, atPlots)
          moDataLock.AcquireWriterLock(TIMEOUT)
 
          Try
@@ -624,7 +624,7 @@ Public Module _modPlot
          If PeekPlotFlag() = False Then Exit Sub
          Dim tPlotData As TypePlotData = PeekPlotData()
          Dim atPlots As PlotStruct() = tPlotData.atPlotPriceStructs
-         HandlePlotInstanceNoBar(tPlotData.oPlottable, sName, afData, Nothing, 0.0!, ColorName, nWidth, enuLineStyle.Solid, CPlottableBase.GivenProperty.Color_Width, False, enuPlotType.PlotPrice, 0.0F, 0.0F, atPlots)
+         HandlePlotInstanceNoBar(tPlotData.oPlottable, sName, afData, Nothing, 0.0!, ColorName, nWidth, enuLineStyle.enuLineStyleSolid, CPlottableBase.GivenProperty.ColorWidth, False, enuPlotType.PlotPrice, 0.0F, 0.0F, atPlots)
          moDataLock.AcquireWriterLock(TIMEOUT)
 
          Try
@@ -648,7 +648,7 @@ Public Module _modPlot
          If PeekPlotFlag() = False Then Exit Sub
          Dim tPlotData As TypePlotData = PeekPlotData()
          Dim atPlots As PlotStruct() = tPlotData.atPlotPriceStructs
-         HandlePlotInstanceWithbar(tPlotData.oPlottable, nBar, sName, ffData, "", 0.0!, Color.Blue, 1, enuLineStyle.Solid, False, CPlottableBase.GivenProperty.None, False, enuPlotType.PlotPrice, 0.0F, 0.0F, atPlots)
+         HandlePlotInstanceWithbar(tPlotData.oPlottable, nBar, sName, ffData, "", 0.0!, Color.Blue, 1, enuLineStyle.enuLineStyleSolid, False, CPlottableBase.GivenProperty.None, False, enuPlotType.PlotPrice, 0.0F, 0.0F, atPlots)
          moDataLock.AcquireWriterLock(TIMEOUT)
 
          Try
@@ -671,7 +671,7 @@ Public Module _modPlot
          If PeekPlotFlag() = False Then Exit Sub
          Dim tPlotData As TypePlotData = PeekPlotData()
          Dim atPlots As PlotStruct() = tPlotData.atPlotPriceStructs
-         HandlePlotInstanceWithbar(tPlotData.oPlottable, nBar, sName, ffData, "", 0.0!, ColorName, 1, enuLineStyle.Solid, True, CPlottableBase.GivenProperty.Color, False, enuPlotType.PlotPrice, 0.0F, 0.0F, atPlots)
+         HandlePlotInstanceWithbar(tPlotData.oPlottable, nBar, sName, ffData, "", 0.0!, ColorName, 1, enuLineStyle.enuLineStyleSolid, True, CPlottableBase.GivenProperty.Color, False, enuPlotType.PlotPrice, 0.0F, 0.0F, atPlots)
          moDataLock.AcquireWriterLock(TIMEOUT)
 
          Try
@@ -694,7 +694,7 @@ Public Module _modPlot
          If PeekPlotFlag() = False Then Exit Sub
          Dim tPlotData As TypePlotData = PeekPlotData()
          Dim atPlots As PlotStruct() = tPlotData.atPlotPriceStructs
-         HandlePlotInstanceWithbar(tPlotData.oPlottable, nBar, sName, ffData, "", 0.0!, ColorName, nWidth, enuLineStyle.Solid, True, CPlottableBase.GivenProperty.Color_Width, False, enuPlotType.PlotPrice, 0.0F, 0.0F, atPlots)
+         HandlePlotInstanceWithbar(tPlotData.oPlottable, nBar, sName, ffData, "", 0.0!, ColorName, nWidth, enuLineStyle.enuLineStyleSolid, True, CPlottableBase.GivenProperty.ColorWidth, False, enuPlotType.PlotPrice, 0.0F, 0.0F, atPlots)
          moDataLock.AcquireWriterLock(TIMEOUT)
 
          Try
@@ -719,7 +719,7 @@ Public Module _modPlot
          If PeekPlotFlag() = False Then Exit Sub
          Dim tPlotData As TypePlotData = PeekPlotData()
          Dim atPlots As PlotStruct() = tPlotData.atPlotVolStructs
-         HandlePlotInstanceNoBar(tPlotData.oPlottable, sName, afData, Nothing, 0.0!, Color.Blue, 1, enuLineStyle.Solid, CPlottableBase.GivenProperty.None, False, enuPlotType.PlotVol, 0.0F, 0.0F, atPlots)
+         HandlePlotInstanceNoBar(tPlotData.oPlottable, sName, afData, Nothing, 0.0!, Color.Blue, 1, enuLineStyle.enuLineStyleSolid, CPlottableBase.GivenProperty.None, False, enuPlotType.PlotVol, 0.0F, 0.0F, atPlots)
          moDataLock.AcquireWriterLock(TIMEOUT)
 
          Try
@@ -743,7 +743,7 @@ Public Module _modPlot
          If PeekPlotFlag() = False Then Exit Sub
          Dim tPlotData As TypePlotData = PeekPlotData()
          Dim atPlots As PlotStruct() = tPlotData.atPlotVolStructs
-         HandlePlotInstanceNoBar(tPlotData.oPlottable, sName, afData, Nothing, 0.0!, ColorName, 1, enuLineStyle.Solid, CPlottableBase.GivenProperty.Color, False, enuPlotType.PlotVol, 0.0F, 0.0F, atPlots)
+         HandlePlotInstanceNoBar(tPlotData.oPlottable, sName, afData, Nothing, 0.0!, ColorName, 1, enuLineStyle.enuLineStyleSolid, CPlottableBase.GivenProperty.Color, False, enuPlotType.PlotVol, 0.0F, 0.0F, atPlots)
          moDataLock.AcquireWriterLock(TIMEOUT)
 
          Try
@@ -766,7 +766,7 @@ Public Module _modPlot
          If PeekPlotFlag() = False Then Exit Sub
          Dim tPlotData As TypePlotData = PeekPlotData()
          Dim atPlots As PlotStruct() = tPlotData.atPlotVolStructs
-         HandlePlotInstanceNoBar(tPlotData.oPlottable, sName, afData, Nothing, 0.0!, ColorName, nWidth, enuLineStyle.Solid, CPlottableBase.GivenProperty.Color_Width, False, enuPlotType.PlotVol, 0.0F, 0.0F, atPlots)
+         HandlePlotInstanceNoBar(tPlotData.oPlottable, sName, afData, Nothing, 0.0!, ColorName, nWidth, enuLineStyle.enuLineStyleSolid, CPlottableBase.GivenProperty.ColorWidth, False, enuPlotType.PlotVol, 0.0F, 0.0F, atPlots)
          moDataLock.AcquireWriterLock(TIMEOUT)
 
          Try
@@ -790,7 +790,7 @@ Public Module _modPlot
          If PeekPlotFlag() = False Then Exit Sub
          Dim tPlotData As TypePlotData = PeekPlotData()
          Dim atPlots As PlotStruct() = tPlotData.atPlotVolStructs
-         HandlePlotInstanceWithbar(tPlotData.oPlottable, nBar, sName, ffData, "", 0.0!, Color.Blue, 1, enuLineStyle.Solid, False, CPlottableBase.GivenProperty.None, False, enuPlotType.PlotVol, 0.0F, 0.0F, atPlots)
+         HandlePlotInstanceWithbar(tPlotData.oPlottable, nBar, sName, ffData, "", 0.0!, Color.Blue, 1, enuLineStyle.enuLineStyleSolid, False, CPlottableBase.GivenProperty.None, False, enuPlotType.PlotVol, 0.0F, 0.0F, atPlots)
          moDataLock.AcquireWriterLock(TIMEOUT)
 
          Try
@@ -814,7 +814,7 @@ Public Module _modPlot
          If PeekPlotFlag() = False Then Exit Sub
          Dim tPlotData As TypePlotData = PeekPlotData()
          Dim atPlots As PlotStruct() = tPlotData.atPlotVolStructs
-         HandlePlotInstanceWithbar(tPlotData.oPlottable, nBar, sName, ffData, "", 0.0!, ColorName, 1, enuLineStyle.Solid, True, CPlottableBase.GivenProperty.Color, False, enuPlotType.PlotVol, 0.0F, 0.0F, atPlots)
+         HandlePlotInstanceWithbar(tPlotData.oPlottable, nBar, sName, ffData, "", 0.0!, ColorName, 1, enuLineStyle.enuLineStyleSolid, True, CPlottableBase.GivenProperty.Color, False, enuPlotType.PlotVol, 0.0F, 0.0F, atPlots)
          moDataLock.AcquireWriterLock(TIMEOUT)
 
          Try
@@ -837,7 +837,7 @@ Public Module _modPlot
          If PeekPlotFlag() = False Then Exit Sub
          Dim tPlotData As TypePlotData = PeekPlotData()
          Dim atPlots As PlotStruct() = tPlotData.atPlotVolStructs
-         HandlePlotInstanceWithbar(tPlotData.oPlottable, nBar, sName, ffData, "", 0.0!, ColorName, nWidth, enuLineStyle.Solid, True, CPlottableBase.GivenProperty.Color_Width, False, enuPlotType.PlotVol, 0.0F, 0.0F, atPlots)
+         HandlePlotInstanceWithbar(tPlotData.oPlottable, nBar, sName, ffData, "", 0.0!, ColorName, nWidth, enuLineStyle.enuLineStyleSolid, True, CPlottableBase.GivenProperty.ColorWidth, False, enuPlotType.PlotVol, 0.0F, 0.0F, atPlots)
          moDataLock.AcquireWriterLock(TIMEOUT)
 
          Try
@@ -858,7 +858,7 @@ Public Module _modPlot
 
       Try
          If PeekPlotFlag() = False Then Exit Sub
-         HandleTrend(Name, aFX1, aFY1, aFX2, aFY2, Color.Blue, 1, enuLineStyle.Solid, enuPlotType.PlotTrend, _
+         HandleTrend(Name, aFX1, aFY1, aFX2, aFY2, Color.Blue, 1, enuLineStyle.enuLineStyleSolid, enuPlotType.PlotTrend, _
          CPlottableBase.GivenProperty.None)
 
       Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
@@ -871,7 +871,7 @@ Public Module _modPlot
 
       Try
          If PeekPlotFlag() = False Then Exit Sub
-         HandleTrend(Name, aFX1, aFY1, aFX2, aFY2, ColorName, 1, enuLineStyle.Solid, enuPlotType.PlotTrend, _
+         HandleTrend(Name, aFX1, aFY1, aFX2, aFY2, ColorName, 1, enuLineStyle.enuLineStyleSolid, enuPlotType.PlotTrend, _
          CPlottableBase.GivenProperty.Color)
 
       Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
@@ -884,8 +884,8 @@ Public Module _modPlot
 
       Try
          If PeekPlotFlag() = False Then Exit Sub
-         HandleTrend(Name, aFX1, aFY1, aFX2, aFY2, ColorName, nWidth, enuLineStyle.Solid, enuPlotType.PlotTrend, _
-         CPlottableBase.GivenProperty.Color_Width)
+         HandleTrend(Name, aFX1, aFY1, aFX2, aFY2, ColorName, nWidth, enuLineStyle.enuLineStyleSolid, enuPlotType.PlotTrend, _
+         CPlottableBase.GivenProperty.ColorWidth)
 
       Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
          LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
@@ -896,7 +896,7 @@ Public Module _modPlot
 
       Try
          If PeekPlotFlag() = False Then Exit Sub
-         HandleTrend(Name, FX1, FY1, FX2, FY2, Color.Blue, 1, enuLineStyle.Solid, _
+         HandleTrend(Name, FX1, FY1, FX2, FY2, Color.Blue, 1, enuLineStyle.enuLineStyleSolid, _
          enuPlotType.PlotPriceTrend, CPlottableBase.GivenProperty.None)
 
       Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
@@ -908,7 +908,7 @@ Public Module _modPlot
 
       Try
          If PeekPlotFlag() = False Then Exit Sub
-         HandleTrend(Name, FX1, FY1, FX2, FY2, ColorName, 1, enuLineStyle.Solid, _
+         HandleTrend(Name, FX1, FY1, FX2, FY2, ColorName, 1, enuLineStyle.enuLineStyleSolid, _
          enuPlotType.PlotPriceTrend, CPlottableBase.GivenProperty.Color)
 
       Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
@@ -920,8 +920,8 @@ Public Module _modPlot
 
       Try
          If PeekPlotFlag() = False Then Exit Sub
-         HandleTrend(Name, FX1, FY1, FX2, FY2, ColorName, nWidth, enuLineStyle.Solid, _
-         enuPlotType.PlotPriceTrend, CPlottableBase.GivenProperty.Color_Width)
+         HandleTrend(Name, FX1, FY1, FX2, FY2, ColorName, nWidth, enuLineStyle.enuLineStyleSolid, _
+         enuPlotType.PlotPriceTrend, CPlottableBase.GivenProperty.ColorWidth)
 
       Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
          LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
@@ -933,7 +933,7 @@ Public Module _modPlot
 
       Try
          If PeekPlotFlag() = False Then Exit Sub
-         HandleTrend(Name, FX1, FY1, FX2, FY2, Color.Blue, 1, enuLineStyle.Solid, _
+         HandleTrend(Name, FX1, FY1, FX2, FY2, Color.Blue, 1, enuLineStyle.enuLineStyleSolid, _
           enuPlotType.PlotVolTrend, CPlottableBase.GivenProperty.None)
 
       Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
@@ -945,7 +945,7 @@ Public Module _modPlot
 
       Try
          If PeekPlotFlag() = False Then Exit Sub
-         HandleTrend(Name, FX1, FY1, FX2, FY2, ColorName, 1, enuLineStyle.Solid, _
+         HandleTrend(Name, FX1, FY1, FX2, FY2, ColorName, 1, enuLineStyle.enuLineStyleSolid, _
          enuPlotType.PlotVolTrend, CPlottableBase.GivenProperty.Color)
 
       Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
@@ -957,8 +957,8 @@ Public Module _modPlot
 
       Try
          If PeekPlotFlag() = False Then Exit Sub
-         HandleTrend(Name, FX1, FY1, FX2, FY2, ColorName, nWidth, enuLineStyle.Solid, _
-         enuPlotType.PlotVolTrend, CPlottableBase.GivenProperty.Color_Width)
+         HandleTrend(Name, FX1, FY1, FX2, FY2, ColorName, nWidth, enuLineStyle.enuLineStyleSolid, _
+         enuPlotType.PlotVolTrend, CPlottableBase.GivenProperty.ColorWidth)
 
       Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
          LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
@@ -977,7 +977,7 @@ Public Module _modPlot
          ' Only the last bar's base level is used, as the single level for the whole histogram.
          ' afBaseLevel needs at least SymbolData.NumRec elements, or the index throws and the
          ' call is logged. Example: with NumRec 500 the level is afBaseLevel(499).
-         HandlePlotInstanceNoBar(tPlotData.oPlottable, sName, afData, Nothing, afBaseLevel(SymbolData.NumRec - 1), Color.Blue, 1, enuLineStyle.Solid, CPlottableBase.GivenProperty.None, False, enuPlotType.PlotHist, 0.0F, 0.0F, atPlots)
+         HandlePlotInstanceNoBar(tPlotData.oPlottable, sName, afData, Nothing, afBaseLevel(SymbolData.NumRec - 1), Color.Blue, 1, enuLineStyle.enuLineStyleSolid, CPlottableBase.GivenProperty.None, False, enuPlotType.PlotHist, 0.0F, 0.0F, atPlots)
          moDataLock.AcquireWriterLock(TIMEOUT)
 
          Try
@@ -1002,7 +1002,7 @@ Public Module _modPlot
          If afData Is Nothing OrElse afData.Length = 0 Then Exit Sub
          Dim tPlotData As TypePlotData = PeekPlotData()
          Dim atPlots As PlotStruct() = tPlotData.atPlotHist
-         HandlePlotInstanceNoBar(tPlotData.oPlottable, sName, afData, Nothing, afBaseLevel(SymbolData.NumRec - 1), ColorName, nWidth, enuLineStyle.Solid, CPlottableBase.GivenProperty.Color_Width, False, enuPlotType.PlotHist, 0.0F, 0.0F, atPlots)
+         HandlePlotInstanceNoBar(tPlotData.oPlottable, sName, afData, Nothing, afBaseLevel(SymbolData.NumRec - 1), ColorName, nWidth, enuLineStyle.enuLineStyleSolid, CPlottableBase.GivenProperty.ColorWidth, False, enuPlotType.PlotHist, 0.0F, 0.0F, atPlots)
          moDataLock.AcquireWriterLock(TIMEOUT)
 
          Try
@@ -1027,7 +1027,7 @@ Public Module _modPlot
          If afData Is Nothing OrElse afData.Length = 0 Then Exit Sub
          Dim tPlotData As TypePlotData = PeekPlotData()
          Dim atPlots As PlotStruct() = tPlotData.atPlotHist
-         HandlePlotInstanceNoBar(tPlotData.oPlottable, sName, afData, Nothing, afBaseLevel(SymbolData.NumRec - 1), ColorName, 1, enuLineStyle.Solid, CPlottableBase.GivenProperty.Color, False, enuPlotType.PlotHist, 0.0F, 0.0F, atPlots)
+         HandlePlotInstanceNoBar(tPlotData.oPlottable, sName, afData, Nothing, afBaseLevel(SymbolData.NumRec - 1), ColorName, 1, enuLineStyle.enuLineStyleSolid, CPlottableBase.GivenProperty.Color, False, enuPlotType.PlotHist, 0.0F, 0.0F, atPlots)
          moDataLock.AcquireWriterLock(TIMEOUT)
 
          Try
@@ -1052,7 +1052,7 @@ Public Module _modPlot
          Dim atPlots As PlotStruct() = tPlotData.atPlotHist
          ' fBaseLevel is stored only by the call that creates the series; later bars do not
          ' change it.
-         HandlePlotInstanceWithbar(tPlotData.oPlottable, nBar, sName, fData, "", fBaseLevel, Color.Blue, 1, enuLineStyle.Solid, False, CPlottableBase.GivenProperty.None, False, enuPlotType.PlotHist, 0.0F, 0.0F, atPlots)
+         HandlePlotInstanceWithbar(tPlotData.oPlottable, nBar, sName, fData, "", fBaseLevel, Color.Blue, 1, enuLineStyle.enuLineStyleSolid, False, CPlottableBase.GivenProperty.None, False, enuPlotType.PlotHist, 0.0F, 0.0F, atPlots)
          moDataLock.AcquireWriterLock(TIMEOUT)
 
          Try
@@ -1075,7 +1075,7 @@ Public Module _modPlot
          If PeekPlotFlag() = False Then Exit Sub
          Dim tPlotData As TypePlotData = PeekPlotData()
          Dim atPlots As PlotStruct() = tPlotData.atPlotHist
-         HandlePlotInstanceWithbar(tPlotData.oPlottable, nBar, sName, fData, "", fBaseLevel, ColorName, nWidth, enuLineStyle.Solid, True, CPlottableBase.GivenProperty.Color_Width, False, enuPlotType.PlotHist, 0.0F, 0.0F, atPlots)
+         HandlePlotInstanceWithbar(tPlotData.oPlottable, nBar, sName, fData, "", fBaseLevel, ColorName, nWidth, enuLineStyle.enuLineStyleSolid, True, CPlottableBase.GivenProperty.ColorWidth, False, enuPlotType.PlotHist, 0.0F, 0.0F, atPlots)
          moDataLock.AcquireWriterLock(TIMEOUT)
 
          Try
@@ -1099,7 +1099,7 @@ Public Module _modPlot
          If PeekPlotFlag() = False Then Exit Sub
          Dim tPlotData As TypePlotData = PeekPlotData()
          Dim atPlots As PlotStruct() = tPlotData.atPlotHist
-         HandlePlotInstanceWithbar(tPlotData.oPlottable, nBar, sName, fData, "", fBaseLevel, ColorName, 1, enuLineStyle.Solid, True, CPlottableBase.GivenProperty.Color, False, enuPlotType.PlotHist, 0.0F, 0.0F, atPlots)
+         HandlePlotInstanceWithbar(tPlotData.oPlottable, nBar, sName, fData, "", fBaseLevel, ColorName, 1, enuLineStyle.enuLineStyleSolid, True, CPlottableBase.GivenProperty.Color, False, enuPlotType.PlotHist, 0.0F, 0.0F, atPlots)
          moDataLock.AcquireWriterLock(TIMEOUT)
 
          Try
@@ -1525,8 +1525,8 @@ Public Module _modPlot
       ' not change which arrays the caller holds. With bCopyToStructScales False, only
       ' bRealMinMax is changed for the caller.
       If bGetReal Then
-         afMin = indMinArray(nStart, nEnd - nStart + 1, afMin, tPlot.afValues)
-         afMax = indMaxArray(nStart, nEnd - nStart + 1, afMax, tPlot.afValues)
+         afMin = _IndicatorLibBase.indMinArray(nStart, nEnd - nStart + 1, afMin, tPlot.afValues)
+         afMax = _IndicatorLibBase.indMaxArray(nStart, nEnd - nStart + 1, afMax, tPlot.afValues)
          tPlot.bRealMinMax = True
       Else
          tPlot.bRealMinMax = False
@@ -1820,8 +1820,8 @@ Public Module _modPlot
          ' in them, and 0 otherwise. Each plot is merged from its nStartRec to the last bar.
          For nCount As Integer = TIIf(bScaleSet, 0, 1) To atPlots.Length - 1
             'find the min and max of the full arrays
-            afMin = indMinArray(atPlots(nCount).nStartRec, nNumRec - atPlots(nCount).nStartRec, afMin, atPlots(nCount).afScaleMinValue)
-            afMax = indMaxArray(atPlots(nCount).nStartRec, nNumRec - atPlots(nCount).nStartRec, afMax, atPlots(nCount).afScaleMaxvalue)
+            afMin = _IndicatorLibBase.indMinArray(atPlots(nCount).nStartRec, nNumRec - atPlots(nCount).nStartRec, afMin, atPlots(nCount).afScaleMinValue)
+            afMax = _IndicatorLibBase.indMaxArray(atPlots(nCount).nStartRec, nNumRec - atPlots(nCount).nStartRec, afMax, atPlots(nCount).afScaleMaxvalue)
          Next
          ' Later groups in the same pass merge into these arrays instead of reseeding them.
          bScaleSet = True
@@ -1896,7 +1896,7 @@ Public Module _modPlot
             Else
                oPlottable.LineColorChanged(tPlotStruct.nLineIndex) = tPlotStruct.alLineColor(nBar)
             End If
-         Case CPlottableBase.GivenProperty.Color_Width
+         Case CPlottableBase.GivenProperty.ColorWidth
             If bResetAll Then
                tPlotStruct.nLineStyle = oPlottable.LineStyle(tPlotStruct.nLineIndex)
             End If
@@ -1910,7 +1910,7 @@ Public Module _modPlot
             ' 12 is drawn as 10.
             If tPlotStruct.nLineWidth > 10 Then tPlotStruct.nLineWidth = 10
             oPlottable.LineWidthChanged(tPlotStruct.nLineIndex) = tPlotStruct.nLineWidth
-         Case CPlottableBase.GivenProperty.LineStyle_Color_LineWidth
+         Case CPlottableBase.GivenProperty.All
             If nBar = -1 Then
                oPlottable.LineColorChanged(tPlotStruct.nLineIndex) = tPlotStruct.lLineColor
             Else
@@ -2038,7 +2038,7 @@ Public Module _modPlot
       Else
          ReDim atPlot(nIndex)
       End If
-      atPlot(nIndex) = New PlotStruct(sName, nPlotType, afX1, afY1, afX2, afY2, nLIneColor, enuLineStyle.Solid, nWidth)
+      atPlot(nIndex) = New PlotStruct(sName, nPlotType, afX1, afY1, afX2, afY2, nLIneColor, enuLineStyle.enuLineStyleSolid, nWidth)
       ' afValues holds SymbolData.ArrClose, so the range and scale code that reads afValues has
       ' data for a trend line.
       atPlot(nIndex).afValues = SymbolData.ArrClose

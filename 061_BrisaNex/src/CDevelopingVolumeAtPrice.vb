@@ -35,14 +35,14 @@ Public Class CDevelopingVolumeAtPrice
         Dim alwMinForOpt() As Single =                    {0.1, 1, 0, 0}
         Dim alwMaxForOpt() As Single =                    {10, 3, 250, 20}
 
-        Dim enuaParamType() As EldeLin.enuParamType = New EldeLin.enuParamType() {EldeLin.enuParamType.NUMERIC, EldeLin.enuParamType.COMBOBOX, EldeLin.enuParamType.WHOLE_NUMBER, EldeLin.enuParamType.WHOLE_NUMBER}
+        Dim enuaParamType() As EldeLin.enuParamType = New EldeLin.enuParamType() {EldeLin.enuParamType.enuParamTypeFloat, EldeLin.enuParamType.enuParamTypeEnum, EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeInteger}
         Dim saParamName() As String = {"Size", "Unit", "Lookback EOD (days)", "Lookback RT (days)"}
 
         Dim saPlottedSeriesNames() As String = {sName, "Developing Volume Histogram"}
         'Colors
         Dim aColors() As System.Drawing.Color = {System.Drawing.Color.Red, System.Drawing.Color.Blue}
         'LineStyles
-        Dim aLineType() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.kSolid, EldeLin.enuLineStyle.kSolid}
+        Dim aLineType() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid, EldeLin.enuLineStyle.enuLineStyleSolid}
         'Line WidthS
         Dim alLineWidth() As Short = {1, 1}
 
@@ -75,7 +75,7 @@ Public Class CDevelopingVolumeAtPrice
         afOptimizeIncrement = alwStep
 
         SeparateArrays = False
-        InitializeIndicator(EldeLin.enuIndicatorType.PRICE)
+        InitializeIndicator(EldeLin.enuIndicatorType.enuIndicatorTypePriceBased)
 
         '        Description,     Symbol,         Short Name
         InitializeDescription(sName, "DVAP", sName)
@@ -122,9 +122,9 @@ Public Class CDevelopingVolumeAtPrice
         ' Combo box value 1, 2 or 3 converted straight to the unit enum.
         Dim eUnit As EldeLin.enuMoneyZoneUnit = ParameterValue(1)
 
-        If oDP.Periodicity <= EldeLin.enuPeriodicity.ONE_DAY Then  'EOD
+        If oDP.Periodicity < EldeLin.enuPeriodicity.enuPeriodDaily Then  'Intraday
             lLookback = ParameterValue(3)
-        Else  'Intraday
+        Else  'EOD
             lLookback = ParameterValue(2)
         End If
 
@@ -135,7 +135,7 @@ Public Class CDevelopingVolumeAtPrice
         oPlot.PlotPriceIndicator(0, oDP.NumRec - 1, afTempL, Me.ArrLineColor(0), Me.ArrLineStyle(0), Me.ArrLineWidth(0))
         ' The histogram is drawn only when GetEntryFilterData succeeded, since a False return
         ' exits first.
-        PlotVolumeProfile(oDP, oPlot, oIndicators, fSize, eUnit, lLookback, 1, Me.ArrLineColor(1), Me.ArrLineStyle(1), Me.ArrLineWidth(1), True, EldeLin.enuMoneyZoneBoundaries.ENTIRE)
+        PlotVolumeProfile(oDP, oPlot, oIndicators, fSize, eUnit, lLookback, 1, Me.ArrLineColor(1), Me.ArrLineStyle(1), Me.ArrLineWidth(1), True, EldeLin.enuMoneyZoneBoundaries.enuDefault)
 
     End Sub
 
@@ -162,9 +162,9 @@ Public Class CDevelopingVolumeAtPrice
         ' Non-time-based periods produce no values. The caller sees False and Plot draws nothing.
         If Not oDP.Period().TimeBased Then Return False
 
-        If oDP.Periodicity <= EldeLin.enuPeriodicity.ONE_DAY Then  'EOD
+        If oDP.Periodicity < EldeLin.enuPeriodicity.enuPeriodDaily Then  'Intraday
             lLookback = ParameterValue(3)
-        Else  'Intraday
+        Else  'EOD
             lLookback = ParameterValue(2)
         End If
 
@@ -172,7 +172,7 @@ Public Class CDevelopingVolumeAtPrice
         For i As Integer = 1 To nTotalRecs
             ' A zero lookback switches the range mode to SESSION_DEPENDENT, and any positive
             ' lookback uses MULTI_DAY.
-            oIndicators.indDetermineMoneyZoneRecordRange(oDP, lLookback, If(lLookback = 0, EldeLin.enuMoneyZoneHistorical.SESSION_DEPENDENT, EldeLin.enuMoneyZoneHistorical.MULTI_DAY), i + 1, lLookbackLatest, lLookbackEarliest)
+            oIndicators.indDetermineMoneyZoneRecordRange(oDP, lLookback, If(lLookback = 0, EldeLin.enuMoneyZoneHistorical.enuHistorical, EldeLin.enuMoneyZoneHistorical.enuAll), i + 1, lLookbackLatest, lLookbackEarliest)
             ' The range is used only when both bounds are non-negative and Latest does not exceed
             ' Earliest. Otherwise the bar stays 0.
             If lLookbackLatest <= lLookbackEarliest AndAlso lLookbackLatest >= 0 AndAlso lLookbackEarliest >= 0 Then
@@ -186,7 +186,7 @@ Public Class CDevelopingVolumeAtPrice
                     ' fPoc is declared outside the loop, so this carries forward whatever the last
                     ' indMoneyZoneVolumeData call left in it, or 0 before any call. It applies
                     ' only to bars stamped exactly at midnight.
-                    If oDP.Periodicity <= EldeLin.enuPeriodicity.ONE_DAY AndAlso oDP.Date(i).TimeOfDay.TotalMilliseconds = 0 Then
+                    If oDP.Periodicity <= EldeLin.enuPeriodicity.enuPeriodDaily AndAlso oDP.Date(i).TimeOfDay.TotalMilliseconds = 0 Then
                         afLongIndicator(i) = fPoc
                         afShortIndicator(i) = fPoc
                     End If

@@ -20,12 +20,12 @@ Public Class CMoneyZone
         Dim alwMinForOpt() As Single =                    {0.1, 1, 1, 1, 1}
         Dim alwMaxForOpt() As Single =                    {10, 3, 250, 20, 20}
 
-        Dim enuaParamType() As EldeLin.enuParamType = New EldeLin.enuParamType() {EldeLin.enuParamType.NUMERIC, EldeLin.enuParamType.COMBOBOX, EldeLin.enuParamType.WHOLE_NUMBER, EldeLin.enuParamType.WHOLE_NUMBER, EldeLin.enuParamType.WHOLE_NUMBER}
+        Dim enuaParamType() As EldeLin.enuParamType = New EldeLin.enuParamType() {EldeLin.enuParamType.enuParamTypeFloat, EldeLin.enuParamType.enuParamTypeEnum, EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeInteger}
         Dim saParamName() As String = {"Size", "Unit", "Lookback EOD (days)", "Lookback RT (days)", "Levels to Plot"}
 
         Dim saPlottedSeriesNames() As String = {"Upper " & sName, "Lower " & sName}
         Dim aColors() As System.Drawing.Color = {System.Drawing.Color.Blue, System.Drawing.Color.Blue}
-        Dim aLineType() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.kSolid, EldeLin.enuLineStyle.kSolid}
+        Dim aLineType() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid, EldeLin.enuLineStyle.enuLineStyleSolid}
         Dim alLineWidth() As Short = {1, 1}
 
         Dim afOptimizeIncrement() As Single       'Optimization Increment
@@ -57,7 +57,7 @@ Public Class CMoneyZone
 
         ' True because the upper and lower bands are distinct series.
         SeparateArrays = True
-        InitializeIndicator(EldeLin.enuIndicatorType.PRICE)
+        InitializeIndicator(EldeLin.enuIndicatorType.enuIndicatorTypePriceBased)
 
         'Description, Symbol, Short Name
         InitializeDescription(sName, "MZ", sName)

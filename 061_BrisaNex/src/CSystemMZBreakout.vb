@@ -21,12 +21,12 @@ Public Class CSystemMZBreakout
         Dim alwMinForOpt() As Single =                    {0.1, 1, 0, 0, -1}
         Dim alwMaxForOpt() As Single =                    {10, 3, 250, 20, 0}
 
-        Dim enuaParamType() As EldeLin.enuParamType = New EldeLin.enuParamType() {EldeLin.enuParamType.NUMERIC, EldeLin.enuParamType.COMBOBOX, EldeLin.enuParamType.WHOLE_NUMBER, EldeLin.enuParamType.WHOLE_NUMBER, EldeLin.enuParamType.CHECKBOX}
+        Dim enuaParamType() As EldeLin.enuParamType = New EldeLin.enuParamType() {EldeLin.enuParamType.enuParamTypeFloat, EldeLin.enuParamType.enuParamTypeEnum, EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeBoolean}
         Dim saParamName() As String = {"Size", "Unit", "Lookback EOD (days)", "Lookback RT (days)", "Developing"}
 
         Dim saPlottedSeriesNames() As String = {"Upper Money Zone", "Lower Money Zone"}
         Dim aColors() As System.Drawing.Color = {System.Drawing.Color.Blue, System.Drawing.Color.Blue}
-        Dim aLineType() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.kSolid, EldeLin.enuLineStyle.kSolid}
+        Dim aLineType() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid, EldeLin.enuLineStyle.enuLineStyleSolid}
         Dim alLineWidth() As Short = {1, 1}
 
         Dim afOptimizeIncrement() As Single       'Optimization Increment
@@ -54,7 +54,7 @@ Public Class CSystemMZBreakout
         anOffset = parmDecimalPlaces
         afOptimizeIncrement = alwStep
 
-        InitializeSystem(EldeLin.enuSystemClass.STOP_AND_REVERSE)
+        InitializeSystem(EldeLin.enuSystemClass.enuSystemClassTrend)
 
         'Description, Symbol, Short Name
         InitializeDescription(sName, "MZ-B", sDescription)
@@ -146,9 +146,9 @@ Public Class CSystemMZBreakout
             ' A long breakout needs the previous low below the upper band and the current close
             ' above it. It is tested first, so it wins if both conditions hold.
             If fLow(i - 1) < afMZUpper(i) And fClose(i) > afMZUpper(i) Then
-                oSignals.AddSignalToPlot(EldeLin.enuSignals.LONGBREAKOUT, i, fClose(i), EldeLin.enuPCDChartZone.PRICE)
+                oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, i, fClose(i), EldeLin.enuPCDChartZone.enuChartZonePricePlot)
             ElseIf fHigh(i - 1) > afMZLower(i) And fClose(i) < afMZLower(i) Then
-                oSignals.AddSignalToPlot(EldeLin.enuSignals.SHORTBREAKOUT, i, fClose(i), EldeLin.enuPCDChartZone.PRICE)
+                oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsShort, i, fClose(i), EldeLin.enuPCDChartZone.enuChartZonePricePlot)
             End If
         Next
 

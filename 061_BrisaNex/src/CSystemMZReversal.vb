@@ -37,7 +37,7 @@ Public Class CSystemMZReversal
         'DO NOT CHANGE THIS SECTION
         asPlot = {"Upper Money Zone", "Lower Money Zone"}
         aclrLineColor = {Color.Blue, Color.Blue}
-        alngLineStyle = {enuLineStyle.Solid, enuLineStyle.Solid}
+        alngLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
         aintLineWidth = {1, 1}
 
         asParamName = {"Size", _
@@ -45,11 +45,11 @@ Public Class CSystemMZReversal
                        "Lookback EOD (days)", _
                        "Lookback RT (days)", _
                        "Developing"}
-        alngParamType = {enuParamType.Float, _
-                         enuParamType.ListBox, _
-                         enuParamType.Numeric, _
-                         enuParamType.Numeric, _
-                         enuParamType.CheckBox}
+        alngParamType = {enuParamType.enuParamTypeFloat, _
+                         enuParamType.enuParamTypeEnum, _
+                         enuParamType.enuParamTypeFloat, _
+                         enuParamType.enuParamTypeFloat, _
+                         enuParamType.enuParamTypeBoolean}
         ' All the parameter arrays are read by index, so entry 4 is the Developing checkbox
         ' everywhere, and RunSignals treats any non-zero value there as on.
         aobjParamDefault = {1, 1, 20, 1, 0}
@@ -75,7 +75,7 @@ Public Class CSystemMZReversal
                                           New String() {"", "", ""}}
         
         'Initialize these arrays above prior to their use in these subs
-        Me.InitializeSystem(enuSystemClass.MoneyZone)
+        Me.InitializeSystem(enuSystemClass.enuSystemClassOscillator)
 
         'Set the description and short name (< 10 Chars) for the System
         Me.InitializeDescription("Money Zone Reversal System", "MZ-R", sDescription)
@@ -200,15 +200,15 @@ Public Class CSystemMZReversal
             If afClose(lRec - 1) > afUpper(lRec - 1) And _
                afClose(lRec) < afUpper(lRec) Then
                 oSignals.AddSignalToPlot( _
-                enuSignals.SellEntry, lRec, afClose(lRec), _
-                enuPCDChartZone.Standard)
+                enuSignals.enuSignalsShort, lRec, afClose(lRec), _
+                enuPCDChartZone.enuChartZonePricePlot)
             ElseIf afClose(lRec - 1) < afLower(lRec - 1) And _
                    afClose(lRec) > afLower(lRec) Then
                 ' Only reached when no sell fired on this record, so a record carries at most one
                 ' signal.
                 oSignals.AddSignalToPlot( _
-                   enuSignals.BuyEntry, lRec, afClose(lRec), _
-                   enuPCDChartZone.Standard)
+                   enuSignals.enuSignalsLong, lRec, afClose(lRec), _
+                   enuPCDChartZone.enuChartZonePricePlot)
             End If
         Next lRec
     End Sub

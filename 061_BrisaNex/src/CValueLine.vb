@@ -34,15 +34,15 @@ Public Class CValueLine
         'DO NOT CHANGE THIS SECTION
         asPlot = {STRNAME}
         aclrLineColor = {System.Drawing.Color.Red}
-        alngLineStyle = {EldeLin.enuLineStyle.Solid}
+        alngLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid}
         aintLineWidth = {1}
 
         asParamName = {"Size", "Unit", "Lookback EOD (days)", "Lookback RT (days)", "Levels to Plot"}
-        alngParamType = {EldeLin.enuParamType.Float, _
-                     EldeLin.enuParamType.ListBox, _
-                     EldeLin.enuParamType.Numeric, _
-                     EldeLin.enuParamType.Numeric, _
-                     EldeLin.enuParamType.Numeric}
+        alngParamType = {EldeLin.enuParamType.enuParamTypeFloat, _
+                     EldeLin.enuParamType.enuParamTypeEnum, _
+                     EldeLin.enuParamType.enuParamTypeFloat, _
+                     EldeLin.enuParamType.enuParamTypeFloat, _
+                     EldeLin.enuParamType.enuParamTypeFloat}
         ' Index 4 is the number of levels to plot, from 1 to 20, default 5.
         aobjParamDefault = {1, 1, 20, 1, 5}
         aobjParamMin = {0.1, 1, 1, 1, 1}
@@ -68,7 +68,7 @@ Public Class CValueLine
         Me.SeparateArrays = False
         ' SeparateArrays is set before InitializeIndicator so the base setup sees one combined
         ' array.
-        Me.InitializeIndicator((enuIndicatorType.Standard))
+        Me.InitializeIndicator((enuIndicatorType.enuIndicatorTypePriceBased))
 
         'Set the description and short name (< 10 Chars) for the Indicator
         Me.InitializeDescription(STRNAME, "VL", STRNAME)

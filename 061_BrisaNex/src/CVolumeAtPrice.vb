@@ -34,15 +34,15 @@ Public Class CVolumeAtPrice
         'DO NOT CHANGE THIS SECTION
         asPlot = {STRNAME, "Volume Histogram"}
         aclrLineColor = {System.Drawing.Color.Red, System.Drawing.Color.Blue}
-        alngLineStyle = {EldeLin.enuLineStyle.Solid, EldeLin.enuLineStyle.Solid}
+        alngLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid, EldeLin.enuLineStyle.enuLineStyleSolid}
         aintLineWidth = {1, 1}
 
         asParamName = {"Size", "Unit", "Lookback EOD (days)", "Lookback RT (days)", "Histograms to Plot"}
-        alngParamType = {EldeLin.enuParamType.Float, _
-                     EldeLin.enuParamType.ListBox, _
-                     EldeLin.enuParamType.Numeric, _
-                     EldeLin.enuParamType.Numeric, _
-                     EldeLin.enuParamType.Numeric}
+        alngParamType = {EldeLin.enuParamType.enuParamTypeFloat, _
+                     EldeLin.enuParamType.enuParamTypeEnum, _
+                     EldeLin.enuParamType.enuParamTypeFloat, _
+                     EldeLin.enuParamType.enuParamTypeFloat, _
+                     EldeLin.enuParamType.enuParamTypeFloat}
         ' Index 4 is the number of histograms, from 1 to 20, default 5.
         aobjParamDefault = {1, 1, 20, 1, 5}
         aobjParamMin = {0.1, 1, 1, 1, 1}
@@ -68,7 +68,7 @@ Public Class CVolumeAtPrice
         Me.SeparateArrays = False
         ' SeparateArrays is set before InitializeIndicator so the base setup sees one combined
         ' array.
-        Me.InitializeIndicator((enuIndicatorType.Standard))
+        Me.InitializeIndicator((enuIndicatorType.enuIndicatorTypePriceBased))
 
         'Set the description and short name (< 10 Chars) for the Indicator
         Me.InitializeDescription(STRNAME, "VAP", STRNAME)
@@ -159,7 +159,7 @@ Public Class CVolumeAtPrice
 
         ' Data at or finer than one minute uses the RT lookback (index 3, default 1 day); coarser
         ' data uses the EOD lookback (index 2, default 20 days).
-        If oDP.Periodicity <= enuDataPeriodicity.Minute1 Then
+        If oDP.Periodicity <= enuPeriodicity.enuPeriodMinutes Then
             lngLookbackDays = CInt(ParameterValue(3))
         Else
             lngLookbackDays = CInt(ParameterValue(2))
@@ -187,7 +187,7 @@ Public Class CVolumeAtPrice
                           Me.ArrLineStyle(1), _
                           Me.ArrLineWidth(1), _
                           False, _
-                          enuMoneyZoneBoundaries.None)
+                          enuMoneyZoneBoundaries.enuDefault)
 
 
     End Sub

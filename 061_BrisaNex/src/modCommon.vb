@@ -3,7 +3,7 @@ Option Strict On
 
 Imports EldeLin
 
-Module modCommon
+Public Module modCommon
     ''' <summary>
     ''' A price band formed when enough monitored levels cluster together. StartRec is the boundary
     ''' bar of the first contributing level and ConfirmedRec the boundary where the cluster formed.
@@ -58,20 +58,20 @@ Module modCommon
         Dim nQuarter As Integer
         Dim bQuarterCrossed As Boolean
 
-        If nBoundary = enuMoneyZoneBoundaries.NA Then
-            If nPeriodicity <= enuPeriodicity.Day Then
-                ' On intraday and daily data a new day is seen only as the hour going down, for
-                ' example 16:00 followed by 09:30. Bars on different days with the same or a later
-                ' hour do not count.
+        If nBoundary = enuMoneyZoneBoundaries.enuDefault Then
+            If nPeriodicity < enuPeriodicity.enuPeriodDaily Then
+                ' On intraday data a new day is seen only as the hour going down, for example 16:00
+                ' followed by 09:30. Bars on different days with the same or a later hour do not
+                ' count.
                 BoundaryCrossed = CBool(adDate(nRec).Hour < adDate(nRec - 1).Hour)
             Else
-                ' Above daily periodicity the same test on the day of the month marks a new month,
+                ' On daily and longer bars the same test on the day of the month marks a new month,
                 ' for example the 30th followed by the 2nd.
                 BoundaryCrossed = CBool(adDate(nRec).Day < adDate(nRec - 1).Day)
             End If
         Else
             Select Case nBoundary
-                Case enuMoneyZoneBoundaries.Week
+                Case enuMoneyZoneBoundaries.enuWeekly
                     ' The date check stops several bars of one Monday from each counting. The
                     ' Friday check still finds the break when a week's first bar falls after
                     ' Monday.
@@ -79,10 +79,10 @@ Module modCommon
                         AndAlso ((adDate(nRec).DayOfWeek = DayOfWeek.Monday) _
                         OrElse (adDate(nRec - 1).DayOfWeek = DayOfWeek.Friday))
 
-                Case enuMoneyZoneBoundaries.Month
+                Case enuMoneyZoneBoundaries.enuMonthly
                     BoundaryCrossed = CBool(adDate(nRec).Day < adDate(nRec - 1).Day)
 
-                Case enuMoneyZoneBoundaries.Quarter
+                Case enuMoneyZoneBoundaries.enuQuartly
                     If nStartRec < 0 Then
                         bQuarterCrossed = True
                     End If
@@ -173,7 +173,7 @@ Module modCommon
         ' the number of bars from it to the last bar, which sets the profile width.
         If bDeveloping Then
             'Preserve the historical lookback
-            nDeveloping = CType(IIf(nLookback = 0, enuMoneyZoneHistorical.Developing, enuMoneyZoneHistorical.NextNCalDays), enuMoneyZoneHistorical)
+            nDeveloping = CType(IIf(nLookback = 0, enuMoneyZoneHistorical.enuHistorical, enuMoneyZoneHistorical.enuAll), enuMoneyZoneHistorical)
             'it is possible that the longer lookback for the developing
             'covers the entire day, then use full day lookback
             For i = nEndAllRec - 1 To 1 Step -1
@@ -183,7 +183,7 @@ Module modCommon
                 If BoundaryCrossed(adDate, i, oDP.Periodicity, nBoundary, -1) Then Exit For
             Next
         Else
-            nDeveloping = enuMoneyZoneHistorical.EntireDay
+            nDeveloping = enuMoneyZoneHistorical.enuCurrent
         End If
         For nRec = nEndAllRec To 1 Step -1
             ' A negative start record selects the backward Quarter test. The quarter is taken from
@@ -373,18 +373,18 @@ Module modCommon
                 If TestMoneyZoneLevel(bLong, fLevel, oDP, fCushionSize, fTriggerDistance, fAnchorSize, nAnchorLookback, nTriggerTime, nATRPeriod, bBreakOutSystem, fARMLevel, nStartRec, nEndRec, anARMRec, anSignalRec, afTrigger, afCushionValue, fARMValue, bReversalSystem) Then
                     For i = 0 To anARMRec.Length - 1
                         If bLong Then
-                            oSignals.AddSignalToPlot(enuSignals.Buy, anSignalRec(i), oDP.Close(anSignalRec(i)), enuPCDChartZone.Price)
+                            oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, anSignalRec(i), oDP.Close(anSignalRec(i)), enuPCDChartZone.enuChartZonePricePlot)
                         Else
-                            oSignals.AddSignalToPlot(enuSignals.Sell, anSignalRec(i), oDP.Close(anSignalRec(i)), enuPCDChartZone.Price)
+                            oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, anSignalRec(i), oDP.Close(anSignalRec(i)), enuPCDChartZone.enuChartZonePricePlot)
                         End If
                         If bPlot Then
-                            AddPlotLine(anARMRec(i), anSignalRec(i), afCushionValue(i), afCushionX, afCushionY, anBox, anCushionNumPoints, anStyleIndex, anLineColor, anLineStyle, anLineWidth, nCushionLineIndex, nLineColor, enuLineStyle.DashDotDot, 1, nNumLevels)
-                            AddPlotLine(anARMRec(i), anSignalRec(i), afTrigger(i), afTriggerX, afTriggerY, anTriggerBox, anTriggerNumPoints, anTriggerStyleIndex, anTriggerLineColor, anTriggerLineStyle, anTriggerLineWidth, nTriggerLineIndex, nLineColor, enuLineStyle.Dash, 1, nNumLevels)
+                            AddPlotLine(anARMRec(i), anSignalRec(i), afCushionValue(i), afCushionX, afCushionY, anBox, anCushionNumPoints, anStyleIndex, anLineColor, anLineStyle, anLineWidth, nCushionLineIndex, nLineColor, enuLineStyle.enuLineStyleDashDotDot, 1, nNumLevels)
+                            AddPlotLine(anARMRec(i), anSignalRec(i), afTrigger(i), afTriggerX, afTriggerY, anTriggerBox, anTriggerNumPoints, anTriggerStyleIndex, anTriggerLineColor, anTriggerLineStyle, anTriggerLineWidth, nTriggerLineIndex, nLineColor, enuLineStyle.enuLineStyleDash, 1, nNumLevels)
                         End If
                     Next
                 End If
                 ' Starting one bar early joins this segment's line to the previous one.
-                If bPlot Then AddPlotLine(nStartRec - 1, nEndRec, fARMValue, afARMX, afARMY, anBox, anARMNumPoints, anStyleIndex, anLineColor, anLineStyle, anLineWidth, nARMLineIndex, nLineColor, enuLineStyle.DashDotDot, 1, nNumLevels)
+                If bPlot Then AddPlotLine(nStartRec - 1, nEndRec, fARMValue, afARMX, afARMY, anBox, anARMNumPoints, anStyleIndex, anLineColor, anLineStyle, anLineWidth, nARMLineIndex, nLineColor, enuLineStyle.enuLineStyleDashDotDot, 1, nNumLevels)
                 fLevel = afMoneyZoneLevels(nRec)
                 nStartRec = nRec
             End If
@@ -395,18 +395,18 @@ Module modCommon
         If TestMoneyZoneLevel(bLong, fLevel, oDP, fCushionSize, fTriggerDistance, fAnchorSize, nAnchorLookback, nTriggerTime, nATRPeriod, bBreakOutSystem, fARMLevel, nStartRec, nEndRec, anARMRec, anSignalRec, afTrigger, afCushionValue, fARMValue, bReversalSystem) Then
             For i = 0 To anARMRec.Length - 1
                 If bLong Then
-                    oSignals.AddSignalToPlot(enuSignals.Buy, anSignalRec(i), oDP.Close(anSignalRec(i)), enuPCDChartZone.Price)
+                    oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, anSignalRec(i), oDP.Close(anSignalRec(i)), enuPCDChartZone.enuChartZonePricePlot)
                 Else
-                    oSignals.AddSignalToPlot(enuSignals.Sell, anSignalRec(i), oDP.Close(anSignalRec(i)), enuPCDChartZone.Price)
+                    oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, anSignalRec(i), oDP.Close(anSignalRec(i)), enuPCDChartZone.enuChartZonePricePlot)
                 End If
                 If bPlot Then
-                    AddPlotLine(anARMRec(i), anSignalRec(i), afCushionValue(i), afCushionX, afCushionY, anBox, anCushionNumPoints, anStyleIndex, anLineColor, anLineStyle, anLineWidth, nCushionLineIndex, nLineColor, enuLineStyle.DashDotDot, 1, nNumLevels)
-                    AddPlotLine(anARMRec(i), anSignalRec(i), afTrigger(i), afTriggerX, afTriggerY, anTriggerBox, anTriggerNumPoints, anTriggerStyleIndex, anTriggerLineColor, anTriggerLineStyle, anTriggerLineWidth, nTriggerLineIndex, nLineColor, enuLineStyle.Dash, 1, nNumLevels)
+                    AddPlotLine(anARMRec(i), anSignalRec(i), afCushionValue(i), afCushionX, afCushionY, anBox, anCushionNumPoints, anStyleIndex, anLineColor, anLineStyle, anLineWidth, nCushionLineIndex, nLineColor, enuLineStyle.enuLineStyleDashDotDot, 1, nNumLevels)
+                    AddPlotLine(anARMRec(i), anSignalRec(i), afTrigger(i), afTriggerX, afTriggerY, anTriggerBox, anTriggerNumPoints, anTriggerStyleIndex, anTriggerLineColor, anTriggerLineStyle, anTriggerLineWidth, nTriggerLineIndex, nLineColor, enuLineStyle.enuLineStyleDash, 1, nNumLevels)
                 End If
             Next
         End If
         If bPlot Then
-            AddPlotLine(nStartRec - 1, nEndRec, fARMValue, afARMX, afARMY, anBox, anARMNumPoints, anStyleIndex, anLineColor, anLineStyle, anLineWidth, nARMLineIndex, nLineColor, enuLineStyle.DashDotDot, 1, nNumLevels)
+            AddPlotLine(nStartRec - 1, nEndRec, fARMValue, afARMX, afARMY, anBox, anARMNumPoints, anStyleIndex, anLineColor, anLineStyle, anLineWidth, nARMLineIndex, nLineColor, enuLineStyle.enuLineStyleDashDotDot, 1, nNumLevels)
             oPlot.PlotPriceMultiPolyLine(afARMX, afARMY, anBox, anARMNumPoints, anStyleIndex, nARMLineIndex, anLineColor, anLineStyle, anLineWidth)
             ' The cushion and trigger sets are allocated only by their first AddPlotLine, so they
             ' are plotted only when at least one signal was found.
@@ -689,8 +689,8 @@ Module modCommon
         For nRec = nOrderEntryRec To oDp.NumRec - 1
             If BoundaryCrossed(adDate, nRec, nPeriodicity, nBoundary, nOrderEntryRec) Then
                 Select Case nBoundary
-                    Case enuMoneyZoneBoundaries.NA
-                        If nPeriodicity <= enuPeriodicity.Day Then
+                    Case enuMoneyZoneBoundaries.enuDefault
+                        If nPeriodicity < enuPeriodicity.enuPeriodDaily Then
                             ' Steps back to the first calendar day before the entry bar's day.
                             ' Example: with entry on the 10th and the boundary bar on the 11th,
                             ' the search starts at the 10th. That day is not before the entry day,
@@ -709,29 +709,29 @@ Module modCommon
                             Do While dtBegin.Day < 10 AndAlso dtBegin.Day > 1
                                 dtBegin = dtBegin.AddDays(-1)
                             Loop
-                            dtBegin = oDp.TradePeriod(enuPeriodicity.Month, 1S).MakeTradeDate(dtBegin)
+                            dtBegin = oDp.TradePeriod(enuPeriodicity.enuPeriodMonthly, 1S).MakeTradeDate(dtBegin)
                             nStopStartRec = oDp.FindRecordByDate(dtBegin)
                             nStopEndRec = nRec - 1
                         End If
-                    Case enuMoneyZoneBoundaries.Month
+                    Case enuMoneyZoneBoundaries.enuMonthly
                         dtBegin = adDate(nRec).AddMonths(-1)
                         Do While dtBegin.Day < 10 AndAlso dtBegin.Day > 1
                             dtBegin = dtBegin.AddDays(-1)
                         Loop
-                        dtBegin = oDp.TradePeriod(enuPeriodicity.Month, 1S).MakeTradeDate(dtBegin)
+                        dtBegin = oDp.TradePeriod(enuPeriodicity.enuPeriodMonthly, 1S).MakeTradeDate(dtBegin)
                         nStopStartRec = oDp.FindRecordByDate(dtBegin)
                         nStopEndRec = nRec - 1
-                    Case enuMoneyZoneBoundaries.Quarter
+                    Case enuMoneyZoneBoundaries.enuQuartly
                         ' Quarter boundaries look back six months and use the same day-of-month
                         ' rule as Month.
                         dtBegin = adDate(nRec).AddMonths(-6)
                         Do While dtBegin.Day < 10 AndAlso dtBegin.Day > 1
                             dtBegin = dtBegin.AddDays(-1)
                         Loop
-                        dtBegin = oDp.TradePeriod(enuPeriodicity.Month, 1S).MakeTradeDate(dtBegin)
+                        dtBegin = oDp.TradePeriod(enuPeriodicity.enuPeriodMonthly, 1S).MakeTradeDate(dtBegin)
                         nStopStartRec = oDp.FindRecordByDate(dtBegin)
                         nStopEndRec = nRec - 1
-                    Case enuMoneyZoneBoundaries.Week
+                    Case enuMoneyZoneBoundaries.enuWeekly
                         'assume its Friday, we know its not Saturday
                         For i1 = 1 To 7
                             ' Looks back up to seven bars for a Monday, or for a Tuesday whose
@@ -759,7 +759,7 @@ Module modCommon
         Return True
     End Function
 
-    Friend Function RunMZIndicator(ByVal oDP As CNSDPBase, _
+    Public Function RunMZIndicator(ByVal oDP As CNSDPBase, _
                                   ByVal oIndicators As CIndicatorLibBase, _
                                   ByVal oPlot As CSystemPlotExBase, _
                                   ByVal bPlot As Boolean, _
@@ -834,7 +834,7 @@ Module modCommon
             Exit Function
         End If
 
-        If oDP.Periodicity <= enuPeriodicity.Day Then
+        If oDP.Periodicity < enuPeriodicity.enuPeriodDaily Then
             nLookback = CInt(afParams(3))
         Else
             nLookback = CInt(afParams(2))
@@ -842,7 +842,7 @@ Module modCommon
         Dim adate() As Date = oDP.ArrDate
         nEndAllRec = oDP.NumRec - 1
         If bMZ2 = False Then
-            nBoundary = enuMoneyZoneBoundaries.NA
+            nBoundary = enuMoneyZoneBoundaries.enuDefault
         Else
             nBoundary = CType(CInt(afParams(4)), enuMoneyZoneBoundaries)
         End If
@@ -869,7 +869,7 @@ Module modCommon
             ' is the bar after that range's end.
             If BoundaryCrossed(adate, nCurRec, oDP.Periodicity, nBoundary, CType(IIf(nTempEndRec > nStartRec, nTempEndRec + 1, nStartRec), Integer)) Then
                 'date transition
-                oIndicators.indDetermineMoneyZoneRecordRange2(CType(oDP, COTDPBase), nLookback, enuMoneyZoneHistorical.EntireDay, nCurRec + 1, nBoundary, nRangeStartRec, nTempEndRec)
+                oIndicators.indDetermineMoneyZoneRecordRange2(CType(oDP, COTDPBase), nLookback, enuMoneyZoneHistorical.enuCurrent, nCurRec + 1, nBoundary, nRangeStartRec, nTempEndRec)
                 If nRangeStartRec > nTempEndRec OrElse nRangeStartRec < 0 OrElse nTempEndRec < 0 Then
                     'end of day?
                 Else
@@ -909,7 +909,7 @@ Module modCommon
         Return True
     End Function
 
-    Friend Function RunVolumeAtPriceIndicator(ByVal oDP As CNSDPBase, _
+    Public Function RunVolumeAtPriceIndicator(ByVal oDP As CNSDPBase, _
                                           ByVal oIndicators As CIndicatorLibBase, _
                                           ByVal oPlot As CSystemPlotExBase, _
                                           ByVal bPlot As Boolean, _
@@ -959,13 +959,13 @@ Module modCommon
         ReDim afLongIndicator(nEndAllRec)
         ReDim afShortIndicator(nEndAllRec)
         'this is key to reading my historical value correctly
-        If oDP.Periodicity <= enuPeriodicity.Day Then
+        If oDP.Periodicity < enuPeriodicity.enuPeriodDaily Then
             nLookBack = CInt(afParam(3))
         Else
             nLookBack = CInt(afParam(2))
         End If
         If bMZ2 = False Then
-            nBoundary = enuMoneyZoneBoundaries.NA
+            nBoundary = enuMoneyZoneBoundaries.enuDefault
         Else
             nBoundary = CType(CInt(afParam(4)), enuMoneyZoneBoundaries)
         End If
@@ -975,7 +975,7 @@ Module modCommon
             ' The start record matters only for Quarter boundaries. nPlotStartRec moves only when
             ' bPlot is set, so without plotting the Quarter reference stays bar 1.
             If BoundaryCrossed(adDate, nCurRec, oDP.Periodicity, nBoundary, CType(IIf(nPlotStartRec > 1, nPlotStartRec + 1, 1), Integer)) Then
-                oIndicators.indDetermineMoneyZoneRecordRange2(CType(oDP, COTDPBase), nLookBack, enuMoneyZoneHistorical.EntireDay, nCurRec + 1, nBoundary, nStartBar, nEndRec)
+                oIndicators.indDetermineMoneyZoneRecordRange2(CType(oDP, COTDPBase), nLookBack, enuMoneyZoneHistorical.enuCurrent, nCurRec + 1, nBoundary, nStartBar, nEndRec)
                 If nStartBar > nEndRec OrElse nStartBar < 0 OrElse nEndRec < 0 Then
                     'no data range, either data is bogas, or bar beyond end of study
                 Else
@@ -1005,7 +1005,7 @@ Module modCommon
         Return True
     End Function
 
-    Friend Function RunValueLineIndicator(ByVal oDP As CNSDPBase, _
+    Public Function RunValueLineIndicator(ByVal oDP As CNSDPBase, _
                                          ByVal oIndicators As CIndicatorLibBase, _
                                          ByVal oPlot As CSystemPlotExBase, _
                                          ByVal bPlot As Boolean, _
@@ -1056,13 +1056,13 @@ Module modCommon
         ReDim afLongIndicator(nEndAllRec)
         ReDim afShortIndicator(nEndAllRec)
         'this is key to reading my historical value correctly
-        If oDP.Periodicity <= enuPeriodicity.Day Then
+        If oDP.Periodicity < enuPeriodicity.enuPeriodDaily Then
             nLookBack = CInt(afParam(3))
         Else
             nLookBack = CInt(afParam(2))
         End If
         If bMZ2 = False Then
-            nBoundary = enuMoneyZoneBoundaries.NA
+            nBoundary = enuMoneyZoneBoundaries.enuDefault
         Else
             nBoundary = CType(CInt(afParam(4)), enuMoneyZoneBoundaries)
         End If
@@ -1070,7 +1070,7 @@ Module modCommon
 
         For nCurRec As Integer = 1 To nEndAllRec
             If BoundaryCrossed(adDate, nCurRec, oDP.Periodicity, nBoundary, CType(IIf(nPlotStartRec > 1, nPlotStartRec + 1, 1), Integer)) Then
-                oIndicators.indDetermineMoneyZoneRecordRange2(CType(oDP, COTDPBase), nLookBack, enuMoneyZoneHistorical.EntireDay, nCurRec + 1, nBoundary, nStartBar, nEndRec)
+                oIndicators.indDetermineMoneyZoneRecordRange2(CType(oDP, COTDPBase), nLookBack, enuMoneyZoneHistorical.enuCurrent, nCurRec + 1, nBoundary, nStartBar, nEndRec)
                 If nStartBar > nEndRec OrElse nStartBar < 0 OrElse nEndRec < 0 Then
                     'no data range, either data is bogas, or bar beyond end of study
                 Else
@@ -1182,13 +1182,13 @@ Module modCommon
         ReDim afLongIndicator(nEndAllRec)
         ReDim afShortIndicator(nEndAllRec)
         'this is key to reading my historical value correctly
-        If oDP.Periodicity <= enuPeriodicity.Day Then
+        If oDP.Periodicity < enuPeriodicity.enuPeriodDaily Then
             nLookBack = CInt(afParam(3))
         Else
             nLookBack = CInt(afParam(2))
         End If
         If bMZ2 = False Then
-            nBoundary = enuMoneyZoneBoundaries.NA
+            nBoundary = enuMoneyZoneBoundaries.enuDefault
         Else
             nBoundary = CType(CInt(afParam(4)), enuMoneyZoneBoundaries)
         End If
@@ -1202,7 +1202,7 @@ Module modCommon
             afShortIndicator(nCurRec) = nLowerLevel
 
             If BoundaryCrossed(adDate, nCurRec, oDP.Periodicity, nBoundary, CType(IIf(nPlotStartRec > 1, nPlotStartRec + 1, 1), Integer)) Then
-                oIndicators.indDetermineMoneyZoneRecordRange2(CType(oDP, COTDPBase), nLookBack, enuMoneyZoneHistorical.EntireDay, nCurRec + 1, nBoundary, nStartBar, nEndRec)
+                oIndicators.indDetermineMoneyZoneRecordRange2(CType(oDP, COTDPBase), nLookBack, enuMoneyZoneHistorical.enuCurrent, nCurRec + 1, nBoundary, nStartBar, nEndRec)
                 If nStartBar > nEndRec OrElse nStartBar < 0 OrElse nEndRec < 0 Then
                     'no data range, either data is bogas, or bar beyond end of study
                 Else
@@ -1365,13 +1365,13 @@ Module modCommon
         ReDim afLongIndicator(nEndAllRec)
         ReDim afShortIndicator(nEndAllRec)
         'this is key to reading my historical value correctly
-        If oDP.Periodicity <= enuPeriodicity.Day Then
+        If oDP.Periodicity < enuPeriodicity.enuPeriodDaily Then
             nLookBack = CInt(afParam(3))
         Else
             nLookBack = CInt(afParam(2))
         End If
         If bMZ2 = False Then
-            nBoundary = enuMoneyZoneBoundaries.NA
+            nBoundary = enuMoneyZoneBoundaries.enuDefault
         Else
             nBoundary = CType(CInt(afParam(4)), enuMoneyZoneBoundaries)
         End If
@@ -1383,7 +1383,7 @@ Module modCommon
             afShortIndicator(nCurRec) = nLowerLevel
 
             If BoundaryCrossed(adDate, nCurRec, oDP.Periodicity, nBoundary, CType(IIf(nPlotStartRec > 1, nPlotStartRec + 1, 1), Integer)) Then
-                oIndicators.indDetermineMoneyZoneRecordRange2(CType(oDP, COTDPBase), nLookBack, enuMoneyZoneHistorical.EntireDay, nCurRec + 1, nBoundary, nStartBar, nEndRec)
+                oIndicators.indDetermineMoneyZoneRecordRange2(CType(oDP, COTDPBase), nLookBack, enuMoneyZoneHistorical.enuCurrent, nCurRec + 1, nBoundary, nStartBar, nEndRec)
                 If nStartBar > nEndRec OrElse nStartBar < 0 OrElse nEndRec < 0 Then
                     'no data range, either data is bogas, or bar beyond end of study
                 Else

@@ -15,7 +15,7 @@ Public Class CDevelopingVolumeAtPrice
         MyBase.SeparateArrays = False
 
         With Me
-            .InitializeIndicator(EldeLin.enuIndicatorType.CustomMoneyZoneIndicator)
+            .InitializeIndicator(EldeLin.enuIndicatorType.enuIndicatorTypePriceBased)
 
             Const sIndicatorName As String = "Developing Volume At Price"
 
@@ -29,8 +29,8 @@ Public Class CDevelopingVolumeAtPrice
             Dim anLineColor() As Color = {Color.Red, _
                                           Color.Blue}
 
-            Dim anLineStyle() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.Solid, _
-                                                        EldeLin.enuLineStyle.Solid}
+            Dim anLineStyle() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid, _
+                                                        EldeLin.enuLineStyle.enuLineStyleSolid}
 
             Dim anLineWidth() As Int16 = {1S, _
                                                1S}
@@ -43,10 +43,10 @@ Public Class CDevelopingVolumeAtPrice
                                              "Lookback EOD (days)", _
                                              "Lookback RT (days)"}
 
-            Dim anParamType() As EldeLin.enuParamType = {EldeLin.enuParamType.Numeric, _
-                                                        EldeLin.enuParamType.NumericMultiChoice, _
-                                                        EldeLin.enuParamType.NumericInteger, _
-                                                        EldeLin.enuParamType.NumericInteger}
+            Dim anParamType() As EldeLin.enuParamType = {EldeLin.enuParamType.enuParamTypeFloat, _
+                                                        EldeLin.enuParamType.enuParamTypeEnum, _
+                                                        EldeLin.enuParamType.enuParamTypeInteger, _
+                                                        EldeLin.enuParamType.enuParamTypeInteger}
 
             ' Both lookbacks default to 0, which selects end-of-day historic ranges in
             ' GetEntryFilterData.
@@ -141,7 +141,7 @@ Public Class CDevelopingVolumeAtPrice
         Dim lookback As Integer
         ' Periodicities ordered before Daily are intraday and use the RT lookback. Daily and
         ' longer use the EOD lookback. This relies on the enum's order.
-        If (CInt(oDP.Periodicity) < CInt(EldeLin.enuPeriodicity.Daily)) Then
+        If (CInt(oDP.Periodicity) < CInt(EldeLin.enuPeriodicity.enuPeriodDaily)) Then
             lookback = CInt(Me.ParameterValue(3))
         Else
             lookback = CInt(Me.ParameterValue(2))
@@ -155,7 +155,7 @@ Public Class CDevelopingVolumeAtPrice
         oPlot.PlotPriceIndicator(0, oDP.NumRec - 1, afLongIndicator, Me.ArrLineColor(0), Me.ArrLineStyle(0), Me.ArrLineWidth(0))
 
         modCommon.PlotVolumeProfile(oDP, oPlot, oIndicators, fSize, enUnit, lookback, 1, _
-                          Me.ArrLineColor(1), Me.ArrLineStyle(1), Me.ArrLineWidth(1), True, EldeLin.enuMoneyZoneBoundaries.DEFAULT)
+                          Me.ArrLineColor(1), Me.ArrLineStyle(1), Me.ArrLineWidth(1), True, EldeLin.enuMoneyZoneBoundaries.enuDefault)
 
 
     End Sub
@@ -195,7 +195,7 @@ Public Class CDevelopingVolumeAtPrice
             Return False
         End If
 
-        If (CInt(oDP.Periodicity) < CInt(EldeLin.enuPeriodicity.Daily)) Then
+        If (CInt(oDP.Periodicity) < CInt(EldeLin.enuPeriodicity.enuPeriodDaily)) Then
             lookback = CInt(Me.ParameterValue(3))
         Else
             lookback = CInt(Me.ParameterValue(2))
@@ -204,7 +204,7 @@ Public Class CDevelopingVolumeAtPrice
         For i As Integer = 1 To nEndRec
             ' A lookback of 0 selects HISTORIC_EOD and any other value selects HISTORIC_RT,
             ' whatever the periodicity.
-            oIndicators.indDetermineMoneyZoneRecordRange(oDP, lookback, IIf(lookback = 0, EldeLin.enuMoneyZoneHistorical.HISTORIC_EOD, EldeLin.enuMoneyZoneHistorical.HISTORIC_RT), i + 1, nOTD, nOTR)
+            oIndicators.indDetermineMoneyZoneRecordRange(oDP, lookback, IIf(lookback = 0, EldeLin.enuMoneyZoneHistorical.enuHistorical, EldeLin.enuMoneyZoneHistorical.enuAll), i + 1, nOTD, nOTR)
 
             ' Skip bars whose range is reversed or starts or ends at a negative record.
             If nOTD <= nOTR AndAlso nOTD >= 0 AndAlso nOTR >= 0 Then
@@ -216,7 +216,7 @@ Public Class CDevelopingVolumeAtPrice
                 Else 'daily begining or yearly begining
                     ' When scaling fails on intraday data, only a bar stamped exactly at midnight
                     ' gets a value; other bars keep 0. Daily and longer bars always continue.
-                    If CInt(oDP.Periodicity) < CInt(EldeLin.enuPeriodicity.Daily) Then
+                    If CInt(oDP.Periodicity) < CInt(EldeLin.enuPeriodicity.enuPeriodDaily) Then
                         If oDP.Date(i).TimeOfDay.TotalMilliseconds = 0 Then
                         Else
                             Continue For

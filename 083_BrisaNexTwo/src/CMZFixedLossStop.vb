@@ -12,7 +12,7 @@ Public Class CMZFixedLossStop
         MyBase.New()
 
         'Initialize stop
-        InitializeStop(False, True, EldeLin.enuPriceUnit.ATR, False, True, False, EldeLin.INSStops.enuEntryCalcOptions.AveragePrice, False)
+        InitializeStop(False, True, EldeLin.enuPriceUnit.enuPriceUnitATR, False, True, False, EldeLin.INSStops.enuEntryCalcOptions.enuEntry, False)
 
         'Description
         Me.InitializeDescription("MZ Fixed Loss Stop 1", "MZ Fixed Loss Stop 1", _
@@ -27,7 +27,7 @@ Public Class CMZFixedLossStop
             {Color.Red}
 
         Dim anLineStyle() As EldeLin.enuLineStyle = _
-            {EldeLin.enuLineStyle.Solid}
+            {EldeLin.enuLineStyle.enuLineStyleSolid}
 
         Dim anLineWidth() As Int16 = _
             {1S}
@@ -47,13 +47,13 @@ Public Class CMZFixedLossStop
         ' Positions 0 to 3 match CMoneyZone's Size, Unit and lookbacks. Cushion is at 4, ATR
         ' period at 5 and boundary at 6, and GetStop's indices follow this order.
         Dim anParamType() As EldeLin.enuParamType = _
-            {EldeLin.enuParamType.Numeric, _
-                EldeLin.enuParamType.NumericMultiChoice, _
-                EldeLin.enuParamType.NumericInteger, _
-                EldeLin.enuParamType.NumericInteger, _
-                EldeLin.enuParamType.Numeric, _
-                EldeLin.enuParamType.NumericInteger, _
-                EldeLin.enuParamType.NumericMultiChoice}
+            {EldeLin.enuParamType.enuParamTypeFloat, _
+                EldeLin.enuParamType.enuParamTypeEnum, _
+                EldeLin.enuParamType.enuParamTypeInteger, _
+                EldeLin.enuParamType.enuParamTypeInteger, _
+                EldeLin.enuParamType.enuParamTypeFloat, _
+                EldeLin.enuParamType.enuParamTypeInteger, _
+                EldeLin.enuParamType.enuParamTypeEnum}
 
         Dim afDefaultValue() As Single = _
             {1, 1, _
@@ -174,7 +174,7 @@ Public Class CMZFixedLossStop
             Exit Sub
         End If
 
-        If (mafParamValue(1) <= 0) AndAlso (mnUnit = EldeLin.enuPriceUnit.ATR) Then
+        If (mafParamValue(1) <= 0) AndAlso (mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR) Then
             Exit Sub
         End If
 
@@ -221,7 +221,7 @@ Public Class CMZFixedLossStop
             For nARRRec = lEntryRec To nLastARRRec
                 If arrLow(nARRRec) <= tExitInfo.fCurrentLossLevel Then
                     tExitInfo.nExitBar = nARRRec
-                    tExitInfo.nSigExit = EldeLin.enuStops.FixedLossStop
+                    tExitInfo.nSigExit = EldeLin.enuStops.enuStopFixedLoss
                     Exit Sub
                 End If
             Next
@@ -229,7 +229,7 @@ Public Class CMZFixedLossStop
             For nARRRec = lEntryRec To nLastARRRec
                 If arrHigh(nARRRec) >= tExitInfo.fCurrentLossLevel Then
                     tExitInfo.nExitBar = nARRRec
-                    tExitInfo.nSigExit = EldeLin.enuStops.FixedLossStop
+                    tExitInfo.nSigExit = EldeLin.enuStops.enuStopFixedLoss
                     Exit Sub
                 End If
             Next
@@ -249,7 +249,7 @@ Public Class CMZFixedLossStop
         If (oDP.NumRec <= 0) Then
             Exit Sub
         End If
-        If (mafParamValue(1) <= 0) AndAlso (mnUnit = EldeLin.enuPriceUnit.ATR) Then
+        If (mafParamValue(1) <= 0) AndAlso (mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR) Then
             Exit Sub
         End If
 
@@ -317,13 +317,13 @@ Public Class CMZFixedLossStop
             ' Reports the Size parameter with the unit from mnUnit. Debug.Assert only fires in
             ' debug builds; otherwise the unitless text is returned.
             Select Case mnUnit
-                Case EldeLin.enuPriceUnit.Points
+                Case EldeLin.enuPriceUnit.enuPriceUnitPoints
                     strText = "Fixed Loss Stop with a stop of " & Me.mafParamValue(0).ToString & " points."
-                Case EldeLin.enuPriceUnit.Percent
+                Case EldeLin.enuPriceUnit.enuPriceUnitPercent
                     strText = "Fixed Loss Stop with a stop of " & Me.mafParamValue(0).ToString & " percent."
-                Case EldeLin.enuPriceUnit.ATR
+                Case EldeLin.enuPriceUnit.enuPriceUnitATR
                     strText = "Fixed Loss Stop with a stop of " & Me.mafParamValue(0).ToString & " ATR."
-                Case EldeLin.enuPriceUnit.PIP
+                Case EldeLin.enuPriceUnit.enuPriceUnitPip
                     strText = "Fixed Loss Stop with a stop of " & Me.mafParamValue(0).ToString & " PIP."
                 Case Else
                     Debug.Assert(False, "")

@@ -32,7 +32,7 @@ Public Class CMZFixedLossStop2
 
         asPlotNames(0) = "Stop Level"
         acolors(0) = System.Drawing.Color.Red
-        aenuLineStyle(0) = enuLineStyle.SOLID
+        aenuLineStyle(0) = enuLineStyle.enuLineStyleSolid
         anLineWidth(0) = 1
 
         asParams(0) = "Size"
@@ -43,7 +43,7 @@ Public Class CMZFixedLossStop2
         asParams(5) = "ATR Period"
         asParams(6) = "Boundary"
 
-        pParamType = {enuParamType.FLOAT, enuParamType.BOUNDRIES, enuParamType.INTEGER, enuParamType.INTEGER, enuParamType.FLOAT, enuParamType.INTEGER, enuParamType.BOUNDRIES}
+        pParamType = {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeEnum}
         fParamValueAt = {1, 1, 20, 1, 1, 10, 0}
         afPropMin = {0.1, 1, 0, 0, 0.1, 6, 0}
         afPropMax = {10, 3, 250, 20, 10, 22, 3}
@@ -60,7 +60,7 @@ Public Class CMZFixedLossStop2
 
         aasRadioNames = {sRadioDefault1, sRadioDefault2, sRadioDefault3, sRadioDefault4, sRadioDefault5, sRadioDefault6, sRadioDefault7}
 
-        InitializeStop(False, True, enuPriceUnit.ATR, False, True, False, INSStops.enuEntryCalcOptions.ENTRY_BAR, False)
+        InitializeStop(False, True, enuPriceUnit.enuPriceUnitATR, False, True, False, INSStops.enuEntryCalcOptions.enuEntry, False)
         InitializeDescription("MZ Fixed Loss Stop 2", "MZ Fixed Loss Stop 2", sDescription, "MZ-FL2")
         InitializeDisplaySettings(1, asPlotNames, acolors, aenuLineStyle, anLineWidth)
         InitializeParameters(asParams.Length, asParams, pParamType, fParamValueAt)
@@ -73,13 +73,13 @@ Public Class CMZFixedLossStop2
             ' Only the Size parameter is reported. An unknown unit asserts in debug builds and
             ' still yields a summary without a unit.
             Select Case mnUnit
-                Case enuPriceUnit.POINTS
+                Case enuPriceUnit.enuPriceUnitPoints
                     Summary = "Fixed Loss Stop with a stop of " & mafParamValue(0).ToString & " points."
-                Case enuPriceUnit.PERCENT
+                Case enuPriceUnit.enuPriceUnitPercent
                     Summary = "Fixed Loss Stop with a stop of " & mafParamValue(0).ToString & " percent."
-                Case enuPriceUnit.ATR
+                Case enuPriceUnit.enuPriceUnitATR
                     Summary = "Fixed Loss Stop with a stop of " & mafParamValue(0).ToString & " ATR."
-                Case enuPriceUnit.PIP
+                Case enuPriceUnit.enuPriceUnitPip
                     Summary = "Fixed Loss Stop with a stop of " & mafParamValue(0).ToString & " PIP."
                 Case Else
                     Debug.Assert(False, "")
@@ -106,7 +106,7 @@ Public Class CMZFixedLossStop2
         If lEntryRec <= 0 Then Exit Sub
         ' ATR is the unit set at construction, so a non-positive Increment leaves tExitInfo
         ' untouched.
-        If mafParamValue(1) <= 0 AndAlso mnUnit = enuPriceUnit.ATR Then Exit Sub
+        If mafParamValue(1) <= 0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR Then Exit Sub
 
         If Not GetMZLevels(oDP, oIndicators, False, Nothing, lEntryRec, mafParamValue, afMoneyZoneHigh, afMoneyZoneLow) Then Exit Sub
 
@@ -135,7 +135,7 @@ Public Class CMZFixedLossStop2
             For i = lEntryRec To nFinalBar
                 If fValue(i) <= tExitInfo.fCurrentLossLevel Then
                     tExitInfo.nExitBar = i
-                    tExitInfo.nSigExit = enuStops.NSSTOP_STOPLOSS
+                    tExitInfo.nSigExit = enuStops.enuStopFixedLoss
                     Exit Sub
                 End If
             Next i
@@ -144,7 +144,7 @@ Public Class CMZFixedLossStop2
                 ' A short exits once the high reaches the stop.
                 If sValue(i) >= tExitInfo.fCurrentLossLevel Then
                     tExitInfo.nExitBar = i
-                    tExitInfo.nSigExit = enuStops.NSSTOP_STOPLOSS
+                    tExitInfo.nSigExit = enuStops.enuStopFixedLoss
                     Exit Sub
                 End If
             Next i
@@ -167,7 +167,7 @@ Public Class CMZFixedLossStop2
         Dim afMoneyZoneHigh() As Single, afMoneyZoneLow() As Single
 
         If oDP.NumRec <= 0 Then Exit Sub
-        If mafParamValue(1) <= 0 AndAlso mnUnit = enuPriceUnit.ATR Then Exit Sub
+        If mafParamValue(1) <= 0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR Then Exit Sub
 
         bSignal = oSignals.GetNextTrade(0, nEntryRec, nEntryBar, nExitRec, nExitBar, fEntryExitPrice, bLong)
         ' Each search resumes from the previous trade's exit record, and an entry record of 0 ends

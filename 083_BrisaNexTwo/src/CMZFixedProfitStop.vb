@@ -31,7 +31,7 @@ Public Class CMZFixedProfitStop
 
         asPlotNames(0) = "Stop Level"
         acolors(0) = System.Drawing.Color.Green
-        aenuLineStyle(0) = enuLineStyle.SOLID
+        aenuLineStyle(0) = enuLineStyle.enuLineStyleSolid
         anLineWidth(0) = 1
 
         asParams(0) = "Size"
@@ -42,7 +42,7 @@ Public Class CMZFixedProfitStop
         asParams(5) = "ATR Period"
         asParams(6) = "Boundary"
 
-        pParamType = {enuParamType.FLOAT, enuParamType.BOUNDRIES, enuParamType.INTEGER, enuParamType.INTEGER, enuParamType.FLOAT, enuParamType.INTEGER, enuParamType.BOUNDRIES}
+        pParamType = {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeEnum}
         fParamValueAt = {1, 1, 20, 1, 1, 10, 0}
         afPropMin = {0.1, 1, 0, 0, 0.1, 6, 0}
         afPropMax = {10, 3, 250, 20, 10, 22, 3}
@@ -59,7 +59,7 @@ Public Class CMZFixedProfitStop
 
         aasRadioNames = {sRadioDefault1, sRadioDefault2, sRadioDefault3, sRadioDefault4, sRadioDefault5, sRadioDefault6, sRadioDefault7}
 
-        InitializeStop(False, False, enuPriceUnit.ATR, False, True, False, INSStops.enuEntryCalcOptions.ENTRY_BAR, False)
+        InitializeStop(False, False, enuPriceUnit.enuPriceUnitATR, False, True, False, INSStops.enuEntryCalcOptions.enuEntry, False)
         InitializeDescription("MZ Fixed Profit Stop", "MZ Fixed Profit Stop", sDescription, "MZ-FP")
         InitializeDisplaySettings(1, asPlotNames, acolors, aenuLineStyle, anLineWidth)
         InitializeParameters(asParams.Length, asParams, pParamType, fParamValueAt)
@@ -72,13 +72,13 @@ Public Class CMZFixedProfitStop
             ' Only the Size parameter is reported. An unknown unit asserts in debug builds and
             ' still yields a summary without a unit.
             Select Case mnUnit
-                Case enuPriceUnit.POINTS
+                Case enuPriceUnit.enuPriceUnitPoints
                     Summary = "Fixed Profit Stop with a stop of " & mafParamValue(0).ToString & " points."
-                Case enuPriceUnit.PERCENT
+                Case enuPriceUnit.enuPriceUnitPercent
                     Summary = "Fixed Profit Stop with a stop of " & mafParamValue(0).ToString & " percent."
-                Case enuPriceUnit.ATR
+                Case enuPriceUnit.enuPriceUnitATR
                     Summary = "Fixed Profit Stop with a stop of " & mafParamValue(0).ToString & " ATR."
-                Case enuPriceUnit.PIP
+                Case enuPriceUnit.enuPriceUnitPip
                     Summary = "Fixed Profit Stop with a stop of " & mafParamValue(0).ToString & " PIP."
                 Case Else
                     Debug.Assert(False, "")
@@ -105,7 +105,7 @@ Public Class CMZFixedProfitStop
         If lEntryRec <= 0 Then Exit Sub
         ' ATR is the unit set at construction, so a non-positive Increment leaves tExitInfo
         ' untouched.
-        If mafParamValue(1) <= 0 AndAlso mnUnit = enuPriceUnit.ATR Then Exit Sub
+        If mafParamValue(1) <= 0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR Then Exit Sub
 
         If Not GetMZLevels(oDP, oIndicators, False, Nothing, lEntryRec, mafParamValue, afMoneyZoneHigh, afMoneyZoneLow) Then Exit Sub
 
@@ -133,7 +133,7 @@ Public Class CMZFixedProfitStop
             For i = lEntryRec To nFinalBar
                 If sValue(i) >= tExitInfo.fCurrentProfitLevel Then
                     tExitInfo.nExitBar = i
-                    tExitInfo.nSigExit = enuStops.NSSTOP_STOPLOSS
+                    tExitInfo.nSigExit = enuStops.enuStopFixedProfit
                     Exit Sub
                 End If
             Next i
@@ -142,7 +142,7 @@ Public Class CMZFixedProfitStop
                 ' A short exits once the low reaches the level.
                 If fValue(i) <= tExitInfo.fCurrentProfitLevel Then
                     tExitInfo.nExitBar = i
-                    tExitInfo.nSigExit = enuStops.NSSTOP_STOPLOSS
+                    tExitInfo.nSigExit = enuStops.enuStopFixedProfit
                     Exit Sub
                 End If
             Next i
@@ -165,7 +165,7 @@ Public Class CMZFixedProfitStop
         Dim afMoneyZoneHigh() As Single, afMoneyZoneLow() As Single
 
         If oDP.NumRec <= 0 Then Exit Sub
-        If mafParamValue(1) <= 0 AndAlso mnUnit = enuPriceUnit.ATR Then Exit Sub
+        If mafParamValue(1) <= 0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR Then Exit Sub
 
         bSignal = oSignals.GetNextTrade(0, nEntryRec, nEntryBar, nExitRec, nExitBar, fEntryExitPrice, bLong)
         ' Each search resumes from the previous trade's exit record, and an entry record of 0 ends

@@ -15,7 +15,7 @@ Public Class CMoneyZone
 
         ' Long and short arrays carry different values, so they are kept separate.
         With Me
-            .InitializeIndicator(EldeLin.enuIndicatorType.CustomMoneyZoneIndicator)
+            .InitializeIndicator(EldeLin.enuIndicatorType.enuIndicatorTypePriceBased)
 
             Const sIndicatorName As String = "Money Zone"
 
@@ -32,8 +32,8 @@ Public Class CMoneyZone
                     Color.Blue}
 
             Dim anLineStyle() As EldeLin.enuLineStyle = _
-                {EldeLin.enuLineStyle.Solid, _
-                    EldeLin.enuLineStyle.Solid}
+                {EldeLin.enuLineStyle.enuLineStyleSolid, _
+                    EldeLin.enuLineStyle.enuLineStyleSolid}
 
             Dim anLineWidth() As Int16 = _
                 {1S, _
@@ -51,12 +51,12 @@ Public Class CMoneyZone
                     "Levels to Plot"}
 
             Dim anParamType() As EldeLin.enuParamType = _
-                {EldeLin.enuParamType.Numeric, _
-                    EldeLin.enuParamType.NumericMultiChoice, _
-                    EldeLin.enuParamType.NumericInteger, _
-                    EldeLin.enuParamType.NumericInteger, _
-                    EldeLin.enuParamType.NumericMultiChoice, _
-                    EldeLin.enuParamType.NumericInteger}
+                {EldeLin.enuParamType.enuParamTypeFloat, _
+                    EldeLin.enuParamType.enuParamTypeEnum, _
+                    EldeLin.enuParamType.enuParamTypeInteger, _
+                    EldeLin.enuParamType.enuParamTypeInteger, _
+                    EldeLin.enuParamType.enuParamTypeEnum, _
+                    EldeLin.enuParamType.enuParamTypeInteger}
 
             ' Defaults are size 1, unit 1, 20 days EOD, 1 day RT, default boundary and 5 levels.
             Dim afDefaultValue() As Single = _

@@ -41,7 +41,7 @@ Public Class CSystemMZBreakout2
         vUpperColor = New System.Drawing.Color() {System.Drawing.Color.Blue, System.Drawing.Color.Blue}
 
 
-        vUpperStyle = New enuLineStyle() {enuLineStyle.SOLID, enuLineStyle.SOLID}
+        vUpperStyle = New enuLineStyle() {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
         vUpperWidth = New Short() {1, 1}
 
         ' Every per-parameter array below holds 12 entries in this label order, and the position
@@ -52,8 +52,8 @@ Public Class CSystemMZBreakout2
             , "Anchor Lookback (bars)", "ARM Level (ATRs)", "Cushion (ATRs)" _
             , "Trigger Distance (ATRs)", "TriggerTime (bars)", "ATR Periods"}
 
-        vOptParamType = New enuParamType() {enuParamType.SINGLE_, enuParamType.CUSTOM, enuParamType.INTEGER_, _
-                    enuParamType.INTEGER_, enuParamType.CUSTOM, enuParamType.SINGLE_, enuParamType.INTEGER_, enuParamType.SINGLE_, enuParamType.SINGLE_, enuParamType.SINGLE_, enuParamType.INTEGER_, enuParamType.INTEGER_}
+        vOptParamType = New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeInteger, _
+                    enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}
 
         ' These are the defaults, since InitializeParameters receives this array as each
         ' parameter's starting value.
@@ -104,7 +104,7 @@ Public Class CSystemMZBreakout2
         vParamFormat(11) = New String() {"", "", ""}
 
 
-        InitializeSystem(enuSystemClass.TRADING_SYSTEM)
+        InitializeSystem(enuSystemClass.enuSystemClassTrend)
         InitializeDescription("Money Zone 2 Breakout", "MZ2-B", vDesc)
         ' The display arrays need two entries each, one per zone line; ArrLineColor(0) and
         ' ArrLineColor(1) are read later for long and short.
@@ -164,7 +164,7 @@ Public Class CSystemMZBreakout2
         'Run the MoneyZone formula using the above parameter settings
         bIsError = oMZ_U.GetEntryFilterData(oDP, oIndicators, afSetupLong, afSetupShort, bSetOrders)
         ' On failure neither the plot nor any signals are produced.
-        If bIsError Then Exit Sub
+        If Not bIsError Then Exit Sub
 
         If bPlot Then
             ' DirectCast throws if the plot object is not a CSystemPlotExBase; only CreatePlot

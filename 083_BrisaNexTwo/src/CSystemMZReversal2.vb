@@ -30,7 +30,7 @@ Public Class CSystemMZReversal2
         ' The color, style and width arrays run parallel to the line names above and need one
         ' entry per line.
         Dim aSETUP_LINE_COLORS() As Color = New Color() {Color.Blue, Color.Blue}
-        Dim aSETUP_LINE_STYLES() As enuLineStyle = New enuLineStyle() {enuLineStyle.Solid, enuLineStyle.Solid}
+        Dim aSETUP_LINE_STYLES() As enuLineStyle = New enuLineStyle() {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
         Dim aSETUP_LINE_WIDTHS() As Int16 = New Int16() {1, 1}
 
         '================================================================
@@ -54,15 +54,15 @@ Public Class CSystemMZReversal2
         '    e.g. Integer, decimal, percentage
         '
         '   type list:
-        '       enuParamType.kReal_PT                  =   0 -- not exposed to user
-        '       enuParamType.kInteger_PT               =   1 -- not exposed to user
+        '       enuParamType.enuParamTypeFloat                  =   0 -- not exposed to user
+        '       enuParamType.enuParamTypeInteger               =   1 -- not exposed to user
         '       enuParamType.kBoolean_PT               =   2 -- not exposed to user
         '       enuParamType.kListText_PT              =   3
-        '       enuParamType.kListNumber_PT            =   4 (must be followed by number indicating number of items in list)
+        '       enuParamType.enuParamTypeEnum            =   4 (must be followed by number indicating number of items in list)
         '       enuParamType.kOptimize_PT              =   5 The user cannot change this value but it can be optimized
         '===============================================================
-        Dim aePARAM_TYPES() As enuParamType = New enuParamType() {enuParamType.kReal_PT, enuParamType.kListNumber_PT, enuParamType.kInteger_PT, enuParamType.kInteger_PT, enuParamType.kListNumber_PT, enuParamType.kReal_PT, enuParamType.kInteger_PT, _
-                                                     enuParamType.kReal_PT, enuParamType.kReal_PT, enuParamType.kReal_PT, enuParamType.kInteger_PT, enuParamType.kInteger_PT}
+        Dim aePARAM_TYPES() As enuParamType = New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, _
+                                                     enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}
 
 
         '==========================================================================
@@ -197,7 +197,7 @@ Public Class CSystemMZReversal2
         '==========================================================================
         'Call any of the initialize functions as necessary
         '=========================================================================== 
-        InitializeSystem(enuSystemClass.eTechnicalOscillator)
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
         InitializeDescription("Money Zone 2 Reversal System", "MZ2-R", sSystemDesc)
         InitializeDisplaySettings(sSETUP_LINES.Length, sSETUP_LINES, _
                                                     aSETUP_LINE_COLORS, aSETUP_LINE_STYLES, _

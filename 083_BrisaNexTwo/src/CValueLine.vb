@@ -16,7 +16,7 @@ Public Class CValueLine
 
         Dim asLINE_NAMES() As String = {sINDICATOR_DESC}
         Dim aclrINDICATOR_COLORS() As System.Drawing.Color = {Drawing.Color.Red}
-        Dim aenuLINE_STYLES() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.Solid}
+        Dim aenuLINE_STYLES() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid}
         Dim aiLINE_WIDTHS() As Int16 = {1}
 
         '================================================================
@@ -36,8 +36,8 @@ Public Class CValueLine
         '       enuListNumber_PT =   4 (must be followed by number indicating number of items in list)
         '       enuOptimize_PT =   5 The user cannot change this value but it can be optimized
         '===============================================================
-        Dim aeParamTypes() As EldeLin.enuParamType = {EldeLin.enuParamType.kReal_PT, EldeLin.enuParamType.kListNumber_PT, EldeLin.enuParamType.kInteger_PT, _
-                                                     EldeLin.enuParamType.kInteger_PT, EldeLin.enuParamType.kListNumber_PT, EldeLin.enuParamType.kInteger_PT}
+        Dim aeParamTypes() As EldeLin.enuParamType = {EldeLin.enuParamType.enuParamTypeFloat, EldeLin.enuParamType.enuParamTypeEnum, EldeLin.enuParamType.enuParamTypeInteger, _
+                                                     EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeEnum, EldeLin.enuParamType.enuParamTypeInteger}
 
 
         '==========================================================================
@@ -100,7 +100,7 @@ Public Class CValueLine
 
         'Add code here to specify the indicator's name, abbreviation, and description
         SeparateArrays = False
-        InitializeIndicator(enuIndicatorType.eTimingIndicator)
+        InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
         InitializeDescription(sINDICATOR_DESC, "VL", sINDICATOR_DESC)
         InitializeDisplaySettings(asLINE_NAMES.Length, asLINE_NAMES, aclrINDICATOR_COLORS, aenuLINE_STYLES, aiLINE_WIDTHS)
         ' The six parameters are read by position. The first five share names and order with the

@@ -18,7 +18,7 @@ Public Class CVolumeAtPrice
         ' index 1 color, style and width.
         Dim asLINE_NAMES() As String = {sINDICATOR_DESC, "Volume Histogram"}
         Dim aclrINDICATOR_COLORS() As System.Drawing.Color = {Drawing.Color.Red, Drawing.Color.Blue}
-        Dim aenuLINE_STYLES() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.Solid, EldeLin.enuLineStyle.Solid}
+        Dim aenuLINE_STYLES() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid, EldeLin.enuLineStyle.enuLineStyleSolid}
         Dim aiLINE_WIDTHS() As Int16 = {1, 1}
 
         '================================================================
@@ -38,8 +38,8 @@ Public Class CVolumeAtPrice
         '       enuListNumber_PT =   4 (must be followed by number indicating number of items in list)
         '       enuOptimize_PT =   5 The user cannot change this value but it can be optimized
         '===============================================================
-        Dim aeParamTypes() As EldeLin.enuParamType = {EldeLin.enuParamType.kReal_PT, EldeLin.enuParamType.kListNumber_PT, EldeLin.enuParamType.kInteger_PT, _
-                                                     EldeLin.enuParamType.kInteger_PT, EldeLin.enuParamType.kListNumber_PT, EldeLin.enuParamType.kInteger_PT}
+        Dim aeParamTypes() As EldeLin.enuParamType = {EldeLin.enuParamType.enuParamTypeFloat, EldeLin.enuParamType.enuParamTypeEnum, EldeLin.enuParamType.enuParamTypeInteger, _
+                                                     EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeEnum, EldeLin.enuParamType.enuParamTypeInteger}
 
 
         '==========================================================================
@@ -102,7 +102,7 @@ Public Class CVolumeAtPrice
 
         'Add code here to specify the indicator's name, abbreviation, and description
         SeparateArrays = False
-        InitializeIndicator(enuIndicatorType.eTimingIndicator)
+        InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
         InitializeDescription(sINDICATOR_DESC, "VAP", sINDICATOR_DESC)
         InitializeDisplaySettings(asLINE_NAMES.Length, asLINE_NAMES, aclrINDICATOR_COLORS, aenuLINE_STYLES, aiLINE_WIDTHS)
         ' Parameters are read by position. Plot reads Histograms to Plot as NumParameters - 1, so

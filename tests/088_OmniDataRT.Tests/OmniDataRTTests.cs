@@ -30,6 +30,13 @@ public class OmniDataRTTests : IDisposable
 		modUtilityMain.goRTTracing.InitializeTracing("OmniDataRTTests", "", Path.Combine(msDir, "rt.log"));
 		modUtilityMain.goEventProcessingManager = new CEventProcessingManager();
 		modUtilityMain.goTradePeriodMgr = HostManager<ITradePeriodMgr>.Create();
+		// The feed opens the vendor translation database the host installs (tables only here).
+		Directory.CreateDirectory(Path.Combine(msDir, "Dlls"));
+		dao.Database oVendors = new dao.DBEngine().CreateDatabase(Path.Combine(msDir, "Dlls", "Vendors.otd"), "");
+		foreach (string sTable in new[] { "Indexes", "SymbolTranslation", "VendorFormat", "CountrySpecificSymbols" })
+			oVendors.Execute("CREATE TABLE " + sTable + " (VendorID INTEGER)");
+		oVendors.Execute("CREATE TABLE VendorsList (VendorID INTEGER, VendorName TEXT)");
+		oVendors.Close();
 	}
 
 	public void Dispose()

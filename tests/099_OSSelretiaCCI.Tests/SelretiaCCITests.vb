@@ -190,4 +190,99 @@ Public Class SelretiaCCITests
         Assert.Contains("rec   37  enuSignalsShort", sOut)
     End Sub
 
+    ''' <summary>
+    ''' Up 1 a bar to 130 (rec 30), three bars up 4, one down 1 (rec 34), then up 3 a bar. CCI peaks at
+    ''' 193.5 (rec 33) and falls inside the 150 origin at rec 34; it bottoms at 131.0 (rec 38), rounds
+    ''' up to 133.3 and breaks back below 131.0 at rec 42 (129.4) with no curvature change for more
+    ''' than Round Bars (3): a short.
+    ''' </summary>
+    <Fact>
+    Public Sub VegasTradesTheBreakFromARoundingAfterAnExtreme()
+        Dim afClose As New List(Of Single)
+        For i As Integer = 0 To 30
+            afClose.Add(100 + i)
+        Next
+        afClose.AddRange({134, 138, 142, 141})
+        For i As Integer = 1 To 14
+            afClose.Add(141 + 3 * i)
+        Next
+        Dim sOut As String = RunOn(afClose.ToArray(), "CSystemWCIVegas2")
+        Assert.Contains("CreateSignals: 1 signals", sOut)
+        Assert.Contains("rec   42  enuSignalsShort", sOut)
+    End Sub
+
+    ''' <summary>
+    ''' Up 1 a bar to 129 (rec 29), then 131, 133, 132, 131, 130, 127, 128, 129, 130, 128 and up 2 a
+    ''' bar. CCI pivots (30 points of turn): high 148.7 at rec 31 (beyond the 120 origin), low -16.7
+    ''' (rec 35), high 35.9 (rec 38), and the lower low -48.4 at rec 39, inside ±50; rec 40 turns up
+    ''' to 22.2, over 10 above it, within 15 bars of the high: a long.
+    ''' </summary>
+    <Fact>
+    Public Sub ReverseDivergenceBuysALowerCciLowAfterAStrongHigh()
+        Dim afClose As New List(Of Single)
+        For i As Integer = 0 To 29
+            afClose.Add(100 + i)
+        Next
+        afClose.AddRange({131, 133, 132, 131, 130, 127, 128, 129, 130, 128})
+        For i As Integer = 1 To 10
+            afClose.Add(128 + 2 * i)
+        Next
+        Dim sOut As String = RunOn(afClose.ToArray(), "CSystemWCIRD")
+        Assert.Contains("CreateSignals: 1 signals", sOut)
+        Assert.Contains("rec   40  enuSignalsLong", sOut)
+    End Sub
+
+    ''' <summary>
+    ''' Closes alternating 100 / 101 to rec 29, then down and up in legs. CCI turns down (by the
+    ''' 30-point pivot sensitivity) from -28.3 at rec 38 and from -30.6 at rec 46: two highs within
+    ''' the cushion (10) of the higher one, a flat line at (2 x -28.3 - 10) / 2 = -33.3, inside ±50.
+    ''' Rec 49 breaks it, from -36.2 to 16.8: a long.
+    ''' </summary>
+    <Fact>
+    Public Sub HorizontalTrendlineBreakBuysAboveTwoEqualCciHighs()
+        Dim afClose As New List(Of Single)
+        For i As Integer = 0 To 29
+            afClose.Add(100 + i Mod 2)
+        Next
+        afClose.AddRange({98, 95, 92, 89, 88, 87, 86, 89, 92, 90, 87, 84, 81, 82, 83, 84, 85, 82, 84, 86, 88, 90, 92, 94, 96, 98})
+        Dim sOut As String = RunOn(afClose.ToArray(), "CSystemWCIHTLB")
+        Assert.Contains("CreateSignals: 1 signals", sOut)
+        Assert.Contains("rec   49  enuSignalsLong", sOut)
+    End Sub
+
+    ''' <summary>
+    ''' An inverse head and shoulders on CCI (pivots turn by the sensitivity 10): lows -180.8 (rec 36),
+    ''' head -249.8 (rec 39) and -111.1 (rec 47), both shoulders over 30 above the head; the
+    ''' neckline through the highs -12.6 (rec 37) and -28.7 (rec 42), inside ±50, stands at -51.2 on
+    ''' rec 49, where CCI crosses it from -60.1 to -2.1: a long.
+    ''' </summary>
+    <Fact>
+    Public Sub GhostBuysTheNecklineBreakOfAnInverseHeadAndShoulders()
+        Dim afClose As New List(Of Single)
+        For i As Integer = 0 To 29
+            afClose.Add(100 + i Mod 2)
+        Next
+        afClose.AddRange({100, 99, 102, 101, 100, 99, 98, 100, 97, 94, 91, 94, 97, 94, 93, 92, 91, 90, 92, 94, 96, 98, 100, 102, 104, 106})
+        Dim sOut As String = RunOn(afClose.ToArray(), "CSystemWCIGhost")
+        Assert.Contains("CreateSignals: 1 signals", sOut)
+        Assert.Contains("rec   49  enuSignalsLong", sOut)
+    End Sub
+
+    ''' <summary>
+    ''' On the Ghost bars the trendline engine (OSTLBSystems) draws the falling line through the CCI
+    ''' highs of rec 37 and 42; CCI breaks above it at rec 49 after being below Long Below (-80) at
+    ''' rec 47 (-111.1): a long.
+    ''' </summary>
+    <Fact>
+    Public Sub TrendlinesBuyACciBreakAboveItsFallingLine()
+        Dim afClose As New List(Of Single)
+        For i As Integer = 0 To 29
+            afClose.Add(100 + i Mod 2)
+        Next
+        afClose.AddRange({100, 99, 102, 101, 100, 99, 98, 100, 97, 94, 91, 94, 97, 94, 93, 92, 91, 90, 92, 94, 96, 98, 100, 102, 104, 106})
+        Dim sOut As String = RunOn(afClose.ToArray(), "CSystemWCITLB")
+        Assert.Contains("CreateSignals: 1 signals", sOut)
+        Assert.Contains("rec   49  enuSignalsLong", sOut)
+    End Sub
+
 End Class
