@@ -74,7 +74,7 @@ Friend Class CTimeZone
 
     ' Implement INSTimeZone interface
 
-    Public Function ConvertDateTo(ByVal dDate As Date, ByVal oTimeZoneTo As INSTimeZone, ByVal bUseDST As Boolean) As Date
+    Public Function ConvertDateTo(ByVal dDate As Date, ByVal oTimeZoneTo As INSTimeZone, ByVal bUseDST As Boolean) As Date Implements INSTimeZone.ConvertDateTo
         ' Goes through UTC. Adding this zone's bias gives UTC, and subtracting the target's bias
         ' gives target local time. Both daylight checks use the source date dDate.
         Dim dDateConverted As Date
@@ -111,7 +111,7 @@ Friend Class CTimeZone
     ''' The mirror of ConvertDateTo. The source zone's bias takes the date to UTC, then this zone's
     ''' bias takes it to local time.
     ''' </summary>
-    Public Function ConvertDateFrom(ByVal dDate As Date, ByVal oTimeZoneFrom As INSTimeZone, ByVal bUseDST As Boolean) As Date
+    Public Function ConvertDateFrom(ByVal dDate As Date, ByVal oTimeZoneFrom As INSTimeZone, ByVal bUseDST As Boolean) As Date Implements INSTimeZone.ConvertDateFrom
         Dim dDateConverted As Date
 
         If oTimeZoneFrom.Id = meId Then
@@ -141,32 +141,31 @@ Friend Class CTimeZone
         Return modTradePeriodUtils.FixDate(dDateConverted)
     End Function
 
-    Public ReadOnly Property DaylightName() As String Implements INSTimeZone.DaylightName
+    Public ReadOnly Property DaylightName() As String
         Get
             Return msDaylightName
         End Get
     End Property
 
-    Public ReadOnly Property DisplayName() As String Implements INSTimeZone.DisplayName
+    Public ReadOnly Property DisplayName() As String
         Get
             Return msDisplayName
         End Get
     End Property
 
-    Public ReadOnly Property StandardName() As String Implements INSTimeZone.StandardName
+    Public ReadOnly Property StandardName() As String
         Get
             Return msStandardName
         End Get
     End Property
 
-    Public ReadOnly Property SupportDaylight() As Boolean Implements INSTimeZone.SupportDaylight
+    Public ReadOnly Property SupportDaylight() As Boolean
         Get
             SupportDaylight = mbSupportDaylight
         End Get
     End Property
 
-    Public Property DefaultTimeZone() As Boolean _
-    Implements INSTimeZone.DefaultTimeZone
+    Public Property DefaultTimeZone() As Boolean
 
         Get
             Return mbDefault
@@ -214,7 +213,7 @@ Friend Class CTimeZone
     ''' <summary>
     ''' UTC to local: subtracts the bias. With Bias 300, 15:00 UTC becomes 10:00.
     ''' </summary>
-    Public Function ConvertDateFromUTC(ByVal dDate As Date, ByVal bUseDST As Boolean) As Date Implements INSTimeZone.ConvertDateFromUTC
+    Public Function ConvertDateFromUTC(ByVal dDate As Date, ByVal bUseDST As Boolean) As Date
         Dim dDateConverted As Date
 
         If bUseDST Then
@@ -229,7 +228,7 @@ Friend Class CTimeZone
 
         Return modTradePeriodUtils.FixDate(dDateConverted)
     End Function
-    Public Function ConvertDateToUTC(ByVal dDate As Date, ByVal bUseDST As Boolean) As Date Implements INSTimeZone.ConvertDateToUTC
+    Public Function ConvertDateToUTC(ByVal dDate As Date, ByVal bUseDST As Boolean) As Date
         Dim dDateConverted As Date
 
         If bUseDST Then
@@ -550,7 +549,7 @@ Friend Class CTimeZone
     ''' <summary>
     ''' nYear is used only for yearly rules. 0 means the current year.
     ''' </summary>
-    Public ReadOnly Property DaylightStartDate(ByVal nYear As Integer) As Date Implements INSTimeZone.DaylightStartDate
+    Public ReadOnly Property DaylightStartDate(ByVal nYear As Integer) As Date
         Get
             Return DateFromSystemTime(mtDaylightDate, nYear)
         End Get
@@ -562,7 +561,7 @@ Friend Class CTimeZone
         End Get
     End Property
 
-    Public ReadOnly Property StandardStartDate(ByVal nYear As Integer) As Date Implements INSTimeZone.StandardStartDate
+    Public ReadOnly Property StandardStartDate(ByVal nYear As Integer) As Date
         Get
             Return DateFromSystemTime(mtStandardDate, nYear)
         End Get

@@ -36,7 +36,7 @@ Friend Class CTimeZonesManager : Implements INSTimeZoneMgr
     ' Database information
     Private Const msJET As String = "Provider=Microsoft.JET.OLEDB.4.0; " & "Data Source="
 
-    Public Sub Terminate() Implements INSTimeZoneMgr.Terminate
+    Public Sub Terminate()
     End Sub
 
     ''' <summary>
@@ -57,7 +57,7 @@ Friend Class CTimeZonesManager : Implements INSTimeZoneMgr
     ''' <summary>
     ''' No null check. The id must refer to a loaded slot.
     ''' </summary>
-    Public Function DateInDaylightRange(ByVal nTZId As enuNSTimeZone, ByVal dtDate As Date) As Boolean Implements INSTimeZoneMgr.DateInDaylightRange
+    Public Function DateInDaylightRange(ByVal nTZId As enuNSTimeZone, ByVal dtDate As Date) As Boolean
         Return maoTimeZones(nTZId).DateInDaylightRange(dtDate)
     End Function
 
@@ -88,7 +88,7 @@ Friend Class CTimeZonesManager : Implements INSTimeZoneMgr
     ''' <summary>
     ''' Only a ListBox or a ComboBox is filled. Any other control is left untouched.
     ''' </summary>
-    Public Sub FillControl(ByVal oControl As Object, ByVal eTZSelect As enuNSTimeZone) Implements INSTimeZoneMgr.FillControl
+    Public Sub FillControl(ByVal oControl As Object, ByVal eTZSelect As enuNSTimeZone)
         Dim oTimeZone As CTimeZone
         Dim nTimeZone As Integer
         Dim oCombo As ComboBox
@@ -105,7 +105,7 @@ Friend Class CTimeZonesManager : Implements INSTimeZoneMgr
             nIndex = 0
             ' Slot 0 (the system zone) is never listed, so passing it as eTZSelect leaves nothing
             ' selected. Every slot in this range must be loaded, or the DisplayName access raises.
-            For nTimeZone = enuNSTimeZone.enuIdSystemTimeZone + 1 To enuNSTimeZone.enuIdSouthAmericaEastBrasilia
+            For nTimeZone = enuNSTimeZone.enuTZSystem + 1 To enuNSTimeZone.enuTZESouthAmerica
                 oTimeZone = maoTimeZones(nTimeZone)
                 oListBox.Items.Add(New OSUtility.modAppUtils.ListItem(oTimeZone.Id, oTimeZone.DisplayName))
                 If oTimeZone.Id = eTZSelect Then
@@ -122,7 +122,7 @@ Friend Class CTimeZonesManager : Implements INSTimeZoneMgr
             oCombo.SelectedIndex = -1
             nIndex = 0
             ' Add one at a time.
-            For nTimeZone = enuNSTimeZone.enuIdSystemTimeZone + 1 To enuNSTimeZone.enuIdSouthAmericaEastBrasilia
+            For nTimeZone = enuNSTimeZone.enuTZSystem + 1 To enuNSTimeZone.enuTZESouthAmerica
                 oTimeZone = maoTimeZones(nTimeZone)
                 oCombo.Items.Add(New OSUtility.modAppUtils.ListItem(oTimeZone.Id, oTimeZone.DisplayName))
                 If oTimeZone.Id = eTZSelect Then
@@ -138,7 +138,7 @@ Friend Class CTimeZonesManager : Implements INSTimeZoneMgr
     ''' Passing Nothing makes InitializeInternal open its own connection from sTimeZoneDb and close
     ''' it afterwards. A connection passed in is left open.
     ''' </summary>
-    Public Sub InitializeADO(ByVal oTimeZoneDb As CADOConnection, ByVal sTimeZoneDb As String) Implements INSTimeZoneMgr.InitializeADO
+    Public Sub InitializeADO(ByVal oTimeZoneDb As CADOConnection, ByVal sTimeZoneDb As String)
         '
         ' Initialize with a database connection (this is fastest method).
         '
@@ -171,7 +171,7 @@ Friend Class CTimeZonesManager : Implements INSTimeZoneMgr
         ' nStep records how far loading got.
         Try
             ' Reset the "system time zone"
-            mnSystemTimeZone = enuNSTimeZone.enuIdNotSet
+            mnSystemTimeZone = enuNSTimeZone.enuTZInvalid
 
             ' Initialize the time zone array from the database.
             ' Open the SASS.mdb database holding all the time zones
@@ -192,8 +192,8 @@ Friend Class CTimeZonesManager : Implements INSTimeZoneMgr
             oTimeZone = New CTimeZone
             ' The system zone is loaded before any rows. LoadFromRegistry ignores the key when the
             ' id is 0.
-            oTimeZone.LoadFromRegistry(enuNSTimeZone.enuIdSystemTimeZone, "")
-            maoTimeZones(enuNSTimeZone.enuIdSystemTimeZone) = oTimeZone
+            oTimeZone.LoadFromRegistry(enuNSTimeZone.enuTZSystem, "")
+            maoTimeZones(enuNSTimeZone.enuTZSystem) = oTimeZone
 
             ' Get the registry key and the database column holding the registry id for this OS version
             nStep = 4
@@ -244,7 +244,7 @@ Friend Class CTimeZonesManager : Implements INSTimeZoneMgr
                 End If
 
                 ' Add the time zone only if it is a valid one.
-                If nTimeZoneId >= 0 And nTimeZoneId <= enuNSTimeZone.enuIdSouthAmericaEastBrasilia Then
+                If nTimeZoneId >= 0 And nTimeZoneId <= enuNSTimeZone.enuTZESouthAmerica Then
                     maoTimeZones(nTimeZoneId) = oTimeZone
                 End If
                 nStep = 11
@@ -254,7 +254,7 @@ Friend Class CTimeZonesManager : Implements INSTimeZoneMgr
             ' Every slot up to UBound must hold an object. The Id test does not guard against an
             ' empty slot.
             For nIndex = LBound(maoTimeZones) To UBound(maoTimeZones)
-                If maoTimeZones(nIndex).Id <> enuNSTimeZone.enuIdNotSet Then
+                If maoTimeZones(nIndex).Id <> enuNSTimeZone.enuTZInvalid Then
                     ' Standard names are compared case-insensitively with slot 0. The first match
                     ' wins, so zones that share a standard name resolve to the lowest id.
                     If StrComp(maoTimeZones(nIndex).StandardName, maoTimeZones(0).StandardName, CompareMethod.Text) = 0 Then
@@ -265,7 +265,7 @@ Friend Class CTimeZonesManager : Implements INSTimeZoneMgr
             Next
             ' Failing to identify the system zone is only logged. SystemTimeZone stays
             ' enuIdNotSet.
-            If mnSystemTimeZone = enuNSTimeZone.enuIdNotSet Then
+            If mnSystemTimeZone = enuNSTimeZone.enuTZInvalid Then
                 Log("CTimeZoneManager.InitilizeInternal: Failed to identify the system time zone")
             End If
         Catch Exception As Exception

@@ -181,8 +181,8 @@ Friend Class CTradePeriod
         ReDim Preserve madSessionClose(0 To CInt(mnNumSessions - 1))
 
         'In Exchange Time
-        madSessionOpen(mnNumSessions - 1) = goTZManager.ConvertDate(dOpen, enuNSTimeZone.TZ_UNDEFINED, moTimeZone.Id, False)
-        madSessionClose(mnNumSessions - 1) = goTZManager.ConvertDate(dClose, enuNSTimeZone.TZ_UNDEFINED, moTimeZone.Id, False)
+        madSessionOpen(mnNumSessions - 1) = goTZManager.ConvertDate(dOpen, enuNSTimeZone.enuTZInvalid, moTimeZone.Id, False)
+        madSessionClose(mnNumSessions - 1) = goTZManager.ConvertDate(dClose, enuNSTimeZone.enuTZInvalid, moTimeZone.Id, False)
 
     End Sub
 
@@ -233,8 +233,8 @@ Friend Class CTradePeriod
         ReDim Preserve madHolidayEnd(0 To mnNumHolidays - 1)
 
         'In Exchange Time
-        dStart = goTZManager.ConvertDate(dStart, enuNSTimeZone.TZ_UNDEFINED, moTimeZone.Id, False)
-        dEnd = goTZManager.ConvertDate(dEnd, enuNSTimeZone.TZ_UNDEFINED, moTimeZone.Id, False)
+        dStart = goTZManager.ConvertDate(dStart, enuNSTimeZone.enuTZInvalid, moTimeZone.Id, False)
+        dEnd = goTZManager.ConvertDate(dEnd, enuNSTimeZone.enuTZInvalid, moTimeZone.Id, False)
         madHolidayStart(mnNumHolidays - 1) = FixDate(dStart)
         madHolidayEnd(mnNumHolidays - 1) = FixDate(dEnd)
 
@@ -449,7 +449,7 @@ Friend Class CTradePeriod
         nComapareCount = nCompression
 
         Select Case nPeriodicity
-            Case enuPeriodicity.enuIntraday
+            Case enuPeriodicity.enuPeriodMinutes
                 If dDiffDateZero < madSessionOpen(0) Then
                     'Before the first session for the week
                     'Need to go to the previous weeks last session's lastBarDate
@@ -469,7 +469,7 @@ Friend Class CTradePeriod
                         dAnswer = GetLastBarDate(dDateZero, nSession, nPeriodicity, nCompression)
                     End If
                 End If
-            Case enuPeriodicity.enuDaily
+            Case enuPeriodicity.enuPeriodDaily
                 'Is it in the current week, before this sessions last bar
                 For nSession = mnNumDailySessions - 1 To 0 Step -1
                     ' Walks the daily sessions from the last one backwards and stops at the last
@@ -500,7 +500,7 @@ Friend Class CTradePeriod
                         End If
                     End If
                     While nComapareCount > 1
-                        dAnswer = MakeTradeDate(dAnswer.AddDays(-1), enuPeriodicity.enuDaily, 1, bIgnoreHolidays)
+                        dAnswer = MakeTradeDate(dAnswer.AddDays(-1), enuPeriodicity.enuPeriodDaily, 1, bIgnoreHolidays)
                         If bIgnoreHolidays = True Then
                             nComapareCount = nComapareCount - 1
                         Else
@@ -510,26 +510,26 @@ Friend Class CTradePeriod
                         End If
                     End While
                 End If
-            Case enuPeriodicity.enuWeekly
+            Case enuPeriodicity.enuPeriodWeekly
                 'Start of current week + mnNumSessions
                 If dDiffDateZero.CompareTo(madDailySessionOpen(0)) < 0 Then
                     dDateZero = dDateZero.AddDays(-7 * nCompression)
                 End If
                 dAnswer = madDailySessionOpen(0).AddTicks(dDateZero.Ticks)
-            Case enuPeriodicity.enuMonthly
+            Case enuPeriodicity.enuPeriodMonthly
 
                 ' Starts from the daily bar and walks back one daily bar at a time until the month
                 ' changes; dAnswer ends as the earliest value still in the month. Once the walk
                 ' reaches a day after the 3rd, it jumps to the 3rd at the same time of day. A bar
                 ' on the 18th therefore goes 17th, 3rd, 2nd, 1st instead of walking every day.
-                dTrialDate = MakeTradeDate(dDate, enuPeriodicity.enuDaily, 1, bIgnoreHolidays)
+                dTrialDate = MakeTradeDate(dDate, enuPeriodicity.enuPeriodDaily, 1, bIgnoreHolidays)
                 bMtd = False
 
                 Do
                     nMonth = dTrialDate.Month
                     Do
                         dAnswer = dTrialDate
-                        dTrialDate = MakeTradeDate(dTrialDate.Subtract(DATE_SECOND), enuPeriodicity.enuDaily, 1, bIgnoreHolidays)
+                        dTrialDate = MakeTradeDate(dTrialDate.Subtract(DATE_SECOND), enuPeriodicity.enuPeriodDaily, 1, bIgnoreHolidays)
                         If dTrialDate.Day > 3 Then
                             dTrialDate = DateSerial(Year(dTrialDate), Month(dTrialDate), 3).Add(dTrialDate.TimeOfDay)
                             bMtd = True
@@ -545,22 +545,22 @@ Friend Class CTradePeriod
                 ' again. If that lands in the previous month, the next daily bar is taken instead.
                 If bMtd Then
                     dTrialDate = dAnswer
-                    dAnswer = MakeTradeDate(dTrialDate, enuPeriodicity.enuDaily, 1, bIgnoreHolidays)
+                    dAnswer = MakeTradeDate(dTrialDate, enuPeriodicity.enuPeriodDaily, 1, bIgnoreHolidays)
                     If dAnswer.Month <> dTrialDate.Month Then
-                        dAnswer = MakeNextTradeDate(dTrialDate, enuPeriodicity.enuDaily, 1, bIgnoreHolidays)
+                        dAnswer = MakeNextTradeDate(dTrialDate, enuPeriodicity.enuPeriodDaily, 1, bIgnoreHolidays)
                     End If
                 End If
 
-            Case enuPeriodicity.enuQuarterly
+            Case enuPeriodicity.enuPeriodQuarterly
 
-                dTrialDate = MakeTradeDate(dDate, enuPeriodicity.enuDaily, 1, bIgnoreHolidays)
+                dTrialDate = MakeTradeDate(dDate, enuPeriodicity.enuPeriodDaily, 1, bIgnoreHolidays)
                 bMtd = False
 
                 Do
                     nQuarter = Quarter(dTrialDate)
                     Do
                         dAnswer = dTrialDate
-                        dTrialDate = MakeTradeDate(dTrialDate.Subtract(DATE_SECOND), enuPeriodicity.enuDaily, 1, bIgnoreHolidays)
+                        dTrialDate = MakeTradeDate(dTrialDate.Subtract(DATE_SECOND), enuPeriodicity.enuPeriodDaily, 1, bIgnoreHolidays)
                         If dTrialDate.Day > 3 Then
                             dTrialDate = DateSerial(Year(dTrialDate), Month(dTrialDate), 3).Add(dTrialDate.TimeOfDay)
                             bMtd = True
@@ -571,22 +571,22 @@ Friend Class CTradePeriod
 
                 If bMtd Then
                     dTrialDate = dAnswer
-                    dAnswer = MakeTradeDate(dTrialDate, enuPeriodicity.enuDaily, 1, bIgnoreHolidays)
+                    dAnswer = MakeTradeDate(dTrialDate, enuPeriodicity.enuPeriodDaily, 1, bIgnoreHolidays)
                     If Quarter(dAnswer) <> Quarter(dTrialDate) Then
-                        dAnswer = MakeNextTradeDate(dTrialDate, enuPeriodicity.enuDaily, 1, bIgnoreHolidays)
+                        dAnswer = MakeNextTradeDate(dTrialDate, enuPeriodicity.enuPeriodDaily, 1, bIgnoreHolidays)
                     End If
                 End If
 
-            Case enuPeriodicity.enuAnnual
+            Case enuPeriodicity.enuPeriodYearly
 
-                dTrialDate = MakeTradeDate(dDate, enuPeriodicity.enuDaily, 1, bIgnoreHolidays)
+                dTrialDate = MakeTradeDate(dDate, enuPeriodicity.enuPeriodDaily, 1, bIgnoreHolidays)
                 bMtd = False
 
                 Do
                     nYear = dTrialDate.Year
                     Do
                         dAnswer = dTrialDate
-                        dTrialDate = MakeTradeDate(dTrialDate.Subtract(DATE_SECOND), enuPeriodicity.enuDaily, 1, bIgnoreHolidays)
+                        dTrialDate = MakeTradeDate(dTrialDate.Subtract(DATE_SECOND), enuPeriodicity.enuPeriodDaily, 1, bIgnoreHolidays)
                         If dTrialDate.Day > 3 Then
                             dTrialDate = DateSerial(Year(dTrialDate), Month(dTrialDate), 3).Add(dTrialDate.TimeOfDay)
                             bMtd = True
@@ -603,9 +603,9 @@ Friend Class CTradePeriod
 
                 If bMtd Then
                     dTrialDate = dAnswer
-                    dAnswer = MakeTradeDate(dTrialDate, enuPeriodicity.enuDaily, 1, bIgnoreHolidays)
+                    dAnswer = MakeTradeDate(dTrialDate, enuPeriodicity.enuPeriodDaily, 1, bIgnoreHolidays)
                     If dAnswer.Year <> dTrialDate.Year Then
-                        dAnswer = MakeNextTradeDate(dTrialDate, enuPeriodicity.enuDaily, 1, bIgnoreHolidays)
+                        dAnswer = MakeNextTradeDate(dTrialDate, enuPeriodicity.enuPeriodDaily, 1, bIgnoreHolidays)
                     End If
                 End If
 
@@ -649,7 +649,7 @@ Friend Class CTradePeriod
         dFixed = dDate
 
         Select Case nPeriodicity
-            Case enuPeriodicity.enuIntraday
+            Case enuPeriodicity.enuPeriodMinutes
                 bIsDataMatchHour = False
                 'Has the session moved to the next week
                 If dDiffDateZero.Ticks - madSessionClose(mnNumSessions - 1).Ticks >= -DATE_EPSILON.Ticks Then
@@ -686,7 +686,7 @@ Friend Class CTradePeriod
                         dNextBarDate = dDateZero.AddTicks(madSessionOpen(nSession + 1).Ticks)
                     End If
                 End If
-            Case enuPeriodicity.enuDaily
+            Case enuPeriodicity.enuPeriodDaily
 
                 'Is it the last session in a week
                 'Has it moved to the next week
@@ -713,7 +713,7 @@ Friend Class CTradePeriod
                         End If
                     End If
                     While nComapareCount > 1
-                        dNextBarDate = MakeNextTradeDate(dNextBarDate, enuPeriodicity.enuDaily, 1, bIgnoreHolidays)
+                        dNextBarDate = MakeNextTradeDate(dNextBarDate, enuPeriodicity.enuPeriodDaily, 1, bIgnoreHolidays)
                         If bIgnoreHolidays = True Then
                             nComapareCount = nComapareCount - 1
                         Else
@@ -724,12 +724,12 @@ Friend Class CTradePeriod
                     End While
                 End If
 
-            Case enuPeriodicity.enuWeekly
+            Case enuPeriodicity.enuPeriodWeekly
                 ' Always moves nCompression whole weeks from the week start and lands on the first
                 ' daily session open.
                 dDateZero = dDateZero.AddDays(7 * nCompression)
                 dNextBarDate = madDailySessionOpen(0).AddTicks(dDateZero.Ticks)
-            Case enuPeriodicity.enuMonthly
+            Case enuPeriodicity.enuPeriodMonthly
                 Do
                     nMonth = Month(dFixed)
                     nYear = Year(dFixed)
@@ -743,13 +743,13 @@ Friend Class CTradePeriod
                     ' Midnight on the 1st is kept only when MakeTradeDate maps it to itself, that
                     ' is, when a daily bar opens exactly then. Otherwise the next daily bar is
                     ' used.
-                    If dFixed <> MakeTradeDate(dFixed, enuPeriodicity.enuDaily, 1, bIgnoreHolidays) Then
-                        dFixed = MakeNextTradeDate(dFixed, enuPeriodicity.enuDaily, 1, bIgnoreHolidays)
+                    If dFixed <> MakeTradeDate(dFixed, enuPeriodicity.enuPeriodDaily, 1, bIgnoreHolidays) Then
+                        dFixed = MakeNextTradeDate(dFixed, enuPeriodicity.enuPeriodDaily, 1, bIgnoreHolidays)
                     End If
                     nComapareCount = nComapareCount - 1
                 Loop While nComapareCount > 0
                 dNextBarDate = dFixed
-            Case enuPeriodicity.enuQuarterly
+            Case enuPeriodicity.enuPeriodQuarterly
 
                 Do
                     nMonth = Month(dFixed)
@@ -763,19 +763,19 @@ Friend Class CTradePeriod
                         nMonth = (nMonth - 1) \ 3 * 3 + 4
                     End If
                     dFixed = DateSerial(nYear, nMonth, 1)
-                    If dFixed <> MakeTradeDate(dFixed, enuPeriodicity.enuDaily, 1, bIgnoreHolidays) Then
-                        dFixed = MakeNextTradeDate(dFixed, enuPeriodicity.enuDaily, 1, bIgnoreHolidays)
+                    If dFixed <> MakeTradeDate(dFixed, enuPeriodicity.enuPeriodDaily, 1, bIgnoreHolidays) Then
+                        dFixed = MakeNextTradeDate(dFixed, enuPeriodicity.enuPeriodDaily, 1, bIgnoreHolidays)
                     End If
                     nComapareCount = nComapareCount - 1
                 Loop While nComapareCount > 0
                 dNextBarDate = dFixed
 
-            Case enuPeriodicity.enuAnnual
+            Case enuPeriodicity.enuPeriodYearly
                 ' January 1st nCompression years after dDate's year, moved to the next daily bar
                 ' when no bar opens exactly then.
                 dNextBarDate = DateSerial(Year(dDate) + nComapareCount, 1, 1)
-                If dNextBarDate <> MakeTradeDate(dNextBarDate, enuPeriodicity.enuDaily, 1, bIgnoreHolidays) Then
-                    dNextBarDate = MakeNextTradeDate(dNextBarDate, enuPeriodicity.enuDaily, 1, bIgnoreHolidays)
+                If dNextBarDate <> MakeTradeDate(dNextBarDate, enuPeriodicity.enuPeriodDaily, 1, bIgnoreHolidays) Then
+                    dNextBarDate = MakeNextTradeDate(dNextBarDate, enuPeriodicity.enuPeriodDaily, 1, bIgnoreHolidays)
                 End If
             Case Else
                 Err.Raise(vbObjectError + 1000, "CTradePeriod.MakeNextTradeDate", "Invalid PC: " & nPeriodicity & "/" & nCompression)
@@ -812,17 +812,17 @@ Friend Class CTradePeriod
 
         ' Monthly, quarterly and yearly counts are calendar differences from DateDiff and ignore
         ' compression and holidays; Jan 31 to Feb 1 gives 1.
-        If nPeriodicity = enuPeriodicity.enuMonthly Then
+        If nPeriodicity = enuPeriodicity.enuPeriodMonthly Then
             NumTradeBarsBetween = DateDiff(DateInterval.Month, dDate1, dDate2)
             Exit Function
         End If
 
-        If nPeriodicity = enuPeriodicity.enuQuarterly Then
+        If nPeriodicity = enuPeriodicity.enuPeriodQuarterly Then
             NumTradeBarsBetween = DateDiff(DateInterval.Quarter, dDate1, dDate2)
             Exit Function
         End If
 
-        If nPeriodicity = enuPeriodicity.enuAnnual Then
+        If nPeriodicity = enuPeriodicity.enuPeriodYearly Then
             NumTradeBarsBetween = DateDiff(DateInterval.Year, dDate1, dDate2)
             Exit Function
         End If
@@ -832,9 +832,9 @@ Friend Class CTradePeriod
 
         'Lets round up dDate1 and dDate2
         dDate1Fixed = dDate1Zero.AddDays(7)
-        If nPeriodicity = enuPeriodicity.enuDaily Then
+        If nPeriodicity = enuPeriodicity.enuPeriodDaily Then
             nNumEndPeriods = mnNumSessions
-        ElseIf nPeriodicity = enuPeriodicity.enuWeekly Then
+        ElseIf nPeriodicity = enuPeriodicity.enuPeriodWeekly Then
             nNumEndPeriods = 1
         Else
             ' Counts the bars in one week by stepping back bar by bar from the next week start to
@@ -895,7 +895,7 @@ Friend Class CTradePeriod
             Loop
             nBarsInWholeWeeks = nBarsAtStart + nBarsAtEnd + (nNumEndPeriods * nNumWholeWeeks)
             'special case for daily which includes the bar the dDate2 lands in
-            If nPeriodicity = enuPeriodicity.enuDaily Then nBarsInWholeWeeks = nBarsInWholeWeeks + 1
+            If nPeriodicity = enuPeriodicity.enuPeriodDaily Then nBarsInWholeWeeks = nBarsInWholeWeeks + 1
             NumTradeBarsBetween = nBarsInWholeWeeks
 
         End If
@@ -956,7 +956,7 @@ Friend Class CTradePeriod
         'Get the date associated with the last bar in this session
         Select Case nPeriodicity
 
-            Case enuPeriodicity.enuIntraday
+            Case enuPeriodicity.enuPeriodMinutes
                 dTmpOpen = madSessionOpen(nSession)
                 dTmpClose = madSessionClose(nSession)
                 ' The Double quotient is rounded when it is stored in the Integer. The loop then
@@ -994,7 +994,7 @@ Friend Class CTradePeriod
         'Get the date associated with the last bar in this session
         Select Case nPeriodicity
 
-            Case enuPeriodicity.enuIntraday
+            Case enuPeriodicity.enuPeriodMinutes
                 dTmpOpen = madSessionOpen(nSession)
                 ' Start of the bar containing dDiffDateZero. With open 09:30, time 10:47 and
                 ' compression 15: 77 / 15 rounds to 5, so the start is 09:30 + 4 * 15 = 10:30. The

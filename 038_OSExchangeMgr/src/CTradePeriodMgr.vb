@@ -26,6 +26,12 @@ Partial Public Class CTradePeriodMgr
     ''' </summary>
     Private mbInitialized As Boolean
 
+    Private msDefCountry As String = String.Empty
+    Private msDefExchange As String = String.Empty
+    Private msSymbolsDBCountry As String = String.Empty
+    Private msExchageFile As String = String.Empty
+    Private mbExchangeTimeZone As Boolean
+
 #Region "Public Properties and Methods"
     Public Property FixedMarketDate() As Boolean Implements ITradePeriodMgr.FixedMarketDate
         Get
@@ -187,7 +193,7 @@ Partial Public Class CTradePeriodMgr
                 If CPeriod.IsCalculated(nPeriodicity) Then
                     oPeriod = CProfile.GetPeriod(nPeriodicity, nCompression)
                     If oPeriod Is Nothing Then
-                        nBasePer = enuPeriodicity.MINUTE
+                        nBasePer = enuPeriodicity.enuPeriodMinutes
                         nBaseComp = 1
                     Else
                         nBasePer = oPeriod.BasePeriodicity
@@ -380,7 +386,7 @@ Partial Public Class CTradePeriodMgr
     Public Function GetReference(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByVal nTimeZone As enuNSTimeZone, ByVal oNotify As ITradePeriodNotify) As INSTradePeriodPC Implements ITradePeriodMgr.GetReference
         Dim sNativeInfo As String = String.Empty
         Try
-            Return Me.GetReferenceEx(sSymbol, sCountry, sExchange, nPeriodicity, nCompression, enuPeriodicity.None, 0, nTimeZone, 0, enuPeriodicity.None, False, oNotify)
+            Return Me.GetReferenceEx(sSymbol, sCountry, sExchange, nPeriodicity, nCompression, enuPeriodicity.enuPeriodInvalid, 0, nTimeZone, 0, enuPeriodicity.enuPeriodInvalid, False, oNotify)
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
@@ -503,7 +509,7 @@ Partial Public Class CTradePeriodMgr
 
             ' These helpers share the reference-free calendars from GetTradePeriodPC with base
             ' periodicity None, and never release them.
-            oTradePeriodPC = GetTradePeriodPC(sCountry, sExchange, nPeriodicity, nCompression, enuPeriodicity.None, 1)
+            oTradePeriodPC = GetTradePeriodPC(sCountry, sExchange, nPeriodicity, nCompression, enuPeriodicity.enuPeriodInvalid, 1)
             If oTradePeriodPC Is Nothing Then
                 MakeTradeDate = Date.FromOADate(0)
             End If
@@ -519,7 +525,7 @@ Partial Public Class CTradePeriodMgr
         Try
             Dim oTradePeriodPC As INSTradePeriodPC
 
-            oTradePeriodPC = GetTradePeriodPC(sCountry, sExchange, nPeriodicity, nCompression, enuPeriodicity.None, 1)
+            oTradePeriodPC = GetTradePeriodPC(sCountry, sExchange, nPeriodicity, nCompression, enuPeriodicity.enuPeriodInvalid, 1)
             If oTradePeriodPC Is Nothing Then
                 ConvertTBOToDate = Date.FromOADate(0)
             End If
@@ -535,7 +541,7 @@ Partial Public Class CTradePeriodMgr
         Try
             Dim oTradePeriodPC As INSTradePeriodPC
 
-            oTradePeriodPC = GetTradePeriodPC(sCountry, sExchange, nPeriodicity, nCompression, enuPeriodicity.None, 1)
+            oTradePeriodPC = GetTradePeriodPC(sCountry, sExchange, nPeriodicity, nCompression, enuPeriodicity.enuPeriodInvalid, 1)
             If oTradePeriodPC Is Nothing Then
                 ConvertDateToTBO = -1
             End If
@@ -551,7 +557,7 @@ Partial Public Class CTradePeriodMgr
         Try
             Dim oTradePeriodPC As INSTradePeriodPC
 
-            oTradePeriodPC = GetTradePeriodPC(sCountry, sExchange, nPeriodicity, nCompression, enuPeriodicity.None, 1)
+            oTradePeriodPC = GetTradePeriodPC(sCountry, sExchange, nPeriodicity, nCompression, enuPeriodicity.enuPeriodInvalid, 1)
             If oTradePeriodPC Is Nothing Then
                 DateBarsAfter = Date.FromOADate(0)
             End If
@@ -567,7 +573,7 @@ Partial Public Class CTradePeriodMgr
         Try
             Dim oTradePeriodPC As INSTradePeriodPC
 
-            oTradePeriodPC = GetTradePeriodPC(sCountry, sExchange, nPeriodicity, nCompression, enuPeriodicity.None, 1)
+            oTradePeriodPC = GetTradePeriodPC(sCountry, sExchange, nPeriodicity, nCompression, enuPeriodicity.enuPeriodInvalid, 1)
             If oTradePeriodPC Is Nothing Then
                 NumTradeBarsBetween = -1
             End If
@@ -583,7 +589,7 @@ Partial Public Class CTradePeriodMgr
         Try
             Dim oTradePeriodPC As INSTradePeriodPC
 
-            oTradePeriodPC = GetTradePeriodPC(sCountry, sExchange, nPeriodicity, nCompression, enuPeriodicity.None, 1)
+            oTradePeriodPC = GetTradePeriodPC(sCountry, sExchange, nPeriodicity, nCompression, enuPeriodicity.enuPeriodInvalid, 1)
             If oTradePeriodPC Is Nothing Then
                 IsValidDate = False
             End If
@@ -618,57 +624,57 @@ Partial Public Class CTradePeriodMgr
             ' Only whole-hour offsets from -12 to 13 are mapped, and any other value returns -1.
             Select Case nDiffGmt
                 Case -12
-                    Return enuNSTimeZone.DateLineGmtMinus12
+                    Return enuNSTimeZone.enuTZDateline
                 Case -11
-                    Return enuNSTimeZone.HawaiimSam
+                    Return enuNSTimeZone.enuTZSamoa
                 Case -10
-                    Return enuNSTimeZone.HawaiimNam
+                    Return enuNSTimeZone.enuTZHawaiian
                 Case -9
-                    Return enuNSTimeZone.AlaskaAnch
+                    Return enuNSTimeZone.enuTZAlaskan
                 Case -8
-                    Return enuNSTimeZone.AlaskaNAR
+                    Return enuNSTimeZone.enuTZPacific
                 Case -7
-                    Return enuNSTimeZone.UsCanadaNam
+                    Return enuNSTimeZone.enuTZMountain
                 Case -6
-                    Return enuNSTimeZone.UsCanadaCam
+                    Return enuNSTimeZone.enuTZCentral
                 Case -5
-                    Return enuNSTimeZone.Est
+                    Return enuNSTimeZone.enuTZEastern
                 Case -4
-                    Return enuNSTimeZone.UsCanadaAtam
+                    Return enuNSTimeZone.enuTZAtlantic
                 Case -3
-                    Return enuNSTimeZone.TorontoArgenWam
+                    Return enuNSTimeZone.enuTZSAEastern
                 Case -2
-                    Return enuNSTimeZone.SaoPauloGmtMinus2
+                    Return enuNSTimeZone.enuTZMidAtlantic
                 Case -1
-                    Return enuNSTimeZone.AzoresGmtMinus1
+                    Return enuNSTimeZone.enuTZAzores
                 Case 0
-                    Return enuNSTimeZone.Cet
+                    Return enuNSTimeZone.enuTZGMT
                 Case 1
-                    Return enuNSTimeZone.Fwt
+                    Return enuNSTimeZone.enuTZWEurope
                 Case 2
-                    Return enuNSTimeZone.Eest
+                    Return enuNSTimeZone.enuTZEEurope
                 Case 3
-                    Return enuNSTimeZone.SaudiArabiaGmtPlus7
+                    Return enuNSTimeZone.enuTZArab
                 Case 4
-                    Return enuNSTimeZone.DubaiGmtPlus4
+                    Return enuNSTimeZone.enuTZArabian
                 Case 5
-                    Return enuNSTimeZone.SriLankaGmtPlus6
+                    Return enuNSTimeZone.enuTZWestAsia
                 Case 6
-                    Return enuNSTimeZone.AlmatyGmtPlus8
+                    Return enuNSTimeZone.enuTZCentralAsia
                 Case 7
-                    Return enuNSTimeZone.BeijingGmtPlus9
+                    Return enuNSTimeZone.enuTZSEAsia
                 Case 8
-                    Return enuNSTimeZone.AustraliaWstGmtPlus10
+                    Return enuNSTimeZone.enuTZWAustralia
                 Case 9
-                    Return enuNSTimeZone.FijiIslandsGmtPlus12
+                    Return enuNSTimeZone.enuTZTokyo
                 Case 10
-                    Return enuNSTimeZone.SolomonIslandsGmtPlus12
+                    Return enuNSTimeZone.enuTZAUSEastern
                 Case 11
-                    Return enuNSTimeZone.NewZealandNZST
+                    Return enuNSTimeZone.enuTZCentralPacific
                 Case 12
-                    Return enuNSTimeZone.TongaGmtPlus13
+                    Return enuNSTimeZone.enuTZNewZealand
                 Case 13
-                    Return enuNSTimeZone.ChathamIslandsGmtPlus12
+                    Return enuNSTimeZone.enuTZTonga
                 Case Else
                     Return -1
             End Select
@@ -711,7 +717,7 @@ Partial Public Class CTradePeriodMgr
         ' Calculated periodicities are cached under their base PC, which must be a time-based
         ' periodicity and not None.
         If CPeriod.IsCalculated(nPeriodicity) Then
-            If nBasePeriodicity = enuPeriodicity.None OrElse CPeriod.IsNonTimeBased(nBasePeriodicity) Then
+            If nBasePeriodicity = enuPeriodicity.enuPeriodInvalid OrElse CPeriod.IsNonTimeBased(nBasePeriodicity) Then
                 Throw New ApplicationException("Invalid base PC: " & nBasePeriodicity.ToString)
             End If
 
@@ -721,7 +727,7 @@ Partial Public Class CTradePeriodMgr
 
         ' These keys use no symbol, time zone 0, offset 0 and holidays included. The calendars
         ' they create are never given references, so they stay cached until Terminate.
-        sKeyPC = KeyPC(Nothing, sCountry, sExchange, nPeriodicity, nCompression, nBasePeriodicity, nBaseCompression, Nothing, 0, enuPeriodicity.None, False)
+        sKeyPC = KeyPC(Nothing, sCountry, sExchange, nPeriodicity, nCompression, nBasePeriodicity, nBaseCompression, Nothing, 0, enuPeriodicity.enuPeriodInvalid, False)
 
         If mcolTradePeriodsPC.ContainsKey(sKeyPC) Then
             Return mcolTradePeriodsPC(sKeyPC)
@@ -857,7 +863,7 @@ Partial Public Class CTradePeriodMgr
         ' a null tick size to 0, and a missing time zone to Est.
         nPriceModifierCol = rs.GetOrdinal("PriceModifier")
         dPriceModifier = modDBUtils.DoubleScreenForNull(rs, nPriceModifierCol, 1.0R)
-        nTZ = CType(modDBUtils.Int16ScreenForNull(rs, nTZCol, enuNSTimeZone.Est), enuNSTimeZone)
+        nTZ = CType(modDBUtils.Int16ScreenForNull(rs, nTZCol, CShort(enuNSTimeZone.enuTZEastern)), enuNSTimeZone)
         nDailyBarsInWeekend = CType(modDBUtils.Int16ScreenForNull(rs, nDBWeekendCol, 0), enuDailyBarsInWeekend)
         nSessions = modDBUtils.Int16ScreenForNull(rs, nSessionsCol, 0)
 
@@ -944,7 +950,7 @@ Partial Public Class CTradePeriodMgr
                     dTickSize = modDBUtils.DoubleScreenForNull(rs, nTickSizeCol, 0)
                     nPriceModifierCol = rs.GetOrdinal("PriceModifier")
                     dPriceModifier = modDBUtils.DoubleScreenForNull(rs, nPriceModifierCol, 1.0R)
-                    nTZ = CType(modDBUtils.Int16ScreenForNull(rs, nTZCol, enuNSTimeZone.Est), enuNSTimeZone)
+                    nTZ = CType(modDBUtils.Int16ScreenForNull(rs, nTZCol, CShort(enuNSTimeZone.enuTZEastern)), enuNSTimeZone)
                     nDailyBarsInWeekend = CType(modDBUtils.Int16ScreenForNull(rs, nDBWeekendCol, 0), enuDailyBarsInWeekend)
                     nSessions = modDBUtils.Int16ScreenForNull(rs, nSessionsCol, 0)
 
@@ -1214,7 +1220,7 @@ Partial Public Class CTradePeriodMgr
             FixErrors()
 
             nStep = 5
-            goSystemTimeZone = CType(goTZManager.TimeZone(enuNSTimeZone.SystemTimeZone), CTimeZone)
+            goSystemTimeZone = CType(goTZManager.TimeZone(enuNSTimeZone.enuTZSystem), CTimeZone)
 
             nStep = 6
 
@@ -1292,7 +1298,7 @@ Partial Public Class CTradePeriodMgr
         ' A missing TimeZoneId is derived from the legacy "Time Zone" hour offset, and a null
         ' offset counts as -5. The update is keyed by offset, so one statement covers every row
         ' sharing it.
-        sSQL = "SELECT * FROM [ExchangeInfo] WHERE TimeZoneId IS NULL OR [TimeZoneId]=" & CInt(enuNSTimeZone.None)
+        sSQL = "SELECT * FROM [ExchangeInfo] WHERE TimeZoneId IS NULL OR [TimeZoneId]=" & CInt(enuNSTimeZone.enuTZInvalid)
         rs = gdbExchanges.GetDataReader(sSQL)
         Try
             nTimeZoneCol = rs.GetOrdinal("Time Zone")
@@ -1705,14 +1711,14 @@ Partial Public Class CTradePeriodMgr
                         ' wall-clock time is then read as exchange-local and converted back to
                         ' UTC, so the holiday keeps its Eastern clock times in the exchange's
                         ' zone.
-                        dtStartUS = goTZManager.ConvertDateFromUTC(dtStart, enuNSTimeZone.Est, False)
-                        dtStartEx = goTZManager.ConvertDate(dtStartUS, enuNSTimeZone.Est, CType(drEx.Item("TimeZoneId"), enuNSTimeZone), False)
+                        dtStartUS = goTZManager.ConvertDateFromUTC(dtStart, enuNSTimeZone.enuTZEastern, False)
+                        dtStartEx = goTZManager.ConvertDate(dtStartUS, enuNSTimeZone.enuTZEastern, CType(drEx.Item("TimeZoneId"), enuNSTimeZone), False)
                         dtStart = goTZManager.ConvertDateToUTC(dtStartUS, CType(drEx.Item("TimeZoneId"), enuNSTimeZone), False)
 
                         'End time
                         dtEnd = CType(drNasdaq.Item("End Time"), Date)
-                        dtEndUS = goTZManager.ConvertDateFromUTC(dtEnd, enuNSTimeZone.Est, False)
-                        dtEndEx = goTZManager.ConvertDate(dtEndUS, enuNSTimeZone.Est, CType(drEx.Item("TimeZoneId"), enuNSTimeZone), False)
+                        dtEndUS = goTZManager.ConvertDateFromUTC(dtEnd, enuNSTimeZone.enuTZEastern, False)
+                        dtEndEx = goTZManager.ConvertDate(dtEndUS, enuNSTimeZone.enuTZEastern, CType(drEx.Item("TimeZoneId"), enuNSTimeZone), False)
                         dtEnd = goTZManager.ConvertDateToUTC(dtEndUS, CType(drEx.Item("TimeZoneId"), enuNSTimeZone), False)
 
                         ' Dates are written in US format for the SQL literal. -1 is Access's True.

@@ -175,9 +175,9 @@ Partial Friend Class CTradePeriodPC
         ' that date plus padding. Example: 12,000 days for weekly with compression 2 gives 12000 /
         ' 7 / 2, about 857, plus 50 = 907 slots.
         Select Case nPeriodicity
-            Case enuPeriodicity.ptINTRADAY
+            Case enuPeriodicity.enuPeriodMinutes
                 mlCount = 350
-            Case enuPeriodicity.ptDAILY
+            Case enuPeriodicity.enuPeriodDaily
                 If nCompression <> 1 Then
                     ' Compression reads mnCompression, so mnCompression must be assigned above
                     ' before this runs.
@@ -185,7 +185,7 @@ Partial Friend Class CTradePeriodPC
                 Else
                     mlCount = 510
                 End If
-            Case enuPeriodicity.ptWEEKLY
+            Case enuPeriodicity.enuPeriodWeekly
                 If nCompression <> 1 Then
                     'TT drops to 12000 TBOs when it does some operations resulting in
                     '  several GOLD tgroups to error.  This should have fixed it.
@@ -193,19 +193,19 @@ Partial Friend Class CTradePeriodPC
                 Else
                     mlCount = 110
                 End If
-            Case enuPeriodicity.ptMONTHLY
+            Case enuPeriodicity.enuPeriodMonthly
                 If nCompression <> 1 Then
                     mlCount = CInt(MyNow.Subtract(#10/23/1989#).TotalDays / 31 / Compression) + 25
                 Else
                     mlCount = 32
                 End If
-            Case enuPeriodicity.ptQUARTERLY
+            Case enuPeriodicity.enuPeriodQuarterly
                 If nCompression <> 1 Then
                     mlCount = CInt(MyNow.Subtract(#10/23/1989#).TotalDays / 93 / Compression) + 25
                 Else
                     mlCount = 8
                 End If
-            Case enuPeriodicity.ptYEARLY
+            Case enuPeriodicity.enuPeriodYearly
                 If nCompression <> 1 Then
                     mlCount = CInt(MyNow.Subtract(#10/23/1989#).TotalDays / 360 / Compression) + 10
                 Else
@@ -220,7 +220,7 @@ Partial Friend Class CTradePeriodPC
         ReDim madDate(mlCount - 1)
         Call UpdateDateBounds()
 
-        Call NotifyClients(OSUtility.ITradePeriodNotify.enuTradePeriodChangedType.tstTradePeriodInitialized)
+        Call NotifyClients(OSUtility.ITradePeriodNotify.enuTradePeriodChangedType.enuTradePeriod_ObjectChanged)
 
     End Sub
 
@@ -231,7 +231,7 @@ Partial Friend Class CTradePeriodPC
 
     Friend Overrides Sub Terminate()
         ' Clients are told before the data is cleared, so they can still query it.
-        Call NotifyClients(OSUtility.ITradePeriodNotify.enuTradePeriodChangedType.tstTradePeriodTerminating)
+        Call NotifyClients(OSUtility.ITradePeriodNotify.enuTradePeriodChangedType.enuTradePeriod_ObjectUsage)
 
         mlCount = 0
         ReDim madDate(0)
@@ -407,7 +407,7 @@ Partial Friend Class CTradePeriodPC
         'to a market hours start or end, so we should just return the date.
         'The daily date is adjusted for the start of the financial day elsewhere.
         If dDate.Ticks - dValidDate.Ticks < DATE_SECOND.Ticks Or _
-            (mnPeriodicity <> enuPeriodicity.ptINTRADAY And mnPeriodicity <> enuPeriodicity.ptDAILY) Then
+            (mnPeriodicity <> enuPeriodicity.enuPeriodMinutes And mnPeriodicity <> enuPeriodicity.enuPeriodDaily) Then
             ' Accepted as is when dDate lies within a second after its bar start, or for weekly
             ' and longer bars. dValidDate is then the bar start.
             Return True
@@ -425,7 +425,7 @@ Partial Friend Class CTradePeriodPC
             dSearchDate = dValidDate
         Else
             Select Case mnPeriodicity
-                Case enuPeriodicity.ptINTRADAY
+                Case enuPeriodicity.enuPeriodMinutes
                     If InSessionInternal(dDate) = False Then lTBO = -1 : dValidDate = Nothing : Return False
                     'Normalize date so that it matches up with a bar date
                     dSessionDate = dDate.Date.Add(dValidDate.TimeOfDay)
@@ -437,7 +437,7 @@ Partial Friend Class CTradePeriodPC
                     ' boundary, one bar less is taken.
                     If lMinutes Mod mnCompression <> 0 AndAlso dSessionDate > dValidDate Then lNumBars = lNumBars - 1
                     dSearchDate = DateAdd(DateInterval.Minute, lNumBars * mnCompression, dSessionDate)
-                Case enuPeriodicity.ptDAILY
+                Case enuPeriodicity.enuPeriodDaily
                     dDate = moTradePeriod.UnfixDateDST(dDate)
                     Call GetDateZero(dDate, dTempDate)
                     If moTradePeriod.GetTradeSessionNumber(dTempDate, mnPeriodicity, bInSession) < 0 Or bInSession = False Then
@@ -455,7 +455,7 @@ Partial Friend Class CTradePeriodPC
 
         ' Intraday and uncompressed bars need an exact match. Compressed daily bars accept the bar
         ' that contains the search date.
-        If mnPeriodicity = enuPeriodicity.ptINTRADAY OrElse mnCompression = 1 Then
+        If mnPeriodicity = enuPeriodicity.enuPeriodMinutes OrElse mnCompression = 1 Then
             lTempTBO = BinarySearchDate(madDate, mlCount, dSearchDate, True)
         Else
             lTempTBO = BinarySearchDate(madDate, mlCount, dSearchDate, False)
@@ -484,10 +484,10 @@ Partial Friend Class CTradePeriodPC
         GetDateZero(dDate, dDateTemp)
 
         'Recoded to do opening/closing date adjustments on 8/15/97.
-        moTradePeriod.GetTradeSessionNumber(dDateTemp, enuPeriodicity.ptDAILY, bInSession)
+        moTradePeriod.GetTradeSessionNumber(dDateTemp, enuPeriodicity.enuPeriodDaily, bInSession)
         ' Daily periodicity uses the cached bars. Others ask CTradePeriod for the daily bar
         ' directly and then step past holidays.
-        If mnPeriodicity = enuPeriodicity.ptDAILY Then
+        If mnPeriodicity = enuPeriodicity.enuPeriodDaily Then
             If bInSession Then
                 dAdjustDate = INSTradePeriodPC_MakeTradeDate(dDate)
             Else
@@ -495,13 +495,13 @@ Partial Friend Class CTradePeriodPC
             End If
         Else
             If bInSession Then
-                dAdjustDate = moTradePeriod.MakeTradeDate(dDate, enuPeriodicity.ptDAILY, 1, mbIgnoreHolidays)
+                dAdjustDate = moTradePeriod.MakeTradeDate(dDate, enuPeriodicity.enuPeriodDaily, 1, mbIgnoreHolidays)
             Else
-                dAdjustDate = moTradePeriod.MakeNextTradeDate(dDate, enuPeriodicity.ptDAILY, 1, mbIgnoreHolidays)
+                dAdjustDate = moTradePeriod.MakeNextTradeDate(dDate, enuPeriodicity.enuPeriodDaily, 1, mbIgnoreHolidays)
             End If
             If mbIgnoreHolidays = False Then
                 Do While moTradePeriod.IsHoliday(dAdjustDate)
-                    dAdjustDate = moTradePeriod.MakeNextTradeDate(dAdjustDate, enuPeriodicity.ptDAILY, 1, mbIgnoreHolidays)
+                    dAdjustDate = moTradePeriod.MakeNextTradeDate(dAdjustDate, enuPeriodicity.enuPeriodDaily, 1, mbIgnoreHolidays)
                 Loop
             End If
         End If
@@ -549,15 +549,15 @@ Partial Friend Class CTradePeriodPC
 
     End Function
 
-    Public Function IsHoliday(ByVal dDate As Date) As Boolean
+    Public Function IsHoliday(ByVal dDate As Date) As Boolean Implements INSTradePeriodPC.IsHoliday
         Return moTradePeriod.IsHoliday(dDate)
     End Function
 
-    Public Function GetHolidays(ByRef adHolidayStart() As Date, ByRef adHolidayEnd() As Date) As Integer
+    Public Function GetHolidays(ByRef adHolidayStart() As Date, ByRef adHolidayEnd() As Date) As Integer Implements INSTradePeriodPC.GetHolidays
         Return moTradePeriod.GetHolidays(adHolidayStart, adHolidayEnd)
     End Function
 
-    Public Function AdjustDateDST(ByVal dDate As Date, ByVal bReverse As Boolean) As Date
+    Public Function AdjustDateDST(ByVal dDate As Date, ByVal bReverse As Boolean) As Date Implements INSTradePeriodPC.AdjustDateDST
         If bReverse Then
             Return moTradePeriod.UnfixDateDST(dDate)
         Else
@@ -718,9 +718,9 @@ Partial Friend Class CTradePeriodPC
                 '  daily or higher.  Normal daily data goes through the else
                 '  with no need to call IsHoliday.  (dTempDate already had
                 '  the holidays removed by MakeTradeDate.)
-                If ((mnPeriodicity <> enuPeriodicity.ptDAILY) Or _
-                    ((mnPeriodicity = enuPeriodicity.ptDAILY) And (mnCompression > 1))) And _
-                     (mnPeriodicity <> enuPeriodicity.ptINTRADAY) Then
+                If ((mnPeriodicity <> enuPeriodicity.enuPeriodDaily) Or _
+                    ((mnPeriodicity = enuPeriodicity.enuPeriodDaily) And (mnCompression > 1))) And _
+                     (mnPeriodicity <> enuPeriodicity.enuPeriodMinutes) Then
                     ' For weekly and longer, or compressed daily bars, a holiday at the bar start
                     ' moves the stored date forward by whole trading days. The bar is kept, dated
                     ' at its first non-holiday day.
@@ -728,7 +728,7 @@ Partial Friend Class CTradePeriodPC
                     Me.AddDateOffset(dScratchDate)
                     If mbIgnoreHolidays = False Then
                         Do While moTradePeriod.IsHoliday(dScratchDate)
-                            dScratchDate = moTradePeriod.MakeNextTradeDate(dScratchDate, enuPeriodicity.ptDAILY, 1, mbIgnoreHolidays)
+                            dScratchDate = moTradePeriod.MakeNextTradeDate(dScratchDate, enuPeriodicity.enuPeriodDaily, 1, mbIgnoreHolidays)
                         Loop
                     End If
                     dScratchDate = moTradePeriod.FixDateDST(dScratchDate)
@@ -790,14 +790,14 @@ Partial Friend Class CTradePeriodPC
                 '  daily or higher.  Normal daily data goes through the else
                 '  with no need to call IsHoliday.  (dTempDate already had
                 '  the holidays removed by MakeTradeDate.)
-                If ((mnPeriodicity <> enuPeriodicity.ptDAILY) Or _
-                    ((mnPeriodicity = enuPeriodicity.ptDAILY) And (mnCompression > 1))) And _
-                     (mnPeriodicity <> enuPeriodicity.ptINTRADAY) Then
+                If ((mnPeriodicity <> enuPeriodicity.enuPeriodDaily) Or _
+                    ((mnPeriodicity = enuPeriodicity.enuPeriodDaily) And (mnCompression > 1))) And _
+                     (mnPeriodicity <> enuPeriodicity.enuPeriodMinutes) Then
                     dScratchDate = dDate
                     Me.AddDateOffset(dScratchDate)
                     If mbIgnoreHolidays = False Then
                         Do While moTradePeriod.IsHoliday(dScratchDate)
-                            dScratchDate = moTradePeriod.MakeNextTradeDate(dScratchDate, enuPeriodicity.ptDAILY, 1, mbIgnoreHolidays)
+                            dScratchDate = moTradePeriod.MakeNextTradeDate(dScratchDate, enuPeriodicity.enuPeriodDaily, 1, mbIgnoreHolidays)
                         Loop
                     End If
                     dScratchDate = moTradePeriod.FixDateDST(dScratchDate)
@@ -830,7 +830,7 @@ Partial Friend Class CTradePeriodPC
                 End If
                 ' Periodicities up to ptDAILY in enum order stop at mdMaxDate here. Longer bars
                 ' run until lEndIndex or until no next trade date is returned.
-                If mnPeriodicity <= enuPeriodicity.ptDAILY And dScratchDate > mdMaxDate Then
+                If mnPeriodicity <= enuPeriodicity.enuPeriodDaily And dScratchDate > mdMaxDate Then
                     Exit Do
                 End If
             Loop
@@ -913,7 +913,7 @@ Partial Friend Class CTradePeriodPC
             ' Compressed daily and longer periodicities instead fill forward from the fixed anchor
             ' date, starting at slot 0. This way compressed bars are always grouped starting from
             ' that date.
-            If mnPeriodicity >= enuPeriodicity.ptDAILY And mnCompression <> 1 Then
+            If mnPeriodicity >= enuPeriodicity.enuPeriodDaily And mnCompression <> 1 Then
                 If Me.CalculateTBO(#10/23/1989#, 0, mlCount - 1, False) < 0 Then
                     Return False
                 End If
@@ -996,7 +996,7 @@ Partial Friend Class CTradePeriodPC
         Dim lGrowSize As Integer
 
         Select Case mnPeriodicity
-            Case enuPeriodicity.ptINTRADAY
+            Case enuPeriodicity.enuPeriodMinutes
                 'Changed to 500 bars, because these have a large amount
                 '  of data usually, closer to 500k each.  This way, we will only
                 '  load 500 day of data for toolbar clicks, velocity, etc.
@@ -1007,15 +1007,15 @@ Partial Friend Class CTradePeriodPC
                 '  as savings, we catch up about a month after when we past the 500
                 '  day mark in the early processing, due to the smaller fill size.
                 lGrowSize = 500
-            Case enuPeriodicity.ptDAILY
+            Case enuPeriodicity.enuPeriodDaily
                 lGrowSize = CInt(IIf(bForward, 100, 500))
-            Case enuPeriodicity.ptWEEKLY
+            Case enuPeriodicity.enuPeriodWeekly
                 lGrowSize = CInt(IIf(bForward, 50, 200))
-            Case enuPeriodicity.ptMONTHLY
+            Case enuPeriodicity.enuPeriodMonthly
                 lGrowSize = CInt(IIf(bForward, 30, 100))
-            Case enuPeriodicity.ptQUARTERLY
+            Case enuPeriodicity.enuPeriodQuarterly
                 lGrowSize = CInt(IIf(bForward, 10, 50))
-            Case enuPeriodicity.ptYEARLY
+            Case enuPeriodicity.enuPeriodYearly
                 lGrowSize = CInt(IIf(bForward, 10, 30))
             Case Else
                 lGrowSize = 500
@@ -1031,19 +1031,19 @@ Partial Friend Class CTradePeriodPC
     Private Sub UpdateDateBounds()
 
         Select Case mnPeriodicity
-            Case enuPeriodicity.ptINTRADAY
+            Case enuPeriodicity.enuPeriodMinutes
                 'This insures that we can get through +10 years
                 '  of prices once for each splitfactor reset.
                 mdMaxDate = DateAdd(DateInterval.Day, 3650, MyNow())
-            Case enuPeriodicity.ptDAILY
+            Case enuPeriodicity.enuPeriodDaily
                 mdMaxDate = DateAdd(DateInterval.Day, 10000, MyNow())
-            Case enuPeriodicity.ptWEEKLY
+            Case enuPeriodicity.enuPeriodWeekly
                 mdMaxDate = DateAdd(DateInterval.WeekOfYear, 1000, MyNow())
-            Case enuPeriodicity.ptMONTHLY
+            Case enuPeriodicity.enuPeriodMonthly
                 mdMaxDate = DateAdd(DateInterval.Month, 1000, MyNow())
-            Case enuPeriodicity.ptQUARTERLY
+            Case enuPeriodicity.enuPeriodQuarterly
                 mdMaxDate = DateAdd(DateInterval.Quarter, 500, MyNow())
-            Case enuPeriodicity.ptYEARLY
+            Case enuPeriodicity.enuPeriodYearly
                 mdMaxDate = DateAdd(DateInterval.Year, 100, MyNow())
             Case Else
                 mdMaxDate = DateAdd(DateInterval.Day, 100, MyNow())
@@ -1059,13 +1059,13 @@ Partial Friend Class CTradePeriodPC
         mdMaxDate = moTradePeriod.MakeNextTradeDate(mdMaxDate, mnPeriodicity, mnCompression, mbIgnoreHolidays)
         If mbIgnoreHolidays = False Then
             Do While moTradePeriod.IsHoliday(mdMaxDate)
-                mdMaxDate = moTradePeriod.MakeNextTradeDate(mdMaxDate, enuPeriodicity.ptDAILY, 1, mbIgnoreHolidays)
+                mdMaxDate = moTradePeriod.MakeNextTradeDate(mdMaxDate, enuPeriodicity.enuPeriodDaily, 1, mbIgnoreHolidays)
             Loop
         End If
         mdMaxDate = moTradePeriod.FixDateDST(mdMaxDate)
 
         If mdMinDate = Nothing OrElse mdMinDate >= mdMaxDate Then
-            If mnPeriodicity <> enuPeriodicity.ptINTRADAY Then
+            If mnPeriodicity <> enuPeriodicity.enuPeriodMinutes Then
                 mdMinDate = #1/1/1970#
             Else
                 'Starting at midnight should be fine and should solve the problem
@@ -1124,7 +1124,7 @@ Partial Friend Class CTradePeriodPC
             Do While mdMinDate <= #1/1/1970# OrElse _
                      mbIgnoreHolidays = False AndAlso moTradePeriod.IsHoliday(mdMinDate)
                 If IsIntradayPeriodicity(mnPeriodicity) Then
-                    mdMinDate = moTradePeriod.MakeNextTradeDate(mdMinDate, enuPeriodicity.ptDAILY, 1, mbIgnoreHolidays)
+                    mdMinDate = moTradePeriod.MakeNextTradeDate(mdMinDate, enuPeriodicity.enuPeriodDaily, 1, mbIgnoreHolidays)
                 Else
                     mdMinDate = moTradePeriod.MakeNextTradeDate(mdMinDate, mnPeriodicity, 1, mbIgnoreHolidays)
                 End If
@@ -1137,15 +1137,15 @@ Partial Friend Class CTradePeriodPC
         Dim dStart As Date, dEnd As Date
 
         Select Case mnPeriodicity
-            Case enuPeriodicity.ptDAILY
+            Case enuPeriodicity.enuPeriodDaily
                 ' Changed to 260 on 8 Jan 2009, continuing with same logic for other periodicities
                 mlNumBarsPerYear = 260
                 Return
-            Case enuPeriodicity.ptWEEKLY
+            Case enuPeriodicity.enuPeriodWeekly
                 ' 52 weeks in year 
                 mlNumBarsPerYear = 52
                 Return
-            Case enuPeriodicity.ptINTRADAY
+            Case enuPeriodicity.enuPeriodMinutes
                 Dim dToday As DateTime = MyNow()
                 dStart = Me.SessionOpenDate(dToday, 0)
                 dEnd = Me.SessionCloseDate(dToday, 0)
@@ -1179,15 +1179,15 @@ Partial Friend Class CTradePeriodPC
         ' periodicity with compression 1. Yearly keeps yearly.
         If (Not IsIntradayPeriodicity(mnPeriodicity)) AndAlso mnCompression > 1 Then
             Select Case mnPeriodicity
-                Case enuPeriodicity.ptDAILY
-                    gnPeriodicity_Renamed = enuPeriodicity.ptWEEKLY
-                Case enuPeriodicity.ptWEEKLY
-                    gnPeriodicity_Renamed = enuPeriodicity.ptMONTHLY
-                Case enuPeriodicity.ptMONTHLY
-                    gnPeriodicity_Renamed = enuPeriodicity.ptQUARTERLY
-                Case enuPeriodicity.ptQUARTERLY
-                    gnPeriodicity_Renamed = enuPeriodicity.ptYEARLY
-                Case enuPeriodicity.ptYEARLY
+                Case enuPeriodicity.enuPeriodDaily
+                    gnPeriodicity_Renamed = enuPeriodicity.enuPeriodWeekly
+                Case enuPeriodicity.enuPeriodWeekly
+                    gnPeriodicity_Renamed = enuPeriodicity.enuPeriodMonthly
+                Case enuPeriodicity.enuPeriodMonthly
+                    gnPeriodicity_Renamed = enuPeriodicity.enuPeriodQuarterly
+                Case enuPeriodicity.enuPeriodQuarterly
+                    gnPeriodicity_Renamed = enuPeriodicity.enuPeriodYearly
+                Case enuPeriodicity.enuPeriodYearly
                 Case Else
                     Throw New ApplicationException("Invalid periodicity: " & mnPeriodicity.ToString)
             End Select
@@ -1223,18 +1223,18 @@ Partial Friend Class CTradePeriodPC
 
         If gnOffset <> 0 Then
             Select Case gnOffsetPeriodicity
-                Case enuPeriodicity.ptINTRADAY
+                Case enuPeriodicity.enuPeriodMinutes
                     dDate = dDate.AddMinutes(gnOffset)
-                Case enuPeriodicity.ptDAILY
+                Case enuPeriodicity.enuPeriodDaily
                     dDate = dDate.AddDays(gnOffset)
-                Case enuPeriodicity.ptWEEKLY
+                Case enuPeriodicity.enuPeriodWeekly
                     ' Weekly offsets count 5 days per unit.
                     dDate = dDate.AddDays(gnOffset * 5)
-                Case enuPeriodicity.ptMONTHLY
+                Case enuPeriodicity.enuPeriodMonthly
                     dDate = dDate.AddMonths(gnOffset)
-                Case enuPeriodicity.ptQUARTERLY
+                Case enuPeriodicity.enuPeriodQuarterly
                     dDate = dDate.AddMonths(gnOffset * 3)
-                Case enuPeriodicity.ptYEARLY
+                Case enuPeriodicity.enuPeriodYearly
                     dDate = dDate.AddYears(gnOffset)
                 Case Else
                     Throw New NotSupportedException(String.Format("{0} not suported as trade period offset", mnOffsetPeriodicity))
@@ -1283,7 +1283,7 @@ Partial Friend Class CTradePeriodPC
             Return Me.moTradePeriod.CalculatedTimeZone
         End Get
     End Property
-    Public ReadOnly Property HasOvernightSessions() As Boolean
+    Public ReadOnly Property HasOvernightSessions() As Boolean Implements INSTradePeriodPC.HasOvernightSessions
         Get
             Return moTradePeriod.HasOvernightSessions
         End Get
@@ -1312,13 +1312,13 @@ Partial Friend Class CTradePeriodPC
         End Get
     End Property
 
-    Public ReadOnly Property TickSize() As Double
+    Public ReadOnly Property TickSize() As Double Implements INSTradePeriodPC.TickSize
         Get
             Return moTradePeriod.TickSize
         End Get
     End Property
 
-    Public ReadOnly Property PriceModifier() As Double
+    Public ReadOnly Property PriceModifier() As Double Implements INSTradePeriodPC.PriceModifier
         Get
             Return moTradePeriod.PriceModifier
         End Get

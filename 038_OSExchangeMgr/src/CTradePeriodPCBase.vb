@@ -10,12 +10,12 @@ Imports OSUtility
 ''' </summary>
 Public MustInherit Class CTradePeriodPCBase
 
-    Protected mnPeriodicity As enuPeriodicity = enuPeriodicity.perNone
+    Protected mnPeriodicity As enuPeriodicity = enuPeriodicity.enuPeriodInvalid
     Protected mnCompression As Short = 0
-    Protected mnBasePeriodicity As enuPeriodicity = enuPeriodicity.perNone
+    Protected mnBasePeriodicity As enuPeriodicity = enuPeriodicity.enuPeriodInvalid
     Protected mnBaseCompression As Short = 0
     Protected mnOffset As Integer = 0
-    Protected mnOffsetPeriodicity As enuPeriodicity = enuPeriodicity.perNone
+    Protected mnOffsetPeriodicity As enuPeriodicity = enuPeriodicity.enuPeriodInvalid
 
     'DTS 201201271114; add feature to ignore holidays; this will allow the
     'user to specify that historical data should not include holidays when

@@ -40,7 +40,7 @@ Public Class CTradePeriodPCNT
     End If
     ' Clients are told after the fields are set, so any callback reads the new periodicity and
     ' compression.
-    NotifyClients(ITradePeriodNotify.enuTradePeriodChangedType.TPCT_Reset)
+    NotifyClients(ITradePeriodNotify.enuTradePeriodChangedType.enuTradePeriod_ObjectChanged)
   End Sub
 
   ''' <summary>
@@ -48,7 +48,7 @@ Public Class CTradePeriodPCNT
   ''' query this object while handling Terminate.
   ''' </summary>
   Friend Overrides Sub Terminate()
-    NotifyClients(ITradePeriodNotify.enuTradePeriodChangedType.TPCT_Terminate)
+    NotifyClients(ITradePeriodNotify.enuTradePeriodChangedType.enuTradePeriod_ObjectUsage)
     If moBasePC IsNot Nothing Then CType(goTradePeriodMgr, CTradePeriodMgr).FreeReference(moBasePC, Nothing)
     moBasePC = Nothing
     moTradePeriod = Nothing

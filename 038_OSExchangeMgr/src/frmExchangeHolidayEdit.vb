@@ -17,6 +17,7 @@ Friend Class frmExchangeHolidayEdit
 	Private msCountry As String
 	Private msExchange As String
 	Private mbChanges As Boolean
+	Private moTPMgr As CTradePeriodMgr
 	
 	Public Sub New()
 		MyBase.New()
@@ -223,9 +224,9 @@ Friend Class frmExchangeHolidayEdit
 		While oDR.Read
 			' A null date reads as 1/1/2970, before it is converted from GMT.
 			dStartTime = modDBUtils.DateScreenForNull(oDR, "Start Time", #1/1/2970#)
-			dStartTime = goTZManager.ConvertDate(dStartTime, enuNSTimeZone.nsTimeGMT0, eTZ, False)
+			dStartTime = goTZManager.ConvertDate(dStartTime, enuNSTimeZone.enuTZGMT, eTZ, False)
 			dEndTime = modDBUtils.DateScreenForNull(oDR, "End Time", #1/1/2970#)
-			dEndTime = goTZManager.ConvertDate(dEndTime, enuNSTimeZone.nsTimeGMT0, eTZ, False)
+			dEndTime = goTZManager.ConvertDate(dEndTime, enuNSTimeZone.enuTZGMT, eTZ, False)
 			
 			If DateDiff(Microsoft.VisualBasic.DateInterval.Minute, dStartTime, dEndTime) = TRADE_DAY_MINUTES Then
 				sTitle = FormatDateTime(dStartTime, DateFormat.ShortDate)
@@ -276,8 +277,8 @@ Friend Class frmExchangeHolidayEdit
 			
 			' Both values are converted to GMT before the comparison, so the leading block is
 			' compared and stored in GMT.
-			dOrigStartDate = goTZManager.ConvertDate(dOrigStartDate, eTZ, enuNSTimeZone.nsTimeGMT0, False)
-			dStartDate = goTZManager.ConvertDate(dStartDate, eTZ, enuNSTimeZone.nsTimeGMT0, False)
+			dOrigStartDate = goTZManager.ConvertDate(dOrigStartDate, eTZ, enuNSTimeZone.enuTZGMT, False)
+			dStartDate = goTZManager.ConvertDate(dStartDate, eTZ, enuNSTimeZone.enuTZGMT, False)
 			
 			' When trading starts at midnight there is no leading closed block and nothing is
 			' saved for it.
@@ -290,8 +291,8 @@ Friend Class frmExchangeHolidayEdit
 				End If
 			End If
 			
-			dOrigEndDate = goTZManager.ConvertDate(dOrigEndDate, eTZ, enuNSTimeZone.nsTimeGMT0, False)
-			dEndDate = goTZManager.ConvertDate(dEndDate, eTZ, enuNSTimeZone.nsTimeGMT0, False)
+			dOrigEndDate = goTZManager.ConvertDate(dOrigEndDate, eTZ, enuNSTimeZone.enuTZGMT, False)
+			dEndDate = goTZManager.ConvertDate(dEndDate, eTZ, enuNSTimeZone.enuTZGMT, False)
 			
 			' When trading runs to 23:59 there is no trailing closed block.
 			If dOrigEndDate > dEndDate Then
@@ -314,8 +315,8 @@ Friend Class frmExchangeHolidayEdit
 				DisplayHolidays(sCountry, sExchange)
 			End If
 		Else
-			dStartDate = goTZManager.ConvertDate(dStartDate, eTZ, enuNSTimeZone.nsTimeGMT0, False)
-			dEndDate = goTZManager.ConvertDate(dEndDate, eTZ, enuNSTimeZone.nsTimeGMT0, False)
+			dStartDate = goTZManager.ConvertDate(dStartDate, eTZ, enuNSTimeZone.enuTZGMT, False)
+			dEndDate = goTZManager.ConvertDate(dEndDate, eTZ, enuNSTimeZone.enuTZGMT, False)
 			
 			If NewHoliday(sCountry, sExchange, dStartDate, dEndDate) Then
 				SaveHolidayToDB(sCountry, sExchange, dStartDate, dEndDate)
@@ -356,9 +357,9 @@ Friend Class frmExchangeHolidayEdit
 			
 			While oDR.Read
 				dOrigStartTime = modDBUtils.DateScreenForNull(oDR, "Start Time", #1/1/2970#)
-				dStartTime = goTZManager.ConvertDate(dOrigStartTime, enuNSTimeZone.nsTimeGMT0, eTZ, False)
+				dStartTime = goTZManager.ConvertDate(dOrigStartTime, enuNSTimeZone.enuTZGMT, eTZ, False)
 				dOrigEndTime = modDBUtils.DateScreenForNull(oDR, "End Time", #1/1/2970#)
-				dEndTime = goTZManager.ConvertDate(dOrigEndTime, enuNSTimeZone.nsTimeGMT0, eTZ, False)
+				dEndTime = goTZManager.ConvertDate(dOrigEndTime, enuNSTimeZone.enuTZGMT, eTZ, False)
 				
 				' This title must be built exactly as in DisplayHolidays, because the row to
 				' delete is found by matching the selected list text.
@@ -453,8 +454,8 @@ Friend Class frmExchangeHolidayEdit
 			dEndTime = modDBUtils.DateScreenForNull(oDR, "End Time", #1/1/1970#)
 			
 			Dim eTZ As enuNSTimeZone = GetExchangeTimeZone(sCountry, sExchange)
-			dStartTime = goTZManager.ConvertDate(dStartTime, enuNSTimeZone.nsTimeGMT0, eTZ, False)
-			dEndTime = goTZManager.ConvertDate(dEndTime, enuNSTimeZone.nsTimeGMT0, eTZ, False)
+			dStartTime = goTZManager.ConvertDate(dStartTime, enuNSTimeZone.enuTZGMT, eTZ, False)
+			dEndTime = goTZManager.ConvertDate(dEndTime, enuNSTimeZone.enuTZGMT, eTZ, False)
 			
 			' The short-time round trip keeps only the local time of day to the minute.
 			dStartTime = CDate(FormatDateTime(dStartTime, DateFormat.ShortTime))

@@ -10,6 +10,11 @@ Friend Module modConstants
     ''' </summary>
     Friend Const PROJECT_NAMESPACE As String = "OSExchangeMgr"
 
+    ' Version numbers of the ExchangeInfo database that CheckDatabaseVersion upgrades from.
+    Friend Const DBExInfoVersion2007PR4D As String = "OT2007 PR4D"
+    Friend Const DBExInfoVersion2008PR2D As String = "OT2008 PR2D"
+    Friend Const DBExInfoVersion2008PR3C As String = "OT2008 PR3C"
+
     Friend Const PROJECT_ASSEMBLY_KEY As String = "Z:\VB60\Dlls\ExchangeMgr.snk"        'Used for finding public key with `sn -Tp`...
 
 End Module

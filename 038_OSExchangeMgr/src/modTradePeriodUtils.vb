@@ -346,7 +346,7 @@ Friend Module modTradePeriodUtils
     Public Function CalcDateDiffPC(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByVal dDate1 As Date, ByVal dDate2 As Date) As Integer
 
         Select Case nPeriodicity
-            Case enuPeriodicity.enuIntraday
+            Case enuPeriodicity.enuPeriodMinutes
                 If nCompression > 0 Then
                     ' CInt rounds half to even: 5 minutes at compression 2 gives 2, and 7 minutes
                     ' gives 4. A compression of zero or less yields 0 instead of dividing.
@@ -354,18 +354,18 @@ Friend Module modTradePeriodUtils
                 Else
                     CalcDateDiffPC = 0
                 End If
-            Case enuPeriodicity.enuDaily
+            Case enuPeriodicity.enuPeriodDaily
                 CalcDateDiffPC = CInt(DateDiff(DateInterval.Day, dDate1, dDate2))
             ' Week to year counts are calendar boundaries crossed, not whole periods: the last day
             ' of a month to the first of the next counts 1. Weeks start on Sunday, as in
             ' GetDateZero.
-            Case enuPeriodicity.enuWeekly
+            Case enuPeriodicity.enuPeriodWeekly
                 CalcDateDiffPC = CInt(DateDiff(DateInterval.WeekOfYear, dDate1, dDate2))
-            Case enuPeriodicity.enuMonthly
+            Case enuPeriodicity.enuPeriodMonthly
                 CalcDateDiffPC = CInt(DateDiff(DateInterval.Month, dDate1, dDate2))
-            Case enuPeriodicity.enuQuarterly
+            Case enuPeriodicity.enuPeriodQuarterly
                 CalcDateDiffPC = CInt(DateDiff(DateInterval.Quarter, dDate1, dDate2))
-            Case enuPeriodicity.enuYearly
+            Case enuPeriodicity.enuPeriodYearly
                 CalcDateDiffPC = CInt(DateDiff(DateInterval.Year, dDate1, dDate2))
             Case Else
                 CalcDateDiffPC = -1
@@ -381,17 +381,17 @@ Friend Module modTradePeriodUtils
             MaxTBOSize = BASE_TBO_OFFSET
         Else
             Select Case nPeriodicity
-                Case enuPeriodicity.enuIntraday
+                Case enuPeriodicity.enuPeriodMinutes
                     MaxTBOSize = BASE_TBO_OFFSET
-                Case enuPeriodicity.enuDaily
+                Case enuPeriodicity.enuPeriodDaily
                     MaxTBOSize = 14000
-                Case enuPeriodicity.enuWeekly
+                Case enuPeriodicity.enuPeriodWeekly
                     MaxTBOSize = 2250
-                Case enuPeriodicity.enuMonthly
+                Case enuPeriodicity.enuPeriodMonthly
                     MaxTBOSize = 480
-                Case enuPeriodicity.enuQuarterly
+                Case enuPeriodicity.enuPeriodQuarterly
                     MaxTBOSize = 160
-                Case enuPeriodicity.enuYearly
+                Case enuPeriodicity.enuPeriodYearly
                     MaxTBOSize = 40
                 Case Else
                     ' Unknown periodicities get 10000 here, while CalcDateDiffPC returns -1 for

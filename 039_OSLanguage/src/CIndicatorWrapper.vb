@@ -1632,7 +1632,7 @@ Public Class CIndicatorWrapper
                 Dim nLowerLine, nUpperLine As Integer
                 GetUpperLowerLineIndexes(nLowerLine, nUpperLine)
 
-                ' Every zone whose value lies between eLPRatio and eVPRatio is treated as a lower
+                ' Every zone whose value lies between enuChartZonePlot1 and enuChartZonePlot16 is treated as a lower
                 ' pane, so the order of those enum values matters.
                 If _
                     CInt(oPlot.PlotArea) < CInt(enuPCDChartZone.enuChartZonePlot1) OrElse _
@@ -1836,12 +1836,12 @@ Public Class CIndicatorWrapper
                 End If
 
                 Dim bIsPeriodicityUpper, bIsPeriodicityLower As Boolean
-                ' ParseTimeframe returns eIntraday as the upper level for the H prefix, and an
-                ' eIntraday upper level marks a calculated timeframe.
+                ' ParseTimeframe returns enuPeriodMinutes as the upper level for the H prefix, and an
+                ' enuPeriodMinutes upper level marks a calculated timeframe.
                 Dim bIsCalculatedTimeFrame As Boolean = (nUpperPeriodicity = enuPeriodicity.enuPeriodMinutes)
 
                 ' For a calculated timeframe the direction is judged on the base level, because
-                ' the upper level is only eIntraday. These tests treat a larger enuPeriodicity
+                ' the upper level is only enuPeriodMinutes. These tests treat a larger enuPeriodicity
                 ' value as a longer bar, so the enum's order is relied on; within the same
                 ' periodicity the compression decides.
                 If nUpperPeriodicity = enuPeriodicity.enuPeriodMinutes Then
@@ -1860,7 +1860,7 @@ Public Class CIndicatorWrapper
                     If moIndicator.TimeframeMethod = enuHigherTimeframesMethod.enuUseCurrentBar Then
                         Return GetEntryFilterDataDynamic(oDP, oIndicators, nUpperPeriodicity, nUpperCompression, nBasePeriodicity, nBaseCompression, afLongIndicator, afShortIndicator, bSeperateArrays)
                     Else
-                        ' Every method other than eDynamic uses the previous-bar mapping. eNative
+                        ' Every method other than enuUseCurrentBar uses the previous-bar mapping. enuUsePreviousBarNative
                         ' also moves the upper dates back to previous trade dates.
                         Return GetEntryFilterDataPreviousBar(oDP, oIndicators, nUpperPeriodicity, nUpperCompression, nBasePeriodicity, nBaseCompression, moIndicator.TimeframeMethod = enuHigherTimeframesMethod.enuUsePreviousBarNative, afLongIndicator, afShortIndicator, bSeperateArrays)
                     End If
@@ -1995,7 +1995,7 @@ Public Class CIndicatorWrapper
         Dim dpUpper As COTDPBase
 
         If bUseNativeTimeframe Then
-            ' eNative path. It takes the data period already at the upper level and builds a child
+            ' enuUsePreviousBarNative path. It takes the data period already at the upper level and builds a child
             ' from offset 0 with the upper base settings. It then moves each child date back to
             ' the previous trade date given by the chart's TradePeriodPC, before the dates are
             ' matched to chart bars.
@@ -2217,7 +2217,7 @@ Public Class CIndicatorWrapper
     End Function
 
     ''' <summary>
-    ''' Calculated timeframe from an H prefix. It builds a child data period at the eIntraday level
+    ''' Calculated timeframe from an H prefix. It builds a child data period at the enuPeriodMinutes level
     ''' from the base level, computes the indicator on it, and carries the values onto the chart's
     ''' bars.
     ''' </summary>
@@ -2292,10 +2292,10 @@ Public Class CIndicatorWrapper
 
     ''' <summary>
     ''' Parses a fixed timeframe into upper and base periodicity and compression. An optional
-    ''' leading H makes the upper level eIntraday with compression 1. The rest is an optional count
+    ''' leading H makes the upper level enuPeriodMinutes with compression 1. The rest is an optional count
     ''' followed by a letter code, M, D, W, Q or Y, read after upper-casing. An unknown or missing
-    ''' code returns False. Examples: "D" gives eDaily and 1 at both levels; "3W" gives eWeekly and
-    ''' 3 at both; "h2d" gives upper eIntraday with 1 and base eDaily with 2.
+    ''' code returns False. Examples: "D" gives enuPeriodDaily and 1 at both levels; "3W" gives enuPeriodWeekly and
+    ''' 3 at both; "h2d" gives upper enuPeriodMinutes with 1 and base enuPeriodDaily with 2.
     ''' </summary>
     Private Function ParseTimeframe(ByVal sTimeframe As String, ByRef nPeriodicity As enuPeriodicity, _
                             ByRef nCompression As Short, ByRef nBasePeriodicity As enuPeriodicity, _

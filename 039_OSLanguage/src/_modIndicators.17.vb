@@ -25,7 +25,7 @@ Imports EldeLin.modMath
 Partial Public Module _modIndicators
 
     'wt
-    <Editor.COTLanguageFunctions(), Editor.CProperty("WT_LH", "OSWaveTrader.CDevLastHigh", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.NONE)> _
+    <Editor.COTLanguageFunctions(), Editor.CProperty("WT_LH", "OSWaveTrader.CDevLastHigh", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function WT_LH(ByVal fSensitivity As Single, ByVal nATRPeriods As Integer, ByVal nCount As Integer) As Single()
 
         ' Receives native stack text from FilterNativeException. The When filter runs before the
@@ -46,7 +46,7 @@ Partial Public Module _modIndicators
     End Function
 
     '--
-    <Editor.COTLanguageFunctions(), Editor.CProperty("WT_LL", "OSWaveTrader.CDevLastLow", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.NONE)> _
+    <Editor.COTLanguageFunctions(), Editor.CProperty("WT_LL", "OSWaveTrader.CDevLastLow", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function WT_LL(ByVal fSensitivity As Single, ByVal nATRPeriods As Integer, ByVal nCount As Integer) As Single()
 
         Dim StrackTrace As String = String.Empty
@@ -61,7 +61,7 @@ Partial Public Module _modIndicators
 
 
     '------------------------
-    <Editor.COTLanguageFunctions(), Editor.CProperty("WT_ZZ", "OSWaveTrader.CWTZigZag", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.NONE)> _
+    <Editor.COTLanguageFunctions(), Editor.CProperty("WT_ZZ", "OSWaveTrader.CWTZigZag", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function WT_ZZ(ByVal fSensitivity As Single, ByVal nATRPeriods As Integer) As Single()
 
         Dim StrackTrace As String = String.Empty
@@ -78,7 +78,7 @@ Partial Public Module _modIndicators
     'vol sys...
 
     '--
-    <Editor.COTLanguageFunctions(), Editor.CProperty("VFO", "OSVolumeSystemsTwo.CVolumeFlowOscillator", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.NONE)> _
+    <Editor.COTLanguageFunctions(), Editor.CProperty("VFO", "OSVolumeSystemsTwo.CVolumeFlowOscillator", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function VFO(ByVal nPeriods As Integer, ByVal nSmoothing As Integer) As Single()
         Dim StrackTrace As String = String.Empty
         Try
@@ -92,7 +92,7 @@ Partial Public Module _modIndicators
 
 
     '--
-    <Editor.COTLanguageFunctions(), Editor.CProperty("VHI", "OSVolumeSystemsTwo.CVolumeHeatIndicator", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.NONE)> _
+    <Editor.COTLanguageFunctions(), Editor.CProperty("VHI", "OSVolumeSystemsTwo.CVolumeHeatIndicator", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function VHI(ByVal nPeriods As Integer, ByVal nSmoothing As Integer, ByVal fBandwidth As Single) As Single()
         Dim StrackTrace As String = String.Empty
         ' The fourth plugin parameter is fixed at 0 and cannot be set from a formula.
@@ -107,7 +107,7 @@ Partial Public Module _modIndicators
 
 
     '--
-    <Editor.COTLanguageFunctions(), Editor.CProperty("VWMA", "OSVolumeSystemsTwo.CVolWeightedMA", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.NONE)> _
+    <Editor.COTLanguageFunctions(), Editor.CProperty("VWMA", "OSVolumeSystemsTwo.CVolWeightedMA", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function VWMA(ByVal nPeriods As Integer) As Single()
         Dim StrackTrace As String = String.Empty
         Try
@@ -121,7 +121,7 @@ Partial Public Module _modIndicators
 
 
     '--
-    <Editor.COTLanguageFunctions(), Editor.CProperty("VWMACD", "OSVolumeSystemsTwo.CVolWeightedMACD", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.NONE)> _
+    <Editor.COTLanguageFunctions(), Editor.CProperty("VWMACD", "OSVolumeSystemsTwo.CVolWeightedMACD", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function VWMACD(ByVal nShortPeriods As Integer, ByVal nLongPeriods As Integer) As Single()
 
         Dim StrackTrace As String = String.Empty
@@ -138,7 +138,7 @@ Partial Public Module _modIndicators
     '====================================================
     '====================================================
     '-- G_CBL...
-    <Editor.COTLanguageFunctions(), Editor.CProperty("G_CBL", "OSGuppyTwo.CGuppyCBL", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.NONE)> _
+    <Editor.COTLanguageFunctions(), Editor.CProperty("G_CBL", "OSGuppyTwo.CGuppyCBL", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function GuppyCBL(ByVal nCount As Integer) As Single()
         ' Runs the installed G_CBL plugin against the current symbol's data. The overload below
         ' computes the same line from close, high and low series supplied by the formula.
@@ -151,7 +151,7 @@ Partial Public Module _modIndicators
 
     End Function
 
-    <Editor.COTLanguageFunctions(), Editor.CProperty("G_CBL", "OSGuppyTwo.CGuppyCBL", "Plugins", "", "", "C,H,L", Editor.CProperty.enuLongsShorts.NONE)> _
+    <Editor.COTLanguageFunctions(), Editor.CProperty("G_CBL", "OSGuppyTwo.CGuppyCBL", "Plugins", "", "", "C,H,L", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function GuppyCBL(ByVal afClose() As Single, ByVal afHigh() As Single, _
                                      ByVal afLow() As Single, ByVal nCount As Integer) As Single()
         Dim StackTrace As String = String.Empty
@@ -189,7 +189,7 @@ Partial Public Module _modIndicators
     End Function
 
     '-- HRS_MKT...
-    <Editor.COTLanguageFunctions(), Editor.CProperty("HRS_MKT", "OSHarnessRelativeStrength.CHRSMkt", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.NONE)> _
+    <Editor.COTLanguageFunctions(), Editor.CProperty("HRS_MKT", "OSHarnessRelativeStrength.CHRSMkt", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function HRS_MKT(ByVal nCount As Integer) As Single()
         Dim StackTrace As String = String.Empty
         Try
@@ -201,7 +201,7 @@ Partial Public Module _modIndicators
     End Function
 
     '-- HRS_PBL...
-    <Editor.COTLanguageFunctions(), Editor.CProperty("HRS_PBL", "OSHarnessRelativeStrength.CPreviousBarLevel", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.NONE)> _
+    <Editor.COTLanguageFunctions(), Editor.CProperty("HRS_PBL", "OSHarnessRelativeStrength.CPreviousBarLevel", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function HRS_PBL(ByVal nCount As Integer) As Single()
         Dim StackTrace As String = String.Empty
         Try
@@ -212,7 +212,7 @@ Partial Public Module _modIndicators
 
     End Function
 
-    <Editor.COTLanguageFunctions(), Editor.CProperty("HRS_PBL", "OSHarnessRelativeStrength.CPreviousBarLevel", "Plugins", "", "", "C,H,L", Editor.CProperty.enuLongsShorts.NONE)> _
+    <Editor.COTLanguageFunctions(), Editor.CProperty("HRS_PBL", "OSHarnessRelativeStrength.CPreviousBarLevel", "Plugins", "", "", "C,H,L", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function HRS_PBL(ByVal afClose() As Single, ByVal afHigh() As Single, _
                                      ByVal afLow() As Single, ByVal nCount As Integer) As Single()
         ' Same calculation and failure handling as the C,H,L GuppyCBL overload, including the call
@@ -243,7 +243,7 @@ Partial Public Module _modIndicators
     End Function
 
     '-- HRS_Diff...
-    <Editor.COTLanguageFunctions(), Editor.CProperty("HRS_Diff", "OSHarnessRelativeStrength.CHRSDiff", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.NONE)> _
+    <Editor.COTLanguageFunctions(), Editor.CProperty("HRS_Diff", "OSHarnessRelativeStrength.CHRSDiff", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function HRS_Diff(ByVal nPeriods As Integer, ByVal nSMAPeriods As Integer, ByVal sRefSymbol As String) As Single()
         Dim StackTrace As String = String.Empty
         Try
@@ -320,7 +320,7 @@ Partial Public Module _modIndicators
     Public Function HRS_Acc_Plus(ByVal nLRPeriods As Integer, ByVal nAccPeriods As Integer, ByVal sRefSymbol As String) As Single()
         Dim StackTrace As String = String.Empty
         Try
-            ' cotLong selects the plugin's first output array.
+            ' Longs selects the plugin's first output array.
             HRS_Acc_Plus = PluginDataHRSAcc("HRS Accumulation", nLRPeriods, nAccPeriods, sRefSymbol, Editor.CProperty.enuLongsShorts.Longs)
             Exit Function
         Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, StackTrace)
@@ -333,7 +333,7 @@ Partial Public Module _modIndicators
     Public Function HRS_Acc_Minus(ByVal nLRPeriods As Integer, ByVal nAccPeriods As Integer, ByVal sRefSymbol As String) As Single()
         Dim StackTrace As String = String.Empty
         Try
-            ' cotShort selects the plugin's second output array.
+            ' Shorts selects the plugin's second output array.
             HRS_Acc_Minus = PluginDataHRSAcc("HRS Accumulation", nLRPeriods, nAccPeriods, sRefSymbol, Editor.CProperty.enuLongsShorts.Shorts)
             Exit Function
         Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, StackTrace)
@@ -342,11 +342,11 @@ Partial Public Module _modIndicators
     End Function
 
     '-- HRS_Acc_Comp...
-    <Editor.COTLanguageFunctions(), Editor.CProperty("HRS_Acc_Comp", "OSHarnessRelativeStrength.CHRSAcc", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.NONE)> _
+    <Editor.COTLanguageFunctions(), Editor.CProperty("HRS_Acc_Comp", "OSHarnessRelativeStrength.CHRSAcc", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function HRS_Acc_Comp(ByVal nLRPeriods As Integer, ByVal nAccPeriods As Integer, ByVal sRefSymbol As String) As Single()
         Dim StackTrace As String = String.Empty
         Try
-            HRS_Acc_Comp = PluginDataHRSAcc("HRS Accumulation", nLRPeriods, nAccPeriods, sRefSymbol, Editor.CProperty.enuLongsShorts.NONE)
+            HRS_Acc_Comp = PluginDataHRSAcc("HRS Accumulation", nLRPeriods, nAccPeriods, sRefSymbol, Editor.CProperty.enuLongsShorts.Both)
             Exit Function
         Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, StackTrace)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & StackTrace, False)
@@ -354,12 +354,12 @@ Partial Public Module _modIndicators
     End Function
 
     '-- HRS_Acc...
-    <Editor.COTLanguageFunctions(), Editor.CProperty("HRS_Acc", "OSHarnessRelativeStrength.CHRSAcc", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.NONE)> _
+    <Editor.COTLanguageFunctions(), Editor.CProperty("HRS_Acc", "OSHarnessRelativeStrength.CHRSAcc", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function HRS_Acc(ByVal nLRPeriods As Integer, ByVal nAccPeriods As Integer, ByVal sRefSymbol As String) As Single()
         Dim StackTrace As String = String.Empty
         Try
             ' Same call as HRS_Acc_Comp. Both return the per-bar sum of the two outputs.
-            HRS_Acc = PluginDataHRSAcc("HRS Accumulation", nLRPeriods, nAccPeriods, sRefSymbol, Editor.CProperty.enuLongsShorts.NONE)
+            HRS_Acc = PluginDataHRSAcc("HRS Accumulation", nLRPeriods, nAccPeriods, sRefSymbol, Editor.CProperty.enuLongsShorts.Both)
             Exit Function
         Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, StackTrace)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & StackTrace, False)
@@ -369,8 +369,8 @@ Partial Public Module _modIndicators
 
     '---------------------------
     Private Function PluginDataHRSAcc(ByVal sIndicatorName As String, ByVal nLRPeriods As Integer, ByVal nAccPeriods As Integer, ByVal sRefSymbol As String, ByVal nWhich As Editor.CProperty.enuLongsShorts) As Single()
-        ' nWhich selects the result: cotLong returns the first plugin output, cotShort the second,
-        ' and cotComposite their per-bar sum. Failure paths match PluginDataHRSDiff, with zeros
+        ' nWhich selects the result: Longs returns the first plugin output, Shorts the second,
+        ' and Both their per-bar sum. Failure paths match PluginDataHRSDiff, with zeros
         ' sized to SymbolData.NumRec.
         Dim afHRS() As Single
         Dim bRetCode As Boolean
@@ -414,7 +414,7 @@ Partial Public Module _modIndicators
                     Case Editor.CProperty.enuLongsShorts.Shorts
                         Call CleanData(afArray2)
                         PluginDataHRSAcc = afArray2
-                    Case Editor.CProperty.enuLongsShorts.NONE
+                    Case Editor.CProperty.enuLongsShorts.Both
                         'ADD SUB ARRAYS
                         ReDim afHRS(afArray.Length - 1)
                         For i = 0 To afArray.Length - 1
@@ -440,7 +440,7 @@ Partial Public Module _modIndicators
     End Function
 
     '-- RBS_Diff...
-    <Editor.COTLanguageFunctions(), Editor.CProperty("RBS_Diff", "OSATMRSBoost.CRSBoostDiff", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.NONE)> _
+    <Editor.COTLanguageFunctions(), Editor.CProperty("RBS_Diff", "OSATMRSBoost.CRSBoostDiff", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function RSB_Diff(ByVal nPeriods As Integer, ByVal nSMAPeriods As Integer, ByVal sRefSymbol As String) As Single()
         Dim StackTrace As String = String.Empty
         Try
@@ -503,8 +503,8 @@ Partial Public Module _modIndicators
     Public Function RSB_Acc_Plus(ByVal nLRPeriods As Integer, ByVal nAccPeriods As Integer, ByVal sRefSymbol As String) As Single()
         Dim StackTrace As String = String.Empty
         Try
-            ' cotLong requests the long-side result from the RS Boost accumulation helper. The
-            ' Minus and Comp forms pass cotShort and cotComposite with the same name and periods.
+            ' Longs requests the long-side result from the RS Boost accumulation helper. The
+            ' Minus and Comp forms pass Shorts and Both with the same name and periods.
             RSB_Acc_Plus = PluginDataRSBAcc("RS Boost Accumulation", nLRPeriods, nAccPeriods, sRefSymbol, Editor.CProperty.enuLongsShorts.Longs)
             Exit Function
         Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, StackTrace)
@@ -526,11 +526,11 @@ Partial Public Module _modIndicators
     End Function
 
     '-- RSB_Acc_Comp...
-    <Editor.COTLanguageFunctions(), Editor.CProperty("RSB_Acc_Comp", "OSATMRSBoost.CRSBoostAcc", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.NONE)> _
+    <Editor.COTLanguageFunctions(), Editor.CProperty("RSB_Acc_Comp", "OSATMRSBoost.CRSBoostAcc", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function RSB_Acc_Comp(ByVal nLRPeriods As Integer, ByVal nAccPeriods As Integer, ByVal sRefSymbol As String) As Single()
         Dim StackTrace As String = String.Empty
         Try
-            RSB_Acc_Comp = PluginDataRSBAcc("RS Boost Accumulation", nLRPeriods, nAccPeriods, sRefSymbol, Editor.CProperty.enuLongsShorts.NONE)
+            RSB_Acc_Comp = PluginDataRSBAcc("RS Boost Accumulation", nLRPeriods, nAccPeriods, sRefSymbol, Editor.CProperty.enuLongsShorts.Both)
             Exit Function
         Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, StackTrace)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & StackTrace, False)

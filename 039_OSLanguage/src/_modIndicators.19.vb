@@ -336,7 +336,7 @@ Partial Public Module _modIndicators
         Try
 
             ' iZS_Bottom uses the same name and parameters with False. Here the True side is
-            ' tagged eBuyLong, as iZD_Bottom is.
+            ' tagged Longs, as iZD_Bottom is.
             rData = PluginData("iZones Supply", True, New Single() {fSensitivity, nATRPeriods, nPivotTolerance, nProjection, nExcursionTolerance})
             Return rData
 

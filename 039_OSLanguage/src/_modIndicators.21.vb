@@ -378,7 +378,7 @@ Partial Public Module _modIndicators
     Public Function AfterSessionOpen(ByVal nHourAfter As Integer, ByVal nMinutesAfter As Integer) As Single()
         Dim strStack As String = String.Empty
         Try
-            ' The two-argument form uses the Default session, which keeps the symbol's own trade
+            ' The two-argument form uses the enuInvalid session, which keeps the symbol's own trade
             ' period.
             Return AfterSessionOpen(nHourAfter, nMinutesAfter, enuTradingSessionEx.enuInvalid)
         Catch ex As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strStack)
@@ -392,7 +392,7 @@ Partial Public Module _modIndicators
     Public Function BeforeSessionClose(ByVal nHourPrior As Integer, ByVal nMinutePrior As Integer) As Single()
         Dim strStack As String = String.Empty
         Try
-            ' The two-argument form uses the Default session, which keeps the symbol's own trade
+            ' The two-argument form uses the enuInvalid session, which keeps the symbol's own trade
             ' period.
             Return BeforeSessionClose(nHourPrior, nMinutePrior, enuTradingSessionEx.enuInvalid)
         Catch ex As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strStack)
@@ -465,13 +465,13 @@ Partial Public Module _modIndicators
     End Function
 
     ''' <summary>
-    ''' Any session other than Overnite or Regular, including Default, uses the symbol's own daily
+    ''' Any session other than enuAllSessions or enuRegularTradingHours, including enuInvalid, uses the symbol's own daily
     ''' trade period unchanged.
     ''' </summary>
     Private Function GetTradePeriodForSession(ByVal oDP As EldeLin.COTDPBase, ByVal nSession As enuTradingSessionEx) As INSTradePeriodPC
         Dim tp As INSTradePeriodPC = oDP.TradePeriod(EldeLin.enuPeriodicity.enuPeriodDaily, 1)
 
-        ' Overnite switches to the exchange's "_ALL" trade period. For example, exchange "X"
+        ' enuAllSessions switches to the exchange's "_ALL" trade period. For example, exchange "X"
         ' becomes "X_ALL". If the exchange already ends in "_ALL", the symbol's own daily period
         ' is kept.
         If nSession = EldeLin.enuTradingSessionEx.enuAllSessions Then

@@ -380,8 +380,8 @@ Partial Public Module _modIndicators
                 oInd.SetTimeframe(nTimeFrame)
             End If
 
-            ' Interpolate and PartialBar map one to one. Every other method value becomes
-            ' CompletedBar.
+            ' enuPrevBarNative and enuDynamic map one to one. Every other method value becomes
+            ' enuUsePreviousBar.
             oInd.SetTimeframeMethod(If(nTimeframeMethod = enuTimeframeMethod.enuPrevBarNative, enuHigherTimeframesMethod.enuUsePreviousBarNative, _
                                     If(nTimeframeMethod = enuTimeframeMethod.enuDynamic, enuHigherTimeframesMethod.enuUseCurrentBar, _
                                        enuHigherTimeframesMethod.enuUsePreviousBar)))

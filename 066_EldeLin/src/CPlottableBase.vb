@@ -153,7 +153,7 @@ Public MustInherit Class CPlottableBase
 
     '-> SYMBOL---------------------------------------------------------------------------
     Protected mnPlotType As enuPlotType                 ' Type of this plottable (unique for each inheritance of CNSPlottableItem).
-    Protected msSymbol As String                        ' Symbol
+    Protected msSymbol As String = ""                   ' Symbol
     Protected msCountry As String                       ' Country
     Protected msExchange As String                      ' Exchange
     Protected mnSymbolType As enuSymbolType             ' Symboltype (see modMain)

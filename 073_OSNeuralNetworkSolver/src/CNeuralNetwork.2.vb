@@ -361,8 +361,8 @@ Partial Public Class CNeuralNetwork
 						' anInputTypes must not be longer than mnNumInputs + 1, or mabPerf
 						' overflows.
 						For nRow = 0 To anInputTypes.Length - 1
-							mabPerf(nRow) = (Not (anInputTypes(nRow) = modMiningUtils.taeTradeData.tdVolume)) And _
-							  (Not (anInputTypes(nRow) = modMiningUtils.taeTradeData.tdDollar))
+							mabPerf(nRow) = (Not (anInputTypes(nRow) = enuAIMeasurementType.enuFilter)) And _
+							  (Not (anInputTypes(nRow) = enuAIMeasurementType.enuSystem))
 						Next nRow
 
 					End If
@@ -370,8 +370,8 @@ Partial Public Class CNeuralNetwork
 				Else
 
 					For nRow = 0 To anInputTypes.Length - 1
-						mabPerf(nRow) = (Not (anInputTypes(nRow) = modMiningUtils.taeTradeData.tdVolume)) And _
-						  (Not (anInputTypes(nRow) = modMiningUtils.taeTradeData.tdDollar))
+						mabPerf(nRow) = (Not (anInputTypes(nRow) = enuAIMeasurementType.enuFilter)) And _
+						  (Not (anInputTypes(nRow) = enuAIMeasurementType.enuSystem))
 					Next nRow
 
 				End If

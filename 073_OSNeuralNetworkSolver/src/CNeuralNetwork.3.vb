@@ -499,7 +499,7 @@ ExitSub:
             Dim adDates() As Date = Nothing
             Dim anIndividuals() As Integer = Nothing
 
-            If GetTrainedNets(oConn, sUniqueID, enuNetworkType.StockSpecific, _
+            If GetTrainedNets(oConn, sUniqueID, enuNetworkType.enuSymbol, _
             asSymbols, adDates, anIndividuals) = True Then
 
                 ' This is an exact string match. The function returns False when nothing matches
@@ -525,7 +525,7 @@ ExitSub:
         Dim adDates() As Date = Nothing
         Dim anIndividuals() As Integer = Nothing
 
-        If GetTrainedNets(oConn, sUniqueID, enuNetworkType.StaticNeurons, _
+        If GetTrainedNets(oConn, sUniqueID, enuNetworkType.enuDate, _
         asSymbols, adDates, anIndividuals) = True Then
 
             ' Dates must be equal including the time part.

@@ -423,7 +423,7 @@ RepeatStep:
                     With matVariableStats(nInp)
 
                         'Quick check if variable have to be rejected or no associated with the target value
-                        If (Not (anInputTypes(nInp) = enuGridTypes.enuQualitative) And Not (anInputTypes(nInp) = enuGridTypes.enuTime)) Then
+                        If (Not (anInputTypes(nInp) = enuAIMeasurementType.enuFilter) And Not (anInputTypes(nInp) = enuAIMeasurementType.enuSystem)) Then
                             mabPerf(nInp) = True
                             lGetSorted = GetSortedData(sUniqueID, adMedValues, afBinLimits, bLong, sSymbol, dStartDate, dEndDate, nIndividual, nInp + 1)
                             If (lGetSorted > 0) Then

@@ -111,7 +111,7 @@ Partial Public Class CNeuralNetwork
                             mafGrid(nInputIndex, j) = afTempDataSet(Min(j / GRID_POINTS * lSize, lSize - 1), nInputIndex)
                         Next j
 
-107:                    mabPerf(nInputIndex) = Not (anInputTypes(nInputIndex) = enuInputTypes.enuDiscrete) And Not (anInputTypes(nInputIndex) = enuInputTypes.enuAnalogDiscrete)
+107:                    mabPerf(nInputIndex) = Not (anInputTypes(nInputIndex) = enuAIMeasurementType.enuFilter) And Not (anInputTypes(nInputIndex) = enuAIMeasurementType.enuSystem)
 
                     Next nInputIndex
 
@@ -511,7 +511,7 @@ Partial Public Class CNeuralNetwork
 
 100:        For i = 0 To lEndRec
 
-101:            If anSignals(i) = IIf(bLong, enuSignalCode.enuLongBuySignal, enuSignalCode.enuShortSellSignal) Then
+101:            If anSignals(i) = IIf(bLong, enuSignals.enuSignalsLong, enuSignals.enuSignalsShort) Then
 
 111:                For j = 0 To mnNumInputs - 1
 122:                    afInputs(j) = IIf(bLong, afDataSetLong(lSample, j), afDataSetShort(lSample, j))

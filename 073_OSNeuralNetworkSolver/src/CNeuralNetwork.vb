@@ -105,6 +105,9 @@ Partial Public Class CNeuralNetwork
     Private mnGridPoints As Short
     Private mnRescaleMethod As enuRescaleMethod
 
+    Public Sub New()
+    End Sub
+
     ''' <summary>
     ''' Deserialization constructor. Each key must match a name written in GetObjectData. Fields not
     ''' listed here, such as msPath, the learning-rate arrays and the previous-weight copies, start

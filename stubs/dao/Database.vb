@@ -91,7 +91,7 @@ End Class
 
 ''' <summary>An open database file.</summary>
 Public Class Database
-    Friend Const QUERY_TABLE As String = "MSysDaoQueries"
+    Friend Const QUERY_TABLE As String = "MSysDaoQueries", TABLE_TIMES As String = "MSysDaoTables"
     Friend moConn As SqliteConnection
     Friend mnChanges As Integer
     Private moTableDefs As TableDefs
@@ -208,6 +208,13 @@ Public Class Database
         End Try
         mnChanges += 1
         If Regex.IsMatch(sSQL, "^\s*(CREATE|DROP|ALTER)\b", RegexOptions.IgnoreCase) Then moTableDefs = Nothing
+        ' Each table's last change of design, which TableDef.LastUpdated reads.
+        Dim oDesign As Match = Regex.Match(sSQL, "^\s*(CREATE|ALTER|DROP)\s+TABLE\s+(IF\s+NOT\s+EXISTS\s+)?(\[[^\]]+\]|\w+)", RegexOptions.IgnoreCase)
+        If oDesign.Success AndAlso Not oDesign.Groups(3).Value.StartsWith("[MSysDao") Then
+            Run("CREATE TABLE IF NOT EXISTS [" & TABLE_TIMES & "] ([Name] TEXT COLLATE NOCASE PRIMARY KEY, [LastUpdated] DATETIME)", Nothing)
+            Run(CStr(IIf(oDesign.Groups(1).Value.ToUpperInvariant() = "DROP", "DELETE FROM [" & TABLE_TIMES & "] WHERE [Name] = @p0",
+                         "INSERT OR REPLACE INTO [" & TABLE_TIMES & "] ([Name], [LastUpdated]) VALUES (@p0, @p1)")), {oDesign.Groups(3).Value.Trim("["c, "]"c), Date.Now})
+        End If
     End Function
 
     Friend Function Command(ByVal sSQL As String, ByVal aoParams As IList(Of Object)) As SqliteCommand

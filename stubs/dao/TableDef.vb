@@ -131,6 +131,19 @@ Public Class TableDef
         End Get
     End Property
 
+    ''' <summary>When the table's design last changed (made here); for a table from elsewhere, the file's last write.</summary>
+    Public ReadOnly Property LastUpdated() As Date
+        Get
+            If moDB.Exists(Database.TABLE_TIMES) Then
+                Using oCmd As SqliteCommand = moDB.Command("SELECT [LastUpdated] FROM [" & Database.TABLE_TIMES & "] WHERE [Name] = @p0", {Name})
+                    Dim oValue As Object = oCmd.ExecuteScalar()
+                    If oValue IsNot Nothing Then Return CDate(Database.FromStore(oValue, DataTypeEnum.dbDate))
+                End Using
+            End If
+            Return File.GetLastWriteTime(Database.MapPath(moDB.Name))
+        End Get
+    End Property
+
     Public Function CreateField(Optional ByVal Name As Object = Nothing, Optional ByVal Type As Object = Nothing, Optional ByVal Size As Object = Nothing) As Field
         Dim oField As New Field With {.Name = CStr(Name)}
         If Type IsNot Nothing AndAlso Not TypeOf Type Is Reflection.Missing Then oField.Type = CType(CInt(Type), DataTypeEnum)
@@ -168,8 +181,8 @@ Public Class TableDefs
     ''' <summary>The file's tables and the linked tables of this session.</summary>
     Public Overrides Sub Refresh()
         moItems.Clear()
-        Using oCmd As SqliteCommand = moDB.Command("SELECT name FROM sqlite_master WHERE type = 'table' AND name NOT LIKE 'sqlite!_%' ESCAPE '!' AND name <> '" & Database.QUERY_TABLE &
-                                                   "' UNION ALL SELECT name FROM sqlite_temp_master WHERE type = 'view' ORDER BY 1", Nothing), oRd As SqliteDataReader = oCmd.ExecuteReader()
+        Using oCmd As SqliteCommand = moDB.Command("SELECT name FROM sqlite_master WHERE type = 'table' AND name NOT LIKE 'sqlite!_%' ESCAPE '!' AND name NOT LIKE 'MSysDao%'" &
+                                                   " UNION ALL SELECT name FROM sqlite_temp_master WHERE type = 'view' ORDER BY 1", Nothing), oRd As SqliteDataReader = oCmd.ExecuteReader()
             Do While oRd.Read()
                 moItems.Add(New TableDef(moDB, oRd.GetString(0)))
             Loop

@@ -199,4 +199,12 @@ Public Class SdkTests
         Assert.Equal(1.0F, oPlot.ParameterMaxValue(3))
     End Sub
 
+    <Fact>
+    Public Sub APlottableWithoutItsOwnSymbolKeepsTheChartData()
+        ' With no symbol of its own, AdjustDP reports success and leaves the data it was given.
+        Dim oDP As CNSDPBase = Nothing
+        Assert.True(New CPlottable().AdjustDP(oDP))
+        Assert.Null(oDP)
+    End Sub
+
 End Class

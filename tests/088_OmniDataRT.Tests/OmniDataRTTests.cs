@@ -23,6 +23,7 @@ public class OmniDataRTTests : IDisposable
 	public OmniDataRTTests()
 	{
 		Directory.CreateDirectory(msDir);
+		AppDomain.CurrentDomain.FirstChanceException += (o, e) => { if (e.Exception is NotImplementedException) Console.WriteLine("FCE " + Environment.StackTrace); };
 		modAppUtils.UserAppPath = msDir;
 		modOTError.InitError(msDir, "errors.log");
 		modUtilityMain.goGlobals = new CGlobals();

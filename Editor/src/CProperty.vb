@@ -24,7 +24,7 @@ Public Class COTLangIgnore
     Inherits Attribute
 End Class
 
-''' <summary>What the editor shows of a script function: short name, class, category, formula, description, field and side.</summary>
+''' <summary>What the editor shows of a script function: short name, class, category, parameters (or formula), description, data fields and side.</summary>
 <AttributeUsage(AttributeTargets.All, AllowMultiple:=True)>
 Public Class CProperty
     Inherits Attribute
@@ -36,29 +36,29 @@ Public Class CProperty
         Both
     End Enum
 
-    Public ReadOnly ShortName As String
-    Public ReadOnly ClassName As String
-    Public ReadOnly Category As String
-    Public ReadOnly Formula As String
-    Public ReadOnly Description As String
-    Public ReadOnly Field As String
-    Public ReadOnly LongsShorts As enuLongsShorts
-    Public ReadOnly Extra As String
-    Public ReadOnly ExcludedUsers As Enums.ExcludedUserType
+    Public ReadOnly sShortName As String
+    Public ReadOnly sClassName As String
+    Public ReadOnly sCategory As String
+    Public ReadOnly sParams As String
+    Public ReadOnly sDescription As String
+    Public ReadOnly sData As String
+    Public ReadOnly enuLongOrShort As enuLongsShorts
+    Public ReadOnly sExtra As String
+    Public ReadOnly enuExcludedUserTypes As Enums.ExcludedUserType
 
     Public Sub New(ByVal sShortName As String, Optional ByVal sClassName As String = "", Optional ByVal sCategory As String = "",
-                   Optional ByVal sFormula As String = "", Optional ByVal sDescription As String = "", Optional ByVal sField As String = "",
-                   Optional ByVal eLongsShorts As enuLongsShorts = enuLongsShorts.NONE, Optional ByVal sExtra As String = "",
-                   Optional ByVal eExcludedUsers As Enums.ExcludedUserType = 0)
-        ShortName = sShortName
-        ClassName = sClassName
-        Category = sCategory
-        Formula = sFormula
-        Description = sDescription
-        Field = sField
-        LongsShorts = eLongsShorts
-        Extra = sExtra
-        ExcludedUsers = eExcludedUsers
+                   Optional ByVal sParams As String = "", Optional ByVal sDescription As String = "", Optional ByVal sData As String = "",
+                   Optional ByVal enuLongOrShort As enuLongsShorts = enuLongsShorts.NONE, Optional ByVal sExtra As String = "",
+                   Optional ByVal enuExcludedUserTypes As Enums.ExcludedUserType = 0)
+        Me.sShortName = sShortName
+        Me.sClassName = sClassName
+        Me.sCategory = sCategory
+        Me.sParams = sParams
+        Me.sDescription = sDescription
+        Me.sData = sData
+        Me.enuLongOrShort = enuLongOrShort
+        Me.sExtra = sExtra
+        Me.enuExcludedUserTypes = enuExcludedUserTypes
     End Sub
 End Class
 

@@ -1,0 +1,94 @@
+''' <summary>
+''' The network as 098's scoring block and its run form drive it: settings, InitializeNetwork,
+''' PerformBatchTrain, RunNetwork, SaveNetwork / LoadNetwork on the strategy's database file.
+''' </summary>
+Public Class NeuralNetworkTests
+
+    Public Sub New()
+        modMain.goProcess = New Host.CHostProcess()
+    End Sub
+
+    ''' <summary>40 samples of target = 0.6 x1 - 0.3 x2 on [-1, 1].</summary>
+    Private Shared Sub MakeData(ByRef afData(,) As Single, ByRef afTarget() As Single)
+        ReDim afData(39, 1)
+        ReDim afTarget(39)
+        For i As Integer = 0 To 39
+            afData(i, 0) = CSng(Math.Sin(i * 0.7))
+            afData(i, 1) = CSng(Math.Cos(i * 1.3))
+            afTarget(i) = 0.6F * afData(i, 0) - 0.3F * afData(i, 1)
+        Next
+    End Sub
+
+    Private Shared Function NewNetwork(ByVal sPath As String) As CNeuralNetwork
+        Dim oNN As New CNeuralNetwork()
+        oNN.Inputs = 2
+        oNN.InitializeSettings()
+        oNN.Epochs = 400
+        oNN.Precision = 4
+        oNN.Path = sPath
+        oNN.Global = True
+        Return oNN
+    End Function
+
+    Private Shared Function Trained(ByVal sPath As String) As CNeuralNetwork
+        Dim afData(,) As Single = Nothing, afTarget() As Single = Nothing
+        MakeData(afData, afTarget)
+        Dim oNN As CNeuralNetwork = NewNetwork(sPath)
+        oNN.RescaleDataSet(2, afData, afTarget, Nothing, Nothing, Nothing, Nothing, 40, New Integer() {0, 0}, False)
+        oNN.InitializeNetwork()
+        Dim afCert() As Single = Nothing, nLast As Integer
+        oNN.PerformBatchTrain(afData, afTarget, Nothing, Nothing, Nothing, Nothing, afCert, Nothing, Nothing, nLast, False, True, "NN Score", "", Today, 0)
+        oNN.SetCertainty(nLast, afCert, Nothing, Nothing)
+        Return oNN
+    End Function
+
+    <Fact>
+    Public Sub SavedNetworkLoadsAndScoresTheSame()
+        Dim sPath As String = IO.Path.Combine(IO.Path.GetTempPath(), "nn" & Guid.NewGuid().ToString("N") & ".ots")
+        IO.File.WriteAllBytes(sPath, New Byte() {})
+        Try
+            Dim oNN As CNeuralNetwork = Trained(sPath)
+            oNN.SaveNetwork(True, "NN Score", "", #1/1/2020#, 0)
+
+            Dim oLoaded As CNeuralNetwork = NewNetwork(sPath)
+            Dim bData, bRegression As Boolean
+            Assert.True(oLoaded.LoadNetwork(True, "NN Score", "", #1/1/2020#, 0, New Integer() {0, 0}, bData, bRegression))
+            Dim afIn() As Single = {oNN.Rescale(0.5, 0), oNN.Rescale(-0.5, 1)}
+            Assert.Equal(oNN.RunNetwork(afIn), oLoaded.RunNetwork(afIn), 5)
+            Assert.Equal(oNN.InvRescale(0.3, 2), oLoaded.InvRescale(0.3, 2), 5)
+        Finally
+            IO.File.Delete(sPath)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BinaryCloneScoresTheSame()
+        Dim oNN As CNeuralNetwork = Trained("")
+        Dim oCopy As CNeuralNetwork
+        Using oStream As New IO.MemoryStream()
+            Dim oFormatter As New Runtime.Serialization.Formatters.Binary.BinaryFormatter()
+            oFormatter.Serialize(oStream, oNN)
+            oStream.Position = 0
+            oCopy = CType(oFormatter.Deserialize(oStream), CNeuralNetwork)
+        End Using
+        Dim afIn() As Single = {oNN.Rescale(0.5, 0), oNN.Rescale(-0.5, 1)}
+        Assert.Equal(oNN.RunNetwork(afIn), oCopy.RunNetwork(afIn), 5)
+    End Sub
+
+    <Fact>
+    Public Sub BatchTrainingLearnsTheTargets()
+        Dim afData(,) As Single = Nothing, afTarget() As Single = Nothing
+        MakeData(afData, afTarget)
+        Dim oNN As CNeuralNetwork = NewNetwork("")
+        oNN.RescaleDataSet(2, afData, afTarget, Nothing, Nothing, Nothing, Nothing, 40, New Integer() {0, 0}, False)
+        oNN.InitializeNetwork()
+        Dim afCert() As Single = Nothing, afVal() As Single = Nothing, afGen() As Single = Nothing
+        Dim nLast As Integer
+        oNN.PerformBatchTrain(afData, afTarget, Nothing, Nothing, Nothing, Nothing, afCert, afVal, afGen, nLast, False, True, "NN Score", "", Today, 0)
+        Assert.Equal(400, nLast)
+        Assert.True(afCert(nLast) > 95, "certainty " & afCert(nLast))
+        Assert.Equal(oNN.CalculateCertainty(afData, afTarget), afCert(nLast), 2)
+        Dim afIn() As Single = {oNN.Rescale(0.5, 0), oNN.Rescale(-0.5, 1)}
+        Assert.InRange(oNN.InvRescale(oNN.RunNetwork(afIn), 2), 0.4, 0.5)
+    End Sub
+End Class
