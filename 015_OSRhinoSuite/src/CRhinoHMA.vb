@@ -12,10 +12,10 @@ Public Class CRhinoHMA
         Dim sSummary As String = "Rhino Hull Moving Average"
         Dim asPlotTitles() As String = {"Rhino HMA Up", "Rhino HMA Down"}
         Dim asPlotColors() As Color = {Color.Blue, Color.Red}
-        Dim anPlotStyles() As enuLineStyle = {enuLineStyle.eSolidLine, enuLineStyle.eSolidLine}
+        Dim anPlotStyles() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
         Dim anPlotWidths() As Int16 = {1, 1}
         Dim asParamNames() As String = {"Period"}
-        Dim anParamTypes() As enuParamType = {enuParamType.eInteger}
+        Dim anParamTypes() As enuParamType = {enuParamType.enuParamTypeInteger}
         Dim afParamDefaultValues() As Single = {20}
         Dim afParamMin() As Single = {3}
         Dim afParamMax() As Single = {100}
@@ -26,7 +26,7 @@ Public Class CRhinoHMA
         Dim abPrecision() As Boolean = {False}
 
 	    SeparateArrays = False
-	    InitializeIndicator(enuIndicatorType.ePrice)
+	    InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
 	    InitializeDescription("Rhino HullMA", "RhinoHullMA", sSummary)
 	    InitializeDisplaySettings(asPlotTitles.Length, asPlotTitles, asPlotColors, anPlotStyles, anPlotWidths)
 	    InitializeParameters(asParamNames.Length, asParamNames, anParamTypes, afParamDefaultValues)
@@ -61,7 +61,7 @@ Public Class CRhinoHMA
 	    Return True
     End Function
 	
-    Private Function CalcIndicatorValue(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal bPlot As Boolean, ByVal oPlot As CSystemPlotExBase, ByRef afIndicator() As Single) As Boolean
+    Friend Function CalcIndicatorValue(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal bPlot As Boolean, ByVal oPlot As CSystemPlotExBase, ByRef afIndicator() As Single, Optional ByRef lupColor() As Integer = Nothing) As Boolean
 	    Dim i As Integer
 	    Dim lLastRec As Integer = oDP.NumRec - 1
 	    Dim lPeriod As Integer = ParameterValue(0)
@@ -70,7 +70,7 @@ Public Class CRhinoHMA
 	    Dim afEMA2() As Single = New Single(lLastRec) {}
         Dim afEMA() As Single = New Single(lLastRec) {}
         Dim afHMA() As Single = New Single(lLastRec) {}
-        Dim lupColor() As Integer = New Integer(lLastRec) {}
+        lupColor = New Integer(lLastRec) {}
         ReDim afIndicator(lLastRec)
 	    If (Not oIndicators.indWeightedMovAvg(0, oDP.NumRec, afClose, lPeriod, afEMA1)) Then
             Return False
@@ -83,7 +83,8 @@ Public Class CRhinoHMA
 		    ' Raw Hull value. For example, WMA10 = 102 and WMA20 = 100 give 2 * 102 - 100 = 104.
 		    afHMA(i) = 2 * afEMA2(i) - afEMA1(i)
 	    Next i
-	    ' The smoothing period is CInt(Sqrt(period)), so 20 gives CInt(4.47) = 4.
+	    ' The smoothing period is CInt(Sqrt(period)), so 20 gives CInt(4.47) = 4; its first full
+	    ' value, the first one plotted, is at (period - 1) + (4 - 1) = 22.
 	    If (Not oIndicators.indWeightedMovAvg(0, oDP.NumRec, afHMA, CInt(Math.Sqrt(lPeriod)), afIndicator)) Then
 		    Return False
         End If
@@ -115,7 +116,7 @@ Public Class CRhinoHMA
 		    End If
 	    Next i
 	    If (bPlot) Then
-		    oPlot.PlotPriceIndicatorWithColors(lPeriod, lLastRec, afIndicator, lupColor, manLineStyle(0), manLineWidth(0))
+		    oPlot.PlotPriceIndicatorWithColors(lPeriod + CInt(Math.Sqrt(lPeriod)) - 2, lLastRec, afIndicator, lupColor, manLineStyle(0), manLineWidth(0))
 	    End If
 	    Return True
     End Function

@@ -12,21 +12,17 @@ Public Class CRhinoSummary
         Dim sSummary As String = "Rhino Summary"
         Dim asPlotTitles() As String = {"Strong Buy", "Buy", "Neutral", "Sell", "Strong Sell"}
         Dim asPlotColors() As Color = {Color.Green, Color.LightGreen, Color.DimGray, Color.LightCoral, Color.Red}
-        Dim anPlotStyles() As enuLineStyle = {enuLineStyle.eSolidLine, enuLineStyle.eSolidLine, enuLineStyle.eSolidLine, enuLineStyle.eSolidLine, enuLineStyle.eSolidLine}
+        Dim anPlotStyles() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
         Dim anPlotWidths() As Int16 = {3, 3, 3, 3, 3}
 
         SeparateArrays = False
-        InitializeIndicator(enuIndicatorType.ePrice)
+        InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
         InitializeDescription("Rhino Summary", "RhinoSummary", sSummary)
         InitializeDisplaySettings(asPlotTitles.Length, asPlotTitles, asPlotColors, anPlotStyles, anPlotWidths)
     End Sub
 
     Public Overrides Function ValidParameters(ByRef sErrorDescription As String) As Boolean
-        If (mafParamValue(0) <= 0) Then
-            sErrorDescription = "Price Change must be a positive number."
-            Return False
-        End If
-        Return True
+        Return MyBase.ValidParameters(sErrorDescription)
     End Function
 
     Public Overrides Sub Plot(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotExBase, ByVal oSignals As CVoteLineBase)
@@ -145,7 +141,6 @@ Public Class CRhinoSummary
             lBuySig = 0
             lSellSig = 0
             ' Ten checks can add a neutral vote, seventeen a buy vote and seventeen a sell vote.
-            ' RSI has two separate sell checks.
             lNeutralSig = 0
 
             'RSI Neutral
@@ -154,7 +149,7 @@ Public Class CRhinoSummary
             End If
 
             'STO Neutral
-            If (afSTO_sig(nRec) <= 7 AndAlso afSTO_sig(nRec) >= 30) Then
+            If (afSTO_sig(nRec) <= 70 AndAlso afSTO_sig(nRec) >= 30) Then
                 lNeutralSig += 1
             End If
 
@@ -164,7 +159,7 @@ Public Class CRhinoSummary
             End If
 
             'Price Neutral
-            If (afClose(nRec) < afMA5(nRec) AndAlso afADX(nRec) > 20) Then
+            If (afADX(nRec) <= 20) Then
                 lNeutralSig += 1
             End If
 
@@ -293,8 +288,8 @@ Public Class CRhinoSummary
                 lSellSig += 1
             End If
 
-            'RSI SELL
-            If (afRSI(nRec) >= 80) Then
+            'STO Sell
+            If (afSTO_sig(nRec) >= 80) Then
                 lSellSig += 1
             End If
 

@@ -15,7 +15,7 @@ Public Class CStopRhinoSScore
         Dim anPlotStyles() As enuLineStyle = {}
         Dim anPlotWidths() As Int16 = {}
         Dim asParamNames() As String = {"Strong"}
-        Dim anParamTypes() As enuParamType = {enuParamType.eBoolean}
+        Dim anParamTypes() As enuParamType = {enuParamType.enuParamTypeBoolean}
         Dim afParamDefaultValues() As Single = {0}
         Dim afParamMin() As Single = {-1}
         Dim afParamMax() As Single = {0}
@@ -25,7 +25,7 @@ Public Class CStopRhinoSScore
         Dim abOptimize() As Boolean = {False}
         Dim abPrecision() As Boolean = {False}
 
-        InitializeStop(False, True, enuPriceUnit.eDollar, False, False, False, INSStops.enuEntryCalcOptions.eAllbars, False)
+        InitializeStop(False, True, enuPriceUnit.enuPriceUnitPoints, False, False, False, INSStops.enuEntryCalcOptions.enuEntry, False)
         InitializeDescription("RhinoSScore Stop", "RhinoSScore Stop", sSummary, "RhinoSScore")
         InitializeDisplaySettings(asPlotTitles.Length, asPlotTitles, asPlotColors, anPlotStyles, anPlotWidths)
         InitializeParameters(asParamNames.Length, asParamNames, anParamTypes, afParamDefaultValues)
@@ -63,7 +63,7 @@ Public Class CStopRhinoSScore
 
                 If (afLongIndicator(nRec) < IIf(bStrCondition, -0.5, 0)) Then
                     tExitInfo.nExitBar = nRec
-                    tExitInfo.nSigExit = enuStops.eStrong
+                    tExitInfo.nSigExit = enuStops.enuStopUserDefined
                     Exit For
 
                 End If
@@ -74,7 +74,7 @@ Public Class CStopRhinoSScore
                 ' for both sides.
                 If (afLongIndicator(nRec) > IIf(bStrCondition, 0.5, 0)) Then
                     tExitInfo.nExitBar = nRec
-                    tExitInfo.nSigExit = enuStops.eStrong
+                    tExitInfo.nSigExit = enuStops.enuStopUserDefined
                     Exit For
 
                 End If

@@ -10,10 +10,10 @@ Partial Public Class CSystemRhinoHMA
      Dim sSummary As String = "Rhino Hull Moving Average"
      Dim asPlotTitles() As String = {"Rhino HMA Up", "Rhino HMA Down"}
      Dim asPlotColors() As Color = {Color.Blue, Color.Red}
-     Dim anPlotStyles() As enuLineStyle = {enuLineStyle.eSolidLine, enuLineStyle.eSolidLine}
+     Dim anPlotStyles() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
      Dim anPlotWidths() As Int16 = {1, 1}
      Dim asParamNames() As String = {"Period"}
-     Dim anParamTypes() As enuParamType = {enuParamType.eInteger}
+     Dim anParamTypes() As enuParamType = {enuParamType.enuParamTypeInteger}
      Dim afParamDefaultValues() As Single = {20}
      Dim afParamMin() As Single = {3}
      Dim afParamMax() As Single = {100}
@@ -24,7 +24,7 @@ Partial Public Class CSystemRhinoHMA
      Dim abPrecision() As Boolean = {False}
 
 
-    InitializeSystem(enuSystemClass.eOSTA)
+    InitializeSystem(enuSystemClass.enuSystemClassMovingAverage)
     InitializeDescription("Rhino HMA", "RhinoHMA", sSummary)
     InitializeDisplaySettings(asPlotTitles.Length, asPlotTitles, asPlotColors, anPlotStyles, Nothing)
     InitializeParameters(asParamNames.Length, asParamNames, anParamTypes, afParamDefaultValues)

@@ -12,7 +12,7 @@ Public Class CDevRTHLLHSystem
 		Dim sDescription As String = "Detects Higher Low and Lower High Patterns"
 		Dim sPlotDesc() As String = {"Pivots"}
 		Dim arrLineColors() As Color = {Color.FromArgb(255, 128, 64, 64)}
-		Dim arrLineStyles() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.eSolid}
+		Dim arrLineStyles() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid}
 		Dim arrLineWidths() As Int16 = {1}
 
 		'Now create parameters
@@ -22,7 +22,7 @@ Public Class CDevRTHLLHSystem
 		' Index order is 0 Sensitivity, 1 ATR Periods, 2 Anchor (nonzero means on), 3 Lookback and
 		' 4 Minimum Hump.
 		Dim arrParamType() As EldeLin.enuParamType = _
-		  {enuParamType.ePercent, enuParamType.eInteger, enuParamType.eList, enuParamType.eInteger, enuParamType.ePercent}
+		  {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat}
 
 		Dim arrParamDefault() As Single = _
 		  {1, 14, 0, 100, 1}
@@ -38,7 +38,7 @@ Public Class CDevRTHLLHSystem
 
 		Dim bStopStep() As Boolean = {False, False, False, False, False}
 
-		InitializeSystem(enuSystemClass.eEntry)
+		InitializeSystem(enuSystemClass.enuSystemClassPattern)
 
 
 		InitializeDescription(218, "WaveTrader RT HLLH", "WT-RT-HLLH", sDescription)
@@ -74,8 +74,8 @@ Public Class CDevRTHLLHSystem
 		If Me.bPivotBars(oDP, oIndicators, arrPivotHL, Me.ParameterValue(2) <> 0, Me.ParameterValue(4), Me.ParameterValue(3), True, oPlot) = False Then Exit Sub
 
 		For j = Math.Max(0, BACK_TEST) To oDP.NumRec - 1
-			If arrPivotHL(j) > 0 Then oSignals.AddSignal(enuSignals.eBuy, j)
-			If arrPivotHL(j) < 0 Then oSignals.AddSignal(enuSignals.eSell, j)
+			If arrPivotHL(j) > 0 Then oSignals.AddSignal(enuSignals.enuSignalsLong, j)
+			If arrPivotHL(j) < 0 Then oSignals.AddSignal(enuSignals.enuSignalsShort, j)
 		Next j
 
 	End Sub
@@ -97,8 +97,8 @@ Public Class CDevRTHLLHSystem
 		' Signals start at the later of nStartRec and bar 100, and the tests below drop bars after
 		' nEndRec.
 		For j = Math.Max(nStartRec, BACK_TEST) To oDP.NumRec - 1
-			If arrPivotHL(j) > 0 And j >= nStartRec And j <= nEndRec Then oSignals.AddSignal(enuSignals.eBuy, j)
-			If arrPivotHL(j) < 0 And j >= nStartRec And j <= nEndRec Then oSignals.AddSignal(enuSignals.eSell, j)
+			If arrPivotHL(j) > 0 And j >= nStartRec And j <= nEndRec Then oSignals.AddSignal(enuSignals.enuSignalsLong, j)
+			If arrPivotHL(j) < 0 And j >= nStartRec And j <= nEndRec Then oSignals.AddSignal(enuSignals.enuSignalsShort, j)
 		Next j
 
 	End Sub

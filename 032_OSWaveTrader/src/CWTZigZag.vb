@@ -11,7 +11,7 @@ Public Class CWTZigZag
 		Dim sDescription As String = "Detects Higher Low and Lower High Patterns"
 		Dim sPlotDesc() As String = {"Pivots","Indicator"}
 		Dim arrLineColors() As Color = {Color.FromArgb(255, 128, 64, 64), Color.Blue}
-		Dim arrLineStyles() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.eSolid, EldeLin.enuLineStyle.eSolid}
+		Dim arrLineStyles() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid, EldeLin.enuLineStyle.enuLineStyleSolid}
 		Dim arrLineWidths() As Int16 = {1, 1}
 
 		'Now create parameters
@@ -21,7 +21,7 @@ Public Class CWTZigZag
 		' Index order must follow sParamDesc: 0 is Sensitivity and 1 is ATR Periods. The count
 		' passed to InitializeParameters is 2.
 		Dim arrParamType() As EldeLin.enuParamType = _
-		  {enuParamType.ePercent, enuParamType.eInteger, enuParamType.eList, enuParamType.eInteger, enuParamType.ePercent}
+		  {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat}
 
 		Dim arrParamDefault() As Single = _
 		  {1, 14, 0, 100, 1}
@@ -37,7 +37,7 @@ Public Class CWTZigZag
 
 		Dim bStopStep() As Boolean = {False, False, False, False, False}
 		SeparateArrays = False
-		InitializeIndicator(enuIndicatorType.eIndicator)
+		InitializeIndicator(enuIndicatorType.enuIndicatorTypeOscillator)
 
 		InitializeDescription(218, "WaveTrader ZigZag", "WT_ZZ", sDescription)
 		InitializeDisplaySettings(2, sPlotDesc, arrLineColors, arrLineStyles, arrLineWidths)

@@ -1213,6 +1213,7 @@ Partial Public Class CTradePeriodMgr
             nStep = 3
 
             'Initialize the timezone class
+            goTZManager = New CTimeZonesManager
             goTZManager.InitializeADO(gdbExchanges, sExchangeFile)
 
             nStep = 4

@@ -13,12 +13,12 @@ Inherits CSystemBase
         Dim asSeriesNames() As String = {"Pivots"}
         Dim abSeriesColors() As System.Drawing.Color = _
         {System.Drawing.Color.FromArgb(255, 128, 64, 64)}
-        Dim aeLineStyles() As enuLineStyle = {enuLineStyle.Solid}
+        Dim aeLineStyles() As enuLineStyle = {enuLineStyle.enuLineStyleSolid}
         Dim anLineWidths() As Short = {1}
         ' Order matters, since ParameterValue(0) to (4) are read by position. Anchor is stored as
         ' a number, and 0 means off.
         Dim asParamNames() As String = {"Sensitivity", "ATR Periods", "Anchor", "Lookback", "Minimum Hump"}
-        Dim aeParamTypes() As enuParamType = {enuParamType.Float, enuParamType.Integer, enuParamType.Boolean, enuParamType.Integer, enuParamType.Float}
+        Dim aeParamTypes() As enuParamType = {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeBoolean, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat}
         Dim afDefault() As Single = {1, 14, 0, 100, 1}
         Dim afJump() As Single = {0, 1, 0, 1, 0}
         Dim afStart() As Single = {5, 500, 1, 500, 10}
@@ -31,7 +31,7 @@ Inherits CSystemBase
         
         'Initialization of system properties and optimization settings happens in this  
         '  called routine.
-        Call Me.InitializeSystem(enuSystemClass.Strategy)
+        Call Me.InitializeSystem(enuSystemClass.enuSystemClassPattern)
                             
         Call Me.InitializeDescription(New CSystemsLib().LibraryID, _
                                       "GapTrader RT HLLH", _
@@ -114,10 +114,10 @@ Inherits CSystemBase
         For nRec = nMinStart To nNumRec
             ' Entries are only 1, -1 or 0, so at most one signal is added per bar.
             If afIndicator(nRec) > 0 Then
-                oSignals.AddSignal(enuSignals.BuyAtMarket, nRec)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, nRec)
             End If
             If afIndicator(nRec) < 0 Then
-                oSignals.AddSignal(enuSignals.ShortAtMarket, nRec)            
+                oSignals.AddSignal(enuSignals.enuSignalsShort, nRec)            
             End If
         Next nRec
     End Sub
@@ -158,10 +158,10 @@ Inherits CSystemBase
             ' bPivotBars always scans from bar 21 to the last bar whatever nStartRec and nEndRec
             ' are, so the window is applied only here.
             If afIndicator(nRec) > 0 And nRec >= nStartRec And nRec <= nEndRec Then
-                oSignals.AddSignal(enuSignals.BuyAtMarket, nRec)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, nRec)
             End If
             If afIndicator(nRec) < 0 And nRec >= nStartRec And nRec <= nEndRec Then
-                oSignals.AddSignal(enuSignals.ShortAtMarket, nRec)            
+                oSignals.AddSignal(enuSignals.enuSignalsShort, nRec)            
             End If
         Next nRec
     End Sub

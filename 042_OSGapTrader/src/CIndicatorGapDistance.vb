@@ -16,7 +16,7 @@ Inherits CIndicatorBase
         Dim sInstructions As String = "Gap Distance"
         Dim asLineNames() As String = {"Gap Distance"}
         Dim abLineColors() As Color = {Color.Blue}
-        Dim aeLineStyles() As enuLineStyle = {enuLineStyle.Solid}
+        Dim aeLineStyles() As enuLineStyle = {enuLineStyle.enuLineStyleSolid}
         Dim anLineWidths() As Short = {1, 1}
         Dim asParamNames() As String = {}
         Dim aeParamTypes() As enuParamType = {}
@@ -30,7 +30,7 @@ Inherits CIndicatorBase
         Dim abFixedParams() As Boolean = {}
         
         'Initialization of indicator properties and optimization settings happens in the base class:
-        Call InitializeIndicator(enuIndicatorType.Basic)
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
         Call InitializeDescription("Gap Distance", "GAP-DIST", sInstructions)
         Call InitializeDisplaySettings(asLineNames.Length, asLineNames, abLineColors, _
                                        aeLineStyles, anLineWidths)

@@ -17,7 +17,7 @@ Public Class CIndicatorGapFillLevel
         Dim asIndicatorName() As String = {sName}
 
         Dim aclrIndicatorColor() As Color = {Color.Blue}
-        Dim aenuIndicatorStyle() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.SOLID}
+        Dim aenuIndicatorStyle() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid}
         Dim anIndicatorWidth() As Short = {1}
 
         '---names for parameters: change as necessary for the number
@@ -25,7 +25,7 @@ Public Class CIndicatorGapFillLevel
         Dim asParamName() As String = {"PartialPercentage"}
 
         '---Types and default values for your parameters
-        Dim aenuParamType() As EldeLin.enuParamType = {EldeLin.enuParamType.INTEGER_NUMBER}
+        Dim aenuParamType() As EldeLin.enuParamType = {EldeLin.enuParamType.enuParamTypeInteger}
         ' At 100 the level equals the previous close. Below 100 it moves toward the open, and
         ' above 100 it lies beyond the previous close.
         Dim afDefault() As Single = {100}
@@ -48,7 +48,7 @@ Public Class CIndicatorGapFillLevel
         '****************************************************************************
 
         '---Finalize the settings
-        Call InitializeIndicator(EldeLin.enuIndicatorType.PRICE)
+        Call InitializeIndicator(EldeLin.enuIndicatorType.enuIndicatorTypePriceBased)
         ' "GAP-FL" is the short name passed to InitializeDescription, next to the display name.
         Call InitializeDescription(sName, "GAP-FL", sDescription)
         Call InitializeDisplaySettings(asIndicatorName.Length, asIndicatorName, _

@@ -17,7 +17,7 @@ Public Class CIndicatorGapSize
         Dim asIndicatorName() As String = {sName}
 
         Dim aclrIndicatorColor() As Color = {Color.Blue}
-        Dim aenuIndicatorStyle() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.SOLID}
+        Dim aenuIndicatorStyle() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid}
         Dim anIndicatorWidth() As Short = {1}
 
         '---names for parameters: change as necessary for the number
@@ -46,7 +46,7 @@ Public Class CIndicatorGapSize
         '****************************************************************************
 
         '---Finalize the settings
-        Call InitializeIndicator(EldeLin.enuIndicatorType.PRICE)
+        Call InitializeIndicator(EldeLin.enuIndicatorType.enuIndicatorTypePriceBased)
         Call InitializeDescription(sName, "GAP-SIZE", sDescription)
         Call InitializeDisplaySettings(asIndicatorName.Length, asIndicatorName, _
                                         aclrIndicatorColor, aenuIndicatorStyle, _

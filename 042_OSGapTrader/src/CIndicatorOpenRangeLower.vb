@@ -18,7 +18,7 @@ Inherits EldeLin.CIndicatorBase
         Dim asIndicatorName() As String = {sName}
 
         Dim aclrIndicatorColor() As Color = {Color.Red}
-        Dim aenuIndicatorStyle() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.SOLID}
+        Dim aenuIndicatorStyle() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid}
         Dim anIndicatorWidth() As Short = {1}
 
         '---names for parameters: change as necessary for the number
@@ -26,8 +26,8 @@ Inherits EldeLin.CIndicatorBase
         Dim asParamName() As String = {"After_Hour", "After_Min"}
 
         '---Types and default values for your parameters
-        Dim aenuParamType() As EldeLin.enuParamType = {EldeLin.enuParamType.INTEGER_TIME, _
-            EldeLin.enuParamType.INTEGER_TIME}
+        Dim aenuParamType() As EldeLin.enuParamType = {EldeLin.enuParamType.enuParamTypeInteger, _
+            EldeLin.enuParamType.enuParamTypeInteger}
         ' Defaults are After_Hour 1 and After_Min 0. The values pass through mafParamValue into
         ' the Integer hour and minute arguments of indOpenRangeLower.
         Dim afDefault() As Single = {1, 0}
@@ -50,7 +50,7 @@ Inherits EldeLin.CIndicatorBase
         '****************************************************************************
 
         '---Finalize the settings
-        Call InitializeIndicator(EldeLin.enuIndicatorType.PRICE)
+        Call InitializeIndicator(EldeLin.enuIndicatorType.enuIndicatorTypePriceBased)
         Call InitializeDescription(sName, "RANGE-LOWER", sDescription)
         Call InitializeDisplaySettings(asIndicatorName.Length, asIndicatorName, _
                                         aclrIndicatorColor, aenuIndicatorStyle, _

@@ -21,7 +21,7 @@ Public Class CRTAdjustedVolume
         Dim asIndicatorName() As String = {"Adjusted Volume"}
 
         Dim aclrIndicatorColor() As Color = {Color.Black}
-        Dim aenuIndicatorStyle() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.SOLID}
+        Dim aenuIndicatorStyle() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid}
         Dim anIndicatorWidth() As Short = {1}
 
         '---names for parameters: change as necessary for the number
@@ -29,7 +29,7 @@ Public Class CRTAdjustedVolume
         Dim asParamName() As String = {"Periods"}
 
         '---Types and default values for your parameters
-        Dim aenuParamType() As EldeLin.enuParamType = {EldeLin.enuParamType.PERCENT_FRACTION}
+        Dim aenuParamType() As EldeLin.enuParamType = {EldeLin.enuParamType.enuParamTypeFloat}
         Dim afDefault() As Single = {14}
 
         '---Defaults are used for min and max for de-optimization
@@ -51,7 +51,7 @@ Public Class CRTAdjustedVolume
 
         MyBase.SeparateArrays = False
         '---Finalize the settings
-        MyBase.InitializeIndicator(EldeLin.enuIndicatorType.VOLUME)
+        MyBase.InitializeIndicator(EldeLin.enuIndicatorType.enuIndicatorTypeVolumeBased)
         MyBase.InitializeDescription("RT Adjusted Volume", "RT-AdjVol", sDescription)
         MyBase.InitializeDisplaySettings(asIndicatorName.Length, asIndicatorName, _
                                         aclrIndicatorColor, aenuIndicatorStyle, _
@@ -95,7 +95,7 @@ Public Class CRTAdjustedVolume
 
         '1) Volume is adjusted over a 390 minute (6.5 hour) period
         '2) Relevant periodicities are listed below (others don't make sense to me)
-        If oDP.Periodicity = enuPeriodicity.MINUTE Then
+        If oDP.Periodicity = enuPeriodicity.enuPeriodMinutes Then
             ' nLag is the number of bars per 390-minute session. For example, 5-minute bars give
             ' 78. CInt rounds when 390 is not a multiple: 7-minute bars give 55.71, which rounds
             ' to 56.
@@ -110,7 +110,7 @@ Public Class CRTAdjustedVolume
         End If
 
         oPlot.PlotFullHistogram(0, oDP.ArrDate.Length - 1, 1, afSeas, _
-            manLineColor(0), enuLineStyle.SOLID, 1, afSeas, afSeas)
+            manLineColor(0), enuLineStyle.enuLineStyleSolid, 1, afSeas, afSeas)
 
     End Sub
 #End Region
@@ -126,7 +126,7 @@ Public Class CRTAdjustedVolume
 
         '1) Volume is adjusted over a 390 minute (6.5 hour) period
         '2) Relevant periodicities are listed below (others don't make sense to me)
-        If oDP.Periodicity = enuPeriodicity.MINUTE Then
+        If oDP.Periodicity = enuPeriodicity.enuPeriodMinutes Then
             nLag = CInt(390 / oDP.Compression)
         Else
             Return False

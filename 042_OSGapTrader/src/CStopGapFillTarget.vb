@@ -20,13 +20,13 @@ Public Class CStopGapFillTarget
 		Dim alParamOptStepSize() As Single = {1}
 		Dim alParamOptMin() As Single = {1}
 		Dim alParamOptMax() As Single = {200}
-		Dim aeParamType() As EldeLin.enuParamType = {enuParamType.F_FLOAT}
+		Dim aeParamType() As EldeLin.enuParamType = {enuParamType.enuParamTypeFloat}
 		Dim acColor() As System.Drawing.Color = {System.Drawing.Color.Red}
-		Dim aeLineStyle() As enuLineStyle = {enuLineStyle.Solid}
+		Dim aeLineStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid}
 		Dim alLineWidth() As Short = {1}
 		Dim asSeriesName() As String = {"Gap Fill Target"}
 
-		Call Me.InitializeStop(False, True, enuPriceUnit.DOLLARS, False, True, False, INSStops.enuEntryCalcOptions.BREAKOUT_PLUS_1SEC, False)
+		Call Me.InitializeStop(False, True, enuPriceUnit.enuPriceUnitPoints, False, True, False, INSStops.enuEntryCalcOptions.enuEntry, False)
 		Call Me.InitializeDescription("Gaps Fill Target", "Gaps Fill Target", sDescription, "GT")
 		Call Me.InitializeDisplaySettings(asSeriesName.Length, asSeriesName, acColor, aeLineStyle, alLineWidth)
 		Call Me.InitializeParameters(asParamNames.Length, asParamNames, aeParamType, alParamValue)
@@ -60,16 +60,16 @@ Public Class CStopGapFillTarget
 		If mafParamValue(0) <= 0 Then Exit Sub
 
 		Select Case mnEntryCalcOption
-			' BREAKOUT_PLUS_1SEC, the option set in the constructor, keeps the entry price
+			' enuEntry, the option set in the constructor, keeps the entry price
 			' passed in.
-			Case INSStops.enuEntryCalcOptions.BREAKOUT_PLUS_1SEC
-			Case INSStops.enuEntryCalcOptions.EntryOnNextBarOpen
+			Case INSStops.enuEntryCalcOptions.enuEntry
+			Case INSStops.enuEntryCalcOptions.enuOpen
 				fEntryValue = oDP.Open(lEntryRec)
 
-			Case INSStops.enuEntryCalcOptions.EntryOnThisBar
+			Case INSStops.enuEntryCalcOptions.enuClose
 				fEntryValue = oDP.Close(lEntryRec - 1)
 
-			Case INSStops.enuEntryCalcOptions.UseSystemEntryPrice
+			Case INSStops.enuEntryCalcOptions.enuHighLow
 				If bLong Then
 					fEntryValue = oDP.High(lEntryRec - 1)
 				Else
@@ -100,7 +100,7 @@ Public Class CStopGapFillTarget
 			For nRec = lEntryRec To nEnd
 				If (afHigh(nRec) >= tExitInfo.fCurrentProfitLevel) Then
 					tExitInfo.nExitBar = nRec
-					tExitInfo.nSigExit = enuStops.STOP_PROFIT_TARGET_HIT
+					tExitInfo.nSigExit = enuStops.enuStopFixedProfit
 					Return
 				End If
 			Next
@@ -108,7 +108,7 @@ Public Class CStopGapFillTarget
 			For nRec = lEntryRec To nEnd
 				If (afLow(nRec) <= tExitInfo.fCurrentProfitLevel) Then
 					tExitInfo.nExitBar = nRec
-					tExitInfo.nSigExit = enuStops.STOP_PROFIT_TARGET_HIT
+					tExitInfo.nSigExit = enuStops.enuStopFixedProfit
 					Return
 				End If
 			Next

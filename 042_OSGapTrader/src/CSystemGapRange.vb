@@ -23,11 +23,11 @@ Public Class CSystemGapRange
 		' Index 0 styles the lower range and index 1 the upper. RunSignals passes
 		' manLineColor(0) and manLineColor(1) to match.
 		Dim acColor() As System.Drawing.Color = {System.Drawing.Color.Red, System.Drawing.Color.Green}
-		Dim aeLineStyle() As enuLineStyle = {enuLineStyle.Solid, enuLineStyle.Solid}
+		Dim aeLineStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
 		Dim alLineWidth() As Short = {1, 1}
 		Dim asSignalName() As String = {"Open Range Lower", "Open Range Upper"}
-		Dim alSignalType() As enuParamType = {enuParamType.F_INTEGER, enuParamType.F_INTEGER}
-		Call Me.InitializeSystem(enuSystemClass.OPEN_SYS)
+		Dim alSignalType() As enuParamType = {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}
+		Call Me.InitializeSystem(enuSystemClass.enuSystemClassPattern)
 		Call Me.InitializeDescription("Gap Range", "GAP-RNG", sDescription)
 
 		Call Me.InitializeDisplaySettings(asSignalName.Length, asSignalName, acColor, aeLineStyle, alLineWidth)
@@ -70,9 +70,9 @@ Public Class CSystemGapRange
 			' signals. For example, with the upper range at 50, a low of 49.8 and a close of
 			' 50.3 give a buy. A bar trading wholly above 50 gives none.
 			If afClose(nRec) > afRangeUpper(nRec) And afLow(nRec) < afRangeUpper(nRec) Then
-				Call oSignals.AddSignal(enuSignals.BUY_OPEN_RECORD, nRec)
+				Call oSignals.AddSignal(enuSignals.enuSignalsLong, nRec)
 			ElseIf afClose(nRec) < afRangeLower(nRec) And afHigh(nRec) > afRangeLower(nRec) Then
-				Call oSignals.AddSignal(enuSignals.SELL_OPEN_RECORD, nRec)
+				Call oSignals.AddSignal(enuSignals.enuSignalsShort, nRec)
 			End If
 		Next nRec
 	End Sub

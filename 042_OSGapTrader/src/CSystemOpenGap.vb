@@ -21,11 +21,11 @@ Public Class CSystemOpenGap
 		Dim alParamOptMin() As Single = {0}
 		Dim alParamOptMax() As Single = {300}
 		Dim acColor() As System.Drawing.Color = {System.Drawing.Color.Blue}
-		Dim aeLineStyle() As enuLineStyle = {enuLineStyle.Solid}
+		Dim aeLineStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid}
 		Dim alLineWidth() As Short = {1}
 		Dim asSignalName() As String = {"Gap Open"}
-		Dim alSignalType() As enuParamType = {enuParamType.F_INTEGER}
-		Call Me.InitializeSystem(enuSystemClass.OPEN_SYS)
+		Dim alSignalType() As enuParamType = {enuParamType.enuParamTypeInteger}
+		Call Me.InitializeSystem(enuSystemClass.enuSystemClassPattern)
 		Call Me.InitializeDescription("Gap Open", "GAP-OPEN", sDescription)
 
 		Call Me.InitializeDisplaySettings(asSignalName.Length, asSignalName, acColor, aeLineStyle, Nothing)
@@ -56,10 +56,10 @@ Public Class CSystemOpenGap
 			' For example, a previous close of 100, a daily open of 102 and a bar from 101.5
 			' down to 101 give a sell.
 			If afClose(nRec) < afOpen(nRec) And DailyOpen(oDP, nRec) > PrevClose(oDP, nRec) And afSessionOpen(nRec) = 0 Then
-				Call oSignals.AddSignal(enuSignals.SELL_OPEN_RECORD, nRec)
+				Call oSignals.AddSignal(enuSignals.enuSignalsShort, nRec)
 
 			ElseIf afClose(nRec) > afOpen(nRec) And DailyOpen(oDP, nRec) < PrevClose(oDP, nRec) And afSessionOpen(nRec) = 0 Then
-				Call oSignals.AddSignal(enuSignals.BUY_OPEN_RECORD, nRec)
+				Call oSignals.AddSignal(enuSignals.enuSignalsLong, nRec)
 
 			End If
 		Next nRec

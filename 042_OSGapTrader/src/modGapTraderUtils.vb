@@ -15,10 +15,10 @@ Module modGapTraderUtils
 			Return 0
 		End If
 
-		If oDP.Periodicity = enuPeriodicity.Day Then
+		If oDP.Periodicity = enuPeriodicity.enuPeriodDaily Then
 			Return oDP.Close(nRec - 1)
 		Else
-			oTP = oDP.TradePeriod(enuPeriodicity.Day, 1)
+			oTP = oDP.TradePeriod(enuPeriodicity.enuPeriodDaily, 1)
 			dtDate = oTP.MakeCloseDate(oTP.PrevTradeDate(oDP.Date(nRec)))
 			nPrevRec = oDP.FindRecordByDate(dtDate)
 			If nPrevRec < 0 OrElse nPrevRec >= oDP.NumRec Then
@@ -42,10 +42,10 @@ Module modGapTraderUtils
 			Return 0
 		End If
 
-		If oDP.Periodicity = enuPeriodicity.Day Then
+		If oDP.Periodicity = enuPeriodicity.enuPeriodDaily Then
 			Return oDP.Open(nRec)
 		Else
-			oTP = oDP.TradePeriod(enuPeriodicity.Day, 1)
+			oTP = oDP.TradePeriod(enuPeriodicity.enuPeriodDaily, 1)
 			dtDate = oTP.MakeTradeDate(oDP.Date(nRec))
 			nPrevRec = oDP.FindRecordByDate(dtDate)
 			If nPrevRec < 0 OrElse nPrevRec >= oDP.NumRec Then
@@ -54,5 +54,23 @@ Module modGapTraderUtils
 				Return oDP.Open(nPrevRec)
 			End If
 		End If
+	End Function
+
+	''' <summary>
+	''' -1 on each bar from the session open plus nHourAfter:nMinutesAfter through the session
+	''' close, 0 on the bars before that time.
+	''' </summary>
+	Friend Function AfterSessionOpen(ByVal oDP As CNSDPBase, ByVal nHourAfter As Integer, ByVal nMinutesAfter As Integer) As Single()
+		Dim oTP As INSTradePeriodPC = oDP.TradePeriod(enuPeriodicity.enuPeriodDaily, 1)
+		Dim tsAfter As New TimeSpan(nHourAfter, nMinutesAfter, 0)
+		Dim adDate() As Date = oDP.ArrDate
+		Dim afResult(oDP.NumRec - 1) As Single
+
+		For nRec As Integer = 0 To oDP.NumRec - 1
+			If adDate(nRec) >= oTP.MakeTradeDate(adDate(nRec)).Add(tsAfter) AndAlso adDate(nRec) <= oTP.MakeCloseDate(adDate(nRec)) Then
+				afResult(nRec) = -1
+			End If
+		Next
+		Return afResult
 	End Function
 End Module

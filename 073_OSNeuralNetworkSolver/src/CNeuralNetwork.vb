@@ -111,7 +111,7 @@ Partial Public Class CNeuralNetwork
     ''' <summary>
     ''' Deserialization constructor. Each key must match a name written in GetObjectData. Fields not
     ''' listed here, such as msPath, the learning-rate arrays and the previous-weight copies, start
-    ''' at their defaults.
+    ''' at their defaults; the hidden-neuron buffers RunNetwork fills are sized again here.
     ''' </summary>
     Protected Sub New( _
             ByVal oData As SerializationInfo, _
@@ -163,6 +163,8 @@ Partial Public Class CNeuralNetwork
         mbDataMining = DirectCast(oData.GetValue("mbDataMining", GetType(Boolean)), Boolean)
         mnRescaleMethod = DirectCast(oData.GetValue("mnRescaleMethod", GetType(Integer)), enuRescaleMethod)
         mnSamplesOutOfRange = DirectCast(oData.GetValue("mnSamplesOutOfRange", GetType(Integer)), Integer)
+        ReDim mafNet(mnNumHiddenNeurons - 1)
+        If mbExtraLayer Then ReDim mafNet2(mnNumHiddenNeuronsTwo - 1)
     End Sub
 
     ''' <summary>
