@@ -11,7 +11,7 @@ Public Class CEventProcessingManager
     Public Const ClassId As String = "67765F25-D2DB-4103-A426-C873E15A096A"
     Public Const InterfaceId As String = "5456B47F-79BD-4b47-BCAC-1ACDF6EB67CA"
 
-    Private moEventsPriority As Generic.Dictionary(Of Integer, EventPriority)
+    Private ReadOnly moEventsPriority As New Generic.Dictionary(Of Integer, EventPriority)
 
     Private Class EventPriority
         Public PrioritySources As New StringCollection

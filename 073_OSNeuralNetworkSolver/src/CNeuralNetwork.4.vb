@@ -600,7 +600,7 @@ Partial Public Class CNeuralNetwork
                     For nCount2 = 0 To mnNumHiddenNeurons - 1
                         ' A single NaN weight fails the whole check, and that ends online
                         ' training.
-                        If CStr(mafWih(nCount1, nCount2)) = "NaN" Then
+                        If Double.IsNaN(mafWih(nCount1, nCount2)) Then
                             Return False
                         End If
                     Next nCount2
@@ -610,19 +610,19 @@ Partial Public Class CNeuralNetwork
                 If mbExtraLayer Then
                     For nCount1 = 0 To mnNumHiddenNeurons
                         For nCount2 = 0 To mnNumHiddenNeuronsTwo - 1
-                            If CStr(mafWhh(nCount1, nCount2)) = "NaN" Then
+                            If Double.IsNaN(mafWhh(nCount1, nCount2)) Then
                                 Return False
                             End If
                         Next nCount2
                     Next nCount1
                     For nCount2 = 0 To mnNumHiddenNeuronsTwo
-                        If CStr(mafWho(nCount2)) = "NaN" Then
+                        If Double.IsNaN(mafWho(nCount2)) Then
                             Return False
                         End If
                     Next nCount2
                 Else
                     For nCount2 = 0 To mnNumHiddenNeurons
-                        If CStr(mafWho(nCount2)) = "NaN" Then
+                        If Double.IsNaN(mafWho(nCount2)) Then
                             Return False
                         End If
                     Next nCount2

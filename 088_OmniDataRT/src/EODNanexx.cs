@@ -531,9 +531,7 @@ public class EODNanexx : IOTDownload, IOTProcessV2, IOTRealTimeClient
                 msProcessStatus = "";
             }
 
-            // A cancelled request still falls through and returns the arrays from the last data
-            // event, which may belong to an earlier symbol.
-            if (!mbProcessCanceled && ((bool)moProcessResult == false))
+            if (mbProcessCanceled || ((bool)moProcessResult == false))
             {
                 return false;
             }

@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Threading;
+using OmniDataRT;
 /// <summary>
 /// COM-visible entry point: the Guid and ProgId come from modGUIDs, so changing them breaks
 /// existing registrations and late-bound callers.
@@ -163,7 +164,7 @@ public class RTManager : EldeLin.IOTRealTimeClient
 		{ 
 			if(moRTObject == null)
 				return false;
-			return moRTObject.get_Connected(nServiceType);       
+			return moRTObject[nServiceType];       
 		}
 		catch(System.Exception ex)
 		{
@@ -434,7 +435,7 @@ public class RTManager : EldeLin.IOTRealTimeClient
 			try
 			{
 			    // Add or Reset the priority of the symbol handle
-			    if (nPriority == EldeLin.enuEventPriority.Lowest)
+			    if (nPriority == EldeLin.enuEventPriority.enuPriorityLowest)
 			    {
 				    // Returns early when the manager reports nothing changed, which also skips the
 				    // queue reshuffle. The finally block still releases the locks.

@@ -81,6 +81,18 @@ Friend Class JetLeft
     End Function
 End Class
 
+''' <summary>Jet's + on two columns: text joins text, numbers add, Null gives Null.</summary>
+<SqliteFunction(Name:="JETPLUS", Arguments:=2, FuncType:=FunctionType.Scalar)>
+Friend Class JetPlus
+    Inherits SqliteFunction
+    Public Overrides Function Invoke(ByVal args() As Object) As Object
+        If IsDBNull(args(0)) OrElse IsDBNull(args(1)) Then Return DBNull.Value
+        If TypeOf args(0) Is String AndAlso TypeOf args(1) Is String Then Return CStr(args(0)) & CStr(args(1))
+        If TypeOf args(0) Is Long AndAlso TypeOf args(1) Is Long Then Return CLng(args(0)) + CLng(args(1))
+        Return CDbl(args(0)) + CDbl(args(1))
+    End Function
+End Class
+
 Public Class DBEngineClass
     Inherits DBEngine
 End Class
@@ -99,6 +111,7 @@ Public Class Database
 
     Shared Sub New()
         SqliteFunction.RegisterFunction(GetType(JetLeft))
+        SqliteFunction.RegisterFunction(GetType(JetPlus))
     End Sub
 
     Friend Sub New(ByVal sName As String, ByVal bReadOnly As Boolean)
@@ -370,7 +383,10 @@ Public Class Database
                 i += 1
             End If
         Loop
-        Return oOut.ToString() & sLimit
+        ' A + between columns goes to JETPLUS, which joins text as Jet does (SQLite's + only adds).
+        Const COLUMN As String = "(\[[^\]]+\](?:\.\[[^\]]+\])?)"
+        Return Regex.Replace(oOut.ToString(), "(?<![*/\-]\s*)" & COLUMN & "((?:\s*\+\s*" & COLUMN & ")+)(?!\s*[*/^])",
+                             Function(m) m.Groups(3).Captures.Cast(Of Capture)().Aggregate(m.Groups(1).Value, Function(a, c) "JETPLUS(" & a & ", " & c.Value & ")")) & sLimit
     End Function
 
     Private Shared Function Placeholder(ByVal sName As String, ByVal asParams As IList(Of String), ByVal sAsIs As String) As String

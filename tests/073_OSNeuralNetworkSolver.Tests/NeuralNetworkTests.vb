@@ -62,6 +62,27 @@ Public Class NeuralNetworkTests
     End Sub
 
     <Fact>
+    Public Sub DivergedWeightsFailConvergenceInAnyCulture()
+        Dim oCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("ru-RU")
+        Try
+            Dim afData(,) As Single = Nothing, afTarget() As Single = Nothing
+            MakeData(afData, afTarget)
+            Dim oNN As CNeuralNetwork = NewNetwork("")
+            oNN.LearningRate = 1.0E+38F
+            oNN.Adaptive = False
+            oNN.RescaleDataSet(2, afData, afTarget, Nothing, Nothing, Nothing, Nothing, 40, New Integer() {0, 0}, False)
+            oNN.InitializeNetwork()
+            Dim afCert() As Single = Nothing, nLast As Integer
+            Assert.True(oNN.PerformBatchTrain(afData, afTarget, Nothing, Nothing, Nothing, Nothing, afCert, Nothing, Nothing, nLast, False, True, "NN Score", "", Today, 0))
+            Assert.False(oNN.CheckConvergence())
+            Assert.True(nLast < 400)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = oCulture
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub BinaryCloneScoresTheSame()
         Dim oNN As CNeuralNetwork = Trained("")
         Dim oCopy As CNeuralNetwork

@@ -1,9 +1,6 @@
 using System;
 using System.Collections.Generic;
-using System.Collections.Specialized;
 using System.IO;
-using System.Net;
-using System.Net.Sockets;
 using System.Runtime.Remoting.Messaging;
 using System.Runtime.Remoting.Proxies;
 using System.Threading;
@@ -13,8 +10,8 @@ using OSUtility;
 using Xunit;
 
 /// <summary>
-/// The feed's jobs as the host runs them: the host sets the globals and its trade period manager,
-/// the data servers are local (127.0.0.1) and the vendor's native client is the stubs/Nanexx stand-in.
+/// The feed's jobs that run on this machine, set up as the host does (globals, trade period manager,
+/// vendor database). Streaming and history need the INI reader (see the report) and are not tried here.
 /// </summary>
 public class OmniDataRTTests : IDisposable
 {
@@ -23,7 +20,6 @@ public class OmniDataRTTests : IDisposable
 	public OmniDataRTTests()
 	{
 		Directory.CreateDirectory(msDir);
-		AppDomain.CurrentDomain.FirstChanceException += (o, e) => { if (e.Exception is NotImplementedException) Console.WriteLine("FCE " + Environment.StackTrace); };
 		modAppUtils.UserAppPath = msDir;
 		modOTError.InitError(msDir, "errors.log");
 		modUtilityMain.goGlobals = new CGlobals();
@@ -42,7 +38,6 @@ public class OmniDataRTTests : IDisposable
 
 	public void Dispose()
 	{
-		Console.WriteLine(File.Exists(Path.Combine(msDir, "errors.log")) ? File.ReadAllText(Path.Combine(msDir, "errors.log")) : "");
 		try { Directory.Delete(msDir, true); } catch (IOException) { }
 	}
 
@@ -61,54 +56,41 @@ public class OmniDataRTTests : IDisposable
 		}
 	}
 
-	private sealed class Client : IOTRealTimeClient
+	[Fact]
+	public void FuturesRollScheduleFollowsTheCommodityRules()
 	{
-		public readonly List<string> Status = new List<string>();
-		public enuErrorCode? Logon;
-		public readonly ManualResetEvent LogonSeen = new ManualResetEvent(false);
-		public void OnLogon(enuErrorCode nErrCode) { Logon = nErrCode; LogonSeen.Set(); }
-		public void OnStatusMessage(string sMessage) { lock (Status) Status.Add(sMessage); }
-		public void OnConnect() { }
-		public void OnDisconnect(enuErrorCode nErrCode) { }
-		public void OnError(enuErrorCode nErrCode, string sDescription, string sSource) { }
-		public void OnSymbolError(int lSymbolHandle, enuErrorCode nErrCode) { }
-		public void OnFieldChange(int lSymbolHandle, short nNumFields, enuField[] anFieldIDs, object[] aoFieldValues, bool bCorrection) { }
-		public void OnDataChange(int lSymbolHandle, enuPeriodicity nPeriodicity, short nCompression, int nNumRecs, double[] adDateTime,
-			float[] afOpen, float[] afHigh, float[] afLow, float[] afClose, float[] afVolume, float[] afOpenInt, bool bEndOfData, bool bCorrection) { }
-		public void OnUserMessage(string sMessage) { }
-		public void OnTimeSinceLastUpdate(int lNumSeconds) { }
-		public void OnServerCorrection(string sCountry, string sExchange, enuSymbolType nSymbolType, string sSymbol, enuPeriodicity nPeriodicity, short nCompression) { }
-	}
+		// The commodity rules come from the host's symbols database.
+		dao.Database oSymbols = new dao.DBEngine().CreateDatabase(Path.Combine(msDir, "Symbols.mdb"), "");
+		oSymbols.Execute("CREATE TABLE Commodities (Commodity TEXT, LastTrading TEXT, RolloverRule TEXT, Months TEXT, CCMonths TEXT, FirstNotice TEXT)");
+		oSymbols.Execute("INSERT INTO Commodities VALUES ('ES', '3rd Fri contract', '', 'HMUZ', '', '3rd Fri contract')");
+		modUtilityMain.goGlobals.gdbSymbols = oSymbols;
+		string sMonths = "", sExpiration = "", sRollover = "", sFirstNotice = "";
+		Assert.True(RTUtils.GetCommodityInfo("ES", ref sMonths, ref sExpiration, ref sRollover, ref sFirstNotice));
+		Assert.Equal(new[] { "HMUZ", "3rd Fri contract", "" }, new[] { sMonths, sExpiration, sRollover });
+		Assert.False(RTUtils.GetCommodityInfo("ZZ", ref sMonths, ref sExpiration, ref sRollover, ref sFirstNotice));
 
-	private static StringDictionary Servers(int nStreamPort, int nHistoryPort)
-	{
-		StringDictionary oSettings = new StringDictionary();
-		oSettings["SS1"] = "127.0.0.1:" + nStreamPort;
-		oSettings["BD1"] = "127.0.0.1:" + nHistoryPort;
-		return oSettings;
-	}
-
-	private static int ClosedPort()
-	{
-		TcpListener oListener = new TcpListener(IPAddress.Loopback, 0);
-		oListener.Start();
-		int nPort = ((IPEndPoint)oListener.LocalEndpoint).Port;
-		oListener.Stop();
-		return nPort;
+		// The host's daily calendar: one bar, then every weekday is a trade day.
+		string sBars = Path.Combine(msDir, "bars.csv");
+		File.WriteAllText(sBars, "2023-12-29,1,1,1,1,1\n");
+		Host.CBarsTradePeriod oTP = new Host.CBarsTradePeriod(Host.CBarsDP.FromCsv(sBars));
+		List<FutureContractInfo> listContracts = RTUtils.GetNecessaryContracts("ES", "HMUZ", "3rd Fri contract", "", "3rd Fri contract",
+			oTP, new DateTime(2024, 1, 2), new DateTime(2024, 6, 28));
+		// Third Fridays, rolled six trade days before them.
+		Assert.Equal(new[] { "ESH4", "ESM4" }, listContracts.ConvertAll(o => o.Symbol));
+		Assert.Equal(new[] { new DateTime(2024, 3, 15), new DateTime(2024, 6, 21) }, listContracts.ConvertAll(o => o.ExpirationDate));
+		Assert.Equal(new[] { new DateTime(2024, 3, 7), new DateTime(2024, 6, 13) }, listContracts.ConvertAll(o => o.RolloverDate));
 	}
 
 	[Fact]
-	public void StreamingLogonFailsWhenNoDataServerAnswers()
+	public void RelayLogSliceKeepsTheEntriesBetweenTheDates()
 	{
+		File.WriteAllLines(Path.Combine(msDir, "NXSRLog.LOG"), new[] {
+			"[12-13-2026 23:59:59] before", "[12-14-2026 09:30:00] open", "no date here", "[12-14-2026 16:00:00] close", "[12-15-2026 00:00:01] after" });
 		RTNanexx oFeed = new RTNanexx(modUtilityMain.goTradePeriodMgr);
-		Client oClient = new Client();
-		IOTRealTimeClient oRef = oClient;
-		oFeed.Advise(ref oRef, -1);
-		oFeed.Settings = Servers(ClosedPort(), ClosedPort());
-		oFeed.Initialize("", "user", "pw", 30);
-		Assert.True(oClient.LogonSeen.WaitOne(20000));
-		oFeed.Terminate();
-		Assert.Equal(enuErrorCode.enuErrorServerNotAvailable, oClient.Logon);
-		Assert.False(oFeed[enuService.enuServiceQuotes]);
+		Assert.Equal("[12-14-2026 09:30:00] open\n[12-14-2026 16:00:00] close\n",
+			oFeed.ReadTelvoDexagerLog(true, new DateTime(2026, 12, 14), new DateTime(2026, 12, 14, 23, 59, 59)));
+		string sAPI = "", sStream = "", sHistory = "", sComposite = "";
+		oFeed.GetSessionInfo(ref sAPI, ref sStream, ref sHistory, ref sComposite);
+		Assert.Equal("N/A", sComposite);
 	}
 }
