@@ -3,7 +3,7 @@ Option Explicit On
 Imports EldeLin
 Imports OSIndicators
 
-Module modTLBSystemUtils
+Public Module modTLBSystemUtils
     Public Const mfMAX_BARS As Single = 500
 
 #Region "Parms and Lines structures"
@@ -52,7 +52,7 @@ Module modTLBSystemUtils
     ''' <summary>
     ''' These trendline parameters become non-editable for this system.
     ''' </summary>
-    Friend Sub OverrideEditableParameters(ByVal oTrendlines As CPatternTrendlines)
+    Public Sub OverrideEditableParameters(ByVal oTrendlines As CPatternTrendlines)
         ' Pivots Term and Min Pivots on Trendline stay editable.
         oTrendlines.mabParmIsEditable(CPatternTrendlines.enuParms.enuParmDrawATRBand) = False
         oTrendlines.mabParmIsEditable(CPatternTrendlines.enuParms.enuParmMaxLength) = False
@@ -292,7 +292,7 @@ Module modTLBSystemUtils
         End If
     End Sub
 
-    Friend Sub PlotPivots(ByVal afInd() As Single, ByVal nSelectedPivotTerms As CTrendline.enuPivotTerms, _
+    Public Sub PlotPivots(ByVal afInd() As Single, ByVal nSelectedPivotTerms As CTrendline.enuPivotTerms, _
                           ByVal nLineIndex As Integer, ByVal nExtensionIndex As Integer, ByVal oPlot As CSystemPlotBase, _
                           ByVal oDP As CNSDPBase, ByVal anLineColor() As Integer, ByVal anLineStyle() As enuLineStyle, _
                           ByVal anLineWidth() As Short, ByVal afMin() As Single, ByVal afMax() As Single, _
@@ -319,7 +319,7 @@ Module modTLBSystemUtils
 
     End Sub
 
-    Friend Sub GetPivotLines(ByVal nLineIndex As Integer, ByVal nExtensionLineIndex As Integer, _
+    Public Sub GetPivotLines(ByVal nLineIndex As Integer, ByVal nExtensionLineIndex As Integer, _
                              ByVal bShowExtensions As Boolean, ByRef oLines As CMultiLines, _
                              ByVal oTLData As CTrendline.structData)
         Dim nOldPivot As Integer
@@ -375,7 +375,7 @@ Module modTLBSystemUtils
     ''' The output arrays are filled in this order: indicator lines, then trendline lines, then
     ''' system lines. They must hold the sum of all three counts.
     ''' </summary>
-    Friend Sub LoadLines(ByVal oInd As CIndicatorBase, ByVal oTrendlines As CPatternTrendlines, ByVal nNumLines As Integer, ByRef asLineName() As String, ByRef anLineColor() As System.Drawing.Color, ByRef anLineStyle() As enuLineStyle, ByRef tSysParms As structLines)
+    Public Sub LoadLines(ByVal oInd As CIndicatorBase, ByVal oTrendlines As CPatternTrendlines, ByVal nNumLines As Integer, ByRef asLineName() As String, ByRef anLineColor() As System.Drawing.Color, ByRef anLineStyle() As enuLineStyle, ByRef tSysParms As structLines)
         Dim i, j As Integer
 
         j = 0
@@ -407,7 +407,7 @@ Module modTLBSystemUtils
     ''' The output arrays are filled in this order: indicator parameters, then the editable
     ''' trendline parameters, then the system parameters. Slots past those are left to the caller.
     ''' </summary>
-    Friend Sub LoadParameters(ByVal oInd As CIndicatorBase, ByVal oTrendlines As CPatternTrendlines, ByVal nNumParms As Integer, _
+    Public Sub LoadParameters(ByVal oInd As CIndicatorBase, ByVal oTrendlines As CPatternTrendlines, ByVal nNumParms As Integer, _
                               ByRef asParamName() As String, ByRef anParamType() As enuParamType, ByRef afDefault() As Single, _
                               ByRef afMinimum() As Single, ByRef afMaximum() As Single, ByRef abUsesUnit() As Boolean, _
                               ByRef abOptimize() As Boolean, ByRef afIncrement() As Single, ByRef asEnumNames()() As String, _
@@ -463,7 +463,7 @@ Module modTLBSystemUtils
 
     '----------------------------------------------------
     'WriteParametersBack 
-    Friend Sub WriteParametersBack(ByVal oMe As CSystemBase, ByVal oInd As CIndicatorBase, ByVal oTrendlines As CPatternTrendlines)
+    Public Sub WriteParametersBack(ByVal oMe As CSystemBase, ByVal oInd As CIndicatorBase, ByVal oTrendlines As CPatternTrendlines)
         Dim i, j As Integer
 
         j = 0
@@ -483,7 +483,7 @@ Module modTLBSystemUtils
 
     '----------------------------------------------------
     'WriteLinesBack 
-    Friend Sub WriteLinesBack(ByVal oMe As CSystemBase, ByVal oInd As CIndicatorBase, ByVal oTrendlines As CPatternTrendlines)
+    Public Sub WriteLinesBack(ByVal oMe As CSystemBase, ByVal oInd As CIndicatorBase, ByVal oTrendlines As CPatternTrendlines)
         Dim i, j As Integer
 
         j = 0
@@ -503,7 +503,7 @@ Module modTLBSystemUtils
         Next i
     End Sub
     '----------------------------------------------------
-    Friend Sub PrepTLBParms(ByVal mfCENTER_VALUE As Single, ByVal mfLOWEST_VALUE As Single, ByVal mfHIGHEST_VALUE As Single, ByVal mfIncrement_Value As Single, ByVal fShortAbove As Single, ByVal fLongBelow As Single, _
+    Public Sub PrepTLBParms(ByVal mfCENTER_VALUE As Single, ByVal mfLOWEST_VALUE As Single, ByVal mfHIGHEST_VALUE As Single, ByVal mfIncrement_Value As Single, ByVal fShortAbove As Single, ByVal fLongBelow As Single, _
                            ByRef mnNumSystemParms As Integer, ByRef mnNumSystemLines As Integer, ByRef tSysParms As structParms, ByRef tSysLines As structLines)
         '----------------------------------------------------
         'set default parameter values
