@@ -1393,6 +1393,11 @@ Public Module modAppUtils
         Public oData As Object
         Public sCaption As String
 
+        Public Sub New(ByVal oData As Object, ByVal sCaption As String)
+            Me.oData = oData
+            Me.sCaption = sCaption
+        End Sub
+
         ''' <summary>
         ''' List controls without a display member show the caption through ToString. A Nothing
         ''' caption shows as an empty entry.
