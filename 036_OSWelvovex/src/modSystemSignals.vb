@@ -6,7 +6,7 @@ Imports EldeLin
 ''' <summary>
 ''' SIG_LONG and SIG_SHORT record GenerateSignalsRSIP's last signal; 0 there means none is pending.
 ''' </summary>
-Module modSystemSignals
+Public Module modSystemSignals
     'Public Values
     Public Const VOLUMELIBRARY As Short = 200
     Public Const SIG_LONG As Integer = 1
