@@ -381,6 +381,23 @@ Friend Class CResult
         End If
 	End Function
 	
+	Public Overrides Sub SaveResults(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByVal dDate As Date, ByVal sItem As String, ByVal nNumResults As Integer, ByRef atResults() As TypeResult)
+		Dim ms As New MemoryStream(1024)
+		Dim slData As New SortedList
+		Dim afValues() As Single
+		Dim nIndex As Integer
+
+		' The blob LoadResults reads: a SortedList of each result's name and its first nNumValues values.
+		For nIndex = 0 To nNumResults - 1
+			ReDim afValues(atResults(nIndex).nNumValues - 1)
+			Array.Copy(atResults(nIndex).afValues, afValues, afValues.Length)
+			slData(atResults(nIndex).sItem) = afValues
+		Next nIndex
+		Call New BinaryFormatter().Serialize(ms, slData)
+
+		SaveBinary(nPeriodicity, nCompression, dDate, sItem, ms.ToArray())
+	End Sub
+
 	Public Overrides Function LoadBinary(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByVal dDate As Date, ByVal sItem As String) As Byte()
 		Dim abyData() As Byte = Nothing
 		Dim sCacheKey As String

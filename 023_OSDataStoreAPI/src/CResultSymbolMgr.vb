@@ -49,6 +49,10 @@ Public Class CResultSymbolMgr
 #End Region
 
 #Region "Class Initialize/Terminate"
+    Public Sub New(ByVal oDBResults As DAO.Database)
+        moDBResults = oDBResults
+    End Sub
+
     ''' <summary>
     ''' Only suppresses finalization. It does not close moDBResults.
     ''' </summary>

@@ -49,6 +49,11 @@ Public Class CResultsMgr
 
     End Sub
 
+    Public Sub New(sResultsPath As String, sStrategy As String, oDBResults As Database)
+        Me.New()
+        Initialize(sResultsPath, sStrategy, oDBResults)
+    End Sub
+
     Public Sub Dispose()
         '-----------------------------------------------------------------
         'Purpose:
@@ -450,10 +455,10 @@ ErrHandler:
     End Sub
 
     '----------------------------------------------------------------------------------------------
-    Friend ReadOnly Property QueryDef(sName As String) As QueryDef
+    Friend ReadOnly Property Item(sName As String) As QueryDef
         '----------------------------------------------------------------------------------------------
         Get
-            QueryDef = moDBResults.QueryDefs(sName)
+            Item = moDBResults.QueryDefs(sName)
         End Get
     End Property
 
