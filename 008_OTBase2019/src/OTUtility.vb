@@ -5,24 +5,6 @@ Option Explicit On
 
 #Const COMPNAME = "OTBase2019"
 
-'*****************************************************************************
-'Interface IOTUIDataServer
-'*****************************************************************************
-<System.Runtime.InteropServices.Guid("92F01922-28BE-41BA-8F37-DF07B076E009")> _
-Public Interface IOTUIDataServer
-
-  Function RetryRTLogin(ByVal sMessage As String, ByVal sTitle As String, ByVal bModifySettings As Boolean) As Boolean
-
-  'ShowMsgBox is utility method called but the OTData Object to line MsgBox in an OmniTrader Window.
-  Function ShowMsgBox(ByVal sPrompt As String, ByVal nButtons As Integer, ByVal sTitle As String) As Integer
-
-  'Logging methods
-  Sub Log(ByVal sMessage As String)
-
-  'Turn on/off animation....
-  Sub EnableAnimation(ByVal bEnabled As Boolean)
-
-End Interface
 
 '*****************************************************************************
 'Interface IOTUtility

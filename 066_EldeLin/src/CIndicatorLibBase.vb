@@ -46,6 +46,14 @@ Public MustInherit Class CIndicatorLibBase
  End Enum
 
  ''' <summary>
+ ''' The calculation method of a dynamic trend (IDynamicTrend.Method). No code of the suite names a
+ ''' method, so only 0, the value an unset Method holds, is declared.
+ ''' </summary>
+ Public Enum enuDynamicTrendMethod
+  enuDefault
+ End Enum
+
+ ''' <summary>
  ''' Read-only and mandatory; every derived library has to return a value, since the interface
  ''' exposes it.
  ''' </summary>

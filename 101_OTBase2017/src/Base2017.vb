@@ -3,17 +3,6 @@ Option Explicit On
 
 Imports System.Runtime.InteropServices
 
-''' <summary>
-''' Members take the implicit values 0 to 4 in declaration order. New states belong at the end so
-''' stored values keep their meaning.
-''' </summary>
-Public Enum enuTODOStatus
-    enuTODOStatusNone
-    enuTODOStatusPending
-    enuTODOStatusRunning
-    enuTODOStatusDone
-    enuTODOStatusBatched
-End Enum
 
 
 ''' <summary>
@@ -50,59 +39,11 @@ End Enum
     enuFocusListSignalOnly = 4
 End Enum
 
-Public Enum enuRTDataPopulation
-    enuINETRT = 1
-    enuM3 = 2
-End Enum
-''' <summary>
-''' Value 3 is unused; the numbering jumps from 2 to 4.
-''' </summary>
-Public Enum enuNeuralNetInputData
-    enuNeuralNetInputDataPrice = 1
-    enuNeuralNetInputDataStrategies = 2
-    enuNeuralNetInputSecurityEquity = 4
-    enuNeuralNetInputOptionStrategies = 5
-    enuNeuralNetInputSecurityBalance = 6
-End Enum
-Public Enum enuNeuralNetShift
-    enuNeuralNetShiftNone = 0
-    enuNeuralNetShiftVeryShort = 3
-    enuNeuralNetShiftShort = 5
-    enuNeuralNetShiftLong = 10
-    enuNeuralNetShiftVeryLong = 20
-    ''' <summary>
-    ''' This alias names the largest shift, 20. Update it if a longer shift is added.
-    ''' </summary>
-    enuNeuralNetShiftMaximum = enuNeuralNetShiftVeryLong
-End Enum
-Public Enum enuNeuralNetTransferFunction
-    enuNeuralNetTransferFunctionSigmoid = 1
-    enuNeuralNetTransferFunctionHyperTan = 2
 
-End Enum
-
-Public Enum enuNeuralNetLearningRule
-    enuNeuralNetLearningRuleDeltaRule = 1
-    enuNeuralNetLearningRuleDeltaBarDelta = 2
-End Enum
 <Guid("F846CF4B-F041-44BF-A5E6-7C41306DB136")> Public Enum enuAnalyzedStrategies
     enuNone
     enuAll
     enuSpecified
-End Enum
-Public Enum enuOptimizeStep
-    eNo_Optimization
-    eOptimize_Just_Forward
-    eOptimize_Full
-End Enum
-Public Enum enuOptWindowMode
-    enuOptWindowModeExpanded = 1
-    enuOptWindowModeSliced = 2
-End Enum
-Public Enum enuVTMode
-    enuVTModeNone = 0
-    enuVTModeSignal = 1
-    enuVTModeStateMachine = 2
 End Enum
 <Guid("2962EAF2-28FE-4406-8F0D-7C2E0B7A9974")> Public Enum enuAITrain
     enuAITrainNone = 0
@@ -166,24 +107,6 @@ End Enum
     enuChartFieldLastField = enuChartFieldBarEnds
 End Enum
 
-Public Enum enuSessionStatistics
-    ''' <summary>
-    ''' Each value is a single bit, so statistics combine with Or and are tested with And. The next
-    ''' member must be 4096.
-    ''' </summary>
-    enuSessionStatisticsNetProfit = 1
-    enuAPR = 2
-    enuSessionStatisticsAvgGainLoss = 4
-    enuSessionStatisticsHitRate = 8
-    enuSessionStatisticsNetLongProfit = 16
-    enuSessionStatisticsNetShortProfit = 32
-    enuSessionStatisticsLongHitRate = 64
-    enuSessionStatisticsShortHitRate = 128
-    enuSessionStatisticsDaysInMarket = 256
-    enuSessionStatisticsAvgNetLongPerTrade = 512
-    enuSessionStatisticsAvgNetShortPerTrade = 1024
-    enuSessionStatisticsDifferential = 2048
-End Enum
 
 <Guid("692A94C1-CC75-4D5F-B420-70D14F564231")> Public Enum enuAllocationMode
     ''' <summary>
@@ -193,78 +116,11 @@ End Enum
     enuDefineBuyingPower = 1
 End Enum
 
-Public Enum enuLogLevel
-    enuLogLevelNone
-    enuLogLevel1
-    enuLogLevel2
-    enuLogLevel3
-    enuLogLevel4
-    enuLogLevelAll
-End Enum
-Public Enum enuSymbolDataField
-    enuDatafieldOpen = 0
-    enuDatafieldHigh = 1
-    enuDatafieldLow = 2
-    enuDatafieldClose = 3
-    enuDatafieldPrevClose = 4
-    enuDatafieldVolume = 5
-    enuDatafieldOpenInt = 6
-    enuDatafieldNet = 7
-    enuDatafieldNetPct = 8
-End Enum
 
-Public Enum enuOptionPriceType
-    enuPriceOptionOpen = 0
-    enuPriceOptionHigh = 1
-    enuPriceOptionLow = 2
-    enuPriceOptionClose = 3
-    ''' <summary>
-    ''' Value 4 is skipped so that Volume and OpenInt keep the same numbers as in
-    ''' enuSymbolDataField.
-    ''' </summary>
-    enuPriceOptionVolume = 5
-    enuPriceOptionOpenInt = 6
-End Enum
 
-Public Enum enuInstanceType
-    enuInstanceTypeMDI = 1
-    enuInstanceTypeNotebook = 2
-End Enum
 
-Public Enum enuCloneType
-    enuCloneTypeAllData = 0
-    enuCloneTypeNoData = 1
-    enuCloneTypeMissingDataOnly = 2
-End Enum
 
-Public Enum enuNonOptimStrategy
-    enuNonOptimStrategyAlways = 1
-    enuNonOptimStrategyIfProfitLong = 2
-    enuNonOptimStrategyIfProfitShort = 3
-End Enum
 
-Public Enum enuSource
-    ''' <summary>
-    ''' Server sits below 0 so the other sources keep their values.
-    ''' </summary>
-    enuSourceServer = -1
-    enuSourceTimeFrame = 0
-    ''' <summary>
-    ''' This shares 0 with TimeFrame, so ToString and Enum.GetName may return either name for 0.
-    ''' </summary>
-    enuSourceDerived = 0 'added to capture old references...
-    enuSourceRealTime = 1
-    enuSourceSwap = 2
-    enuSourceCurrency = 3
-    ''' <summary>
-    ''' This alias equals Currency and marks the highest source.
-    ''' </summary>
-    enuSourceLast = 3
-End Enum
-Public Enum enuProjection
-    enuProjectionAhead = 1
-    enuProjectionBack = 2
-End Enum
 
 <Guid("45DF9C0D-7C5D-4F5E-82B3-6A2A1519BEC3")> Public Enum enuDrawCommand
     ''' <summary>
@@ -311,11 +167,6 @@ End Enum
     enuDrawEightsAlert
 End Enum
 
-Public Enum enuSignalPrecedence
-    enuOneCrossPerSignal
-    enuInclusivePrecedence
-    enuExclusivePrecedence
-End Enum
 
 <Guid("6FA9E471-A21F-45C0-9701-077D0758567F")> Public Enum enuAccountValues
     enuAccountValuesCashBalance = 1
@@ -351,20 +202,6 @@ End Enum
 <Guid("F2940A39-B514-4FC7-9459-A9DDFE75F5BC")> Public Enum enuCommissionReference
     enuShareContract = 1 'stock trariff
     enuTrade = 2   'options, futures or any other instrument prices as a package
-End Enum
-Public Enum enuPrediction
-    ''' <summary>
-    ''' Up is -1 and Down is 1, unlike enuDirection where Up is 1 and Down is 0. Convert between
-    ''' them by name, not by cast.
-    ''' </summary>
-    enuPredictionUP = -1
-    enuPredictionNone = 0
-    enuPredictionDown = 1
-End Enum
-Public Enum enuChartScrollMode
-    enuChartScrollNone = 0
-    enuChartScrollLeft = 1
-    enuChartScrollRight = 2
 End Enum
 <Guid("A5A983E2-83FF-49C3-987A-DD5DDA08B379")> Public Enum enuDataChangedType
     enuRTData_SeizeDPUsage = 1
@@ -415,38 +252,8 @@ End Enum
     enuCalculationTypeAvgPerTrade = 4
 End Enum
 
-Public Interface IWidgetPosDimension
-    ''' <summary>
-    ''' These are typed as Object, which COM sees as VARIANT, so callers convert the value
-    ''' themselves.
-    ''' </summary>
-    Property Left() As Object
-    Property Top() As Object
-    Property Right() As Object
-    Property Bottom() As Object
-End Interface
 
-Public Interface IOTWidget
-    Inherits IWidgetPosDimension
 
-    Property Name() As String
-    ''' <summary>
-    ''' The valid index range is set by the implementer; use ValuesCount to bound loops.
-    ''' </summary>
-    Property Values(ByVal nIndex As Integer) As Object
-    ReadOnly Property ValuesCount() As Integer
-End Interface
-
-Public Enum enuCrossEventCategory
-    enuCrossEventCategoryDefault
-    enuCrossEventCategoryPrice
-    enuCrossEventCategoryStudy
-    enuCrossEventCategoryTradingSystem
-    enuCrossEventCategoryCOT
-    enuCrossEventCategoryHi
-    enuCrossEventCategoryLo
-    enuCrossEventCategoryNetLong
-End Enum
 
 <Guid("A47243C6-DDC9-4258-9433-A92912241F7A")> Public Enum enuBarPos
     enuBarPosLeft
@@ -490,16 +297,7 @@ End Enum
     enuDeleteAll
 End Enum
 
-Public Enum enuScanResult
-    enuScanResultPostitive = 1
-    enuScanResultNegative = 2
-End Enum
 
-Public Enum enuSymbolListFilter
-    enuSymbolListFilterSector = 0
-    enuSymbolListFilterGroup = 1
-    enuSymbolListFilterIndex = 2
-End Enum
 
 <Guid("63AC2951-FD56-469A-AFFB-49892559D3AF")> Public Enum enuCommandId
     ''' <summary>

@@ -876,18 +876,6 @@ End Enum
     enuLast = enuDaysToEarnings
 End Enum
 
-'
-'Identifies certain time frame options
-'
-<System.Runtime.InteropServices.GuidAttribute("C6E39DD6-9E1F-11D4-8E42-5254AB1C5407")> Public Enum enuTimeframeType
-    ''' <summary>
-    ''' Zero is Invalid, so an unassigned value reads as Invalid.
-    ''' </summary>
-    enuInvalid = 0
-    enuActiveTimeframe = 1
-    enuEndTimeframe = 2
-    enuStartTimeFrame = 3
-End Enum
 
 <System.Runtime.InteropServices.GuidAttribute("6F0F09D7-8905-456A-AE4A-41CB0861A26B")> Public Enum enuOptionType
     enuUnknown = 0

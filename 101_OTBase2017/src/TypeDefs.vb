@@ -46,82 +46,20 @@ Public Enum enuScanList
     enuScanListFocusList
 End Enum
 
-Public Enum enuAnalysisMode
-    enuAnalyze = 1
-    enuCacheData
-    enuIndicatorColumns
-    enuEasyColumns
-    enuSystemColumns
-    enuOptionChainData
-    enuRunPatterns
-    enuTradePlans
-    enuRunStrategies
-    enuRunVoteline
-    enuScanLists
-    enuPortfolio
-End Enum
 
 #Region " Enumeration: enuAScanRangeDirections "
-Public Enum enuAScanRangeDirections
-    [Both] = 0
-    ASLongs
-    AsShorts
-End Enum
 #End Region
 
 #Region " Enumeration: enuBaseCalcSimulationKeys "
-<Flags()> Public Enum enuBaseCalcSimulationKeys
-    enuArrayPointer = 1
-    enuArraySecondScalar
-    enuArrayTMA
-    enuSimulationID
-    enuChartFolder
-    enuModelName
-    enuCallstack
-    enuMASubtype
-    enuLastRunDate
-End Enum
 #End Region
 
 #Region "  Base Calc Types Used in Prefs OTC files "
-''' : This enumeration indicates the SubGroups of all the existing calculations. From caclulations, back test,
-''' : forwad test and other misc list used in any way by the OT program.
-<Flags()> Public Enum enuBaseCalcType
-    [Date] = 0
-    Calc1
-    Calc2
-    Calc3
-    enuVoteLine
-    enuGroupTradeLine
-    enuGroupSqueezeLine
-    enuGroupEngineLine
-    enuGroupPrimeLine
-    enuFIMATrend
-    enuCombVoteLine
-    enuATRLine
-    enuMAConvergeLine
-    enuBetaLine
-    enuBBSqueeze
-End Enum
 #End Region
 
 #Region "Old Back Test Types used in VBA -> VBB "
-''' : Obsolete Back Test2k and earlier - VBA -> VBB takes alse these values
-Public Enum enuBackTestType
-    btLong = 1
-    btShort
-    btBoth
-End Enum
 #End Region
 
 #Region " Enumeration: enuColorAttributes "
-<Flags()> _
-Public Enum enuColorAttributes
-    ColorTransparent = &HFF000000
-    ColorChartCandle = &HFE000000
-    ColorChartGrid = &HFD000000
-    ColorWidgetSelected = &HFC000000
-End Enum
 #End Region
 
 
@@ -134,17 +72,6 @@ End Enum
 #End Region
 
 #Region " Commandline option enum "
-<Flags()> _
-Public Enum enuCommandLineOption
-    enuUnknown = 1
-    enuMetaTrader = 2
-    enuVBBTest = 4
-    enuVBITest = 8
-    enuRefresh = 16
-    enuTestManagerAllPeriods = 32
-    enuOutputvba = 64
-    enuOutputCcc = 128
-End Enum
 #End Region
 
 
@@ -199,14 +126,6 @@ End Enum
 #End Region
 
 #Region " Vote Type enumeration "
-<Flags()> _
-Public Enum enuVoteType
-    enuLongVote
-    enuShortVote
-    enuNoVote
-    enuSystemStopped
-    enuFilterVeto
-End Enum
 #End Region
 
 #Region " Strategy Optimization Types "
@@ -315,29 +234,6 @@ Public Enum enuSymbolCommand
 End Enum
 
 #Region " Enumeration enuParameterUses "
-Public Enum enuParameterUses
-    'These values represent the flags stored on the Systems table for each parameter
-    enuParamUseNotUsed = 0
-    enuParamUseReserved1 = 1
-    enuParamUsePositionEntry = 2
-    enuParamUseStopEntry = 4
-    enuParamUseStopReversingEntry = 8
-    enuParamUseSystemReversing = 16
-    enuParamUseRsvd6 = 32
-    enuParamUseRsvd7 = 64
-    enuParamUsePositionEntryPricePair = 128
-    enuParamUseStopEntryPricePair = 256
-    enuParamUseStopReversingPricePair = 512
-    enuParamUsePositionEntrySigma = 1024
-    enuParamUseStopEntrySigma = 2048
-    enuParamUseStopReversingSigma = 4096
-        enuParamUsePositionEntryPullbackPoints = 8192
-        enuParamUsePositionEntryPullbackPct = 16384
-        enuParamUseStopEntryPullbackPoints = 32768
-        enuParamUseStopEntryPullbackPct = 65536
-        enuParamUseStopReversingPullbackPoints = 131072  
-        enuParamUseStopReversingPullbackPct = 262144
-End Enum
 #End Region
 
 #Region " Enumeration Main Signals "
@@ -419,118 +315,21 @@ End Enum
 #End Region
 
 
-Public Enum enuFTScanType
-    enuFTScanTypePoint
-    enuFTScanTypeWindow
-End Enum
 
 
 #Region "Chart  Color Attributes "
 
-Public Enum enuChartAttributeType
-    enuChartAttributeTypeDefault
-    enuChartAttributeTypeBar
-    enuChartAttributeTypeBarHL
-    enuChartAttributeTypeCandleBorder
-    enuChartAttributeTypeCandleFillDark
-    enuChartAttributeTypeCandleFillLight
-
-
-    enuChartAttributeTypeVolumeBorder
-    enuChartAttributeTypeVolumeFill
-    enuChartAttributeTypePattern
-    enuChartAttributeTypeMAConverge
-    enuChartAttributeTypePivotLine
-    enuChartAttributeTypeGannSwingLine
-    enuChartAttributeTypeZigZagLine
-    enuChartAttributeTypeStopsLine
-    enuChartAttributeTypeStopsMark
-    enuChartAttributeTypeTradeLine
-    enuChartAttributeTypeTradeMark
-    enuChartAttributeTypeSystemLine
-    enuChartAttributeTypeSystemMark
-    enuChartAttributeTypePatternStopLine
-    enuChartAttributeTypePatternStopMark
-    enuChartAttributeTypeTargetLine
-    enuChartAttributeTypeTargetMark
-    enuChartAttributeTypeScope
-    enuChartAttributeTypeTrendLine
-    enuChartAttributeTypeFibTrendLine
-    enuChartAttributeTypeExitVeto
-
-    enuChartAttributeTypeComposite
-
-
-    enuChartAttributeTypeStudyLine
-    enuChartAttributeTypeStudyStick
-    enuChartAttributeTypeStudyFillPositive
-    enuChartAttributeTypeStudyFillNegative
-    enuChartAttributeTypeStudyOverbought
-    enuChartAttributeTypeStudyOversold
-    enuChartAttributeTypeStudyBand2Lines
-    enuChartAttributeTypeStudyBand2Fill
-    enuChartAttributeTypeStudyBand3Lines
-    enuChartAttributeTypeStudyBand3Fill
-    enuChartAttributeTypeStudyBand3FillTriangular
-
-
-    enuChartAttributeTypeFilterPositive
-    enuChartAttributeTypeFilterNegative
-    enuChartAttributeTypeFilterNeutral
-
-    enuChartAttributeTypeRuleArrowPositive
-    enuChartAttributeTypeRuleArrowNegative
-    enuChartAttributeTypeRuleArrowNeutral
-    enuChartAttributeTypeRuleNonArrowPositive
-    enuChartAttributeTypeRuleNonArrowNegative
-    enuChartAttributeTypeRuleNonArrowNeutral
-
-    enuChartAttributeTypeVoteLine
-    enuChartAttributeTypeSystemLine2
-    enuChartAttributeTypeStudyLine2
-    enuChartAttributeTypeNeutralLines
-    enuChartAttributeTypeCommentLines
-    enuChartAttributeTypeEnvelopes
-    enuChartAttributeTypeVoteMeter
-
-    enuChartAttributeTypeMouseDate
-End Enum
 
 #End Region
 
 #Region "Chart Display Modes"
-Public Enum enuChartDataDisplayMode
-    enuChartDataDisplayBar
-    enuChartDataDisplayCandle
-End Enum
 
 #End Region
 
 #Region " Mark Type Used for the OHLCdrawing "
-Public Enum enuMarkType
-    None = 0
-    RedLong
-    GreenLong
-    RedExit
-    BlueLong
-    CyanExit
-End Enum
 #End Region
 
 #Region " Operation Types "
-<Flags()> _
-Public Enum enuCheckExistResults
-    cexSuccess = 0
-    cexNotExist
-    cexClassNotExist
-    cexClassNotExistsButInParent
-    cexModuleNotExist
-    cexModuleNotExistButInParent
-    cexColorChartNotExist
-    cexColorChartNotExistButInParent
-    cexFunctionalCannotFind
-    cexModuleMatchFoundBySig
-End Enum
 #End Region
 
 #Region " Trading Units Enumerator "
@@ -964,15 +763,6 @@ End Enum
 
 
 #Region "Alert Type enumeration (PriceField used as Tag on the TeechForgulaAtom in the TFScripts for events "
-Public Enum enuAlertType
-    nAlertEventAdvice = &H30000000
-    nAlertTypeEventDivident = &H40000000
-    nAlertTypeEventExDiv = &H50000000
-    nAlertTypeEventSplits = &H60000000
-    nAlertTypeEventNews = &H70000000
-    ' nAlertTypeCustomAlerts does not need to give the group of event this field is filled with information on the alert. Either the PrimaryMessage Alert Pattern or the System Name
-    nAlertTypeCustomAlerts = &H80000000
-End Enum
 #End Region
 
 ''' : This enumeration declares the possible values of PriceField on main price types
@@ -987,11 +777,6 @@ Public Enum enuPrice
     enuOpenInterest
 End Enum
 
-''' : Possible values for enuFields flags (Only for options flag)
-<Flags()> Public Enum enuFieldClass
-    enuGeneral = 1
-    enuOptions = 2
-End Enum
 
 <Guid("4B897D06-5BD0-4DB9-84E9-89B545B45F8D")>
 Public Enum enuRTStatistic
@@ -1019,52 +804,20 @@ Public Enum enuRTStatistic
     enuRTAskTime
 End Enum
 
-Public Enum enuAggrCalcType
-    enuStandardDeviation = 0
-    enuAverage = 1
-End Enum
 
 #Region " Columns and Allowed Periodicity "
-''' : We need to filter by periodicity the columns so they get calculated only in a After the Simulation
-''' : period is changed from basic params or Lab. The Columns added are more users friendly and easy to handle
-''' : in OT these are simple code modelings of arrays and the facility for adding new items to it
-''' : this are -1 based, the above item represent an option which will start in zero
-''' : This is all the OT variables and non colums which are not list like tables.
-''' : This is the [Number of Periodicitys] * [Number of Compressions(Supported also)]
-Public Enum enuAvailablePeriodicity
-    enuAvailablePeriodicityInvalid = -1
-    enuAvailablePeriodicityEOD
-    enuAvailablePeriodicityEOW
-    enuAvailablePeriodicityEOM
-    enuAvailablePeriodicityHourly
-    enuAvailablePeriodicityEODTick
-End Enum
 #End Region
 
 #Region " Trend Lines enumerations "
 
 #End Region
 
-Public Enum enuFTStatisticType
-    enuFTAsGordon
-End Enum
 
 #Region " Bitmap Directions "
-Public Enum enuBitmapDirection
-    enuBitmapDirectionHorizontal
-    enuBitmapDirectionVertical
-    enuBitmapDirectionBoth
-End Enum
 
 #End Region  ' Bitmap Directions
 
 #Region " Paling "
-Public Enum enuPalette
-    enuPaletteClassic = 0
-    enuPaletteCustom1
-    enuPaletteCustom2
-    enuPaletteCustom3
-End Enum
 
 <Guid("CBD45014-1B3B-4A6B-875E-FBA774D9E039")>
 Public Enum enuSystemPalette
@@ -1090,13 +843,6 @@ End Enum
 
 
 #Region " Pattern Find Type "
-<Flags()> _
-Public Enum enuGeneratedTradeObjectType
-    enuGeneratedTradeObjectTypePattern = 1
-    enuGeneratedTradeObjectTypeTrendLine = 2
-    enuGeneratedTradeObjectTypeSignal = 4
-    enuGeneratedTradeObjectTypeSystemLine = 8
-End Enum
 #End Region
 ''' : Represents the systems which won't take entry signals.
 <Guid("A6986451-A1C0-4990-A79E-E9F726207F8B")>
@@ -1111,10 +857,6 @@ End Enum
 #End Region
 
 #Region " Historical Data Providers Volume Reliability Level "
-Public Enum enuHotspotLevel
-    enuHotspotLevelNone = 0
-    enuHotspotLevelTopEnd = 1
-End Enum
 #End Region
 
 #Region " Enumeration: enuPriority "
@@ -1155,12 +897,6 @@ End Enum
 
 #End Region
 
-Public Enum enuAlertSubType
-    enuAlertSubTypeCustom = 0
-    enuAlertSubTypeNews
-    enuAlertSubTypeDonReport
-    enuAlertSubTypeMarketExtremes
-End Enum
 
 #Region " Recalc Options "
 <Guid("908DD64B-4BD1-4D0B-B73A-94A0B15D73AF")>
