@@ -58,15 +58,6 @@ Public Interface IOTGraphManager
    ) As Boolean
 End Interface
 
-<System.Runtime.InteropServices.Guid("A841ED10-067D-46AE-B0A7-98EF373DDC82")> _
-Public Interface IOTGraphNotify
-   Sub NotifyGraphAdded(ByVal oGraph As IOTGraph)
-   Sub NotifyGraphDeleted(ByVal oGraph As IOTGraph)
-   Sub NotifyGraphChanged(ByVal oGraph As IOTGraph)
-   Function GraphData() As Byte()
-   Property Tag() As Integer
-End Interface
-
 <System.Runtime.InteropServices.Guid("BB0E474B-4E61-4220-8D1D-1F12060AA44A")> _
 Public Interface IOTListBoxOwnerDrawn
    Sub Clear()

@@ -11,8 +11,3 @@ Public Structure TypeTradeCommissions
     Dim fEntryCommission As Single
     Dim fExitCommission As Single
 End Structure
-
-Public Enum enumSlippageMethod
-    enuSlippageCalculationUnknown = 0
-    enuSlippageCalculationPercent = 1
-End Enum

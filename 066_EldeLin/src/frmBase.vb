@@ -220,8 +220,6 @@ Public Class frmBase
             Case Cursors.Cross
                 Return enuMousePointers.enuCrossHair
             Case Cursors.Default
-                Return enuMousePointers.enuCustom
-            Case Cursors.Default
                 Return enuMousePointers.enuDefault
             Case Cursors.WaitCursor
                 Return enuMousePointers.enuHourGlass

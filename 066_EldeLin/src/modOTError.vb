@@ -630,8 +630,15 @@ Public Module modOTError
 
     ' Either part falls back to a fixed text when the native call fails. The function always
     ' returns True.
-    If NSExceptionDescription(nExceptionPointers.ToInt32, sDesc) = False Then sDesc = "Description N/A"
-    If NSCallStack(nExceptionPointers.ToInt32, sStack) = False Then sStack = "Call Stack N/A"
+    ' The native helper (Dlls\VTExceptionHandler120) is the host's and not part of the suite; where it
+    ' cannot be loaded, both parts take the fixed texts.
+    Try
+      If NSExceptionDescription(nExceptionPointers.ToInt32, sDesc) = False Then sDesc = "Description N/A"
+      If NSCallStack(nExceptionPointers.ToInt32, sStack) = False Then sStack = "Call Stack N/A"
+    Catch ex As DllNotFoundException
+      sDesc = "Description N/A"
+      sStack = "Call Stack N/A"
+    End Try
     sNativeExceptionInfo = sDesc & vbCrLf & sStack
     Return True
   End Function

@@ -219,12 +219,6 @@ Public Enum enuChartSpeed
     enuFocusListSignalOnly = 4
 End Enum
 
-<Guid("795BD369-DC96-4800-A702-A79F98A94C3E")> _
-Public Enum enuTradeDirection
-    enuTradeDirectionUp = 1
-    enuTradeDirectionDown = 2
-End Enum
-
 <Guid("CFD381BC-D6D2-49D7-A95A-B9C484CD5108")> _
 Public Enum enuCommissionReference
     enuShareContract = 1

@@ -1,4 +1,4 @@
-Imports PridaLio.CIndicatorLibBase
+Imports EldeLin.CIndicatorLibBase
 
 Imports System.Drawing
 Imports System.Runtime.InteropServices

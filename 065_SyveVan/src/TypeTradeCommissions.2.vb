@@ -1,0 +1,7 @@
+Option Strict Off
+Option Explicit On
+
+Public Enum enumSlippageMethod
+    enuSlippageCalculationUnknown = 0
+    enuSlippageCalculationPercent = 1
+End Enum
