@@ -295,9 +295,9 @@ namespace OTControl2010
 
         public void OpenProfile(string sProfileName)
         {
-            // The inner OpenProfile takes a second argument that is always false here, and its
-            // result is not passed back to the caller.
-            moLanbeTro.OpenProfile(sProfileName, false);
+            // The inner OpenProfile's flags (read-only, silent, ask about auto-trading) are always
+            // false here.
+            moLanbeTro.OpenProfile(sProfileName, false, false, false);
         }
 
         public enuPeriodicity Periodicity
@@ -352,8 +352,8 @@ namespace OTControl2010
 
         public bool get_SymbolExists(string sSymbol)
         {
-            // Exposed to COM as get_SymbolExists but forwards to the inner method SymbolExists.
-            return moLanbeTro.SymbolExists(sSymbol);
+            // Exposed to COM as get_SymbolExists; reads the inner property SymbolExists.
+            return moLanbeTro.get_SymbolExists(sSymbol);
         }
 
         public string AppPath
@@ -481,9 +481,9 @@ namespace OTControl2010
         }
         public void CloseOT()
         {
-            // Shutdown always uses the direct method with no profile save, so unsaved profile
+            // Shutdown always ends the process directly, with no profile save, so unsaved profile
             // changes are lost. Callers cannot choose another method.
-            moWalkForward.CloseOT(enumShutdownMethod.enuShutdownMethod_DirectWithNoProfileSave);
+            moWalkForward.CloseOT(enumShutdownMethod.enuExitProcess);
         }
         public void FreeDataReference()
         {
