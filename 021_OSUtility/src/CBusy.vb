@@ -51,6 +51,11 @@ Public Class CBusy
     Private moProcess As IOTProcessStatus
     Private mbProcessMajorLocked As Boolean
 
+    Public Sub New()
+        ReDim maMouse(MAX_DEPTH)
+        mcolCBObjects = New SortedList(Of String, INSMouseCB)
+    End Sub
+
     ''' <summary>
     ''' Sends the top level's pointer to the form and to every listener; does nothing while locked.
     ''' </summary>

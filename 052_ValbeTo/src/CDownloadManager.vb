@@ -76,7 +76,13 @@ Friend Class CDownloadManager : Implements IDisposable
 			oWebClient = CType(oSender, WebClient)
 
 			If (moClient IsNot Nothing) Then
-				moClient.DownloadComplete(oWebClient.BaseAddress)
+				If (oEventData.Error IsNot Nothing) OrElse oEventData.Cancelled Then
+					' A failed or cancelled download is an error, and the same URL may be queued again.
+					mcolWebClients.Remove(oWebClient.BaseAddress)
+					moClient.DownloadError(oWebClient.BaseAddress, If(oEventData.Error Is Nothing, "Cancelled", oEventData.Error.Message))
+				Else
+					moClient.DownloadComplete(oWebClient.BaseAddress)
+				End If
 			End If
 		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sError)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, True)
