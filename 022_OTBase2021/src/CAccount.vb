@@ -72,6 +72,11 @@ Public Class CAccount
 
     Private madEquityDates() As Date 'CB58863
     Private madEquityValues() As Double 'CB58863
+
+    Public Sub New()
+        moCommissions = New CCommissions
+        ReDim matTransactions(-1)
+    End Sub
     Private mdStartingBalance As Double 'CB58863
     Private mdEndingBalance As Double 'CB58863
     Private mdNetProfit As Double 'CB58863

@@ -15,6 +15,11 @@ Public Class CAccountCollection
 
   Private moAccountsLock As ReaderWriterLockSlim
 
+  Public Sub New()
+    mcolAccounts = New Generic.Dictionary(Of String, IAccount)
+    moAccountsLock = New ReaderWriterLockSlim
+  End Sub
+
   ''' <summary>
   ''' A name already present is ignored without error, so the first account added under that name is
   ''' kept.
@@ -117,7 +122,7 @@ Public Class CAccountCollection
     End Try
   End Function
 
-  Private Property IAccountCollection_AccountItem(ByVal sAccountName As String) As IAccount Implements IAccountCollection.Item
+  Private Property IAccountCollection_AccountItem(ByVal sAccountName As String) As IAccount Implements IAccountCollection.Account
     Get
       moAccountsLock.EnterReadLock()
 

@@ -32,6 +32,14 @@ Public Class CNotificationManager
     Private mcolPositionNotify As SortedList(Of String, SortedList(Of String, IPositionEventsNotify))
     Private _IDPositionNotify As Long
 
+    Public Sub New()
+        mcolBrokerNotify = New SortedList(Of String, SortedList(Of String, IBrokerEventsNotify))
+        mcolAccountNotify = New SortedList(Of String, SortedList(Of String, IAccountEventsNotify))
+        mcolOrderNotify = New SortedList(Of String, SortedList(Of String, IOrderEventsNotify))
+        mcolOrderNotificationNotify = New SortedList(Of String, SortedList(Of String, IOrderNotificationEventsNotify))
+        mcolPositionNotify = New SortedList(Of String, SortedList(Of String, IPositionEventsNotify))
+    End Sub
+
     Public Enum enuBrokerEvent
         enuConnect
         enuDisconnect

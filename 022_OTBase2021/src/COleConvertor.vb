@@ -91,12 +91,12 @@ Public Class COleConvertor
 		End Try
 	End Function
 
-	<CLSCompliant(False)> Public Shared Function FontFromIFontDisp(ByVal oIFont As IFontDisp) As Font
+	<CLSCompliant(False)> Public Shared Function FontFromIFontDisp(ByVal oIFont As IFontDisp) As Drawing.Font
 		Dim sError As String = String.Empty
 
 		Try
 			Dim oAxHost As New CAxHost()
-			Dim oFont As Font = oAxHost.FontFromIFontDisp(oIFont)
+			Dim oFont As Drawing.Font = oAxHost.FontFromIFontDisp(oIFont)
 			oAxHost.Dispose()
 
 			Return oFont
@@ -105,12 +105,12 @@ Public Class COleConvertor
 		End Try
 	End Function
 
-	<CLSCompliant(False)> Public Shared Function FontFromIFont(ByVal oIFont As IFont) As Font
+	<CLSCompliant(False)> Public Shared Function FontFromIFont(ByVal oIFont As IFont) As Drawing.Font
 		Dim sError As String = String.Empty
 
 		Try
 			Dim oAxHost As New CAxHost()
-			Dim oFont As Font = oAxHost.FontFromIFont(oIFont)
+			Dim oFont As Drawing.Font = oAxHost.FontFromIFont(oIFont)
 			oAxHost.Dispose()
 
 			Return oFont
@@ -119,7 +119,7 @@ Public Class COleConvertor
 		End Try
 	End Function
 
-	<CLSCompliant(False)> Public Shared Function IFontDispFromFont(ByVal oFont As Font) As IFontDisp
+	<CLSCompliant(False)> Public Shared Function IFontDispFromFont(ByVal oFont As Drawing.Font) As IFontDisp
 		Dim sError As String = String.Empty
 
 		Try
@@ -133,7 +133,7 @@ Public Class COleConvertor
 		End Try
 	End Function
 
-	<CLSCompliant(False)> Public Shared Function IFontFromFont(ByVal oFont As Font) As IFont
+	<CLSCompliant(False)> Public Shared Function IFontFromFont(ByVal oFont As Drawing.Font) As IFont
 		Dim sError As String = String.Empty
 
 		Try
@@ -183,18 +183,18 @@ Public Class COleConvertor
 		Public Function PictureFromIPicture(ByVal oImage As IPicture) As Image
 			Return GetPictureFromIPicture(oImage)
 		End Function
-		Public Function IFontDispFromFont(ByVal oFont As Font) As IFontDisp
+		Public Function IFontDispFromFont(ByVal oFont As Drawing.Font) As IFontDisp
 			' The helper returns a plain object, which is cast here to the stdole interface. A
 			' cast failure reaches the caller's filter.
 			Return CType(GetIFontDispFromFont(oFont), IFontDisp)
 		End Function
-		Public Function IFontFromFont(ByVal oFont As Font) As IFont
+		Public Function IFontFromFont(ByVal oFont As Drawing.Font) As IFont
 			Return CType(GetIFontFromFont(oFont), IFont)
 		End Function
-		Public Function FontFromIFontDisp(ByVal oIFont As IFontDisp) As Font
+		Public Function FontFromIFontDisp(ByVal oIFont As IFontDisp) As Drawing.Font
 			Return GetFontFromIFontDisp(oIFont)
 		End Function
-		Public Function FontFromIFont(ByVal oIFont As IFont) As Font
+		Public Function FontFromIFont(ByVal oIFont As IFont) As Drawing.Font
 			Return GetFontFromIFont(oIFont)
 		End Function
 

@@ -71,6 +71,10 @@ Public Class COrder
     Private mbMultiLeg As Boolean
     Private mnNumMultiLegs As Integer
     Private mlistMultiLegs As List(Of IMultiLeg)
+
+    Public Sub New()
+        mlistMultiLegs = New List(Of IMultiLeg)
+    End Sub
     Private msMultiLegDescription As String
 
 
@@ -1145,9 +1149,9 @@ Public Class COrder
     End Property
 
     ''' <summary>
-    ''' Not part of IOrder, but it is still written and read by ToBinary and FromBinary.
+    ''' Written and read by ToBinary and FromBinary.
     ''' </summary>
-    Friend Property TimeLimit() As Integer
+    Friend Property TimeLimit() As Integer Implements IOrder.TimeLimit
         Get
             Return mnTimeLimit
         End Get

@@ -17,6 +17,11 @@ Public Class COrderCollection
     '-- thread lock
     Private moOrdersLock As ReaderWriterLockSlim
 
+    Public Sub New()
+        mcolOrders = New Dictionary(Of String, IOrder)
+        moOrdersLock = New ReaderWriterLockSlim
+    End Sub
+
 #Region "Add/Edit/Remove/Find Methods"
 
     '***************************************************
@@ -553,7 +558,7 @@ Public Class COrderCollection
     'Revisions:
     '***************************************************
     Private Property Item(ByVal sOrderNumber As String) As IOrder _
-        Implements IOrderCollection.Item
+        Implements IOrderCollection.Order
 
         Get
             moOrdersLock.EnterReadLock()

@@ -16,6 +16,11 @@ Public Class COrderHistoryList
     ' our thread locker
     Private moOrdersLock As ReaderWriterLockSlim
 
+    Public Sub New()
+        mlistOrders = New List(Of IOrder)
+        moOrdersLock = New ReaderWriterLockSlim
+    End Sub
+
 #Region " Add/Remove Orders "
 
     '************************************************************************************
@@ -226,7 +231,7 @@ Public Class COrderHistoryList
     'Description: Retrieves/saves an order by index
     'Revisions:
     '***************************************************
-    Private Property Item(ByVal nIndex As Integer) As IOrder Implements IOrderHistoryList.Item
+    Private Property Item(ByVal nIndex As Integer) As IOrder Implements IOrderHistoryList.Order
         Get
             moOrdersLock.EnterReadLock()
             Try

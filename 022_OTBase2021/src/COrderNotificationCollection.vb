@@ -81,7 +81,7 @@ Public Class COrderNotificationCollection
         Return osIOrderNotifications
     End Function
 
-    Private Property IOrderNotificationCollection_Item(ByVal sAccountName As String, ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, ByVal dDate As Date) As IOrderNotification Implements IOrderNotificationCollection.Item
+    Private Property IOrderNotificationCollection_Item(ByVal sAccountName As String, ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, ByVal dDate As Date) As IOrderNotification Implements IOrderNotificationCollection.Notification
         Get
             Dim sKey As String
 

@@ -31,6 +31,17 @@ Public Class COrderSupport
     Private mfMaxLeverage As Single
     Private mbPaperBased As Boolean
 
+    Public Sub New()
+        mlistStocksEasyToBorrow = New List(Of String)
+        mlistAccounts = New List(Of String)
+        mcolMargin = New SortedList(Of String, Double)
+        mcolEquity = New SortedList(Of String, Double)
+        mcolBuyingPower = New SortedList(Of String, Double)
+        mcolAllocation = New SortedList(Of String, Double)
+        mcolStartingBalance = New SortedList(Of String, Double)
+        mcolOrderSupportInfo = New Dictionary(Of enuSymbolType, COrderSupportInfo)
+    End Sub
+
     Private Sub IOrderSupport_AddAccountSupport(ByVal sAccountName As String, ByVal dMargin As Double, ByVal dCurrentEquity As Double, ByVal dCurrentBuyingPower As Double, ByVal dStartingBalance As Double, ByVal dAllocated As Double) Implements IOrderSupport.AddAccountSupport
 
         ' A duplicate account is ignored without updating its margin, equity, buying power,
@@ -340,7 +351,7 @@ Public Class COrderSupport
     ''' <summary>
     ''' Returns the number of order types registered for the symbol type, or -1 if none are.
     ''' </summary>
-    Private ReadOnly Property IOrderSupport_Item(ByVal nSymbolType As enuSymbolType) As Integer Implements IOrderSupport.Item
+    Private ReadOnly Property IOrderSupport_Item(ByVal nSymbolType As enuSymbolType) As Integer Implements IOrderSupport.NumSupportedOrderTypes
         Get
             If Me.mcolOrderSupportInfo.ContainsKey(nSymbolType) Then
                 Return Me.mcolOrderSupportInfo.Item(nSymbolType).OrderTypes.Count

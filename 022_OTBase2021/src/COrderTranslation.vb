@@ -3,6 +3,10 @@ Imports System.Runtime.InteropServices
 Public Class COrderTranslation
     Private mcolOrderTranslations As SortedList
 
+    Public Sub New()
+        mcolOrderTranslations = New SortedList
+    End Sub
+
     Public Sub AddTranslation(ByVal sBroker As String, _
                                 ByVal nPaperOrderType As IOrder.enuOrderType, _
                                 ByVal nPaperTIF As IOrder.enuTimeInForce, _

@@ -10,6 +10,7 @@ Public Class CPosition
 
     Private msManagerID As String
     Private msAccountName As String
+    Private mnContractId As Integer
     Private msSymbol As String
     Private msCountry As String
     Private msExchange As String
@@ -49,6 +50,10 @@ Public Class CPosition
     ''' EditTransaction and DeleteTransaction is a position in this sorted order.
     ''' </summary>
     Private matTransactions() As IPosition.TypePositionTransaction
+
+    Public Sub New()
+        ReDim matTransactions(-1)
+    End Sub
 
     '
     '========================================================================================================
@@ -833,6 +838,15 @@ Public Class CPosition
         End Set
     End Property
     '
+    Private Property IPosition_ContractId() As Integer Implements IPosition.ContractId
+        Get
+            IPosition_ContractId = mnContractId
+        End Get
+        Set(ByVal Value As Integer)
+            mnContractId = Value
+        End Set
+    End Property
+    '
     Private Property IPosition_Symbol() As String Implements IPosition.Symbol
         Get
             IPosition_Symbol = msSymbol
@@ -1133,7 +1147,7 @@ Public Class CPosition
         End Get
     End Property
     '
-    Private ReadOnly Property IPosition_Transactions(ByVal nIndex As Integer) As IPosition.TypePositionTransaction Implements IPosition.Item
+    Private ReadOnly Property IPosition_Transactions(ByVal nIndex As Integer) As IPosition.TypePositionTransaction Implements IPosition.Transaction
         Get
             IPosition_Transactions = matTransactions(nIndex)
         End Get

@@ -13,6 +13,11 @@ Public Class CPositionCollection
     Private mcolPositions As Dictionary(Of String, IPositionManager)
     Private moPositionsLock As ReaderWriterLockSlim
 
+    Public Sub New()
+        mcolPositions = New Dictionary(Of String, IPositionManager)
+        moPositionsLock = New ReaderWriterLockSlim
+    End Sub
+
     Private Sub AddPosition(ByVal oPositionMgr As IPositionManager) Implements IPositionCollection.AddPosition
         ' The key is built before the lock is taken, so the write lock covers only the
         ' dictionary check and add.
@@ -157,7 +162,7 @@ Public Class CPositionCollection
     ''' Get returns Nothing when the key is missing. Set only replaces an existing entry and
     ''' never adds one.
     ''' </summary>
-    Private Property Item(ByVal sAccountName As String, ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType) As IPositionManager Implements IPositionCollection.Item
+    Private Property Item(ByVal sAccountName As String, ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType) As IPositionManager Implements IPositionCollection.Position
         Get
             Dim sKey As String = Key(sAccountName, sSymbol, sCountry, sExchange, nSymbolType)
             Dim oRet As IPositionManager
@@ -190,7 +195,7 @@ Public Class CPositionCollection
     ''' The ID is not part of the key, so this is a linear scan over all managers. If several
     ''' share an ID, which one comes first depends on the dictionary's enumeration order.
     ''' </summary>
-    Private Property Item(ByVal sID As String) As IPositionManager Implements IPositionCollection.Item
+    Private Property Item(ByVal sID As String) As IPositionManager Implements IPositionCollection.Position
         Get
             Dim oRetArr As IEnumerable(Of IPositionManager)
             moPositionsLock.EnterReadLock()
@@ -268,7 +273,7 @@ Public Class CPositionCollection
         End Get
     End Property
 
-    Private ReadOnly Property SubPositionsVB6() As OTBase2021.IPosition() Implements IPositionCollection.SubPositionsVB6
+    Private ReadOnly Property SubPositionsVB6() As EldeLin.IPosition() Implements IPositionCollection.SubPositionsVB6
         Get
             ' Dim oRetArr(-1) yields a zero-length array rather than Nothing, so callers
             ' always get an array to iterate.
@@ -299,7 +304,7 @@ Public Class CPositionCollection
         End Get
     End Property
 
-    Private ReadOnly Property SubPositionsByAccountVB6(ByVal sAccountName As String) As OTBase2021.IPosition() Implements IPositionCollection.SubPositionsByAccountVB6
+    Private ReadOnly Property SubPositionsByAccountVB6(ByVal sAccountName As String) As EldeLin.IPosition() Implements IPositionCollection.SubPositionsByAccountVB6
         Get
             Dim oRetArr(-1) As IPosition
             Dim oRetList As List(Of IPosition) = SubPositionsByAccount(sAccountName)

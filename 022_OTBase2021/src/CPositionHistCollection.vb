@@ -14,6 +14,11 @@ Public Class CPositionHistCollection
     Private mcolPositions As Dictionary(Of String, IPositionManager)
     Private moPositionsLock As ReaderWriterLockSlim
 
+    Public Sub New()
+        mcolPositions = New Dictionary(Of String, IPositionManager)
+        moPositionsLock = New ReaderWriterLockSlim
+    End Sub
+
     ''' <summary>
     ''' A manager whose ID is already stored is ignored, and the first one kept stays in place.
     ''' </summary>
@@ -114,7 +119,7 @@ Public Class CPositionHistCollection
     ''' Get returns Nothing for an unknown ID. Set only replaces an existing entry and never
     ''' adds one.
     ''' </summary>
-    Private Property Item(ByVal sID As String) As IPositionManager Implements IPositionHistCollection.Item
+    Private Property Item(ByVal sID As String) As IPositionManager Implements IPositionHistCollection.Position
         Get
             moPositionsLock.EnterReadLock()
             Try
@@ -173,7 +178,7 @@ Public Class CPositionHistCollection
         End Get
     End Property
 
-    Private ReadOnly Property SubPositionsVB6() As OTBase2021.IPosition() Implements IPositionHistCollection.SubPositionsVB6
+    Private ReadOnly Property SubPositionsVB6() As EldeLin.IPosition() Implements IPositionHistCollection.SubPositionsVB6
         Get
             ' A zero-length array, not Nothing, is returned when there are no sub-positions.
             Dim oRetArr(-1) As IPosition
@@ -203,10 +208,39 @@ Public Class CPositionHistCollection
         End Get
     End Property
 
-    Private ReadOnly Property SubPositionsByAccountVB6(ByVal sAccountName As String) As OTBase2021.IPosition() Implements IPositionHistCollection.SubPositionsByAccountVB6
+    Private ReadOnly Property SubPositionsByAccountVB6(ByVal sAccountName As String) As EldeLin.IPosition() Implements IPositionHistCollection.SubPositionsByAccountVB6
         Get
             Dim oRetArr(-1) As IPosition
             Dim oRetList As List(Of IPosition) = SubPositionsByAccount(sAccountName)
+            If oRetList.Count > 0 Then
+                ReDim oRetArr(0 To oRetList.Count - 1)
+                oRetList.CopyTo(oRetArr, 0)
+            End If
+            Return oRetArr
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The account's sub-positions closed between dStart and dEnd (both inclusive). With
+    ''' bAggregate, every sub-position held at some time in the interval is taken as well.
+    ''' </summary>
+    Private ReadOnly Property SubPositionsByAccountAndInterval(ByVal sAccountName As String, ByVal dStart As Date, ByVal dEnd As Date, ByVal bAggregate As Boolean) As List(Of IPosition) Implements IPositionHistCollection.SubPositionsByAccountAndInterval
+        Get
+            Dim oRetList As New List(Of IPosition)
+            Dim oPosition As IPosition
+            For Each oPosition In SubPositionsByAccount(sAccountName)
+                If (oPosition.ExitDate >= dStart AndAlso oPosition.ExitDate <= dEnd) OrElse (bAggregate AndAlso oPosition.EntryDate <= dEnd AndAlso oPosition.ExitDate >= dStart) Then
+                    oRetList.Add(oPosition)
+                End If
+            Next
+            Return oRetList
+        End Get
+    End Property
+
+    Private ReadOnly Property SubPositionsByAccountAndIntervalVB6(ByVal sAccountName As String, ByVal dStart As Date, ByVal dEnd As Date, ByVal bAggregate As Boolean) As EldeLin.IPosition() Implements IPositionHistCollection.SubPositionsByAccountAndIntervalVB6
+        Get
+            Dim oRetArr(-1) As IPosition
+            Dim oRetList As List(Of IPosition) = SubPositionsByAccountAndInterval(sAccountName, dStart, dEnd, bAggregate)
             If oRetList.Count > 0 Then
                 ReDim oRetArr(0 To oRetList.Count - 1)
                 oRetList.CopyTo(oRetArr, 0)

@@ -17,6 +17,10 @@ Public Class CPositionManager
   Private msGrouping As String
   Private mcolPositions As Generic.Dictionary(Of String, IPosition)
 
+  Public Sub New()
+    mcolPositions = New Generic.Dictionary(Of String, IPosition)
+  End Sub
+
 #Region "IPositionManager Implementation"
 
   Private Sub IPositionManager_ToBinary(ByVal oWriter As System.IO.BinaryWriter) Implements IPositionManager.ToBinary
@@ -418,7 +422,7 @@ Public Class CPositionManager
   ''' <summary>
   ''' Returns Nothing for an unknown symbol and type.
   ''' </summary>
-  Private Property IPositionManager_Item(ByVal sSymbol As String, ByVal nSymbolType As enuSymbolType) As IPosition Implements IPositionManager.Item
+  Private Property IPositionManager_Item(ByVal sSymbol As String, ByVal nSymbolType As enuSymbolType) As IPosition Implements IPositionManager.Position
     Get
       Dim sKey As String = Key(sSymbol, nSymbolType)
       If mcolPositions.ContainsKey(sKey) Then
@@ -479,10 +483,7 @@ Public Class CPositionManager
     End Get
   End Property
 
-  ''' <summary>
-  ''' Not part of IPositionManager, so it is only reachable inside this class.
-  ''' </summary>
-  Private ReadOnly Property IPositionManager_NumPositionsByType(ByVal nSymbolType As enuSymbolType) As Integer
+  Private ReadOnly Property IPositionManager_NumPositionsByType(ByVal nSymbolType As enuSymbolType) As Integer Implements IPositionManager.NumPositionsByType
     Get
       Dim nNumPositions As Integer
 

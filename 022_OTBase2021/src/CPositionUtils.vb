@@ -4,7 +4,7 @@
 Public Class CPositionUtils
 
   ''' <summary>
-  ''' Each transaction's quantity is priced against the next transaction's price and added to
+  ''' Each transaction's quantity is priced against the next transaction's price and summed into
   ''' RealizedPL. The last transaction against dLastPrice gives CurrentPL.
   ''' </summary>
   Public Shared Sub UpdatePositionPL(ByVal oPosition As IPosition, ByVal dLastPrice As Double)
@@ -20,6 +20,7 @@ Public Class CPositionUtils
         Exit Sub
 
       Else
+        oPosition.RealizedPL = 0
         For i = 0 To oPosition.NumTransactions - 1
           oLastTrans = oPosition.Transactions(i)
 

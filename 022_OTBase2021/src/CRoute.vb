@@ -41,7 +41,7 @@ Public Class CRoute
   ''' The base route accepts every order type and ignores the Allow flags. A derived route must
   ''' override this to restrict orders.
   ''' </summary>
-  Public Overridable Function IsAllowableOrderType(ByVal nOrderType As OTBase2021.IOrder.enuOrderType) As Boolean Implements OTBase2021.IRoute.IsAllowableOrderType
+  Public Overridable Function IsAllowableOrderType(ByVal nOrderType As EldeLin.IOrder.enuOrderType) As Boolean Implements EldeLin.IRoute.IsAllowableOrderType
 
     Dim sNativeMsg As String = String.Empty
 
@@ -59,7 +59,7 @@ Public Class CRoute
   ''' The base route accepts every time in force, whatever AllowDay, AllowGTC or AllowIOC hold.
   ''' Overrides are where those flags take effect.
   ''' </summary>
-  Public Overridable Function IsAllowableTIF(ByVal nTimeInForce As OTBase2021.IOrder.enuTimeInForce) As Boolean Implements OTBase2021.IRoute.IsAllowableTIF
+  Public Overridable Function IsAllowableTIF(ByVal nTimeInForce As EldeLin.IOrder.enuTimeInForce) As Boolean Implements EldeLin.IRoute.IsAllowableTIF
 
     Dim sNativeMsg As String = String.Empty
 
@@ -77,7 +77,7 @@ Public Class CRoute
   ''' This time-in-force flag is not read by the base IsAllowableTIF. It only limits orders where an
   ''' override checks it.
   ''' </summary>
-  Public Property AllowDay() As Boolean Implements OTBase2021.IRoute.AllowDay
+  Public Property AllowDay() As Boolean Implements EldeLin.IRoute.AllowDay
     Get
       Dim sNativeMsg As String = String.Empty
 
@@ -98,7 +98,7 @@ Public Class CRoute
   ''' <summary>
   ''' Same rule as AllowDay: a stored flag that only a derived IsAllowableTIF can enforce.
   ''' </summary>
-  Public Property AllowDayPlus() As Boolean Implements OTBase2021.IRoute.AllowDayPlus
+  Public Property AllowDayPlus() As Boolean Implements EldeLin.IRoute.AllowDayPlus
     Get
       Dim sNativeMsg As String = String.Empty
 
@@ -120,7 +120,7 @@ Public Class CRoute
   ''' An instrument flag. No member of this class checks it before an order is accepted, so callers
   ''' must test it themselves.
   ''' </summary>
-  Public Property AllowOptions() As Boolean Implements OTBase2021.IRoute.AllowOptions
+  Public Property AllowOptions() As Boolean Implements EldeLin.IRoute.AllowOptions
     Get
       Dim sNativeMsg As String = String.Empty
 
@@ -142,7 +142,7 @@ Public Class CRoute
   ''' An instrument flag with the same rule as AllowOptions: it is stored only and enforced by
   ''' callers.
   ''' </summary>
-  Public Property AllowFutures() As Boolean Implements OTBase2021.IRoute.AllowFutures
+  Public Property AllowFutures() As Boolean Implements EldeLin.IRoute.AllowFutures
     Get
       Dim sNativeMsg As String = String.Empty
 
@@ -164,7 +164,7 @@ Public Class CRoute
   ''' A time-in-force flag with no effect in the base class. It matters only to code that reads it
   ''' directly or to an override.
   ''' </summary>
-  Public Property AllowGTC() As Boolean Implements OTBase2021.IRoute.AllowGTC
+  Public Property AllowGTC() As Boolean Implements EldeLin.IRoute.AllowGTC
     Get
       Dim sNativeMsg As String = String.Empty
 
@@ -186,7 +186,7 @@ Public Class CRoute
   ''' A time-in-force flag stored as given. The base IsAllowableTIF returns True whether it is set
   ''' or not.
   ''' </summary>
-  Public Property AllowIOC() As Boolean Implements OTBase2021.IRoute.AllowIOC
+  Public Property AllowIOC() As Boolean Implements EldeLin.IRoute.AllowIOC
     Get
       Dim sNativeMsg As String = String.Empty
 
@@ -207,7 +207,7 @@ Public Class CRoute
   ''' <summary>
   ''' An order-type flag. The base IsAllowableOrderType does not consult it.
   ''' </summary>
-  Public Property AllowMarket() As Boolean Implements OTBase2021.IRoute.AllowMarket
+  Public Property AllowMarket() As Boolean Implements EldeLin.IRoute.AllowMarket
     Get
       Dim sNativeMsg As String = String.Empty
 
@@ -228,7 +228,7 @@ Public Class CRoute
   ''' <summary>
   ''' A flag stored as given. Nothing in this class reads it beyond returning it.
   ''' </summary>
-  Public Property AllowMOC() As Boolean Implements OTBase2021.IRoute.AllowMOC
+  Public Property AllowMOC() As Boolean Implements EldeLin.IRoute.AllowMOC
     Get
       Dim sNativeMsg As String = String.Empty
 
@@ -249,7 +249,7 @@ Public Class CRoute
   ''' <summary>
   ''' A flag stored as given. Nothing in this class reads it beyond returning it.
   ''' </summary>
-  Public Property AllowMOO() As Boolean Implements OTBase2021.IRoute.AllowMOO
+  Public Property AllowMOO() As Boolean Implements EldeLin.IRoute.AllowMOO
     Get
       Dim sNativeMsg As String = String.Empty
 
@@ -270,7 +270,7 @@ Public Class CRoute
   ''' <summary>
   ''' A flag stored as given. Nothing in this class reads it beyond returning it.
   ''' </summary>
-  Public Property AllowPref() As Boolean Implements OTBase2021.IRoute.AllowPref
+  Public Property AllowPref() As Boolean Implements EldeLin.IRoute.AllowPref
     Get
       Dim sNativeMsg As String = String.Empty
 
@@ -291,7 +291,7 @@ Public Class CRoute
   ''' <summary>
   ''' A flag stored as given. Nothing in this class reads it beyond returning it.
   ''' </summary>
-  Public Property AllowReplace() As Boolean Implements OTBase2021.IRoute.AllowReplace
+  Public Property AllowReplace() As Boolean Implements EldeLin.IRoute.AllowReplace
     Get
       Dim sNativeMsg As String = String.Empty
 
@@ -313,7 +313,7 @@ Public Class CRoute
   ''' An order-type flag, stored only. The base IsAllowableOrderType returns True whether it is set
   ''' or not.
   ''' </summary>
-  Public Property AllowStop() As Boolean Implements OTBase2021.IRoute.AllowStop
+  Public Property AllowStop() As Boolean Implements EldeLin.IRoute.AllowStop
     Get
       Dim sNativeMsg As String = String.Empty
 
@@ -334,7 +334,7 @@ Public Class CRoute
   ''' <summary>
   ''' An order-type flag that only an overriding IsAllowableOrderType or a caller can enforce.
   ''' </summary>
-  Public Property AllowStopLimit() As Boolean Implements OTBase2021.IRoute.AllowStopLimit
+  Public Property AllowStopLimit() As Boolean Implements EldeLin.IRoute.AllowStopLimit
     Get
       Dim sNativeMsg As String = String.Empty
 
@@ -355,7 +355,7 @@ Public Class CRoute
   ''' <summary>
   ''' A flag stored as given. Nothing in this class reads it beyond returning it.
   ''' </summary>
-  Public Property AllowTimeTriggered() As Boolean Implements OTBase2021.IRoute.AllowTimeTriggered
+  Public Property AllowTimeTriggered() As Boolean Implements EldeLin.IRoute.AllowTimeTriggered
     Get
       Dim sNativeMsg As String = String.Empty
 
@@ -376,7 +376,7 @@ Public Class CRoute
   ''' <summary>
   ''' An order-type flag stored without validation and ignored by the base order type check.
   ''' </summary>
-  Public Property AllowTrailingStop() As Boolean Implements OTBase2021.IRoute.AllowTrailingStop
+  Public Property AllowTrailingStop() As Boolean Implements EldeLin.IRoute.AllowTrailingStop
     Get
       Dim sNativeMsg As String = String.Empty
 
@@ -398,7 +398,7 @@ Public Class CRoute
   ''' Nothing here clears the marker on other routes, so several routes can be flagged default at
   ''' once. Whoever assigns it must keep that rule.
   ''' </summary>
-  Public Property DefaultRoute() As Boolean Implements OTBase2021.IRoute.DefaultRoute
+  Public Property DefaultRoute() As Boolean Implements EldeLin.IRoute.DefaultRoute
     Get
       Dim sNativeMsg As String = String.Empty
 
@@ -420,7 +420,7 @@ Public Class CRoute
   ''' Returns Nothing until a name has been assigned. The setter accepts any value, including
   ''' Nothing or an empty string.
   ''' </summary>
-  Public Property Name() As String Implements OTBase2021.IRoute.Name
+  Public Property Name() As String Implements EldeLin.IRoute.Name
     Get
       Dim sNativeMsg As String = String.Empty
 

@@ -77,7 +77,7 @@ Public Class CRouteCollection
 
   End Sub
 
-  Private Property IRouteCollection_Item(ByVal sRouteName As String) As IRoute Implements IRouteCollection.Item
+  Private Property IRouteCollection_Item(ByVal sRouteName As String) As IRoute Implements IRouteCollection.Route
     Get
       If Me.IRouteCollection_ContainsRoute(sRouteName) Then
         Return DirectCast(MyBase.Dictionary(sRouteName), IRoute)

@@ -21,6 +21,13 @@ Implements IDisposable
     Private moLanbeTro As IOTLanbeTro
 
     ''' <summary>
+    ''' The host application's chart and profile automation object, made through its ProgID.
+    ''' </summary>
+    Public Sub New()
+        moLanbeTro = CType(CreateObject("OS.CCtrlLanbeTro"), IOTLanbeTro)
+    End Sub
+
+    ''' <summary>
     ''' Dispose only drops the reference. It does not call CloseProfile or CloseOT, so the host
     ''' application's open profile and charts are left as they are.
     ''' </summary>

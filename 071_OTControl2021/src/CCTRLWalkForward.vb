@@ -21,7 +21,14 @@ Public Class CCTRLWalkForward
     ' Vars
     '====================================================================================================================
     '
-    Private moWalkForward As OTBase2021.IOTWalkForward
+    Private moWalkForward As EldeLin.IOTWalkForward
+
+    ''' <summary>
+    ''' The host application's walk-forward automation object, made through its ProgID.
+    ''' </summary>
+    Public Sub New()
+        moWalkForward = CType(CreateObject("OS.CCtrlWalkforward"), EldeLin.IOTWalkForward)
+    End Sub
 
     '====================================================================================================================
     ' Interface Implementations
@@ -110,8 +117,8 @@ Public Class CCTRLWalkForward
     End Sub
 
     ''' <summary>
-    ''' The shutdown method is fixed to shutdownNoPrompts; this wrapper gives callers no other
-    ''' choice.
+    ''' The shutdown method is fixed to enuExitProcess, which ends the host without prompts; this
+    ''' wrapper gives callers no other choice.
     ''' </summary>
     Public Sub CloseOT()
         Dim sProcName As String = ""
@@ -119,7 +126,7 @@ Public Class CCTRLWalkForward
 
             '++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
             'SEND TO OTCORE
-            moWalkForward.CloseOT(enumShutdownMethod.shutdownNoPrompts)
+            moWalkForward.CloseOT(enumShutdownMethod.enuExitProcess)
             '++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
 
 
@@ -153,7 +160,7 @@ Public Class CCTRLWalkForward
 
             '++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
             'SEND TO OTCORE
-            GetDP = moWalkForward.GetDP(sSymbol, sCountry, sExchange, nSymbolType)
+            GetDP = CType(moWalkForward.GetDP(sSymbol, sCountry, sExchange, nSymbolType), COTDPBase)
             '++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
 
 
