@@ -15,12 +15,19 @@ Public Class CStoreEngine
     Inherits System.EnterpriseServices.ServicedComponent
     Private moChannel As TcpChannel
 
+    ''' <summary>
+    ''' The channel's port is picked by the system (port 0), so the engine records the URL it is
+    ''' published under in this file of the temp folder; OSDataStoreAPI's CDataStoreAPI reads it there.
+    ''' </summary>
+    Public Const ENGINE_URL_FILE As String = "OSDataStoreEngine.url"
+    Public Const ENGINE_OBJECT_URI As String = "CStoreEngine"
+
     Public Sub Initialize()
         Dim sTest As String
         sTest = String.Empty
     End Sub
 
-    Private Sub InitializeRemoteChannel()
+    Friend Sub InitializeRemoteChannel()
         Dim x As Hashtable
         x = New Hashtable
 
@@ -34,10 +41,20 @@ Public Class CStoreEngine
             x.Item("rejectRemoteRequests") = True
             moChannel = New TcpChannel(x, Nothing, Nothing)
             ChannelServices.RegisterChannel(moChannel)
+            ' Publishes this engine on the channel and records its URL for the clients.
+            RemotingServices.Marshal(Me, ENGINE_OBJECT_URI)
+            System.IO.File.WriteAllText(System.IO.Path.Combine(System.IO.Path.GetTempPath(), ENGINE_URL_FILE), moChannel.GetUrlsForUri(ENGINE_OBJECT_URI)(0))
         Catch ex As Exception
             LogError(ex, Err.Number, Err.Description & vbCrLf & "WARNING! OmniPilot application will not function properly.", True)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' The published engine lives as long as its process, not for a remoting lease.
+    ''' </summary>
+    Public Overrides Function InitializeLifetimeService() As Object
+        Return Nothing
+    End Function
 
     Protected Overrides Sub Construct(ByVal s As String)
         MsgBox(s)
@@ -49,6 +66,8 @@ Public Class CStoreEngine
 
         Try
             If Not moChannel Is Nothing Then
+                System.IO.File.Delete(System.IO.Path.Combine(System.IO.Path.GetTempPath(), ENGINE_URL_FILE))
+                RemotingServices.Disconnect(Me)
                 moChannel.StopListening(Nothing)
                 ChannelServices.UnregisterChannel(moChannel)
             End If

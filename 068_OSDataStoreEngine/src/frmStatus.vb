@@ -26,9 +26,13 @@ Public Class frmStatus
 
     <STAThread()> _
     Public Shared Sub Main()
+        Dim oEngine As New CStoreEngine
+        ' The engine serves its clients over its remoting channel while the program runs.
+        oEngine.InitializeRemoteChannel()
         ' The message loop ends when this form closes, so the application exits only through the
         ' mbClosing paths.
         System.Windows.Forms.Application.Run(frmStatus)
+        oEngine.Dispose1()
     End Sub
 
     Private Sub frmStatus_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
