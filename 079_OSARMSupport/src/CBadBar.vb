@@ -26,20 +26,20 @@ Public Class CBadBar
         SeparateArrays = False
 
         'Initialize the indicatore
-        Call InitializeIndicator(enuIndicatorType.PriceIndicator)
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
         Call InitializeDescription("Bad Bar", "BadBar", sDesc)
 
         'Set the Display Arrays in the base
         Dim manLineName() As String = {"Indicator"}
         Dim manLineColor() As System.Drawing.Color = {Color.Blue}
-        Dim manLineStyle() As enuLineStyle = {enuLineStyle.Solid}
+        Dim manLineStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid}
         Dim manLineWidth() As Short = {1}
         Call InitializeDisplaySettings(1, manLineName, manLineColor, manLineStyle, manLineWidth)
 
 
         'Initialize the Parameters
         Dim manParamName() As String = {"Multiplier", "ATR Periods"}
-        Dim manParamType() As enuParamType = {enuParamType.Double, enuParamType.Int}
+        Dim manParamType() As enuParamType = {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger}
         Dim manParamDefaultValue() As single = {10, 14}
         Call InitializeParameters(2, manParamName, manParamType, manParamDefaultValue)
 
@@ -47,7 +47,7 @@ Public Class CBadBar
         Call InitializeParameterDisplaySettings(manOptimizeStartValue, manOptimizeStopValue, manParamBackTestOnly)
 
         'Initialize the Parameter Optimization Step Value Arrays.
-        Call InitializeOptimization(manOptimizeStepValue, manParamMaxValue, manParamMinValue, manOptimizeFlag)
+        Call InitializeOptimization(manParamMinValue, manParamMaxValue, manOptimizeStepValue, manOptimizeFlag)
 
     End Sub
 

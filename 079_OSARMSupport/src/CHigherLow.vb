@@ -26,20 +26,20 @@ Public Class CHigherLow
         SeparateArrays = False
 
         'Initialize the indicatore
-        Call InitializeIndicator(enuIndicatorType.PriceIndicator)
+        Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
         Call InitializeDescription("Higher Low Indicator", "HLLH", sDesc)
 
         'Set the Display Arrays in the base
         Dim manLineName() As String = {"Pivots", "Signals"}
         Dim manLineColor() As System.Drawing.Color = {Color.Blue, Color.Blue}
-        Dim manLineStyle() As enuLineStyle = {enuLineStyle.Solid, enuLineStyle.Solid}
+        Dim manLineStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
         Dim manLineWidth() As Short = {3, 3}
         Call InitializeDisplaySettings(2, manLineName, manLineColor, manLineStyle, manLineWidth)
 
 
         'Initialize the Parameters
         Dim manParamName() As String = {"Sensitivity", "ATR Periods", "Anchor", "Lookback", "Minimum Hump"}
-        Dim manParamType() As enuParamType = {enuParamType.Double, enuParamType.Int, enuParamType.YesNo, enuParamType.Int, enuParamType.Double}
+        Dim manParamType() As enuParamType = {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeBoolean, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat}
         Dim manParamDefaultValue() As single = {1, 14, 0, 100, 1}
         Call InitializeParameters(5, manParamName, manParamType, manParamDefaultValue)
 
@@ -47,7 +47,7 @@ Public Class CHigherLow
         Call InitializeParameterDisplaySettings(manOptimizeStartValue, manOptimizeStopValue, manParamBackTestOnly)
 
         'Initialize the Parameter Optimization Step Value Arrays.
-        Call InitializeOptimization(manOptimizeStepValue, manParamMaxValue, manParamMinValue, manOptimizeFlag)
+        Call InitializeOptimization(manParamMinValue, manParamMaxValue, manOptimizeStepValue, manOptimizeFlag)
 
     End Sub
 
@@ -206,10 +206,10 @@ ByVal oSignals As CVoteLineBase)
                     If bPlot Then
                         ' Draws four segments that join the two pivot pairs and run on to the
                         ' close of bar n.
-                        Call oPlot.PlotPriceLine(manDirection(1), manDistance(1), manBarNumber(1), manPivot(1), manLineColor(0), enuLineStyle.Solid, 1)
-                        Call oPlot.PlotPriceLine(manDirection(0), manDistance(0), manBarNumber(0), manPivot(0), manLineColor(0), enuLineStyle.Solid, 1)
-                        Call oPlot.PlotPriceLine(manBarNumber(1), manPivot(1), manDirection(0), manDistance(0), manLineColor(0), enuLineStyle.Solid, 1)
-                        Call oPlot.PlotPriceLine(manBarNumber(0), manPivot(0), n, manClose(n), manLineColor(0), enuLineStyle.Solid, 1)
+                        Call oPlot.PlotPriceLine(manDirection(1), manDistance(1), manBarNumber(1), manPivot(1), manLineColor(0), enuLineStyle.enuLineStyleSolid, 1)
+                        Call oPlot.PlotPriceLine(manDirection(0), manDistance(0), manBarNumber(0), manPivot(0), manLineColor(0), enuLineStyle.enuLineStyleSolid, 1)
+                        Call oPlot.PlotPriceLine(manBarNumber(1), manPivot(1), manDirection(0), manDistance(0), manLineColor(0), enuLineStyle.enuLineStyleSolid, 1)
+                        Call oPlot.PlotPriceLine(manBarNumber(0), manPivot(0), n, manClose(n), manLineColor(0), enuLineStyle.enuLineStyleSolid, 1)
 
                     End If
                 ElseIf (nPivotDirection = -1 And manDistance(0) < manDistance(1) And (Not bAnchor Or manDistance(1) > manDistance(2)) And manDirection(1) > n - nLookback And manDistance(0) - manPivot(0) > (fHump * manATR(n))) Then
@@ -218,10 +218,10 @@ ByVal oSignals As CVoteLineBase)
                     afLongIndicator(n) = manDistance(0) - manDistance(1)
                     bNewPivot = False
                     If bPlot Then
-                        Call oPlot.PlotPriceLine(manBarNumber(1), manPivot(1), manDirection(1), manDistance(1), manLineColor(0), enuLineStyle.Solid, 1)
-                        Call oPlot.PlotPriceLine(manBarNumber(0), manPivot(0), manDirection(0), manDistance(0), manLineColor(0), enuLineStyle.Solid, 1)
-                        Call oPlot.PlotPriceLine(manDirection(1), manDistance(1), manBarNumber(0), manPivot(0), manLineColor(0), enuLineStyle.Solid, 1)
-                        Call oPlot.PlotPriceLine(manDirection(0), manDistance(0), n, manClose(n), manLineColor(0), enuLineStyle.Solid, 1)
+                        Call oPlot.PlotPriceLine(manBarNumber(1), manPivot(1), manDirection(1), manDistance(1), manLineColor(0), enuLineStyle.enuLineStyleSolid, 1)
+                        Call oPlot.PlotPriceLine(manBarNumber(0), manPivot(0), manDirection(0), manDistance(0), manLineColor(0), enuLineStyle.enuLineStyleSolid, 1)
+                        Call oPlot.PlotPriceLine(manDirection(1), manDistance(1), manBarNumber(0), manPivot(0), manLineColor(0), enuLineStyle.enuLineStyleSolid, 1)
+                        Call oPlot.PlotPriceLine(manDirection(0), manDistance(0), n, manClose(n), manLineColor(0), enuLineStyle.enuLineStyleSolid, 1)
 
                     End If
 

@@ -16,10 +16,10 @@ Public Class CMarketIndicator
         Dim arrDisplayNames() As String = {"Market Timing"}
 
         Dim arrLineColors() As Color = {Color.Blue}
-        Dim arrLineStyles() As enuLineStyle = {enuLineStyle.Solid}
+        Dim arrLineStyles() As enuLineStyle = {enuLineStyle.enuLineStyleSolid}
         Dim arrLineWidth() As Int16 = {1}
 
-        MyBase.InitializeIndicator(enuIndicatorType.NonPlottableCharts)
+        MyBase.InitializeIndicator(enuIndicatorType.enuIndicatorTypeOscillator)
         MyBase.InitializeDescription(sDescription, "MTI", sDescription)
         MyBase.InitializeDisplaySettings(arrDisplayNames.Length, arrDisplayNames, arrLineColors, arrLineStyles, arrLineWidth)
     End Sub

@@ -14,11 +14,11 @@ Public Class CR2VRatio
         Dim arrDisplayNames() As String = {"Indicator"}
 
         Dim arrLineColors() As Color = {Color.Blue}
-        Dim arrLineStyles() As enuLineStyle = {enuLineStyle.Solid}
+        Dim arrLineStyles() As enuLineStyle = {enuLineStyle.enuLineStyleSolid}
         Dim arrLineWidth() As Int16 = {3}
 
         Dim arrParameterNames() As String = {"Periods"}
-        Dim arrParameterType() As enuParamType = {enuParamType.Types_Int32}
+        Dim arrParameterType() As enuParamType = {enuParamType.enuParamTypeInteger}
         ' Periods defaults to 60 and steps by 1 up to 250.
         Dim arrParameterStart() As Single = {60.0}
         Dim arrParameterStep() As Single = {1.0}
@@ -31,7 +31,7 @@ Public Class CR2VRatio
 
         Me.MakeProperietary()
         MyBase.SeparateArrays = False
-        MyBase.InitializeIndicator(enuIndicatorType.Regression)
+        MyBase.InitializeIndicator(enuIndicatorType.enuIndicatorTypeZeroBased)
         MyBase.InitializeDescription("R2V Ratio", "R2V", sDescription)
         MyBase.InitializeDisplaySettings(1, arrDisplayNames, arrLineColors, arrLineStyles, arrLineWidth)
         MyBase.InitializeParameters(1, arrParameterNames, arrParameterType, arrParameterStart)

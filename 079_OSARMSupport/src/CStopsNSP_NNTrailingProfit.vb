@@ -16,13 +16,13 @@ Public Class CStopsNSP_NNTrailingProfit
         MyBase.New()
 
         InitializeStop(
-            True, True, enuPriceUnit.ATR_PER_CONTRACT, True, True, True, EldeLin.INSStops.enuEntryCalcOptions.HIGH_LOW, True)
+            True, True, enuPriceUnit.enuPriceUnitATR, True, True, True, EldeLin.INSStops.enuEntryCalcOptions.enuHighLow, True)
         Const sDESCRIPTION As String = _
             "Works as an NSP Trailing Profit stop, with a cushion " _
           & "that varies linearly with the NN Score value at the current bar."
         InitializeDescription("NN NSP Trailing Profit Stop", "NN NSP Trailing Profit Stop", sDESCRIPTION, "NNNSPTP")
         InitializeDisplaySettings(2, Nothing, New Color() {Color.Purple, Color.DarkGray}, _
-            New enuLineStyle() {enuLineStyle.LINE_SOLID, enuLineStyle.LINE_DOT}, Nothing, modStops.gofrmPictures.picTrailingProfit.Image)
+            New enuLineStyle() {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleDot}, Nothing, modStops.gofrmPictures.picTrailingProfit.Image)
 
         Dim asParamName() As String = { _
             "Threshold", _
@@ -31,11 +31,11 @@ Public Class CStopsNSP_NNTrailingProfit
             "Time Limit", _
             "Max Cushion (NN = 100)"}
         Dim anParamType() As enuParamType = { _
-            enuParamType.SINGLE, _
-            enuParamType.SINGLE, _
-            enuParamType.NON_BAR_BASED_INTEGER, _
-            enuParamType.NON_BAR_BASED_INTEGER, _
-            enuParamType.SINGLE}
+            enuParamType.enuParamTypeFloat, _
+            enuParamType.enuParamTypeFloat, _
+            enuParamType.enuParamTypeInteger, _
+            enuParamType.enuParamTypeInteger, _
+            enuParamType.enuParamTypeFloat}
         ' A time limit of 0 means no limit, because the exit scan caps bars only when
         ' parameter 3 is above zero. The defaults give a cushion of 2 at score 50 and 1 at
         ' score 100, so a higher score narrows the cushion: score 0 gives 3 and score 75 gives
@@ -54,7 +54,7 @@ Public Class CStopsNSP_NNTrailingProfit
         InitializeParameterDisplaySettings(afManParamStepValue, afManParamMaxValue)
 
         InitializeOptimization( _
-            afParamStepValue, afParamMaxValue, afParamMinValue, abParamOptimizable)
+            afParamMinValue, afParamMaxValue, afParamStepValue, abParamOptimizable)
     End Sub
 
     Public Overrides ReadOnly Property Summary() As String
@@ -64,22 +64,22 @@ Public Class CStopsNSP_NNTrailingProfit
             ' and returns Nothing.
             Select Case mnUnit
 
-                Case enuPriceUnit.DOLLAR_PER_CONTRACT
+                Case enuPriceUnit.enuPriceUnitPoints
                     sSummary = "Trailing Profit Stop with a threshold of " & _
                         mafParamValue(0).ToString() & " points, and a stop of " & _
                       mafParamValue(1).ToString() & " points."
 
-                Case enuPriceUnit.PERCENT
+                Case enuPriceUnit.enuPriceUnitPercent
                     sSummary = "Trailing Profit Stop with a threshold of " & _
                         mafParamValue(0).ToString() & " percent, and a stop of " & _
                       mafParamValue(1).ToString() & " percent."
 
-                Case enuPriceUnit.ATR_PER_CONTRACT
+                Case enuPriceUnit.enuPriceUnitATR
                     sSummary = "Trailing Profit Stop with a threshold of " & _
                         mafParamValue(0).ToString() & " ATR, and a stop of " & _
                       mafParamValue(1).ToString() & " ATR."
 
-                Case enuPriceUnit.PRICE_UNITS
+                Case enuPriceUnit.enuPriceUnitPip
                     sSummary = "Trailing Profit Stop with a threshold of " & _
                         mafParamValue(0).ToString() & " PIP, and a stop of " & _
                       mafParamValue(1).ToString() & " PIP."
@@ -266,7 +266,7 @@ Public Class CStopsNSP_NNTrailingProfit
 
         Dim fATR As Single
         Select Case mnUnit
-            Case enuPriceUnit.ATR_PER_CONTRACT
+            Case enuPriceUnit.enuPriceUnitATR
                 fATR = oDP.ATREx(lEntryRec, CInt(mafParamValue(2)))
 
                 ' Every comparison with NaN is False, so this check also rejects NaN. An
@@ -276,12 +276,12 @@ Public Class CStopsNSP_NNTrailingProfit
                     mafParamValue(1) = fCushion / fATR 'Avg Loss divided by ATR.
                 End If
 
-            Case enuPriceUnit.PERCENT
+            Case enuPriceUnit.enuPriceUnitPercent
                 ' Example: a cushion of 4 on an entry of 200 stores 2 percent.
                 mafParamValue(1) = fCushion * 100 / fEntryValue   'Avg loss as a percentage of entry price.
 
             Case Else
-                If mnUnit = enuPriceUnit.PRICE_UNITS AndAlso oDP.SymbolType = enuSymbolType.FOREX Then
+                If mnUnit = enuPriceUnit.enuPriceUnitPip AndAlso oDP.SymbolType = enuSymbolType.enuSymbolTypeForex Then
                     mafParamValue(1) = fCushion / CSng(oDP.ProfitData.Pip)  'Avg loss in units of pip.
                 Else
                     mafParamValue(1) = fCushion    'Avg loss in dollar per contract.
@@ -346,7 +346,7 @@ Public Class CStopsNSP_NNTrailingProfit
         End If
         Dim fStop As Single
         Select Case mnUnit
-            Case enuPriceUnit.ATR_PER_CONTRACT
+            Case enuPriceUnit.enuPriceUnitATR
                 Dim fATR As Single = oDP.ATREx(lEntryRec, CInt(mafParamValue(2)))
                 If fATR > -1.0E+38 And fATR < 1.0E+38 And fATR > 0 Then
                     fStop = fValue * fATR
@@ -356,12 +356,12 @@ Public Class CStopsNSP_NNTrailingProfit
                     fStop = fEntryValue * 0.01F
                 End If
 
-            Case enuPriceUnit.PERCENT
+            Case enuPriceUnit.enuPriceUnitPercent
                 ' Example: 2 percent of an entry of 200 gives 4.
                 fStop = CSng(fEntryValue * fValue / 100)
 
             Case Else
-                If mnUnit = enuPriceUnit.PRICE_UNITS AndAlso oDP.SymbolType = enuSymbolType.FOREX Then
+                If mnUnit = enuPriceUnit.enuPriceUnitPip AndAlso oDP.SymbolType = enuSymbolType.enuSymbolTypeForex Then
                     ' Forex price units count in pips. Other price units are used as raw price
                     ' distances.
                     fStop = fValue * CSng(oDP.ProfitData.Pip)

@@ -17,13 +17,13 @@ Public Class CSystemBLOK
         'Descriptions
         Const sDESCRIPTION As String = "This system fires on block bars."
 
-        InitializeSystem(enuSystemClass.GENERIC_PLOT_GENERAL)
+        InitializeSystem(enuSystemClass.enuSystemClassPattern)
         InitializeDescription("Block System", _
             "BLOK", sDESCRIPTION)
 
         'Parameters.
         Dim asParamName() As String = {"Body Size", "Bars back"}
-        Dim anParamType() As enuParamType = {enuParamType.SINGLE, enuParamType.INTEGER}
+        Dim anParamType() As enuParamType = {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger}
         Dim afParamDefaultValue() As Single = {0.75, 5}
         Dim afManParamStepValue() As Single = {0, 1}
         Dim afManParamMaxValue() As Single = {10, 50}
@@ -83,14 +83,14 @@ Public Class CSystemBLOK
                 ' bars are checked first, so a bar never gets both signals.
                 If afClose(lRec) - afOpen(lRec) >= fBodySize * (afHigh(lRec) - afLow(lRec)) And _
                     afClose(lRec) - afOpen(lRec) > afAvgBody(lRec) Then
-                    oSignals.AddSignal(enuSignals.BUYATSTOP, lRec)
+                    oSignals.AddSignal(enuSignals.enuSignalsLong, lRec)
                 ElseIf afOpen(lRec) - afClose(lRec) >= fBodySize * (afHigh(lRec) - afLow(lRec)) And _
                     afOpen(lRec) - afClose(lRec) > afAvgBody(lRec) Then
-                    oSignals.AddSignal(enuSignals.SELLATSTOP, lRec)
+                    oSignals.AddSignal(enuSignals.enuSignalsShort, lRec)
                 End If
             End If
         Next lRec
 
-        If bPlot Then oPlot.PlotFullSignals(oSignals)
+        If bPlot Then oPlot.PlotFullSignals(CType(oSignals, CSignalsExBase))
     End Sub
 End Class

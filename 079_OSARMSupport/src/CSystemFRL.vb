@@ -15,7 +15,7 @@ Public Class CSystemFRL
 
         Const sDESCRIPTION As String = "This system fires a long signal at every bar."
 
-        InitializeSystem(enuSystemClass.GENERIC_PLOT_GENERAL)
+        InitializeSystem(enuSystemClass.enuSystemClassPattern)
         InitializeDescription("Fire Longs System", "AllLongs", sDESCRIPTION)
     End Sub
 
@@ -43,10 +43,10 @@ Public Class CSystemFRL
         If nEndRec < nStartRec Then Exit Sub
 
         For lRec As Integer = nStartRec To nEndRec
-            oSignals.AddSignal(enuSignals.BUYATSTOP, lRec)
+            oSignals.AddSignal(enuSignals.enuSignalsLong, lRec)
         Next lRec
 
-        If bPlot Then oPlot.PlotFullSignals(oSignals)
+        If bPlot Then oPlot.PlotFullSignals(CType(oSignals, CSignalsExBase))
     End Sub
 
 End Class

@@ -14,15 +14,15 @@ Public Class CSystemGAPB
         MyBase.New()
 
         'Descriptions
-        Const sDESCRIPTION As String = "This system fires on block bars."
+        Const sDESCRIPTION As String = "This system fires on breakouts from gaps of Min to Max Gap Size times the ATR."
 
-        InitializeSystem(enuSystemClass.GENERIC_PLOT_GENERAL)
+        InitializeSystem(enuSystemClass.enuSystemClassPattern)
         InitializeDescription("Gap Breakout (ARM3R5)", _
              "GAP-A", sDESCRIPTION)
 
         'Parameters.
         Dim asParamName() As String = {"Min Gap Size", "Max Gap Size", "ATR Periods"}
-        Dim anParamType() As enuParamType = {enuParamType.SINGLE, enuParamType.SINGLE, enuParamType.INTEGER}
+        Dim anParamType() As enuParamType = {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger}
         Dim afParamDefaultValue() As Single = {1.5, 8, 8}
         Dim afManParamStepValue() As Single = {0.1, 0.5, 1}
         Dim afManParamMaxValue() As Single = {8, 15, 50}
@@ -84,7 +84,7 @@ Public Class CSystemGAPB
                 (afOpen(lRec - 1) <= afLow(lRec - 2) - fMinGap * oDP.ATREx(lRec, nPeriod)) < (afOpen(lRec - 1) <= afLow(lRec - 2) - fMaxGap * oDP.ATREx(lRec, nPeriod)) Or _
                 afClose(lRec) < afLow(lRec - 2) And afOpen(lRec - 2) <= afLow(lRec - 3) - fMinGap * oDP.ATREx(lRec, nPeriod) And _
                 (afOpen(lRec - 2) <= afLow(lRec - 3) - fMinGap * oDP.ATREx(lRec, nPeriod)) < (afOpen(lRec - 2) <= afLow(lRec - 3) - fMaxGap * oDP.ATREx(lRec, nPeriod)) Then
-                oSignals.AddSignal(enuSignals.SELLATSTOP, lRec)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, lRec)
             ElseIf afOpen(lRec) >= afHigh(lRec - 1) + fMinGap * oDP.ATREx(lRec, nPeriod) And afClose(lRec) > afOpen(lRec) And _
                 (afOpen(lRec) >= afHigh(lRec - 1) + fMinGap * oDP.ATREx(lRec, nPeriod)) < (afOpen(lRec) >= afHigh(lRec - 1) + fMaxGap * oDP.ATREx(lRec, nPeriod)) Or _
                 afClose(lRec) > afHigh(lRec - 1) And afOpen(lRec - 1) >= afHigh(lRec - 2) + fMinGap * oDP.ATREx(lRec, nPeriod) And _
@@ -93,10 +93,10 @@ Public Class CSystemGAPB
                 (afOpen(lRec - 2) >= afHigh(lRec - 3) + fMinGap * oDP.ATREx(lRec, nPeriod)) < (afOpen(lRec - 2) >= afHigh(lRec - 3) + fMaxGap * oDP.ATREx(lRec, nPeriod)) Then
                 ' Mirror for up gaps against prior highs: the bar closes above its open, or
                 ' this close is above the gap bar's high.
-                oSignals.AddSignal(enuSignals.BUYATSTOP, lRec)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, lRec)
             End If
         Next lRec
 
-        If bPlot Then oPlot.PlotFullSignals(oSignals)
+        If bPlot Then oPlot.PlotFullSignals(CType(oSignals, CSignalsExBase))
     End Sub
 End Class

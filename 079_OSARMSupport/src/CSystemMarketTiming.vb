@@ -41,10 +41,10 @@ Public Class CSystemMarketTiming
         aclrLineColors(3) = System.Drawing.Color.Green
 
         ReDim aenuLineStyles(3)
-        aenuLineStyles(0) = enuLineStyle.Solid
-        aenuLineStyles(1) = enuLineStyle.Solid
-        aenuLineStyles(2) = enuLineStyle.Solid
-        aenuLineStyles(3) = enuLineStyle.Solid
+        aenuLineStyles(0) = enuLineStyle.enuLineStyleSolid
+        aenuLineStyles(1) = enuLineStyle.enuLineStyleSolid
+        aenuLineStyles(2) = enuLineStyle.enuLineStyleSolid
+        aenuLineStyles(3) = enuLineStyle.enuLineStyleSolid
 
         ReDim anLineWidths(3)
         anLineWidths(0) = 1
@@ -57,8 +57,8 @@ Public Class CSystemMarketTiming
         asParamNames(1) = "Bandwidth"
 
         ReDim aenuParamTypes(1)
-        aenuParamTypes(0) = enuParamType.Long
-        aenuParamTypes(1) = enuParamType.[Single]
+        aenuParamTypes(0) = enuParamType.enuParamTypeInteger
+        aenuParamTypes(1) = enuParamType.enuParamTypeFloat
 
         ReDim afMaxParmVals(1)
         afMaxParmVals(0) = 100
@@ -88,7 +88,7 @@ Public Class CSystemMarketTiming
         abDecreasing(0) = False
         abDecreasing(1) = False
 
-        InitializeSystem(enuSystemClass.Standard)
+        InitializeSystem(enuSystemClass.enuSystemClassOscillator)
 
         InitializeDescription("Market Timing System", "MTS", sDescr)
 
@@ -103,11 +103,11 @@ Public Class CSystemMarketTiming
     End Sub
 
     ''' <summary>
-    ''' Fixed at 28 whatever the parameters; keep in step with the 28 used as the first signal
-    ''' record in RunSignals.
+    ''' The market timing indicator starts at record 28 and its band needs Periods values of it;
+    ''' keep in step with the first signal record in RunSignals.
     ''' </summary>
     Overrides Function WarmupPeriod(ByRef afMaxParm() As Single) As Integer
-        Return 28
+        Return 28 + CInt(afMaxParm(0)) - 1
     End Function
 
     ''' <summary>
@@ -184,7 +184,7 @@ Public Class CSystemMarketTiming
         If Not oIndicators.indStdDev(nStartRec, nEndRec + 1, afEntFlt, nPeriods, afSD) Then Exit Sub
 
         'Loop through each record calculating system signals
-        lStart = Math.Max(nStartRec, 28)
+        lStart = Math.Max(nStartRec, 28 + nPeriods - 1)
         lEnd = nEndRec
         For lRec = lStart To lEnd
             ' With Bandwidth 0 both bands equal the moving average. Example: MA 50, SD 4,
@@ -196,12 +196,12 @@ Public Class CSystemMarketTiming
             ' record gets at most one signal.
             If afEntFlt(lRec - 1) > afUB(lRec) And afEntFlt(lRec) < afEntFlt(lRec - 1) Then
                 'Fire Sell Signal
-                oSignals.AddSignal(enuSignals.SellShort, lRec)
-                oSignals.AddSignalToPlot(enuSignals.SellShort, lRec, afEntFlt(lRec), enuPCDChartZone.Auto)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, lRec)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lRec, afEntFlt(lRec), enuPCDChartZone.enuChartZoneSystemPlot)
             ElseIf afEntFlt(lRec - 1) < afLB(lRec) And afEntFlt(lRec) > afEntFlt(lRec - 1) Then
                 'Fire Buy Signal
-                oSignals.AddSignal(enuSignals.Buy, lRec)
-                oSignals.AddSignalToPlot(enuSignals.Buy, lRec, afEntFlt(lRec), enuPCDChartZone.Auto)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, lRec)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lRec, afEntFlt(lRec), enuPCDChartZone.enuChartZoneSystemPlot)
             End If
         Next lRec
 

@@ -25,8 +25,8 @@ Public Class CSystemWIKS
         asParamNames(1) = "Body Percentage"
 
         ReDim aenuParamTypes(1)
-        aenuParamTypes(0) = enuParamType.[Single]
-        aenuParamTypes(1) = enuParamType.[Single]
+        aenuParamTypes(0) = enuParamType.enuParamTypeFloat
+        aenuParamTypes(1) = enuParamType.enuParamTypeFloat
 
         ReDim afMaxParmVals(1)
         afMaxParmVals(0) = 2.5
@@ -56,7 +56,7 @@ Public Class CSystemWIKS
         abDecreasing(0) = False
         abDecreasing(1) = False
 
-        InitializeSystem(enuSystemClass.WickBar)
+        InitializeSystem(enuSystemClass.enuSystemClassPattern)
 
         InitializeDescription("Wick System", "WIKS", sDescr)
 
@@ -115,12 +115,12 @@ Public Class CSystemWIKS
                (afClose(lRec) < afOpen(lRec) And (afClose(lRec) - afLow(lRec)) >= ((afOpen(lRec) - afClose(lRec)) * fWick) And (afHigh(lRec) - afClose(lRec)) <= ((afHigh(lRec) - afLow(lRec)) * fBody)) Or _
                (afClose(lRec) = afOpen(lRec) And afClose(lRec) <> afHigh(lRec) And (afHigh(lRec) - afLow(lRec)) >= ((afHigh(lRec) - afClose(lRec)) * fWick) And (afHigh(lRec) - afClose(lRec)) <= ((afHigh(lRec) - afLow(lRec)) * fBody)) Then
                 'fire buy signal
-                oSignals.AddSignal(enuSignals.Buy, lRec)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, lRec)
             ElseIf (afClose(lRec) < afOpen(lRec) And (afHigh(lRec) - afOpen(lRec)) >= ((afOpen(lRec) - afClose(lRec)) * fWick) And (afClose(lRec) - afLow(lRec)) <= ((afHigh(lRec) - afLow(lRec)) * fBody)) Or _
                    (afClose(lRec) > afOpen(lRec) And (afHigh(lRec) - afClose(lRec)) >= ((afClose(lRec) - afOpen(lRec)) * fWick) And (afClose(lRec) - afLow(lRec)) <= ((afHigh(lRec) - afLow(lRec)) * fBody)) Or _
                    (afClose(lRec) = afOpen(lRec) And afClose(lRec) <> afLow(lRec) And (afHigh(lRec) - afClose(lRec)) >= ((afClose(lRec) - afLow(lRec)) * fWick) And (afClose(lRec) - afLow(lRec)) <= ((afHigh(lRec) - afLow(lRec)) * fBody)) Then
                 'fire sell signal
-                oSignals.AddSignal(enuSignals.SellShort, lRec)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, lRec)
             End If
         Next
 
