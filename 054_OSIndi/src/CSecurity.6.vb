@@ -5,7 +5,7 @@ Imports OSUtility
 
 Partial Public Class CSecurity
 
-    Friend Sub Initialize()
+    Public Sub Initialize()
 
         Dim abBytes(127) As Byte
         Dim lIndex As Integer

@@ -15,6 +15,14 @@ Public Class CEquityComparer
     Dim matSort As EldeLin.typePortSimCompareField()
 
     ''' <summary>
+    ''' Orders are sorted as the simulation's parameters ask: intraday money reuse and the sort fields.
+    ''' </summary>
+    Public Sub New(ByVal oParameters As EldeLin.CEquityParameters)
+        mbReUseIntradayMoney = oParameters.bReuseIntradayMoney
+        matSort = oParameters.atSortOrder
+    End Sub
+
+    ''' <summary>
     ''' If either argument is not a CEquityOrder, the result is 0 and the pair counts as equal.
     ''' </summary>
     Public Function Compare(ByVal oX As Object, ByVal oY As Object) As Integer Implements System.Collections.IComparer.Compare
@@ -174,72 +182,72 @@ Public Class CEquityComparer
 
             Select Case nCompareType
 
-                Case enuPortSimCompareField.None
+                Case enuPortSimCompareField.enuNone
 
                     nRetVal = 0
 
-                Case enuPortSimCompareField.Symbol
+                Case enuPortSimCompareField.enuSymbol
 
                     nRetVal = oOrderX.sSymbol.CompareTo(oOrderY.sSymbol)
 
-                Case enuPortSimCompareField.Exchange
+                Case enuPortSimCompareField.enuExchange
 
                     nRetVal = oOrderX.sExchange.CompareTo(oOrderY.sExchange)
 
-                Case enuPortSimCompareField.Strategy
+                Case enuPortSimCompareField.enuStrategy
 
                     nRetVal = oOrderX.sStrategy.CompareTo(oOrderY.sStrategy)
 
-                Case enuPortSimCompareField.SignalDirection
+                Case enuPortSimCompareField.enuLongShort
 
                     ' Negated so that, ascending, long signals (True) sort before short ones.
                     nRetVal = -1 * oOrderX.bLong.CompareTo(oOrderY.bLong)
 
-                Case enuPortSimCompareField.BTAPR
+                Case enuPortSimCompareField.enuBTAPR
 
                     nRetVal = oOrderX.tBTStats.btapr.CompareTo((oOrderY.tBTStats.btapr))
 
-                Case enuPortSimCompareField.BTHitRate
+                Case enuPortSimCompareField.enuBTHR
 
                     nRetVal = oOrderX.tBTStats.bthr.CompareTo(oOrderY.tBTStats.bthr)
 
-                Case enuPortSimCompareField.Advisor
+                Case enuPortSimCompareField.enuAdvisor
 
                     nRetVal = oOrderX.nADV.CompareTo(oOrderY.nADV)
 
-                Case enuPortSimCompareField.BTNetProfit
+                Case enuPortSimCompareField.enuBTNetProfit
 
                     nRetVal = oOrderX.tBTStats.btnp.CompareTo((oOrderY.tBTStats.btnp))
 
-                Case enuPortSimCompareField.BTAvgProfitPerTrade
+                Case enuPortSimCompareField.enuBTAvgProfitPerTrade
 
                     nRetVal = oOrderX.tBTStats.fBTAvgPerTrade.CompareTo(oOrderY.tBTStats.fBTAvgPerTrade)
 
-                Case enuPortSimCompareField.BTNumLongs
+                Case enuPortSimCompareField.enuBTNumLongs
 
                     nRetVal = oOrderX.tBTStats.btnl.CompareTo((oOrderY.tBTStats.btnl))
 
-                Case enuPortSimCompareField.BTNumShorts
+                Case enuPortSimCompareField.enuBTNumShorts
 
                     nRetVal = oOrderX.tBTStats.btns.CompareTo((oOrderY.tBTStats.btns))
 
-                Case enuPortSimCompareField.BTNumTrades
+                Case enuPortSimCompareField.enuBTNumTrades
 
                     nRetVal = oOrderX.tBTStats.btnt.CompareTo((oOrderY.tBTStats.btnt))
 
-                Case enuPortSimCompareField.BTNumProfitableLongs
+                Case enuPortSimCompareField.enuBTNumProfitableLongs
 
                     nRetVal = oOrderX.tBTStats.btpl.CompareTo((oOrderY.tBTStats.btpl))
 
-                Case enuPortSimCompareField.BTNumProfitableShorst
+                Case enuPortSimCompareField.enuBTNumProfitableShorts
 
                     nRetVal = oOrderX.tBTStats.btps.CompareTo((oOrderY.tBTStats.btps))
 
-                Case enuPortSimCompareField.BTNumProfitableTrades
+                Case enuPortSimCompareField.enuBTNumProfitableTrades
 
                     nRetVal = oOrderX.tBTStats.btpt.CompareTo((oOrderY.tBTStats.btpt))
 
-                Case enuPortSimCompareField.BTTotalDaysInTrade
+                Case enuPortSimCompareField.enuBTNumDaysInTrade
 
                     nRetVal = oOrderX.tBTStats.bttdays.CompareTo((oOrderY.tBTStats.bttdays))
 
@@ -279,39 +287,39 @@ Public Class CEquityComparer
         Try
 
             Select Case nField
-                Case enuPortSimCompareField.None
+                Case enuPortSimCompareField.enuNone
                     PortSimCompareFieldToString = ""
-                Case enuPortSimCompareField.Advisor
+                Case enuPortSimCompareField.enuAdvisor
                     PortSimCompareFieldToString = TL("Advisor")
-                Case enuPortSimCompareField.BTAPR
+                Case enuPortSimCompareField.enuBTAPR
                     PortSimCompareFieldToString = TL("BT APR")
-                Case enuPortSimCompareField.BTAvgProfitPerTrade
+                Case enuPortSimCompareField.enuBTAvgProfitPerTrade
                     PortSimCompareFieldToString = TL("BT Avg Profit/Trade")
-                Case enuPortSimCompareField.BTHitRate
+                Case enuPortSimCompareField.enuBTHR
                     PortSimCompareFieldToString = TL("BT Hitrate")
-                Case enuPortSimCompareField.BTNetProfit
+                Case enuPortSimCompareField.enuBTNetProfit
                     PortSimCompareFieldToString = TL("BT Net Profit")
-                Case enuPortSimCompareField.BTNumLongs
+                Case enuPortSimCompareField.enuBTNumLongs
                     PortSimCompareFieldToString = TL("BT Num Longs")
-                Case enuPortSimCompareField.BTNumProfitableLongs
+                Case enuPortSimCompareField.enuBTNumProfitableLongs
                     PortSimCompareFieldToString = TL("BT Num Profitable Longs")
-                Case enuPortSimCompareField.BTNumProfitableShorst
+                Case enuPortSimCompareField.enuBTNumProfitableShorts
                     PortSimCompareFieldToString = TL("BT Num Profitable Shorts")
-                Case enuPortSimCompareField.BTNumProfitableTrades
+                Case enuPortSimCompareField.enuBTNumProfitableTrades
                     PortSimCompareFieldToString = TL("BT Num Profitable Trades")
-                Case enuPortSimCompareField.BTNumShorts
+                Case enuPortSimCompareField.enuBTNumShorts
                     PortSimCompareFieldToString = TL("BT Num Shorts")
-                Case enuPortSimCompareField.BTNumTrades
+                Case enuPortSimCompareField.enuBTNumTrades
                     PortSimCompareFieldToString = TL("BT Num Trades")
-                Case enuPortSimCompareField.BTTotalDaysInTrade
+                Case enuPortSimCompareField.enuBTNumDaysInTrade
                     PortSimCompareFieldToString = TL("BT Total Days in Trade")
-                Case enuPortSimCompareField.Exchange
+                Case enuPortSimCompareField.enuExchange
                     PortSimCompareFieldToString = TL("Exchange")
-                Case enuPortSimCompareField.SignalDirection
+                Case enuPortSimCompareField.enuLongShort
                     PortSimCompareFieldToString = TL("Signal Direction")
-                Case enuPortSimCompareField.Strategy
+                Case enuPortSimCompareField.enuStrategy
                     PortSimCompareFieldToString = TL("Strategy")
-                Case enuPortSimCompareField.Symbol
+                Case enuPortSimCompareField.enuSymbol
                     PortSimCompareFieldToString = TL("Symbol")
                 ' Values with no name fall here and cannot be parsed back.
                 Case Else
@@ -344,7 +352,7 @@ Public Class CEquityComparer
 
             ' Only values from None through Strategy are searched, so any field outside that enum
             ' range can never be returned.
-            For nField = EldeLin.enuPortSimCompareField.None To EldeLin.enuPortSimCompareField.Strategy
+            For nField = EldeLin.enuPortSimCompareField.enuNone To EldeLin.enuPortSimCompareField.enuStrategy
 
                 If StrComp(sField, PortSimCompareFieldToString(nField)) = 0 Then
                     StringToPortSimCompareField = nField
@@ -353,7 +361,7 @@ Public Class CEquityComparer
 
             Next nField
 
-            StringToPortSimCompareField = EldeLin.enuPortSimCompareField.None
+            StringToPortSimCompareField = EldeLin.enuPortSimCompareField.enuNone
             Exit Function
 
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStackInfo)

@@ -61,7 +61,7 @@ Public Class CGARulesReport
             oCRReport.SetParameterValue("REPORT_TITLE", sReportTitle)
             oCRReport.SetParameterValue("RULE_NUMBER", mnRuleNumber)
 
-            CCrystalUtils.ShowReport(oCRReport, EldeLin.enuReportTypes.GARuleSummary, sReportTitle, Nothing, bPrint, True)
+            CCrystalUtils.ShowReport(oCRReport, EldeLin.enuReportTypes.enuGARuleSummary, sReportTitle, Nothing, bPrint, True)
 
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStackInfo)
             Const br As String = vbCrLf

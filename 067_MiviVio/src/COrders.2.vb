@@ -336,7 +336,7 @@ Partial Public Class COrders
             'Make sure the local table cache is updated
             moDBResults.TableDefs.Refresh()
             'Create the order table if it doesn't already exist
-            If Not TableExists(moDBResults, msTableName) Then
+            If Not DAOTableExists(moDBResults, msTableName) Then
                 CreateOrdersTable(msTableName)
             End If
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sStackTrace)
@@ -454,20 +454,20 @@ Partial Public Class COrders
 
             'Create the SQL statement based on what produced the results
             Select Case nWhatList
-                Case enuScanList.eStaticList
+                Case enuScanList.enuScanListSpecific
                     ' sListID is ByRef, so the caller sees the list actually used. Static is
                     ' always "1"; dynamic and in-play lists use the profile's ActiveList, with "0"
                     ' when it is unset.
                     sListID = "1"
-                Case enuScanList.eDynamicList, enuScanList.eInPlayList
+                Case enuScanList.enuScanListCurrent, enuScanList.enuScanListCurrent
                     sListID = oProfileIni.LoadString("LanraFen", "ActiveList", "0")
-                Case enuScanList.ePositions
+                Case enuScanList.enuScanListMySymbols
                     'Do Nothing - sListId should have already been initialized before calling into this function
-                Case enuScanList.eAll
+                Case enuScanList.enuScanListAll
                     'Do Nothing - sListId should have already been initialized before calling into this function
             End Select
 
-            If nWhatList = enuScanList.eAll Then
+            If nWhatList = enuScanList.enuScanListAll Then
                 ' Analyzing everything gives an empty filter flagged as static, so the caller
                 ' copies all FocusList symbols.
                 bStaticList = True

@@ -65,7 +65,7 @@ Partial Public Class COrders
 
                 ' Trade dates are always stepped on the daily, compression-1 calendar, whatever
                 ' periodicity the orders use.
-                oTPBackTest = goTradePeriodMgr.DefaultTP(enuPeriodicity.Daily, 1)
+                oTPBackTest = goTradePeriodMgr.DefaultTP(enuPeriodicity.enuPeriodDaily, 1)
 
                 Using oProgressForm As New OSUtility.frmProgress
                     oProgressForm.StartPosition = FormStartPosition.CenterScreen
@@ -530,14 +530,14 @@ CleanExit:
         '   Store the error message
         sMessage = String.Empty
         Try
-            If nTestPeriod = enuTestPeriod.BackTest Then
+            If nTestPeriod = enuTestPeriod.enuBackTest Then
                 ' The bars in the test period are divided by bars per year, for example 504 / 252
                 ' = 2.0. Integer "/" gives a Double, so 0 bars per year yields infinity rather
                 ' than an error.
                 Return CSng(mtSettings.nLenBT / nNumBarsPerYear)
             End If
 
-            If nTestPeriod = enuTestPeriod.ForwardTest Then
+            If nTestPeriod = enuTestPeriod.enuForwardTest Then
                 Return CSng(mtSettings.nLenFT / nNumBarsPerYear)
             End If
 

@@ -412,9 +412,9 @@ Partial Public Class COrders
             For Each oOrderData In aoFilteredData
                 ' This sums the period lengths of each filtered entry, whether or not it has
                 ' orders. Any test period other than BT or FT adds both lengths.
-                If nTestPeriod = enuTestPeriod.BT_TEST_PERIOD Then
+                If nTestPeriod = enuTestPeriod.enuBackTest Then
                     nTotalTradeLength = nTotalTradeLength + oOrderData.nBTLength
-                ElseIf nTestPeriod = enuTestPeriod.FT_TEST_PERIOD Then
+                ElseIf nTestPeriod = enuTestPeriod.enuForwardTest Then
                     nTotalTradeLength = nTotalTradeLength + oOrderData.nFTLength
                 Else
                     nTotalTradeLength = nTotalTradeLength + (oOrderData.nFTLength + oOrderData.nBTLength)

@@ -647,7 +647,7 @@ Partial Public Class COrders
     ''' <param name="nOrderType">order type</param>
     ''' <returns>the calculated geometry mean</returns>
     Private Function GeometryMeanF(ByVal sSymbol As String, ByVal nTestPeriod As enuTestPeriod, _
-                                    ByVal nOrderType As enuTradeTypes, ByRef fBestAlpha As Single) As Single
+                                    ByVal nOrderType As enuTradeTypes, Optional ByRef fBestAlpha As Single = 0) As Single
         Dim aoOrderData() As COrderData
 
         If maoOrderData Is Nothing Then Exit Function

@@ -224,7 +224,7 @@ Partial Public Class COrders
             ' Refreshes TableDefs so that a table created through another connection is seen
             ' before deciding whether to create one.
             moDBResults.TableDefs.Refresh()
-            If Not TableExists(moDBResults, msTableName) Then
+            If Not DAOTableExists(moDBResults, msTableName) Then
                 CreateOrdersTable(msTableName)
             End If
 
@@ -357,11 +357,11 @@ Partial Public Class COrders
                                     ' bars 100 to 149. The back-test window is checked first, so a
                                     ' bar in both windows counts as back test.
                                     If oOrder.nEntryRec >= nBTBegin AndAlso oOrder.nEntryRec <= nBTBegin + oOrderData.nBTLength - 1 Then
-                                        oOrderData.aoOrders(lCount).nTestPeriod = enuTestPeriod.BackTest
+                                        oOrderData.aoOrders(lCount).nTestPeriod = enuTestPeriod.enuBackTest
                                     ElseIf oOrder.nEntryRec >= nFTBegin And oOrder.nEntryRec <= nFTBegin + oOrderData.nFTLength - 1 Then
-                                        oOrderData.aoOrders(lCount).nTestPeriod = enuTestPeriod.ForwardTest
+                                        oOrderData.aoOrders(lCount).nTestPeriod = enuTestPeriod.enuForwardTest
                                     Else
-                                        oOrderData.aoOrders(lCount).nTestPeriod = enuTestPeriod.Other
+                                        oOrderData.aoOrders(lCount).nTestPeriod = enuTestPeriod.enuNone
                                     End If
                                 End If
 
@@ -571,7 +571,7 @@ Partial Public Class COrders
             ' Refreshes TableDefs so the existence check sees the current set of tables before the
             ' DROP.
             moDBResults.TableDefs.Refresh()
-            If TableExists(moDBResults, msTableName) Then
+            If DAOTableExists(moDBResults, msTableName) Then
                 moDBResults.Execute("DROP TABLE [" & msTableName & "]")
             End If
 

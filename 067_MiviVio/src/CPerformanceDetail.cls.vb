@@ -40,6 +40,11 @@ Public Class CPerformanceDetail
     Public Sub New()
         MyBase.New()
     End Sub
+
+    Public Sub New(ByVal oDBResults As dao.Database)
+        MyBase.New()
+        SetResultsDatabase(oDBResults)
+    End Sub
     ''' <summary>
     ''' Call this before Initialize, because Initialize builds the orders from this database.
     ''' </summary>
@@ -114,7 +119,7 @@ Public Class CPerformanceDetail
             moOrders.LoadOrders(mnPeriodicity, mnCompression)
 
             'make sure we got some orders
-            If moOrders.NumOrders(enuTradeTypes.B_FT) <= 0 Then
+            If moOrders.NumOrders(enuTradeTypes.enuBoth) <= 0 Then
                 Initialize = False
                 Exit Function
             End If
@@ -148,7 +153,7 @@ Public Class CPerformanceDetail
 
             Select Case nReportType
 
-                Case enuReportTypes.Detail_Strategy
+                Case enuReportTypes.enuStrategyPerformanceDetail
                     GenerateStrategyDetail(bPrint)
 
                 Case Else
@@ -198,12 +203,12 @@ Public Class CPerformanceDetail
             oTable.Rows.Clear()
         Next
 
-        AddStatsRow(moStats.Tables.Item("BT_Perf_Detail_Longs"), enuTradeTypes.B_L, enuTestPeriod.BackTest, sSymbol)
-        AddStatsRow(moStats.Tables.Item("BT_Perf_Detail_Shorts"), enuTradeTypes.B_S, enuTestPeriod.BackTest, sSymbol)
-        AddStatsRow(moStats.Tables.Item("BT_Perf_Detail_Both"), enuTradeTypes.B_FT, enuTestPeriod.BackTest, sSymbol)
-        AddStatsRow(moStats.Tables.Item("FT_Perf_Detail_Longs"), enuTradeTypes.B_L, enuTestPeriod.ForwardTest, sSymbol)
-        AddStatsRow(moStats.Tables.Item("FT_Perf_Detail_Shorts"), enuTradeTypes.B_S, enuTestPeriod.ForwardTest, sSymbol)
-        AddStatsRow(moStats.Tables.Item("FT_Perf_Detail_Both"), enuTradeTypes.B_FT, enuTestPeriod.ForwardTest, sSymbol)
+        AddStatsRow(moStats.Tables.Item("BT_Perf_Detail_Longs"), enuTradeTypes.enuLongs, enuTestPeriod.enuBackTest, sSymbol)
+        AddStatsRow(moStats.Tables.Item("BT_Perf_Detail_Shorts"), enuTradeTypes.enuShorts, enuTestPeriod.enuBackTest, sSymbol)
+        AddStatsRow(moStats.Tables.Item("BT_Perf_Detail_Both"), enuTradeTypes.enuBoth, enuTestPeriod.enuBackTest, sSymbol)
+        AddStatsRow(moStats.Tables.Item("FT_Perf_Detail_Longs"), enuTradeTypes.enuLongs, enuTestPeriod.enuForwardTest, sSymbol)
+        AddStatsRow(moStats.Tables.Item("FT_Perf_Detail_Shorts"), enuTradeTypes.enuShorts, enuTestPeriod.enuForwardTest, sSymbol)
+        AddStatsRow(moStats.Tables.Item("FT_Perf_Detail_Both"), enuTradeTypes.enuBoth, enuTestPeriod.enuForwardTest, sSymbol)
 
         'set the datasource of the report to our data set
         CCrystalUtils.SetDataSources(oReport, moStats)
@@ -248,7 +253,7 @@ Public Class CPerformanceDetail
         oReport.SetParameterValue("SYMBOL", "ALL SYMBOLS")     'mark that this report is for all symbols
 
         'show the report to the user
-        CCrystalUtils.ShowReport(oReport, enuReportTypes.PerformanceDetail, REPORT_TITLE, Nothing, bPrint, True)
+        CCrystalUtils.ShowReport(oReport, enuReportTypes.enuStrategyPerformanceDetail, REPORT_TITLE, Nothing, bPrint, True)
 
     End Sub
     ''' <summary>
@@ -256,12 +261,12 @@ Public Class CPerformanceDetail
     ''' </summary>
     Private Sub SetupStrategyDetails()
 
-        AddStatsRow(moStats.Tables.Item("BT_Perf_Detail_Longs"), enuTradeTypes.B_L, enuTestPeriod.BackTest, "")
-        AddStatsRow(moStats.Tables.Item("BT_Perf_Detail_Shorts"), enuTradeTypes.B_S, enuTestPeriod.BackTest, "")
-        AddStatsRow(moStats.Tables.Item("BT_Perf_Detail_Both"), enuTradeTypes.B_FT, enuTestPeriod.BackTest, "")
-        AddStatsRow(moStats.Tables.Item("FT_Perf_Detail_Longs"), enuTradeTypes.B_L, enuTestPeriod.ForwardTest, "")
-        AddStatsRow(moStats.Tables.Item("FT_Perf_Detail_Shorts"), enuTradeTypes.B_S, enuTestPeriod.ForwardTest, "")
-        AddStatsRow(moStats.Tables.Item("FT_Perf_Detail_Both"), enuTradeTypes.B_FT, enuTestPeriod.ForwardTest, "")
+        AddStatsRow(moStats.Tables.Item("BT_Perf_Detail_Longs"), enuTradeTypes.enuLongs, enuTestPeriod.enuBackTest, "")
+        AddStatsRow(moStats.Tables.Item("BT_Perf_Detail_Shorts"), enuTradeTypes.enuShorts, enuTestPeriod.enuBackTest, "")
+        AddStatsRow(moStats.Tables.Item("BT_Perf_Detail_Both"), enuTradeTypes.enuBoth, enuTestPeriod.enuBackTest, "")
+        AddStatsRow(moStats.Tables.Item("FT_Perf_Detail_Longs"), enuTradeTypes.enuLongs, enuTestPeriod.enuForwardTest, "")
+        AddStatsRow(moStats.Tables.Item("FT_Perf_Detail_Shorts"), enuTradeTypes.enuShorts, enuTestPeriod.enuForwardTest, "")
+        AddStatsRow(moStats.Tables.Item("FT_Perf_Detail_Both"), enuTradeTypes.enuBoth, enuTestPeriod.enuForwardTest, "")
 
     End Sub
     Private Sub GenerateSymbolDetail()

@@ -44,6 +44,18 @@ Public Class CPerformanceSummary
     ' string containing results
     Private moStats As DataSet
 
+	''' <summary>
+	''' COM creation needs a public constructor with no parameters; SetResultsDatabase must follow.
+	''' </summary>
+	Public Sub New()
+		MyBase.New()
+	End Sub
+
+	Public Sub New(ByVal oDBResults As dao.Database)
+		MyBase.New()
+		SetResultsDatabase(oDBResults)
+	End Sub
+
 	Public Sub SetResultsDatabase(ByVal oDBResults As dao.Database)
 
 		Dim sProcName As String = String.Empty
@@ -64,7 +76,7 @@ Public Class CPerformanceSummary
 		Try
 			' An empty active list is used when the profile itself is scanned. Otherwise the list
 			' is read from the LanraFen section of the profile ini.
-			msActiveList = If(nWhatList = enuScanList.USE_THE_PROFILE, String.Empty, goProfileIni.LoadData("LanraFen", "ActiveList", String.Empty))
+			msActiveList = If(nWhatList = enuScanList.enuScanListAll, String.Empty, goProfileIni.LoadData("LanraFen", "ActiveList", String.Empty))
 
 			msProfileName = sProfileName
 			masStrategyNames = asStrategyNames
@@ -99,7 +111,7 @@ Public Class CPerformanceSummary
 					For ii = 0 To masStrategyNames.Length - 1
 						oOrders.Initialize(masStrategyNames(ii), mtSettings, msActiveList)
 						oOrders.LoadOrders(mnPeriodicity, mnCompression)
-						bNoTrades = bNoTrades And (oOrders.NumOrders(enuTradeTypes.BOTH) <= 0)
+						bNoTrades = bNoTrades And (oOrders.NumOrders(enuTradeTypes.enuBoth) <= 0)
 					Next
 
 					oOrders.Dispose()
@@ -138,7 +150,7 @@ Public Class CPerformanceSummary
 
 			' Every report type other than cByStrategy goes to the symbol dialog, which does not
 			' use bPrint.
-			If nReportType = enuReportTypes.cByStrategy Then
+			If nReportType = enuReportTypes.enuStrategyPerformanceSummary Then
 				GenerateStrategySummary(bPrint)
 			Else
 				GenerateSymbolSummary()
@@ -222,13 +234,13 @@ Public Class CPerformanceSummary
 			nOrderType = nDirection
 
 			Select Case nOrderType
-				Case EldeLin.enuTradeTypes.BOTH
+				Case EldeLin.enuTradeTypes.enuBoth
 					oSummTbl = moStats.Tables("Perf_Summ_Both")
 					sDirection = "Both"
-				Case EldeLin.enuTradeTypes.LONGS
+				Case EldeLin.enuTradeTypes.enuLongs
 					oSummTbl = moStats.Tables("Perf_Summ_Longs")
 					sDirection = "Long"
-				Case EldeLin.enuTradeTypes.SHORTS
+				Case EldeLin.enuTradeTypes.enuShorts
 					oSummTbl = moStats.Tables("Perf_Summ_Shorts")
 					sDirection = "Short"
 				' Any other direction writes nothing to the file.
@@ -285,7 +297,7 @@ Public Class CPerformanceSummary
 		oRpt.SetParameterValue("SYMBOL", "ALL SYMBOLS")
 		oRpt.SetParameterValue("REPORT_ON", "Strategy")
 
-		CCrystalUtils.ShowReport(oRpt, enuReportTypes.cPerformanceSummary, REPORT_TITLE, vbNullString, bPrint, True)
+		CCrystalUtils.ShowReport(oRpt, enuReportTypes.enuStrategyPerformanceSummary, REPORT_TITLE, Nothing, bPrint, True)
 
 	End Sub
 	Private Sub GenerateSymbolSummary()
@@ -318,9 +330,9 @@ Public Class CPerformanceSummary
 		oOrders.LoadOrders(mnPeriodicity, mnCompression)
 
 		'set "all" strategy summary data
-		SetupSummaryData(moStats.Tables("Perf_Summ_Both"), oOrders, EldeLin.enuTradeTypes.BOTH, "All Strategies", "", False)
-		SetupSummaryData(moStats.Tables("Perf_Summ_Longs"), oOrders, EldeLin.enuTradeTypes.LONGS, "All Strategies", "", False)
-		SetupSummaryData(moStats.Tables("Perf_Summ_Shorts"), oOrders, EldeLin.enuTradeTypes.SHORTS, "All Strategies", "", False)
+		SetupSummaryData(moStats.Tables("Perf_Summ_Both"), oOrders, EldeLin.enuTradeTypes.enuBoth, "All Strategies", "", False)
+		SetupSummaryData(moStats.Tables("Perf_Summ_Longs"), oOrders, EldeLin.enuTradeTypes.enuLongs, "All Strategies", "", False)
+		SetupSummaryData(moStats.Tables("Perf_Summ_Shorts"), oOrders, EldeLin.enuTradeTypes.enuShorts, "All Strategies", "", False)
 
 		'set summary data for each strategy
 		Dim iStrat As Integer
@@ -330,18 +342,18 @@ Public Class CPerformanceSummary
 			oOrders.Initialize(sStrategy, mtSettings, msActiveList)
 			oOrders.LoadOrders(mnPeriodicity, mnCompression)
 
-			SetupSummaryData(moStats.Tables("Perf_Summ_Both"), oOrders, EldeLin.enuTradeTypes.BOTH, sStrategy, "", False)
-			SetupSummaryData(moStats.Tables("Perf_Summ_Longs"), oOrders, EldeLin.enuTradeTypes.LONGS, sStrategy, "", False)
-			SetupSummaryData(moStats.Tables("Perf_Summ_Shorts"), oOrders, EldeLin.enuTradeTypes.SHORTS, sStrategy, "", False)
+			SetupSummaryData(moStats.Tables("Perf_Summ_Both"), oOrders, EldeLin.enuTradeTypes.enuBoth, sStrategy, "", False)
+			SetupSummaryData(moStats.Tables("Perf_Summ_Longs"), oOrders, EldeLin.enuTradeTypes.enuLongs, sStrategy, "", False)
+			SetupSummaryData(moStats.Tables("Perf_Summ_Shorts"), oOrders, EldeLin.enuTradeTypes.enuShorts, sStrategy, "", False)
 		Next
 
 		' The best strategy goes into the separate AVG tables, not the per-direction tables filled
 		' above.
 		oOrders.Initialize(msBestStrategy, mtSettings, msActiveList)
 		oOrders.LoadOrders(mnPeriodicity, mnCompression)
-		SetupSummaryData(moStats.Tables("Perf_Summ_AVG_Both"), oOrders, EldeLin.enuTradeTypes.BOTH, msBestStrategy, "", False)
-		SetupSummaryData(moStats.Tables("Perf_Summ_AVG_Longs"), oOrders, EldeLin.enuTradeTypes.LONGS, msBestStrategy, "", False)
-		SetupSummaryData(moStats.Tables("Perf_Summ_AVG_Shorts"), oOrders, EldeLin.enuTradeTypes.SHORTS, msBestStrategy, "", False)
+		SetupSummaryData(moStats.Tables("Perf_Summ_AVG_Both"), oOrders, EldeLin.enuTradeTypes.enuBoth, msBestStrategy, "", False)
+		SetupSummaryData(moStats.Tables("Perf_Summ_AVG_Longs"), oOrders, EldeLin.enuTradeTypes.enuLongs, msBestStrategy, "", False)
+		SetupSummaryData(moStats.Tables("Perf_Summ_AVG_Shorts"), oOrders, EldeLin.enuTradeTypes.enuShorts, msBestStrategy, "", False)
 
 		oOrders.Dispose()
 
@@ -359,9 +371,9 @@ Public Class CPerformanceSummary
 		oOrders.LoadOrders(mnPeriodicity, mnCompression)
 
 		'set "all" strategy summary data
-		SetupSummaryData(moStats.Tables("Perf_Summ_Both"), oOrders, EldeLin.enuTradeTypes.BOTH, "All Strategies", sSymbol, True)
-		SetupSummaryData(moStats.Tables("Perf_Summ_Longs"), oOrders, EldeLin.enuTradeTypes.LONGS, "All Strategies", sSymbol, True)
-		SetupSummaryData(moStats.Tables("Perf_Summ_Shorts"), oOrders, EldeLin.enuTradeTypes.SHORTS, "All Strategies", sSymbol, True)
+		SetupSummaryData(moStats.Tables("Perf_Summ_Both"), oOrders, EldeLin.enuTradeTypes.enuBoth, "All Strategies", sSymbol, True)
+		SetupSummaryData(moStats.Tables("Perf_Summ_Longs"), oOrders, EldeLin.enuTradeTypes.enuLongs, "All Strategies", sSymbol, True)
+		SetupSummaryData(moStats.Tables("Perf_Summ_Shorts"), oOrders, EldeLin.enuTradeTypes.enuShorts, "All Strategies", sSymbol, True)
 
 		'set summary data for each strategy
 		Dim iStrat As Integer
@@ -371,17 +383,17 @@ Public Class CPerformanceSummary
 			oOrders.Initialize(sStrategy, mtSettings, msActiveList)
 			oOrders.LoadOrders(mnPeriodicity, mnCompression)
 
-			SetupSummaryData(moStats.Tables("Perf_Summ_Both"), oOrders, EldeLin.enuTradeTypes.BOTH, sStrategy, sSymbol, True)
-			SetupSummaryData(moStats.Tables("Perf_Summ_Longs"), oOrders, EldeLin.enuTradeTypes.LONGS, sStrategy, sSymbol, True)
-			SetupSummaryData(moStats.Tables("Perf_Summ_Shorts"), oOrders, EldeLin.enuTradeTypes.SHORTS, sStrategy, sSymbol, True)
+			SetupSummaryData(moStats.Tables("Perf_Summ_Both"), oOrders, EldeLin.enuTradeTypes.enuBoth, sStrategy, sSymbol, True)
+			SetupSummaryData(moStats.Tables("Perf_Summ_Longs"), oOrders, EldeLin.enuTradeTypes.enuLongs, sStrategy, sSymbol, True)
+			SetupSummaryData(moStats.Tables("Perf_Summ_Shorts"), oOrders, EldeLin.enuTradeTypes.enuShorts, sStrategy, sSymbol, True)
 
 		Next
 
 		oOrders.Initialize(msBestStrategy, mtSettings, msActiveList)
 		oOrders.LoadOrders(mnPeriodicity, mnCompression)
-		SetupSummaryData(moStats.Tables("Perf_Summ_AVG_Both"), oOrders, EldeLin.enuTradeTypes.BOTH, msBestStrategy, sSymbol, True)
-		SetupSummaryData(moStats.Tables("Perf_Summ_AVG_Longs"), oOrders, EldeLin.enuTradeTypes.LONGS, msBestStrategy, sSymbol, True)
-		SetupSummaryData(moStats.Tables("Perf_Summ_AVG_Shorts"), oOrders, EldeLin.enuTradeTypes.SHORTS, msBestStrategy, sSymbol, True)
+		SetupSummaryData(moStats.Tables("Perf_Summ_AVG_Both"), oOrders, EldeLin.enuTradeTypes.enuBoth, msBestStrategy, sSymbol, True)
+		SetupSummaryData(moStats.Tables("Perf_Summ_AVG_Longs"), oOrders, EldeLin.enuTradeTypes.enuLongs, msBestStrategy, sSymbol, True)
+		SetupSummaryData(moStats.Tables("Perf_Summ_AVG_Shorts"), oOrders, EldeLin.enuTradeTypes.enuShorts, msBestStrategy, sSymbol, True)
 
 		oOrders.Dispose()
 
@@ -413,20 +425,20 @@ Public Class CPerformanceSummary
 		' Each column name must exist in the schema table.
 		With oOrders
 			'Backtest tranche of info
-			oRow.Item("BTTotalTrades") = .NumberofTrades(sSymbol, EldeLin.enuTestPeriod.BT, nOrderType)
-			oRow.Item("BTProfitableTrades") = .ProfitableTrades(sSymbol, EldeLin.enuTestPeriod.BT, nOrderType)
-			oRow.Item("BTAvgHitRate") = .AverageHitRate(sSymbol, EldeLin.enuTestPeriod.BT, nOrderType)
-			oRow.Item("BTAvgNetProfitSymbol") = .AverageNetProfitPctSymbol(sSymbol, EldeLin.enuTestPeriod.BT, nOrderType)
-			oRow.Item("BTAvgNetProfitTrade") = .AverageNetProfitPct(sSymbol, EldeLin.enuTestPeriod.BT, nOrderType)
-			oRow.Item("BTAvgTradeLength") = .AverageTradeLength(sSymbol, EldeLin.enuTestPeriod.BT, nOrderType)
+			oRow.Item("BTTotalTrades") = .NumberofTrades(sSymbol, EldeLin.enuTestPeriod.enuBackTest, nOrderType)
+			oRow.Item("BTProfitableTrades") = .ProfitableTrades(sSymbol, EldeLin.enuTestPeriod.enuBackTest, nOrderType)
+			oRow.Item("BTAvgHitRate") = .AverageHitRate(sSymbol, EldeLin.enuTestPeriod.enuBackTest, nOrderType)
+			oRow.Item("BTAvgNetProfitSymbol") = .AverageNetProfitPctSymbol(sSymbol, EldeLin.enuTestPeriod.enuBackTest, nOrderType)
+			oRow.Item("BTAvgNetProfitTrade") = .AverageNetProfitPct(sSymbol, EldeLin.enuTestPeriod.enuBackTest, nOrderType)
+			oRow.Item("BTAvgTradeLength") = .AverageTradeLength(sSymbol, EldeLin.enuTestPeriod.enuBackTest, nOrderType)
 
 			'Walk Forward tranche of info
-			oRow.Item("FTTotalTrades") = .NumberofTrades(sSymbol, EldeLin.enuTestPeriod.FT, nOrderType)
-			oRow.Item("FTProfitableTrades") = .ProfitableTrades(sSymbol, EldeLin.enuTestPeriod.FT, nOrderType)
-			oRow.Item("FTAvgHitRate") = .AverageHitRate(sSymbol, EldeLin.enuTestPeriod.FT, nOrderType)
-			oRow.Item("FTAvgNetProfitSymbol") = .AverageNetProfitPctSymbol(sSymbol, EldeLin.enuTestPeriod.FT, nOrderType)
-			oRow.Item("FTAvgNetProfitTrade") = .AverageNetProfitPct(sSymbol, EldeLin.enuTestPeriod.FT, nOrderType)
-			oRow.Item("FTAvgTradeLength") = .AverageTradeLength(sSymbol, EldeLin.enuTestPeriod.FT, nOrderType)
+			oRow.Item("FTTotalTrades") = .NumberofTrades(sSymbol, EldeLin.enuTestPeriod.enuForwardTest, nOrderType)
+			oRow.Item("FTProfitableTrades") = .ProfitableTrades(sSymbol, EldeLin.enuTestPeriod.enuForwardTest, nOrderType)
+			oRow.Item("FTAvgHitRate") = .AverageHitRate(sSymbol, EldeLin.enuTestPeriod.enuForwardTest, nOrderType)
+			oRow.Item("FTAvgNetProfitSymbol") = .AverageNetProfitPctSymbol(sSymbol, EldeLin.enuTestPeriod.enuForwardTest, nOrderType)
+			oRow.Item("FTAvgNetProfitTrade") = .AverageNetProfitPct(sSymbol, EldeLin.enuTestPeriod.enuForwardTest, nOrderType)
+			oRow.Item("FTAvgTradeLength") = .AverageTradeLength(sSymbol, EldeLin.enuTestPeriod.enuForwardTest, nOrderType)
 
 		End With
 	End Sub

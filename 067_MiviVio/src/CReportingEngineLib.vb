@@ -17,12 +17,20 @@ Imports System.Runtime.InteropServices
 <ComClass("9DC53AD7-8289-4F6D-A3AE-7279A5165281", "2C03758F-E402-4C7D-9269-2EA23147631A", "98C71153-C51C-48CA-820F-A6B1E328795F")> _
 Public Class CReportingEngineLib
 
+    ''' <summary>
+    ''' The host's instance is the one the report dialogs raise GenerateVotingLineReportDB on.
+    ''' </summary>
+    Public Sub New()
+        MyBase.New()
+        goReportingEngineLib = Me
+    End Sub
+
     Public Sub Initialize()
         Dim sNativeInfo As String = String.Empty
         Try
 
-            ' No Nothing check here, unlike ReInitialize, so a missing goSecurity raises
-            ' NullReferenceException and goes through the same filter and log path.
+            ' Asks the host for each authorization through goSecurity's events; what the host does
+            ' not grant stays unauthorized.
             modMain.goSecurity.Initialize()
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)

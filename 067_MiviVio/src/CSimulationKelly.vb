@@ -12,6 +12,16 @@ Public Class CSimulationKelly : Inherits CSimulationMethodBase
     '   param2: Number of Periods Average
     '   param3: Bet Adjustment Factor
 
+    ''' <summary>
+    ''' The parameters the simulator shows and optimizes, with their defaults.
+    ''' </summary>
+    Public Sub New()
+        InitializeDescription("Kelly", "Kelly", "A Kelly fraction of current equity over the largest loss, after enough closed trades.")
+        InitializeParameters(3, New String() {"Average Equity", "Number of Periods Average", "Bet Adjustment Factor"}, _
+            New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat}, _
+            New Single() {10000, 10, 0.5!})
+    End Sub
+
     Public Overrides Function CalculateInvestment(ByVal oDP As CNSDPBase, ByVal oParameters As CEquityParameters, ByVal oEquityRunDetails As CEquityRunDetails, ByVal aoEquityOrder() As CEquityOrder, ByVal dMargin As Double, ByVal aoAllEquityOrder() As CEquityOrder) As Double
 
         Dim dLoserPct As Double
@@ -49,7 +59,7 @@ Public Class CSimulationKelly : Inherits CSimulationMethodBase
                     dKelly = dMargin
                 End If
 
-                If oParameters.nAllocationMode = enuAllocationMode.FIXED_POSITION Then
+                If oParameters.nAllocationMode = enuAllocationMode.enuDefineSingleSymbolAllocation Then
 
                     ' A size exactly equal to dMargin skips both the max-percent scaling and the
                     ' invested-amount reduction.
@@ -120,7 +130,7 @@ Public Class CSimulationKelly : Inherits CSimulationMethodBase
         Get
             Dim sNativeInfo As String = String.Empty
             Try
-                Return enuPositionUnit.MONEY
+                Return enuPositionUnit.enuDollars
             Catch ExceptionErr As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 LogError(ExceptionErr, Err.Number, Err.Description, ExceptionErr.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try

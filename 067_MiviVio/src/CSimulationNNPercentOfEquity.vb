@@ -13,6 +13,16 @@ Public Class CSimulationNNPercentOfEquity : Inherits CSimulationMethodBase
     '   param3: ADV when percentage equals % param 4
     '   param4: Percentage of equity investment #2
 
+    ''' <summary>
+    ''' The parameters the simulator shows and optimizes, with their defaults.
+    ''' </summary>
+    Public Sub New()
+        InitializeDescription("ADV Percent of Equity", "ADVPct", "A percent of equity on the line through two (ADV, percent) points.")
+        InitializeParameters(4, New String() {"ADV #1", "% of Equity #1", "ADV #2", "% of Equity #2"}, _
+            New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat}, _
+            New Single() {100000, 2, 500000, 6})
+    End Sub
+
     Public Overrides Function CalculateInvestment(ByVal oDP As CNSDPBase, ByVal oParameters As CEquityParameters, ByVal oEquityRunDetails As CEquityRunDetails, ByVal aoEquityOrder() As CEquityOrder, ByVal dMargin As Double, ByVal aoAllEquityOrder() As CEquityOrder) As Double
 
         Dim sNativeInfo As String = String.Empty
@@ -73,7 +83,7 @@ Public Class CSimulationNNPercentOfEquity : Inherits CSimulationMethodBase
         Get
             Dim sNativeInfo As String = String.Empty
             Try
-                Return enuPositionUnit.MONEY
+                Return enuPositionUnit.enuDollars
             Catch ExceptionErr As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 LogError(ExceptionErr, Err.Number, Err.Description, ExceptionErr.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try

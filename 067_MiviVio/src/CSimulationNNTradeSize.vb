@@ -13,6 +13,16 @@ Public Class CSimulationNNTradeSize : Inherits CSimulationMethodBase
     '   param3: ADV when order size equals param 4
     '   param4: order size #2
 
+    ''' <summary>
+    ''' The parameters the simulator shows and optimizes, with their defaults.
+    ''' </summary>
+    Public Sub New()
+        InitializeDescription("ADV Trade Size", "ADVSize", "An order size on the line through two (ADV, size) points.")
+        InitializeParameters(4, New String() {"ADV #1", "Order Size #1", "ADV #2", "Order Size #2"}, _
+            New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger}, _
+            New Single() {100000, 100, 500000, 500})
+    End Sub
+
     Public Overrides Function CalculateInvestment(ByVal oDP As CNSDPBase, ByVal oParameters As CEquityParameters, ByVal oEquityRunDetails As CEquityRunDetails, ByVal aoEquityOrder() As CEquityOrder, ByVal dMargin As Double, ByVal aoAllEquityOrder() As CEquityOrder) As Double
 
         Dim sNativeInfo As String = String.Empty
@@ -74,7 +84,7 @@ Public Class CSimulationNNTradeSize : Inherits CSimulationMethodBase
         Get
             Dim sNativeInfo As String = String.Empty
             Try
-                Return enuPositionUnit.UNITS
+                Return enuPositionUnit.enuShares
             Catch ExceptionErr As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 LogError(ExceptionErr, Err.Number, Err.Description, ExceptionErr.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try

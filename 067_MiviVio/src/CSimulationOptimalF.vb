@@ -7,6 +7,16 @@ Imports System.Runtime.InteropServices
 ''' </summary>
 Public Class CSimulationOptimalF : Inherits CSimulationMethodBase
 
+    ''' <summary>
+    ''' The parameters the simulator shows and optimizes, with their defaults.
+    ''' </summary>
+    Public Sub New()
+        InitializeDescription("Optimal F", "OptF", "Current equity times the run's optimal f times a factor.")
+        InitializeParameters(1, New String() {"Optimal F Factor"}, _
+            New enuParamType() {enuParamType.enuParamTypeFloat}, _
+            New Single() {1})
+    End Sub
+
     Public Overrides Function CalculateInvestment(ByVal oDP As CNSDPBase, ByVal oParameters As CEquityParameters, ByVal oEquityRunDetails As CEquityRunDetails, ByVal aoEquityOrder() As CEquityOrder, ByVal dMargin As Double, ByVal aoAllEquityOrder() As CEquityOrder) As Double
 
         Dim dParamEquity As Double
@@ -22,7 +32,7 @@ Public Class CSimulationOptimalF : Inherits CSimulationMethodBase
             ' Example: equity 100000, dOptimalF 0.25 and param1 0.5 give 12500.
             dPosSize = oEquityRunDetails.dCurrentEquity * (oEquityRunDetails.dOptimalF * dParamEquity) ' dParamEquity %
 
-            If oParameters.nAllocationMode = enuAllocationMode.FIXED_POSITION Then
+            If oParameters.nAllocationMode = enuAllocationMode.enuDefineSingleSymbolAllocation Then
                 If oParameters.bMaxPercent Then
                     ' For example, fMaxPercent 40 turns 12500 into 5000.
                     dMargincalc = CDbl(dPosSize * (oParameters.fMaxPercent / 100))
@@ -83,7 +93,7 @@ Public Class CSimulationOptimalF : Inherits CSimulationMethodBase
         Get
             Dim sNativeInfo As String = String.Empty
             Try
-                Return enuPositionUnit.MONEY
+                Return enuPositionUnit.enuDollars
             Catch ExceptionErr As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 LogError(ExceptionErr, Err.Number, Err.Description, ExceptionErr.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try

@@ -9,6 +9,16 @@ Public Class CSimulationPercentOfEquity : Inherits CSimulationMethodBase
     ' Parameters:
     '   param1: % of equity to use for each trade
 
+    ''' <summary>
+    ''' The parameters the simulator shows and optimizes, with their defaults.
+    ''' </summary>
+    Public Sub New()
+        InitializeDescription("Percent of Equity", "PctEq", "A fixed percent of current equity for every trade.")
+        InitializeParameters(1, New String() {"% of Equity"}, _
+            New enuParamType() {enuParamType.enuParamTypeFloat}, _
+            New Single() {10})
+    End Sub
+
     Public Overrides Function CalculateInvestment(ByVal oDP As CNSDPBase, ByVal oParameters As CEquityParameters, ByVal oEquityRunDetails As CEquityRunDetails, ByVal aoEquityOrder() As CEquityOrder, ByVal dMargin As Double, ByVal aoAllEquityOrder() As CEquityOrder) As Double
 
         Dim sNativeInfo As String = String.Empty
@@ -58,7 +68,7 @@ Public Class CSimulationPercentOfEquity : Inherits CSimulationMethodBase
             Try
                 ' The result of CalculateInvestment is a cash amount, unlike the unit-based
                 ' sizers.
-                Return enuPositionUnit.MONEY
+                Return enuPositionUnit.enuDollars
             Catch ExceptionErr As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 LogError(ExceptionErr, Err.Number, Err.Description, ExceptionErr.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try

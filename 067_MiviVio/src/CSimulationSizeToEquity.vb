@@ -7,6 +7,16 @@ Imports System.Runtime.InteropServices
 ''' </summary>
 Public Class CSimulationSizeToEquity : Inherits CSimulationMethodBase
 
+    ''' <summary>
+    ''' The parameters the simulator shows and optimizes, with their defaults.
+    ''' </summary>
+    Public Sub New()
+        InitializeDescription("Size to Equity", "SizeEq", "Base units moved by a number of units for each step equity moved from the start.")
+        InitializeParameters(3, New String() {"Base Units", "Equity Step", "Units per Step"}, _
+            New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger}, _
+            New Single() {100, 10000, 50})
+    End Sub
+
     Public Overrides Function CalculateInvestment(ByVal oDP As CNSDPBase, ByVal oParameters As CEquityParameters, ByVal oEquityRunDetails As CEquityRunDetails, ByVal aoEquityOrder() As CEquityOrder, ByVal dMargin As Double, ByVal aoAllEquityOrder() As CEquityOrder) As Double
 
         Dim dBaseEquity As Double
@@ -76,7 +86,7 @@ Public Class CSimulationSizeToEquity : Inherits CSimulationMethodBase
         Get
             Dim sNativeInfo As String = String.Empty
             Try
-                Return enuPositionUnit.UNITS
+                Return enuPositionUnit.enuShares
             Catch ExceptionErr As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 LogError(ExceptionErr, Err.Number, Err.Description, ExceptionErr.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try

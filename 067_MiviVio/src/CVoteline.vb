@@ -21,6 +21,13 @@ Public Class CVoteline
     Private msDBPath As String
 
     ''' <summary>
+    ''' The host builds the vote line database beside the user's other report files.
+    ''' </summary>
+    Public Sub New()
+        msDBPath = OSUtility.modAppUtils.UserAppPath & "\" & REPORT_SYMBOL_VOTELINE_DB
+    End Sub
+
+    ''' <summary>
     ''' Report types other than the two voteline ones return False without opening a report. bPrint
     ''' is passed through to ShowReport.
     ''' </summary>
@@ -30,9 +37,9 @@ Public Class CVoteline
 
         Try
             Select Case nReportType
-                Case enuReportTypes.VOTELINE_SUMMARY
+                Case enuReportTypes.enuVoteLineSummary
                     Return GenerateVotelineSummary(bPrint)
-                Case enuReportTypes.VOTELINE_DETAILED
+                Case enuReportTypes.enuVoteLineReport
                     Return GenerateVotelineReport(bPrint)
                 Case Else
                     Return False
@@ -52,7 +59,9 @@ Public Class CVoteline
         ' Apply connection info to LOCAL dB
         Call CCrystalUtils.ApplyConnectionInfo(oReport, "Admin", "", msDBPath)
 
-        Call CCrystalUtils.ShowReport(oReport, enuReportTypes.VOTELINE_DETAILED, TITLE_VOTELINE_REPORT, Nothing, bPrint, True)
+        Call CCrystalUtils.ShowReport(oReport, enuReportTypes.enuVoteLineReport, TITLE_VOTELINE_REPORT, Nothing, bPrint, True)
+
+        Return True
 
     End Function
 
@@ -67,7 +76,9 @@ Public Class CVoteline
 
         ' Both reports use the same CReportVoteline and differ only in the report type and title
         ' passed here.
-        Call CCrystalUtils.ShowReport(oReport, enuReportTypes.VOTELINE_SUMMARY, TITLE_VOTELINE_SUMMARY, Nothing, bPrint, True)
+        Call CCrystalUtils.ShowReport(oReport, enuReportTypes.enuVoteLineSummary, TITLE_VOTELINE_SUMMARY, Nothing, bPrint, True)
+
+        Return True
 
     End Function
 

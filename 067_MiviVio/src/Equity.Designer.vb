@@ -1926,6 +1926,12 @@ Partial Public Class Equity
         Private eventRow As Equity_StatisticsRow
         
         Private eventAction As Global.System.Data.DataRowAction
+
+        Public Sub New(ByVal row As Equity_StatisticsRow, ByVal action As Global.System.Data.DataRowAction)
+            MyBase.New()
+            Me.eventRow = row
+            Me.eventAction = action
+        End Sub
         
         <Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
          Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")>  _
@@ -1978,6 +1984,12 @@ Partial Public Class Equity
         Private eventRow As Equity_TradesRow
         
         Private eventAction As Global.System.Data.DataRowAction
+
+        Public Sub New(ByVal row As Equity_TradesRow, ByVal action As Global.System.Data.DataRowAction)
+            MyBase.New()
+            Me.eventRow = row
+            Me.eventAction = action
+        End Sub
         
         <Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
          Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")>  _

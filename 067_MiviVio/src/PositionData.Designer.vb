@@ -1831,6 +1831,12 @@ Public Class PositionData
         Private eventRow As PositionsRow
         
         Private eventAction As Global.System.Data.DataRowAction
+
+        Public Sub New(ByVal row As PositionsRow, ByVal action As Global.System.Data.DataRowAction)
+            MyBase.New()
+            Me.eventRow = row
+            Me.eventAction = action
+        End Sub
         
         <Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
          Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")>  _
@@ -1869,6 +1875,12 @@ Public Class PositionData
         Private eventRow As TransactionsRow
         
         Private eventAction As Global.System.Data.DataRowAction
+
+        Public Sub New(ByVal row As TransactionsRow, ByVal action As Global.System.Data.DataRowAction)
+            MyBase.New()
+            Me.eventRow = row
+            Me.eventAction = action
+        End Sub
         
         <Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
          Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")>  _

@@ -8,19 +8,19 @@ Imports EldeLin
 ''' </summary>
 Public Class frmReport
     'used to reference the main Ini file information (DB string)
-    Private INI_DB As String
+    Private INI_DB As String = "OT.otd"
     'used to reference the main Ini file information (which section of the Ini file to read data from)
-    Private INI_TABLE As String
-    Private INI_ITEM_WINDOW_STATE As String
+    Private INI_TABLE As String = "INI"
+    Private INI_ITEM_WINDOW_STATE As String = "WindowState"
 
     ''' <summary>
     ''' Compared against lstDirection.SelectedIndex, where "Ascending" is item 0 and "Descending" is
     ''' item 1.
     ''' </summary>
-    Private SORT_ASCENDING As Integer
-    Private SORT_DESCENDING As Integer
+    Private SORT_ASCENDING As Integer = 0
+    Private SORT_DESCENDING As Integer = 1
 
-    Private msINI_PATH As String
+    Private msINI_PATH As String = OSUtility.modAppUtils.UserAppPath & "\" & INI_DB
 
     Private mnReportType As enuReportTypes
 
@@ -63,7 +63,7 @@ Public Class frmReport
         End Try
     End Sub
 
-    Private Sub frmReport_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub frmReport_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         Dim sErrorMsg As String = String.Empty
 
         Dim oIni As OSUtility.CIni
@@ -158,7 +158,7 @@ Public Class frmReport
             crvReport.ReportSource = oReport
 
             '6-8-09 - disable drilldown for these reports
-            If ((mnReportType <> enuReportTypes.StrategyPerformanceSummary) AndAlso (mnReportType <> enuReportTypes.StrategyPortfolioSimulation)) Then
+            If ((mnReportType <> enuReportTypes.enuStrategyPerformanceSummary) AndAlso (mnReportType <> enuReportTypes.enuStrategyPortfolioSimulation)) Then
                 crvReport.EnableDrillDown = True
             Else
                 crvReport.EnableDrillDown = False
@@ -181,47 +181,47 @@ Public Class frmReport
         Dim sRet As String
 
         Select Case nReportType
-            Case enuReportTypes.StrategyPerformanceDetail
+            Case enuReportTypes.enuStrategyPerformanceDetail
                 sRet = "StrategyPerformanceDetail"
-            Case enuReportTypes.StrategyPerformanceSummary
+            Case enuReportTypes.enuStrategyPerformanceSummary
                 sRet = "StrategyPerformanceSummary"
-            Case enuReportTypes.StrategyPortfolioSimulation
+            Case enuReportTypes.enuStrategyPortfolioSimulation
                 sRet = "StrategyPortfolioSimulation"
-            Case enuReportTypes.SymbolPerformanceDetail
+            Case enuReportTypes.enuSymbolPerformanceDetail
                 sRet = "SymbolPerformanceDetail"
-            Case enuReportTypes.SymbolPerformanceSummary
+            Case enuReportTypes.enuSymbolPerformanceSummary
                 sRet = "SymbolPerformanceSummary"
-            Case enuReportTypes.SymbolPortfolioSimulation
+            Case enuReportTypes.enuSymbolPortfolioSimulation
                 sRet = "SymbolPortfolioSimulation"
-            Case enuReportTypes.SystemsPerformance
+            Case enuReportTypes.enuSystemsPerformance
                 sRet = "SystemsPerformance"
-            Case enuReportTypes.SystemsSummary
+            Case enuReportTypes.enuSystemsSummary
                 sRet = "SystemsSummary"
-            Case enuReportTypes.VoteLineReport
+            Case enuReportTypes.enuVoteLineReport
                 sRet = "VoteLineReport"
-            Case enuReportTypes.VoteLineSummary
+            Case enuReportTypes.enuVoteLineSummary
                 sRet = "VoteLineSummary"
-            Case enuReportTypes.GARuleSummary
+            Case enuReportTypes.enuGARuleSummary
                 sRet = "GARuleSummary"
-            Case enuReportTypes.PortfolioAccountSummary
+            Case enuReportTypes.enuPortfolioAccountSummary
                 sRet = "PortfolioAccountSummary"
-            Case enuReportTypes.PortfolioOrdersPending
+            Case enuReportTypes.enuPortfolioOrdersPending
                 sRet = "PortfolioOrdersPending"
-            Case enuReportTypes.PortfolioOpenPositions
+            Case enuReportTypes.enuPortfolioOpenPositions
                 sRet = "PortfolioOpenPositions"
-            Case enuReportTypes.PortfolioClosedPositions
+            Case enuReportTypes.enuPortfolioClosedPositions
                 sRet = "PortfolioClosedPositions"
-            Case enuReportTypes.PortfolioClosedPositionsDetail
+            Case enuReportTypes.enuPortfolioClosedPositions
                 sRet = "PortfolioClosedPositions"
-            Case enuReportTypes.PortfolioScheduleD
+            Case enuReportTypes.enuPortfolioScheduleD
                 sRet = "PortfolioScheduleD"
-            Case enuReportTypes.EquityTradeReport
+            Case enuReportTypes.enuTradeReport
                 sRet = "Equity Trade Report"
-            Case enuReportTypes.EquityTradesStatisticsReport
+            Case enuReportTypes.enuTradesStatsReport
                 sRet = "Equity Trades Statistics Report"
-            Case enuReportTypes.ConsensusReport
+            Case enuReportTypes.enuConsensusReport
                 sRet = "Consensus Report"
-            Case enuReportTypes.PatternReport
+            Case enuReportTypes.enuPatternReport
                 sRet = "Pattern Report"
             Case Else
                 'Sentinel
@@ -249,7 +249,7 @@ Public Class frmReport
             oReport = crvReport.ReportSource
 
             ' For this report, choosing the entry date sorts by TradeID instead.
-            If (mnReportType = enuReportTypes.EquityTradeReport) AndAlso (sField = "EntryDate") Then 'sort by TradeID
+            If (mnReportType = enuReportTypes.enuTradeReport) AndAlso (sField = "EntryDate") Then 'sort by TradeID
                 sField = "TradeID"
             End If
 

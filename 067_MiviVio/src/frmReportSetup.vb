@@ -55,7 +55,7 @@ Public Class frmReportSetup
     Private Const REPORT_SYMBOL_VOTELINE_SHORT As Integer = REPORT_SYMBOL_BASE + 2
     Private Const REPORT_SYMBOL_VOTELINE_LONG As Integer = REPORT_SYMBOL_BASE + 3
 
-    Dim WithEvents ctlCmbPC As OSUtility.ctlCmbPC
+    Dim WithEvents ctlCmbPC As New OSUtility.ctlCmbPC
     Dim mcolTimeFrames As SortedList
     Dim mbInitialized As Boolean
     Dim mnPrevTabIndex As Integer
@@ -64,6 +64,14 @@ Public Class frmReportSetup
     Dim masStrategyNames() As String
 
     Dim mtSettings As TypeAnalyzeSettings
+
+    Public Sub New()
+        MyBase.New()
+
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+    End Sub
 
     Protected Overrides Sub InitializeNSComponents()
         ' ctlCmbPC takes its size from lblctlCmbPC, which the designer keeps hidden as a
@@ -118,17 +126,17 @@ Public Class frmReportSetup
                 Case REPORT_STRATEGY_PERFORMANCE_SUMMARY
                     ' PERFORMANCE_DETAIL is also what DoPerformanceSummaryReport checks to choose
                     ' the all-strategies message.
-                    DoPerformanceSummaryReport(True, enuReportTypes.PERFORMANCE_DETAIL) 'so performance detail report is on all strategies
+                    DoPerformanceSummaryReport(True, enuReportTypes.enuStrategyPerformanceSummary) 'so performance detail report is on all strategies
                 Case REPORT_STRATEGY_PERFORMANCE_DETAILED
-                    DoPerformanceDetailedReport(True, enuReportTypes.PERFORMANCE_DETAILED_SINGLE_STRATEGY)
+                    DoPerformanceDetailedReport(True, enuReportTypes.enuStrategyPerformanceDetail)
                 Case REPORT_SYMBOL_PERFORMANCE_DETAILED
-                    DoPerformanceDetailedReport(True, enuReportTypes.PERFORMANCE_DETAILED_SINGLE_SYMBOL)
+                    DoPerformanceDetailedReport(True, enuReportTypes.enuSymbolPerformanceDetail)
                 Case REPORT_SYMBOL_PERFORMANCE_SUMMARY
-                    DoPerformanceSummaryReport(True, enuReportTypes.PERFORMANCE_SUMMARY)
+                    DoPerformanceSummaryReport(True, enuReportTypes.enuSymbolPerformanceSummary)
                 Case REPORT_SYMBOL_VOTELINE_LONG
-                    DoSymbolVoteLineReport(True, enuReportTypes.SYMBOL_VOTELINE_LONG)
+                    DoSymbolVoteLineReport(True, enuReportTypes.enuVoteLineReport)
                 Case REPORT_SYMBOL_VOTELINE_SHORT
-                    DoSymbolVoteLineReport(True, enuReportTypes.SYMBOL_VOTELINE_SHORT)
+                    DoSymbolVoteLineReport(True, enuReportTypes.enuVoteLineSummary)
             End Select
 
             goMouse.Done()
@@ -154,17 +162,17 @@ Public Class frmReportSetup
 
             Select Case nReportID
                 Case REPORT_STRATEGY_PERFORMANCE_SUMMARY
-                    DoPerformanceSummaryReport(False, enuReportTypes.PERFORMANCE_DETAIL)
+                    DoPerformanceSummaryReport(False, enuReportTypes.enuStrategyPerformanceSummary)
                 Case REPORT_STRATEGY_PERFORMANCE_DETAILED
-                    DoPerformanceDetailedReport(False, enuReportTypes.PERFORMANCE_DETAILED_SINGLE_STRATEGY)
+                    DoPerformanceDetailedReport(False, enuReportTypes.enuStrategyPerformanceDetail)
                 Case REPORT_SYMBOL_PERFORMANCE_DETAILED
-                    DoPerformanceDetailedReport(False, enuReportTypes.PERFORMANCE_DETAILED_SINGLE_SYMBOL)
+                    DoPerformanceDetailedReport(False, enuReportTypes.enuSymbolPerformanceDetail)
                 Case REPORT_SYMBOL_PERFORMANCE_SUMMARY
-                    DoPerformanceSummaryReport(False, enuReportTypes.PERFORMANCE_SUMMARY)
+                    DoPerformanceSummaryReport(False, enuReportTypes.enuSymbolPerformanceSummary)
                 Case REPORT_SYMBOL_VOTELINE_LONG
-                    DoSymbolVoteLineReport(False, enuReportTypes.SYMBOL_VOTELINE_LONG)
+                    DoSymbolVoteLineReport(False, enuReportTypes.enuVoteLineReport)
                 Case REPORT_SYMBOL_VOTELINE_SHORT
-                    DoSymbolVoteLineReport(False, enuReportTypes.SYMBOL_VOTELINE_SHORT)
+                    DoSymbolVoteLineReport(False, enuReportTypes.enuVoteLineSummary)
             End Select
 
             goMouse.Done()
@@ -248,6 +256,8 @@ Public Class frmReportSetup
             masStrategyNames = asStrategyNames
             mtSettings = tSettings
 
+            ' The time frame list must be made before the control is set up or filled.
+            ctlCmbPC.ResetCollection()
             ctlCmbPC.ShowAll = True
 
             'add all of the strategies for this profile
@@ -266,6 +276,8 @@ Public Class frmReportSetup
 
             'for throwing up the focus list(if turned on at a dialog in the analyze process)
             SetupSymbolsList(masStrategyNames(0))
+
+            mbInitialized = True
 
             goMouse.Done()
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
@@ -307,14 +319,14 @@ Public Class frmReportSetup
         Const PROC_NAME As String = "DoPerformanceSummaryReport"
         Dim sMSG As String
 
-        ' IIf evaluates both goDBResultsDSS() and goDBResults() before choosing one.
-        Dim DetailRep As New CPerformanceSummary(IIf(goProfile.FLUsesDSSView, goDBResultsDSS(), goDBResults()))
-        If DetailRep.Initialize(enuScanList.FOCUS_LIST, msProfileName, masStrategyNames, cmbStrategy.Text, ctlCmbPC.Periodicity, ctlCmbPC.Compression, mtSettings) Then
+        ' If opens only the database the profile uses.
+        Dim DetailRep As New CPerformanceSummary(If(goProfile.FLUsesDSSView, goDBResultsDSS(), goDBResults()))
+        If DetailRep.Initialize(enuScanList.enuScanListFocusList, msProfileName, masStrategyNames, cmbStrategy.Text, ctlCmbPC.Periodicity, ctlCmbPC.Compression, mtSettings) Then
             DetailRep.GenerateReport(bPrint, nReportType)
         Else
             ' PERFORMANCE_DETAIL arrives here only from the Strategy Reports tab's summary entry,
             ' which covers all strategies.
-            If nReportType = enuReportTypes.PERFORMANCE_DETAIL Then
+            If nReportType = enuReportTypes.enuStrategyPerformanceSummary Then
                 'for all strategies 
                 sMSG = TL("There are no orders for all enabled strategies, please run the To Do List.")
             Else
@@ -330,7 +342,7 @@ Public Class frmReportSetup
         Const PROC_NAME As String = "DoPerformanceDetailedReport"
         Dim sMsg As String
 
-        Dim DetailRep As New CPerformanceDetail(IIf(goProfile.FLUsesDSSView, goDBResultsDSS(), goDBResults()))
+        Dim DetailRep As New CPerformanceDetail(If(goProfile.FLUsesDSSView, goDBResultsDSS(), goDBResults()))
         If DetailRep.Initialize(msProfileName, cmbStrategy.Text, ctlCmbPC.Periodicity, ctlCmbPC.Compression, mtSettings) Then
             DetailRep.GenerateReport(bPrint, nReportType)
         Else
@@ -388,7 +400,7 @@ Public Class frmReportSetup
         'sets up a focus list based on a particular strategy
 
         Dim oCADO As New CADOConnection
-        Dim rsRecords As OleDbDataReader
+        Dim rsRecords As System.Data.Common.DbDataReader
         Dim sSQL As String
         Dim sFocusListTable As String
 

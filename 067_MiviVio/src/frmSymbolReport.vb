@@ -105,9 +105,9 @@ Partial Friend Class frmSymbolReport
                If StrComp(sSymbol, msCurrentSymbol, CompareMethod.Text) <> 0 Then
                    goMouse.Busy()
                    Select Case mnReportType
-                       Case enuReportTypes.PerformanceDetail
+                       Case enuReportTypes.enuSymbolPerformanceDetail
                            crvReport.ReportSource = moPerfDetail.GetSymbolReport(sSymbol)
-                       Case enuReportTypes.PerformanceSummary
+                       Case enuReportTypes.enuSymbolPerformanceSummary
                            crvReport.ReportSource = moPerfSummary.GetSymbolReport(sSymbol)
                    End Select
                    ' Recorded only after the report is assigned, so if building it throws, the
@@ -125,7 +125,7 @@ Partial Friend Class frmSymbolReport
 	Public Overloads Sub Initialize(oPerfDetail As CPerformanceDetail, asSymbols() As String)
 		Me.Text = TL("Symbol Performance Detail Viewer")
 		moPerfDetail = oPerfDetail
-		mnReportType = enuReportTypes.PerformanceDetail
+		mnReportType = enuReportTypes.enuSymbolPerformanceDetail
 		' The report object and type are set before DataSource, because binding can select the
 		' first symbol and raise SelectedIndexChanged.
 		lstSymbols.[DataSource] = asSymbols
@@ -134,7 +134,7 @@ Partial Friend Class frmSymbolReport
 	Public Overloads Sub Initialize(oPerfSummary As CPerformanceSummary, asSymbols() As String)
 		Me.Text = TL("Symbol Performance Summary Viewer")
 		moPerfSummary = oPerfSummary
-		mnReportType = enuReportTypes.PerformanceSummary
+		mnReportType = enuReportTypes.enuSymbolPerformanceSummary
 		crvReport.EnableDrillDown = False
 		lstSymbols.[DataSource] = asSymbols
 	End Sub
@@ -142,7 +142,7 @@ Partial Friend Class frmSymbolReport
 
 	Public Overloads Sub Initialize(asSymbols() As String)
 		Me.Text = TL("Symbol Performance Summary Viewer")
-		mnReportType = enuReportTypes.Custom
+		mnReportType = enuReportTypes.enuSymbolPortfolioSimulation
 		crvReport.EnableDrillDown = False
 		lstSymbols.[DataSource] = asSymbols
 	End Sub

@@ -22,6 +22,6 @@ Module modMain
     Friend goReportingEngineLib As CReportingEngineLib
 
     'New Security Object
-    Friend goSecurity As CSecurity
+    Friend goSecurity As New CSecurity
 
 End Module

@@ -326,8 +326,20 @@ Public Class Database
         Dim sLastWord As String = ""
         Dim sLimit As String = ""
         sSQL = Regex.Replace(sSQL.Trim().TrimEnd(";"c).Trim(), "^PARAMETERS\b[^;]*;\s*", "", RegexOptions.IgnoreCase)
+        ' Jet's DELETE [A].* FROM [A] INNER/LEFT JOIN ... deletes the rows of A the join selects.
+        Dim oDeleteJoin As Match = Regex.Match(sSQL, "^DELETE\s+(\[[^\]]+\]|\w+)\.\*\s+FROM\s+(\[[^\]]+\]|\w+)\s+((?:INNER|LEFT)\s+JOIN\s.*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+        If oDeleteJoin.Success Then
+            sSQL = "DELETE FROM " & oDeleteJoin.Groups(2).Value & " WHERE rowid IN (SELECT " & oDeleteJoin.Groups(1).Value & ".rowid FROM " & oDeleteJoin.Groups(2).Value & " " & oDeleteJoin.Groups(3).Value & ")"
+        End If
         sSQL = Regex.Replace(sSQL, "^DELETE\s+(\[?\w+\]?\.)?\*\s+FROM\b", "DELETE FROM", RegexOptions.IgnoreCase)
         sSQL = Regex.Replace(sSQL, "\bDISTINCTROW\b", "DISTINCT", RegexOptions.IgnoreCase)
+        ' Jet's UPDATE A, B SET A.x = B.y WHERE ... is SQLite's UPDATE A SET x = B.y FROM B WHERE ...
+        Dim oJoin As Match = Regex.Match(sSQL, "^UPDATE\s+(\[[^\]]+\]|\w+)\s*,\s*(\[[^\]]+\]|\w+)\s+SET\s+(\[[^\]]+\]|\w+)\.(.*?)\s+WHERE\s+(.*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+        If oJoin.Success Then
+            Dim sOther As String = CStr(IIf(String.Compare(oJoin.Groups(3).Value, oJoin.Groups(1).Value, True) = 0, oJoin.Groups(2).Value, oJoin.Groups(1).Value))
+            sSQL = "UPDATE " & oJoin.Groups(3).Value & " SET " & Regex.Replace(oJoin.Groups(4).Value, ",\s*" & Regex.Escape(oJoin.Groups(3).Value) & "\.", ", ", RegexOptions.IgnoreCase) &
+                   " FROM " & sOther & " WHERE " & oJoin.Groups(5).Value
+        End If
         Dim oTop As Match = Regex.Match(sSQL, "^SELECT\s+(DISTINCT\s+)?TOP\s+(\d+)\s+", RegexOptions.IgnoreCase)
         If oTop.Success Then
             sSQL = "SELECT " & oTop.Groups(1).Value & sSQL.Substring(oTop.Length)
@@ -389,6 +401,21 @@ Public Class Database
                              Function(m) m.Groups(3).Captures.Cast(Of Capture)().Aggregate(m.Groups(1).Value, Function(a, c) "JETPLUS(" & a & ", " & c.Value & ")")) & sLimit
     End Function
 
+    ''' <summary>
+    ''' Jet SQL as SQLite runs it, for other connections to the same files (OSUtility's CADOConnection under Mono):
+    ''' the statements to run, joined by ";".
+    ''' </summary>
+    Public Shared Function JetToSqlite(ByVal sSQL As String) As String
+        Dim asPost As New List(Of String)
+        asPost.Insert(0, TranslateCreate(Translate(sSQL, Nothing), asPost))
+        Return String.Join("; ", asPost)
+    End Function
+
+    ''' <summary>Makes Jet's functions (JETLEFT, JETPLUS) known to the SQLite connections opened after this call.</summary>
+    Public Shared Sub RegisterJetFunctions()
+        ' The Shared Sub New has registered them once this runs.
+    End Sub
+
     Private Shared Function Placeholder(ByVal sName As String, ByVal asParams As IList(Of String), ByVal sAsIs As String) As String
         If asParams IsNot Nothing Then
             For n As Integer = 0 To asParams.Count - 1
@@ -405,6 +432,10 @@ Public Class Database
     Private Shared Function TranslateCreate(ByVal sSQL As String, ByVal asPost As List(Of String)) As String
         Dim oIndex As Match = Regex.Match(sSQL, "^(\s*CREATE\s+(UNIQUE\s+)?INDEX\b.*?\))\s*WITH\b.*$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
         If oIndex.Success Then Return oIndex.Groups(1).Value
+        ' SQLite adds no constraint to a table: a primary key or unique constraint becomes a unique index named after
+        ' the table and the constraint (SQLite's index names are the file's, Jet's the table's).
+        Dim oKey As Match = Regex.Match(sSQL, "^\s*ALTER\s+TABLE\s+(\[[^\]]+\]|\w+)\s+ADD\s+CONSTRAINT\s+(\[[^\]]+\]|\w+)\s+(?:PRIMARY\s+KEY|UNIQUE)\s*(\(.*\))\s*$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+        If oKey.Success Then Return "CREATE UNIQUE INDEX [" & oKey.Groups(1).Value.Trim("["c, "]"c) & "_" & oKey.Groups(2).Value.Trim("["c, "]"c) & "] ON " & oKey.Groups(1).Value & " " & oKey.Groups(3).Value
         Dim oAdd As Match = Regex.Match(sSQL, "^(\s*ALTER\s+TABLE\s+(?:\[[^\]]+\]|\w+)\s+ADD\s+(?:COLUMN\s+)?)(?!CONSTRAINT|PRIMARY)(.*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
         If oAdd.Success Then ' SQLite adds a NOT NULL column only with a default
             Return oAdd.Groups(1).Value & ColumnDef(CStr(IIf(oAdd.Groups(2).Value.ToUpperInvariant().Contains("DEFAULT"), oAdd.Groups(2).Value, Regex.Replace(oAdd.Groups(2).Value, "\bNOT\s+NULL\b", "", RegexOptions.IgnoreCase))), Nothing)
