@@ -433,4 +433,16 @@ Public Class ctlCurvePlot
     Protected Overrides Sub TranslateForm()
 
     End Sub
+
+    ''' <summary>
+    ''' Takes the place of oControl, the hidden label the host form lays out for it, as
+    ''' ctlCmbPC.SetControlSize does.
+    ''' </summary>
+    Public Sub SetControlSize(ByVal oControl As System.Windows.Forms.Control)
+        Parent = oControl.Parent
+        Anchor = oControl.Anchor
+        Size = oControl.Size
+        Location = oControl.Location
+        Dock = oControl.Dock
+    End Sub
 End Class

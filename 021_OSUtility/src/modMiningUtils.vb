@@ -21,6 +21,12 @@ Public Enum enuAIMeasurementType
    enuSymbol
    enuBoolean
    enuGroup
+   enuCustomPrice
+   enuExternalCustomPrice
+   enuDynamicComb
+   enuDynamicLimitOrder
+   enuDynamicStopLoss
+   enuFrequency
 End Enum
 
 ''' <summary>
@@ -41,6 +47,37 @@ Public Structure TypeInput
    Public nTolerance As Integer
    Public sSymbol As String
    Public nTimeframe As Integer
+   Public sCondition As String
+   ' What the genetic algorithm learnt about the input, per side: runs it took part in, rules
+   ' that used it and rules it was removed from, the mean change that removing it made to the
+   ' fitness, profit per trade, hit rate and equity curve with their deviations, and whether it
+   ' is switched off.
+   Public nIterationsLong As Integer
+   Public nIterationsShort As Integer
+   Public nUsedLong As Integer
+   Public nUsedShort As Integer
+   Public nRemovedLong As Integer
+   Public nRemovedShort As Integer
+   Public dDeltaFitnessLong As Double
+   Public dDeltaFitnessShort As Double
+   Public dDFStDevLong As Double
+   Public dDFStDevShort As Double
+   Public dDeltaPPTLong As Double
+   Public dDeltaPPTShort As Double
+   Public dStDevPPTLong As Double
+   Public dStDevPPTShort As Double
+   Public dDeltaHRLong As Double
+   Public dDeltaHRShort As Double
+   Public dStDevHRLong As Double
+   Public dStDevHRShort As Double
+   Public dDeltaECLong As Double
+   Public dDeltaECShort As Double
+   Public dStDevECLong As Double
+   Public dStDevECShort As Double
+   Public dCVLong As Double
+   Public dCVShort As Double
+   Public bDisabledLong As Boolean
+   Public bDisabledShort As Boolean
 End Structure
 
 Public Module modMiningUtils

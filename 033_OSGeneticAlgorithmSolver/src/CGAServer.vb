@@ -106,7 +106,7 @@ Public Class CGAServer
 			sBuffer = New System.Text.StringBuilder
 			sCommaGenes = ""
 			For nGene = 0 To atGenes.Length - 1
-				If atGenes(nGene).nSignal <> If(bLong = True, ENUMSIGNALS.Short, ENUMSIGNALS.Long) Then	  'The Long system will have 1 = Long where the Short system will have 2 = Short and vice versa
+				If atGenes(nGene).nSignal <> If(bLong = True, enuAISignalType.enuShort, enuAISignalType.enuLong) Then	  'The Long system will have 1 = Long where the Short system will have 2 = Short and vice versa
 					nMappedGene = colGeneMapping.Item(atGenes(nGene).nNumber) - 1
 					If oRule.Genes(nMappedGene) <> -1 Then nActualNumGenes += 1
 				End If
@@ -150,7 +150,7 @@ Public Class CGAServer
 				oWriter.WriteAttributeString("Discretization", nDiscretization.ToString())
 				oWriter.WriteString(vbCrLf)
 				For nGene = 0 To atGenes.Length - 1
-					If atGenes(nGene).nSignal <> If(bLong = True, ENUMSIGNALS.Short, ENUMSIGNALS.Long) Then	  'The Long system will have 1 = Long where the Short system will have 2 = Short and vice versa
+					If atGenes(nGene).nSignal <> If(bLong = True, enuAISignalType.enuShort, enuAISignalType.enuLong) Then	  'The Long system will have 1 = Long where the Short system will have 2 = Short and vice versa
 						nMappedGene = colGeneMapping.Item(atGenes(nGene).nNumber) - 1
 						If oRule.Genes(nMappedGene) <> -1 Then
 							oWriter.WriteStartElement("Gene_" & nGeneIndex)
@@ -189,14 +189,14 @@ Public Class CGAServer
 				Using oCADO As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & sPath)
 					oCADO.Open()
 					sSQL = "SELECT Count(*) As MyCount FROM [" & Replace(sName, "]", "") & "_DataFilters]"
-					Using oDR As System.Data.OleDb.OleDbDataReader = oCADO.GetDataReader(sSQL)
+					Using oDR As System.Data.Common.DbDataReader = oCADO.GetDataReader(sSQL)
 						If oDR.Read() = True Then
 							nNumDataFilters = oDR.Item("MyCount")
 						End If
 					End Using
 					oWriter.WriteAttributeString("NumDataFilters", nNumDataFilters.ToString())
 					sSQL = "SELECT * FROM [" & Replace(sName, "]", "") & "_DataFilters]"
-					Using oDR As System.Data.OleDb.OleDbDataReader = oCADO.GetDataReader(sSQL)
+					Using oDR As System.Data.Common.DbDataReader = oCADO.GetDataReader(sSQL)
 						While oDR.Read() = True
 							nNumParams = oDR.Item("Number") - 1
 							oWriter.WriteStartElement("Param_" & nNumParams)
@@ -213,7 +213,7 @@ Public Class CGAServer
 						End While
 					End Using
 					sSQL = "SELECT * FROM [" & Replace(sName, "]", "") & "_FilterParams]"
-					Using oDR As System.Data.OleDb.OleDbDataReader = oCADO.GetDataReader(sSQL)
+					Using oDR As System.Data.Common.DbDataReader = oCADO.GetDataReader(sSQL)
 						While oDR.Read() = True
 							nNumParams = oDR.Item("Number")
 							oWriter.WriteStartElement("FilterParams_" & nNumParams)

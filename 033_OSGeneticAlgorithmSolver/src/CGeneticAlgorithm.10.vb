@@ -13,7 +13,7 @@ Partial Public Class CGeneticAlgorithm
     ''' <summary>
     ''' Writes one row per gene with its number and whether it is disabled.
     ''' </summary>
-    Public Sub SaveDisabledGenes(ByVal atGenes() As modAITypes.TypeInput,
+    Public Sub SaveDisabledGenes(ByVal atGenes() As TypeInput,
                                  ByVal bLong As Boolean,
                                  ByVal anDisabled() As Integer)
 
@@ -345,8 +345,8 @@ Partial Public Class CGeneticAlgorithm
                     manTypeShort(CInt(adt.Rows(j).Item("ID")) - 1) = CType(nType, enuGeneType)
                 End If
 
-                'Load grid if type = enuGeneType.enuReal
-                If nType = enuGeneType.enuReal Then
+                'Load grid if type = enuGeneType.enuContinuous
+                If nType = enuGeneType.enuContinuous Then
                     For i = 0 To mnDiscretization - 2
 
                         Dim value As Single = CSng(adt.Rows(j).Item("Bound" & i))
@@ -596,7 +596,7 @@ Partial Public Class CGeneticAlgorithm
             'Add data info if present.
             If (bLong Or bShort) AndAlso dStart < Today And dtNext > #1/2/1970# AndAlso dStart > #1/2/1970# Then
                 If Not nTrainPeriodicity = -100 Then
-                    sDataInfo = vbNewLine & "Timeframe: " & CPeriod.GetDescription(New CPeriod(nTrainPeriodicity, nTrainCompression)) & "."
+                    sDataInfo = vbNewLine & "Timeframe: " & CPeriod.GetDescription(New CPeriod(nTrainPeriodicity, nTrainCompression), CType(0, CPeriod.enuCPeriodDescription)) & "."
                 End If
                 sDataInfo &= vbNewLine & "Data Collection Date Range: " & dStart & " to " & dtNext & "."
                 If nNumSymbols > 0 Then

@@ -17,28 +17,6 @@ Imports System.IO
 Partial Public Class CGeneticAlgorithm
     Implements System.Runtime.Serialization.ISerializable
 
-	''' <summary>
-	''' Table names are msName plus one of these suffixes. For example, msName "Run1" gives
-	''' "Run1_Rules-L" and "Run1_Info-S".
-	''' </summary>
-	Public Const SYMBOLS_TABLE As String = "_Symbols"
-	Public Const GROUPS_TABLE As String = "_Groups"
-	Public Const LONG_RULES_TABLE As String = "_Rules-L"
-	Public Const SHORT_RULES_TABLE As String = "_Rules-S"
-	Public Const LONG_INFO_TABLE As String = "_Info-L"
-	Public Const SHORT_INFO_TABLE As String = "_Info-S"
-    ''' <summary>
-    ''' Last threshold found by AdjustFilter. It only changes when AdjustFilter returns True.
-    ''' </summary>
-    Private mfAdjustedFilterValue As Single
-    Private msPath As String
-    Private msName As String
-    Private mbDynamic As Boolean
-    ''' <summary>
-    ''' Symbol name to ID, and group name to ID. LoadSymbolAndGroupIDs rebuilds both on every call.
-    ''' </summary>
-    Private mlistSymbols As SortedList(Of String, Integer)
-    Private mlistGroups As SortedList(Of String, Integer)
 #If Not OSTS_SERV Then
 
     ''' <summary>

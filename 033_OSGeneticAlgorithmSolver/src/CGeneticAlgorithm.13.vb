@@ -61,9 +61,9 @@ Partial Public Class CGeneticAlgorithm
             ' columns Gene1 and Gene2 filter data columns Gene1 and Gene3.
             For nGene = 1 To mnNumGenes
                 ' anSigTypes is read from index 1 to mnNumGenes, so index 0 is not used here.
-                If (anSigTypes(nGene) = enuSignalTypes.enuBoth) Or
-                   (bLong And (anSigTypes(nGene) = enuSignalTypes.enuLong)) Or
-                  ((Not bLong) And (anSigTypes(nGene) = enuSignalTypes.enuShort)) Then
+                If (anSigTypes(nGene) = enuAISignalType.enuBoth) Or
+                   (bLong And (anSigTypes(nGene) = enuAISignalType.enuLong)) Or
+                  ((Not bLong) And (anSigTypes(nGene) = enuAISignalType.enuShort)) Then
                     ' Row 0 is the rule with ID nRule, and the rules query has already applied the
                     ' end-date filter.
                     nGeneVal = dtRules.Rows(0)("Gene" & (nGeneIndex + 1).ToString)
@@ -99,7 +99,7 @@ Partial Public Class CGeneticAlgorithm
                 "WildersRisk" & sSuffix & " As WildersRisk, " &
                 "Excursion" & sSuffix & " As Excursion " &
                 "FROM [" & msName & DATA_TABLE & "] " &
-                "WHERE ([SignalType] = 0 Or [SignalType] = " & If(bLong, enuSignalTypes.enuLong, enuSignalTypes.enuShort) & ") And " &
+                "WHERE ([SignalType] = 0 Or [SignalType] = " & If(bLong, enuAISignalType.enuLong, enuAISignalType.enuShort) & ") And " &
                 "Filter" & sSuffix & " = True And " & sWhere
 
             ' In dynamic mode a sample is returned only if its target date for this side falls

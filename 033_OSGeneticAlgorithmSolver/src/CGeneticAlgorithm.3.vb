@@ -582,7 +582,7 @@ Partial Public Class CGeneticAlgorithm
         ' if we are static mining, make FORCE the visual basic rule to allow calculate stats to tie back to VB code.
         If Not Me.mbDynamic AndAlso atGenes.Length <= MAX_GENES_PER_TABLE AndAlso atGenes IsNot Nothing Then
             For i = 1 To atGenes.Length - 1
-                If If(bLong, (atGenes(i).bDisabledLong AndAlso atGenes(i).nSignal <> enuAISignalType.enuSignalSellShort), (atGenes(i).bDisabledShort AndAlso atGenes(i).nSignal <> enuAISignalType.enuSignalBuyLong)) Then
+                If If(bLong, (atGenes(i).bDisabledLong AndAlso atGenes(i).nSignal <> enuAISignalType.enuShort), (atGenes(i).bDisabledShort AndAlso atGenes(i).nSignal <> enuAISignalType.enuLong)) Then
                     sSelect &= If(bWhere, " AND ", " WHERE ") & "Gene" & GetInputIndex(atGenes, i, bLong) & " = -1"
                     bWhere = True
                 End If

@@ -627,7 +627,8 @@ Partial Public Class CGeneticAlgorithm
         End If
 
         If mbConstraintMaxExcursionEnabled AndAlso mfConstraintMaxExcursion > 0 Then
-            fScore = oChromosome.Excursion / mfConstraintMaxExcursion
+            ' A maximum: met in full at or below it, and less the further the excursion exceeds it.
+            fScore = If(oChromosome.Excursion <= mfConstraintMaxExcursion, 1.0F, mfConstraintMaxExcursion / oChromosome.Excursion)
             nMinGateScore += If(fScore > 1.0F, 1.0F, fScore)
         End If
 

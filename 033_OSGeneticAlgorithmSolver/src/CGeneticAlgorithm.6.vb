@@ -89,7 +89,7 @@ Partial Public Class CGeneticAlgorithm
                    " ORDER BY Number"
             ' Each table Number is translated through colInputMap, so the keys are consecutive
             ' gene numbers. A Number missing from the map throws.
-            Using oRS As OleDbDataReader = oConn.GetDataReader(sSQL)
+            Using oRS As System.Data.Common.DbDataReader = oConn.GetDataReader(sSQL)
                 While oRS.Read()
 
                     '*** Map the input number ***
@@ -117,7 +117,7 @@ Partial Public Class CGeneticAlgorithm
                        If(mbAutoInputs_DeleteByUsedStatistic, If(bLong, "UsedLong/IterationsLong", "UsedShort/IterationsShort") & " ASC, ", "") & _
                        If(bLong, "DeltaFitnessLong", "DeltaFitnessShort") & " ASC, Number"
 
-                Using oRS As OleDbDataReader = oConn.GetDataReader(sSQL)
+                Using oRS As System.Data.Common.DbDataReader = oConn.GetDataReader(sSQL)
                     ' The count already includes non-compiling and unused inputs, so
                     ' nNumDelete caps the total rather than the rarely-used additions. If
                     ' those already reach it, no rarely-used input is added, and unused inputs
@@ -307,13 +307,13 @@ Partial Public Class CGeneticAlgorithm
 
             '**** Get a Gene mapping from GENE_TABLE number (sparse) to GA source code/numbering (consecutive) ***
             sSQL = "SELECT * FROM [" & SQLFixup(msName & GENES_TABLE) & "] ORDER BY [Number] ASC"
-            Using oRS As OleDbDataReader = oConn.GetDataReader(sSQL)
+            Using oRS As System.Data.Common.DbDataReader = oConn.GetDataReader(sSQL)
                 While oRS.Read
 
                     eSigType = oRS("Signal")
 
                     '*** Skip opposite genes ***
-                    If eSigType = If(bLong, enuAISignalType.OneForShort, enuAISignalType.zeroForLong) Then
+                    If eSigType = If(bLong, enuAISignalType.enuShort, enuAISignalType.enuLong) Then
                         Continue While
                     End If
 
@@ -402,7 +402,7 @@ Partial Public Class CGeneticAlgorithm
                         If sSQL.Length > 0 Then
                             ' Inputs with no GeneN column in any table leave the SQL empty and
                             ' are skipped.
-                            Using oRS As OleDbDataReader = oConn.GetDataReader(sSQL)
+                            Using oRS As System.Data.Common.DbDataReader = oConn.GetDataReader(sSQL)
                                 While oRS.Read
                                     ' A rule that uses several deleted inputs is listed only
                                     ' once.
@@ -703,7 +703,7 @@ Partial Public Class CGeneticAlgorithm
         Dim nCount As Integer
         Dim nResult As Integer
 
-        Using oRS As OleDbDataReader = oConn.GetDataReader(sSQL)
+        Using oRS As System.Data.Common.DbDataReader = oConn.GetDataReader(sSQL)
 
             If oRS.Read Then
                 ' An empty table gives a Null maximum, and there is nothing to renumber.
@@ -739,7 +739,7 @@ Partial Public Class CGeneticAlgorithm
         '********************************
         oNewID = 1
         sSQL = "SELECT ID FROM [" & sTable & "] ORDER BY [ID] ASC"
-        Using oRS As OleDbDataReader = oConn.GetDataReader(sSQL)
+        Using oRS As System.Data.Common.DbDataReader = oConn.GetDataReader(sSQL)
             While oRS.Read
                 'Does this row need to be re-numbered?
                 If Not CInt(oRS("ID")) = oNewID Then

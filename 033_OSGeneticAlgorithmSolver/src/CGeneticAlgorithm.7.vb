@@ -40,8 +40,8 @@ Partial Public Class CGeneticAlgorithm
                     .Open()
                     ' Excluding the opposite signal keeps rows for this side and rows for both
                     ' sides, the same selection DiscretizeData uses to number its columns.
-                    sRecordset = "SELECT * FROM [" & SQLFixup(msName & GENES_TABLE) & "] WHERE [Signal]<>" & If(bLong, CStr(CInt(enuSignalType.enuShort)), CStr(CInt(enuSignalType.enuLong)))
-                    Using rs As OleDb.OleDbDataReader = .GetDataReader(sRecordset)
+                    sRecordset = "SELECT * FROM [" & SQLFixup(msName & GENES_TABLE) & "] WHERE [Signal]<>" & If(bLong, CStr(CInt(enuAISignalType.enuShort)), CStr(CInt(enuAISignalType.enuLong)))
+                    Using rs As System.Data.Common.DbDataReader = .GetDataReader(sRecordset)
                         Do While rs.Read()
                             listInputs.Add(lIndex, (CStr(rs("Measurement")) & " " & CStr(rs("Symbol"))).Trim())
                             lIndex += 1
@@ -104,9 +104,9 @@ Partial Public Class CGeneticAlgorithm
                 lCol = 0
                 ' The loop runs to mnNumGenes. The nGenes parameter only sizes the grid load.
                 For j = 1 To mnNumGenes
-                    If anSigTypes(j) = enuSignalType.enuLongAndShort _
-                        Or (bLong And anSigTypes(j) = enuSignalType.enuLong) _
-                        Or (Not bLong And anSigTypes(j) = enuSignalType.enuShort) Then
+                    If anSigTypes(j) = enuAISignalType.enuBoth _
+                        Or (bLong And anSigTypes(j) = enuAISignalType.enuLong) _
+                        Or (Not bLong And anSigTypes(j) = enuAISignalType.enuShort) Then
 
                         anDiscreteData(i, lCol) = DiscretizeSample(antypeLocal(lCol), afDataSet(j, i), afLocal, lCol)
                         lCol += 1

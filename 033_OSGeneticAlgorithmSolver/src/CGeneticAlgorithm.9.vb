@@ -146,7 +146,7 @@ Partial Public Class CGeneticAlgorithm
             Dim fPPT_StDev As Double
             Dim fHR_StDev As Double
             Dim fEC_StDev As Double
-            Dim typInput As modAITypes.TypeInput
+            Dim typInput As TypeInput
             Dim nGeneIdx As Integer
             Dim oSW As StreamWriter
             Dim nDeleteEffectIdx As Integer
@@ -196,7 +196,7 @@ Partial Public Class CGeneticAlgorithm
                 ' must yield at least nNumGenes such entries, or the lookup in the report loop
                 ' fails.
                 For nColIdx = 1 To colGenes.Count
-                    If CType(colGenes(nColIdx), modAITypes.TypeInput).nSignal <> If(bLong, modAITypes.enuAISignalType.Long, modAITypes.enuAISignalType.Short) Then
+                    If CType(colGenes(nColIdx), TypeInput).nSignal <> If(bLong, enuAISignalType.enuLong, enuAISignalType.enuShort) Then
                         oGenes.Add(oGenes.Count + 1, nColIdx)
                     End If
                 Next
@@ -253,7 +253,7 @@ Partial Public Class CGeneticAlgorithm
                             End If
                         End If
 
-                        typInput = CType(colGenes(oGenes(1 + nGeneIdx)), modAITypes.TypeInput)
+                        typInput = CType(colGenes(oGenes(1 + nGeneIdx)), TypeInput)
 
                         ' Formula and symbol are quoted with embedded quotes doubled, following
                         ' CSV rules. The rounded numbers are quoted too, because they are
@@ -285,13 +285,13 @@ Partial Public Class CGeneticAlgorithm
         Dim sError As String = String.Empty
         Try
             Dim nColIdx As Integer
-            Dim typInput As modAITypes.TypeInput
+            Dim typInput As TypeInput
 
             For nColIdx = 0 To colGenes.Count - 1
                 ' Collection items are 1-based, hence the +1 on a 0-based loop.
-                typInput = DirectCast(colGenes(nColIdx + 1), modAITypes.TypeInput)
+                typInput = DirectCast(colGenes(nColIdx + 1), TypeInput)
                 ' The side's own signal input is not a gene and is not marked as used.
-                If typInput.nSignal <> If(bLong, modAITypes.enuAISignalType.Long, modAITypes.enuAISignalType.Short) Then
+                If typInput.nSignal <> If(bLong, enuAISignalType.enuLong, enuAISignalType.enuShort) Then
                     CInputTracking.SetTracking_InputBeenUsed(msPath, msName, typInput.nNumber, bLong)
                 End If
             Next
@@ -400,7 +400,7 @@ Partial Public Class CGeneticAlgorithm
         Return sSQLGrid
     End Function
 
-    Public Sub SaveStats(ByVal atGenes() As modAITypes.TypeInput, ByVal bLong As Boolean, ByVal dDate As Date, _
+    Public Sub SaveStats(ByVal atGenes() As TypeInput, ByVal bLong As Boolean, ByVal dDate As Date, _
                             ByVal bRecalcStats As Boolean)
         Dim sError As String = String.Empty
         Dim sSQL As String
@@ -495,7 +495,7 @@ Partial Public Class CGeneticAlgorithm
             For nGeneIdx = 1 To atGenes.Length - 1
                 RaiseEvent UpdateStatus(String.Format("Calculating Report Statistics for {0}: {1} of {2} ({3}%).", If(bLong, "Longs", "Shorts"), nGeneIdx, atGenes.Length - 1, CInt(100 * nGeneIdx / (atGenes.Length - 1))))
 
-                If If(bLong, atGenes(nGeneIdx).nSignal <> modAITypes.enuAISignalType.Long, atGenes(nGeneIdx).nSignal <> modAITypes.enuAISignalType.Short) Then
+                If If(bLong, atGenes(nGeneIdx).nSignal <> enuAISignalType.enuLong, atGenes(nGeneIdx).nSignal <> enuAISignalType.enuShort) Then
                     If bRecalcStats Then
                         nNumEnabled_Recalc = CalculateStats(atGenes, bLong, dDate, String.Empty, nGeneIdx, False, fHitsMax, fFitnessMax, fStDevMax, fPPTMax, fHitRateMax,
                                                             fAPRMax, fSNRMax, fWildersRiskMax, fExcursionMax, fNumActiveGenesMax, fUniquenessMax)

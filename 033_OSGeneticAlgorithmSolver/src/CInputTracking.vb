@@ -12,12 +12,12 @@ Partial Public Class CInputTracking
 
     Public msInputHash As String
     Public mbLong As Boolean
-    Public mnSignal As modAITypes.enuAISignalType
+    Public mnSignal As enuAISignalType
 
     Public msInput As String
     Public msInputSymbol As String
     Public msInputCondition As String
-    Public mnInputType As modAITypes.enuAIMeasurementType
+    Public mnInputType As enuAIMeasurementType
     Public moSystem As CSystemBase
     Public mfServerRankPPT As Single
     Public mnServerNumRunsPPT As Integer
@@ -164,7 +164,7 @@ Partial Public Class CInputTracking
     ''' Writes test results for genes with at least 100 iterations on the given side. Only existing
     ''' rows are updated; genes without a tracking row are not inserted.
     ''' </summary>
-    Public Shared Sub SaveTrackingStats(ByVal sDBPath As String, ByVal sName As String, ByVal atGenes() As modAITypes.TypeInput, ByVal bLong As Boolean)
+    Public Shared Sub SaveTrackingStats(ByVal sDBPath As String, ByVal sName As String, ByVal atGenes() As TypeInput, ByVal bLong As Boolean)
         Dim sErrorDescription As String = String.Empty
         Try
             CreateInputTrackingTable(sDBPath, sName)
@@ -174,21 +174,21 @@ Partial Public Class CInputTracking
 
             Using oConn As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & sDBPath)
                 oConn.Open()
-                For Each tGene As modAITypes.TypeInput In atGenes
+                For Each tGene As TypeInput In atGenes
                     If If(bLong, tGene.nIterationsLong, tGene.nIterationsShort) >= 100 Then
                         ' The hash must be built from the same fields and side as when the row was
                         ' inserted. Otherwise the WHERE matches nothing and the update silently
                         ' affects 0 rows.
                         sInputHash = CalculateInputHash(tGene.sFormula, tGene.sSymbol, tGene.sCondition, tGene.nType, bLong)
                         sSQL = "UPDATE [" & SQLFixup(sName & INPUT_TRACKING_TABLE) & "] " & _
-                            "SET [DeltaFitness]=" & If(bLong, tGene.dDeltaFitnessLong, tGene.dDeltaFitnessLong) & ", " & _
-                            "    [StdDevDeltaFitness]=" & If(bLong, tGene.dDFStDevLong, tGene.dDFStDevLong) & ", " & _
-                            "    [DeltaFitnessPPT]=" & If(bLong, tGene.dDeltaPPTLong, tGene.dDeltaPPTLong) & ", " & _
-                            "    [StdDevDeltaFitnessPPT]=" & If(bLong, tGene.dStDevPPTLong, tGene.dStDevPPTLong) & ", " & _
-                            "    [DeltaFitnessHR]=" & If(bLong, tGene.dDeltaHRLong, tGene.dDeltaHRLong) & ", " & _
-                            "    [StdDevDeltaFitnessHR]=" & If(bLong, tGene.dStDevHRLong, tGene.dStDevHRLong) & ", " & _
-                            "    [DeltaFitnessEC]=" & If(bLong, tGene.dDeltaECLong, tGene.dDeltaECLong) & ", " & _
-                            "    [StdDevDeltaFitnessEC]=" & If(bLong, tGene.dStDevECLong, tGene.dStDevECLong) & " " & _
+                            "SET [DeltaFitness]=" & If(bLong, tGene.dDeltaFitnessLong, tGene.dDeltaFitnessShort) & ", " & _
+                            "    [StdDevDeltaFitness]=" & If(bLong, tGene.dDFStDevLong, tGene.dDFStDevShort) & ", " & _
+                            "    [DeltaFitnessPPT]=" & If(bLong, tGene.dDeltaPPTLong, tGene.dDeltaPPTShort) & ", " & _
+                            "    [StdDevDeltaFitnessPPT]=" & If(bLong, tGene.dStDevPPTLong, tGene.dStDevPPTShort) & ", " & _
+                            "    [DeltaFitnessHR]=" & If(bLong, tGene.dDeltaHRLong, tGene.dDeltaHRShort) & ", " & _
+                            "    [StdDevDeltaFitnessHR]=" & If(bLong, tGene.dStDevHRLong, tGene.dStDevHRShort) & ", " & _
+                            "    [DeltaFitnessEC]=" & If(bLong, tGene.dDeltaECLong, tGene.dDeltaECShort) & ", " & _
+                            "    [StdDevDeltaFitnessEC]=" & If(bLong, tGene.dStDevECLong, tGene.dStDevECShort) & " " & _
                             "WHERE [InputHash]='" & SQLFixup(sInputHash) & "'"
 
                         nResult = oConn.ExecuteNonQuery(sSQL)
@@ -221,11 +221,11 @@ Partial Public Class CInputTracking
 
                 ' Reads the Measurement, Symbol and Type columns of the gene with this Number.
                 sSQL = "SELECT * FROM [" & SQLFixup(sName & "_GAGenes") & "] WHERE [Number]=" & nNumber
-                Using oResults As OleDbDataReader = oConn.GetDataReader(sSQL)
+                Using oResults As System.Data.Common.DbDataReader = oConn.GetDataReader(sSQL)
                     If oResults.Read() Then
                         ' The hash uses an empty condition, so only tracking rows whose
                         ' InputCondition hashed as empty can match.
-                        sInputHash = CalculateInputHash(CStr(oResults("Measurement")), CStr(oResults("Symbol")), "", CType(CInt(oResults("Type")), modAITypes.enuAIMeasurementType), bLong)
+                        sInputHash = CalculateInputHash(CStr(oResults("Measurement")), CStr(oResults("Symbol")), "", CType(CInt(oResults("Type")), enuAIMeasurementType), bLong)
                     End If
                 End Using
 
@@ -296,7 +296,7 @@ Partial Public Class CInputTracking
                        "AND [Long]=" & bLong & " " & _
                        "ORDER BY IIF(" & sNumRunsField & ">=10, 1, 0) DESC, [" & sRankField & "] DESC, [Input] ASC"
 
-                Using oResults As OleDbDataReader = oConn.GetDataReader(sSQL)
+                Using oResults As System.Data.Common.DbDataReader = oConn.GetDataReader(sSQL)
                     ' Inputs already present as genes in the current GA are left out of the
                     ' candidate list entirely.
                     Do While oResults.Read()
@@ -375,7 +375,7 @@ Partial Public Class CInputTracking
         ' The suffixed name is used both for the delegate call and for the script directory
         ' lookup.
         sStrategy = sStrategy & "_AutoInputCheck"
-        sRoot = ScriptNameFix(sStrategy & "_" & sName & "_")
+        sRoot = CIDE.ScriptNameFix(sStrategy & "_" & sName & "_")
 
         ' Gene numbers are 1-based and follow the sorted key order of colInputs, so Gene1 is the
         ' first key. The mapping is identity.
@@ -392,7 +392,7 @@ Partial Public Class CInputTracking
             sKey = colInputs.Keys(nIndex - 1)
             ' Only custom price inputs are removed and recorded as failed. Other inputs without a
             ' script stay in colInputs and do not affect bOK.
-            If colInputs(sKey).mnInputType = modAITypes.enuAIMeasurementType.enuCustomPrice Or colInputs(sKey).mnInputType = modAITypes.enuAIMeasurementType.enuExternalCustomPrice Then
+            If colInputs(sKey).mnInputType = enuAIMeasurementType.enuCustomPrice Or colInputs(sKey).mnInputType = enuAIMeasurementType.enuExternalCustomPrice Then
                 bOK = False
                 If Not colFailed.ContainsKey(sKey) Then
                     colFailed.Add(sKey, colInputs(sKey))
@@ -421,8 +421,8 @@ Partial Public Class CInputTracking
             For Each nIndex As Integer In colGeneMapping.Keys
                 If colGeneMapping.ContainsKey(nIndex) Then
                     sRoot = sVBARootName & "Gene" & nIndex
-                    sChartScriptPath = UserAppPath & "\VBA" & CIDE.GetScriptDirectory(enumVBAScriptType.enTradeDecisionChartPlotScript, sStrategy) & "\" & sRoot & ".txt"
-                    sStudyScriptPath = UserAppPath & "\VBA" & CIDE.GetScriptDirectory(enumVBAScriptType.enTradeDecisionStudyPlotScript, sStrategy) & "\" & sRoot & ".txt"
+                    sChartScriptPath = UserAppPath & "\VBA" & CIDE.GetScriptDirectory(enumVBAScriptType.enuMeasurement, sStrategy) & "\" & sRoot & ".txt"
+                    sStudyScriptPath = UserAppPath & "\VBA" & CIDE.GetScriptDirectory(enumVBAScriptType.enuMeasurement, sStrategy) & "\" & sRoot & ".txt"
 
                     If Not File.Exists(sChartScriptPath) AndAlso Not File.Exists(sStudyScriptPath) Then
                         colInvalid.Add(colGeneMapping(nIndex), colGeneMapping(nIndex))
@@ -439,16 +439,16 @@ Partial Public Class CInputTracking
     ''' </summary>
     Private Shared Function InCurrentGA(ByVal oInput As CInputTracking, ByVal bLong As Boolean, ByVal colGenes As Collection) As Boolean
         ' Returns True when a gene not of the opposite signal hashes the same as oInput.
-        Dim tGene As modAITypes.TypeInput
+        Dim tGene As TypeInput
         Dim sInputHash As String
         Dim nIndex As Integer
         Dim nCount As Integer
 
         nCount = colGenes.Count
         For nIndex = 1 To nCount
-            tGene = CType(colGenes(nIndex), modAITypes.TypeInput)
+            tGene = CType(colGenes(nIndex), TypeInput)
             ' Genes of the opposite signal are ignored; every other signal is compared.
-            If Not tGene.nSignal = If(bLong, modAITypes.enuAISignalType.enuShort, modAITypes.enuAISignalType.enuLong) Then
+            If Not tGene.nSignal = If(bLong, enuAISignalType.enuShort, enuAISignalType.enuLong) Then
                 sInputHash = CalculateInputHash(tGene.sFormula, tGene.sSymbol, tGene.sCondition, tGene.nType, bLong)
                 If sInputHash = oInput.msInputHash Then
                     Return True
@@ -464,7 +464,7 @@ Partial Public Class CInputTracking
     ''' Temporary custom won't be in our GA.
     '''</summary>
     Private Shared Function SimilarInputExists(ByVal colInputs As SortedList(Of String, CInputTracking), ByVal colGenes As Collection, ByVal bLong As Boolean, ByVal oInput As CInputTracking) As Boolean
-        Dim tGene As modAITypes.TypeInput
+        Dim tGene As TypeInput
         Dim sReduced As String = ReduceInput(oInput.msInput, oInput.msInputSymbol, oInput.msInputCondition, oInput.mnInputType)
         Dim sReducedCompare As String
         Dim nIndex As Integer
@@ -472,8 +472,8 @@ Partial Public Class CInputTracking
 
         nCount = colGenes.Count
         For nIndex = 1 To nCount
-            tGene = CType(colGenes(nIndex), modAITypes.TypeInput)
-            If Not tGene.nSignal = If(bLong, modAITypes.enuAISignalType.enuShort, modAITypes.enuAISignalType.enuLong) Then
+            tGene = CType(colGenes(nIndex), TypeInput)
+            If Not tGene.nSignal = If(bLong, enuAISignalType.enuShort, enuAISignalType.enuLong) Then
                 sReducedCompare = ReduceInput(tGene.sFormula, tGene.sSymbol, tGene.sCondition, tGene.nType)
 
                 If sReducedCompare = sReduced Then
@@ -500,7 +500,7 @@ Partial Public Class CInputTracking
     ''' numeric parameter drop out. Inputs that differ only in those values reduce alike, and &gt;=
     ''' and &lt;= collapse into &gt; and &lt;.
     ''' </summary>
-    Private Shared Function ReduceInput(ByVal sFormula As String, ByVal sInputSymbol As String, ByVal sInputCondition As String, ByVal nInputType As modAITypes.enuAIMeasurementType) As String
+    Private Shared Function ReduceInput(ByVal sFormula As String, ByVal sInputSymbol As String, ByVal sInputCondition As String, ByVal nInputType As enuAIMeasurementType) As String
         Dim sResult As String
         Dim nIndex As Integer
 
@@ -526,7 +526,7 @@ Partial Public Class CInputTracking
     ''' "close3abc;true&gt;1". Stored rows are keyed by this result, so any change to the text, key
     ''' or encoding orphans every existing row.
     ''' </summary>
-    Public Shared Function CalculateInputHash(ByVal sInput As String, ByVal sInputSymbol As String, ByVal sInputCondition As String, ByVal nInputType As modAITypes.enuAIMeasurementType, ByVal bLong As Boolean) As String
+    Public Shared Function CalculateInputHash(ByVal sInput As String, ByVal sInputSymbol As String, ByVal sInputCondition As String, ByVal nInputType As enuAIMeasurementType, ByVal bLong As Boolean) As String
         Dim sErrorDescription As String = String.Empty
         Try
             Dim sResult As String

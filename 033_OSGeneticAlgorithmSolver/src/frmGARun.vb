@@ -283,7 +283,7 @@ Partial Public Class frmGARun
 
     End Sub
 
-    Private Sub frmGARun_Closing(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs)
+    Private Sub frmGARun_Closing(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles Me.Closing
 
         Dim sENI As String = String.Empty
 
@@ -589,12 +589,12 @@ Partial Public Class frmGARun
                 ' Example: Both, Long, Short, Both gives 3 long and 3 short genes.
                 For m = 1 To moGA.Genes
                     Select Case anSigTypes(m)
-                        Case enuAISignalType.eiBoth
+                        Case enuAISignalType.enuBoth
                             nNumLongGenes += 1
                             nNumShortGenes += 1
-                        Case enuAISignalType.eiLongSignal
+                        Case enuAISignalType.enuLong
                             nNumLongGenes += 1
-                        Case enuAISignalType.eiShortSignal
+                        Case enuAISignalType.enuShort
                             nNumShortGenes += 1
                         Case Else
                     End Select
@@ -653,7 +653,7 @@ Partial Public Class frmGARun
                         ' where each run of equal frequency domains starts. Only neighbours are
                         ' compared, so domains 3,3,5,3 give three starts, at genes 1, 3 and 4.
                         For m = 1 To moGA.Genes
-                            If anSigTypes(m) <> enuAISignalType.eiShortSignal Then
+                            If anSigTypes(m) <> enuAISignalType.enuShort Then
                                 abLongRequired(n) = abRequired(m)
                                 anLongFrequencyDomainIndexes(n) = anFrequencyDomainLong(m)
                                 If n = 0 OrElse anLongFrequencyDomainIndexes(n) <> anLongFrequencyDomainIndexes(n - 1) Then
@@ -830,7 +830,7 @@ Partial Public Class frmGARun
                         n = 0
                         nNumFrequencyDomainsShort = 0
                         For m = 1 To moGA.Genes
-                            If anSigTypes(m) <> enuAISignalType.eiLongSignal Then
+                            If anSigTypes(m) <> enuAISignalType.enuLong Then
                                 abShortRequired(n) = abRequired(m)
                                 ' The same per-gene frequency domain array serves both sides.
                                 anShortFrequencyDomainIndexes(n) = anFrequencyDomainLong(m)
@@ -1072,7 +1072,7 @@ Partial Public Class frmGARun
             ReDim anRecord(nNumSamples - 1)
 
             sSQL = "SELECT * FROM [" & moGA.Name & "_Data] " & sCondition & " ORDER By [Rec] ASC"
-            Using hDR As System.Data.OleDb.OleDbDataReader = dbTemp.GetDataReader(sSQL)
+            Using hDR As System.Data.Common.DbDataReader = dbTemp.GetDataReader(sSQL)
                 Do While hDR.Read()
 
                     ' Values are converted implicitly from Object, so a Null in any of these
@@ -1095,7 +1095,7 @@ Partial Public Class frmGARun
                     nCount2 = 0
                     ' The main table holds genes 1 to 220; the extra tables hold the rest.
                     For nGene As Integer = 1 To System.Math.Min(moGA.Genes, 220)
-                        If anSigTypes(nGene) = enuAISignalType.eiBoth Or anSigTypes(nGene) = If(bLong, enuAISignalType.eiLongSignal, enuAISignalType.eiShortSignal) Then
+                        If anSigTypes(nGene) = enuAISignalType.enuBoth Or anSigTypes(nGene) = If(bLong, enuAISignalType.enuLong, enuAISignalType.enuShort) Then
                             afData(nCount2)(nCount) = hDR("Gene" & nGene)
                             nCount2 += 1
                         End If
@@ -1123,7 +1123,7 @@ Partial Public Class frmGARun
                 ' extra rows overflow the arrays, and missing ones leave zeros.
                 sSQL = "SELECT [" & sTable & "].* " & _
                     "FROM [" & sTable & "] INNER JOIN [" & sDataTable & "] ON [" & sDataTable & "].Rec=[" & sTable & "].Rec " & sCondition & " ORDER By [" & sTable & "].[Rec] ASC"
-                Using hDR As System.Data.OleDb.OleDbDataReader = dbTemp.GetDataReader(sSQL)
+                Using hDR As System.Data.Common.DbDataReader = dbTemp.GetDataReader(sSQL)
                     nCount = 0
                     Do While hDR.Read()
 
@@ -1132,7 +1132,7 @@ Partial Public Class frmGARun
                         ' 441 to 500. nCount2Start carries the compacted index on from the
                         ' previous table.
                         For nGene As Integer = 220 * (n - 1) + 1 To System.Math.Min(moGA.Genes, n * 220)
-                            If anSigTypes(nGene) = enuAISignalType.eiBoth Or anSigTypes(nGene) = If(bLong, enuAISignalType.eiLongSignal, enuAISignalType.eiShortSignal) Then
+                            If anSigTypes(nGene) = enuAISignalType.enuBoth Or anSigTypes(nGene) = If(bLong, enuAISignalType.enuLong, enuAISignalType.enuShort) Then
                                 afData(nCount2)(nCount) = hDR("Gene" & nGene)
                                 nCount2 += 1
                             End If

@@ -1,0 +1,110 @@
+''' <summary>
+''' The GA web service calls against the stand-in server (stubs/GaltaTo) on this machine, at the
+''' address the test configuration's "GaltaToSoap" setting gives.
+''' </summary>
+Public Class GAServerTests
+    Implements IDisposable
+
+    Private ReadOnly moServer As New Global.GaltaTo.CGaltaToServer()
+
+    Public Sub New()
+        modMain.goProcess = New Host.CHostProcess()
+        Call New CUtility().SetDBEngine(New DAO.DBEngine)
+        modUtilityMain.goProfile = New CProfile()
+        modUtilityMain.goGlobals = New CGlobals()
+        moServer.Start(18033)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        moServer.Stop()
+    End Sub
+
+    <Fact>
+    Public Sub HighQualityRuleIsUploadedAsXml()
+        Dim oRule As New CChromosome(True)
+        oRule.Genes = New Integer() {3, 0, -1}
+        oRule.Reset()
+        oRule.Hits = 240
+        oRule.HitRate = 85
+        oRule.Profit = 4.5F
+        Dim tGene As New TypeInput
+        Dim atGenes(2) As TypeInput
+        Dim oMapping As New SortedList(Of Integer, Integer)
+        For nGene As Integer = 0 To 2
+            tGene.nNumber = nGene + 1
+            tGene.nSignal = enuAISignalType.enuBoth
+            tGene.nType = enuAIMeasurementType.enuMeasurement
+            tGene.sFormula = "X" & (nGene + 1)
+            atGenes(nGene) = tGene
+            oMapping.Add(nGene + 1, nGene + 1)
+        Next
+        Dim afGrid(2, 2) As Single
+        ' The strategy's data filters go with the rule: this one has none.
+        Dim sPath As String = IO.Path.Combine(IO.Path.GetTempPath(), "Strategy" & Guid.NewGuid().ToString("N") & ".ots")
+        IO.File.WriteAllBytes(sPath, New Byte() {})
+        Using oConn As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Data Source=" & sPath)
+            oConn.Open()
+            CGeneticAlgorithm.CreateGAGenesTable(oConn, "GA1", "_DataFilters", False)
+            oConn.ExecuteNonQuery("CREATE TABLE [GA1_FilterParams] ([Number] INT, [Parameter] INT, [ParameterName] TEXT(255), [Value] FLOAT)")
+            oConn.Close()
+        End Using
+
+        CGAServer.UploadHighQualityRuleToServer(True, oRule, sPath, "GA1", "Daily", "enuProfit", CGADataSet.EnumDataSetMethod.enuTimeSlices, 2, 20, 20,
+                                                #1/1/2020#, #7/1/2020#, 25, 600, 4, oMapping, atGenes, afGrid)
+
+        IO.File.Delete(sPath)
+        Dim oXml As XElement = XElement.Parse(Assert.Single(moServer.Rules))
+        Assert.Equal(IO.Path.GetFileNameWithoutExtension(sPath), CStr(oXml.Element("Training").Attribute("StrategyName")))
+        Assert.Equal("240", CStr(oXml.Element("RuleStats").Attribute("Hits")))
+        Assert.Equal("2", CStr(oXml.Element("Genes").Attribute("NumGenes")))
+        Assert.Equal("3", CStr(oXml.Element("Genes").Element("Gene_0").Attribute("Bin")))
+        Assert.Equal("X1", CStr(oXml.Element("Genes").Element("Gene_0").Attribute("GeneFormula")))
+        Assert.Equal("0", CStr(oXml.Element("Genes").Element("Gene_1").Attribute("Bin")))
+        Assert.Equal("0", CStr(oXml.Element("DataFilters").Attribute("NumDataFilters")))
+    End Sub
+
+    <Fact>
+    Public Sub RunUploadsInputStatsThatAutoInputsDownload()
+        Dim colGenes As Collection = Nothing
+        ' The inputs are of the kinds whose statistics are shared (the dynamic ones).
+        Dim sPath As String = GARunTests.MakeStrategy("GA1", colGenes, enuAIMeasurementType.enuDynamicComb)
+        modUtilityMain.goVote = New CTestStrategyManager()
+        Try
+            Dim oGA As CGeneticAlgorithm = GARunTests.NewGA("GA1", sPath)
+            oGA.UploadInputStatsEnabled = True
+            GARunTests.Run(oGA, colGenes)
+
+            ' One run (ID 1): each input took part in the 12 iterations.
+            Assert.Equal(3, moServer.InputStats.Count)
+            For Each oStats As Global.GaltaTo.CGaltaToServer.CInputStats In moServer.InputStats
+                Assert.Equal(1, oStats.RunID)
+                Assert.True(oStats.IsLong)
+                Assert.Equal(12, oStats.Iterations)
+                Assert.Equal(CInt(enuAIMeasurementType.enuDynamicComb), oStats.InputType)
+            Next
+            Assert.Equal(New String() {"X1", "X2", "X3"}, moServer.InputStats.Select(Function(o) o.Input).OrderBy(Function(x) x).ToArray())
+
+            ' Automatic inputs first download the shared inputs into the strategy's tracking
+            ' table; replacing inputs then needs OSVBA (060), which does not build yet.
+            Assert.ThrowsAny(Of Exception)(Sub() oGA.DoAutoInputs(colGenes, Sub(sStrategy As String, sUniqueID As String, colInputs As SortedList(Of String, CInputTracking)) Return))
+            Using oConn As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Data Source=" & sPath)
+                oConn.Open()
+                Dim dtTracking As DataTable = oConn.GetDataTable("SELECT [Input], [InputHash], [ServerNumRunsPPT] FROM [GA1" & CInputTracking.INPUT_TRACKING_TABLE & "] ORDER BY [Input]", "GA1" & CInputTracking.INPUT_TRACKING_TABLE)
+                Assert.Equal(3, dtTracking.Rows.Count)
+                Assert.Equal("X1", CStr(dtTracking.Rows(0)("Input")))
+                Assert.Equal(1, CInt(dtTracking.Rows(0)("ServerNumRunsPPT")))
+                Assert.Equal(CInputTracking.CalculateInputHash("X1", "", "", enuAIMeasurementType.enuDynamicComb, True), CStr(dtTracking.Rows(0)("InputHash")))
+                oConn.Close()
+            End Using
+        Finally
+            modUtilityMain.goVote = Nothing
+            IO.File.Delete(sPath)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ClubMembershipIsNotGranted()
+        Assert.False(CGAServer.NCLubServerEnabled())
+    End Sub
+
+End Class
