@@ -101,10 +101,12 @@ Public NotInheritable Class CSmoothD : Inherits CIndicatorBase
         With oDP
             If Not oIndicatorLib.indSmoothD(0, .NumRec, CInt(mafParamValue(0)), CInt(mafParamValue(1)), CInt(mafParamValue(2)), .ArrClose(), afSmoothD, afTrigger) Then Exit Sub
 
-            oPlot.PlotFullIndicator(0, .NumRec - 1, afSmoothD, manLineColor(0), manLineStyle(0), manLineWidth(0), afSmoothD, afSmoothD)
+            ' Both lines start where SmoothD stops being FLT_FLOOR (Single.MinValue), as in the
+            ' SmoothD system.
+            oPlot.PlotFullIndicator(GetStartIndex(afSmoothD), .NumRec - 1, afSmoothD, manLineColor(0), manLineStyle(0), manLineWidth(0), afSmoothD, afSmoothD)
             ' The trigger is scaled with the SmoothD array as bounds, so both lines share one
             ' scale.
-            oPlot.PlotFullIndicator(0, .NumRec - 1, afTrigger, manLineColor(1), manLineStyle(1), manLineWidth(1), afSmoothD, afSmoothD)
+            oPlot.PlotFullIndicator(GetStartIndex(afSmoothD), .NumRec - 1, afTrigger, manLineColor(1), manLineStyle(1), manLineWidth(1), afSmoothD, afSmoothD)
             aLevel(0) = 0
             aLabel(0) = "0"
             ' Zero level, on the same scale as SmoothD.

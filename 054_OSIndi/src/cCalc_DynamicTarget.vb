@@ -428,11 +428,12 @@ Public NotInheritable Class CCalc_DynamicTarget
                 fDistSum = 0
                 nCyclesetSize = 0
                 If oATR.WildersPivotData(lPivotRefIndex, nPivotType, fPivot, nNewPivotBar, alPivotLowBar, afPivotLow, alPivotHighBar, _
-                  afPivotHigh, bSignalOK) Then
-                    ' Only the first True record after a run of False records computes a new
-                    ' target. bEndAverage starts False, so a True result before any False one
-                    ' computes nothing. Later consecutive True records leave their record at the
-                    ' zero that ReDim set.
+                  afPivotHigh, bSignalOK) AndAlso bSignalOK Then
+                    ' The pivot data holds every record from 2 * ATR Periods + 1 on; a new target
+                    ' is computed on each record where a pivot is confirmed (bSignalOK), and the
+                    ' records between carry it forward. bEndAverage starts False and turns True on
+                    ' the first carried record, so a confirmation before any carried record
+                    ' computes nothing.
                     If bEndAverage Then
                         ' Without All Cycles, a pivot on the same side as the target (type -1 for
                         ' a short target, 1 for a long one) starts with bIgnorePoint set, so
@@ -546,7 +547,6 @@ Public NotInheritable Class CCalc_DynamicTarget
                             mafTarget(lPivotRefIndex) = fLastSignal + mfTargetPercent * fAvgDist / 100
                             mafEights(lPivotRefIndex) = (fLastSignal - mafTarget(lPivotRefIndex)) / 8
                         End If
-                        bEndAverage = False
                     End If
                 Else
                     ' lPivotRefIndex - 1 is at least 2 * ATR Periods, so the first carried record

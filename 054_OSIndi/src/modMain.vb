@@ -163,11 +163,10 @@ Friend Module modMain
         Return 1
     End Function
 
-    ' The triple exponential average: EMA of EMA of EMA, each over nPeriods.
+    ' TRIX: the one-bar rate of change in percent of the triple exponential average (EMA of EMA
+    ' of EMA, each over nPeriods), as indTrixMomentumCPP gives it.
     Friend Function indTrixCPP(ByRef fClose As Single, ByVal nPeriods As Integer, ByRef fTrix As Single, ByVal nNumRec As Integer) As Integer
-        If nNumRec <= 0 Or nPeriods <= 0 Then Return 0
-        Store(EMA(EMA(EMA(Slice(fClose, nNumRec), nPeriods), nPeriods), nPeriods), fTrix)
-        Return 1
+        Return indTrixMomentumCPP(fClose, nPeriods, fTrix, nNumRec)
     End Function
 
     ' 100 * (T - T[1]) / T[1] of the triple exponential average T.
@@ -243,14 +242,14 @@ Friend Module modMain
         Return 1
     End Function
 
-    ' -100 * (HH - C) / (HH - LL); indWillR turns the sign.
+    ' 100 * (HH - C) / (HH - LL); indWillR turns the sign, so its callers read -100..0.
     Friend Function indWILLRCPP(ByRef fHigh As Single, ByRef fLow As Single, ByRef fClose As Single, ByVal nPeriods As Integer, ByRef fWILLR As Single, ByVal nNumRec As Integer) As Integer
         If nNumRec <= 0 Or nPeriods <= 0 Then Return 0
         Dim afH() As Single = Slice(fHigh, nNumRec), afL() As Single = Slice(fLow, nNumRec), afC() As Single = Slice(fClose, nNumRec)
         Dim afOut(nNumRec - 1) As Single
         For i As Integer = nPeriods - 1 To nNumRec - 1
             Dim fHH As Single = Highest(afH, i, nPeriods), fLL As Single = Lowest(afL, i, nPeriods)
-            If fHH <> fLL Then afOut(i) = -100 * (fHH - afC(i)) / (fHH - fLL)
+            If fHH <> fLL Then afOut(i) = 100 * (fHH - afC(i)) / (fHH - fLL)
         Next
         Store(afOut, fWILLR)
         Return 1

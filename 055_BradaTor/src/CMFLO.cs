@@ -23,12 +23,12 @@ namespace BradaTor
 			bool[] abParamOptFlag = { false };
             string[] astrDispNames = { "Money Flow" };
             Color[] aManDefColors = { Color.Orange };
-            EldeLin.enuParamType[] aenuParameterTypes = { EldeLin.enuParamType.Period };
+            EldeLin.enuParamType[] aenuParameterTypes = { EldeLin.enuParamType.enuParamTypePeriod };
 			string[] astrParameterNames = { "Periods" };
 			float[] afParamDisplayInc = { 1f };
 			float[] afParamDisplayMax = { 300f };
 
-			InitializeIndicator(EldeLin.enuIndicatorType.BelowChart);
+			InitializeIndicator(EldeLin.enuIndicatorType.enuIndicatorTypeVolumeBased);
 
 			InitializeDescription("MFLO", "MFLO", "");
 

@@ -23,15 +23,15 @@ namespace BradaTor
 			float[] afParamOptMin = { 4f };
 			bool[] abParamOptFlag = { false };
 			Color[] aManDefColors = { Color.DarkGray, Color.DarkRed, Color.Purple };
-			enuLineStyle[] aManDefLineStyle = { enuLineStyle.Solid, enuLineStyle.Solid, enuLineStyle.Solid };
-            enuParamType[] aenuParameterTypes = { enuParamType.Period };
+			enuLineStyle[] aManDefLineStyle = { enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid };
+            enuParamType[] aenuParameterTypes = { enuParamType.enuParamTypePeriod };
 			string[] astrParameterNames = { "Periods" };
 
 			string MyDescriptionLong = modLocalize.TL("HIRLO system for VelveZo.");
 			float[] afParamDisplayInc = { 5f };
 			float[] afParamDisplayMax = { 100f };
 
-			InitializeSystem(EldeLin.enuSystemClass.None);
+			InitializeSystem(EldeLin.enuSystemClass.enuSystemClassPattern);
 			InitializeDescription("Top Gun Higher Low", "HIRLO", MyDescriptionLong);
 
 			InitializeDisplaySettings(aManDefColors.Length, null, aManDefColors, aManDefLineStyle, null);
@@ -129,13 +129,13 @@ namespace BradaTor
                 if (aC[i] > aO[i] && aC[i - 1] < aO[i - 1])
                 {
                     if (fPreviousHigh < fHigh)
-                        oSignals.AddSignalToPlot(EldeLin.enuSignals.EnterLongOnOpen, i, aC[i], (EldeLin.enuPCDChartZone)(-2));
+                        oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, i, aC[i], (EldeLin.enuPCDChartZone)(-2));
                 }
                 // The current bar closes down after an up bar.
                 if (aC[i] < aO[i] && aC[i - 1] > aO[i - 1])
                 {
                     if (fPreviousLow > fLow)
-                        oSignals.AddSignalToPlot(EldeLin.enuSignals.EnterShortOnOpen, i, aC[i], (EldeLin.enuPCDChartZone)(-2));
+                        oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsShort, i, aC[i], (EldeLin.enuPCDChartZone)(-2));
                 }
             }
         }

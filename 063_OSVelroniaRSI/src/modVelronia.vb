@@ -100,9 +100,9 @@ Module modVelronia
             ' VB "/" divides in floating point, so 37 smaller out of 100 gives 37, not 0.
             afTmpPercRSI(zc) = nSum / nPercentilePeriods * 100
             If nVelroniaType = enuVelroniaIndicator.enuWilliams Then
-                ' The library's %R is 100 * (HH - C) / (HH - LL), 0 at the high; 100 minus it puts
-                ' each Williams term on the 0..100 scale of the percentile rank, 100 at the high.
-                afVelronia(zc) = (100 - afStochastic(zc) + (100 - afTmpRSIOverShortStreakSer(zc)) + afTmpPercRSI(zc)) / 3
+                ' The +100 moves each Williams %R term from the -100..0 scale onto 0..100, like
+                ' the percentile rank.
+                afVelronia(zc) = (afStochastic(zc) + 100 + (afTmpRSIOverShortStreakSer(zc) + 100) + afTmpPercRSI(zc)) / 3
             Else
                 ' Plain mean of the three terms: RSI 30, streak RSI 60 and rank 15 give 35.
                 afVelronia(zc) = (afStochastic(zc) + afTmpRSIOverShortStreakSer(zc) + afTmpPercRSI(zc)) / 3

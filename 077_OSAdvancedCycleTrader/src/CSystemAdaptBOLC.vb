@@ -90,6 +90,9 @@ Public Class CSystemAdaptBOLC
         ' see if signals are traded by the system
         GenerateSignalsBOLC(lPeriodMax, lStartRec, lEndRec, fDeviations, oDP.ArrHigh, oDP.ArrLow, afExpMovAvg, _
                             afMovADev, afUpperBand, afLowerBand, oSignals)
+        ' The bands hold values from Max Periods - 1 records after the start on.
+        lStartPointU = lPeriodMax - 1
+        lStartPointD = lPeriodMax - 1
 
         If bPlot Then
             ' The EMA is drawn from Max Periods after the start, so warm-up records are skipped.

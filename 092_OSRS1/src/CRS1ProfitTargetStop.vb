@@ -21,9 +21,8 @@ Public Class CRS1ProfitTargetStop
         '-- Make sure entry and exit bars were specified.
         If lEntryRec <= 0 Then Exit Sub
         fClose = oDP.ArrClose()
-        ' EMA of the data at medium term for nPeriods. The result is read by record index like
-        ' fClose.
-        GetMovingAvg(oDP, nPeriods, fMovAvg)
+        ' EMA of the closes over nPeriods. The result is read by record index like fClose.
+        GetMovingAvg(oDP, oIndicators, nPeriods, fMovAvg)
         '-- Evaluate data from entry bar or lookback bar to the exit bar.
         If lEntryRec < nPeriods Then lEntryRec = nPeriods
         ' The scan starts no earlier than record nPeriods (an entry at 3 with 5 periods starts at
@@ -55,12 +54,11 @@ Public Class CRS1ProfitTargetStop
     End Sub
 
     ''' <summary>
-    ''' Casts oDP to COTDPBase, so a data provider of any other type makes CType throw.
+    ''' The EMA of the closes over nParam bars from the indicator library: the data's moving
+    ''' average calculation is a simple one, whose second parameter (4) only picks the closes.
     ''' </summary>
-    Private Shared Sub GetMovingAvg(ByVal oDP As EldeLin.CNSDPBase, ByVal nParam As Integer, ByRef afMovAvg() As Single)
-        Dim objCalculations As CCalculationsBase
-        objCalculations = CType(oDP, EldeLin.COTDPBase).GetDPCalculation(enuDPCalculationType.enuDPCalculationTypeSimpleMovAvg, enuTerm.enuTermMedium, New Single() {nParam, 4})
-        afMovAvg = objCalculations.ArraySingleData(0)
+    Private Shared Sub GetMovingAvg(ByVal oDP As EldeLin.CNSDPBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByVal nParam As Integer, ByRef afMovAvg() As Single)
+        oIndicators.indExpMovAvg(0, oDP.NumRec, oDP.ArrClose, nParam, afMovAvg)
     End Sub
 #End Region
 

@@ -11,7 +11,8 @@ Public Class CSystemMACD
 
   ''' <summary>
   ''' Names the system, its lines and its parameters for the host, in the order the code reads
-  ''' manLine*(0..2) and mafParamValue(0..3).
+  ''' manLine*(0..2) and mafParamValue(0..3). EMA Periods and Strength reach GenericDivergence as
+  ''' its indicator and close slope tolerances, 0 like the other divergence systems' levels.
   ''' </summary>
   Public Sub New()
     InitializeSystem(enuSystemClass.enuSystemClassDivergence)
@@ -19,7 +20,7 @@ Public Class CSystemMACD
     InitializeDisplaySettings(3, New String() {"MACD", "Connector", "Divergence"})
     InitializeParameters(4, New String() {"Fast Periods", "Slow Periods", "EMA Periods", "Strength"}, _
         New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat}, _
-        New Single() {12, 26, 9, 1})
+        New Single() {12, 26, 0, 0})
   End Sub
 
 #Region " System Parameters "

@@ -67,10 +67,6 @@ Public Class CSystemWLRC
         ' needs lEndRec of 14 or more.
         If (iNumRecs > 0) And (lEndRec >= lStartRec + lWRdays) Then
             If oIndicators.indWillR(lStartRec, iNumRecs, oDP.ArrHigh(), oDP.ArrLow(), oDP.ArrClose(), lWRdays, afOscVal) Then
-                ' The library gives %R on the 0..100 scale; the bands and zone lines here are on -100..0.
-                For i = lStartRec To lEndRec
-                    afOscVal(i) = -afOscVal(i)
-                Next
                 ' The first signal bar is lStartRec + lWRdays. Each test reads only bars i and i -
                 ' 1.
                 For i = (lStartRec + lWRdays) To lEndRec

@@ -82,10 +82,6 @@ Public Class CSystemWLRP
         If (lEndRec >= 0 And lStartRec >= 0) And (iNumRecs > 0) And (lWRdays >= 1) Then
 
             If oIndicators.indWillR(lStartRec, iNumRecs, oDP.ArrHigh(), oDP.ArrLow(), oDP.ArrClose(), lWRdays, afOscVal) Then
-                ' The library gives %R on the 0..100 scale; the bands and zone lines here are on -100..0.
-                For i = lStartRec To lEndRec
-                    afOscVal(i) = -afOscVal(i)
-                Next
 
                 ' A long needs the previous value below the lower band and a trough there: the
                 ' value at i - 1 is at or under the one at i - 2, and the value at i is higher. A

@@ -1,8 +1,13 @@
 ''' <summary>
-''' The host's data provider for one symbol: daily bars read from a CSV file with the columns
-''' Date,Open,High,Low,Close,Volume[,OpenInt] (a header line is allowed). The symbol is the file
-''' name. Like the host's own provider it is a COTDPBase, which plug-ins may cast to. Other
-''' symbols, periods and data the file does not hold are not found (Nothing) or not supplied
+''' The host's data provider for one symbol: bars read from a CSV file with the columns
+''' Date[,Time],Open,High,Low,Close,Volume[,OpenInt] (a header line is allowed; the time may also
+''' stand in the date field). The symbol is the file name, and the periodicity is read from the
+''' bars: minutes when a bar has a time of day (the compression is the shortest step between two
+''' bars of one day), else daily, weekly or monthly by the shortest step between bars. Like the
+''' host's own provider it is a COTDPBase, which plug-ins may cast to. Longer timeframes of the
+''' symbol are built from its bars (each bar stamped with the time of its first bar); other
+''' symbols are read from SYMBOL.csv beside the bars file and a pair's second leg from
+''' NAME.pair.csv. Data the files do not hold is not found (Nothing) or not supplied
 ''' (NotSupportedException); the bars are read-only.
 ''' </summary>
 Public Class CBarsDP
@@ -10,6 +15,7 @@ Public Class CBarsDP
 
     Private msSymbol As String
     Private madDate() As Date
+    Private madCloseDate() As Date
     Private mafOpen() As Single
     Private mafHigh() As Single
     Private mafLow() As Single
@@ -17,9 +23,20 @@ Public Class CBarsDP
     Private mafVolume() As Single
     Private mafOpenInt() As Single
     Private manTBO() As Integer
-    Private moPeriod As IPeriod = New OSUtility.CPeriod(enuPeriodicity.enuPeriodDaily, 1)
+    Private mnPeriodicity As enuPeriodicity = enuPeriodicity.enuPeriodDaily
+    Private mnCompression As Short = 1
+    Private moPeriod As IPeriod
     Private ReadOnly moATR As New Dictionary(Of Integer, Single())
     Private moTradePeriod As CBarsTradePeriod
+    ''' <summary>The bars read from the file, that the other timeframes are built from (Me for those).</summary>
+    Private moBase As CBarsDP
+    ''' <summary>The folder of the bars file, where other symbols' files are read.</summary>
+    Private msFolder As String
+    Private ReadOnly moTimeframes As New Dictionary(Of String, CBarsDP)
+    Private ReadOnly moSymbols As New Dictionary(Of String, CBarsDP)(StringComparer.OrdinalIgnoreCase)
+    ''' <summary>The usual session of intraday bars: the earliest first and the latest last time of a day.</summary>
+    Friend SessionOpenTime As TimeSpan
+    Friend SessionCloseTime As TimeSpan
 
     Public Shared Function FromCsv(ByVal sPath As String) As CBarsDP
         If Not File.Exists(sPath) Then Throw New HostException("bars file not found: " & sPath)
@@ -32,7 +49,9 @@ Public Class CBarsDP
             If sLine.Trim() = "" Then Continue For
             Dim asField() As String = sLine.Split(","c)
             If nLine = 1 AndAlso asField(0).Trim().ToLowerInvariant() = "date" Then Continue For
-            If asField.Length < 6 Then Throw New HostException(sPath & " line " & nLine & ": expected Date,Open,High,Low,Close,Volume[,OpenInt]")
+            ' A time column: no price holds a colon.
+            If asField.Length > 1 AndAlso asField(1).Contains(":") Then asField = {asField(0).Trim() & " " & asField(1).Trim()}.Concat(asField.Skip(2)).ToArray()
+            If asField.Length < 6 Then Throw New HostException(sPath & " line " & nLine & ": expected Date[,Time],Open,High,Low,Close,Volume[,OpenInt]")
             aoBars.Add(asField)
         Next
         If aoBars.Count = 0 Then Throw New HostException(sPath & " holds no bars")
@@ -56,11 +75,143 @@ Public Class CBarsDP
             If nRec > 0 AndAlso oDP.madDate(nRec) <= oDP.madDate(nRec - 1) Then Throw New HostException(sPath & " bar " & (nRec + 1) & ": dates must ascend")
             oDP.manTBO(nRec) = nRec
         Next
+        oDP.madCloseDate = oDP.madDate
         oDP.msSymbol = Path.GetFileNameWithoutExtension(sPath)
-        oDP.MarketDate = oDP.madDate(nNum - 1)
-        oDP.InitialSize = nNum
-        oDP.moTradePeriod = New CBarsTradePeriod(oDP)
+        oDP.msFolder = Path.GetDirectoryName(Path.GetFullPath(sPath))
+        oDP.moBase = oDP
+        oDP.SetPeriodFromBars()
+        oDP.Ready()
+        Dim sOptions As String = Path.Combine(oDP.msFolder, oDP.msSymbol & ".options.csv")
+        If File.Exists(sOptions) Then oDP.OptionData = CHostOptionData.FromCsv(sOptions)
+        Dim sPair As String = Path.Combine(oDP.msFolder, oDP.msSymbol & ".pair.csv")
+        If File.Exists(sPair) Then
+            oDP.IsPairTrader = True
+            oDP.SpreadOperation = enuSpreadOperation.DivisionAB
+            oDP.PairDP1 = oDP
+            oDP.PairDP2 = FromCsv(sPair)
+        End If
         Return oDP
+    End Function
+
+    ''' <summary>
+    ''' Minutes when a bar has a time of day, with the shortest step between two bars of one day
+    ''' as compression; else monthly (steps of 20 days or more), weekly (4 or more) or daily.
+    ''' </summary>
+    Private Sub SetPeriodFromBars()
+        Dim bIntraday As Boolean = madDate.Any(Function(d) d.TimeOfDay <> TimeSpan.Zero)
+        Dim fStep As Double = Double.MaxValue
+        For nRec As Integer = 1 To NumRec - 1
+            If Not bIntraday OrElse madDate(nRec).Date = madDate(nRec - 1).Date Then fStep = Math.Min(fStep, (madDate(nRec) - madDate(nRec - 1)).TotalMinutes)
+        Next
+        If bIntraday Then
+            mnPeriodicity = enuPeriodicity.enuPeriodMinutes
+            mnCompression = CShort(If(fStep = Double.MaxValue, 1, Math.Max(1, Math.Round(fStep))))
+            SessionOpenTime = madDate.Min(Function(d) d.TimeOfDay)
+            SessionCloseTime = madDate.Max(Function(d) d.TimeOfDay)
+        ElseIf fStep <> Double.MaxValue AndAlso fStep >= 20 * 1440 Then
+            mnPeriodicity = enuPeriodicity.enuPeriodMonthly
+        ElseIf fStep <> Double.MaxValue AndAlso fStep >= 4 * 1440 Then
+            mnPeriodicity = enuPeriodicity.enuPeriodWeekly
+        End If
+    End Sub
+
+    Private Sub Ready()
+        moPeriod = New OSUtility.CPeriod(mnPeriodicity, mnCompression)
+        MarketDate = madDate(NumRec - 1)
+        InitialSize = NumRec
+        moTradePeriod = New CBarsTradePeriod(Me)
+    End Sub
+
+    ''' <summary>
+    ''' Where a bar of this timeframe starts: the c-minute step from the day's open, the day, the
+    ''' Monday of the week, the first day of the month, quarter or year.
+    ''' </summary>
+    Friend Shared Function PeriodKey(ByVal dDate As Date, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByVal tsDayOpen As TimeSpan) As Date
+        Select Case nPeriodicity
+            Case enuPeriodicity.enuPeriodMinutes
+                Dim nStep As Integer = CInt(Math.Floor((dDate.TimeOfDay - tsDayOpen).TotalMinutes / nCompression))
+                Return dDate.Date.Add(tsDayOpen).AddMinutes(nStep * nCompression)
+            Case enuPeriodicity.enuPeriodDaily : Return dDate.Date
+            Case enuPeriodicity.enuPeriodWeekly : Return dDate.Date.AddDays(-((CInt(dDate.DayOfWeek) + 6) Mod 7))
+            Case enuPeriodicity.enuPeriodMonthly : Return New Date(dDate.Year, dDate.Month, 1)
+            Case enuPeriodicity.enuPeriodQuarterly : Return New Date(dDate.Year, ((dDate.Month - 1) \ 3) * 3 + 1, 1)
+            Case Else : Return New Date(dDate.Year, 1, 1)
+        End Select
+    End Function
+
+    Private Shared ReadOnly manPeriodOrder() As enuPeriodicity = {enuPeriodicity.enuPeriodMinutes, enuPeriodicity.enuPeriodDaily, enuPeriodicity.enuPeriodWeekly,
+        enuPeriodicity.enuPeriodMonthly, enuPeriodicity.enuPeriodQuarterly, enuPeriodicity.enuPeriodYearly}
+
+    ''' <summary>
+    ''' The bars of a timeframe as long as the file's or longer, built from the file's bars: open of
+    ''' the first, highest high, lowest low, close of the last, volume summed; each stamped with its
+    ''' first bar's time and closing at its last bar's. Nothing for a shorter timeframe, a minute
+    ''' compression that is no multiple of the file's, or a timeframe the host does not build.
+    ''' </summary>
+    Private Function Timeframe(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As CBarsDP
+        If nPeriodicity = mnPeriodicity AndAlso nCompression = mnCompression Then Return Me
+        Dim nOrder As Integer = Array.IndexOf(manPeriodOrder, nPeriodicity)
+        If nOrder < 0 OrElse nCompression < 1 OrElse nOrder < Array.IndexOf(manPeriodOrder, mnPeriodicity) Then Return Nothing
+        If nPeriodicity = enuPeriodicity.enuPeriodMinutes AndAlso nCompression Mod mnCompression <> 0 Then Return Nothing
+        If nPeriodicity = mnPeriodicity AndAlso nPeriodicity <> enuPeriodicity.enuPeriodMinutes AndAlso mnCompression <> 1 Then Return Nothing
+
+        Dim sKey As String = nPeriodicity.ToString() & "/" & nCompression
+        Dim oDP As CBarsDP = Nothing
+        If moTimeframes.TryGetValue(sKey, oDP) Then Return oDP
+
+        ' Each bar goes to the group of its period key; timeframes longer than minutes join nCompression keys.
+        Dim anFirst As New List(Of Integer)
+        Dim dLastKey As Date = Date.MinValue
+        Dim nKeys As Integer = 0
+        For nRec As Integer = 0 To NumRec - 1
+            Dim dKey As Date = PeriodKey(madDate(nRec), nPeriodicity, If(nPeriodicity = enuPeriodicity.enuPeriodMinutes, nCompression, 1S), DayOpen(nRec))
+            If nRec = 0 OrElse dKey <> dLastKey Then
+                If nPeriodicity = enuPeriodicity.enuPeriodMinutes OrElse nKeys Mod nCompression = 0 Then anFirst.Add(nRec)
+                nKeys += 1
+                dLastKey = dKey
+            End If
+        Next
+        anFirst.Add(NumRec)
+
+        oDP = New CBarsDP()
+        Dim nNum As Integer = anFirst.Count - 1
+        ReDim oDP.madDate(nNum - 1), oDP.madCloseDate(nNum - 1), oDP.mafOpen(nNum - 1), oDP.mafHigh(nNum - 1), oDP.mafLow(nNum - 1), oDP.mafClose(nNum - 1)
+        ReDim oDP.mafVolume(nNum - 1), oDP.mafOpenInt(nNum - 1), oDP.manTBO(nNum - 1)
+        For nBar As Integer = 0 To nNum - 1
+            Dim nFirst As Integer = anFirst(nBar)
+            Dim nLast As Integer = anFirst(nBar + 1) - 1
+            oDP.madDate(nBar) = madDate(nFirst)
+            oDP.madCloseDate(nBar) = madCloseDate(nLast)
+            oDP.mafOpen(nBar) = mafOpen(nFirst)
+            oDP.mafHigh(nBar) = mafHigh(nFirst)
+            oDP.mafLow(nBar) = mafLow(nFirst)
+            For nRec As Integer = nFirst To nLast
+                oDP.mafHigh(nBar) = Math.Max(oDP.mafHigh(nBar), mafHigh(nRec))
+                oDP.mafLow(nBar) = Math.Min(oDP.mafLow(nBar), mafLow(nRec))
+                oDP.mafVolume(nBar) += mafVolume(nRec)
+            Next
+            oDP.mafClose(nBar) = mafClose(nLast)
+            oDP.mafOpenInt(nBar) = mafOpenInt(nLast)
+            oDP.manTBO(nBar) = nBar
+        Next
+        oDP.msSymbol = msSymbol
+        oDP.msFolder = msFolder
+        oDP.moBase = Me
+        oDP.mnPeriodicity = nPeriodicity
+        oDP.mnCompression = nCompression
+        oDP.SessionOpenTime = SessionOpenTime
+        oDP.SessionCloseTime = SessionCloseTime
+        oDP.Ready()
+        moTimeframes(sKey) = oDP
+        Return oDP
+    End Function
+
+    ''' <summary>The time of the first bar of nRec's day.</summary>
+    Friend Function DayOpen(ByVal nRec As Integer) As TimeSpan
+        Do While nRec > 0 AndAlso madDate(nRec - 1).Date = madDate(nRec).Date
+            nRec -= 1
+        Loop
+        Return madDate(nRec).TimeOfDay
     End Function
 
     Public Overrides ReadOnly Property Symbol() As String
@@ -85,12 +236,12 @@ Public Class CBarsDP
     End Property
     Public Overrides ReadOnly Property Periodicity() As enuPeriodicity
         Get
-            Return enuPeriodicity.enuPeriodDaily
+            Return mnPeriodicity
         End Get
     End Property
     Public Overrides ReadOnly Property Compression() As Short
         Get
-            Return 1
+            Return mnCompression
         End Get
     End Property
     Public Overrides ReadOnly Property Period() As IPeriod
@@ -150,11 +301,19 @@ Public Class CBarsDP
         End Get
     End Property
     ''' <summary>
-    ''' A daily bar closes on its own date.
+    ''' The date of bar nRec as run prints it, with the time on intraday bars.
+    ''' </summary>
+    Friend ReadOnly Property DateText(ByVal nRec As Integer) As String
+        Get
+            Return madDate(nRec).ToString(If(mnPeriodicity = enuPeriodicity.enuPeriodMinutes, "yyyy-MM-dd HH:mm", "yyyy-MM-dd"), CultureInfo.InvariantCulture)
+        End Get
+    End Property
+    ''' <summary>
+    ''' A bar of the file closes at its own time, a bar built from them at its last one's.
     ''' </summary>
     Public Overrides ReadOnly Property CloseDate(ByVal nRec As Integer) As Date
         Get
-            Return madDate(nRec)
+            Return madCloseDate(nRec)
         End Get
     End Property
 
@@ -240,14 +399,27 @@ Public Class CBarsDP
     End Function
 
     ''' <summary>
-    ''' The host holds one symbol in one period: asking for that gives this provider; another
-    ''' period, symbol, index or sector is not found (Nothing).
+    ''' The symbol's bars in another timeframe, built from the file's bars (see Timeframe); an
+    ''' index, sector or group of the symbol is not found (Nothing).
     ''' </summary>
     Public Overrides Function GetDP(ByVal nType As enuDPConfirmation, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As CNSDPBase
-        Return If(nType = enuDPConfirmation.enuDPConfirmationTimeFrame AndAlso nPeriodicity = Periodicity AndAlso nCompression = Compression, Me, Nothing)
+        If nPeriodicity = Periodicity AndAlso nCompression = Compression Then Return If(nType = enuDPConfirmation.enuDPConfirmationTimeFrame, Me, Nothing)
+        Return If(nType = enuDPConfirmation.enuDPConfirmationTimeFrame, moBase.Timeframe(nPeriodicity, nCompression), Nothing)
     End Function
+    ''' <summary>
+    ''' Another symbol's bars, read from SYMBOL.csv beside the bars file, in the timeframe asked
+    ''' for; Nothing where there is no such file or the timeframe cannot be built from it.
+    ''' </summary>
     Public Overrides Function GetDPEx(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As CNSDPBase
-        Return If(String.Compare(sSymbol, msSymbol, True) = 0, GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, nPeriodicity, nCompression), Nothing)
+        If String.Compare(sSymbol, msSymbol, True) = 0 Then Return GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, nPeriodicity, nCompression)
+        Dim oDP As CBarsDP = Nothing
+        If Not moBase.moSymbols.TryGetValue(sSymbol, oDP) Then
+            Dim sPath As String = Path.Combine(msFolder, sSymbol & ".csv")
+            If sSymbol.IndexOfAny(Path.GetInvalidFileNameChars()) >= 0 OrElse Not File.Exists(sPath) Then Return Nothing
+            oDP = FromCsv(sPath)
+            moBase.moSymbols(sSymbol) = oDP
+        End If
+        Return oDP.GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, nPeriodicity, nCompression)
     End Function
     Public Overrides Function GetDPExEx(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByVal bKeepReference As Boolean) As CNSDPBase
         Return GetDPEx(sSymbol, sCountry, sExchange, nSymbolType, nPeriodicity, nCompression)
@@ -259,22 +431,30 @@ Public Class CBarsDP
         End Get
     End Property
     ''' <summary>
-    ''' The trade calendar of the bars' own period; other periods are not supplied.
+    ''' The trade calendar of a timeframe: of these bars, or of the bars built from them for a
+    ''' longer one. A shorter timeframe than the file's is not supplied.
     ''' </summary>
     Public Overrides ReadOnly Property TradePeriod(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As INSTradePeriodPC
         Get
-            If nPeriodicity <> Periodicity OrElse nCompression <> Compression Then Throw New NotSupportedException("the host stand-in holds daily bars only")
-            Return moTradePeriod
+            If nPeriodicity = Periodicity AndAlso nCompression = Compression Then Return moTradePeriod
+            Dim oDP As CNSDPBase = GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, nPeriodicity, nCompression)
+            If oDP Is Nothing Then Throw New NotSupportedException("the bars of " & msSymbol & " are " & mnPeriodicity.ToString() & " " & mnCompression & "; " & nPeriodicity.ToString() & " " & nCompression & " cannot be built from them")
+            Return oDP.TradePeriodPC
         End Get
     End Property
 
+    ''' <summary>Set when NAME.options.csv stands beside the bars file NAME.csv (see CHostOptionData).</summary>
     Public Overrides Property OptionData() As IOptionable
     Public Overrides ReadOnly Property SupportsOptions() As Boolean
         Get
-            Return False
+            Return OptionData IsNot Nothing
         End Get
     End Property
     Public Overrides Property MarketDate() As Date
+    ''' <summary>
+    ''' A pair chart: set when NAME.pair.csv stands beside the bars file NAME.csv; the bars are the
+    ''' first leg, that file the second.
+    ''' </summary>
     Public Overrides Property IsPairTrader() As Boolean
     Public Overrides Property SpreadOperation() As enuSpreadOperation
     Public Overrides Property PairDP1() As IOTDP
@@ -299,8 +479,18 @@ Public Class CBarsDP
             Throw New NotSupportedException("a bars file holds no pair")
         End Get
     End Property
+    ''' <summary>
+    ''' The first leg's close over the second leg's on the same date, per bar; 0 where the second
+    ''' leg has no bar of that date.
+    ''' </summary>
     Public Overrides Function ArrPairRatio() As Single()
-        Throw New NotSupportedException("a bars file holds no pair")
+        If Not IsPairTrader Then Throw New NotSupportedException("a bars file holds no pair")
+        Dim afRatio(NumRec - 1) As Single
+        For nRec As Integer = 0 To NumRec - 1
+            Dim nRec2 As Integer = PairDP2.FindRecordByDate(madDate(nRec))
+            If nRec2 >= 0 AndAlso PairDP2.Date(nRec2) = madDate(nRec) AndAlso PairDP2.Close(nRec2) <> 0 Then afRatio(nRec) = mafClose(nRec) / PairDP2.Close(nRec2)
+        Next
+        Return afRatio
     End Function
     Public Overrides Function ArrFundamentalsSingle(ByVal nFundamental As enuFundamentalHistoricalField, ByVal nQuartersBack As Integer) As Single()
         Throw New NotSupportedException("a bars file holds no fundamentals")
@@ -401,16 +591,16 @@ Public Class CBarsDP
         Throw New NotSupportedException("the host stand-in has no symbol database")
     End Function
     Public Overrides Function GetDPMgr() As IOTDPMgr
-        Throw New NotSupportedException("the host stand-in has no data provider manager")
+        Return New CHostDPMgr(msFolder)
     End Function
     Public Overrides Function GetPivotPointForDate(ByVal dMarketDate As Date, ByVal nPivotPointType As enuPivotPointType) As Integer
         Throw New NotSupportedException("the host stand-in supplies no pivot points")
     End Function
     Public Overrides Function CreateChildDP(ByVal nUpperPeriodicity As enuPeriodicity, ByVal nUpperCompression As Short, ByVal nUpperBasePeriodicity As enuPeriodicity, ByVal nUpperBaseCompression As Short, ByVal nOffset As Integer, ByVal bDatesToUpperInterval As Boolean) As CNSDPBase
-        Throw New NotSupportedException("the host stand-in holds daily bars only")
+        Throw New NotSupportedException("the host stand-in builds no child or aligned bars")
     End Function
     Public Overrides Function CreateAlignedDP(ByVal nUpperPeriodicity As enuPeriodicity, ByVal nUpperCompression As Short, ByVal nUpperBasePeriodicity As enuPeriodicity, ByVal nUpperBaseCompression As Short, ByVal nTimeframeMode As enuHigherTimeframesMethod) As CNSDPBase
-        Throw New NotSupportedException("the host stand-in holds daily bars only")
+        Throw New NotSupportedException("the host stand-in builds no child or aligned bars")
     End Function
 
     ' The bars are read from the file and not changed afterwards.

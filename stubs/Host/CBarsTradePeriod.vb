@@ -1,8 +1,10 @@
 ''' <summary>
-''' The trade calendar of the host's daily bars: each bar date is a trade day and its bar offset
-''' (TBO) is its record number; after the last bar every weekday is a trade day. A daily bar has no
-''' session times, so a bar opens and closes on its date. Sessions, time zones and holidays are not
-''' supplied.
+''' The trade calendar of the host's bars (the file's or a timeframe built from them): each bar is
+''' a trade bar, stamped with its start, and its bar offset (TBO) is its record number; a date
+''' belongs to the last bar that starts at or before it, or to the next bar where that one starts
+''' the date's day, week or month. After the last bar the bars go on: every weekday (the usual
+''' session of intraday bars in steps of the compression), week, month, quarter or year. A day's
+''' session runs from its first to its last intraday bar. Time zones and holidays are not supplied.
 ''' </summary>
 Public Class CBarsTradePeriod
     Implements INSTradePeriodPC
@@ -13,40 +15,79 @@ Public Class CBarsTradePeriod
         moDP = oDP
     End Sub
 
+    Private ReadOnly Property Intraday() As Boolean
+        Get
+            Return moDP.Periodicity = enuPeriodicity.enuPeriodMinutes
+        End Get
+    End Property
+
     ''' <summary>
-    ''' The bar holding dDate: the last bar on or before it; -1 before the first bar.
+    ''' The bar holding dDate; -1 before the first bar.
     ''' </summary>
     Public Function ConvertDateToTBO(ByVal dDate As Date) As Integer Implements INSTradePeriodPC.ConvertDateToTBO
         Dim nLast As Integer = moDP.NumRec - 1
-        If dDate.Date <= moDP.Date(nLast) Then Return moDP.FindRecordByDate(dDate.Date)
-        Dim nTBO As Integer = nLast
-        Dim dDay As Date = moDP.Date(nLast)
+        Dim nTBO As Integer = moDP.FindRecordByDate(dDate)
+        If nTBO < nLast Then
+            ' A daily or longer bar starts at its first trade time: an earlier time of its day belongs to it.
+            If Not Intraday AndAlso Key(moDP.Date(nTBO + 1)) = Key(dDate) Then nTBO += 1
+            Return nTBO
+        End If
+        Dim dBar As Date = moDP.Date(nLast)
         Do
-            dDay = NextWeekday(dDay)
-            If dDay > dDate.Date Then Return nTBO
+            dBar = NextBar(dBar)
+            If dBar > dDate Then Return nTBO
             nTBO += 1
         Loop
     End Function
 
     ''' <summary>
-    ''' The date of bar lTBO; Nothing before the first bar.
+    ''' The start of bar lTBO; Nothing before the first bar.
     ''' </summary>
     Public Function ConvertTBOToDate(ByVal lTBO As Integer) As Date Implements INSTradePeriodPC.ConvertTBOToDate
         If lTBO < 0 Then Return Nothing
         If lTBO < moDP.NumRec Then Return moDP.Date(lTBO)
-        Dim dDay As Date = moDP.Date(moDP.NumRec - 1)
+        Dim dBar As Date = moDP.Date(moDP.NumRec - 1)
         For nBar As Integer = moDP.NumRec To lTBO
-            dDay = NextWeekday(dDay)
+            dBar = NextBar(dBar)
         Next
-        Return dDay
+        Return dBar
     End Function
 
-    Private Shared Function NextWeekday(ByVal dDay As Date) As Date
-        Do
-            dDay = dDay.AddDays(1)
-        Loop While dDay.DayOfWeek = DayOfWeek.Saturday OrElse dDay.DayOfWeek = DayOfWeek.Sunday
-        Return dDay
+    Private Function Key(ByVal dDate As Date) As Date
+        Return CBarsDP.PeriodKey(dDate, moDP.Periodicity, 1S, TimeSpan.Zero)
     End Function
+
+    ''' <summary>
+    ''' The start of the bar after dBar past the last bar: the next step of the compression within
+    ''' the usual session, else the next weekday, week, month, quarter or year at the session open.
+    ''' </summary>
+    Private Function NextBar(ByVal dBar As Date) As Date
+        Dim dDay As Date
+        Select Case moDP.Periodicity
+            Case enuPeriodicity.enuPeriodMinutes
+                Dim dNext As Date = dBar.AddMinutes(moDP.Compression)
+                If dNext.Date = dBar.Date AndAlso dNext.TimeOfDay <= moDP.SessionCloseTime Then Return dNext
+                dDay = dBar.Date.AddDays(1)
+            Case enuPeriodicity.enuPeriodWeekly : dDay = Key(dBar).AddDays(7)
+            Case enuPeriodicity.enuPeriodMonthly : dDay = Key(dBar).AddMonths(1)
+            Case enuPeriodicity.enuPeriodQuarterly : dDay = Key(dBar).AddMonths(3)
+            Case enuPeriodicity.enuPeriodYearly : dDay = Key(dBar).AddYears(1)
+            Case Else : dDay = dBar.Date.AddDays(1)
+        End Select
+        Do While dDay.DayOfWeek = DayOfWeek.Saturday OrElse dDay.DayOfWeek = DayOfWeek.Sunday
+            dDay = dDay.AddDays(1)
+        Loop
+        Return dDay.Add(moDP.SessionOpenTime)
+    End Function
+
+    ''' <summary>
+    ''' The daily calendar of intraday bars, whose days are their sessions.
+    ''' </summary>
+    Private ReadOnly Property Sessions() As INSTradePeriodPC
+        Get
+            Return moDP.TradePeriod(enuPeriodicity.enuPeriodDaily, 1)
+        End Get
+    End Property
 
     Public Function MakeTradeDate(ByVal dDate As Date) As Date Implements INSTradePeriodPC.MakeTradeDate
         Return ConvertTBOToDate(ConvertDateToTBO(dDate))
@@ -65,11 +106,23 @@ Public Class CBarsTradePeriod
     Public Function NumTradeBarsBetween(ByVal dDate1 As Date, ByVal dDate2 As Date) As Integer Implements INSTradePeriodPC.NumTradeBarsBetween
         Return ConvertDateToTBO(dDate2) - ConvertDateToTBO(dDate1)
     End Function
+    ''' <summary>
+    ''' The open of the bar holding dDate; on intraday bars the open of its session.
+    ''' </summary>
     Public Function MakeOpenDate(ByVal dDate As Date) As Date Implements INSTradePeriodPC.MakeOpenDate
+        If Intraday Then Return Sessions.MakeOpenDate(dDate)
         Return MakeTradeDate(dDate)
     End Function
+    ''' <summary>
+    ''' The close of the bar holding dDate (its last intraday bar's time, or the usual session close
+    ''' after the last bar); on intraday bars the close of its session.
+    ''' </summary>
     Public Function MakeCloseDate(ByVal dDate As Date) As Date Implements INSTradePeriodPC.MakeCloseDate
-        Return MakeTradeDate(dDate)
+        If Intraday Then Return Sessions.MakeCloseDate(dDate)
+        Dim lTBO As Integer = ConvertDateToTBO(dDate)
+        If lTBO < 0 Then Return Nothing
+        If lTBO < moDP.NumRec Then Return moDP.CloseDate(lTBO)
+        Return ConvertTBOToDate(lTBO).Date.Add(moDP.SessionCloseTime)
     End Function
     Public Function MakeBarOpenDate(ByVal dDate As Date) As Date Implements INSTradePeriodPC.MakeBarOpenDate
         Return MakeTradeDate(dDate)
@@ -78,7 +131,7 @@ Public Class CBarsTradePeriod
         Return MakeTradeDate(dDate)
     End Function
     Public Function IsValidDate(ByVal dDate As Date) As Boolean Implements INSTradePeriodPC.IsValidDate
-        Return ConvertDateToTBO(dDate) >= 0 AndAlso MakeTradeDate(dDate) = dDate.Date
+        Return ConvertDateToTBO(dDate) >= 0 AndAlso MakeTradeDate(dDate) = If(Intraday, dDate, dDate.Date)
     End Function
     Public Sub GetDateBounds(ByRef pdMinDate As Date, ByRef pdMaxDate As Date) Implements INSTradePeriodPC.GetDateBounds
         pdMinDate = moDP.Date(0)
@@ -131,8 +184,8 @@ Public Class CBarsTradePeriod
         End Get
     End Property
 
-#Region "Not supplied: sessions, time zones, holidays"
-    Private Const NO_SESSIONS As String = "the host stand-in's daily bars carry no sessions, time zones or holidays"
+#Region "Not supplied: session table, time zones, holidays"
+    Private Const NO_SESSIONS As String = "the host stand-in's bars carry no session table, time zones or holidays"
 
     Public Sub SetDP(ByVal oDP As COTDPBase) Implements INSTradePeriodPC.SetDP
         Throw New NotSupportedException(NO_SESSIONS)

@@ -15,6 +15,7 @@ Public Class CPlotRecorder
         Public Values() As Single
         Public EndValue As Single
         Public Text As String
+        Public Colors() As Integer
     End Class
 
     Private ReadOnly moCalls As New List(Of CPlotCall)
@@ -68,6 +69,10 @@ Public Class CPlotRecorder
             RecordLine("PlotPricePolyLine", anRecords(i), afValues(i), anRecords(i + 1), afValues(i + 1))
         Next
     End Sub
+    ''' <summary>One row of a heat map at fValue: a color (red * 65536 + green * 256 + blue) per record.</summary>
+    Public Overrides Sub PlotFullHeatmap(ByVal fValue As Single, ByVal fMinValue As Single, ByVal fMaxValue As Single, ByVal nNumLines As Integer, ByVal lStartRecord As Integer, ByVal lEndRecord As Integer, ByRef alLineColor() As Integer)
+        moCalls.Add(New CPlotCall With {.Name = "PlotFullHeatmap", .StartRec = lStartRecord, .EndRec = lEndRecord, .Values = {fValue}, .Colors = CType(alLineColor.Clone(), Integer())})
+    End Sub
     ''' <summary>Line i runs through the points (afX(i, k), afY(i, k)), k below anNumPoints(i).</summary>
     Public Overrides Sub PlotPriceMultiPolyLine(ByRef afX(,) As Single, ByRef afY(,) As Single, ByRef anBox() As Integer, ByRef anNumPoints() As Integer, ByRef anStyleIndex() As Short, ByVal nNumLines As Integer, ByRef alLineColor() As Integer, ByRef anLineStyle() As enuLineStyle, ByRef anLineWidth() As Short)
         For i As Integer = 0 To nNumLines - 1
@@ -79,22 +84,27 @@ Public Class CPlotRecorder
 
     ''' <summary>
     ''' Each recorded call in order: a series as one line per record with its date and value, a
-    ''' line as its two end points.
+    ''' line as its two end points, a heat-map row as its value and its colors in hex (RRGGBB).
     ''' </summary>
-    Public Sub Print(ByVal oDP As CNSDPBase)
+    Public Sub Print(ByVal oDP As CBarsDP)
         If moCalls.Count = 0 Then Console.WriteLine("  (nothing plotted)")
         For Each oCall As CPlotCall In moCalls
             If oCall.Text IsNot Nothing Then
                 Console.WriteLine("  {0} rec {1} at {2}: {3}", oCall.Name, oCall.StartRec, Num(oCall.Values(0)), oCall.Text)
                 Continue For
             End If
-            If oCall.Name.EndsWith("Line") Then
+            If oCall.Colors IsNot Nothing Then
+                Console.WriteLine("  {0} row at {1} recs {2}..{3}: {4}", oCall.Name, Num(oCall.Values(0)), oCall.StartRec, oCall.EndRec,
+                                  String.Join(" ", oCall.Colors.Skip(Math.Max(0, oCall.StartRec)).Take(oCall.EndRec - Math.Max(0, oCall.StartRec) + 1).Select(Function(n) n.ToString("X6"))))
+                Continue For
+            End If
+            If oCall.Name.Contains("Line") Then
                 Console.WriteLine("  {0} rec {1} at {2} to rec {3} at {4}", oCall.Name, oCall.StartRec, Num(oCall.Values(0)), oCall.EndRec, Num(oCall.EndValue))
                 Continue For
             End If
             Console.WriteLine("  {0} recs {1}..{2}", oCall.Name, oCall.StartRec, oCall.EndRec)
             For nRec As Integer = Math.Max(0, oCall.StartRec) To Math.Min(oCall.EndRec, Math.Min(oCall.Values.Length, oDP.NumRec) - 1)
-                Console.WriteLine("    {0:yyyy-MM-dd}  {1}", oDP.Date(nRec), Num(oCall.Values(nRec)))
+                Console.WriteLine("    {0}  {1}", oDP.DateText(nRec), Num(oCall.Values(nRec)))
             Next
         Next
     End Sub

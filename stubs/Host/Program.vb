@@ -1,14 +1,15 @@
 '-------------------------------------------------------------------------------
 ' Host: stands in for the host trading program that loads the suite's plug-in libraries
 ' (systems, indicators, stops, strategy blocks, forms). It does the host's part and no more:
-' it supplies the bars (CBarsDP, read from a CSV file) and the no-op goMouse/goProcess, and
-' drives each plug-in through the interface the host calls (IOTSystem, INSIndicator,
-' INSStops) with OSIndi's CIndicatorLib, OSUtility's CSignals and OSGraphs' CSystemPlot, whose
+' it supplies the bars (CBarsDP, read from a CSV file, with the files beside it) and the no-op
+' goMouse/goProcess, and drives each plug-in through the interface the host calls (IOTSystem,
+' INSIndicator, INSStops, CPatternBase, CSimulationMethodBase) with OSIndi's CIndicatorLib,
+' OSUtility's CSignals and OSGraphs' CSystemPlot, whose
 ' drawing calls it records in place of a chart (CPlotRecorder). It authorizes no product and
 ' leaves CSecurity as it is.
 '
 '   Host.exe list <assembly>
-'   Host.exe run <assembly> <class> <bars.csv> [name=value ...]
+'   Host.exe run <assembly> <class>[(constructor arguments)] <bars.csv> [name=value ...]
 '   Host.exe show <assembly> <form or control class> [seconds]
 '-------------------------------------------------------------------------------
 Public Module Program
@@ -59,7 +60,7 @@ Public Module Program
 
         For Each oType In PluginTypes(oAssembly)
             Dim sKind As String = KindOf(oType)
-            Console.WriteLine("{0,-15}{1}", sKind, oType.FullName)
+            Console.WriteLine("{0,-15}{1}", sKind & " ", oType.FullName)
             If sKind = "form" OrElse sKind = "control" Then Continue For
 
             Dim oObject As Object
@@ -97,24 +98,31 @@ Public Module Program
 
     Private Function Run(ByVal sAssembly As String, ByVal sClass As String, ByVal sBars As String, ByVal asParams() As String) As Integer
         Dim oAssembly As Assembly = LoadLibrary(sAssembly)
-        Dim oType As Type = FindClass(oAssembly, sClass)
+        ' A plug-in the host makes for a file (a script-backed indicator or system) is named with its
+        ' constructor's arguments: "CVBAIndicator(/path/MyScript.txt,False,False)".
+        Dim asArgs() As String = Nothing
+        If sClass.EndsWith(")") AndAlso sClass.IndexOf("("c) > 0 Then
+            asArgs = sClass.Substring(sClass.IndexOf("("c) + 1, sClass.Length - sClass.IndexOf("("c) - 2).Split(","c)
+            sClass = sClass.Substring(0, sClass.IndexOf("("c))
+        End If
+        Dim oType As Type = If(asArgs Is Nothing, FindClass(oAssembly, sClass), FindClassWith(oAssembly, sClass, asArgs.Length))
         Dim sKind As String = KindOf(oType)
         If sKind = "form" OrElse sKind = "control" Then Throw New HostException(oType.Name & " is a " & sKind & "; use show")
         If sKind = "library" Then Throw New HostException(oType.Name & " is the library; list shows its classes")
         ' A strategy block's Analyze needs the voting signals and results of a strategy run, which this host does not hold.
-        If sKind = "strategy block" Then Throw New HostException(oType.Name & " is a strategy block; this host runs systems, indicators and stops")
+        If sKind = "strategy block" Then Throw New HostException(oType.Name & " is a strategy block; this host runs systems, indicators, stops, patterns and simulation methods")
 
         Dim oDP As CBarsDP = CBarsDP.FromCsv(sBars)
         InitLibraries(oAssembly)
-        Dim oObject As Object = Activator.CreateInstance(oType)
+        Dim oObject As Object = If(asArgs Is Nothing, Activator.CreateInstance(oType), CreateWith(oType, asArgs))
 
         Dim oPlottable As CPlottableBase = CType(oObject, CPlottableBase)
         ' No symbol of its own: the plug-in works on the chart's bars.
         oPlottable.SetSymbol("", "", "", enuSymbolType.enuSymbolTypeNotSet)
         SetParameters(oPlottable, asParams)
 
-        Console.WriteLine("{0} ""{1}"" ({2}) on {3}: {4} bars {5:yyyy-MM-dd}..{6:yyyy-MM-dd}", sKind, oPlottable.Name, oType.FullName,
-                          Path.GetFileName(sBars), oDP.NumRec, oDP.Date(0), oDP.Date(oDP.NumRec - 1))
+        Console.WriteLine("{0} ""{1}"" ({2}) on {3}: {4} bars {5}..{6}", sKind, oPlottable.Name, oType.FullName,
+                          Path.GetFileName(sBars), oDP.NumRec, oDP.DateText(0), oDP.DateText(oDP.NumRec - 1))
         Console.WriteLine("parameters: " & String.Join(", ", Enumerable.Range(0, oPlottable.NumParameters).Select(
                           Function(i) oPlottable.ParameterName(i) & "=" & ParamText(oPlottable, i))))
 
@@ -127,17 +135,29 @@ Public Module Program
                 RunIndicator(CType(oObject, INSIndicator), oDP, oIndicators, oPlot)
             Case "stop"
                 RunStop(CType(oObject, INSStops), oDP, oIndicators, oPlot)
+            Case "pattern"
+                RunPattern(CType(oObject, CPatternBase), oDP, oIndicators, oPlot)
+            Case "simulation method"
+                RunSimulation(CType(oObject, CSimulationMethodBase), oDP, sBars)
         End Select
         oPlot.Print(oDP)
         Return 0
     End Function
 
+    ''' <summary>
+    ''' The system gets all bars, those before the test as its warm-up; the host takes its signals
+    ''' from the bar after the warm-up on.
+    ''' </summary>
     Private Sub RunSystem(ByVal oSystem As IOTSystem, ByVal oDP As CBarsDP, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotExBase)
         Dim oSignals As New OSUtility.CSignals()
+        Dim nWarmup As Integer = Warmup(CType(oSystem, CPlottableBase))
 
         oSystem.CreateSignals(0, oDP.NumRec - 1, oDP, oSignals, oIndicators)
-        Console.WriteLine("CreateSignals: {0} signals", oSignals.NumberOfSignals)
-        PrintSignals(oSignals, oDP)
+        Dim anRecs() As Integer = oSignals.ArrRecordNumbers
+        Dim nInWarmup As Integer = Enumerable.Range(0, oSignals.NumberOfSignals).Count(Function(i) anRecs(i) < nWarmup)
+        If nWarmup > 0 Then Console.WriteLine("warm-up: {0} bars, signals from rec {0} on", nWarmup)
+        Console.WriteLine("CreateSignals: {0} signals", oSignals.NumberOfSignals - nInWarmup)
+        PrintSignals(oSignals, oDP, nWarmup)
 
         oSystem.CreatePlot(oDP, New OSUtility.CSignals(), oIndicators, oPlot)
         Console.WriteLine("CreatePlot:")
@@ -151,7 +171,7 @@ Public Module Program
         If oIndicator.GetEntryFilterData(oDP, oIndicators, afLong, afShort, bSeparate) Then
             Console.WriteLine("GetEntryFilterData: " & If(bSeparate, "long, short", "one array for long and short"))
             For nRec As Integer = 0 To oDP.NumRec - 1
-                Console.WriteLine("  {0:yyyy-MM-dd}  {1}{2}", oDP.Date(nRec), Num(afLong(nRec)), If(bSeparate, "  " & Num(afShort(nRec)), ""))
+                Console.WriteLine("  {0}  {1}{2}", oDP.DateText(nRec), Num(afLong(nRec)), If(bSeparate, "  " & Num(afShort(nRec)), ""))
             Next
         Else
             Console.WriteLine("GetEntryFilterData: returned False")
@@ -162,16 +182,21 @@ Public Module Program
     End Sub
 
     ''' <summary>
-    ''' The stop is run on a chain of trades: long from bar STOP_FIRST_ENTRY, then each exit the stop
-    ''' finds opens a trade the other way on the next bar. Each entry gets one CalculateExit that may
-    ''' run to the last bar; the trades then go to CSignals for the stop's Plot.
+    ''' The stop is run on a chain of trades: long from bar STOP_FIRST_ENTRY or the end of the
+    ''' stop's warm-up, whichever is later, then each trade opens the next one the other way on the
+    ''' bar after its exit, or after its entry where the stop finds no exit. Each entry gets one
+    ''' CalculateExit that may run to the last bar; the trades with an exit and the first open one
+    ''' of the last run without exit then go to CSignals for the stop's Plot. A run of trades
+    ''' without exit prints its first and the range of entries it spans.
     ''' </summary>
     Private Sub RunStop(ByVal oStop As INSStops, ByVal oDP As CBarsDP, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotExBase)
         Dim anLongAdvisor(oDP.NumRec - 1) As Short
         Dim anShortAdvisor(oDP.NumRec - 1) As Short
         Dim oSignals As New OSUtility.CSignals()
-        Dim nEntry As Integer = STOP_FIRST_ENTRY
+        Dim nEntry As Integer = Math.Max(STOP_FIRST_ENTRY, Warmup(CType(oStop, CPlottableBase)))
         Dim bLong As Boolean = True
+        Dim nOpenEntry As Integer = -1
+        Dim bOpenLong As Boolean
 
         Console.WriteLine("CalculateExit (close through stop: {0}):", oStop.UseClosePrice)
         Do While nEntry < oDP.NumRec
@@ -179,29 +204,117 @@ Public Module Program
             tExit.nExitBar = oDP.NumRec - 1
             oStop.CalculateExit(bLong, oDP, oIndicators, nEntry, oDP.Close(nEntry), oStop.UseClosePrice, anLongAdvisor, anShortAdvisor, tExit)
 
-            oSignals.AddSignal(If(bLong, enuSignals.enuSignalsLong, enuSignals.enuSignalsShort), oDP.Close(nEntry), nEntry)
-            Console.Write("  {0,-5} entry {1:yyyy-MM-dd} (rec {2}) at {3}: ", If(bLong, "long", "short"), oDP.Date(nEntry), nEntry, Num(oDP.Close(nEntry)))
+            Dim sTarget As String = If(tExit.fCurrentProfitLevel <> 0, ", target " & Num(tExit.fCurrentProfitLevel), "")
             If tExit.nSigExit = 0 Then
-                Console.WriteLine("no exit up to the last bar, level {0}", Num(tExit.fCurrentLossLevel))
-                Exit Do
+                If nOpenEntry < 0 Then
+                    Console.WriteLine("  {0,-5} entry {1} (rec {2}) at {3}: no exit up to the last bar, level {4}{5}", If(bLong, "long", "short"), oDP.DateText(nEntry), nEntry, Num(oDP.Close(nEntry)), Num(tExit.fCurrentLossLevel), sTarget)
+                    nOpenEntry = nEntry
+                    bOpenLong = bLong
+                End If
+                nEntry += 1
+                bLong = Not bLong
+                Continue Do
             End If
-            Console.WriteLine("exit {0:yyyy-MM-dd} (rec {1}) at level {2} [{3}]", oDP.Date(tExit.nExitBar), tExit.nExitBar, Num(tExit.fCurrentLossLevel), tExit.nSigExit)
+            PrintNoExitRun(nOpenEntry, nEntry - 1)
+            nOpenEntry = -1
+            oSignals.AddSignal(If(bLong, enuSignals.enuSignalsLong, enuSignals.enuSignalsShort), oDP.Close(nEntry), nEntry)
+            Console.WriteLine("  {0,-5} entry {1} (rec {2}) at {3}: exit {4} (rec {5}) at level {6} [{7}]{8}", If(bLong, "long", "short"), oDP.DateText(nEntry), nEntry, Num(oDP.Close(nEntry)),
+                              oDP.DateText(tExit.nExitBar), tExit.nExitBar, Num(tExit.fCurrentLossLevel), tExit.nSigExit, sTarget)
             oSignals.AddSignal(enuSignals.enuSignalsExit, tExit.nExitBar)
             nEntry = tExit.nExitBar + 1
             bLong = Not bLong
         Loop
+        PrintNoExitRun(nOpenEntry, oDP.NumRec - 1)
+        If nOpenEntry >= 0 Then oSignals.AddSignal(If(bOpenLong, enuSignals.enuSignalsLong, enuSignals.enuSignalsShort), oDP.Close(nOpenEntry), nOpenEntry)
 
         oStop.Plot(oDP, oSignals, oIndicators, oPlot, anLongAdvisor, anShortAdvisor)
         Console.WriteLine("Plot:")
     End Sub
 
-    Private Sub PrintSignals(ByVal oSignals As CSignalsExBase, ByVal oDP As CBarsDP)
+    ''' <summary>
+    ''' As the host's pattern scan: the patterns found over all bars, then all of them drawn.
+    ''' </summary>
+    Private Sub RunPattern(ByVal oPattern As CPatternBase, ByVal oDP As CBarsDP, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotExBase)
+        Dim atResults() As CPatternBase.TypePatternResult = oPattern.FindPatterns(oDP, oIndicators, Nothing, 0, oDP.NumRec - 1)
+        Console.WriteLine("FindPatterns: {0} patterns", If(atResults Is Nothing, 0, atResults.Length))
+        If atResults IsNot Nothing Then
+            For Each tResult As CPatternBase.TypePatternResult In atResults
+                Console.WriteLine("  {0} {1} {2}..{3} (formed {4}): {5} [{6}]", tResult.nType, tResult.nDirection, DateText(oDP, tResult.dStartDate), DateText(oDP, tResult.dEndDate),
+                                  DateText(oDP, tResult.dFormDate), tResult.sDescription, tResult.sPatternKey)
+            Next
+        End If
+        oPattern.PlotAllPatterns(oDP, oIndicators, oPlot)
+        Console.WriteLine("PlotAllPatterns:")
+    End Sub
+
+    Private Function DateText(ByVal oDP As CBarsDP, ByVal dDate As Date) As String
+        Return dDate.ToString(If(oDP.Periodicity = enuPeriodicity.enuPeriodMinutes, "yyyy-MM-dd HH:mm", "yyyy-MM-dd"), CultureInfo.InvariantCulture)
+    End Function
+
+    ''' <summary>
+    ''' The equity run's starting balance.
+    ''' </summary>
+    Private Const SIMULATION_EQUITY As Double = 100000
+
+    ''' <summary>
+    ''' As the host's equity run asks a simulation method to size each order in turn: the orders
+    ''' are the lines Date[,Time],Long|Short of NAME.orders.csv beside the bars file NAME.csv, each
+    ''' priced at its bar's close; the equity is the starting balance and the cash falls by what
+    ''' each order invests.
+    ''' </summary>
+    Private Sub RunSimulation(ByVal oMethod As CSimulationMethodBase, ByVal oDP As CBarsDP, ByVal sBars As String)
+        Dim sOrders As String = Path.Combine(Path.GetDirectoryName(Path.GetFullPath(sBars)), Path.GetFileNameWithoutExtension(sBars) & ".orders.csv")
+        If Not File.Exists(sOrders) Then Throw New HostException("orders file not found: " & sOrders)
+        Dim aoOrders As New List(Of CEquityOrder)
+        For Each sLine As String In File.ReadAllLines(sOrders).Where(Function(s) s.Trim() <> "")
+            Dim asField() As String = sLine.Split(","c)
+            Dim dDate As Date
+            Dim sSide As String = asField(asField.Length - 1).Trim().ToLowerInvariant()
+            If Not Date.TryParse(String.Join(" ", asField.Take(asField.Length - 1)), CultureInfo.InvariantCulture, DateTimeStyles.None, dDate) OrElse (sSide <> "long" AndAlso sSide <> "short") Then
+                Throw New HostException(sOrders & ": expected Date[,Time],Long|Short, not '" & sLine & "'")
+            End If
+            Dim nRec As Integer = oDP.FindRecordByDate(dDate)
+            If nRec < 0 OrElse oDP.Date(nRec) <> dDate Then Throw New HostException(sOrders & ": no bar at " & DateText(oDP, dDate))
+            aoOrders.Add(New CEquityOrder With {.nTradeID = aoOrders.Count + 1, .sSymbol = oDP.Symbol, .nSymbolType = oDP.SymbolType, .dDate = dDate, .dSigDate = dDate,
+                                                .bLong = (sSide = "long"), .bNewPosition = True, .fCurrentPrice = oDP.Close(nRec)})
+        Next
+
+        Dim aoAll() As CEquityOrder = aoOrders.ToArray()
+        Dim oParameters As New CEquityParameters With {.dblStartingBalance = SIMULATION_EQUITY, .sSymbol = oDP.Symbol, .nPeriodicity = oDP.Periodicity, .nCompression = oDP.Compression}
+        Dim oRun As New CEquityRunDetails With {.dCurrentEquity = SIMULATION_EQUITY, .dCurrentCash = SIMULATION_EQUITY, .dCurrentBP = SIMULATION_EQUITY}
+        Console.WriteLine("CalculateInvestment ({0} orders, equity {1}, position unit {2}):", aoAll.Length, Num(CSng(SIMULATION_EQUITY)), oMethod.PositionUnit)
+        For nOrder As Integer = 0 To aoAll.Length - 1
+            oRun.nEquityIndex = nOrder
+            oRun.dCurrentDate = aoAll(nOrder).dDate
+            Dim dInvestment As Double = oMethod.CalculateInvestment(oDP, oParameters, oRun, {aoAll(nOrder)}, 0, aoAll)
+            aoAll(nOrder).fInvestment = CSng(dInvestment)
+            oRun.dCurrentCash -= dInvestment
+            oRun.dCurrentInvested += dInvestment
+            Console.WriteLine("  order {0} {1} {2} at {3}: {4}", nOrder + 1, DateText(oDP, aoAll(nOrder).dDate), If(aoAll(nOrder).bLong, "long", "short"), Num(aoAll(nOrder).fCurrentPrice), dInvestment.ToString("0.##", CultureInfo.InvariantCulture))
+        Next
+    End Sub
+
+    Private Sub PrintNoExitRun(ByVal nFirstEntry As Integer, ByVal nLastEntry As Integer)
+        If nFirstEntry >= 0 AndAlso nLastEntry > nFirstEntry Then
+            Console.WriteLine("  no exit either for the {0}, each the other way", If(nLastEntry = nFirstEntry + 1, "entry of rec " & nLastEntry, "entries of recs " & (nFirstEntry + 1) & ".." & nLastEntry))
+        End If
+    End Sub
+
+    Private Sub PrintSignals(ByVal oSignals As CSignalsExBase, ByVal oDP As CBarsDP, ByVal nFirstRec As Integer)
         Dim anSignals() As enuSignals = oSignals.ArrSignals
         Dim anRecs() As Integer = oSignals.ArrRecordNumbers
         For nItem As Integer = 0 To oSignals.NumberOfSignals - 1
-            Console.WriteLine("  {0:yyyy-MM-dd}  rec {1,4}  {2}", oDP.Date(anRecs(nItem)), anRecs(nItem), anSignals(nItem))
+            If anRecs(nItem) < nFirstRec Then Continue For
+            Console.WriteLine("  {0}  rec {1,4}  {2}", oDP.DateText(anRecs(nItem)), anRecs(nItem), anSignals(nItem))
         Next
     End Sub
+
+    ''' <summary>
+    ''' The plug-in's warm-up at its parameters' values, as the host asks for it.
+    ''' </summary>
+    Private Function Warmup(ByVal oPlottable As CPlottableBase) As Integer
+        Return oPlottable.WarmupPeriod(Enumerable.Range(0, oPlottable.NumParameters).Select(Function(i) oPlottable.ParameterValue(i)).ToArray())
+    End Function
 
     ''' <summary>
     ''' Sets parameters by display name (any letter case; a name may hold "=", so the value follows the last one) and asks the plug-in whether they are valid.
@@ -291,6 +404,8 @@ Public Module Program
             ' The host's own error log; a console host shows no error dialogs.
             modOTError.InitError(Path.GetTempPath(), "Host.log")
             modOTError.SilentReport = True
+            ' The user's folder of the host: scripts and settings a plug-in keeps there.
+            If String.IsNullOrEmpty(OSUtility.modAppUtils.UserAppPath) Then OSUtility.modAppUtils.UserAppPath = Path.Combine(OSUtility.modAppUtils.AppPath, "User")
             mbHostReady = True
         End If
         Try
@@ -316,10 +431,11 @@ Public Module Program
         Catch ex As ReflectionTypeLoadException
             aoTypes = ex.Types.Where(Function(t) t IsNot Nothing).ToArray()
         End Try
-        Return aoTypes.Where(Function(t) t.IsPublic AndAlso Not t.IsAbstract AndAlso KindOf(t) IsNot Nothing).OrderBy(Function(t) KindOrder(KindOf(t))).ThenBy(Function(t) t.FullName)
+        ' The host creates plug-ins with New(): a class with no parameterless constructor is no plug-in of its own.
+        Return aoTypes.Where(Function(t) t.IsPublic AndAlso Not t.IsAbstract AndAlso KindOf(t) IsNot Nothing AndAlso t.GetConstructor(Type.EmptyTypes) IsNot Nothing).OrderBy(Function(t) KindOrder(KindOf(t))).ThenBy(Function(t) t.FullName)
     End Function
 
-    Private ReadOnly masKinds() As String = {"library", "system", "indicator", "stop", "strategy block", "form", "control"}
+    Private ReadOnly masKinds() As String = {"library", "system", "indicator", "stop", "pattern", "simulation method", "strategy block", "form", "control"}
 
     Private Function KindOrder(ByVal sKind As String) As Integer
         Return Array.IndexOf(masKinds, sKind)
@@ -330,10 +446,41 @@ Public Module Program
         If GetType(CSystemBase).IsAssignableFrom(oType) Then Return "system"
         If GetType(CIndicatorBase).IsAssignableFrom(oType) Then Return "indicator"
         If GetType(CStopBase).IsAssignableFrom(oType) Then Return "stop"
+        If GetType(CPatternBase).IsAssignableFrom(oType) Then Return "pattern"
+        If GetType(CSimulationMethodBase).IsAssignableFrom(oType) Then Return "simulation method"
         If GetType(CStrategyBlockBase).IsAssignableFrom(oType) Then Return "strategy block"
         If GetType(Form).IsAssignableFrom(oType) Then Return "form"
         If GetType(UserControl).IsAssignableFrom(oType) Then Return "control"
         Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' A plug-in class with a public constructor of nArgs parameters.
+    ''' </summary>
+    Private Function FindClassWith(ByVal oAssembly As Assembly, ByVal sClass As String, ByVal nArgs As Integer) As Type
+        Dim oType As Type = oAssembly.GetTypes().FirstOrDefault(Function(t) t.IsPublic AndAlso Not t.IsAbstract AndAlso KindOf(t) IsNot Nothing AndAlso
+                                                                    (String.Compare(t.FullName, sClass, True) = 0 OrElse String.Compare(t.Name, sClass, True) = 0))
+        If oType Is Nothing OrElse Not oType.GetConstructors().Any(Function(c) c.GetParameters().Length = nArgs) Then
+            Throw New HostException("no plug-in class '" & sClass & "' with a constructor of " & nArgs & " arguments in " & oAssembly.GetName().Name)
+        End If
+        Return oType
+    End Function
+
+    ''' <summary>
+    ''' Makes the plug-in with the constructor that takes as many arguments, each converted to its parameter's type.
+    ''' </summary>
+    Private Function CreateWith(ByVal oType As Type, ByVal asArgs() As String) As Object
+        Dim oCtor As ConstructorInfo = oType.GetConstructors().First(Function(c) c.GetParameters().Length = asArgs.Length)
+        Dim aoParams() As ParameterInfo = oCtor.GetParameters()
+        Dim aoValues(asArgs.Length - 1) As Object
+        For nIndex As Integer = 0 To asArgs.Length - 1
+            Try
+                aoValues(nIndex) = Convert.ChangeType(asArgs(nIndex).Trim(), aoParams(nIndex).ParameterType, CultureInfo.InvariantCulture)
+            Catch ex As FormatException
+                Throw New HostException("'" & asArgs(nIndex).Trim() & "' is not a " & aoParams(nIndex).ParameterType.Name & " for " & aoParams(nIndex).Name)
+            End Try
+        Next
+        Return oCtor.Invoke(aoValues)
     End Function
 
     Private Function FindClass(ByVal oAssembly As Assembly, ByVal sClass As String) As Type
@@ -352,7 +499,11 @@ Public Module Program
         Return Num(oPlottable.ParameterValue(nIndex))
     End Function
 
+    ''' <summary>
+    ''' Four decimals; a value too small for them keeps four significant digits instead of showing as 0.
+    ''' </summary>
     Friend Function Num(ByVal fValue As Single) As String
+        If fValue <> 0 AndAlso Math.Abs(fValue) < 0.00005F Then Return fValue.ToString("G4", CultureInfo.InvariantCulture)
         Return fValue.ToString("0.####", CultureInfo.InvariantCulture)
     End Function
 

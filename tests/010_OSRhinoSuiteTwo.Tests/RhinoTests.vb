@@ -92,8 +92,10 @@ Public Class RhinoTests
 
     <Fact>
     Public Sub SummaryCountsBullishAndBearishVotes()
+        ' Rec 18: Williams %R(14) -100 * (113.91 - 107.73) / (113.91 - 106.73) = -86.1 is under -80,
+        ' a short vote.
         Dim sOut As String = Run(0, "CRhinoSummary2")
-        Assert.Contains("2020-01-19  9  -3" & vbLf, sOut)
+        Assert.Contains("2020-01-19  8  -4" & vbLf, sOut)
         Assert.Equal(2, sOut.Split({"PlotFullHistogramWithColors recs 0..299"}, StringSplitOptions.None).Length - 1)
     End Sub
 

@@ -55,17 +55,19 @@ Public Class RhinoSuiteTests
 
     <Fact>
     Public Sub SummaryVotesBuyOnTheRiseAndSellAfterTheTurn()
+        ' Williams %R (-100..0) votes buy above -20 on the rise and sell under -80 soon after the
+        ' top (rec 209).
         Dim sOut As String = Run("CRhinoSummary")
-        Assert.Contains("2020-07-28  1" & vbLf, sOut)
-        Assert.Contains("2020-08-03  0" & vbLf, sOut)
-        Assert.Contains("2020-08-04  -1" & vbLf, sOut)
+        Assert.Contains("2020-07-31  1" & vbLf, sOut)
+        Assert.Contains("2020-08-01  0.5" & vbLf, sOut)
+        Assert.Contains("2020-08-02  -1" & vbLf, sOut)
     End Sub
 
     <Fact>
     Public Sub SScoreStopExitsALongWhenTheScoreTurnsNegative()
         Dim sOut As String = Run("CStopRhinoSScore")
-        Assert.Contains("long  entry 2020-01-21 (rec 20) at 110: exit 2020-08-04 (rec 216)", sOut)
-        Assert.Contains("short entry 2020-08-05 (rec 217) at 196.5: no exit up to the last bar", sOut)
+        Assert.Contains("long  entry 2020-01-21 (rec 20) at 110: exit 2020-08-02 (rec 214)", sOut)
+        Assert.Contains("short entry 2020-08-03 (rec 215) at 198.5: no exit up to the last bar", sOut)
     End Sub
 
 End Class

@@ -1,8 +1,8 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' The CamPivot library run as the host runs it (stubs/Host), on daily bars made here. The host
-''' stand-in holds daily bars only, on which each session is one day.
+''' The CamPivot library run as the host runs it (stubs/Host), on daily bars made here, on which
+''' each session is one day (HostIntradayTests runs it on minute bars).
 ''' </summary>
 Public Class CamPivotTests
 

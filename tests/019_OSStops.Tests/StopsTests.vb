@@ -61,7 +61,7 @@ Public Class StopsTests
     <InlineData("CStops_Inactivity", "long  entry 2020-01-21 (rec 20) at 124: no exit up to the last bar")>
     <InlineData("CStops_NBar", "long  entry 2020-01-21 (rec 20) at 124: exit 2020-01-31 (rec 30) at level 0 [enuStopNBar]")>
     <InlineData("CStops_MovingAvg", "long  entry 2020-01-21 (rec 20) at 124: exit 2020-01-29 (rec 28) at level 115.62 [enuStopMovAvgXOver]")>
-    <InlineData("CStops_2MovingAvg", "long  entry 2020-01-21 (rec 20) at 124: exit 2020-01-31 (rec 30) at level 113.6 [enuStop2MovAvgXOver]")>
+    <InlineData("CStops_2MovingAvg", "long  entry 2020-01-31 (rec 30) at 108: exit 2020-02-18 (rec 48) at level 121.2 [enuStop2MovAvgXOver]")>
     <InlineData("CStops_Eights", "long  entry 2020-01-21 (rec 20) at 124: exit 2020-01-25 (rec 24) at level 124 [enuStopEights]")>
     <InlineData("CStops_TrailingPivotPoint", "long  entry 2020-01-21 (rec 20) at 124: no exit up to the last bar, level 114.28")>
     <InlineData("CStops_NextPivotPoint", "short entry 2020-01-24 (rec 23) at 125.5: exit 2020-01-31 (rec 30) at level 0 [enuStopNextPivot]")>

@@ -42,9 +42,9 @@ Public Class VBX3Tests
         Assert.Contains("rec  124  enuSignalsLong", sOut)
         ' Before rec 90 the trend intensity index has no value yet (0), so a steady rise reads as a
         ' weak trend at the top of the band; the warm-up covers all of those.
-        Assert.Contains("rec   89  enuSignalsShort", sOut)
+        Assert.DoesNotContain("rec   89  enuSignalsShort", sOut)
         Assert.Equal(90, New CSystemVBX3().WarmupPeriod(Nothing))
-        Assert.Contains("CreateSignals: 89 signals", sOut)
+        Assert.Contains("CreateSignals: 1 signals", sOut)
     End Sub
 
     <Fact>

@@ -56,7 +56,7 @@ Public Class IchiCloudTests
     <InlineData("CLaggingSpan", "  2020-01-31  120" & vbLf)>
     <InlineData("CIchiCloud", "  2020-02-26  116  114" & vbLf)>
     <InlineData("CSystemCBCross", "  2020-02-05  rec   35  enuSignalsShort" & vbLf & "  2020-02-10  rec   40  enuSignalsLong" & vbLf)>
-    <InlineData("CSystemCouldBounce", "CreateSignals: 1 signals" & vbLf & "  2020-02-18  rec   48  enuSignalsLong" & vbLf)>
+    <InlineData("CSystemCouldBounce", "warm-up: 52 bars, signals from rec 52 on" & vbLf & "CreateSignals: 0 signals" & vbLf)>
     <InlineData("CSystemRedCouldBounce", "CreateSignals: 0 signals" & vbLf)>
     <InlineData("CStopIchiCloud", "long  entry 2020-01-21 (rec 20) at 124: exit 2020-01-26 (rec 25) at level 122.5 [enuStopUserDefined]")>
     Public Sub JobRunsThroughTheHost(ByVal sClass As String, ByVal sExpected As String)

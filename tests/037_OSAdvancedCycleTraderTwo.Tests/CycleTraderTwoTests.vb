@@ -52,7 +52,8 @@ Public Class CycleTraderTwoTests
     <Fact>
     Public Sub FocusedCCIShortsBackThroughPlusLevelAndLongsThroughMinusLevel()
         Dim sOut As String = Run("CSystemFocusedCCI", "Max Periods=40")
-        Assert.Matches("CreateSignals: 12 signals\s+2020-02-17  rec   47  enuSignalsShort\s+2020-02-27  rec   57  enuSignalsLong", sOut)
+        ' The host reads the signals after the warm-up, 2 x Max Periods + 1 = 81 bars.
+        Assert.Matches("CreateSignals: 8 signals[^\n]*\s+2020-03-28  rec   87  enuSignalsShort\s+2020-04-07  rec   97  enuSignalsLong", sOut)
         Assert.Contains("rec  157  enuSignalsLong", sOut)
         Assert.Matches("PlotFullIndicator recs 39..159\s+2020-02-09  -31.8136\s+2020-02-10  0\s", sOut)
     End Sub
@@ -65,7 +66,7 @@ Public Class CycleTraderTwoTests
     <Fact>
     Public Sub FocusedRSIShortsThroughHighLevelAndLongsThroughLowLevel()
         Dim sOut As String = Run("CSystemFocusedRSI", "Max Periods=40")
-        Assert.Matches("CreateSignals: 12 signals\s+2020-02-19  rec   49  enuSignalsShort\s+2020-02-29  rec   59  enuSignalsLong", sOut)
+        Assert.Matches("CreateSignals: 12 signals[^\n]*\s+2020-02-19  rec   49  enuSignalsShort\s+2020-02-29  rec   59  enuSignalsLong", sOut)
         Assert.Matches("PlotFullIndicator recs 40..159\s+2020-02-10  50\s", sOut)
     End Sub
 
@@ -76,18 +77,18 @@ Public Class CycleTraderTwoTests
     <Fact>
     Public Sub SmoothDSystemSignalsOnTriggerCrossings()
         Dim sOut As String = Run("CSystemSmoothD")
-        Assert.Matches("CreateSignals: 13 signals\s+2020-02-07  rec   37  enuSignalsLong\s+2020-02-17  rec   47  enuSignalsShort", sOut)
+        Assert.Matches("CreateSignals: 13 signals[^\n]*\s+2020-02-07  rec   37  enuSignalsLong\s+2020-02-17  rec   47  enuSignalsShort", sOut)
         Assert.Matches("PlotFullIndicator recs 35..159\s+2020-02-05  -3.8337", sOut)
     End Sub
 
     ''' <summary>
-    ''' The SmoothD indicator draws the same line as the system, both lines over the whole series.
+    ''' The SmoothD indicator draws the same line as the system, both lines from the first record
+    ''' that holds a value (rec 35) on.
     ''' </summary>
     <Fact>
     Public Sub SmoothDIndicatorDrawsTheLineAndItsTrigger()
         Dim sOut As String = Run("CSmoothD")
-        Assert.Equal(2, Text.RegularExpressions.Regex.Matches(sOut, "PlotFullIndicator recs 0..159").Count)
-        Assert.Contains("2020-02-05  -3.8337", sOut)
+        Assert.Matches("PlotFullIndicator recs 35..159\s+2020-02-05  -3.8337\s[\s\S]*PlotFullIndicator recs 35..159\s+2020-02-05  -2.7673\s", sOut)
     End Sub
 
     ''' <summary>

@@ -4,8 +4,8 @@
 ''' The Gap Trader library run as the host runs it (stubs/Host) on daily bars made here: flat at 100
 ''' (high 100.5, low 99.5) but for a gap up to 102 that closes down at 101.5 (rec 1), a gap down to
 ''' 99 that closes up at 101 (rec 2) and a gap down to 97 that closes up at 98 (rec 20), then 98.5
-''' and 100 (highs 99 and 100.2). The host's bars are daily: the session windows of the intraday
-''' jobs cover the whole bar there. Expected values were worked out by hand.
+''' and 100 (highs 99 and 100.2). On daily bars the session windows of the intraday jobs cover
+''' the whole bar (HostIntradayTests runs them on minute bars). Expected values were worked out by hand.
 ''' </summary>
 Public Class GapTraderTests
 

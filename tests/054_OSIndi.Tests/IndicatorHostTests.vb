@@ -32,6 +32,38 @@ Public Class IndicatorHostTests
         Assert.Matches("OSIndi.CBollingerBands\s+""Bollinger Bands"" \(BOL\)\s+Periods = 20\s+Std. Dev. = 1.96", sOut)
     End Sub
 
+    ''' <summary>
+    ''' Eight bars made here: closes 10 11 12 11 13 14 13 15, highs one above and lows one below.
+    ''' </summary>
+    Private Shared Function EightBars() As String
+        Dim sBars As String = IO.Path.Combine(IO.Path.GetTempPath(), "OSIndiTests.eight.csv")
+        Dim oLines As New List(Of String) From {"Date,Open,High,Low,Close,Volume"}
+        Dim afClose() As Single = {10, 11, 12, 11, 13, 14, 13, 15}
+        For i As Integer = 0 To afClose.Length - 1
+            oLines.Add(String.Format(Globalization.CultureInfo.InvariantCulture, "{0:yyyy-MM-dd},{1},{2},{3},{1},1000",
+                                     New Date(2020, 1, 1).AddDays(i), afClose(i), afClose(i) + 1, afClose(i) - 1))
+        Next
+        IO.File.WriteAllLines(sBars, oLines)
+        Return sBars
+    End Function
+
+    <Fact>
+    Public Sub WilliamsPercentRThroughTheHostIsOnTheScaleOfItsLines()
+        ' 3 bars: bar 2 -100 * (13 - 12) / (13 - 9) = -25, bar 3 -100 * (13 - 11) / (13 - 10), bar
+        ' 5 (high 15, low 10, close 14) -20; the -20 and -80 lines are on the same scale.
+        Dim sOut As String = Host("run", GetType(CWILLR).Assembly.Location, "CWILLR", EightBars(), "Periods=3").Replace(vbCrLf, vbLf)
+        Assert.Contains("2020-01-03  -25" & vbLf & "  2020-01-04  -66.6667" & vbLf, sOut)
+        Assert.Contains("2020-01-06  -20" & vbLf, sOut)
+    End Sub
+
+    <Fact>
+    Public Sub TrixIsTheRateOfChangeOfTheTripleAverage()
+        ' EMA(3) three times over, seeded at the first close (k = 0.5): 10, 10.125, 10.4375,
+        ' 10.6875 ...; TRIX = 100 * (T - T[1]) / T[1]: 1.25, 3.0864, 2.3952.
+        Dim sOut As String = Host("run", GetType(CTrix).Assembly.Location, "CTrix", EightBars(), "Periods=3").Replace(vbCrLf, vbLf)
+        Assert.Contains("2020-01-01  0" & vbLf & "  2020-01-02  1.25" & vbLf & "  2020-01-03  3.0864" & vbLf & "  2020-01-04  2.3952" & vbLf, sOut)
+    End Sub
+
     <Fact>
     Public Sub BollingerBandsThroughTheHostMatchAHandComputation()
         ' The last five closes 13 7 11 9 10: the mean is 10 and the deviations 3 -3 1 -1 0 give a

@@ -92,11 +92,12 @@ Public Class IndicatorLibTests
     End Sub
 
     <Fact>
-    Public Sub WilliamsPercentRIsPositive()
+    Public Sub WilliamsPercentRRunsFromMinusHundredAtTheLowToZeroAtTheHigh()
         Dim afWR() As Single = Nothing
         Assert.True(moLib.indWillR(0, 8, mafHigh, mafLow, mafClose, 3, afWR))
-        ' Bar 2: 100 * (13 - 12) / (13 - 9)
-        Assert.Equal(25.0F, afWR(2), 3)
+        ' Bar 2: -100 * (13 - 12) / (13 - 9); bar 3: -100 * (13 - 11) / (13 - 10)
+        Assert.Equal(-25.0F, afWR(2), 3)
+        Assert.Equal(-66.6667F, afWR(3), 3)
     End Sub
 
     <Fact>

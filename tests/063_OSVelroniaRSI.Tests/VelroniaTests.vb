@@ -61,9 +61,10 @@ Public Class VelroniaTests
     End Sub
 
     <Fact>
-    Public Sub WilliamsSystemReadsPercentROnTheZeroToHundredScale()
-        ' The library gives %R as 100 (HH - C) / (HH - LL). Rising: closes 16.67, so 83.33; the
-        ' streak is at its 2-bar high, 100; rank 0: 61.1111. Rec 20: 100 - 75, 100 - 100, 0: 8.3333.
+    Public Sub WilliamsSystemMovesPercentROntoTheZeroToHundredScale()
+        ' The library gives %R as -100 (HH - C) / (HH - LL), and +100 moves it onto 0..100.
+        ' Rising: closes -16.67, so 83.33; the streak is at its 2-bar high, 100; rank 0: 61.1111.
+        ' Rec 20: -75 + 100, -100 + 100, 0: 8.3333.
         Dim sOut As String = Run("CSystemVelroniaWilliamsR", True)
         Assert.Contains("2020-01-20  61.1111" & vbLf & "    2020-01-21  8.3333" & vbLf, sOut)
         Assert.Contains("CreateSignals: 1 signals" & vbLf & "  2020-01-21  rec   20  enuSignalsLong" & vbLf, sOut)

@@ -54,33 +54,38 @@ Public Class CycleTraderTests
     End Sub
 
     ''' <summary>
-    ''' ADX climbs through the trend and sinks on the flat after it; the bar it falls back through
-    ''' the level (rec 136 for level 50) has +DI over -DI, so the entry is long.
+    ''' ADX climbs through the trend and sinks on the flat after it; with Max Periods 40 (warm-up
+    ''' 3 x 40 = 120 bars) the bar it falls back through the level (rec 131 for level 50, 50.86 to
+    ''' 49.76) has +DI (55.88) over -DI (31.18), so the entry is long.
     ''' </summary>
     <Fact>
     Public Sub AdaptADXEntersWithTheDIsWhenADXFallsThroughTheLevel()
-        Dim sOut As String = Run("CSystemAdaptADX", Trend(), "ADX Level=50")
-        Assert.Matches("CreateSignals: 1 signals\s+2020-05-16  rec  136  enuSignalsLong", sOut)
-        Assert.Contains("2020-05-15  50.1633", sOut)
+        Dim sOut As String = Run("CSystemAdaptADX", Trend(), "ADX Level=50", "Max Periods=40")
+        Assert.Matches("CreateSignals: 1 signals[^\n]*\s+2020-05-11  rec  131  enuSignalsLong", sOut)
+        Assert.Contains("2020-05-10  50.8558" & vbLf & "    2020-05-11  49.7586", sOut.Replace(vbCrLf, vbLf))
+        Assert.Contains("2020-05-11  55.8783", sOut)
     End Sub
 
     ''' <summary>
     ''' Highs run over the upper band in the climb; the short comes when the band has caught up and
-    ''' the high is back inside it (rec 88). The flat bars stay inside both bands.
+    ''' the high is back inside it (rec 88). The flat bars stay inside both bands, which are drawn
+    ''' from their first value (Max Periods - 1, rec 49) on.
     ''' </summary>
     <Fact>
     Public Sub AdaptBollingerShortsWhenTheHighComesBackInside()
         Dim sOut As String = Run("CSystemAdaptBOLC", Trend())
-        Assert.Matches("CreateSignals: 1 signals\s+2020-03-29  rec   88  enuSignalsShort", sOut)
+        Assert.Matches("CreateSignals: 1 signals[^\n]*\s+2020-03-29  rec   88  enuSignalsShort", sOut)
+        Assert.Matches("PlotPriceIndicator recs 49..159\s+2020-02-19  100.58\s[\s\S]*PlotPriceIndicator recs 49..159\s+2020-02-19  99.4335\s", sOut)
     End Sub
 
     ''' <summary>
-    ''' The adaptive CCI crosses back under +100 after each crest and over -100 after each trough.
+    ''' The adaptive CCI crosses back under +100 after each crest and over -100 after each trough;
+    ''' the host reads the signals after the warm-up (2 x Max Periods + 1 = 101 bars).
     ''' </summary>
     <Fact>
     Public Sub AdaptCCICrossoverShortsAfterCrestsAndLongsAfterTroughs()
         Dim sOut As String = Run("CSystemAdaptCCIC", Sine(20))
-        Assert.Matches("CreateSignals: 13 signals\s+2020-01-26  rec   25  enuSignalsShort\s+2020-02-06  rec   36  enuSignalsLong", sOut)
+        Assert.Matches("CreateSignals: 6 signals[^\n]*\s+2020-04-15  rec  105  enuSignalsShort\s+2020-04-25  rec  115  enuSignalsLong", sOut)
         Assert.Contains("rec  155  enuSignalsLong", sOut)
     End Sub
 
@@ -91,7 +96,7 @@ Public Class CycleTraderTests
     <Fact>
     Public Sub AdaptCCIPeaksTradesTurnsBeyondTheLevels()
         Dim sOut As String = Run("CSystemAdaptCCIP", Sine(20))
-        Assert.Matches("CreateSignals: 6 signals\s+2020-04-14  rec  104  enuSignalsShort\s+2020-04-24  rec  114  enuSignalsLong", sOut)
+        Assert.Matches("CreateSignals: 6 signals[^\n]*\s+2020-04-14  rec  104  enuSignalsShort\s+2020-04-24  rec  114  enuSignalsLong", sOut)
     End Sub
 
     ''' <summary>
@@ -102,9 +107,9 @@ Public Class CycleTraderTests
     <Fact>
     Public Sub AdaptRSICrossoverAndPeaks()
         Dim sOut As String = Run("CSystemAdaptRSIC", Sine(20))
-        Assert.Matches("CreateSignals: 11 signals\s+2020-02-27  rec   57  enuSignalsLong\s+2020-03-08  rec   67  enuSignalsShort", sOut)
+        Assert.Matches("CreateSignals: 11 signals[^\n]*\s+2020-02-27  rec   57  enuSignalsLong\s+2020-03-08  rec   67  enuSignalsShort", sOut)
         sOut = Run("CSystemAdaptRSIP", Sine(20))
-        Assert.Matches("CreateSignals: 11 signals\s+2020-02-26  rec   56  enuSignalsLong\s+2020-03-07  rec   66  enuSignalsShort", sOut)
+        Assert.Matches("CreateSignals: 11 signals[^\n]*\s+2020-02-26  rec   56  enuSignalsLong\s+2020-03-07  rec   66  enuSignalsShort", sOut)
     End Sub
 
     ''' <summary>

@@ -63,4 +63,35 @@ Public Class DynamicTargetTests
         Assert.Contains("2020-04-30  -1" & vbLf & "  2020-05-01  1" & vbLf, sOut.Replace(vbCrLf, vbLf))
     End Sub
 
+    ''' <summary>
+    ''' The targets are computed on each bar a pivot is confirmed and carried to the next one. On
+    ''' rec 121 the trough of rec 119 (low 99.5) is confirmed; the last five swings between the
+    ''' pivots are all 41 points (140.5 - 99.5), so the long target is 99.5 + 75 % of 41 = 130.25.
+    ''' The short target starts from the high since that trough (104.5, rec 121): legs 5 and four
+    ''' of 41 average 33.8, so 104.5 - 25.35 = 79.15. Before the first confirmation (rec 41) both
+    ''' read 0.
+    ''' </summary>
+    <Fact>
+    Public Sub PivotTargetSitsThreeQuartersOfTheAverageSwingFromThePivot()
+        Dim sOut As String = Run("CPivotTarget").Replace(vbCrLf, vbLf)
+        Assert.Contains("  2020-02-10  0  0" & vbLf & "  2020-02-11  115.25  100.75" & vbLf, sOut)
+        Assert.Contains("  2020-04-30  157.25  109.75" & vbLf & "  2020-05-01  130.25  79.15" & vbLf, sOut)
+        Assert.Contains("  2020-05-20  130.25  79.15" & vbLf & "  2020-05-21  160.85  109.75" & vbLf, sOut)
+    End Sub
+
+    ''' <summary>
+    ''' Custom Target exits at the target of the entry bar: a short on rec 57 (close 136) at the
+    ''' 100.75 set on rec 41, reached on rec 79; the long on rec 80 at 139.25, reached by the high
+    ''' of rec 99. Predicted Target with Fibonacci number 1 takes 38 % of the swing, so its short
+    ''' on rec 57 aims at 104.5 - 0.38 * 5 = 102.6 and exits a bar earlier.
+    ''' </summary>
+    <Fact>
+    Public Sub TargetStopsExitWhereThePriceReachesTheirTarget()
+        Dim sOut As String = Run("CStopCustomTarget")
+        Assert.Matches("short entry 2020-02-27 \(rec 57\) at 136: exit 2020-03-20 \(rec 79\)[^\n]*\[enuStopProfitPivot\]", sOut)
+        Assert.Matches("long  entry 2020-03-21 \(rec 80\) at 102: exit 2020-04-09 \(rec 99\)[^\n]*\[enuStopProfitPivot\]", sOut)
+        sOut = Run("CPredictedTarget")
+        Assert.Matches("short entry 2020-02-27 \(rec 57\) at 136: exit 2020-03-19 \(rec 78\)[^\n]*\[enuStopProfitPivot\]", sOut)
+    End Sub
+
 End Class

@@ -117,7 +117,7 @@ Public Class MoneyZone2Tests
     End Sub
 
     ''' <summary>
-    ''' The stops on weekly zones (the host's bars give no monthly trade period): loss stop 1 holds
+    ''' The stops on weekly zones: loss stop 1 holds
     ''' a long from Jan 21 at 97 until the Feb 20 drop; loss stop 2 stops the Jan 27 long at 98.6 (the
     ''' week's zone high 101 less an ATR) on Feb 20; the profit stop closes the Jan 26 short on Feb 20
     ''' with its own exit code.

@@ -2,8 +2,8 @@
 
 ''' <summary>
 ''' The option module's indicators run as the host runs them (stubs/Host), on daily bars made here:
-''' closes alternating 100 / 101 (one a day from 2020-01-01). The bars file carries no option chain,
-''' so only the historical volatility has data; the chain indicators must draw nothing.
+''' closes alternating 100 / 101 (one a day from 2020-01-01). No option data stands beside the bars
+''' file, so only the historical volatility has data; the chain indicators must draw nothing.
 ''' </summary>
 Public Class OptionSupportTwoTests
 

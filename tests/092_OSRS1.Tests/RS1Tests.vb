@@ -68,14 +68,42 @@ Public Class RS1Tests
     End Sub
 
     ''' <summary>
-    ''' Long from rec 20: the close is above its 5-bar average at once, so the target is taken on
-    ''' the entry bar; the short that follows runs until the close falls under the average (rec 121).
+    ''' Long from rec 20: the close is above its 5-bar EMA at once, so the target is taken on the
+    ''' entry bar; the short that follows runs until the close falls under the EMA (rec 121).
     ''' </summary>
     <Fact>
     Public Sub ProfitTargetStopExitsWhenTheCloseCrossesTheAverage()
         Dim sOut As String = HostRun(0, "CRS1ProfitTargetStop")
         Assert.Contains("long  entry 2020-01-21 (rec 20) at 120: exit 2020-01-21 (rec 20) at level 0 [enuStopUserDefined]", sOut)
         Assert.Contains("short entry 2020-01-22 (rec 21) at 121: exit 2020-05-01 (rec 121) at level 0 [enuStopUserDefined]", sOut)
+    End Sub
+
+    ''' <summary>
+    ''' The average is the 5-bar EMA of the closes (seeded at the first close): on bars rising 1 a
+    ''' bar to 125 (rec 25), flat to rec 28, then 124.5 and down 1 a bar from 124 (rec 30), the
+    ''' short from rec 21 holds on rec 29 (124.5 over the EMA's 124.4383; the 5-bar simple average is
+    ''' 124.9) and exits on rec 30 (124 under 124.2922).
+    ''' </summary>
+    <Fact>
+    Public Sub ProfitTargetStopFollowsTheExponentialAverage()
+        Dim sPath As String = Path.Combine(Path.GetTempPath(), "rs1ema.csv")
+        Dim oLines As New List(Of String) From {"Date,Open,High,Low,Close,Volume"}
+        Dim fClose As Single
+        For i As Integer = 0 To 39
+            fClose = If(i <= 25, 100 + i, If(i <= 28, 125, If(i = 29, 124.5F, 124 - (i - 30))))
+            oLines.Add(String.Format(Globalization.CultureInfo.InvariantCulture, "{0:yyyy-MM-dd},{1},{2},{3},{1},1000",
+                                     New Date(2020, 1, 1).AddDays(i), fClose, fClose + 0.5, fClose - 0.5))
+        Next
+        File.WriteAllLines(sPath, oLines)
+        Dim oOut As New StringWriter()
+        Dim oOld As TextWriter = Console.Out
+        Console.SetOut(oOut)
+        Try
+            Assert.Equal(0, Global.Host.Program.Main({"run", GetType(CSystemsLib).Assembly.Location, "CRS1ProfitTargetStop", sPath}))
+        Finally
+            Console.SetOut(oOld)
+        End Try
+        Assert.Contains("short entry 2020-01-22 (rec 21) at 121: exit 2020-01-31 (rec 30) at level 0 [enuStopUserDefined]", oOut.ToString())
     End Sub
 
     ''' <summary>

@@ -78,20 +78,41 @@ Public Class SystemsTests
         Assert.Contains("rec  102  enuSignalsLong", sOut)
     End Sub
 
+    ''' <summary>
+    ''' The bars of MakeBars after 500 flat bars at 100 (from 2018-08-19), for the Floor Pivot
+    ''' systems, whose warm-up is 500 bars: rec 500 is 2020-01-01.
+    ''' </summary>
+    Private Shared Function RunAfterHistory(ByVal sClass As String, ByVal ParamArray asParams() As String) As String
+        Dim sPath As String = Path.Combine(Path.GetTempPath(), "WelmeLorTests.history.csv")
+        Dim oLines As New List(Of String) From {"Date,Open,High,Low,Close,Volume"}
+        For i As Integer = -500 To -1
+            oLines.Add(String.Format(Globalization.CultureInfo.InvariantCulture, "{0:yyyy-MM-dd},100,100.5,99.5,100,1000", New Date(2020, 1, 1).AddDays(i)))
+        Next
+        oLines.AddRange(File.ReadAllLines(MakeBars()).Skip(1))
+        File.WriteAllLines(sPath, oLines)
+        Return Host({"run", GetType(CSystemsLib).Assembly.Location, sClass, sPath}.Concat(asParams).ToArray())
+    End Function
+
     <Fact>
     Public Sub FloorBreakFirstBuysWhereTheCloseCrossesR1OfThePreviousMonth()
-        ' Sessions are months; February only opens, March only sets the range. April (H 111.5, L
-        ' 89.5, C 111) gives P 104 and R1 2P - L = 118.5, crossed by May's close 119 at rec 128.
-        Dim sOut As String = Run("CSystemFloorBreakFirst")
-        Assert.Contains("CreateSignals: 1 signals", sOut)
-        Assert.Contains("rec  128  enuSignalsLong", sOut)
+        ' Sessions are months, each traded on the levels of the one before from its second bar on;
+        ' the flat months leave a central range of 0, so February, the first session with one, only
+        ' sets it. February (H 130.5, L 100.5,
+        ' C 130) gives P 120.33 and S1 2P - H = 110.17, crossed by March's close 110 at rec 579;
+        ' April (H 111.5, L 89.5, C 111) gives P 104 and R1 2P - L = 118.5, crossed by May's close
+        ' 119 at rec 628.
+        Dim sOut As String = RunAfterHistory("CSystemFloorBreakFirst").Replace(vbCrLf, vbLf)
+        Assert.Matches("CreateSignals: 2 signals[^\n]*\n(?:[^\n]*\n)??  2020-03-20  rec  579  enuSignalsShort\n  2020-05-08  rec  628  enuSignalsLong\n", sOut)
     End Sub
 
     <Fact>
     Public Sub FloorBreakFirstWithUsePercentNeedsTheCentralRangeToNarrowEnough()
         ' The central range (T - B) is 10 from March and 7 from April: 40% narrowing asks below 6.
-        Assert.Contains("CreateSignals: 0 signals", Run("CSystemFloorBreakFirst", "Use Percent=1", "Percent=40"))
-        Assert.Contains("rec  128  enuSignalsLong", Run("CSystemFloorBreakFirst", "Use Percent=1", "Percent=20"))
+        ' February's range is wider than January's, so March trades nothing.
+        Assert.Contains("CreateSignals: 0 signals", RunAfterHistory("CSystemFloorBreakFirst", "Use Percent=1", "Percent=40"))
+        Dim sOut As String = RunAfterHistory("CSystemFloorBreakFirst", "Use Percent=1", "Percent=20")
+        Assert.Contains("CreateSignals: 1 signals", sOut)
+        Assert.Contains("rec  628  enuSignalsLong", sOut)
     End Sub
 
     <Fact>
@@ -103,6 +124,61 @@ Public Class SystemsTests
         Assert.Contains("CreateSignals: 1 signals", sOut)
         Assert.Contains("rec  100  enuSignalsLong", sOut)
         Assert.Contains("CreateSignals: 0 signals", Run("CSystemRSID", "Threshold=1"))
+    End Sub
+
+    <Fact>
+    Public Sub WilliamsCrossoverShortsAndBuysWhereTheValueLeavesItsZones()
+        ' %R(14) = -100 * (HH - C) / (HH - LL): -50 on the flat; at rec 60 -100 * 1.5 / 13 =
+        ' -11.54, at rec 61 (close 128, LL 118.5) -100 * 2.5 / 12 = -20.83, down through -20: short.
+        ' Rec 100 -88.46, rec 101 (HH 101.5) -100 * 9.5 / 12 = -79.17, up through -80: long.
+        Dim sOut As String = Run("CSystemWLRC").Replace(vbCrLf, vbLf)
+        Assert.Matches("CreateSignals: 2 signals[^\n]*\n  2020-03-02  rec   61  enuSignalsShort\n  2020-04-11  rec  101  enuSignalsLong\n", sOut)
+        Assert.Contains("2020-01-14  -50" & vbLf, sOut)
+        Assert.Contains("2020-03-01  -11.5385" & vbLf & "    2020-03-02  -20.8333" & vbLf, sOut)
+        Assert.Contains("2020-04-10  -88.4615" & vbLf & "    2020-04-11  -79.1667" & vbLf, sOut)
+    End Sub
+
+    ''' <summary>
+    ''' Bars for the divergence systems: flat at 100 for 30 bars, up 2 a bar to 140 (rec 49), down
+    ''' 1 a bar to 125 (rec 64), up 0.6 a bar to 152 (rec 109), then down 1 a bar; each bar spans
+    ''' half a point either side of its close. The second, higher price peak comes on a slower rise.
+    ''' </summary>
+    Private Shared Function MakeDivergenceBars() As String
+        Dim sPath As String = Path.Combine(Path.GetTempPath(), "WelmeLorTests.divergence.csv")
+        Dim oLines As New List(Of String) From {"Date,Open,High,Low,Close,Volume"}
+        Dim fClose As Single = 100
+        For i As Integer = 0 To 159
+            If i >= 30 Then fClose += If(i < 50, 2, If(i < 65, -1, If(i < 110, 0.6F, -1)))
+            oLines.Add(String.Format(Globalization.CultureInfo.InvariantCulture, "{0:yyyy-MM-dd},{1},{2},{3},{1},1000",
+                                     New Date(2020, 1, 1).AddDays(i), Math.Round(fClose, 2), Math.Round(fClose + 0.5, 2), Math.Round(fClose - 0.5, 2)))
+        Next
+        File.WriteAllLines(sPath, oLines)
+        Return sPath
+    End Function
+
+    <Fact>
+    Public Sub TrixDivergenceShortsOnALowerTrixPeakAgainstAHigherClose()
+        ' TRIX(9), the rate of change of the triple EMA, peaks at 1.4565 on rec 49 (close 140) and
+        ' at 0.4206 on rec 101 (close 147.2); the 25% zigzag confirms the second peak on rec 113
+        ' (0.3006), where the short is given.
+        Dim sOut As String = Host("run", GetType(CSystemsLib).Assembly.Location, "CSystemTRXD", MakeDivergenceBars()).Replace(vbCrLf, vbLf)
+        Assert.Matches("CreateSignals: 1 signals[^\n]*\n  2020-04-23  rec  113  enuSignalsShort\n", sOut)
+        Assert.Contains("PlotPriceMultiPolyLine rec 49 at 140 to rec 101 at 147.2", sOut)
+        Assert.Contains("2020-02-19  1.4565" & vbLf, sOut)
+        Assert.Contains("2020-04-11  0.4206" & vbLf, sOut)
+    End Sub
+
+    <Fact>
+    Public Sub MacdDivergenceAtItsDefaultsShortsOnALowerMacdPeak()
+        ' MACD(12, 26) peaks at 9.12 on rec 50 and 3.89 on rec 109 while the close rises from 139
+        ' to 152: a slope of -0.09 a bar. The defaults (0, 0) pass any falling slope; EMA Periods 9
+        ' as the indicator slope tolerance passes none.
+        Dim sOut As String = Host("run", GetType(CSystemsLib).Assembly.Location, "CSystemMACD", MakeDivergenceBars()).Replace(vbCrLf, vbLf)
+        Assert.Contains("parameters: Fast Periods=12, Slow Periods=26, EMA Periods=0, Strength=0", sOut)
+        Assert.Matches("CreateSignals: 1 signals[^\n]*\n  2020-04-24  rec  114  enuSignalsShort\n", sOut)
+        Assert.Contains("PlotPriceMultiPolyLine rec 50 at 139 to rec 109 at 152", sOut)
+        sOut = Host("run", GetType(CSystemsLib).Assembly.Location, "CSystemMACD", MakeDivergenceBars(), "EMA Periods=9")
+        Assert.Contains("CreateSignals: 0 signals", sOut)
     End Sub
 
     ''' <summary>

@@ -98,7 +98,9 @@ Public Class TLBSystems096Tests
 
     ''' <summary>
     ''' The other oscillators on the same bars (CCI with both thresholds at its centre): the signal
-    ''' count and the first signal.
+    ''' count and the first signal. Williams %R runs from -100 to 0, centre -50 (its defaults): its
+    ''' rising troughs (-69.0 on rec 100, -56.7 on rec 110) make a line near -48 on rec 117, which
+    ''' the fall breaks (-72.2).
     ''' </summary>
     <Theory>
     <InlineData("CSystemCCITLB", 0, 0, 1, "rec   90  enuSignalsShort")>
@@ -106,6 +108,7 @@ Public Class TLBSystems096Tests
     <InlineData("CSystemMACDTLB", 0, 0, 4, "rec   46  enuSignalsLong")>
     <InlineData("CSystemStochasticsTLB", 50, 50, 2, "rec   90  enuSignalsShort")>
     <InlineData("CSystemULTOTLB", 50, 50, 1, "rec   87  enuSignalsLong")>
+    <InlineData("CSystemWILLRTLB", -50, -50, 1, "rec  117  enuSignalsShort")>
     Public Sub OscillatorSignalsBreaksOfItsTrendlines(ByVal sClass As String, ByVal nShortAbove As Integer, ByVal nLongBelow As Integer, ByVal nSignals As Integer, ByVal sFirst As String)
         Dim sOut As String = Run(sClass, "Short Above=" & nShortAbove, "Long Below=" & nLongBelow)
         Assert.Contains("CreateSignals: " & nSignals & " signals", sOut)

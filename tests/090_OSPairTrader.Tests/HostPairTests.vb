@@ -1,0 +1,54 @@
+''' <summary>
+''' The pair indicators on a pair chart: the host takes the bars as the first leg and reads the
+''' second from NAME.pair.csv beside them (stubs/Host). Leg 1 closes at 100 + n on day n from
+''' 2020-01-01; leg 2 follows it to rec 19 and mirrors it from rec 20 (200 - leg 1).
+''' </summary>
+Public Class HostPairTests
+
+    Private Shared Function Run(ByVal sClass As String) As String
+        Dim sFolder As String = Path.Combine(Path.GetTempPath(), "OSPairTraderHostPair")
+        Directory.CreateDirectory(sFolder)
+        Dim oLeg1 As New List(Of String) From {"Date,Open,High,Low,Close,Volume"}
+        Dim oLeg2 As New List(Of String) From {"Date,Open,High,Low,Close,Volume"}
+        For n As Integer = 0 To 49
+            Dim dDay As Date = New Date(2020, 1, 1).AddDays(n)
+            Dim nLeg2 As Integer = If(n < 20, 100 + n, 100 - n)
+            oLeg1.Add(String.Format("{0:yyyy-MM-dd},{1},{2},{3},{1},1000", dDay, 100 + n, 101 + n, 99 + n))
+            oLeg2.Add(String.Format("{0:yyyy-MM-dd},{1},{2},{3},{1},1000", dDay, nLeg2, nLeg2 + 1, nLeg2 - 1))
+        Next
+        Dim sBars As String = Path.Combine(sFolder, "LEG.csv")
+        File.WriteAllLines(sBars, oLeg1)
+        File.WriteAllLines(Path.Combine(sFolder, "LEG.pair.csv"), oLeg2)
+        Dim oOut As New StringWriter()
+        Dim oOld As TextWriter = Console.Out
+        Console.SetOut(oOut)
+        Try
+            Assert.Equal(0, Global.Host.Program.Main({"run", GetType(CPairTraderRatio).Assembly.Location, sClass, sBars}))
+        Finally
+            Console.SetOut(oOld)
+        End Try
+        Return oOut.ToString().Replace(vbCr, "")
+    End Function
+
+    ''' <summary>
+    ''' Leg 1 over leg 2: 1 while they move together, 130 / 70 = 1.8571 on rec 30.
+    ''' </summary>
+    <Fact>
+    Public Sub PriceRatioIsTheFirstLegOverTheSecond()
+        Dim sOut As String = Run("CPairTraderRatio")
+        Assert.Contains("  2020-01-20  1" & vbLf, sOut)
+        Assert.Contains("  2020-01-31  1.8571" & vbLf, sOut)
+    End Sub
+
+    ''' <summary>
+    ''' Over 14 bars the legs correlate fully while they move together (1 on rec 19) and inversely
+    ''' once the window holds only mirrored bars (-1 from rec 33).
+    ''' </summary>
+    <Fact>
+    Public Sub CorrelationTurnsWhenTheSecondLegMirrorsTheFirst()
+        Dim sOut As String = Run("CPairCorrelation")
+        Assert.Contains("  2020-01-20  1" & vbLf, sOut)
+        Assert.Contains("  2020-02-03  -1" & vbLf, sOut)
+    End Sub
+
+End Class
