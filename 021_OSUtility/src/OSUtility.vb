@@ -115,6 +115,10 @@ Public Class CNSCollection
 
     Private moCollection As SortedList
 
+    Public Sub New()
+        Initialize()
+    End Sub
+
     Private Sub Initialize()
 
         moCollection = New SortedList()

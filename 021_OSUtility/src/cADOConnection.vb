@@ -246,6 +246,7 @@ Partial Public Class CADOConnection
     ''' </summary>
     Private Function NewConnection(ByVal sConnectionString As String) As Common.DbConnection
         If mbNoOleDb Then
+            dao.Database.RegisterJetFunctions()
             moFactory = Common.DbProviderFactories.GetFactory("Mono.Data.Sqlite")
         Else
             moFactory = OleDb.OleDbFactory.Instance
@@ -273,9 +274,12 @@ Partial Public Class CADOConnection
         Return Nothing
     End Function
 
+    ''' <summary>
+    ''' Without OLE DB the Jet SQL is put in SQLite's terms as the DAO stand-in does (Jet DDL included).
+    ''' </summary>
     Private Shared Function NewCommand(ByVal sSQL As String, ByVal oConn As Common.DbConnection, ByVal oTransaction As Common.DbTransaction) As Common.DbCommand
         NewCommand = oConn.CreateCommand()
-        NewCommand.CommandText = sSQL
+        NewCommand.CommandText = CStr(IIf(mbNoOleDb, dao.Database.JetToSqlite(sSQL), sSQL))
         NewCommand.Transaction = oTransaction
     End Function
 

@@ -1520,6 +1520,42 @@ Public Module modDBUtils
         End Try
     End Function
 
+    ''' <summary>
+    ''' The same screens for the readers CADOConnection returns from any provider (SQLite under
+    ''' Mono); a reader of OLE DB keeps taking the overloads above.
+    ''' </summary>
+    Public Function StringScreenForNull(ByVal rd As Common.DbDataReader, ByVal nOrdinal As Integer, ByVal sDefaultValue As String) As String
+        If rd.IsDBNull(nOrdinal) Then Return sDefaultValue
+        Return rd.GetString(nOrdinal)
+    End Function
+
+    Public Function DateScreenForNull(ByVal rd As Common.DbDataReader, ByVal nOrdinal As Integer, ByVal dDefaultValue As Date) As Date
+        If rd.IsDBNull(nOrdinal) Then Return dDefaultValue
+        Return rd.GetDateTime(nOrdinal)
+    End Function
+
+    Public Function DateScreenForNull(ByVal rd As Common.DbDataReader, ByVal sField As String, ByVal dDefaultValue As Date) As Date
+        Return DateScreenForNull(rd, rd.GetOrdinal(sField), dDefaultValue)
+    End Function
+
+    ''' <summary>
+    ''' The default is an Integer so that a literal default (0, -5) picks this overload rather than
+    ''' the OLE DB one.
+    ''' </summary>
+    Public Function Int16ScreenForNull(ByVal rd As Common.DbDataReader, ByVal nOrdinal As Integer, ByVal nDefaultValue As Integer) As Int16
+        If rd.IsDBNull(nOrdinal) Then Return CShort(nDefaultValue)
+        Return rd.GetInt16(nOrdinal)
+    End Function
+
+    Public Function Int16ScreenForNull(ByVal rd As Common.DbDataReader, ByVal sField As String, ByVal nDefaultValue As Integer) As Int16
+        Return Int16ScreenForNull(rd, rd.GetOrdinal(sField), nDefaultValue)
+    End Function
+
+    Public Function DoubleScreenForNull(ByVal rd As Common.DbDataReader, ByVal nOrdinal As Integer, ByVal nDefaultValue As Double) As Double
+        If rd.IsDBNull(nOrdinal) Then Return nDefaultValue
+        Return rd.GetDouble(nOrdinal)
+    End Function
+
     Public Function SingleScreenForNull(ByVal rd As OleDbDataReader, ByVal nOrdinal As Integer, ByVal nDefaultValue As Single) As Single
         Dim sNativeException As String = String.Empty
         Try

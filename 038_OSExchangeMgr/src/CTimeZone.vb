@@ -17,7 +17,55 @@ Friend Class CTimeZone
     Private Const TIME_ZONE_ID_INVALID As Integer = &HFFFFFFFF
 
     ' API declarations
-    Private Declare Function GetTimeZoneInformation Lib "kernel32" Alias "GetTimeZoneInformation" (ByRef lpTimeZoneInformation As TIME_ZONE_INFORMATION) As Integer
+    Private Declare Function NativeGetTimeZoneInformation Lib "kernel32" Alias "GetTimeZoneInformation" (ByRef lpTimeZoneInformation As TIME_ZONE_INFORMATION) As Integer
+
+    ''' <summary>
+    ''' kernel32's answer on Windows. Where kernel32 is missing (Mono on Linux) the same fields come
+    ''' from the system's zone (an IANA zone there): its offset, and the daylight rule in force today.
+    ''' </summary>
+    Private Function GetTimeZoneInformation(ByRef lpTimeZoneInformation As TIME_ZONE_INFORMATION) As Integer
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then Return NativeGetTimeZoneInformation(lpTimeZoneInformation)
+
+        Dim oZone As TimeZoneInfo = TimeZoneInfo.Local
+        With lpTimeZoneInformation
+            .Bias = CInt(-oZone.BaseUtcOffset.TotalMinutes)
+            For Each oRule As TimeZoneInfo.AdjustmentRule In oZone.GetAdjustmentRules()
+                If oRule.DateStart <= Today AndAlso oRule.DateEnd >= Today AndAlso oRule.DaylightDelta <> TimeSpan.Zero Then
+                    .DaylightBias = CInt(-oRule.DaylightDelta.TotalMinutes)
+                    .DaylightDate = SystemTimeFromTransition(oRule.DaylightTransitionStart)
+                    .StandardDate = SystemTimeFromTransition(oRule.DaylightTransitionEnd)
+                End If
+            Next
+            For nChar As Integer = 0 To Math.Min(oZone.StandardName.Length, 31) - 1
+                .StandardName(nChar) = CShort(AscW(oZone.StandardName(nChar)))
+            Next
+            For nChar As Integer = 0 To Math.Min(oZone.DaylightName.Length, 31) - 1
+                .DaylightName(nChar) = CShort(AscW(oZone.DaylightName(nChar)))
+            Next
+        End With
+        Return 0
+    End Function
+
+    ''' <summary>
+    ''' A yearly rule as SYSTEMTIME holds it: year 0, the month, weekday and week (5 = last); a rule on
+    ''' a fixed day keeps this year's date.
+    ''' </summary>
+    Private Function SystemTimeFromTransition(ByVal oTransition As TimeZoneInfo.TransitionTime) As SYSTEMTIME
+        Dim tTime As New SYSTEMTIME
+        With tTime
+            .wMonth = CShort(oTransition.Month)
+            .wHour = CShort(oTransition.TimeOfDay.Hour)
+            .wMinute = CShort(oTransition.TimeOfDay.Minute)
+            If oTransition.IsFixedDateRule Then
+                .wYear = CShort(Year(Today))
+                .wDay = CShort(oTransition.Day)
+            Else
+                .wDayOfWeek = CShort(oTransition.DayOfWeek)
+                .wDay = CShort(oTransition.Week)
+            End If
+        End With
+        Return tTime
+    End Function
 
     ' Members for property: SupportDaylight
     Private mbSupportDaylight As Boolean
@@ -411,7 +459,7 @@ Friend Class CTimeZone
 
     ' Return information from an ADO recordset based on a
     ' database table.
-    Public Function LoadFromRecordset(ByVal oTZRecord As OleDbDataReader) As Boolean
+    Public Function LoadFromRecordset(ByVal oTZRecord As Common.DbDataReader) As Boolean
 
         ' Get the time zone information
         ' This function asssume that all the information is

@@ -105,7 +105,7 @@ Friend Class CTimeZonesManager : Implements INSTimeZoneMgr
             nIndex = 0
             ' Slot 0 (the system zone) is never listed, so passing it as eTZSelect leaves nothing
             ' selected. Every slot in this range must be loaded, or the DisplayName access raises.
-            For nTimeZone = enuNSTimeZone.enuTZSystem + 1 To enuNSTimeZone.enuTZESouthAmerica
+            For nTimeZone = enuNSTimeZone.enuTZSystem + 1 To enuNSTimeZone.enuTZLast
                 oTimeZone = maoTimeZones(nTimeZone)
                 oListBox.Items.Add(New OSUtility.modAppUtils.ListItem(oTimeZone.Id, oTimeZone.DisplayName))
                 If oTimeZone.Id = eTZSelect Then
@@ -122,7 +122,7 @@ Friend Class CTimeZonesManager : Implements INSTimeZoneMgr
             oCombo.SelectedIndex = -1
             nIndex = 0
             ' Add one at a time.
-            For nTimeZone = enuNSTimeZone.enuTZSystem + 1 To enuNSTimeZone.enuTZESouthAmerica
+            For nTimeZone = enuNSTimeZone.enuTZSystem + 1 To enuNSTimeZone.enuTZLast
                 oTimeZone = maoTimeZones(nTimeZone)
                 oCombo.Items.Add(New OSUtility.modAppUtils.ListItem(oTimeZone.Id, oTimeZone.DisplayName))
                 If oTimeZone.Id = eTZSelect Then
@@ -157,13 +157,9 @@ Friend Class CTimeZonesManager : Implements INSTimeZoneMgr
         Dim sTZRegId As String
         Dim nTimeZoneId As enuNSTimeZone
         Dim nVersion As enuOSVersion
-        Dim nHandle As Integer
         Dim sFileLastModified As String
-        Dim ofd As WIN32_FIND_DATA
-        Dim timeLocal As FILETIME
-        Dim timeSystem As SYSTEMTIME
         Dim sSQL As String
-        Dim oReader As OleDb.OleDbDataReader = Nothing
+        Dim oReader As Common.DbDataReader = Nothing
         Dim nStep As Integer
         Dim bCreateDb As Boolean
 
@@ -244,7 +240,7 @@ Friend Class CTimeZonesManager : Implements INSTimeZoneMgr
                 End If
 
                 ' Add the time zone only if it is a valid one.
-                If nTimeZoneId >= 0 And nTimeZoneId <= enuNSTimeZone.enuTZESouthAmerica Then
+                If nTimeZoneId >= 0 And nTimeZoneId <= enuNSTimeZone.enuTZLast Then
                     maoTimeZones(nTimeZoneId) = oTimeZone
                 End If
                 nStep = 11
@@ -271,16 +267,10 @@ Friend Class CTimeZonesManager : Implements INSTimeZoneMgr
         Catch Exception As Exception
             Log("CTimeZonesManager.InitilizeInternal: Step=" & nStep & ", Error=" & Exception.Message)
             ' Log the informational part.
-            nHandle = FindFirstFile(sTimeZoneDB, ofd)
-            If nHandle <> 0 Then
-                ' Found the file, so close it.
-                FindClose(nHandle)
+            If IO.File.Exists(sTimeZoneDB) Then
                 ' Get the file last date modified (in local time) - this is the local time of the last time that this file was modified.
-                FileTimeToLocalFileTime(ofd.ftLastWriteTime, timeLocal)
-                FileTimeToSystemTime(timeLocal, timeSystem)
                 ' Always formatted as month/day/year, whatever the current culture.
-                sFileLastModified = CStr(timeSystem.wMonth) & "/" & timeSystem.wDay & "/" & timeSystem.wYear & " " & _
-                    Format(timeSystem.wHour, "00") & ":" & Format(timeSystem.wMinute, "00") & ":" & Format(timeSystem.wSecond, "00")
+                sFileLastModified = IO.File.GetLastWriteTime(sTimeZoneDB).ToString("M/d/yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
             Else
                 sFileLastModified = "N/A"
             End If

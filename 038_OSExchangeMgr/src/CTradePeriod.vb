@@ -181,8 +181,8 @@ Friend Class CTradePeriod
         ReDim Preserve madSessionClose(0 To CInt(mnNumSessions - 1))
 
         'In Exchange Time
-        madSessionOpen(mnNumSessions - 1) = goTZManager.ConvertDate(dOpen, enuNSTimeZone.enuTZInvalid, moTimeZone.Id, False)
-        madSessionClose(mnNumSessions - 1) = goTZManager.ConvertDate(dClose, enuNSTimeZone.enuTZInvalid, moTimeZone.Id, False)
+        madSessionOpen(mnNumSessions - 1) = goTZManager.ConvertDate(dOpen, enuNSTimeZone.enuTZGMT, moTimeZone.Id, False)
+        madSessionClose(mnNumSessions - 1) = goTZManager.ConvertDate(dClose, enuNSTimeZone.enuTZGMT, moTimeZone.Id, False)
 
     End Sub
 
@@ -233,8 +233,8 @@ Friend Class CTradePeriod
         ReDim Preserve madHolidayEnd(0 To mnNumHolidays - 1)
 
         'In Exchange Time
-        dStart = goTZManager.ConvertDate(dStart, enuNSTimeZone.enuTZInvalid, moTimeZone.Id, False)
-        dEnd = goTZManager.ConvertDate(dEnd, enuNSTimeZone.enuTZInvalid, moTimeZone.Id, False)
+        dStart = goTZManager.ConvertDate(dStart, enuNSTimeZone.enuTZGMT, moTimeZone.Id, False)
+        dEnd = goTZManager.ConvertDate(dEnd, enuNSTimeZone.enuTZGMT, moTimeZone.Id, False)
         madHolidayStart(mnNumHolidays - 1) = FixDate(dStart)
         madHolidayEnd(mnNumHolidays - 1) = FixDate(dEnd)
 

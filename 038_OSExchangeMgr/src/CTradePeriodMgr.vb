@@ -760,7 +760,7 @@ Partial Public Class CTradePeriodMgr
     ''' <summary>
     ''' Field names are matched case-insensitively.
     ''' </summary>
-    Private Function IsFieldExist(ByVal rs As OleDb.OleDbDataReader, ByVal sField As String) As Boolean
+    Private Function IsFieldExist(ByVal rs As Common.DbDataReader, ByVal sField As String) As Boolean
         Dim i As Integer
 
         For i = 0 To rs.FieldCount - 1
@@ -795,8 +795,8 @@ Partial Public Class CTradePeriodMgr
     Private Sub LoadTradingPeriods(ByVal sFilterCountry As String, ByVal sFilterExchange As String)
         Dim oTP As CTradePeriod
         Dim sSQL As String
-        Dim rs As OleDb.OleDbDataReader
-        Dim rsDefault As OleDb.OleDbDataReader
+        Dim rs As Common.DbDataReader
+        Dim rsDefault As Common.DbDataReader
         Dim sCountry As String
         Dim sExchange As String
         Dim dTickSize As Double
@@ -810,7 +810,7 @@ Partial Public Class CTradePeriodMgr
         Dim bEOF As Boolean
         Dim dtStart As Date
         Dim dtEnd As Date
-        Dim rsHol As OleDb.OleDbDataReader
+        Dim rsHol As Common.DbDataReader
         Dim bFilter As Boolean
         Dim bError As Boolean
         Dim nCountryCol As Integer
@@ -1075,7 +1075,7 @@ Partial Public Class CTradePeriodMgr
     End Sub
 
     Private Sub LoadCurrencySymbols()
-        Dim rs As OleDb.OleDbDataReader
+        Dim rs As Common.DbDataReader
         Dim sSymbol As String
         Dim sName As String
         Dim sSQL As String
@@ -1241,7 +1241,7 @@ Partial Public Class CTradePeriodMgr
     End Sub
 
     Private Sub FixErrors()
-        Dim rs As OleDb.OleDbDataReader
+        Dim rs As Common.DbDataReader
         Dim sSQL As String
         Dim sStr As String
         Dim sLastStr As String
@@ -1389,7 +1389,7 @@ Partial Public Class CTradePeriodMgr
                 Dim oList As New CNSCollection
                 Dim oPeriod As CTradePeriod
                 Dim oData As CADOConnection
-                Dim rs As OleDb.OleDbDataReader
+                Dim rs As Common.DbDataReader
                 Dim sSQL As String
 
                 ' Before initialization, the list is read directly from the ExchangeInfo database
@@ -1435,7 +1435,7 @@ Partial Public Class CTradePeriodMgr
                 Dim oList As New CNSCollection
                 Dim oPeriod As CTradePeriod
                 Dim oData As CADOConnection
-                Dim rs As OleDb.OleDbDataReader
+                Dim rs As Common.DbDataReader
                 Dim sSQL As String, sCountry As String
 
                 ' Countries are upper-cased and de-duplicated in both branches, so "us" and "US"
@@ -1487,7 +1487,7 @@ Partial Public Class CTradePeriodMgr
                 Dim oList As New List(Of String)
                 Dim oPeriod As CTradePeriod
                 Dim oData As CADOConnection
-                Dim rs As OleDb.OleDbDataReader
+                Dim rs As Common.DbDataReader
                 Dim sSQL As String, sDBFilePath As String
 
                 If mcolTradePeriods Is Nothing Then
@@ -1537,7 +1537,7 @@ Partial Public Class CTradePeriodMgr
             Dim oList As New List(Of String)
             Dim oPeriod As CTradePeriod
             Dim oData As CADOConnection
-            Dim rs As OleDb.OleDbDataReader
+            Dim rs As Common.DbDataReader
             Dim sSQL As String, sDBFilePath As String
 
             If mcolTradePeriods Is Nothing Then

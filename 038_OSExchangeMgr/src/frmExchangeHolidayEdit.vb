@@ -167,7 +167,7 @@ Friend Class frmExchangeHolidayEdit
 	
 	Private Sub LoadList(ByVal oList As System.Windows.Forms.ListBox, ByVal sQuery As String, ByVal sField As String)
 		
-		Dim oDR As OleDb.OleDbDataReader
+		Dim oDR As Common.DbDataReader
 		Dim lField As Integer
 		
 		oDR = gdbExchanges.GetDataReaderEx(sQuery)
@@ -201,7 +201,7 @@ Friend Class frmExchangeHolidayEdit
 	
 	Private Sub DisplayHolidays(ByVal sCountry As String, ByVal sExchange As String)
 		
-		Dim oDR As OleDb.OleDbDataReader
+		Dim oDR As Common.DbDataReader
 		Dim sSQL As String
 		Dim sTitle As String
 		Dim dStartTime As Date
@@ -331,7 +331,7 @@ Friend Class frmExchangeHolidayEdit
 	
 	Public Function RemoveHoliday() As Boolean
 		
-		Dim oDR As OleDb.OleDbDataReader
+		Dim oDR As Common.DbDataReader
 		Dim sSQL As String
 		Dim sTitle As String
 		Dim dEndTime As Date
@@ -408,7 +408,7 @@ Friend Class frmExchangeHolidayEdit
 	End Function
 	
 	Private Function GetExchangeTimeZone(ByVal sCountry As String, ByVal sExchange As String) As enuNSTimeZone
-		Dim rs As OleDb.OleDbDataReader
+		Dim rs As Common.DbDataReader
 		Dim sSQL As String
 		
 		If sExchange = ALL_EXCHANGES Then
@@ -434,7 +434,7 @@ Friend Class frmExchangeHolidayEdit
 	Private Sub GetExchangeSessionTimeInfo(ByVal sCountry As String, ByVal sExchange As String, ByRef dStartTime As Date, ByRef dEndTime As Date)
 		
 		Dim sSQL As String
-		Dim oDR As OleDb.OleDbDataReader
+		Dim oDR As Common.DbDataReader
 		
 		If sExchange = ALL_EXCHANGES Then
 			' "(All Exchanges)" has no session row of its own, so the default country's default

@@ -47,9 +47,14 @@ Imports System.Windows.Forms
     Private DATA_CACHE_TIMEOUT As TimeSpan = TimeSpan.FromSeconds(5)
 
     ''' <summary>
-    ''' The broker the position functions read; the host sets it.
+    ''' The broker the position functions read: the default broker of the broker manager the host
+    ''' hands to OSUtility.
     ''' </summary>
-    Public goDefaultBroker As IBrokerClient
+    Public ReadOnly Property goDefaultBroker As IBrokerClient
+        Get
+            Return OSUtility.modUtilityMain.goBrokerManager.DefaultBroker
+        End Get
+    End Property
 
 #End Region
 
@@ -122,7 +127,7 @@ Imports System.Windows.Forms
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeInfo, False)
         End Try
     End Sub
-    Public Sub _PushObjects(ByVal nScriptType As enumVBAScriptType, ByVal oDP As CNSDPBase, ByVal nStartRec As Integer, ByVal nEndRec As Integer, ByVal oPlot As CSystemPlotBase, ByVal oSignals As CSignalsBase, ByVal nSigType As enuSignals, ByVal nTradeEntryRec As Integer, ByVal nTradeExitRec As Integer, ByVal fTradeEntryValue As Single, ByVal anLongScore() As Int16, ByVal anShortScore() As Int16)
+    Public Sub _PushObjects(ByVal nScriptType As enumVBAScriptType, ByVal oDP As CNSDPBase, ByVal nStartRec As Integer, ByVal nEndRec As Integer, Optional ByVal oPlot As CSystemPlotBase = Nothing, Optional ByVal oSignals As CSignalsBase = Nothing, Optional ByVal nSigType As enuSignals = enuSignals.enuSignalsNone, Optional ByVal nTradeEntryRec As Integer = -1, Optional ByVal nTradeExitRec As Integer = -1, Optional ByVal fTradeEntryValue As Single = 0, Optional ByVal anLongScore() As Int16 = Nothing, Optional ByVal anShortScore() As Int16 = Nothing)
         Dim sNativeInfo As String = String.Empty
         Try
 

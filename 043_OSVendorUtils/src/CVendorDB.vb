@@ -1514,11 +1514,11 @@ Public Class CVendorDB
                             nNumChars = nNumChars + 1
                             nSymbolPos = nSymbolPos + 1
 
-                            ' With no contributor separator and the contributor at the very start
-                            ' of the symbol, one character is taken as the contributor and parsing
-                            ' moves on to the currencies. Example with format %C%B%F: BEURUSD
-                            ' gives contributor B, then EUR and USD.
-                            If (sContributorSeparator.Length = 0 AndAlso nSymbolPos = 1) Then
+                            ' With the contributor at the very start of the symbol and no
+                            ' contributor separator after it in the format, one character is taken
+                            ' as the contributor and parsing moves on to the currencies. Example
+                            ' with format %C%B%F: BEURUSD gives contributor B, then EUR and USD.
+                            If (nSymbolPos = 1 AndAlso (sContributorSeparator.Length = 0 OrElse String.Compare(sFormat, nFormatPos, "%S", 0, 2, True) <> 0)) Then
                                 nNumChars = 0
                                 nState = enuForexSymbolState.enuFirstCurrency
                             End If

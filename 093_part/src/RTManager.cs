@@ -69,6 +69,9 @@ public class RTManager : EldeLin.IOTRealTimeClient
 			mbEnabled = true;
 			mbPaused = false;
 			mThreadSynch = new OSUtility.frmThreadSynch();
+			// The handle is made now, on the creating thread, so Invoke from the timer thread
+			// runs the events there.
+			IntPtr hThreadSynch = mThreadSynch.Handle;
 		}
 		catch (Exception ex)
 		{

@@ -67,6 +67,15 @@ Public Class VendorsUtilsTests
     End Sub
 
     <Fact>
+    Public Sub IQFeedForexWithTheContributorFirstTranslatesBack()
+        ' The contributor letter before the pair goes behind it, after the vendor's separator @.
+        Assert.Equal("EURJPY@T", moUtils.GalvevanSymbol(4, "IQFeed", "TEURJPY", "", "", enuSymbolType.enuSymbolTypeForex))
+        Assert.Equal("EURUSD@B", moUtils.GalvevanSymbol(4, "IQFeed", "BEURUSD", "", "", enuSymbolType.enuSymbolTypeForex))
+        ' In the vendor's own format (%B%S%C) the contributor follows the separator.
+        Assert.Equal("EURUSD@C", moUtils.GalvevanSymbol(4, "IQFeed", "EURUSD@C", "", "", enuSymbolType.enuSymbolTypeForex))
+    End Sub
+
+    <Fact>
     Public Sub TranslatesVendorSymbolsBack()
         Assert.Equal("DJ30", moUtils.GalvevanSymbol(4, "IQFeed", "$DJI", "US", "", enuSymbolType.enuSymbolTypeIndex))
         Dim asSymbols() As String = Nothing

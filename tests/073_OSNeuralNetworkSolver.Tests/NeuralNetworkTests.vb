@@ -30,10 +30,15 @@ Public Class NeuralNetworkTests
         Return oNN
     End Function
 
-    Private Shared Function Trained(ByVal sPath As String) As CNeuralNetwork
+    Private Shared Function Trained(ByVal sPath As String, Optional ByVal bPerSymbolOrDynamic As Object = Nothing) As CNeuralNetwork
         Dim afData(,) As Single = Nothing, afTarget() As Single = Nothing
         MakeData(afData, afTarget)
         Dim oNN As CNeuralNetwork = NewNetwork(sPath)
+        ' False: one network per symbol; True: a global network per end date.
+        If bPerSymbolOrDynamic IsNot Nothing Then
+            oNN.Global = CBool(bPerSymbolOrDynamic)
+            oNN.Dynamic = CBool(bPerSymbolOrDynamic)
+        End If
         oNN.RescaleDataSet(2, afData, afTarget, Nothing, Nothing, Nothing, Nothing, 40, New Integer() {0, 0}, False)
         oNN.InitializeNetwork()
         Dim afCert() As Single = Nothing, nLast As Integer
@@ -56,6 +61,54 @@ Public Class NeuralNetworkTests
             Dim afIn() As Single = {oNN.Rescale(0.5, 0), oNN.Rescale(-0.5, 1)}
             Assert.Equal(oNN.RunNetwork(afIn), oLoaded.RunNetwork(afIn), 5)
             Assert.Equal(oNN.InvRescale(0.3, 2), oLoaded.InvRescale(0.3, 2), 5)
+        Finally
+            IO.File.Delete(sPath)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PerSymbolDynamicAndClusterNetworksAreSavedAndListed()
+        Dim sPath As String = IO.Path.Combine(IO.Path.GetTempPath(), "nn" & Guid.NewGuid().ToString("N") & ".ots")
+        IO.File.WriteAllBytes(sPath, New Byte() {})
+        Try
+            ' One network per symbol, each saved with its own key (the table's added constraint).
+            Dim oIBM As CNeuralNetwork = Trained(sPath, False)
+            oIBM.SaveNetwork(True, "NN Score", "IBM", #1/1/2020#, 0)
+            Trained(sPath, False).SaveNetwork(True, "NN Score", "MSFT", #1/1/2020#, 0)
+
+            Dim oLoaded As CNeuralNetwork = NewNetwork(sPath)
+            oLoaded.Global = False
+            Dim asSymbols() As String = Nothing, adDates() As Date = Nothing, anIndividuals() As Integer = Nothing
+            Dim oConn As New OSUtility.CADOConnection(OSUtility.CADOConnection.FormatDSNJET(sPath))
+            oConn.Open()
+            Assert.True(oLoaded.GetTrainedNets(oConn, "NN Score", CNeuralNetwork.enuNetworkType.enuSymbol, asSymbols, adDates, anIndividuals))
+            oConn.Close()
+            Assert.Equal(New String() {"IBM", "MSFT"}, asSymbols)
+            Dim bData, bRegression As Boolean
+            Assert.True(oLoaded.LoadNetwork(True, "NN Score", "IBM", #1/1/2020#, 0, New Integer() {0, 0}, bData, bRegression))
+            Dim afIn() As Single = {oIBM.Rescale(0.5, 0), oIBM.Rescale(-0.5, 1)}
+            Assert.Equal(oIBM.RunNetwork(afIn), oLoaded.RunNetwork(afIn), 5)
+
+            ' A dynamic network is saved per end date.
+            Dim oDynamic As CNeuralNetwork = Trained(sPath, True)
+            oDynamic.SaveNetwork(True, "NN Dyn", "", #3/2/2020#, 0)
+            oDynamic.SaveNetwork(True, "NN Dyn", "", #3/9/2020#, 0)
+            oConn = New OSUtility.CADOConnection(OSUtility.CADOConnection.FormatDSNJET(sPath))
+            oConn.Open()
+            Assert.True(oDynamic.GetTrainedNets(oConn, "NN Dyn", CNeuralNetwork.enuNetworkType.enuDate, asSymbols, adDates, anIndividuals))
+            oConn.Close()
+            Assert.Equal(New Date() {#3/2/2020#, #3/9/2020#}, adDates)
+
+            ' A cluster network is saved per individual.
+            Dim oCluster As CNeuralNetwork = Trained(sPath)
+            oCluster.Cluster = True
+            oCluster.SaveNetwork(True, "NN Clu", "", #1/1/2020#, 1)
+            oCluster.SaveNetwork(True, "NN Clu", "", #1/1/2020#, 2)
+            oConn = New OSUtility.CADOConnection(OSUtility.CADOConnection.FormatDSNJET(sPath))
+            oConn.Open()
+            Assert.True(oCluster.GetTrainedNets(oConn, "NN Clu", CNeuralNetwork.enuNetworkType.enuIndividual, asSymbols, adDates, anIndividuals))
+            oConn.Close()
+            Assert.Equal(New Integer() {1, 2}, anIndividuals)
         Finally
             IO.File.Delete(sPath)
         End Try

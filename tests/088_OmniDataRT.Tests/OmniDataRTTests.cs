@@ -11,7 +11,7 @@ using Xunit;
 
 /// <summary>
 /// The feed's jobs that run on this machine, set up as the host does (globals, trade period manager,
-/// vendor database). Streaming and history need the INI reader (see the report) and are not tried here.
+/// vendor database). Streaming and history are in FeedTests.
 /// </summary>
 public class OmniDataRTTests : IDisposable
 {

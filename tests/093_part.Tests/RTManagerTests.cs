@@ -68,4 +68,51 @@ public class RTManagerTests
 		Assert.False(oManager.HistoryOnlyMode);
 		Assert.True(oManager.Connected(enuService.enuServiceQuotes));
 	}
+
+	/// <summary>Records what reaches the subscriber, and on which thread.</summary>
+	private sealed class Subscriber : IRTManagerEvents
+	{
+		public readonly System.Collections.Generic.List<string> Events = new System.Collections.Generic.List<string>();
+		public int ThreadId;
+		public void OnLogon(enuErrorCode nErrCode) { Events.Add("Logon " + nErrCode); }
+		public void OnDisconnect(enuErrorCode nErrCode) { }
+		public void OnConnect() { Events.Add("Connect"); ThreadId = Thread.CurrentThread.ManagedThreadId; }
+		public void OnSymbolError(int lSymbolHandle, enuErrorCode nErrCode) { }
+		public void OnStatusMessage(string sMessage) { Events.Add(sMessage); }
+		public void OnUserMessage(string sMessage) { }
+		public void OnError(enuErrorCode nErrCode, string sErrDesc, string sSource) { }
+		public void OnTimeSinceLastUpdate(int nNumSeconds) { }
+		public void OnDataChange(int lSymbolHandle, enuPeriodicity nPeriodicity, short nCompression, int nNumRecs, DateTime[] adDateTime, float[] afOpen, float[] afHigh, float[] afLow, float[] afClose, float[] afVolume, float[] afOpenInt, bool bEndOfData, bool bCorrection)
+		{
+			Events.Add(string.Format("Bars {0} {1:yyyy-MM-dd} {2}", lSymbolHandle, adDateTime[nNumRecs - 1], afClose[nNumRecs - 1]));
+		}
+		public void OnFieldChange(int lSymbolHandle, short nNumFields, enuField[] anFields, object[] avValues, bool bCorrection) { }
+		public void OnMultiFieldChange(int lSymbolHandle, int nNumFieldChanges, t_RTFieldChange[] atFieldChanges) { }
+		public void OnServerCorrection(string sCountry, string sExchange, enuSymbolType nSymbolType, string sSymbol, enuPeriodicity nPeriodicity, short nCompression) { }
+	}
+
+	[Fact]
+	public void FeedEventsReachTheSubscriberOnTheThreadThatMadeTheManager()
+	{
+		RTManager oManager = new RTManager();
+		Feed oFeed = new Feed();
+		Subscriber oSubscriber = new Subscriber();
+		oManager.SetRTObject(oFeed);
+		oManager.EventsSubscribe(oSubscriber);
+		oManager.Initialize("127.0.0.1", "user", "", 10);
+		int nHandle = oManager.OpenSymbol("IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, false);
+		// The feed answers from its own thread; the manager's timer hands the events to this thread.
+		oManager.OnConnect();
+		oManager.OnStatusMessage("Connected to 127.0.0.1");
+		oManager.RequestData(nHandle, new DateTime(2026, 12, 1), new DateTime(2026, 12, 11), 0, enuPeriodicity.enuPeriodDaily, 1, 1, false);
+		DateTime dStop = DateTime.Now.AddSeconds(10);
+		while (oSubscriber.Events.Count < 3 && DateTime.Now < dStop)
+		{
+			System.Windows.Forms.Application.DoEvents();
+			Thread.Sleep(10);
+		}
+		oManager.DestroyObject();
+		Assert.Equal(new[] { "Connect", "Connected to 127.0.0.1", "Bars 7 2026-12-11 3" }, oSubscriber.Events);
+		Assert.Equal(Thread.CurrentThread.ManagedThreadId, oSubscriber.ThreadId);
+	}
 }
