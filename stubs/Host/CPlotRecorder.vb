@@ -3,7 +3,8 @@
 ''' lines recorded instead of drawn, because CSystemPlot draws on the chart window (its graph
 ''' manager and picture: palette, panels, scales), which a console host does not have. Its other
 ''' members stay CSystemPlot's; with no chart, Palette gives 0 and the other drawing calls draw
-''' nothing. Print writes what was recorded.
+''' nothing. Made for the bars, its graph manager is the chart's geometry (CHostChart). Print
+''' writes what was recorded.
 ''' </summary>
 Public Class CPlotRecorder
     Inherits OSGraphs.CSystemPlot
@@ -19,6 +20,23 @@ Public Class CPlotRecorder
     End Class
 
     Private ReadOnly moCalls As New List(Of CPlotCall)
+    Private ReadOnly moChart As IOTGraphManager
+
+    Public Sub New()
+    End Sub
+
+    ''' <summary>
+    ''' A plot on a chart of these bars.
+    ''' </summary>
+    Public Sub New(ByVal oDP As CBarsDP)
+        moChart = CHostChart.Create(oDP)
+    End Sub
+
+    Public Overrides ReadOnly Property GraphManager() As IOTGraphManager
+        Get
+            Return moChart
+        End Get
+    End Property
 
     Private Sub Record(ByVal sName As String, ByVal nStartRec As Integer, ByVal nEndRec As Integer, ByVal afValues() As Single)
         moCalls.Add(New CPlotCall With {.Name = sName, .StartRec = nStartRec, .EndRec = nEndRec, .Values = CType(afValues.Clone(), Single())})
@@ -60,6 +78,9 @@ Public Class CPlotRecorder
     End Sub
     Public Overrides Sub PlotPriceText(ByVal lRecord As Integer, ByVal fValue As Single, ByVal sText As String)
         moCalls.Add(New CPlotCall With {.Name = "PlotPriceText", .StartRec = lRecord, .Values = {fValue}, .Text = sText})
+    End Sub
+    Public Overrides Sub PlotFullText(ByVal lRecord As Integer, ByVal fValue As Single, ByVal sText As String, ByRef afScaleMinValue() As Single, ByRef afScaleMaxValue() As Single, ByVal fWidth As Single, ByVal fHeight As Single, ByVal lColor As Object, ByRef oFont As Object, ByVal nFormat As enuTextFormat)
+        moCalls.Add(New CPlotCall With {.Name = "PlotFullText", .StartRec = lRecord, .Values = {fValue}, .Text = sText})
     End Sub
     Public Overrides Sub PlotPriceLineEx(ByVal lStartRecord As Integer, ByVal fStartValue As Single, ByVal nStartBarPos As enuBarPos, ByVal lEndRecord As Integer, ByVal fEndValue As Single, ByVal nEndBarPos As enuBarPos, ByVal lLineColor As Integer, ByVal nLineStyle As enuLineStyle, ByVal nLineWidth As Short)
         RecordLine("PlotPriceLineEx", lStartRecord, fStartValue, lEndRecord, fEndValue)

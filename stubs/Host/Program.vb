@@ -5,8 +5,9 @@
 ' goMouse/goProcess, and drives each plug-in through the interface the host calls (IOTSystem,
 ' INSIndicator, INSStops, CPatternBase, CSimulationMethodBase) with OSIndi's CIndicatorLib,
 ' OSUtility's CSignals and OSGraphs' CSystemPlot, whose
-' drawing calls it records in place of a chart (CPlotRecorder). It authorizes no product and
-' leaves CSecurity as it is.
+' drawing calls it records in place of a chart (CPlotRecorder), on a chart that answers only
+' the geometry plug-ins ask of it (CHostChart). It authorizes no product and leaves CSecurity
+' as it is.
 '
 '   Host.exe list <assembly>
 '   Host.exe run <assembly> <class>[(constructor arguments)] <bars.csv> [name=value ...]
@@ -127,7 +128,7 @@ Public Module Program
                           Function(i) oPlottable.ParameterName(i) & "=" & ParamText(oPlottable, i))))
 
         Dim oIndicators As CIndicatorLibBase = New OSIndi.CIndicatorLib()
-        Dim oPlot As New CPlotRecorder()
+        Dim oPlot As New CPlotRecorder(oDP)
         Select Case sKind
             Case "system"
                 RunSystem(CType(oObject, IOTSystem), oDP, oIndicators, oPlot)
