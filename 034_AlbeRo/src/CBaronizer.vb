@@ -683,7 +683,7 @@ Class CBaronizer
         ElseIf TypeOf oStatement Is CStatementPragma Then
             ' ==== Create a variable for the parameter.
             oPragma = DirectCast(oStatement, CStatementPragma)
-            If oPragma.PragmaType = enuPragmaType.enuPragmaInput Then
+            If oPragma.PragmaType = CStatementPragma.enuPragmaType.enuParam Then
                 sVarName = oPragma.Pragma
                 If oInfo.colVars.ContainsKey(sVarName) = True Then
                     SetStatus(oInfo, oStatement.SourceLineNumber, "Variable '" & sVarName & "' is already declared.")
@@ -763,7 +763,7 @@ Class CBaronizer
                     End If
                 ElseIf TypeOf aoStatements(nPass) Is CStatementPragma Then
                     oPragma = DirectCast(aoStatements(nPass), CStatementPragma)
-                    If oPragma.PragmaType = enuPragmaType.enuPragmaInput Then
+                    If oPragma.PragmaType = CStatementPragma.enuPragmaType.enuParam Then
                         sVarName = oPragma.Pragma
                         If colTempVars.ContainsKey(sVarName) = False Then
                             colTempVars.Add(sVarName, New TypeDeclInfo(sVarName, True, False, False, GetType(Single)))

@@ -352,6 +352,11 @@ Friend Class CStatementForLoop
     Private mbBarLoop As Boolean
     Private mnNextLineNumber As Integer = -1
 
+    Public Sub New(ByVal sVariable As String, ByVal sStart As String, ByVal sEnd As String, ByVal oStatements As CStatementBase)
+        ' The baronizer's loop over the bars.
+        Me.New(sVariable, sStart, sEnd, oStatements, True)
+    End Sub
+
     Public Sub New(ByVal sVariable As String, ByVal sStart As String, ByVal sEnd As String, ByVal oStatements As CStatementBase, ByVal bBarLoop As Boolean)
         ' Start and end text are wrapped as literals and the body as a one-item block; no step is
         ' given.
@@ -592,6 +597,10 @@ Friend Class CStatementIf
     Private maoThenStatement() As CStatementBase
     Private moElseStatement As CStatementBase
     Private mnEndIfLineNumber As Integer = -1
+
+    Public Sub New(ByVal oIfExpr As CExprBase, ByVal oThenStatement As CStatementBase)
+        Me.New(oIfExpr, oThenStatement, Nothing)
+    End Sub
 
     Public Sub New(ByVal oIfExpr As CExprBase, ByVal oThenStatement As CStatementBase, ByVal oElseStatement As CStatementBase)
         Me.New(New CExprBase() {oIfExpr}, New CStatementBase() {oThenStatement}, oElseStatement)

@@ -11,6 +11,9 @@ Module modGlobalTypes
         ''' bParam is not a constructor argument and always starts False; it has to be set after
         ''' construction to mark a parameter.
         ''' </summary>
+        Public Sub New(ByVal sVarName As String, bDetermined As Boolean, bReassign As Boolean, bNeverAssigned As Boolean, oType As Type)
+            Me.New(sVarName, bDetermined, bReassign, bNeverAssigned, oType, Nothing)
+        End Sub
         Public Sub New(ByVal sVarName As String, bDetermined As Boolean, bReassign As Boolean, bNeverAssigned As Boolean, oType As Type, oBarOffsetExpr As CExprOperator)
             Me.sVarName = sVarName
             Me.bDetermined = bDetermined

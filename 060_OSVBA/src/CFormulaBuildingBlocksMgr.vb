@@ -467,12 +467,12 @@ Public Class CFormulaBuildingBlocksMgr
 
 		' All four script types are stored under one category. A formula name already used by an
 		' earlier type, or by any other block, is dropped.
-		For Each enuScriptType As enumVBAScriptType In New enumVBAScriptType () { enumVBAScriptType.enuNamedFormula, _
-																					enumVBAScriptType.enuCriteriaApp, _
-																					enumVBAScriptType.enuCriteriaArea, _
-																					enumVBAScriptType.enuCriteriaLibraryTree }
+		For Each enuScriptType As enumVBAScriptType In New enumVBAScriptType () { enumVBAScriptType.enuNamedFormulas, _
+																					enumVBAScriptType.enuNamedFormulaMarketState, _
+																					enumVBAScriptType.enuNamedFormulaTradeFiltering, _
+																					enumVBAScriptType.enuNamedFormulaTradeRanking }
 			moNamedFormulaMgr.Initialize (enuScriptType)
-			Dim colNamedFormula As SortedList = moNamedFormulaMgr.Item (enuScriptType)
+			Dim colNamedFormula As SortedList = moNamedFormulaMgr.TechnicalFormulaCollection (enuScriptType)
 			Dim iIndex As Integer
 			For iIndex = 0 To colNamedFormula.Count - 1
 				With DirectCast (colNamedFormula.GetByIndex (iIndex), CNamedFormula)
@@ -611,7 +611,7 @@ Public Class CFormulaBuildingBlocksMgr
                         ' String parameters are wrapped in double quotes so they read as literals
                         ' in the formula. Numeric ones use ToString and therefore follow the
                         ' current culture's number format.
-                        If .ParameterType(iIndex) = enuParamType.enuString Then
+                        If .ParameterType(iIndex) = enuParamType.enuParamTypeString Then
                             sDefaultParameters &= """" & .ParameterFixedValueString(iIndex) & """"
                         Else
                             sDefaultParameters &= (.ParameterFixedValue(iIndex)).ToString()
@@ -682,9 +682,9 @@ Public Class CFormulaBuildingBlocksMgr
         Dim enuShortOrLong As CProperty.enuLongsShorts
 
         If bLong Then
-            enuShortOrLong = CProperty.enuLongsShorts.Long
+            enuShortOrLong = CProperty.enuLongsShorts.Longs
         Else
-            enuShortOrLong = CProperty.enuLongsShorts.Short
+            enuShortOrLong = CProperty.enuLongsShorts.Shorts
         End If
 
         For iIndex = 0 To mcolVBAAttributeList.Count - 1

@@ -1,7 +1,6 @@
 Imports System.IO
 
 Imports EldeLin
-Imports EldeLin.ICIDE
 Imports EldeLin.modMain
 Imports EldeLin.modIdent
 Imports EldeLin.modLocalize
@@ -25,7 +24,7 @@ Partial Public Class CIDE
                             ByVal bAllowPartialCompile As Boolean, _
                             ByVal bForce As Boolean, _
                             ByVal dKnownModified As Date, _
-                            ByRef sErrorLog As String) As Boolean
+                            ByRef sErrorLog As String) As Boolean Implements ICIDE.Compile
 
         Dim bRet As Boolean
         Dim sStackTrace As String = String.Empty
@@ -45,7 +44,7 @@ Partial Public Class CIDE
 
             ' Temp output is wiped only for a forced rebuild of all scripts. The compiler
             ' collection is passed along with the path.
-            If nCompileType = enuVBACompileProject.eAllScripts AndAlso bForce Then
+            If nCompileType = enuVBACompileProject.enuCompileAll AndAlso bForce Then
                 If Directory.Exists(UserAppPath & "\VBA\Temp") Then
                     DeleteAllVBAFiles(UserAppPath & "\VBA\Temp", "*", True, mcolVBCompilers)
                 End If
@@ -55,7 +54,7 @@ Partial Public Class CIDE
 
             ' A strategies build keeps the previous build, runtime and debug messages. Every other
             ' type clears them first.
-            If nCompileType <> enuVBACompileProject.eStrategies Then
+            If nCompileType <> enuVBACompileProject.enuCompileStrategies Then
                 mfrmIDE.ShowBuildMessage("", False)
                 mfrmIDE.ShowRuntimeMessage("", False)
                 mfrmIDE.ShowDebugMessage("", False)
@@ -74,7 +73,7 @@ Partial Public Class CIDE
             ' compares file times against the Compiled stamp from the previous build, not this
             ' one.
             bRet = CompileDLLs(nCompileType, sProject, bDebug, bStrict, bAllowPartialCompile, _
-                               dKnownModified, GetFunctionsChangedSinceLastBuild(enuVBACompileProject.eGlobal, msGLOBAL), bForce, bCompiled, sErrorLog)
+                               dKnownModified, GetFunctionsChangedSinceLastBuild(enuVBACompileProject.enuCompileGlobal, msGLOBAL), bForce, bCompiled, sErrorLog)
             ' Unlike the other timings, this one is always written, not only in verbose tracing.
             Trace.WriteLine("CIDE.Compile: CompileDLLs for " & nCompileType.ToString() _
                          & " took: " & sw.ElapsedMilliseconds & " ms")
@@ -110,15 +109,15 @@ Partial Public Class CIDE
             If mbUpdateDelegatesAndNotifyChanges Then
                 Select Case nCompileType
                     ' These types never get UpdateDelegates or NotifyAllChanges.
-                    Case enuVBACompileProject.eColorCharts, enuVBACompileProject.eSetups, enuVBACompileProject.eDynamicTrends
-                    Case enuVBACompileProject.eLists, enuVBACompileProject.eDSSMarketFilters
+                    Case enuVBACompileProject.enuCompileColorCharts, enuVBACompileProject.enuCompileSetups, enuVBACompileProject.enuCompileDynamicTrends
+                    Case enuVBACompileProject.enuCompileLists, enuVBACompileProject.enuCompileDSSMarketFilters
                     Case Else
                         ' Any type not excluded here gets UpdateDelegates, including the aggregate
                         ' build types such as eAllScripts.
-                        If nCompileType <> enuVBACompileProject.eDSSSignalRanks AndAlso nCompileType <> enuVBACompileProject.eRunTimeScripts AndAlso _
-                            nCompileType <> enuVBACompileProject.eAlerts AndAlso nCompileType <> enuVBACompileProject.eQuickIndicators AndAlso _
-                            nCompileType <> enuVBACompileProject.eTradeScopes AndAlso nCompileType <> enuVBACompileProject.eITS AndAlso _
-                            nCompileType <> enuVBACompileProject.eStrategyWizard AndAlso nCompileType <> enuVBACompileProject.eThrottle Then
+                        If nCompileType <> enuVBACompileProject.enuCompileDSSSignalRanks AndAlso nCompileType <> enuVBACompileProject.enuCompileOptionTargets AndAlso _
+                            nCompileType <> enuVBACompileProject.enuCompileAlerts AndAlso nCompileType <> enuVBACompileProject.enuCompileQuickIndicators AndAlso _
+                            nCompileType <> enuVBACompileProject.enuCompileTradeScopes AndAlso nCompileType <> enuVBACompileProject.enuCompileITS AndAlso _
+                            nCompileType <> enuVBACompileProject.enuCompileWizard AndAlso nCompileType <> enuVBACompileProject.enuCompileThrottle Then
                             sw.Restart()
                             UpdateDelegates(nCompileType)
                             bNotifiedChanged = True
@@ -128,8 +127,8 @@ Partial Public Class CIDE
                 End Select
                 ' eQuickIndicators is excluded from UpdateDelegates above but still gets
                 ' NotifyAllChanges. The aggregate types get both.
-                If nCompileType = enuVBACompileProject.eAllScripts OrElse nCompileType = enuVBACompileProject.eAllProjects OrElse nCompileType = enuVBACompileProject.eDSS OrElse _
-                   nCompileType = enuVBACompileProject.eGlobal OrElse nCompileType = enuVBACompileProject.eQuickIndicators OrElse nCompileType = enuVBACompileProject.eProject Then
+                If nCompileType = enuVBACompileProject.enuCompileAll OrElse nCompileType = enuVBACompileProject.enuCompileAllUserDefined OrElse nCompileType = enuVBACompileProject.enuCompileAllUserDefinedGlobal OrElse _
+                   nCompileType = enuVBACompileProject.enuCompileGlobal OrElse nCompileType = enuVBACompileProject.enuCompileQuickIndicators OrElse nCompileType = enuVBACompileProject.enuCompileUserDefined Then
                     sw.Restart()
                     NotifyAllChanges()
                     bNotifiedChanged = True
@@ -225,105 +224,105 @@ Partial Public Class CIDE
 
         Select Case nCompileType
 
-            Case enuVBACompileProject.eGlobal
+            Case enuVBACompileProject.enuCompileGlobal
 
                 ' Global is the only call passing True in this argument position.
                 bRet = CompileDLL(msGLOBAL, msGLOBAL, GetScriptFilesForProject(nCompileType, sProject), nCompileType, False, False, bDebug, _
                                     bStrict, bAllowPartialCompile, True, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
 
-            Case enuVBACompileProject.eOmniPilot
+            Case enuVBACompileProject.enuCompileOuterloop
 
                 bRet = CompileDLL("OmniPilot", "OmniPilot", GetScriptFilesForProject(nCompileType, sProject), nCompileType, False, False, bDebug, _
                                    bStrict, bAllowPartialCompile, False, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
 
-            Case enuVBACompileProject.eProject
+            Case enuVBACompileProject.enuCompileUserDefined
 
                 bRet = CompileDLL(sProject, sProject, GetScriptFilesForProject(nCompileType, sProject), nCompileType, True, False, bDebug, _
                                     bStrict, bAllowPartialCompile, False, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
 
-            Case enuVBACompileProject.eStrategies
+            Case enuVBACompileProject.enuCompileStrategies
 
                 bRet = CompileDLL("Strategies" & sProject, "Strategies - " & sProject, GetScriptFilesForProject(nCompileType, sProject), nCompileType, True, True, bDebug, _
                                     bStrict, bAllowPartialCompile, False, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
 
-            Case enuVBACompileProject.eLists
+            Case enuVBACompileProject.enuCompileLists
 
                 ' Lists keep the folder identifier as the first name and show the restored name as
                 ' the second.
                 bRet = CompileDLL(sProject, RestoreFromUniqueVBAIdentifier(sProject), GetScriptFilesForProject(nCompileType, sProject), nCompileType, True, True, bDebug, _
                                     bStrict, bAllowPartialCompile, False, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
 
-            Case enuVBACompileProject.eColorCharts
+            Case enuVBACompileProject.enuCompileColorCharts
 
                 bRet = CompileDLL("ColorCharts" & sProject, "ColorCharts - " & sProject, GetScriptFilesForProject(nCompileType, sProject), nCompileType, True, True, bDebug, _
                                    bStrict, bAllowPartialCompile, False, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
 
-            Case enuVBACompileProject.eTradePlans
+            Case enuVBACompileProject.enuCompileTradePlans
 
                 bRet = CompileDLL("TradePlans" & sProject, "TradePlans - " & sProject, GetScriptFilesForProject(nCompileType, sProject), nCompileType, True, True, bDebug, _
                                     bStrict, bAllowPartialCompile, False, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
 
-            Case enuVBACompileProject.eSetups
+            Case enuVBACompileProject.enuCompileSetups
 
                 bRet = CompileDLL("Setups" & sProject, "Setups - " & sProject, GetScriptFilesForProject(nCompileType, sProject), nCompileType, True, True, bDebug, _
                                    bStrict, bAllowPartialCompile, False, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
 
-            Case enuVBACompileProject.eDynamicTrends
+            Case enuVBACompileProject.enuCompileDynamicTrends
 
                 bRet = CompileDLL("DynamicTrends" & sProject, "DynamicTrends - " & sProject, GetScriptFilesForProject(nCompileType, sProject), nCompileType, True, True, bDebug, _
                                    bStrict, bAllowPartialCompile, False, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
 
-            Case enuVBACompileProject.eDSSSignalRanks
+            Case enuVBACompileProject.enuCompileDSSSignalRanks
 
                 bRet = CompileDLL("DSSSignalRanks" & sProject, "SignalRanks - " & sProject, GetScriptFilesForProject(nCompileType, sProject), nCompileType, True, True, bDebug, _
                                    bStrict, bAllowPartialCompile, False, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
 
-            Case enuVBACompileProject.eDSSMarketFilters
+            Case enuVBACompileProject.enuCompileDSSMarketFilters
 
                 bRet = CompileDLL("DSSMarketFilters" & sProject, "MarketFilters - " & sProject, GetScriptFilesForProject(nCompileType, sProject), nCompileType, True, True, bDebug, _
                                    bStrict, bAllowPartialCompile, False, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
 
-            Case enuVBACompileProject.eRunTimeScripts
+            Case enuVBACompileProject.enuCompileOptionTargets
 
                 bRet = CompileDLL(sProject, sProject, GetScriptFilesForProject(nCompileType, sProject), nCompileType, True, True, bDebug, _
                                     bStrict, bAllowPartialCompile, False, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
 
-            Case enuVBACompileProject.eTradeScopes
+            Case enuVBACompileProject.enuCompileTradeScopes
 
                 bRet = CompileDLL("TradeScopes" & sProject, "TradeScopes - " & sProject, GetScriptFilesForProject(nCompileType, sProject), nCompileType, True, True, bDebug, _
                                    bStrict, bAllowPartialCompile, False, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
 
-            Case enuVBACompileProject.eAlerts
+            Case enuVBACompileProject.enuCompileAlerts
 
                 bRet = CompileDLL("Alerts" & sProject, "Alerts - " & sProject, GetScriptFilesForProject(nCompileType, sProject), nCompileType, True, True, bDebug, _
                                    bStrict, bAllowPartialCompile, False, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
 
-            Case enuVBACompileProject.eQuickIndicators
+            Case enuVBACompileProject.enuCompileQuickIndicators
 
                 bRet = CompileDLL("QuickIndicators" & sProject, "QuickIndicators - " & sProject, GetScriptFilesForProject(nCompileType, sProject), nCompileType, True, True, bDebug, _
                                    bStrict, bAllowPartialCompile, False, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
 
-            Case enuVBACompileProject.eStaticIndicators
+            Case enuVBACompileProject.enuCompileInternalIndicators
 
                 bRet = CompileDLL("InternalIndicators" & sProject, "InternalIndicators - " & sProject, GetScriptFilesForProject(nCompileType, sProject), nCompileType, True, True, bDebug, _
                                    bStrict, bAllowPartialCompile, False, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
 
-            Case enuVBACompileProject.eITS
+            Case enuVBACompileProject.enuCompileITS
 
                 bRet = CompileDLL("ITS" & sProject, "ITS - " & sProject, GetScriptFilesForProject(nCompileType, sProject), nCompileType, True, True, bDebug, _
                                    bStrict, bAllowPartialCompile, False, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
 
-            Case enuVBACompileProject.eStrategyWizard
+            Case enuVBACompileProject.enuCompileWizard
 
                 bRet = CompileDLL("StrategyWizard" & sProject, "StrategyWizard - " & sProject, GetScriptFilesForProject(nCompileType, sProject), nCompileType, True, True, bDebug, _
                                    bStrict, bAllowPartialCompile, False, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
 
-            Case enuVBACompileProject.eThrottle
+            Case enuVBACompileProject.enuCompileThrottle
 
                 bRet = CompileDLL("Throttle" & sProject, "Throttle - " & sProject, GetScriptFilesForProject(nCompileType, sProject), nCompileType, True, True, bDebug, _
                                    bStrict, bAllowPartialCompile, False, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
 
-            Case enuVBACompileProject.eAllProjects
+            Case enuVBACompileProject.enuCompileAllUserDefined
 
                 ' No existence check here because Compile has already confirmed the VBA root
                 ' exists.
@@ -334,112 +333,112 @@ Partial Public Class CIDE
                         sProject = Path.GetFileNameWithoutExtension(strProject)
                         ' And does not short-circuit, so the remaining projects are still compiled
                         ' after one fails. Reserved folders under the VBA root are skipped.
-                        bRet = bRet And CompileDLL(sProject, sProject, GetScriptFilesForProject(enuVBACompileProject.eProject, sProject), enuVBACompileProject.eProject, True, False, bDebug, _
+                        bRet = bRet And CompileDLL(sProject, sProject, GetScriptFilesForProject(enuVBACompileProject.enuCompileUserDefined, sProject), enuVBACompileProject.enuCompileUserDefined, True, False, bDebug, _
                                                    bStrict, bAllowPartialCompile, False, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
                     End If
                 Next
 
                 ' Quick and static indicators are always built here without partial compile and
                 ' with DateTime.MinValue, ignoring the caller's values for those two arguments.
-                bRet = bRet And CompileDLLs(enuVBACompileProject.eQuickIndicators, String.Empty, bDebug, bStrict, False, System.DateTime.MinValue, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
-                bRet = bRet And CompileDLLs(enuVBACompileProject.eStaticIndicators, String.Empty, bDebug, bStrict, False, System.DateTime.MinValue, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
+                bRet = bRet And CompileDLLs(enuVBACompileProject.enuCompileQuickIndicators, String.Empty, bDebug, bStrict, False, System.DateTime.MinValue, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
+                bRet = bRet And CompileDLLs(enuVBACompileProject.enuCompileInternalIndicators, String.Empty, bDebug, bStrict, False, System.DateTime.MinValue, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
 
-            Case enuVBACompileProject.eAllStrategies
+            Case enuVBACompileProject.enuCompileAllStrategies
 
                 ' A missing category folder is skipped and leaves the result True.
                 If System.IO.Directory.Exists(UserAppPath & "\VBA\Strategies") Then
                     For Each strProject As String In System.IO.Directory.GetDirectories(UserAppPath & "\VBA\Strategies")
                         sProject = Path.GetFileNameWithoutExtension(strProject)
-                        bRet = bRet And CompileDLL("Strategies" & sProject, "Strategies - " & sProject, GetScriptFilesForProject(enuVBACompileProject.eStrategies, sProject), enuVBACompileProject.eStrategies, True, True, bDebug, _
+                        bRet = bRet And CompileDLL("Strategies" & sProject, "Strategies - " & sProject, GetScriptFilesForProject(enuVBACompileProject.enuCompileStrategies, sProject), enuVBACompileProject.enuCompileStrategies, True, True, bDebug, _
                                                    bStrict, bAllowPartialCompile, False, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
                     Next
                 End If
 
-            Case enuVBACompileProject.eAllLists
+            Case enuVBACompileProject.enuCompileAllLists
 
                 If System.IO.Directory.Exists(UserAppPath & "\VBA\Lists") Then
                     For Each strProject As String In System.IO.Directory.GetDirectories(UserAppPath & "\VBA\Lists")
                         sProject = Path.GetFileNameWithoutExtension(strProject)
-                        bRet = bRet And CompileDLL(sProject, RestoreFromUniqueVBAIdentifier(sProject), GetScriptFilesForProject(enuVBACompileProject.eLists, sProject), enuVBACompileProject.eLists, True, True, bDebug, _
+                        bRet = bRet And CompileDLL(sProject, RestoreFromUniqueVBAIdentifier(sProject), GetScriptFilesForProject(enuVBACompileProject.enuCompileLists, sProject), enuVBACompileProject.enuCompileLists, True, True, bDebug, _
                                                    bStrict, bAllowPartialCompile, False, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
                     Next
                 End If
 
-            Case enuVBACompileProject.eAllColorCharts
+            Case enuVBACompileProject.enuCompileAllColorCharts
 
                 If System.IO.Directory.Exists(UserAppPath & "\VBA\ColorCharts") Then
                     For Each strProject As String In System.IO.Directory.GetDirectories(UserAppPath & "\VBA\ColorCharts")
                         sProject = Path.GetFileNameWithoutExtension(strProject)
                         ' Each folder goes back through CompileDLLs with the single-item type, so
                         ' naming stays the same as a one-project build.
-                        bRet = bRet And CompileDLLs(enuVBACompileProject.eColorCharts, sProject, bDebug, bStrict, bAllowPartialCompile, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
+                        bRet = bRet And CompileDLLs(enuVBACompileProject.enuCompileColorCharts, sProject, bDebug, bStrict, bAllowPartialCompile, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
                     Next
                 End If
 
-            Case enuVBACompileProject.eAllTradePlans
+            Case enuVBACompileProject.enuCompileAllTradePlans
 
                 If System.IO.Directory.Exists(UserAppPath & "\VBA\TradePlans") Then
                     For Each strProject As String In System.IO.Directory.GetDirectories(UserAppPath & "\VBA\TradePlans")
                         sProject = Path.GetFileNameWithoutExtension(strProject)
-                        bRet = bRet And CompileDLLs(enuVBACompileProject.eTradePlans, sProject, bDebug, bStrict, bAllowPartialCompile, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
+                        bRet = bRet And CompileDLLs(enuVBACompileProject.enuCompileTradePlans, sProject, bDebug, bStrict, bAllowPartialCompile, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
                     Next
                 End If
 
-            Case enuVBACompileProject.eAllSetups
+            Case enuVBACompileProject.enuCompileAllSetups
 
                 If System.IO.Directory.Exists(UserAppPath & "\VBA\Setups") Then
                     For Each strProject As String In System.IO.Directory.GetDirectories(UserAppPath & "\VBA\Setups")
                         sProject = Path.GetFileNameWithoutExtension(strProject)
-                        bRet = bRet And CompileDLLs(enuVBACompileProject.eSetups, sProject, bDebug, bStrict, bAllowPartialCompile, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
+                        bRet = bRet And CompileDLLs(enuVBACompileProject.enuCompileSetups, sProject, bDebug, bStrict, bAllowPartialCompile, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
                     Next
                 End If
 
-            Case enuVBACompileProject.eAllITS
+            Case enuVBACompileProject.enuCompileAllITS
 
                 If System.IO.Directory.Exists(UserAppPath & "\VBA\ITS") Then
                     For Each strProject As String In System.IO.Directory.GetDirectories(UserAppPath & "\VBA\ITS")
                         sProject = Path.GetFileNameWithoutExtension(strProject)
-                        bRet = bRet And CompileDLLs(enuVBACompileProject.eITS, sProject, bDebug, bStrict, bAllowPartialCompile, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
+                        bRet = bRet And CompileDLLs(enuVBACompileProject.enuCompileITS, sProject, bDebug, bStrict, bAllowPartialCompile, dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
                     Next
                 End If
 
-            Case enuVBACompileProject.eAllScripts
+            Case enuVBACompileProject.enuCompileAll
 
                 ' A forced full build keeps the list the caller passed. A normal one recomputes it
                 ' here, before Global is rebuilt, so it still reflects the files as they were
                 ' before this build.
                 If Not bForce Then
-                    globalFunctionsChanged = GetFunctionsChangedSinceLastBuild(enuVBACompileProject.eGlobal, msGLOBAL)
+                    globalFunctionsChanged = GetFunctionsChangedSinceLastBuild(enuVBACompileProject.enuCompileGlobal, msGLOBAL)
                 End If
                 ' And, not AndAlso, so every group is built even after an earlier one fails.
                 ' Operands run left to right, so Global is always built before the projects and
                 ' script categories. The same bCompiled and sErrorLog are passed to every call.
-                bRet = (CompileDLLs(enuVBACompileProject.eGlobal, "", bDebug, bStrict, bAllowPartialCompile, _
+                bRet = (CompileDLLs(enuVBACompileProject.enuCompileGlobal, "", bDebug, bStrict, bAllowPartialCompile, _
                                      dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog) And _
-                        CompileDLLs(enuVBACompileProject.eAllProjects, "", bDebug, bStrict, bAllowPartialCompile, _
+                        CompileDLLs(enuVBACompileProject.enuCompileAllUserDefined, "", bDebug, bStrict, bAllowPartialCompile, _
                                     dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)) And _
-                       (CompileDLLs(enuVBACompileProject.eAllStrategies, "", bDebug, bStrict, bAllowPartialCompile, _
+                       (CompileDLLs(enuVBACompileProject.enuCompileAllStrategies, "", bDebug, bStrict, bAllowPartialCompile, _
                                     dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog) And _
-                        CompileDLLs(enuVBACompileProject.eAllColorCharts, "", bDebug, bStrict, bAllowPartialCompile, _
+                        CompileDLLs(enuVBACompileProject.enuCompileAllColorCharts, "", bDebug, bStrict, bAllowPartialCompile, _
                                     dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog) And _
-                        CompileDLLs(enuVBACompileProject.eAllTradePlans, "", bDebug, bStrict, bAllowPartialCompile, _
+                        CompileDLLs(enuVBACompileProject.enuCompileAllTradePlans, "", bDebug, bStrict, bAllowPartialCompile, _
                                     dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog) And _
-                        CompileDLLs(enuVBACompileProject.eAllSetups, "", bDebug, bStrict, bAllowPartialCompile, _
+                        CompileDLLs(enuVBACompileProject.enuCompileAllSetups, "", bDebug, bStrict, bAllowPartialCompile, _
                                     dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog) And _
-                        CompileDLLs(enuVBACompileProject.eAllLists, "", bDebug, bStrict, bAllowPartialCompile, _
+                        CompileDLLs(enuVBACompileProject.enuCompileAllLists, "", bDebug, bStrict, bAllowPartialCompile, _
                                     dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog) And _
-                        CompileDLLs(enuVBACompileProject.eAllITS, "", bDebug, bStrict, bAllowPartialCompile, _
+                        CompileDLLs(enuVBACompileProject.enuCompileAllITS, "", bDebug, bStrict, bAllowPartialCompile, _
                                     dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog))
 
-            Case enuVBACompileProject.eDSS
+            Case enuVBACompileProject.enuCompileAllUserDefinedGlobal
 
                 ' The DSS build is Global followed by all projects. Both run even if Global fails.
-                bRet = CompileDLLs(enuVBACompileProject.eGlobal, "", bDebug, bStrict, bAllowPartialCompile, _
+                bRet = CompileDLLs(enuVBACompileProject.enuCompileGlobal, "", bDebug, bStrict, bAllowPartialCompile, _
                                     dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog) _
-                       And CompileDLLs(enuVBACompileProject.eAllProjects, "", bDebug, bStrict, bAllowPartialCompile, _
+                       And CompileDLLs(enuVBACompileProject.enuCompileAllUserDefined, "", bDebug, bStrict, bAllowPartialCompile, _
                                     dKnownModified, globalFunctionsChanged, bForce, bCompiled, sErrorLog)
 
-            Case enuVBACompileProject.eNone
+            Case enuVBACompileProject.enuCompileInvalid
 
                 ' Nothing is compiled for eNone.
                 Return False

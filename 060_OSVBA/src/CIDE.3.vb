@@ -54,7 +54,7 @@ Partial Public Class CIDE
 
             ' These per-call lists are comma-separated. The appends below extend them for this
             ' compile only.
-            Dim sSystemReferences As String = "Microsoft.VisualBasic.dll,System.dll,System.Data.dll,System.Drawing.dll,System.Windows.Forms.dll,System.XML.dll,EldeLin.dll,OSLanguage.dll"
+            Dim sSystemReferences As String = "Microsoft.VisualBasic.dll,System.dll,System.Data.dll,System.Drawing.dll,System.Windows.Forms.dll,System.Xml.dll,EldeLin.dll,OSLanguage.dll"
             Dim sLocalReferences As String = String.Empty 'References to .dll files in the Temp-directory - These are added when compiling to make sure External libraries are always saved in the Temp-directory and thus supporting offline Renvelor.
             Dim sImportsNamespaces As String = "Microsoft.VisualBasic,System,System.Collections,System.Data,System.Diagnostics,System.Drawing,System.Windows.Forms,System.Drawing.Color,EldeLin,OSLanguage,OSLanguage.Signal"
 
@@ -196,7 +196,7 @@ Partial Public Class CIDE
                     ' Custom projects are taken in the list's sorted key order, and only those
                     ' already compiled.
                     For Each oCustom As CVBCompiler In mcolVBCompilers.Values
-                        If oCustom.Compiled AndAlso oCustom.CompileType = enuVBACompileProject.eCustomProject Then
+                        If oCustom.Compiled AndAlso oCustom.CompileType = enuVBACompileProject.enuCompileUserDefined Then
                             If String.Compare(Path.GetDirectoryName(sCompiledFile), Path.GetDirectoryName(oCustom.DLLPath), True) = 0 Then
                                 sSystemReferences &= "," & Path.GetFileName(oCustom.DLLPath)
                                 sLocalReferences &= Path.GetFileName(oCustom.DLLPath) & ","
@@ -234,7 +234,7 @@ Partial Public Class CIDE
                     Exit Function
                 Else
                     'Default an error message.
-                    sCompileErrors = "***** " & If(nCompileType = enuVBACompileProject.eScript Or nCompileType = enuVBACompileProject.eOmniscanProject, "OmniScan ", String.Empty) & sProjectDisplayName & " *****:" & vbNewLine & sCompileErrors
+                    sCompileErrors = "***** " & If(nCompileType = enuVBACompileProject.enuCompileUserDefined Or nCompileType = enuVBACompileProject.enuCompileLists, "OmniScan ", String.Empty) & sProjectDisplayName & " *****:" & vbNewLine & sCompileErrors
                     mfrmIDE.ShowBuildMessage(sCompileErrors, True)
 
                     '(#1645) If we can't load the last good DLL then don't let IsOutdatedDLL 
@@ -268,8 +268,7 @@ Partial Public Class CIDE
 
     Public Function MustCompileProject(sProjectName As String, nCompileType As enuVBACompileProject, _
                                        bLinkToGlobal As Boolean, dKnownModified As DateTime, _
-                                       globalFunctionsChanged As List(Of String)) As Boolean _
-                                    Implements EldeLin.ICIDE.MustCompileProject
+                                       globalFunctionsChanged As List(Of String)) As Boolean
 
         Dim asPaths() As String
         Dim sSavedDll As String
@@ -331,25 +330,25 @@ Partial Public Class CIDE
     Private Shared Function MakeVBAProject(nCompileType As enuVBACompileProject, sProject As String) As String
 
         Select Case nCompileType
-            Case enuVBACompileProject.eGlobalProject : Return msGLOBAL
-            Case enuVBACompileProject.eOmniPilotProject : Return "OmniPilot"
-            Case enuVBACompileProject.eCustomProject : Return sProject
-            Case enuVBACompileProject.eAllAActiveStrategies, enuVBACompileProject.eAllStrategies : Return "Strategies" & sProject
-            Case enuVBACompileProject.eScript, enuVBACompileProject.eOmniscanProject : Return sProject
-            Case enuVBACompileProject.eAllAcolorCharts, enuVBACompileProject.eColorChart : Return "ColorCharts" & sProject
-            Case enuVBACompileProject.eAllAtradePlans, enuVBACompileProject.eTradePlan : Return "TradePlans" & sProject
-            Case enuVBACompileProject.eSetup, enuVBACompileProject.eAllSetups : Return "Setups" & sProject
-            Case enuVBACompileProject.eDynamicTrends : Return "DynamicTrends" & sProject
-            Case enuVBACompileProject.eDSSSignalRanks : Return "DSSSignalRanks" & sProject
-            Case enuVBACompileProject.eDSSMarketFilters : Return "DSSMarketFilters" & sProject
-            Case enuVBACompileProject.eAdvancedITS : Return sProject
-            Case enuVBACompileProject.eTradeScope : Return "TradeScopes" & sProject
-            Case enuVBACompileProject.eAlerts : Return "Alerts" & sProject
-            Case enuVBACompileProject.eQuickIndicatorStudy : Return "QuickIndicators" & sProject
-            Case enuVBACompileProject.eInternalIndicators : Return "InternalIndicators" & sProject
-            Case enuVBACompileProject.eAllITSproject, enuVBACompileProject.eConditions : Return "ITS" & sProject
-			Case enuVBACompileProject.eStrategyWizard : Return "StrategyWizard" & sProject
-			 Case enuVBACompileProject.eThrottles : Return "Throttle" & sProject
+            Case enuVBACompileProject.enuCompileGlobal : Return msGLOBAL
+            Case enuVBACompileProject.enuCompileOuterloop : Return "OmniPilot"
+            Case enuVBACompileProject.enuCompileUserDefined : Return sProject
+            Case enuVBACompileProject.enuCompileAllStrategies, enuVBACompileProject.enuCompileAllStrategies : Return "Strategies" & sProject
+            Case enuVBACompileProject.enuCompileUserDefined, enuVBACompileProject.enuCompileLists : Return sProject
+            Case enuVBACompileProject.enuCompileAllColorCharts, enuVBACompileProject.enuCompileColorCharts : Return "ColorCharts" & sProject
+            Case enuVBACompileProject.enuCompileAllTradePlans, enuVBACompileProject.enuCompileTradePlans : Return "TradePlans" & sProject
+            Case enuVBACompileProject.enuCompileSetups, enuVBACompileProject.enuCompileAllSetups : Return "Setups" & sProject
+            Case enuVBACompileProject.enuCompileDynamicTrends : Return "DynamicTrends" & sProject
+            Case enuVBACompileProject.enuCompileDSSSignalRanks : Return "DSSSignalRanks" & sProject
+            Case enuVBACompileProject.enuCompileDSSMarketFilters : Return "DSSMarketFilters" & sProject
+            Case enuVBACompileProject.enuCompileITS : Return sProject
+            Case enuVBACompileProject.enuCompileTradeScopes : Return "TradeScopes" & sProject
+            Case enuVBACompileProject.enuCompileAlerts : Return "Alerts" & sProject
+            Case enuVBACompileProject.enuCompileQuickIndicators : Return "QuickIndicators" & sProject
+            Case enuVBACompileProject.enuCompileInternalIndicators : Return "InternalIndicators" & sProject
+            Case enuVBACompileProject.enuCompileAllITS, enuVBACompileProject.enuCompileITS : Return "ITS" & sProject
+			Case enuVBACompileProject.enuCompileWizard : Return "StrategyWizard" & sProject
+			 Case enuVBACompileProject.enuCompileThrottle : Return "Throttle" & sProject
 
 
             Case Else : Return sProject
@@ -430,9 +429,9 @@ Partial Public Class CIDE
                     ' Other projects link to Global and custom project DLLs by file name, so their
                     ' older temp files are left for CleanupUnusedGlobalReferences.
                     Select Case nCompileType
-                        Case enuVBACompileProject.eGlobalProject
+                        Case enuVBACompileProject.enuCompileGlobal
                             '<nop>
-                        Case enuVBACompileProject.eCustomProject
+                        Case enuVBACompileProject.enuCompileUserDefined
                             '<nop>
                         Case Else
                             ' This deletes this project's other temp DLLs, keeping only the one
@@ -456,10 +455,10 @@ Partial Public Class CIDE
     Private Sub CleanupUnusedScripts()
 
         'List of Scripts that are read when used...
-        CleanupTempProjectFiles(enuVBACompileProject.eAllAActiveStrategies, UserAppPath & VBA_STRATEGIES, New List(Of String)(New [String]() {"_Filter_", "_GA_Signals", "_NN_Score", "_Consensus"}), ".ots")
-        CleanupTempProjectFiles(enuVBACompileProject.eAllITSproject, UserAppPath & "\ATM", New List(Of String)(New [String]() {""}), ".its.txt")
-        CleanupTempProjectFiles(enuVBACompileProject.eAllSetups, UserAppPath & VBA_SETUPS, New List(Of String)(New [String]() {"_Column_"}), ".ez.txt")
-        CleanupTempProjectFiles(enuVBACompileProject.eAllAcolorCharts, UserAppPath & "\ChartTemplates", New List(Of String)(New [String]() {""}), ".otd")
+        CleanupTempProjectFiles(enuVBACompileProject.enuCompileAllStrategies, UserAppPath & VBA_STRATEGIES, New List(Of String)(New [String]() {"_Filter_", "_GA_Signals", "_NN_Score", "_Consensus"}), ".ots")
+        CleanupTempProjectFiles(enuVBACompileProject.enuCompileAllITS, UserAppPath & "\ATM", New List(Of String)(New [String]() {""}), ".its.txt")
+        CleanupTempProjectFiles(enuVBACompileProject.enuCompileAllSetups, UserAppPath & VBA_SETUPS, New List(Of String)(New [String]() {"_Column_"}), ".ez.txt")
+        CleanupTempProjectFiles(enuVBACompileProject.enuCompileAllColorCharts, UserAppPath & "\ChartTemplates", New List(Of String)(New [String]() {""}), ".otd")
     End Sub
 
     ''If we don't know the name of the functions in global.dll that changed - it might

@@ -182,7 +182,7 @@ Partial Class CIDE
 
             bFoundMethod = False
             If IsGlobalDirectory(Path.GetDirectoryName(sScriptPath)) Then
-                asScriptPath = UserAppPath & VBA_DIRECTORY & GetScriptDirectory(enumVBAScriptType.Indicators_Scripts, "") & "\" & sFuncName & VBA_EXTENSION
+                asScriptPath = UserAppPath & VBA_DIRECTORY & GetScriptDirectory(enumVBAScriptType.enuIndicator, "") & "\" & sFuncName & VBA_EXTENSION
             Else
                 asScriptPath = Path.GetDirectoryName(sScriptPath) & "\" & sFuncName & VBA_EXTENSION
             End If
@@ -265,7 +265,7 @@ Partial Class CIDE
 
         Try
             goProcess.ProcessMajor = "Updating Delegates"
-            For Each oCompileNotification As CIDE.ICompileNotification In mcolCompileNotification.Values
+            For Each oCompileNotification As ICompileNotification In mcolCompileNotification.Values
                 oCompileNotification.UpdateDelegate(nCompileType)
             Next
             goProcess.ProcessMajor = ""
@@ -273,7 +273,7 @@ Partial Class CIDE
             ' Step -1 notifies from MirrorPriority down to LowestPriority, and subscribers with a
             ' priority outside this range are never called. Within one priority they run in the
             ' key order of mcolNotify. All compile notifications above run before any subscriber.
-            For nNotifyPriority = enumNotifyPriority.MirrorPriority To enumNotifyPriority.LowestPriority Step -1
+            For nNotifyPriority = enumNotifyPriority.enuHighest1 To enumNotifyPriority.enuLowest Step CType(-1, enumNotifyPriority)
                 For Each oTemplate In mcolNotify.Values
                     If oTemplate.VBAScriptNotifyPriority = nNotifyPriority Then oTemplate.DelegatesUpdated(nCompileType)
                 Next
@@ -287,7 +287,7 @@ Partial Class CIDE
         Dim oTemplate As IOTVBAScriptNotify
 
         Dim nNotifyPriority As enumNotifyPriority
-        Dim asGlobalScripts() As String = GetScriptFiles(enumVBAScriptType.Global_Scripts)
+        Dim asGlobalScripts() As String = GetScriptFiles(enumVBAScriptType.enuAny)
         ' With no global scripts nothing is sent.
         If asGlobalScripts.Length > 0 Then
             ' ananScriptTypes and asProjectNames are parallel to asGlobalScripts by index.
@@ -300,13 +300,13 @@ Partial Class CIDE
 
             ' Every subscriber gets VBAScriptChanged before any gets VBAScriptChangedFinalCall, in
             ' the same priority order.
-            For nNotifyPriority = enumNotifyPriority.MirrorPriority To enumNotifyPriority.LowestPriority Step -1
+            For nNotifyPriority = enumNotifyPriority.enuHighest1 To enumNotifyPriority.enuLowest Step CType(-1, enumNotifyPriority)
                 For Each oTemplate In mcolNotify.Values
                     If oTemplate.VBAScriptNotifyPriority = nNotifyPriority Then oTemplate.VBAScriptChanged(ananScriptTypes, asProjectNames)
                 Next
             Next
 
-            For nNotifyPriority = enumNotifyPriority.MirrorPriority To enumNotifyPriority.LowestPriority Step -1
+            For nNotifyPriority = enumNotifyPriority.enuHighest1 To enumNotifyPriority.enuLowest Step CType(-1, enumNotifyPriority)
                 For Each oTemplate In mcolNotify.Values
                     If oTemplate.VBAScriptNotifyPriority = nNotifyPriority Then oTemplate.VBAScriptChangedFinalCall()
                 Next
@@ -326,11 +326,11 @@ Partial Class CIDE
         Dim asDirectory As String
         Dim oUpdate As New CUtility
 
-        asDirectory = UserAppPath & VBA_DIRECTORY & GetScriptDirectory(enumVBAScriptType.Stops_Scripts, "") & "\"
+        asDirectory = UserAppPath & VBA_DIRECTORY & GetScriptDirectory(enumVBAScriptType.enuStop, "") & "\"
         ' Each folder uses a different version key in the same settings file.
         oUpdate.ReplaceFiles(asDirectory, "ReplacedScriptFiles", VBA_EXTENSION, UserAppPath & "\\OmniScanRT.otd", "INI", "StopsVersion", TL("Dalriza has made some important improvements to the installed OmniLanguage Stops Scripts:"), TL("Replaced Scripts"), False)
 
-        asDirectory = UserAppPath & VBA_DIRECTORY & GetScriptDirectory(enumVBAScriptType.Indicators_Scripts, "") & "\"
+        asDirectory = UserAppPath & VBA_DIRECTORY & GetScriptDirectory(enumVBAScriptType.enuIndicator, "") & "\"
         oUpdate.ReplaceFiles(asDirectory, "ReplacedScriptFiles", VBA_EXTENSION, UserAppPath & "\\OmniScanRT.otd", "INI", "IndicatorsVersion", TL("Dalriza has made some important improvements to the installed OmniLanguage Indicators Scripts:"), TL("Replaced Scripts"), False)
 
         asDirectory = UserAppPath & "\VBA\MyProject\"

@@ -40,78 +40,78 @@ Partial Public Class CIDE
 
             ' Get the prog ID
             Select Case nType
-                Case enumVBAScriptType.enum_SCRIPT_NONE
+                Case enumVBAScriptType.enuInvalid
                     sProgID = ""
 
-                Case enumVBAScriptType.enum_SCRIPT_INDICATOR
+                Case enumVBAScriptType.enuIndicator
                     ' Only the file name is used, so two scripts with the same name in different
                     ' folders get the same prog ID.
                     sProgID = VBAINDICATORID & Path.GetFileNameWithoutExtension(sPath)
 
-                Case enumVBAScriptType.enum_SCRIPT_SYSTEM
+                Case enumVBAScriptType.enuSystem
                     sProgID = VBASYSTEMID & Path.GetFileNameWithoutExtension(sPath)
 
-                Case enumVBAScriptType.enum_SCRIPT_STOP
+                Case enumVBAScriptType.enuStop
                     sProgID = VBASTOPID & Path.GetFileNameWithoutExtension(sPath)
 
-                Case enumVBAScriptType.enum_SCRIPT_FILTER
+                Case enumVBAScriptType.enuFilter
                     sProgID = VBAFILTERID & Path.GetFileNameWithoutExtension(sPath)
 
-                Case enumVBAScriptType.enum_SCRIPT_MEASURE
+                Case enumVBAScriptType.enuMeasurement
                     sProgID = VBAMEASUREMENTID & Path.GetFileNameWithoutExtension(sPath)
 
                     ' Their calls should be NOPs
-                Case enumVBAScriptType.enum_SCRIPT_BLOBCONSTANT
+                Case enumVBAScriptType.enuInvalid
                     sProgID = ""
-                Case enumVBAScriptType.enum_SCRIPT_STRATEGYTEMPLATE
+                Case enumVBAScriptType.enuInvalid
                     sProgID = ""
-                Case enumVBAScriptType.enum_SCRIPT_OPTTARGETTEMPLATE
+                Case enumVBAScriptType.enuInvalid
                     sProgID = ""
-                Case enumVBAScriptType.enum_SCRIPT_RANKTEMPLATE
+                Case enumVBAScriptType.enuInvalid
                     sProgID = ""
 
                 ' Super edit as well
-                Case enumVBAScriptType.enum_SCRIPT_COLORCHART
+                Case enumVBAScriptType.enuColorChartsFunc
                     sProgID = ""
-                Case enumVBAScriptType.enum_SCRIPT_ALERTS
+                Case enumVBAScriptType.enuAlertFunc
                     sProgID = ""
-                Case enumVBAScriptType.enum_SCRIPT_STRATEGY
+                Case enumVBAScriptType.enuBoolFunc
                     sProgID = ""
-                Case enumVBAScriptType.enum_SCRIPT_OPTTARGET
+                Case enumVBAScriptType.enuOptionTarget
                     sProgID = ""
-                Case enumVBAScriptType.enum_SCRIPT_BACKTEST
+                Case enumVBAScriptType.enuInvalid
                     sProgID = ""
-                Case enumVBAScriptType.enum_SCRIPT_BACKTESTSYSPEC
+                Case enumVBAScriptType.enuInvalid
                     sProgID = ""
-                Case enumVBAScriptType.enum_SCRIPT_SIGNALRANK
+                Case enumVBAScriptType.enuDSSSignalRankFunc
                     sProgID = ""
-                Case enumVBAScriptType.enum_SCRIPT_MARKETFILTER
+                Case enumVBAScriptType.enuDSSMarketFilterFunc
                     sProgID = ""
-                Case enumVBAScriptType.enum_SCRIPT_QUICKINDICATOR
+                Case enumVBAScriptType.enuQuickIndicator
                     sProgID = ""
-                Case enumVBAScriptType.enum_SCRIPT_ITS
+                Case enumVBAScriptType.enuITSFilter
                     sProgID = ""
-                Case enumVBAScriptType.enum_SCRIPT_THROTTLE
+                Case enumVBAScriptType.enuThrottle
                     sProgID = ""
-                Case enumVBAScriptType.enum_SCRIPT_STRATEGYWIZARD
+                Case enumVBAScriptType.enuSWMarketState
                     sProgID = ""
-                Case enumVBAScriptType.enum_SCRIPT_PAPERTRADERINFO
+                Case enumVBAScriptType.enuInvalid
                     sProgID = ""
-                Case enumVBAScriptType.enum_SCRIPT_ITBSYSTEMBOOTSTRAP
+                Case enumVBAScriptType.enuEndEnum
                     sProgID = ""
 
                 ' The quick indicator prog ID comes from the template type.
                 ' enum_SCRIPT_QUICKINDICATOR itself gets an empty ID above.
-                Case enumVBAScriptType.enum_SCRIPT_QUICKINDICATORTEMPLATE
+                Case enumVBAScriptType.enuQuickIndicator
                     sProgID = VBAQUICKINDICATORID & Path.GetFileNameWithoutExtension(sPath)
 
-                Case enumVBAScriptType.enum_SCRIPT_INTERNALINDICATOR
+                Case enumVBAScriptType.enuInternalIndicator
                     sProgID = VBAINTERNALINDICATORID & Path.GetFileNameWithoutExtension(sPath)
 
-                Case enumVBAScriptType.enum_SCRIPT_GUI
+                Case enumVBAScriptType.enuInvalid
                     sProgID = ""
 
-                Case enumVBAScriptType.enum_SCRIPT_GENERAL
+                Case enumVBAScriptType.enuInvalid
                     sProgID = ""
 
                 ' Any type not listed, such as enum_SCRIPT_BACKUPMODEL, gets an empty prog ID.
@@ -160,7 +160,7 @@ Partial Public Class CIDE
         Try
 
             ' Go through all directories
-            If nType = enumVBAScriptType.enum_SCRIPT_GENERAL Then
+            If nType = enumVBAScriptType.enuInvalid Then
 
                 ' Go through all general directories
                 ReDim sFiles(-1)
@@ -199,7 +199,7 @@ Partial Public Class CIDE
                 Next
 
                 ' Loop through and get all the .txt files for lists.
-                sFilesLocal = GetScriptFilesForProject(enuVBACompileProject.enum_VBA_PROJECT_LIST, "")
+                sFilesLocal = GetScriptFilesForProject(enuVBACompileProject.enuCompileAllLists, "")
 
                 ' Copy into the main array
                 ReDim Preserve sFiles(nCount3 + sFilesLocal.Length - 1)
@@ -209,7 +209,7 @@ Partial Public Class CIDE
                 nCount3 = nCount3 + sFilesLocal.Length
 
                 ' Same thing for strategies
-                sFilesLocal = GetScriptFilesForProject(enuVBACompileProject.enum_VBA_PROJECT_STRATEGY, "")
+                sFilesLocal = GetScriptFilesForProject(enuVBACompileProject.enuCompileAllStrategies, "")
 
                 ' Copy into the main array
                 ReDim Preserve sFiles(nCount3 + sFilesLocal.Length - 1)
@@ -224,7 +224,7 @@ Partial Public Class CIDE
             Else
 
                 ' Not all the files do not include VBNet files
-                bIncludeVBNetFiles = (nType = enumVBAScriptType.enum_SCRIPT_BACKTESTSYSPEC)
+                bIncludeVBNetFiles = (nType = enumVBAScriptType.enuInvalid)
                 ' The flag is passed as bGlobalOnly. So backtest system specs are looked for only
                 ' in the reserved type folders, and every other type in all VBA subfolders. .vb
                 ' files are always included there. For the types in that function's exclusion
@@ -263,7 +263,7 @@ Partial Public Class CIDE
         ReDim sFilesReturn(-1)
 
         ' Get all indicators
-        sFiles = GetScriptFilesForSpecificType(enumVBAScriptType.enum_SCRIPT_INDICATOR, True)
+        sFiles = GetScriptFilesForSpecificType(enumVBAScriptType.enuIndicator, True)
         ' Each block grows the array by the new count, then copies at Length minus that count,
         ' which is the start of the new tail. For example, 3 indicators then 2 systems give a
         ' length of 5, with the systems copied at index 3. The types are appended in the fixed
@@ -272,37 +272,37 @@ Partial Public Class CIDE
         sFiles.CopyTo(sFilesReturn, sFilesReturn.Length - sFiles.Length)
 
         ' Get all systems
-        sFiles = GetScriptFilesForSpecificType(enumVBAScriptType.enum_SCRIPT_SYSTEM, True)
+        sFiles = GetScriptFilesForSpecificType(enumVBAScriptType.enuSystem, True)
         ReDim Preserve sFilesReturn(sFilesReturn.Length + sFiles.Length - 1)
         sFiles.CopyTo(sFilesReturn, sFilesReturn.Length - sFiles.Length)
 
         ' Get all stops
-        sFiles = GetScriptFilesForSpecificType(enumVBAScriptType.enum_SCRIPT_STOP, True)
+        sFiles = GetScriptFilesForSpecificType(enumVBAScriptType.enuStop, True)
         ReDim Preserve sFilesReturn(sFilesReturn.Length + sFiles.Length - 1)
         sFiles.CopyTo(sFilesReturn, sFilesReturn.Length - sFiles.Length)
 
         ' Get all generic blob constants
-        sFiles = GetScriptFilesForSpecificType(enumVBAScriptType.enum_SCRIPT_BLOBCONSTANT, True)
+        sFiles = GetScriptFilesForSpecificType(enumVBAScriptType.enuAny, True)
         ReDim Preserve sFilesReturn(sFilesReturn.Length + sFiles.Length - 1)
         sFiles.CopyTo(sFilesReturn, sFilesReturn.Length - sFiles.Length)
 
         ' Get all strategy templates
-        sFiles = GetScriptFilesForSpecificType(enumVBAScriptType.enum_SCRIPT_STRATEGYTEMPLATE, True)
+        sFiles = GetScriptFilesForSpecificType(enumVBAScriptType.enuAny, True)
         ReDim Preserve sFilesReturn(sFilesReturn.Length + sFiles.Length - 1)
         sFiles.CopyTo(sFilesReturn, sFilesReturn.Length - sFiles.Length)
 
         ' Get all option target templates
-        sFiles = GetScriptFilesForSpecificType(enumVBAScriptType.enum_SCRIPT_OPTTARGETTEMPLATE, True)
+        sFiles = GetScriptFilesForSpecificType(enumVBAScriptType.enuAny, True)
         ReDim Preserve sFilesReturn(sFilesReturn.Length + sFiles.Length - 1)
         sFiles.CopyTo(sFilesReturn, sFilesReturn.Length - sFiles.Length)
 
         ' Get all rank templates
-        sFiles = GetScriptFilesForSpecificType(enumVBAScriptType.enum_SCRIPT_RANKTEMPLATE, True)
+        sFiles = GetScriptFilesForSpecificType(enumVBAScriptType.enuAny, True)
         ReDim Preserve sFilesReturn(sFilesReturn.Length + sFiles.Length - 1)
         sFiles.CopyTo(sFilesReturn, sFilesReturn.Length - sFiles.Length)
 
         ' Get all signal ranks
-        sFiles = GetScriptFilesForSpecificType(enumVBAScriptType.enum_SCRIPT_SIGNALRANK, True)
+        sFiles = GetScriptFilesForSpecificType(enumVBAScriptType.enuDSSSignalRankFunc, True)
         ReDim Preserve sFilesReturn(sFilesReturn.Length + sFiles.Length - 1)
         sFiles.CopyTo(sFilesReturn, sFilesReturn.Length - sFiles.Length)
 
@@ -336,16 +336,16 @@ Partial Public Class CIDE
         Dim nCount3 As Integer
 
         ' Check if it is one of the ones that has no VBA files
-        If nScriptType = enumVBAScriptType.enum_SCRIPT_GENERAL _
-        Or nScriptType = enumVBAScriptType.enum_SCRIPT_STRATEGY _
-        Or nScriptType = enumVBAScriptType.enum_SCRIPT_ALERTS _
-        Or nScriptType = enumVBAScriptType.enum_SCRIPT_COLORCHART _
-        Or nScriptType = enumVBAScriptType.enum_SCRIPT_OPTTARGET _
-        Or nScriptType = enumVBAScriptType.enum_SCRIPT_BACKUPMODEL _
-        Or nScriptType = enumVBAScriptType.enum_SCRIPT_BACKTEST _
-        Or nScriptType = enumVBAScriptType.enum_SCRIPT_ITS _
-        Or nScriptType = enumVBAScriptType.enum_SCRIPT_STRATEGYWIZARD _
-        Or nScriptType = enumVBAScriptType.enum_SCRIPT_THROTTLE Then
+        If nScriptType = enumVBAScriptType.enuInvalid _
+        Or nScriptType = enumVBAScriptType.enuBoolFunc _
+        Or nScriptType = enumVBAScriptType.enuAlertFunc _
+        Or nScriptType = enumVBAScriptType.enuColorChartsFunc _
+        Or nScriptType = enumVBAScriptType.enuOptionTarget _
+        Or nScriptType = enumVBAScriptType.enuInvalid _
+        Or nScriptType = enumVBAScriptType.enuInvalid _
+        Or nScriptType = enumVBAScriptType.enuITSFilter _
+        Or nScriptType = enumVBAScriptType.enuSWMarketState _
+        Or nScriptType = enumVBAScriptType.enuThrottle Then
 
             ' ALL are nested in sub directories- so they cannot be processed with GetDirectories.
             Return Nothing
@@ -468,21 +468,21 @@ Partial Public Class CIDE
 
             ' Get which project we are talking about
             Select Case nCompileType
-                Case enuVBACompileProject.enum_VBA_PROJECT_NONE
+                Case enuVBACompileProject.enuCompileInvalid
                     ' This returns an empty array, not Nothing.
                     Return sFiles
 
-                Case enuVBACompileProject.enum_VBA_PROJECT_GLOBAL
+                Case enuVBACompileProject.enuCompileGlobal
                     ' The global set covers indicators, systems, stops, blob constants, the three
                     ' template types and signal ranks, taken only from the reserved folders.
                     Return GetScriptFilesGlobal()
 
-                Case enuVBACompileProject.enum_VBA_PROJECT_BACKTEST
+                Case enuVBACompileProject.enuCompileInvalid
                     ' Only backtest system specs in the reserved folders are returned, including
                     ' .vb files.
-                    Return GetScriptFilesForSpecificType(enumVBAScriptType.enum_SCRIPT_BACKTESTSYSPEC, True)
+                    Return GetScriptFilesForSpecificType(enumVBAScriptType.enuInvalid, True)
 
-                Case enuVBACompileProject.enum_VBA_PROJECT_LIST
+                Case enuVBACompileProject.enuCompileAllLists
 
                     ' Go through every directory
                     If Directory.Exists(OSUtility.modAppUtils.UserAppPath + "\VBA\Lists") Then
@@ -494,7 +494,7 @@ Partial Public Class CIDE
                         For nCount = 0 To sSubDirectories.Length - 1
 
                             ' Get all the script files available
-                            sSubFiles = GetScriptFilesForProject(enuVBACompileProject.enum_VBA_PROJECT_LISTPLAN, Path.GetFileNameWithoutExtension(sSubDirectories(nCount)))
+                            sSubFiles = GetScriptFilesForProject(enuVBACompileProject.enuCompileLists, Path.GetFileNameWithoutExtension(sSubDirectories(nCount)))
 
                             ' Copy into the main array
                             ReDim Preserve sFiles(sFiles.Length + sSubFiles.Length - 1)
@@ -505,7 +505,7 @@ Partial Public Class CIDE
                         Next
                     End If
 
-                Case enuVBACompileProject.enum_VBA_PROJECT_LISTPLAN
+                Case enuVBACompileProject.enuCompileLists
 
                     ' Get specific directory
                     sFileSearchPath = OSUtility.modAppUtils.UserAppPath + "\VBA\Lists\" & sProject
@@ -517,7 +517,7 @@ Partial Public Class CIDE
                         Return GetScriptFiles(sFileSearchPath, False)
                     End If
 
-                Case enuVBACompileProject.enum_VBA_PROJECT_COLORCHARTPLAN
+                Case enuVBACompileProject.enuCompileColorCharts
 
                     ' Get specific directory
                     sFileSearchPath = OSUtility.modAppUtils.UserAppPath + "\VBA\ColorCharts\" & sProject
@@ -527,7 +527,7 @@ Partial Public Class CIDE
                         Return GetScriptFiles(sFileSearchPath, False)
                     End If
 
-                Case enuVBACompileProject.enum_VBA_PROJECT_COLORCHART
+                Case enuVBACompileProject.enuCompileAllColorCharts
 
                     ' Go through every directory
                     If Directory.Exists(OSUtility.modAppUtils.UserAppPath + "\VBA\ColorCharts") Then
@@ -539,7 +539,7 @@ Partial Public Class CIDE
                         For nCount = 0 To sSubDirectories.Length - 1
 
                             ' Get all the script files available
-                            sSubFiles = GetScriptFilesForProject(enuVBACompileProject.enum_VBA_PROJECT_COLORCHARTPLAN, Path.GetFileNameWithoutExtension(sSubDirectories(nCount)))
+                            sSubFiles = GetScriptFilesForProject(enuVBACompileProject.enuCompileColorCharts, Path.GetFileNameWithoutExtension(sSubDirectories(nCount)))
 
                             ' Copy into the main array
                             ReDim Preserve sFiles(sFiles.Length + sSubFiles.Length - 1)
@@ -547,7 +547,7 @@ Partial Public Class CIDE
                         Next
                     End If
 
-                Case enuVBACompileProject.enum_VBA_PROJECT_TRADEPLANPLAN
+                Case enuVBACompileProject.enuCompileTradePlans
 
                     ' Get specific directory
                     sFileSearchPath = OSUtility.modAppUtils.UserAppPath + "\VBA\TradePlans\" & sProject
@@ -557,7 +557,7 @@ Partial Public Class CIDE
                         Return GetScriptFiles(sFileSearchPath, False)
                     End If
 
-                Case enuVBACompileProject.enum_VBA_PROJECT_TRADEPLAN
+                Case enuVBACompileProject.enuCompileAllTradePlans
 
                     ' Go through every directory
                     If Directory.Exists(OSUtility.modAppUtils.UserAppPath + "\VBA\TradePlans") Then
@@ -569,7 +569,7 @@ Partial Public Class CIDE
                         For nCount = 0 To sSubDirectories.Length - 1
 
                             ' Get all the script files available
-                            sSubFiles = GetScriptFilesForProject(enuVBACompileProject.enum_VBA_PROJECT_TRADEPLANPLAN, Path.GetFileNameWithoutExtension(sSubDirectories(nCount)))
+                            sSubFiles = GetScriptFilesForProject(enuVBACompileProject.enuCompileTradePlans, Path.GetFileNameWithoutExtension(sSubDirectories(nCount)))
 
                             ' Copy into the main array
                             ReDim Preserve sFiles(sFiles.Length + sSubFiles.Length - 1)
@@ -577,7 +577,7 @@ Partial Public Class CIDE
                         Next
                     End If
 
-                Case enuVBACompileProject.enum_VBA_PROJECT_SETUP
+                Case enuVBACompileProject.enuCompileSetups
 
                     ' Get specific directory
                     sFileSearchPath = OSUtility.modAppUtils.UserAppPath + "\VBA\Setups\" & sProject
@@ -587,7 +587,7 @@ Partial Public Class CIDE
                         Return GetScriptFiles(sFileSearchPath, False)
                     End If
 
-                Case enuVBACompileProject.enum_VBA_PROJECT_DYNAMICTREND
+                Case enuVBACompileProject.enuCompileDynamicTrends
 
                     ' Get specific directory
                     sFileSearchPath = OSUtility.modAppUtils.UserAppPath + "\VBA\DynamicTrends\" & sProject
@@ -597,7 +597,7 @@ Partial Public Class CIDE
                         Return GetScriptFiles(sFileSearchPath, False)
                     End If
 
-                Case enuVBACompileProject.enum_VBA_PROJECT_SIGNALRANK
+                Case enuVBACompileProject.enuCompileDSSSignalRanks
 
                     ' Get specific directory
                     sFileSearchPath = OSUtility.modAppUtils.UserAppPath + "\VBA\DSSSignalRanks\" & sProject
@@ -607,7 +607,7 @@ Partial Public Class CIDE
                         Return GetScriptFiles(sFileSearchPath, False)
                     End If
 
-                Case enuVBACompileProject.enum_VBA_PROJECT_MARKETFILTER
+                Case enuVBACompileProject.enuCompileDSSMarketFilters
 
                     ' Get specific directory
                     sFileSearchPath = OSUtility.modAppUtils.UserAppPath + "\VBA\DSSMarketFilters\" & sProject
@@ -618,7 +618,7 @@ Partial Public Class CIDE
                     End If
 
                 ' This case ignores sProject and always reads the OptionTargets root.
-                Case enuVBACompileProject.enum_VBA_PROJECT_OPTIONTARGET
+                Case enuVBACompileProject.enuCompileOptionTargets
 
                     ' Get specific directory
                     sFileSearchPath = OSUtility.modAppUtils.UserAppPath + "\VBA\OptionTargets"
@@ -628,7 +628,7 @@ Partial Public Class CIDE
                         Return GetScriptFiles(sFileSearchPath, False)
                     End If
 
-                Case enuVBACompileProject.enum_VBA_PROJECT_TRADESCOPE
+                Case enuVBACompileProject.enuCompileTradeScopes
 
                     ' Get specific directory
                     sFileSearchPath = OSUtility.modAppUtils.UserAppPath + "\VBA\TradeScopes\" & sProject
@@ -657,7 +657,7 @@ Partial Public Class CIDE
                     ReDim Preserve sFiles(sFiles.Length + sSubFiles.Length - 1)
                     Array.Copy(sSubFiles, 0, sFiles, nOriginalFileCount, sSubFiles.Length)
 
-                Case enuVBACompileProject.enum_VBA_PROJECT_CUSTOM
+                Case enuVBACompileProject.enuCompileUserDefined
 
                     ' Get specific directory
                     sFileSearchPath = OSUtility.modAppUtils.UserAppPath + "\VBA\" & sProject
@@ -669,7 +669,7 @@ Partial Public Class CIDE
                         Return GetScriptFiles(sFileSearchPath, True)
                     End If
 
-                Case enuVBACompileProject.enum_VBA_PROJECT_ALERTS
+                Case enuVBACompileProject.enuCompileAlerts
 
                     ' Get specific directory
                     sFileSearchPath = OSUtility.modAppUtils.UserAppPath + "\VBA\Alerts\" & sProject
@@ -679,7 +679,7 @@ Partial Public Class CIDE
                         Return GetScriptFiles(sFileSearchPath, True)
                     End If
 
-                Case enuVBACompileProject.enum_VBA_PROJECT_QUICKINDICATOR
+                Case enuVBACompileProject.enuCompileQuickIndicators
 
                     ' Get specific directory
                     sFileSearchPath = OSUtility.modAppUtils.UserAppPath + "\VBA\QuickIndicators\" & sProject
@@ -689,7 +689,7 @@ Partial Public Class CIDE
                         Return GetScriptFiles(sFileSearchPath, True)
                     End If
 
-                Case enuVBACompileProject.enum_VBA_PROJECT_INTERNALINDICATOR
+                Case enuVBACompileProject.enuCompileInternalIndicators
 
                     ' Get specific directory
                     sFileSearchPath = OSUtility.modAppUtils.UserAppPath + "\VBA\InternalIndicators\" & sProject
@@ -699,7 +699,7 @@ Partial Public Class CIDE
                         Return GetScriptFiles(sFileSearchPath, True)
                     End If
 
-                Case enuVBACompileProject.enum_VBA_PROJECT_STRATEGY
+                Case enuVBACompileProject.enuCompileAllStrategies
 
                     ' Go through every directory
                     If Directory.Exists(OSUtility.modAppUtils.UserAppPath + "\VBA\Strategies") Then
@@ -711,7 +711,7 @@ Partial Public Class CIDE
                         For nCount = 0 To sSubDirectories.Length - 1
 
                             ' Get all the script files available
-                            sSubFiles = GetScriptFilesForProject(enuVBACompileProject.enum_VBA_PROJECT_STRATEGYPLAN, Path.GetFileNameWithoutExtension(sSubDirectories(nCount)))
+                            sSubFiles = GetScriptFilesForProject(enuVBACompileProject.enuCompileStrategies, Path.GetFileNameWithoutExtension(sSubDirectories(nCount)))
 
                             ' Copy into the main array
                             ReDim Preserve sFiles(sFiles.Length + sSubFiles.Length - 1)
@@ -719,7 +719,7 @@ Partial Public Class CIDE
                         Next
                     End If
 
-                Case enuVBACompileProject.enum_VBA_PROJECT_STRATEGYPLAN
+                Case enuVBACompileProject.enuCompileStrategies
 
                     ' Get specific directory
                     sFileSearchPath = OSUtility.modAppUtils.UserAppPath + "\VBA\Strategies\" & sProject
@@ -746,7 +746,7 @@ Partial Public Class CIDE
                     ' Float files start.
                     Array.Copy(sSubFiles, 0, sFiles, nCount, sSubFiles.Length)
 
-                Case enuVBACompileProject.enum_VBA_PROJECT_ITS
+                Case enuVBACompileProject.enuCompileAllITS
 
                     ' Go through every directory
                     If Directory.Exists(OSUtility.modAppUtils.UserAppPath + "\VBA\ITS") Then
@@ -758,7 +758,7 @@ Partial Public Class CIDE
                         For nCount = 0 To sSubDirectories.Length - 1
 
                             ' Get all the script files available
-                            sSubFiles = GetScriptFilesForProject(enuVBACompileProject.enum_VBA_PROJECT_ITSPLAN, Path.GetFileNameWithoutExtension(sSubDirectories(nCount)))
+                            sSubFiles = GetScriptFilesForProject(enuVBACompileProject.enuCompileITS, Path.GetFileNameWithoutExtension(sSubDirectories(nCount)))
 
                             ' Copy into the main array
                             ReDim Preserve sFiles(sFiles.Length + sSubFiles.Length - 1)
@@ -766,7 +766,7 @@ Partial Public Class CIDE
                         Next
                     End If
 
-                Case enuVBACompileProject.enum_VBA_PROJECT_ITSPLAN
+                Case enuVBACompileProject.enuCompileITS
 
                     ' Get specific directory
                     sFileSearchPath = OSUtility.modAppUtils.UserAppPath + "\VBA\ITS\" & sProject
@@ -789,7 +789,7 @@ Partial Public Class CIDE
                     Array.Copy(sSubFiles, 0, sFiles, nCount, sSubFiles.Length)
                     Array.Copy(sRankFiles, 0, sFiles, nCount + sSubFiles.Length, sRankFiles.Length)
 
-                Case enuVBACompileProject.enum_VBA_PROJECT_STRATEGYWIZARD
+                Case enuVBACompileProject.enuCompileWizard
 
                     ' Get specific directory
                     sFileSearchPath = OSUtility.modAppUtils.UserAppPath + "\VBA\StrategyWizard\" & sProject
@@ -797,7 +797,7 @@ Partial Public Class CIDE
                         sFiles = GetScriptFiles(sFileSearchPath, False)
                     End If
 
-                Case enuVBACompileProject.enum_VBA_PROJECT_THROTTLE
+                Case enuVBACompileProject.enuCompileThrottle
 
                     ' Get specific directory
                     sFileSearchPath = OSUtility.modAppUtils.UserAppPath + "\VBA\Throttle\" & sProject
@@ -806,9 +806,9 @@ Partial Public Class CIDE
                     End If
 
                     ' Do not include these cases
-                Case enuVBACompileProject.enum_VBA_PROJECT_ITBSYSTEMBOOTSTRAP, _
-                     enuVBACompileProject.enum_VBA_PROJECT_PAPERTRADERINFO, _
-                     enuVBACompileProject.enum_VBA_PROJECT_BACKTESTBOOTSTRAP
+                Case enuVBACompileProject.enuCompileInvalid, _
+                     enuVBACompileProject.enuCompileInvalid, _
+                     enuVBACompileProject.enuCompileInvalid
                     ' These project types never return script files.
                     Return sFiles
                 Case Else
@@ -853,10 +853,10 @@ Partial Public Class CIDE
         sVBAPath = OSUtility.modAppUtils.UserAppPath & VBA_DIRECTORY
 
         ' Loop through all the 'reserverd' types
-        For nType = enumVBAScriptType.enum_SCRIPT_INDICATOR To enumVBAScriptType.enum_SCRIPT_ITBSYSTEMBOOTSTRAP
+        For nType = enumVBAScriptType.enuIndicator To enumVBAScriptType.enuEndEnum
 
             ' Check if it is a match
-            If StrComp(sDirectory, sVBAPath & GetScriptDirectory(nType, ""), CompareMethod.Text) = 0 Then Return True
+            If SamePath(sDirectory, sVBAPath & GetScriptDirectory(nType, "")) Then Return True
         Next
 
         ' Send back
@@ -891,6 +891,13 @@ Partial Public Class CIDE
     ''' <returns>Indicates if the directory is reserved.</returns>
     ''' <remarks></remarks>
     ''' ----------------------------------------------------------------------------------------------------
+    ''' <summary>
+    ''' True when both paths name the same folder, ignoring case and whether "\" or "/" separates the folders.
+    ''' </summary>
+    Private Shared Function SamePath(ByVal sPath1 As String, ByVal sPath2 As String) As Boolean
+        Return StrComp(sPath1.Replace("\"c, "/"c), sPath2.Replace("\"c, "/"c), CompareMethod.Text) = 0
+    End Function
+
     Private Shared Function IsReservedDirectory(ByVal sVBAPath As String, ByVal sDirectory As String) As Boolean
 
         ' Declare variables
@@ -899,22 +906,22 @@ Partial Public Class CIDE
         Dim sFiles() As String
 
         ' Loop through all the 'reserverd' types
-        For nType = enumVBAScriptType.enum_SCRIPT_INDICATOR To enumVBAScriptType.enum_SCRIPT_ITBSYSTEMBOOTSTRAP
+        For nType = enumVBAScriptType.enuIndicator To enumVBAScriptType.enuEndEnum
 
             ' Check if it is a match
-            If StrComp(sDirectory, sVBAPath & GetScriptDirectory(nType, ""), CompareMethod.Text) = 0 Then Return True
+            If SamePath(sDirectory, sVBAPath & GetScriptDirectory(nType, "")) Then Return True
         Next
 
         ' Check for special ones
-        If StrComp(sDirectory, sVBAPath & VBA_STRATEGIES, CompareMethod.Text) = 0 Then
+        If SamePath(sDirectory, sVBAPath & VBA_STRATEGIES) Then
             ' Strategies, Lists and Temp are not script types in the loop above, so they are
             ' checked by name here.
             Return True
 
-        ElseIf StrComp(sDirectory, sVBAPath & VBA_LISTS, CompareMethod.Text) = 0 Then
+        ElseIf SamePath(sDirectory, sVBAPath & VBA_LISTS) Then
             Return True
 
-        ElseIf StrComp(sDirectory, sVBAPath & VBA_TEMPDIRECTORY, CompareMethod.Text) = 0 Then
+        ElseIf SamePath(sDirectory, sVBAPath & VBA_TEMPDIRECTORY) Then
             Return True
 
         ElseIf Directory.Exists(sDirectory) = True Then

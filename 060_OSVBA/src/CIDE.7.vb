@@ -21,6 +21,11 @@ Partial Public Class CIDE
         Dim sName As String
         Dim nLine As Integer
         Dim sDescription As String
+
+        Public Sub New(ByVal sScriptName As String)
+            sName = sScriptName
+            sDescription = ""
+        End Sub
     End Structure 'VBAErrorMsg
     Public Shared Sub CleanupScriptFilesExcept(ByVal nCompileType As enuVBACompileProject, ByVal sProject As String, ByVal colKeepProjects As Generic.HashSet(Of String))
         Dim sScriptFilePath As String
@@ -321,11 +326,11 @@ Partial Public Class CIDE
 
             ' The script is saved before compiling; it is deleted again at the end if the compile
             ' reports errors.
-            SaveScript(enumVBAScriptType.QuickIndicator, String.Empty, sIndicatorName & VBA_EXTENSION, sCode, True)
+            SaveScript(enumVBAScriptType.enuQuickIndicator, String.Empty, sIndicatorName & VBA_EXTENSION, sCode, True)
 
             If Not bCompile Then Return True
 
-            GetInstance().Compile(enuVBACompileProject.Indicators, String.Empty, False, False, False, True, Nothing, sErrrorLog)
+            GetInstance().Compile(enuVBACompileProject.enuCompileQuickIndicators, String.Empty, False, False, False, True, Nothing, sErrrorLog)
 
             ' Any non-blank error log counts as failure of this indicator, whichever script it
             ' names, and this indicator's script is then deleted.
@@ -340,7 +345,7 @@ Partial Public Class CIDE
 
                 MsgBox(TL("The following files have compiling errors: " & vbCrLf & sErrorMessage), MsgBoxStyle.Exclamation, TL("Compile errors"))
 
-                goIDE.DeleteScript(sIndicatorName, enumVBAScriptType.QuickIndicator, String.Empty, True)
+                goIDE.DeleteScript(sIndicatorName, enumVBAScriptType.enuQuickIndicator, String.Empty, True)
                 Return False
             End If
 
@@ -359,7 +364,7 @@ Partial Public Class CIDE
 
             sCode = GetInternalIndicatorCode(sIndicatorFormula)
 
-            SaveScript(enumVBAScriptType.InternalIndicator, String.Empty, sIndicatorName & VBA_EXTENSION, sCode, True)
+            SaveScript(enumVBAScriptType.enuInternalIndicator, String.Empty, sIndicatorName & VBA_EXTENSION, sCode, True)
 
             ' With bCompile False the script is saved but not added to the lookup maps.
             If Not bCompile Then Return True
@@ -371,7 +376,7 @@ Partial Public Class CIDE
 
             If Not mcolInternalIndicatorNames.Contains(sIndicatorName) Then mcolInternalIndicatorNames.Add(sIndicatorName)
 
-            GetInstance().Compile(enuVBACompileProject.InternalIndicators, String.Empty, False, False, False, True, Nothing, sErrrorLog)
+            GetInstance().Compile(enuVBACompileProject.enuCompileInternalIndicators, String.Empty, False, False, False, True, Nothing, sErrrorLog)
 
             If Not sErrrorLog Is Nothing AndAlso sErrrorLog.Trim.Length > 0 Then
                 Try
@@ -386,7 +391,7 @@ Partial Public Class CIDE
                 ' entry and no script file.
                 mcolInternalIndicators.Remove(sCode)
                 mcolInternalIndicatorNames.Remove(sIndicatorName)
-                goIDE.DeleteScript(sIndicatorName, enumVBAScriptType.InternalIndicator, String.Empty, True)
+                goIDE.DeleteScript(sIndicatorName, enumVBAScriptType.enuInternalIndicator, String.Empty, True)
                 Return False
             End If
 
@@ -427,7 +432,7 @@ Partial Public Class CIDE
 
         Try
             Dim sFilename As String
-            sFilename = UserAppPath & VBA_DIRECTORY & GetScriptDirectory(enumVBAScriptType.InternalIndicator, String.Empty) & "\" & sIndicatorName & VBA_EXTENSION
+            sFilename = UserAppPath & VBA_DIRECTORY & GetScriptDirectory(enumVBAScriptType.enuInternalIndicator, String.Empty) & "\" & sIndicatorName & VBA_EXTENSION
 
             If Not System.IO.File.Exists(sFilename) Then Exit Sub
             ' Refreshing the write time keeps an indicator in use out of the ten-day purge. A
@@ -444,7 +449,7 @@ Partial Public Class CIDE
         Dim sName As String
         Dim sFile As String
 
-        saFiles = GetScriptFiles(enumVBAScriptType.InternalIndicator)
+        saFiles = GetScriptFiles(enumVBAScriptType.enuInternalIndicator)
 
         mcolInternalIndicators.Clear()
         mcolInternalIndicatorNames.Clear()

@@ -188,6 +188,11 @@ Partial Public Class CIDE
 
         Try
 
+            ' The IDE comes up once, on first use, with its scripts compiled as at start-up.
+            If goIDE Is Nothing Then
+                goIDE = New CIDE()
+                goIDE.InitCompileGlobals()
+            End If
             Return goIDE
 
         Catch oEx As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sStack)
@@ -204,21 +209,21 @@ Partial Public Class CIDE
         Try
 
             Select Case nScriptType
-                Case enumVBAScriptType.INDICATOR
+                Case enumVBAScriptType.enuIndicator
                     Return "\Indicators"
-                Case enumVBAScriptType.SYSTEM
+                Case enumVBAScriptType.enuSystem
                     Return "\Systems"
-                Case enumVBAScriptType.STOP
+                Case enumVBAScriptType.enuStop
                     Return "\Stops"
-                Case enumVBAScriptType.NAMEDFORMULA
+                Case enumVBAScriptType.enuNamedFormulas
                     Return "\NamedFormulas"
-                Case enumVBAScriptType.NAMEDFORMULAMarketState
+                Case enumVBAScriptType.enuNamedFormulaMarketState
                     Return "\NamedFormulasMarketState"
-                Case enumVBAScriptType.NAMEDFORMULAFilters
+                Case enumVBAScriptType.enuNamedFormulaTradeFiltering
                     Return "\NamedFormulasTradeFiltering"
-                Case enumVBAScriptType.NAMEDFORMULARanks
+                Case enumVBAScriptType.enuNamedFormulaTradeRanking
                     Return "\NamedFormulasTradeRanking"
-                Case enumVBAScriptType.FLOAT
+                Case enumVBAScriptType.enuFloatFunc
                     ' Unlike the IIf cases, these append sProject unconditionally. With an empty
                     ' project the result holds a doubled backslash, e.g. "\Strategies\\Float". The
                     ' parent-folder test in DetermineScriptType and the root search in
@@ -226,49 +231,49 @@ Partial Public Class CIDE
                     Return "\Strategies" & "\" & sProject & "\Float"
                 ' BOOLEAN and FILTER share one folder, so a folder lookup can only ever yield
                 ' whichever of the two comes first in the enum.
-                Case enumVBAScriptType.BOOLEAN, enumVBAScriptType.FILTER
+                Case enumVBAScriptType.enuBoolFunc, enumVBAScriptType.enuFilter
                     Return "\Strategies" & "\" & sProject & "\Boolean"
-                Case enumVBAScriptType.TECHNICALFORMULA
+                Case enumVBAScriptType.enuTechFormula
                     Return "\Lists" & "\" & sProject
-                Case enumVBAScriptType.MEASUREMENT
+                Case enumVBAScriptType.enuMeasurement
                     Return "\Measurements"
-                Case enumVBAScriptType.OMNIPILOT
+                Case enumVBAScriptType.enuOmniPilot
                     Return "\OmniPilot"
-                Case enumVBAScriptType.COLORCHARTS
+                Case enumVBAScriptType.enuColorChartsFunc
                     ' An empty project yields just the base folder. IIf evaluates both branches,
                     ' which is harmless here because both are plain strings.
                     Return VBA_COLORCHARTS & CStr(IIf(sProject = "", "", "\" & sProject))
-                Case enumVBAScriptType.SETUPS
+                Case enumVBAScriptType.enuSetupFunc
                     Return VBA_SETUPS & CStr(IIf(sProject = "", "", "\" & sProject))
-                Case enumVBAScriptType.TRADEPLANS
+                Case enumVBAScriptType.enuTradePlans
                     Return VBA_TRADEPLANS & CStr(IIf(sProject = "", "", "\" & sProject))
-                Case enumVBAScriptType.OPTIONTARGETS
+                Case enumVBAScriptType.enuOptionTarget
                     Return VBA_OPTIONTARGETS
-                Case enumVBAScriptType.FLOAT_TRADESCOPE
+                Case enumVBAScriptType.enuTradeScopeFloat
                     Return "\TradeScopes" + "\" & sProject + "\Float"
-                Case enumVBAScriptType.BOOLEAN_TRADESCOPE
+                Case enumVBAScriptType.enuTradeScopeBool
                     Return "\TradeScopes" + "\" & sProject + "\Boolean"
-                Case enumVBAScriptType.DYNAMICTRENDS
+                Case enumVBAScriptType.enuDynamicTrendFunc
                     Return VBA_DYNAMICTRENDS & CStr(IIf(sProject = "", "", "\" & sProject))
-                Case enumVBAScriptType.DSSSIGNALRANKS
+                Case enumVBAScriptType.enuDSSSignalRankFunc
                     Return VBA_DSSSIGNALRANKS & CStr(IIf(sProject = "", "", "\" & sProject))
-                Case enumVBAScriptType.DSSMARKETFILTERS
+                Case enumVBAScriptType.enuDSSMarketFilterFunc
                     Return VBA_DSSMARKETFILTERS & CStr(IIf(sProject = "", "", "\" & sProject))
-                Case enumVBAScriptType.ALERTS
+                Case enumVBAScriptType.enuAlertFunc
                     Return "\Alerts" & "\" & sProject
-                Case enumVBAScriptType.QUICKINDICATOR
+                Case enumVBAScriptType.enuQuickIndicator
                     Return VBA_QUICKINDICATORS
-                Case enumVBAScriptType.INTERNALINDICATOR
+                Case enumVBAScriptType.enuInternalIndicator
                     Return VBA_INTERNALINDICATORS
-                Case enumVBAScriptType.SCANSUITE_FILTERS
+                Case enumVBAScriptType.enuITSFilter
                     Return VBA_ITS & CStr(IIf(sProject = "", "", "\" & sProject)) & "\Filters"
-                Case enumVBAScriptType.SCANSUITE_RANKS
+                Case enumVBAScriptType.enuITSRank
                     Return VBA_ITS & CStr(IIf(sProject = "", "", "\" & sProject)) & "\Ranks"
-                Case enumVBAScriptType.SCANSUITE_GENERAL
+                Case enumVBAScriptType.enuITSMarketState
                     Return VBA_ITS & CStr(IIf(sProject = "", "", "\" & sProject))
-                Case enumVBAScriptType.STRATEGYWIZARD
+                Case enumVBAScriptType.enuSWMarketState
                     Return VBA_STRATEGYWIZARD & CStr(IIf(sProject = "", "", "\" & sProject))
-                Case enumVBAScriptType.THROTTLE
+                Case enumVBAScriptType.enuThrottle
                     Return VBA_THROTTLE & CStr(IIf(sProject = "", "", "\" & sProject))
                 ' Unknown types map to the VBA root itself.
                 Case Else
@@ -292,53 +297,53 @@ Partial Public Class CIDE
 
         Try
             Select Case nCompileType
-                Case enuVBACompileProject.LIST
+                Case enuVBACompileProject.enuCompileAllLists
                     Return UserAppPath + "\VBA\Lists"
-                Case enuVBACompileProject.LIST_SINGLE
+                Case enuVBACompileProject.enuCompileLists
                     Return UserAppPath + "\VBA\Lists\" + sProject
-                Case enuVBACompileProject.COLORS
+                Case enuVBACompileProject.enuCompileAllColorCharts
                     Return UserAppPath + "\VBA\ColorCharts"
-                Case enuVBACompileProject.COLORS_SINGLE
+                Case enuVBACompileProject.enuCompileColorCharts
                     Return UserAppPath + "\VBA\ColorCharts\" + sProject
-                Case enuVBACompileProject.TRADEPLANS_SINGLE
+                Case enuVBACompileProject.enuCompileTradePlans
                     Return UserAppPath + "\VBA\TradePlans\" + sProject
-                Case enuVBACompileProject.TRADEPLANS
+                Case enuVBACompileProject.enuCompileAllTradePlans
                     Return UserAppPath + "\VBA\TradePlans"
-                Case enuVBACompileProject.SETUPS_SINGLE
+                Case enuVBACompileProject.enuCompileSetups
                     Return UserAppPath + "\VBA\Setups\" + sProject
-                Case enuVBACompileProject.SETUPS
+                Case enuVBACompileProject.enuCompileAllSetups
                     Return UserAppPath + "\VBA\Setups"
-                Case enuVBACompileProject.DYNAMICTRENDS
+                Case enuVBACompileProject.enuCompileDynamicTrends
                     Return UserAppPath + "\VBA\DynamicTrends\" + sProject
-                Case enuVBACompileProject.DSSSIGNALRANKS
+                Case enuVBACompileProject.enuCompileDSSSignalRanks
                     Return UserAppPath + "\VBA\DSSSignalRanks\" + sProject
-                Case enuVBACompileProject.DSSMARKETFILTERS
+                Case enuVBACompileProject.enuCompileDSSMarketFilters
                     Return UserAppPath + "\VBA\DSSMarketFilters\" + sProject
-                Case enuVBACompileProject.OPTIONTARGETS
+                Case enuVBACompileProject.enuCompileOptionTargets
                     Return UserAppPath + "\VBA\OptionTargets"
-                Case enuVBACompileProject.TRADESCOPES_SINGLE
+                Case enuVBACompileProject.enuCompileTradeScopes
                     Return UserAppPath + "\VBA\TradeScopes\" + sProject
-                Case enuVBACompileProject.OMNIPILOT
+                Case enuVBACompileProject.enuCompileOuterloop
                     ' The project folder sits directly under the VBA root here, not under
                     ' "\OmniPilot" as GetScriptDirectory gives.
                     Return UserAppPath + "\VBA\" + sProject
-                Case enuVBACompileProject.ALERTS_SINGLE
+                Case enuVBACompileProject.enuCompileAlerts
                     Return UserAppPath + "\VBA\Alerts\" + sProject
-                Case enuVBACompileProject.QUICKINDICATORS_SINGLE
+                Case enuVBACompileProject.enuCompileQuickIndicators
                     Return UserAppPath + "\VBA\QuickIndicators\" + sProject
-                Case enuVBACompileProject.INTERNALINDICATORS_SINGLE
+                Case enuVBACompileProject.enuCompileInternalIndicators
                     Return UserAppPath + "\VBA\InternalIndicators\" + sProject
-                Case enuVBACompileProject.STRATEGIES
+                Case enuVBACompileProject.enuCompileAllStrategies
                     Return UserAppPath + "\VBA\Strategies"
-                Case enuVBACompileProject.STRATEGIES_SINGLE
+                Case enuVBACompileProject.enuCompileStrategies
                     Return UserAppPath + "\VBA\Strategies\" + sProject
-                Case enuVBACompileProject.ITS
+                Case enuVBACompileProject.enuCompileAllITS
                     Return UserAppPath + "\VBA\ITS"
-                Case enuVBACompileProject.ITS_SINGLE
+                Case enuVBACompileProject.enuCompileITS
                     Return UserAppPath + "\VBA\ITS\" + sProject
-                Case enuVBACompileProject.STRATEGYWIZARD_SINGLE
+                Case enuVBACompileProject.enuCompileWizard
                     Return UserAppPath + "\VBA\StrategyWizard\" + sProject
-                Case enuVBACompileProject.THROTTLE_SINGLE
+                Case enuVBACompileProject.enuCompileThrottle
                     Return UserAppPath + "\VBA\Throttle\" + sProject
                 Case Else
                     Return String.Empty
@@ -362,67 +367,67 @@ Partial Public Class CIDE
         Try
 
             Select Case nScriptType
-                Case enumVBAScriptType.INDICATOR
+                Case enumVBAScriptType.enuIndicator
                     Return "#Indicator"
-                Case enumVBAScriptType.SYSTEM
+                Case enumVBAScriptType.enuSystem
                     Return "#System"
-                Case enumVBAScriptType.STOP
+                Case enumVBAScriptType.enuStop
                     Return "#Stop"
-                Case enumVBAScriptType.NAMEDFORMULA
+                Case enumVBAScriptType.enuNamedFormulas
                     Return "#NamedFormula"
-                Case enumVBAScriptType.NAMEDFORMULAMarketState
+                Case enumVBAScriptType.enuNamedFormulaMarketState
                     Return "#NamedFormula"
-                Case enumVBAScriptType.NAMEDFORMULAFilters
+                Case enumVBAScriptType.enuNamedFormulaTradeFiltering
                     Return "#NamedFormula"
-                Case enumVBAScriptType.NAMEDFORMULARanks
+                Case enumVBAScriptType.enuNamedFormulaTradeRanking
                     Return "#NamedFormula"
-                Case enumVBAScriptType.FLOAT
+                Case enumVBAScriptType.enuFloatFunc
                     Return "#Float"
-                Case enumVBAScriptType.BOOLEAN
+                Case enumVBAScriptType.enuBoolFunc
                     Return "#Boolean"
-                Case enumVBAScriptType.FILTER
+                Case enumVBAScriptType.enuFilter
                     Return "#Filter"
-                Case enumVBAScriptType.COLORCHARTS
+                Case enumVBAScriptType.enuColorChartsFunc
                     Return "#ColorCharts"
-                Case enumVBAScriptType.TRADEPLANS
+                Case enumVBAScriptType.enuTradePlans
                     Return "#TradePlans"
-                Case enumVBAScriptType.SETUPS
+                Case enumVBAScriptType.enuSetupFunc
                     Return "#Setups"
-                Case enumVBAScriptType.TECHNICALFORMULA
+                Case enumVBAScriptType.enuTechFormula
                     Return "#TechnicalFormula"
-                Case enumVBAScriptType.MEASUREMENT
+                Case enumVBAScriptType.enuMeasurement
                     Return "#Measurement"
-                Case enumVBAScriptType.OMNIPILOT
+                Case enumVBAScriptType.enuOmniPilot
                     Return "#OmniPilot"
-                Case enumVBAScriptType.OPTIONTARGETS
+                Case enumVBAScriptType.enuOptionTarget
                     Return "#OptionTargets"
                     ''''''''''''''''''' BEGIN TradeScopes '''''''''''''''''''
-                Case enumVBAScriptType.FLOAT_TRADESCOPE
+                Case enumVBAScriptType.enuTradeScopeFloat
                     Return "#Float"
-                Case enumVBAScriptType.BOOLEAN_TRADESCOPE
+                Case enumVBAScriptType.enuTradeScopeBool
                     Return "#Boolean"
                     ''''''''''''''''''' END TradeScopes '''''''''''''''''''
-                Case enumVBAScriptType.DYNAMICTRENDS
+                Case enumVBAScriptType.enuDynamicTrendFunc
                     Return "#DynamicTrends"
-                Case enumVBAScriptType.DSSSIGNALRANKS
+                Case enumVBAScriptType.enuDSSSignalRankFunc
                     Return "#Indicator"
-                Case enumVBAScriptType.DSSMARKETFILTERS
+                Case enumVBAScriptType.enuDSSMarketFilterFunc
                     Return "#Indicator"
-                Case enumVBAScriptType.ALERTS
+                Case enumVBAScriptType.enuAlertFunc
                     Return "#Boolean"
-                Case enumVBAScriptType.QUICKINDICATOR
+                Case enumVBAScriptType.enuQuickIndicator
                     Return "#Indicator"
-                Case enumVBAScriptType.INTERNALINDICATOR
+                Case enumVBAScriptType.enuInternalIndicator
                     Return "#Indicator"
-                Case enumVBAScriptType.SCANSUITE_FILTERS
+                Case enumVBAScriptType.enuITSFilter
                     Return "#Boolean"
-                Case enumVBAScriptType.SCANSUITE_RANKS
+                Case enumVBAScriptType.enuITSRank
                     Return "#Float"
-                Case enumVBAScriptType.SCANSUITE_GENERAL
+                Case enumVBAScriptType.enuITSMarketState
                     Return "#Boolean"
-                Case enumVBAScriptType.STRATEGYWIZARD
+                Case enumVBAScriptType.enuSWMarketState
                     Return "#Boolean"
-                Case enumVBAScriptType.THROTTLE
+                Case enumVBAScriptType.enuThrottle
                     Return "#Float"
                 Case Else
                     ' An empty directive is skipped by the header scan; a pattern of just "^\s*"
@@ -449,7 +454,7 @@ Partial Public Class CIDE
             'No script type for non #{VBA or VB.NET file} files
             If Not StrComp(GetExtension(sPath), VBA_EXTENSION, vbTextCompare) = 0 AndAlso
                Not StrComp(GetExtension(sPath), VBNET_EXTENSION, vbTextCompare) = 0 Then
-                Return enumVBAScriptType.NONE
+                Return enumVBAScriptType.enuInvalid
             End If
 
             Dim sProjectDirParent, sProjectDirGrandParent As String
@@ -463,9 +468,9 @@ Partial Public Class CIDE
             Dim nScriptType As enumVBAScriptType
 
             ' Determine script type from Directory Directive
-            For nScriptType = enumVBAScriptType.INDICATOR To enumVBAScriptType.THROTTLE
+            For nScriptType = enumVBAScriptType.enuIndicator To enumVBAScriptType.enuThrottle
                 'Exception for custom lists
-                If Not nScriptType = enumVBAScriptType.TECHNICALFORMULA Then
+                If Not nScriptType = enumVBAScriptType.enuTechFormula Then
                     ' The first test matches on the parent folder's name alone, wherever it lies,
                     ' e.g. any "...\Indicators\x.txt". The other two accept the parent or
                     ' grandparent as the project name. For "<root>\VBA\Strategies\P1\Float\a.txt"
@@ -482,15 +487,15 @@ Partial Public Class CIDE
 
             ' Checked only after the folder loop finds nothing, and before the file is read. Only
             ' files directly in Temp are caught; its subfolders are not.
-            If StrComp(GetDirectoryName(sPath), sProjectDir + VBA_TEMPDIRECTORY, vbTextCompare) = 0 Then Return enumVBAScriptType.NONE
+            If StrComp(GetDirectoryName(sPath), sProjectDir + VBA_TEMPDIRECTORY, vbTextCompare) = 0 Then Return enumVBAScriptType.enuInvalid
 
             ' Determine script type from Script Directive
             sScript = CFile.Load(sPath)
 
             ' Must be the very first characters, with exact case; leading whitespace defeats it.
-            If sScript.StartsWith("'#NATIVE") Then Return enumVBAScriptType.NONE
+            If sScript.StartsWith("'#NATIVE") Then Return enumVBAScriptType.enuInvalid
 
-            For nScriptType = enumVBAScriptType.INDICATOR To enumVBAScriptType.THROTTLE
+            For nScriptType = enumVBAScriptType.enuIndicator To enumVBAScriptType.enuThrottle
                 sScriptDirective = GetScriptDirective(nScriptType)
                 If sScriptDirective.Length > 0 Then
                     ' The directive may begin any line, after whitespace, optionally commented out
@@ -508,7 +513,7 @@ Partial Public Class CIDE
             ' files.
             Log("No VBA script type defined for: " + Chr(39) + sPath +
                 Chr(39) + ". This file will be ignored")
-            Return enumVBAScriptType.NONE
+            Return enumVBAScriptType.enuInvalid
 
         Catch oEx As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sStack)
             LogError(oEx, Err.Number, Err.Description, oEx.StackTrace + vbNewLine +
@@ -547,14 +552,14 @@ Partial Public Class CIDE
             ' Types are tried in enum order and the first file found decides. Its type is then
             ' re-derived by DetermineScriptType, so it may differ from the folder where it was
             ' found.
-            For nScriptType = enumVBAScriptType.INDICATOR To enumVBAScriptType.THROTTLE
+            For nScriptType = enumVBAScriptType.enuIndicator To enumVBAScriptType.enuThrottle
                 sPath = sProjectRoot + GetScriptDirectory(nScriptType, String.Empty) + "\" + sFunctionName + VBA_EXTENSION
                 If File.Exists(sPath) Then Return DetermineScriptType(sPath)
                 sPath = sProjectRoot + GetScriptDirectory(nScriptType, String.Empty) + "\" + sFunctionName + VBNET_EXTENSION
                 If File.Exists(sPath) Then Return DetermineScriptType(sPath)
             Next
 
-            Return enumVBAScriptType.NONE
+            Return enumVBAScriptType.enuInvalid
 
         Catch oEx As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sStack)
             LogError(oEx, Err.Number, Err.Description, oEx.StackTrace + vbNewLine +

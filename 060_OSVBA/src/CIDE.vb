@@ -104,6 +104,29 @@ Partial Public Class CIDE
     Private mbInternalIndicatorsLoaded As Boolean
 #End Region
 
+    ''' <summary>
+    ''' The IDE with its window, compilers and notification lists; CIDE.GetInstance makes the one instance.
+    ''' </summary>
+    Public Sub New()
+        mcolVBCompilers = New SortedList(Of String, CVBCompiler)(StringComparer.CurrentCultureIgnoreCase)
+        mcolCompileNotification = New Hashtable
+        mcolCompiledDlls = New HashSet(Of String)(StringComparer.CurrentCultureIgnoreCase)
+        mcolLoadedReferences = New HashSet(Of String)(StringComparer.CurrentCultureIgnoreCase)
+        mcolNotify = New SortedList(Of Integer, EldeLin.IOTVBAScriptNotify)
+        moHashNameLineTable = New Dictionary(Of String, SortedList(Of Integer, Integer))
+        mcolProjectsCleanup = New Specialized.StringCollection
+        mcolInternalIndicators = New Dictionary(Of String, String)
+        mcolInternalIndicatorNames = New HashSet(Of String)
+        mbUpdateDelegatesAndNotifyChanges = True
+        msStatsFile = UserAppPath & VBA_DIRECTORY & VBA_TEMPDIRECTORY & "\Compiled.ini"
+        Directory.CreateDirectory(UserAppPath & VBA_DIRECTORY & VBA_TEMPDIRECTORY)
+
+        mfrmIDE = New frmIDE
+        moListener = New CListener(mfrmIDE)
+        ' The script run-time writes the scripts' debug output to the IDE through the listener.
+        OSLanguage._modMain._Initialize(moListener)
+    End Sub
+
     Public Function InitCompileGlobals() As Boolean
 
         Dim sStackInfo As String = String.Empty
@@ -133,10 +156,8 @@ Partial Public Class CIDE
             End If
 
             Const SKIPDEBUG As Boolean = False
-            ' Startup compiles every project except the strategy wizard and ITS ones. The
-            ' subtraction clears those two flags only while scAll includes both of them; otherwise
-            ' it would borrow into other bits.
-            Dim nCompileType As EldeLin.enuVBACompileProject = CType(EldeLin.enuVBACompileProject.scAll - (EldeLin.enuVBACompileProject.scStrategyWizard Or EldeLin.enuVBACompileProject.scITS), EldeLin.enuVBACompileProject), sProject As String = String.Empty
+            ' Startup runs the whole build: the global scripts, the projects, strategies, lists and the rest.
+            Dim nCompileType As EldeLin.enuVBACompileProject = EldeLin.enuVBACompileProject.enuCompileAll, sProject As String = String.Empty
             Dim bBuildSuccesful As Boolean, bDebug As Boolean = False, bVBNet As Boolean = False, bForce As Boolean = False
             Dim sErrorList As String
             Dim CriteriaDate As Date = Nothing
@@ -145,13 +166,13 @@ Partial Public Class CIDE
 
 
             ' Used when we compile the globals and modules.  This version is used when we initially load up the scripts on start up
-            gFunctionsChanged = Me.GetFunctionsChangedSinceLastBuild(EldeLin.enuVBACompileProject.scGlobals, msGLOBAL)
+            gFunctionsChanged = Me.GetFunctionsChangedSinceLastBuild(EldeLin.enuVBACompileProject.enuCompileGlobal, msGLOBAL)
             bBuildSuccesful = CompileDLLs(nCompileType, sProject, SKIPDEBUG, bDebug, bVBNet, CriteriaDate, gFunctionsChanged, _
              bForce, isChanged, sErrorList)
 
             ' This mask must match the one compiled above, so delegates are refreshed for exactly
             ' the projects that were just built.
-            Me.UpdateDelegates(CType(EldeLin.enuVBACompileProject.scAll - (EldeLin.enuVBACompileProject.scStrategyWizard Or EldeLin.enuVBACompileProject.scITS), EldeLin.enuVBACompileProject))
+            Me.UpdateDelegates(nCompileType)
 
             ' Subscribers are told only after the delegates are updated, so any delegate they
             ' fetch comes from the new build.
@@ -256,7 +277,7 @@ Partial Public Class CIDE
 
 #Region ":IDE Functions:"
 
-    Public Property UpdateDelegatesAndNotifyChanges As Boolean Implements EldeLin.ICIDE.UpdateDelegatesAndNotifyChanges
+    Public Property UpdateDelegatesAndNotifyChanges As Boolean
         Get
             Return mbUpdateDelegatesAndNotifyChanges
         End Get
@@ -305,7 +326,7 @@ Partial Public Class CIDE
             End If
 
             '- Notification of the incoming change
-            For i As EldeLin.enumNotifyPriority = EldeLin.enumNotifyPriority.VBAREBUILD To EldeLin.enumNotifyPriority.DEFAULTPRIORITY Step -1
+            For i As EldeLin.enumNotifyPriority = EldeLin.enumNotifyPriority.enuHighest1 To EldeLin.enumNotifyPriority.enuLowest Step -1
                 For Each oNotify In mcolNotify.Values
                     If oNotify.VBAScriptNotifyPriority = i Then
                         ' A subscriber must not add or remove notifications during this call,
@@ -391,7 +412,7 @@ Partial Public Class CIDE
             ' hidden. An already visible editor keeps its state, but LoadUI runs every time.
             If Not mfrmIDE.Visible Then
                 mfrmIDE.Initialize(bAuthorizedPro)
-                mfrmIDE.SetFiles(Me.GetScriptFiles(EldeLin.enumVBAScriptType.ALL), bAuthorizedPro)
+                mfrmIDE.SetFiles(Me.GetScriptFiles(EldeLin.enumVBAScriptType.enuAny), bAuthorizedPro)
             End If
             mfrmIDE.Show()
             mfrmIDE.LoadUI()
@@ -574,7 +595,7 @@ Partial Public Class CIDE
             ' Only the indicator project is compiled, with no project name and no date filter.
             ' Compile errors are dropped, and the return value tells the caller whether the build
             ' succeeded.
-            CompileAll = Compile(EldeLin.enuVBACompileProject.scIndicator, "", bDebug, False, False, bForce, Date.MinValue, errs)
+            CompileAll = Compile(EldeLin.enuVBACompileProject.enuCompileGlobal, "", bDebug, False, False, bForce, Date.MinValue, errs)
 
         Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sStackInfo)
             modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStackInfo, False)

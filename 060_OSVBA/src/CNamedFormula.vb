@@ -9,6 +9,23 @@ Public Class CNamedFormula
     Public IsClonable As Boolean
     Public IsTechnical As Boolean
 
+    Public Sub New(ByVal sFormulaName As String)
+        Me.New("", sFormulaName, "", "", "")
+    End Sub
+
+    ''' <summary>A technical formula the user may edit, delete and clone.</summary>
+    Public Sub New(ByVal sFilePath As String, ByVal sFormulaName As String, ByVal sFormulaText As String, ByVal sDescription As String, ByVal sSymbol As String)
+        FilePath = sFilePath
+        FormulaName = sFormulaName
+        FormulaText = sFormulaText
+        Description = sDescription
+        Symbol = sSymbol
+        IsEditable = True
+        IsDeletable = True
+        IsClonable = True
+        IsTechnical = True
+    End Sub
+
     Public ReadOnly Property FormulaDisplayText As String
         Get
             Dim sNativeInfo As String = String.Empty
@@ -44,7 +61,7 @@ Public Class CNamedFormula
             ' The layout is the directive line, the description and symbol header lines, then
             ' a single Return statement. Through FormulaFileText, that statement carries
             ' continuations across lines.
-            Return CIDE.GetScriptDirective(EldeLin.enumVBAScriptType.NamedFormula) & vbNewLine & _
+            Return CIDE.GetScriptDirective(EldeLin.enumVBAScriptType.enuNamedFormulas) & vbNewLine & _
                 "'#Description: " & Description & vbNewLine & _
                 "'#Symbol: " & Symbol & vbNewLine & _
                 "Return " & FormulaFileText

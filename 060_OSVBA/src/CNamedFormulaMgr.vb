@@ -161,7 +161,7 @@ Public Class CNamedFormulaMgr
                 Dim i As Integer
 
                 Select Case nVBASCriptType
-                    Case enumVBAScriptType.NAMED_FORMULA_SCRIPT
+                    Case enumVBAScriptType.enuNamedFormulas
                         ' Only technical formulas from the main collection are copied into a new
                         ' list. Adding to or removing from that list does not affect the store.
                         For i = 0 To mcolNamedFormulaColl.Count - 1
@@ -174,14 +174,14 @@ Public Class CNamedFormulaMgr
                         ' The filtered list is keyed by formula name, which matches the source's
                         ' keys, so no duplicates arise.
                         TechnicalFormulaCollection = colTechnicalNamedFormulas
-                    Case enumVBAScriptType.MARKET_STATE_SCRIPT
+                    Case enumVBAScriptType.enuNamedFormulaMarketState
                         ' For these script types the live internal list is returned, so changes
                         ' made by the caller change the manager's store. Only the named-formula
                         ' case builds a separate, filtered list.
                         TechnicalFormulaCollection = mcolNamedFormulaMarketStateColl
-                    Case enumVBAScriptType.TRADE_FILTERING_SCRIPT
+                    Case enumVBAScriptType.enuNamedFormulaTradeFiltering
                         TechnicalFormulaCollection = mcolNamedFormulaTradeFilteringColl
-                    Case enumVBAScriptType.TRADE_RANKING_SCRIPT
+                    Case enumVBAScriptType.enuNamedFormulaTradeRanking
                         TechnicalFormulaCollection = mcolNamedFormulaTradeRankingColl
                     Case Else
                         TechnicalFormulaCollection = mcolNamedFormulaColl
@@ -307,7 +307,7 @@ Public Class CNamedFormulaMgr
                 ' The manager is fetched and initialized once, always for the named-formula script
                 ' type, whatever type this manager is later used with.
                 moBuildingBlocksMgr = CFormulaBuildingBlocksMgr.GetInstance
-                moBuildingBlocksMgr.Initialize(enumVBAScriptType.NAMED_FORMULA_SCRIPT)
+                moBuildingBlocksMgr.Initialize(enumVBAScriptType.enuNamedFormulas)
             End If
 
             BuildingBlocksMgr = moBuildingBlocksMgr
@@ -415,22 +415,22 @@ Public Class CNamedFormulaMgr
 
     Private Function AddNamedFormulaToCollection(ByVal nVBAScriptType As enumVBAScriptType, ByVal oNamedFormula As CNamedFormula) As Boolean
         Select Case nVBAScriptType
-            Case enumVBAScriptType.NAMED_FORMULA_SCRIPT
+            Case enumVBAScriptType.enuNamedFormulas
                 ' A name already in this collection is skipped, so the first file loaded under a
                 ' name wins and repeated Initialize calls do not replace loaded formulas. An
                 ' unknown script type adds nothing, yet the function still returns True.
                 If Not mcolNamedFormulaColl.Contains(oNamedFormula.FormulaName) Then
                     mcolNamedFormulaColl.Add(oNamedFormula.FormulaName, oNamedFormula)
                 End If
-            Case enumVBAScriptType.MARKET_STATE_SCRIPT
+            Case enumVBAScriptType.enuNamedFormulaMarketState
                 If Not mcolNamedFormulaMarketStateColl.Contains(oNamedFormula.FormulaName) Then
                     mcolNamedFormulaMarketStateColl.Add(oNamedFormula.FormulaName, oNamedFormula)
                 End If
-            Case enumVBAScriptType.TRADE_FILTERING_SCRIPT
+            Case enumVBAScriptType.enuNamedFormulaTradeFiltering
                 If Not mcolNamedFormulaTradeFilteringColl.Contains(oNamedFormula.FormulaName) Then
                     mcolNamedFormulaTradeFilteringColl.Add(oNamedFormula.FormulaName, oNamedFormula)
                 End If
-            Case enumVBAScriptType.TRADE_RANKING_SCRIPT
+            Case enumVBAScriptType.enuNamedFormulaTradeRanking
                 If Not mcolNamedFormulaTradeRankingColl.Contains(oNamedFormula.FormulaName) Then
                     mcolNamedFormulaTradeRankingColl.Add(oNamedFormula.FormulaName, oNamedFormula)
                 End If
@@ -535,16 +535,16 @@ Public Class CNamedFormulaMgr
             Dim oNamedFormula As CNamedFormula = Nothing
 
             'Loop thru all strategy types
-            For Each nVBAScriptType As enumVBAScriptType In New enumVBAScriptType() {enumVBAScriptType.NAMED_FORMULA_SCRIPT, enumVBAScriptType.MARKET_STATE_SCRIPT, enumVBAScriptType.TRADE_FILTERING_SCRIPT, enumVBAScriptType.TRADE_RANKING_SCRIPT}
+            For Each nVBAScriptType As enumVBAScriptType In New enumVBAScriptType() {enumVBAScriptType.enuNamedFormulas, enumVBAScriptType.enuNamedFormulaMarketState, enumVBAScriptType.enuNamedFormulaTradeFiltering, enumVBAScriptType.enuNamedFormulaTradeRanking}
                 Dim colNamedFormula As SortedList
                 Select Case nVBAScriptType
-                    Case enumVBAScriptType.NAMED_FORMULA_SCRIPT
+                    Case enumVBAScriptType.enuNamedFormulas
                         colNamedFormula = mcolNamedFormulaColl
-                    Case enumVBAScriptType.MARKET_STATE_SCRIPT
+                    Case enumVBAScriptType.enuNamedFormulaMarketState
                         colNamedFormula = mcolNamedFormulaMarketStateColl
-                    Case enumVBAScriptType.TRADE_FILTERING_SCRIPT
+                    Case enumVBAScriptType.enuNamedFormulaTradeFiltering
                         colNamedFormula = mcolNamedFormulaTradeFilteringColl
-                    Case enumVBAScriptType.TRADE_RANKING_SCRIPT
+                    Case enumVBAScriptType.enuNamedFormulaTradeRanking
                         colNamedFormula = mcolNamedFormulaTradeRankingColl
                     Case Else
                         colNamedFormula = mcolNamedFormulaColl
@@ -690,7 +690,7 @@ Public Class CNamedFormulaMgr
             tmpFile.Close()
 
             'Compile the newly created or modified file
-            goIDE.Compile(enuVBACompileProject.eCompileOneWatchList, "", False, False, False, True, DateTime.MinValue, "")
+            goIDE.Compile(enuVBACompileProject.enuCompileLists, "", False, False, False, True, DateTime.MinValue, "")
 
         Catch
             OutputToNewFile = False
@@ -1114,7 +1114,7 @@ Public Class CNamedFormulaMgr
                 System.IO.File.Delete(oNamedFormula.FilePath)
 
                 'Compile the newly created or modified file
-                goIDE.Compile(enuVBACompileProject.eCompileOneWatchList, "", False, False, False, True, DateTime.MinValue, "")
+                goIDE.Compile(enuVBACompileProject.enuCompileLists, "", False, False, False, True, DateTime.MinValue, "")
 
             End If
 
@@ -1196,7 +1196,7 @@ Public Class CNamedFormulaMgr
                     ' disk or added through AddNamedFormula.
                     System.IO.File.Move(oNamedFormula.FilePath, sNewFilePath)
                     'Compile the newly created or modified file
-                    goIDE.Compile(enuVBACompileProject.eCompileOneWatchList, "", False, False, False, True, DateTime.MinValue, "")
+                    goIDE.Compile(enuVBACompileProject.enuCompileLists, "", False, False, False, True, DateTime.MinValue, "")
                 Catch
                     Return False
                 End Try
@@ -1329,7 +1329,7 @@ Public Class CNamedFormulaMgr
             goMouse.Busy()
 
             'Compile and see what errors come back, if any.
-            goIDE.Compile(enuVBACompileProject.eCompileOneWatchList, "", False, False, False, False, DateTime.MinValue, sAllCurrentErrors)
+            goIDE.Compile(enuVBACompileProject.enuCompileLists, "", False, False, False, False, DateTime.MinValue, sAllCurrentErrors)
 
             For Each oVBAErrorMsg In CIDE.GetFailedFileVBAErrorMsg(sAllCurrentErrors)
 

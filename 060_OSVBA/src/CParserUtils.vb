@@ -998,12 +998,12 @@ EndLoop:
         ' Types not listed here, including any added to the enumeration later, get no return
         ' statement.
         Select Case nScriptType
-            Case enumVBAScriptType.kIndicator, enumVBAScriptType.kSystem, enumVBAScriptType.kPortExpert, enumVBAScriptType.kPortEntry,
-                 enumVBAScriptType.kPortExit, enumVBAScriptType.kNameFormula, enumVBAScriptType.kPortHPR, enumVBAScriptType.kExplorer,
-                 enumVBAScriptType.kGame, enumVBAScriptType.kWorksheet, enumVBAScriptType.kTableQuery, enumVBAScriptType.kFuturesSelection
+            Case enumVBAScriptType.enuIndicator, enumVBAScriptType.enuSystem, enumVBAScriptType.enuBoolFunc, enumVBAScriptType.enuFilter,
+                 enumVBAScriptType.enuFloatFunc, enumVBAScriptType.enuNamedFormulas, enumVBAScriptType.enuMeasurement, enumVBAScriptType.enuTechFormula,
+                 enumVBAScriptType.enuNamedFormulaMarketState, enumVBAScriptType.enuNamedFormulaTradeFiltering, enumVBAScriptType.enuNamedFormulaTradeRanking, enumVBAScriptType.enuQuickIndicator
                 Return True
 
-            Case enumVBAScriptType.kSingleSignal, enumVBAScriptType.kStop
+            Case enumVBAScriptType.enuInvalid, enumVBAScriptType.enuStop
                 Return False
 
             Case Else
@@ -1057,11 +1057,11 @@ EndLoop:
 
                 ' sFnName keeps its value from an earlier line when this line has no "(", because
                 ' GetPlotLineName then leaves it untouched.
-                sName = GetPlotLineName(sLine, sFnName, nScriptType = enumVBAScriptType.kStop)
+                sName = GetPlotLineName(sLine, sFnName, nScriptType = enumVBAScriptType.enuStop)
 
                 ' In stop scripts, plot, plothist, plottrendline and plottext are rejected as
                 ' InvalidInStop. So is any call whose first argument is not a quoted name.
-                If sName Is Nothing AndAlso Not sFnName Is Nothing AndAlso nScriptType = enumVBAScriptType.kStop Then
+                If sName Is Nothing AndAlso Not sFnName Is Nothing AndAlso nScriptType = enumVBAScriptType.enuStop Then
                     sErrorLine = sFnName
                     nErrorFlag = enumErrorFlag.InvalidInStop
                     Return Nothing
@@ -4412,13 +4412,13 @@ EndLoop:
 
         Select Case nResult
 
-            Case enumVBAScriptType.kNameFormula
+            Case enumVBAScriptType.enuNamedFormulas
                 Return True
-            Case enumVBAScriptType.kWorksheet
+            Case enumVBAScriptType.enuNamedFormulaTradeFiltering
                 Return True
-            Case enumVBAScriptType.kTableQuery
+            Case enumVBAScriptType.enuNamedFormulaTradeRanking
                 Return True
-            Case enumVBAScriptType.kFuturesSelection
+            Case enumVBAScriptType.enuQuickIndicator
                 Return True
             Case Else
                 Return False

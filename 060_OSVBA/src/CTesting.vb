@@ -60,7 +60,7 @@ Public Class CTesting
             ' Only the three parsing groups use this generated data set. TestVBALineNumber
             ' builds its own, and the bar-by-bar check uses the fixed eight-bar series from
             ' InitTestData.
-            oTesting.CreateDataSet(0, oDP, 500, enuPeriodicity.Daily, 1, True)
+            oTesting.CreateDataSet(0, oDP, 500, enuPeriodicity.enuPeriodDaily, 1, True)
 
             Select Case nType
                 Case enumTestVBATypes.EnumTestVBAParsingValid
@@ -1373,7 +1373,7 @@ Public Class CTesting
         Dim oErrors As SortedList(Of Integer, Integer) = Nothing
         ' The name "TestCodeSnippet" must be the same one given to GetProcInfo, to Parse and
         ' to the CVBAIndicator below, so they all refer to the same generated procedure.
-        Dim oCompiler As New CVBCompiler("TestCodeSnippet", enuVBACompileProject.enuScriptSystem)
+        Dim oCompiler As New CVBCompiler("TestCodeSnippet", enuVBACompileProject.enuCompileGlobal)
         goIDE.AddVBCompiler(oCompiler)
         Dim sCode As String, sNameSpace As String = Nothing, sReturnType As String = Nothing, sFunction As String = Nothing, oReturnType As Type = Nothing
         Dim sOutput As String = Nothing, sErrorList As String = Nothing
@@ -1404,7 +1404,7 @@ Public Class CTesting
                 ' Keep this reference list, the import list and the DLL folder the same as in
                 ' TestVBABarByBarCalculation, so that both paths compile generated code
                 ' against the same assemblies. References are resolved from AppPath\Dlls.
-                oCompiler.Compile(False, {sCode}, True, False, "Microsoft.VisualBasic.dll,System.dll,System.Data.dll,System.Drawing.dll,System.Windows.Forms.dll,System.XML.dll,EldeLin.dll,OSLanguage.dll", "Microsoft.VisualBasic,System,System.Collections,System.Data,System.Diagnostics,System.Drawing,System.Windows.Forms,System.Drawing.Color,EldeLin,OSLanguage,OSLanguage.Signal", New String() {AppPath & "\Dlls"}, "", sOutput, sErrorList, Nothing)
+                oCompiler.Compile(False, {sCode}, True, False, "Microsoft.VisualBasic.dll,System.dll,System.Data.dll,System.Drawing.dll,System.Windows.Forms.dll,System.Xml.dll,EldeLin.dll,OSLanguage.dll", "Microsoft.VisualBasic,System,System.Collections,System.Data,System.Diagnostics,System.Drawing,System.Windows.Forms,System.Drawing.Color,EldeLin,OSLanguage,OSLanguage.Signal", New String() {AppPath & "\Dlls"}, "", sOutput, sErrorList, Nothing)
                 If oCompiler.Compiled = False Then
                     lNumFailed += 1
                     Log("Failed to compile: " & sCodeSnippet)
@@ -1463,7 +1463,7 @@ Public Class CTesting
         Dim oTesting As IOTTesting = CreateObject("OS.CTesting")
         Dim oDP As COTDPBase = CreateObject("OTVotingEngine.CDP")
 
-        oTesting.CreateDataSet(0, oDP, 500, enuPeriodicity.Daily, 1, True)
+        oTesting.CreateDataSet(0, oDP, 500, enuPeriodicity.enuPeriodDaily, 1, True)
 
         'Test a number of vba snippets that should be valid and parsable
         Dim saCodeSnippet() As String = {}
@@ -1490,7 +1490,7 @@ Public Class CTesting
             ' From here on, sScriptDir is a path relative to UserAppPath & "\VBA". The
             ' directory is created under that root, the file name is then appended, and the
             ' delete at the end rebuilds the full path the same way.
-            Dim sScriptDir As String = CIDE.GetScriptDirectory(enumVBAScriptType.enumScript, "")
+            Dim sScriptDir As String = CIDE.GetScriptDirectory(enumVBAScriptType.enuIndicator, "")
             System.IO.Directory.CreateDirectory(UserAppPath & "\VBA" & sScriptDir)
             sScriptDir &= "\TestVBAIntellisense.txt"
             ' The IDE is shown before anything below reaches into goIDE.mfrmIDE.
@@ -1582,7 +1582,7 @@ Public Class CTesting
             Dim sCompileErrors As String = Nothing
             ' A failed compile ends the test here, before the file is deleted and before the
             ' second compile.
-            If goIDE.Compile(enuVBACompileProject.enuSystem, "", False, False, False, False, Nothing, sCompileErrors) = False Then
+            If goIDE.Compile(enuVBACompileProject.enuCompileGlobal, "", False, False, False, False, Nothing, sCompileErrors) = False Then
                 lNumFailed += 1
                 Exit Sub
             End If
@@ -1591,7 +1591,7 @@ Public Class CTesting
             ' succeed. The project therefore has to compile both with and without the
             ' generated indicator.
             goIDE.mfrmIDE.DeleteVBAFile(UserAppPath & "\VBA" & sScriptDir)
-            If goIDE.Compile(enuVBACompileProject.enuSystem, "", False, False, False, False, Nothing, sCompileErrors) = False Then
+            If goIDE.Compile(enuVBACompileProject.enuCompileGlobal, "", False, False, False, False, Nothing, sCompileErrors) = False Then
                 lNumFailed += 1
             End If
 
@@ -1664,7 +1664,7 @@ Public Class CTesting
         Dim oParser As New CParser
         ' One compiler serves every check. TestVBABarByBarCalculation resets its assembly
         ' before each compile.
-        Dim oCompiler As New CVBCompiler(msNAMESPACE, enuVBACompileProject.enuScriptSystem)
+        Dim oCompiler As New CVBCompiler(msNAMESPACE, enuVBACompileProject.enuCompileGlobal)
         Dim oIndiLib As New OSIndi.CIndicatorLib
 
         Dim oDP As COTDPBase = CreateObject("OTVotingEngine.CDP")
@@ -1818,7 +1818,7 @@ Public Class CTesting
         End If
 
         ' A False result counts one failure and ends this check without running anything.
-        If oCompiler.Compile(False, {sCode}, True, False, "Microsoft.VisualBasic.dll,System.dll,System.Data.dll,System.Drawing.dll,System.Windows.Forms.dll,System.XML.dll,EldeLin.dll,OSLanguage.dll", "Microsoft.VisualBasic,System,System.Collections,System.Data,System.Diagnostics,System.Drawing,System.Windows.Forms,System.Drawing.Color,EldeLin,OSLanguage,OSLanguage.Signal", New String() {AppPath & "\Dlls"}, "", sOutput, sErrorList, Nothing) = False Then
+        If oCompiler.Compile(False, {sCode}, True, False, "Microsoft.VisualBasic.dll,System.dll,System.Data.dll,System.Drawing.dll,System.Windows.Forms.dll,System.Xml.dll,EldeLin.dll,OSLanguage.dll", "Microsoft.VisualBasic,System,System.Collections,System.Data,System.Diagnostics,System.Drawing,System.Windows.Forms,System.Drawing.Color,EldeLin,OSLanguage,OSLanguage.Signal", New String() {AppPath & "\Dlls"}, "", sOutput, sErrorList, Nothing) = False Then
             lNumFailed += 1
             If bErrorOnFailure Then
                 Err.Raise(-1, "TestVBABarByBarCalculations: Failed to parse/compile: " & sCodeSnippet)
@@ -1873,7 +1873,7 @@ Public Class CTesting
     ''' high and low arrays must hold at least as many values.
     ''' </summary>
     Friend Shared Sub InitTestData(ByVal oDP As COTDPBase, ByVal afOpen As Single(), ByVal afHigh As Single(), ByVal afLow As Single(), ByVal afClose As Single())
-        oDP.Initialize("TestSymbol", "US", "NYSE", enuSymbolType.Stock, 0, New CPeriod(enuPeriodicity.Daily, 1), Nothing, Nothing, Nothing, Nothing, True)
+        oDP.Initialize("TestSymbol", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, 0, New CPeriod(enuPeriodicity.enuPeriodDaily, 1), Nothing, Nothing, Nothing, Nothing, True)
         Dim lNumData As Integer = afClose.Length
 
         Dim afVolume(lNumData - 1) As Single, adtDate(lNumData - 1) As Date, afVolumeUnadjusted(lNumData - 1) As Single

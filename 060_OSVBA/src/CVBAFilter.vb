@@ -40,7 +40,7 @@ Public NotInheritable Class CVBAFilter
 
 #Region " IVBAPlottable Implementations "
   '-- IVBAPlottable.SetNumParameters (for standard system management (CSystem.Reflect))
-  Public Sub SetNumParameters(ByVal nNumParameters As Integer)
+  Public Sub SetNumParameters(ByVal nNumParameters As Integer) Implements OSLanguage.IVBAPlottable.SetNumParameters
     Const sPROC As String = "Filter.SetNumParameters"
     Dim sNativeExceptionInfo As String = String.Empty
     ' The When filter runs before the stack unwinds, so the native exception pointers are still
@@ -82,7 +82,7 @@ Public NotInheritable Class CVBAFilter
 
 
   '-- IVBAPlottable.Description
-  Public Shadows Sub Description(ByVal sDescription As String)
+  Public Shadows Sub Description(ByVal sDescription As String) Implements OSLanguage.IVBAPlottable.Description
     Const sPROC As String = "Filter.Description"
     Dim sNativeExceptionInfo As String = String.Empty
     Try
@@ -107,7 +107,7 @@ Public NotInheritable Class CVBAFilter
   End Sub
 
   '-- IVBAPlottable.Param (singles)
-  Public Overloads Sub Param(ByVal nParamID As Integer, ByVal sName As String, ByVal dblFixed As Double)
+  Public Overloads Sub Param(ByVal nParamID As Integer, ByVal sName As String, ByVal dblFixed As Double) Implements OSLanguage.IVBAPlottable.Param
     Const sPROC As String = "Filter.Param(s)"
     Dim sNativeExceptionInfo As String = String.Empty
     Try
@@ -122,7 +122,7 @@ Public NotInheritable Class CVBAFilter
     Const sPROC As String = "Filter.Param(s)"
     Dim sNativeExceptionInfo As String = String.Empty
     Try
-      Me.InitializeParameters(nParamID, sName, EldeLin.enuParamType.eSingle, fFixed)
+      Me.InitializeParameters(nParamID, sName, EldeLin.enuParamType.enuParamTypeFloat, fFixed)
     Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
       EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
     End Try
@@ -135,14 +135,14 @@ Public NotInheritable Class CVBAFilter
     Try
       ' Integer parameters are stored as Single with type eLong. Values are exact only up to
       ' 16,777,216 (2^24).
-      Me.InitializeParameters(nParamID, sName, EldeLin.enuParamType.eLong, CSng(nFixed))
+      Me.InitializeParameters(nParamID, sName, EldeLin.enuParamType.enuParamTypeInteger, CSng(nFixed))
     Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
       EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
     End Try
   End Sub
 
   '-- additional IVBAPlottable.Param (singles)
-  Public Overloads Sub Param(ByVal nParamID As Integer, ByVal sName As String, ByVal dblFixed As Double, ByVal dblDisplayMin As Double, ByVal dblDisplayMax As Double)
+  Public Overloads Sub Param(ByVal nParamID As Integer, ByVal sName As String, ByVal dblFixed As Double, ByVal dblDisplayMin As Double, ByVal dblDisplayMax As Double) Implements OSLanguage.IVBAPlottable.Param
     Const sPROC As String = "Filter.Param(s) + Display"
     Dim sNativeExceptionInfo As String = String.Empty
     Try
@@ -157,7 +157,7 @@ Public NotInheritable Class CVBAFilter
     Try
       ' The parameter is registered first. Its display and optimisation settings then use the same
       ' ID.
-      Me.InitializeParameters(nParamID, sName, EldeLin.enuParamType.eSingle, fFixed)
+      Me.InitializeParameters(nParamID, sName, EldeLin.enuParamType.enuParamTypeFloat, fFixed)
       Me.InitializeParameterDisplaySettings(nParamID, fDisplayMin, fDisplayMax)
     Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
       EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
@@ -169,7 +169,7 @@ Public NotInheritable Class CVBAFilter
     Const sPROC As String = "Filter.Param(l) + Display"
     Dim sNativeExceptionInfo As String = String.Empty
     Try
-      Me.InitializeParameters(nParamID, sName, EldeLin.enuParamType.eLong, CSng(nFixed))
+      Me.InitializeParameters(nParamID, sName, EldeLin.enuParamType.enuParamTypeInteger, CSng(nFixed))
       Me.InitializeParameterDisplaySettings(nParamID, CSng(nDisplayMin), CSng(nDisplayMax))
     Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
       EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
@@ -179,7 +179,7 @@ Public NotInheritable Class CVBAFilter
   '-- additional IVBAPlottable.Param (singles)
   Public Overloads Sub Param(ByVal nParamID As Integer, ByVal sName As String,
       ByVal dblFixed As Double, ByVal dblDisplayMin As Double, ByVal dblDisplayMax As Double,
-      ByVal bOptimize As Boolean, ByVal dblMin As Double, ByVal dblMax As Double, ByVal dblIncrement As Double)
+      ByVal bOptimize As Boolean, ByVal dblMin As Double, ByVal dblMax As Double, ByVal dblIncrement As Double) Implements OSLanguage.IVBAPlottable.Param
     Const sPROC As String = "Filter.Param(s) + Optimization"
     Dim sNativeExceptionInfo As String = String.Empty
     Try
@@ -195,7 +195,7 @@ Public NotInheritable Class CVBAFilter
     Const sPROC As String = "Filter.Param(s) + Optimization"
     Dim sNativeExceptionInfo As String = String.Empty
     Try
-      Me.InitializeParameters(nParamID, sName, EldeLin.enuParamType.eSingle, fFixed)
+      Me.InitializeParameters(nParamID, sName, EldeLin.enuParamType.enuParamTypeFloat, fFixed)
       Me.InitializeParameterDisplaySettings(nParamID, fDisplayMin, fDisplayMax)
       Me.InitializeOptimization(nParamID, fMin, fMax, fIncrement, bOptimize)
     Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
@@ -210,7 +210,7 @@ Public NotInheritable Class CVBAFilter
     Const sPROC As String = "Filter.Param(l) + Optimization"
     Dim sNativeExceptionInfo As String = String.Empty
     Try
-      Me.InitializeParameters(nParamID, sName, EldeLin.enuParamType.eLong, CSng(nFixed))
+      Me.InitializeParameters(nParamID, sName, EldeLin.enuParamType.enuParamTypeInteger, CSng(nFixed))
       Me.InitializeParameterDisplaySettings(nParamID, CSng(nDisplayMin), CSng(nDisplayMax))
       Me.InitializeOptimization(nParamID, CSng(nMin), CSng(nMax), CSng(nIncrement), bOptimize)
     Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
@@ -229,7 +229,7 @@ Public NotInheritable Class CVBAFilter
       Dim sNativeExceptionInfo As String = String.Empty
       Try
         ' A filter always plots as a boolean series.
-        Return EldeLin.enuPlotType.ePlotBoolean
+        Return EldeLin.enuPlotType.enuPlotTypeFilter
       Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
         EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
       End Try
@@ -288,7 +288,7 @@ Public NotInheritable Class CVBAFilter
     ' On init and reset OSLanguage handles binding itself, so only other compile types rebind
     ' here.
     Select Case nCompileType
-      Case EldeLin.enuVBACompileProject.eInit, EldeLin.enuVBACompileProject.eReset
+      Case EldeLin.enuVBACompileProject.enuCompileInvalid, EldeLin.enuVBACompileProject.enuCompileInvalid
       ' Do nothing, OSLanguage handles trading system during init and reset
       Case Else
         Me.GetDelegate()
@@ -348,7 +348,7 @@ Public NotInheritable Class CVBAFilter
 
       ' push the filter object
       ' onto the object stack
-      OSLanguage._modMain._PushObjects(EldeLin.enumVBAScriptType.eFilter, oDP, nStartRec, nEndRec, Nothing, Nothing, EldeLin.enuSignals.eNone, -1, -1, 0.0F, Nothing, Nothing)
+      OSLanguage._modMain._PushObjects(EldeLin.enumVBAScriptType.enuFilter, oDP, nStartRec, nEndRec, Nothing, Nothing, EldeLin.enuSignals.enuSignalsNone, -1, -1, 0.0F, Nothing, Nothing)
 
       ' success captured in enclosing function!
       Try
@@ -416,7 +416,7 @@ Public NotInheritable Class CVBAFilter
 
       ' push the calling plot
       ' onto the object stack
-      OSLanguage._modMain._PushObjects(EldeLin.enumVBAScriptType.eFilter, oDP, oPlot, Nothing, EldeLin.enuSignals.eNone, -1, -1, 0.0F, Me, Nothing, Nothing)
+      OSLanguage._modMain._PushObjects(EldeLin.enumVBAScriptType.enuFilter, oDP, oPlot, Nothing, EldeLin.enuSignals.enuSignalsNone, -1, -1, 0.0F, Me, Nothing, Nothing)
 
       ' The push happens before this Try, so the Finally always pops exactly what was pushed, even
       ' when the script throws. Script errors are recorded as runtime errors for the symbol rather

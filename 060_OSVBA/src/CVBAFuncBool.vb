@@ -3,7 +3,6 @@ Imports EldeLin.CLanguageBase
 Imports EldeLin.modOTError
 Imports OSLanguage._modMain
 Imports OSLanguage._modPlot
-Imports OSLanguage.IVBAPlottable
 Imports EldeLin
 Imports System.IO
 
@@ -26,7 +25,7 @@ Public NotInheritable Class CVBAFuncBool
     ''' The init routine takes this object as IVBAPlottable and returns nothing, which is why its
     ''' return type is Nothing.
     ''' </summary>
-    Private ReadOnly matInitType() As System.Type = {GetType(DelegateInit)}
+    Private ReadOnly matInitType() As System.Type = {GetType(IVBAPlottable)}
     Private ReadOnly matInitReturnType As System.Type = Nothing
 
     ''' <summary>
@@ -53,7 +52,15 @@ Public NotInheritable Class CVBAFuncBool
     Private msCompileKey As String
     Private moStackTrace As System.Diagnostics.StackTrace
 
-    Public Overloads Sub SetNumParameters(ByVal nNumParameters As Integer)
+    ''' <summary>The boolean function of the script named sName.</summary>
+    Public Sub New(ByVal sName As String)
+        mnNumObjects += 1 : msCompileKey = "CVBAFuncBool_" & mnNumObjects.ToString()
+        msPath = sName
+        CIDE.GetInstance().AddCompileNotification(Me)
+        GetDelegate()
+    End Sub
+
+    Public Overloads Sub SetNumParameters(ByVal nNumParameters As Integer) Implements OSLanguage.IVBAPlottable.SetNumParameters
         Const sPROCNAME As String = "SetNumParameters"
 
         Dim sEM As String = String.Empty
@@ -70,7 +77,7 @@ Public NotInheritable Class CVBAFuncBool
 
     End Sub
 
-    Public Overloads Sub InitLineNames(ByVal nNumLines As Integer, ByVal ParamArray asLineNames() As String)
+    Public Overloads Sub InitLineNames(ByVal nNumLines As Integer, ByVal ParamArray asLineNames() As String) Implements OSLanguage.IVBAPlottable.InitLineNames
         Const sPROCNAME As String = "InitLineNames"
 
         Dim sEM As String = String.Empty
@@ -110,7 +117,7 @@ Public NotInheritable Class CVBAFuncBool
 
     End Sub
 
-    Public Overloads Sub Description(ByVal sDescription As String)
+    Public Overloads Sub Description(ByVal sDescription As String) Implements OSLanguage.IVBAPlottable.Description
         Const sPROCNAME As String = "Description"
 
         Dim sEM As String = String.Empty
@@ -129,7 +136,7 @@ Public NotInheritable Class CVBAFuncBool
 
     End Sub
 
-    Public Overloads Sub ShortName(ByVal sShortName As String)
+    Public Overloads Sub ShortName(ByVal sShortName As String) Implements OSLanguage.IVBAPlottable.ShortName
         Const sPROCNAME As String = "ShortName"
 
         Dim sEM As String = String.Empty
@@ -146,7 +153,7 @@ Public NotInheritable Class CVBAFuncBool
 
     End Sub
 
-    Public Overloads Sub Param(ByVal nParamID As Integer, ByVal sName As String, ByVal dblFixed As System.Double)
+    Public Overloads Sub Param(ByVal nParamID As Integer, ByVal sName As String, ByVal dblFixed As System.Double) Implements OSLanguage.IVBAPlottable.Param
         Const sPROCNAME As String = "Param"
 
         Dim sEM As String = String.Empty
@@ -154,7 +161,7 @@ Public NotInheritable Class CVBAFuncBool
         Try
 
             ' Doubles are narrowed to Single, so 0.1 is stored as the nearest Single. All Single
-            ' parameters are registered as enuParamType.Double.
+            ' parameters are registered as enuParamType.enuParamTypeFloat.
             Call IVBAPlottable_Param(nParamID, sName, CSng(dblFixed)) 'actual parameter param does not support optimization
 
         Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), sEM)
@@ -172,7 +179,7 @@ Public NotInheritable Class CVBAFuncBool
 
         Try
 
-            InitializeParameters(nParamID, sName, enuParamType.Double, fFixed)
+            InitializeParameters(nParamID, sName, enuParamType.enuParamTypeFloat, fFixed)
 
         Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), sEM)
 
@@ -189,7 +196,7 @@ Public NotInheritable Class CVBAFuncBool
 
         Try
 
-            InitializeParameters(nParamID, sName, enuParamType.Int32, nFixed)
+            InitializeParameters(nParamID, sName, enuParamType.enuParamTypeInteger, nFixed)
 
         Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), sEM)
 
@@ -201,7 +208,7 @@ Public NotInheritable Class CVBAFuncBool
 
     Public Overloads Sub Param(ByVal nParamID As Integer, ByVal sName As String, _
         ByVal dblFixed As System.Double, ByVal dblDisplayMin As System.Double, _
-        ByVal dblDisplayMax As System.Double)
+        ByVal dblDisplayMax As System.Double) Implements OSLanguage.IVBAPlottable.Param
         Const sPROCNAME As String = "Param"
 
         Dim sEM As String = String.Empty
@@ -226,7 +233,7 @@ Public NotInheritable Class CVBAFuncBool
 
         Try
 
-            InitializeParameters(nParamID, sName, enuParamType.Double, fFixed)
+            InitializeParameters(nParamID, sName, enuParamType.enuParamTypeFloat, fFixed)
 
             InitializeParameterDisplaySettings(nParamID, fDisplayMin, fDisplayMax)
 
@@ -247,7 +254,7 @@ Public NotInheritable Class CVBAFuncBool
 
         Try
 
-            InitializeParameters(nParamID, sName, enuParamType.Int32, nFixed)
+            InitializeParameters(nParamID, sName, enuParamType.enuParamTypeInteger, nFixed)
 
             InitializeParameterDisplaySettings(nParamID, nDisplayMin, nDisplayMax)
 
@@ -263,7 +270,7 @@ Public NotInheritable Class CVBAFuncBool
         ByVal dblFixed As System.Double, ByVal dblDisplayMin As System.Double, _
         ByVal dblDisplayMax As System.Double, ByVal bOptimize As Boolean, _
         ByVal dblMin As System.Double, ByVal dblMax As System.Double, _
-        ByVal dblIncrement As System.Double)
+        ByVal dblIncrement As System.Double) Implements OSLanguage.IVBAPlottable.Param
         Const sPROCNAME As String = "Param"
 
         Dim sEM As String = String.Empty
@@ -291,7 +298,7 @@ Public NotInheritable Class CVBAFuncBool
 
         Try
 
-            InitializeParameters(nParamID, sName, enuParamType.Double, fFixed)
+            InitializeParameters(nParamID, sName, enuParamType.enuParamTypeFloat, fFixed)
 
             InitializeParameterDisplaySettings(nParamID, fDisplayMin, fDisplayMax)
 
@@ -317,7 +324,7 @@ Public NotInheritable Class CVBAFuncBool
 
         Try
 
-            InitializeParameters(nParamID, sName, enuParamType.Int32, nFixed)
+            InitializeParameters(nParamID, sName, enuParamType.enuParamTypeInteger, nFixed)
 
             InitializeParameterDisplaySettings(nParamID, nDisplayMin, nDisplayMax)
 
@@ -462,7 +469,7 @@ Public NotInheritable Class CVBAFuncBool
 
             ' The push is always paired with the _PopObjects in Finally, so the object stack stays
             ' balanced even when the script throws.
-            Call _PushObjects(enumVBAScriptType.Plotting, oDP, nStartRec, nEndRec, Nothing, Nothing, enuSignals.None, -1, -1, 0, anLongScore, anShortscore)
+            Call _PushObjects(enumVBAScriptType.enuBoolFunc, oDP, nStartRec, nEndRec, Nothing, Nothing, enuSignals.enuSignalsNone, -1, -1, 0, anLongScore, anShortscore)
 
             Try
 
@@ -547,7 +554,7 @@ Public NotInheritable Class CVBAFuncBool
 
             ' The plot overload of _PushObjects hands over this object, so _PlotMultiple below can
             ' plot the lines the script filled.
-            Call _PushObjects(enumVBAScriptType.Plotting, oDP, oPlot, Nothing, enuSignals.None, -1, -1, 0, Me, Nothing, Nothing)
+            Call _PushObjects(enumVBAScriptType.enuBoolFunc, oDP, oPlot, Nothing, enuSignals.enuSignalsNone, -1, -1, 0, Me, Nothing, Nothing)
 
             Try
 

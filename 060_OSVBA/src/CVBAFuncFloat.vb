@@ -39,6 +39,17 @@ Public NotInheritable Class CVBAFuncFloat
     Private msCompileKey As String
     Private moStackTrace As System.Diagnostics.StackTrace
 
+    ''' <summary>The float function of the script named sName.</summary>
+    Public Sub New(ByVal sName As String)
+        mnNumObjects += 1 : msCompileKey = "CVBAFuncFloat_" & mnNumObjects.ToString()
+        msPath = sName
+        matParamType = {GetType(Single()), GetType(Boolean)}
+        matInitType = {GetType(IVBAPlottable)}
+        matInitReturnType = Nothing
+        CIDE.GetInstance().AddCompileNotification(Me)
+        GetDelegate()
+    End Sub
+
     Public Overloads Overrides Sub Dispose()
         Dim sErrorDescription As String = System.String.Empty
         ' Only exceptions accepted by FilterNativeException are caught and logged here, with
@@ -61,7 +72,7 @@ Public NotInheritable Class CVBAFuncFloat
         End Try
     End Sub
 
-    Public Sub SetNumParameters(ByVal nNumParameters As Int32)
+    Public Sub SetNumParameters(ByVal nNumParameters As Int32) Implements OSLanguage.IVBAPlottable.SetNumParameters
         Dim sErrorDescription As String = System.String.Empty
         Try
 
@@ -72,7 +83,7 @@ Public NotInheritable Class CVBAFuncFloat
         End Try
     End Sub
 
-    Public Sub InitLineNames(ByVal nNumLines As Integer, ByVal ParamArray asLineNames() As String)
+    Public Sub InitLineNames(ByVal nNumLines As Integer, ByVal ParamArray asLineNames() As String) Implements OSLanguage.IVBAPlottable.InitLineNames
         Dim sErrorDescription As String = System.String.Empty
         Try
 
@@ -81,7 +92,7 @@ Public NotInheritable Class CVBAFuncFloat
         End Try
     End Sub
 
-    Public Sub Description(ByVal sDescription As String)
+    Public Sub Description(ByVal sDescription As String) Implements OSLanguage.IVBAPlottable.Description
         Dim sErrorDescription As String = System.String.Empty
         Try
 
@@ -94,7 +105,7 @@ Public NotInheritable Class CVBAFuncFloat
         End Try
     End Sub
 
-    Public Sub ShortName(ByVal sShortName As String)
+    Public Sub ShortName(ByVal sShortName As String) Implements OSLanguage.IVBAPlottable.ShortName
         Dim sErrorDescription As String = System.String.Empty
         Try
 
@@ -111,7 +122,7 @@ Public NotInheritable Class CVBAFuncFloat
     ''' The Double overloads narrow every value with CSng, so digits beyond Single precision are
     ''' lost. For example, 0.1 is stored as the nearest Single.
     ''' </summary>
-    Public Sub Param(ByVal nParamID As Integer, ByVal sName As String, ByVal dblFixed As Double)
+    Public Sub Param(ByVal nParamID As Integer, ByVal sName As String, ByVal dblFixed As Double) Implements OSLanguage.IVBAPlottable.Param
         Dim sErrorDescription As String = System.String.Empty
         Try
 
@@ -126,7 +137,7 @@ Public NotInheritable Class CVBAFuncFloat
         Dim sErrorDescription As String = System.String.Empty
         Try
 
-            MyBase.InitializeParameters(nParamID, sName, EldeLin.enuParamType.Float, fFixed)
+            MyBase.InitializeParameters(nParamID, sName, EldeLin.enuParamType.enuParamTypeFloat, fFixed)
 
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrorDescription)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrorDescription, False)
@@ -141,14 +152,14 @@ Public NotInheritable Class CVBAFuncFloat
         Dim sErrorDescription As String = System.String.Empty
         Try
 
-            MyBase.InitializeParameters(nParamID, sName, EldeLin.enuParamType.Integer, CSng(nFixed))
+            MyBase.InitializeParameters(nParamID, sName, EldeLin.enuParamType.enuParamTypeInteger, CSng(nFixed))
 
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrorDescription)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrorDescription, False)
         End Try
     End Sub
 
-    Public Sub Param(ByVal nParamID As Int32, ByVal sName As String, ByVal dblFixed As Double, ByVal dblDisplayMin As Double, ByVal dblDisplayMax As Double)
+    Public Sub Param(ByVal nParamID As Int32, ByVal sName As String, ByVal dblFixed As Double, ByVal dblDisplayMin As Double, ByVal dblDisplayMax As Double) Implements OSLanguage.IVBAPlottable.Param
         Dim sErrorDescription As String = System.String.Empty
         Try
 
@@ -166,7 +177,7 @@ Public NotInheritable Class CVBAFuncFloat
         Dim sErrorDescription As String = System.String.Empty
         Try
 
-            MyBase.InitializeParameters(nParamID, sName, EldeLin.enuParamType.Float, fFixed)
+            MyBase.InitializeParameters(nParamID, sName, EldeLin.enuParamType.enuParamTypeFloat, fFixed)
             MyBase.InitializeParameterDisplaySettings(nParamID, fDisplayMin, fDisplayMax)
 
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrorDescription)
@@ -178,7 +189,7 @@ Public NotInheritable Class CVBAFuncFloat
         Dim sErrorDescription As String = System.String.Empty
         Try
 
-            MyBase.InitializeParameters(nParamID, sName, EldeLin.enuParamType.Integer, CSng(nFixed))
+            MyBase.InitializeParameters(nParamID, sName, EldeLin.enuParamType.enuParamTypeInteger, CSng(nFixed))
             MyBase.InitializeParameterDisplaySettings(nParamID, CSng(nDisplayMin), CSng(nDisplayMax))
 
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrorDescription)
@@ -186,7 +197,7 @@ Public NotInheritable Class CVBAFuncFloat
         End Try
     End Sub
 
-    Public Sub Param(ByVal nParamID As Int32, ByVal sName As String, ByVal dblFixed As Double, ByVal dblDisplayMin As Double, ByVal dblDisplayMax As Double, ByVal bOptimize As Boolean, ByVal dblMin As Double, ByVal dblMax As Double, ByVal dblIncrement As Double)
+    Public Sub Param(ByVal nParamID As Int32, ByVal sName As String, ByVal dblFixed As Double, ByVal dblDisplayMin As Double, ByVal dblDisplayMax As Double, ByVal bOptimize As Boolean, ByVal dblMin As Double, ByVal dblMax As Double, ByVal dblIncrement As Double) Implements OSLanguage.IVBAPlottable.Param
         Dim sErrorDescription As String = System.String.Empty
         Try
 
@@ -201,7 +212,7 @@ Public NotInheritable Class CVBAFuncFloat
         Dim sErrorDescription As String = System.String.Empty
         Try
 
-            MyBase.InitializeParameters(nParamID, sName, EldeLin.enuParamType.Float, fFixed)
+            MyBase.InitializeParameters(nParamID, sName, EldeLin.enuParamType.enuParamTypeFloat, fFixed)
             MyBase.InitializeParameterDisplaySettings(nParamID, fDisplayMin, fDisplayMax)
             ' The base call takes bOptimize last, after the minimum, maximum and increment.
             MyBase.InitializeOptimization(nParamID, fMin, fMax, fIncrement, bOptimize)
@@ -219,7 +230,7 @@ Public NotInheritable Class CVBAFuncFloat
         Dim sErrorDescription As String = System.String.Empty
         Try
 
-            MyBase.InitializeParameters(nParamID, sName, EldeLin.enuParamType.Integer, CSng(nFixed))
+            MyBase.InitializeParameters(nParamID, sName, EldeLin.enuParamType.enuParamTypeInteger, CSng(nFixed))
             MyBase.InitializeParameterDisplaySettings(nParamID, CSng(nDisplayMin), CSng(nDisplayMax))
             MyBase.InitializeOptimization(nParamID, CSng(nMin), CSng(nMax), CSng(nIncrement), bOptimize)
 
@@ -233,7 +244,7 @@ Public NotInheritable Class CVBAFuncFloat
     ''' and reruns init.
     ''' </summary>
     Private Sub ICompileNotification_UpdateDelegate(ByVal nCompileType As EldeLin.enuVBACompileProject) Implements ICompileNotification.UpdateDelegate
-        If nCompileType <> EldeLin.enuVBACompileProject.WorkspaceOptions AndAlso nCompileType <> EldeLin.enuVBACompileProject.Properties Then
+        If nCompileType <> EldeLin.enuVBACompileProject.enuCompileInvalid AndAlso nCompileType <> EldeLin.enuVBACompileProject.enuCompileInvalid Then
             'only reload if a code change was actually made...
             Me.GetDelegate()
         End If
@@ -299,7 +310,7 @@ Public NotInheritable Class CVBAFuncFloat
             If oDP Is Nothing Then Return False
 
             'Push onto stack the needed objects: dp
-            _PushObjects(EldeLin.enumVBAScriptType.Function, oDP, Nothing, Nothing, EldeLin.enuSignals.None, -1, -1, 0.0F, Nothing, Nothing)
+            _PushObjects(EldeLin.enumVBAScriptType.enuFloatFunc, oDP, Nothing, Nothing, EldeLin.enuSignals.enuSignalsNone, -1, -1, 0.0F, Nothing, Nothing)
 
             ' The pop in Finally also runs when the Catch returns False, so every push above
             ' is matched by one pop.
@@ -340,7 +351,7 @@ Public NotInheritable Class CVBAFuncFloat
             If oDP Is Nothing Then Return False
 
             'Push onto stack the needed objects: dp
-            _PushObjects(EldeLin.enumVBAScriptType.Function, oDP, Nothing, Nothing, EldeLin.enuSignals.None, -1, -1, 0.0F, Nothing, Nothing)
+            _PushObjects(EldeLin.enumVBAScriptType.enuFloatFunc, oDP, Nothing, Nothing, EldeLin.enuSignals.enuSignalsNone, -1, -1, 0.0F, Nothing, Nothing)
 
             Try
                 afData = Me.mdelFloatFunction.Invoke(afParams, False)

@@ -33,6 +33,24 @@ Public NotInheritable Class CVBAIndicator
     Private msCompileKey As String
     Private moStackTrace As StackTrace
 
+    ''' <summary>
+    ''' The indicator of the script at sPath. The host makes quick and internal indicators (told apart by their
+    ''' prog IDs) the same way: each binds the routines named after its file.
+    ''' </summary>
+    Public Sub New(ByVal sPath As String, ByVal bQuickIndicator As Boolean, ByVal bInternalIndicator As Boolean)
+        mnNumObjects += 1 : msCompileKey = "CVBAIndicator_" & mnNumObjects.ToString()
+        msPath = sPath
+        matParamType = {GetType(Single()), GetType(Boolean)}
+        matInitType = {GetType(IVBAPlottable)}
+        matInitReturnType = Nothing
+        Dim sName As String = System.IO.Path.GetFileNameWithoutExtension(sPath)
+        InitializeDescription(0, sName, sName, sName)
+        ' No lines until the script's init routine names them.
+        ResetLines()
+        CIDE.GetInstance().AddCompileNotification(Me)
+        GetDelegate()
+    End Sub
+
     Public Overrides Sub Dispose()
         Dim sDebug As String = String.Empty
 
@@ -59,8 +77,8 @@ Public NotInheritable Class CVBAIndicator
         Select Case nCompileType
             ' These compile kinds leave the delegates as they are. Every other kind fetches them
             ' again, which also reruns the script's init routine.
-            Case enuVBACompileProject.GENERAL, enuVBACompileProject.STATIC_VARIALBES, enuVBACompileProject.CLEAR _
-                , enuVBACompileProject.Parameter, enuVBACompileProject.PLOTTABLE, enuVBACompileProject.ClearSystemNames
+            Case enuVBACompileProject.enuCompileInvalid, enuVBACompileProject.enuCompileInvalid, enuVBACompileProject.enuCompileInvalid _
+                , enuVBACompileProject.enuCompileInvalid, enuVBACompileProject.enuCompileInvalid, enuVBACompileProject.enuCompileInvalid
                 ' do nothing
             Case Else
                 GetDelegate()
@@ -107,7 +125,7 @@ Public NotInheritable Class CVBAIndicator
         End If
     End Sub
 
-    Public Sub SetNumParameters(ByVal nNumParameters As Integer)
+    Public Sub SetNumParameters(ByVal nNumParameters As Integer) Implements OSLanguage.IVBAPlottable.SetNumParameters
         Dim sDebug As String = String.Empty
 
         Try
@@ -118,7 +136,7 @@ Public NotInheritable Class CVBAIndicator
         End Try
     End Sub
 
-    Public Sub Description(ByVal sDescription As String)
+    Public Sub Description(ByVal sDescription As String) Implements OSLanguage.IVBAPlottable.Description
         Dim sDebug As String = String.Empty
 
         Try
@@ -131,7 +149,7 @@ Public NotInheritable Class CVBAIndicator
         End Try
     End Sub
 
-    Public Sub ShortName(ByVal sShortName As String)
+    Public Sub ShortName(ByVal sShortName As String) Implements OSLanguage.IVBAPlottable.ShortName
         Dim sDebug As String = String.Empty
 
         Try
@@ -144,7 +162,7 @@ Public NotInheritable Class CVBAIndicator
     End Sub
 
 #Region "Create Parameters (standard)"
-    Public Sub Param(ByVal nParamID As Integer, ByVal sName As String, ByVal dblFixed As Double)
+    Public Sub Param(ByVal nParamID As Integer, ByVal sName As String, ByVal dblFixed As Double) Implements OSLanguage.IVBAPlottable.Param
         Dim sDebug As String = String.Empty
 
         Try
@@ -170,7 +188,7 @@ Public NotInheritable Class CVBAIndicator
                 Exit Sub
             End If
 
-            InitializeParameters(nParamID, sName, enuParamType.FLOAT, fFixed)
+            InitializeParameters(nParamID, sName, enuParamType.enuParamTypeFloat, fFixed)
 
         Catch rException As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sDebug)
             modOTError.LogError(rException, Err.Number, Err.Description, rException.StackTrace + vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" + vbNewLine + sDebug)
@@ -190,7 +208,7 @@ Public NotInheritable Class CVBAIndicator
 
             ' Integer parameters are stored as Single with the INTEGERPARAM type. Integers above
             ' 2^24 may not survive exactly.
-            InitializeParameters(nParamID, sName, enuParamType.INTEGERPARAM, CSng(nFixed))
+            InitializeParameters(nParamID, sName, enuParamType.enuParamTypeInteger, CSng(nFixed))
 
         Catch rException As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sDebug)
             modOTError.LogError(rException, Err.Number, Err.Description, rException.StackTrace + vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" + vbNewLine + sDebug)
@@ -201,7 +219,7 @@ Public NotInheritable Class CVBAIndicator
 
 #Region "Create Parameters (with display settings)"
     Public Sub Param(ByVal nParamID As Integer, ByVal sName As String, ByVal dblFixed As Double _
-        , ByVal dblDisplayMin As Double, ByVal dblDisplayMax As Double)
+        , ByVal dblDisplayMin As Double, ByVal dblDisplayMax As Double) Implements OSLanguage.IVBAPlottable.Param
         Dim sDebug As String = String.Empty
 
         Try
@@ -221,7 +239,7 @@ Public NotInheritable Class CVBAIndicator
             ' optimisation range below) when the parameter already exists. Re-running init
             ' therefore updates ranges but never the value.
             If Not IsParameterInitialized(nParamID, sName, Me) Then
-                InitializeParameters(nParamID, sName, enuParamType.FLOAT, fFixed)
+                InitializeParameters(nParamID, sName, enuParamType.enuParamTypeFloat, fFixed)
             End If
 
             InitializeParameterDisplaySettings(nParamID, fDisplayMin, fDisplayMax)
@@ -238,7 +256,7 @@ Public NotInheritable Class CVBAIndicator
 
         Try
             If Not IsParameterInitialized(nParamID, sName, Me) Then
-                InitializeParameters(nParamID, sName, enuParamType.INTEGERPARAM, CSng(nFixed))
+                InitializeParameters(nParamID, sName, enuParamType.enuParamTypeInteger, CSng(nFixed))
             End If
             InitializeParameterDisplaySettings(nParamID, nDisplayMin, nDisplayMax)
 
@@ -252,7 +270,7 @@ Public NotInheritable Class CVBAIndicator
 #Region "Create Parameters (with display settings and optimize settings)"
     Public Sub Param(ByVal nParamID As Integer, ByVal sName As String, ByVal dblFixed As Double _
         , ByVal dblDisplayMin As Double, ByVal dblDisplayMax As Double, ByVal bOptimize As Boolean _
-        , ByVal dblMin As Double, ByVal dblMax As Double, ByVal dblIncrement As Double)
+        , ByVal dblMin As Double, ByVal dblMax As Double, ByVal dblIncrement As Double) Implements OSLanguage.IVBAPlottable.Param
         Dim sDebug As String = String.Empty
 
         Try
@@ -270,7 +288,7 @@ Public NotInheritable Class CVBAIndicator
 
         Try
             If Not IsParameterInitialized(nParamID, sName, Me) Then
-                InitializeParameters(nParamID, sName, enuParamType.FLOAT, fFixed)
+                InitializeParameters(nParamID, sName, enuParamType.enuParamTypeFloat, fFixed)
             End If
             InitializeParameterDisplaySettings(nParamID, fDisplayMin, fDisplayMax)
             InitializeOptimization(nParamID, fMin, fMax, fIncrement, bOptimize)
@@ -288,7 +306,7 @@ Public NotInheritable Class CVBAIndicator
 
         Try
             If Not IsParameterInitialized(nParamID, sName, Me) Then
-                InitializeParameters(nParamID, sName, enuParamType.INTEGERPARAM, CSng(nFixed))
+                InitializeParameters(nParamID, sName, enuParamType.enuParamTypeInteger, CSng(nFixed))
             End If
             InitializeParameterDisplaySettings(nParamID, nDisplayMin, nDisplayMax)
             InitializeOptimization(nParamID, nMin, nMax, nIncrement, bOptimize)
@@ -300,7 +318,7 @@ Public NotInheritable Class CVBAIndicator
     End Sub
 #End Region
 
-    Public Sub InitLineNames(ByVal nNumLines As Integer, ByVal ParamArray asLineNames() As String)
+    Public Sub InitLineNames(ByVal nNumLines As Integer, ByVal ParamArray asLineNames() As String) Implements OSLanguage.IVBAPlottable.InitLineNames
         Dim sDebug As String = String.Empty
 
         Try
@@ -336,7 +354,7 @@ Public NotInheritable Class CVBAIndicator
             If mdelIndicator Is Nothing Then Return False
             If oDP Is Nothing Then Return False
 
-            Call _PushObjects(enumVBAScriptType.ScriptIndicator, oDP, Nothing, Nothing, Nothing, -1, -1, 0.0!, Nothing, Nothing)
+            Call _PushObjects(enumVBAScriptType.enuIndicator, oDP, Nothing, Nothing, Nothing, -1, -1, 0.0!, Nothing, Nothing)
             Try
                 ' call the delegate
                 afLongIndicator = mdelIndicator.Invoke(mafParamValue, False)
@@ -383,7 +401,7 @@ Public NotInheritable Class CVBAIndicator
             ' Push and pop must pair. The early exit in the catch below skips the pop at the end
             ' of this method, so it pops on its own first. Unlike the entry-filter call, this push
             ' passes Me as the plottable.
-            Call _PushObjects(enumVBAScriptType.ScriptIndicator, oDP, oPlot, Nothing, Nothing, -1, -1, 0.0!, Me, Nothing, Nothing)
+            Call _PushObjects(enumVBAScriptType.enuIndicator, oDP, oPlot, Nothing, Nothing, -1, -1, 0.0!, Me, Nothing, Nothing)
 
             Dim afIndicatorValue() As Single
 
@@ -405,13 +423,13 @@ Public NotInheritable Class CVBAIndicator
                     ' Price overlay and absolute-price indicators plot on the price scale, and
                     ' absolute volume on the volume scale. Every other type goes to the general
                     ' plot.
-                    If IndicatorType = enuIndicatorType.PRICEOVERLAY _
-                        OrElse IndicatorType = enuIndicatorType.PRICEABSOLUTE _
+                    If IndicatorType = enuIndicatorType.enuIndicatorTypePriceBased _
+                        OrElse IndicatorType = enuIndicatorType.enuIndicatorTypePriceEnvelope _
                         Then
                         ' plot prices
                         PlotPrice("Default", afIndicatorValue)
 
-                    ElseIf IndicatorType = enuIndicatorType.VOLUMEABSOLUTE Then
+                    ElseIf IndicatorType = enuIndicatorType.enuIndicatorTypeVolumeBased Then
                         ' plot volume
                         PlotVolume("Default", afIndicatorValue)
 

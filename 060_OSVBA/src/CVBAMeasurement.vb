@@ -27,6 +27,17 @@ Public NotInheritable Class CVBAMeasurement
 
     Private moStackTrace As System.Diagnostics.StackTrace
 
+    ''' <summary>The measurement of the script at sPath; the "ghost" command-line argument sets its bars back.</summary>
+    Public Sub New(ByVal sPath As String)
+        mnNumObjects += 1 : msCompileKey = "CVBAMeasurement_" & mnNumObjects.ToString()
+        msPath = sPath
+        Set_BARSBACK()
+        Dim sName As String = System.IO.Path.GetFileNameWithoutExtension(sPath)
+        InitializeDescription(0, sName, sName, sName)
+        CIDE.GetInstance().AddCompileNotification(Me)
+        GetDelegate()
+    End Sub
+
     ''' <summary>
     ''' These must stay in step with DelegateMeasurement (Integer in, Single() out).
     ''' </summary>
@@ -48,7 +59,7 @@ Public NotInheritable Class CVBAMeasurement
     Private Sub UpdateDelegate(ByVal nCompileType As enuVBACompileProject) Implements ICompileNotification.UpdateDelegate
         ' Only real compiles rebind the delegate. Break mode, reset, syntax check and unload
         ' keep the current binding.
-        If nCompileType <> enuVBACompileProject.BreakMode AndAlso nCompileType <> enuVBACompileProject.ResetProject AndAlso nCompileType <> enuVBACompileProject.CheckSyntax AndAlso nCompileType <> enuVBACompileProject.UnloadProject Then
+        If nCompileType <> enuVBACompileProject.enuCompileInvalid AndAlso nCompileType <> enuVBACompileProject.enuCompileInvalid AndAlso nCompileType <> enuVBACompileProject.enuCompileInvalid AndAlso nCompileType <> enuVBACompileProject.enuCompileInvalid Then
             GetDelegate()
         End If
     End Sub
@@ -189,7 +200,7 @@ Public NotInheritable Class CVBAMeasurement
                 ' script runs on a series ending at lRec.
                 oData = DirectCast(oData.Copy(lRec + 1), COTDPBase)
             End If
-            _modMain._PushObjects(enumVBAScriptType.Measurement, oData)
+            _modMain._PushObjects(enumVBAScriptType.enuMeasurement, oData)
             Dim bSuccess As Boolean
             Try
                 ' The delegate returns a whole series. Only the entry at lRec is kept, so the
@@ -209,7 +220,7 @@ Public NotInheritable Class CVBAMeasurement
                 ' scored. BARS_BACK is 0 unless Set_BARSBACK read a value, in which case the
                 ' copy has the same length as oData.
                 Dim oGhost As COTDPBase = DirectCast(oData.Copy(oData.NumRec - BARS_BACK), COTDPBase)
-                _modMain._PushObjects(enumVBAScriptType.Measurement, oGhost)
+                _modMain._PushObjects(enumVBAScriptType.enuMeasurement, oGhost)
                 Try
                     fGhostValue = mdelMeasurement.Invoke(oGhost.NumRec - 1)(oGhost.NumRec - 1)
                     ' A failure in the look-back run makes the whole call return False, even
@@ -240,7 +251,7 @@ Public NotInheritable Class CVBAMeasurement
                 Return False
             End If
             Dim oData As COTDPBase = DirectCast(oDP, COTDPBase)
-            _modMain._PushObjects(enumVBAScriptType.Measurement, oData)
+            _modMain._PushObjects(enumVBAScriptType.enuMeasurement, oData)
             Dim bSuccess As Boolean
             Try
                 ' Start record 0 asks the script for the full series, which is returned

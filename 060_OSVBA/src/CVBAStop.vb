@@ -31,6 +31,21 @@ Public NotInheritable Class CVBAStop
   Private msCompileKey As String
   Private moStackTrace As System.Diagnostics.StackTrace
 
+  ''' <summary>The stop of the script at sPath.</summary>
+  Public Sub New(ByVal sPath As String)
+    mnNumObjects += 1 : msCompileKey = "CVBAStop_" & mnNumObjects.ToString()
+    msPath = sPath
+    matParamType = {GetType(Single()), GetType(Boolean)}
+    matInitType = {GetType(IVBAPlottable)}
+    matInitReturnType = Nothing
+    Dim sName As String = System.IO.Path.GetFileNameWithoutExtension(sPath)
+    InitializeDescription(0, sName, sName, sName)
+    ' No lines until the script's init routine names them.
+    ResetLines()
+    CIDE.GetInstance().AddCompileNotification(Me)
+    GetDelegate()
+  End Sub
+
   Public Overrides Sub Dispose()
 
     Dim sNativeExceptionInfo As String = String.Empty
@@ -60,12 +75,12 @@ Public NotInheritable Class CVBAStop
   Private Sub ICompileNotification_UpdateDelegate(ByVal nCompileType As EldeLin.enuVBACompileProject) Implements ICompileNotification.UpdateDelegate
     ' The six compile types listed here leave the current delegates untouched. Every other compile
     ' type rebinds them and reruns the script's init.
-    If nCompileType <> enuVBACompileProject.vbaInteractiveCompile _
-      AndAlso nCompileType <> enuVBACompileProject.vbaAutoCompile _
-      AndAlso nCompileType <> enuVBACompileProject.vbaResumeState _
-      AndAlso nCompileType <> enuVBACompileProject.vbaCompleteCompile _
-      AndAlso nCompileType <> enuVBACompileProject.vbaProjectCompile _
-      AndAlso nCompileType <> enuVBACompileProject.vbaCheckerCompile Then
+    If nCompileType <> enuVBACompileProject.enuCompileInvalid _
+      AndAlso nCompileType <> enuVBACompileProject.enuCompileInvalid _
+      AndAlso nCompileType <> enuVBACompileProject.enuCompileInvalid _
+      AndAlso nCompileType <> enuVBACompileProject.enuCompileInvalid _
+      AndAlso nCompileType <> enuVBACompileProject.enuCompileInvalid _
+      AndAlso nCompileType <> enuVBACompileProject.enuCompileInvalid Then
       Call GetDelegate()
     End If
   End Sub
@@ -120,7 +135,7 @@ Public NotInheritable Class CVBAStop
 
   End Sub
 
-  Overloads Sub SetNumParameters(ByVal nNumParameters As Integer)
+  Overloads Sub SetNumParameters(ByVal nNumParameters As Integer) Implements OSLanguage.IVBAPlottable.SetNumParameters
 
     Dim sNativeExceptionInfo As String = String.Empty
 
@@ -137,7 +152,7 @@ Public NotInheritable Class CVBAStop
 
   End Sub
 
-  Overloads Sub InitLineNames(ByVal nNumLines As Integer, ByVal ParamArray asLineNames() As String)
+  Overloads Sub InitLineNames(ByVal nNumLines As Integer, ByVal ParamArray asLineNames() As String) Implements OSLanguage.IVBAPlottable.InitLineNames
 
     Dim sNativeExceptionInfo As String = String.Empty
 
@@ -169,7 +184,7 @@ Public NotInheritable Class CVBAStop
 
   End Sub
 
-  Overloads Sub Description(ByVal sDescription As String)
+  Overloads Sub Description(ByVal sDescription As String) Implements OSLanguage.IVBAPlottable.Description
 
     Dim sNativeExceptionInfo As String = String.Empty
 
@@ -187,7 +202,7 @@ Public NotInheritable Class CVBAStop
 
   End Sub
 
-  Overloads Sub ShortName(ByVal sShortName As String)
+  Overloads Sub ShortName(ByVal sShortName As String) Implements OSLanguage.IVBAPlottable.ShortName
 
     Dim sNativeExceptionInfo As String = String.Empty
 
@@ -207,7 +222,7 @@ Public NotInheritable Class CVBAStop
 
   Overloads Sub Param(ByVal nParamID As Integer, _
                      ByVal sName As String, _
-                     ByVal dblFixed As Double)
+                     ByVal dblFixed As Double) Implements OSLanguage.IVBAPlottable.Param
 
     Dim sNativeExceptionInfo As String = String.Empty
 
@@ -236,7 +251,7 @@ Public NotInheritable Class CVBAStop
 
       ' Single values are registered as float parameters, and the Integer overloads below as
       ' integer parameters.
-      Call InitializeParameters(nParamID, sName, EldeLin.enuParamType.vbaFloat, fFixed)
+      Call InitializeParameters(nParamID, sName, EldeLin.enuParamType.enuParamTypeFloat, fFixed)
 
     Catch exc As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, _
                                                               sNativeExceptionInfo)
@@ -255,7 +270,7 @@ Public NotInheritable Class CVBAStop
 
     Try
 
-      Call InitializeParameters(nParamID, sName, EldeLin.enuParamType.vbaInteger, nFixed)
+      Call InitializeParameters(nParamID, sName, EldeLin.enuParamType.enuParamTypeInteger, nFixed)
 
     Catch exc As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, _
                                                               sNativeExceptionInfo)
@@ -270,7 +285,7 @@ Public NotInheritable Class CVBAStop
                      ByVal sName As String, _
                      ByVal dblFixed As Double, _
                      ByVal dblDisplayMin As Double, _
-                     ByVal dblDisplayMax As Double)
+                     ByVal dblDisplayMax As Double) Implements OSLanguage.IVBAPlottable.Param
 
     Dim sNativeExceptionInfo As String = String.Empty
 
@@ -301,7 +316,7 @@ Public NotInheritable Class CVBAStop
 
     Try
 
-      Call InitializeParameters(nParamID, sName, EldeLin.enuParamType.vbaFloat, fFixed)
+      Call InitializeParameters(nParamID, sName, EldeLin.enuParamType.enuParamTypeFloat, fFixed)
       ' The display range is set after the parameter is registered under the same nParamID.
       Call InitializeParameterDisplaySettings(nParamID, _
                                               fDisplayMin, _
@@ -326,7 +341,7 @@ Public NotInheritable Class CVBAStop
 
     Try
 
-      Call InitializeParameters(nParamID, sName, EldeLin.enuParamType.vbaInteger, nFixed)
+      Call InitializeParameters(nParamID, sName, EldeLin.enuParamType.enuParamTypeInteger, nFixed)
       Call InitializeParameterDisplaySettings(nParamID, _
                                               nDisplayMin, _
                                               nDisplayMax)
@@ -348,7 +363,7 @@ Public NotInheritable Class CVBAStop
                      ByVal bOptimize As Boolean, _
                      ByVal dblMin As Double, _
                      ByVal dblMax As Double, _
-                     ByVal dblIncrement As Double)
+                     ByVal dblIncrement As Double) Implements OSLanguage.IVBAPlottable.Param
 
     Dim sNativeExceptionInfo As String = String.Empty
 
@@ -387,7 +402,7 @@ Public NotInheritable Class CVBAStop
 
     Try
 
-      Call InitializeParameters(nParamID, sName, EldeLin.enuParamType.vbaFloat, fFixed)
+      Call InitializeParameters(nParamID, sName, EldeLin.enuParamType.enuParamTypeFloat, fFixed)
       Call InitializeParameterDisplaySettings(nParamID, _
                                               fDisplayMin, _
                                               fDisplayMax)
@@ -422,7 +437,7 @@ Public NotInheritable Class CVBAStop
 
     Try
 
-      Call InitializeParameters(nParamID, sName, EldeLin.enuParamType.vbaInteger, nFixed)
+      Call InitializeParameters(nParamID, sName, EldeLin.enuParamType.enuParamTypeInteger, nFixed)
       Call InitializeParameterDisplaySettings(nParamID, _
                                               nDisplayMin, _
                                               nDisplayMax)
@@ -463,11 +478,11 @@ Public NotInheritable Class CVBAStop
 
       ' The script reads its data, direction, bars and entry price from this pushed context. Every
       ' push needs a matching _PopObjects, including on the script-error path below.
-      OSLanguage._modMain._PushObjects(enumVBAScriptType.vbaStop, _
+      OSLanguage._modMain._PushObjects(enumVBAScriptType.enuStop, _
                                     oDP, _
                                     Nothing, _
                                     Nothing, _
-                                    IIf(bLong, enuSignals.vbaBuyShort, enuSignals.vbaSellShort), _
+                                    IIf(bLong, enuSignals.enuSignalsLong, enuSignals.enuSignalsShort), _
                                     lEntryRec, _
                                     tExitInfo.nExitBar, _
                                     fEntryValue, _
@@ -488,14 +503,14 @@ Public NotInheritable Class CVBAStop
       ' at the exit bar that came in.
       If Signal._ExitSet Then
         tExitInfo.nExitBar = Signal._StopExitRecord
-        tExitInfo.nSigExit = enuStops.vbaOpenStop
+        tExitInfo.nSigExit = enuStops.enuStopUserDefined
       End If
 
       ' Levels are rounded to the data's tick size. The next levels are set equal to the current
       ' ones.
-      tExitInfo.fCurrentLossLevel = RoundLevel(Signal.__StopLevel(tExitInfo.nExitBar), oDP.TickSize)
+      tExitInfo.fCurrentLossLevel = RoundLevel(Signal._StopLevel(tExitInfo.nExitBar), oDP.TickSize)
       tExitInfo.fNextLossLevel = RoundLevel(tExitInfo.fCurrentLossLevel, oDP.TickSize)
-      tExitInfo.fCurrentProfitLevel = RoundLevel(Signal.__ProfitLevel(tExitInfo.nExitBar), oDP.TickSize)
+      tExitInfo.fCurrentProfitLevel = RoundLevel(Signal._ProfitLevel(tExitInfo.nExitBar), oDP.TickSize)
       tExitInfo.fNextProfitLevel = RoundLevel(tExitInfo.fCurrentProfitLevel, oDP.TickSize)
       ' The exit is marked active whenever the script ran without error, whether or not it set an
       ' exit.
@@ -534,11 +549,11 @@ Public NotInheritable Class CVBAStop
       ' returns False.
       While oSignals.GetNextTrade(lExitBar, lEntryBar, lExitBar, lQty, lOther, fPrice, bLong)
 
-        Call OSLanguage._modMain._PushObjects(enumVBAScriptType.vbaStop, _
+        Call OSLanguage._modMain._PushObjects(enumVBAScriptType.enuStop, _
                                               oDP, _
                                               oPlot, _
                                               Nothing, _
-                                              IIf(bLong, enuSignals.vbaBuyShort, enuSignals.vbaSellShort), _
+                                              IIf(bLong, enuSignals.enuSignalsLong, enuSignals.enuSignalsShort), _
                                               lEntryBar, _
                                               lExitBar, _
                                               fPrice, _

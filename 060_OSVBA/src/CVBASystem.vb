@@ -31,12 +31,12 @@ Public NotInheritable Class CVBASystem
     ''' compile type rebinds both routines.
     ''' </summary>
     Private Sub UpdateDelegate(ByVal nCompileType As enuVBACompileProject) Implements ICompileNotification.UpdateDelegate
-        If nCompileType <> enuVBACompileProject.IDE_Close AndAlso _
-            nCompileType <> enuVBACompileProject.IDE_Exit AndAlso _
-            nCompileType <> enuVBACompileProject.Study_Validation AndAlso _
-            nCompileType <> enuVBACompileProject.Study_System_Run AndAlso _
-            nCompileType <> enuVBACompileProject.MC_Validation AndAlso _
-            nCompileType <> enuVBACompileProject.MC_Signal_Run Then
+        If nCompileType <> enuVBACompileProject.enuCompileInvalid AndAlso _
+            nCompileType <> enuVBACompileProject.enuCompileInvalid AndAlso _
+            nCompileType <> enuVBACompileProject.enuCompileInvalid AndAlso _
+            nCompileType <> enuVBACompileProject.enuCompileInvalid AndAlso _
+            nCompileType <> enuVBACompileProject.enuCompileInvalid AndAlso _
+            nCompileType <> enuVBACompileProject.enuCompileInvalid Then
             Call GetDelegate()
         End If
     End Sub
@@ -129,6 +129,21 @@ Public NotInheritable Class CVBASystem
     Private msCompileKey As String
     Private moStackTrace As System.Diagnostics.StackTrace
 
+    ''' <summary>The trading system of the script at sPath.</summary>
+    Public Sub New(ByVal sPath As String)
+        mnNumObjects += 1 : msCompileKey = "CVBASystem_" & mnNumObjects.ToString()
+        msPath = sPath
+        matParamType = {GetType(Single()), GetType(Boolean)}
+        matInitType = {GetType(IVBAPlottable)}
+        matInitReturnType = Nothing
+        Dim sName As String = System.IO.Path.GetFileNameWithoutExtension(sPath)
+        InitializeDescription(0, sName, sName, sName)
+        ' No lines until the script's init routine names them.
+        ResetLines()
+        CIDE.GetInstance().AddCompileNotification(Me)
+        GetDelegate()
+    End Sub
+
     Public Sub SetNumParameters(ByVal nNumParameters As Integer) Implements IVBAPlottable.SetNumParameters
         Dim sNativeInfo As String = String.Empty
         Try
@@ -201,7 +216,7 @@ Public NotInheritable Class CVBASystem
             ' the init routine on each rebind does not initialize it again.
             If IsParameterInitialized(nParamID, sName, Me) Then Exit Sub
 
-            MyBase.InitializeParameters(nParamID, sName, enuParamType.DoubleType, fFixed)
+            MyBase.InitializeParameters(nParamID, sName, enuParamType.enuParamTypeFloat, fFixed)
         Catch oExc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(oExc, Err.Number, Err.Description, oExc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
@@ -213,7 +228,7 @@ Public NotInheritable Class CVBASystem
             If IsParameterInitialized(nParamID, sName, Me) Then Exit Sub
 
             ' The Integer form registers the parameter as IntegerType rather than DoubleType.
-            MyBase.InitializeParameters(nParamID, sName, enuParamType.IntegerType, nFixed)
+            MyBase.InitializeParameters(nParamID, sName, enuParamType.enuParamTypeInteger, nFixed)
         Catch oExc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(oExc, Err.Number, Err.Description, oExc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
@@ -233,7 +248,7 @@ Public NotInheritable Class CVBASystem
         Try
             ' Initialization is skipped for an existing parameter, but the display range is
             ' applied on every call, even when the parameter already exists.
-            If Not IsParameterInitialized(nParamID, sName, Me) Then MyBase.InitializeParameters(nParamID, sName, enuParamType.DoubleType, fFixed)
+            If Not IsParameterInitialized(nParamID, sName, Me) Then MyBase.InitializeParameters(nParamID, sName, enuParamType.enuParamTypeFloat, fFixed)
             MyBase.InitializeParameterDisplaySettings(nParamID, fDisplayMin, fDisplayMax)
         Catch oExc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(oExc, Err.Number, Err.Description, oExc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -243,7 +258,7 @@ Public NotInheritable Class CVBASystem
     Public Sub IVBAPlottable_Param(ByVal nParamID As Integer, ByVal sName As String, ByVal nFixed As Integer, ByVal nDisplayMin As Integer, ByVal nDisplayMax As Integer) Implements OSLanguage.IVBAPlottable.Param
         Dim sNativeInfo As String = String.Empty
         Try
-            If Not IsParameterInitialized(nParamID, sName, Me) Then MyBase.InitializeParameters(nParamID, sName, enuParamType.IntegerType, nFixed)
+            If Not IsParameterInitialized(nParamID, sName, Me) Then MyBase.InitializeParameters(nParamID, sName, enuParamType.enuParamTypeInteger, nFixed)
             MyBase.InitializeParameterDisplaySettings(nParamID, nDisplayMin, nDisplayMax)
         Catch oExc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(oExc, Err.Number, Err.Description, oExc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -262,7 +277,7 @@ Public NotInheritable Class CVBASystem
     Public Sub IVBAPlottable_Param(ByVal nParamID As Integer, ByVal sName As String, ByVal fFixed As Single, ByVal fDisplayMin As Single, ByVal fDisplayMax As Single, ByVal bOptimize As Boolean, ByVal fMin As Single, ByVal fMax As Single, ByVal fIncrement As Single) Implements OSLanguage.IVBAPlottable.Param
         Dim sNativeInfo As String = String.Empty
         Try
-            If Not IsParameterInitialized(nParamID, sName, Me) Then MyBase.InitializeParameters(nParamID, sName, enuParamType.DoubleType, fFixed)
+            If Not IsParameterInitialized(nParamID, sName, Me) Then MyBase.InitializeParameters(nParamID, sName, enuParamType.enuParamTypeFloat, fFixed)
             MyBase.InitializeParameterDisplaySettings(nParamID, fDisplayMin, fDisplayMax)
             ' Optimization bounds, increment and flag are also reapplied on every call.
             MyBase.InitializeOptimization(nParamID, fMin, fMax, fIncrement, bOptimize)
@@ -274,7 +289,7 @@ Public NotInheritable Class CVBASystem
     Public Sub IVBAPlottable_Param(ByVal nParamID As Integer, ByVal sName As String, ByVal nFixed As Integer, ByVal nDisplayMin As Integer, ByVal nDisplayMax As Integer, ByVal bOptimize As Boolean, ByVal nMin As Integer, ByVal nMax As Integer, ByVal nIncrement As Integer) Implements OSLanguage.IVBAPlottable.Param
         Dim sNativeInfo As String = String.Empty
         Try
-            If Not IsParameterInitialized(nParamID, sName, Me) Then MyBase.InitializeParameters(nParamID, sName, enuParamType.IntegerType, nFixed)
+            If Not IsParameterInitialized(nParamID, sName, Me) Then MyBase.InitializeParameters(nParamID, sName, enuParamType.enuParamTypeInteger, nFixed)
             MyBase.InitializeParameterDisplaySettings(nParamID, (nDisplayMin), (nDisplayMax))
             MyBase.InitializeOptimization(nParamID, (nMin), (nMax), nIncrement, bOptimize)
         Catch oExc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
@@ -294,7 +309,7 @@ Public NotInheritable Class CVBASystem
 
             ' Signals run over the caller's range with no plot object and the plot flag False; the
             ' Finally block guarantees the matching pop.
-            Call _PushObjects(enumVBAScriptType.SystemBlock, oDP, Nothing, oSignals, enuSignals.ltErrors, nStartRec, nEndRec, 0, Me)
+            Call _PushObjects(enumVBAScriptType.enuSystem, oDP, Nothing, oSignals, enuSignals.enuSignalsNone, nStartRec, nEndRec, 0, Me, Nothing, Nothing)
             Try
                 Call Me.mdelSystem(Me.mafParamValue, False)
             Catch oExc As Exception
@@ -319,7 +334,7 @@ Public NotInheritable Class CVBASystem
 
             ' Plots always cover the whole series, records 0 to NumRec - 1, regardless of any
             ' signal range; empty data gives the range 0 to -1.
-            Call _PushObjects(enumVBAScriptType.SystemBlock, oDP, oPlot, oSignals, enuSignals.ltErrors, 0, oDP.NumRec - 1, 0, Me)
+            Call _PushObjects(enumVBAScriptType.enuSystem, oDP, oPlot, oSignals, enuSignals.enuSignalsNone, 0, oDP.NumRec - 1, 0, Me, Nothing, Nothing)
             Try
                 Call Me.mdelSystem(Me.mafParamValue, True)
             Catch oExc As Exception

@@ -17,6 +17,15 @@ Public Class CVBATechnicalFormula
     Private msCompileKey As String
     Private moStackTrace As System.Diagnostics.StackTrace
 
+    ''' <summary>The technical formula compiled under sUniqueId; it takes no parameters.</summary>
+    Public Sub New(ByVal sUniqueId As String)
+        mnNumObjects += 1 : msCompileKey = "CVBATechnicalFormula_" & mnNumObjects.ToString()
+        msUniqueId = sUniqueId
+        matParamType = New Type() {}
+        CIDE.GetInstance().AddCompileNotification(Me)
+        GetDelegate()
+    End Sub
+
     Public Sub Dispose()
         Dim sNativeInfo As String = String.Empty
         Try
@@ -32,10 +41,10 @@ Public Class CVBATechnicalFormula
     ''' validation or system-run compiles, which leave the current delegate as it is.
     ''' </summary>
     Private Sub UpdateDelegate(ByVal nCompileType As enuVBACompileProject) Implements ICompileNotification.UpdateDelegate
-        If nCompileType <> enuVBACompileProject.IDE_Close AndAlso _
-            nCompileType <> enuVBACompileProject.IDE_Exit AndAlso _
-            nCompileType <> enuVBACompileProject.Study_Validation AndAlso _
-            nCompileType <> enuVBACompileProject.Study_System_Run Then
+        If nCompileType <> enuVBACompileProject.enuCompileInvalid AndAlso _
+            nCompileType <> enuVBACompileProject.enuCompileInvalid AndAlso _
+            nCompileType <> enuVBACompileProject.enuCompileInvalid AndAlso _
+            nCompileType <> enuVBACompileProject.enuCompileInvalid Then
             Call GetDelegate()
         End If
     End Sub
@@ -90,7 +99,7 @@ Public Class CVBATechnicalFormula
             If Me.mdelTechnicalFormula Is Nothing Then Return False
             If oDP Is Nothing Then Return False
 
-            Call _PushObjects(enumVBAScriptType.TechnicalFormula, oDP, nStartRec, nEndRec)
+            Call _PushObjects(enumVBAScriptType.enuTechFormula, oDP, nStartRec, nEndRec)
             Dim bResult As Boolean
             Try
                 bResult = Me.mdelTechnicalFormula()

@@ -23,6 +23,15 @@ Public Class CVBCompiler
 	'Places where the compiled methods reside
 	Private masDLLPaths() As String
 
+	''' <summary>
+	''' A compiler for one project: sNameSpace (made a safe name) is the root namespace of its assemblies.
+	''' </summary>
+	Public Sub New(ByVal sNameSpace As String, ByVal nCompileType As enuVBACompileProject)
+		msNameSpace = SafeNameSpaceName(sNameSpace)
+		mnCompileType = nCompileType
+		masDLLPaths = New String() {}
+	End Sub
+
 #End Region 'Class Static
 
 #Region "Class Instance"
@@ -284,9 +293,8 @@ Public Class CVBCompiler
 				Return False
 			End If
 
-			' Output(0) is read unconditionally, so the compiler output must hold at least one
-			' line. Only lines from index 3 onward are copied into sCompilerOutput.
-			Dim sCompiledLine As String = moResult.Output(0).ToString
+			' Only lines from index 3 onward (after the command line and the compiler's banner)
+			' are copied into sCompilerOutput; Mono's compiler gives no output lines.
 			Dim lcv As Integer
 			' sCompilerOutput is ByRef and is appended to, never reset, so any text the caller
 			' passed in is kept at the front.

@@ -164,12 +164,12 @@ Partial Public Class CIDE
         nScriptType = DetermineScriptType(sPath)
 
         ' False for these six formula-style types and True for every other type.
-        bDozLines = Not (nScriptType = enumVBAScriptType.vbaTechnicalFormula _
-                         Or nScriptType = enumVBAScriptType.vbaFilter _
-                         Or nScriptType = enumVBAScriptType.vbaQuickScript _
-                         Or nScriptType = enumVBAScriptType.vbaDashboard _
-                         Or nScriptType = enumVBAScriptType.vbaDataFormula _
-                         Or nScriptType = enumVBAScriptType.vbaAddInTechFormula)
+        bDozLines = Not (nScriptType = enumVBAScriptType.enuTechFormula _
+                         Or nScriptType = enumVBAScriptType.enuNamedFormulas _
+                         Or nScriptType = enumVBAScriptType.enuNamedFormulaMarketState _
+                         Or nScriptType = enumVBAScriptType.enuNamedFormulaTradeFiltering _
+                         Or nScriptType = enumVBAScriptType.enuNamedFormulaTradeRanking _
+                         Or nScriptType = enumVBAScriptType.enuTechFormula)
 
         ' If GetProcInfo logs an exception, it returns the default False with sError possibly
         ' still empty.
@@ -180,18 +180,18 @@ Partial Public Class CIDE
 
         ' These bounds are source text handed to CParser.Parse, not values. They must stay valid
         ' expressions in the generated code.
-        If nScriptType = enumVBAScriptType.vbaTradeScript Then
+        If nScriptType = enumVBAScriptType.enuStop Then
             sMainStart = "Signal.EntryRecord - 1"
             sMainEnd = "Signal.ExitRecord + 1 - 1"
-        ElseIf nScriptType = enumVBAScriptType.vbaCollectionFilter _
-            OrElse nScriptType = enumVBAScriptType.vbaAddInFloat _
-            OrElse nScriptType = enumVBAScriptType.vbaTechnicalFormula _
-            OrElse nScriptType = enumVBAScriptType.vbaAlertList _
-            OrElse nScriptType = enumVBAScriptType.vbaAddInIndicator _
-            OrElse nScriptType = enumVBAScriptType.vbaBoolEquation Then
+        ElseIf nScriptType = enumVBAScriptType.enuFilter _
+            OrElse nScriptType = enumVBAScriptType.enuThrottle _
+            OrElse nScriptType = enumVBAScriptType.enuTechFormula _
+            OrElse nScriptType = enumVBAScriptType.enuInternalIndicator _
+            OrElse nScriptType = enumVBAScriptType.enuQuickIndicator _
+            OrElse nScriptType = enumVBAScriptType.enuBoolFunc Then
             sMainStart = "StartRec"
             sMainEnd = "EndRec"
-        ElseIf nScriptType = enumVBAScriptType.vbaComplex Then
+        ElseIf nScriptType = enumVBAScriptType.enuFloatFunc Then
             sMainStart = "StartRec"
             sMainEnd = "NumRec-1"
         Else
@@ -253,74 +253,74 @@ Partial Public Class CIDE
 
             Select Case nScriptType
 
-                Case enumVBAScriptType.vbaIndicator
+                Case enumVBAScriptType.enuIndicator
                     CVBAIndicator.GetProcInfo(sFileName, sProcDeclaration, sParamID, oReturnType, sPlotFlag)
 
-                Case enumVBAScriptType.vbaTradeScript
+                Case enumVBAScriptType.enuStop
                     CVBAStop.GetProcInfo(sFileName, sProcDeclaration, sParamID, oReturnType, sPlotFlag)
 
-                Case enumVBAScriptType.vbaSystem
+                Case enumVBAScriptType.enuSystem
                     CVBASystem.GetProcInfo(sFileName, sProcDeclaration, sParamID, oReturnType, sPlotFlag)
 
                     'BOOLEAN 
-                Case enumVBAScriptType.vbaBoolEquation, _
-                    enumVBAScriptType.vbaAddInBool, _
-                    enumVBAScriptType.vbaAlert, _
-                    enumVBAScriptType.vbaDataMapping, _
-                    enumVBAScriptType.vbaDataScreenLogic
+                Case enumVBAScriptType.enuBoolFunc, _
+                    enumVBAScriptType.enuTradeScopeBool, _
+                    enumVBAScriptType.enuAlertFunc, _
+                    enumVBAScriptType.enuITSFilter, _
+                    enumVBAScriptType.enuITSMarketState
                     CVBAFuncBool.GetProcInfo(sFileName, sProcDeclaration, sParamID, oReturnType, sPlotFlag)
 
                     'SINGLE
-                Case enumVBAScriptType.vbaComplex, enumVBAScriptType.vbaPerformance, enumVBAScriptType.vbaAddInComplex
+                Case enumVBAScriptType.enuFloatFunc, enumVBAScriptType.enuTradeScopeFloat, enumVBAScriptType.enuITSRank
                     CVBAFuncFloat.GetProcInfo(sFileName, sProcDeclaration, sParamID, oReturnType, sPlotFlag)
 
-                Case enumVBAScriptType.vbaFundamental
+                Case enumVBAScriptType.enuSWMarketState
                     CVBAFuncBool.GetProcInfo(sFileName, sProcDeclaration, sParamID, oReturnType, sPlotFlag)
 
-                Case enumVBAScriptType.vbaRegression
+                Case enumVBAScriptType.enuSetupFunc
                     CVBAFuncBool.GetProcInfo(sFileName, sProcDeclaration, sParamID, oReturnType, sPlotFlag)
 
-                Case enumVBAScriptType.vbaCollectionFilter
+                Case enumVBAScriptType.enuFilter
                     CVBAFuncBool.GetProcInfo(sFileName, sProcDeclaration, sParamID, oReturnType, sPlotFlag)
 
-                Case enumVBAScriptType.vbaAddInFloat
+                Case enumVBAScriptType.enuThrottle
                     CVBAFuncFloat.GetProcInfo(sFileName, sProcDeclaration, sParamID, oReturnType, sPlotFlag)
 
-                Case enumVBAScriptType.vbaAddInIndicator
+                Case enumVBAScriptType.enuQuickIndicator
                     CVBAIndicator.GetProcInfo(sFileName, sProcDeclaration, sParamID, oReturnType, sPlotFlag)
 
-                Case enumVBAScriptType.vbaAlertList
+                Case enumVBAScriptType.enuInternalIndicator
                     CVBAIndicator.GetProcInfo(sFileName, sProcDeclaration, sParamID, oReturnType, sPlotFlag)
 
-                Case enumVBAScriptType.vbaPosition
+                Case enumVBAScriptType.enuDynamicTrendFunc
                     CVBAFuncFloat.GetProcInfo(sFileName, sProcDeclaration, sParamID, oReturnType, sPlotFlag)
 
-                Case enumVBAScriptType.vbaCollateral
+                Case enumVBAScriptType.enuOptionTarget
                     CVBAFuncFloat.GetProcInfo(sFileName, sProcDeclaration, sParamID, oReturnType, sPlotFlag)
 
-                Case enumVBAScriptType.vbaDataTransformation
+                Case enumVBAScriptType.enuColorChartsFunc
                     CVBAFuncBool.GetProcInfo(sFileName, sProcDeclaration, sParamID, oReturnType, sPlotFlag)
 
                     'Technical indicator formulas
-                Case enumVBAScriptType.vbaTechnicalFormula
+                Case enumVBAScriptType.enuTechFormula
                     ' This call takes no sPlotFlag, so the caller's value stays as it was. From
                     ' ParseScript that is the empty string, which passes False as the plot
                     ' argument to CParser.Parse.
                     CVBATechnicalFormula.GetProcInfo(sFileName, sProcDeclaration, sParamID, oReturnType)
                     'Added 4/9/09
-                Case enumVBAScriptType.vbaTechnicalIndicator
+                Case enumVBAScriptType.enuTradePlans
                     CVBAFuncBool.GetProcInfo(sFileName, sProcDeclaration, sParamID, oReturnType, sPlotFlag)
 
-                Case enumVBAScriptType.vbaFCIndicator
+                Case enumVBAScriptType.enuDSSSignalRankFunc
                     CVBAIndicator.GetProcInfo(sFileName, sProcDeclaration, sParamID, oReturnType, sPlotFlag)
 
-                Case enumVBAScriptType.vbaFCEvent
+                Case enumVBAScriptType.enuDSSMarketFilterFunc
                     CVBAIndicator.GetProcInfo(sFileName, sProcDeclaration, sParamID, oReturnType, sPlotFlag)
 
 
-                Case enumVBAScriptType.vbaFilter, _
-                    enumVBAScriptType.vbaQuickScript, _
-                    enumVBAScriptType.vbaDashboard
+                Case enumVBAScriptType.enuNamedFormulas, _
+                    enumVBAScriptType.enuNamedFormulaMarketState, _
+                    enumVBAScriptType.enuNamedFormulaTradeFiltering
 
                     ' For example, sFileName "MyFilter" gives "Public Function MyFilter() As
                     ' Boolean()". sPlotFlag is left unchanged.
@@ -328,17 +328,17 @@ Partial Public Class CIDE
                     sParamID = ""
                     oReturnType = GetType(Boolean())
 
-                Case enumVBAScriptType.vbaDataFormula
+                Case enumVBAScriptType.enuNamedFormulaTradeRanking
 
                     sProcDeclaration = "Public Function _NamedFormula() As Single()".Replace("_NamedFormula", sFileName)
                     sParamID = ""
                     oReturnType = GetType(Single())
 
-                Case enumVBAScriptType.vbaScriptTypeNeedsToBeDefined
+                Case enumVBAScriptType.enuInvalid
                     sError = "Line 1, " & TL("Script type needs to be defined (e.g. #Indicator, #System, etc).") & vbNewLine
                     Return False
 
-                Case enumVBAScriptType.vbaOmniPilot
+                Case enumVBAScriptType.enuOmniPilot
                     sError = "Line 1, " & TL("ParseScript: Script Type not implemented! (OmniPilot)") & vbNewLine
                     Return False
 
@@ -488,7 +488,7 @@ Partial Public Class CIDE
                                        ByVal nType As enumVBAScriptType, _
                                        ByVal sProject As String, _
                                        ByVal bNotifySubscribers As Boolean) _
-                                       As Boolean Implements ICIDE.DeleteScript
+                                       As Boolean
         Dim sMsg As String = String.Empty
         Try
 
@@ -508,7 +508,7 @@ Partial Public Class CIDE
                 ' Subscribers are notified from High down to value 0, one step at a time, and each
                 ' pass walks every subscriber. All High ones are told before any lower ones, and a
                 ' priority outside this range is never notified.
-                Dim nPriority As enumNotifyPriority = enumNotifyPriority.High
+                Dim nPriority As enumNotifyPriority = enumNotifyPriority.enuHighest1
 
                 Do
                     For Each iNotify As IOTVBAScriptNotify In mcolNotify.Values

@@ -11,6 +11,10 @@ Imports EldeLin.modLocalize
 Public Class ctlFormulaBuildingBlocks
     Inherits EldeLin.ctlBase
 
+  Public Sub New()
+    InitializeComponent()
+  End Sub
+
 #Region "Declarations"
 
   ''' <summary>
@@ -580,7 +584,7 @@ Public Class ctlFormulaBuildingBlocks
 
       ' Reinitializing always uses the General script type and resets the view to "All", so the
       ' current category choice is lost.
-      Call BuildingBlocksMgr.Initialize(enumVBAScriptType.General)
+      Call BuildingBlocksMgr.Initialize(enumVBAScriptType.enuAny)
 			Call LoadControl("All")
 
 		Catch oEx As System.Exception

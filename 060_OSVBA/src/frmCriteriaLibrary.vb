@@ -14,6 +14,10 @@ Imports OSUtility.modAppUtils
 ''' </summary>
 Public Class frmCriteriaLibrary
 
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
 #Region "Class Constants"
     ''' <summary>
     ''' Section and key under which the selected tab index is stored; Initialize reads it back.
@@ -148,7 +152,7 @@ Public Class frmCriteriaLibrary
                         ElseIf (Not oSaveCandidate.IsTechnical) AndAlso (Not bTechOrig) Then
                             ' Edit Fundamental - replaces Fundamental
 
-                            moNamedFormulaMgr.EditNamedFormula(sSelectedName, oSaveCandidate.FormulaText, oSaveCandidate.Symbol, oSaveCandidate.Description, enumVBAScriptType.CommonVariableLibrary)
+                            moNamedFormulaMgr.EditNamedFormula(sSelectedName, oSaveCandidate.FormulaText, oSaveCandidate.Symbol, oSaveCandidate.Description, enumVBAScriptType.enuNamedFormulas)
 
                             UnselectAllActiveListViewItems()
                             moNamedFormulaSaveCandidate.FormulaName = sSelectedName
@@ -394,7 +398,7 @@ Public Class frmCriteriaLibrary
             cmdCancel.Left = cmdInsertRule.Left
 
             Select Case mnVBAScriptType
-                Case enumVBAScriptType.MarketStateScript
+                Case enumVBAScriptType.enuNamedFormulaMarketState
                     cmdInsertText.Text = "Add MarketState"
                     ' MarketState example: Close moves to 470 - 25 = 445 and Insert Text to 551 -
                     ' 25 = 526 with width 100. Its right edge stays at 626, the same as the
@@ -402,9 +406,9 @@ Public Class frmCriteriaLibrary
                     cmdCancel.Left -= 25
                     cmdInsertText.Left -= 25
                     cmdInsertText.Width = 100
-                Case enumVBAScriptType.FilterScript
+                Case enumVBAScriptType.enuNamedFormulaTradeFiltering
                     cmdInsertText.Text = "Add Filter"
-                Case enumVBAScriptType.RankingScript
+                Case enumVBAScriptType.enuNamedFormulaTradeRanking
                     cmdInsertText.Text = "Add Ranker"
                 Case Else
             End Select
@@ -465,13 +469,13 @@ Public Class frmCriteriaLibrary
 
             ' Script types not listed here load no rules.
             Select Case mnVBAScriptType
-                Case enumVBAScriptType.CommonVariableLibrary
+                Case enumVBAScriptType.enuNamedFormulas
                     AddFromNamedFormulasColl(moNamedFormulaMgr.NamedFormulaCollection)
-                Case enumVBAScriptType.MarketStateScript
+                Case enumVBAScriptType.enuNamedFormulaMarketState
                     AddFromNamedFormulasColl(moNamedFormulaMgr.NamedFormulaMarketStateCollection)
-                Case enumVBAScriptType.FilterScript
+                Case enumVBAScriptType.enuNamedFormulaTradeFiltering
                     AddFromNamedFormulasColl(moNamedFormulaMgr.NamedFormulaTradeFilteringCollection)
-                Case enumVBAScriptType.RankingScript
+                Case enumVBAScriptType.enuNamedFormulaTradeRanking
                     AddFromNamedFormulasColl(moNamedFormulaMgr.NamedFormulaTradeRankingCollection)
                 Case Else
             End Select
@@ -858,13 +862,13 @@ Public Class frmCriteriaLibrary
             lvTechnical.Items.Clear()
 
             Select Case mnVBAScriptType
-                Case enumVBAScriptType.CommonVariableLibrary
+                Case enumVBAScriptType.enuNamedFormulas
                     AddFromNamedFormulasColl(moNamedFormulaMgr.NamedFormulaCollection)
-                Case enumVBAScriptType.MarketStateScript
+                Case enumVBAScriptType.enuNamedFormulaMarketState
                     AddFromNamedFormulasColl(moNamedFormulaMgr.NamedFormulaMarketStateCollection)
-                Case enumVBAScriptType.FilterScript
+                Case enumVBAScriptType.enuNamedFormulaTradeFiltering
                     AddFromNamedFormulasColl(moNamedFormulaMgr.NamedFormulaTradeFilteringCollection)
-                Case enumVBAScriptType.RankingScript
+                Case enumVBAScriptType.enuNamedFormulaTradeRanking
                     AddFromNamedFormulasColl(moNamedFormulaMgr.NamedFormulaTradeRankingCollection)
                 Case Else
             End Select

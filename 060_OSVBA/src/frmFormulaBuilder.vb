@@ -38,18 +38,26 @@ Partial Public Class frmFormulaBuilder
     ''' This is the baseline text for the Apply button and the close prompt. It is set by the
     ''' FormulaText setter, OK and Apply.
     ''' </summary>
-    Dim msAppliedFormulaText As String
+    Dim msAppliedFormulaText As String = ""
     Dim msDescription As String
     Dim mbIsDirty As Boolean
     Dim mbCloseNoMessage As Boolean
     Dim mbLongCondition As Boolean
-    Dim msINI_PATH As String
+    Dim msINI_PATH As String = UserAppPath & "\OmniScanRT.otd"
 
     Dim msSymbol As String
     Dim moTimeframes As IList(Of CPeriod)
     Dim moTimeframe As CPeriod
 
 #End Region
+
+    ''' <summary>
+    ''' The form with its formula editor in place.
+    ''' </summary>
+    Public Sub New()
+        InitializeComponent()
+        AddEditorControl()
+    End Sub
 
 #Region "Overrides"
 
@@ -406,11 +414,11 @@ Partial Public Class frmFormulaBuilder
                 ' Pre-Market is checked first, then Post-Market. When neither is checked, the
                 ' result is RegularTradingHours.
                 If Me.optPreMarket.Checked = True Then
-                    Return enuTradingSession.PreMarket
+                    Return enuTradingSession.enuPreMarket
                 ElseIf Me.optPostMarket.Checked = True Then
-                    Return enuTradingSession.PostMarket
+                    Return enuTradingSession.enuPostMarket
                 Else
-                    TradingSession = enuTradingSession.RegularTradingHours
+                    TradingSession = enuTradingSession.enuRTH
                 End If
 
             Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
@@ -479,9 +487,9 @@ Partial Public Class frmFormulaBuilder
 
             ' A value matching none of the three sessions leaves all options unchecked.
             ' TradingSession then reports RegularTradingHours.
-            Me.optRTH.Checked = (nMarketSession = enuTradingSession.RegularTradingHours)
-            Me.optPreMarket.Checked = (nMarketSession = enuTradingSession.PreMarket)
-            Me.optPostMarket.Checked = (nMarketSession = enuTradingSession.PostMarket)
+            Me.optRTH.Checked = (nMarketSession = enuTradingSession.enuRTH)
+            Me.optPreMarket.Checked = (nMarketSession = enuTradingSession.enuPreMarket)
+            Me.optPostMarket.Checked = (nMarketSession = enuTradingSession.enuPostMarket)
 
             Initialize(sFormTitle, sFormulaText, bShowSaveToLibraryButton, oTimeframes IsNot Nothing, enuUserType)
 
@@ -1098,6 +1106,25 @@ Partial Public Class frmFormulaBuilder
 
         Try
             Description = txtDescription.Text
+
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
+        End Try
+
+    End Sub
+
+    ''' <summary>
+    ''' The chosen timeframe becomes the one the formula is evaluated on (Timeframe).
+    ''' </summary>
+    Private Sub cmbTimeframe_SelectedIndexChanged(ByVal sender As System.Object, _
+                                                  ByVal e As System.EventArgs) Handles cmbTimeframe.SelectedIndexChanged
+
+        Dim sNativeStack As String = String.Empty
+
+        Try
+            If cmbTimeframe.SelectedIndex >= 0 Then
+                Timeframe = DirectCast(DirectCast(cmbTimeframe.SelectedItem, modAppUtils.ListItem).oData, CPeriod)
+            End If
 
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)

@@ -9,6 +9,10 @@ Imports System.Windows.Forms
 Public Class frmIDE
     Implements IDockable
 
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
     Const MAXLINESDEBUG As Integer = 100
     Const MAXLINESRUNTIME As Integer = 100
 
@@ -368,7 +372,7 @@ Public Class frmIDE
         Try
             SaveCode(False)
 
-            CreateNewFile(enumVBAScriptType.enumIndicatorScript)
+            CreateNewFile(enumVBAScriptType.enuIndicator)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNativeStack, True)
@@ -381,7 +385,7 @@ Public Class frmIDE
         Try
             SaveCode(False)
 
-            CreateNewFile(enumVBAScriptType.enumSystemScript)
+            CreateNewFile(enumVBAScriptType.enuSystem)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNativeStack, True)
@@ -394,7 +398,7 @@ Public Class frmIDE
         Try
             SaveCode(False)
 
-            CreateNewFile(enumVBAScriptType.enumFailScript)
+            CreateNewFile(enumVBAScriptType.enuStop)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNativeStack, True)
@@ -407,7 +411,7 @@ Public Class frmIDE
         Try
             SaveCode(False)
 
-            CreateNewFile(enumVBAScriptType.enumMeasurementScript)
+            CreateNewFile(enumVBAScriptType.enuMeasurement)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNativeStack, True)
@@ -726,9 +730,9 @@ Public Class frmIDE
             ' A global directory compiles as the globals set with no project name. Any other
             ' folder compiles as that one project, forced.
             If CIDE.IsGlobalDirectory(UserAppPath & "\VBA\" & sProject) Then
-                RaiseEvent Compile(Me, enuVBACompileProject.enumGlobals, "", True, sErrors)
+                RaiseEvent Compile(Me, enuVBACompileProject.enuCompileGlobal, "", True, sErrors)
             Else
-                RaiseEvent Compile(Me, enuVBACompileProject.enumOne, sProject, True, sErrors)
+                RaiseEvent Compile(Me, enuVBACompileProject.enuCompileUserDefined, sProject, True, sErrors)
             End If
             goMouse.Done()
 
@@ -854,15 +858,15 @@ Public Class frmIDE
             ' in a script directory open with the editor disabled.
             If System.IO.File.Exists(sPath & oNode.Parent.Text & "\" & oNode.Text) Then
                 LoadCode(sPath & oNode.Parent.Text & "\" & oNode.Text)
-            ElseIf System.IO.File.Exists(sPath & CIDE.GetScriptDirectory(enumVBAScriptType.enumOmniScript, oNode.Parent.Text) & "\" & oNode.Text) Then
-                LoadCode(sPath & CIDE.GetScriptDirectory(enumVBAScriptType.enumOmniScript, oNode.Parent.Text) & "\" & oNode.Text)
+            ElseIf System.IO.File.Exists(sPath & CIDE.GetScriptDirectory(enumVBAScriptType.enuFloatFunc, oNode.Parent.Text) & "\" & oNode.Text) Then
+                LoadCode(sPath & CIDE.GetScriptDirectory(enumVBAScriptType.enuFloatFunc, oNode.Parent.Text) & "\" & oNode.Text)
                 moTextEditorControl.Enabled = False  ' Don't allow the user to edit default files.
                 msSelectedNode = oNode.Text
-            ElseIf System.IO.File.Exists(sPath & CIDE.GetScriptDirectory(enumVBAScriptType.enumGlobalScript, oNode.Parent.Text) & "\" & oNode.Text) Then
-                LoadCode(sPath & CIDE.GetScriptDirectory(enumVBAScriptType.enumGlobalScript, oNode.Parent.Text) & "\" & oNode.Text)
+            ElseIf System.IO.File.Exists(sPath & CIDE.GetScriptDirectory(enumVBAScriptType.enuBoolFunc, oNode.Parent.Text) & "\" & oNode.Text) Then
+                LoadCode(sPath & CIDE.GetScriptDirectory(enumVBAScriptType.enuBoolFunc, oNode.Parent.Text) & "\" & oNode.Text)
                 moTextEditorControl.Enabled = False  ' Don't allow the user to edit default files.
-            ElseIf System.IO.File.Exists(sPath & CIDE.GetScriptDirectory(enumVBAScriptType.enumListScript, oNode.Parent.Text) & "\" & oNode.Text) Then
-                LoadCode(sPath & CIDE.GetScriptDirectory(enumVBAScriptType.enumListScript, oNode.Parent.Text) & "\" & oNode.Text)
+            ElseIf System.IO.File.Exists(sPath & CIDE.GetScriptDirectory(enumVBAScriptType.enuTechFormula, oNode.Parent.Text) & "\" & oNode.Text) Then
+                LoadCode(sPath & CIDE.GetScriptDirectory(enumVBAScriptType.enuTechFormula, oNode.Parent.Text) & "\" & oNode.Text)
                 moTextEditorControl.Enabled = False  ' Don't allow the user to edit default files.
             Else
                 LoadCode(sPath & oNode.Parent.Text & "\" & oNode.Text)
@@ -1014,11 +1018,11 @@ Public Class frmIDE
         If bAuthorizedPro Then
             ' GetScriptDirectory is appended straight onto a path at 1721, so its result starts
             ' with the separator. Substring(1) drops that separator to get the node text.
-            TreeView1.Nodes.Add(CIDE.GetScriptDirectory(enumVBAScriptType.enumIndicatorScript, "").Substring(1))      ' make indicators
+            TreeView1.Nodes.Add(CIDE.GetScriptDirectory(enumVBAScriptType.enuIndicator, "").Substring(1))      ' make indicators
 
-            TreeView1.Nodes.Add(CIDE.GetScriptDirectory(enumVBAScriptType.enumSystemScript, "").Substring(1))      ' make systems
+            TreeView1.Nodes.Add(CIDE.GetScriptDirectory(enumVBAScriptType.enuSystem, "").Substring(1))      ' make systems
 
-            TreeView1.Nodes.Add(CIDE.GetScriptDirectory(enumVBAScriptType.enumFailScript, "").Substring(1))      ' make stops
+            TreeView1.Nodes.Add(CIDE.GetScriptDirectory(enumVBAScriptType.enuStop, "").Substring(1))      ' make stops
         End If
 
 
@@ -1312,7 +1316,7 @@ Public Class frmIDE
 
         If gbDebug Then
             nScriptType = CIDE.DetermineScriptType(sPath)
-            If nScriptType = enumVBAScriptType.enumListScript Then
+            If nScriptType = enumVBAScriptType.enuTechFormula Then
                 oFlowNode = FindNode(TreeView1.Nodes, "Lists")
 
                 If oFlowNode Is Nothing Then
@@ -1321,7 +1325,7 @@ Public Class frmIDE
 
                 oNode = oFlowNode.Nodes.Add(sFolder)
 
-            ElseIf (nScriptType = enumVBAScriptType.enumOmniScript) Or (nScriptType = enumVBAScriptType.enumGlobalScript) Then
+            ElseIf (nScriptType = enumVBAScriptType.enuFloatFunc) Or (nScriptType = enumVBAScriptType.enuBoolFunc) Then
                 oFlowNode = FindNode(TreeView1.Nodes, "Strategies")
                 If oFlowNode Is Nothing Then
                     oFlowNode = TreeView1.Nodes.Add("Strategies")
@@ -1546,7 +1550,7 @@ Public Class frmIDE
 
             SaveCode(False)
 
-            RaiseEvent Compile(Me, enuVBACompileProject.enumCurrent, "", bForce, sErrors)
+            RaiseEvent Compile(Me, enuVBACompileProject.enuCompileAll, "", bForce, sErrors)
 
             ' The cancel flag is read here, before the Finally block restores it at 2172. Keep the
             ' restore after this check. Cancel is tested first, so a canceled build that also
@@ -1727,13 +1731,13 @@ Public Class frmIDE
                 DisplaySelection(TreeView1.SelectedNode)
 
                 ' Default statement when starting a new project
-                If (nScriptType <> enumVBAScriptType.enumMeasurementScript) OrElse (StrComp(sFolder, CIDE.GetScriptDirectory(enumVBAScriptType.enumMeasurementScript, ""), CompareMethod.Text) <> 0) Then
+                If (nScriptType <> enumVBAScriptType.enuMeasurement) OrElse (StrComp(sFolder, CIDE.GetScriptDirectory(enumVBAScriptType.enuMeasurement, ""), CompareMethod.Text) <> 0) Then
                     moTextEditorControl.Text = CIDE.GetScriptDirective(nScriptType) & ControlChars.CrLf & ControlChars.CrLf
                 Else
                     moTextEditorControl.Text = ""
                 End If
 
-                If nScriptType = enumVBAScriptType.enumIndicatorScript Then
+                If nScriptType = enumVBAScriptType.enuIndicator Then
                     moTextEditorControl.Text &= "Return 0     ' Return the value calculated by the indicator" & ControlChars.CrLf
                 End If
 
@@ -1872,7 +1876,7 @@ Public Class frmIDE
         Get
             Dim sNativeStack As String = String.Empty
             Try
-                Id = enuDockableFormId.OmniLanguageEditor
+                Id = enuDockableFormId.enuOmniLanguageEditor
 
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNativeStack, False)
@@ -1913,7 +1917,7 @@ Public Class frmIDE
     ''' Symbol arguments are ignored. This window is not tied to a symbol, as the empty Symbol,
     ''' Country and Exchange values below show.
     ''' </summary>
-    Sub Initialize(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As EldeLin.enuSymbolType)
+    Sub Initialize(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As EldeLin.enuSymbolType) Implements EldeLin.IDockable.Initialize
         Dim sNativeStack As String = String.Empty
         Try
 
@@ -1962,7 +1966,7 @@ Public Class frmIDE
         Get
             Dim sNativeStack As String = String.Empty
             Try
-                Return EldeLin.enuSymbolType.None
+                Return EldeLin.enuSymbolType.enuSymbolTypeNotSet
 
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNativeStack, False)

@@ -11,6 +11,15 @@ Public Class frmSymbolsInput
 
     Private msSymbol As String
 
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+    Public Sub New(ByVal sStartSymbol As String)
+        Me.New()
+        Initialize(sStartSymbol)
+    End Sub
+
     Public Property Symbol() As String
         Get
             Dim sNativeInfo As String = String.Empty

@@ -21,7 +21,7 @@ Module modMain
                                             "System.Data.dll," & _
                                             "System.Drawing.dll," & _
                                             "System.Windows.Forms.dll," & _
-                                            "System.XML.dll," & _
+                                            "System.Xml.dll," & _
                                             "EldeLin.dll," & _
                                             "OSLanguage.dll" 
 

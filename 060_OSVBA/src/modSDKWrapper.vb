@@ -87,7 +87,7 @@ Public Module modSDKWrapper
 
             ' When the DLL is not outdated, there is no rebuild, but editors are still refreshed.
             ' This path returns before msCode is cleared.
-            If Not CIDE.IsOutdatedDLL(enuVBACompileProject.SDK, SDK_NAMESPACE, False, False, asProgIds, mdLastModified.Ticks, Nothing, msOutPutDll, lLastModifiedLow, lLastModifiedHigh, sLastModifiedText) Then
+            If Not CIDE.IsOutdatedDLL(enuVBACompileProject.enuCompileInvalid, SDK_NAMESPACE, False, False, asProgIds, mdLastModified.Ticks, Nothing, msOutPutDll, lLastModifiedLow, lLastModifiedHigh, sLastModifiedText) Then
                 mbCompiled = True
                 goIDE.UpdateEditorCollection(sDLLPathFromAppPath)
                 Exit Sub
@@ -95,7 +95,7 @@ Public Module modSDKWrapper
                 msOutPutDll = UserAppPath & sDLLPathFromAppPath
             End If
 
-            oCompiler = New CVBCompiler(SDK_NAMESPACE, enuVBACompileProject.Charts)
+            oCompiler = New CVBCompiler(SDK_NAMESPACE, enuVBACompileProject.enuCompileInvalid)
 
             ' Wraps all collected code in a single module named by MODULENSME.
             msCode = MakeModule()
@@ -104,7 +104,7 @@ Public Module modSDKWrapper
                                      New String() {msCode},
                                      True, _
                                      False, _
-                                     "Microsoft.VisualBasic.dll,System.dll,System.Data.dll,System.Drawing.dll,System.Windows.Forms.dll,System.XML.dll,EldeLin.dll,OSLanguage.dll,OSEditor.dll", _
+                                     "Microsoft.VisualBasic.dll,System.dll,System.Data.dll,System.Drawing.dll,System.Windows.Forms.dll,System.Xml.dll,EldeLin.dll,OSLanguage.dll,OSEditor.dll", _
                                      "Microsoft.VisualBasic,System,System.Collections,System.Data,System.Diagnostics,System.Drawing,System.Windows.Forms,System.Drawing.Color,EldeLin,OSLanguage,OSLanguage.Signal", _
                                      New String() {OSUtility.modAppUtils.AppPath & "\Dlls"}, msOutPutDll, sOut, sErr, Nothing) Then
 

@@ -69,4 +69,27 @@ Public Class Enums
         VBALight = 1
         PowerUser = 2
     End Enum
+
+    ''' <summary>Who a formula builder serves; a block whose excluded user types share a bit with it is hidden.</summary>
+    <Flags>
+    Public Enum UserType
+        Master = 0
+        VBA = ExcludedUserType.VBALight
+        EndUser = 4
+        NormalUser = 8
+    End Enum
+
+    ''' <summary>Kinds of scan criteria rule the formula and rule editors of 084_RaltaTra edit.</summary>
+    Public Enum enuCriteriaRuleType
+        enuNone = 0
+        enuBlank
+        enuTechnicalFormula
+        enuFundamentalFormula
+        enuFundamentalField
+        enuFundamentalRangeLowerOnly
+        enuFundamentalRangeUpperOnly
+        enuFundamentalRangeBoth
+        enuPattern
+        enuList
+    End Enum
 End Class

@@ -16,7 +16,7 @@
 Public Module Program
 
     Private Const USAGE As String = "usage: Host.exe list <assembly>" & vbLf &
-        "       Host.exe run <assembly> <class> <bars.csv> [name=value ...]" & vbLf &
+        "       Host.exe run <assembly> <class>[(constructor arguments)] <bars.csv> [name=value ...]" & vbLf &
         "       Host.exe show <assembly> <form or control class> [seconds]"
 
     ''' <summary>
@@ -407,6 +407,8 @@ Public Module Program
             modOTError.SilentReport = True
             ' The user's folder of the host: scripts and settings a plug-in keeps there.
             If String.IsNullOrEmpty(OSUtility.modAppUtils.UserAppPath) Then OSUtility.modAppUtils.UserAppPath = Path.Combine(OSUtility.modAppUtils.AppPath, "User")
+            ' The host's data engine, which settings files (CIni) are kept through.
+            Call New OSUtility.CUtility().SetDBEngine(New DAO.DBEngine())
             mbHostReady = True
         End If
         Try
