@@ -142,6 +142,13 @@
         Return bMineInOther OrElse bOtherInMine
     End Function
 
+    ''' <summary>
+    ''' Orders rules by fitness, highest first (for List.Sort).
+    ''' </summary>
+    Public Shared Function CompareHighestFitness(ByVal oA As CChromosome, ByVal oB As CChromosome) As Integer
+        Return oB.Fitness.CompareTo(oA.Fitness)
+    End Function
+
 End Class
 
 ''' <summary>
