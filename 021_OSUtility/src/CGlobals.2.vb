@@ -152,6 +152,10 @@ Partial Public Class CGlobals
         End Set
     End Property
 
+    ' Names of the scan lists' definition table (system lists database) and of the profile's lists table (084_RaltaTra).
+    Public Property gsSymbolListTable As String = "Lists"
+    Public Property gsProfileListTable As String = "OmniScanLists"
+
     ''' <summary>
     ''' CLSCompliant(False) marks this member as exposing a DAO COM interop type, so a CLS-compliant
     ''' assembly does not warn about it. gdbConfig and gdbSymbols carry the same attribute for the

@@ -158,6 +158,12 @@ Partial Public Class CUtility
             oSecAttr1.nLength = Marshal.SizeOf(oSecAttr1)
             oSecAttr2.nLength = Marshal.SizeOf(oSecAttr2)
 
+            ' Where kernel32 is missing (Mono on Linux) the process is started through .NET, also without waiting.
+            If Environment.OSVersion.Platform <> PlatformID.Win32NT Then
+                Process.Start(New ProcessStartInfo(sPath, sCommandLine) With {.WorkingDirectory = sWorkingDirectory, .UseShellExecute = False})
+                Return True
+            End If
+
             ' Returns as soon as the process is created and does not wait for it. Handles are not
             ' inherited by the child.
             StartInstance = CreateProcess(sPath, sCommandLine, oSecAttr1, oSecAttr2, False, 0, IntPtr.Zero, sWorkingDirectory, oStartupInfo, oProcessInfo)

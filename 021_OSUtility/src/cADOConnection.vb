@@ -287,7 +287,7 @@ Partial Public Class CADOConnection
     ''' OLE DB schema rowsets; other providers answer the same-named collection (Tables, Columns),
     ''' whose restrictions come in the same order (catalog, schema, table, type or column).
     ''' </summary>
-    Private Function GetSchemaTable(ByVal oSchema As Guid, ByVal sCollection As String, ByVal aosRestrictions() As Object) As DataTable
+    Public Function GetSchemaTable(ByVal oSchema As Guid, ByVal sCollection As String, ByVal aosRestrictions() As Object) As DataTable
         If TypeOf moConnection Is OleDb.OleDbConnection Then
             Return CType(moConnection, OleDb.OleDbConnection).GetOleDbSchemaTable(oSchema, aosRestrictions)
         End If

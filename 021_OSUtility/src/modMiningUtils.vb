@@ -30,6 +30,50 @@ Public Enum enuAIMeasurementType
 End Enum
 
 ''' <summary>
+''' The kind of AI block an input list belongs to: it decides which columns the input tables hold
+''' (condition, GA gene statistics or binning).
+''' </summary>
+Public Enum enuAIType
+   eConditionalLearning = 0
+   eGeneticAlgorithm
+   eNeuralNet
+End Enum
+
+''' <summary>
+''' How a neural-net input is cut into bins: by equal numbers of samples, by equal widths between
+''' a minimum and a maximum, or at the boundaries the user lists.
+''' </summary>
+Public Enum enuBinningMethod
+   enuSamples = 0
+   enuSize
+   enuCustom
+End Enum
+
+''' <summary>
+''' The binning of one neural-net input.
+''' </summary>
+Public Structure TypeBinSettings
+   Public nBinningMethod As enuBinningMethod
+   Public nNumBinsSamples As Integer
+   Public fMinBin As Single
+   Public fMaxBin As Single
+   Public nNumBinsSize As Integer
+   Public sCustomBoundaries As String
+
+   ''' <summary>
+   ''' The defaults of a new input: ten bins of equal samples.
+   ''' </summary>
+   Public Sub Initialize()
+      nBinningMethod = enuBinningMethod.enuSamples
+      nNumBinsSamples = 10
+      fMinBin = 0
+      fMaxBin = 0
+      nNumBinsSize = 10
+      sCustomBoundaries = ""
+   End Sub
+End Structure
+
+''' <summary>
 ''' One input of an AI probe: its number, side, kind, the formula or system it reads and the
 ''' symbol and timeframe it reads them on.
 ''' </summary>
@@ -78,6 +122,148 @@ Public Structure TypeInput
    Public dCVShort As Double
    Public bDisabledLong As Boolean
    Public bDisabledShort As Boolean
+   Public tBinSettings As TypeBinSettings
+   ' Which measurement of a system input is read, whether the GA keeps the gene per side, and
+   ' boolean data given with the input instead of a script to run.
+   Public nIndexSystemMeas As Integer
+   Public bPreserveLong As Boolean
+   Public bPreserveShort As Boolean
+   Public abUserData() As Boolean
+
+   ''' <summary>
+   ''' A system (or indicator measurement) input: oSystem is read at its measurement
+   ''' nIndexSystemMeas.
+   ''' </summary>
+   Public Sub New(ByVal nNumber As Integer, ByVal sFormula As String, ByVal sCondition As String, _
+                  ByVal oSystem As Object, ByVal nIndexSystemMeas As Integer, ByVal sSymbol As String, _
+                  ByVal nTimeframe As Integer, ByVal bDynamic As Boolean, ByVal nTolerance As Integer, _
+                  ByVal nSignal As enuAISignalType, ByVal bRequired As Boolean, ByVal bFrequencyDomain As Boolean, _
+                  ByVal sFrequencyDomain As String, ByVal nFrequencyDomain As Integer, _
+                  ByVal bDisabledLong As Boolean, ByVal bDisabledShort As Boolean, _
+                  ByVal bPreserveLong As Boolean, ByVal bPreserveShort As Boolean, _
+                  ByVal nIterationsLong As Integer, ByVal nIterationsShort As Integer, _
+                  ByVal nUsedLong As Integer, ByVal nUsedShort As Integer, _
+                  ByVal nRemovedLong As Integer, ByVal nRemovedShort As Integer, _
+                  ByVal dDeltaFitnessLong As Double, ByVal dDeltaFitnessShort As Double, _
+                  ByVal dDeltaPPTLong As Double, ByVal dDeltaPPTShort As Double, _
+                  ByVal dDeltaHRLong As Double, ByVal dDeltaHRShort As Double, _
+                  ByVal dDeltaECLong As Double, ByVal dDeltaECShort As Double, _
+                  ByVal dDFStDevLong As Double, ByVal dDFStDevShort As Double, _
+                  ByVal dStDevPPTLong As Double, ByVal dStDevPPTShort As Double, _
+                  ByVal dStDevHRLong As Double, ByVal dStDevHRShort As Double, _
+                  ByVal dStDevECLong As Double, ByVal dStDevECShort As Double, _
+                  ByVal dCVLong As Double, ByVal dCVShort As Double, _
+                  ByVal tBinSettings As TypeBinSettings)
+      Me.nNumber = nNumber
+      Me.sFormula = sFormula
+      Me.sCondition = sCondition
+      Me.oSystem = oSystem
+      Me.nIndexSystemMeas = nIndexSystemMeas
+      Me.sSymbol = sSymbol
+      Me.nTimeframe = nTimeframe
+      Me.bDynamic = bDynamic
+      Me.nTolerance = nTolerance
+      Me.nSignal = nSignal
+      Me.nType = enuAIMeasurementType.enuSystem
+      Me.bRequired = bRequired
+      Me.bFrequencyDomain = bFrequencyDomain
+      Me.sFrequencyDomain = sFrequencyDomain
+      Me.nFrequencyDomain = nFrequencyDomain
+      Me.bDisabledLong = bDisabledLong
+      Me.bDisabledShort = bDisabledShort
+      Me.bPreserveLong = bPreserveLong
+      Me.bPreserveShort = bPreserveShort
+      Me.nIterationsLong = nIterationsLong
+      Me.nIterationsShort = nIterationsShort
+      Me.nUsedLong = nUsedLong
+      Me.nUsedShort = nUsedShort
+      Me.nRemovedLong = nRemovedLong
+      Me.nRemovedShort = nRemovedShort
+      Me.dDeltaFitnessLong = dDeltaFitnessLong
+      Me.dDeltaFitnessShort = dDeltaFitnessShort
+      Me.dDeltaPPTLong = dDeltaPPTLong
+      Me.dDeltaPPTShort = dDeltaPPTShort
+      Me.dDeltaHRLong = dDeltaHRLong
+      Me.dDeltaHRShort = dDeltaHRShort
+      Me.dDeltaECLong = dDeltaECLong
+      Me.dDeltaECShort = dDeltaECShort
+      Me.dDFStDevLong = dDFStDevLong
+      Me.dDFStDevShort = dDFStDevShort
+      Me.dStDevPPTLong = dStDevPPTLong
+      Me.dStDevPPTShort = dStDevPPTShort
+      Me.dStDevHRLong = dStDevHRLong
+      Me.dStDevHRShort = dStDevHRShort
+      Me.dStDevECLong = dStDevECLong
+      Me.dStDevECShort = dStDevECShort
+      Me.dCVLong = dCVLong
+      Me.dCVShort = dCVShort
+      Me.tBinSettings = tBinSettings
+   End Sub
+
+   ''' <summary>
+   ''' An input of kind nType read from its formula (no system object).
+   ''' </summary>
+   Public Sub New(ByVal nNumber As Integer, ByVal sFormula As String, ByVal sCondition As String, _
+                  ByVal sSymbol As String, ByVal nTimeframe As Integer, ByVal bDynamic As Boolean, _
+                  ByVal nSignal As enuAISignalType, ByVal nType As enuAIMeasurementType, ByVal bRequired As Boolean, _
+                  ByVal bFrequencyDomain As Boolean, ByVal sFrequencyDomain As String, ByVal nFrequencyDomain As Integer, _
+                  ByVal bDisabledLong As Boolean, ByVal bDisabledShort As Boolean, _
+                  ByVal bPreserveLong As Boolean, ByVal bPreserveShort As Boolean, _
+                  ByVal nIterationsLong As Integer, ByVal nIterationsShort As Integer, _
+                  ByVal nUsedLong As Integer, ByVal nUsedShort As Integer, _
+                  ByVal nRemovedLong As Integer, ByVal nRemovedShort As Integer, _
+                  ByVal dDeltaFitnessLong As Double, ByVal dDeltaFitnessShort As Double, _
+                  ByVal dDeltaPPTLong As Double, ByVal dDeltaPPTShort As Double, _
+                  ByVal dDeltaHRLong As Double, ByVal dDeltaHRShort As Double, _
+                  ByVal dDeltaECLong As Double, ByVal dDeltaECShort As Double, _
+                  ByVal dDFStDevLong As Double, ByVal dDFStDevShort As Double, _
+                  ByVal dStDevPPTLong As Double, ByVal dStDevPPTShort As Double, _
+                  ByVal dStDevHRLong As Double, ByVal dStDevHRShort As Double, _
+                  ByVal dStDevECLong As Double, ByVal dStDevECShort As Double, _
+                  ByVal dCVLong As Double, ByVal dCVShort As Double, _
+                  ByVal tBinSettings As TypeBinSettings)
+      Me.nNumber = nNumber
+      Me.sFormula = sFormula
+      Me.sCondition = sCondition
+      Me.sSymbol = sSymbol
+      Me.nTimeframe = nTimeframe
+      Me.bDynamic = bDynamic
+      Me.nSignal = nSignal
+      Me.nType = nType
+      Me.bRequired = bRequired
+      Me.bFrequencyDomain = bFrequencyDomain
+      Me.sFrequencyDomain = sFrequencyDomain
+      Me.nFrequencyDomain = nFrequencyDomain
+      Me.bDisabledLong = bDisabledLong
+      Me.bDisabledShort = bDisabledShort
+      Me.bPreserveLong = bPreserveLong
+      Me.bPreserveShort = bPreserveShort
+      Me.nIterationsLong = nIterationsLong
+      Me.nIterationsShort = nIterationsShort
+      Me.nUsedLong = nUsedLong
+      Me.nUsedShort = nUsedShort
+      Me.nRemovedLong = nRemovedLong
+      Me.nRemovedShort = nRemovedShort
+      Me.dDeltaFitnessLong = dDeltaFitnessLong
+      Me.dDeltaFitnessShort = dDeltaFitnessShort
+      Me.dDeltaPPTLong = dDeltaPPTLong
+      Me.dDeltaPPTShort = dDeltaPPTShort
+      Me.dDeltaHRLong = dDeltaHRLong
+      Me.dDeltaHRShort = dDeltaHRShort
+      Me.dDeltaECLong = dDeltaECLong
+      Me.dDeltaECShort = dDeltaECShort
+      Me.dDFStDevLong = dDFStDevLong
+      Me.dDFStDevShort = dDFStDevShort
+      Me.dStDevPPTLong = dStDevPPTLong
+      Me.dStDevPPTShort = dStDevPPTShort
+      Me.dStDevHRLong = dStDevHRLong
+      Me.dStDevHRShort = dStDevHRShort
+      Me.dStDevECLong = dStDevECLong
+      Me.dStDevECShort = dStDevECShort
+      Me.dCVLong = dCVLong
+      Me.dCVShort = dCVShort
+      Me.tBinSettings = tBinSettings
+   End Sub
 End Structure
 
 Public Module modMiningUtils

@@ -420,6 +420,7 @@ Partial Public Class CSecurity
         Call InitializeNSP35()
 
         Call InitializeNSP41()
+        Call InitializeVotingEngine()
 
         For lIndex = 0 To (abBytes.Length - 1)
             abBytes(lIndex) = CByte(255 * Rnd())

@@ -76,6 +76,28 @@ Public MustInherit Class CCalculationsBase
     Public Overridable Sub Dispose()
     End Sub
 
+    ''' <summary>
+    ''' 0 when oOther holds the same output arrays as this calculation (same count, lengths and
+    ''' single, integer and date values), else 1.
+    ''' </summary>
+    Public Overridable Function CompareTo(ByVal oOther As CCalculationsBase) As Integer
+        If NumArrays <> oOther.NumArrays Then Return 1
+        For nArray As Short = 0 To CShort(NumArrays - 1)
+            If ArrayNumRec(nArray) <> oOther.ArrayNumRec(nArray) Then Return 1
+            For lRec As Integer = 0 To ArrayNumRec(nArray) - 1
+                Select Case ArrayType(nArray)
+                    Case enumCalculationArrayType.cat_Single
+                        If SingleData(nArray, lRec) <> oOther.SingleData(nArray, lRec) Then Return 1
+                    Case enumCalculationArrayType.cat_Integer
+                        If IntegerData(nArray, lRec) <> oOther.IntegerData(nArray, lRec) Then Return 1
+                    Case enumCalculationArrayType.cat_Date
+                        If DateData(nArray, lRec) <> oOther.DateData(nArray, lRec) Then Return 1
+                End Select
+            Next
+        Next
+        Return 0
+    End Function
+
 #Region "INSCalculations adapters"
     Private Function ncArraySingleData(ByVal nArrayIndex As Short) As Single() Implements INSCalculations.ArraySingleData
         Return ArraySingleData(nArrayIndex)

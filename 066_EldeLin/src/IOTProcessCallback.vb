@@ -50,6 +50,8 @@ Public Interface IOTProcessCallback
     ''' </summary>
     Function LoadOTData(ByVal oSymbol As INSSymbol, ByVal dMarketDate As Date, ByVal nDataType As enuSymbolType, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As Integer
     Function LoadOTDataNET(ByVal oSymbol As INSSymbol, ByVal dMarketDate As Date, ByVal nDataType As enuSymbolType, ByVal oPeriod As IPeriod, ByRef bAdjustNumRec As Boolean, ByRef dStartDate As Date) As IOTDP
+    ' The last nNumBarsToLoad daily bars up to dMarketDate as arrays (084_RaltaTra's technical scans, when OmniData is not the feed).
+    Function LoadOTDataArrays(ByVal sSymbol As String, ByVal sCountry As String, ByVal nSymbolType As enuSymbolType, ByVal dMarketDate As Date, ByVal nNumBarsToLoad As Integer, ByRef nNumBars As Integer, ByRef adDates() As Date, ByRef afOpen() As Single, ByRef afHigh() As Single, ByRef afLow() As Single, ByRef afClose() As Single, ByRef afVolume() As Single) As Boolean
 
     ' needs to go into the new interface
     Sub frmFocusListDataChanged()

@@ -6,7 +6,7 @@ Imports EldeLin.Security
 ''' <summary>
 ''' Friend members here are shared across this assembly and hidden from other assemblies.
 ''' </summary>
-Module modMain
+Public Module modMain
 
     Friend Const PROJECT_NAME As String = "Reporting Engine"
     Friend Const PROJECT_NAME_SHORT As String = "ReportingEngine"
@@ -23,5 +23,14 @@ Module modMain
 
     'New Security Object
     Friend goSecurity As New CSecurity
+
+    ''' <summary>
+    ''' The same licence object, for the voting engine, which reads the same authorizations.
+    ''' </summary>
+    Public ReadOnly Property SharedSecurity() As CSecurity
+        Get
+            Return goSecurity
+        End Get
+    End Property
 
 End Module

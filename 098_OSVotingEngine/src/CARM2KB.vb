@@ -24,7 +24,7 @@ Friend Class CARM2KB
     Private Const INI_SECT_ARM2 As String = "ARM2"
     Private Const INI_SECT_ARM2R3 As String = "ARM2REL3"
 
-    Public Const ARM2SYSTERM As enuTerm = enuTerm.enuMedium
+    Public Const ARM2SYSTERM As enuTerm = enuTerm.enuTermMedium
     Public Const KBLookupDisabled As Integer = -999
 
     Private Enum enuDirection As Integer
@@ -76,6 +76,13 @@ Friend Class CARM2KB
         Public ReadOnly nMinHits As Integer
         Public ReadOnly fMinDeviation As Single
         Public ReadOnly fMinRewardRisk As Single
+
+        Public Sub New(ByVal nMinAdvisor As Integer, ByVal nMinHits As Integer, ByVal fMinDeviation As Single, ByVal fMinRewardRisk As Single)
+            Me.nMinAdvisor = nMinAdvisor
+            Me.nMinHits = nMinHits
+            Me.fMinDeviation = fMinDeviation
+            Me.fMinRewardRisk = fMinRewardRisk
+        End Sub
     End Structure
 
     Public Structure TypeKBUnit
@@ -269,11 +276,11 @@ Friend Class CARM2KB
 
                 ' The minimum move in whole percent of today's close: Long 8, Medium 5, Short 3.
                 Select Case EnuTerm
-                    Case enuTerm.enuLong
+                    Case enuTerm.enuTermLong
                         nPercent = 8
-                    Case enuTerm.enuMedium
+                    Case enuTerm.enuTermMedium
                         nPercent = 5
-                    Case enuTerm.enuShort
+                    Case enuTerm.enuTermShort
                         nPercent = 3
                 End Select
 
@@ -395,15 +402,15 @@ Friend Class CARM2KB
                 ' characters are indexed.
                 Select Case sValue(0)
                     Case "S"
-                        maoFactor(nFactor - 1).enuTerm = enuTerm.enuShort
+                        maoFactor(nFactor - 1).enuTerm = enuTerm.enuTermShort
                         ' SetupTermType either returns True or throws, so construction continues
                         ' only with a valid term type.
                         If Not SetupTermType(maoFactor(nFactor - 1), sIniFile, sValue) Then Exit Sub
                     Case "M"
-                        maoFactor(nFactor - 1).enuTerm = enuTerm.enuMedium
+                        maoFactor(nFactor - 1).enuTerm = enuTerm.enuTermMedium
                         If Not SetupTermType(maoFactor(nFactor - 1), sIniFile, sValue) Then Exit Sub
                     Case "L"
-                        maoFactor(nFactor - 1).enuTerm = enuTerm.enuLong
+                        maoFactor(nFactor - 1).enuTerm = enuTerm.enuTermLong
                         If Not SetupTermType(maoFactor(nFactor - 1), sIniFile, sValue) Then Exit Sub
                     Case "D"
                         ' An unrecognised second letter leaves enuType at 0, so CalcKey marks that
@@ -656,11 +663,11 @@ Friend Class CARM2KB
 
                             nStep = 4
                             Select Case nModelTerm
-                                Case enuTerm.enuLong
+                                Case enuTerm.enuTermLong
                                     sTerm = "L"c
-                                Case enuTerm.enuMedium
+                                Case enuTerm.enuTermMedium
                                     sTerm = "M"c
-                                Case enuTerm.enuShort
+                                Case enuTerm.enuTermShort
                                     sTerm = "S"c
                                 Case Else
                                     sTerm = "M"c
@@ -769,13 +776,13 @@ Friend Class CARM2KB
     ''' </summary>
     Private Function nRetVal(ByVal Signal As Char, ByVal enuTerm As enuTerm) As Integer
 
-        If (Signal = "L"c And enuTerm = enuTerm.enuLong) Then
+        If (Signal = "L"c And enuTerm = enuTerm.enuTermLong) Then
             nRetVal = 0
-        ElseIf (Signal = "L"c And enuTerm = enuTerm.enuMedium) Then
+        ElseIf (Signal = "L"c And enuTerm = enuTerm.enuTermMedium) Then
             nRetVal = 1
-        ElseIf (Signal = "S"c And enuTerm = enuTerm.enuLong) Then
+        ElseIf (Signal = "S"c And enuTerm = enuTerm.enuTermLong) Then
             nRetVal = 2
-        ElseIf (Signal = "S"c And enuTerm = enuTerm.enuMedium) Then
+        ElseIf (Signal = "S"c And enuTerm = enuTerm.enuTermMedium) Then
             nRetVal = 3
         Else
             nRetVal = -1

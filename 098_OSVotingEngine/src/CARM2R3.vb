@@ -258,11 +258,11 @@ Class CARM2R3
         Dim oKBOutput As New CARM2KB.ARM2_KBOutput
 
         Select Case nModelTerm
-            Case enuTerm.enuShort
+            Case enuTerm.enuTermShort
                 snTerm = "S"
-            Case enuTerm.enuMedium
+            Case enuTerm.enuTermMedium
                 snTerm = "M"
-            Case enuTerm.enuLong
+            Case enuTerm.enuTermLong
                 snTerm = "L"
             ' An unrecognised term is reported as medium.
             Case Else

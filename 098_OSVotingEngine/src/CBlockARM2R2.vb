@@ -29,6 +29,29 @@ Imports OSVotingEngine.CVotingSignals
     Public bAvailable As Boolean
 
     ''' <summary>
+    ''' The canned accuracy levels of one knowledge base: level n (1 to nNumLevels) is the key
+    ''' sKeyPrefix &amp; n of section sSection in the knowledge base's INI file, holding
+    ''' "MinAdvisor,MinHits,MinDeviation,MinRewardRisk". Slot 0 is the user's custom level; it
+    ''' starts as the most accurate canned level, which is also the one selected.
+    ''' </summary>
+    Friend Sub New(ByVal sIniPath As String, ByVal sSection As String, ByVal nNumLevels As Integer, ByVal sKeyPrefix As String)
+      Dim asValues() As String
+      Dim nLevel As Integer
+
+      sName = sSection
+      ReDim atKBLookup(nNumLevels)
+      For nLevel = 1 To nNumLevels
+        asValues = CIni.LoadStringFromIni(sIniPath, sSection, sKeyPrefix & nLevel.ToString, "0,0,0,0").Split(","c)
+        If asValues.Length >= 4 Then
+          atKBLookup(nLevel) = New CARM2KB.TypeKBLookup(CInt(Val(asValues(0))), CInt(Val(asValues(1))), CSng(Val(asValues(2))), CSng(Val(asValues(3))))
+        End If
+      Next nLevel
+      atKBLookup(0) = atKBLookup(nNumLevels)
+      nIndex = nNumLevels
+      bAvailable = True
+    End Sub
+
+    ''' <summary>
     ''' Copies into a new array, so resizing or replacing elements in the target never touches this
     ''' instance. A Nothing source becomes a zero-length array.
     ''' </summary>
@@ -99,6 +122,24 @@ Imports OSVotingEngine.CVotingSignals
     End If
     ' Set even when no files were found, so an empty result still counts as loaded.
     mbInitialized = True
+  End Sub
+
+  ''' <summary>
+  ''' The canned settings and knowledge bases are read once and shared by every block; each new
+  ''' block starts with its own copy of the canned settings.
+  ''' </summary>
+  Public Sub New()
+    Dim nIndex As Integer
+
+    If Not mbInitialized Then LoadCannedSettings()
+
+    mtCannedStocks.CopyTo(mtStocks)
+    mtCannedFunds.CopyTo(mtFunds)
+    ReDim matFutures(matCannedFutures.Length - 1)
+    For nIndex = 0 To matCannedFutures.Length - 1
+      matCannedFutures(nIndex).CopyTo(matFutures(nIndex))
+    Next
+    mbDirty = True
   End Sub
 
   ''' <summary>
@@ -550,18 +591,18 @@ Imports OSVotingEngine.CVotingSignals
   ''' </summary>
   Friend Function GetSymbolKBAndCmdty(ByVal nSymbolType As enuSymbolType, ByRef tCannedSettings As TypeCannedSettings, ByRef oARM2KB As CARM2KB, ByVal nCommodity As Short) As Boolean
     Select Case nSymbolType
-      Case enuSymbolType.ssInvalid, enuSymbolType.ssStocks, enuSymbolType.ssOption, enuSymbolType.ssIndexOption, enuSymbolType.ssIndexFutureOption
+      Case enuSymbolType.enuSymbolTypeInvalid, enuSymbolType.enuSymbolTypeStock, enuSymbolType.enuSymbolTypeOption, enuSymbolType.enuSymbolTypeOption, enuSymbolType.enuSymbolTypeOption
         ' Assigning the structure copies its fields, but atKBLookup is an array reference, so the
         ' copy and the field share the same lookup array.
         tCannedSettings = mtStocks
         oARM2KB = moStocksKB
-      Case enuSymbolType.ssMutFund
+      Case enuSymbolType.enuSymbolTypeFund
         tCannedSettings = mtFunds
         oARM2KB = moFundsKB
-      Case enuSymbolType.ssCurrency, enuSymbolType.ssInterestRate, enuSymbolType.ssStockIndex
+      Case enuSymbolType.enuSymbolTypeForex, enuSymbolType.enuSymbolTypeFuture, enuSymbolType.enuSymbolTypeIndex
         tCannedSettings = matFutures(nCommodity)
         oARM2KB = moFuturesKB
-      Case enuSymbolType.ssFuture, enuSymbolType.ssIndex, enuSymbolType.ssFutureOption
+      Case enuSymbolType.enuSymbolTypeFuture, enuSymbolType.enuSymbolTypeIndex, enuSymbolType.enuSymbolTypeOption
         tCannedSettings = mtStocks
         oARM2KB = moStocksKB
       Case Else
@@ -687,13 +728,13 @@ Imports OSVotingEngine.CVotingSignals
         afVol = oDP.ArrVolume
         ' Element 0 of each pivot calculation holds price pivots and element 1 holds volume
         ' pivots, for the primary, secondary and tertiary terms.
-        anSPS = oparentDP.GetDPCalculation(enuDPCalculationType.dpcPP, enuTerm.tPrimary, afParm).ArrayIntegerData(0)
-        anMPS = oparentDP.GetDPCalculation(enuDPCalculationType.dpcPP, enuTerm.tSecondary, afParm).ArrayIntegerData(0)
-        anLPS = oparentDP.GetDPCalculation(enuDPCalculationType.dpcPP, enuTerm.tTertiary, afParm).ArrayIntegerData(0)
+        anSPS = oparentDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationTypePivotPoints, enuTerm.enuTermShort, afParm).ArrayIntegerData(0)
+        anMPS = oparentDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationTypePivotPoints, enuTerm.enuTermMedium, afParm).ArrayIntegerData(0)
+        anLPS = oparentDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationTypePivotPoints, enuTerm.enuTermLong, afParm).ArrayIntegerData(0)
         'Load volume pivot point history
-        anSPV = oparentDP.GetDPCalculation(enuDPCalculationType.dpcPP, enuTerm.tPrimary, afParm).ArrayIntegerData(1)
-        anMPV = oparentDP.GetDPCalculation(enuDPCalculationType.dpcPP, enuTerm.tSecondary, afParm).ArrayIntegerData(1)
-        anLPV = oparentDP.GetDPCalculation(enuDPCalculationType.dpcPP, enuTerm.tTertiary, afParm).ArrayIntegerData(1)
+        anSPV = oparentDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationTypePivotPoints, enuTerm.enuTermShort, afParm).ArrayIntegerData(1)
+        anMPV = oparentDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationTypePivotPoints, enuTerm.enuTermMedium, afParm).ArrayIntegerData(1)
+        anLPV = oparentDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationTypePivotPoints, enuTerm.enuTermLong, afParm).ArrayIntegerData(1)
         For nCurrRec = 0 To tSigInfo.nNumSignals - 1
           nToday = tSigInfo.anRec(nCurrRec)
           ' Only signals inside lStartRec..nEndRec are analyzed, and the probe output is captured
@@ -737,10 +778,10 @@ Imports OSVotingEngine.CVotingSignals
       'Get this system's signal
 
       Select Case SigSign(GetSignal(nToday, anSysSig(nSystem), mnTolerance, False))
-        Case enuSigSign.ssBuy
+        Case enuSigSign.enuLong
           'System is correctly BUYISH
           sSystemCorrectness = "L"c
-        Case enuSigSign.ssSell
+        Case enuSigSign.enuShort
           'System is correctly SELLISH
           sSystemCorrectness = "S"c
         Case Else
@@ -754,9 +795,9 @@ Imports OSVotingEngine.CVotingSignals
         ' because every agreeing system shares them.
         If tPivotPoint Is Nothing Then
           tPivotPoint = New CARM2KB.ARM2_PivotPoint
-          tPivotPoint.GetPivotPionts(nToday, nEnd, afClose, afHigh, afLow, anShortPPivots, anShortVPivots, enuTerm.tPrimary)
-          tPivotPoint.GetPivotPionts(nToday, nEnd, afClose, afHigh, afLow, anMediumPPivots, anMediumVPivots, enuTerm.tSecondary)
-          tPivotPoint.GetPivotPionts(nToday, nEnd, afClose, afHigh, afLow, anLongPPivots, anLongVPivots, enuTerm.tTertiary)
+          tPivotPoint.GetPivotPionts(nToday, nEnd, afClose, afHigh, afLow, anShortPPivots, anShortVPivots, enuTerm.enuTermShort)
+          tPivotPoint.GetPivotPionts(nToday, nEnd, afClose, afHigh, afLow, anMediumPPivots, anMediumVPivots, enuTerm.enuTermMedium)
+          tPivotPoint.GetPivotPionts(nToday, nEnd, afClose, afHigh, afLow, anLongPPivots, anLongVPivots, enuTerm.enuTermLong)
         End If
 
         aSystemParams = atSysStats(nSystem).resParm
@@ -778,7 +819,7 @@ Imports OSVotingEngine.CVotingSignals
 
         ' kboutput is returned ByRef and ends up holding the last record fetched, or an empty
         ' output if no system agreed. This is what the vote probe displays.
-        kboutput = oARM2KB.FetchRecord(asSystem(nSystem), aSystemParams, sSystemCorrectness, enuTerm.tSecondary, nCommodity, mtStocks.atKBLookup(mtStocks.nIndex), tCalcKey)
+        kboutput = oARM2KB.FetchRecord(asSystem(nSystem), aSystemParams, sSystemCorrectness, enuTerm.enuTermMedium, nCommodity, mtStocks.atKBLookup(mtStocks.nIndex), tCalcKey)
 
         If Not kboutput Is Nothing AndAlso CShort(kboutput.nGHits + kboutput.nLHits) <> 0 Then
           ' Confidence is the share of gain hits among all hits, as a percentage. For example, 30

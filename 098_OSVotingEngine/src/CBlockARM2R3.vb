@@ -52,6 +52,33 @@ Public Class CBlockARM2R3
 #Region " Construct/Serialize/Terminate "
 
     ''' <summary>
+    ''' The first block made sets up what all blocks share: the installed networks of each asset
+    ''' class, the knowledge bases (their ARM2 Release 3 section) and the network object.
+    ''' </summary>
+    Public Sub New()
+        Dim sNetworks As String
+
+        If Not mbInitialized Then
+            sNetworks = UserAppPath() & "\ARM2Networks\"
+            mcolStocks = New ArrayList
+            mcolFutures = New ArrayList
+            mcolFunds = New ArrayList
+            LoadNetWorks(mcolStocks, sNetworks & "Stocks\", "Stocks")
+            LoadNetWorks(mcolFutures, sNetworks & "Futures\", "Futures")
+            LoadNetWorks(mcolFunds, sNetworks & "Funds\", "Funds")
+
+            If FileExists(UserAppPath() & CBlockARM2R2.STOCKSKBFILE & ".ini") Then moStocksKB = New CARM2KB(UserAppPath() & CBlockARM2R2.STOCKSKBFILE & ".ini", "")
+            If FileExists(UserAppPath() & CBlockARM2R2.FUNDSKBFILE & ".ini") Then moFundsKB = New CARM2KB(UserAppPath() & CBlockARM2R2.FUNDSKBFILE & ".ini", "")
+            If FileExists(UserAppPath() & CBlockARM2R2.FUTURESKBFILE & ".ini") Then moFuturesKB = New CARM2KB(UserAppPath() & CBlockARM2R2.FUTURESKBFILE & ".ini", "")
+
+            moLastNetwork = New CARM2R3
+            mbInitialized = True
+        End If
+
+        mbDirty = True
+    End Sub
+
+    ''' <summary>
     ''' Deserialization reads the settings from the CIni that GetObjectData stored under "oIni".
     ''' </summary>
     Protected Sub New(ByVal oData As Runtime.Serialization.SerializationInfo, ByVal oContext As System.Runtime.Serialization.StreamingContext)
@@ -518,7 +545,7 @@ Public Class CBlockARM2R3
         Select Case nSymbolType
 
 
-            Case enuSymbolType.enuSymbolTypeStock, enuSymbolType.enuSymbolTypeIndex, enuSymbolType.enuSymbolTypeBond
+            Case enuSymbolType.enuSymbolTypeStock, enuSymbolType.enuSymbolTypeIndex, enuSymbolType.enuSymbolTypeFuture
 
                 sNetwork = sNetwork & "Stocks\"
                 ' Stock networks are reloaded only when the loaded network type changes.
@@ -543,7 +570,7 @@ Public Class CBlockARM2R3
 
                 oARM2KB = moFundsKB
 
-            Case enuSymbolType.enuSymbolTypeCommodity, enuSymbolType.enuSymbolTypeCurrency, enuSymbolType.enuSymbolTypeFuture
+            Case enuSymbolType.enuSymbolTypeCommodity, enuSymbolType.enuSymbolTypeForex, enuSymbolType.enuSymbolTypeFuture
 
                 sNetwork = sNetwork & "Futures\"
                 ' If either commodity file is missing, both fall back to the generic Futures pair,
@@ -564,10 +591,10 @@ Public Class CBlockARM2R3
                 oARM2KB = moFuturesKB
 
             ' These types use the stock networks and the stock KB.
-            Case enuSymbolType.enuSymbolTypeUnknown, _
-                enuSymbolType.enuSymbolTypeCash, _
-                enuSymbolType.enuSymbolTypeSpread, _
-                enuSymbolType.enuSymbolTypeOptionsChain
+            Case enuSymbolType.enuSymbolTypeNotSet, _
+                enuSymbolType.enuSymbolTypeForex, _
+                enuSymbolType.enuSymbolTypeStockSpread, _
+                enuSymbolType.enuSymbolTypeOption
                 'in the case of intraday/unknown; use the stock network
                 ' this would fail if we're not using daily, but taking a guess anyways here.
                 sNetwork = sNetwork & "Stocks\"
@@ -728,7 +755,7 @@ Public Class CBlockARM2R3
                 'Get the tracks sig index
                 ReDim anSysBarTrack(lStartRec + lNumRec)
 
-                If oSignals.TrackSignalsRange(oPeriod.Periodicity, oPeriod.Compression, nSys, 0, lStartRec + lNumRec, sTrackSystem, False, False, Nothing, Nothing, anSysBarTrack) > 0 Then
+                If oSignals.TrackSignalsRange(oPeriod.Periodicity, oPeriod.Compression, nSys, 0, lStartRec + lNumRec, sTrackSystem, False, False, Nothing, Nothing, anSysBarTrack, Nothing) > 0 Then
                     ' A fresh anSysBarTrack is allocated for every system because anSysSig keeps a
                     ' reference to it. Reusing one array would make every stored entry the same
                     ' data.
@@ -760,7 +787,7 @@ Public Class CBlockARM2R3
             If GetKBAndNetwork(CType(oDP, CNSDPBase).SymbolType, oARM2KB, oSymbol.Commodity) = False Then
 
                 If nProbeRec = -1 Then  'do not save this (it is graphic based "what if")
-                    oSignals.SetVoteLine(oPeriod.Periodicity, oPeriod.Compression, CType(oDP, CNSDPBase).NumRec, 0)
+                    oSignals.SetVoteLine(oPeriod.Periodicity, oPeriod.Compression, CType(oDP, CNSDPBase).NumRec, 0, Nothing, Nothing, Nothing, Nothing, Nothing)
                 End If
                 Exit Sub
 
@@ -778,13 +805,13 @@ Public Class CBlockARM2R3
 
             ' Each term's pivot calculation yields two integer arrays: element 0 feeds the P
             ' arrays and element 1 the V arrays passed to AnalyzeDay.
-            anSPDayRecs = oDP.GetDPCalculation(enuDPCalculationType.enuDPCalcPivotPoints, enuTerm.enuShort, afWeights).ArrayIntegerData(0)
-            anMPDayRecs = oDP.GetDPCalculation(enuDPCalculationType.enuDPCalcPivotPoints, enuTerm.enuMedium, afWeights).ArrayIntegerData(0)
-            anLPDayRecs = oDP.GetDPCalculation(enuDPCalculationType.enuDPCalcPivotPoints, enuTerm.enuLong, afWeights).ArrayIntegerData(0)
+            anSPDayRecs = oDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationTypePivotPoints, enuTerm.enuTermShort, afWeights).ArrayIntegerData(0)
+            anMPDayRecs = oDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationTypePivotPoints, enuTerm.enuTermMedium, afWeights).ArrayIntegerData(0)
+            anLPDayRecs = oDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationTypePivotPoints, enuTerm.enuTermLong, afWeights).ArrayIntegerData(0)
 
-            anSVDayRecs = oDP.GetDPCalculation(enuDPCalculationType.enuDPCalcPivotPoints, enuTerm.enuShort, afWeights).ArrayIntegerData(1)
-            anMVDayRecs = oDP.GetDPCalculation(enuDPCalculationType.enuDPCalcPivotPoints, enuTerm.enuMedium, afWeights).ArrayIntegerData(1)
-            anLVDayRecs = oDP.GetDPCalculation(enuDPCalculationType.enuDPCalcPivotPoints, enuTerm.enuLong, afWeights).ArrayIntegerData(1)
+            anSVDayRecs = oDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationTypePivotPoints, enuTerm.enuTermShort, afWeights).ArrayIntegerData(1)
+            anMVDayRecs = oDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationTypePivotPoints, enuTerm.enuTermMedium, afWeights).ArrayIntegerData(1)
+            anLVDayRecs = oDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationTypePivotPoints, enuTerm.enuTermLong, afWeights).ArrayIntegerData(1)
 
 
             For nTrack = 0 To oTrack.nNumSignals - 1
@@ -813,7 +840,7 @@ Public Class CBlockARM2R3
                 ' No signal passed the cutoff, so the vote line is stored empty.
                 If anARMRec Is Nothing Then
 
-                    oSignals.SetVoteLine(oPeriod.Periodicity, oPeriod.Compression, CType(oDP, CNSDPBase).NumRec, 0)
+                    oSignals.SetVoteLine(oPeriod.Periodicity, oPeriod.Compression, CType(oDP, CNSDPBase).NumRec, 0, Nothing, Nothing, Nothing, Nothing, Nothing)
 
                 Else
 
@@ -882,11 +909,11 @@ Public Class CBlockARM2R3
 
         nVotedSigSign = SigSign(nVotedSig)
         For nSys = 0 To nNumSystems - 1
-            nCurSigSign = SigSign(GetSignal(nToday, anSysSig(nSys), Tolerance))   'use default tolerance for bars This call is redundant dot net does this now
+            nCurSigSign = SigSign(GetSignal(nToday, anSysSig(nSys), Tolerance, False))   'use default tolerance for bars This call is redundant dot net does this now
 
-            If nCurSigSign = enuSigSign.enuSigSignLong Then
+            If nCurSigSign = enuSigSign.enuLong Then
                 sNewSigSys = "L"
-            ElseIf nCurSigSign = enuSigSign.enuSigSignShort Then
+            ElseIf nCurSigSign = enuSigSign.enuShort Then
                 sNewSigSys = "S"
             Else
                 sNewSigSys = " "
@@ -900,9 +927,9 @@ Public Class CBlockARM2R3
                 ' with the voted signal. Later agreeing systems reuse them.
                 If oPivotPoint Is Nothing Then
                     oPivotPoint = New CARM2KB.ARM2_PivotPoint
-                    oPivotPoint.GetPivotPionts(nToday, nEnd, afClose, afHigh, afLow, anShortPPivots, anShortVPivots, enuTerm.enuShort)
-                    oPivotPoint.GetPivotPionts(nToday, nEnd, afClose, afHigh, afLow, anMediumPPivots, anMediumVPivots, enuTerm.enuMedium)
-                    oPivotPoint.GetPivotPionts(nToday, nEnd, afClose, afHigh, afLow, anLongPPivots, anLongVPivots, enuTerm.enuLong)
+                    oPivotPoint.GetPivotPionts(nToday, nEnd, afClose, afHigh, afLow, anShortPPivots, anShortVPivots, enuTerm.enuTermShort)
+                    oPivotPoint.GetPivotPionts(nToday, nEnd, afClose, afHigh, afLow, anMediumPPivots, anMediumVPivots, enuTerm.enuTermMedium)
+                    oPivotPoint.GetPivotPionts(nToday, nEnd, afClose, afHigh, afLow, anLongPPivots, anLongVPivots, enuTerm.enuTermLong)
                 End If
 
                 afParm = atSysStats(nSys).resParm
@@ -928,7 +955,7 @@ Public Class CBlockARM2R3
 
 
                 ' The network is always queried with the medium term.
-                kboutput = moLastNetwork.MICROPREDITOR(asSystem(nSys), sNewSigSys, CType(enuTerm.enuMedium, enuTerm), oKBInfo)
+                kboutput = moLastNetwork.MICROPREDITOR(asSystem(nSys), sNewSigSys, CType(enuTerm.enuTermMedium, enuTerm), oKBInfo)
 
                 If Not kboutput Is Nothing Then
 

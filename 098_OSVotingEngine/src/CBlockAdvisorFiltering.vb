@@ -49,6 +49,15 @@ Imports System.Runtime.InteropServices
     Private mbReversingSignals As Boolean
     Private moStops As CBlockStops
 
+    ''' <summary>
+    ''' A new block has the settings LoadSettings gives when nothing is stored: a fixed cutoff of
+    ''' 0, and the default stops and optimisation metric.
+    ''' </summary>
+    Public Sub New()
+        ApplySettings(New OSUtility.CIni)
+        mbDirty = True
+    End Sub
+
     ' Constructor for deserialization
     'MOD 6/23/2011 - added this support
     Protected Sub New(ByVal oData As System.Runtime.Serialization.SerializationInfo, ByVal oContext As System.Runtime.Serialization.StreamingContext)
@@ -240,15 +249,15 @@ Imports System.Runtime.InteropServices
 
             oINI = New OSUtility.CIni(sFilePath, msUniqueID, sStrategyPassWord, oDB)
             'bugfix 3444 fixing bug 3385 where this mysteriously got set to "offline" mode.
-            eOptimizeBy = oINI.LoadData("General", "OptimizeBy", enuCalculationType.enuInsample)
+            eOptimizeBy = oINI.LoadData("General", "OptimizeBy", enuCalculationType.enuCalculationTypeHitRate)
             ' An OptimizeBy value that is not recognised is saved back as in-sample before
             ' ApplySettings reads it.
             Select Case eOptimizeBy 'legacy stored these values differently
-                Case enuCalculationType.enuInsample, enuCalculationType.enuOutofSample, enuCalculationType.enuOffline, enuCalculationType.enuContinuous
+                Case enuCalculationType.enuCalculationTypeHitRate, enuCalculationType.enuCalculationTypeAPR, enuCalculationType.enuCalculationTypeNetProfit, enuCalculationType.enuCalculationTypeAvgPerTrade
                 Case Else 'in case it's set to something weird, set it to default
 
                     'bugfix 3598
-                    oINI.SaveData("General", "OptimizeBy", enuCalculationType.enuInsample)
+                    oINI.SaveData("General", "OptimizeBy", enuCalculationType.enuCalculationTypeHitRate)
             End Select
             'end fix3444
 
@@ -376,13 +385,13 @@ Imports System.Runtime.InteropServices
         Dim sNativeInfo As String = String.Empty
 
         Try
-            colList.Add("MinAdvisor", EldeLin.enuFieldType.enuNumericType)
-            colList.Add("CutoffType", EldeLin.enuFieldType.enuNumericType)
-            colList.Add("Performance", EldeLin.enuFieldType.enuNumericType)
-            colList.Add("OptimizeBy", EldeLin.enuFieldType.enuNumericType)
-            colList.Add("Term", EldeLin.enuFieldType.enuNumericType)
-            colList.Add("NumBars", EldeLin.enuFieldType.enuNumericType)
-            colList.Add("ReversingSignal", EldeLin.enuFieldType.enuBooleanType)
+            colList.Add("MinAdvisor", EldeLin.enuFieldType.enuFieldTypeSingle)
+            colList.Add("CutoffType", EldeLin.enuFieldType.enuFieldTypeSingle)
+            colList.Add("Performance", EldeLin.enuFieldType.enuFieldTypeSingle)
+            colList.Add("OptimizeBy", EldeLin.enuFieldType.enuFieldTypeSingle)
+            colList.Add("Term", EldeLin.enuFieldType.enuFieldTypeSingle)
+            colList.Add("NumBars", EldeLin.enuFieldType.enuFieldTypeSingle)
+            colList.Add("ReversingSignal", EldeLin.enuFieldType.enuFieldTypeBoolean)
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
@@ -563,7 +572,7 @@ Imports System.Runtime.InteropServices
         ' and fixed.
         mnCutoffType = CType(oIni.LoadData("General", "CutoffType", CInt(IIf(bOptimizeAdvisor, enuCutoffType.enuOptimized, enuCutoffType.enuFixed))), enuCutoffType)
         ' Also rebuilds moStops and both stop objects; CalcStatistics applies moStops.
-        ctlOptimizationMetrics.LoadSettings(oIni, moStops, moStopNBar, moStopNPP, False, mbReversingSignals, True, mnOptimizeBy, enuCalculationType.enuInsample)
+        ctlOptimizationMetrics.LoadSettings(oIni, moStops, moStopNBar, moStopNPP, False, mbReversingSignals, True, mnOptimizeBy, enuCalculationType.enuCalculationTypeHitRate)
         mdSettingsDate = oIni.LoadData("General", "SettingsDate", #1/1/1970#)
 
     End Sub
@@ -984,8 +993,8 @@ LocalError:
             'Map the sharpe estimate to a probability in the range given. The better the advisor stats, 
             'the closer to 1 the probability.
             Select Case nSymbolType
-                Case EldeLin.enuSymbolType.enuStock, EldeLin.enuSymbolType.enuFuture, EldeLin.enuSymbolType.enuIndex, _
-                     EldeLin.enuSymbolType.enuForex, EldeLin.enuSymbolType.enuFund, EldeLin.enuSymbolType.enuSpot, EldeLin.enuSymbolType.enuCommodity
+                Case EldeLin.enuSymbolType.enuSymbolTypeStock, EldeLin.enuSymbolType.enuSymbolTypeFuture, EldeLin.enuSymbolType.enuSymbolTypeIndex, _
+                     EldeLin.enuSymbolType.enuSymbolTypeForex, EldeLin.enuSymbolType.enuSymbolTypeFund, EldeLin.enuSymbolType.enuSymbolTypeCommodity, EldeLin.enuSymbolType.enuSymbolTypeCommodity
 
                     If fSharpeEst <= 0 Then
                         dSharpe = 0.4
@@ -996,7 +1005,7 @@ LocalError:
                         dSharpe = dSharpe / 100
                     End If
 
-                Case EldeLin.enuSymbolType.enuIntraday, EldeLin.enuSymbolType.enuBasket, EldeLin.enuSymbolType.enuSystemBlock, EldeLin.enuSymbolType.enuSymbolSystem
+                Case EldeLin.enuSymbolType.enuSymbolTypeNotSet, EldeLin.enuSymbolType.enuSymbolTypeGroup, EldeLin.enuSymbolType.enuSymbolTypeComposite, EldeLin.enuSymbolType.enuSymbolTypeComposite
 
                     If fSharpeEst <= 0 Then
                         dSharpe = 0.4

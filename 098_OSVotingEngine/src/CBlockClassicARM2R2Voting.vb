@@ -22,6 +22,16 @@ Imports OSUtility.modSignals.enuSigSign
 	Dim moARM2R2 As CStrategyBlockBase
 
 	''' <summary>
+	''' A new block owns a new voting child and a new ARM2R2 child, synchronised as on loading.
+	''' </summary>
+	Public Sub New()
+		moVote = New CBlockVoting()
+		moARM2R2 = New CBlockARM2R2()
+
+		SynchronizeVoteProperties()
+	End Sub
+
+	''' <summary>
 	''' Deserialization constructor: it restores both children under the same keys that
 	''' GetObjectData writes.
 	''' </summary>

@@ -21,6 +21,15 @@ Imports System.Runtime.Serialization
     Private moARM2R3 As CStrategyBlockBase
 
     ''' <summary>
+    ''' A new block owns a new voting block and a new ARM2R3 block, synchronised as on loading.
+    ''' </summary>
+    Public Sub New()
+        moVote = New CBlockVoting()
+        moARM2R3 = New CBlockARM2R3()
+        SynchronizeVoteProperties()
+    End Sub
+
+    ''' <summary>
     ''' Deserialization constructor: the keys and types read here must match those written in
     ''' GetObjectData, or stored blocks will no longer load.
     ''' </summary>

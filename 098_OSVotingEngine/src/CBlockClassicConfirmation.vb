@@ -22,6 +22,14 @@ Imports System.Runtime.InteropServices
 
 
 #Region "Serialization"
+    ''' <summary>
+    ''' A new block owns a new systems-testing block and a new confirmation block.
+    ''' </summary>
+    Public Sub New()
+        moSystems = New CBlockSystemTesting
+        moConfirmation = New CBlockConfirmation
+    End Sub
+
     'Constructor to deserialize
     Protected Sub New(ByVal oData As SerializationInfo, ByVal oContext As StreamingContext)
         ' Only the two child blocks are restored. The keys must match those written in
@@ -543,7 +551,7 @@ Imports System.Runtime.InteropServices
             ' With the weighted method and a positive offset, one aligned series is built per
             ' voted signal instead of a single run at the other timeframe. PrepareAlignedSignals
             ' reads the signals already voted in oSignals for this period.
-            If moSystems.Timeframe > 0 AndAlso HigherTimeframesMethod = enuHigherTimeframesMethod.eOpenTimeframeWeighted Then
+            If moSystems.Timeframe > 0 AndAlso HigherTimeframesMethod = enuHigherTimeframesMethod.enuUseCurrentBar Then
                 If Not PrepareAlignedSignals(moSystems.Timeframe, oADP, nPeriodicity, nCompression, oSignals, bOptimize, tLocalAnalyzeSettings, oConfirmSymbol, oADPResult) Then
                     Call oSignals.ClearTracks(nPeriodicity, nCompression)
                     Exit Sub
@@ -553,7 +561,7 @@ Imports System.Runtime.InteropServices
 
             ' This condition is the exact complement of the one above, so only one of the two
             ' preparation paths runs.
-            If HigherTimeframesMethod <> enuHigherTimeframesMethod.eOpenTimeframeWeighted OrElse moSystems.Timeframe <= 0 Then
+            If HigherTimeframesMethod <> enuHigherTimeframesMethod.enuUseCurrentBar OrElse moSystems.Timeframe <= 0 Then
                 ' A Timeframe of 0 keeps the caller's period. Any other value moves to another
                 ' entry of mcolTimeframes, and the whole adjusted series is then analyzed.
                 If moSystems.Timeframe <> 0 Then
@@ -579,7 +587,7 @@ Imports System.Runtime.InteropServices
                 ' This change stays on moConfirmation after the call; only LoadSettings and
                 ' EditSettingsEx set the method back from the systems block.
                 If moSystems.Timeframe <= 0 Then
-                    moConfirmation.HigherTimeframesMethod = enuHigherTimeframesMethod.eAlignedComposite
+                    moConfirmation.HigherTimeframesMethod = enuHigherTimeframesMethod.enuAlign
                 End If
             End If
 
@@ -589,7 +597,7 @@ Imports System.Runtime.InteropServices
             If bConfirmSystemReRun = True Or bHigherTimeframesSystemReRun = True Then
                 tSettings.bOptimized = tLocalAnalyzeSettings.bOptimized
                 'Convert higher timeframes to lower timeframes
-                Call oSignals.ConvertTracks(nPeriodicity, nCompression, oADP, oDP, HigherTimeframesMethod = enuHigherTimeframesMethod.eOpenTimeframeWeighted OrElse HigherTimeframesMethod = enuHigherTimeframesMethod.eOpenTimeframe, moSystems.Timeframe < 0, moConfirmation.ToleranceBefore, moConfirmation.ToleranceAfter)
+                Call oSignals.ConvertTracks(nPeriodicity, nCompression, oADP, oDP, HigherTimeframesMethod = enuHigherTimeframesMethod.enuUseCurrentBar OrElse HigherTimeframesMethod = enuHigherTimeframesMethod.enuUsePreviousBarNative, moSystems.Timeframe < 0, moConfirmation.ToleranceBefore, moConfirmation.ToleranceAfter)
             End If
             If bConfirmSystemReRun = True Then
                 ' The run date and backtest end are written only when the local run actually
@@ -632,7 +640,7 @@ Imports System.Runtime.InteropServices
             ' For the weighted method, tracks of this period are cleared after confirmation
             ' whenever the offset is nonzero, including negative offsets that took the other
             ' branch.
-            If HigherTimeframesMethod = enuHigherTimeframesMethod.eOpenTimeframeWeighted AndAlso moSystems.Timeframe <> 0 Then
+            If HigherTimeframesMethod = enuHigherTimeframesMethod.enuUseCurrentBar AndAlso moSystems.Timeframe <> 0 Then
                 Call oSignals.ClearTracks(nPeriodicity, nCompression)
             End If
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sKB)
@@ -757,7 +765,7 @@ Imports System.Runtime.InteropServices
         Get
             Dim sKB As String = String.Empty
             Try
-                VBAScriptNotifyPriority = enumNotifyPriority.eSkipDuplicated
+                VBAScriptNotifyPriority = enumNotifyPriority.enuLowest
             Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sKB)
                 Call modOTError.LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKB, False)
             End Try

@@ -28,6 +28,16 @@ Public Class CBlockClassicOTVoting
     Private moAdvisorFilter As CStrategyBlockBase       ' advisor filter (with cutoff)
 
     ''' <summary>
+    ''' A new block owns a new vote and a new advisor filter, synchronised as on loading.
+    ''' </summary>
+    Public Sub New()
+        moVote = New CBlockVoting()
+        moAdvisorFilter = New CBlockAdvisorFiltering()
+
+        SynchronizeVoteProperties()
+    End Sub
+
+    ''' <summary>
     ''' Deserialize.
     ''' </summary>
     Protected Sub New(ByVal oData As System.Runtime.Serialization.SerializationInfo, ByVal oContext As System.Runtime.Serialization.StreamingContext)

@@ -22,6 +22,20 @@ Imports System.Runtime.InteropServices
 #Region "SERIALIZATION"
 
     ''' <summary>
+    ''' A new block has the settings LoadSettings gives when nothing is stored (tolerances 1, any
+    ''' confirmation at 60 percent) and the voting block, set to any, that votes aligned signals.
+    ''' </summary>
+    Public Sub New()
+        ApplySettings(New CIni())
+
+        moVote = New CBlockVoting()
+        moVote.VoteMethod = CBlockVoting.enuVoteMethod.enuAny
+        moVote.UniqueID = msUniqueID
+
+        mbDirty = True
+    End Sub
+
+    ''' <summary>
     ''' A deserialized block gets its settings from the CIni stored under "oIni". It is marked
     ''' dirty, so the next SaveSettings stamps a new SettingsDate.
     ''' </summary>
@@ -341,10 +355,10 @@ Imports System.Runtime.InteropServices
         Dim sNativeException As String = String.Empty
 
         Try
-            colList.Add("ToleranceBefore", enuFieldType.enuTypeInteger)
-            colList.Add("ToleranceAfter", enuFieldType.enuTypeInteger)
-            colList.Add("ConfirmMethod", enuFieldType.enuTypeInteger)
-            colList.Add("ConfirmPct", enuFieldType.gnTypeFloat)
+            colList.Add("ToleranceBefore", enuFieldType.enuFieldTypeLong)
+            colList.Add("ToleranceAfter", enuFieldType.enuFieldTypeLong)
+            colList.Add("ConfirmMethod", enuFieldType.enuFieldTypeLong)
+            colList.Add("ConfirmPct", enuFieldType.enuFieldTypeSingle)
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeException)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeException, False)
         End Try
@@ -555,7 +569,7 @@ Imports System.Runtime.InteropServices
             ' This counting pass sizes the slot arrays. It must follow the same branches as
             ' the filling pass below, which advances unSigIndex at most once per slot counted
             ' here.
-            If mnHigherTimeframesMethod = enuHigherTimeframesMethod.enuOnlyLatestSignals Then
+            If mnHigherTimeframesMethod = enuHigherTimeframesMethod.enuUseCurrentBar Then
                 nNumSignals += 1
             Else
                 nNumSignals += oSignals.NumTracks(oPeriod.Periodicity, oPeriod.Compression)
@@ -606,7 +620,7 @@ Imports System.Runtime.InteropServices
         'Set the signals to analogs
         'Set the track signals
         If oSignals.HasTracks Then
-            If mnHigherTimeframesMethod = enuHigherTimeframesMethod.enuOnlyLatestSignals Then
+            If mnHigherTimeframesMethod = enuHigherTimeframesMethod.enuUseCurrentBar Then
                 nNumAnalogsConfirmWith(unSigIndex) = GetSignalsToConfirmWith(oDP, oPeriod, -1, nStartRec, nNumRec, oSignals, tSettings, anPeriodicity(unSigIndex), anCompression(unSigIndex), anSignals)
                 ' GetSignalsToConfirmWith returns -1 or 0 when it has nothing. Such a slot is
                 ' reused by the next line, because unSigIndex is not advanced.
@@ -649,7 +663,7 @@ Imports System.Runtime.InteropServices
         For i = 1 To oSignals.NumChildSignals - 1
             'Choose the first Vote
             If oSignals.ChildSignals(i).HasVote Then
-                If mnHigherTimeframesMethod = enuHigherTimeframesMethod.enuOnlyLatestSignals Then
+                If mnHigherTimeframesMethod = enuHigherTimeframesMethod.enuUseCurrentBar Then
                     nNumAnalogsConfirmWith(unSigIndex) = GetSignalsToConfirmWith(oDP, oPeriod, -1, nStartRec, nNumRec, oSignals, tSettings, anPeriodicity(unSigIndex), anCompression(unSigIndex), anSignals)
                 Else
                     nNumAnalogsConfirmWith(unSigIndex) = GetSignalsToConfirmWith(oDP, oPeriod, -1, nStartRec, nNumRec, oSignals.ChildSignals(i), tSettings, anPeriodicity(unSigIndex), anCompression(unSigIndex), anSignals)
@@ -678,7 +692,7 @@ Imports System.Runtime.InteropServices
                 'If no Vote, choose the track
                 If oSignals.ChildSignals(i).HasTracks Then
                     For j As Integer = 0 To oSignals.ChildSignals(i).NumTracks(oPeriod.Periodicity, oPeriod.Compression) - 1
-                        If mnHigherTimeframesMethod = enuHigherTimeframesMethod.enuOnlyLatestSignals Then
+                        If mnHigherTimeframesMethod = enuHigherTimeframesMethod.enuUseCurrentBar Then
                             nNumAnalogsConfirmWith(unSigIndex) = GetSignalsToConfirmWith(oDP, oPeriod, j, nStartRec, nNumRec, oSignals, tSettings, anPeriodicity(unSigIndex), anCompression(unSigIndex), anSignals)
                         Else
                             nNumAnalogsConfirmWith(unSigIndex) = GetSignalsToConfirmWith(oDP, oPeriod, j, nStartRec, nNumRec, oSignals.ChildSignals(i), tSettings, anPeriodicity(unSigIndex), anCompression(unSigIndex), anSignals)
@@ -736,7 +750,7 @@ Imports System.Runtime.InteropServices
         Dim nRes As Integer
         Dim nSig As Integer
 
-        If mnHigherTimeframesMethod = enuHigherTimeframesMethod.enuOnlyLatestSignals Then
+        If mnHigherTimeframesMethod = enuHigherTimeframesMethod.enuUseCurrentBar Then
             ' In enuOnlyLatestSignals mode the aligned signals are wrapped in a temporary
             ' container and voted with moVote. moVote is set to enuAny in the serialization
             ' constructor, so any aligned line's signal reaches the result.
@@ -832,7 +846,7 @@ Imports System.Runtime.InteropServices
                 bConfirmed = True
             ElseIf ConfirmSignal(nSig, anSigWith.Length, nNumLongsBefore + nNumLongsAfter, nNumShortsBefore + nNumShortsAfter, nConfirmMethod, fConfirmPct) Then
                 'Confirm using signals before or after
-                If modSignals.SigSign(nSig) = enuSigSign.enuSigLong Then
+                If modSignals.SigSign(nSig) = enuSigSign.enuLong Then
                     'Long
                     anSigDst(nNewRecLong) = nSig
                     ' The signal and its pattern info are copied to the latest bar at which a
@@ -923,14 +937,14 @@ Imports System.Runtime.InteropServices
 
         Select Case nMethod
             Case enuConfirmationMethod.enuAny
-                If ((nSigSign = enuSigSign.enuSigLong) And (nNumLongs > 0)) Or ((nSigSign = enuSigSign.enuSigShort) And (nNumShorts > 0)) Then
+                If ((nSigSign = enuSigSign.enuLong) And (nNumLongs > 0)) Or ((nSigSign = enuSigSign.enuShort) And (nNumShorts > 0)) Then
                     Return True
                 End If
 
             Case enuConfirmationMethod.enuAll
                 ' With no confirming slots at all, 0 = 0 holds, so enuAll passes every signal.
                 ' enuAny does not.
-                If ((nSigSign = enuSigSign.enuSigLong) And (nNumLongs = nTotalConfirm)) Or ((nSigSign = enuSigSign.enuSigShort) And (nNumShorts = nTotalConfirm)) Then
+                If ((nSigSign = enuSigSign.enuLong) And (nNumLongs = nTotalConfirm)) Or ((nSigSign = enuSigSign.enuShort) And (nNumShorts = nTotalConfirm)) Then
                     Return True
                 End If
 
@@ -940,11 +954,11 @@ Imports System.Runtime.InteropServices
                 ' longs, 1 short, 0.6: 0.667 > 0.333 and 0.667 >= 0.6, so a long is confirmed.
                 fLongsPct = CDbl(nNumLongs) / nTotalConfirm
                 fShortsPct = CDbl(nNumShorts) / nTotalConfirm
-                If nSigSign = enuSigSign.enuSigLong Then
+                If nSigSign = enuSigSign.enuLong Then
                     ' The signal's side must lead the other side outright. A tie fails even
                     ' when it reaches fPercent.
                     If (fLongsPct > fShortsPct) And (fLongsPct >= fPercent) Then Return True
-                ElseIf nSigSign = enuSigSign.enuSigShort Then
+                ElseIf nSigSign = enuSigSign.enuShort Then
                     If (fShortsPct > fLongsPct) And (fShortsPct >= fPercent) Then Return True
                 End If
         End Select
@@ -982,7 +996,7 @@ Imports System.Runtime.InteropServices
             ' look-back. Confirmations older than that belong to a different trade.
             If anMainSig(i) Then
                 nSigSign = modSignals.SigSign(anMainSig(i))
-                If nSigSign = enuSigSign.enuSigNone Then
+                If nSigSign = enuSigSign.enuNone Then
                     'Check main tool exit signals
                     If IsExitSignal(anMainSig(i)) Then Exit For
                 Else
@@ -994,13 +1008,13 @@ Imports System.Runtime.InteropServices
             'Check for a valid signal confirm
             If anSig(i) Then
                 nSigSign = modSignals.SigSign(anSig(i))
-                If nSigSign = enuSigSign.enuSigLong Then
+                If nSigSign = enuSigSign.enuLong Then
                     nNumLongsBefore += 1
                     bFoundSignalLongBefore = True
                     ' Only the nearest confirming signal counts, whatever its direction. An
                     ' earlier signal on the same line is never seen.
                     Exit For
-                ElseIf nSigSign = enuSigSign.enuSigShort Then
+                ElseIf nSigSign = enuSigSign.enuShort Then
                     nNumShortsBefore += 1
                     bFoundSignalShortBefore = True
                     Exit For
@@ -1019,7 +1033,7 @@ Imports System.Runtime.InteropServices
         For i = nRec + 1 To nEndRec
             If anMainSig(i) Then
                 nSigSign = modSignals.SigSign(anMainSig(i))
-                If nSigSign = enuSigSign.enuSigNone Then
+                If nSigSign = enuSigSign.enuNone Then
                     'If main tool has an exit signal, we can´t take the signal
                     'When having VoteBoth or protected reversals we should stopOnExit is set to false 
                     'then we can detect a new reversal directly once detected and wait for it
@@ -1037,7 +1051,7 @@ Imports System.Runtime.InteropServices
 
             If anSig(i) Then
                 nSigSign = SigSign(anSig(i))
-                If nSigSign = enuSigSign.enuSigLong Then
+                If nSigSign = enuSigSign.enuLong Then
                     ' A line that already agreed before the bar is not counted again after it.
                     If bFoundSignalLongBefore Then Exit For
                     nNumLongsAfter += 1
@@ -1047,7 +1061,7 @@ Imports System.Runtime.InteropServices
                     If i <= nSigRecLong Then Exit For
                     nSigRecLong = i
                     Return
-                ElseIf nSigSign = enuSigSign.enuSigShort Then
+                ElseIf nSigSign = enuSigSign.enuShort Then
                     If bFoundSignalShortBefore Then Exit For
                     nNumShortsAfter += 1
                     If i <= nSigRecShort Then Exit For

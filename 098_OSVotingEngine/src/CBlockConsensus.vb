@@ -25,7 +25,7 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
     Private msSelectedSymbol As String             'The currently selected symbol in the signal preview UI.
     Private mdSelectedDate As Date                 'The currently selected date in the signal preview UI.
     Private mnSelectedIndividual As Integer        'The currently selected individual, as an index into the population (not used anymore,however number from 2007 loads this value).
-    Private mcolInputs As Collection    '<modAITypes.TypeInput>
+    Private mcolInputs As Collection    '<OSUtility.TypeInput>
 
     'Stops
     Private moStops As CBlockStops
@@ -95,6 +95,21 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
 #End Region
 
 #Region " Serialization "
+
+    ''' <summary>
+    ''' A new block has no inputs yet (LoadSettings fills the tables and the matrices from the
+    ''' strategy), empty score caches and the settings ApplySettings gives when nothing is stored.
+    ''' </summary>
+    Public Sub New()
+        mcolLongScoreValues = New Dictionary(Of String, Short())
+        mcolShortScoreValues = New Dictionary(Of String, Short())
+        mcolScoreLastDate = New Dictionary(Of String, Date)
+
+        mdtNNInputs = New DataTable
+        mdtSystemParams = New DataTable
+        ApplySettings(New CIni, False)
+        mbDirty = True
+    End Sub
 
     Protected Sub New(ByVal oData As SerializationInfo, ByVal oContext As StreamingContext)
         Me.New()
@@ -359,7 +374,7 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
         Get
             Dim sRet As String = ""
             Dim lCounter As Integer
-            Dim oInput As modAITypes.TypeInput
+            Dim oInput As OSUtility.TypeInput
             Dim asTemp() As String
 
             If mcolInputs Is Nothing Then
@@ -488,7 +503,7 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
                 ' on. A single input reports not trainable.
                 If (mbRetrain Or mbCollect) And (mcolInputs.Count > 1) Then
                     If moLongMatrix Is Nothing Then
-                        vRet = enuAITrain.enuAINeedsRetraining
+                        vRet = enuAITrain.enuAITrainFull
                         Exit Try
                     End If
                     ' Only a global matrix with collected data and collecting off reports as
@@ -499,19 +514,19 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
                         Dim bData As Boolean
 
                         oConn.Open()
-                        bData = moLongMatrix.CheckDataExistance(oConn, msUniqueID)
+                        bData = moLongMatrix.CheckDataExistance(oConn, msUniqueID, Nothing, Nothing)
                         oConn.Close()
                         oConn.Dispose()
 
                         If bData And Not mbCollect Then
-                            vRet = enuAITrain.enuAITrained
+                            vRet = enuAITrain.enuAITrainResumeTraining
                             Exit Try
                         End If
                     End If
-                    vRet = enuAITrain.enuAINeedsRetraining
+                    vRet = enuAITrain.enuAITrainFull
                     Exit Try
                 Else
-                    vRet = enuAITrain.enuAINotTrainable
+                    vRet = enuAITrain.enuAITrainNone
                 End If
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -590,7 +605,7 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
             ' A schema mismatch raises here. The catch below only logs it, so the rest of the load
             ' is skipped.
             ValidateTables(oConn)
-            UpdateMeasurements(oConn, msUniqueID, modAITypes.enuAIType.enuAIConsensus, False)
+            UpdateMeasurements(oConn, msUniqueID, OSUtility.enuAIType.eConditionalLearning, False)
 
             'Load System data.
             LoadInputs(oConn)
@@ -806,7 +821,7 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
             If bOK Then
                 'GET UPDATED RESULTS FROM THE FORM.
                 oFrm.GetValues(mcolInputs, moStopNBar, moStopNPP, mnTargetType, mbRetrain, mfLongCutOff, mfShortCutoff, moLongMatrix, moShortMatrix, msSelectedSymbol, msVBATargetLong, msVBATargetshort, mbTargetCutoff, mbCollect)
-                UpdateAIDataTables(mcolInputs, modAITypes.enuAIType.enuAIConsensus, False, mdtNNInputs, mdtSystemParams)
+                UpdateAIDataTables(mcolInputs, OSUtility.enuAIType.eConditionalLearning, False, mdtNNInputs, mdtSystemParams)
 
                 ' Dirty is set by the first change found: the ini settings, then the input rows,
                 ' the parameter rows, and finally the whole dataset.
@@ -824,7 +839,7 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
                 Dim oConn As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & sPath)
 
                 oConn.Open()
-                If Not moLongMatrix.CheckDataExistance(oConn, msUniqueID) Then
+                If Not moLongMatrix.CheckDataExistance(oConn, msUniqueID, Nothing, Nothing) Then
                     mbDataCollectionComplete = False
                 End If
                 oConn.Close()
@@ -899,7 +914,7 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
 
             ' SaveInputScripts fills asTemp and the cleanup then receives it. DeleteSettings
             ' passes Nothing there instead.
-            modAIUtils.SaveInputScripts(mdtNNInputs, msVBATargetLong, msVBATargetshort, msVBARootName, msVBARootName & "Input", sStrategyName, modAITypes.enuAIType.enuAIConsensus, True, False, asTemp)
+            modAIUtils.SaveInputScripts(mdtNNInputs, msVBATargetLong, msVBATargetshort, msVBARootName, msVBARootName & "Input", sStrategyName, OSUtility.enuAIType.eConditionalLearning, True, False, asTemp)
             CStrategyManager.DeleteScriptsOfThisBlock(sStrategyName, msVBARootName, asTemp)
 
             bRet = True
@@ -963,9 +978,9 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
         Try
 
             ' These names are the keys SetParameters looks for.
-            colList.Add("Long Cutoff", enuFieldType.enuNones)
-            colList.Add("Short Cutoff", enuFieldType.enuNones)
-            colList.Add("Filter Type", enuFieldType.enuLists)
+            colList.Add("Long Cutoff", enuFieldType.enuFieldTypeString)
+            colList.Add("Short Cutoff", enuFieldType.enuFieldTypeString)
+            colList.Add("Filter Type", enuFieldType.enuFieldTypeLong)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1098,7 +1113,7 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
 
         Try
             ' Scores are drawn only on the run-time statistics plot.
-            If oPlot.PlotType <> enuPlotType.enuPlotTypeRunTimeStats Then Exit Sub
+            If oPlot.PlotType <> enuPlotType.enuPlotTypeMeasurement Then Exit Sub
 
             ' The plot arrays are indexed by absolute record, so they cover 0 to the window end.
             ReDim anScoreLong(0 To nStartRec + nNumRec - 1)
@@ -1110,7 +1125,7 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
             Dim bLongMatrixExists As Boolean = (moLongMatrix.TrainFor <> CMatrix.enuTrainFor.enuTrainForShort)
             Dim bShortMatrixExists As Boolean = (moLongMatrix.TrainFor <> CMatrix.enuTrainFor.enuTrainForLong)
 
-            UploadData(mcolInputs, msStrategyPath, oDP, nStartRec, nNumRec, msVBARootName & "Input", afInputs, abInputs, enuAIType.enuAIConsensus, False, mcolTimeframes)
+            UploadData(mcolInputs, msStrategyPath, oDP, nStartRec, nNumRec, msVBARootName & "Input", afInputs, abInputs, enuAIType.eConditionalLearning, False, mcolTimeframes)
 
 #Region " Analyze "
             If bLongMatrixExists Then
@@ -1233,7 +1248,7 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
             nNeuralNetworkPass = tSettings.nPass
             ' With neither collecting nor retraining switched on, a Collect pass is scored like an
             ' Analyze pass, so the block still votes.
-            If Not mbCollect AndAlso Not mbRetrain And nNeuralNetworkPass = enuNeuralNetworkPass.enuCollect Then
+            If Not mbCollect AndAlso Not mbRetrain And nNeuralNetworkPass = enuNeuralNetworkPass.enuCollectData Then
                 nNeuralNetworkPass = enuNeuralNetworkPass.enuAnalyze
             End If
             ' Nothing is done without inputs. Once training is off, every pass except Analyze is
@@ -1244,17 +1259,17 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
 
             Select Case nNeuralNetworkPass
 
-                Case enuNeuralNetworkPass.enuInitialize
+                Case enuNeuralNetworkPass.enuCollectDataInitialize
                     InitializeDataCollection()
                     mdBenchmark = Now
 
                 Case enuNeuralNetworkPass.enuTrainPerSymbol
                     TrainPerSymbol(oSymbol)
 
-                Case enuNeuralNetworkPass.enuCollect
+                Case enuNeuralNetworkPass.enuCollectData
                     PerformDataCollection(oDP, lStartRec, lNumRec, tSettings, oSymbol, oResult, oSignals)
 
-                Case enuNeuralNetworkPass.enuCollectComplete
+                Case enuNeuralNetworkPass.enuCollectDataFinalize
                     mbDataCollectionComplete = True
                     modOTError.Log(TL("Data collection complete: %1 sec.", (Now.Subtract(mdBenchmark)).Seconds))
 
@@ -1328,7 +1343,7 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
             Dim sNativeInfo As String = String.Empty
 
             Try
-                vRet = enumNotifyPriority.enuLowPriority
+                vRet = enumNotifyPriority.enuLowest
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
@@ -1396,7 +1411,7 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
 
         'Setup the inputs.
         InitStops(oIni, msStrategyPath, moTradePlans, moStops, moStopNBar, moStopNPP, mbTradePlan, bInitStops)
-        modAIUtils.InitInputs(mdtNNInputs, mdtSystemParams, modAITypes.enuAIType.enuAIConsensus, False, mcolInputs)
+        modAIUtils.InitInputs(mdtNNInputs, mdtSystemParams, OSUtility.enuAIType.eConditionalLearning, False, mcolInputs)
 
         ' The old single ScoreCutoff value, default 0, is the default for both the long and the
         ' short cutoff.
@@ -1426,26 +1441,26 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
         Dim bSucceeded As Boolean
 
         'Validate the input table.
-        bSucceeded = oConn.FieldTypeCheck(msUniqueID & INPUTS_TABLE, "Number", OleDb.OleDbType.Integer, 0, True)
+        bSucceeded = oConn.FieldTypeCheck(msUniqueID & INPUTS_TABLE, "Number", OleDb.OleDbType.Integer, 0, True, False, Nothing)
         ' The checks are chained with And, so one failed check fails the whole validation.
-        bSucceeded = bSucceeded And oConn.FieldTypeCheck(msUniqueID & INPUTS_TABLE, "Measurement", OleDb.OleDbType.WChar, 255, True)
-        bSucceeded = bSucceeded And oConn.FieldTypeCheck(msUniqueID & INPUTS_TABLE, "Condition", OleDb.OleDbType.WChar, 255, True)
-        bSucceeded = bSucceeded And oConn.FieldTypeCheck(msUniqueID & INPUTS_TABLE, "Symbol", OleDb.OleDbType.WChar, 255, True)
-        bSucceeded = bSucceeded And oConn.FieldTypeCheck(msUniqueID & INPUTS_TABLE, "Timeframe", OleDb.OleDbType.Integer, 0, True)
-        bSucceeded = bSucceeded And oConn.FieldTypeCheck(msUniqueID & INPUTS_TABLE, "Dynamic", OleDb.OleDbType.Boolean, 0, True)
-        bSucceeded = bSucceeded And oConn.FieldTypeCheck(msUniqueID & INPUTS_TABLE, "Tolerance", OleDb.OleDbType.Integer, 0, True)
-        bSucceeded = bSucceeded And oConn.FieldTypeCheck(msUniqueID & INPUTS_TABLE, "Signal", OleDb.OleDbType.Integer, 0, True)
-        bSucceeded = bSucceeded And oConn.FieldTypeCheck(msUniqueID & INPUTS_TABLE, "Type", OleDb.OleDbType.Integer, 0, True)
+        bSucceeded = bSucceeded And oConn.FieldTypeCheck(msUniqueID & INPUTS_TABLE, "Measurement", OleDb.OleDbType.WChar, 255, True, False, Nothing)
+        bSucceeded = bSucceeded And oConn.FieldTypeCheck(msUniqueID & INPUTS_TABLE, "Condition", OleDb.OleDbType.WChar, 255, True, False, Nothing)
+        bSucceeded = bSucceeded And oConn.FieldTypeCheck(msUniqueID & INPUTS_TABLE, "Symbol", OleDb.OleDbType.WChar, 255, True, False, Nothing)
+        bSucceeded = bSucceeded And oConn.FieldTypeCheck(msUniqueID & INPUTS_TABLE, "Timeframe", OleDb.OleDbType.Integer, 0, True, False, Nothing)
+        bSucceeded = bSucceeded And oConn.FieldTypeCheck(msUniqueID & INPUTS_TABLE, "Dynamic", OleDb.OleDbType.Boolean, 0, True, False, Nothing)
+        bSucceeded = bSucceeded And oConn.FieldTypeCheck(msUniqueID & INPUTS_TABLE, "Tolerance", OleDb.OleDbType.Integer, 0, True, False, Nothing)
+        bSucceeded = bSucceeded And oConn.FieldTypeCheck(msUniqueID & INPUTS_TABLE, "Signal", OleDb.OleDbType.Integer, 0, True, False, Nothing)
+        bSucceeded = bSucceeded And oConn.FieldTypeCheck(msUniqueID & INPUTS_TABLE, "Type", OleDb.OleDbType.Integer, 0, True, False, Nothing)
         bSucceeded = bSucceeded And oConn.PrimaryKeyCheck(msUniqueID & INPUTS_TABLE, New String() {"Number"})
         ' The field counts 9 and 4 must match CreateVariableTable and CreateSystemParamsTable.
         ' Adding a column means changing both the CREATE statement and these checks.
         bSucceeded = bSucceeded And oConn.NumFieldCheck(msUniqueID & INPUTS_TABLE, 9)
 
         'Validate the System Params table.
-        bSucceeded = bSucceeded And oConn.FieldTypeCheck(msUniqueID & SYSTEMPARAMS_TABLE, "Number", OleDb.OleDbType.Integer, 0, True)
-        bSucceeded = bSucceeded And oConn.FieldTypeCheck(msUniqueID & SYSTEMPARAMS_TABLE, "Parameter", OleDb.OleDbType.Integer, 0, True)
-        bSucceeded = bSucceeded And oConn.FieldTypeCheck(msUniqueID & SYSTEMPARAMS_TABLE, "ParameterName", OleDb.OleDbType.WChar, 255, True)
-        bSucceeded = bSucceeded And oConn.FieldTypeCheck(msUniqueID & SYSTEMPARAMS_TABLE, "Value", OleDb.OleDbType.Single, 0, True)
+        bSucceeded = bSucceeded And oConn.FieldTypeCheck(msUniqueID & SYSTEMPARAMS_TABLE, "Number", OleDb.OleDbType.Integer, 0, True, False, Nothing)
+        bSucceeded = bSucceeded And oConn.FieldTypeCheck(msUniqueID & SYSTEMPARAMS_TABLE, "Parameter", OleDb.OleDbType.Integer, 0, True, False, Nothing)
+        bSucceeded = bSucceeded And oConn.FieldTypeCheck(msUniqueID & SYSTEMPARAMS_TABLE, "ParameterName", OleDb.OleDbType.WChar, 255, True, False, Nothing)
+        bSucceeded = bSucceeded And oConn.FieldTypeCheck(msUniqueID & SYSTEMPARAMS_TABLE, "Value", OleDb.OleDbType.Single, 0, True, False, Nothing)
         bSucceeded = bSucceeded And oConn.PrimaryKeyCheck(msUniqueID & SYSTEMPARAMS_TABLE, New String() {"Number", "Parameter"})
         bSucceeded = bSucceeded And oConn.NumFieldCheck(msUniqueID & SYSTEMPARAMS_TABLE, 4)
 
@@ -1547,7 +1562,7 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
             sSQL = "INSERT INTO [" & msUniqueID & "_Parameters] " & _
                    "([Name], [Parameter], [ParameterName], [Value]) " & _
                    "VALUES ('" & SQLFixup(sName) & "', " & nParameter & _
-                    ", '" & SQLFixup(oIndicator.ParameterName(CType(nParameter, Int16))) & "', " & NumericToUS(fValue) & ")"
+                    ", '" & SQLFixup(CType(oIndicator, CPlottableBase).ParameterName(CType(nParameter, Int16))) & "', " & NumericToUS(fValue) & ")"
             oConnection.ExecuteNonQuery(sSQL)
         Next
 
@@ -2495,7 +2510,7 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
                     For lSampleCounter = 1 To lTempNumInputs
                         ' Inputs tagged for the opposite side are left out. Inputs for both sides
                         ' and for this side are kept, in collection order.
-                        If CType(mcolInputs.Item(lSampleCounter), modAITypes.TypeInput).nSignal <> CInt(IIf(bLong, modAITypes.enuAISignalType.enuSignalTypeShort, modAITypes.enuAISignalType.enuSignalTypeLong)) Then
+                        If CType(mcolInputs.Item(lSampleCounter), OSUtility.TypeInput).nSignal <> CInt(IIf(bLong, OSUtility.enuAISignalType.enuShort, OSUtility.enuAISignalType.enuLong)) Then
                             lInputCounter = lInputCounter + 1
                             afFormatData(lInputCounter, nNumVotedRec) = afData(lSampleCounter, lCounter)
                             abFormatData(lInputCounter, nNumVotedRec) = abData(lSampleCounter, lCounter)
@@ -2635,7 +2650,7 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
         ' signals instead of stale ones.
         If Not AnalysisAuthorized(oDP.SymbolType) Then
             If Not oSignals Is Nothing Then
-                oSignals.SetVoteLine(nPeriodicity, oDP.Compression, oDP.NumRec)
+                oSignals.SetVoteLine(nPeriodicity, oDP.Compression, oDP.NumRec, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
             End If
             Exit Sub
         End If
@@ -2645,7 +2660,7 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
             bNoSignals = True
         Else
             bNoSignals = (oSignals.NumChildSignals <= 0)
-            oSignals.VotedSignals(nPeriodicity, oDP.Compression, anResultSig, anResultRec)
+            oSignals.VotedSignals(nPeriodicity, oDP.Compression, anResultSig, anResultRec, Nothing, Nothing, Nothing)
             oSignals.GetOrders(nPeriodicity, oDP.Compression, oStrategy)
         End If
 
@@ -2658,7 +2673,7 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
         ' line.
         If (Not bNoSignals) And (anResultRec Is Nothing) Then Exit Sub
         'Upload the data.
-        UploadData(mcolInputs, msStrategyPath, oDP, nStartRec, nNumRec, msVBARootName & "Input", afData, abData, enuAIType.enuAIConsensus, False, mcolTimeframes)
+        UploadData(mcolInputs, msStrategyPath, oDP, nStartRec, nNumRec, msVBARootName & "Input", afData, abData, enuAIType.eConditionalLearning, False, mcolTimeframes)
 
 #Region " Analyze "
         If bLongMatrixExists Then
@@ -2773,7 +2788,7 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
         'Set the vote line.
         If Not oSignals Is Nothing Then
             If afSignalsShort Is Nothing Then
-                oSignals.SetVoteLine(nPeriodicity, oDP.Compression, oDP.NumRec)
+                oSignals.SetVoteLine(nPeriodicity, oDP.Compression, oDP.NumRec, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
             Else
                 oSignals.SetVoteLine(nPeriodicity, oDP.Compression, oDP.NumRec, afSignalsShort.Length, afSignalsLong, afSignalsShort, Nothing, anScoreLong, anScoreShort)
 
@@ -2785,7 +2800,7 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
                     If IsVotedRec(oProbe.Rec, afSignalsLong, afSignalsShort, bProbeRecLong) Then
                         oProbe.LongSig = bProbeRecLong
 
-                        nSignalProbe = IIf(oProbe.LongSig, enuSignals.enuLong, enuSignals.enuShort)
+                        nSignalProbe = IIf(oProbe.LongSig, enuSignals.enuSignalsLong, enuSignals.enuSignalsShort)
 
                         If bLongMatrixExists AndAlso oProbe.LongSig Then
                             oProbe = aoProbeLong(oProbe.Rec)
@@ -2829,7 +2844,7 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
         ' upstream.
         oSignals.VotedSignals(oDP.Periodicity, oDP.Compression, anSignalRec, anVotedRec, Nothing, anLongScore, anShortScore)
 
-        If UploadData(mcolInputs, msStrategyPath, oDP, nStartRec, nEndRec, msVBARootName & "Input", afDataLong, abDataLong, enuAIType.enuAIConsensus, False, mcolTimeframes) Then
+        If UploadData(mcolInputs, msStrategyPath, oDP, nStartRec, nEndRec, msVBARootName & "Input", afDataLong, abDataLong, enuAIType.eConditionalLearning, False, mcolTimeframes) Then
 
             If (moLongMatrix.TrainFor <> CMatrix.enuTrainFor.enuTrainForShort) Then
                 CalculateTarget(True, oDP, oSymbol, nStartRec, nEndRec, afFormatLong, anBarsInTradeLong, tSettings, oResult, anLongScore, anShortScore)
@@ -2903,7 +2918,7 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
         Dim fScore As Single
         Dim afActualValue() As Single
         Dim afActualScore() As Single
-        Dim oInput As modAITypes.TypeInput
+        Dim oInput As OSUtility.TypeInput
         Dim tSettings As TypeAnalyzeSettings
         Dim anSigLong() As Short
         Dim anSigShort() As Short
@@ -2931,7 +2946,7 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
 
         'Score and fill in the prediction.
         Score(oDP, 0, oDP.NumRec, Nothing, oSignals, oDP.Periodicity, oSymbol, nSignal, nScore, fScore, oProbe, anSigLong, anSigShort)
-        oProbe.LongSig = IIf(nSignal = enuSignals.enuLong, True, False)
+        oProbe.LongSig = IIf(nSignal = enuSignals.enuSignalsLong, True, False)
 
         'Fill in the input information.
         If oProbe.AIResults.Count Then
@@ -2939,10 +2954,10 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
                 oInput = mcolInputs.Item(n + 1)
                 ' lCounter advances only for inputs used by the probed side, which keeps it
                 ' aligned with the probe's result list.
-                If (oProbe.LongSig And (oInput.nSignal <> modAITypes.enuAISignalType.enuSignalTypeShort)) _
-                        Or (Not oProbe.LongSig And (oInput.nSignal <> modAITypes.enuAISignalType.enuSignalTypeLong)) Then
+                If (oProbe.LongSig And (oInput.nSignal <> OSUtility.enuAISignalType.enuShort)) _
+                        Or (Not oProbe.LongSig And (oInput.nSignal <> OSUtility.enuAISignalType.enuLong)) Then
                     ' Binary inputs are flagged with BoolOperator True and all others with False.
-                    If oInput.nType = modAITypes.enuAIMeasurementType.enuBinary Then
+                    If oInput.nType = OSUtility.enuAIMeasurementType.enuBoolean Then
                         oProbe.AIResults.Item(lCounter).BoolOperator = True
                     Else
                         oProbe.AIResults.Item(lCounter).BoolOperator = False
@@ -2954,7 +2969,7 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
             'Get Actual values and actual scores.
             oSignals.VotedSignals(oDP.Periodicity, oDP.Compression, anSigRecLong, anSigRecShort, Nothing, anSigLong, anSigShort)
 
-            If nSignal = enuSignals.enuLong Then
+            If nSignal = enuSignals.enuSignalsLong Then
 
                 CalculateActualScore(oDP, nRec, oSymbol, tSettings, oResult, True, anSigLong, afActualValue, afActualScore)
                 If LoadLocalMatrix(True, oSymbol) Is Nothing Then

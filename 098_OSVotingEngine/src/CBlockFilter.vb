@@ -113,6 +113,13 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
         Dim fIncrement As Single
         Dim fDefault As Single
         Dim bOptimize As Boolean
+
+        ''' <summary>
+        ''' A parameter named sName; the caller fills in its range, default and filter.
+        ''' </summary>
+        Public Sub New(ByVal sName As String)
+            Me.sName = sName
+        End Sub
     End Structure
     Private mnFilterMethod As enuFilterMethod
     ''' <summary>
@@ -157,6 +164,20 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
     ''' </summary>
     Private mlistResults As SortedList(Of CPeriod, SortedList(Of Date, SortedList(Of String, SortedList)))
     Private mlistGlobalResults As SortedList(Of CPeriod, SortedList(Of Date, SortedList(Of String, Single())))
+
+    ''' <summary>
+    ''' A new block has no filters yet (LoadSettings fills the tables from the strategy) and the
+    ''' settings ApplySettings gives when nothing is stored: any filter, 60 percent, the vote
+    ''' period, the default stops and optimisation metric.
+    ''' </summary>
+    Public Sub New()
+        mdtFilters = New DataTable
+        mdtParameters = New DataTable
+        mdtConditions = New DataTable
+
+        ApplySettings(New CIni, "")
+        mbDirty = True
+    End Sub
 
     ''' <summary>
     ''' The tables arrive without their DataSet, so the relations are rebuilt before ApplySettings,
@@ -661,17 +682,17 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
         Try
             For Each oFilterInfo In mcolFilters
                 colParamList = New SortedList
-                colParamList.Add("Enabled", enuFieldType.enuBoolean)
-                colParamList.Add("Optimize", enuFieldType.enuBoolean)
+                colParamList.Add("Enabled", enuFieldType.enuFieldTypeBoolean)
+                colParamList.Add("Optimize", enuFieldType.enuFieldTypeBoolean)
 
                 'Add parameters
                 For nNumParam = 0 To oFilterInfo.nNumParameter - 1
                     colParam = New SortedList
-                    colParam.Add("Default", enuFieldType.enuSingle)
-                    colParam.Add("Min", enuFieldType.enuSingle)
-                    colParam.Add("Max", enuFieldType.enuSingle)
-                    colParam.Add("Increment", enuFieldType.enuSingle)
-                    colParam.Add("Optimized", enuFieldType.enuBoolean)
+                    colParam.Add("Default", enuFieldType.enuFieldTypeSingle)
+                    colParam.Add("Min", enuFieldType.enuFieldTypeSingle)
+                    colParam.Add("Max", enuFieldType.enuFieldTypeSingle)
+                    colParam.Add("Increment", enuFieldType.enuFieldTypeSingle)
+                    colParam.Add("Optimized", enuFieldType.enuFieldTypeBoolean)
 
                     colParamList.Add(oFilterInfo.asParamNames(nNumParam), colParam)
                 Next nNumParam
@@ -857,7 +878,7 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
         Dim tFilterInfo As TypeFilterInfo
         Dim bFound As Boolean
         Try
-            If oPlot.PlotType <> enuPlotType.enuFilter Then Exit Sub
+            If oPlot.PlotType <> enuPlotType.enuPlotTypeFilter Then Exit Sub
 
             If msSymbol.Length > 0 And oDP.Symbol <> msSymbol Then Exit Sub
 
@@ -1038,7 +1059,7 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
                         sText = modLocalize.TL("This filter does not have any parameters.")
                     End If
 
-                    Dim oFrm As FrmSystemAssistant = New FrmSystemAssistant(sTitle, Nothing, sUse, "", "", sText, "", False, enuSystemClass.enuFilter)
+                    Dim oFrm As FrmSystemAssistant = New FrmSystemAssistant(sTitle, Nothing, sUse, "", "", sText, "", False, enuSystemClass.enuSystemClassOscillator)
                     oFrm.ShowDialog()
 
                     Exit For
@@ -1064,7 +1085,7 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
 
             If COptimizator.RunGlobalOptimization(nPeriodicity, nCompression, tSettings, True, mcolFilters, mlistResults, mlistGlobalResults) = False Then Exit Sub
 
-            If mnHigherTimeframesMethod = enuHigherTimeframesMethod.enuByDynamicAlignment AndAlso mnTimeframe > 0 Then
+            If mnHigherTimeframesMethod = enuHigherTimeframesMethod.enuAlign AndAlso mnTimeframe > 0 Then
                 RunFiltersDynamic(oDP, oSymbol, lStartRec, lNumRec, bOptimize, tSettings, oResult, oSignals, oAnalysisPeriod)
             Else
                 RunFilters(oDP, oSymbol, lStartRec, lNumRec, bOptimize, tSettings, oResult, oSignals, oAnalysisPeriod, mnTimeframe, False)
@@ -1103,7 +1124,7 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
                 End If
             Next
 
-            If mnHigherTimeframesMethod = enuHigherTimeframesMethod.enuByTimeShift Then
+            If mnHigherTimeframesMethod = enuHigherTimeframesMethod.enuUsePreviousBar Then
                 Return (mnTimeframe <= 0)
             End If
 
@@ -1117,11 +1138,11 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
             Dim sEH As String = String.Empty
             Try
                 If NoOptimization() Then
-                    Return enuAITrain.enuNone
+                    Return enuAITrain.enuAITrainNone
                 End If
                 'Global optimization param in t.ini
-                If Not goProfileIni.LoadData("Time Periods", "GlobalOptimization", False) Then Return enuAITrain.enuNone
-                Return enuAITrain.enuGlobal
+                If Not goProfileIni.LoadData("Time Periods", "GlobalOptimization", False) Then Return enuAITrain.enuAITrainNone
+                Return enuAITrain.enuAITrainFull
             Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sEH)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sEH, False)
             End Try
@@ -1145,7 +1166,7 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
         msSymbol = oIni.LoadData("General", "Symbol", "")
         mnTimeframe = oIni.LoadData("General", "TimeFrame", 0)
         mnHigherTimeframesMethod = CType(oIni.LoadData("General", "HigherTimeframesMethod", 1), enuHigherTimeframesMethod)
-        ctlOptimizationMetrics.LoadSettings(oIni, moStops, moStopNBar, moStopNPP, True, mbReversingSignals, True, mnOptimizeBy)
+        ctlOptimizationMetrics.LoadSettings(oIni, moStops, moStopNBar, moStopNPP, True, mbReversingSignals, True, mnOptimizeBy, Nothing)
         'Strategy blocks entry date in the BEditor.
         mdSettingsDate = oIni.LoadData("General", "SettingsDate", DateSerial(1970, 1, 1))
     End Sub
@@ -1393,7 +1414,7 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
             ' If the window cannot be mapped, every vote bar is set to 0. The Finally block still
             ' runs.
             If bDiffDP AndAlso Not AdjustInterval(oDPVote, oDPFilter, nStartRecAdjusted, nNumRecAdjusted) Then
-                oSignals.SetVoteLine(oPeriodVote.Periodicity, oPeriodVote.Compression, oDPVote.NumRec, 0)
+                oSignals.SetVoteLine(oPeriodVote.Periodicity, oPeriodVote.Compression, oDPVote.NumRec, 0, Nothing, Nothing, Nothing, Nothing, Nothing)
                 Return
             End If
 
@@ -1405,7 +1426,7 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
 
             ' With no voted signals, an all-zero array covering the window is used, so
             ' optimization still has a signal array to work on.
-            If oSignals.VotedSignalsRange(oPeriodVote.Periodicity, oPeriodVote.Compression, nStartRecFilter, nNumRecFilter, anSig) = 0 Then
+            If oSignals.VotedSignalsRange(oPeriodVote.Periodicity, oPeriodVote.Compression, nStartRecFilter, nNumRecFilter, anSig, Nothing, Nothing, Nothing) = 0 Then
                 ReDim anSig(nStartRecFilter + nNumRecFilter - 1)
             End If
 
@@ -1430,7 +1451,7 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
                 End If
             Next
             If bOptimized Then
-                sTFName = CPeriod.GetDescription(oAnalysisPeriod, CPeriod.enuCPeriodDescription.enuStrategy)
+                sTFName = CPeriod.GetDescription(oAnalysisPeriod, CPeriod.enuCPeriodDescription.enuShort)
                 LoadResults(oResult, oDPFilter.Periodicity, oDPFilter.Compression, tSettings.dBTEndDate, "Filters", tSettings, colexOptimum)
             End If
             Dim colParams As New SortedList(mcolFilters.Count)
@@ -1444,7 +1465,7 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
                         ' Without the advanced-strategy authorization, an optimized filter cannot
                         ' run. Every vote bar is set to 0 and the remaining filters are skipped.
                         If Not bAllow Then
-                            oSignals.SetVoteLine(oPeriodVote.Periodicity, oPeriodVote.Compression, oDPVote.NumRec, 0)
+                            oSignals.SetVoteLine(oPeriodVote.Periodicity, oPeriodVote.Compression, oDPVote.NumRec, 0, Nothing, Nothing, Nothing, Nothing, Nothing)
                             Exit Sub
                         Else
 
@@ -1460,7 +1481,7 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
                             ' enuGlobalOpt pass. Otherwise they are optimized only in the
                             ' enuOptimization pass, and only when the caller asked, NeedToOptimize
                             ' said so, or no stored optimum exists.
-                            If CBool(IIf(bSpeedUp, tSettings.nPass = enuNeuralNetworkPass.enuGlobalOpt, tSettings.nPass = enuNeuralNetworkPass.enuOptimization AndAlso (bOptimize Or bNeedToOptimize Or afOptParam Is Nothing))) Then
+                            If CBool(IIf(bSpeedUp, tSettings.nPass = enuNeuralNetworkPass.enuTrain, tSettings.nPass = enuNeuralNetworkPass.enuTrainPerSymbol AndAlso (bOptimize Or bNeedToOptimize Or afOptParam Is Nothing))) Then
                                 ' An empty optimization window falls back to the defaults and adds
                                 ' nothing to colParams.
                                 If nNumRecFilter > 0 Then
@@ -1474,7 +1495,7 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
                                     colParams.Add(oFilterInfo.sName, oFilterInfo.afOptParam)
                                     ' Results are saved later only when this pass is
                                     ' enuOptimization, or when a global result was found.
-                                    bAdjustResult = tSettings.nPass = enuNeuralNetworkPass.enuOptimization
+                                    bAdjustResult = tSettings.nPass = enuNeuralNetworkPass.enuTrainPerSymbol
 
                                     ReDim afOptParam(oFilterInfo.afOptParam.Length - 1)
                                     Array.Copy(oFilterInfo.afOptParam, afOptParam, oFilterInfo.afOptParam.Length)
@@ -1531,7 +1552,7 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
                     ' nProgress + 5, unless it lands on a multiple of 5.
                     nProgress = CInt(nFilterInfo / mcolFilters.Count * 100)
                     If nProgress Mod 5 = 0 Or nProgress > nLastProgress Then
-                        If tSettings.nPass <> enuNeuralNetworkPass.enuOptimization Then
+                        If tSettings.nPass <> enuNeuralNetworkPass.enuTrainPerSymbol Then
                             goProcess.ProcessMajor = String.Format("{0}: Performing Global Optimization...", oDPFilter.Symbol)
                         Else
                             goProcess.ProcessMajor = String.Format("{0}: {1}: Optimizing {2} {3} ({4})%...", oDPFilter.Symbol, msStrategyDisplayName, msUniqueID, sTFName, nProgress)
@@ -1565,7 +1586,7 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
             ' Filter results computed on other bars are converted to vote bars before the signals
             ' are filtered.
             If bDiffDP Then
-                oSignals.ConvertFilters(oPeriodVote.Periodicity, oPeriodVote.Compression, oDPFilter, oDPVote, mnHigherTimeframesMethod <> enuHigherTimeframesMethod.enuByTimeShift, False)  '@Ver 7.0
+                oSignals.ConvertFilters(oPeriodVote.Periodicity, oPeriodVote.Compression, oDPFilter, oDPVote, mnHigherTimeframesMethod <> enuHigherTimeframesMethod.enuUsePreviousBar, False)  '@Ver 7.0
 
                 If bAdjustResult AndAlso oDPVote.Symbol <> oDPFilter.Symbol Then
                     oSymbolFilter.BeginUpdate()
@@ -1617,7 +1638,7 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
 
         If oDPFrom.NumRec = 0 Then Return
 
-        CVotingSignals.TypeFilter.Convert(oDPFrom, oDPTo, abLong.Length, abLong, abShort, abNewLong, abNewShort, mnHigherTimeframesMethod <> enuHigherTimeframesMethod.enuByTimeShift, False) '@Ver 7.0
+        CVotingSignals.TypeFilter.Convert(oDPFrom, oDPTo, abLong.Length, abLong, abShort, abNewLong, abNewShort, mnHigherTimeframesMethod <> enuHigherTimeframesMethod.enuUsePreviousBar, False) '@Ver 7.0
 
         abShort = abNewShort
         abLong = abNewLong
@@ -1653,15 +1674,15 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
             If oSignals.ChildSignals(nChild).HasVote Then
                 oSignals.HasVote = True
                 ' A voting child with an empty range still sets HasVote but is left untouched.
-                If oSignals.ChildSignals(nChild).VotedSignalsRange(oPeriod.Periodicity, oPeriod.Compression, nStartRecVote, nNumRecVote, anSig, anUnCompleted) > 0 Then
+                If oSignals.ChildSignals(nChild).VotedSignalsRange(oPeriod.Periodicity, oPeriod.Compression, nStartRecVote, nNumRecVote, anSig, anUnCompleted, Nothing, Nothing) > 0 Then
                     'Children have already filtered
-                    oSignals.ChildSignals(nChild).VotedSignals(oPeriod.Periodicity, oPeriod.Compression, Nothing, anRecAIInfo, Nothing)
+                    oSignals.ChildSignals(nChild).VotedSignals(oPeriod.Periodicity, oPeriod.Compression, Nothing, anRecAIInfo, Nothing, Nothing, Nothing)
                     nNumAIInfo = CType(oSignals.ChildSignals(nChild), CVotingSignals).GetSignalAIInfo(oPeriod.Periodicity, oPeriod.Compression, aoAIInfo)
 
                     If ApplyFilter(anSig, bConvert, oDPVote, oDPFilter, nStartRecVote, nNumRecVote, abLong, abShort, anRecAIInfo, aoAIInfo, nNumAIInfo, aoNewAIInfo, nNewNumAIInfo) Then
                         ' Written back only when something was filtered; otherwise the child's
                         ' range stays as it was.
-                        oSignals.SetVoteLineRange(oPeriod.Periodicity, oPeriod.Compression, nStartRecVote, nNumRecVote, anSig, anUnCompleted)
+                        oSignals.SetVoteLineRange(oPeriod.Periodicity, oPeriod.Compression, nStartRecVote, nNumRecVote, anSig, anUnCompleted, Nothing, Nothing)
                         CType(oSignals, CVotingSignals).SetSignalAIInfo(oPeriod.Periodicity, oPeriod.Compression, nNewNumAIInfo, aoNewAIInfo)
                         bSignalsFiltered = True
                     End If
@@ -1706,9 +1727,9 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
 
         For nChild = 0 To oSignals.NumChildSignals - 1
             If oSignals.ChildSignals(nChild).HasVote Then
-                If oSignals.ChildSignals(nChild).VotedSignalsRange(oPeriod.Periodicity, oPeriod.Compression, nStartRecVote, nNumRecVote, anSig, anUnCompleted) > 0 AndAlso _
+                If oSignals.ChildSignals(nChild).VotedSignalsRange(oPeriod.Periodicity, oPeriod.Compression, nStartRecVote, nNumRecVote, anSig, anUnCompleted, Nothing, Nothing) > 0 AndAlso _
                 ApplyFilterDynamic(oSignals, anSig, oDPVote, oHigherTimeframe, nStartRecVote, nNumRecVote) Then
-                    oSignals.SetVoteLineRange(oPeriod.Periodicity, oPeriod.Compression, nStartRecVote, nNumRecVote, anSig, anUnCompleted)
+                    oSignals.SetVoteLineRange(oPeriod.Periodicity, oPeriod.Compression, nStartRecVote, nNumRecVote, anSig, anUnCompleted, Nothing, Nothing)
                     bSignalsFiltered = True
                 End If
             Else
@@ -2583,7 +2604,7 @@ ErrorHandler:
                 ' sPath here holds the #Param header, not a path.
                 sPath = AddParametersIntoScript(oParamsList, sCode)
                 'Save into test block
-                If Not sCode.Trim.StartsWith("'") Then asPaths(nNum) = SaveScript(sName, sCode, sPath, enumVBAScriptType.enuVBBlockFilter, sStrategy, True, bIsLong)
+                If Not sCode.Trim.StartsWith("'") Then asPaths(nNum) = SaveScript(sName, sCode, sPath, enumVBAScriptType.enuFilter, sStrategy, True, bIsLong)
             End If
         Next nNum
     End Sub
@@ -2630,12 +2651,12 @@ ErrorHandler:
         ' bSaveScripts the block's scripts are rewritten first.
         If bSaveScripts Then SaveScripts(sStrategy)
         Dim sErrorCode As String
-        CIDE.GetInstance.Compile(enuVBACompileProject.enuProjectTestingLog, sStrategy, False, False, False, False, mdSettingsDate, sErrorCode)
+        CIDE.GetInstance.Compile(enuVBACompileProject.enuCompileUserDefined, sStrategy, False, False, False, False, mdSettingsDate, sErrorCode)
         If sErrorCode Is Nothing OrElse sErrorCode.Length = 0 Then Return True Else Return False
     End Function
     Private Function Compile() As Boolean
         Dim sErrorCode As String
-        CIDE.GetInstance.Compile(enuVBACompileProject.enuProjectTestingLog, "", False, False, False, False, mdSettingsDate, sErrorCode)
+        CIDE.GetInstance.Compile(enuVBACompileProject.enuCompileUserDefined, "", False, False, False, False, mdSettingsDate, sErrorCode)
         If sErrorCode Is Nothing Then Return True Else Return False
     End Function
     ''' <summary>
@@ -2697,7 +2718,7 @@ ErrorHandler:
 
             sCode = AddParametersIntoScript(LoadParamsNameWithDefaultValuesEx(nNumParams, asNames, afDefaultValues, False), sScript)
             If Not sScript.StartsWith("'") Then
-                sPath = SaveScript(sName, sScript, sCode, enumVBAScriptType.enuVBProjectLog, IO.Path.GetFileNameWithoutExtension(msStrategyPath), True, bLong)
+                sPath = SaveScript(sName, sScript, sCode, enumVBAScriptType.enuTechFormula, IO.Path.GetFileNameWithoutExtension(msStrategyPath), True, bLong)
                 If Not colExceptFiles.Contains(sPath) Then colExceptFiles.Add(sPath)
             End If
         End If
@@ -3175,7 +3196,7 @@ ErrorHandler:
                 'Genereta the scripts and save
                 If Not sStrategy Is Nothing AndAlso sStrategy.Length <> 0 Then
                     If Not sCondition.Trim.StartsWith("'") Then
-                        oFilterInfo.sLongPath = SaveScript(sKey, sCondition, sInputParams, enumVBAScriptType.enuVBBlockFilter, sStrategy, False, True)
+                        oFilterInfo.sLongPath = SaveScript(sKey, sCondition, sInputParams, enumVBAScriptType.enuFilter, sStrategy, False, True)
                         oFilterInfo.oLongVBAFunc = New CVBAFilter(oFilterInfo.sLongPath)
                     End If
                 End If
@@ -3187,7 +3208,7 @@ ErrorHandler:
                 'Genereta the scripts and save
                 If Not sStrategy Is Nothing AndAlso sStrategy.Length <> 0 Then
                     If Not sCondition.Trim.StartsWith("'") Then
-                        oFilterInfo.sShortPath = SaveScript(sKey, sCondition, sInputParams, enumVBAScriptType.enuVBBlockFilter, sStrategy, False, False)
+                        oFilterInfo.sShortPath = SaveScript(sKey, sCondition, sInputParams, enumVBAScriptType.enuFilter, sStrategy, False, False)
                         oFilterInfo.oShortVBAFunc = New CVBAFilter(oFilterInfo.sShortPath)
                     End If
                 End If
@@ -3244,7 +3265,7 @@ ErrorHandler:
         Get
             Dim sEH As String = String.Empty
             Try
-                VBAScriptNotifyPriority = enumNotifyPriority.medium
+                VBAScriptNotifyPriority = enumNotifyPriority.enuMedium
             Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sEH)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sEH, False)
             End Try
@@ -3260,7 +3281,7 @@ ErrorHandler:
         Dim sFunctionName As String
         Try
             sFunctionName = Nothing
-            If nType = enumVBAScriptType.enuVBFunction OrElse nType = enumVBAScriptType.enuExcelFunction Then
+            If nType = enumVBAScriptType.enuFloatFunc OrElse nType = enumVBAScriptType.enuBoolFunc Then
                 If Not mcolFilters Is Nothing Then
                     If sProgID.IndexOf(".") <> -1 Then
                         sFunctionName = sProgID.Substring(sProgID.IndexOf("."c) + 1)
@@ -3299,7 +3320,7 @@ ErrorHandler:
 
             If Not mcolFilters Is Nothing Then
                 For nIndex = 0 To asProgID.Length - 1
-                    If CInt(anType.GetValue(nIndex)) = enumVBAScriptType.enuVBFunction OrElse CInt(anType.GetValue(nIndex)) = enumVBAScriptType.enuExcelFunction Then
+                    If CInt(anType.GetValue(nIndex)) = enumVBAScriptType.enuFloatFunc OrElse CInt(anType.GetValue(nIndex)) = enumVBAScriptType.enuBoolFunc Then
                         If CStr(asProgID.GetValue(nIndex)).IndexOf(".") <> -1 Then
                             sFunctionName = CStr(asProgID.GetValue(nIndex)).Substring(CStr(asProgID.GetValue(nIndex)).IndexOf(".") + 1)
                         End If
@@ -3728,7 +3749,7 @@ ErrorHandler:
                 dtConditions.Rows.Add(oRowConditions)
                 'Add the parameters into the paameters table
                 For nParam = 0 To oFilter.NumParameters - 1
-                    If oFilter.ParameterType(nParam) <> enuParamType.enuArray AndAlso oFilter.ParameterType(nParam) <> enuParamType.enuEnumeration Then
+                    If oFilter.ParameterType(nParam) <> enuParamType.enuParamTypePlot AndAlso oFilter.ParameterType(nParam) <> enuParamType.enuParamTypeEnum Then
                         oRowParams = dtParams.NewRow
                         oRowParams("Name") = CStr(gcolAllIndicators.GetKey(nIndi))
                         oRowParams("Parameter") = nParam

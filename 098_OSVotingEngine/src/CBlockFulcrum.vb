@@ -46,6 +46,21 @@ Partial Public Class CBlockFulcrum
 
 #Region "Serialization Handlers"
     ''' <summary>
+    ''' A new block uses the managers the host registered (goTradePlanManager, goFulcrumManager),
+    ''' a trade-plan block for its templates, and the voting block for chained child signals.
+    ''' LoadSettings reads its template and fulcrum from the strategy.
+    ''' </summary>
+    Public Sub New()
+        moTradePlanMgr = goTradePlanManager
+        moFulcrumMgr = goFulcrumManager
+        moTradePlanBlock = New CBlockTradePlans
+        moVote = New CBlockVoting
+
+        ApplySettings(New CIni)
+        mbDirty = True
+    End Sub
+
+    ''' <summary>
     ''' MyClass.New() must run first, because moTradePlanBlock, moTradePlanMgr and moFulcrumMgr are
     ''' used right away. Every key read here must match GetObjectData exactly, including its
     ''' spelling.
@@ -520,20 +535,20 @@ Partial Public Class CBlockFulcrum
     Public Overrides Sub GetParameterList(ByVal colList As SortedList)
         Dim sNativeInfo As String = String.Empty
         Try
-            colList.Add("ArmRule", enuFieldType.List)
-            colList.Add("TradeRule", enuFieldType.List)
-            colList.Add("Indefinite", enuFieldType.YesNo)
-            colList.Add("ActiveFor", enuFieldType.List)
-            colList.Add("ReactivateCount", enuFieldType.List)
-            colList.Add("AdjustPosition", enuFieldType.YesNo)
-            colList.Add("UseTradeCushion", enuFieldType.YesNo)
-            colList.Add("TradeCushion", enuFieldType.Number)
-            colList.Add("TradeCushionUnit", enuFieldType.List)
-            colList.Add("UseFulcrumZone", enuFieldType.YesNo)
-            colList.Add("FulcrumZone", enuFieldType.Number)
-            colList.Add("FulcrumZoneUnit", enuFieldType.List)
-            colList.Add("ATRPeriods", enuFieldType.List)
-            colList.Add("ArmWhenInZone", enuFieldType.YesNo)
+            colList.Add("ArmRule", enuFieldType.enuFieldTypeLong)
+            colList.Add("TradeRule", enuFieldType.enuFieldTypeLong)
+            colList.Add("Indefinite", enuFieldType.enuFieldTypeBoolean)
+            colList.Add("ActiveFor", enuFieldType.enuFieldTypeLong)
+            colList.Add("ReactivateCount", enuFieldType.enuFieldTypeLong)
+            colList.Add("AdjustPosition", enuFieldType.enuFieldTypeBoolean)
+            colList.Add("UseTradeCushion", enuFieldType.enuFieldTypeBoolean)
+            colList.Add("TradeCushion", enuFieldType.enuFieldTypeSingle)
+            colList.Add("TradeCushionUnit", enuFieldType.enuFieldTypeLong)
+            colList.Add("UseFulcrumZone", enuFieldType.enuFieldTypeBoolean)
+            colList.Add("FulcrumZone", enuFieldType.enuFieldTypeSingle)
+            colList.Add("FulcrumZoneUnit", enuFieldType.enuFieldTypeLong)
+            colList.Add("ATRPeriods", enuFieldType.enuFieldTypeLong)
+            colList.Add("ArmWhenInZone", enuFieldType.enuFieldTypeBoolean)
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
@@ -731,10 +746,10 @@ Partial Public Class CBlockFulcrum
                 Exit Sub
             End If
 
-            If moTemplate.Target = ITradePlanTemplate.enuTemplateTarget.Options AndAlso oDP.OptionData Is Nothing Then
-                oDP.OptionData = goGlobals.goOptionsTelvoDexager.LoadOptionable(oDP.Symbol, oDP.Country, oDP.Exchange, enuSymbolType.Option)
+            If moTemplate.Target = ITradePlanTemplate.enuTemplateTarget.enuOptions AndAlso oDP.OptionData Is Nothing Then
+                oDP.OptionData = goGlobals.goOptionsTelvoDexager.LoadOptionable(oDP.Symbol, oDP.Country, oDP.Exchange, enuSymbolType.enuSymbolTypeOption)
             End If
-            If moTemplate.Target = ITradePlanTemplate.enuTemplateTarget.Options AndAlso Not oDP.SupportsOptions Then
+            If moTemplate.Target = ITradePlanTemplate.enuTemplateTarget.enuOptions AndAlso Not oDP.SupportsOptions Then
                 'no option data for template tied to options. Can't do anything.
                 oSignals.SetVoteLine(oPeriodicity.Periodicity, oPeriodicity.Compression, oDP.NumRec, 0, Nothing, Nothing, Nothing, Nothing, Nothing)
                 Exit Sub
@@ -831,8 +846,8 @@ Partial Public Class CBlockFulcrum
                         ' A side is active only when its position script produced data and the
                         ' entry type does not exclude it. When RespectSignalDirection is set, the
                         ' side must also not be contradicted by the signal.
-                        bLongActive = (bLongPosition AndAlso mnEntryType <> ITradePlan.enuEntryType.Shorts AndAlso CBool(IIf(moFulcrum.RespectSignalDirection, nSig <> 2, True)))
-                        bShortActive = (bShortPosition AndAlso mnEntryType <> ITradePlan.enuEntryType.Longs AndAlso CBool(IIf(moFulcrum.RespectSignalDirection, nSig <> 1, True)))
+                        bLongActive = (bLongPosition AndAlso mnEntryType <> ITradePlan.enuEntryType.enuShorts AndAlso CBool(IIf(moFulcrum.RespectSignalDirection, nSig <> 2, True)))
+                        bShortActive = (bShortPosition AndAlso mnEntryType <> ITradePlan.enuEntryType.enuLongs AndAlso CBool(IIf(moFulcrum.RespectSignalDirection, nSig <> 1, True)))
 
                         '---------------- Create all the orders ------------------------------
                         PrepareNextFulcrum(nFulcrum, nEndFulcrum, nSig, nOrders, aoOrders)
@@ -854,7 +869,7 @@ Partial Public Class CBlockFulcrum
                                 ' With a close-based rule, both sides test the close. Otherwise,
                                 ' the long side tests the high and the short side tests the low,
                                 ' so an intrabar touch can arm.
-                                If (moFulcrum.ArmedRule = IFulcrum.enuFulcrumArmedRule.CloseBased) Then
+                                If (moFulcrum.ArmedRule = IFulcrum.enuFulcrumArmedRule.enuBarClosesThruLevel) Then
                                     curPrice = oDP.Close(nRec)
                                 Else
                                     curPrice = oDP.High(nRec)
@@ -866,7 +881,7 @@ Partial Public Class CBlockFulcrum
 
                             If bShortActive Then
                                 Dim curPrice As Single
-                                If (moFulcrum.ArmedRule = IFulcrum.enuFulcrumArmedRule.CloseBased) Then
+                                If (moFulcrum.ArmedRule = IFulcrum.enuFulcrumArmedRule.enuBarClosesThruLevel) Then
                                     curPrice = oDP.Close(nRec)
                                 Else
                                     curPrice = oDP.Low(nRec)
@@ -880,8 +895,8 @@ Partial Public Class CBlockFulcrum
                             If bArmed Then ' if armed, then see if we are good to go
                                 nAction = DetermineOrderAction(bLongFulcrumArmed, bShortFulcrumArmed, nFulcrum, nRec, oDP, fArmedPriceLong, fArmedPriceShort)
 
-                                If nAction = IOrder.enuOrderAction.Buy Or nAction = IOrder.enuOrderAction.SellShort Then
-                                    nOrderSig = CInt(IIf(nAction = IOrder.enuOrderAction.Buy, enuBlockBehaviorType.BuySig, enuBlockBehaviorType.SellSig))
+                                If nAction = IOrder.enuOrderAction.enuBuy Or nAction = IOrder.enuOrderAction.enuSellShort Then
+                                    nOrderSig = CInt(IIf(nAction = IOrder.enuOrderAction.enuBuy, modSignals.SIG_LONG, modSignals.SIG_SHORT))
                                     ' The entry bit is OR-ed in so that bits already on the record
                                     ' are kept.
                                     anSig(nRec) = anSig(nRec) Or nOrderSig
@@ -961,7 +976,7 @@ Partial Public Class CBlockFulcrum
                         ' When the last evaluated action is None, the scan resumes after the
                         ' window. If the window 10..14 completes, nRec is 15 after Next, nFulcrum
                         ' becomes 14, and the increment below moves it to 15.
-                        If nAction = IOrder.enuOrderAction.None Then nFulcrum = nRec - 1
+                        If nAction = IOrder.enuOrderAction.enuNoAction Then nFulcrum = nRec - 1
                     End If
                 End If
                 nFulcrum += 1
@@ -1039,7 +1054,7 @@ Partial Public Class CBlockFulcrum
         Dim anLongScore As Short()
         Dim anShortScore As Short()
 
-        If oPlot Is Nothing OrElse oPlot.PlotType = enuPlotType.plScale Then
+        If oPlot Is Nothing OrElse oPlot.PlotType = enuPlotType.enuPlotTypeIndicator Then
 
             sStrategyFileName = System.IO.Path.GetFileNameWithoutExtension(msStrategyPath)
             ' With several child signals, the vote line is the one whose child UniqueID equals the
@@ -1069,12 +1084,12 @@ Partial Public Class CBlockFulcrum
             atFulcrumPlotInfo(2).sName = "Trade Cushion"
             atFulcrumPlotInfo(3).sName = "Fulcrum Zone"
 
-            eFulcrumPlotStyle = enuLineStyle.Solid
+            eFulcrumPlotStyle = enuLineStyle.enuLineStyleSolid
             For nRec = 0 To atFulcrumPlotInfo.Length - 1
                 atFulcrumPlotInfo(nRec).nColor = oDisplaySettings.LineColor("Fulcrum_" & atFulcrumPlotInfo(nRec).sName, "Color", System.Drawing.ColorTranslator.ToWin32(System.Drawing.Color.Black))
                 atFulcrumPlotInfo(nRec).nWidth = oDisplaySettings.LineWidth("Fulcrum_" & atFulcrumPlotInfo(nRec).sName, "Width", 1)
                 If nRec > 1 Then
-                    eFulcrumPlotStyle = enuLineStyle.Dash_Dot
+                    eFulcrumPlotStyle = enuLineStyle.enuLineStyleDashDot
                 End If
                 atFulcrumPlotInfo(nRec).nStyle = oDisplaySettings.LineStyle("Fulcrum_" & atFulcrumPlotInfo(nRec).sName, "Style", eFulcrumPlotStyle)
             Next nRec
@@ -1089,8 +1104,8 @@ Partial Public Class CBlockFulcrum
                         If bLongPosition Then fLongPosition = afPositionLong(nStartSig)
                         If bShortPosition Then fShortPosition = afPositionShort(nStartSig)
                         oFulcrumMgr.EstablishFulcrumLevels(oDP, nStartSig, fLongPosition, fShortPosition, oFulcrum)
-                        bLongActive = (bLongPosition AndAlso nEntryType <> ITradePlan.enuEntryType.Shorts AndAlso CBool(IIf(oFulcrum.RespectSignalDirection, oOrder.bLong, True)))
-                        bShortActive = (bShortPosition AndAlso nEntryType <> ITradePlan.enuEntryType.Longs AndAlso CBool(IIf(oFulcrum.RespectSignalDirection, Not oOrder.bLong, True)))
+                        bLongActive = (bLongPosition AndAlso nEntryType <> ITradePlan.enuEntryType.enuShorts AndAlso CBool(IIf(oFulcrum.RespectSignalDirection, oOrder.bLong, True)))
+                        bShortActive = (bShortPosition AndAlso nEntryType <> ITradePlan.enuEntryType.enuLongs AndAlso CBool(IIf(oFulcrum.RespectSignalDirection, Not oOrder.bLong, True)))
 
                         'Consider direction when plotting the fulcrum levels, too
                         If bLongActive Then
@@ -1266,7 +1281,7 @@ Partial Public Class CBlockFulcrum
         Get
             Dim sNativeInfo As String = String.Empty
             Try
-                Return enumNotifyPriority.eLow
+                Return enumNotifyPriority.enuLowest
             Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
@@ -1278,7 +1293,7 @@ Partial Public Class CBlockFulcrum
         Try
             ' Only trade plan function scripts matter here. Before any load, msStrategyPath is
             ' Nothing and nothing is refreshed.
-            If nType <> enumVBAScriptType.eScriptTradePlanFunction Then Exit Sub
+            If nType <> enumVBAScriptType.enuTradePlans Then Exit Sub
             If msStrategyPath Is Nothing Then Exit Sub
             moTradePlanMgr.UpdateSDKCollections()
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
@@ -1295,7 +1310,7 @@ Partial Public Class CBlockFulcrum
             ' One trade plan function among the changed scripts is enough to refresh the
             ' collections and re-prepare the VBA stops.
             For nIndex As Integer = 0 To anType.Length - 1
-                If CType(anType.GetValue(nIndex), enumVBAScriptType) = enumVBAScriptType.eScriptTradePlanFunction Then
+                If CType(anType.GetValue(nIndex), enumVBAScriptType) = enumVBAScriptType.enuTradePlans Then
                     bTPFunction = True
                     Exit For
                 End If
@@ -1319,10 +1334,10 @@ Partial Public Class CBlockFulcrum
         Try
             ' These compile kinds leave the trade plan delegates alone. Any other kind re-prepares
             ' the stops of both plans.
-            If nType = enuVBACompileProject.eCompileAll Then Exit Sub
-            If nType = enuVBACompileProject.eCompileMiscProjects Then Exit Sub
-            If nType = enuVBACompileProject.eCompileDesktopEngine Then Exit Sub
-            If nType = enuVBACompileProject.eCompileSystemIndependantScripts Then Exit Sub
+            If nType = enuVBACompileProject.enuCompileAll Then Exit Sub
+            If nType = enuVBACompileProject.enuCompileAllUserDefined Then Exit Sub
+            If nType = enuVBACompileProject.enuCompileOuterloop Then Exit Sub
+            If nType = enuVBACompileProject.enuCompileGlobal Then Exit Sub
 
             If Not moTemplate Is Nothing Then
                 moTradePlanBlock.PrepareVBAStops(moTemplate.LongPlan)
@@ -1422,7 +1437,7 @@ Partial Public Class CBlockFulcrum
             ' The block's unique ID doubles as the system ID shown by the assistant.
             sSystemID = msUniqueID
 
-            oForm = New FrmSystemAssistant(sTitle, Nothing, sSystemID, "", "", "", "", False, enuSystemClass.gnSYSTEMCLASS_OTHER)
+            oForm = New FrmSystemAssistant(sTitle, Nothing, sSystemID, "", "", "", "", False, enuSystemClass.enuSystemClassPattern)
             oForm.ShowDialog()
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1468,7 +1483,7 @@ Partial Public Class CBlockFulcrum
         aoOrders(nNumOrders).nFulcrumEndRec = nFulcrumEndRec
         aoOrders(nNumOrders).bMechanical = True
         aoOrders(nNumOrders).sSource = msUniqueID
-        aoOrders(nNumOrders).bLong = nSig And enuBlockBehaviorType.BuySig
+        aoOrders(nNumOrders).bLong = nSig And modSignals.SIG_LONG
     End Sub
 
     Friend Function ApplyPlan(ByVal oDP As CNSDPBase, ByVal oOTDP As COTDPBase, ByVal anTBO() As Integer, ByVal afClose() As Single, ByVal nNumBarsPerYear As Integer, ByVal tCommissions As TypeTradeCommissions, ByVal anLongScore() As Short, ByVal anShortScore() As Short, ByRef anSig() As Integer, ByVal anExitSig() As Integer, ByVal nNumSig As Integer, ByRef aoOrders() As COrderStrategy, ByVal nBeg As Integer, ByVal nEnd As Integer, ByVal bMechanicalExits As Boolean) As Integer
@@ -1486,12 +1501,12 @@ Partial Public Class CBlockFulcrum
         Dim nLongAction As IOrder.enuOrderAction
         Dim nShortAction As IOrder.enuOrderAction
 
-        nLongAction = IOrder.enuOrderAction.None
-        nShortAction = IOrder.enuOrderAction.None
-        moFulcrum.State = IFulcrum.enuFulcrumState.Inactive
+        nLongAction = IOrder.enuOrderAction.enuNoAction
+        nShortAction = IOrder.enuOrderAction.enuNoAction
+        moFulcrum.State = IFulcrum.enuFulcrumState.enuExpired
 
         If bArmedLong Then
-            moFulcrum.ArmedCondition = IFulcrum.enuFulcrumTradeCondition.LongOnly
+            moFulcrum.ArmedCondition = IFulcrum.enuFulcrumTradeCondition.enuLong
             moFulcrum.TradeCondition = moFulcrum.ArmedCondition
             moFulcrum.Price1 = fLongPosition
             moFulcrum.Price2 = moFulcrum.Price1
@@ -1499,7 +1514,7 @@ Partial Public Class CBlockFulcrum
         End If
 
         If bArmedShort Then
-            moFulcrum.ArmedCondition = IFulcrum.enuFulcrumTradeCondition.ShortOnly
+            moFulcrum.ArmedCondition = IFulcrum.enuFulcrumTradeCondition.enuShort
             moFulcrum.TradeCondition = moFulcrum.ArmedCondition
             moFulcrum.Price1 = fShortPosition
             moFulcrum.Price2 = moFulcrum.Price1
@@ -1508,13 +1523,13 @@ Partial Public Class CBlockFulcrum
 
         ' When both sides trigger on the same bar, the bar's direction decides. A close at or
         ' above the open buys, and a lower close sells short.
-        If nLongAction = IOrder.enuOrderAction.Buy And nShortAction = IOrder.enuOrderAction.SellShort Then
+        If nLongAction = IOrder.enuOrderAction.enuBuy And nShortAction = IOrder.enuOrderAction.enuSellShort Then
             If oDP.Close(nCurrentRec) >= oDP.Open(nCurrentRec) Then
-                nActionIn = IOrder.enuOrderAction.Buy
+                nActionIn = IOrder.enuOrderAction.enuBuy
             Else
-                nActionIn = IOrder.enuOrderAction.SellShort
+                nActionIn = IOrder.enuOrderAction.enuSellShort
             End If
-        ElseIf nLongAction = IOrder.enuOrderAction.Buy Then
+        ElseIf nLongAction = IOrder.enuOrderAction.enuBuy Then
             nActionIn = nLongAction
         Else
             nActionIn = nShortAction
@@ -1560,15 +1575,15 @@ Partial Public Class CBlockFulcrum
 
         If msPositionLong.Trim.Length > 0 Then
             sScript = sVBARootName & "PositionLong"  'this name is also used in CalculateFulcrumPosition()
-            OSVBA.CIDE.SaveScript(enumVBAScriptType.eScriptControl, sSymbol, sScript, "Return " & msPositionLong, True)
+            OSVBA.CIDE.SaveScript(enumVBAScriptType.enuBoolFunc, sSymbol, sScript, "Return " & msPositionLong, True)
         End If
 
         If msPositionShort.Trim.Length > 0 Then
             sScript = sVBARootName & "PositionShort" 'this name is also used in CalculateFulcrumPosition()
-            OSVBA.CIDE.SaveScript(enumVBAScriptType.eScriptControl, sSymbol, sScript, "Return " & msPositionShort, True)
+            OSVBA.CIDE.SaveScript(enumVBAScriptType.enuBoolFunc, sSymbol, sScript, "Return " & msPositionShort, True)
         End If
 
-        OSVBA.CIDE.GetInstance().Compile(enuVBACompileProject.eCompileSystemIndependantScripts, sSymbol, False, False, False, False, Nothing, sError)
+        OSVBA.CIDE.GetInstance().Compile(enuVBACompileProject.enuCompileGlobal, sSymbol, False, False, False, False, Nothing, sError)
 
         If sError Is Nothing OrElse sError.Length = 0 Then
             Return True

@@ -20,7 +20,11 @@ Public Class CBlockFulgentAI
     Implements ISerializable
 
     Private Const TIMEOUT As Integer = 10000
-    Private Const URL As String = "http://127.0.0.1/fulgent/"
+    ''' <summary>
+    ''' The service's address: the application setting "FulgentAI" (appSettings of the program's
+    ''' config), else the service on this machine.
+    ''' </summary>
+    Private Shared ReadOnly URL As String = If(System.Configuration.ConfigurationManager.AppSettings("FulgentAI"), "http://127.0.0.1/fulgent/")
     Private Const WARMUP As Integer = 500
 
     ''' <summary>
@@ -58,6 +62,18 @@ Public Class CBlockFulgentAI
     Private msIndex As String = "$SPX"
     Private msVolatility As String = "$VIX"
     Private msBenchmark As String = "SPY"
+
+    ''' <summary>
+    ''' A new block has the settings LoadSettings gives when nothing is stored, no profiles or
+    ''' experts yet and no web client: it connects to the service when LoadSettings runs.
+    ''' </summary>
+    Public Sub New()
+        ApplySettings(New CIni)
+        mlistProfiles = New SortedList(Of String, String())
+        mlistEnableExperts = New SortedList(Of String, Boolean)
+        mcolRefSymbols = New SortedList(Of String, Date)
+        mbDirty = True
+    End Sub
 
     ''' <summary>
     ''' Rebuilds state from the CIni written by GetObjectData only. The web client is not restored,
@@ -131,7 +147,7 @@ Public Class CBlockFulgentAI
             Dim sNativeInfo As String = String.Empty
 
             Try
-                Timeframe = enuTimeFrames.enuTFUndefined
+                Timeframe = 0
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
@@ -146,11 +162,11 @@ Public Class CBlockFulgentAI
                 ' Training lasts only until the TrainSystem pass clears mbTrain; after that, the
                 ' block reports Never.
                 If mbTrain Then
-                    Trainable = enuAITrain.enuAITrainEternally
+                    Trainable = enuAITrain.enuAITrainFull
                     Exit Property
                 End If
 
-                Trainable = enuAITrain.enuAITrainNever
+                Trainable = enuAITrain.enuAITrainNone
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
@@ -306,7 +322,7 @@ Public Class CBlockFulgentAI
         Try
             oFrm = New frmBlockFulgentAI
 
-            Dim profilesUri As String = "http://127.0.0.1/fulgent/Profiles"
+            Dim profilesUri As String = URL & "Profiles"
 
             ' Editing requires a live connection. Without a web client, or when the Profiles
             ' request fails, the dialog is never shown and False is returned.
@@ -375,23 +391,23 @@ Public Class CBlockFulgentAI
         Try
             If bSaveScripts Then
                 If Not (msLongFilter Is Nothing) AndAlso (msLongFilter.Length > 0) Then
-                    CIDE.SaveScript(enumVBAScriptType.enuVBAUserFilter, msStrategy, CIDE.ScriptNameFix(msStrategy & "_" & msUniqueID & "_FulgentFilterLong"), "Return " & msLongFilter, True)
+                    CIDE.SaveScript(enumVBAScriptType.enuFilter, msStrategy, CIDE.ScriptNameFix(msStrategy & "_" & msUniqueID & "_FulgentFilterLong"), "Return " & msLongFilter, True)
                     bCompile = True
                 End If
                 If Not (msShortFilter Is Nothing) AndAlso (msShortFilter.Length > 0) Then
-                    CIDE.SaveScript(enumVBAScriptType.enuVBAUserFilter, msStrategy, CIDE.ScriptNameFix(msStrategy & "_" & msUniqueID & "_FulgentFilterShort"), "Return " & msShortFilter, True)
+                    CIDE.SaveScript(enumVBAScriptType.enuFilter, msStrategy, CIDE.ScriptNameFix(msStrategy & "_" & msUniqueID & "_FulgentFilterShort"), "Return " & msShortFilter, True)
                     bCompile = True
                 End If
             End If
 
             ' With no filters, nothing is compiled and the result is True.
             If bCompile Then
-                CIDE.GetInstance.Compile(enuVBACompileProject.enuVBAFulgentAIProject, msStrategy, False, False, False, True, Nothing, sRes)
+                CIDE.GetInstance.Compile(enuVBACompileProject.enuCompileUserDefined, msStrategy, False, False, False, True, Nothing, sRes)
 
                 ' Any compiler output counts as failure. The failed scripts are deleted and False
                 ' is returned.
                 If ((Not sRes Is Nothing) AndAlso (sRes.Trim.Length > 0)) Then
-                    CIDE.DeleteFailedScripts(CIDE.GetFailedFileVBAErrorMsg(sRes), enumVBAScriptType.enuVBAUserFilter, msStrategy)
+                    CIDE.DeleteFailedScripts(CIDE.GetFailedFileVBAErrorMsg(sRes), enumVBAScriptType.enuFilter, msStrategy)
                     Compile = False
                     Exit Function
                 End If
@@ -474,17 +490,17 @@ Public Class CBlockFulgentAI
                 ' reference cache so the next upload resends every series; InitSystem uploads
                 ' training data; TrainSystem ends training; ProcessData fetches the signals.
                 Select Case .nPass
-                    Case enuNeuralNetworkPass.enuNeuralNetworkPassSetRange, _
-                    enuNeuralNetworkPass.enuNeuralNetworkPassSetInputs
+                    Case enuNeuralNetworkPass.enuCollectData, _
+                    enuNeuralNetworkPass.enuCollectData
                         mcolRefSymbols = New SortedList(Of String, Date)
-                    Case enuNeuralNetworkPass.enuNeuralNetworkPassInitSystem
+                    Case enuNeuralNetworkPass.enuCollectDataInitialize
                         CollectData(oDP)
-                    Case enuNeuralNetworkPass.enuNeuralNetworkPassTrainSystem
+                    Case enuNeuralNetworkPass.enuTrain
                         ' Clearing the flag before saving stores Train=False, so training data is
                         ' collected only once until the user enables training again.
                         mbTrain = False
                         SaveSettings(msPath, False)
-                    Case enuNeuralNetworkPass.enuNeuralNetworkPassProcessData
+                    Case enuNeuralNetworkPass.enuCollectData
                         AnalyzePC(oDP, lStartRec, lNumRec, oSignals, tSettings)
                 End Select
             End With
@@ -533,13 +549,13 @@ Public Class CBlockFulgentAI
     ''' </summary>
     Private Sub ConnectToFulgent(sPath As String, bSilent As Boolean)
         Dim sRequestParameter As String
-        Dim connectUri As String = "http://127.0.0.1/fulgent/Connect/0/{0}/{1}"
+        Dim connectUri As String = URL & "Connect/0/{0}/{1}"
         Dim sProfileString As String
         Dim sProfiles() As String
         Dim sExpertString As String
         Dim sExperts() As String
-        Dim profilesUri As String = "http://127.0.0.1/fulgent/Profiles"
-        Dim profileUri As String = "http://127.0.0.1/fulgent/Strategies/{0}"
+        Dim profilesUri As String = URL & "Profiles"
+        Dim profileUri As String = URL & "Strategies/{0}"
 
         If moWebClient Is Nothing Then
             moWebClient = New WebClient
@@ -632,11 +648,11 @@ Public Class CBlockFulgentAI
                 Case 3 : sSymbol = msBenchmark
             End Select
 
-            sRefUploadString = "http://127.0.0.1/fulgent/UsingSymbol/{0}/{1}/{2}/{3}/{4}/{5}/{6}/{7}/{8}"
+            sRefUploadString = URL & "UsingSymbol/{0}/{1}/{2}/{3}/{4}/{5}/{6}/{7}/{8}"
             sKey = sSymbol & ";" & oDP.Periodicity & ";" & oDP.Compression
 
             Try
-                oRefDP = oDP.GetDPEx(sSymbol, String.Empty, String.Empty, enuSymbolType.enuAll, oDP.Periodicity, oDP.Compression)
+                oRefDP = oDP.GetDPEx(sSymbol, String.Empty, String.Empty, enuSymbolType.enuSymbolTypeNotSet, oDP.Periodicity, oDP.Compression)
 
                 If oRefDP Is Nothing Then Continue For
 
@@ -699,8 +715,8 @@ Public Class CBlockFulgentAI
     ''' </summary>
     Private Sub CollectData(oDP As CNSDPBase)
         Dim sNeuralString As String
-        Dim trainDataUri As String = "http://127.0.0.1/fulgent/TrainData/{0}/{1}/{2}/{3}/{4}/{5}/{6}/{7}"
-        Dim userFilterFormat As String = "http://127.0.0.1/fulgent/UserFilter/{0}/{1}/{2}/{3}/{4}/{5}/{6}/{7}/{8}/{9}/{10}/1"
+        Dim trainDataUri As String = URL & "TrainData/{0}/{1}/{2}/{3}/{4}/{5}/{6}/{7}"
+        Dim userFilterFormat As String = URL & "UserFilter/{0}/{1}/{2}/{3}/{4}/{5}/{6}/{7}/{8}/{9}/{10}/1"
         Dim userFilterUri As String
 
         If (Not mbTrain OrElse msProfile.Length = 0 OrElse moWebClient Is Nothing) Then Exit Sub
@@ -757,11 +773,11 @@ Public Class CBlockFulgentAI
         Dim nScoreLong() As Short
         Dim nRec As Integer
         Dim sBar As String
-        Dim statusUri As String = "http://127.0.0.1/fulgent/Status"
-        Dim signalsUri As String = "http://127.0.0.1/fulgent/Signals/{0}/{1}/{2}/ALL/{3}/{4}/{5}/{6}/0"
-        Dim signalsSourcesUri As String = "http://127.0.0.1/fulgent/SignalsSources/{0}/{1}/{2}/ALL/{3}/{4}/{5}"
-        Dim statisticUri As String = "http://127.0.0.1/fulgent/Statistic/{0}/{1}/{2}/ALL/{3}/{4}/{5}/{6}"
-        Dim userFilterUri As String = "http://127.0.0.1/fulgent/UserFilter/{0}/{1}/{2}/{3}/{4}/{5}/{6}/{7}/{8}/{9}/{10}/0"
+        Dim statusUri As String = URL & "Status"
+        Dim signalsUri As String = URL & "Signals/{0}/{1}/{2}/ALL/{3}/{4}/{5}/{6}/0"
+        Dim signalsSourcesUri As String = URL & "SignalsSources/{0}/{1}/{2}/ALL/{3}/{4}/{5}"
+        Dim statisticUri As String = URL & "Statistic/{0}/{1}/{2}/ALL/{3}/{4}/{5}/{6}"
+        Dim userFilterUri As String = URL & "UserFilter/{0}/{1}/{2}/{3}/{4}/{5}/{6}/{7}/{8}/{9}/{10}/0"
 
         oPC = New CPeriod(oDP.Periodicity, oDP.Compression)
 
@@ -843,17 +859,17 @@ Public Class CBlockFulgentAI
                     ' nothing.
                     Select Case sBar
                         Case "1"
-                            AddSignal(nRec, enuSignals.enuBP1, naVotedRec, naVotedSig, nNumSignals)
+                            AddSignal(nRec, enuSignals.enuSignalsLong, naVotedRec, naVotedSig, nNumSignals)
                         Case "-1"
-                            AddSignal(nRec, enuSignals.enuBP2, naVotedRec, naVotedSig, nNumSignals)
+                            AddSignal(nRec, enuSignals.enuSignalsShort, naVotedRec, naVotedSig, nNumSignals)
                         Case "2", "-2"
-                            AddSignal(nRec, enuSignals.enuBP3, naVotedRec, naVotedSig, nNumSignals)
+                            AddSignal(nRec, enuSignals.enuSignalsExit, naVotedRec, naVotedSig, nNumSignals)
                         Case "5" 'Long Entry + Exit 
-                            AddSignal(nRec, enuSignals.enuBP3, naVotedRec, naVotedSig, nNumSignals)
-                            AddSignal(nRec, enuSignals.enuBP1, naVotedRec, naVotedSig, nNumSignals)
+                            AddSignal(nRec, enuSignals.enuSignalsExit, naVotedRec, naVotedSig, nNumSignals)
+                            AddSignal(nRec, enuSignals.enuSignalsLong, naVotedRec, naVotedSig, nNumSignals)
                         Case "-5" 'Short Entry + Exit 
-                            AddSignal(nRec, enuSignals.enuBP3, naVotedRec, naVotedSig, nNumSignals)
-                            AddSignal(nRec, enuSignals.enuBP2, naVotedRec, naVotedSig, nNumSignals)
+                            AddSignal(nRec, enuSignals.enuSignalsExit, naVotedRec, naVotedSig, nNumSignals)
+                            AddSignal(nRec, enuSignals.enuSignalsShort, naVotedRec, naVotedSig, nNumSignals)
                     End Select
                 End If
             Next

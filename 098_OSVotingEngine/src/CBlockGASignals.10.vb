@@ -94,7 +94,7 @@ Partial Public Class CBlockGASignals
             End If
 
             nSignals = OSUtility.modMiningUtils.GetSignalTypes(mcolGenes)
-            If (oDP.SymbolType = enuSymbolType.enuFutures Or oDP.SymbolType = enuSymbolType.enuOption) AndAlso oSymbol IsNot Nothing Then
+            If (oDP.SymbolType = enuSymbolType.enuSymbolTypeFuture Or oDP.SymbolType = enuSymbolType.enuSymbolTypeOption) AndAlso oSymbol IsNot Nothing Then
                 ' sGroup is filled only for futures and options with a symbol given; otherwise it
                 ' stays empty.
                 sGroup = oSymbol.GetString("comgroup").Trim
@@ -113,19 +113,19 @@ Partial Public Class CBlockGASignals
 
                 '************************
                 'CALL DISPLAY EVENT
-                If oProbe.LongSig And (oCurGene.nSignal <> enuAISignalType.enuAIShortSignal) Or _
-                    oProbe.LongSig = False And (oCurGene.nSignal <> enuAISignalType.enuAILongSignal) Then
+                If oProbe.LongSig And (oCurGene.nSignal <> enuAISignalType.enuShort) Or _
+                    oProbe.LongSig = False And (oCurGene.nSignal <> enuAISignalType.enuLong) Then
                     ' At most one of BoolOperator, Symbol and Group ends up True; any other
                     ' measurement type clears all three.
-                    If oCurGene.nType = enuAIMeasurementType.enuAIMBoolean Then
+                    If oCurGene.nType = enuAIMeasurementType.enuBoolean Then
                         oProbe.AIResults(n).BoolOperator = True
                         oProbe.AIResults(n).Symbol = False
                         oProbe.AIResults(n).Group = False
-                    ElseIf oCurGene.nType = enuAIMeasurementType.enuAIMString Then
+                    ElseIf oCurGene.nType = enuAIMeasurementType.enuFilter Then
                         oProbe.AIResults(n).BoolOperator = False
                         oProbe.AIResults(n).Symbol = True
                         oProbe.AIResults(n).Group = False
-                    ElseIf oCurGene.nType = enuAIMeasurementType.enuAIMGroup Then
+                    ElseIf oCurGene.nType = enuAIMeasurementType.enuGroup Then
                         oProbe.AIResults(n).BoolOperator = False
                         oProbe.AIResults(n).Symbol = False
                         oProbe.AIResults(n).Group = True
@@ -390,7 +390,7 @@ Partial Public Class CBlockGASignals
         Try
             'CHECK FOR AUTOMATICMETRIC CASE
             If Me.matCannedSettings(0).AutomaticAdjustment = True AndAlso _
-               Me.matCannedSettings(0).AutomaticMetric = enuGALookupType.enuHitRate Then
+               Me.matCannedSettings(0).AutomaticMetric = enuGALookupType.enuHR Then
                 Exit Sub
             End If
 
@@ -423,8 +423,8 @@ Partial Public Class CBlockGASignals
                 sSystem = CType(mdtGAGenes.Rows(i)("Measurement"), String)
                 ' Both system and symbol inputs are listed. Duplicates are kept, and the order
                 ' follows the table rows. On an error the function returns Nothing.
-                If CType(mdtGAGenes.Rows(i)("Type"), Integer) = enuAIMeasurementType.enuAIMSystem OrElse _
-                   CType(mdtGAGenes.Rows(i)("Type"), Integer) = enuAIMeasurementType.enuAIMSymbol Then
+                If CType(mdtGAGenes.Rows(i)("Type"), Integer) = enuAIMeasurementType.enuSystem OrElse _
+                   CType(mdtGAGenes.Rows(i)("Type"), Integer) = enuAIMeasurementType.enuSymbol Then
                     colSystems.Add(sSystem)
                 End If
             Next

@@ -184,7 +184,6 @@ Partial Public Class CBlockGASignals
 	''' </summary>
 	Private Sub ConvertFrom2005R3to2006R1(ByVal oConn As CADOConnection, ByVal oIni As CIni)
 
-		Dim bOK As Boolean
 		Dim bImport As Boolean
 
 		bImport = True
@@ -194,7 +193,7 @@ Partial Public Class CBlockGASignals
 		If Not oConn.TableExists(msUniqueID & SYSTEMPARAMS_TABLE) Then
 			CreateSystemParamsTable(oConn, SYSTEMPARAMS_TABLE)
 		End If
-		bOK = ConvertToOT2006(oConn, msUniqueID, bImport, msStrategyPath)
+		ConvertToOT2006(oConn, msUniqueID, bImport, msStrategyPath)
 
 		moGeneticAlgorithm.DeleteSamples()
 		mbDataCollectionComplete = False
@@ -237,7 +236,7 @@ Partial Public Class CBlockGASignals
 				oConn.ExecuteNonQuery("ALTER TABLE [" & sGenes & "] ADD [IterationsLong] INT NOT NULL")
 				sInfo = msUniqueID & "_Info-L"
 				If oConn.TableExists(sInfo) Then
-					bResult = oNewGA.GetNoOfIterations(True, Date.MinValue, nIterations)
+					oNewGA.GetNoOfIterations(True, Date.MinValue, nIterations)
 				Else
 					' Without a long info table there are no recorded iterations, so the
 					' column is filled with 0.
@@ -249,7 +248,7 @@ Partial Public Class CBlockGASignals
 				oConn.ExecuteNonQuery("ALTER TABLE [" & sGenes & "] ADD [IterationsShort] INT NOT NULL")
 				sInfo = msUniqueID & "_Info-S"
 				If oConn.TableExists(sInfo) Then
-					bResult = oNewGA.GetNoOfIterations(False, Date.MinValue, nIterations)
+					oNewGA.GetNoOfIterations(False, Date.MinValue, nIterations)
 				Else
 					nIterations = 0
 				End If

@@ -40,7 +40,7 @@ Partial Public Class CBlockGASignals
 							 Me.msVBARootName, _
 							 Me.msVBARootName & "Gene", _
 							 sStrategyName, _
-							 modAITypes.enuAIType.Signals, True, False, _
+							 OSUtility.enuAIType.eGeneticAlgorithm, True, False, _
 							 hshGeneScripts)
 
 			' we pass hshGeneScripts as OutputScripts so they don't get overwritten
@@ -50,7 +50,7 @@ Partial Public Class CBlockGASignals
 						 Me.msVBARootName, _
 						 Me.msVBARootName & "Filter", _
 						 sStrategyName, _
-						 modAITypes.enuAIType.Signals, True, False, _
+						 OSUtility.enuAIType.eGeneticAlgorithm, True, False, _
 						 hshGeneScripts)
 
 			' Runs after both saves so the set holds every gene and filter script name written
@@ -241,8 +241,8 @@ Partial Public Class CBlockGASignals
 				Me.LoadInputs(oDB)
 				' Genes pass False and filters pass True. This matches the flags given to
 				' UpdateAIDataTables in TerminateSettingsUI.
-				InitInputs(mdtGAGenes, mdtSystemParams, modAITypes.enuAIType.Signals, False, mcolGenes)
-				InitInputs(mdtFilters, mdtFiltersParams, modAITypes.enuAIType.Signals, True, mcolDataFilters)
+				InitInputs(mdtGAGenes, mdtSystemParams, OSUtility.enuAIType.eGeneticAlgorithm, False, mcolGenes)
+				InitInputs(mdtFilters, mdtFiltersParams, OSUtility.enuAIType.eGeneticAlgorithm, True, mcolDataFilters)
 			End If
 
 			oDB.Dispose()
@@ -402,8 +402,8 @@ Partial Public Class CBlockGASignals
 
 
 			' update datatables
-			modAIUtils.UpdateAIDataTables(mcolGenes, modAITypes.enuAIType.Signals, False, mdtGAGenes, mdtSystemParams)
-			modAIUtils.UpdateAIDataTables(mcolDataFilters, modAITypes.enuAIType.Signals, True, mdtFilters, mdtFiltersParams)
+			modAIUtils.UpdateAIDataTables(mcolGenes, OSUtility.enuAIType.eGeneticAlgorithm, False, mdtGAGenes, mdtSystemParams)
+			modAIUtils.UpdateAIDataTables(mcolDataFilters, OSUtility.enuAIType.eGeneticAlgorithm, True, mdtFilters, mdtFiltersParams)
 
 			' ver 4.3.586 begin changes
 			If Not Me.mbDirty Then
@@ -443,13 +443,13 @@ Partial Public Class CBlockGASignals
 		If bSaveSettings Then
 			' create VBA code from datatables
 			SaveInputScripts(Me.mdtGAGenes, Me.msVBATargetLong, Me.msVBATargetShort, Me.msVBARootName, _
-			 Me.msVBARootName & "Gene", sStrategyName, modAITypes.enuAIType.Signals, True, False, hshGeneScripts)
+			 Me.msVBARootName & "Gene", sStrategyName, OSUtility.enuAIType.eGeneticAlgorithm, True, False, hshGeneScripts)
 
 			SaveInputScripts(Me.mdtFilters, "", "", _
 							 Me.msVBARootName, _
 							 Me.msVBARootName & "Filter", _
 							 sStrategyName, _
-							 modAITypes.enuAIType.Signals, True, True, hshGeneScripts)
+							 OSUtility.enuAIType.eGeneticAlgorithm, True, True, hshGeneScripts)
 		End If
 
 		' dispose/free memory

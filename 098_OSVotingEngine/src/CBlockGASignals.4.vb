@@ -37,9 +37,9 @@ Partial Public Class CBlockGASignals
         Dim lGene As Integer
         Dim lGeneCnt As Integer
         Dim bEnable As Boolean
-        Dim tiGene As modAITypes.TypeInput
+        Dim tiGene As OSUtility.TypeInput
         Dim coll As Collection = Nothing
-        Dim tiGenes() As modAITypes.TypeInput
+        Dim tiGenes() As OSUtility.TypeInput
         Dim ldtTrained() As DateTime = Nothing
         Dim bSettingsChanged As Boolean
         Dim bFound As Boolean
@@ -102,7 +102,7 @@ Partial Public Class CBlockGASignals
                 ReDim tiGenes(mcolGenes.Count)
 
                 For lGene = 1 To mcolGenes.Count
-                    tiGenes(lGene) = CType(mcolGenes(lGene), modAITypes.TypeInput)
+                    tiGenes(lGene) = CType(mcolGenes(lGene), OSUtility.TypeInput)
                 Next lGene
 
                 If moGeneticAlgorithm.Dynamic Then
@@ -154,7 +154,7 @@ Partial Public Class CBlockGASignals
             If colList.Contains("FilterMetric") Then
                 moGeneticAlgorithm.AutomaticMetric = CInt(colList("FilterMetric"))
                 Select Case CType(moGeneticAlgorithm.AutomaticMetric, CGeneticAlgorithm.enuGALookupType)
-                    Case CGeneticAlgorithm.enuGALookupType.eAPR
+                    Case CGeneticAlgorithm.enuGALookupType.enuAPR
                         tLookup = New CGeneticAlgorithm.TypeGALookup(True, tLookup.MinAPR, False, tLookup.MinPPT, _
                             False, tLookup.MinHitRate, False, tLookup.MinHits, _
                             False, tLookup.MaxDeviation, False, tLookup.MinSNR, _
@@ -162,7 +162,7 @@ Partial Public Class CBlockGASignals
                             False, tLookup.MinBarsInTrade, False, tLookup.MaxBarsInTrade, _
                             False, tLookup.MinNumActiveGenes, False, tLookup.MaxNumActiveGenes, _
                             False, tLookup.MinUniqueness, tLookup.AutomaticAdjustment, moGeneticAlgorithm.AutomaticMetric, tLookup.DesiredSignals)
-                    Case CGeneticAlgorithm.enuGALookupType.ePPT
+                    Case CGeneticAlgorithm.enuGALookupType.enuPPT
                         tLookup = New CGeneticAlgorithm.TypeGALookup(False, tLookup.MinAPR, True, tLookup.MinPPT, _
                             False, tLookup.MinHitRate, False, tLookup.MinHits, _
                             False, tLookup.MaxDeviation, False, tLookup.MinSNR, _
@@ -170,7 +170,7 @@ Partial Public Class CBlockGASignals
                             False, tLookup.MinBarsInTrade, False, tLookup.MaxBarsInTrade, _
                             False, tLookup.MinNumActiveGenes, False, tLookup.MaxNumActiveGenes, _
                             False, tLookup.MinUniqueness, tLookup.AutomaticAdjustment, moGeneticAlgorithm.AutomaticMetric, tLookup.DesiredSignals)
-                    Case CGeneticAlgorithm.enuGALookupType.eHitRate
+                    Case CGeneticAlgorithm.enuGALookupType.enuHR
                         tLookup = New CGeneticAlgorithm.TypeGALookup(False, tLookup.MinAPR, False, tLookup.MinPPT, _
                             True, tLookup.MinHitRate, False, tLookup.MinHits, _
                             False, tLookup.MaxDeviation, False, tLookup.MinSNR, _
@@ -178,7 +178,7 @@ Partial Public Class CBlockGASignals
                             False, tLookup.MinBarsInTrade, False, tLookup.MaxBarsInTrade, _
                             False, tLookup.MinNumActiveGenes, False, tLookup.MaxNumActiveGenes, _
                             False, tLookup.MinUniqueness, tLookup.AutomaticAdjustment, moGeneticAlgorithm.AutomaticMetric, tLookup.DesiredSignals)
-                    Case CGeneticAlgorithm.enuGALookupType.eHITS
+                    Case CGeneticAlgorithm.enuGALookupType.enuHits
                         tLookup = New CGeneticAlgorithm.TypeGALookup(False, tLookup.MinAPR, False, tLookup.MinPPT, _
                             False, tLookup.MinHitRate, True, tLookup.MinHits, _
                             False, tLookup.MaxDeviation, False, tLookup.MinSNR, _
@@ -186,7 +186,7 @@ Partial Public Class CBlockGASignals
                             False, tLookup.MinBarsInTrade, False, tLookup.MaxBarsInTrade, _
                             False, tLookup.MinNumActiveGenes, False, tLookup.MaxNumActiveGenes, _
                             False, tLookup.MinUniqueness, tLookup.AutomaticAdjustment, moGeneticAlgorithm.AutomaticMetric, tLookup.DesiredSignals)
-                    Case CGeneticAlgorithm.enuGALookupType.eDeviation
+                    Case CGeneticAlgorithm.enuGALookupType.enuStDev
                         tLookup = New CGeneticAlgorithm.TypeGALookup(False, tLookup.MinAPR, False, tLookup.MinPPT, _
                             False, tLookup.MinHitRate, False, tLookup.MinHits, _
                             True, tLookup.MaxDeviation, False, tLookup.MinSNR, _
@@ -194,7 +194,7 @@ Partial Public Class CBlockGASignals
                             False, tLookup.MinBarsInTrade, False, tLookup.MaxBarsInTrade, _
                             False, tLookup.MinNumActiveGenes, False, tLookup.MaxNumActiveGenes, _
                             False, tLookup.MinUniqueness, tLookup.AutomaticAdjustment, moGeneticAlgorithm.AutomaticMetric, tLookup.DesiredSignals)
-                    Case CGeneticAlgorithm.enuGALookupType.eSNR
+                    Case CGeneticAlgorithm.enuGALookupType.enuSNR
                         tLookup = New CGeneticAlgorithm.TypeGALookup(False, tLookup.MinAPR, False, tLookup.MinPPT, _
                             False, tLookup.MinHitRate, False, tLookup.MinHits, _
                             False, tLookup.MaxDeviation, True, tLookup.MinSNR, _
@@ -202,7 +202,7 @@ Partial Public Class CBlockGASignals
                             False, tLookup.MinBarsInTrade, False, tLookup.MaxBarsInTrade, _
                             False, tLookup.MinNumActiveGenes, False, tLookup.MaxNumActiveGenes, _
                             False, tLookup.MinUniqueness, tLookup.AutomaticAdjustment, moGeneticAlgorithm.AutomaticMetric, tLookup.DesiredSignals)
-                    Case CGeneticAlgorithm.enuGALookupType.eWildersRisk
+                    Case CGeneticAlgorithm.enuGALookupType.enuWildersRisk
                         tLookup = New CGeneticAlgorithm.TypeGALookup(False, tLookup.MinAPR, False, tLookup.MinPPT, _
                             False, tLookup.MinHitRate, False, tLookup.MinHits, _
                             False, tLookup.MaxDeviation, False, tLookup.MinSNR, _
@@ -210,7 +210,7 @@ Partial Public Class CBlockGASignals
                             False, tLookup.MinBarsInTrade, False, tLookup.MaxBarsInTrade, _
                             False, tLookup.MinNumActiveGenes, False, tLookup.MaxNumActiveGenes, _
                             False, tLookup.MinUniqueness, False, moGeneticAlgorithm.AutomaticMetric, tLookup.DesiredSignals)
-                    Case CGeneticAlgorithm.enuGALookupType.eExcursions
+                    Case CGeneticAlgorithm.enuGALookupType.enuExcursion
                         tLookup = New CGeneticAlgorithm.TypeGALookup(False, tLookup.MinAPR, False, tLookup.MinPPT, _
                             False, tLookup.MinHitRate, False, tLookup.MinHits, _
                             False, tLookup.MaxDeviation, False, tLookup.MinSNR, _
@@ -218,7 +218,7 @@ Partial Public Class CBlockGASignals
                             False, tLookup.MinBarsInTrade, False, tLookup.MaxBarsInTrade, _
                             False, tLookup.MinNumActiveGenes, False, tLookup.MaxNumActiveGenes, _
                             False, tLookup.MinUniqueness, tLookup.AutomaticAdjustment, moGeneticAlgorithm.AutomaticMetric, tLookup.DesiredSignals)
-                    Case CGeneticAlgorithm.enuGALookupType.eMinBarsInTrade
+                    Case CGeneticAlgorithm.enuGALookupType.enuMinBIT
                         tLookup = New CGeneticAlgorithm.TypeGALookup(False, tLookup.MinAPR, False, tLookup.MinPPT, _
                             False, tLookup.MinHitRate, False, tLookup.MinHits, _
                             False, tLookup.MaxDeviation, False, tLookup.MinSNR, _
@@ -226,7 +226,7 @@ Partial Public Class CBlockGASignals
                             True, tLookup.MinBarsInTrade, False, tLookup.MaxBarsInTrade, _
                             False, tLookup.MinNumActiveGenes, False, tLookup.MaxNumActiveGenes, _
                             False, tLookup.MinUniqueness, tLookup.AutomaticAdjustment, moGeneticAlgorithm.AutomaticMetric, tLookup.DesiredSignals)
-                    Case CGeneticAlgorithm.enuGALookupType.eMaxBarsInTrade
+                    Case CGeneticAlgorithm.enuGALookupType.enuMaxBIT
                         tLookup = New CGeneticAlgorithm.TypeGALookup(tLookup.EnableMinAPR, tLookup.MinAPR, False, tLookup.MinPPT, _
                             False, tLookup.MinHitRate, False, tLookup.MinHits, _
                             False, tLookup.MaxDeviation, False, tLookup.MinSNR, _
@@ -234,7 +234,7 @@ Partial Public Class CBlockGASignals
                             False, tLookup.MinBarsInTrade, True, tLookup.MaxBarsInTrade, _
                             False, tLookup.MinNumActiveGenes, False, tLookup.MaxNumActiveGenes, _
                             False, tLookup.MinUniqueness, tLookup.AutomaticAdjustment, moGeneticAlgorithm.AutomaticMetric, tLookup.DesiredSignals)
-                    Case CGeneticAlgorithm.enuGALookupType.eMinNumActiveGenes
+                    Case CGeneticAlgorithm.enuGALookupType.enuMinActiveGenes
                         tLookup = New CGeneticAlgorithm.TypeGALookup(False, tLookup.MinAPR, False, tLookup.MinPPT, _
                             False, tLookup.MinHitRate, False, tLookup.MinHits, _
                             False, tLookup.MaxDeviation, False, tLookup.MinSNR, _
@@ -242,7 +242,7 @@ Partial Public Class CBlockGASignals
                             False, tLookup.MinBarsInTrade, False, tLookup.MaxBarsInTrade, _
                             True, tLookup.MinNumActiveGenes, False, tLookup.MaxNumActiveGenes, _
                             False, tLookup.MinUniqueness, tLookup.AutomaticAdjustment, moGeneticAlgorithm.AutomaticMetric, tLookup.DesiredSignals)
-                    Case CGeneticAlgorithm.enuGALookupType.eMaxNumActiveGenes
+                    Case CGeneticAlgorithm.enuGALookupType.enuMaxActiveGenes
                         tLookup = New CGeneticAlgorithm.TypeGALookup(False, tLookup.MinAPR, False, tLookup.MinPPT, _
                             False, tLookup.MinHitRate, False, tLookup.MinHits, _
                             False, tLookup.MaxDeviation, False, tLookup.MinSNR, _
@@ -250,7 +250,7 @@ Partial Public Class CBlockGASignals
                             False, tLookup.MinBarsInTrade, False, tLookup.MaxBarsInTrade, _
                             False, tLookup.MinNumActiveGenes, True, tLookup.MaxNumActiveGenes, _
                             False, tLookup.MinUniqueness, tLookup.AutomaticAdjustment, moGeneticAlgorithm.AutomaticMetric, tLookup.DesiredSignals)
-                    Case CGeneticAlgorithm.enuGALookupType.eUniqueness
+                    Case CGeneticAlgorithm.enuGALookupType.enuUniqueness
                         tLookup = New CGeneticAlgorithm.TypeGALookup(False, tLookup.MinAPR, False, tLookup.MinPPT, _
                             False, tLookup.MinHitRate, False, tLookup.MinHits, _
                             False, tLookup.MaxDeviation, False, tLookup.MinSNR, _
@@ -455,7 +455,7 @@ Partial Public Class CBlockGASignals
                 If colList.Contains("Gene " + CStr(lGene)) Then
                     If coll Is Nothing Then coll = New Collection
                     bEnable = CBool(colList("Gene " + CStr(lGene)))
-                    tiGene = CType(mcolGenes(lGene), modAITypes.TypeInput)
+                    tiGene = CType(mcolGenes(lGene), OSUtility.TypeInput)
                     ' One switch drives both directions: enabling a gene clears both its long and
                     ' short disable flags, and disabling it sets both.
                     tiGene.bDisabledLong = Not bEnable
@@ -766,10 +766,10 @@ Partial Public Class CBlockGASignals
                 ' the method unchanged but still flags training.
                 If colList.Contains("ValidationMethod") Then
                     Select Case CInt(colList("ValidationMethod"))
-                        Case CGADataSet.EnumDataSetMethod.eVariableDataSet
-                            moGeneticAlgorithm.mnDataSetValidationMethod = CGADataSet.EnumDataSetMethod.eVariableDataSet
-                        Case CGADataSet.EnumDataSetMethod.eStaticDataSet
-                            moGeneticAlgorithm.mnDataSetValidationMethod = CGADataSet.EnumDataSetMethod.eStaticDataSet
+                        Case CGADataSet.EnumDataSetMethod.enuDefault
+                            moGeneticAlgorithm.mnDataSetValidationMethod = CGADataSet.EnumDataSetMethod.enuDefault
+                        Case CGADataSet.EnumDataSetMethod.enuTimeSlices
+                            moGeneticAlgorithm.mnDataSetValidationMethod = CGADataSet.EnumDataSetMethod.enuTimeSlices
                     End Select
                     bDoTraining = True
                 End If
@@ -918,7 +918,7 @@ Partial Public Class CBlockGASignals
             If bRefreshGui Then
                 GetRules(Nothing)
 
-                Call modAIUtils.UpdateAIDataTables(mcolGenes, modAITypes.enuAIType.eBuy, False, mdtGAGenes, mdtSystemParams)
+                Call modAIUtils.UpdateAIDataTables(mcolGenes, OSUtility.enuAIType.eGeneticAlgorithm, False, mdtGAGenes, mdtSystemParams)
             End If
 
             ' This final save is the only one that covers gene switches and auto-disable changes.

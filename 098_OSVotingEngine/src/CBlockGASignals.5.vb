@@ -13,6 +13,9 @@ Imports OSGeneticAlgorithmSolver.CGeneticAlgorithm
 Partial Public Class CBlockGASignals
     Inherits EldeLin.CStrategyBlockBase
 
+    ' When the last collection pass began the training; the training pass logs the time since.
+    Private h As Date
+
     ''' <summary>
     ''' Only genes named "Gene n" in colList survive. A True value keeps the gene enabled for long
     ''' and short, and False disables both. Genes missing from colList are dropped from mcolGenes
@@ -109,7 +112,7 @@ Partial Public Class CBlockGASignals
             'set strategy info
             msUniqueID = sUniqueID
             msStrategyPath = sStrategyPath
-            msStrategyName = Path.GetFileNameWithoutExtension(msStrategyPath)
+            msStrategyName = IO.Path.GetFileNameWithoutExtension(msStrategyPath)
 
             'need to reset GA object too
             moGeneticAlgorithm.Name = sUniqueID
@@ -124,21 +127,21 @@ Partial Public Class CBlockGASignals
 
             'apply our settings from INI
             oIni = New CIni(sStrategyPath, msUniqueID)
-            ApplySettings(oIni, True) 'do not apply any defaults to main signal
+            ApplySettings(oIni, True, False) 'do not apply any defaults to main signal
             oIni.Dispose()
 
             'something missing here is that we're really just overwriting the scripts and leaving them there for the dependents
             'so if the user changes an input in the child, we don't draw warning that they're going to lose changes to the base
             'so we add UDP fix (12/8/09)
-            SaveInputScripts(mdtGAGenes, Nothing, Nothing, msVBARootName, msVBARootName & "Gene", sBaseStrategy, enuAIType.aiGeneticAlgorithmSignals, True, False, oUniqueIDs)
-            SaveInputScripts(mdtFilters, Nothing, Nothing, msVBARootName, msVBARootName & "Filter", sBaseStrategy, enuAIType.aiGeneticAlgorithmSignals, True, False, oUniqueIDs)
+            SaveInputScripts(mdtGAGenes, Nothing, Nothing, msVBARootName, msVBARootName & "Gene", sBaseStrategy, enuAIType.eGeneticAlgorithm, True, False, oUniqueIDs)
+            SaveInputScripts(mdtFilters, Nothing, Nothing, msVBARootName, msVBARootName & "Filter", sBaseStrategy, enuAIType.eGeneticAlgorithm, True, False, oUniqueIDs)
             ' oUniqueIDs is passed to both saves and then to this delete, so the saves must run
             ' first. Compiling comes last.
             CStrategyManager.DeleteScriptsOfThisBlock(sBaseStrategy, msVBARootName, oUniqueIDs) 'remove previous scripts
             CompileInputScripts(sBaseStrategy, True)
 
             'need to reload our analyzer class with our new knowledge bases
-            GetRules()
+            GetRules(Nothing)
 
             'save the settings
             If bSaveSettings Then
@@ -161,7 +164,7 @@ Partial Public Class CBlockGASignals
             ' The name is taken again from the restored path, not from the saved values, so the
             ' two always agree.
             msStrategyPath = sStrategyPathOld
-            msStrategyName = Path.GetFileNameWithoutExtension(msStrategyPath)
+            msStrategyName = IO.Path.GetFileNameWithoutExtension(msStrategyPath)
             'need to reset GA object too
             moGeneticAlgorithm.Name = msUniqueID
             moGeneticAlgorithm.Path = msStrategyPath
@@ -255,15 +258,15 @@ Partial Public Class CBlockGASignals
             nPass = tSettings.nPass
 
             'go right to testing if we already have a solution
-            If Not moGeneticAlgorithm.ReRun AndAlso Not moGeneticAlgorithm.Dynamic AndAlso nPass = EldeLin.enuNeuralNetworkPass.TrainData Then
+            If Not moGeneticAlgorithm.ReRun AndAlso Not moGeneticAlgorithm.Dynamic AndAlso nPass = EldeLin.enuNeuralNetworkPass.enuCollectData Then
                 ' When a solution exists and neither ReRun nor Dynamic is set, a training-data
                 ' pass is run as a testing pass. Every other pass then exits on the next check, so
                 ' only scoring happens.
-                nPass = EldeLin.enuNeuralNetworkPass.Testing
+                nPass = EldeLin.enuNeuralNetworkPass.enuAnalyze
             End If
 
             'we skip the init and training data collection passes if we already have a solution here
-            If (Not moGeneticAlgorithm.ReRun AndAlso Not moGeneticAlgorithm.Dynamic) And nPass <> EldeLin.enuNeuralNetworkPass.Testing Then
+            If (Not moGeneticAlgorithm.ReRun AndAlso Not moGeneticAlgorithm.Dynamic) And nPass <> EldeLin.enuNeuralNetworkPass.enuAnalyze Then
                 Exit Sub
             End If
 
@@ -272,7 +275,7 @@ Partial Public Class CBlockGASignals
             moGeneticAlgorithm.CheckKBs(bCheckLongKB, bCheckShortKB, bLoadDataFromDBs)
 
             Select Case nPass
-                Case EldeLin.enuNeuralNetworkPass.Initialization
+                Case EldeLin.enuNeuralNetworkPass.enuCollectDataInitialize
 
                     'are we desiring autoinputs
                     If moGeneticAlgorithm.AutoInputs Then
@@ -294,7 +297,7 @@ Partial Public Class CBlockGASignals
                     End Using
 
                     'reset training status on last pass
-                    If Trainable = enuAITrain.aiOnce Then
+                    If Trainable = enuAITrain.enuAITrainFull Then
                         ' TrainSolve logs the seconds elapsed since this value, so this pass must
                         ' run before it. The log uses the Seconds component only: 2 min 5 s is
                         ' logged as 5.
@@ -312,7 +315,7 @@ Partial Public Class CBlockGASignals
                         mnLongSamples = 0
                         mnShortSamples = 0
                     End If
-                Case EldeLin.enuNeuralNetworkPass.TrainData
+                Case EldeLin.enuNeuralNetworkPass.enuCollectData
 
                     'filter on other symbols in our training set
                     '2/29/08
@@ -326,7 +329,7 @@ Partial Public Class CBlockGASignals
                     If oDP.Periodicity <> mnTrainPeriodicity OrElse oDP.Compression <> mnTrainCompression Then Exit Sub
 
                     'initialize training status if not done yet
-                    If Trainable = enuAITrain.aiOnce Then
+                    If Trainable = enuAITrain.enuAITrainFull Then
                         If lNumRec <= 0 Then
                             Exit Sub
                         End If
@@ -365,21 +368,21 @@ Partial Public Class CBlockGASignals
 
                         'now get our record counts.
                         Dim lSamples As Long
-                        lSamples = moGeneticAlgorithm.GetDataSetSize(enuRunFor.optimizeA, #12:00:00 AM#, #12:00:00 AM#, True)
+                        lSamples = moGeneticAlgorithm.GetDataSetSize(enuRunFor.enuLongs, #12:00:00 AM#, #12:00:00 AM#, True)
                         ' CInt throws an OverflowException for a count above 2,147,483,647.
                         ' optimizeA counts long samples and optimizeB counts short samples.
                         mnLongSamples = CInt(lSamples)
 
-                        lSamples = moGeneticAlgorithm.GetDataSetSize(enuRunFor.optimizeB, #12:00:00 AM#, #12:00:00 AM#, True)
+                        lSamples = moGeneticAlgorithm.GetDataSetSize(enuRunFor.enuShorts, #12:00:00 AM#, #12:00:00 AM#, True)
                         mnShortSamples = CInt(lSamples)
                     End If
 
-                Case EldeLin.enuNeuralNetworkPass.TrainSolve
+                Case EldeLin.enuNeuralNetworkPass.enuTrain
                     ' oDP may be Nothing on this pass, hence the check.
                     If oDP IsNot Nothing Then InitializeDynamicBoundaries(oDP)
 
                     'genetic algorithm only training
-                    If Trainable = enuAITrain.aiOnce Then
+                    If Trainable = enuAITrain.enuAITrainFull Then
 
                         'mark as complete
                         If bLoadDataFromDBs Then
@@ -396,13 +399,13 @@ Partial Public Class CBlockGASignals
                         EldeLin.modOTError.Log(modLocalize.TL("Data collection complete: %1 sec.", Now.Subtract(h).Seconds))
                     End If
 
-                Case EldeLin.enuNeuralNetworkPass.Finalize
+                Case EldeLin.enuNeuralNetworkPass.enuCollectDataFinalize
 
                     '----------- GENETIC ALGORITHM ------------------------------------
                     If Not (modMain.goSecurity.AuthorizedARM3Stocks() _
                         Or modMain.goSecurity.AuthorizedARM3Funds() _
                             Or modMain.goSecurity.AuthorizedARM3Futures() _
-                                Or AnalysisAuthorized(enuSymbolType.Stock)) Then
+                                Or AnalysisAuthorized(enuSymbolType.enuSymbolTypeStock)) Then
                         Exit Sub
                     End If
 
@@ -484,8 +487,8 @@ Partial Public Class CBlockGASignals
                             oCnn.Close()
 
                             'have to give separate param tables for our core block and the base genetic algorithm object rules
-                            InitInputs(mdtGAGenes, mdtSystemParams, enuAIType.aiGeneticAlgorithmSignals, False, mcolGenes)
-                            InitInputs(mdtFilters, mdtFiltersParams, enuAIType.aiGeneticAlgorithmSignals, True, mcolDataFilters)
+                            InitInputs(mdtGAGenes, mdtSystemParams, enuAIType.eGeneticAlgorithm, False, mcolGenes)
+                            InitInputs(mdtFilters, mdtFiltersParams, enuAIType.eGeneticAlgorithm, True, mcolDataFilters)
                             Call RemoveEmptyTables(oCnn)
                         End Using
 
@@ -498,17 +501,17 @@ Partial Public Class CBlockGASignals
                         Call DBCompact(msStrategyPath)
                     End If
 
-                Case EldeLin.enuNeuralNetworkPass.WalkForward 'rule testing pass
+                Case EldeLin.enuNeuralNetworkPass.enuAnalyze 'rule testing pass
                     If Not (modMain.goSecurity.AuthorizedARM3Stocks() _
                         Or modMain.goSecurity.AuthorizedARM3Funds() _
                             Or modMain.goSecurity.AuthorizedARM3Futures() _
-                                Or AnalysisAuthorized(enuSymbolType.Stock)) Then
+                                Or AnalysisAuthorized(enuSymbolType.enuSymbolTypeStock)) Then
                         Exit Sub
                     End If
 
                     DoAutoInputs()
 
-                Case EldeLin.enuNeuralNetworkPass.Testing
+                Case EldeLin.enuNeuralNetworkPass.enuAnalyze
 
                     'just return if no rules in correct perodicty
                     If lNumRec <= 0 Then Exit Sub
@@ -539,7 +542,7 @@ Partial Public Class CBlockGASignals
                     End If
 
                     If Not bGAValid Then
-                        If (oDP.SymbolType = enuSymbolType.Future Or oDP.SymbolType = enuSymbolType.Fund) AndAlso (oSymbol IsNot Nothing) Then
+                        If (oDP.SymbolType = enuSymbolType.enuSymbolTypeFuture Or oDP.SymbolType = enuSymbolType.enuSymbolTypeFund) AndAlso (oSymbol IsNot Nothing) Then
                             ' A symbol group is looked up only for futures and funds with a symbol
                             ' object. Other symbols pass an empty group.
                             sSymbolGroup = oSymbol.GetString("comgroup").Trim
@@ -622,8 +625,8 @@ Partial Public Class CBlockGASignals
                 LoadInputs(oCnn)
 
                 'initialize current inputs
-                InitInputs(mdtGAGenes, mdtSystemParams, enuAIType.aiGeneticAlgorithmSignals, False, mcolGenes)
-                InitInputs(mdtFilters, mdtFiltersParams, enuAIType.aiGeneticAlgorithmSignals, True, mcolDataFilters)
+                InitInputs(mdtGAGenes, mdtSystemParams, enuAIType.eGeneticAlgorithm, False, mcolGenes)
+                InitInputs(mdtFilters, mdtFiltersParams, enuAIType.eGeneticAlgorithm, True, mcolDataFilters)
 
                 'get our rule locals (e.g. phenotype values) information
                 GetRules(Nothing)
@@ -632,7 +635,7 @@ Partial Public Class CBlockGASignals
             End Using
 
             'get our strategy name for VBA folder
-            sStrategy = Path.GetFileNameWithoutExtension(msStrategyPath)
+            sStrategy = IO.Path.GetFileNameWithoutExtension(msStrategyPath)
             ' The script root is the strategy name, the unique ID and underscores, passed through
             ' ScriptNameFix. For example, "Alpha" and "7" give "Alpha_7_" before the fix.
             msVBARootName = CIDE.ScriptNameFix(sStrategy & "_" & msUniqueID & "_")
@@ -640,8 +643,8 @@ Partial Public Class CBlockGASignals
             ' Gene scripts get the long and short targets, while filter scripts get empty ones.
             ' Both saves must run before DeleteScriptsOfThisBlock, which receives the same
             ' oUniqueIDs.
-            SaveInputScripts(mdtGAGenes, msVBATargetLong, msVBATargetShort, msVBARootName, msVBARootName & "Gene", sStrategy, enuAIType.aiGeneticAlgorithmSignals, True, False, oUniqueIDs)
-            SaveInputScripts(mdtFilters, "", "", msVBARootName, msVBARootName & "Filter", sStrategy, enuAIType.aiGeneticAlgorithmSignals, True, False, oUniqueIDs)
+            SaveInputScripts(mdtGAGenes, msVBATargetLong, msVBATargetShort, msVBARootName, msVBARootName & "Gene", sStrategy, enuAIType.eGeneticAlgorithm, True, False, oUniqueIDs)
+            SaveInputScripts(mdtFilters, "", "", msVBARootName, msVBARootName & "Filter", sStrategy, enuAIType.eGeneticAlgorithm, True, False, oUniqueIDs)
             CStrategyManager.DeleteScriptsOfThisBlock(sStrategy, msVBARootName, oUniqueIDs)
             CompileInputScripts(sStrategy, True)
 

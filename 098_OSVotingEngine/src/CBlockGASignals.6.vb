@@ -46,7 +46,7 @@ Partial Public Class CBlockGASignals
             'for extra/removed gene scripts just SaveInputScripts again:
             'save scripts
             sModuleName = OSVBA.CIDE.ScriptNameFix(sStrategy & "_" & sUniqueID & "_")
-            modAIUtils.SaveInputScripts(dtGAGenes, Nothing, Nothing, sModuleName, sModuleName & "Gene", sStrategy, enuAIType.GeneticAlgorithm, True, False, hshSigSet)
+            modAIUtils.SaveInputScripts(dtGAGenes, Nothing, Nothing, sModuleName, sModuleName & "Gene", sStrategy, enuAIType.eGeneticAlgorithm, True, False, hshSigSet)
             'delete nonexistent scripts (deleted genes)
             CStrategyManager.DeleteScriptsOfThisBlock(sStrategy, sModuleName, hshSigSet)
 
@@ -80,7 +80,7 @@ Partial Public Class CBlockGASignals
             Dim sError As String = String.Empty
             Try
 
-                VBAScriptNotifyPriority = enumNotifyPriority.NotifyMedium
+                VBAScriptNotifyPriority = enumNotifyPriority.enuMedium
 
             Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sError)
                 Call modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sError, False)
@@ -116,8 +116,8 @@ Partial Public Class CBlockGASignals
 
         ' The genes are built with filter flag False and the data filters with True. Swapping the
         ' tables or the flag mixes the two input sets.
-        modAIUtils.InitInputs(mdtGAGenes, mdtSystemParams, enuAIType.GeneticAlgorithm, False, mcolGenes)
-        modAIUtils.InitInputs(mdtFilters, mdtFiltersParams, enuAIType.GeneticAlgorithm, True, mcolDataFilters)
+        modAIUtils.InitInputs(mdtGAGenes, mdtSystemParams, enuAIType.eGeneticAlgorithm, False, mcolGenes)
+        modAIUtils.InitInputs(mdtFilters, mdtFiltersParams, enuAIType.eGeneticAlgorithm, True, mcolDataFilters)
 
         ' InitGA must run before InitMiscSettings. Both write ReRun, FitnessType, the weighting
         ' and penalty settings, and ORFilters, so the later call's defaults win. For example, a
@@ -146,7 +146,7 @@ Partial Public Class CBlockGASignals
         mdTrainDateStart = oIni.LoadData("Samples", "StartDate", Today)
         mdTrainDateEnd = oIni.LoadData("Samples", "EndDate", #1/1/1970#)
 
-        moGeneticAlgorithm.FitnessType = CType(oIni.LoadData("FitnessType", "Value", CGeneticAlgorithm.enuFitnessType.enuReward), CGeneticAlgorithm.enuFitnessType)
+        moGeneticAlgorithm.FitnessType = CType(oIni.LoadData("FitnessType", "Value", CGeneticAlgorithm.enuFitnessType.enuProfit), CGeneticAlgorithm.enuFitnessType)
         moGeneticAlgorithm.RecencyWeighting = oIni.LoadData("GASettings", "RecencyWeighting", False) 'SC 5.2.8.15
         moGeneticAlgorithm.WeightingCoefficient = oIni.LoadData("GASettings", "WeightingCoefficient", 0.5F) 'SC 5.2.8.15
         moGeneticAlgorithm.PenaltyFunction = oIni.LoadData("GASettings", "PenaltyFunction", False) 'SC 5.2.8.15
@@ -167,7 +167,7 @@ Partial Public Class CBlockGASignals
         mbDataFilterShortTFDynamic = oIni.LoadData("Settings", "DataFilterShortTFDynamic", True)
 
         moGeneticAlgorithm.ORFilters = oIni.LoadData("GASettings", "ORFilters", False)
-        mnTrainPeriodicity = oIni.LoadData("Train", "Periodicity", enuPeriodicity.NONE)
+        mnTrainPeriodicity = oIni.LoadData("Train", "Periodicity", enuPeriodicity.enuPeriodInvalid)
         mnTrainCompression = oIni.LoadData("Train", "Compression", 0) 'SC-2654: set default value to 0 (not 1) so that new blocks implicitly use the new (1.1.31) Education Tab compression logic
 
     End Sub
@@ -182,9 +182,9 @@ Partial Public Class CBlockGASignals
         oGA.ECMaxPositions = oIni.LoadData("GASettings", "ECMaxPositions", 10)
         oGA.Automatic = oIni.LoadData("GASettings", "Automatic", True)
         oGA.Genes = oIni.LoadData("GASettings", "NoOfGenes", 0)
-        oGA.RunFor = oIni.LoadData("GASettings", "RunFor", CGeneticAlgorithm.enuRunFor.Matlab)
+        oGA.RunFor = oIni.LoadData("GASettings", "RunFor", CGeneticAlgorithm.enuRunFor.enuBoth)
         oGA.Dynamic = oIni.LoadData("GASettings", "Dynamic", False)
-        oGA.DynamicStep = oIni.LoadData("GASettings", "DynamicStep", CGeneticAlgorithm.enuDynamicStepType.StepByInterval)
+        oGA.DynamicStep = oIni.LoadData("GASettings", "DynamicStep", CGeneticAlgorithm.enuDynamicStepType.enuDaily)
         oGA.DynamicLockTrainedPeriods = oIni.LoadData("GASettings", "DynamicLockTrainedPeriods", True)
         oGA.DataPeriod = oIni.LoadData("GASettings", "DataPeriod", False)
         oGA.BarsPriorTo = oIni.LoadData("GASettings", "BarsPriorTo", 0)
@@ -270,7 +270,7 @@ Partial Public Class CBlockGASignals
         ' The stored enum value is used directly as an index into matCannedSettings. It must be 0
         ' to 3, and the four LoadFilter calls must stay in the same order as the enum values they
         ' stand for.
-        mnCannedSetting = oIni.LoadData("General", "CannedSetting", enuCannedAccuracy.CustomRangeAccuracy)
+        mnCannedSetting = oIni.LoadData("General", "CannedSetting", enuCannedAccuracy.enuCustom)
         LoadFilter(matCannedSettings(0), oIni, "Filters")
         LoadFilter(matCannedSettings(1), oIni, "Filters_Low")
         LoadFilter(matCannedSettings(2), oIni, "Filters_Medium")
@@ -286,11 +286,11 @@ Partial Public Class CBlockGASignals
         End If
 
         oGA.mbTraining_EnableValidation = oIni.LoadData("GASettings", "Training_EnableValidation", False)
-        oGA.mnDataSetValidationMethod = oIni.LoadData("GASettings", "DataSetValidationMethod", CGADataSet.EnumDataSetMethod.eValidateNextBars)
+        oGA.mnDataSetValidationMethod = oIni.LoadData("GASettings", "DataSetValidationMethod", CGADataSet.EnumDataSetMethod.enuTimeSlices)
         ' A stored bypass method is replaced by next-bars validation, so oGA never receives
         ' eByPass from the settings file.
-        If oGA.mnDataSetValidationMethod = CGADataSet.EnumDataSetMethod.eByPass Then
-            oGA.mnDataSetValidationMethod = CGADataSet.EnumDataSetMethod.eValidateNextBars
+        If oGA.mnDataSetValidationMethod = CGADataSet.EnumDataSetMethod.enuSymbol Then
+            oGA.mnDataSetValidationMethod = CGADataSet.EnumDataSetMethod.enuTimeSlices
         End If
         oGA.mnNumValidationDataSets = oIni.LoadData("GASettings", "NumValidationDataSets", 1)
         oGA.mnValidationTrainingNumBars = oIni.LoadData("GASettings", "ValidationTrainingNumBars", 20)
@@ -333,7 +333,7 @@ Partial Public Class CBlockGASignals
             oIni.LoadData(sSection, "EnableMaxNumActiveGenes", False), oIni.LoadData(sSection, "MaxNumActiveGenes", 10), _
             oIni.LoadData(sSection, "EnableUniqueness", False), oIni.LoadData(sSection, "Uniqueness", 0.0F), _
             oIni.LoadData(sSection, "AutomaticAdjustment", False), _
-            oIni.LoadData(sSection, "AutomaticMetric", CGeneticAlgorithm.enuGALookupType.enuReward), _
+            oIni.LoadData(sSection, "AutomaticMetric", CGeneticAlgorithm.enuGALookupType.enuPPT), _
             oIni.LoadData(sSection, "DesiredSignals", 1000.0F))
     End Sub
 

@@ -29,46 +29,46 @@ Partial Public Class CBlockGASignals
 
 		' The checks are joined with And rather than AndAlso, so every check still runs after one
 		' has failed. Only the combined result decides whether the error below is raised.
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "Number", OleDbType.Integer, 0, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "Measurement", OleDbType.WChar, 255, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "Symbol", OleDbType.WChar, 255, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "Timeframe", OleDbType.Integer, 0, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "Dynamic", OleDbType.Boolean, 0, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "Tolerance", OleDbType.Integer, 0, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "Signal", OleDbType.Integer, 0, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "Req", OleDbType.Boolean, 0, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "PreserveGeneLong", OleDbType.Boolean, 0, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "PreserveGeneShort", OleDbType.Boolean, 0, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "FrequencyDomain", OleDbType.Boolean, 0, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "FDFormula", OleDbType.WChar, 255, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "FDParent", OleDbType.Integer, 0, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "Type", OleDbType.Integer, 0, True)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "Number", OleDbType.Integer, 0, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "Measurement", OleDbType.WChar, 255, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "Symbol", OleDbType.WChar, 255, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "Timeframe", OleDbType.Integer, 0, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "Dynamic", OleDbType.Boolean, 0, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "Tolerance", OleDbType.Integer, 0, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "Signal", OleDbType.Integer, 0, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "Req", OleDbType.Boolean, 0, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "PreserveGeneLong", OleDbType.Boolean, 0, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "PreserveGeneShort", OleDbType.Boolean, 0, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "FrequencyDomain", OleDbType.Boolean, 0, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "FDFormula", OleDbType.WChar, 255, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "FDParent", OleDbType.Integer, 0, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "Type", OleDbType.Integer, 0, True, False, Nothing)
 		'F0286 Begin
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "DisabledLong", OleDbType.Boolean, 0, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "DisabledShort", OleDbType.Boolean, 0, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "IterationsLong", OleDbType.Integer, Nothing, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "IterationsShort", OleDbType.Integer, Nothing, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "UsedLong", OleDbType.Integer, Nothing, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "UsedShort", OleDbType.Integer, Nothing, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "RemovedLong", OleDbType.Integer, Nothing, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "RemovedShort", OleDbType.Integer, Nothing, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "DeltaFitnessLong", OleDbType.Double, Nothing, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "DeltaFitnessShort", OleDbType.Double, Nothing, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "StDevLong", OleDbType.Double, Nothing, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "StDevShort", OleDbType.Double, Nothing, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "DeltaPPTLong", OleDbType.Double, Nothing, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "DeltaPPTShort", OleDbType.Double, Nothing, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "StdevPPTLong", OleDbType.Double, Nothing, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "StdevPPTShort", OleDbType.Double, Nothing, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "DeltaHRLong", OleDbType.Double, Nothing, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "DeltaHRShort", OleDbType.Double, Nothing, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "StdevHRLong", OleDbType.Double, Nothing, True)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "DisabledLong", OleDbType.Boolean, 0, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "DisabledShort", OleDbType.Boolean, 0, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "IterationsLong", OleDbType.Integer, Nothing, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "IterationsShort", OleDbType.Integer, Nothing, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "UsedLong", OleDbType.Integer, Nothing, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "UsedShort", OleDbType.Integer, Nothing, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "RemovedLong", OleDbType.Integer, Nothing, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "RemovedShort", OleDbType.Integer, Nothing, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "DeltaFitnessLong", OleDbType.Double, Nothing, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "DeltaFitnessShort", OleDbType.Double, Nothing, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "StDevLong", OleDbType.Double, Nothing, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "StDevShort", OleDbType.Double, Nothing, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "DeltaPPTLong", OleDbType.Double, Nothing, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "DeltaPPTShort", OleDbType.Double, Nothing, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "StdevPPTLong", OleDbType.Double, Nothing, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "StdevPPTShort", OleDbType.Double, Nothing, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "DeltaHRLong", OleDbType.Double, Nothing, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "DeltaHRShort", OleDbType.Double, Nothing, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "StdevHRLong", OleDbType.Double, Nothing, True, False, Nothing)
 		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "StdevHRShort", OleDbType.Double, Nothing, True, False, _
 			bECDeltaExists And _
-			oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "DeltaECLong", OleDbType.Double, Nothing, True) And _
-			oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "DeltaECShort", OleDbType.Double, Nothing, True) And _
-			oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "StdevECLong", OleDbType.Double, Nothing, True) And _
-			oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "StdevECShort", OleDbType.Double, Nothing, True))
+			oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "DeltaECLong", OleDbType.Double, Nothing, True, False, Nothing) And _
+			oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "DeltaECShort", OleDbType.Double, Nothing, True, False, Nothing) And _
+			oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "StdevECLong", OleDbType.Double, Nothing, True, False, Nothing) And _
+			oConn.FieldTypeCheck(msUniqueID & GENES_TABLE, "StdevECShort", OleDbType.Double, Nothing, True, False, Nothing))
 		'F0286 End
 
 
@@ -81,35 +81,35 @@ Partial Public Class CBlockGASignals
 		'F0347 End
 
 		' GA Parameters table
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & SYSTEMPARAMS_TABLE, "Number", OleDbType.Integer, 0, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & SYSTEMPARAMS_TABLE, "Parameter", OleDbType.Integer, 0, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & SYSTEMPARAMS_TABLE, "ParameterName", OleDbType.WChar, 255, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & SYSTEMPARAMS_TABLE, "Value", OleDbType.Single, 0, True)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & SYSTEMPARAMS_TABLE, "Number", OleDbType.Integer, 0, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & SYSTEMPARAMS_TABLE, "Parameter", OleDbType.Integer, 0, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & SYSTEMPARAMS_TABLE, "ParameterName", OleDbType.WChar, 255, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & SYSTEMPARAMS_TABLE, "Value", OleDbType.Single, 0, True, False, Nothing)
 		bValid = bValid And oConn.PrimaryKeyCheck(msUniqueID & SYSTEMPARAMS_TABLE, New String() {"Number", "Parameter"})
 		' The count of 4 and the composite key on Number and Parameter must match the schema built
 		' in CreateSystemParamsTable, which also serves the filter parameters table.
 		bValid = bValid And oConn.NumFieldCheck(msUniqueID & SYSTEMPARAMS_TABLE, 4)
 
 		' Data Filters Table
-		bValid = oConn.FieldTypeCheck(msUniqueID & FILTERS_TABLE, "Number", OleDbType.Integer, 0, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & FILTERS_TABLE, "Measurement", OleDbType.WChar, 255, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & FILTERS_TABLE, "Symbol", OleDbType.WChar, 255, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & FILTERS_TABLE, "Timeframe", OleDbType.Integer, 0, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & FILTERS_TABLE, "Dynamic", OleDbType.Boolean, 0, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & FILTERS_TABLE, "Tolerance", OleDbType.Integer, 0, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & FILTERS_TABLE, "Signal", OleDbType.Integer, 0, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & FILTERS_TABLE, "Req", OleDbType.Boolean, 0, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & FILTERS_TABLE, "Type", OleDbType.Integer, 0, True) 'F0382
+		bValid = oConn.FieldTypeCheck(msUniqueID & FILTERS_TABLE, "Number", OleDbType.Integer, 0, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & FILTERS_TABLE, "Measurement", OleDbType.WChar, 255, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & FILTERS_TABLE, "Symbol", OleDbType.WChar, 255, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & FILTERS_TABLE, "Timeframe", OleDbType.Integer, 0, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & FILTERS_TABLE, "Dynamic", OleDbType.Boolean, 0, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & FILTERS_TABLE, "Tolerance", OleDbType.Integer, 0, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & FILTERS_TABLE, "Signal", OleDbType.Integer, 0, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & FILTERS_TABLE, "Req", OleDbType.Boolean, 0, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & FILTERS_TABLE, "Type", OleDbType.Integer, 0, True, False, Nothing) 'F0382
 		bValid = bValid And oConn.PrimaryKeyCheck(msUniqueID & FILTERS_TABLE, New String() {"Number"})
 		' 9 matches the nine columns checked above, from Number through Type. A filters table with
 		' any extra column fails validation.
 		bValid = bValid And oConn.NumFieldCheck(msUniqueID & FILTERS_TABLE, 9) ' F0382
 
 		' Data Filters Parameters table
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & FILTERSPARAMS_TABLE, "Number", OleDbType.Integer, 0, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & FILTERSPARAMS_TABLE, "Parameter", OleDbType.Integer, 0, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & FILTERSPARAMS_TABLE, "ParameterName", OleDbType.WChar, 255, True)
-		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & FILTERSPARAMS_TABLE, "Value", OleDbType.Single, 0, True)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & FILTERSPARAMS_TABLE, "Number", OleDbType.Integer, 0, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & FILTERSPARAMS_TABLE, "Parameter", OleDbType.Integer, 0, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & FILTERSPARAMS_TABLE, "ParameterName", OleDbType.WChar, 255, True, False, Nothing)
+		bValid = bValid And oConn.FieldTypeCheck(msUniqueID & FILTERSPARAMS_TABLE, "Value", OleDbType.Single, 0, True, False, Nothing)
 		bValid = bValid And oConn.PrimaryKeyCheck(msUniqueID & FILTERSPARAMS_TABLE, New String() {"Number", "Parameter"})
 		bValid = bValid And oConn.NumFieldCheck(msUniqueID & FILTERSPARAMS_TABLE, 4)
 

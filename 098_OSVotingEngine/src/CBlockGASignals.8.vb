@@ -16,12 +16,6 @@ Partial Public Class CBlockGASignals
 
 #Region " Target Calculation"
 
-    Private Enum enuSymbolFilter
-        enuSymbolFilterAll = 1
-        enuSymbolFilterCommodityGroup = 2
-        enuSymbolFilterSymbolList = 3
-    End Enum
-
     ''' <summary>
     ''' Returns whether the data series passes the filter. Group filtering applies only to
     ''' commodities and mutual funds, and an unknown filter value rejects the series.
@@ -34,7 +28,7 @@ Partial Public Class CBlockGASignals
         Dim bCommodity As Boolean
 
         sCommGroup = ""
-        bCommodity = oDP.SymbolType = enuSymbolType.Commodity Or oDP.SymbolType = enuSymbolType.MutualFund
+        bCommodity = oDP.SymbolType = enuSymbolType.enuSymbolTypeCommodity Or oDP.SymbolType = enuSymbolType.enuSymbolTypeFund
 
         Select Case tSymbolFilter.nFilter
             Case enuSymbolFilter.enuSymbolFilterAll
@@ -149,7 +143,7 @@ Partial Public Class CBlockGASignals
             afConstraints(5, nRec) = modAIUtils.WildersRisk(bLong, nRec, nBarsInTrade, CType(oDP, COTDPBase))
 
             ' Row 6 is filled only for VBA fitness and stays zero otherwise.
-            If moGeneticAlgorithm.FitnessType = CGeneticAlgorithm.enuFitnessType.VBA Then
+            If moGeneticAlgorithm.FitnessType = CGeneticAlgorithm.enuFitnessType.enuOmniLanguageFormula Then
                 afConstraints(6, nRec) = modAIUtils.VBATarget(bLong, nRec, nBarsInTrade, oDP, msVBARootName)
             End If
         End If
@@ -180,36 +174,36 @@ Partial Public Class CBlockGASignals
             tInput = CType(mcolGenes(nSig), TypeInput)
             ' Counted first because SetGeneType takes the total number of genes on that side. A
             ' signal for both sides is counted on each side.
-            If tInput.nSignal <> enuAISignalType.ShortOnly Then nNumLongSignals = nNumLongSignals + 1
-            If tInput.nSignal <> enuAISignalType.LongOnly Then nNumShortSignals = nNumShortSignals + 1
+            If tInput.nSignal <> enuAISignalType.enuShort Then nNumLongSignals = nNumLongSignals + 1
+            If tInput.nSignal <> enuAISignalType.enuLong Then nNumShortSignals = nNumShortSignals + 1
         Next nSig
 
         'Loop through all the indicators/signals used in the rule book and assign them to their respective gene slot
         For nSig = 1 To mcolGenes.Count()
             tInput = CType(mcolGenes(nSig), TypeInput)
             Select Case tInput.nType
-                Case enuAIMeasurementType.eIndicator
-                    nGeneType = CGeneticAlgorithm.enuGeneType.GAOscillator
-                Case enuAIMeasurementType.eFX
-                    nGeneType = CGeneticAlgorithm.enuGeneType.eFX
-                Case enuAIMeasurementType.eSystem
-                    nGeneType = CGeneticAlgorithm.enuGeneType.eSystem
-                Case enuAIMeasurementType.eIndex
+                Case enuAIMeasurementType.enuMeasurement
+                    nGeneType = CGeneticAlgorithm.enuGeneType.enuContinuous
+                Case enuAIMeasurementType.enuExternalCustomPrice
+                    nGeneType = CGeneticAlgorithm.enuGeneType.enuContinuous
+                Case enuAIMeasurementType.enuSystem
+                    nGeneType = CGeneticAlgorithm.enuGeneType.enuBinary
+                Case enuAIMeasurementType.enuMeasurement
                     ' Index measurements share the system gene type.
-                    nGeneType = CGeneticAlgorithm.enuGeneType.eSystem
-                Case enuAIMeasurementType.eFundamental
-                    nGeneType = CGeneticAlgorithm.enuGeneType.eFundamental
-                Case enuAIMeasurementType.ePosition
-                    nGeneType = CGeneticAlgorithm.enuGeneType.ePosition
+                    nGeneType = CGeneticAlgorithm.enuGeneType.enuBinary
+                Case enuAIMeasurementType.enuMeasurement
+                    nGeneType = CGeneticAlgorithm.enuGeneType.enuContinuous
+                Case enuAIMeasurementType.enuCustomPrice
+                    nGeneType = CGeneticAlgorithm.enuGeneType.enuContinuous
             End Select
 
             'Set the gene type for both the long and the short positions
-            If tInput.nSignal <> enuAISignalType.ShortOnly Then
+            If tInput.nSignal <> enuAISignalType.enuShort Then
                 Call moGeneticAlgorithm.SetGeneType(nLongGene, nGeneType, nNumLongSignals, True)
                 nLongGene = nLongGene + 1
             End If
 
-            If tInput.nSignal <> enuAISignalType.LongOnly Then
+            If tInput.nSignal <> enuAISignalType.enuLong Then
                 Call moGeneticAlgorithm.SetGeneType(nShortGene, nGeneType, nNumShortSignals, False)
                 nShortGene = nShortGene + 1
             End If
@@ -265,7 +259,7 @@ Partial Public Class CBlockGASignals
             ReDim anGARules(nStartRec + nNumRec - 1)
         Else
             bAllRecs = oSignals.NumChildSignals <= 0
-            oSignals.VotedSignals(nPeriodicity, oDP.Compression, anVoteSig, anVoteRec, Nothing, Nothing, Nothing)
+            oSignals.VotedSignals(nPeriodicity, CType(oDP, CNSDPBase).Compression, anVoteSig, anVoteRec, Nothing, Nothing, Nothing)
         End If
 
         anSigTypes = GetSignalTypes(mcolGenes)

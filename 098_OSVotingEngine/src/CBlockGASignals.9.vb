@@ -28,7 +28,7 @@ Partial Public Class CBlockGASignals
     Private Function FormatData(ByVal oDP As INSDP, ByVal nStartRec As Integer, ByVal nNumRec As Integer, ByVal anVotedSig() As Integer, ByVal anVotedRec As Integer(), ByVal anBarsInTradeLong() As Integer, ByVal anBarsInTradeShort() As Integer, ByRef afData(,) As Single, ByRef abLongFilter() As Boolean, ByRef abShortFilter() As Boolean, ByRef anLongFilterIndex() As Integer, ByRef anShortFilterIndex() As Integer, ByRef asInfo(,) As String, ByRef afConstraintsLong(,) As Single, ByRef afConstraintsShort(,) As Single, ByRef anSignalType() As Integer) As Boolean
 
         Dim i, j As Integer
-        Dim nNumInputs As Integer = moGeneticAlgorithm.Genes.Count
+        Dim nNumInputs As Integer = moGeneticAlgorithm.Genes
         ' Sized for the worst case of every bar up to nStartRec + nNumRec being kept, then trimmed
         ' to the kept count at the end. Rows run 0 to nNumInputs inclusive, so row i matches
         ' 1-based gene position i.
@@ -235,7 +235,7 @@ Partial Public Class CBlockGASignals
             matGA(i) = New CDynamicGA
 
             ' Load Long Strings from a table.  
-            If bLongKB And moGeneticAlgorithm.RunFor <> enuRunFor.ToShort Then
+            If bLongKB And moGeneticAlgorithm.RunFor <> enuRunFor.enuShorts Then
                 matGA(i).LongGA = GetDynamicRules(dLookupEndDate, True, nNumLongGenes, oINI, anDisabled, bTrained, atRules)
                 matGA(i).TrainedLong = bTrained
                 ' bTrained and atRules are shared by both sides, so rules are copied only when
@@ -244,7 +244,7 @@ Partial Public Class CBlockGASignals
             End If
 
             ' Load Short Strings from a table.  
-            If bShortKB And moGeneticAlgorithm.RunFor <> enuRunFor.ToLong Then
+            If bShortKB And moGeneticAlgorithm.RunFor <> enuRunFor.enuLongs Then
                 matGA(i).ShortGA = GetDynamicRules(dLookupEndDate, False, nNumShortGenes, oINI, anDisabled, bTrained, atRules)
                 matGA(i).TrainedShort = bTrained
                 If bTrained Then matGA(i).ShortRules = atRules
@@ -287,7 +287,7 @@ Partial Public Class CBlockGASignals
 		' Load GA statistics for validation grid viewing.
 		' Load the rules from a table.
         Call result.LoadGrid(msUniqueID, nGenes, bLong, dDate)
-        bTrained = result.LoadRules(mcolGenes, bLong, msUniqueID, nGenes, dDate, False, Nothing, False, CGeneticAlgorithm.enuGALookupType.glNone, anDisabled, atRules)
+        bTrained = result.LoadRules(mcolGenes, bLong, msUniqueID, nGenes, dDate, False, Nothing, False, CGeneticAlgorithm.enuGALookupType.enuPPT, anDisabled, atRules)
 		
 		' Sort rules by fitness in descending order.  Note that high fitness rules are always low risk and
 		' low fitness rules are always high risk.  In low risk situations, we'll rely on the higher probability
@@ -349,18 +349,18 @@ Partial Public Class CBlockGASignals
 		End With
 		
         ' Check to see if the symbol is an index or a future on an index.  If so, use the symbol group.
-        If oDP.SymbolType = enuSymbolType.SYM_FUTURE_INDEX Or oDP.SymbolType = enuSymbolType.SYM_FUTURE_OTHER Then
+        If oDP.SymbolType = enuSymbolType.enuSymbolTypeFuture Or oDP.SymbolType = enuSymbolType.enuSymbolTypeFuture Then
             If Not oSymbol Is Nothing Then sGroup = oSymbol.GetString("comgroup").Trim
         End If
 
-        If UploadData(mcolGenes, msStrategyPath, oDP, nStartRec, nNumRec, msVBARootName & "Gene", afInputData, Nothing, enuAIType.AITrain, False, mcolTimeframes) Then
+        If UploadData(mcolGenes, msStrategyPath, oDP, nStartRec, nNumRec, msVBARootName & "Gene", afInputData, Nothing, enuAIType.eGeneticAlgorithm, False, mcolTimeframes) Then
 
             'Get the Filter Criteria foreach group
             colDataFilters = GetUserGADataFilters(tSettings)
             ' Falls back to the block's own filters when no user filters are returned.
             If colDataFilters Is Nothing OrElse colDataFilters.Count = 0 Then colDataFilters = mcolDataFilters
 
-            If UploadData(colDataFilters, msStrategyPath, oDP, nStartRec, nNumRec, msVBARootName & "Filter", afFilterData, Nothing, enuAIType.AITrain, False, mcolTimeframes) Then
+            If UploadData(colDataFilters, msStrategyPath, oDP, nStartRec, nNumRec, msVBARootName & "Filter", afFilterData, Nothing, enuAIType.eGeneticAlgorithm, False, mcolTimeframes) Then
 
                 ' Overwrites the symbol and group input rows with database IDs after the gene
                 ' upload has filled the array.
@@ -401,12 +401,12 @@ Partial Public Class CBlockGASignals
         For i = 1 To colInputs.Count
 
             oInput = colInputs(i)
-            If oInput.nType = enuAIMeasurementType.ITEM_SYM Then
+            If oInput.nType = enuAIMeasurementType.enuSymbol Then
                 lID = moGeneticAlgorithm.SymbolID(oDP.Symbol)
                 For j = nStartRec To lEndRec
                     afData(i, j) = lID
                 Next j
-            ElseIf oInput.nType = enuAIMeasurementType.ITEM_GRP Then
+            ElseIf oInput.nType = enuAIMeasurementType.enuGroup Then
                 lID = moGeneticAlgorithm.GroupID(sGroup)
                 For j = nStartRec To lEndRec
                     afData(i, j) = lID
@@ -442,8 +442,8 @@ Partial Public Class CBlockGASignals
 
             oInput = colDataFilters(i)
             If oInput.bRequired Then
-                If oInput.nSignal <> enuAISignalType.SIGNAL_SHORT Then bHadLongFilter = True
-                If oInput.nSignal <> enuAISignalType.SIGNAL_LONG Then bHadShortFilter = True
+                If oInput.nSignal <> enuAISignalType.enuShort Then bHadLongFilter = True
+                If oInput.nSignal <> enuAISignalType.enuLong Then bHadShortFilter = True
             End If
         Next i
 
@@ -468,9 +468,9 @@ Partial Public Class CBlockGASignals
                     ' otherwise, so one filter can serve both sides.
                     nValue = afFilterData(i, j)
                     ' Does the filter for a long position match?
-                    If oInput.nSignal <> enuAISignalType.SIGNAL_SHORT Then
+                    If oInput.nSignal <> enuAISignalType.enuShort Then
                         ' Determine if the filter value matches a long signal.
-                        bMatch = IIf(oInput.nType = enuAIMeasurementType.ITEM_BOOL, nValue = 1, nValue = 1)
+                        bMatch = IIf(oInput.nType = enuAIMeasurementType.enuBoolean, nValue = 1, nValue = 1)
                         ' Set the long filter to TRUE.
                         If bMatch AndAlso anLongFilterIndex(j) = 0 Then anLongFilterIndex(j) = i
                         ' As with the index array, only the first matching filter is recorded, as
@@ -485,9 +485,9 @@ Partial Public Class CBlockGASignals
                         End If
                     End If
                     ' Does the filter for a short position match?
-                    If oInput.nSignal <> enuAISignalType.SIGNAL_LONG Then
+                    If oInput.nSignal <> enuAISignalType.enuLong Then
                         ' Determine if the filter value matches a short signal.
-                        bMatch = IIf(oInput.nType = enuAIMeasurementType.ITEM_BOOL, nValue = 1, nValue = 2)
+                        bMatch = IIf(oInput.nType = enuAIMeasurementType.enuBoolean, nValue = 1, nValue = 2)
                         ' Set the short filter to TRUE.
                         If bMatch AndAlso anShortFilterIndex(j) = 0 Then anShortFilterIndex(j) = i
                         If bMatch AndAlso Not aoProbeShort Is Nothing AndAlso aoProbeShort(j) IsNot Nothing AndAlso aoProbeShort(j).FilterIndex = 0 Then aoProbeShort(j).FilterIndex = i
@@ -519,11 +519,11 @@ Partial Public Class CBlockGASignals
 
         ' Static GAs, automatic inputs and an empty period list all report NeverTrained.
         If moGeneticAlgorithm Is Nothing OrElse Not moGeneticAlgorithm.Dynamic Then
-            TrainType = enuAITrain.NeverTrained
+            TrainType = enuAITrain.enuAITrainFull
         ElseIf moGeneticAlgorithm.AutoInputs Then
-            TrainType = enuAITrain.NeverTrained
+            TrainType = enuAITrain.enuAITrainFull
         ElseIf matGA Is Nothing OrElse matGA.Length = 0 Then
-            TrainType = enuAITrain.NeverTrained
+            TrainType = enuAITrain.enuAITrainFull
         Else
             ' Get last end date from list.
             If matGA.Length < 2 Then
@@ -543,7 +543,7 @@ Partial Public Class CBlockGASignals
             If dLastRequiredDate < dLastEndDate Then
                 ' Today is before the latest trained end date, so the existing rules still cover
                 ' it.
-                TrainType = enuAITrain.UseLast
+                TrainType = enuAITrain.enuAITrainResumeTraining
             Else
                 dDate = dLastEndDate
                 dNextDate = dLastEndDate.AddDays(1)
@@ -554,13 +554,13 @@ Partial Public Class CBlockGASignals
                 Do While dNextDate.Date <= dLastRequiredDate.Date
                     ' If we find that the next date is the date that crosses a boundary from
                     If CrossedBoundary(dDate, dNextDate) Then
-                        Return enuAITrain.NeverTrained
+                        Return enuAITrain.enuAITrainFull
                     End If
                     dDate = dNextDate
                     dNextDate = dNextDate.AddDays(1)
                     lCounter += 1
                 Loop
-                TrainType = enuAITrain.UseLast
+                TrainType = enuAITrain.enuAITrainResumeTraining
             End If
         End If
 
@@ -623,17 +623,17 @@ Partial Public Class CBlockGASignals
     Private Function CrossedBoundary(ByVal dDate As Date, ByVal dNextDate As Date) As Boolean
 
         Select Case moGeneticAlgorithm.DynamicStep
-            Case enuDynamicStepType.glDynamicDaily
+            Case enuDynamicStepType.enuDaily
                 CrossedBoundary = dDate.DayOfYear <> dNextDate.DayOfYear
-            Case enuDynamicStepType.glDynamicWeekly
+            Case enuDynamicStepType.enuWeekly
                 CrossedBoundary = dDate.DayOfWeek > dNextDate.DayOfWeek
-            Case enuDynamicStepType.glDynamicMonthly
+            Case enuDynamicStepType.enuMonthly
                 CrossedBoundary = dDate.Day > dNextDate.Day
-            Case enuDynamicStepType.glDynamicQuarterly
+            Case enuDynamicStepType.enuQuarterly
                 CrossedBoundary = dDate.Day > dNextDate.Day And (dNextDate.Month = 1 Or dNextDate.Month = 4 Or dNextDate.Month = 7 Or dNextDate.Month = 10)
-            Case enuDynamicStepType.glDynamicSemiannual
+            Case enuDynamicStepType.enuBiyearly
                 CrossedBoundary = dDate.Day > dNextDate.Day And (dNextDate.Month = 1 Or dNextDate.Month = 7)
-            Case enuDynamicStepType.glDynamicAnnual
+            Case enuDynamicStepType.enuYearly
                 CrossedBoundary = dDate.Year < dNextDate.Year
         End Select
 

@@ -107,6 +107,23 @@ Partial Public Class CBlockGASignals
 
 #Region " Serialization "
 
+    ''' <summary>
+    ''' A new block has its GA, the four canned accuracy settings (custom, low, medium, high) that
+    ''' ApplySettings reads, empty rule caches and no user data filters. LoadSettings reads the
+    ''' inputs and settings from the strategy.
+    ''' </summary>
+    Public Sub New()
+        moGeneticAlgorithm = New CGeneticAlgorithm
+        ReDim matCannedSettings(3)
+
+        mcolLongGARulesValues = New Dictionary(Of String, Integer())
+        mcolShortGARulesValues = New Dictionary(Of String, Integer())
+        mcolGARulesLastDate = New Dictionary(Of String, Date)
+        mcolUserDataFilters = New HashSet(Of String)
+
+        mbDirty = True
+    End Sub
+
     Protected Sub New(ByVal oData As SerializationInfo, ByVal oContext As StreamingContext)
         Me.New()
 
@@ -359,14 +376,14 @@ Partial Public Class CBlockGASignals
             Try
                 If moGeneticAlgorithm.ReRun = False Then
                     If moGeneticAlgorithm Is Nothing OrElse Not moGeneticAlgorithm.Dynamic Then
-                        Return enuAITrain.NotTrainable
+                        Return enuAITrain.enuAITrainNone
                     End If
                     'apply the genetic algorithm for the current date and apply the results to the model before generating the signal
                     Return TrainType()
                 Else
                     Dim bGridInL, bGridInS, bKB As Boolean
                     moGeneticAlgorithm.CheckKBs(bGridInL, bGridInS, bKB)
-                    If bKB And mbDataCollectionComplete Then Return enuAITrain.Trained
+                    If bKB And mbDataCollectionComplete Then Return enuAITrain.enuAITrainResumeTraining
                     Return TrainType()
                 End If
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
@@ -424,8 +441,8 @@ Partial Public Class CBlockGASignals
             ValidateTables(PLADO)
 
             'reset accuracy
-            modAIUtils.UpdateMeasurements(PLADO, msUniqueID, enuAIType.GASignals, False)
-            modAIUtils.UpdateMeasurements(PLADO, msUniqueID, enuAIType.GASignals, True)
+            modAIUtils.UpdateMeasurements(PLADO, msUniqueID, enuAIType.eGeneticAlgorithm, False)
+            modAIUtils.UpdateMeasurements(PLADO, msUniqueID, enuAIType.eGeneticAlgorithm, True)
 
             LoadInputs(PLADO)
             ApplySettings(oIni, True, False)

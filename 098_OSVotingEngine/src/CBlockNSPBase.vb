@@ -459,7 +459,7 @@ Public MustInherit Class CBlockNSPBase
 
         ' This member has no Try/Catch, so exceptions from Compile reach the caller. It
         ' returns False only when Compile reports failure. The log line names the block file.
-        If Not CIDE.GetInstance.Compile(enuVBACompileProject.vbcpBlock, sBlockFileName, False, False, False, False, SettingsDate, sMessage) Then
+        If Not CIDE.GetInstance.Compile(enuVBACompileProject.enuCompileStrategies, sBlockFileName, False, False, False, False, SettingsDate, sMessage) Then
             'Log error message
             Log(TL("Compile errors in strategy: '%1'", sBlockFileName))
             Return False

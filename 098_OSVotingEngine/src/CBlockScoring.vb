@@ -123,6 +123,21 @@ Partial Public Class CBlockScoring
 
 #End Region
 
+    ''' <summary>
+    ''' A new block has no inputs yet (LoadSettings fills the tables and the networks from the
+    ''' strategy), empty score caches and the settings ApplySettings gives when nothing is stored.
+    ''' </summary>
+    Public Sub New()
+        mcolLongNNScoreValues = New Dictionary(Of String, Short())
+        mcolShortNNScoreValues = New Dictionary(Of String, Short())
+        mcolNNScoreLastDate = New Dictionary(Of String, DateTime)
+
+        mdtNNInputs = New DataTable
+        mdtSystemParams = New DataTable
+        ApplySettings(New CIni, False)
+        mbDirty = True
+    End Sub
+
     Protected Sub New(ByVal oData As System.Runtime.Serialization.SerializationInfo, ByVal oContext As System.Runtime.Serialization.StreamingContext)
         ' Me.New() runs the normal initialisation first. The copy is then marked dirty with a
         ' fresh settings date, so it is saved as changed.
@@ -542,7 +557,7 @@ Partial Public Class CBlockScoring
                 If (mbRetrain Or mbCollect) And mcolInputs.Count > 1 Then
                     Return TrainType()
                 Else
-                    Return enuAITrain.enuNone
+                    Return enuAITrain.enuAITrainNone
                 End If
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -619,7 +634,7 @@ Partial Public Class CBlockScoring
             CreateAllTables(oConn, oIni)
             ValidateTables(oConn)
 
-            modAIUtils.UpdateMeasurements(oConn, Me.msUniqueID, modAITypes.enuAIType.enuNNScore, False)
+            modAIUtils.UpdateMeasurements(oConn, Me.msUniqueID, OSUtility.enuAIType.eNeuralNet, False)
             ' Inputs must be loaded before ApplySettings, which builds mcolInputs from these
             ' tables.
             LoadInputs(oConn)
@@ -867,7 +882,7 @@ Partial Public Class CBlockScoring
                     Me.moLongNN, Me.moShortNN, Me.msSelectedSymbol, Me.mnIgnoreSamples, Me.msVBATargetLong, Me.msVBATargetshort, Me.mbCollect, _
                     Me.mbTargetCutoff, Me.mfTickMultiplier, Me.mdSelectedDate, Me.mnSelectedIndividual, Me.mnClusterMethod)
 
-                modAIUtils.UpdateAIDataTables(mcolInputs, modAITypes.enuAIType.enuNNScore, False, mdtNNInputs, mdtSystemParams)
+                modAIUtils.UpdateAIDataTables(mcolInputs, OSUtility.enuAIType.eNeuralNet, False, mdtNNInputs, mdtSystemParams)
 
                 'Generalized change monitoring system
                 If Not mbDirty Then
@@ -948,7 +963,7 @@ Partial Public Class CBlockScoring
         Dim sNativeInfo As String = String.Empty
         Try
             Dim sVBAScripts As New System.Collections.Generic.HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
-            modAIUtils.SaveInputScripts(mdtNNInputs, msVBATargetLong, msVBATargetshort, msVBARootName, msVBARootName & "Input", sStrategyName, modAITypes.enuAIType.enuNNScore, True, False, sVBAScripts)
+            modAIUtils.SaveInputScripts(mdtNNInputs, msVBATargetLong, msVBATargetshort, msVBARootName, msVBARootName & "Input", sStrategyName, OSUtility.enuAIType.eNeuralNet, True, False, sVBAScripts)
             'due to an error with autoparam we are going to delete scripts
             'that were orginally in the strategy. This will fix the autoparam problems as long as the writing is done correctly.
             Call CStrategyManager.DeleteScriptsOfThisBlock(sStrategyName, msVBARootName, sVBAScripts)
@@ -1015,11 +1030,11 @@ Partial Public Class CBlockScoring
         Try
             ' These names are the keys SetParameters looks up, so both lists must use the same
             ' strings character for character.
-            colList.Add("Long Cutoff", enuFieldType.enuDouble) 'Slider bar
-            colList.Add("Short Cutoff", enuFieldType.enuDouble) 'Slider bar
-            colList.Add("Ingore Samples", enuFieldType.enuInteger) 'Combo box
-            colList.Add("Cluster Method", enuFieldType.enuInteger) 'Combo box
-            colList.Add("Filter Type", enuFieldType.enuBoolean)
+            colList.Add("Long Cutoff", enuFieldType.enuFieldTypeDouble) 'Slider bar
+            colList.Add("Short Cutoff", enuFieldType.enuFieldTypeDouble) 'Slider bar
+            colList.Add("Ingore Samples", enuFieldType.enuFieldTypeLong) 'Combo box
+            colList.Add("Cluster Method", enuFieldType.enuFieldTypeLong) 'Combo box
+            colList.Add("Filter Type", enuFieldType.enuFieldTypeBoolean)
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
@@ -1199,24 +1214,24 @@ Partial Public Class CBlockScoring
             oPass = tSettings.nPass
 
             ' go to optimize stage if we do not want to collect data or retrain
-            If Not mbCollect AndAlso Not mbRetrain And oPass = enuNeuralNetworkPass.enuAnalyzeMakeSignals Then
-                oPass = enuNeuralNetworkPass.enuNone
+            If Not mbCollect AndAlso Not mbRetrain And oPass = enuNeuralNetworkPass.enuAnalyze Then
+                oPass = enuNeuralNetworkPass.enuAnalyze
             End If
 
             ' Nothing runs with fewer than two inputs. With collect and retrain both off, only the
             ' scoring pass (enuNone) gets through.
-            If mcolInputs.Count >= 2 And ((mbCollect Or mbRetrain) Or oPass = enuNeuralNetworkPass.enuNone) Then
+            If mcolInputs.Count >= 2 And ((mbCollect Or mbRetrain) Or oPass = enuNeuralNetworkPass.enuAnalyze) Then
 
                 Select Case oPass
-                    Case enuNeuralNetworkPass.enuPeriodInitialize
+                    Case enuNeuralNetworkPass.enuCollectDataInitialize
                         InitializeDataCollection()
                     Case enuNeuralNetworkPass.enuTrainPerSymbol
                         TrainPerSymbol(oSymbol)
-                    Case enuNeuralNetworkPass.enuAnalyzeMakeSignals ' Optimize
+                    Case enuNeuralNetworkPass.enuAnalyze ' Optimize
                         PerformDataCollection(oDP, lStartRec, lNumRec, tSettings, oSymbol, oResult, oSignals)
-                    Case enuNeuralNetworkPass.enuPeriodFinalize
+                    Case enuNeuralNetworkPass.enuCollectDataFinalize
                         Train()
-                    Case enuNeuralNetworkPass.enuNone
+                    Case enuNeuralNetworkPass.enuAnalyze
                         If oSignals Is Nothing Then ' >>> Called from Analyze and not Vote, check if score is already cached
                             ' The cache key joins symbol, periodicity and compression; CStr on the
                             ' enum gives its numeric value.
@@ -1272,7 +1287,7 @@ Partial Public Class CBlockScoring
         Get
             Dim sNativeInfo As String = String.Empty
             Try
-                Return enumNotifyPriority.enuSaveLast
+                Return enumNotifyPriority.enuLowest
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
@@ -1297,7 +1312,7 @@ Partial Public Class CBlockScoring
     Private Sub ApplySettings(ByVal oIni As CIni, ByVal bInitStops As Boolean)
         InitStops(oIni, Me.msStrategyPath, Me.moTradePlans, Me.moStops, Me.moStopNBar, Me.moStopNPP, Me.mbTradePlan, bInitStops)
 
-        InitInputs(mdtNNInputs, mdtSystemParams, modAITypes.enuAIType.enuNNScore, False, mcolInputs)
+        InitInputs(mdtNNInputs, mdtSystemParams, OSUtility.enuAIType.eNeuralNet, False, mcolInputs)
 
         Dim fScoreCutoff As Single
         ' Older files store a single ScoreCutoff, which becomes the default for both the long and
@@ -1432,7 +1447,7 @@ Partial Public Class CBlockScoring
 
         For nParam = 0 To oIndicator.NumParameters - 1
             fValue = oIndicator.ParameterValue(CShort(nParam))
-            sSQL = "INSERT INTO [" & Me.msUniqueID & "_Parameters] ([Name], [Parameter], [ParameterName], [Value]) VALUES ('" & SQLFixup(sName) & "', " & CStr(nParam) & ", '" & SQLFixup(oIndicator.ParameterName(CShort(nParam))) & "', " & NumericToUS(fValue) & ")"
+            sSQL = "INSERT INTO [" & Me.msUniqueID & "_Parameters] ([Name], [Parameter], [ParameterName], [Value]) VALUES ('" & SQLFixup(sName) & "', " & CStr(nParam) & ", '" & SQLFixup(CType(oIndicator, CPlottableBase).ParameterName(CShort(nParam))) & "', " & NumericToUS(fValue) & ")"
             oConnection.ExecuteNonQuery(sSQL)
         Next nParam
     End Sub
@@ -1779,14 +1794,14 @@ Partial Public Class CBlockScoring
             ' TrainFor is one shared INI key loaded into both networks, so the long network's
             ' value decides both branches. A disabled direction reports 0 samples and False, so no
             ' table is created for it.
-            If moLongNN.TrainFor = CNeuralNetwork.enuTrainFor.Short Then
+            If moLongNN.TrainFor = CNeuralNetwork.enuTrainFor.enuShort Then
                 nSamples = 0
                 Return False
             Else
                 sTable = Me.msUniqueID & "_Data-L"
             End If
         Else
-            If moLongNN.TrainFor = CNeuralNetwork.enuTrainFor.Long Then
+            If moLongNN.TrainFor = CNeuralNetwork.enuTrainFor.enuLong Then
                 nSamples = 0
                 Return False
             Else
@@ -1905,9 +1920,9 @@ Partial Public Class CBlockScoring
                         bNewUpdate = dCurrent.Day > dNextUpdate.Day
                     Case CNeuralNetwork.enuDynamicStepType.enuQuarterly
                         bNewUpdate = (dCurrent.Day > dNextUpdate.Day And (dNextUpdate.Month = 1 Or dNextUpdate.Month = 4 Or dNextUpdate.Month = 7 Or dNextUpdate.Month = 10))
-                    Case CNeuralNetwork.enuDynamicStepType.enuSemiAnnualy
+                    Case CNeuralNetwork.enuDynamicStepType.enuBiyearly
                         bNewUpdate = (dCurrent.Day > dNextUpdate.Day And (dNextUpdate.Month = 1 Or dNextUpdate.Month = 7))
-                    Case CNeuralNetwork.enuDynamicStepType.enuAnnualy
+                    Case CNeuralNetwork.enuDynamicStepType.enuYearly
                         bNewUpdate = dCurrent.Year < dNextUpdate.Year
                 End Select
 
@@ -1941,7 +1956,7 @@ Partial Public Class CBlockScoring
         ' Non-dynamic networks always report enuTrain; Trainable only asks when retraining or
         ' collecting is on.
         If moLongNN Is Nothing OrElse Not moLongNN.Dynamic Then
-            Return enuAITrain.enuTrain
+            Return enuAITrain.enuAITrainFull
         Else
             Dim dLastTrained As Date
             Dim dCurrentDate As Date
@@ -1951,7 +1966,7 @@ Partial Public Class CBlockScoring
 
             ' Dynamic mode with no windows loaded always asks for training.
             If matNN Is Nothing OrElse matNN.Length = 0 Then
-                Return enuAITrain.enuTrain
+                Return enuAITrain.enuAITrainFull
             End If
             ' The walk starts from the first window's end date even if that window is untrained;
             ' later windows only move it forward when trained in either direction.
@@ -1964,7 +1979,7 @@ Partial Public Class CBlockScoring
             dCurrentDate = Today
             If dCurrentDate < dLastTrained Then
                 'Historical time travel mode. Not permitted at this point.
-                Return enuAITrain.enuNone
+                Return enuAITrain.enuAITrainNone
             End If
             ' Walks day by day from the day after the last trained window up to today; nNNSteps
             ' counts the days walked and enforces a minimum gap. Example, monthly step: the first
@@ -1982,19 +1997,19 @@ Partial Public Class CBlockScoring
                         bTrainNow = nNNSteps >= 28 AndAlso dCheckDate.Day = 1
                     Case CNeuralNetwork.enuDynamicStepType.enuQuarterly
                         bTrainNow = (nNNSteps >= 28 AndAlso dCheckDate.Day = 1) And (dCheckDate.Month = 1 Or dCheckDate.Month = 4 Or dCheckDate.Month = 7 Or dCheckDate.Month = 10)
-                    Case CNeuralNetwork.enuDynamicStepType.enuSemiAnnualy
+                    Case CNeuralNetwork.enuDynamicStepType.enuBiyearly
                         bTrainNow = (nNNSteps >= 28 AndAlso dCheckDate.Day = 1) And (dCheckDate.Month = 1 Or dCheckDate.Month = 7)
-                    Case CNeuralNetwork.enuDynamicStepType.enuAnnualy
+                    Case CNeuralNetwork.enuDynamicStepType.enuYearly
                         bTrainNow = nNNSteps >= 365 AndAlso dCheckDate.DayOfYear = 1
                 End Select
 
                 If bTrainNow Then
-                    Return enuAITrain.enuTrain
+                    Return enuAITrain.enuAITrainFull
                 End If
                 dCheckDate = dCheckDate.AddDays(1)
                 nNNSteps += 1
             End While
-            Return enuAITrain.enuNone
+            Return enuAITrain.enuAITrainNone
         End If
     End Function
 
@@ -2050,12 +2065,12 @@ Partial Public Class CBlockScoring
 
             'we need this before loading the datatables, so that we pass the appropriate parameters to the Load and filtering method
             If moLongNN.Dynamic Then
-                bDynamicExists = moLongNN.GetTrainedNets(oConnIo, Me.msUniqueID, CNeuralNetwork.enuNetworkType.enuDynamic, Nothing,
+                bDynamicExists = moLongNN.GetTrainedNets(oConnIo, Me.msUniqueID, CNeuralNetwork.enuNetworkType.enuDate, Nothing,
                                     adtDates, Nothing)
                 If bDynamicExists Then nLongDynamics = adtDates.Length
             End If
             If Not moLongNN.Global Then
-                bSymbolExists = moLongNN.GetTrainedNets(oConnIo, Me.msUniqueID, CNeuralNetwork.enuNetworkType.enuSymbolic, asSymbols, Nothing, Nothing)
+                bSymbolExists = moLongNN.GetTrainedNets(oConnIo, Me.msUniqueID, CNeuralNetwork.enuNetworkType.enuSymbol, asSymbols, Nothing, Nothing)
                 If bSymbolExists Then nLongSymbols = asSymbols.Length
             End If
             If moLongNN.Cluster Then
@@ -2207,7 +2222,7 @@ Partial Public Class CBlockScoring
                     sSymbol = oSymbol.Symbol
                     ' Funds are trained under their commodity string, the same key
                     ' LoadLocalNetwork looks up.
-                    If oSymbol.SymbolType = enuSymbolType.Funds Then
+                    If oSymbol.SymbolType = enuSymbolType.enuSymbolTypeFund Then
                         sSymbol = oSymbol.GetString("Commodity")
                     End If
 
@@ -2354,37 +2369,37 @@ Partial Public Class CBlockScoring
             Dim fTargetAPR As Single = oOrder.fAPR
 
             Select Case Me.mnTargetType
-                Case CNeuralNetwork.enuTargetType.ProfitPct
+                Case CNeuralNetwork.enuTargetType.enuProfit
                     afTarget(nRec) = fTargetProfitPct
-                Case CNeuralNetwork.enuTargetType.APR
+                Case CNeuralNetwork.enuTargetType.enuAPR
                     afTarget(nRec) = fTargetAPR
-                Case CNeuralNetwork.enuTargetType.Accuracy
+                Case CNeuralNetwork.enuTargetType.enuDirection
                     ' Accuracy is 1 for a trade with a positive gross profit percent, else 0.
                     afTarget(nRec) = CType(IIf(fTargetProfitPct > 0, 1, 0), Single)
-                Case CNeuralNetwork.enuTargetType.SignalToNoise
+                Case CNeuralNetwork.enuTargetType.enuSignalToNoise
                     afTarget(nRec) = SignalToNoiseRatio(bLong, nRec, nBarsInTrade, oDP)
-                Case CNeuralNetwork.enuTargetType.Excursion
+                Case CNeuralNetwork.enuTargetType.enuExcursion
                     afTarget(nRec) = Excursion(bLong, nRec, nBarsInTrade, fTargetProfitPct, oDP)
-                Case CNeuralNetwork.enuTargetType.WildersRisk
+                Case CNeuralNetwork.enuTargetType.enuWildersRisk
                     afTarget(nRec) = WildersRisk(bLong, nRec, nBarsInTrade, oDP)
-                Case CNeuralNetwork.enuTargetType.Range
+                Case CNeuralNetwork.enuTargetType.enuRange
                     afTarget(nRec) = Range(nRec, nBarsInTrade, oDP, Me.mfTargetParameter)
-                Case CNeuralNetwork.enuTargetType.NetRange
+                Case CNeuralNetwork.enuTargetType.enuNetRange
                     afTarget(nRec) = NetRange(nRec, nBarsInTrade, oDP, Me.mfTargetParameter)
-                Case CNeuralNetwork.enuTargetType.RangeSignChanges
+                Case CNeuralNetwork.enuTargetType.enuRangeSignChanges
                     afTarget(nRec) = RangeSignChanges(nRec, nBarsInTrade, oDP)
-                Case CNeuralNetwork.enuTargetType.DirectionalChanges
+                Case CNeuralNetwork.enuTargetType.enuDirectionChanges
                     afTarget(nRec) = DirectionChanges(nRec, nBarsInTrade, oDP)
-                Case CNeuralNetwork.enuTargetType.HurstExponent
+                Case CNeuralNetwork.enuTargetType.enuHurstExponent
                     afTarget(nRec) = HurstExponent(nRec, nBarsInTrade, oDP, Me.mfTargetParameter)
-                Case CNeuralNetwork.enuTargetType.VBA
+                Case CNeuralNetwork.enuTargetType.enuOmniLanguageFormula
                     afTarget(nRec) = modAIUtils.VBATarget(bLong, nRec, nBarsInTrade, oDP, Me.msVBARootName)
-                Case CNeuralNetwork.enuTargetType.PriceDiff
+                Case CNeuralNetwork.enuTargetType.enuTickProfit
                     ' Price difference in ticks, with the sign flipped for shorts; a series with
                     ' no tick size uses mfTargetParameter as the divisor. Example: long entry 100,
                     ' exit 101.5, tick 0.25 gives 6; the same move for a short gives -6.
                     afTarget(nRec) = CSng((oOrder.fExitValue - oOrder.fEntryValue) / CDbl(IIf(oDP.TickSize <> 0, oDP.TickSize, Me.mfTargetParameter)) * CInt(IIf(bLong, 1, -1)))
-                Case CNeuralNetwork.enuTargetType.PriceGain
+                Case CNeuralNetwork.enuTargetType.enuPositiveTickProfit
                     ' Same as PriceDiff, but losses floor at 0: the short in the example above
                     ' gives 0.
                     afTarget(nRec) = CSng(Math.Max(0, (oOrder.fExitValue - oOrder.fEntryValue) / CDbl(IIf(oDP.TickSize <> 0, oDP.TickSize, Me.mfTargetParameter)) * CInt(IIf(bLong, 1, -1))))
@@ -2461,14 +2476,14 @@ Partial Public Class CBlockScoring
                             ' Only the bounded target types are saturated, and never with target
                             ' cutoff on. Example: 112.6 becomes 100 and -3 becomes 0. Range,
                             ' count, Hurst, VBA and price types keep their raw scale.
-                            If Me.mnTargetType <> CNeuralNetwork.enuTargetType.Range _
-                                And Me.mnTargetType <> CNeuralNetwork.enuTargetType.NetRange _
-                                And Me.mnTargetType <> CNeuralNetwork.enuTargetType.RangeSignChanges _
-                                And Me.mnTargetType <> CNeuralNetwork.enuTargetType.DirectionalChanges _
-                                And Me.mnTargetType <> CNeuralNetwork.enuTargetType.HurstExponent _
-                                And Me.mnTargetType <> CNeuralNetwork.enuTargetType.VBA _
-                                And Me.mnTargetType <> CNeuralNetwork.enuTargetType.PriceDiff _
-                                And Me.mnTargetType <> CNeuralNetwork.enuTargetType.PriceGain _
+                            If Me.mnTargetType <> CNeuralNetwork.enuTargetType.enuRange _
+                                And Me.mnTargetType <> CNeuralNetwork.enuTargetType.enuNetRange _
+                                And Me.mnTargetType <> CNeuralNetwork.enuTargetType.enuRangeSignChanges _
+                                And Me.mnTargetType <> CNeuralNetwork.enuTargetType.enuDirectionChanges _
+                                And Me.mnTargetType <> CNeuralNetwork.enuTargetType.enuHurstExponent _
+                                And Me.mnTargetType <> CNeuralNetwork.enuTargetType.enuOmniLanguageFormula _
+                                And Me.mnTargetType <> CNeuralNetwork.enuTargetType.enuTickProfit _
+                                And Me.mnTargetType <> CNeuralNetwork.enuTargetType.enuPositiveTickProfit _
                                 And Not Me.mbTargetCutoff Then
                                 ' >>> Saturate these target types
                                 ' >>> All other scores must be within 0 and 100
@@ -2487,15 +2502,15 @@ Partial Public Class CBlockScoring
                         ' rescaled prediction instead of the network output. Hurst is multiplied
                         ' by 100 to match the scale CalculateActualScore uses.
                         If goSecurity.AuthorizedDalrizaInternal Then
-                            If Me.mnTargetType = CNeuralNetwork.enuTargetType.Range _
-                                Or Me.mnTargetType = CNeuralNetwork.enuTargetType.NetRange _
-                                Or Me.mnTargetType = CNeuralNetwork.enuTargetType.RangeSignChanges _
-                                Or Me.mnTargetType = CNeuralNetwork.enuTargetType.DirectionalChanges _
-                                Or Me.mnTargetType = CNeuralNetwork.enuTargetType.HurstExponent _
-                                Or Me.mnTargetType = CNeuralNetwork.enuTargetType.VBA _
-                                Or Me.mnTargetType = CNeuralNetwork.enuTargetType.PriceDiff _
-                                Or Me.mnTargetType = CNeuralNetwork.enuTargetType.PriceGain Then
-                                If Me.mnTargetType = CNeuralNetwork.enuTargetType.HurstExponent Then
+                            If Me.mnTargetType = CNeuralNetwork.enuTargetType.enuRange _
+                                Or Me.mnTargetType = CNeuralNetwork.enuTargetType.enuNetRange _
+                                Or Me.mnTargetType = CNeuralNetwork.enuTargetType.enuRangeSignChanges _
+                                Or Me.mnTargetType = CNeuralNetwork.enuTargetType.enuDirectionChanges _
+                                Or Me.mnTargetType = CNeuralNetwork.enuTargetType.enuHurstExponent _
+                                Or Me.mnTargetType = CNeuralNetwork.enuTargetType.enuOmniLanguageFormula _
+                                Or Me.mnTargetType = CNeuralNetwork.enuTargetType.enuTickProfit _
+                                Or Me.mnTargetType = CNeuralNetwork.enuTargetType.enuPositiveTickProfit Then
+                                If Me.mnTargetType = CNeuralNetwork.enuTargetType.enuHurstExponent Then
                                     fRecScore = afPrediction(i) * 100
                                 Else
                                     fRecScore = afPrediction(i)
@@ -2506,11 +2521,11 @@ Partial Public Class CBlockScoring
                             ' others by tick size times multiplier, with a tick of 0.01 when the
                             ' series has none. Example: a prediction of 0.5 with tick size 0.25
                             ' and multiplier 1 gives 2.
-                            If Me.mbTargetCutoff And Me.mnTargetType <> CNeuralNetwork.enuTargetType.HurstExponent Then
-                                If Me.mnTargetType = CNeuralNetwork.enuTargetType.Range _
-                                Or Me.mnTargetType = CNeuralNetwork.enuTargetType.NetRange _
-                                Or Me.mnTargetType = CNeuralNetwork.enuTargetType.PriceDiff _
-                                Or Me.mnTargetType = CNeuralNetwork.enuTargetType.PriceGain Then
+                            If Me.mbTargetCutoff And Me.mnTargetType <> CNeuralNetwork.enuTargetType.enuHurstExponent Then
+                                If Me.mnTargetType = CNeuralNetwork.enuTargetType.enuRange _
+                                Or Me.mnTargetType = CNeuralNetwork.enuTargetType.enuNetRange _
+                                Or Me.mnTargetType = CNeuralNetwork.enuTargetType.enuTickProfit _
+                                Or Me.mnTargetType = CNeuralNetwork.enuTargetType.enuPositiveTickProfit Then
                                     'Value Range: Values greater than 1! (In the range far beyond)
                                     fRecScore = afPrediction(i) / Me.mfTickMultiplier
                                 Else 'Value Range: Values between -1 to 1 (sometimes beyond)
@@ -2655,7 +2670,7 @@ Partial Public Class CBlockScoring
             If bAddToPass And Not Me.moLongNN.Global Then
                 If Not oSymbol Is Nothing Then
                     sSymbol = oSymbol.Symbol
-                    If oSymbol.SymbolType = enuSymbolType.Funds Then
+                    If oSymbol.SymbolType = enuSymbolType.enuSymbolTypeFund Then
                         sSymbol = oSymbol.GetString("Commodity")
                     End If
                 Else
@@ -2707,7 +2722,7 @@ Partial Public Class CBlockScoring
         ReDim asInfo(2, nStartRec + nNumRec)
 
         sSymbol = oSymbol.Symbol
-        If oSymbol.SymbolType = enuSymbolType.Funds Then
+        If oSymbol.SymbolType = enuSymbolType.enuSymbolTypeFund Then
             sSymbol = oSymbol.GetString("Commodity")
         End If
 
@@ -2730,7 +2745,7 @@ Partial Public Class CBlockScoring
                         ' Inputs tied to the opposite direction's signal are left out; all others
                         ' are packed into consecutive rows from 1.
                         If CType(CType(mcolInputs.Item(nInput), TypeInput).nSignal, Integer) <> _
-                            CType(IIf(bLong, modAITypes.enuAISignalType.enuShortSig, modAITypes.enuAISignalType.enuLongSig), Integer) Then
+                            CType(IIf(bLong, OSUtility.enuAISignalType.enuShort, OSUtility.enuAISignalType.enuLong), Integer) Then
                             nNumSignalToggles += 1
                             afFormatData(nNumSignalToggles, nRecUse) = afData(nInput, nRec)
 
@@ -2859,8 +2874,8 @@ Partial Public Class CBlockScoring
             End If
 
             ' A direction is scored unless TrainFor limits training to the other one.
-            bLongNet = (Me.moLongNN.TrainFor <> CNeuralNetwork.enuTrainFor.Short)
-            bShortNet = (Me.moShortNN.TrainFor <> CNeuralNetwork.enuTrainFor.Long)
+            bLongNet = (Me.moLongNN.TrainFor <> CNeuralNetwork.enuTrainFor.enuShort)
+            bShortNet = (Me.moShortNN.TrainFor <> CNeuralNetwork.enuTrainFor.enuLong)
 
             ' Scoring is skipped only when child signals exist but none voted; without signals, or
             ' with no child signals, it goes ahead.
@@ -2869,7 +2884,7 @@ Partial Public Class CBlockScoring
                 Dim abCertainty(,) As Boolean = Nothing
 
                 UploadData(Me.mcolInputs, Me.msStrategyPath, oDP, nStartRec, nNumRec, Me.msVBARootName & "Input",
-                        oData, abCertainty, modAITypes.enuAIType.enuNNScore, False, Me.mcolTimeframes)
+                        oData, abCertainty, OSUtility.enuAIType.eNeuralNet, False, Me.mcolTimeframes)
                 If bLongNet AndAlso Not oData Is Nothing Then
                     AssignScore(True, oDP, nStartRec, nNumRec, anVotedSig, anVotedRec,
                         anScoreLong, afTargetLong, oData, oSymbol, oSignals, tSettings)
@@ -2979,7 +2994,7 @@ Partial Public Class CBlockScoring
                         End If
                         If Not oProbe Is Nothing AndAlso IsVotedRec(oProbe.Rec, anSigDates, anSigType, bLongSig) Then
                             oProbe.LongSig = bLongSig
-                            nSignalProbe = CType(IIf(oProbe.LongSig, enuSignals.enuLongSignal, enuSignals.enuShortSignal), enuSignals)
+                            nSignalProbe = CType(IIf(oProbe.LongSig, enuSignals.enuSignalsLong, enuSignals.enuSignalsShort), enuSignals)
                             If bLongNet AndAlso oProbe.LongSig Then
                                 oProbe = aoLongProbes(oProbe.Rec)
                                 fPrediction = afTargetLong(oProbe.Rec)
@@ -3032,8 +3047,8 @@ Partial Public Class CBlockScoring
         End If
 
         If UploadData(Me.mcolInputs, Me.msStrategyPath, oDP, nTrainStartRec, nTrainNumRec,
-                Me.msVBARootName & "Input", oData, Nothing, modAITypes.enuAIType.enuNNScore, False, Me.mcolTimeframes) Then
-            If Me.moLongNN.TrainFor <> CNeuralNetwork.enuTrainFor.Short Then
+                Me.msVBARootName & "Input", oData, Nothing, OSUtility.enuAIType.eNeuralNet, False, Me.mcolTimeframes) Then
+            If Me.moLongNN.TrainFor <> CNeuralNetwork.enuTrainFor.enuShort Then
                 ' aoSig and ao2Sig from VotedSignals are passed as the long and short score arrays
                 ' to the target calculation.
                 CalculateTarget(True, oDP, oSymbol, nTrainStartRec, nTrainNumRec, afTargetLong, anBarsInTradeLong, tSettings, oResult, aoSig, ao2Sig)
@@ -3043,7 +3058,7 @@ Partial Public Class CBlockScoring
                 End If
             End If
 
-            If Me.moShortNN.TrainFor <> CNeuralNetwork.enuTrainFor.Long Then
+            If Me.moShortNN.TrainFor <> CNeuralNetwork.enuTrainFor.enuLong Then
                 CalculateTarget(False, oDP, oSymbol, nTrainStartRec, nTrainNumRec, afTargetShort, anBarsInTradeShort, tSettings, oResult, aoSig, ao2Sig)
                 If FormatData(False, oDP, oSymbol, nTrainStartRec, nTrainNumRec, anVotedSig, anVotedRec, oData, afTargetShort,
                         anBarsInTradeShort, ao2FormatDataShort, ao2InfoShort) Then
@@ -3082,16 +3097,16 @@ Partial Public Class CBlockScoring
                 If Not Single.IsNaN(afActualValue(nRec)) Then
                     ' Actual scores use the same scale as the predictions: Hurst times 100, the
                     ' listed types raw, all others rescaled by the network and multiplied by 100.
-                    If Me.mnTargetType = CNeuralNetwork.enuTargetType.HurstExponent Then
+                    If Me.mnTargetType = CNeuralNetwork.enuTargetType.enuHurstExponent Then
                         afActualScore(nRec) = afActualValue(nRec) * 100
-                    ElseIf (Me.mnTargetType = CNeuralNetwork.enuTargetType.Accuracy _
-                            Or Me.mnTargetType = CNeuralNetwork.enuTargetType.DirectionalChanges _
-                            Or Me.mnTargetType = CNeuralNetwork.enuTargetType.Range _
-                            Or Me.mnTargetType = CNeuralNetwork.enuTargetType.NetRange _
-                            Or Me.mnTargetType = CNeuralNetwork.enuTargetType.VBA _
-                            Or Me.mnTargetType = CNeuralNetwork.enuTargetType.RangeSignChanges _
-                            Or Me.mnTargetType = CNeuralNetwork.enuTargetType.PriceDiff _
-                            Or Me.mnTargetType = CNeuralNetwork.enuTargetType.PriceGain) Then
+                    ElseIf (Me.mnTargetType = CNeuralNetwork.enuTargetType.enuDirection _
+                            Or Me.mnTargetType = CNeuralNetwork.enuTargetType.enuDirectionChanges _
+                            Or Me.mnTargetType = CNeuralNetwork.enuTargetType.enuRange _
+                            Or Me.mnTargetType = CNeuralNetwork.enuTargetType.enuNetRange _
+                            Or Me.mnTargetType = CNeuralNetwork.enuTargetType.enuOmniLanguageFormula _
+                            Or Me.mnTargetType = CNeuralNetwork.enuTargetType.enuRangeSignChanges _
+                            Or Me.mnTargetType = CNeuralNetwork.enuTargetType.enuTickProfit _
+                            Or Me.mnTargetType = CNeuralNetwork.enuTargetType.enuPositiveTickProfit) Then
                         afActualScore(nRec) = afActualValue(nRec)
                     Else
                         afActualScore(nRec) = oTargetNN.Rescale(CDbl(afActualValue(nRec)), oTargetNN.Inputs) * 100
@@ -3150,7 +3165,7 @@ Partial Public Class CBlockScoring
             ' reports its direction, score and prediction.
             Call Score(oDP, 0, oDP.NumRec, Nothing, oSignals, oDP.Periodicity, oSymbol, nAlgoProbe, nScoreProbe, fPrediction, _
                 oProbe, Nothing, Nothing)
-            oProbe.LongSig = CBool(IIf(nAlgoProbe = enuSignals.enuLongSignal, True, False))
+            oProbe.LongSig = CBool(IIf(nAlgoProbe = enuSignals.enuSignalsLong, True, False))
 
             ' With no probe results there is nothing to show.
             If oProbe.AIResults.Count = 0 Then Exit Sub
@@ -3161,13 +3176,13 @@ Partial Public Class CBlockScoring
             For i As Integer = 0 To mcolInputs.Count - 1
                 Dim oInput As TypeInput
                 oInput = CType(mcolInputs.Item(i + 1), TypeInput)
-                If (oProbe.LongSig And (Not oInput.nSignal = modAITypes.enuAISignalType.enuShortSig)) _
-                    Or ((Not oProbe.LongSig) And (Not oInput.nSignal = modAITypes.enuAISignalType.enuLongSig)) Then
+                If (oProbe.LongSig And (Not oInput.nSignal = OSUtility.enuAISignalType.enuShort)) _
+                    Or ((Not oProbe.LongSig) And (Not oInput.nSignal = OSUtility.enuAISignalType.enuLong)) Then
                     ' >>> Only check what matters: boolean operator
-                    If oInput.nType = modAITypes.enuAIMeasurementType.enuBoolean Then
-                        CType(oProbe.AIResults(n), CAIProbe).BoolOperator = True
+                    If oInput.nType = OSUtility.enuAIMeasurementType.enuBoolean Then
+                        CType(oProbe.AIResults(n), CAIResult).BoolOperator = True
                     Else
-                        CType(oProbe.AIResults(n), CAIProbe).BoolOperator = False
+                        CType(oProbe.AIResults(n), CAIResult).BoolOperator = False
                     End If
                     n += 1
                 End If
@@ -3188,7 +3203,7 @@ Partial Public Class CBlockScoring
 
             oSignals.VotedSignals(oDP.Periodicity, oDP.Compression, anVotedSig, anVotedRec, Nothing, asBLOBInfo, asBLOBData)
 
-            If nAlgoProbe = enuSignals.enuLongSignal Then
+            If nAlgoProbe = enuSignals.enuSignalsLong Then
                 Call CalculateActualScore(oDP, nRec, oSymbol, tSettings, oResult, True, asBLOBInfo, fScore, fActualScore)
 
                 oNet = LoadLocalNetwork(True, oSymbol, oDP, oDP.Date(nRec), 0, dEndDate)

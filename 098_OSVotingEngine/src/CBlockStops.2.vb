@@ -52,18 +52,18 @@ Partial Public Class CBlockStops
                 ' Stops unknown to gcolAllStops are left out of the list.
                 If gcolAllStops.Contains(sStopID) Then
                     colStopParam = New SortedList
-                    colStopParam.Add("Enabled", enuFieldType.OTBoolean)
-                    colStopParam.Add("Optimize", enuFieldType.OTBoolean)
-                    colStopParam.Add("UseClosePrice", enuFieldType.OTBoolean)
-                    colStopParam.Add("Unit", enuFieldType.OTCombo)
+                    colStopParam.Add("Enabled", enuFieldType.enuFieldTypeBoolean)
+                    colStopParam.Add("Optimize", enuFieldType.enuFieldTypeBoolean)
+                    colStopParam.Add("UseClosePrice", enuFieldType.enuFieldTypeBoolean)
+                    colStopParam.Add("Unit", enuFieldType.enuFieldTypeLong)
                     adrStops = mdtStops.Rows(i).GetChildRows("Parameters")
                     For j = 0 To adrStops.Length - 1
                         colStopParamValues = New SortedList
-                        colStopParamValues.Add("Default", enuFieldType.OTNumeric)
-                        colStopParamValues.Add("Min", enuFieldType.OTNumeric)
-                        colStopParamValues.Add("Max", enuFieldType.OTNumeric)
-                        colStopParamValues.Add("Increment", enuFieldType.OTNumeric)
-                        colStopParamValues.Add("Optimized", enuFieldType.OTBoolean)
+                        colStopParamValues.Add("Default", enuFieldType.enuFieldTypeSingle)
+                        colStopParamValues.Add("Min", enuFieldType.enuFieldTypeSingle)
+                        colStopParamValues.Add("Max", enuFieldType.enuFieldTypeSingle)
+                        colStopParamValues.Add("Increment", enuFieldType.enuFieldTypeSingle)
+                        colStopParamValues.Add("Optimized", enuFieldType.enuFieldTypeBoolean)
                         ' A repeated parameter name is listed once, and the first row wins.
                         If Not colStopParam.Contains(CStr(adrStops(j).Item("ParameterName"))) Then
                             colStopParam.Add(CStr(adrStops(j).Item("ParameterName")), colStopParamValues)
@@ -124,7 +124,7 @@ Partial Public Class CBlockStops
                         'loop thru all the stop's parameters
                         For j = 0 To oStop.NumParameters - 1
                             ' Boolean and Button parameters have no numeric range and are skipped.
-                            If oStop.ParameterType(j) <> enuParamType.Boolean And oStop.ParameterType(j) <> enuParamType.Button Then
+                            If oStop.ParameterType(j) <> enuParamType.enuParamTypeBoolean And oStop.ParameterType(j) <> enuParamType.enuParamTypeBoolean Then
                                 If colStopParam.Contains(oStop.ParameterName(j)) Then
                                     Dim colParam As SortedList = CType(colStopParam.Item(oStop.ParameterName(j)), SortedList)
                                     If colParam.Contains("Default") Then
@@ -262,7 +262,7 @@ Partial Public Class CBlockStops
         Try
 
             ' Stops are drawn only on entry/exit plots.
-            If oPlot.PlotType <> enuPlotType.EntryExit Then
+            If oPlot.PlotType <> enuPlotType.enuPlotTypeStops Then
                 Exit Sub
             End If
 
@@ -306,7 +306,7 @@ Partial Public Class CBlockStops
                 ' in 496 (16+32+64+128+256) is set, so one signal can add both.
                 If (lBarNum And 1048576) = 0 Then
                     pSignal = CType(OrderSignal(lBarNum), enuSignals)
-                    If Not pSignal = enuSignals.None Then
+                    If Not pSignal = enuSignals.enuSignalsNone Then
                         oOrder = FindOrder(aOrderStrategies, lORderEntryRec)
                         If Not oOrder Is Nothing Then
                             oSignalsEx.AddSignal(pSignal, oOrder.fEntryValue, lORderEntryRec)
@@ -315,7 +315,7 @@ Partial Public Class CBlockStops
                     End If
                 End If
                 If (lBarNum And 496) <> 0 Then
-                    oSignalsEx.AddSignal(enuSignals.CS_Exit, lORderEntryRec)
+                    oSignalsEx.AddSignal(enuSignals.enuSignalsExit, lORderEntryRec)
                 End If
             Next lSignalIndex
             ' Nothing is drawn if no entry or exit was collected in the visible range.

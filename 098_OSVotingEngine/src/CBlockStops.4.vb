@@ -65,7 +65,7 @@ Partial Public Class CBlockStops
 
                 ' The first pass removed every row whose name is not in gcolAllStops, so this
                 ' lookup finds a ProgID for each remaining row.
-                oStop = CreateStopObject(CStr(gcolAllStops.Item(sStop)))
+                oStop = CVotingEngineLib.CreateStopObject(CStr(gcolAllStops.Item(sStop)))
                 advParameters.RowFilter = "Stop='" & SQLFixup(sStop) & "'"
                 ' A stored parameter count that differs from the stop's is rewritten only for
                 ' compiled stops; other stops keep their rows as they are.
@@ -82,7 +82,7 @@ Partial Public Class CBlockStops
         ' Figure out which stops need to be added
         For lCount = 0 To gcolAllStops.Count - 1
             sStop = gcolAllStops.GetKey(lCount)
-            oStop = CreateStopObject(CStr(gcolAllStops.GetByIndex(lCount)))
+            oStop = CVotingEngineLib.CreateStopObject(CStr(gcolAllStops.GetByIndex(lCount)))
             If bNewlyCreating Then
                 ' On a new solution only "Fixed Loss Stop" and "Eights Stop" are stored enabled
                 ' (the flag goes to the bEnable argument); every other stop starts disabled.
@@ -148,7 +148,7 @@ Partial Public Class CBlockStops
         lCount = 0
         ' The defaults come from the "Highest High Price" indicator, so that name must exist in
         ' gcolAllIndicators.
-        oIndicator = CreateIndicatorObject(CStr(gcolAllIndicators.Item("Highest High Price")))
+        oIndicator = CVotingEngineLib.CreateIndicatorObject(CStr(gcolAllIndicators.Item("Highest High Price")))
 
         ' Delete all the old ones just in case they didn't clean up last time
         sSQL = "DELETE * FROM [" & msUniqueID & "_EntryParameters]"
@@ -256,8 +256,8 @@ Partial Public Class CBlockStops
             sStop = "Next Pivot Point"
             If gcolAllStops.Contains(sStop) Then
                 sProgID = CStr(gcolAllStops.Item(sStop))
-                oStop = CreateStopObject(sProgID)
-                oStop.Unit = enuPriceUnit.enuPoints
+                oStop = CVotingEngineLib.CreateStopObject(sProgID)
+                oStop.Unit = enuPriceUnit.enuPriceUnitPoints
                 oStop.EntryCalcOption = INSStops.enuEntryCalcOptions.enuClose
 
                 oStop.UseClosePrice = True
@@ -301,7 +301,7 @@ Partial Public Class CBlockStops
     End Sub
 
     Private Sub InitStop(ByVal drStop As DataRow, ByVal sProgID As String, ByRef oStop As CStopBase, ByRef oStopInfo As TypeStopInfo)
-        oStop = CreateStopObject(sProgID)
+        oStop = CVotingEngineLib.CreateStopObject(sProgID)
         oStop.Unit = CInt(drStop("Unit"))
 
         oStop.EntryCalcOption = CInt(drStop("EntryCalcOption"))
@@ -351,12 +351,12 @@ Partial Public Class CBlockStops
         ' This is only a fallback. It is used when no entry-specific OptimizeEntryBy is saved.
         Dim nGlobalOptimizeBy As enuCalculationType
         ' dont clone the optimize by as the form cloning will do it
-        nGlobalOptimizeBy = CType(oIni.LoadData("General", "OptimizeBy", CInt(enuCalculationType.enuNone)), enuCalculationType)
+        nGlobalOptimizeBy = CType(oIni.LoadData("General", "OptimizeBy", CInt(enuCalculationType.enuCalculationTypeNetProfit)), enuCalculationType)
 
         With mtEntryExecution
-            .mnExecution = CType(oIni.LoadData("Execution", "EntryExecution", CInt(enumEntryExecution.enuStopAndReverse)), enumEntryExecution)
+            .mnExecution = CType(oIni.LoadData("Execution", "EntryExecution", CInt(enumEntryExecution.enuMarketOnClose)), enumEntryExecution)
             ' A stored "none" is never kept; entry falls back to market-on-close.
-            If .mnExecution = enumEntryExecution.enuNone Then .mnExecution = enumEntryExecution.enuMarketOnClose
+            If .mnExecution = enumEntryExecution.enuStopMarketDisabled Then .mnExecution = enumEntryExecution.enuMarketOnClose
             .mnOptimizeBy = CType(oIni.LoadData("Execution", "OptimizeEntryBy", CInt(nGlobalOptimizeBy)), enuCalculationType)
             .mnEnterTrades = CType(oIni.LoadData("Execution", "EnterTrades", CInt(enumEnterTrades.enuBoth)), enumEnterTrades)
             ' The enum ToString gives member names, for example "Entry_enuMarketOnClose_enuBoth".
@@ -401,10 +401,10 @@ Partial Public Class CBlockStops
     ''' </summary>
     Private Sub InitExitExecution(ByVal oIni As CIni)
         With mtExitExecution
-            .mnExecution = CType(oIni.LoadData("Execution", "ExitExecution", CInt(enumExitExecution.enuStopAndReverse)), enumExitExecution)
+            .mnExecution = CType(oIni.LoadData("Execution", "ExitExecution", CInt(enumExitExecution.enuMarketReversal)), enumExitExecution)
             ' Unlike entry and re-entry, exit always uses the general OptimizeBy setting. There is
             ' no exit-specific key.
-            .mnOptimizeBy = CType(oIni.LoadData("General", "OptimizeBy", CInt(enuCalculationType.enuNone)), enuCalculationType)
+            .mnOptimizeBy = CType(oIni.LoadData("General", "OptimizeBy", CInt(enuCalculationType.enuCalculationTypeNetProfit)), enuCalculationType)
             .msName = "Exit_" & .mnExecution.ToString()
         End With
     End Sub
@@ -413,7 +413,7 @@ Partial Public Class CBlockStops
         Dim lCount As Integer
         Dim nGlobalOptimizeBy As enuCalculationType
         ' dont clone the optimize by as the form cloning will do it
-        nGlobalOptimizeBy = CType(oIni.LoadData("General", "OptimizeBy", CInt(enuCalculationType.enuNone)), enuCalculationType)
+        nGlobalOptimizeBy = CType(oIni.LoadData("General", "OptimizeBy", CInt(enuCalculationType.enuCalculationTypeNetProfit)), enuCalculationType)
 
         With mtReEntryExecution
             .mnExecution = CType(oIni.LoadData("Execution", "ReEntryExecution", CInt(enumReEntryExecution.enuNone)), enumReEntryExecution)
@@ -448,7 +448,7 @@ Partial Public Class CBlockStops
     Private Sub InitDefaultEntryExecution()
         With mtEntryExecution
             .mnExecution = enumEntryExecution.enuMarketOnClose
-            .mnOptimizeBy = enuCalculationType.enuNone
+            .mnOptimizeBy = enuCalculationType.enuCalculationTypeNetProfit
             .mnEnterTrades = enumEnterTrades.enuBoth
             .msName = "Entry_" & .mnExecution.ToString() & "_" & .mnEnterTrades.ToString()
 
@@ -472,7 +472,7 @@ Partial Public Class CBlockStops
             ' The default exit is market-on-close, so InitStops takes the table-driven path, not
             ' market reversal.
             .mnExecution = enumExitExecution.enuMarketOnClose
-            .mnOptimizeBy = enuCalculationType.enuNone
+            .mnOptimizeBy = enuCalculationType.enuCalculationTypeNetProfit
             .msName = "Exit_" & .mnExecution.ToString()
         End With
     End Sub
@@ -480,7 +480,7 @@ Partial Public Class CBlockStops
     Private Sub InitDefaultReEntryExecution()
         With mtReEntryExecution
             .mnExecution = enumReEntryExecution.enuNone
-            .mnOptimizeBy = enuCalculationType.enuNone
+            .mnOptimizeBy = enuCalculationType.enuCalculationTypeNetProfit
             .msName = "ReEntry_" & .mnExecution.ToString()
             .mnNumParam = 0
             ' Zero-length arrays, as in the default entry execution.

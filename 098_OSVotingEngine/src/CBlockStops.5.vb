@@ -130,7 +130,7 @@ Partial Public Class CBlockStops
             If bChanged Then
                 nPctComplete = CInt((i + 1) / mcolStops.Count * 100)
                 If nPctComplete Mod 5 = 0 Or nPctComplete > nLastPct Then
-                    If nPass <> enuNeuralNetworkPass.enuNeuralNetworkPassNone Then
+                    If nPass <> enuNeuralNetworkPass.enuAnalyze Then
                         goProcess.ProcessMajor = String.Format("{0}: Collecting Samples...", oDP.Symbol)
                     Else
                         goProcess.ProcessMajor = String.Format("{0}: {1}: Optimizing {2} {3} ({4})%...", oDP.Symbol, msStrategyDisplayName, msUniqueID, sPeriod, nPctComplete)
@@ -215,7 +215,7 @@ Partial Public Class CBlockStops
         Dim oStop As CStopBase = CType(oListArgs("Stop"), CStopBase)
 
         For i = 0 To CType(oStop, CPlottableBase).NumParameters - 1
-            If CType(oStop, CPlottableBase).ParameterType(i) <> enuParamType.enuParamTypeConstant And CType(oStop, CPlottableBase).ParameterType(i) <> enuParamType.enuParamTypeDependent Then
+            If CType(oStop, CPlottableBase).ParameterType(i) <> enuParamType.enuParamTypeFloat And CType(oStop, CPlottableBase).ParameterType(i) <> enuParamType.enuParamTypePeriod Then
                 CType(oStop, CPlottableBase).ParameterValue(i) = afParams(i)
             End If
         Next i
@@ -230,7 +230,7 @@ Partial Public Class CBlockStops
         Dim i As Integer
 
         For i = 0 To CType(oStop, CPlottableBase).NumParameters - 1
-            If CType(oStop, CPlottableBase).ParameterType(i) <> enuParamType.enuParamTypeConstant And CType(oStop, CPlottableBase).ParameterType(i) <> enuParamType.enuParamTypeDependent Then
+            If CType(oStop, CPlottableBase).ParameterType(i) <> enuParamType.enuParamTypeFloat And CType(oStop, CPlottableBase).ParameterType(i) <> enuParamType.enuParamTypePeriod Then
                 CType(oStop, CPlottableBase).ParameterValue(i) = afParam(i)
             End If
         Next i
@@ -263,7 +263,7 @@ Partial Public Class CBlockStops
             ' bOptimize forces a new optimization.
             If bOptimize Or Not CStrategyBlockUtils.LoadResult(oResult, oDP.Periodicity, oDP.Compression, tSettings.dBTEndDate, "Entry", mtEntryExecution.msName, tSettings, mtEntryExecution.afOptParam) Then
                 If nLenBT > 0 Then
-                    If nPass <> enuNeuralNetworkPass.enuNeuralNetworkPassNone Then
+                    If nPass <> enuNeuralNetworkPass.enuAnalyze Then
                         goProcess.ProcessMajor = String.Format("{0}: Collecting Samples...", oDP.Symbol)
                     Else
                         goProcess.ProcessMajor = String.Format("{0}: {1}: Optimizing entry execution {2} {3}...", oDP.Symbol, msStrategyDisplayName, msUniqueID, sPeriod)
@@ -445,7 +445,7 @@ Partial Public Class CBlockStops
                 Exit Function
             End If
 
-            oDataProvider = oDP.GetDP(enuDPConfirmation.enuDPConfirmationConfirmed, oDP.Period.BasePeriodicity, oDP.Period.BaseCompression)
+            oDataProvider = oDP.GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, oDP.Period.BasePeriodicity, oDP.Period.BaseCompression)
             If oDataProvider Is Nothing Then
                 CalcEntryOrder = False
                 Exit Function
@@ -508,29 +508,29 @@ Partial Public Class CBlockStops
                     oOrder.dEntryDate = oDataProvider.Date(nEndRec)
                     oOrder.dExitDate = oDataProvider.Date(nEndRec)
                     oOrder.fExitValue = oDataProvider.Close(nEndRec)
-                    nOrderType = enumSignalMask.enuSignalPosOpenNextOpen
+                    nOrderType = modSignals.SIG_ORDER_MARKETONOPEN
 
                     bExited = True
                 Else
                     nEntryRec = nSigRec + 1
                     oOrder.dEntryDate = oDataProvider.Date(nEntryLie + 1)
-                    nOrderType = enumSignalMask.enuSignalEntryPosSameClose
+                    nOrderType = modSignals.SIG_ORDER_MARKETONCLOSE
                     bExecuted = True
                 End If
 
                 oOrder.fEntryValue = oDataProvider.Close(nEntryLie)
-                oOrder.fEntryPairPrice1 = oDataProvider.PairPrice1(enuPrice.enuPriceClose, oDataProvider.Date(nEntryLie))
-                oOrder.fEntryPairPrice2 = oDataProvider.PairPrice2(enuPrice.enuPriceClose, oDataProvider.Date(nEntryLie))
+                oOrder.fEntryPairPrice1 = oDataProvider.PairPrice1(enuPrice.enuClose, oDataProvider.Date(nEntryLie))
+                oOrder.fEntryPairPrice2 = oDataProvider.PairPrice2(enuPrice.enuClose, oDataProvider.Date(nEntryLie))
 
             Case enumEntryExecution.enuMarketOnOpen
                 If nRec + 1 > nEnd Then
                     nEntryRec = nEnd
-                    nOrderType = enumSignalMask.enuSignalPosOpenNextOpen
+                    nOrderType = modSignals.SIG_ORDER_MARKETONOPEN
 
                     bExited = True
                 Else
                     nEntryRec = nRec + 1
-                    nOrderType = enumSignalMask.enuSignalEntryPosNextOpen
+                    nOrderType = modSignals.SIG_ORDER_MARKETONOPEN
                     bExecuted = True
                 End If
 
@@ -561,8 +561,8 @@ Partial Public Class CBlockStops
                             oOrder.dExitDate = oDataProvider.Date(nEndRec)
                             oOrder.fExitValue = oDataProvider.Close(nEndRec)
                         End If
-                        oOrder.fEntryPairPrice1 = oDataProvider.PairPrice1(enuPrice.enuPriceOpen, oDataProvider.Date(nPriceRec))
-                        oOrder.fEntryPairPrice2 = oDataProvider.PairPrice2(enuPrice.enuPriceOpen, oDataProvider.Date(nPriceRec))
+                        oOrder.fEntryPairPrice1 = oDataProvider.PairPrice1(enuPrice.enuOpen, oDataProvider.Date(nPriceRec))
+                        oOrder.fEntryPairPrice2 = oDataProvider.PairPrice2(enuPrice.enuOpen, oDataProvider.Date(nPriceRec))
                     Else
                         ' For a calculated period with a range or swing mode, this call reruns the
                         ' configured mode with no score and price-only set. It fills only the
@@ -582,17 +582,17 @@ Partial Public Class CBlockStops
                         oOrder.dExitDate = oDataProvider.Date(nEndRec)
                         oOrder.fExitValue = oDataProvider.Close(nEndRec)
                     End If
-                    oOrder.fEntryPairPrice1 = oDataProvider.PairPrice1(enuPrice.enuPriceOpen, oDataProvider.Date(nPriceRec))
-                    oOrder.fEntryPairPrice2 = oDataProvider.PairPrice2(enuPrice.enuPriceOpen, oDataProvider.Date(nPriceRec))
+                    oOrder.fEntryPairPrice1 = oDataProvider.PairPrice1(enuPrice.enuOpen, oDataProvider.Date(nPriceRec))
+                    oOrder.fEntryPairPrice2 = oDataProvider.PairPrice2(enuPrice.enuOpen, oDataProvider.Date(nPriceRec))
                 End If
 
             Case enumEntryExecution.enuMarketRange
                 If nRec + 1 > nEnd Then
                     nEntryRec = nEnd
-                    nOrderType = enumSignalMask.enuSignalPosOpenNextOpen
+                    nOrderType = modSignals.SIG_ORDER_MARKETONOPEN
 
                     bExited = True
-                ElseIf (anSig(nOrigRec) And (enumSignalMask.enuSignalExitLong Or enumSignalMask.enuSignalExitShort)) = 0 Then
+                ElseIf (anSig(nOrigRec) And (modSignals.SIG_ORDER_EXIT_LONG Or modSignals.SIG_ORDER_EXIT_SHORT)) = 0 Then
                     nRec += 1
                     nStartRec += 1
                     If nStartRec > nEndRec Then
@@ -606,7 +606,7 @@ Partial Public Class CBlockStops
                     bExecuted = CheckStopMarketOrder(bLong, fStopValue, oDataProvider.Open(nStartRec), oDataProvider.High(nStartRec), oDataProvider.Low(nStartRec), fFillValue)
                     If bExecuted Then
                         nEntryRec = nRec
-                        nOrderType = enumSignalMask.enuSignalEntryPosStopNext
+                        nOrderType = modSignals.SIG_ORDER_STOPMARKET
                         If oDP.Period.Calculated Then
                             ' On calculated periods the fill is taken at the open of the base bar
                             ' after the trigger bar, not at the stop level.
@@ -632,7 +632,7 @@ Partial Public Class CBlockStops
             Case enumEntryExecution.enuLimitRange
                 If nRec + 1 > nEnd Then
                     nEntryRec = nEnd
-                    nOrderType = enumSignalMask.enuSignalPosOpenNextOpen
+                    nOrderType = modSignals.SIG_ORDER_MARKETONOPEN
 
                     bExited = True
                 Else
@@ -644,7 +644,7 @@ Partial Public Class CBlockStops
                     If nStartRec > nEndRec Then
                         nStartRec = nEndRec
                     End If
-                    If (anSig(nOrigRec) And (enumSignalMask.enuSignalExitLong Or enumSignalMask.enuSignalExitShort)) = 0 Then
+                    If (anSig(nOrigRec) And (modSignals.SIG_ORDER_EXIT_LONG Or modSignals.SIG_ORDER_EXIT_SHORT)) = 0 Then
                         If bLong Then
                             fStopValue = afLowLow(nOrigSigRec)
                         Else
@@ -653,7 +653,7 @@ Partial Public Class CBlockStops
                         bExecuted = CheckLimitOrder(bLong, fStopValue, oDataProvider.Open(nStartRec), oDataProvider.High(nStartRec), oDataProvider.Low(nStartRec), fFillValue)
                         If bExecuted Then
                             nEntryRec = nRec
-                            nOrderType = enumSignalMask.enuSignalEntryPosLimitNext
+                            nOrderType = modSignals.SIG_ORDER_LIMITRANGE
                             If oDP.Period.Calculated Then
                                 nPriceRec = nStartRec + 1
                                 If nPriceRec < 0 OrElse nPriceRec >= oDataProvider.NumRec Then
@@ -682,7 +682,7 @@ Partial Public Class CBlockStops
 
                 ' Swing fractal arrays: index 0 is the swing-high change, 1 the swing-high value,
                 ' 2 the swing-low change, 3 the swing-low value.
-                oCalculations = CType(oDataProvider, COTDPBase).GetDPCalculation(enuDPCalculationType.enuOTSwingFractal, enuTerm.enuTermLong, axTemp)
+                oCalculations = CType(oDataProvider, COTDPBase).GetDPCalculation(enuDPCalculationType.enuDPCalculationTypePivotPoints, enuTerm.enuTermLong, axTemp)
                 anSWChangeUp = oCalculations.ArrayIntegerData(0)
                 afSWHighValue = oCalculations.ArraySingleData(1)
                 anSWChangeDn = oCalculations.ArrayIntegerData(2)
@@ -729,7 +729,7 @@ Partial Public Class CBlockStops
                     End If
                 End If
 
-                nOrderType = enumSignalMask.enuSignalEntryPosSameClose
+                nOrderType = modSignals.SIG_ORDER_MARKETONCLOSE
                 nEntryRec = nSigRec
                 bExecuted = True
 
@@ -746,11 +746,11 @@ Partial Public Class CBlockStops
         ' stop was not executed within the range, we got to the end of range
         If Not bExecuted And nRec >= nEnd Then
             nEntryRec = nEnd
-            nOrderType = enumSignalMask.enuSignalPosOpenNextOpen
+            nOrderType = modSignals.SIG_ORDER_MARKETONOPEN
             oOrder.fEntryValue = oDataProvider.Close(nStartRec)
             oOrder.dEntryDate = oDataProvider.Date(nStartRec)
-            oOrder.fEntryPairPrice1 = oDataProvider.PairPrice1(enuPrice.enuPriceClose, oDataProvider.Date(nStartRec))
-            oOrder.fEntryPairPrice2 = oDataProvider.PairPrice2(enuPrice.enuPriceClose, oDataProvider.Date(nStartRec))
+            oOrder.fEntryPairPrice1 = oDataProvider.PairPrice1(enuPrice.enuClose, oDataProvider.Date(nStartRec))
+            oOrder.fEntryPairPrice2 = oDataProvider.PairPrice2(enuPrice.enuClose, oDataProvider.Date(nStartRec))
         End If
 
         If bExecuted Or bExited Then
@@ -762,11 +762,11 @@ Partial Public Class CBlockStops
             Next i
             ' The entry flag and order type are added only when the entry bar carries no entry or
             ' exit flag.
-            If (anSig(nEntryRec) And (enumSignalMask.enuSignalEntryLong Or enumSignalMask.enuSignalEntryShort Or enumSignalMask.enuSignalExitLong Or enumSignalMask.enuSignalExitShort)) = 0 Then
+            If (anSig(nEntryRec) And (modSignals.SIG_ORDER_ENTER_LONG Or modSignals.SIG_ORDER_ENTER_SHORT Or modSignals.SIG_ORDER_EXIT_LONG Or modSignals.SIG_ORDER_EXIT_SHORT)) = 0 Then
                 If bLong Then
-                    anSig(nEntryRec) = anSig(nEntryRec) Or enumSignalMask.enuSignalEntryLong Or nOrderType
+                    anSig(nEntryRec) = anSig(nEntryRec) Or modSignals.SIG_ORDER_ENTER_LONG Or nOrderType
                 Else
-                    anSig(nEntryRec) = anSig(nEntryRec) Or enumSignalMask.enuSignalEntryShort Or nOrderType
+                    anSig(nEntryRec) = anSig(nEntryRec) Or modSignals.SIG_ORDER_ENTER_SHORT Or nOrderType
                 End If
             End If
 
@@ -784,20 +784,20 @@ Partial Public Class CBlockStops
             ' Market on close always reports a same-close execution, even when the order was
             ' closed at nEnd.
             If nExecution = enumEntryExecution.enuMarketOnClose Then
-                oOrder.nEntryExecution = enumSignalMask.enuSignalEntryPosSameClose
+                oOrder.nEntryExecution = modSignals.SIG_ORDER_MARKETONCLOSE
             Else
                 oOrder.nEntryExecution = nOrderType
             End If
 
             ' An exited order that still has an entry flag is marked as closed by a mechanical
             ' exit.
-            If bExited AndAlso (anSig(nEntryRec) And (enumSignalMask.enuSignalEntryLong Or enumSignalMask.enuSignalEntryShort)) <> 0 Then
+            If bExited AndAlso (anSig(nEntryRec) And (modSignals.SIG_ORDER_ENTER_LONG Or modSignals.SIG_ORDER_ENTER_SHORT)) <> 0 Then
                 If bLong Then
-                    anSig(nEntryRec) = anSig(nEntryRec) Or enumSignalMask.enuSignalLongPosClosedByMechExit
+                    anSig(nEntryRec) = anSig(nEntryRec) Or modSignals.SIG_XLONG
                 Else
-                    anSig(nEntryRec) = anSig(nEntryRec) Or enumSignalMask.enuSignalShortPosClosedByMechExit
+                    anSig(nEntryRec) = anSig(nEntryRec) Or modSignals.SIG_XSHORT
                 End If
-                anSig(nEntryRec) = anSig(nEntryRec) Or enumSignalMask.enuSignalShortEntryAlarmActive
+                anSig(nEntryRec) = anSig(nEntryRec) Or modSignals.SIG_NONETRIGGERED
             End If
             oOrder.nEntryMask = anSig(nEntryRec)
 

@@ -41,7 +41,7 @@ Partial Public Class CBlockStops
             Return False
         End If
         ' Periodicities other than custom minute bars skip the time window.
-        If oDP.Periodicity <> enuPeriodicity.enuMinBarsCustom Then
+        If oDP.Periodicity <> enuPeriodicity.enuPeriodMinutes Then
             Return True
         End If
         If nMinsAfterOpen <> 0 Or nMinsBeforeClose <> 0 Then
@@ -116,7 +116,7 @@ Partial Public Class CBlockStops
             End If
             ' Calculated periods are priced on the data at the base periodicity and
             ' compression, and each record is matched there by close date.
-            oDPC = oDP.GetDP(enuDPConfirmation.enuDefault, oDP.Period.BasePeriodicity, oDP.Period.BaseCompression)
+            oDPC = oDP.GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, oDP.Period.BasePeriodicity, oDP.Period.BaseCompression)
             If oDPC Is Nothing Then Return False
             nNSSigRec = CStrategyBlockUtils.MoveRecordToLastOfSameDate(oDPB, nSigRec)
             If nNSSigRec < 0 Then Return False
@@ -165,7 +165,7 @@ Partial Public Class CBlockStops
                         oOrder.dExitDate = .[Date](nXSigRec)
                         oOrder.fExitPairPrice1 = .PairPrice1(enuPrice.enuClose, .[Date](nXSigRec))
                         oOrder.fExitPairPrice2 = .PairPrice2(enuPrice.enuClose, .[Date](nXSigRec))
-                        nBase = CInt(enuExecution.enuMarketOnClose)
+                        nBase = CInt(modSignals.SIG_ORDER_MARKETONCLOSE)
                         nExitRec = nSigRec
                         bExit = True
                     ' A reversal is priced and recorded exactly like a market-on-close exit.
@@ -174,7 +174,7 @@ Partial Public Class CBlockStops
                         oOrder.dExitDate = .[Date](nXSigRec)
                         oOrder.fExitPairPrice1 = .PairPrice1(enuPrice.enuClose, .[Date](nXSigRec))
                         oOrder.fExitPairPrice2 = .PairPrice2(enuPrice.enuClose, .[Date](nXSigRec))
-                        nBase = CInt(enuExecution.enuMarketOnClose)
+                        nBase = CInt(modSignals.SIG_ORDER_MARKETONCLOSE)
                         nExitRec = nSigRec
                         bExit = True
                     ' This needs a bar after nRec within nEnd. The exit is marked on nRec + 1
@@ -183,7 +183,7 @@ Partial Public Class CBlockStops
                     Case enumExitExecution.enuMarketOnCloseThruStop
                         If nRec + 1 <= nEnd Then
                             nExitRec = nRec + 1
-                            nBase = CInt(enuExecution.enuMarketOnClose)
+                            nBase = CInt(modSignals.SIG_ORDER_MARKETONCLOSE)
                             If oDP.Period.Calculated Then
                                 nActualExitRec = nXSigRec + 1
                                 If nActualExitRec < 0 OrElse nActualExitRec >= oDPC.NumRec Then
@@ -203,7 +203,7 @@ Partial Public Class CBlockStops
                     Case enumExitExecution.enuMarketOnOpen
                         If nRec + 1 <= nEnd Then
                             nExitRec = nRec + 1
-                            nBase = CInt(enuExecution.enuMarketOnOpen)
+                            nBase = CInt(modSignals.SIG_ORDER_MARKETONOPEN)
                             If oDP.Period.Calculated Then
                                 If nExecution = enumExitExecution.enuMarketOnOpen Then
                                     nActualExitRec = nXSigRec + 1
@@ -251,7 +251,7 @@ Partial Public Class CBlockStops
                                     ' passed because the exit order is on the opposite side.
                                     bExit = CheckStopMarketOrder(Not bLong, fLossLevel, oDP.[Open](nRec), oDP.High(nRec), oDP.Low(nRec), fExitLevel)
                                     If bExit Then
-                                        nBase = CInt(enuExecution.enuStopMarket)
+                                        nBase = CInt(modSignals.SIG_ORDER_STOPMARKET)
                                         If oDP.Period.Calculated Then
                                             nActualExitRec = nXRec + 1
                                             If nActualExitRec < 0 Then
@@ -274,7 +274,7 @@ Partial Public Class CBlockStops
                                     'Worst than next bar open
                                     If nRec + 1 <= nEnd Then
                                         nExitRec = nRec + 1
-                                        nBase = CInt(enuExecution.enuMarketOnOpen)
+                                        nBase = CInt(modSignals.SIG_ORDER_MARKETONOPEN)
                                         If oDP.Period.Calculated Then
                                             nActualExitRec = nXRec + 1
                                             If nActualExitRec < 0 OrElse nActualExitRec >= oDPC.NumRec Then
@@ -297,7 +297,7 @@ Partial Public Class CBlockStops
                                     ' base, the same as a loss stop.
                                     bExit = CheckLimitOrder(Not bLong, fProfitLevel, oDP.[Open](nRec), oDP.High(nRec), oDP.Low(nRec), fExitLevel)
                                     If bExit Then
-                                        nBase = CInt(enuExecution.enuStopMarket)
+                                        nBase = CInt(modSignals.SIG_ORDER_STOPMARKET)
                                         If oDP.Period.Calculated Then
                                             nActualExitRec = nXRec + 1
                                             If nActualExitRec < 0 Then
@@ -318,7 +318,7 @@ Partial Public Class CBlockStops
                                     'Worst than next bar open
                                     If nRec + 1 <= nEnd Then
                                         nExitRec = nRec + 1
-                                        nBase = CInt(enuExecution.enuMarketOnOpen)
+                                        nBase = CInt(modSignals.SIG_ORDER_MARKETONOPEN)
                                         If oDP.Period.Calculated Then
                                             nActualExitRec = nXRec + 1
                                             If nActualExitRec < 0 OrElse nActualExitRec >= oDPC.NumRec Then
@@ -367,7 +367,7 @@ Partial Public Class CBlockStops
             ' close, and the base becomes the end-of-data flag.
             If bEndOfData Then
                 nExitRec = nEnd
-                nBase = CInt(enuExitMask.enuExitAtEndOfData)
+                nBase = CInt(modSignals.SIG_ORDER_ENDOFDATA)
                 oOrder.fExitValue = oDPC.Close(nXEnd)
                 oOrder.dExitDate = oDPC.[Date](nXEnd)
                 oOrder.fExitPairPrice1 = oDPC.PairPrice1(enuPrice.enuClose, oDPC.[Date](nXEnd))
@@ -378,18 +378,18 @@ Partial Public Class CBlockStops
             ' the exit base.
             If (anSig(nEnd) And nExitSignalMask) = nExitSignalMask Then
                 nBase = nBase Or nExitSignalMask
-                If anSig(nEnd) And enuSignal.enuBuy Then
-                    anSig(nEnd) = anSig(nEnd) And Not CInt(enuSignal.enuBuy)
-                    anSig(nEnd) = anSig(nEnd) Or enuSignal.enuExitBuy 'This prevents the re-entry of the current trade!
-                ElseIf anSig(nEnd) And enuSignal.enuSell Then
-                    anSig(nEnd) = anSig(nEnd) And Not CInt(enuSignal.enuSell)
-                    anSig(nEnd) = anSig(nEnd) Or enuSignal.enuExitSell 'This prevents the re-entry of the current trade!
+                If anSig(nEnd) And modSignals.SIG_LONG Then
+                    anSig(nEnd) = anSig(nEnd) And Not CInt(modSignals.SIG_LONG)
+                    anSig(nEnd) = anSig(nEnd) Or modSignals.SIG_XLONG 'This prevents the re-entry of the current trade!
+                ElseIf anSig(nEnd) And modSignals.SIG_SHORT Then
+                    anSig(nEnd) = anSig(nEnd) And Not CInt(modSignals.SIG_SHORT)
+                    anSig(nEnd) = anSig(nEnd) Or modSignals.SIG_XSHORT 'This prevents the re-entry of the current trade!
                 End If
             ElseIf bExit = False And bEndOfData Then
-                If anSig(nEnd) And enuSignal.enuBuy Then
-                    anSig(nEnd) = anSig(nEnd) And Not CInt(enuSignal.enuBuy)
-                ElseIf anSig(nEnd) And enuSignal.enuSell Then
-                    anSig(nEnd) = anSig(nEnd) And Not CInt(enuSignal.enuSell)
+                If anSig(nEnd) And modSignals.SIG_LONG Then
+                    anSig(nEnd) = anSig(nEnd) And Not CInt(modSignals.SIG_LONG)
+                ElseIf anSig(nEnd) And modSignals.SIG_SHORT Then
+                    anSig(nEnd) = anSig(nEnd) And Not CInt(modSignals.SIG_SHORT)
                 End If
             End If
 
@@ -412,9 +412,9 @@ Partial Public Class CBlockStops
                 oOrder.nExitRec = nExitRec
                 oOrder.nExitExecution = nBase
                 If bLong Then
-                    anSig(nExitRec) = anSig(nExitRec) Or (CInt(enuExitMask.enuExitNowWithLongs) Or nBase)
+                    anSig(nExitRec) = anSig(nExitRec) Or (CInt(modSignals.SIG_ORDER_EXIT_LONG) Or nBase)
                 Else
-                    anSig(nExitRec) = anSig(nExitRec) Or (CInt(enuExitMask.enuExitNowWithShorts) Or nBase)
+                    anSig(nExitRec) = anSig(nExitRec) Or (CInt(modSignals.SIG_ORDER_EXIT_SHORT) Or nBase)
                 End If
                 ' This is read after the exit flags are ORed in, so the saved mask includes
                 ' them.
@@ -523,7 +523,7 @@ Partial Public Class CBlockStops
                     Next i
                 End If
 
-                bOptimized = OptimizeMultiParamsExhaustive(Me, True, oDPC, oSymbol, anSig, anLongScore, anShortScore, nEndRec, True, nStartRec, nNumRec, _
+                bOptimized = COptimizator.OptimizeMultiParamsExhaustive(Me, True, oDPC, oSymbol, anSig, anLongScore, anShortScore, nEndRec, True, nStartRec, nNumRec, _
                                                  .mnOptimizeBy, .abOptimize, .afMinParam, .afMaxParam, .afIncParam, _
                                                  .afDefParam, afParam, .mnNumParam, AddressOf ReEntryOptimizator, oListArgs)
                 ' The result is copied whether or not bOptimized is True.
@@ -596,7 +596,7 @@ Partial Public Class CBlockStops
                 Return False
             ElseIf nRec - nFirstEntryRec >= .afOptParam(2) Then
                 Return False
-            ElseIf (anSig(nRec) And CInt(enuExitMask.enuExitAtEndOfData)) = CInt(enuExitMask.enuExitAtEndOfData) Then
+            ElseIf (anSig(nRec) And CInt(modSignals.SIG_ORDER_ENDOFDATA)) = CInt(modSignals.SIG_ORDER_ENDOFDATA) Then
                 'Do not allow re-entries on last bar
                 Return False
             End If
@@ -618,18 +618,18 @@ Partial Public Class CBlockStops
                     If bLong Then
                         ' Re-enter keeps the side. The opposite entry is cleared, and the
                         ' entry is flagged as a second order.
-                        anSig(nReEntryRec) = (anSig(nReEntryRec) And Not CInt(enuSignal.enuSell)) Or enuSignal.enuBuy Or enuOrderMask.enuSecondBuyOrder
+                        anSig(nReEntryRec) = (anSig(nReEntryRec) And Not CInt(modSignals.SIG_SHORT)) Or modSignals.SIG_LONG Or modSignals.SIG_ORDER_REENTRY
                     Else
-                        anSig(nReEntryRec) = (anSig(nReEntryRec) And Not CInt(enuSignal.enuBuy)) Or enuSignal.enuSell Or enuOrderMask.enuSecondSellOrder
+                        anSig(nReEntryRec) = (anSig(nReEntryRec) And Not CInt(modSignals.SIG_LONG)) Or modSignals.SIG_SHORT Or modSignals.SIG_ORDER_REENTRY
                     End If
                     bReEntryLong = bLong
                 Case enumReEntryExecution.enuReverse
                     If bLong Then
                         ' Reverse clears this side's entry and second-order flag and opens the
                         ' other side with a reversal flag, so bReEntryLong flips.
-                        anSig(nReEntryRec) = (anSig(nReEntryRec) And Not CInt(enuSignal.enuBuy) And Not CInt(enuOrderMask.enuSecondBuyOrder)) Or enuSignal.enuSell Or enuOrderMask.enuReversalSellOrder
+                        anSig(nReEntryRec) = (anSig(nReEntryRec) And Not CInt(modSignals.SIG_LONG) And Not CInt(modSignals.SIG_ORDER_REENTRY)) Or modSignals.SIG_SHORT Or modSignals.SIG_ORDER_REVERSING
                     Else
-                        anSig(nReEntryRec) = (anSig(nReEntryRec) And Not CInt(enuSignal.enuSell) And Not CInt(enuOrderMask.enuSecondSellOrder)) Or enuSignal.enuBuy Or enuOrderMask.enuReversalBuyOrder
+                        anSig(nReEntryRec) = (anSig(nReEntryRec) And Not CInt(modSignals.SIG_SHORT) And Not CInt(modSignals.SIG_ORDER_REENTRY)) Or modSignals.SIG_LONG Or modSignals.SIG_ORDER_REVERSING
                     End If
                     bReEntryLong = Not bLong
                 Case Else

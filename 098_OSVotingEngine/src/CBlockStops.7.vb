@@ -11,6 +11,9 @@ Imports System.Threading
 Partial Public Class CBlockStops
     Inherits CStrategyBlockBase
 
+    ' Names the class in the errors ApplyStops and CalcExitOrder throw again.
+    Private mstrErrorTrace As String = "OSVotingEngine.CBlockStops"
+
 
     ''' <summary>
     ''' Turns the bar signals in anSig from nBeg to nEnd into orders in aoOrders and returns how
@@ -63,7 +66,7 @@ Partial Public Class CBlockStops
         ' cleared, and nBeg moves past them. The scan stops at the first bar on or after that
         ' date.
         If oDP.Period.Calculated Then
-            Dim dpBaseFuturesDates As CNSDPBase = oDP.GetDP(enuDPConfirmation.None, oDP.Period.BasePeriodicity, oDP.Period.BaseCompression)
+            Dim dpBaseFuturesDates As CNSDPBase = oDP.GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, oDP.Period.BasePeriodicity, oDP.Period.BaseCompression)
             If dpBaseFuturesDates IsNot Nothing AndAlso dpBaseFuturesDates.NumRec > 0 Then
                 For i = nBeg To nEnd
                     If oDP.Date(i) >= dpBaseFuturesDates.Date(0) Then Exit For
@@ -75,7 +78,7 @@ Partial Public Class CBlockStops
 
         '//Entry execution:
         If mbUseEntries Then
-            If oDP.Periodicity = enuPeriodicity.Intraday Then
+            If oDP.Periodicity = enuPeriodicity.enuPeriodMinutes Then
                 Call GetEntryExecutionTimeBoundaryData(oDP, dmyaDate, dmyTradePeriod, dmyBharArr, dmyIntraBarSearchDeep)
             End If
 
@@ -154,7 +157,7 @@ Partial Public Class CBlockStops
                             ' position is not held, and it closes on its own entry bar.
                             If dmybControlTBO Then
                                 nState = enuSignalState.InLong
-                                If aoOrders(nOrdersCounter - 1).nEntryExecution = enumEntrySignalExecution.enuExecuteAndContinue Then
+                                If aoOrders(nOrdersCounter - 1).nEntryExecution = modSignals.SIG_ORDER_MARKETONCLOSE Then
                                     ' Step back one bar so the exit logic also runs on the entry
                                     ' bar.
                                     i = i - 1
@@ -165,7 +168,7 @@ Partial Public Class CBlockStops
                                 aoOrders(nOrdersCounter - 1).nSigExitRec = i
 
                                 aoOrders(nOrdersCounter - 1).dSigExitDate = oDP.Date(i)
-                                anSig(i) = anSig(i) Or enumBarSignals.enuExitLongTomorrow
+                                anSig(i) = anSig(i) Or modSignals.SIG_PENDING_EXIT
                                 nState = enuSignalState.None
                             End If
                         End If
@@ -192,7 +195,7 @@ Partial Public Class CBlockStops
 
                     ' If CalcExitOrder returns False the state stays PendingExitLong, and the exit
                     ' is tried again on the next bar.
-                    If CalcExitOrder(True, dmyExitExecType, oDP, anSig, i, nEnd, nToBar, ((anSig(nToBar) And enumBarSignals.enuWasOrderExitByStopChange) = enumBarSignals.enuWasOrderExitByStopChange), _
+                    If CalcExitOrder(True, dmyExitExecType, oDP, anSig, i, nEnd, nToBar, ((anSig(nToBar) And modSignals.SIG_ORDER_STOPMARKET) = modSignals.SIG_ORDER_STOPMARKET), _
                                             dmyFillPrice, dmyFillLabel, dmyTCCost, dmyTCLabel, dmyasBid, dmyanBidSize, dmyablnBidAsk, nNextBar, aoOrders(nOrdersCounter - 1)) Then
 
                         ' The scan goes on at nNextBar.
@@ -264,7 +267,7 @@ Partial Public Class CBlockStops
 
                             If dmybControlTBO Then
                                 nState = enuSignalState.InShort
-                                If aoOrders(nOrdersCounter - 1).nEntryExecution = enumEntrySignalExecution.enuExecuteAndContinue Then
+                                If aoOrders(nOrdersCounter - 1).nEntryExecution = modSignals.SIG_ORDER_MARKETONCLOSE Then
                                     i = i - 1
                                 End If
                             Else      '//this is a zero holding strategy. Exit in the next bar
@@ -272,7 +275,7 @@ Partial Public Class CBlockStops
                                 aoOrders(nOrdersCounter - 1).nSigExitRec = i
 
                                 aoOrders(nOrdersCounter - 1).dSigExitDate = oDP.Date(i)
-                                anSig(i) = anSig(i) Or enumBarSignals.enuExitLongTomorrow
+                                anSig(i) = anSig(i) Or modSignals.SIG_PENDING_EXIT
                                 nState = enuSignalState.None
                             End If
                         End If
@@ -295,7 +298,7 @@ Partial Public Class CBlockStops
 
                 Case enuSignalState.PendingExitShort
 
-                    If CalcExitOrder(False, dmyExitExecType, oDP, anSig, i, nEnd, nToBar, ((anSig(nToBar) And enumBarSignals.enuWasOrderExitByStopChange) = enumBarSignals.enuWasOrderExitByStopChange), _
+                    If CalcExitOrder(False, dmyExitExecType, oDP, anSig, i, nEnd, nToBar, ((anSig(nToBar) And modSignals.SIG_ORDER_STOPMARKET) = modSignals.SIG_ORDER_STOPMARKET), _
                                             dmyFillPrice, dmyFillLabel, dmyTCCost, dmyTCLabel, dmyasBid, dmyanBidSize, dmyablnBidAsk, nNextBar, aoOrders(nOrdersCounter - 1)) Then
 
                         i = nNextBar - 1
@@ -364,7 +367,7 @@ Partial Public Class CBlockStops
                     If aoOrders(nOrdersCounter - 1).nExitExecution = 0 Then
                         ' For reverse entries, the exit is not calculated. The order is just
                         ' marked to exit after the last bar.
-                        If aoOrders(nOrdersCounter - 1).nEntryExecution <> enumEntrySignalExecution.enuReverse Then
+                        If aoOrders(nOrdersCounter - 1).nEntryExecution <> modSignals.SIG_ORDER_REVERSING Then
                             Call CalculateExit(nCachedExits, tPerfStats, oDP, True, nCalcExitsFromBar, nEnd, aoOrders(nOrdersCounter - 1).fEntryValue, anLongAdvisor, anShortAdvisor)
 
                             Call TradeCalculate(True, bUseRepeatingSignals, bAllTrades, dmyExitExecType, oDP, nEnd, nCalcExitsFromBar, nToBar, tPerfStats, _
@@ -378,12 +381,12 @@ Partial Public Class CBlockStops
                             aoOrders(nOrdersCounter - 1).nExitRec = nEnd
                             aoOrders(nOrdersCounter - 1).nSigExitRec = nEnd
                             aoOrders(nOrdersCounter - 1).dSigExitDate = oDP.Date(nEnd)
-                            anSig(nEnd) = anSig(nEnd) Or enumBarSignals.enuExitLongTomorrow
+                            anSig(nEnd) = anSig(nEnd) Or modSignals.SIG_PENDING_EXIT
                         End If
                     End If
                 Case enuSignalState.InShort  'CoverShort at the last dia
                     If aoOrders(nOrdersCounter - 1).nExitExecution = 0 Then
-                        If aoOrders(nOrdersCounter - 1).nEntryExecution <> enumEntrySignalExecution.enuReverse Then
+                        If aoOrders(nOrdersCounter - 1).nEntryExecution <> modSignals.SIG_ORDER_REVERSING Then
                             Call Cache_CalculateExit(nCachedExits, tPerfStats, oDP, False, nCalcExitsFromBar, nEnd, aoOrders(nOrdersCounter - 1).fEntryValue, anLongAdvisor, anShortAdvisor)
 
                             Call TradeCalculate(False, bUseRepeatingSignals, bAllTrades, dmyExitExecType, oDP, nEnd, nCalcExitsFromBar, nToBar, tPerfStats, _
@@ -397,7 +400,7 @@ Partial Public Class CBlockStops
                             aoOrders(nOrdersCounter - 1).nSigExitRec = nEnd
 
                             aoOrders(nOrdersCounter - 1).dSigExitDate = oDP.Date(nEnd)
-                            anSig(nEnd) = anSig(nEnd) Or enumBarSignals.enuExitLongTomorrow
+                            anSig(nEnd) = anSig(nEnd) Or modSignals.SIG_PENDING_EXIT
                         End If
 
 
@@ -465,7 +468,7 @@ ERROR_LABEL:
         On Error GoTo ERROR_LABEL
 
         ' The market type is read here but not used by the loop below.
-        Dim dmyEntExecType As CBlockStops.enumEntryExecution = mtEntryExecution.mnExecution, dmyExitExecType As enumExitExecution = mtExitExecution.mnExecution, dccMarketType As enuAssetClass = oDP.SymbolType
+        Dim dmyEntExecType As CBlockStops.enumEntryExecution = mtEntryExecution.mnExecution, dmyExitExecType As enumExitExecution = mtExitExecution.mnExecution, dccMarketType As enuSymbolType = oDP.SymbolType
 
 
         ' The cached-exits value is passed as the first argument to each Cache_CalculateExit call.
@@ -485,12 +488,12 @@ ERROR_LABEL:
                     If anSig(iBar) = 1 Then      ''//Enter Long
                         nFromBar = iBar
                         nState = enuSignalState.InLong
-                        anSig(iBar) = 1 Or enumBarSignals.enterLong
+                        anSig(iBar) = 1 Or modSignals.SIG_ORDER_ENTER_LONG
                         bRet = True
                     ElseIf anSig(iBar) = 2 Then
                         nFromBar = iBar
                         nState = enuSignalState.InShort
-                        anSig(iBar) = 2 Or enumBarSignals.enterShort
+                        anSig(iBar) = 2 Or modSignals.SIG_ORDER_ENTER_SHORT
                         bRet = True
                     Else        'sig = 0
                         anSig(iBar) = 0
@@ -505,10 +508,10 @@ ERROR_LABEL:
                     ' The Next adds one, so the exit bar is not scanned again for a new entry. A
                     ' reversal is flagged on the exit bar instead.
                     iBar = nToBar
-                    anSig(nToBar) = anSig(nToBar) Or enumBarSignals.enuEnterAtMarketToExit Or enumBarSignals.exitLong
+                    anSig(nToBar) = anSig(nToBar) Or modSignals.SIG_ORDER_MARKETONOPEN Or modSignals.SIG_ORDER_EXIT_LONG
                     ' If TradeCalculate switched to InShort, the short entry shares the exit bar.
                     If nState = enuSignalState.InShort Then
-                        anSig(nToBar) = anSig(nToBar) Or enumBarSignals.enterShort
+                        anSig(nToBar) = anSig(nToBar) Or modSignals.SIG_ORDER_ENTER_SHORT
                     End If
                 Case enuSignalState.InShort
                     Call Cache_CalculateExit(nCalcExitsFromBar, tPerfStats, oDP, False, nFromBar, nEnd, oDP.Close(nFromBar), anLongScore, anShortScore)
@@ -516,9 +519,9 @@ ERROR_LABEL:
                     Call TradeCalculate(False, bUseRepeatingSignals, bAllTrades, dmyExitExecType, oDP, nEnd, nFromBar, nToBar, tPerfStats,
                             0, Nothing, 0, Nothing, anSig, Nothing, nState, Nothing, Nothing, Nothing)
                     iBar = nToBar
-                    anSig(nToBar) = anSig(nToBar) Or enumBarSignals.enuEnterAtMarketToExit Or enumBarSignals.exitShort
+                    anSig(nToBar) = anSig(nToBar) Or modSignals.SIG_ORDER_MARKETONOPEN Or modSignals.SIG_ORDER_EXIT_SHORT
                     If nState = enuSignalState.InLong Then
-                        anSig(nToBar) = anSig(nToBar) Or enumBarSignals.enterLong
+                        anSig(nToBar) = anSig(nToBar) Or modSignals.SIG_ORDER_ENTER_LONG
                     End If
             End Select
 

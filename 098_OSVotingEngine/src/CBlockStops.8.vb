@@ -10,7 +10,6 @@ Imports OSUtility.modGlobals
 Imports OSUtility.modProfit
 Imports OSUtility.modSignals
 Imports EldeLin.CBaseSerializationHelper
-Imports OSVotingEngine.CBlockStops.enuSignalState
 
 Partial Public Class CBlockStops
     Inherits EldeLin.CStrategyBlockBase
@@ -320,20 +319,20 @@ Partial Public Class CBlockStops
         For nBar = nEntryRec + 1 To nExitRec - 1
 
             If bLong Then
-                If (bUseRepeatingSignals And anSig(nBar) = EldeLin.enuSignals.Buy) Then
-                    anSig(nBar) = EldeLin.enuSignals.Repeating_Buy
-                ElseIf (bAllTrades And anSig(nBar) = EldeLin.enuSignals.Buy) Then
-                    anSig(nBar) = EldeLin.enuSignals.Buy
+                If (bUseRepeatingSignals And anSig(nBar) = EldeLin.enuSignals.enuSignalsLong) Then
+                    anSig(nBar) = EldeLin.enuSignals.enuSignalsReinforcingLong
+                ElseIf (bAllTrades And anSig(nBar) = EldeLin.enuSignals.enuSignalsLong) Then
+                    anSig(nBar) = EldeLin.enuSignals.enuSignalsLong
                 Else
-                    anSig(nBar) = EldeLin.enuSignals.None
+                    anSig(nBar) = EldeLin.enuSignals.enuSignalsNone
                 End If
             Else
-                If (bUseRepeatingSignals And anSig(nBar) = EldeLin.enuSignals.Sell) Then
-                    anSig(nBar) = EldeLin.enuSignals.Repeating_Sell
-                ElseIf (bAllTrades And anSig(nBar) = EldeLin.enuSignals.Sell) Then
-                    anSig(nBar) = EldeLin.enuSignals.Sell
+                If (bUseRepeatingSignals And anSig(nBar) = EldeLin.enuSignals.enuSignalsShort) Then
+                    anSig(nBar) = EldeLin.enuSignals.enuSignalsReinforcingShort
+                ElseIf (bAllTrades And anSig(nBar) = EldeLin.enuSignals.enuSignalsShort) Then
+                    anSig(nBar) = EldeLin.enuSignals.enuSignalsShort
                 Else
-                    anSig(nBar) = EldeLin.enuSignals.None
+                    anSig(nBar) = EldeLin.enuSignals.enuSignalsNone
                 End If
             End If
 
@@ -341,7 +340,7 @@ Partial Public Class CBlockStops
 
         ' A reversing exit can open the opposite position on the exit bar; nState reports the
         ' resulting position.
-        If nSigExit = Stop_Reverse_Signal Then
+        If nSigExit = enuStops.enuStopReversing Then
 
             ' Stop-market and market-on-open exits never open a new position here; they only set
             ' flag 16 and go flat.
@@ -350,11 +349,11 @@ Partial Public Class CBlockStops
 
                 ' Reverse only when the exit bar holds exactly the opposite signal and the entry
                 ' settings allow that side.
-                If (bLong And anSig(nExitRec) = enuSignals.Sell And (mtEntryExecution.mnEnterTrades = enumEnterTrades.enuBoth Or mtEntryExecution.mnEnterTrades = enumEnterTrades.enuShorts)) Then
-                    anSig(nExitRec) = anSig(nExitRec) Or 16 Or EldeLin.enuSignals.Sell
+                If (bLong And anSig(nExitRec) = enuSignals.enuSignalsShort And (mtEntryExecution.mnEnterTrades = enumEnterTrades.enuBoth Or mtEntryExecution.mnEnterTrades = enumEnterTrades.enuShorts)) Then
+                    anSig(nExitRec) = anSig(nExitRec) Or 16 Or EldeLin.enuSignals.enuSignalsShort
                     nState = enuSignalState.InShort
-                ElseIf (Not bLong And anSig(nExitRec) = enuSignals.Buy And (mtEntryExecution.mnEnterTrades = enumEnterTrades.enuBoth Or mtEntryExecution.mnEnterTrades = enumEnterTrades.enuLongs)) Then
-                    anSig(nExitRec) = anSig(nExitRec) Or 16 Or EldeLin.enuSignals.Buy
+                ElseIf (Not bLong And anSig(nExitRec) = enuSignals.enuSignalsLong And (mtEntryExecution.mnEnterTrades = enumEnterTrades.enuBoth Or mtEntryExecution.mnEnterTrades = enumEnterTrades.enuLongs)) Then
+                    anSig(nExitRec) = anSig(nExitRec) Or 16 Or EldeLin.enuSignals.enuSignalsLong
                     nState = enuSignalState.InLong
                 Else
                     anSig(nExitRec) = anSig(nExitRec) Or 16
@@ -369,17 +368,17 @@ Partial Public Class CBlockStops
             End If
 
 
-        ElseIf nSigExit = Stop_All_Trades_Stop Then
+        ElseIf nSigExit = enuStops.enuStopUserDefined Then
 
             ' An all-trades exit re-enters the same direction on the exit bar when its signal
             ' matches exactly and that side is enabled. Flag 320 is set in every case.
             If nExitExecution <> enumExitExecution.enuStopMarket And nExitExecution <> enumExitExecution.enuMarketOnOpen Then
 
-                If ((bLong And anSig(nExitRec) = enuSignals.Buy) And (mtEntryExecution.mnEnterTrades = enumEnterTrades.enuBoth Or mtEntryExecution.mnEnterTrades = enumEnterTrades.enuLongs)) Then
-                    anSig(nExitRec) = anSig(nExitRec) Or 320 Or enuSignals.Buy
+                If ((bLong And anSig(nExitRec) = enuSignals.enuSignalsLong) And (mtEntryExecution.mnEnterTrades = enumEnterTrades.enuBoth Or mtEntryExecution.mnEnterTrades = enumEnterTrades.enuLongs)) Then
+                    anSig(nExitRec) = anSig(nExitRec) Or 320 Or enuSignals.enuSignalsLong
                     nState = enuSignalState.InLong
-                ElseIf (Not bLong And anSig(nExitRec) = enuSignals.Sell And (mtEntryExecution.mnEnterTrades = enumEnterTrades.enuBoth Or mtEntryExecution.mnEnterTrades = enumEnterTrades.enuShorts)) Then
-                    anSig(nExitRec) = anSig(nExitRec) Or 320 Or enuSignals.Sell
+                ElseIf (Not bLong And anSig(nExitRec) = enuSignals.enuSignalsShort And (mtEntryExecution.mnEnterTrades = enumEnterTrades.enuBoth Or mtEntryExecution.mnEnterTrades = enumEnterTrades.enuShorts)) Then
+                    anSig(nExitRec) = anSig(nExitRec) Or 320 Or enuSignals.enuSignalsShort
                     nState = enuSignalState.InShort
                 Else
                     anSig(nExitRec) = anSig(nExitRec) Or 320
@@ -401,16 +400,16 @@ Partial Public Class CBlockStops
 
             nSigExitingPosition = 0
             ' The exiting-position flag is added only when the bar has no position-state bits yet.
-            If (anSig(nExitRec) And enuSignals.Position_State_Mask) = 0 Then
-                nSigExitingPosition = enuSignals.Exiting_Long_Position
+            If (anSig(nExitRec) And enuSignals.enuSignalsExit) = 0 Then
+                nSigExitingPosition = enuSignals.enuSignalsExit
             End If
 
             If bLong Then
-                If anSig(nExitRec) = enuSignals.Buy Then
-                    anSig(nExitRec) = anSig(nExitRec) Or enuSignals.Repeating_Buy Or 496 _
+                If anSig(nExitRec) = enuSignals.enuSignalsLong Then
+                    anSig(nExitRec) = anSig(nExitRec) Or enuSignals.enuSignalsReinforcingLong Or 496 _
                                                                                   Or nSigExitingPosition
                 Else
-                    If (anSig(nExitRec) And enuSignals.Position_State_Mask) = 0 Then
+                    If (anSig(nExitRec) And enuSignals.enuSignalsExit) = 0 Then
                         anSig(nExitRec) = anSig(nExitRec) Or 496 Or nSigExitingPosition
                     Else
                         anSig(nExitRec) = anSig(nExitRec) Or 496
@@ -418,15 +417,15 @@ Partial Public Class CBlockStops
                 End If
                 ' Clears the Sell bits so this bar cannot also read as an opposite entry; the
                 ' short side clears Buy bits the same way.
-                anSig(nExitRec) = anSig(nExitRec) And (Not enuSignals.Sell)
+                anSig(nExitRec) = anSig(nExitRec) And (Not enuSignals.enuSignalsShort)
             Else
-                If anSig(nExitRec) = enuSignals.Sell Then
-                    anSig(nExitRec) = anSig(nExitRec) Or enuSignals.Repeating_Sell Or 496 _
+                If anSig(nExitRec) = enuSignals.enuSignalsShort Then
+                    anSig(nExitRec) = anSig(nExitRec) Or enuSignals.enuSignalsReinforcingShort Or 496 _
                                                                                    Or nSigExitingPosition
                 Else
                     anSig(nExitRec) = anSig(nExitRec) Or 496 Or nSigExitingPosition
                 End If
-                anSig(nExitRec) = anSig(nExitRec) And (Not enuSignals.Buy)
+                anSig(nExitRec) = anSig(nExitRec) And (Not enuSignals.enuSignalsLong)
             End If
 
         Else
@@ -450,15 +449,15 @@ Partial Public Class CBlockStops
         Dim nOppositeSig As Integer
 
         If bLong Then
-            nOppositeSig = enuSignals.Sell
+            nOppositeSig = enuSignals.enuSignalsShort
         Else
-            nOppositeSig = enuSignals.Buy
+            nOppositeSig = enuSignals.enuSignalsLong
         End If
 
         For nBar = nEntryRec To nExitBar
 
             If (anSig(nBar) And 7) = nOppositeSig Then
-                nSigExit = Stop_Reverse_Signal
+                nSigExit = enuStops.enuStopReversing
                 nExitBar = nBar
                 fPrcExit = 0
                 Return True
@@ -480,15 +479,15 @@ Partial Public Class CBlockStops
         Dim nSignal As Integer
 
         If bLong Then
-            nSignal = enuSignals.Buy
+            nSignal = enuSignals.enuSignalsLong
         Else
-            nSignal = enuSignals.Sell
+            nSignal = enuSignals.enuSignalsShort
         End If
 
         For nBar = nEntryRec + 1 To nExitBar
 
             If (anSig(nBar) And 7) = nSignal Then
-                nSigExit = Stop_All_Trades_Stop
+                nSigExit = enuStops.enuStopUserDefined
                 nExitBar = nBar
                 fPrcExit = 0
                 Return True
@@ -510,16 +509,16 @@ Partial Public Class CBlockStops
         Dim nMask As Integer
 
         If bLong Then
-            nMask = enumIndicatorMasks.NSE_Advisors_Strong_Buy Or enumIndicatorMasks.NSE_Advisors_Buy
+            nMask = enuSignals.enuSignalsReinforcingLong Or enuSignals.enuSignalsPendingLong
         Else
-            nMask = enumIndicatorMasks.NSE_Advisors_Strong_Sell Or enumIndicatorMasks.NSE_Advisors_Sell
+            nMask = enuSignals.enuSignalsReinforcingShort Or enuSignals.enuSignalsPendingShort
         End If
 
         For nBar = nEntryRec + 1 To nExitBar
 
             ' Any nonzero masked value counts as a hit.
             If (anSig(nBar) And nMask) Then
-                nSigExit = enuStops.Stop_Advisor_Exit
+                nSigExit = enuStops.enuStopSystemDefined
                 nExitBar = nBar
                 fPrcExit = oDP.Close(nExitBar)
                 Return True

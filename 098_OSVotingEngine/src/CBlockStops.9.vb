@@ -23,7 +23,7 @@ Partial Public Class CBlockStops
             bOptimize = CStrategyBlockUtils.NeedToOptimize(tSettings, mdSettingsDate, tSettings.bForceFullOptimization)
             CStrategyBlockUtils.GetOptimizationIntervals(oDP, tSettings, nOptStart, nOptEnd, nTestStart, nTestEnd)
             ' PrepareStops must run before ApplyStops, which uses what it sets up.
-            PrepareStops(oDP, oSymbol, oResult, tSettings, bOptimize, enuNeuralNetworkPass.enuNone, anSig, anLongScore, anShortScore, 1, nOptStart, nOptEnd, nTestStart, nTestEnd, bCancel, oSignals)
+            PrepareStops(oDP, oSymbol, oResult, tSettings, bOptimize, enuNeuralNetworkPass.enuAnalyze, anSig, anLongScore, anShortScore, 1, nOptStart, nOptEnd, nTestStart, nTestEnd, bCancel, oSignals)
             oOTDP = CType(oDP, COTDPBase)
             ' Stops are applied from nRec through the last record.
             ApplyStops(oDP, oOTDP.ArrTBO, CType(oOTDP, CNSDPBase).ArrClose(), oOTDP.TradePeriodPC.NumBarsPerYear, tSettings.tCommissions, anLongScore, anShortScore, anSig, Nothing, 1, aoOrders, nRec, oDP.NumRec - 1, True, False, mbMechanicalExits, False, False)
@@ -87,7 +87,7 @@ Partial Public Class CBlockStops
                 ' Limit.
                 sParameters = sParameters & "Parameters (re-entry):" & vbCrLf & "Max Reentry".PadRight(nPad + 10, " "c) & CStr(afParam.GetValue(0)) & vbCrLf & "Max Loss".PadRight(nPad + 10, " "c) & CStr(afParam.GetValue(1)) & vbCrLf & "Time Limit".PadRight(nPad + 10, " "c) & CStr(afParam.GetValue(2)) & vbCrLf
             End If
-            Dim frm As New FrmSystemAssistant(sTitle, Nothing, sName, "", "", sParameters, "", False, enuSystemClass.enuStops)
+            Dim frm As New FrmSystemAssistant(sTitle, Nothing, sName, "", "", sParameters, "", False, enuSystemClass.enuSystemClassPattern)
             frm.ShowDialog()
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)

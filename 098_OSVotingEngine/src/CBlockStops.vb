@@ -48,6 +48,42 @@ Partial Public Class CBlockStops
 
 
 #Region "Serialization"
+    ''' <summary>
+    ''' A new block has empty stop tables (LoadSettings fills them from the strategy), the
+    ''' exits and re-entries LoadSettings gives when nothing is stored, entries on the close for
+    ''' both sides (the fallback InitEntryExecution uses) without entry parameters, no stops until
+    ''' AddStop or LoadSettings installs them, the voting block for its child signals, entries in
+    ''' use, and exit caching as the strategy manager set it (gbCacheExits).
+    ''' </summary>
+    Public Sub New()
+        Dim oIni As New CIni
+
+        mdtStops = New DataTable
+        mdtParameters = New DataTable
+        mdtEntryParameters = New DataTable
+        mdtReEntryParameters = New DataTable
+        matExits = New tCachedExits() {}
+
+        moVote = New CBlockVoting
+        mbUseEntries = True
+        mbCacheExits = gbCacheExits
+
+        With mtEntryExecution
+            .mnExecution = enumEntryExecution.enuMarketOnClose
+            .mnEnterTrades = enumEnterTrades.enuBoth
+            .mnOptimizeBy = CType(oIni.LoadData("General", "OptimizeBy", CInt(enuCalculationType.enuCalculationTypeNetProfit)), enuCalculationType)
+            .msName = "Entry_" & .mnExecution.ToString() & "_" & .mnEnterTrades.ToString()
+            .bEnabled = True
+            ReDim .abOptimize(-1), .afDefParam(-1), .afOptParam(-1), .afMinParam(-1), .afMaxParam(-1), .afIncParam(-1)
+        End With
+        Me.InitExitExecution(oIni)
+        Me.InitReEntryExecution(oIni)
+        mcolStops = New SortedList
+        mbMechanicalExits = True
+
+        mbDirty = True
+    End Sub
+
     Protected Sub New(ByVal oData As SerializationInfo, ByVal oContext As StreamingContext)
         Me.New()
 

@@ -21,6 +21,18 @@ Imports System.Security.Permissions
 
 <Serializable()> Partial Public Class CBlockSystemRanking : Inherits CStrategyBlockBase
     Implements ISerializable
+    ''' <summary>
+    ''' A new block ranks by APR and keeps systems with a hit rate over 70 and more than 2
+    ''' signals, without a limit on their number (the description "Rank by APR, HR > 70, Sig > 2").
+    ''' These are also the defaults ApplySettings uses for a strategy that stores none.
+    ''' </summary>
+    Public Sub New()
+        mnDefaultRateBy = enuSystemRate.enuAPR
+        mnDefaultFilterBy = enuSystemFilter.enuHitRate Or enuSystemFilter.enuNumSignals
+        mbDefaultLimitSystems = False
+        ApplySettings(New CIni)
+        mbDirty = True
+    End Sub
     Protected Sub New(ByVal oData As SerializationInfo, _
                                 ByVal oContext As StreamingContext)
         MyClass.New()
@@ -373,17 +385,17 @@ Imports System.Security.Permissions
     Public Overrides Sub GetParameterList(ByVal colList As System.Collections.SortedList)
         Dim sNativeInfo As String = String.Empty
         Try
-            colList.Add("RateSystemsBy", enuFieldType.enuListField)
+            colList.Add("RateSystemsBy", enuFieldType.enuFieldTypeLong)
 
-            colList.Add("MinHitRate", enuFieldType.enuUDField)
-            colList.Add("MinAPR", enuFieldType.enuUDField)
-            colList.Add("MinSignals", enuFieldType.enuUDField)
-            colList.Add("MaxActiveSystem", enuFieldType.enuUDField)
+            colList.Add("MinHitRate", enuFieldType.enuFieldTypeString)
+            colList.Add("MinAPR", enuFieldType.enuFieldTypeString)
+            colList.Add("MinSignals", enuFieldType.enuFieldTypeString)
+            colList.Add("MaxActiveSystem", enuFieldType.enuFieldTypeString)
 
-            colList.Add("EnableMinHitRate", enuFieldType.enuCheckboxField)
-            colList.Add("EnableMinAPR", enuFieldType.enuCheckboxField)
-            colList.Add("EnableMinSignals", enuFieldType.enuCheckboxField)
-            colList.Add("EnableMaxActiveSystem", enuFieldType.enuCheckboxField)
+            colList.Add("EnableMinHitRate", enuFieldType.enuFieldTypeBoolean)
+            colList.Add("EnableMinAPR", enuFieldType.enuFieldTypeBoolean)
+            colList.Add("EnableMinSignals", enuFieldType.enuFieldTypeBoolean)
+            colList.Add("EnableMaxActiveSystem", enuFieldType.enuFieldTypeBoolean)
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try

@@ -63,6 +63,19 @@ Partial Public Class CBlockSystemTesting
 
 #Region "   ISerializable Implementation"
 
+    ''' <summary>
+    ''' A new block has no systems yet (LoadSettings fills the tables from the strategy), its
+    ''' indicator library, and the stops and settings ApplySettings gives when nothing is stored.
+    ''' </summary>
+    Public Sub New()
+        moIndicators = New CIndicatorLib
+        mdtSystems = New System.Data.DataTable
+        mdtParameters = New System.Data.DataTable
+
+        ApplySettings(New OSUtility.CIni)
+        mbDirty = True
+    End Sub
+
     ' This construtor takes care of loading the data from the serialization stream.
     Protected Sub New(ByVal oData As SerializationInfo, _
                     ByVal oContext As StreamingContext)
@@ -577,7 +590,7 @@ Partial Public Class CBlockSystemTesting
         Dim sNativeInfo As String = String.Empty
 
         Try
-            colList.Add("SignalDirection", EldeLin.enuFieldType.enumChoice)
+            colList.Add("SignalDirection", EldeLin.enuFieldType.enuFieldTypeLong)
             ' System parametrid
             For nSystem = 0 To mdtSystems.Rows.Count - 1
                 sClass = CType(mdtSystems.Rows(nSystem).Item("System"), String)
@@ -585,16 +598,16 @@ Partial Public Class CBlockSystemTesting
                 ' Rows whose System class is not registered are left out.
                 If OST.gcolAllSystems.Contains(sClass) Then
                     colParams = New SortedList
-                    colParams.Add("Enabled", EldeLin.enuFieldType.enumBoolean)
-                    colParams.Add("Force", EldeLin.enuFieldType.enumBoolean)
-                    colParams.Add("Optimize", EldeLin.enuFieldType.enumBoolean)
+                    colParams.Add("Enabled", EldeLin.enuFieldType.enuFieldTypeBoolean)
+                    colParams.Add("Force", EldeLin.enuFieldType.enuFieldTypeBoolean)
+                    colParams.Add("Optimize", EldeLin.enuFieldType.enuFieldTypeBoolean)
                     For Each tDataRow In mdtSystems.Rows(nSystem).GetChildRows("Systems")
                         colSystem = New SortedList
-                        colSystem.Add("DefaultValue", EldeLin.enuFieldType.enumDouble)
-                        colSystem.Add("MinValue", EldeLin.enuFieldType.enumDouble)
-                        colSystem.Add("MaxValue", EldeLin.enuFieldType.enumDouble)
-                        colSystem.Add("Increment", EldeLin.enuFieldType.enumDouble)
-                        colSystem.Add("Optimize", EldeLin.enuFieldType.enumBoolean)
+                        colSystem.Add("DefaultValue", EldeLin.enuFieldType.enuFieldTypeDouble)
+                        colSystem.Add("MinValue", EldeLin.enuFieldType.enuFieldTypeDouble)
+                        colSystem.Add("MaxValue", EldeLin.enuFieldType.enuFieldTypeDouble)
+                        colSystem.Add("Increment", EldeLin.enuFieldType.enuFieldTypeDouble)
+                        colSystem.Add("Optimize", EldeLin.enuFieldType.enuFieldTypeBoolean)
                         ' SortedList.Add throws on a duplicate key. This happens for a parameter
                         ' name that repeats or equals "Enabled", "Force" or "Optimize".
                         colParams.Add(CType(tDataRow("ParameterName"), String), colSystem)
@@ -792,7 +805,7 @@ Partial Public Class CBlockSystemTesting
             ' match".
             tMatchSystemInfo = New TypeSystemInfo
             ' Check chart type
-            If oPlot.PlotType <> EldeLin.enuPlotType.enumPlotClassic Then Exit Sub
+            If oPlot.PlotType <> EldeLin.enuPlotType.enuPlotTypeSystem Then Exit Sub
 
             ' Do not plot if symbol not match
             If msSymbol.Length > 0 And oDP.Symbol <> msSymbol Then Exit Sub
@@ -841,7 +854,7 @@ Partial Public Class CBlockSystemTesting
                 afParams = tMatchSystemInfo.afDefParam
             End If
             For nCnt = 0 To oSystem.NumParameters - 1
-                If oSystem.ParameterType(nCnt) <> enuParamType.enumNone Then
+                If oSystem.ParameterType(nCnt) <> enuParamType.enuParamTypeFloat Then
                     oSystem.ParameterValue(nCnt) = afParams(nCnt)
                 End If
             Next
@@ -858,7 +871,7 @@ Partial Public Class CBlockSystemTesting
 
             Else
                 'Create a new DP
-                oDP = oDP.GetDP(enuDPConfirmation.NotConfirmed, nPeriodicity, nCompression)
+                oDP = oDP.GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, nPeriodicity, nCompression)
                 ' When there is no data for that period, nothing is plotted.
                 If oDP Is Nothing Then Exit Sub
                 'Create a new set of Signals for higher timeframes
@@ -868,7 +881,7 @@ Partial Public Class CBlockSystemTesting
                     For nCnt = 0 To oSignalsEx.NumberOfSignals - 1
                         oSignalsClassic.AddSignalToPlot(CType(oSignalsEx.ArrSignals.GetValue(nCnt), EldeLin.enuSignals), _
                                                         CInt(oSignalsEx.ArrRecordNumbers.GetValue(nCnt)), _
-                                                        0, EldeLin.enuPCDChartZone.enumChartZone1)
+                                                        0, EldeLin.enuPCDChartZone.enuChartZonePlot1)
                     Next
                     oPlot.PlotPriceSignals(oSignalsClassic)
                 End If
@@ -1159,7 +1172,7 @@ Partial Public Class CBlockSystemTesting
 
                         If oSystem.Compiled Then
                             For nParam As Integer = 0 To oSystem.NumParameters - 1
-                                If oSystem.ParameterType(nParam) <> EldeLin.enuParamType.enumNone And oSystem.ParameterType(nParam) <> enuParamType.enumChoice Then
+                                If oSystem.ParameterType(nParam) <> EldeLin.enuParamType.enuParamTypeFloat And oSystem.ParameterType(nParam) <> enuParamType.enuParamTypeEnum Then
                                     ' Parameter rows are taken by position, as in InitSystems.
                                     If tDataRow.GetChildRows("Systems")(nParam).Item("Optimize") Then
                                         NoOptimization = False
@@ -1174,7 +1187,7 @@ Partial Public Class CBlockSystemTesting
 
             If Not mbReversingSignals AndAlso moStopNPP.Enabled Then
                 NoOptimization = False
-            ElseIf mnHigherTimeframesMethod = enuHigherTimeframesMethod.Interpolate Then
+            ElseIf mnHigherTimeframesMethod = enuHigherTimeframesMethod.enuUsePreviousBar Then
                 NoOptimization = (mnTimeframe <= 0)
             Else
                 NoOptimization = True
@@ -1261,7 +1274,7 @@ Partial Public Class CBlockSystemTesting
         Get
             Dim sNativeInfo As String = String.Empty
             Try
-                Return EldeLin.enumNotifyPriority.enumEndOfSection
+                Return EldeLin.enumNotifyPriority.enuLowest
             Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
@@ -1273,7 +1286,7 @@ Partial Public Class CBlockSystemTesting
         Try
             ' Only system scripts affect this block. A reload needs the strategy path from an
             ' earlier LoadSettings.
-            If nType <> enumVBAScriptType.enumSystem Then Exit Sub
+            If nType <> enumVBAScriptType.enuSystem Then Exit Sub
             If msStrategyPath Is Nothing Then Exit Sub
 
             Me.LoadSettings(msStrategyPath, "", "", Me.msStrategyPassWord)
@@ -1291,7 +1304,7 @@ Partial Public Class CBlockSystemTesting
 
 
             For i = 0 To anType.Length - 1
-                If CInt(anType.GetValue(i)) = enumVBAScriptType.enumSystem Then
+                If CInt(anType.GetValue(i)) = enumVBAScriptType.enuSystem Then
                     bFound = True
                     Exit For
                 End If
@@ -1320,11 +1333,11 @@ Partial Public Class CBlockSystemTesting
             Try
                 ' This needs both something to optimize and GlobalOptimization switched on in the
                 ' profile's Time Periods section.
-                If NoOptimization() Then Return enuAITrain.NotOptimizable
+                If NoOptimization() Then Return enuAITrain.enuAITrainNone
                 If Not Utility.goProfileIni.LoadData("Time Periods", "GlobalOptimization", False) Then
-                    Return enuAITrain.NotOptimizable
+                    Return enuAITrain.enuAITrainNone
                 Else
-                    Return enuAITrain.GloballyOptimizable
+                    Return enuAITrain.enuAITrainFull
                 End If
             Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1358,7 +1371,7 @@ Partial Public Class CBlockSystemTesting
     Private Sub ApplySettings(ByVal oIni As OSUtility.CIni)
         InitSystems()
 
-        ctlOptimizationMetrics.LoadSettings(oIni, Me.moStops, Me.moStopNBar, Me.moStopNPP, True, Me.mbReversingSignals, True, mnOptimizeBy, enuCalculationType.enumExactFast)
+        ctlOptimizationMetrics.LoadSettings(oIni, Me.moStops, Me.moStopNBar, Me.moStopNPP, True, Me.mbReversingSignals, True, mnOptimizeBy, enuCalculationType.enuCalculationTypeHitRate)
         msSymbol = oIni.LoadData("General", "Symbol", "")
         mnTimeframe = oIni.LoadData("General", "TimeFrame", 0)
         mnHigherTimeframesMethod = CType(oIni.LoadData("General", "HigherTimeframesMethod", 1), enuHigherTimeframesMethod)
@@ -1542,8 +1555,8 @@ Partial Public Class CBlockSystemTesting
                     ' optimized in the All or Optimization pass when a run is requested, when
                     ' NeedToOptimize says so, or when no usable stored set exists.
                     If IIf(bGlobalOptimization, _
-                            (tSettings.nPass = enuNeuralNetworkPass.Optimization), _
-                            ((tSettings.nPass = enuNeuralNetworkPass.All OrElse tSettings.nPass = enuNeuralNetworkPass.Optimization) AndAlso (bOptimize Or bNeedToOptimize Or afParams Is Nothing))) Then
+                            (tSettings.nPass = enuNeuralNetworkPass.enuTrainPerSymbol), _
+                            ((tSettings.nPass = enuNeuralNetworkPass.enuAnalyze OrElse tSettings.nPass = enuNeuralNetworkPass.enuTrainPerSymbol) AndAlso (bOptimize Or bNeedToOptimize Or afParams Is Nothing))) Then
                         ' When there is no optimization window (lOptNumRec = 0), the defaults are
                         ' used and nothing is optimized.
                         If lOptNumRec > 0 Then
@@ -1559,7 +1572,7 @@ Partial Public Class CBlockSystemTesting
                             ' Freshly optimized sets are saved to the results folder only in the
                             ' All pass. The Optimization pass passes them on through
                             ' GlobalOptimizationCollectData below.
-                            bUpdateResults = (tSettings.nPass = enuNeuralNetworkPass.All)
+                            bUpdateResults = (tSettings.nPass = enuNeuralNetworkPass.enuAnalyze)
                             ' afParams gets its own copy. afOptParam is overwritten in place by
                             ' the next OptimizeSystem call for this system, and colAllParameters
                             ' holds that same array.
@@ -1621,7 +1634,7 @@ Partial Public Class CBlockSystemTesting
                 ' are generated. enumNone entries are skipped, and afParams must hold at least
                 ' NumParameters values.
                 For nParam As Integer = 0 To oSystem.NumParameters - 1
-                    If oSystem.ParameterType(nParam) <> EldeLin.enuParamType.enumNone Then
+                    If oSystem.ParameterType(nParam) <> EldeLin.enuParamType.enuParamTypeFloat Then
                         oSystem.ParameterValue(nParam) = afParams(nParam)
                     End If
                 Next nParam
@@ -1684,10 +1697,10 @@ Partial Public Class CBlockSystemTesting
                 ' multiple of 10 or a value above 53.
                 nGlobalPctS = CInt(nSystem / mcolSystems.Count * 100)
                 If nGlobalPctS Mod 10 = 0 Or nGlobalPctS > nGlobalPctPrevMax Then
-                    If tSettings.nPass <> enuNeuralNetworkPass.All Then
+                    If tSettings.nPass <> enuNeuralNetworkPass.enuAnalyze Then
                         EldeLin.modMain.goProcess.ProcessMajor = String.Format("{0}: Performing Global Optimization...", oDP.Symbol)
                     ElseIf tSettings.bFloatingBacktest And tSettings.bDynamicBacktest Then
-                        EldeLin.modMain.goProcess.ProcessMajor = String.Format("{0}: {1} - Optimizing {2} {3} {4} ({5})%...", oDP.Symbol, msStrategyDisplayName, msUniqueID, sSystemName, OSUtility.modUtility.TIIf((oDP.Periodicity <= enuPeriodicity.enumM1R), tSettings.dBTEndDate.ToString, tSettings.dBTEndDate.ToShortDateString), nGlobalPctS)
+                        EldeLin.modMain.goProcess.ProcessMajor = String.Format("{0}: {1} - Optimizing {2} {3} {4} ({5})%...", oDP.Symbol, msStrategyDisplayName, msUniqueID, sSystemName, OSUtility.modUtility.TIIf((oDP.Periodicity <= enuPeriodicity.enuPeriodMinutes), tSettings.dBTEndDate.ToString, tSettings.dBTEndDate.ToShortDateString), nGlobalPctS)
                     Else
                         EldeLin.modMain.goProcess.ProcessMajor = String.Format("{0}: {1} - Optimizing {2} {3} ({4})%...", oDP.Symbol, msStrategyDisplayName, msUniqueID, sSystemName, nGlobalPctS)
                     End If
@@ -1820,7 +1833,7 @@ Partial Public Class CBlockSystemTesting
         'Set parameters
         For nParam = 0 To tSystemInfo.oSystem.NumParameters - 1
             ' These values are set on the shared system object and stay there after the call.
-            If oSystem.ParameterType(nParam) <> EldeLin.enuParamType.enumNone Then
+            If oSystem.ParameterType(nParam) <> EldeLin.enuParamType.enuParamTypeFloat Then
                 oSystem.ParameterValue(nParam) = afParams(nParam)
             End If
         Next
@@ -2125,7 +2138,7 @@ Partial Public Class CBlockSystemTesting
                 ' enumNone or enumChoice.
                 If oSystem.Compiled Then
                     For nParam = 0 To nNumParam - 1
-                        If Not (oSystem.ParameterType(nParam) = enuParamType.enumNone) And Not (oSystem.ParameterType(nParam) = EldeLin.enuParamType.enumChoice) Then
+                        If Not (oSystem.ParameterType(nParam) = enuParamType.enuParamTypeFloat) And Not (oSystem.ParameterType(nParam) = EldeLin.enuParamType.enuParamTypeEnum) Then
                             ' Child rows are taken by position. This relies on LoadSystemsData
                             ' sorting them by Parameter and on AddSystemParameters numbering them
                             ' from 0 to NumParameters - 1.

@@ -18,11 +18,6 @@ Partial Public Class CBlockTradePlans
     Inherits CStrategyBlockBase
     Implements ISerializable
 
-    'number of orders to initialize the order plan array por plan
-    'Most plans won't generate a lot of orders. Increasing this number may cause
-    'performance problems in PlotStops and GetParameterList
-    Const INITIAL_TPORDER_SIZE As Integer = 10
-
 #Region " Aug 14   Block Voting Base Functions "
 
     Public Overrides Sub SetTimeFrames(ByVal nNumPCs As Short, ByRef anPeriodicity() As enuPeriodicity, ByRef anCompression() As Short)
@@ -72,7 +67,7 @@ Partial Public Class CBlockTradePlans
 
             oTradePlanBase = moTradePlanMgr.CloneTradePlan(moBaseTemplate.ShortPlan) 'flips short plan, no worries
 
-            oTradePlanBase.SetPlanDirection(IOrder.enuOrderAction.enuOaBuy)
+            oTradePlanBase.SetPlanDirection(IOrder.enuOrderAction.enuBuy)
 
             ' With CopyLong, one "Both" group is built from the long plan and the loop ends after
             ' the first pass. Otherwise "Long" and "Short" groups are built in turn.
@@ -115,7 +110,7 @@ Partial Public Class CBlockTradePlans
                     colPrimary.Add("Step " & (nStep + 1), colSecondary) 'insert step collection into list
                     oTradeStep = oTradePlanBase.Steps(nStep)
 
-                    colSecondary.Add("QuantityPercent", enuParamType.ParamDouble)
+                    colSecondary.Add("QuantityPercent", enuParamType.enuParamTypeFloat)
 
                     'create third level collection, for the condition
                     For nCondition = 0 To oTradeStep.Conditions.Count - 1
@@ -128,11 +123,11 @@ Partial Public Class CBlockTradePlans
                             colPrimaryParams = New SortedList(New CaseInsensitiveComparer)
 
                             colSecondaryParams.Add("Order " & (nOrder + 1), colPrimaryParams)
-                            colPrimaryParams.Add("QuantityPercent", enuParamType.ParamDouble) 'next phase, after feature is working, because we plan on having more than one order
-                            colPrimaryParams.Add("StopLevel", enuParamType.ParamDouble)
-                            colPrimaryParams.Add("LimitLevel", enuParamType.ParamDouble)
-                            colPrimaryParams.Add("TimeLimit", enuParamType.ParamInteger)
-                            colPrimaryParams.Add("ATRPeriods", enuParamType.ParamInteger)
+                            colPrimaryParams.Add("QuantityPercent", enuParamType.enuParamTypeFloat) 'next phase, after feature is working, because we plan on having more than one order
+                            colPrimaryParams.Add("StopLevel", enuParamType.enuParamTypeFloat)
+                            colPrimaryParams.Add("LimitLevel", enuParamType.enuParamTypeFloat)
+                            colPrimaryParams.Add("TimeLimit", enuParamType.enuParamTypeInteger)
+                            colPrimaryParams.Add("ATRPeriods", enuParamType.enuParamTypeInteger)
                         Next nOrder
 
                         ' A fresh collection is made for every condition but is attached only when
@@ -145,11 +140,11 @@ Partial Public Class CBlockTradePlans
                             colSecondaryParams.Add(oTradeCondition.Stop.Name, colPrimaryParams)
                             oPlottable = oTradeCondition.Stop
 
-                            colPrimaryParams.Add("UseClosePrice", enuParamType.ParamBoolean)
-                            colPrimaryParams.Add("Unit", enuParamType.ParamInteger)
+                            colPrimaryParams.Add("UseClosePrice", enuParamType.enuParamTypeBoolean)
+                            colPrimaryParams.Add("Unit", enuParamType.enuParamTypeInteger)
 
                             For nParam = 0 To oPlottable.NumParameters - 1
-                                colPrimaryParams.Add(oPlottable.ParameterName(nParam), oPlottable.ParameterType(nParam))
+                                colPrimaryParams.Add(CType(oPlottable, CPlottableBase).ParameterName(nParam), oPlottable.ParameterType(nParam))
                             Next nParam
                         End If
                     Next nCondition
@@ -472,14 +467,14 @@ Partial Public Class CBlockTradePlans
 
             'if the template should operate on options and we don't have options data
             'then load the options into the dp
-            If moTemplate.Target = ITradePlanTemplate.enuTemplateTarget.enuTargetOptions AndAlso oDPSrc.OptionData Is Nothing Then
+            If moTemplate.Target = ITradePlanTemplate.enuTemplateTarget.enuOptions AndAlso oDPSrc.OptionData Is Nothing Then
                 ' Options data is loaded only when the dp has none yet, so later calls on the same
                 ' dp reuse it.
-                oDPSrc.OptionData = goGlobals.goOptionsTelvoDexager.LoadOptionable(oDPSrc.Symbol, oDPSrc.Country, oDPSrc.Exchange, enuSymbolType.enuOption)
+                oDPSrc.OptionData = goGlobals.goOptionsTelvoDexager.LoadOptionable(oDPSrc.Symbol, oDPSrc.Country, oDPSrc.Exchange, enuSymbolType.enuSymbolTypeOption)
             End If
 
             'if the template targets options and the dp doesn't support options then there's nothing else we can do...
-            If moTemplate.Target = ITradePlanTemplate.enuTemplateTarget.enuTargetOptions AndAlso oDP.SupportsOptions = False Then
+            If moTemplate.Target = ITradePlanTemplate.enuTemplateTarget.enuOptions AndAlso oDP.SupportsOptions = False Then
                 ' This runs after the load above, so a dp can still be rejected once its options
                 ' data is in place.
                 oSignals.SetVoteLine(oPeriod.Periodicity, oPeriod.Compression, oDP.NumRec, 0, Nothing, Nothing, Nothing, Nothing, Nothing)
@@ -488,8 +483,8 @@ Partial Public Class CBlockTradePlans
             End If
 
             'if the template targets underlyings and the dp is neither a spread nor a forex pair then don't trade...
-            If moTemplate.Target = ITradePlanTemplate.enuTemplateTarget.enuTargetUnderlying AndAlso _
-               (oDP.SymbolType <> enuSymbolType.enuSpread AndAlso oDP.SymbolType <> enuSymbolType.enuForexPair) Then
+            If moTemplate.Target = ITradePlanTemplate.enuTemplateTarget.enuStocksFutures AndAlso _
+               (oDP.SymbolType <> enuSymbolType.enuSymbolTypeStockSpread AndAlso oDP.SymbolType <> enuSymbolType.enuSymbolTypeForex) Then
                 ' Taken with the two checks below: an underlying template trades only a spread or
                 ' forex pair that is a pair trader, and such a pair trader trades only an
                 ' underlying template. A spread or forex pair that is not a pair trader still
@@ -500,8 +495,8 @@ Partial Public Class CBlockTradePlans
             End If
 
             'if the dp is a spread or a forex pair and it is a pair trade, but the template is targeting something else, then don't trade
-            If oDP.SymbolType = enuSymbolType.enuSpread OrElse oDP.SymbolType = enuSymbolType.enuForexPair Then
-                If oDP.IsPairTrader = True AndAlso moTemplate.Target <> ITradePlanTemplate.enuTemplateTarget.enuTargetUnderlying Then
+            If oDP.SymbolType = enuSymbolType.enuSymbolTypeStockSpread OrElse oDP.SymbolType = enuSymbolType.enuSymbolTypeForex Then
+                If oDP.IsPairTrader = True AndAlso moTemplate.Target <> ITradePlanTemplate.enuTemplateTarget.enuStocksFutures Then
                     oSignals.SetVoteLine(oPeriod.Periodicity, oPeriod.Compression, oDP.NumRec, 0, Nothing, Nothing, Nothing, Nothing, Nothing)
                     oSignals.SetOrders(oPeriod.Periodicity, oPeriod.Compression, 0, aoNoOrders)
                     Exit Sub
@@ -509,8 +504,8 @@ Partial Public Class CBlockTradePlans
             End If
 
             'if the dp is a spread or a forex pair, but not a pair trade, and the template targets underlyings, then don't trade
-            If oDP.SymbolType = enuSymbolType.enuSpread OrElse oDP.SymbolType = enuSymbolType.enuForexPair Then
-                If oDP.IsPairTrader = False AndAlso moTemplate.Target = ITradePlanTemplate.enuTemplateTarget.enuTargetUnderlying Then
+            If oDP.SymbolType = enuSymbolType.enuSymbolTypeStockSpread OrElse oDP.SymbolType = enuSymbolType.enuSymbolTypeForex Then
+                If oDP.IsPairTrader = False AndAlso moTemplate.Target = ITradePlanTemplate.enuTemplateTarget.enuStocksFutures Then
                     oSignals.SetVoteLine(oPeriod.Periodicity, oPeriod.Compression, oDP.NumRec, 0, Nothing, Nothing, Nothing, Nothing, Nothing)
                     oSignals.SetOrders(oPeriod.Periodicity, oPeriod.Compression, 0, aoNoOrders)
                     Exit Sub

@@ -51,7 +51,7 @@ Partial Public Class CBlockTradePlans
 
             ' A missing plot passes this check. A supplied plot proceeds only when it is a
             ' risk/reward info plot.
-            If Not oPlot Is Nothing AndAlso Not oPlot.PlotType = enuPlotType.RiskRewardInfo Then Exit Sub
+            If Not oPlot Is Nothing AndAlso Not oPlot.PlotType = enuPlotType.enuPlotTypeStops Then Exit Sub
 
             Dim nStrategyIndex As Integer
             sStrategyName = Path.GetFileNameWithoutExtension(Me.msStrategyPath)
@@ -105,7 +105,7 @@ Partial Public Class CBlockTradePlans
                     ' The option-space search builds the plan from the base template at the
                     ' signal entry bar. Otherwise the shared template plan for that side is
                     ' used.
-                    If oTradePlanData.oBasePlan.TemplateTarget = ITradePlanTemplate.enuTemplateTarget.Option _
+                    If oTradePlanData.oBasePlan.TemplateTarget = ITradePlanTemplate.enuTemplateTarget.enuOptions _
                         AndAlso oTradePlanData.oBasePlan.OptionSearchSettings.SearchOptionSpace Then
 
                         oTradePlanData.oTradePlan = moTradePlanMgr.FindOptionPlan(moBaseTemplate, oOTDP, oOrder.nSigEntryRec, _
@@ -119,7 +119,7 @@ Partial Public Class CBlockTradePlans
                     End If
 
                     'Apply spread settings
-                    If moTemplate.Target = ITradePlanTemplate.enuTemplateTarget.Spread Then
+                    If moTemplate.Target = ITradePlanTemplate.enuTemplateTarget.enuSpreads Then
                         moTradePlanMgr.CreateSpreadPlan(oTradePlanData.oTradePlan, False)
                         ' The spread ratio comes from the pair weight at the signal entry bar.
                         oTradePlanData.oTradePlan.ApplySpreadRatio(oDP.PairWeight2(oOrder.nSigEntryRec))
@@ -299,7 +299,7 @@ Partial Public Class CBlockTradePlans
             Dim sKey As String = Me.msUniqueID
 
             Dim oAsst As New FrmSystemAssistant(sTitle, Nothing, sKey, "", _
-                                                "", "", "", False, enuSystemClass.STRATEGY)
+                                                "", "", "", False, enuSystemClass.enuSystemClassTrend)
             oAsst.ShowDialog()
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sError)
@@ -382,7 +382,7 @@ Partial Public Class CBlockTradePlans
         Dim bAdd As Boolean
 
         'Breaks any first order if signal is not in history.
-        If oTemplate.Target = ITradePlanTemplate.enuTemplateTarget.Option Then
+        If oTemplate.Target = ITradePlanTemplate.enuTemplateTarget.enuOptions Then
             Dim lRec As Integer
             For lRec = nBeg To nEnd
                 If oDP.Date(lRec) >= oDP.OptionData.HistoryStartDate Then
@@ -400,7 +400,7 @@ Partial Public Class CBlockTradePlans
         ' dated before its first bar are cleared the same way. No data, or an empty set,
         ' leaves the range unchanged.
         If oDP.Period.Calculated Then
-            oLowerDP = oDP.GetDP(enuDPConfirmation.Confirmed, oDP.Period.BasePeriodicity, oDP.Period.BaseCompression)
+            oLowerDP = oDP.GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, oDP.Period.BasePeriodicity, oDP.Period.BaseCompression)
             If oLowerDP Is Nothing = False AndAlso oLowerDP.NumRec > 0 Then
                 Dim lRec As Integer
                 For lRec = nBeg To nEnd

@@ -46,7 +46,7 @@ Partial Public Class CBlockTradePlans
         Else
             ' Option plans that search the option space are built from the base template at
             ' nStartRec. All others come from oTemplate, not from moBaseTemplate.
-            If oData.oBasePlan.TemplateTarget = ITradePlanTemplate.enuTemplateTarget.Options AndAlso oData.oBasePlan.OptionSearchSettings.SearchOptionSpace Then
+            If oData.oBasePlan.TemplateTarget = ITradePlanTemplate.enuTemplateTarget.enuOptions AndAlso oData.oBasePlan.OptionSearchSettings.SearchOptionSpace Then
                 oData.oTradePlan = moTradePlanMgr.FindOptionPlan(moBaseTemplate, oOTDP, nStartRec, bLong, 100.0F, False, False)
             Else
                 If bLong Then
@@ -61,7 +61,7 @@ Partial Public Class CBlockTradePlans
                 oData.bCancelledEntry = True
             Else
                 ' A pairs-spread plan is scaled by the second pair weight at the start record.
-                If oTemplate.Target = ITradePlanTemplate.enuTemplateTarget.PairsSpread Then
+                If oTemplate.Target = ITradePlanTemplate.enuTemplateTarget.enuSpreads Then
                     moTradePlanMgr.CreateSpreadPlan(oData.oTradePlan, False)
                     oData.oTradePlan.ApplySpreadRatio(oDP.PairWeight2(nStartRec))
                 End If
@@ -367,7 +367,7 @@ Partial Public Class CBlockTradePlans
                                     .OrderFilled = False
                                     .SubmittedPrice = 0
                                     .ExecutedPrice = 0
-                                    .OrderEvent = EldeLin.IOrder.enuOrderEvent.None
+                                    .OrderEvent = EldeLin.IOrder.enuOrderEvent.enuOrderNotSubmitted
                                     .Quantity = 0
                                     .OrderNumber = ""
                                     .OrderToken = ""
@@ -376,7 +376,7 @@ Partial Public Class CBlockTradePlans
 
                                     'Only reset offsets if they are already initialized
                                     'Some orders have positive and negative stops at the same time
-                                    If .OrderType = IOrder.enuOrderType.OCO OrElse COrderUtils.IsVirtualDependent(oOrder) Then
+                                    If .OrderType = IOrder.enuOrderType.enuCondOrdMarket OrElse COrderUtils.IsVirtualDependent(oOrder) Then
                                         .StopOffset = 0
                                         .LimitOffset = 0
                                     End If
@@ -386,7 +386,7 @@ Partial Public Class CBlockTradePlans
                                     ' Long option legs drop their chosen contract and take the
                                     ' selection settings back from the base plan, so the next run
                                     ' selects a contract again.
-                                    If .OrderClass = IOrder.enuOrderClass.CallLong OrElse .OrderClass = IOrder.enuOrderClass.PutLong Then
+                                    If .OrderClass = IOrder.enuOrderClass.enuCall OrElse .OrderClass = IOrder.enuOrderClass.enuPut Then
                                         With oBasePlan.Steps(nStep).Conditions(nCondition).Orders(nOrder)
                                             oOrder.OptionContract = Nothing
                                             oOrder.OptionExpiration = .OptionExpiration
@@ -433,14 +433,14 @@ Partial Public Class CBlockTradePlans
                 .oCurrentStep.Started = True
             End If
 
-            COrders.CalcEntryExitPriceForWholePosition(.oStrategyOrder, .fEntryValue)
+            COrders.CalcEntryExitPriceForWholePosition(.oStrategyOrder, .fEntryValue, Nothing)
 
             .aoPositions = GetPositionInfo(oData)
             Dim bConditionMet As Boolean = ProcessConditions(oData)
             If oData.oTradePlan.CurrentStep = 0 Then
                 ' Entry value is recomputed while still on the first step, since orders filled by
                 ' its condition change it.
-                COrders.CalcEntryExitPriceForWholePosition(.oStrategyOrder, .fEntryValue)
+                COrders.CalcEntryExitPriceForWholePosition(.oStrategyOrder, .fEntryValue, Nothing)
             End If
 
             If bConditionMet Then
@@ -478,7 +478,7 @@ Partial Public Class CBlockTradePlans
                         End If
                         .oStrategyOrder.nExitRec = .nEndRec
                         If .oDP.Period.Calculated Then
-                            Dim oMother As CNSDPBase = .oDP.GetDP(EldeLin.enuDPConfirmation.Prev, .oDP.Period.BasePeriodicity, .oDP.Period.BaseCompression)
+                            Dim oMother As CNSDPBase = .oDP.GetDP(EldeLin.enuDPConfirmation.enuDPConfirmationTimeFrame, .oDP.Period.BasePeriodicity, .oDP.Period.BaseCompression)
                             If oMother Is Nothing Then
                                 ' Without base-period data the method returns before any closing
                                 ' order or trade stats are added.
@@ -540,7 +540,7 @@ Partial Public Class CBlockTradePlans
             ' colOptionData must hold the leg ID, since the SortedList indexer throws on a missing
             ' key.
             Return colOptionData(oPosition.nLegID).HistClose(oDP, nRec)
-        ElseIf oPosition.nOrderClass = IOrder.enuOrderClass.Simple Then
+        ElseIf oPosition.nOrderClass = IOrder.enuOrderClass.enuStockFuture Then
             'optimise for daily and intraday periods
             If oDP.Period.Calculated Then
                 Dim oDPOTDP As COTDPBase = oDP
@@ -555,7 +555,7 @@ Partial Public Class CBlockTradePlans
                     Return 0
                 Else
                     Dim dt As DateTime = oDP.CloseDate(nLastValidRecordBefore)
-                    Dim oMotherDP As CNSDPBase = oDP.GetDP(EldeLin.enuDPConfirmation.Prev, oDP.Period.BasePeriodicity, oDP.Period.BaseCompression)
+                    Dim oMotherDP As CNSDPBase = oDP.GetDP(EldeLin.enuDPConfirmation.enuDPConfirmationTimeFrame, oDP.Period.BasePeriodicity, oDP.Period.BaseCompression)
                     Dim nSearchRec As Integer
                     If oMotherDP Is Nothing Then
                         Return 0
@@ -575,10 +575,10 @@ Partial Public Class CBlockTradePlans
             Else
                 Return oDP.Close(nRec)
             End If
-        ElseIf oPosition.nOrderClass = IOrder.enuOrderClass.Long1 Then
-            Return oDP.PairPrice1(enuPrice.Close, oDP.Date(nRec))
-        ElseIf oPosition.nOrderClass = IOrder.enuOrderClass.Short2 Then
-            Return oDP.PairPrice2(enuPrice.Close, oDP.Date(nRec))
+        ElseIf oPosition.nOrderClass = IOrder.enuOrderClass.enuSpreadA Then
+            Return oDP.PairPrice1(enuPrice.enuClose, oDP.Date(nRec))
+        ElseIf oPosition.nOrderClass = IOrder.enuOrderClass.enuSpreadB Then
+            Return oDP.PairPrice2(enuPrice.enuClose, oDP.Date(nRec))
         End If
     End Function
 
@@ -669,16 +669,16 @@ Partial Public Class CBlockTradePlans
         If oData.oCurrentCondition IsNot Nothing Then
 
             ' A market virtual stop firing before any order exists carries no exit code.
-            If oData.oCurrentCondition.ConditionType = ITradeCondition.enuConditionType.Market AndAlso oData.oCurrentCondition.VirtualType = ITradeCondition.enuVirtualType.Stop Then
+            If oData.oCurrentCondition.ConditionType = ITradeCondition.enuConditionType.enuOrder AndAlso oData.oCurrentCondition.VirtualType = ITradeCondition.enuVirtualType.enuStop Then
                 If oData.oStrategyOrder.aoOrderTradePlan Is Nothing OrElse oData.oStrategyOrder.aoOrderTradePlan.Length <= 0 Then
                     oData.nFinalExitCode = 0
                 End If
             End If
 
-            If oData.oCurrentCondition.ConditionType = ITradeCondition.enuConditionType.Market OrElse oData.oCurrentCondition.ConditionType = ITradeCondition.enuConditionType.MarketStop Then
-                If oData.oCurrentCondition.VirtualType = ITradeCondition.enuVirtualType.Stop Then
+            If oData.oCurrentCondition.ConditionType = ITradeCondition.enuConditionType.enuOrder OrElse oData.oCurrentCondition.ConditionType = ITradeCondition.enuConditionType.enuVirtual Then
+                If oData.oCurrentCondition.VirtualType = ITradeCondition.enuVirtualType.enuStop Then
                     oData.sCondition = CType(oData.oCurrentCondition.Stop, CPlottableBase).ShortName
-                ElseIf oData.oCurrentCondition.VirtualType = ITradeCondition.enuVirtualType.VBA Then
+                ElseIf oData.oCurrentCondition.VirtualType = ITradeCondition.enuVirtualType.enuVBA Then
                     oData.sCondition = "VBA"
                 End If
             End If
@@ -693,7 +693,7 @@ Partial Public Class CBlockTradePlans
                     oData.oStrategyOrder.nEntryRec = oData.nRec
                     oData.bCancelledEntry = True
                 Else
-                    If oData.oCurrentCondition.ConditionType = ITradeCondition.enuConditionType.MarketStop Then ' we reset the counter only on market stops
+                    If oData.oCurrentCondition.ConditionType = ITradeCondition.enuConditionType.enuVirtual Then ' we reset the counter only on market stops
                         oData.nRec = oData.nVirtualExecutedRec
                         If oData.nNextStep = 0 Then
                             oData.oStrategyOrder.nExitRec = oData.nVirtualExecutedRec

@@ -31,8 +31,6 @@ Partial Public Class CBlockTradePlans
     Inherits CStrategyBlockBase
     Implements ISerializable
 
-    Private Const INITIAL_TPORDER_SIZE As Integer = 10, MIN_QUANTITY As Single = 0.000001
-
 #Region "Process Trade Plan"
 
     Private Function TestVirtualConditions(ByVal oData As CTradePlanData) As ITradeCondition
@@ -76,11 +74,11 @@ Partial Public Class CBlockTradePlans
             bNewStopActive = False
             dNewVLevel = 0.0
             dCurrentVLevel = 0.0
-            If oTPCondition.ConditionType = ITradeCondition.enuConditionType.nctPriceByTrigger Or _
-                oTPCondition.ConditionType = ITradeCondition.enuConditionType.ntcCorridorByTrigger Then
+            If oTPCondition.ConditionType = ITradeCondition.enuConditionType.enuVirtual Or _
+                oTPCondition.ConditionType = ITradeCondition.enuConditionType.enuVirtual Then
 
                 ' Only check if stops were virtual
-                If oTPCondition.VirtualType = EldeLin.ITradeCondition.enuVirtualType.nvtVirtualStop Then
+                If oTPCondition.VirtualType = EldeLin.ITradeCondition.enuVirtualType.enuStop Then
                     'Get stop's last order price for pricing the stop
                     If oTPCondition.Stop.PositionBased Then
                         fStopPrice = oData.fUnderlyerAtEntry
@@ -101,7 +99,7 @@ Partial Public Class CBlockTradePlans
                     ' that triggers there.
                     ' Create strategy name by, for now, concatenating step number and whether long or short 
                     ' plan
-                ElseIf oTPCondition.VirtualType = EldeLin.ITradeCondition.enuVirtualType.nvtVirtualVBA Then
+                ElseIf oTPCondition.VirtualType = EldeLin.ITradeCondition.enuVirtualType.enuVBA Then
                     abPositiveStopArray = _
                         oTPCondition.TestVBA_Strategy(oData.sStrategyName, oData.sUniqueID & _
                         CStr(IIf(oData.oTradePlan.LongSide, "_LongPlan", "_ShortPlan")), _
@@ -145,7 +143,7 @@ Partial Public Class CBlockTradePlans
                         nVExitCode = nNewVExitCode
                         oData.nVirtualExecutedRec = nVExecutedRec
                         oData.nVirtualExitCode = nVExitCode
-                        If oTPCondition.VirtualType = EldeLin.ITradeCondition.enuVirtualType.nvtVirtualVBA Then
+                        If oTPCondition.VirtualType = EldeLin.ITradeCondition.enuVirtualType.enuVBA Then
                             ' A VBA exit stores no level. A priced stop found on the same bar by a
                             ' later condition therefore takes over, because the level comparison
                             ' at the same-bar test is skipped when the held level is zero.
@@ -199,7 +197,7 @@ Partial Public Class CBlockTradePlans
         ' Loop through all conditions to see if any order condition is satisfied
         For nCurrRec = 0 To oData.oCurrentStep.Conditions.Count - 1
             oOrderCondition = oData.oCurrentStep.Conditions(nCurrRec)
-            If oOrderCondition.ConditionType = EldeLin.ITradeCondition.enuConditionType.nctOrderExecuted Then
+            If oOrderCondition.ConditionType = EldeLin.ITradeCondition.enuConditionType.enuOrder Then
                 ' VB evaluates the loop bound once, on entry. Each later condition is searched
                 ' only up to the earliest fill found by the conditions before it, so the returned
                 ' condition is the leftmost fill.
@@ -208,7 +206,7 @@ Partial Public Class CBlockTradePlans
                         ' Elapsed bars are counted inclusively through TBO. For example,
                         ' TBO(start)=10 and TBO(test)=14 give 5 bars, which times out a limit of
                         ' 4. Symbol-price multileg orders and a zero limit never time out.
-                        bTimeout = oOrderCondition.MultiLegOrderType <> EldeLin.IOrder.enuOrderType.ntSymbolPrice AndAlso _
+                        bTimeout = oOrderCondition.MultiLegOrderType <> EldeLin.IOrder.enuOrderType.enuLimit AndAlso _
                                 (oOrderCondition.MultiLegTimeLimit > 0 AndAlso (oData.oOTDP.TBO(nTestOrderRec) - oData.oOTDP.TBO(nStartRec) + 1) > oOrderCondition.MultiLegTimeLimit)
                         If Not bTimeout Then
                             If IsMultilegOrderReady(oOrderCondition, oData.oDP, oData.nSigRec, nStartRec, nTestOrderRec, oData.bAnyOpenPosition, fLastOrderPrice, oData.dLimitPrice, dFillPrice) Then
@@ -238,7 +236,7 @@ Partial Public Class CBlockTradePlans
                                     fLastOrderPrice = 0
                                 End If
 
-                                If oTPOrder.OrderClass = EldeLin.IOrder.enuOrderClass.nocOption Or oTPOrder.OrderClass = EldeLin.IOrder.enuOrderClass.nocSpreadOption Then
+                                If oTPOrder.OrderClass = EldeLin.IOrder.enuOrderClass.enuCall Or oTPOrder.OrderClass = EldeLin.IOrder.enuOrderClass.enuSpread Then
                                     oOption = CreateOptionContractInOrder(oTPOrder, oData.oDP, nStartRec, False)
                                     ' We have to create option contract here    
                                     If oOption Is Nothing Then
@@ -282,14 +280,14 @@ Partial Public Class CBlockTradePlans
         Dim fOptionPrice As Single
 
         ' Put stop price in order if it is on the order's level
-        If oOrderCondition.ConditionType = ITradeCondition.enuConditionType.nctPriceByTrigger Then
+        If oOrderCondition.ConditionType = ITradeCondition.enuConditionType.enuVirtual Then
             ' An option order's stop is the option value priced at the underlyer stop with the IV
             ' and interest of bar nRec. If that calculation fails, the previous StopOffset is
             ' kept.
-            If oOrder.OrderType = EldeLin.IOrder.enuOrderType.ntStopByTrigger AndAlso _
+            If oOrder.OrderType = EldeLin.IOrder.enuOrderType.enuStopTTO AndAlso _
               dStopPrice <> 0 Then
                 ' The entry process should automatically save the order's stop price
-                If oOrder.OrderClass = EldeLin.IOrder.enuOrderClass.nocOption Or oOrder.OrderClass = EldeLin.IOrder.enuOrderClass.nocSpreadOption Then
+                If oOrder.OrderClass = EldeLin.IOrder.enuOrderClass.enuCall Or oOrder.OrderClass = EldeLin.IOrder.enuOrderClass.enuSpread Then
                     With oOption.Contract
                         If OSUtility.modOptionsUtils.CalculateOptionValue(.Call,
                                 CSng(dStopPrice), .StrikePrice, oOption.HistInterest(oDP, nRec),
@@ -309,16 +307,16 @@ Partial Public Class CBlockTradePlans
             ' For adjustable orders whose offsets are measured in stock price, the raw underlyer
             ' stop is used as the offset.
             If COrderUtils.IsAdjustable(oOrder.OrderType) Then
-                If COrderUtils.IsLimitOrder(oOrder.OrderType) AndAlso oOrder.LimitOffsetUnit = IOrder.enuOffsetUnit.cosStockPrice Then
+                If COrderUtils.IsLimitOrder(oOrder.OrderType) AndAlso oOrder.LimitOffsetUnit = IOrder.enuOffsetUnit.enuOffsetUnitNone Then
                     oOrder.LimitOffset = dStopPrice
                 End If
-                If COrderUtils.IsStopOrder(oOrder.OrderType) AndAlso oOrder.StopOffsetUnit = IOrder.enuOffsetUnit.cosStockPrice Then
+                If COrderUtils.IsStopOrder(oOrder.OrderType) AndAlso oOrder.StopOffsetUnit = IOrder.enuOffsetUnit.enuOffsetUnitNone Then
                     ' The entry process should automatically save a future order's stop price
                     oOrder.StopOffset = dStopPrice
                 End If
             End If
-        ElseIf oOrderCondition.ConditionType = ITradeCondition.enuConditionType.nctOrderExecuted Then
-                If oOrder.OrderType = EldeLin.IOrder.enuOrderType.ntSymbolPrice Then
+        ElseIf oOrderCondition.ConditionType = ITradeCondition.enuConditionType.enuOrder Then
+                If oOrder.OrderType = EldeLin.IOrder.enuOrderType.enuLimit Then
                     ' A symbol-price order under an order-executed condition carries no stop
                     ' offset.
                     oOrder.StopOffset = 0
@@ -359,7 +357,7 @@ Partial Public Class CBlockTradePlans
         If Not oTPPosition.oSymbolX Is Nothing Then
             ' Option positions take their contract from colOptionData under the same leg ID, so
             ' that entry must exist.
-            oPosInfo = New CPositionInfo(oData.oDP.GetDP(EldeLin.enuDPConfirmation.ncNormal, EldeLin.enuPeriodicity.nDaily, 1), True)
+            oPosInfo = New CPositionInfo(oData.oDP.GetDP(EldeLin.enuDPConfirmation.enuDPConfirmationTimeFrame, EldeLin.enuPeriodicity.enuPeriodDaily, 1), True)
             oPosInfo.Contract = oData.colOptionData.Item(oTPPosition.nLegID).Contract
             oPosInfo.Symbol = oTPPosition.oSymbolX.sSymbol
             oPosInfo.Country = oTPPosition.oSymbolX.sCountry
@@ -384,7 +382,7 @@ Partial Public Class CBlockTradePlans
     Private Function GetOptionData(ByVal oOrder As ITradePlanOrder, ByRef oData As CTradePlanData) As IOptionContract
         Dim oOption As IOptionContract
 
-        If oOrder.OrderClass <> EldeLin.IOrder.enuOrderClass.nocSymbol Then
+        If oOrder.OrderClass <> EldeLin.IOrder.enuOrderClass.enuStockFuture Then
             If oData.colOptionData.ContainsKey(oOrder.LegID) Then
                 oOption = oData.colOptionData.Item(oOrder.LegID)
             Else
@@ -407,17 +405,17 @@ Partial Public Class CBlockTradePlans
             oTPPosition = oData.colPositions.Item(oOrder.LegID)
         Else
             oTPPosition = New CTradePlanPosition
-            If oOrder.OrderClass = EldeLin.IOrder.enuOrderClass.nocSymbol Then
+            If oOrder.OrderClass = EldeLin.IOrder.enuOrderClass.enuStockFuture Then
                 oTPPosition.sSymbol = oData.oDP.Symbol
                 oTPPosition.sCountry = oData.oDP.Country
                 oTPPosition.sExchange = oData.oDP.Exchange
                 oTPPosition.nSymbolType = oData.oDP.SymbolType
-            ElseIf oOrder.OrderClass = EldeLin.IOrder.enuOrderClass.nocDP1 Then
+            ElseIf oOrder.OrderClass = EldeLin.IOrder.enuOrderClass.enuSpreadA Then
                 oTPPosition.sSymbol = oData.oDP.PairDP1.Symbol
                 oTPPosition.sCountry = oData.oDP.PairDP1.Country
                 oTPPosition.sExchange = oData.oDP.PairDP1.Exchange
                 oTPPosition.nSymbolType = oData.oDP.PairDP1.SymbolType
-            ElseIf oOrder.OrderClass = EldeLin.IOrder.enuOrderClass.nocDP2 Then
+            ElseIf oOrder.OrderClass = EldeLin.IOrder.enuOrderClass.enuSpreadB Then
                 oTPPosition.sSymbol = oData.oDP.PairDP2.Symbol
                 oTPPosition.sCountry = oData.oDP.PairDP2.Country
                 oTPPosition.sExchange = oData.oDP.PairDP2.Exchange
@@ -431,7 +429,7 @@ Partial Public Class CBlockTradePlans
                 ' Reaching here requires oOption to be set, since its Contract is read.
                 oTPPosition.oSymbolX = New CSymbolX
                 oTPPosition.oSymbolX.Initialize(oOption.Contract.Symbol, oData.oDP.Symbol, _
-                        oData.oDP.Country, oData.oDP.Exchange, INITIAL_TPORDER_SIZE, 1, 0, 1)
+                        oData.oDP.Country, oData.oDP.Exchange, INITIAL_TPORDER_SIZE, 1, 0, 1, enuGlobalCurrencyIndicator.enuGlobalCurrencyBase)
                 oTPPosition.nExpirationRec = oData.oDP.FindRecordByDate(oOption.Contract.ExpirationDate)
             End If
 
@@ -444,9 +442,9 @@ Partial Public Class CBlockTradePlans
         ' The class and profit data are refreshed on every call, also for existing positions.
         oTPPosition.nOrderClass = oOrder.OrderClass
 
-        If oTPPosition.nOrderClass = EldeLin.IOrder.enuOrderClass.nocDP1 Then
+        If oTPPosition.nOrderClass = EldeLin.IOrder.enuOrderClass.enuSpreadA Then
             oTPPosition.oProfitData = oData.oDP.PairDP1.ProfitData
-        ElseIf oTPPosition.nOrderClass = EldeLin.IOrder.enuOrderClass.nocDP2 Then
+        ElseIf oTPPosition.nOrderClass = EldeLin.IOrder.enuOrderClass.enuSpreadB Then
             oTPPosition.oProfitData = oData.oDP.PairDP2.ProfitData
         Else
             oTPPosition.oProfitData = oData.oDP.ProfitData
@@ -478,7 +476,7 @@ Partial Public Class CBlockTradePlans
 
             ' Then try to process the order.
             For nPosRec = oData.nRec To oData.nEndRec
-                If oData.oCurrentCondition.ConditionType = ITradeCondition.enuConditionType.nctOrderExecuted Then
+                If oData.oCurrentCondition.ConditionType = ITradeCondition.enuConditionType.enuOrder Then
                     oData.sCondition = COrderUtils.OrderTypeToString(oTPOrder.OrderType) & " order"
                 End If
 
@@ -544,7 +542,7 @@ Partial Public Class CBlockTradePlans
         Dim oPosInfo As CPositionInfo
         ' Loop through all orders within a condition to see if they were all executed. 
 
-        If oData.oCurrentCondition.ConditionType = ITradeCondition.enuConditionType.nctOrderExecuted Then
+        If oData.oCurrentCondition.ConditionType = ITradeCondition.enuConditionType.enuOrder Then
             oData.sCondition = "Multileg " & COrderUtils.OrderTypeToString(oData.oCurrentCondition.MultiLegOrderType) & " order"
         End If
 
@@ -627,7 +625,7 @@ Partial Public Class CBlockTradePlans
         oTPOrder.Quantity = oData.oTradePlan.InitialQuantity * (oTPOrder.QuantityPercent / 100)
 
         ' Set order event handler as order is now processing rather than pending.
-        oTPOrder.OrderEvent = EldeLin.IOrder.enuOrderEvent.nstEventProcessing
+        oTPOrder.OrderEvent = EldeLin.IOrder.enuOrderEvent.enuOrderExecuting
         ' The submit date is the plan's start bar, not the bar being tested.
         oTPOrder.DateSubmitted = oData.oDP.Date(oData.nStartRec)
         oTPOrder.OrderSubmitted = True
@@ -647,8 +645,8 @@ Partial Public Class CBlockTradePlans
 
             ' A close order against a flat position (zero closable quantity) is routed through
             ' ProcessEntry.
-            If oTPOrder.OrderAction = EldeLin.IOrder.enuOrderAction.nOpenPosition Or _
-                    oTPOrder.OrderAction = EldeLin.IOrder.enuOrderAction.nOpenPositionConditionCheck Or _
+            If oTPOrder.OrderAction = EldeLin.IOrder.enuOrderAction.enuNoAction Or _
+                    oTPOrder.OrderAction = EldeLin.IOrder.enuOrderAction.enuNoAction Or _
                     oPosition.fClosableQuantity = 0 Then
                 ProcessEntry(oData, oTPOrder, oOption, oPosition, nStartRec, nRec, fMarketConditionPrice, dFillPrice, dCurrentDate)
             Else
@@ -656,12 +654,12 @@ Partial Public Class CBlockTradePlans
             End If
 
             ' If order successfull set as evaluated
-            oTPOrder.OrderEvent = EldeLin.IOrder.enuOrderEvent.nstEventCompleted
+            oTPOrder.OrderEvent = EldeLin.IOrder.enuOrderEvent.enuOrderExecuted
             oTPOrder.ExecutedPrice = CType(dFillPrice, Single)
             oTPOrder.DateExecuted = dCurrentDate
             oTPOrder.OrderFilled = True
 
-            oTPOrder.OrderError = oTPOrder.OrderEvent = EldeLin.IOrder.enuOrderEvent.nstEventError
+            oTPOrder.OrderError = oTPOrder.OrderEvent = EldeLin.IOrder.enuOrderEvent.enuOrderRejected
 
             ' If one position was open and we exited it entirely, then we reset the
             ' entry price.
@@ -698,7 +696,7 @@ Partial Public Class CBlockTradePlans
                 With oTPOrder
                     oWriter.WriteLine(String.Format("{0},{1},{2},{3},{4}",
                                                     oPosition.sSymbol, .DateExecuted,
-                                                    IIf(.OrderAction = IOrder.enuOrderAction.nOpenPosition Or .OrderAction = IOrder.enuOrderAction.nOpenPositionConditionCheck, "Buy", "Sell"),
+                                                    IIf(.OrderAction = IOrder.enuOrderAction.enuNoAction Or .OrderAction = IOrder.enuOrderAction.enuNoAction, "Buy", "Sell"),
                                                     .Quantity, .ExecutedPrice))
                     oWriter.Flush()
                     oWriter.Close()
@@ -740,7 +738,7 @@ Partial Public Class CBlockTradePlans
             oTPOrder.Quantity = oData.oTradePlan.InitialQuantity * (oTPOrder.QuantityPercent / 100)
 
             ' Set order event handler as order is now processing rather than pending.
-            oTPOrder.OrderEvent = EldeLin.IOrder.enuOrderEvent.nstEventProcessing
+            oTPOrder.OrderEvent = EldeLin.IOrder.enuOrderEvent.enuOrderExecuting
             oTPOrder.DateSubmitted = oData.oDP.Date(oData.nStartRec)
             oTPOrder.OrderSubmitted = True
 
@@ -764,11 +762,11 @@ Partial Public Class CBlockTradePlans
                 oTPPosition = GetPositionData(oTPOrder, oOption, oData)
 
                 ' If order successfull set as evaluated
-                oTPOrder.OrderEvent = EldeLin.IOrder.enuOrderEvent.nstEventCompleted
+                oTPOrder.OrderEvent = EldeLin.IOrder.enuOrderEvent.enuOrderExecuted
                 oTPOrder.ExecutedPrice = CType(dFillPrice, Single)
                 oTPOrder.DateExecuted = dCurrentDate
                 oTPOrder.OrderFilled = True
-                oTPOrder.OrderError = oTPOrder.OrderEvent = EldeLin.IOrder.enuOrderEvent.nstEventError
+                oTPOrder.OrderError = oTPOrder.OrderEvent = EldeLin.IOrder.enuOrderEvent.enuOrderRejected
 
                 ' If one position was open and we exited it entirely, then we reset the
                 ' entry price.
@@ -803,7 +801,7 @@ Partial Public Class CBlockTradePlans
         ' price get equal numbers.
         oTPOrder.OrderNumber = oData.oDP.Symbol & "-" & nRec & "-" & dFillPrice
 
-        If oTPOrder.OrderAction = EldeLin.IOrder.enuOrderAction.nOpenPosition Or oTPOrder.OrderAction = EldeLin.IOrder.enuOrderAction.nOpenPositionConditionCheck Then
+        If oTPOrder.OrderAction = EldeLin.IOrder.enuOrderAction.enuNoAction Or oTPOrder.OrderAction = EldeLin.IOrder.enuOrderAction.enuNoAction Then
             fTradeQuantity = oTPOrder.Quantity
         Else
             fTradeQuantity = -oTPOrder.Quantity  ' reverse for closing trade

@@ -8,7 +8,6 @@ Partial Public Class CBlockTradePlans
     Inherits CStrategyBlockBase
 
 #Region "Member Variables"
-    Private Const INITIAL_TPORDER_SIZE = 10
 #End Region
 
 
@@ -24,7 +23,7 @@ Partial Public Class CBlockTradePlans
         Dim fShares As Single
         With oData
             ' Buy and Cover give positive shares. Every other action gives negative shares.
-            If oTPOrder.OrderAction = IOrder.enuOrderAction.Cover Or oTPOrder.OrderAction = IOrder.enuOrderAction.Buy Then fShares = oTPOrder.Quantity Else fShares = -1 * oTPOrder.Quantity
+            If oTPOrder.OrderAction = IOrder.enuOrderAction.enuCover Or oTPOrder.OrderAction = IOrder.enuOrderAction.enuBuy Then fShares = oTPOrder.Quantity Else fShares = -1 * oTPOrder.Quantity
             dFillPrice = GetOrderFillPrice(oTPOrder, .oDP, oOption, nStartRec, nRec, oPosition.nLastOrderRec, fLastOrderPrice, oPosition.fClosableQuantity, .bLossStop, .bPositionStop, .bDirection, dCurrentDate)
             ' This must run before nLastOrderRec is overwritten on the next line, because it
             ' counts bars from the previous order to this one.
@@ -75,7 +74,7 @@ Partial Public Class CBlockTradePlans
 
         For Each oOrder As ITradePlanOrder In oData.oCurrentCondition.Orders
             oOrder.OrderNumber = oData.oDP.Symbol & "-" & nRec & "-" & dFillPrice
-            If oOrder.OrderAction = IOrder.enuOrderAction.Buy Or oOrder.OrderAction = IOrder.enuOrderAction.Cover Then
+            If oOrder.OrderAction = IOrder.enuOrderAction.enuBuy Or oOrder.OrderAction = IOrder.enuOrderAction.enuCover Then
                 fShares = oOrder.Quantity
             Else : fShares = -1 * oOrder.Quantity
             End If
@@ -146,9 +145,9 @@ Partial Public Class CBlockTradePlans
         If Not GetMultilegPrices(oCondition, oDP, nStartRec, nCurrentRec, fTotalClose, fTotalOpen, fTotalHigh, fTotalLow, fTotalClosePrior, colPositions) Then Return False
 
         Select Case nOrderType
-            Case IOrder.enuOrderType.AtMarketMOO 'in theory should never get here - at market Multileg orders not supported
+            Case IOrder.enuOrderType.enuMarketOpen 'in theory should never get here - at market Multileg orders not supported
                 bReady = (nCurrentRec >= nUseableRec + 1)
-            Case IOrder.enuOrderType.LimitCB
+            Case IOrder.enuOrderType.enuLimit
                 bReady = (nCurrentRec >= nUseableRec + 1) Or bAnyOpenPosition
                 If bReady Then
                     dLimitPrice = COrderUtils.GetPriceFromOffsetMultileg(colPositions, oDP, oDP.Close(nCurrentRec), oDP.Date(nCurrentRec), fTotalClose, fTotalOpen, fTotalClosePrior, oCondition.MultiLegOrderLevel, oDP.ATR(nCurrentRec), _
@@ -176,11 +175,11 @@ Partial Public Class CBlockTradePlans
         colPositions = New List(Of CPositionInfo)
 
         For Each oOrder As ITradePlanOrder In oCondition.Orders
-            If oOrder.OrderClass = IOrder.enuOrderClass.Stock OrElse _
-            oOrder.OrderClass = IOrder.enuOrderClass.Option OrElse oOrder.OrderClass = IOrder.enuOrderClass.Fut Then
+            If oOrder.OrderClass = IOrder.enuOrderClass.enuStockFuture OrElse _
+            oOrder.OrderClass = IOrder.enuOrderClass.enuCall OrElse oOrder.OrderClass = IOrder.enuOrderClass.enuStockFuture Then
                 'set current rec to calc period
                 If oDP.Period.Calculated Then
-                    oDP_sym = oDP.GetDP(enuDPConfirmation.Intrabar, oDP.Period.BasePeriodicity, oDP.Period.BaseCompression)
+                    oDP_sym = oDP.GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, oDP.Period.BasePeriodicity, oDP.Period.BaseCompression)
                     If oDP_sym Is Nothing Then Return False
                     Dim nRec As Integer = oDP_sym.FindRecordByDate(dDate)
                     If nRec < 0 Then Return False 'this should not happen
@@ -195,13 +194,13 @@ Partial Public Class CBlockTradePlans
             Dim oPosData = New CPositionInfo(oDP_sym, True)
             Dim bBuy As Boolean
 
-            If oOrder.OrderClass = IOrder.enuOrderClass.Fut OrElse oOrder.OrderClass = IOrder.enuOrderClass.Option Then
+            If oOrder.OrderClass = IOrder.enuOrderClass.enuStockFuture OrElse oOrder.OrderClass = IOrder.enuOrderClass.enuCall Then
                 oOption = CreateOptionContractInOrder(oOrder, oDP, nStartRec, False)
                 If oOption Is Nothing Then Return False
 
                 oPosData.Contract = oOption.Contract
                 oPosData.Symbol = oOption.Contract.Symbol
-                oPosData.SymbolType = enuSymbolType.Option
+                oPosData.SymbolType = enuSymbolType.enuSymbolTypeOption
                 ' Option and future legs carry a quantity of 100 and stock legs 1. The sign is
                 ' flipped below for sells, so a sold option leg ends at -100.
                 oPosData.Quantity = 100
@@ -213,18 +212,18 @@ Partial Public Class CBlockTradePlans
 
             oPosData.OrderClass = oOrder.OrderClass
 
-            bBuy = oOrder.OrderAction = IOrder.enuOrderAction.Buy Or oOrder.OrderAction = IOrder.enuOrderAction.Cover
+            bBuy = oOrder.OrderAction = IOrder.enuOrderAction.enuBuy Or oOrder.OrderAction = IOrder.enuOrderAction.enuCover
 
             If Not bBuy Then
                 oPosData.Quantity *= -1
             End If
 
             Select Case oOrder.OrderClass
-                Case IOrder.enuOrderClass.Stock
+                Case IOrder.enuOrderClass.enuStockFuture
                     fHigh = oDP_sym.High(nCurrentRec)
                     fLow = oDP_sym.Low(nCurrentRec)
                     fClose = oDP_sym.Close(nCurrentRec)
-                Case IOrder.enuOrderClass.Option, IOrder.enuOrderClass.Fut
+                Case IOrder.enuOrderClass.enuCall, IOrder.enuOrderClass.enuStockFuture
                     fHigh = oOption.HistHigh(oDP_sym, nCurrentRec)
                     fLow = oOption.HistLow(oDP_sym, nCurrentRec)
                     fClose = oOption.HistClose(oDP_sym, nCurrentRec)
@@ -262,7 +261,7 @@ Partial Public Class CBlockTradePlans
                                   ByRef dStopPrice As Double, ByRef dLimitPrice As Double, ByRef dOrderLevel As Double) As Boolean
         Dim nUseableRec As Integer, nUseableSigRec As Integer
         Dim nOrderType As IOrder.enuOrderType = oOrder.OrderType
-        Dim bLong As Boolean = (oOrder.OrderAction = IOrder.enuOrderAction.Buy Or oOrder.OrderAction = IOrder.enuOrderAction.Cover)
+        Dim bLong As Boolean = (oOrder.OrderAction = IOrder.enuOrderAction.enuBuy Or oOrder.OrderAction = IOrder.enuOrderAction.enuCover)
         Dim dCurrDate As Date
         Dim fHighUnderlying As Single, fLowUnderlying As Single, fCloseUnderlying As Single
         Dim oDP_sym As CNSDPBase
@@ -275,19 +274,19 @@ Partial Public Class CBlockTradePlans
         ' converted type, not oOrder.OrderType.
         If Not GetUseableRecords(oDP, nStartRec, nCurrentRec, nSigRec, False, nUseableRec, nUseableSigRec, dCurrDate, nOrderType) Then Return False
 
-        If oOrder.OrderClass = IOrder.enuOrderClass.Stock OrElse oOrder.OrderClass = IOrder.enuOrderClass.Option OrElse _
-            oOrder.OrderClass = IOrder.enuOrderClass.Fut Then
+        If oOrder.OrderClass = IOrder.enuOrderClass.enuStockFuture OrElse oOrder.OrderClass = IOrder.enuOrderClass.enuCall OrElse _
+            oOrder.OrderClass = IOrder.enuOrderClass.enuStockFuture Then
 
             'set current rec to calc period
             If oDP.Period.Calculated Then bTradePlan = True Else bTradePlan = False
             If bTradePlan Then
-                oDP_sym = oDP.GetDP(enuDPConfirmation.Intrabar, oDP.Period.BasePeriodicity, oDP.Period.BaseCompression)
+                oDP_sym = oDP.GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, oDP.Period.BasePeriodicity, oDP.Period.BaseCompression)
                 If oDP_sym Is Nothing Then Return False
                 nRec = oDP_sym.FindRecordByDate(dCurrDate)
                 If nRec < 0 Then Return False 'this should not happen
                 ' Stop-on-open and stop-on-close orders look at the next base bar after the date.
                 ' With no next bar, the order cannot be ready.
-                If nOrderType = IOrder.enuOrderType.StopLOO OrElse nOrderType = IOrder.enuOrderType.StopLOC Then
+                If nOrderType = IOrder.enuOrderType.enuLimitOpen OrElse nOrderType = IOrder.enuOrderType.enuLimitClose Then
                     nRec += 1
                     If nRec >= oDP_sym.NumRec Then Return False
                 End If
@@ -298,28 +297,28 @@ Partial Public Class CBlockTradePlans
 
         'Futures are stored as option contracts but combired into one underlying bar
         Select Case oOrder.OrderClass
-            Case IOrder.enuOrderClass.Option, IOrder.enuOrderClass.Fut
+            Case IOrder.enuOrderClass.enuCall, IOrder.enuOrderClass.enuStockFuture
                 fHighUnderlying = oOption.HistHigh(oDP_sym, nCurrentRec)
                 fLowUnderlying = oOption.HistLow(oDP_sym, nCurrentRec)
                 fCloseUnderlying = oOption.HistClose(oDP_sym, nCurrentRec)
-            Case IOrder.enuOrderClass.EquPair1
+            Case IOrder.enuOrderClass.enuSpreadA
                 ' Pair prices are looked up by date, not by record, so the remapped record does
                 ' not apply to them.
-                fHighUnderlying = oDP.PairPrice1(enuPrice.High, dCurrDate)
-                fLowUnderlying = oDP.PairPrice1(enuPrice.Low, dCurrDate)
-                fCloseUnderlying = oDP.PairPrice1(enuPrice.Close, dCurrDate)
-            Case IOrder.enuOrderClass.EquPair2
-                fHighUnderlying = oDP.PairPrice2(enuPrice.High, dCurrDate)
-                fLowUnderlying = oDP.PairPrice2(enuPrice.Low, dCurrDate)
-                fCloseUnderlying = oDP.PairPrice2(enuPrice.Close, dCurrDate)
-            Case IOrder.enuOrderClass.Stock
+                fHighUnderlying = oDP.PairPrice1(enuPrice.enuHigh, dCurrDate)
+                fLowUnderlying = oDP.PairPrice1(enuPrice.enuLow, dCurrDate)
+                fCloseUnderlying = oDP.PairPrice1(enuPrice.enuClose, dCurrDate)
+            Case IOrder.enuOrderClass.enuSpreadB
+                fHighUnderlying = oDP.PairPrice2(enuPrice.enuHigh, dCurrDate)
+                fLowUnderlying = oDP.PairPrice2(enuPrice.enuLow, dCurrDate)
+                fCloseUnderlying = oDP.PairPrice2(enuPrice.enuClose, dCurrDate)
+            Case IOrder.enuOrderClass.enuStockFuture
                 fHighUnderlying = oDP_sym.High(nCurrentRec)
                 fLowUnderlying = oDP_sym.Low(nCurrentRec)
                 fCloseUnderlying = oDP_sym.Close(nCurrentRec)
         End Select
 
         Select Case True
-            Case nOrderType = IOrder.enuOrderType.AtMarketMOO
+            Case nOrderType = IOrder.enuOrderType.enuMarketOpen
                 ' A market-on-open order with a positive StopOffset is ready at once, without
                 ' waiting for the bar after the useable record.
                 If oOrder.StopOffset > 0 Then
@@ -328,21 +327,21 @@ Partial Public Class CBlockTradePlans
                     bReady = True
                 End If
 
-            Case nOrderType = IOrder.enuOrderType.StopMIT
+            Case nOrderType = IOrder.enuOrderType.enuLimitStop
                 If bAnyOpenPosition Then
                     bReady = True
                 ElseIf nCurrentRec >= nUseableRec + 1 Then
                     bReady = True
                 End If
 
-            Case nOrderType = IOrder.enuOrderType.StopLOO, nOrderType = IOrder.enuOrderType.StopLOC
+            Case nOrderType = IOrder.enuOrderType.enuLimitOpen, nOrderType = IOrder.enuOrderType.enuLimitClose
                 bReady = nCurrentRec >= nUseableRec + 1
 
             ' AndAlso binds tighter than OrElse, so LimitCB matches whatever StopTriggered is,
             ' while StopLimitCB matches here only after its stop has triggered.
-            Case nOrderType = IOrder.enuOrderType.LimitCB OrElse nOrderType = IOrder.enuOrderType.StopLimitCB AndAlso oOrder.StopTriggered
+            Case nOrderType = IOrder.enuOrderType.enuLimit OrElse nOrderType = IOrder.enuOrderType.enuStopLimit AndAlso oOrder.StopTriggered
                 'if there is an open position OR the current date is after the current bar, BP can be limited to the previous close
-                If oOrder.LimitOffsetUnit = IOrder.enuOffsetUnit.Percent Then
+                If oOrder.LimitOffsetUnit = IOrder.enuOffsetUnit.enuOffsetUnitPercent Then
                     ' Percent offsets count from the signal record and other units from the start
                     ' record. An open position makes the order ready regardless.
                     bReady = nCurrentRec >= nUseableSigRec + 1 Or bAnyOpenPosition
@@ -350,14 +349,14 @@ Partial Public Class CBlockTradePlans
                     bReady = nCurrentRec >= nUseableRec + 1 Or bAnyOpenPosition
                 End If
                 If bReady Then
-                    If oOrder.OrderClass = IOrder.enuOrderClass.Stock Then
+                    If oOrder.OrderClass = IOrder.enuOrderClass.enuStockFuture Then
                         dLimitPrice = COrderUtils.GetPriceFromOffset(oDP, nStartRec, oOrder.ATRPeriods, oOrder.LimitOffset, oOrder.LimitOffsetDirection, oOrder.LimitOffsetUnit, dEntry, False)
                     Else
                         dLimitPrice = COrderUtils.GetPriceFromOffset(oDP, oOption.Contract, nStartRec, oOrder.ATRPeriods, oOrder.LimitOffset, oOrder.LimitOffsetDirection, oOrder.LimitOffsetUnit, dEntry, bLong, False)
                     End If
                     ' A zero price means no price could be derived, so the order is not ready.
                     If dLimitPrice <> 0 Then
-                        If oOrder.OrderAction = IOrder.enuOrderAction.Buy Or oOrder.OrderAction = IOrder.enuOrderAction.Cover Then
+                        If oOrder.OrderAction = IOrder.enuOrderAction.enuBuy Or oOrder.OrderAction = IOrder.enuOrderAction.enuCover Then
                             ' A buy limit is reachable when it is at or above the bar low, and a
                             ' sell limit when it is at or below the bar high.
                             bReady = CompareDoubleToSingle(dLimitPrice, fLowUnderlying, 0.00001) >= 0
@@ -373,15 +372,15 @@ Partial Public Class CBlockTradePlans
             ' Same precedence as above: StopMarketCB always matches, but StopLimitCB matches only
             ' while its stop is untriggered. Select Case True takes the first matching case, so a
             ' triggered StopLimitCB never reaches this branch.
-            Case nOrderType = IOrder.enuOrderType.StopMarketCB OrElse nOrderType = IOrder.enuOrderType.StopLimitCB AndAlso Not oOrder.StopTriggered
+            Case nOrderType = IOrder.enuOrderType.enuStopMarket OrElse nOrderType = IOrder.enuOrderType.enuStopLimit AndAlso Not oOrder.StopTriggered
                 'if there is an open position OR the current date is after the current bar, BP can be stoped to the previous close
-                If oOrder.StopOffsetUnit = IOrder.enuOffsetUnit.Percent Then
+                If oOrder.StopOffsetUnit = IOrder.enuOffsetUnit.enuOffsetUnitPercent Then
                     bReady = nCurrentRec >= nUseableSigRec + 1 Or bAnyOpenPosition
                 Else
                     bReady = nCurrentRec >= nUseableRec + 1 Or bAnyOpenPosition
                 End If
                 If bReady Then
-                    If oOrder.OrderClass = IOrder.enuOrderClass.Stock Then
+                    If oOrder.OrderClass = IOrder.enuOrderClass.enuStockFuture Then
                         dStopPrice = COrderUtils.GetPriceFromOffset(oDP, nStartRec, oOrder.ATRPeriods, oOrder.StopOffset, oOrder.StopOffsetDirection, oOrder.StopOffsetUnit, dEntry, False)
                     Else
                         dStopPrice = COrderUtils.GetPriceFromOffset(oDP, oOption.Contract, nStartRec, oOrder.ATRPeriods, oOrder.StopOffset, oOrder.StopOffsetDirection, oOrder.StopOffsetUnit, dEntry, bLong, False)
@@ -389,7 +388,7 @@ Partial Public Class CBlockTradePlans
                     If dStopPrice <> 0 Then
                         ' A sell stop triggers when the bar low reaches down to it, and a buy stop
                         ' when the bar high reaches up to it.
-                        If oOrder.OrderAction = IOrder.enuOrderAction.Sell Or oOrder.OrderAction = IOrder.enuOrderAction.Short Then
+                        If oOrder.OrderAction = IOrder.enuOrderAction.enuSell Or oOrder.OrderAction = IOrder.enuOrderAction.enuSellShort Then
                             bReady = CompareDoubleToSingle(dStopPrice, fLowUnderlying, 0.00001) >= 0
                         Else : bReady = CompareDoubleToSingle(dStopPrice, fHighUnderlying, 0.00001) <= 0
                         End If
@@ -403,7 +402,7 @@ Partial Public Class CBlockTradePlans
         End Select
 
         'if it is a stop limit order and it is turned on - call it again to see if the order should actually go
-        If nOrderType = IOrder.enuOrderType.StopLimitCB And bReady AndAlso Not oOrder.StopTriggered Then
+        If nOrderType = IOrder.enuOrderType.enuStopLimit And bReady AndAlso Not oOrder.StopTriggered Then
             ' StopTriggered stays set on the order after this call. The recursive call then takes
             ' the limit branch for the same bar, and it recurses at most once because the flag is
             ' now True.
@@ -446,9 +445,9 @@ Partial Public Class CBlockTradePlans
                 ' Outside ledger time and loss optimization, single-leg stop orders on a
                 ' calculated period are treated as market-on-open orders. The caller's order type
                 ' is changed through the ByRef argument.
-                If goGlobals.Mode <> enuMode.LedgerTime AndAlso goGlobals.Mode <> enuMode.LossOptimization Then 'not allowed in ledger time or loss optimization
-                    If nUseableOrderType = IOrder.enuOrderType.StopMarketCB OrElse nUseableOrderType = IOrder.enuOrderType.StopLimitCB Then
-                        nUseableOrderType = IOrder.enuOrderType.AtMarketMOO
+                If goGlobals.Mode <> enuMode.TRADES_MODE AndAlso goGlobals.Mode <> enuMode.SIMULATION_MODE Then 'not allowed in ledger time or loss optimization
+                    If nUseableOrderType = IOrder.enuOrderType.enuStopMarket OrElse nUseableOrderType = IOrder.enuOrderType.enuStopLimit Then
+                        nUseableOrderType = IOrder.enuOrderType.enuMarketOpen
                     End If
                 End If
             End If
@@ -487,7 +486,7 @@ Partial Public Class CBlockTradePlans
         Dim bTradePlan As Boolean
         Dim fStopPrice As Double, fLimitPrice As Double
         Dim dFillPrice As Double
-        Dim bBuy As Boolean = (oOrder.OrderAction = IOrder.enuOrderAction.Buy Or oOrder.OrderAction = IOrder.enuOrderAction.Cover)
+        Dim bBuy As Boolean = (oOrder.OrderAction = IOrder.enuOrderAction.enuBuy Or oOrder.OrderAction = IOrder.enuOrderAction.enuCover)
         Dim dEntryDate As Date, dFill As Date, nRec As Integer
 
         dEntryDate = oDP.Date(nStartRec)
@@ -502,17 +501,17 @@ Partial Public Class CBlockTradePlans
         End If
         dCurrentDate = dFill
 
-        If oOrder.OrderClass = IOrder.enuOrderClass.Stock OrElse oOrder.OrderClass = IOrder.enuOrderClass.Option OrElse _
-            oOrder.OrderClass = IOrder.enuOrderClass.Fut Then
+        If oOrder.OrderClass = IOrder.enuOrderClass.enuStockFuture OrElse oOrder.OrderClass = IOrder.enuOrderClass.enuCall OrElse _
+            oOrder.OrderClass = IOrder.enuOrderClass.enuStockFuture Then
             'set current rec to calc period
             If oDP.Period.Calculated Then bTradePlan = True Else bTradePlan = False
             If bTradePlan Then
-                oFillDP = oDP.GetDP(enuDPConfirmation.Intrabar, oDP.Period.BasePeriodicity, oDP.Period.BaseCompression)
+                oFillDP = oDP.GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, oDP.Period.BasePeriodicity, oDP.Period.BaseCompression)
                 If oFillDP Is Nothing Then Return Nothing
                 nFillStartRec = oFillDP.FindRecordByDate(dEntryDate)
                 nFillRec = oFillDP.FindRecordByDate(dFill)
                 If nFillStartRec < 0 OrElse nFillRec < 0 Then Return Nothing
-                If oOrder.OrderType <> IOrder.enuOrderType.StopMIT Then
+                If oOrder.OrderType <> IOrder.enuOrderType.enuLimitStop Then
                     ' Except for StopMIT, the fill happens on the next base bar after that date.
                     ' Past the last bar there is no fill.
                     nFillRec += 1
@@ -527,7 +526,7 @@ Partial Public Class CBlockTradePlans
 
         'Futures are stored as option contracts but combired into one underlying bar
         Select Case oOrder.OrderClass
-            Case IOrder.enuOrderClass.Option, IOrder.enuOrderClass.Fut
+            Case IOrder.enuOrderClass.enuCall, IOrder.enuOrderClass.enuStockFuture
                 ' fClose comes from the start record, while open, high, low and current close come
                 ' from the fill bar.
                 fClose = oOption.HistClose(oFillDP, nFillStartRec)
@@ -535,19 +534,19 @@ Partial Public Class CBlockTradePlans
                 fCloseCurrent = oOption.HistClose(oFillDP, nFillRec)
                 fLow = oOption.HistLow(oFillDP, nFillRec)
                 fHigh = oOption.HistHigh(oFillDP, nFillRec)
-            Case IOrder.enuOrderClass.EquPair1
-                fClose = oDP.PairPrice1(enuPrice.Close, dEntryDate)
-                fOpen = oDP.PairPrice1(enuPrice.Open, dCurrentDate)
-                fCloseCurrent = oDP.PairPrice1(enuPrice.Close, dCurrentDate)
-                fLow = oDP.PairPrice1(enuPrice.Low, dCurrentDate)
-                fHigh = oDP.PairPrice1(enuPrice.High, dCurrentDate)
-            Case IOrder.enuOrderClass.EquPair2
-                fClose = oDP.PairPrice2(enuPrice.Close, dEntryDate)
-                fOpen = oDP.PairPrice2(enuPrice.Open, dCurrentDate)
-                fCloseCurrent = oDP.PairPrice2(enuPrice.Close, dCurrentDate)
-                fLow = oDP.PairPrice2(enuPrice.Low, dCurrentDate)
-                fHigh = oDP.PairPrice2(enuPrice.High, dCurrentDate)
-            Case IOrder.enuOrderClass.Stock
+            Case IOrder.enuOrderClass.enuSpreadA
+                fClose = oDP.PairPrice1(enuPrice.enuClose, dEntryDate)
+                fOpen = oDP.PairPrice1(enuPrice.enuOpen, dCurrentDate)
+                fCloseCurrent = oDP.PairPrice1(enuPrice.enuClose, dCurrentDate)
+                fLow = oDP.PairPrice1(enuPrice.enuLow, dCurrentDate)
+                fHigh = oDP.PairPrice1(enuPrice.enuHigh, dCurrentDate)
+            Case IOrder.enuOrderClass.enuSpreadB
+                fClose = oDP.PairPrice2(enuPrice.enuClose, dEntryDate)
+                fOpen = oDP.PairPrice2(enuPrice.enuOpen, dCurrentDate)
+                fCloseCurrent = oDP.PairPrice2(enuPrice.enuClose, dCurrentDate)
+                fLow = oDP.PairPrice2(enuPrice.enuLow, dCurrentDate)
+                fHigh = oDP.PairPrice2(enuPrice.enuHigh, dCurrentDate)
+            Case IOrder.enuOrderClass.enuStockFuture
                 fClose = oFillDP.Close(nFillStartRec)
                 fOpen = oFillDP.Open(nFillRec)
                 fCloseCurrent = oFillDP.Close(nFillRec)
@@ -556,7 +555,7 @@ Partial Public Class CBlockTradePlans
         End Select
 
         Select Case oOrder.OrderType
-            Case IOrder.enuOrderType.AtMarketMOO
+            Case IOrder.enuOrderType.enuMarketOpen
                 If oOrder.StopOffset > 0 Then
                     ' Here StopOffset is used directly as the stop price, not as an offset.
                     fStopPrice = CSng(oOrder.StopOffset)
@@ -566,20 +565,20 @@ Partial Public Class CBlockTradePlans
                         fOpen = dEntry
                     End If
                 End If
-            Case IOrder.enuOrderType.StopMarketCB
-                If oOrder.OrderClass = IOrder.enuOrderClass.Stock Then
+            Case IOrder.enuOrderType.enuStopMarket
+                If oOrder.OrderClass = IOrder.enuOrderClass.enuStockFuture Then
                     fStopPrice = COrderUtils.GetPriceFromOffset(oDP, nStartRec, oOrder.ATRPeriods, oOrder.StopOffset, oOrder.StopOffsetDirection, oOrder.StopOffsetUnit, dEntry, False)
                 Else
                     fStopPrice = COrderUtils.GetPriceFromOffset(oDP, oOption.Contract, nStartRec, oOrder.ATRPeriods, oOrder.StopOffset, oOrder.StopOffsetDirection, oOrder.StopOffsetUnit, dEntry, bBuy, False)
                 End If
-            Case IOrder.enuOrderType.LimitCB
-                If oOrder.OrderClass = IOrder.enuOrderClass.Stock Then
+            Case IOrder.enuOrderType.enuLimit
+                If oOrder.OrderClass = IOrder.enuOrderClass.enuStockFuture Then
                     fLimitPrice = COrderUtils.GetPriceFromOffset(oDP, nStartRec, oOrder.ATRPeriods, oOrder.LimitOffset, oOrder.LimitOffsetDirection, oOrder.LimitOffsetUnit, dEntry, False)
                 Else
                     fLimitPrice = COrderUtils.GetPriceFromOffset(oDP, oOption.Contract, nStartRec, oOrder.ATRPeriods, oOrder.LimitOffset, oOrder.LimitOffsetDirection, oOrder.LimitOffsetUnit, dEntry, bBuy, False)
                 End If
-            Case IOrder.enuOrderType.StopLimitCB
-                If oOrder.OrderClass = IOrder.enuOrderClass.Stock Then
+            Case IOrder.enuOrderType.enuStopLimit
+                If oOrder.OrderClass = IOrder.enuOrderClass.enuStockFuture Then
                     fLimitPrice = COrderUtils.GetPriceFromOffset(oDP, nStartRec, oOrder.ATRPeriods, oOrder.LimitOffset, oOrder.LimitOffsetDirection, oOrder.LimitOffsetUnit, dEntry, False)
                     fStopPrice = COrderUtils.GetPriceFromOffset(oDP, nStartRec, oOrder.ATRPeriods, oOrder.StopOffset, oOrder.StopOffsetDirection, oOrder.StopOffsetUnit, dEntry, False)
                 Else
@@ -593,7 +592,7 @@ Partial Public Class CBlockTradePlans
 
         dFillPrice = COrderUtils.GetFillPrice(oOrder.OrderClass, oOrder.OrderType, oOrder.OrderAction, bLossStop, bPositionStop, bDirection, fStopPrice, fLimitPrice, fCloseableQuantity, fOpen, fHigh, fLow, fClose, True)
         'if high/low moved to its max/min, check if high/low equals open or is between high and low figure it is gap through and set the fill price to open, which is then adjusted for slippage
-        If oOrder.OrderType <> IOrder.enuOrderType.StopMIT AndAlso Not (CompareDoubleToSingle(dFillPrice, fLow, 0.00001) >= 0 And CompareDoubleToSingle(dFillPrice, fHigh, 0.00001) <= 0) Then
+        If oOrder.OrderType <> IOrder.enuOrderType.enuLimitStop AndAlso Not (CompareDoubleToSingle(dFillPrice, fLow, 0.00001) >= 0 And CompareDoubleToSingle(dFillPrice, fHigh, 0.00001) <= 0) Then
             dFillPrice = fOpen
         End If
 

@@ -53,10 +53,10 @@ Partial Public Class CBlockTradePlans
         End If
 
         Select Case oData.oCurrentCondition.MultiLegOrderType
-            Case ITradeCondition.enuMultiLegOrderType.MultiLegFromDollar
+            Case IOrder.enuOrderType.enuLimit
                 dFillPrice = COrderUtils.GetPriceFromOffsetMultileg(colPositions, oDP, oDP.Close(nCurrentRec), oDP.Date(nCurrentRec), fVal1, fVal2, fUnderlyerPrice, oData.oCurrentCondition.MultiLegOrderLevel, oDP.ATR(nCurrentRec), oData.oCurrentCondition.MultiLegOffsetDirection, oData.oCurrentCondition.MultiLegOrderLevelUnit, dEntry, False)
 
-            Case ITradeCondition.enuMultiLegOrderType.MultiLegFromPercent
+            Case IOrder.enuOrderType.enuMarket
                 ' For percent orders, the fill is the first value from GetMultilegPrices, taken as
                 ' is.
                 dFillPrice = fVal1
@@ -116,10 +116,10 @@ Error_Renamed:
 
         ' Margin-traded instruments are measured against margin, and everything else against the
         ' entry value.
-        If (oProfitData.SymbolType = enuSymbolType.eFutureInstrument) _
-                OrElse (oProfitData.SymbolType = enuSymbolType.eFutureInstrument) _
-                OrElse (oProfitData.SymbolType = enuSymbolType.eOptionInstrument) _
-                OrElse (oProfitData.SymbolType = enuSymbolType.eCFDInstrument) Then
+        If (oProfitData.SymbolType = enuSymbolType.enuSymbolTypeFuture) _
+                OrElse (oProfitData.SymbolType = enuSymbolType.enuSymbolTypeFuture) _
+                OrElse (oProfitData.SymbolType = enuSymbolType.enuSymbolTypeOption) _
+                OrElse (oProfitData.SymbolType = enuSymbolType.enuSymbolTypeFuture) Then
             fBase = oProfitData.Margin
         Else
             fBase = fEntryValue
@@ -196,7 +196,7 @@ Error_Renamed:
             Dim ofProfit As TypeProfit = Nothing
             ' The sign is derived from bLong; only the gross amount of the result is returned.
             ofProfit.Calculate(anTBOs, nNumBarsPerYear, _
-                                oProfitData, 0, IIf(bLong, enuSigSign.ssPositive, enuSigSign.ssNegative), _
+                                oProfitData, 0, IIf(bLong, enuSigSign.enuLong, enuSigSign.enuShort), _
                                 nBarEntry, fPriceEntry, nBarExit, fPriceExit)
             CalculateGrossProfit = ofProfit.fGross
 
@@ -223,7 +223,7 @@ Error_Renamed:
         Try
             Dim ofProfit As TypeProfit = Nothing
             ofProfit.Calculate(anTBOs, nNumBarsPerYear, _
-                                oProfitData, 0, IIf(bLong, enuSigSign.ssPositive, enuSigSign.ssNegative), _
+                                oProfitData, 0, IIf(bLong, enuSigSign.enuLong, enuSigSign.enuShort), _
                                 nBarEntry, fPriceEntry, nBarExit, fPriceExit)
             ' This returns the percentage gross from the same calculation as CalculateGrossProfit.
             CalculateGrossProfitPerc = ofProfit.fPctGross
@@ -270,7 +270,7 @@ Error_Renamed:
 
                         nBarsInTrade = alTBO(aoOrders(nOrder).nExitRec) - alTBO(aoOrders(nOrder).nEntryRec)
 
-                        oSign = IIf(aoOrders(nOrder).bLong = False, enuSigSign.ssNegative, enuSigSign.ssPositive)
+                        oSign = IIf(aoOrders(nOrder).bLong = False, enuSigSign.enuShort, enuSigSign.enuLong)
 
                         ' The return base is margin when oProfitData uses margin, otherwise the
                         ' entry value. A zero base zeroes the order's percentages and APR.
@@ -332,9 +332,9 @@ Error_Renamed:
             If nStopStartRec <= oData.nSigRec Then nStopStartRec += 1
 
             If oData.oTradePlan.LongSide = True Then
-                oSignalType = enuSignals.Long
+                oSignalType = enuSignals.enuSignalsLong
             Else
-                oSignalType = enuSignals.Short
+                oSignalType = enuSignals.enuSignalsShort
             End If
 
             'Get number of records
@@ -358,14 +358,14 @@ Error_Renamed:
                 ' No end marker is drawn on the last record unless that record is also the current
                 ' one.
                 If nEndRec <> oData.oDP.NumRec - 1 OrElse nEndRec = oData.nRec Then
-                    oSystemPlot.PlotPriceVerticalMarker(nEndRec, oData.oDP.High(nEndRec), oData.oDP.Low(nEndRec), ColorTranslator.ToOle(Color.FromArgb(nColor)), enuLineStyle.eSolid, 1)
+                    oSystemPlot.PlotPriceVerticalMarker(nEndRec, oData.oDP.High(nEndRec), oData.oDP.Low(nEndRec), ColorTranslator.ToOle(Color.FromArgb(nColor)), enuLineStyle.enuLineStyleSolid, 1)
                 End If
 
             End If
 
             For Each oCondition In oData.oCurrentStep.Conditions
-                If oCondition.ConditionType = ITradeCondition.enuConditionType.eActionCondition OrElse _
-                    oCondition.ConditionType = ITradeCondition.enuConditionType.eCondition Then
+                If oCondition.ConditionType = ITradeCondition.enuConditionType.enuBoth OrElse _
+                    oCondition.ConditionType = ITradeCondition.enuConditionType.enuVirtual Then
 
                     If Not oCondition.Stop Is Nothing Then
                         ' A stop is plotted only when its start record is valid and does not lie
@@ -374,7 +374,7 @@ Error_Renamed:
 
                             If oCondition.Stop.PositionBased = True Then
                                 oSignal.AddSignal(oSignalType, oData.fEntryValue, nStopStartRec, oData.aoPositions)
-                                oSignal.AddSignal(enuSignals.Exit, oData.nPlotEndRec)
+                                oSignal.AddSignal(enuSignals.enuSignalsExit, oData.nPlotEndRec)
                             Else
                                 ' When the step starts and ends on the same record, the stop is
                                 ' measured from the underlyer leg's last order price; otherwise it
@@ -388,7 +388,7 @@ Error_Renamed:
                                     fFromValue = oData.colPositions.Item(oData.nUnderlyerLegID).fPrevOrderPrice
                                 End If
                                 oSignal.AddSignal(oSignalType, fFromValue, nStopStartRec)
-                                oSignal.AddSignal(enuSignals.Exit, oData.nPlotEndRec)
+                                oSignal.AddSignal(enuSignals.enuSignalsExit, oData.nPlotEndRec)
                             End If
 
                             If oCondition.Plot(oData.oDP, oSignal, goIndiLib, oSystemPlot, oDisplaySettings, oData.anLongScore, oData.anShortScore, oStopPlotinfo) Then
@@ -469,7 +469,7 @@ Error_Renamed:
         If bFulcrum = True Then
 
             Dim oFulcrumDisplayInfo(3) As CPlottableBase.TypeFulcrumPlotInfo
-            Dim nStyle As enuLineStyle = enuLineStyle.eSolid
+            Dim nStyle As enuLineStyle = enuLineStyle.enuLineStyleSolid
 
             oFulcrumDisplayInfo(0).sName = "Long Position"
             oFulcrumDisplayInfo(1).sName = "Short Position"
@@ -484,7 +484,7 @@ Error_Renamed:
                 ' Once nIndex passes 1, nStyle stays dotted. The position lines therefore default
                 ' to solid, and the cushion and zone lines default to dotted.
                 If nIndex > 1 Then
-                    nStyle = enuLineStyle.eDot
+                    nStyle = enuLineStyle.enuLineStyleDot
                 End If
                 oFulcrumDisplayInfo(nIndex).nStyle = oDisplaySettings.LineStyle("Fulcrum_" & oFulcrumDisplayInfo(nIndex).sName, "Style", nStyle)
             Next
@@ -511,21 +511,21 @@ Error_Renamed:
                         ' not short-only. When RespectSignalDirection is set, the order must also
                         ' be long.
                         bPlotLongLine = bUsePriceDev1 AndAlso _
-                            nEntryType <> ITradePlan.enuEntryType.eShort AndAlso _
+                            nEntryType <> ITradePlan.enuEntryType.enuShorts AndAlso _
                             CBool(IIf(oFulcrum.RespectSignalDirection, oOrder.bLong, True))
 
                         ' A short line mirrors the long rule: it needs the second deviation
                         ' series, a non-long-only entry type and, when direction is respected, a
                         ' short order.
                         bPlotShortLine = bUsePriceDev2 AndAlso _
-                            nEntryType <> ITradePlan.enuEntryType.eLong AndAlso _
+                            nEntryType <> ITradePlan.enuEntryType.enuLongs AndAlso _
                             CBool(IIf(oFulcrum.RespectSignalDirection, Not oOrder.bLong, True))
 
                         ' long trade cushion
 
                         If bPlotLongLine = True Then
 
-                            PlotLine(nFulcrumRec, fPrice1, oOrder.nFulcrumEndRec, fPrice1, nMaxLineCount, afValues, afEndRecValues, anYPositions, anLineWidth, nMaxLineCount)
+                            OSStops.modStops.PlotLine(nFulcrumRec, fPrice1, oOrder.nFulcrumEndRec, fPrice1, nMaxLineCount, afValues, afEndRecValues, anYPositions, anLineWidth, nMaxLineCount)
                             ' This call must come directly after each PlotLine. It fills the
                             ' color, width and style slot at nMaxLineCount - 1, so it has to run
                             ' while that index still matches the line just added.
@@ -537,7 +537,7 @@ Error_Renamed:
 
                         If bPlotShortLine = True Then
 
-                            PlotLine(nFulcrumRec, fPrice2, oOrder.nFulcrumEndRec, fPrice2, nMaxLineCount, afValues, afEndRecValues, anYPositions, anLineWidth, nMaxLineCount)
+                            OSStops.modStops.PlotLine(nFulcrumRec, fPrice2, oOrder.nFulcrumEndRec, fPrice2, nMaxLineCount, afValues, afEndRecValues, anYPositions, anLineWidth, nMaxLineCount)
                             AddFulcrumDiplayLine(nMaxLineCount, oFulcrumDisplayInfo(1), anLineColor, anLineWidths, anLineStyles)
 
                         End If
@@ -547,7 +547,7 @@ Error_Renamed:
 
                             If bPlotLongLine = True Then
 
-                                PlotLine(nFulcrumRec, oFulcrum.TradingUpperCushionLevel, oOrder.nFulcrumEndRec, oFulcrum.TradingUpperCushionLevel, nMaxLineCount, afValues, afEndRecValues, anYPositions, anLineWidth, nMaxLineCount)
+                                OSStops.modStops.PlotLine(nFulcrumRec, oFulcrum.TradingUpperCushionLevel, oOrder.nFulcrumEndRec, oFulcrum.TradingUpperCushionLevel, nMaxLineCount, afValues, afEndRecValues, anYPositions, anLineWidth, nMaxLineCount)
                                 AddFulcrumDiplayLine(nMaxLineCount, oFulcrumDisplayInfo(2), anLineColor, anLineWidths, anLineStyles)
 
                             End If
@@ -556,7 +556,7 @@ Error_Renamed:
 
                             If bPlotShortLine = True Then
 
-                                PlotLine(nFulcrumRec, oFulcrum.TradingLowerCushionLevel, oOrder.nFulcrumEndRec, oFulcrum.TradingLowerCushionLevel, nMaxLineCount, afValues, afEndRecValues, anYPositions, anLineWidth, nMaxLineCount)
+                                OSStops.modStops.PlotLine(nFulcrumRec, oFulcrum.TradingLowerCushionLevel, oOrder.nFulcrumEndRec, oFulcrum.TradingLowerCushionLevel, nMaxLineCount, afValues, afEndRecValues, anYPositions, anLineWidth, nMaxLineCount)
                                 ' Both the upper and lower trade-cushion lines share the "Trade
                                 ' Cushion" display settings.
                                 AddFulcrumDiplayLine(nMaxLineCount, oFulcrumDisplayInfo(2), anLineColor, anLineWidths, anLineStyles)
@@ -570,7 +570,7 @@ Error_Renamed:
 
                             If bPlotLongLine = True Then
 
-                                PlotLine(nFulcrumRec, oFulcrum.FulcrumUpperCushionLevel, oOrder.nFulcrumEndRec, oFulcrum.FulcrumUpperCushionLevel, nMaxLineCount, afValues, afEndRecValues, anYPositions, anLineWidth, nMaxLineCount)
+                                OSStops.modStops.PlotLine(nFulcrumRec, oFulcrum.FulcrumUpperCushionLevel, oOrder.nFulcrumEndRec, oFulcrum.FulcrumUpperCushionLevel, nMaxLineCount, afValues, afEndRecValues, anYPositions, anLineWidth, nMaxLineCount)
                                 AddFulcrumDiplayLine(nMaxLineCount, oFulcrumDisplayInfo(3), anLineColor, anLineWidths, anLineStyles)
 
                             End If
@@ -579,7 +579,7 @@ Error_Renamed:
 
                             If bPlotShortLine = True Then
 
-                                PlotLine(nFulcrumRec, oFulcrum.FulcrumLowerCushionLevel, oOrder.nFulcrumEndRec, oFulcrum.FulcrumLowerCushionLevel, nMaxLineCount, afValues, afEndRecValues, anYPositions, anLineWidth, nMaxLineCount)
+                                OSStops.modStops.PlotLine(nFulcrumRec, oFulcrum.FulcrumLowerCushionLevel, oOrder.nFulcrumEndRec, oFulcrum.FulcrumLowerCushionLevel, nMaxLineCount, afValues, afEndRecValues, anYPositions, anLineWidth, nMaxLineCount)
                                 ' Both fulcrum-zone lines share the "Fulcrum Zone" display
                                 ' settings.
                                 AddFulcrumDiplayLine(nMaxLineCount, oFulcrumDisplayInfo(3), anLineColor, anLineWidths, anLineStyles)
@@ -594,7 +594,7 @@ Error_Renamed:
 
             ' All collected lines are drawn in one call across the full data range, not just the
             ' requested window.
-            PlotPriceMultiLine(oPlot, 0, oDP.NumRec - 1, afValues, afEndRecValues, anYPositions, anLineWidth, nMaxLineCount, anLineColor, anLineStyles, anLineWidths)
+            OSStops.modStops.PlotPriceMultiLine(oPlot, 0, oDP.NumRec - 1, afValues, afEndRecValues, anYPositions, anLineWidth, nMaxLineCount, anLineColor, anLineStyles, anLineWidths)
 
         End If
 
@@ -618,9 +618,9 @@ Error_Renamed:
                 ' Only buy and sell orders get a contract; any other order class returns Nothing.
                 ' The buy flag and the close and date at nRec are passed to the contract
                 ' selection.
-                If .OrderClass = IOrder.enuOrderClass.eBuy OrElse .OrderClass = IOrder.enuOrderClass.eSell Then
+                If .OrderClass = IOrder.enuOrderClass.enuStockFuture OrElse .OrderClass = IOrder.enuOrderClass.enuStockFuture Then
 
-                    oContract = oDp.OptionData.GetContractsByInTheMoney(.OptionOffsetAmount, .OptionITM, .OptionOffset, .OptionRoll, .OptionExpiration, CBool(IIf(.OrderClass = IOrder.enuOrderClass.eBuy, True, False)), oDp.Close(nRec), oDp.Date(nRec), oDp.Symbol, False, False, bForceModeledData)
+                    oContract = oDp.OptionData.GetContractsByInTheMoney(.OptionOffsetAmount, .OptionITM, .OptionOffset, .OptionRoll, .OptionExpiration, CBool(IIf(.OrderClass = IOrder.enuOrderClass.enuStockFuture, True, False)), oDp.Close(nRec), oDp.Date(nRec), oDp.Symbol, False, False, bForceModeledData)
 
                 End If
             End With
@@ -640,9 +640,9 @@ Error_Renamed:
     ''' </summary>
     Private Function IsValidEntry(ByVal bLong As Boolean, ByVal nCurrentSig As Integer, ByVal nEntryType As ITradePlan.enuEntryType) As Boolean
 
-        Return (bLong AndAlso (nEntryType = ITradePlan.enuEntryType.eShortAndLong Or nEntryType = ITradePlan.enuEntryType.eLong) _
-               Or (Not bLong AndAlso (nEntryType = ITradePlan.enuEntryType.eShortAndLong Or nEntryType = ITradePlan.enuEntryType.eShort))) _
-               And ((nCurrentSig And enuSignals.Flip) = 0 Or (nCurrentSig And enuSignals.ForceTrade) = enuSignals.ForceTrade)
+        Return (bLong AndAlso (nEntryType = ITradePlan.enuEntryType.enuBoth Or nEntryType = ITradePlan.enuEntryType.enuLongs) _
+               Or (Not bLong AndAlso (nEntryType = ITradePlan.enuEntryType.enuBoth Or nEntryType = ITradePlan.enuEntryType.enuShorts))) _
+               And ((nCurrentSig And enuSignals.enuSignalsExit) = 0 Or (nCurrentSig And enuSignals.enuSignalsTradingLong) = enuSignals.enuSignalsTradingLong)
 
     End Function
 
@@ -655,15 +655,15 @@ Error_Renamed:
         Dim fLargetExposure As Single
 
         ' Options-base templates report a fixed exposure of 1.
-        If oPlan.TemplateTarget = ITradePlanTemplate.enuTemplateTarget.eOptionsBase Then
+        If oPlan.TemplateTarget = ITradePlanTemplate.enuTemplateTarget.enuOptions Then
             Return 1
         End If
 
         For Each oStep In oPlan.Steps
             For Each oCondition In oStep.Conditions
 
-                If oCondition.ConditionType = ITradeCondition.enuConditionType.eCondition _
-                        Or oCondition.ConditionType = ITradeCondition.enuConditionType.eActionCondition Then
+                If oCondition.ConditionType = ITradeCondition.enuConditionType.enuVirtual _
+                        Or oCondition.ConditionType = ITradeCondition.enuConditionType.enuBoth Then
 
                     For Each oOrder In oCondition.Orders()
                         ' Exposure is the initial quantity scaled by the order's percent, so 1000
@@ -718,8 +718,8 @@ Error_Renamed:
             ' With no condition, or a leg ID beyond its orders, the record is stored with no order
             ' type and no event.
             If oCurrentCondition Is Nothing OrElse nLegID >= oCurrentCondition.Orders.Count Then
-                .nOrderEvent = IOrder.enuOrderEvent.NoEvent
-                .nOrderType = IOrder.enuOrderType.None
+                .nOrderEvent = IOrder.enuOrderEvent.enuOrderNotSubmitted
+                .nOrderType = IOrder.enuOrderType.enuNoOrder
             Else
                 .nOrderType = oCurrentCondition.Orders(nLegID).OrderType
                 .nOrderEvent = oCurrentCondition.Orders(nLegID).OrderEvent

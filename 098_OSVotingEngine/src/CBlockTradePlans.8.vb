@@ -19,13 +19,6 @@ Partial Public Class CBlockTradePlans
 
 #Region "Class Members"
 
-    ''' ---------------------------------------------------------------------------------------------
-    ''' <summary>
-    ''' The initial order size used when dimensioning an array of orders.
-    ''' </summary>
-    ''' <remarks></remarks>
-    ''' ---------------------------------------------------------------------------------------------
-    Private Const INITIAL_TPORDER_SIZE As Integer = 10
 
 #End Region
 
@@ -52,7 +45,7 @@ Partial Public Class CBlockTradePlans
         oOrder.aoOrderTradePlan(nNumPlanOrders) = New COrderTradePlan()
 
         With oOrder.aoOrderTradePlan(nNumPlanOrders)
-            If oTPOrder.OrderClass = IOrder.enuOrderClass.OptionPut OrElse oTPOrder.OrderClass = IOrder.enuOrderClass.OptionCall Then
+            If oTPOrder.OrderClass = IOrder.enuOrderClass.enuPut OrElse oTPOrder.OrderClass = IOrder.enuOrderClass.enuCall Then
                 oContract = CreateOptionContractInOrder(oTPOrder, oDP, oDP.NumRec - 1, True)
                 ' A Last of 0 is treated as no quote, and the contract's historical close at the
                 ' same bar is used instead, since Last becomes the leg's price below.
@@ -61,7 +54,7 @@ Partial Public Class CBlockTradePlans
                 End If
                 .sSymbol = oDP.Symbol
                 .nSymbolType = oDP.SymbolType
-                bIsCall = (oTPOrder.OrderClass = IOrder.enuOrderClass.OptionCall)
+                bIsCall = (oTPOrder.OrderClass = IOrder.enuOrderClass.enuCall)
                 ' If no contract could be created, the stop and limit prices stay 0. The leg is
                 ' then recorded on the main symbol, because bMainSymbol depends only on whether a
                 ' contract exists.
@@ -80,15 +73,15 @@ Partial Public Class CBlockTradePlans
             .sExchange = oDP.Exchange
             ' Quantity carries only the sign: +1 for Buy and BuyToCover, and -1 for every other
             ' action.
-            .fQuantity = CSng(IIf(oTPOrder.OrderAction = IOrder.enuOrderAction.Buy OrElse oTPOrder.OrderAction = IOrder.enuOrderAction.BuyToCover, 1, -1))
+            .fQuantity = CSng(IIf(oTPOrder.OrderAction = IOrder.enuOrderAction.enuBuy OrElse oTPOrder.OrderAction = IOrder.enuOrderAction.enuCover, 1, -1))
             .dDate = oDP.Date(oDP.NumRec - 1)
 
             ' LegID is compared against the current condition's order count, so it acts as a
             ' zero-based index. Legs beyond that count, or with no current condition, become plain
             ' market orders without an event.
             If oCurrentCondition Is Nothing OrElse oTPOrder.LegID >= oCurrentCondition.Orders().Count Then
-                .nOrderType = IOrder.enuOrderType.Market
-                .nOrderEvent = IOrder.enuOrderEvent.None
+                .nOrderType = IOrder.enuOrderType.enuMarket
+                .nOrderEvent = IOrder.enuOrderEvent.enuOrderNotSubmitted
             Else
                 .nOrderType = oTPOrder.OrderType
                 .nOrderEvent = oTPOrder.OrderEvent
@@ -120,7 +113,7 @@ Partial Public Class CBlockTradePlans
                 .oTradeOnSymbolX.sSymbol = oContract.Contract.Symbol
                 .oTradeOnSymbolX.sCountry = oDP.Country
                 .oTradeOnSymbolX.sExchange = oDP.Exchange
-                .oTradeOnSymbolX.nSymbolType = enuSymbolType.Options
+                .oTradeOnSymbolX.nSymbolType = enuSymbolType.enuSymbolTypeOption
                 .oTradeOnSymbolX.sUnderlyer = oDP.Symbol
                 .oTradeOnSymbolX.dblPriceFactor = 1.0
                 .oTradeOnSymbolX.dblMargin = 1.0
@@ -164,7 +157,7 @@ Partial Public Class CBlockTradePlans
         If oTradePlan IsNot Nothing Then
             For Each oStep In oTradePlan.Steps
                 For Each oCondition In oStep.Conditions
-                    If (oCondition.ConditionType = ITradeCondition.enuConditionType.TrailingStop Or oCondition.ConditionType = ITradeCondition.enuConditionType.StopLoss) AndAlso oCondition.Stop IsNot Nothing AndAlso TypeOf oCondition.Stop Is OSVBA.CVBAStop AndAlso DirectCast(oCondition.Stop, CPlottableBase).Compiled Then
+                    If (oCondition.ConditionType = ITradeCondition.enuConditionType.enuVirtual Or oCondition.ConditionType = ITradeCondition.enuConditionType.enuVirtual) AndAlso oCondition.Stop IsNot Nothing AndAlso TypeOf oCondition.Stop Is OSVBA.CVBAStop AndAlso DirectCast(oCondition.Stop, CPlottableBase).Compiled Then
                         ' Saved parameter values are applied only when the parameter count
                         ' matches. Even then, a value is applied only where the name at the same
                         ' index matches ignoring case; any other parameter keeps the script's own

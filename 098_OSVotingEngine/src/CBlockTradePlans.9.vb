@@ -9,7 +9,6 @@ Partial Public Class CBlockTradePlans
     Inherits CStrategyBlockBase
 
 #Region " Attributes "
-    Private Const INITIAL_TPORDER_SIZE As Integer = 10
 
     'Declare the string that stores the path to the strategy file so when the plan save events are fired, the trade plan manager can be updated
 
@@ -264,7 +263,7 @@ Partial Public Class CBlockTradePlans
                 'if the long plan is the same as the short plan minus the direction and the 'long side' flag, then set copyLong flag
                 oTemplate.LongPlan.LongSide = True
                 Dim oShortPlan As ITradePlan = moTradePlanMgr.CloneTradePlan(oTemplate.LongPlan)
-                oShortPlan.SetPlanDirection(IOrder.enuOrderAction.kSell)
+                oShortPlan.SetPlanDirection(IOrder.enuOrderAction.enuSell)
                 oShortPlan.LongSide = False
                 'If plans match then copy long flag is set
                 oTemplate.CopyLong = (oShortPlan.CompareTo(oTemplate.ShortPlan, True) = 0)
@@ -617,10 +616,10 @@ Partial Public Class CBlockTradePlans
                 For nCondition = 0 To oTradeStep.Conditions.Count - 1
                     oTradeCondition = oTradeStep.Conditions(nCondition)
                     'Only custom conditions need the compiler right now
-                    If oTradeCondition.ConditionType = ITradeCondition.enuConditionType.kCustomStrategyConditions _
-                    Or oTradeCondition.ConditionType = ITradeCondition.enuConditionType.kCustomTradePlanConditions Then
+                    If oTradeCondition.ConditionType = ITradeCondition.enuConditionType.enuVirtual _
+                    Or oTradeCondition.ConditionType = ITradeCondition.enuConditionType.enuVirtual Then
                         'Make sure that the condition is set to virtual - otherwise it is a reference and needs to be blank
-                        If oTradeCondition.VirtualType = ITradeCondition.enuVirtualType.kTrue Then
+                        If oTradeCondition.VirtualType = ITradeCondition.enuVirtualType.enuVBA Then
                             ' Script names are built from the step and condition indexes.
                             ' Inserting, removing or reordering steps or conditions therefore
                             ' renames the scripts of every later entry.
@@ -639,9 +638,9 @@ Partial Public Class CBlockTradePlans
         ' When no script was saved, neither DeleteProjectScripts nor Compile runs. Any scripts
         ' already stored under this key are left in the project and True is returned.
         If bScriptsFound Then
-            CIDE.DeleteProjectScripts(enuVBACompileProject.kProject_TradePlans, sVBAKey, hsScripts)
+            CIDE.DeleteProjectScripts(enuVBACompileProject.enuCompileTradePlans, sVBAKey, hsScripts)
             Dim sErr As String
-            CIDE.GetInstance.Compile(enuVBACompileProject.kProject_TradePlans, sVBAKey, False, False, False, False, Date.MinValue, sErr)
+            CIDE.GetInstance.Compile(enuVBACompileProject.enuCompileTradePlans, sVBAKey, False, False, False, False, Date.MinValue, sErr)
             ' Compile reports failure only through sErr. Nothing or an all-whitespace string
             ' is treated as success.
             If sErr IsNot Nothing AndAlso sErr.Trim.Length > 0 Then
@@ -649,7 +648,7 @@ Partial Public Class CBlockTradePlans
                 Dim oErrors() As CIDE.VBAErrorMsg = CIDE.GetFailedFileVBAErrorMsg(sErr)
                 ' Failed scripts are removed under this key, and their errors are turned into
                 ' sErrorMsg with the label "Trade Plans" before False is returned.
-                CIDE.DeleteFailedScripts(oErrors, enumVBAScriptType.CustomVariableFunction, sVBAKey)
+                CIDE.DeleteFailedScripts(oErrors, enumVBAScriptType.enuFloatFunc, sVBAKey)
                 sErrorMsg = CIDE.ConvertErrorMsgIntoString(oErrors, False, True, "Trade Plans")
                 Return False
             End If
@@ -683,7 +682,7 @@ Partial Public Class CBlockTradePlans
         If InStr(sScript, "Return", CompareMethod.Text) <> 1 Then
             sScript = "Return " & sScript
         End If
-        Return CIDE.SaveScript(enumVBAScriptType.CustomVariableFunction, sVBAKey, sFunction, sScript, True)
+        Return CIDE.SaveScript(enumVBAScriptType.enuFloatFunc, sVBAKey, sFunction, sScript, True)
     End Function
 
     Private Function VBAKey(ByVal sStrategyName As String, ByVal sBlockID As String) As String
@@ -750,7 +749,7 @@ Partial Public Class CBlockTradePlans
             Const ksSource As String = "VBAScriptNotifyPriority"
             Dim sStackInfo As String = String.Empty
             Try
-                Return enumNotifyPriority.ntyNATMP_MEDIUM
+                Return enumNotifyPriority.enuMedium
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sStackInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sStackInfo, False)
             End Try
@@ -762,7 +761,7 @@ Partial Public Class CBlockTradePlans
         Dim sStackInfo As String = String.Empty
         Try
             Select Case nType
-                Case enumVBAScriptType.SelectStrategy
+                Case enumVBAScriptType.enuSetupFunc
                     ' Only SelectStrategy deletions are acted on, and only after
                     ' msStrategyPath has been set. Every other script type is ignored.
                     If Not (Me.msStrategyPath Is Nothing) Then
@@ -791,7 +790,7 @@ Partial Public Class CBlockTradePlans
             ' The scan stops at the first SelectStrategy entry, so one such entry is enough to
             ' trigger a single refresh for the whole batch.
             For i = 0 To anType.Length - 1
-                If CInt(anType.GetValue(i)) = enumVBAScriptType.SelectStrategy Then
+                If CInt(anType.GetValue(i)) = enumVBAScriptType.enuSetupFunc Then
                     bTemplateChanged = True
                     Exit For
                 End If
@@ -824,7 +823,7 @@ Partial Public Class CBlockTradePlans
         Dim sStackInfo As String = String.Empty
         Try
             Select Case nType
-                Case enuVBACompileProject.TradePlan, enuVBACompileProject.TemplateScript, enuVBACompileProject.Exits
+                Case enuVBACompileProject.enuCompileTradePlans, enuVBACompileProject.enuCompileSetups, enuVBACompileProject.enuCompileTradePlans
                     ' This is the same refresh as in VBAScriptChanged, without
                     ' UpdateSDKCollections. It runs only for the three listed project kinds
                     ' and only when both the strategy path and moTemplate are set.
@@ -849,7 +848,7 @@ Partial Public Class CBlockTradePlans
         Try
             ' With moTemplate set to Nothing this access throws. If FilterNativeException
             ' returns True, the error is logged and the function returns False.
-            Return moTemplate.Target = ITradePlanTemplate.enuTemplateTarget.kOptions
+            Return moTemplate.Target = ITradePlanTemplate.enuTemplateTarget.enuOptions
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sStackInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackInfo, False)
         End Try

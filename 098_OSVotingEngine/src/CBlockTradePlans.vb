@@ -72,6 +72,18 @@ Imports System.Security.Permissions
 #Region "Serialization"
 
 	''' <summary>
+	''' A new block uses the trade plan manager the host registered (goTradePlanManager), has the
+	''' voting block for its chained child signals and the settings LoadSettings gives when
+	''' nothing is stored (all entries allowed). LoadSettings reads its template.
+	''' </summary>
+	Public Sub New()
+		moTradePlanMgr = goTradePlanManager
+		moVote = New CBlockVoting
+		Call ApplySettings(New CIni)
+		mbDirty = True
+	End Sub
+
+	''' <summary>
 	''' Me.New() must run first, since the template manager it uses here is expected to be set
 	''' up by then. The keys "manTradePlan" and "oIni" must match the ones written by
 	''' GetObjectData.
@@ -136,7 +148,7 @@ Imports System.Security.Permissions
 			If Not moTemplate Is Nothing Then
 				For Each oStep As ITradeStep In moTemplate.LongPlan.Steps
 					For Each oCond As ITradeCondition In oStep.Conditions
-						If (oCond.ConditionType = ITradeCondition.enuConditionType.MoveStop) Or (oCond.ConditionType = ITradeCondition.enuConditionType.StopStep) Then
+						If (oCond.ConditionType = ITradeCondition.enuConditionType.enuVirtual) Or (oCond.ConditionType = ITradeCondition.enuConditionType.enuVirtual) Then
 							If Not oCond.Stop Is Nothing Then
 								If oCond.Stop.Compiled Then
 									oStops.Add(oCond.Stop)
@@ -147,7 +159,7 @@ Imports System.Security.Permissions
 				Next oStep
 				For Each oStep As ITradeStep In moTemplate.ShortPlan.Steps
 					For Each oCond As ITradeCondition In oStep.Conditions
-						If (oCond.ConditionType = ITradeCondition.enuConditionType.MoveStop) Or (oCond.ConditionType = ITradeCondition.enuConditionType.StopStep) Then
+						If (oCond.ConditionType = ITradeCondition.enuConditionType.enuVirtual) Or (oCond.ConditionType = ITradeCondition.enuConditionType.enuVirtual) Then
 							If Not oCond.Stop Is Nothing Then
 								If oCond.Stop.Compiled Then
 									oStops.Add(oCond.Stop)
@@ -483,7 +495,7 @@ Imports System.Security.Permissions
 
 		' The third arguments are the fallbacks: AllowAll for the entry type, and the
 		' 1970-01-01 date that LoadSettings treats as unset.
-		mnEntryType = oIni.LoadData("TradePlanExecution", "EnterTrades", ITradePlan.enuEntryType.AllowAll)
+		mnEntryType = oIni.LoadData("TradePlanExecution", "EnterTrades", ITradePlan.enuEntryType.enuBoth)
 		mdSettingsDate = oIni.LoadData("General", "SettingsDate", New Date(1970, 1, 1))
 
 	End Sub
@@ -609,7 +621,7 @@ Imports System.Security.Permissions
                If moBaseTemplate IsNot Nothing Then
                    ' For spread targets, both plans pass through CreateSpreadPlan before the
                    ' copies are taken.
-                   If moBaseTemplate.Target = ITradePlanTemplate.enuTemplateTarget.Spread Then
+                   If moBaseTemplate.Target = ITradePlanTemplate.enuTemplateTarget.enuSpreads Then
                        Call moTradePlanMgr.CreateSpreadPlan(moBaseTemplate.LongPlan, True)
                        Call moTradePlanMgr.CreateSpreadPlan(moBaseTemplate.ShortPlan, True)
                    End If

@@ -54,6 +54,16 @@ Partial Public Class CBlockVoting
 #Region " Enter Section when using helper routines "
 
     ''' <summary>
+    ''' A new block starts with the settings LoadSettings gives when nothing is stored: any vote,
+    ''' 60 percent, conflicts ignored (70 percent), tolerance 0, reinforced signals counted.
+    ''' </summary>
+    Public Sub New()
+        ApplySettings(New OSUtility.CIni)
+        IgnoreReinforcedSignals = False
+        mbDirty = True
+    End Sub
+
+    ''' <summary>
     ''' Rebuilds the block from the CIni stored under "oIni" by GetObjectData; the key must match.
     ''' The block is marked dirty with a fresh settings date.
     ''' </summary>
@@ -441,11 +451,11 @@ Partial Public Class CBlockVoting
         Try
 
             'return the parameter list
-            colList.Add("Tolerance", EldeLin.enuFieldType.iType_Int)
-            colList.Add("VoteMethod", EldeLin.enuFieldType.iType_Int)
-            colList.Add("VotePct", EldeLin.enuFieldType.iType_Single)
-            colList.Add("ConflictResolution", EldeLin.enuFieldType.iType_Int)
-            colList.Add("ConflictPct", EldeLin.enuFieldType.iType_Single)
+            colList.Add("Tolerance", EldeLin.enuFieldType.enuFieldTypeLong)
+            colList.Add("VoteMethod", EldeLin.enuFieldType.enuFieldTypeLong)
+            colList.Add("VotePct", EldeLin.enuFieldType.enuFieldTypeSingle)
+            colList.Add("ConflictResolution", EldeLin.enuFieldType.enuFieldTypeLong)
+            colList.Add("ConflictPct", EldeLin.enuFieldType.enuFieldTypeSingle)
 
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sSource)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)

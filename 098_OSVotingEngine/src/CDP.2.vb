@@ -297,7 +297,7 @@ Partial Public Class CDP
 
         Try
             'check if basic request...
-            If (nType = enuDPConfirmation.None) Then
+            If (nType = enuDPConfirmation.enuDPConfirmationTimeFrame) Then
                 ' Only a plain request for this series' own timeframe returns Me. Any other
                 ' timeframe goes through the confirming-symbol lookup even when the type is
                 ' None.
@@ -338,29 +338,29 @@ Partial Public Class CDP
             Me.moDataLock.AcquireWriterLock(TIMEOUT)
             Try
                 Select Case nType
-                    Case enuDPCalculationType.Volatility
+                    Case enuDPCalculationType.enuDPCalculationTypeVolatility
                         oCalc = New OSIndi.CCalc_DPVolatility
-                    Case enuDPCalculationType.ConnectTheDots
+                    Case enuDPCalculationType.enuDPCalculationTypeTrendLines
                         oCalc = New OSIndi.CCalc_DPTrendLines
-                    Case enuDPCalculationType.ZigZags
+                    Case enuDPCalculationType.enuDPCalculationTypeTrendLines
                         oCalc = New OSIndi.CCalc_DPZigZags
-                    Case enuDPCalculationType.SimpleMovingAverage
+                    Case enuDPCalculationType.enuDPCalculationTypeSimpleMovAvg
                         oCalc = New OSIndi.CCalc_SimpleMovAvg
-                    Case enuDPCalculationType.Median
+                    Case enuDPCalculationType.enuDPCalculationTypeMedian
                         oCalc = New OSIndi.CCalc_DPMedian
-                    Case enuDPCalculationType.COTData
+                    Case enuDPCalculationType.enuDPCalculationTypeCOTNetLongData
                         oCalc = New OSIndi.CCalc_DPCOTData
-                    Case enuDPCalculationType.PointAndFigureChart
+                    Case enuDPCalculationType.enuDPCalculationTypePointAndFigure
                         oCalc = New OSIndi.CCalc_PointAndFigure
-                    Case enuDPCalculationType.SupportAndResistance
+                    Case enuDPCalculationType.enuDPCalculationSWLevels
                         oCalc = New OSIndi.CCalc_DPSWLevels
-                    Case enuDPCalculationType.EquityCurve
+                    Case enuDPCalculationType.enuDPCalculationEquityCurve
                         oCalc = New OSIndi.CCalc_EquityCurve
-                    Case enuDPCalculationType.OptionPLCurves
+                    Case enuDPCalculationType.enuDPCalculationOptionPLCurve
                         oCalc = New OSIndi.CCalc_OptionP_LCurves
-                    Case enuDPCalculationType.WildersPivots
+                    Case enuDPCalculationType.enuDPCalculationWildersPivots
                         oCalc = New OSIndi.CCalc_WildersPivots
-                    Case enuDPCalculationType.DynamicTarget
+                    Case enuDPCalculationType.enuDPCalculationDynamicTarget
                         oCalc = New OSIndi.CCalc_DynamicTarget
                     ' An unknown type is logged and gives Nothing. Exit Function still runs
                     ' the Finally, so the writer lock is released.

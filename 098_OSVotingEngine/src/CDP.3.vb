@@ -476,8 +476,8 @@ Partial Public Class CDP
                     End If
                 End If
 
-                If mnSymbolType = EldeLin.enuSymbolType.PAIR OrElse _
-                        mnSymbolType = EldeLin.enuSymbolType.COMPONENT_PAIR Then
+                If mnSymbolType = EldeLin.enuSymbolType.enuSymbolTypeStockSpread OrElse _
+                        mnSymbolType = EldeLin.enuSymbolType.enuSymbolTypeStockSpread Then
                     ' The pair series and ratio array are carried over only for the pair
                     ' symbol types. The leg series are shared references.
                     odp.PairDP1 = moDp1

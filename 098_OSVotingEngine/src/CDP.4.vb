@@ -282,7 +282,7 @@ Partial Public Class CDP
                 If nRecIndex = mlNumRec - 1 Then
                     ' The latest bar reuses the attached short-term zigzag calculation instead of
                     ' calculating again.
-                    objZigZags = Me.GetDPCalculation(EldeLin.enuDPCalculationType.DP_ZigZagDailyNoFractal, EldeLin.enuTerm.enuShort, afClosesIn)
+                    objZigZags = Me.GetDPCalculation(EldeLin.enuDPCalculationType.enuDPCalculationTypeTrendLines, EldeLin.enuTerm.enuTermShort, afClosesIn)
                 Else
                     objZigZags = New OSIndi.CCalc_DPZigZags
                     Dim lNumRec As Integer = mlNumRec
@@ -300,9 +300,9 @@ Partial Public Class CDP
                     End Try
                 End If
                 Dim lPivotPoint As Integer
-                If nPivotPointType = EldeLin.enuPivotPointType.enuHighs Then
+                If nPivotPointType = EldeLin.enuPivotPointType.enuPeak Then
                     lPivotPoint = objZigZags.IntegerData(0, nRecIndex)
-                ElseIf nPivotPointType = EldeLin.enuPivotPointType.enuLows Then
+                ElseIf nPivotPointType = EldeLin.enuPivotPointType.enuValley Then
                     lPivotPoint = objZigZags.IntegerData(1, nRecIndex)
                 Else
                     ' For any other type, the larger of the high and low values at that bar is

@@ -8,12 +8,6 @@ Imports System.Runtime.InteropServices
 Partial Public Class CDP
   Inherits COTDPBase
 
-  ''' <summary>
-  ''' Half a second in OLE Automation date days (1 / 86400 / 2). FindDateBinarySearch treats dates
-  ''' closer than this as equal.
-  ''' </summary>
-  Private Const DATE_EPSILON As Double = 0.0000057870370370370375
-
 #Region " Local Variables "
 
 
@@ -38,7 +32,7 @@ Partial Public Class CDP
         nOffset = 0
       End If
 
-      Dim oTradePeriod As INSTradePeriodPC = modUtilityMain.goTradePeriodMgr.GetReferenceEx(msSymbol, moTradePeriodPC.Country, moTradePeriodPC.Exchange, nUpperBasePeriodicity, nUpperBaseCompression, nUpperBasePeriodicity, nUpperBaseCompression, enuNSTimeZone.Exchange, nOffset, moPeriod.BasePeriodicity, False, Nothing)
+      Dim oTradePeriod As INSTradePeriodPC = modUtilityMain.goTradePeriodMgr.GetReferenceEx(msSymbol, moTradePeriodPC.Country, moTradePeriodPC.Exchange, nUpperBasePeriodicity, nUpperBaseCompression, nUpperBasePeriodicity, nUpperBaseCompression, enuNSTimeZone.enuTZSystem, nOffset, moPeriod.BasePeriodicity, False, Nothing)
 
       oChildDP.Initialize(msSymbol, msCountry, msExchange, mnSymbolType, mdTickSize, CType(New CPeriod(nUpperPeriodicity, nUpperCompression), IPeriod), oTradePeriod, moDPMgr, moCOTCmdtyData, moSeasonalityData, True)
       oChildDP.ProfitData = ProfitData
@@ -59,12 +53,12 @@ Partial Public Class CDP
       If bDatesToUpperInterval Then
         ' Time-based, non-custom periods align on their own periodicity and compression; other
         ' periods use the base ones.
-        nBasePeriodicity = If(moPeriod.TimeBased AndAlso moPeriod.Periodicity <> enuPeriodicity.Custom, moPeriod.Periodicity, moPeriod.BasePeriodicity)
-        nBaseCompression = If(moPeriod.TimeBased AndAlso moPeriod.Periodicity <> enuPeriodicity.Custom, moPeriod.Compression, moPeriod.BaseCompression)
+        nBasePeriodicity = If(moPeriod.TimeBased AndAlso moPeriod.Periodicity <> enuPeriodicity.enuPeriodMinutes, moPeriod.Periodicity, moPeriod.BasePeriodicity)
+        nBaseCompression = If(moPeriod.TimeBased AndAlso moPeriod.Periodicity <> enuPeriodicity.enuPeriodMinutes, moPeriod.Compression, moPeriod.BaseCompression)
 
         ' Weekly over daily bars: the offset steps back one trading day and wraps 0 to 4. For
         ' example offset 0 gives 4 and offset 3 gives 2.
-        If nUpperBasePeriodicity = enuPeriodicity.Weekly AndAlso nUpperBaseCompression = 1 AndAlso nBasePeriodicity = enuPeriodicity.Daily AndAlso nBaseCompression = 1 Then
+        If nUpperBasePeriodicity = enuPeriodicity.enuPeriodWeekly AndAlso nUpperBaseCompression = 1 AndAlso nBasePeriodicity = enuPeriodicity.enuPeriodDaily AndAlso nBaseCompression = 1 Then
           nAlignOffset = nOffset - 1
           If nAlignOffset < 0 Then
             nAlignOffset = 4
@@ -89,7 +83,7 @@ Partial Public Class CDP
           End If
         End If
 
-        oAlignTradePeriod = modUtilityMain.goTradePeriodMgr.GetReferenceEx(msSymbol, moTradePeriodPC.Country, moTradePeriodPC.Exchange, nUpperBasePeriodicity, nUpperBaseCompression, nUpperBasePeriodicity, nUpperBaseCompression, enuNSTimeZone.Exchange, nAlignOffset, nBasePeriodicity, False, Nothing)
+        oAlignTradePeriod = modUtilityMain.goTradePeriodMgr.GetReferenceEx(msSymbol, moTradePeriodPC.Country, moTradePeriodPC.Exchange, nUpperBasePeriodicity, nUpperBaseCompression, nUpperBasePeriodicity, nUpperBaseCompression, enuNSTimeZone.enuTZSystem, nAlignOffset, nBasePeriodicity, False, Nothing)
 
         For nRec As Integer = 0 To oChildDP.NumRec - 1
           oChildDP.SetDate(nRec, oAlignTradePeriod.NextTradeDate(oChildDP.Date(nRec)))
@@ -123,7 +117,7 @@ Partial Public Class CDP
     Dim i As Integer
     Dim nWeekStart As Integer = -1
 
-    If moPeriod.Periodicity <> enuPeriodicity.Daily OrElse nPeriodicity <> enuPeriodicity.Weekly Then
+    If moPeriod.Periodicity <> enuPeriodicity.enuPeriodDaily OrElse nPeriodicity <> enuPeriodicity.enuPeriodWeekly Then
       Return Nothing
     End If
 
@@ -181,8 +175,8 @@ Partial Public Class CDP
     Try
       ' Any method other than Aligned gives a plain child series at offset 0. Dates move to the
       ' upper interval only for UpperInterval.
-      If nTimeframeMethod <> enuHigherTimeframesMethod.Aligned Then
-        Return CType(CreateChildDP(nUpperPeriodicity, nUpperCompression, nUpperBasePeriodicity, nUpperBaseCompression, 0, nTimeframeMethod = enuHigherTimeframesMethod.UpperInterval), COTDPBase)
+      If nTimeframeMethod <> enuHigherTimeframesMethod.enuAlign Then
+        Return CType(CreateChildDP(nUpperPeriodicity, nUpperCompression, nUpperBasePeriodicity, nUpperBaseCompression, 0, nTimeframeMethod = enuHigherTimeframesMethod.enuUseCurrentBar), COTDPBase)
       End If
 
       Dim nAlignOffset As Integer
@@ -408,13 +402,13 @@ Partial Public Class CDP
       End If
 
       Select Case modUtilityMain.goGlobals.BadTicksFilter
-        Case enuBadTicksFilter.Standard
+        Case enuBadTicksFilter.enuDefault
           FilterDataDefault(lStartRec, False)
 
-        Case enuBadTicksFilter.VT
+        Case enuBadTicksFilter.enuVT7
           FilterDataDefault(lStartRec, True)
 
-        Case enuBadTicksFilter.OT2008
+        Case enuBadTicksFilter.enuOT2008
           FilterDataOT2008(lStartRec)
 
         Case Else
@@ -496,7 +490,7 @@ Partial Public Class CDP
     Dim fClose As Single        'for logging purposes
     Dim bDirty As Boolean
 
-    If bVT AndAlso Periodicity <> enuPeriodicity.Intraday Then
+    If bVT AndAlso Periodicity <> enuPeriodicity.enuPeriodMinutes Then
       'if VT filtering, then set tickbands to different values
       fTickBandLow = 0.02!
       fTickBandHigh = 50.0!
@@ -830,9 +824,9 @@ Partial Public Class CDP
 
       ' Futures, indices and spreads skip the band check. For any other symbol, a close at or
       ' beyond the band removes the bar.
-      If (mnSymbolType <> enuSymbolType.stFUTURES) AndAlso _
-         (mnSymbolType <> enuSymbolType.stINDICES) AndAlso _
-         (mnSymbolType <> enuSymbolType.stSPREADS) Then
+      If (mnSymbolType <> enuSymbolType.enuSymbolTypeFuture) AndAlso _
+         (mnSymbolType <> enuSymbolType.enuSymbolTypeIndex) AndAlso _
+         (mnSymbolType <> enuSymbolType.enuSymbolTypeStockSpread) Then
         'Had to turn this off for Indices like IUX, GSZ
 
         If (fClose >= fMaxPctChangeThresh) OrElse (fClose <= fMinPctChangeThresh) Then

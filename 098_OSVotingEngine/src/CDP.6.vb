@@ -124,7 +124,7 @@ Partial Public Class CDP
             Else
                 'If this period is based off the neutral base period, then get the OHLC for that bar to use as the Open
                 If moPeriod.Calculated AndAlso Not mbUpdateOnTicks AndAlso Not bHistorical AndAlso moPeriod.BasePeriodicity <> 0 Then
-                    If moPeriod.Periodicity = enuPeriodicity.ptHeikinAshi Then
+                    If moPeriod.Periodicity = enuPeriodicity.enuPeriodHeikinAshi Then
                         If Not GetBarFromBasePC(dCurDate, fBaseOpen, fBaseHigh, fBaseLow, fLast, fVolume, bNewBar) Then
                             'No new bar added, and the tick filtered, exit
                             nNumBarsAdded = -1
@@ -143,18 +143,18 @@ Partial Public Class CDP
                 End If
 
                 Select Case moPeriod.Periodicity
-                    Case enuPeriodicity.ptTick
+                    Case enuPeriodicity.enuPeriodTicks
                         ' Example with compression 3: counts run 0,1,2,0. The tick seen at count 0
                         ' creates a bar, and the next two update it.
                         bUpdatePeriod = mnNumTicks > 0
                         mnNumTicks = (mnNumTicks + 1) Mod moPeriod.Compression
 
-                    Case enuPeriodicity.ptVolume
+                    Case enuPeriodicity.enuPeriodVolume
                         'Keep adding bars until there is no more volume in this tick
                         ProcessTickVolume(dCurDate, fLast, fVolume, bProcessDP, nNumBarsAdded)
                         Exit Sub
 
-                    Case enuPeriodicity.ptNeutralTech
+                    Case enuPeriodicity.enuPeriodRange
                         If bNewBaseBar Then
                             If fLast > fBaseOpen Then                                                 'This is an up bar.
                                 If mbUseOHLCForNTB Then
@@ -182,11 +182,11 @@ Partial Public Class CDP
                         End If
                         Exit Sub
 
-                    Case enuPeriodicity.ptThreeLineBreak
+                    Case enuPeriodicity.enuPeriodThreeLineBreak
                         ProcessTickThreeLineBreak(dCurDate, fLast, fVolume, bProcessDP, nNumBarsAdded)
                         Exit Sub
 
-                    Case enuPeriodicity.ptHeikinAshi
+                    Case enuPeriodicity.enuPeriodHeikinAshi
                         ' Only a new base bar or a historical tick changes Heikin-Ashi bars. Other
                         ' live ticks are ignored without setting nNumBarsAdded to -1.
                         If bNewBaseBar OrElse bHistorical Then
@@ -195,7 +195,7 @@ Partial Public Class CDP
                         Exit Sub
 
                     ' Kagi uses the same brick logic as Renko here.
-                    Case enuPeriodicity.ptRenko, enuPeriodicity.ptKagi
+                    Case enuPeriodicity.enuPeriodRenko, enuPeriodicity.enuPeriodKagi
                         If bNewBaseBar Then
                             If fLast > fBaseOpen Then
                                 'Process open-low-high-event
@@ -220,7 +220,7 @@ Partial Public Class CDP
                         End If
                         Exit Sub
 
-                    Case enuPeriodicity.ptPointAndFigure
+                    Case enuPeriodicity.enuPeriodPointAndFigure
                         If bNewBaseBar Then
                             If fLast > fBaseOpen Then
                                 If mbUseOHLCForNTB Then
@@ -265,12 +265,12 @@ Partial Public Class CDP
 
         'Get the point value we have to work with ... if we are being calculated 
         'off a base period, then just use the chart point in the validated base
-        If mnCalcParamUnit = enuPriceUnit.puPercentATR Then
+        If mnCalcParamUnit = enuPriceUnit.enuPriceUnitATR Then
             ' With no base period, the ATR comes from the daily series.
             If moPeriod.BasePeriodicity = 0 Then
-                dcp = GetDP(enuDPConfirmation.ptNotApplicable, enuPeriodicity.ptDay, 1)
+                dcp = GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, enuPeriodicity.enuPeriodDaily, 1)
             Else
-                dcp = GetDP(enuDPConfirmation.ptNotApplicable, moPeriod.BasePeriodicity, moPeriod.BaseCompression)
+                dcp = GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, moPeriod.BasePeriodicity, moPeriod.BaseCompression)
             End If
 
             If dcp IsNot Nothing Then
@@ -280,7 +280,7 @@ Partial Public Class CDP
                 'Make sure a new valid bar is in the base period, then assume that the latest point value off of it is close enough to use for recreating the period bar.
                 If nBasePC > 0 AndAlso nBasePC < dcp.NumRec Then
                     Dim afParam() As Single = {mnCalcATRPeriods, 5}
-                    Dim dcATR As CCalculationsBase = b.GetDPCalculation(enuDPCalculationType.cATR, enuTerm.pcNormalTerm, afParam)
+                    Dim dcATR As CCalculationsBase = b.GetDPCalculation(enuDPCalculationType.enuDPCalculationTypeVolatility, enuTerm.enuTermMedium, afParam)
                     If Not dcATR.ArraySingleData(0) Is Nothing Then
                         Dim fATR As Single = dcATR.SingleData(0, nBasePC)
 
@@ -346,9 +346,9 @@ Partial Public Class CDP
 
         'Get the point value we have to work with
         Select Case mnCalcParamUnit
-            Case enuPriceUnit.puPoints
+            Case enuPriceUnit.enuPriceUnitPoints
                 fPointValue = mfCalcParam
-            Case enuPriceUnit.puPercent
+            Case enuPriceUnit.enuPriceUnitPercent
                 ' The percent base follows the breakout side. A break up sizes off the last low
                 ' and a break down sizes off the last high, so with low 100 and 2 the size is 2.0.
                 ' With no bars the size stays 0, which only the first-bar branch below uses.
@@ -361,13 +361,13 @@ Partial Public Class CDP
                         fPointValue = mafClose(mlNumRec - 1) * mfCalcParam / 100.0#
                     End If
                 End If
-            Case enuPriceUnit.puPercentATR
+            Case enuPriceUnit.enuPriceUnitATR
                 'If they are based on the ATR, then it is percent of ATR (not points), just like Range Bars
                 'If we are being calculated off a base period, then just use the chart point in the validated base
                 If moPeriod.BasePeriodicity = 0 Then
-                    dcp = GetDP(enuDPConfirmation.ptNotApplicable, enuPeriodicity.ptDay, 1)
+                    dcp = GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, enuPeriodicity.enuPeriodDaily, 1)
                 Else
-                    dcp = GetDP(enuDPConfirmation.ptNotApplicable, moPeriod.BasePeriodicity, moPeriod.BaseCompression)
+                    dcp = GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, moPeriod.BasePeriodicity, moPeriod.BaseCompression)
                 End If
 
                 If dcp IsNot Nothing Then
@@ -583,11 +583,11 @@ Partial Public Class CDP
     ''' </summary>
     Private Sub ProcessTickRenko(ByVal dTime As Date, ByVal fLast As Single, ByVal fVolume As Single, ByVal bProcessDP As Boolean, ByRef nNumBarsAdded As Integer)
         Select Case mnCalcParamUnit
-            Case enuPriceUnit.puPoints
+            Case enuPriceUnit.enuPriceUnitPoints
                 ProcessTickRenkoPoints(dTime, fLast, fVolume, bProcessDP, nNumBarsAdded)
-            Case enuPriceUnit.puPercent
+            Case enuPriceUnit.enuPriceUnitPercent
                 ProcessTickRenkoPercent(dTime, fLast, fVolume, bProcessDP, nNumBarsAdded)
-            Case enuPriceUnit.puPercentATR
+            Case enuPriceUnit.enuPriceUnitATR
                 ProcessTickRenkoATR(dTime, fLast, fVolume, bProcessDP, nNumBarsAdded)
             Case Else
                 Throw New ApplicationException("Invalid period parameter: Unit=" & mnCalcParamUnit.ToString)
@@ -727,9 +727,9 @@ Partial Public Class CDP
         'Get the point value we have to work with ... if we are being calculated 
         'off a base period, then just use the chart point in the validated base
         If moPeriod.BasePeriodicity = 0 Then
-            dcp = GetDP(enuDPConfirmation.ptNotApplicable, enuPeriodicity.ptDay, 1)
+            dcp = GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, enuPeriodicity.enuPeriodDaily, 1)
         Else
-            dcp = GetDP(enuDPConfirmation.ptNotApplicable, moPeriod.BasePeriodicity, moPeriod.BaseCompression)
+            dcp = GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, moPeriod.BasePeriodicity, moPeriod.BaseCompression)
         End If
 
         ' With no ATR available, the tick is dropped without a bar, including the very first one.

@@ -22,7 +22,7 @@ Partial Public Class CDP
         End If
 
         If mlNumRec = 0 Then    'First Calc
-            If mnCalcParamUnit = enuPriceUnit.ptPoints Then
+            If mnCalcParamUnit = enuPriceUnit.enuPriceUnitPoints Then
                 ' The first bar's price is floored to a multiple of mfUserParam1 and kept at 0.01
                 ' or more. Example: 103.7 with 3 gives floor(34.57) * 3 = 102.
                 CreateNewBar(CSng(Max(Floor(fPrice / mfUserParam1) * mfUserParam1, 0.01)), fVolume, dTime, dTime, bProcessDP, nNumBarsAdded)
@@ -132,9 +132,9 @@ Partial Public Class CDP
         'current box size (mafOpenInt(mlNumRec - 1)).
         If bReversing Then
             Select Case mnCalcParamUnit
-                Case enuPriceUnit.ptPoints
+                Case enuPriceUnit.enuPriceUnitPoints
                     fBoxSize = mfCalcParam      'Box size is just user entered parameter
-                Case enuPriceUnit.ptPercentOpen
+                Case enuPriceUnit.enuPriceUnitPercent
                     If mlNumRec = 0 Then
                         fBoxSize = fClose * mfCalcParam / 100.0F
                     Else
@@ -142,14 +142,14 @@ Partial Public Class CDP
                         ' parameter 2 gives a box of 5.
                         fBoxSize = mafClose(mlNumRec - 1) * mfCalcParam / 100.0F
                     End If
-                Case enuPriceUnit.ptPercentOfATR
+                Case enuPriceUnit.enuPriceUnitATR
                     ' Tick-bar data has no ATR of its own, so ATR is read from one-day bars. Any
                     ' missing series, date outside the series, or ATR that is zero, negative or
                     ' Single.MinValue means no box size.
-                    If moPeriod.BasePeriodicity = enuPeriodicity.psTickBar Then
-                        oDP = GetDP(enuDPConfirmation.dpLastCompleted, enuPeriodicity.psDayBar, 1)
+                    If moPeriod.BasePeriodicity = enuPeriodicity.enuPeriodTicks Then
+                        oDP = GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, enuPeriodicity.enuPeriodDaily, 1)
                     Else
-                        oDP = GetDP(enuDPConfirmation.dpLastCompleted, moPeriod.BasePeriodicity, moPeriod.BaseCompression)
+                        oDP = GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, moPeriod.BasePeriodicity, moPeriod.BaseCompression)
                     End If
                     If oDP Is Nothing Then Return False
 
@@ -410,7 +410,7 @@ Partial Public Class CDP
             moDataLock.AcquireWriterLock(TIMEOUT)
             Try
                 If nNumBars <= 0 Or _
-                        moPeriod.Periodicity = enuPeriodicity.psNone Or moPeriod.Periodicity = enuPeriodicity.psAllTicks Or _
+                        moPeriod.Periodicity = enuPeriodicity.enuPeriodInvalid Or moPeriod.Periodicity = enuPeriodicity.enuPeriodTicks Or _
                         moPeriod.Compression <= 0 Then
                     Exit Function
                 End If
@@ -518,7 +518,7 @@ Partial Public Class CDP
                         malTBO(lCnt) = lCnt
                     Next lCnt
                     ' The tick counter restarts from the last bar's volume.
-                    If moPeriod.Periodicity = enuPeriodicity.psTickBar And mlNumRec > 0 Then mnNumTicks = CInt(mafVolume(mlNumRec - 1))  'Reset tick #
+                    If moPeriod.Periodicity = enuPeriodicity.enuPeriodTicks And mlNumRec > 0 Then mnNumTicks = CInt(mafVolume(mlNumRec - 1))  'Reset tick #
                 End If
 
                 mdLastUpdated = Date.Now
@@ -544,14 +544,14 @@ Partial Public Class CDP
         Try
             'If a period has the same base and compression we want to use the trade period specific to that period. This way
             'important details such as start/end dates, start/end times, etc. can be set by user at a detailed level
-            If (moPeriod.TimeBased AndAlso moPeriod.Periodicity <> enuPeriodicity.psNSDayNormalTime) OrElse _
+            If (moPeriod.TimeBased AndAlso moPeriod.Periodicity <> enuPeriodicity.enuPeriodDaily) OrElse _
                     (moPeriod.Periodicity = moPeriod.BasePeriodicity AndAlso moPeriod.Compression = moPeriod.BaseCompression) Then
                 oTradePeriodPC = moTradePeriodPC
             Else
-                If moPeriod.BasePeriodicity = enuPeriodicity.psTickBar Then
-                    oTradePeriodPC = goTradePeriodMgr.GetReference(String.Empty, moTradePeriodPC.Country, moTradePeriodPC.Exchange, enuPeriodicity.psDayBar, 1, enuNSTimeZone.nsTimeZone, Nothing)
+                If moPeriod.BasePeriodicity = enuPeriodicity.enuPeriodTicks Then
+                    oTradePeriodPC = goTradePeriodMgr.GetReference(String.Empty, moTradePeriodPC.Country, moTradePeriodPC.Exchange, enuPeriodicity.enuPeriodDaily, 1, enuNSTimeZone.enuTZSystem, Nothing)
                 Else
-                    oTradePeriodPC = goTradePeriodMgr.GetReference(String.Empty, moTradePeriodPC.Country, moTradePeriodPC.Exchange, moPeriod.BasePeriodicity, moPeriod.BaseCompression, enuNSTimeZone.nsTimeZone, Nothing)
+                    oTradePeriodPC = goTradePeriodMgr.GetReference(String.Empty, moTradePeriodPC.Country, moTradePeriodPC.Exchange, moPeriod.BasePeriodicity, moPeriod.BaseCompression, enuNSTimeZone.enuTZSystem, Nothing)
                 End If
             End If
 
@@ -659,7 +659,7 @@ Partial Public Class CDP
             nNumBarsAdded = -1
 
             If nTicks <= 0 Or _
-                    moPeriod.Periodicity = enuPeriodicity.psNone Or moPeriod.Periodicity = enuPeriodicity.psAllTicks Or _
+                    moPeriod.Periodicity = enuPeriodicity.enuPeriodInvalid Or moPeriod.Periodicity = enuPeriodicity.enuPeriodTicks Or _
                     moPeriod.Compression <= 0 Then
                 nNumBarsAdded = -1
                 Exit Function

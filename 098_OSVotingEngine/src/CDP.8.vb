@@ -170,7 +170,7 @@ Partial Public Class CDP
             Dim dTickSize As Double = 0
 
             ' Only weekly and monthly DPs are supported
-            If nPeriod <> EldeLin.enuPeriodicity.Weekly AndAlso nPeriod <> EldeLin.enuPeriodicity.Monthly Then Return Nothing
+            If nPeriod <> EldeLin.enuPeriodicity.enuPeriodWeekly AndAlso nPeriod <> EldeLin.enuPeriodicity.enuPeriodMonthly Then Return Nothing
 
             ' Both DPs must contain data
             If oDP1.NumRec < 1 OrElse oDP2.NumRec < 1 Then Return Nothing
@@ -180,7 +180,7 @@ Partial Public Class CDP
 
             ' Only futures take a tick size from DP1. For any other symbol type the spread is
             ' initialized with 0.
-            If oDP1.SymbolType = EldeLin.enuSymbolType.stFutures Then
+            If oDP1.SymbolType = EldeLin.enuSymbolType.enuSymbolTypeFuture Then
                 dTickSize = oDP1.TickSize
             End If
 
@@ -303,7 +303,7 @@ Partial Public Class CDP
                 End If
                 'Now both DPs should contain data on the same date.
                 Select Case nOperator
-                    Case EldeLin.enuSpreadOperation.Add
+                    Case EldeLin.enuSpreadOperation.Addition
                         'Open and close of DP1 + Open and close of DP2
                         If nReturnDPRec < oReturnDP.NumRec Then
                             oReturnDP.SetDate(nReturnDPRec, oDP1.ArrDate(nDP1Date))
@@ -311,7 +311,7 @@ Partial Public Class CDP
                             fClose = oDP1.Close(nDP1Date) * fWeight1 + oDP2.Close(nDP2Date) * fWeight2
                         End If
 
-                    Case EldeLin.enuSpreadOperation.Subtract
+                    Case EldeLin.enuSpreadOperation.SubtractionAB
                         'Open and close of DP1 - Open and close of DP2
 
                         If nReturnDPRec < oReturnDP.NumRec Then
@@ -320,7 +320,7 @@ Partial Public Class CDP
                             fClose = oDP1.Close(nDP1Date) * fWeight1 - oDP2.Close(nDP2Date) * fWeight2
                         End If
 
-                    Case EldeLin.enuSpreadOperation.InverseSubtract
+                    Case EldeLin.enuSpreadOperation.SubtractionBA
                         'Open and close of DP2 - Open and close of DP1
                         If nReturnDPRec < oReturnDP.NumRec Then
                             oReturnDP.SetDate(nReturnDPRec, oDP2.ArrDate(nDP2Date))
@@ -330,14 +330,14 @@ Partial Public Class CDP
                             fClose = oDP2.Close(nDP2Date) * fWeight2 - oDP1.Close(nDP1Date) * fWeight1
                         End If
 
-                    Case EldeLin.enuSpreadOperation.Multiply
+                    Case EldeLin.enuSpreadOperation.Multiplication
                         If nReturnDPRec < oReturnDP.NumRec Then
                             oReturnDP.SetDate(nReturnDPRec, oDP1.ArrDate(nDP1Date))
                             'Open and close of DP1 * Open and close of DP2
                             fOpen = oDP1.Open(nDP1Date) * fWeight1 * oDP2.Open(nDP2Date) * fWeight2
                             fClose = oDP1.Close(nDP1Date) * fWeight1 * oDP2.Close(nDP2Date) * fWeight2
                         End If
-                    Case EldeLin.enuSpreadOperation.Ratio
+                    Case EldeLin.enuSpreadOperation.DivisionAB
                         If nReturnDPRec < oReturnDP.NumRec Then
                             oReturnDP.SetDate(nReturnDPRec, oDP1.ArrDate(nDP1Date))
                             'Open and close of DP1 / Open and close of DP2
@@ -345,7 +345,7 @@ Partial Public Class CDP
                             fClose = oDP1.Close(nDP1Date) * fWeight1 / oDP2.Close(nDP2Date) * fWeight2
                         End If
 
-                    Case EldeLin.enuSpreadOperation.InverseRatio
+                    Case EldeLin.enuSpreadOperation.DivisionBA
                         If nReturnDPRec < oReturnDP.NumRec Then
                             oReturnDP.SetDate(nReturnDPRec, oDP2.ArrDate(nDP2Date))
                             'Open and close of DP2 / Open and close of DP1
@@ -421,7 +421,7 @@ Partial Public Class CDP
             nCCDPIndex = 0
 
             ' Only allow weekly and monthly DPs
-            If nPeriod <> EldeLin.enuPeriodicity.Weekly AndAlso nPeriod <> EldeLin.enuPeriodicity.Monthly Then Return Nothing
+            If nPeriod <> EldeLin.enuPeriodicity.enuPeriodWeekly AndAlso nPeriod <> EldeLin.enuPeriodicity.enuPeriodMonthly Then Return Nothing
 
             ' Check all contracts are of the given compression
             Dim nSize As Integer, nIndex As Integer
@@ -587,22 +587,22 @@ Partial Public Class CDP
 
 
         Select Case nPriceType
-            Case EldeLin.enuPrice.dPriceClose
+            Case EldeLin.enuPrice.enuClose
                 Return oDp.Close(nPosition)
 
-            Case EldeLin.enuPrice.dPriceHigh
+            Case EldeLin.enuPrice.enuHigh
                 Return oDp.High(nPosition)
 
-            Case EldeLin.enuPrice.dPriceLow
+            Case EldeLin.enuPrice.enuLow
                 Return oDp.Low(nPosition)
 
-            Case EldeLin.enuPrice.dPriceOpen
+            Case EldeLin.enuPrice.enuOpen
                 Return oDp.Open(nPosition)
 
-            Case EldeLin.enuPrice.dPriceVolume
+            Case EldeLin.enuPrice.enuVolume
                 Return oDp.Volume(nPosition)
 
-            Case EldeLin.enuPrice.dPriceOpenInt
+            Case EldeLin.enuPrice.enuOpenInterest
                 Return oDp.OpenInt(nPosition)
 
         End Select

@@ -84,13 +84,13 @@ Partial Public Class CDP
         Dim bResult As Boolean = True
         ' Other periodicities return True and leave the arrays untouched.
         Select Case moPeriod.Periodicity
-            Case enuPeriodicity.Tick
+            Case enuPeriodicity.enuPeriodTicks
                 bResult = CalculateTicks(nNumBars, afOpen, afHigh, afLow, afClose, afVolume, afOpenInt, adDate, adCloseDate, anTBO)
-            Case enuPeriodicity.TickBars, enuPeriodicity.VolumeBars
+            Case enuPeriodicity.enuPeriodTicks, enuPeriodicity.enuPeriodVolume
                 bResult = CalculateGeneric(nMaxNumBars, nNumBars, afOpen, afHigh, afLow, afClose, afVolume, afOpenInt, adDate, adCloseDate, anTBO)
-            Case enuPeriodicity.HeikinAshi
+            Case enuPeriodicity.enuPeriodHeikinAshi
                 bResult = CalculateHeikinAshi(nMaxNumBars, nNumBars, afOpen, afHigh, afLow, afClose, afVolume, afOpenInt, adDate, adCloseDate, anTBO)
-            Case enuPeriodicity.MedianRenko, enuPeriodicity.PointAndFigure, enuPeriodicity.Renko, enuPeriodicity.RangeBars
+            Case enuPeriodicity.enuPeriodRenkoV2, enuPeriodicity.enuPeriodPointAndFigure, enuPeriodicity.enuPeriodRenko, enuPeriodicity.enuPeriodRange
                 bResult = CalculateGenericEx(nMaxNumBars, nNumBars, afOpen, afHigh, afLow, afClose, afVolume, afOpenInt, adDate, adCloseDate, anTBO)
             Case Else
                 Return True
@@ -103,7 +103,7 @@ Partial Public Class CDP
         ' close dates come from a one-minute trade period.
         ReDim afOpenInt(nNumBars - 1)
         ReDim adCloseDate(nNumBars - 1)
-        Dim oTradePeriod As INSTradePeriodPC = TradePeriod(enuPeriodicity.Minute, 1)
+        Dim oTradePeriod As INSTradePeriodPC = TradePeriod(enuPeriodicity.enuPeriodMinutes, 1)
         For i As Integer = 0 To nNumBars - 1
             adCloseDate(i) = oTradePeriod.MakeBarCloseDate(adDate(i))
         Next
@@ -122,7 +122,7 @@ Partial Public Class CDP
         ' For ATR units, walk back from the newest bar until the scratch series holds 1.2 times
         ' the maximum bar count. For example, with nMaxNumBars 500 it stops at 600 bars, and that
         ' index becomes the start. For other units the start stays 0.
-        If mnCalcParamUnit = enuPriceUnit.ATR Then
+        If mnCalcParamUnit = enuPriceUnit.enuPriceUnitATR Then
             For i As Integer = nNumBars - 1 To 0 Step -1
                 oDP.ProcessTick(adDate(i), afClose(i), afVolume(i), False, True, 0)
                 If oDP.NumRec >= 1.2 * nMaxNumBars Then
@@ -139,13 +139,13 @@ Partial Public Class CDP
             oDP.AddBar(madDate(mlNumRec - 1), 0, mafOpen(mlNumRec - 1), mafHigh(mlNumRec - 1), mafLow(mlNumRec - 1), mafClose(mlNumRec - 1), mafVolume(mlNumRec - 1), mafOpenInt(mlNumRec - 1), False)
             oDP.madCloseDate(oDP.NumRec - 1) = madCloseDate(mlNumRec - 1)
         Else
-            nStartRec = AdjustStartRec(TradePeriod(enuPeriodicity.Daily, 1), adDate, nNumBars, nStartRec)
+            nStartRec = AdjustStartRec(TradePeriod(enuPeriodicity.enuPeriodDaily, 1), adDate, nNumBars, nStartRec)
         End If
 
         ' For end-of-day profiles or tick base data every bar is processed. Otherwise the newest
         ' base bar is left out here, and NewBarInBasePC later hands over the bar before the newest
         ' once a newer one appears.
-        nEndRec = TIIf(goProfile.IsEODProfile OrElse moPeriod.BasePeriodicity = enuPeriodicity.Tick, nNumBars - 1, nNumBars - 2)
+        nEndRec = TIIf(goProfile.IsEODProfile OrElse moPeriod.BasePeriodicity = enuPeriodicity.enuPeriodTicks, nNumBars - 1, nNumBars - 2)
         ' With a single non-EOD bar the end would be -1, so it is held at 0.
         If nEndRec < 0 Then
             nEndRec = 0
@@ -217,7 +217,7 @@ Partial Public Class CDP
 
         ' Same backward walk as in CalculateGeneric, but here the count must exceed 1.2 times the
         ' maximum rather than reach it.
-        If mnCalcParamUnit = enuPriceUnit.ATR Then
+        If mnCalcParamUnit = enuPriceUnit.enuPriceUnitATR Then
             For i As Integer = nNumBars - 1 To 0 Step -1
                 nMS = 0
                 If mbUseOHLCForNTB Then
@@ -245,10 +245,10 @@ Partial Public Class CDP
             oDP.AddBar(madDate(mlNumRec - 1), 0, mafOpen(mlNumRec - 1), mafHigh(mlNumRec - 1), mafLow(mlNumRec - 1), mafClose(mlNumRec - 1), mafVolume(mlNumRec - 1), mafOpenInt(mlNumRec - 1), False)
             oDP.madCloseDate(oDP.NumRec - 1) = madCloseDate(mlNumRec - 1)
         Else
-            nStartRec = AdjustStartRec(TradePeriod(enuPeriodicity.Daily, 1), adDate, nNumBars, nStartRec)
+            nStartRec = AdjustStartRec(TradePeriod(enuPeriodicity.enuPeriodDaily, 1), adDate, nNumBars, nStartRec)
         End If
 
-        nEndRec = TIIf(goProfile.IsEODProfile OrElse moPeriod.BasePeriodicity = enuPeriodicity.Tick, nNumBars - 1, nNumBars - 2)
+        nEndRec = TIIf(goProfile.IsEODProfile OrElse moPeriod.BasePeriodicity = enuPeriodicity.enuPeriodTicks, nNumBars - 1, nNumBars - 2)
         If nEndRec < 0 Then
             nEndRec = 0
         End If
@@ -373,7 +373,7 @@ Partial Public Class CDP
             If CPeriod.HasParameters(moPeriod.Periodicity) Then
                 CPeriod.ParsePeriodParams(moPeriod.Parameters, mnCalcParamUnit, mfCalcParam, mnCalcATRPeriods, mfUserParam1, mbUpdateOnTicks)
                 ' Point-and-figure needs a positive user parameter, so zero or negative becomes 1.
-                If moPeriod.Periodicity = enuPeriodicity.PointAndFigure AndAlso mfUserParam1 <= 0 Then
+                If moPeriod.Periodicity = enuPeriodicity.enuPeriodPointAndFigure AndAlso mfUserParam1 <= 0 Then
                     mfUserParam1 = 1
                 End If
             End If
@@ -388,14 +388,14 @@ Partial Public Class CDP
         moSeasonalityData = oSeasonalityData
         mcolChildDPs = New Dictionary(Of String, CDP)
         ' Bad-tick filtering is off for forex, mutual funds and indexes.
-        mbFilterBadTicks = mnSymbolType <> enuSymbolType.Forex AndAlso mnSymbolType <> enuSymbolType.MutualFund AndAlso Not (mnSymbolType = enuSymbolType.Index)
+        mbFilterBadTicks = mnSymbolType <> enuSymbolType.enuSymbolTypeForex AndAlso mnSymbolType <> enuSymbolType.enuSymbolTypeFund AndAlso Not (mnSymbolType = enuSymbolType.enuSymbolTypeIndex)
         mdOpenCalcDate = Date.MinValue
         ' OHLC tick paths apply only to renko, median renko, range and point-and-figure bars whose
         ' global calculation price is OHLC.
-        mbUseOHLCForNTB = (moPeriod.Periodicity = enuPeriodicity.Renko AndAlso goGlobals.RenkoCalculationPrice = enuNTBCalcPrice.OHLC) OrElse _
-                          (moPeriod.Periodicity = enuPeriodicity.MedianRenko AndAlso goGlobals.RenkoCalculationPrice = enuNTBCalcPrice.OHLC) OrElse _
-                          (moPeriod.Periodicity = enuPeriodicity.RangeBars AndAlso goGlobals.RangeBarCalculationPrice = enuNTBCalcPrice.OHLC) OrElse _
-                          (moPeriod.Periodicity = enuPeriodicity.PointAndFigure AndAlso goGlobals.PFCalculationPrice = enuNTBCalcPrice.OHLC)
+        mbUseOHLCForNTB = (moPeriod.Periodicity = enuPeriodicity.enuPeriodRenko AndAlso goGlobals.RenkoCalculationPrice = enuNTBCalcPrice.enuOpenHighLowClose) OrElse _
+                          (moPeriod.Periodicity = enuPeriodicity.enuPeriodRenkoV2 AndAlso goGlobals.RenkoCalculationPrice = enuNTBCalcPrice.enuOpenHighLowClose) OrElse _
+                          (moPeriod.Periodicity = enuPeriodicity.enuPeriodRange AndAlso goGlobals.RangeBarCalculationPrice = enuNTBCalcPrice.enuOpenHighLowClose) OrElse _
+                          (moPeriod.Periodicity = enuPeriodicity.enuPeriodPointAndFigure AndAlso goGlobals.PFCalculationPrice = enuNTBCalcPrice.enuOpenHighLowClose)
         ' Variable tick size applies only when the trade period's tick size is 0 and the exchange
         ' matches case-insensitively.
         mbVariableTickSize = moTradePeriodPC.TickSize = 0 AndAlso String.Compare(msExchange, "ASX", True) = 0
@@ -406,7 +406,7 @@ Partial Public Class CDP
     ''' calculation. Otherwise it returns the bar before the newest and advances mdLastCalcDate.
     ''' </summary>
     Private Function NewBarInBasePC(ByRef dTime As Date, ByRef fOpen As Single, ByRef fHigh As Single, ByRef fLow As Single, ByRef fLast As Single, ByRef fVolume As Single) As Boolean
-        Dim oBaseDP As CNSDPBase = GetDP(enuDPConfirmation.None, moPeriod.BasePeriodicity, moPeriod.BaseCompression)
+        Dim oBaseDP As CNSDPBase = GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, moPeriod.BasePeriodicity, moPeriod.BaseCompression)
         If oBaseDP Is Nothing OrElse oBaseDP.NumRec < 2 Then
             Return False
         End If

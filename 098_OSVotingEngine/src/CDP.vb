@@ -141,7 +141,7 @@ Partial Public Class CDP
             Dim sCaller As String = String.Empty
 
             Try
-                If mnSymbolType = enuSymbolType.C_SYM_COMCX_FUTURES OrElse mnSymbolType = enuSymbolType.C_SYM_CBOT_FUTURES OrElse mnSymbolType = enuSymbolType.C_SYM_CBOE_FUTURES Then
+                If mnSymbolType = enuSymbolType.enuSymbolTypeFuture OrElse mnSymbolType = enuSymbolType.enuSymbolTypeFuture OrElse mnSymbolType = enuSymbolType.enuSymbolTypeFuture Then
                     Return mdTickSize
                 ElseIf mbVariableTickSize Then
 
@@ -528,7 +528,7 @@ Partial Public Class CDP
 
             Try
                 ' The result is 0 when a logged exception is caught.
-                Return GetDPCalculation(enuDPCalculationType.ATR, enuTerm.Medium, New Single() {14}).SingleData(0, nRec)
+                Return GetDPCalculation(enuDPCalculationType.enuDPCalculationTypeVolatility, enuTerm.enuTermMedium, New Single() {14}).SingleData(0, nRec)
             Catch sngException As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sCaller)
                 LogError(sngException, Err.Number, Err.Description, sngException.StackTrace + vbCrLf + vbCrLf + "NATIVE EXCEPTION INFO/STACK:" + vbCrLf + sCaller, False)
 
@@ -547,7 +547,7 @@ Partial Public Class CDP
             Dim sCaller As String = String.Empty
 
             Try
-                Return GetDPCalculation(enuDPCalculationType.ATR, enuTerm.Medium, New Single() {14}).ArraySingleData(0)
+                Return GetDPCalculation(enuDPCalculationType.enuDPCalculationTypeVolatility, enuTerm.enuTermMedium, New Single() {14}).ArraySingleData(0)
             Catch sngException As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sCaller)
                 LogError(sngException, Err.Number, Err.Description, sngException.StackTrace + vbCrLf + vbCrLf + "NATIVE EXCEPTION INFO/STACK:" + vbCrLf + sCaller, False)
 
@@ -566,7 +566,7 @@ Partial Public Class CDP
             Try
                 ' lPeriods is passed as Single in the parameter array, for example 20 becomes
                 ' 20.0.
-                Return GetDPCalculation(enuDPCalculationType.ATR, enuTerm.Medium, New Single() {lPeriods}).SingleData(0, nRec)
+                Return GetDPCalculation(enuDPCalculationType.enuDPCalculationTypeVolatility, enuTerm.enuTermMedium, New Single() {lPeriods}).SingleData(0, nRec)
             Catch sngException As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sCaller)
                 LogError(sngException, Err.Number, Err.Description, sngException.StackTrace + vbCrLf + vbCrLf + "NATIVE EXCEPTION INFO/STACK:" + vbCrLf + sCaller, False)
 

@@ -40,7 +40,7 @@ Friend Class COptimizator
 
         ' Stores one parameter set under period, date, name and symbol. Only the
         ' eCollectGlobalOptResults pass does anything here.
-        If tSettings.nPass <> enuNeuralNetworkPass.eCollectGlobalOptResults Then Exit Sub
+        If tSettings.nPass <> enuNeuralNetworkPass.enuCollectData Then Exit Sub
 
         ' listResults is ByRef, so a list created here replaces the caller's Nothing.
         If listResults Is Nothing Then
@@ -135,9 +135,9 @@ Friend Class COptimizator
         Dim arrParamsVotesData() As SortedList(Of Single, Integer)
 
         ' Global data collecting
-        If tSettings.nPass = enuNeuralNetworkPass.eFinalResults OrElse tSettings.nPass = enuNeuralNetworkPass.eCollectResults Then
+        If tSettings.nPass = enuNeuralNetworkPass.enuAnalyze OrElse tSettings.nPass = enuNeuralNetworkPass.enuCollectDataFinalize Then
             Return (False)
-        ElseIf tSettings.nPass = enuNeuralNetworkPass.eLoadSystemSettings Then
+        ElseIf tSettings.nPass = enuNeuralNetworkPass.enuCollectDataInitialize Then
             ' The load-settings pass discards earlier collected data, so each run starts from
             ' an empty set.
             listResults = New SortedList(Of CPeriod, SortedList(Of Date, SortedList(Of String, SortedList)))
@@ -148,7 +148,7 @@ Friend Class COptimizator
         bOptimizeBySelection = (goProfileIni.LoadData("Time Periods", "GlobalOptSelection", 0) = 1)
 
         ' Global Optimization process
-        If tSettings.nPass = enuNeuralNetworkPass.eFindGlobalOptimizedParameters Then
+        If tSettings.nPass = enuNeuralNetworkPass.enuTrain Then
             ' Without collected data, listGlobalOptResults is left as it was.
             If listResults Is Nothing Then Return (False)
 
@@ -370,12 +370,12 @@ Friend Class COptimizator
             anWorkSig = anSig
         End If
 
-        ' Sentinels at the minimum, so the first scored trial becomes the best for the metrics
-        ' set here.
+        ' Sentinels at the minimum, so the first scored trial becomes the best.
         tBestProfit.nHitRate = Integer.MinValue
         tBestProfit.fAPR = Single.MinValue
         tBestProfit.fTotalNet = Single.MinValue
         tBestProfit.fSignificanceRating = Single.MinValue
+        tBestProfit.fAvgPerTrade = Single.MinValue
 
         If gtsOptimize.TraceVerbose Then
             Trace.WriteLine("Optimizing param-" & nParamIndex & "; " & fMin & " -> " & fMax & " (" & fIncrement & ")")
@@ -744,7 +744,7 @@ Friend Class COptimizator
         End If
 
         Select Case nOptimizeBy
-            Case enuCalculationType.eTotalNet
+            Case enuCalculationType.enuCalculationTypeNetProfit
                 If gtsOptimize.TraceVerbose Then
                     Trace.WriteLine("TotalNet: " & tProfit.fTotalNet)
                 End If
@@ -752,7 +752,7 @@ Friend Class COptimizator
                     tBestProfit = tProfit
                     Return True
                 End If
-            Case enuCalculationType.eROA
+            Case enuCalculationType.enuCalculationTypeAPR
                 If gtsOptimize.TraceVerbose Then
                     Trace.WriteLine("APR: " & tProfit.fAPR)
                 End If
@@ -760,7 +760,7 @@ Friend Class COptimizator
                     tBestProfit = tProfit
                     Return True
                 End If
-            Case enuCalculationType.eHitRate
+            Case enuCalculationType.enuCalculationTypeHitRate
                 If gtsOptimize.TraceVerbose Then
                     Trace.WriteLine("HR: " & tProfit.nHitRate)
                 End If
@@ -768,7 +768,7 @@ Friend Class COptimizator
                     tBestProfit = tProfit
                     Return True
                 End If
-            Case enuCalculationType.eAvgPerTrade
+            Case enuCalculationType.enuCalculationTypeAvgPerTrade
                 If gtsOptimize.TraceVerbose Then
                     Trace.WriteLine("AvgPerTrade: " & tProfit.fAvgPerTrade)
                 End If

@@ -34,9 +34,9 @@ Public Class COrderUtils
         Try
 
             'order types without price offset
-            Return (nOrderType = IOrder.enuOrderType.fdxMarket OrElse nOrderType = IOrder.enuOrderType.fdxMarketOnClose OrElse _
-                    nOrderType = IOrder.enuOrderType.fdxMarketOnOpen OrElse nOrderType = IOrder.enuOrderType.fdxMarketTrail OrElse _
-                    nOrderType = IOrder.enuOrderType.fdxMarketTimeTriggered OrElse nOrderType = IOrder.enuOrderType.fdxBarOnOpen)
+            Return (nOrderType = IOrder.enuOrderType.enuMarket OrElse nOrderType = IOrder.enuOrderType.enuMarketClose OrElse _
+                    nOrderType = IOrder.enuOrderType.enuMarketOpen OrElse nOrderType = IOrder.enuOrderType.enuMarketTrail OrElse _
+                    nOrderType = IOrder.enuOrderType.enuMarketTTO OrElse nOrderType = IOrder.enuOrderType.enuBarOpen)
 
         Catch Exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             ' This Catch runs only when FilterNativeException returns True. The filter runs before
@@ -63,9 +63,9 @@ Public Class COrderUtils
 
             ' fdxStopLimit, the discretionary types and the reserve types all count as limit
             ' types. A type can therefore also pass IsStopOrder or IsTTOOrder.
-            Return (nOrderType = IOrder.enuOrderType.fdxLimit OrElse nOrderType = IOrder.enuOrderType.fdxLimitOnClose OrElse _
-                    nOrderType = IOrder.enuOrderType.fdxLimitOnOpen OrElse nOrderType = IOrder.enuOrderType.fdxLimitTrail OrElse _
-                    nOrderType = IOrder.enuOrderType.fdxLimitTimeTriggered OrElse nOrderType = IOrder.enuOrderType.fdxStopLimit OrElse _
+            Return (nOrderType = IOrder.enuOrderType.enuLimit OrElse nOrderType = IOrder.enuOrderType.enuLimitClose OrElse _
+                    nOrderType = IOrder.enuOrderType.enuLimitOpen OrElse nOrderType = IOrder.enuOrderType.enuLimitTrail OrElse _
+                    nOrderType = IOrder.enuOrderType.enuLimitTTO OrElse nOrderType = IOrder.enuOrderType.enuStopLimit OrElse _
                     IsDiscretionaryOrder(nOrderType) OrElse IsReserveOrder(nOrderType))
 
         Catch Exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
@@ -89,9 +89,9 @@ Public Class COrderUtils
 
             ' fdxReserveTimeTriggered is both a TTO type and, through IsReserveOrder, a limit
             ' type.
-            Return (nOrderType = IOrder.enuOrderType.fdxTimeTriggered OrElse nOrderType = IOrder.enuOrderType.fdxLimitTimeTriggered OrElse _
-                    nOrderType = IOrder.enuOrderType.fdxMarketTimeTriggered OrElse nOrderType = IOrder.enuOrderType.fdxStopTimeTriggered OrElse _
-                    nOrderType = IOrder.enuOrderType.fdxReserveTimeTriggered)
+            Return (nOrderType = IOrder.enuOrderType.enuTTOOrder OrElse nOrderType = IOrder.enuOrderType.enuLimitTTO OrElse _
+                    nOrderType = IOrder.enuOrderType.enuMarketTTO OrElse nOrderType = IOrder.enuOrderType.enuStopTTO OrElse _
+                    nOrderType = IOrder.enuOrderType.enuReserveTTO)
 
         Catch Exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(Exc, Err.Number, Err.Description, Exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -113,8 +113,8 @@ Public Class COrderUtils
 
         Try
 
-            Return (nOrderType = IOrder.enuOrderType.fdxStopLimit OrElse nOrderType = IOrder.enuOrderType.fdxStopMarket OrElse _
-                    nOrderType = IOrder.enuOrderType.fdxStopTimeTriggered) 'careful in the future as stop trailing was added
+            Return (nOrderType = IOrder.enuOrderType.enuStopLimit OrElse nOrderType = IOrder.enuOrderType.enuStopMarket OrElse _
+                    nOrderType = IOrder.enuOrderType.enuStopTTO) 'careful in the future as stop trailing was added
 
         Catch Exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(Exc, Err.Number, Err.Description, Exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -135,7 +135,7 @@ Public Class COrderUtils
 
         Try
 
-            Return (nOrderType = IOrder.enuOrderType.fdxDiscretionary OrElse nOrderType = IOrder.enuOrderType.fdxDiscretionaryReserveOrder)
+            Return (nOrderType = IOrder.enuOrderType.enuDiscretionary OrElse nOrderType = IOrder.enuOrderType.enuReserveDisc)
 
         Catch Exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(Exc, Err.Number, Err.Description, Exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -156,9 +156,9 @@ Public Class COrderUtils
 
         Try
 
-            Return (nOrderType = IOrder.enuOrderType.fdxReserveOrder OrElse _
-                    nOrderType = IOrder.enuOrderType.fdxDiscretionaryReserveOrder OrElse _
-                    nOrderType = IOrder.enuOrderType.fdxReserveTimeTriggered)
+            Return (nOrderType = IOrder.enuOrderType.enuReserve OrElse _
+                    nOrderType = IOrder.enuOrderType.enuReserveDisc OrElse _
+                    nOrderType = IOrder.enuOrderType.enuReserveTTO)
 
         Catch Exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(Exc, Err.Number, Err.Description, Exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -180,7 +180,7 @@ Public Class COrderUtils
         Try
 
             ' Only fdxTrailingStop counts here.
-            Return (nOrderType = IOrder.enuOrderType.fdxTrailingStop)
+            Return (nOrderType = IOrder.enuOrderType.enuTrailingStop)
 
         Catch Exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(Exc, Err.Number, Err.Description, Exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -203,7 +203,7 @@ Public Class COrderUtils
 
             ' Only the base limit and market types qualify; the TTO variants are separate order
             ' types.
-            Return (nOrderType = IOrder.enuOrderType.fdxLimit OrElse nOrderType = IOrder.enuOrderType.fdxMarket)
+            Return (nOrderType = IOrder.enuOrderType.enuLimit OrElse nOrderType = IOrder.enuOrderType.enuMarket)
 
         Catch Exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(Exc, Err.Number, Err.Description, Exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -227,7 +227,7 @@ Public Class COrderUtils
             Select Case nOrderType
 
                 ' These five types are the ones ReplaceOrder has price rules for.
-                Case IOrder.enuOrderType.fdxLimit, IOrder.enuOrderType.fdxLimitOnOpen, IOrder.enuOrderType.fdxStopMarket, IOrder.enuOrderType.fdxTrailingStop, IOrder.enuOrderType.fdxStopLimit
+                Case IOrder.enuOrderType.enuLimit, IOrder.enuOrderType.enuLimitOpen, IOrder.enuOrderType.enuStopMarket, IOrder.enuOrderType.enuTrailingStop, IOrder.enuOrderType.enuStopLimit
 
                     Return True
 
@@ -256,7 +256,7 @@ Public Class COrderUtils
 
         Try
 
-            Return (nOrderType = IOrder.enuOrderType.fdxLimit OrElse nOrderType = IOrder.enuOrderType.fdxStopMarket)
+            Return (nOrderType = IOrder.enuOrderType.enuLimit OrElse nOrderType = IOrder.enuOrderType.enuStopMarket)
 
         Catch Exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(Exc, Err.Number, Err.Description, Exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -279,7 +279,7 @@ Public Class COrderUtils
 
             ' Only dependent conditions can hold virtual dependents; any other condition type
             ' returns False.
-            If oCondition.ConditionType = ITradeCondition.enuConditionType.ctDependent Then
+            If oCondition.ConditionType = ITradeCondition.enuConditionType.enuBoth Then
 
                 For Each oTPOrder As ITradePlanOrder In oCondition.Orders
 
@@ -287,7 +287,7 @@ Public Class COrderUtils
                     ' unit on either side counts.
                     If COrderUtils.IsStopOrder(oTPOrder.OrderType) Then
 
-                        If oTPOrder.StopOffsetUnit = IOrder.enuOffsetUnit.ouVirtual Then
+                        If oTPOrder.StopOffsetUnit = IOrder.enuOffsetUnit.enuOffsetVirtualLevel Then
                             Return True
                         End If
 
@@ -295,7 +295,7 @@ Public Class COrderUtils
 
                     If COrderUtils.IsLimitOrder(oTPOrder.OrderType) Then
 
-                        If oTPOrder.LimitOffsetUnit = IOrder.enuOffsetUnit.ouVirtual Then
+                        If oTPOrder.LimitOffsetUnit = IOrder.enuOffsetUnit.enuOffsetVirtualLevel Then
                             Return True
                         End If
 
@@ -327,7 +327,7 @@ Public Class COrderUtils
 
         Try
 
-            If oCondition.ConditionType = ITradeCondition.enuConditionType.ctDependent Then
+            If oCondition.ConditionType = ITradeCondition.enuConditionType.enuBoth Then
 
                 For Each oTPOrder As ITradePlanOrder In oCondition.Orders
 
@@ -335,7 +335,7 @@ Public Class COrderUtils
 
                         If COrderUtils.IsStopOrder(oTPOrder.OrderType) Then
 
-                            If oTPOrder.StopOffsetUnit = IOrder.enuOffsetUnit.ouVirtual Then
+                            If oTPOrder.StopOffsetUnit = IOrder.enuOffsetUnit.enuOffsetVirtualLevel Then
 
                                 ' bStopLoss chooses the side: True counts only virtual stop
                                 ' offsets on the leg, and False counts only virtual limit offsets.
@@ -347,7 +347,7 @@ Public Class COrderUtils
 
                         If COrderUtils.IsLimitOrder(oTPOrder.OrderType) Then
 
-                            If oTPOrder.LimitOffsetUnit = IOrder.enuOffsetUnit.ouVirtual Then
+                            If oTPOrder.LimitOffsetUnit = IOrder.enuOffsetUnit.enuOffsetVirtualLevel Then
 
                                 If Not bStopLoss Then Return True
 
@@ -387,11 +387,11 @@ Public Class COrderUtils
             ' limit unit is ignored.
             If COrderUtils.IsStopOrder(oTPOrder.OrderType) Then
 
-                Return (oTPOrder.StopOffsetUnit = IOrder.enuOffsetUnit.ouVirtual)
+                Return (oTPOrder.StopOffsetUnit = IOrder.enuOffsetUnit.enuOffsetVirtualLevel)
 
             ElseIf COrderUtils.IsLimitOrder(oTPOrder.OrderType) Then
 
-                Return (oTPOrder.LimitOffsetUnit = IOrder.enuOffsetUnit.ouVirtual)
+                Return (oTPOrder.LimitOffsetUnit = IOrder.enuOffsetUnit.enuOffsetVirtualLevel)
 
             End If
 
@@ -417,12 +417,12 @@ Public Class COrderUtils
             Select Case nOrderClass
 
                 ' These class labels are returned as literals and not passed through TL.
-                Case IOrder.enuOrderClass.ocSymbol : Return "SYM"
-                Case IOrder.enuOrderClass.ocCall : Return "CALL"
-                Case IOrder.enuOrderClass.ocPut : Return "PUT"
-                Case IOrder.enuOrderClass.ocSpread : Return "SPREAD"
-                Case IOrder.enuOrderClass.ocSpreadA : Return "SPREAD A"
-                Case IOrder.enuOrderClass.ocSpreadB : Return "SPREAD B"
+                Case IOrder.enuOrderClass.enuStockFuture : Return "SYM"
+                Case IOrder.enuOrderClass.enuCall : Return "CALL"
+                Case IOrder.enuOrderClass.enuPut : Return "PUT"
+                Case IOrder.enuOrderClass.enuSpread : Return "SPREAD"
+                Case IOrder.enuOrderClass.enuSpreadA : Return "SPREAD A"
+                Case IOrder.enuOrderClass.enuSpreadB : Return "SPREAD B"
                 Case Else : Return "UNK"
 
             End Select
@@ -448,11 +448,11 @@ Public Class COrderUtils
 
             Select Case nOrderAction
 
-                Case IOrder.enuOrderAction.oaBuy : Return TL("Buy")
-                Case IOrder.enuOrderAction.oaCover : Return TL("Cover")
-                Case IOrder.enuOrderAction.oaSell : Return TL("Sell")
-                Case IOrder.enuOrderAction.oaShort : Return TL("Short")
-                Case IOrder.enuOrderAction.oaNone : Return TL("-")
+                Case IOrder.enuOrderAction.enuBuy : Return TL("Buy")
+                Case IOrder.enuOrderAction.enuCover : Return TL("Cover")
+                Case IOrder.enuOrderAction.enuSell : Return TL("Sell")
+                Case IOrder.enuOrderAction.enuSellShort : Return TL("Short")
+                Case IOrder.enuOrderAction.enuNoAction : Return TL("-")
                 ' Unknown actions give an empty string, so the caller must handle "".
                 Case Else : Return ""
 
@@ -479,38 +479,38 @@ Public Class COrderUtils
 
             Select Case nOrderType
 
-                Case IOrder.enuOrderType.fdxAllOrNothing : Return TL("All or Nothing")
-                Case IOrder.enuOrderType.fdxBarOnOpen : Return TL("Bar on Open")
-                Case IOrder.enuOrderType.fdxConditionalLimit : Return TL("Conditional Limit")
-                Case IOrder.enuOrderType.fdxConditionalMarket : Return TL("Conditional Market")
-                Case IOrder.enuOrderType.fdxDiscretionary : Return TL("Descretionary")
-                Case IOrder.enuOrderType.fdxHidden : Return TL("Hidden")
-                Case IOrder.enuOrderType.fdxLimit : Return TL("Limit")
-                Case IOrder.enuOrderType.fdxLimitOnClose : Return TL("Limit on Close")
-                Case IOrder.enuOrderType.fdxLimitOnOpen : Return TL("Limit on Open")
-                Case IOrder.enuOrderType.fdxLimitTrail : Return TL("Limit Trail")
-                Case IOrder.enuOrderType.fdxLimitTimeTriggered : Return TL("Limit TTO")
-                Case IOrder.enuOrderType.fdxMarket : Return TL("Market")
-                Case IOrder.enuOrderType.fdxMarketOnClose : Return TL("Market on Close")
-                Case IOrder.enuOrderType.fdxMarketOnOpen : Return TL("Market on Open")
-                Case IOrder.enuOrderType.fdxMarketTrail : Return TL("Market Trail")
-                Case IOrder.enuOrderType.fdxMarketTimeTriggered : Return TL("Market TTO")
-                Case IOrder.enuOrderType.fdxNoOrder : Return TL("No Order")
-                Case IOrder.enuOrderType.fdxNormal : Return TL("Normal")
-                Case IOrder.enuOrderType.fdxNowMarket : Return TL("NOW")
-                Case IOrder.enuOrderType.fdxPartial : Return TL("Partial")
-                Case IOrder.enuOrderType.fdxPNP : Return TL("PNP")
-                Case IOrder.enuOrderType.fdxReserveOrder : Return TL("Reserve")
-                Case IOrder.enuOrderType.fdxDiscretionaryReserveOrder : Return TL("Disc. Reserve")
-                Case IOrder.enuOrderType.fdxPeggedReserveOrder : Return TL("Reserve PEG")
-                Case IOrder.enuOrderType.fdxReserveTimeTriggered : Return TL("Reserve TTO")
-                Case IOrder.enuOrderType.fdxStopLimit : Return TL("Stop Limit")
-                Case IOrder.enuOrderType.fdxStopMarket : Return TL("Stop Market")
-                Case IOrder.enuOrderType.fdxStopTrailing : Return TL("Stop Trailing")
-                Case IOrder.enuOrderType.fdxStopTimeTriggered : Return TL("Stop TTO")
-                Case IOrder.enuOrderType.fdxThru : Return TL("Thru")
-                Case IOrder.enuOrderType.fdxTrailingStop : Return TL("Trailing Stop")
-                Case IOrder.enuOrderType.fdxTimeTriggered : Return TL("TTO")
+                Case IOrder.enuOrderType.enuAON : Return TL("All or Nothing")
+                Case IOrder.enuOrderType.enuBarOpen : Return TL("Bar on Open")
+                Case IOrder.enuOrderType.enuCondOrdLimit : Return TL("Conditional Limit")
+                Case IOrder.enuOrderType.enuCondOrdMarket : Return TL("Conditional Market")
+                Case IOrder.enuOrderType.enuDiscretionary : Return TL("Descretionary")
+                Case IOrder.enuOrderType.enuHidden : Return TL("Hidden")
+                Case IOrder.enuOrderType.enuLimit : Return TL("Limit")
+                Case IOrder.enuOrderType.enuLimitClose : Return TL("Limit on Close")
+                Case IOrder.enuOrderType.enuLimitOpen : Return TL("Limit on Open")
+                Case IOrder.enuOrderType.enuLimitTrail : Return TL("Limit Trail")
+                Case IOrder.enuOrderType.enuLimitTTO : Return TL("Limit TTO")
+                Case IOrder.enuOrderType.enuMarket : Return TL("Market")
+                Case IOrder.enuOrderType.enuMarketClose : Return TL("Market on Close")
+                Case IOrder.enuOrderType.enuMarketOpen : Return TL("Market on Open")
+                Case IOrder.enuOrderType.enuMarketTrail : Return TL("Market Trail")
+                Case IOrder.enuOrderType.enuMarketTTO : Return TL("Market TTO")
+                Case IOrder.enuOrderType.enuNoOrder : Return TL("No Order")
+                Case IOrder.enuOrderType.enuNormal : Return TL("Normal")
+                Case IOrder.enuOrderType.enuNOW : Return TL("NOW")
+                Case IOrder.enuOrderType.enuPartial : Return TL("Partial")
+                Case IOrder.enuOrderType.enuPNP : Return TL("PNP")
+                Case IOrder.enuOrderType.enuReserve : Return TL("Reserve")
+                Case IOrder.enuOrderType.enuReserveDisc : Return TL("Disc. Reserve")
+                Case IOrder.enuOrderType.enuReservePEG : Return TL("Reserve PEG")
+                Case IOrder.enuOrderType.enuReserveTTO : Return TL("Reserve TTO")
+                Case IOrder.enuOrderType.enuStopLimit : Return TL("Stop Limit")
+                Case IOrder.enuOrderType.enuStopMarket : Return TL("Stop Market")
+                Case IOrder.enuOrderType.enuStopTrail : Return TL("Stop Trailing")
+                Case IOrder.enuOrderType.enuStopTTO : Return TL("Stop TTO")
+                Case IOrder.enuOrderType.enuThru : Return TL("Thru")
+                Case IOrder.enuOrderType.enuTrailingStop : Return TL("Trailing Stop")
+                Case IOrder.enuOrderType.enuTTOOrder : Return TL("TTO")
                 Case Else : Return ""
 
             End Select
@@ -535,13 +535,13 @@ Public Class COrderUtils
         Try
 
             Select Case nOrderTIF
-                Case IOrder.enuTimeInForce.tifDay : Return TL("Day")
-                Case IOrder.enuTimeInForce.tifDayNB : Return TL("Day NB")
-                Case IOrder.enuTimeInForce.tifDayPlus : Return TL("Day+")
-                Case IOrder.enuTimeInForce.tifGTC : Return TL("GTC")
-                Case IOrder.enuTimeInForce.tifIOC : Return TL("IOC")
-                Case IOrder.enuTimeInForce.tifOPG : Return TL("OPG")
-                Case IOrder.enuTimeInForce.tifNone : Return TL("None")
+                Case IOrder.enuTimeInForce.enuDay : Return TL("Day")
+                Case IOrder.enuTimeInForce.enuDayNB : Return TL("Day NB")
+                Case IOrder.enuTimeInForce.enuDayPlus : Return TL("Day+")
+                Case IOrder.enuTimeInForce.enuGTC : Return TL("GTC")
+                Case IOrder.enuTimeInForce.enuIOC : Return TL("IOC")
+                Case IOrder.enuTimeInForce.enuOPG : Return TL("OPG")
+                Case IOrder.enuTimeInForce.enuNone : Return TL("None")
                 Case Else : Return ""
 
             End Select
@@ -567,38 +567,38 @@ Public Class COrderUtils
 
             Select Case nOrderType
 
-                Case IOrder.enuOrderType.fdxAllOrNothing : Return TL("AN")
-                Case IOrder.enuOrderType.fdxBarOnOpen : Return TL("BO")
-                Case IOrder.enuOrderType.fdxConditionalLimit : Return TL("CL")
-                Case IOrder.enuOrderType.fdxConditionalMarket : Return TL("CM")
-                Case IOrder.enuOrderType.fdxDiscretionary : Return TL("DS")
-                Case IOrder.enuOrderType.fdxHidden : Return TL("HD")
-                Case IOrder.enuOrderType.fdxLimit : Return TL("LI")
-                Case IOrder.enuOrderType.fdxLimitOnClose : Return TL("LC")
-                Case IOrder.enuOrderType.fdxLimitOnOpen : Return TL("LO")
-                Case IOrder.enuOrderType.fdxLimitTrail : Return TL("LR")
-                Case IOrder.enuOrderType.fdxLimitTimeTriggered : Return TL("LT")
-                Case IOrder.enuOrderType.fdxMarket : Return TL("MA")
-                Case IOrder.enuOrderType.fdxMarketOnClose : Return TL("MC")
-                Case IOrder.enuOrderType.fdxMarketOnOpen : Return TL("MO")
-                Case IOrder.enuOrderType.fdxMarketTrail : Return TL("MR")
-                Case IOrder.enuOrderType.fdxMarketTimeTriggered : Return TL("MT")
-                Case IOrder.enuOrderType.fdxNormal : Return TL("NM")
-                Case IOrder.enuOrderType.fdxNowMarket : Return TL("NW")
-                Case IOrder.enuOrderType.fdxPartial : Return TL("PT")
-                Case IOrder.enuOrderType.fdxPNP : Return TL("PN")
-                Case IOrder.enuOrderType.fdxReserveOrder : Return TL("RV")
-                Case IOrder.enuOrderType.fdxDiscretionaryReserveOrder : Return TL("RD")
-                Case IOrder.enuOrderType.fdxPeggedReserveOrder : Return TL("RP")
-                Case IOrder.enuOrderType.fdxReserveTimeTriggered : Return TL("RT")
-                Case IOrder.enuOrderType.fdxStopLimit : Return TL("LI")
-                Case IOrder.enuOrderType.fdxStopMarket : Return TL("SM")
-                Case IOrder.enuOrderType.fdxStopTrailing : Return TL("SR")
-                Case IOrder.enuOrderType.fdxStopTimeTriggered : Return TL("ST")
-                Case IOrder.enuOrderType.fdxThru : Return TL("TH")
-                Case IOrder.enuOrderType.fdxTrailingStop : Return TL("TS")
-                Case IOrder.enuOrderType.fdxTimeTriggered : Return TL("TT")
-                Case IOrder.enuOrderType.fdxNoOrder : Return TL("")
+                Case IOrder.enuOrderType.enuAON : Return TL("AN")
+                Case IOrder.enuOrderType.enuBarOpen : Return TL("BO")
+                Case IOrder.enuOrderType.enuCondOrdLimit : Return TL("CL")
+                Case IOrder.enuOrderType.enuCondOrdMarket : Return TL("CM")
+                Case IOrder.enuOrderType.enuDiscretionary : Return TL("DS")
+                Case IOrder.enuOrderType.enuHidden : Return TL("HD")
+                Case IOrder.enuOrderType.enuLimit : Return TL("LI")
+                Case IOrder.enuOrderType.enuLimitClose : Return TL("LC")
+                Case IOrder.enuOrderType.enuLimitOpen : Return TL("LO")
+                Case IOrder.enuOrderType.enuLimitTrail : Return TL("LR")
+                Case IOrder.enuOrderType.enuLimitTTO : Return TL("LT")
+                Case IOrder.enuOrderType.enuMarket : Return TL("MA")
+                Case IOrder.enuOrderType.enuMarketClose : Return TL("MC")
+                Case IOrder.enuOrderType.enuMarketOpen : Return TL("MO")
+                Case IOrder.enuOrderType.enuMarketTrail : Return TL("MR")
+                Case IOrder.enuOrderType.enuMarketTTO : Return TL("MT")
+                Case IOrder.enuOrderType.enuNormal : Return TL("NM")
+                Case IOrder.enuOrderType.enuNOW : Return TL("NW")
+                Case IOrder.enuOrderType.enuPartial : Return TL("PT")
+                Case IOrder.enuOrderType.enuPNP : Return TL("PN")
+                Case IOrder.enuOrderType.enuReserve : Return TL("RV")
+                Case IOrder.enuOrderType.enuReserveDisc : Return TL("RD")
+                Case IOrder.enuOrderType.enuReservePEG : Return TL("RP")
+                Case IOrder.enuOrderType.enuReserveTTO : Return TL("RT")
+                Case IOrder.enuOrderType.enuStopLimit : Return TL("LI")
+                Case IOrder.enuOrderType.enuStopMarket : Return TL("SM")
+                Case IOrder.enuOrderType.enuStopTrail : Return TL("SR")
+                Case IOrder.enuOrderType.enuStopTTO : Return TL("ST")
+                Case IOrder.enuOrderType.enuThru : Return TL("TH")
+                Case IOrder.enuOrderType.enuTrailingStop : Return TL("TS")
+                Case IOrder.enuOrderType.enuTTOOrder : Return TL("TT")
+                Case IOrder.enuOrderType.enuNoOrder : Return TL("")
                 Case Else : Return ""
 
             End Select
@@ -624,23 +624,23 @@ Public Class COrderUtils
 
             Select Case nOrderEvent
 
-                Case IOrder.enuOrderEvent.oeAcknowledged : Return "Acknowledged"
-                Case IOrder.enuOrderEvent.oeCanceled : Return "Canceled"
-                Case IOrder.enuOrderEvent.oeCancelRejected : Return "Cancel Rejected"
-                Case IOrder.enuOrderEvent.oeEnter : Return "Enter"
-                Case IOrder.enuOrderEvent.oeExecuted : Return "Executed"
-                Case IOrder.enuOrderEvent.oeExecuting : Return "Executing"
-                Case IOrder.enuOrderEvent.oeLive : Return "Live"
-                Case IOrder.enuOrderEvent.oeNotSubmitted : Return "Not Submitted"
-                Case IOrder.enuOrderEvent.oePendingCancel : Return "Pending Cancel"
-                Case IOrder.enuOrderEvent.oePriceUpdate : Return "Price Update"
-                Case IOrder.enuOrderEvent.oeRejected : Return "Rejected"
-                Case IOrder.enuOrderEvent.oeRemoved : Return "Removed"
-                Case IOrder.enuOrderEvent.oeReplacePlaced : Return "Replace Placed"
-                Case IOrder.enuOrderEvent.oeReplaceRejected : Return "Replace Rejected"
-                Case IOrder.enuOrderEvent.oeStopped : Return "Stopped"
-                Case IOrder.enuOrderEvent.oeSubmitted : Return "Submitted"
-                Case IOrder.enuOrderEvent.oeExpired : Return "Expired"
+                Case IOrder.enuOrderEvent.enuOrderAcknowleged : Return "Acknowledged"
+                Case IOrder.enuOrderEvent.enuOrderCanceled : Return "Canceled"
+                Case IOrder.enuOrderEvent.enuOrderCancelRejected : Return "Cancel Rejected"
+                Case IOrder.enuOrderEvent.enuOrderEnter : Return "Enter"
+                Case IOrder.enuOrderEvent.enuOrderExecuted : Return "Executed"
+                Case IOrder.enuOrderEvent.enuOrderExecuting : Return "Executing"
+                Case IOrder.enuOrderEvent.enuOrderLive : Return "Live"
+                Case IOrder.enuOrderEvent.enuOrderNotSubmitted : Return "Not Submitted"
+                Case IOrder.enuOrderEvent.enuOrderPendingCancel : Return "Pending Cancel"
+                Case IOrder.enuOrderEvent.enuOrderPriceUpdate : Return "Price Update"
+                Case IOrder.enuOrderEvent.enuOrderRejected : Return "Rejected"
+                Case IOrder.enuOrderEvent.enuOrderRemoved : Return "Removed"
+                Case IOrder.enuOrderEvent.enuOrderReplacePlaced : Return "Replace Placed"
+                Case IOrder.enuOrderEvent.enuOrderReplaceRejected : Return "Replace Rejected"
+                Case IOrder.enuOrderEvent.enuOrderStopped : Return "Stopped"
+                Case IOrder.enuOrderEvent.enuOrderSubmitted : Return "Submitted"
+                Case IOrder.enuOrderEvent.enuOrderExpired : Return "Expired"
                 Case Else : Return ""
 
             End Select
@@ -666,21 +666,21 @@ Public Class COrderUtils
 
             Select Case nDirection
 
-                Case IOrder.enuOffsetDirection.odAboveLast : Return TL("Above Last")
-                Case IOrder.enuOffsetDirection.odAboveHigh : Return TL("Above High")
-                Case IOrder.enuOffsetDirection.odBelowLast : Return TL("Below Last")
-                Case IOrder.enuOffsetDirection.odBelowLow : Return TL("Below Low")
-                Case IOrder.enuOffsetDirection.odAboveFill : Return TL("Above Prior Fill")
-                Case IOrder.enuOffsetDirection.odBelowFill : Return TL("Below Prior Fill")
-                Case IOrder.enuOffsetDirection.odAbovePriorClose : Return TL("Above Close Prior Bar")
-                Case IOrder.enuOffsetDirection.odAbovePriorHigh : Return TL("Above High Prior Bar")
-                Case IOrder.enuOffsetDirection.odBelowPriorClose : Return TL("Below Close Prior Bar")
-                Case IOrder.enuOffsetDirection.odBelowPriorLow : Return TL("Below Low Prior Bar")
-                Case IOrder.enuOffsetDirection.odBelowOpen : Return TL("Below Open")
-                Case IOrder.enuOffsetDirection.odAboveOpen : Return TL("Above Open")
-                Case IOrder.enuOffsetDirection.odImpactPoint : Return TL("Bid-Ask Spread")
-                Case IOrder.enuOffsetDirection.odAboveFairValue : Return TL("Above Fair Value")
-                Case IOrder.enuOffsetDirection.odBelowFairValue : Return TL("Below Fair Value")
+                Case IOrder.enuOffsetDirection.enuAboveClose : Return TL("Above Last")
+                Case IOrder.enuOffsetDirection.enuAboveHigh : Return TL("Above High")
+                Case IOrder.enuOffsetDirection.enuBelowClose : Return TL("Below Last")
+                Case IOrder.enuOffsetDirection.enuBelowLow : Return TL("Below Low")
+                Case IOrder.enuOffsetDirection.enuAbovePriorFill : Return TL("Above Prior Fill")
+                Case IOrder.enuOffsetDirection.enuBelowPriorFill : Return TL("Below Prior Fill")
+                Case IOrder.enuOffsetDirection.enuAboveClosePrior : Return TL("Above Close Prior Bar")
+                Case IOrder.enuOffsetDirection.enuAboveHighPrior : Return TL("Above High Prior Bar")
+                Case IOrder.enuOffsetDirection.enuBelowClosePrior : Return TL("Below Close Prior Bar")
+                Case IOrder.enuOffsetDirection.enuBelowLowPrior : Return TL("Below Low Prior Bar")
+                Case IOrder.enuOffsetDirection.enuBelowOpen : Return TL("Below Open")
+                Case IOrder.enuOffsetDirection.enuAboveOpen : Return TL("Above Open")
+                Case IOrder.enuOffsetDirection.enuBidAskSpread : Return TL("Bid-Ask Spread")
+                Case IOrder.enuOffsetDirection.enuAboveFairValue : Return TL("Above Fair Value")
+                Case IOrder.enuOffsetDirection.enuBelowFairValue : Return TL("Below Fair Value")
                 Case Else : Return ""
 
             End Select
@@ -706,13 +706,13 @@ Public Class COrderUtils
 
             Select Case nUnit
 
-                Case IOrder.enuOffsetUnit.ouActual : Return TL("Actual Value")
-                Case IOrder.enuOffsetUnit.ouATR : Return TL("ATRs")
-                Case IOrder.enuOffsetUnit.ouPercent : Return TL("Percent")
-                Case IOrder.enuOffsetUnit.ouPoint : Return TL("Points")
-                Case IOrder.enuOffsetUnit.ouPIP : Return TL("PIPs")
-                Case IOrder.enuOffsetUnit.ouVirtual : Return TL("Virtual Level")
-                Case IOrder.enuOffsetUnit.ouMicro : Return TL("uATRs")
+                Case IOrder.enuOffsetUnit.enuOffsetUnitNone : Return TL("Actual Value")
+                Case IOrder.enuOffsetUnit.enuOffsetUnitATR : Return TL("ATRs")
+                Case IOrder.enuOffsetUnit.enuOffsetUnitPercent : Return TL("Percent")
+                Case IOrder.enuOffsetUnit.enuOffsetUnitPoints : Return TL("Points")
+                Case IOrder.enuOffsetUnit.enuOffsetUnitPip : Return TL("PIPs")
+                Case IOrder.enuOffsetUnit.enuOffsetVirtualLevel : Return TL("Virtual Level")
+                Case IOrder.enuOffsetUnit.enuOffsetUnitUnderlierATRs : Return TL("uATRs")
                 Case Else : Return ""
 
             End Select
@@ -837,7 +837,7 @@ Public Class COrderUtils
 
             ' An order with a replace already placed is not replaced again until its event moves
             ' on.
-            If oTradePlanOrder.OrderEvent = IOrder.enuOrderEvent.oeReplacePlaced Then Return False
+            If oTradePlanOrder.OrderEvent = IOrder.enuOrderEvent.enuOrderReplacePlaced Then Return False
 
             ' Only orders that were submitted and are not filled qualify. Both flags are plain
             ' Booleans, so the non-short-circuit Or only evaluates one extra property.
@@ -860,19 +860,19 @@ Public Class COrderUtils
             ' replaced.
             Select Case oTradePlanOrder.OrderType
 
-                Case IOrder.enuOrderType.fdxStopMarket
+                Case IOrder.enuOrderType.enuStopMarket
 
                     dNewPrice = RoundPrice(Math.Abs(oTradePlanOrder.SubmittedPrice - oOrderDetails.dStopPrice), dTickSize)
 
-                Case IOrder.enuOrderType.fdxLimit
+                Case IOrder.enuOrderType.enuLimit
 
                     dNewPrice = RoundPrice(Math.Abs(oTradePlanOrder.SubmittedPrice - oOrderDetails.dLimitPrice), dTickSize)
 
-                Case IOrder.enuOrderType.fdxLimitOnOpen
+                Case IOrder.enuOrderType.enuLimitOpen
 
                     dNewPrice = RoundPrice(Math.Abs(oTradePlanOrder.SubmittedPrice - oOrderDetails.dLimitPrice), dTickSize)
 
-                Case IOrder.enuOrderType.fdxStopLimit
+                Case IOrder.enuOrderType.enuStopLimit
 
                     dNewPrice = RoundPrice(Math.Abs(oTradePlanOrder.SubmittedPrice - oOrderDetails.dLimitPrice), dTickSize)
 
@@ -885,7 +885,7 @@ Public Class COrderUtils
 
                     End If
 
-                Case IOrder.enuOrderType.fdxTrailingStop
+                Case IOrder.enuOrderType.enuTrailingStop
 
                     ' The trailing case compares the submitted stop price with dTrailOffset, which
                     ' GetOrderLevels stores as the distance from the close to the trail level.
@@ -935,7 +935,7 @@ Public Class COrderUtils
             If nRec < 0 Then nRec = oDP.NumRec - 1
 
             With oTPOrder
-                bLong = .OrderAction = IOrder.enuOrderAction.oaBuy OrElse .OrderAction = IOrder.enuOrderAction.oaCover
+                bLong = .OrderAction = IOrder.enuOrderAction.enuBuy OrElse .OrderAction = IOrder.enuOrderAction.enuCover
 
 
                 ' A missing ATR period count is written back to the order as 14, so the order
@@ -948,7 +948,7 @@ Public Class COrderUtils
                     ' fdxStopLimit must come before the IsLimitOrder and IsStopOrder cases,
                     ' because both of those return True for it. bStopPrice then chooses whether
                     ' the stop offset or the limit offset is recalculated.
-                    Case .OrderType = IOrder.enuOrderType.fdxStopLimit
+                    Case .OrderType = IOrder.enuOrderType.enuStopLimit
 
                         If bStopPrice Then
 
@@ -1033,41 +1033,41 @@ Public Class COrderUtils
 
                 ' Below- and above-prior-close share one basis. The sign is applied later by the
                 ' per-unit helpers.
-                Case IOrder.enuOffsetDirection.odBelowPriorClose, IOrder.enuOffsetDirection.odAbovePriorClose
+                Case IOrder.enuOffsetDirection.enuBelowClosePrior, IOrder.enuOffsetDirection.enuAboveClosePrior
 
                     dOffsetPrice = oDP.Close(nRec - 1)
 
-                Case IOrder.enuOffsetDirection.odAbovePriorHigh
+                Case IOrder.enuOffsetDirection.enuAboveHighPrior
 
                     dOffsetPrice = oDP.High(nRec - 1)
 
-                Case IOrder.enuOffsetDirection.odBelowPriorLow
+                Case IOrder.enuOffsetDirection.enuBelowLowPrior
 
                     dOffsetPrice = oDP.Low(nRec - 1)
 
-                Case IOrder.enuOffsetDirection.odAboveOpen, IOrder.enuOffsetDirection.odBelowOpen
+                Case IOrder.enuOffsetDirection.enuAboveOpen, IOrder.enuOffsetDirection.enuBelowOpen
 
                     dOffsetPrice = oDP.Open(nRec)
 
-                Case IOrder.enuOffsetDirection.odAboveLast, IOrder.enuOffsetDirection.odBelowLast
+                Case IOrder.enuOffsetDirection.enuAboveClose, IOrder.enuOffsetDirection.enuBelowClose
 
                     dOffsetPrice = oDP.Close(nRec)
 
-                Case IOrder.enuOffsetDirection.odAboveHigh
+                Case IOrder.enuOffsetDirection.enuAboveHigh
 
                     dOffsetPrice = oDP.High(nRec)
 
-                Case IOrder.enuOffsetDirection.odBelowLow
+                Case IOrder.enuOffsetDirection.enuBelowLow
 
                     dOffsetPrice = oDP.Low(nRec)
 
-                Case IOrder.enuOffsetDirection.odAboveFairValue, IOrder.enuOffsetDirection.odBelowFairValue
+                Case IOrder.enuOffsetDirection.enuAboveFairValue, IOrder.enuOffsetDirection.enuBelowFairValue
 
                     ' Fair-value directions use the option's fair value, for the side given by
                     ' bLong, as their basis.
                     dOffsetPrice = FairOptionValue(oDP, bLong, oContract)
 
-                Case IOrder.enuOffsetDirection.odAboveFill, IOrder.enuOffsetDirection.odBelowFill
+                Case IOrder.enuOffsetDirection.enuAbovePriorFill, IOrder.enuOffsetDirection.enuBelowPriorFill
 
                     ' Fill-relative directions measure from dEntry, which SetOrderLevel fills from
                     ' dRecentOrderLevel.
@@ -1087,14 +1087,14 @@ Public Class COrderUtils
             'calculate the expected directional variance
             Select Case nUnit
 
-                Case IOrder.enuOffsetUnit.ouATR
+                Case IOrder.enuOffsetUnit.enuOffsetUnitATR
 
                     ' The ATR comes from the bar before nRec, the same bar GetPriceFromOffset
                     ' uses. This makes the two methods inverses for ATR units. Example: high 20,
                     ' level 21, ATR 0.5 gives 2 ATRs, and 2 ATRs above a high of 20 gives 21.
                     dExpectedDirectionalVariance = CalculateATROffset(nDirection, oDP.ATREx(nRec - 1, nATRPeriods), dLevel, dOffsetPrice)
 
-                Case IOrder.enuOffsetUnit.ouPercent
+                Case IOrder.enuOffsetUnit.enuOffsetUnitPercent
 
                     ' The percent here is relative to the basis price itself. GetPriceFromOffset
                     ' scales percent by the prior close, so the two agree exactly only when the
@@ -1102,15 +1102,15 @@ Public Class COrderUtils
                     ' close gives 5.
                     dExpectedDirectionalVariance = CalculatePercentOffset(nDirection, dLevel, dOffsetPrice)
 
-                Case IOrder.enuOffsetUnit.ouPoint
+                Case IOrder.enuOffsetUnit.enuOffsetUnitPoints
 
                     dExpectedDirectionalVariance = CalculatePointsOffset(nDirection, dLevel, dOffsetPrice)
 
-                Case IOrder.enuOffsetUnit.ouPIP
+                Case IOrder.enuOffsetUnit.enuOffsetUnitPip
 
                     dExpectedDirectionalVariance = CalculatePIPOffset(nDirection, oDP.ProfitData.Pip, dLevel, dOffsetPrice)
 
-                Case IOrder.enuOffsetUnit.ouActual, IOrder.enuOffsetUnit.ouVirtual
+                Case IOrder.enuOffsetUnit.enuOffsetUnitNone, IOrder.enuOffsetUnit.enuOffsetVirtualLevel
 
                     ' For actual and virtual units the offset is the level itself, an absolute
                     ' price, and the direction plays no part.
@@ -1151,44 +1151,44 @@ Public Class COrderUtils
 
             Select Case nDirection
 
-                Case IOrder.enuOffsetDirection.odAboveLast, _
-                     IOrder.enuOffsetDirection.odAbovePriorClose, _
-                     IOrder.enuOffsetDirection.odAbovePriorHigh, _
-                     IOrder.enuOffsetDirection.odAboveHigh
+                Case IOrder.enuOffsetDirection.enuAboveClose, _
+                     IOrder.enuOffsetDirection.enuAboveClosePrior, _
+                     IOrder.enuOffsetDirection.enuAboveHighPrior, _
+                     IOrder.enuOffsetDirection.enuAboveHigh
 
                     ' The result is positive when the level lies on the named side of the basis.
                     ' Dividing by an ATR of 0 is floating-point division, so it gives Infinity or
                     ' NaN rather than throwing. A direction with no Case returns 0.
                     Return (dLevel - dBasis) / dATR
 
-                Case IOrder.enuOffsetDirection.odBelowLast, _
-                     IOrder.enuOffsetDirection.odBelowPriorClose, _
-                     IOrder.enuOffsetDirection.odBelowPriorLow, _
-                     IOrder.enuOffsetDirection.odBelowLow
+                Case IOrder.enuOffsetDirection.enuBelowClose, _
+                     IOrder.enuOffsetDirection.enuBelowClosePrior, _
+                     IOrder.enuOffsetDirection.enuBelowLowPrior, _
+                     IOrder.enuOffsetDirection.enuBelowLow
 
                     Return (dBasis - dLevel) / dATR
 
-                Case IOrder.enuOffsetDirection.odAboveFill
+                Case IOrder.enuOffsetDirection.enuAbovePriorFill
 
                     Return (dLevel - dBasis) / dATR
 
-                Case IOrder.enuOffsetDirection.odBelowFill
+                Case IOrder.enuOffsetDirection.enuBelowPriorFill
 
                     Return (dBasis - dLevel) / dATR
 
-                Case IOrder.enuOffsetDirection.odBelowOpen
+                Case IOrder.enuOffsetDirection.enuBelowOpen
 
                     Return (dBasis - dLevel) / dATR
 
-                Case IOrder.enuOffsetDirection.odAboveOpen
+                Case IOrder.enuOffsetDirection.enuAboveOpen
 
                     Return (dLevel - dBasis) / dATR
 
-                Case IOrder.enuOffsetDirection.odBelowFairValue
+                Case IOrder.enuOffsetDirection.enuBelowFairValue
 
                     Return (dBasis - dLevel) / dATR
 
-                Case IOrder.enuOffsetDirection.odAboveFairValue
+                Case IOrder.enuOffsetDirection.enuAboveFairValue
 
                     Return (dLevel - dBasis) / dATR
 
@@ -1219,43 +1219,43 @@ Public Class COrderUtils
 
             Select Case nDirection
 
-                Case IOrder.enuOffsetDirection.odAboveLast, _
-                     IOrder.enuOffsetDirection.odAbovePriorClose, _
-                     IOrder.enuOffsetDirection.odAbovePriorHigh, _
-                     IOrder.enuOffsetDirection.odAboveHigh
+                Case IOrder.enuOffsetDirection.enuAboveClose, _
+                     IOrder.enuOffsetDirection.enuAboveClosePrior, _
+                     IOrder.enuOffsetDirection.enuAboveHighPrior, _
+                     IOrder.enuOffsetDirection.enuAboveHigh
 
                     ' Example: above last, basis 50, level 52 gives (52 - 50) / 50 * 100 = 4. A
                     ' basis of 0 gives Infinity or NaN, not an exception.
                     Return (dLevel - dBasis) / dBasis * 100
 
-                Case IOrder.enuOffsetDirection.odBelowLast, _
-                     IOrder.enuOffsetDirection.odBelowPriorClose, _
-                     IOrder.enuOffsetDirection.odBelowPriorLow, _
-                     IOrder.enuOffsetDirection.odBelowLow
+                Case IOrder.enuOffsetDirection.enuBelowClose, _
+                     IOrder.enuOffsetDirection.enuBelowClosePrior, _
+                     IOrder.enuOffsetDirection.enuBelowLowPrior, _
+                     IOrder.enuOffsetDirection.enuBelowLow
 
                     Return (dBasis - dLevel) / dBasis * 100
 
-                Case IOrder.enuOffsetDirection.odAboveFill
+                Case IOrder.enuOffsetDirection.enuAbovePriorFill
 
                     Return (dLevel - dBasis) / dBasis * 100
 
-                Case IOrder.enuOffsetDirection.odBelowFill
+                Case IOrder.enuOffsetDirection.enuBelowPriorFill
 
                     Return (dBasis - dLevel) / dBasis * 100
 
-                Case IOrder.enuOffsetDirection.odBelowOpen
+                Case IOrder.enuOffsetDirection.enuBelowOpen
 
                     Return (dBasis - dLevel) / dBasis * 100
 
-                Case IOrder.enuOffsetDirection.odAboveOpen
+                Case IOrder.enuOffsetDirection.enuAboveOpen
 
                     Return (dLevel - dBasis) / dBasis * 100
 
-                Case IOrder.enuOffsetDirection.odAboveFairValue
+                Case IOrder.enuOffsetDirection.enuAboveFairValue
 
                     Return (dLevel - dBasis) / dBasis * 100
 
-                Case IOrder.enuOffsetDirection.odBelowFairValue
+                Case IOrder.enuOffsetDirection.enuBelowFairValue
 
                     Return (dBasis - dLevel) / dBasis * 100
             End Select
@@ -1286,41 +1286,41 @@ Public Class COrderUtils
 
             Select Case nDirection
 
-                Case IOrder.enuOffsetDirection.odAboveLast, _
-                     IOrder.enuOffsetDirection.odAbovePriorClose, _
-                     IOrder.enuOffsetDirection.odAbovePriorHigh, _
-                     IOrder.enuOffsetDirection.odAboveHigh
+                Case IOrder.enuOffsetDirection.enuAboveClose, _
+                     IOrder.enuOffsetDirection.enuAboveClosePrior, _
+                     IOrder.enuOffsetDirection.enuAboveHighPrior, _
+                     IOrder.enuOffsetDirection.enuAboveHigh
 
                     Return dLevel - dBasis
 
-                Case IOrder.enuOffsetDirection.odBelowLast, _
-                     IOrder.enuOffsetDirection.odBelowPriorClose, _
-                     IOrder.enuOffsetDirection.odBelowPriorLow, _
-                     IOrder.enuOffsetDirection.odBelowLow
+                Case IOrder.enuOffsetDirection.enuBelowClose, _
+                     IOrder.enuOffsetDirection.enuBelowClosePrior, _
+                     IOrder.enuOffsetDirection.enuBelowLowPrior, _
+                     IOrder.enuOffsetDirection.enuBelowLow
 
                     Return dBasis - dLevel
 
-                Case IOrder.enuOffsetDirection.odAboveFill
+                Case IOrder.enuOffsetDirection.enuAbovePriorFill
 
                     Return dLevel - dBasis
 
-                Case IOrder.enuOffsetDirection.odBelowFill
+                Case IOrder.enuOffsetDirection.enuBelowPriorFill
 
                     Return dBasis - dLevel
 
-                Case IOrder.enuOffsetDirection.odBelowOpen
+                Case IOrder.enuOffsetDirection.enuBelowOpen
 
                     Return dBasis - dLevel
 
-                Case IOrder.enuOffsetDirection.odAboveOpen
+                Case IOrder.enuOffsetDirection.enuAboveOpen
 
                     Return dLevel - dBasis
 
-                Case IOrder.enuOffsetDirection.odAboveFairValue
+                Case IOrder.enuOffsetDirection.enuAboveFairValue
 
                     Return dLevel - dBasis
 
-                Case IOrder.enuOffsetDirection.odBelowFairValue
+                Case IOrder.enuOffsetDirection.enuBelowFairValue
 
                     Return dBasis - dLevel
 
@@ -1354,43 +1354,43 @@ Public Class COrderUtils
 
             Select Case nDirection
 
-                Case IOrder.enuOffsetDirection.odAboveLast, _
-                     IOrder.enuOffsetDirection.odAbovePriorClose, _
-                     IOrder.enuOffsetDirection.odAbovePriorHigh, _
-                     IOrder.enuOffsetDirection.odAboveHigh
+                Case IOrder.enuOffsetDirection.enuAboveClose, _
+                     IOrder.enuOffsetDirection.enuAboveClosePrior, _
+                     IOrder.enuOffsetDirection.enuAboveHighPrior, _
+                     IOrder.enuOffsetDirection.enuAboveHigh
 
                     ' Example: above last, pip 0.0001, basis 1.2000, level 1.2025 gives 25 pips. A
                     ' pip of 0 gives Infinity or NaN.
                     Return (dLevel - dBasis) / dPIP
 
-                Case IOrder.enuOffsetDirection.odBelowLast, _
-                     IOrder.enuOffsetDirection.odBelowPriorClose, _
-                     IOrder.enuOffsetDirection.odBelowPriorLow, _
-                     IOrder.enuOffsetDirection.odBelowLow
+                Case IOrder.enuOffsetDirection.enuBelowClose, _
+                     IOrder.enuOffsetDirection.enuBelowClosePrior, _
+                     IOrder.enuOffsetDirection.enuBelowLowPrior, _
+                     IOrder.enuOffsetDirection.enuBelowLow
 
                     Return (dBasis - dLevel) / dPIP
 
-                Case IOrder.enuOffsetDirection.odAboveFill
+                Case IOrder.enuOffsetDirection.enuAbovePriorFill
 
                     Return (dLevel - dBasis) / dPIP
 
-                Case IOrder.enuOffsetDirection.odBelowFill
+                Case IOrder.enuOffsetDirection.enuBelowPriorFill
 
                     Return (dBasis - dLevel) / dPIP
 
-                Case IOrder.enuOffsetDirection.odBelowOpen
+                Case IOrder.enuOffsetDirection.enuBelowOpen
 
                     Return (dBasis - dLevel) / dPIP
 
-                Case IOrder.enuOffsetDirection.odAboveOpen
+                Case IOrder.enuOffsetDirection.enuAboveOpen
 
                     Return (dLevel - dBasis) / dPIP
 
-                Case IOrder.enuOffsetDirection.odBelowFairValue
+                Case IOrder.enuOffsetDirection.enuBelowFairValue
 
                     Return (dBasis - dLevel) / dPIP
 
-                Case IOrder.enuOffsetDirection.odAboveFairValue
+                Case IOrder.enuOffsetDirection.enuAboveFairValue
 
                     Return (dLevel - dBasis) / dPIP
 
@@ -1437,13 +1437,13 @@ Public Class COrderUtils
 
             If oTickData IsNot Nothing Then
 
-                dOpenPrice = oTickData.GetRTFieldDouble(EldeLin.enuField.fdxOpen)
-                dHighPrice = oTickData.GetRTFieldDouble(EldeLin.enuField.fdxHigh)
-                dLowPrice = oTickData.GetRTFieldDouble(EldeLin.enuField.fdxLow)
+                dOpenPrice = oTickData.GetRTFieldDouble(EldeLin.enuField.enuFieldOpen)
+                dHighPrice = oTickData.GetRTFieldDouble(EldeLin.enuField.enuFieldHigh)
+                dLowPrice = oTickData.GetRTFieldDouble(EldeLin.enuField.enuFieldLow)
 
                 ' Buy and cover take the ask as the current price; sell and short take the bid.
-                If bBuyOrCover Then dClosePrice = oTickData.GetRTFieldDouble(EldeLin.enuField.fdxAsk) _
-                Else dClosePrice = oTickData.GetRTFieldDouble(EldeLin.enuField.fdxBid)
+                If bBuyOrCover Then dClosePrice = oTickData.GetRTFieldDouble(EldeLin.enuField.enuFieldAsk) _
+                Else dClosePrice = oTickData.GetRTFieldDouble(EldeLin.enuField.enuFieldBid)
             End If
 
             'If no price, get the option last price
@@ -1498,7 +1498,7 @@ Public Class COrderUtils
             ' A submitted limit order priced from fair value keeps its submitted price and is not
             ' recalculated, unless that price is still 0.
             If oTPOrder.OrderSubmitted Then
-                If oTPOrder.LimitOffsetDirection = IOrder.enuOffsetDirection.odAboveFairValue OrElse oTPOrder.LimitOffsetDirection = IOrder.enuOffsetDirection.odBelowFairValue Then
+                If oTPOrder.LimitOffsetDirection = IOrder.enuOffsetDirection.enuAboveFairValue OrElse oTPOrder.LimitOffsetDirection = IOrder.enuOffsetDirection.enuBelowFairValue Then
                     If Not oTPOrder.SubmittedPrice = 0 Then Exit Sub
                 End If
             End If
@@ -1511,7 +1511,7 @@ Public Class COrderUtils
             Dim bLong As Boolean
 
             oPlanOrder = oTPOrder
-            bLong = oTPOrder.OrderAction = IOrder.enuOrderAction.oaBuy OrElse oTPOrder.OrderAction = IOrder.enuOrderAction.oaCover
+            bLong = oTPOrder.OrderAction = IOrder.enuOrderAction.enuBuy OrElse oTPOrder.OrderAction = IOrder.enuOrderAction.enuCover
 
             With oPlanOrder
 
@@ -1575,27 +1575,27 @@ Public Class COrderUtils
             'calculate an offset in currency terms
             Select Case nUnit
 
-                Case IOrder.enuOffsetUnit.ouATR
+                Case IOrder.enuOffsetUnit.enuOffsetUnitATR
 
                     ' ATR units are multiplied by the ATR of the bar before nCalcRec; nCalcRec
                     ' must be at least 1.
                     fOffsetPrice = dOffset * oDP.ATREx(nCalcRec - 1, nATRPeriods)
 
-                Case IOrder.enuOffsetUnit.ouPercent
+                Case IOrder.enuOffsetUnit.enuOffsetUnitPercent
 
                     ' Percent units are always a share of the prior bar's close, whatever the
                     ' direction. Example: 2 percent of a prior close of 50 is 1.00.
                     fOffsetPrice = dOffset / 100.0# * oDP.Close(nCalcRec - 1)
 
-                Case IOrder.enuOffsetUnit.ouPoint
+                Case IOrder.enuOffsetUnit.enuOffsetUnitPoints
 
                     fOffsetPrice = dOffset
 
-                Case IOrder.enuOffsetUnit.ouPIP
+                Case IOrder.enuOffsetUnit.enuOffsetUnitPip
 
                     fOffsetPrice = dOffset * oDP.ProfitData.Pip
 
-                Case IOrder.enuOffsetUnit.ouActual, IOrder.enuOffsetUnit.ouVirtual
+                Case IOrder.enuOffsetUnit.enuOffsetUnitNone, IOrder.enuOffsetUnit.enuOffsetVirtualLevel
 
                     ' Actual and virtual offsets are the price itself, and the direction Select
                     ' below is skipped for them.
@@ -1604,59 +1604,59 @@ Public Class COrderUtils
             End Select
 
             'calculate price
-            If Not nUnit = IOrder.enuOffsetUnit.ouVirtual And Not nUnit = IOrder.enuOffsetUnit.ouActual Then
+            If Not nUnit = IOrder.enuOffsetUnit.enuOffsetVirtualLevel And Not nUnit = IOrder.enuOffsetUnit.enuOffsetUnitNone Then
 
                 Select Case nDirection
 
-                    Case IOrder.enuOffsetDirection.odAboveLast
+                    Case IOrder.enuOffsetDirection.enuAboveClose
                         dPriceFromOffset = oDP.Close(nCalcRec) + fOffsetPrice
 
-                    Case IOrder.enuOffsetDirection.odAboveHigh
+                    Case IOrder.enuOffsetDirection.enuAboveHigh
                         dPriceFromOffset = oDP.High(nCalcRec) + fOffsetPrice
 
 
-                    Case IOrder.enuOffsetDirection.odBelowLast
+                    Case IOrder.enuOffsetDirection.enuBelowClose
                         dPriceFromOffset = oDP.Close(nCalcRec) - fOffsetPrice
 
-                    Case IOrder.enuOffsetDirection.odBelowLow
+                    Case IOrder.enuOffsetDirection.enuBelowLow
                         dPriceFromOffset = oDP.Low(nCalcRec) - fOffsetPrice
 
-                    Case IOrder.enuOffsetDirection.odAboveFill
+                    Case IOrder.enuOffsetDirection.enuAbovePriorFill
                         dPriceFromOffset = dEntry + fOffsetPrice
 
-                    Case IOrder.enuOffsetDirection.odBelowFill
+                    Case IOrder.enuOffsetDirection.enuBelowPriorFill
                         dPriceFromOffset = dEntry - fOffsetPrice
 
-                    Case IOrder.enuOffsetDirection.odAbovePriorClose
+                    Case IOrder.enuOffsetDirection.enuAboveClosePrior
                         dPriceFromOffset = oDP.Close(nCalcRec - 1) + fOffsetPrice
 
-                    Case IOrder.enuOffsetDirection.odAbovePriorHigh
+                    Case IOrder.enuOffsetDirection.enuAboveHighPrior
                         dPriceFromOffset = oDP.High(nCalcRec - 1) + fOffsetPrice
 
 
-                    Case IOrder.enuOffsetDirection.odBelowPriorClose
+                    Case IOrder.enuOffsetDirection.enuBelowClosePrior
                         dPriceFromOffset = oDP.Close(nCalcRec - 1) - fOffsetPrice
 
-                    Case IOrder.enuOffsetDirection.odBelowPriorLow
+                    Case IOrder.enuOffsetDirection.enuBelowLowPrior
                         dPriceFromOffset = oDP.Low(nCalcRec - 1) - fOffsetPrice
 
-                    Case IOrder.enuOffsetDirection.odBelowOpen
+                    Case IOrder.enuOffsetDirection.enuBelowOpen
                         dPriceFromOffset = oDP.Open(nCalcRec) - fOffsetPrice
 
-                    Case IOrder.enuOffsetDirection.odAboveOpen
+                    Case IOrder.enuOffsetDirection.enuAboveOpen
                         dPriceFromOffset = oDP.Open(nCalcRec) + fOffsetPrice
 
-                    Case IOrder.enuOffsetDirection.odImpactPoint
+                    Case IOrder.enuOffsetDirection.enuBidAskSpread
                         ' The impact-point direction returns the close and ignores the offset in
                         ' this overload.
                         dPriceFromOffset = oDP.Close(nCalcRec)
 
                     ' In this overload the fair-value directions measure from dEntry, so callers
                     ' must pass the fair value there.
-                    Case IOrder.enuOffsetDirection.odAboveFairValue
+                    Case IOrder.enuOffsetDirection.enuAboveFairValue
                         dPriceFromOffset = dEntry + fOffsetPrice
 
-                    Case IOrder.enuOffsetDirection.odBelowFairValue
+                    Case IOrder.enuOffsetDirection.enuBelowFairValue
                         dPriceFromOffset = dEntry - fOffsetPrice
 
                 End Select
@@ -1690,23 +1690,23 @@ Public Class COrderUtils
             'calculate an offset in currency terms
             Select Case nUnit
 
-                Case IOrder.enuOffsetUnit.ouPercent
+                Case IOrder.enuOffsetUnit.enuOffsetUnitPercent
 
                     fOffsetPrice = dOffset / 100.0# * fClosePrior
 
-                Case IOrder.enuOffsetUnit.ouPoint
+                Case IOrder.enuOffsetUnit.enuOffsetUnitPoints
 
                     fOffsetPrice = dOffset
 
-                Case IOrder.enuOffsetUnit.ouPIP
+                Case IOrder.enuOffsetUnit.enuOffsetUnitPip
 
                     fOffsetPrice = dOffset * oDP.ProfitData.Pip
 
-                Case IOrder.enuOffsetUnit.ouActual
+                Case IOrder.enuOffsetUnit.enuOffsetUnitNone
 
                     dPriceFromOffset = dOffset
 
-                Case IOrder.enuOffsetUnit.ouMicro
+                Case IOrder.enuOffsetUnit.enuOffsetUnitUnderlierATRs
 
                     ' Micro units skip the direction step. The price is the position value at
                     ' fPrice plus dOffset ATRs on dDate, divided by 100.
@@ -1719,7 +1719,7 @@ Public Class COrderUtils
 
                 ' Actual and micro results are already final; every other unit is added to or
                 ' subtracted from the basis chosen by direction.
-                Case IOrder.enuOffsetUnit.ouActual, IOrder.enuOffsetUnit.ouMicro
+                Case IOrder.enuOffsetUnit.enuOffsetUnitNone, IOrder.enuOffsetUnit.enuOffsetUnitUnderlierATRs
 
                     'nothing
 
@@ -1727,31 +1727,31 @@ Public Class COrderUtils
 
                     Select Case nDirection
 
-                        Case IOrder.enuOffsetDirection.odAboveLast
+                        Case IOrder.enuOffsetDirection.enuAboveClose
                             dPriceFromOffset = fClose + fOffsetPrice
 
-                        Case IOrder.enuOffsetDirection.odBelowLast
+                        Case IOrder.enuOffsetDirection.enuBelowClose
                             dPriceFromOffset = fClose - fOffsetPrice
 
-                        Case IOrder.enuOffsetDirection.odAbovePriorClose
+                        Case IOrder.enuOffsetDirection.enuAboveClosePrior
                             dPriceFromOffset = fClosePrior + fOffsetPrice
 
-                        Case IOrder.enuOffsetDirection.odBelowPriorClose
+                        Case IOrder.enuOffsetDirection.enuBelowClosePrior
                             dPriceFromOffset = fClosePrior - fOffsetPrice
 
-                        Case IOrder.enuOffsetDirection.odBelowOpen
+                        Case IOrder.enuOffsetDirection.enuBelowOpen
                             dPriceFromOffset = fOpen - fOffsetPrice
 
-                        Case IOrder.enuOffsetDirection.odAboveOpen
+                        Case IOrder.enuOffsetDirection.enuAboveOpen
                             dPriceFromOffset = fOpen + fOffsetPrice
 
-                        Case IOrder.enuOffsetDirection.odImpactPoint
+                        Case IOrder.enuOffsetDirection.enuBidAskSpread
                             dPriceFromOffset = fClose
 
-                        Case IOrder.enuOffsetDirection.odAboveFairValue
+                        Case IOrder.enuOffsetDirection.enuAboveFairValue
                             dPriceFromOffset = dEntry + fOffsetPrice
 
-                        Case IOrder.enuOffsetDirection.odBelowFairValue
+                        Case IOrder.enuOffsetDirection.enuBelowFairValue
                             dPriceFromOffset = dEntry - fOffsetPrice
 
                     End Select
@@ -1848,7 +1848,7 @@ Public Class COrderUtils
                 fBid = fClose
 
 SkipHistValue:
-                If nDirection = IOrder.enuOffsetDirection.odAboveFairValue OrElse nDirection = IOrder.enuOffsetDirection.odBelowFairValue Then
+                If nDirection = IOrder.enuOffsetDirection.enuAboveFairValue OrElse nDirection = IOrder.enuOffsetDirection.enuBelowFairValue Then
 
                     ' dFairValue is set only on this option path. Without an option it stays 0,
                     ' and the fair-value directions measure from 0.
@@ -1873,22 +1873,22 @@ SkipHistValue:
             End If
 
             'calculate an offset in currency terms
-            If nDirection = IOrder.enuOffsetDirection.odImpactPoint Then
+            If nDirection = IOrder.enuOffsetDirection.enuBidAskSpread Then
 
                 Select Case nUnit
 
-                    Case IOrder.enuOffsetUnit.ouPercent
+                    Case IOrder.enuOffsetUnit.enuOffsetUnitPercent
 
                         ' For impact point, percent is a share of the bid-ask spread. Only
                         ' percent, point, actual and virtual units apply here; other units leave
                         ' the offset at 0.
                         fOffsetPrice = dOffset / 100.0# * Math.Abs(fBid - fAsk)
 
-                    Case IOrder.enuOffsetUnit.ouPoint
+                    Case IOrder.enuOffsetUnit.enuOffsetUnitPoints
 
                         fOffsetPrice = dOffset
 
-                    Case IOrder.enuOffsetUnit.ouActual, IOrder.enuOffsetUnit.ouVirtual
+                    Case IOrder.enuOffsetUnit.enuOffsetUnitNone, IOrder.enuOffsetUnit.enuOffsetVirtualLevel
 
                         dPriceFromOffset = dOffset
 
@@ -1898,25 +1898,25 @@ SkipHistValue:
 
                 Select Case nUnit
 
-                    Case IOrder.enuOffsetUnit.ouATR
+                    Case IOrder.enuOffsetUnit.enuOffsetUnitATR
 
                         ' ATR units use the underlying's ATR from oDP, even when the prices being
                         ' offset are the option's.
                         fOffsetPrice = dOffset * oDP.ATREx(nCalcRec - 1, nATRPeriods)
 
-                    Case IOrder.enuOffsetUnit.ouPercent
+                    Case IOrder.enuOffsetUnit.enuOffsetUnitPercent
 
                         fOffsetPrice = dOffset / 100.0# * fClosePrior
 
-                    Case IOrder.enuOffsetUnit.ouPoint
+                    Case IOrder.enuOffsetUnit.enuOffsetUnitPoints
 
                         fOffsetPrice = dOffset
 
-                    Case IOrder.enuOffsetUnit.ouPIP
+                    Case IOrder.enuOffsetUnit.enuOffsetUnitPip
 
                         fOffsetPrice = dOffset * oDP.ProfitData.Pip
 
-                    Case IOrder.enuOffsetUnit.ouActual, IOrder.enuOffsetUnit.ouVirtual
+                    Case IOrder.enuOffsetUnit.enuOffsetUnitNone, IOrder.enuOffsetUnit.enuOffsetVirtualLevel
 
                         dPriceFromOffset = dOffset
 
@@ -1925,59 +1925,59 @@ SkipHistValue:
             End If
 
             'calculate price
-            If Not nUnit = IOrder.enuOffsetUnit.ouVirtual And Not nUnit = IOrder.enuOffsetUnit.ouActual Then
+            If Not nUnit = IOrder.enuOffsetUnit.enuOffsetVirtualLevel And Not nUnit = IOrder.enuOffsetUnit.enuOffsetUnitNone Then
 
                 Select Case nDirection
 
-                    Case IOrder.enuOffsetDirection.odAboveLast
+                    Case IOrder.enuOffsetDirection.enuAboveClose
                         dPriceFromOffset = fClose + fOffsetPrice
 
-                    Case IOrder.enuOffsetDirection.odAboveHigh
+                    Case IOrder.enuOffsetDirection.enuAboveHigh
                         dPriceFromOffset = fHigh + fOffsetPrice
 
 
-                    Case IOrder.enuOffsetDirection.odBelowLast
+                    Case IOrder.enuOffsetDirection.enuBelowClose
                         dPriceFromOffset = fClose - fOffsetPrice
 
-                    Case IOrder.enuOffsetDirection.odBelowLow
+                    Case IOrder.enuOffsetDirection.enuBelowLow
                         dPriceFromOffset = fLow - fOffsetPrice
 
-                    Case IOrder.enuOffsetDirection.odAboveFill
+                    Case IOrder.enuOffsetDirection.enuAbovePriorFill
                         dPriceFromOffset = dEntry + fOffsetPrice
 
-                    Case IOrder.enuOffsetDirection.odBelowFill
+                    Case IOrder.enuOffsetDirection.enuBelowPriorFill
                         dPriceFromOffset = dEntry - fOffsetPrice
 
-                    Case IOrder.enuOffsetDirection.odAbovePriorClose
+                    Case IOrder.enuOffsetDirection.enuAboveClosePrior
                         dPriceFromOffset = fClosePrior + fOffsetPrice
 
-                    Case IOrder.enuOffsetDirection.odAbovePriorHigh
+                    Case IOrder.enuOffsetDirection.enuAboveHighPrior
                         dPriceFromOffset = fHighPrior + fOffsetPrice
 
-                    Case IOrder.enuOffsetDirection.odBelowPriorClose
+                    Case IOrder.enuOffsetDirection.enuBelowClosePrior
                         dPriceFromOffset = fClosePrior - fOffsetPrice
 
-                    Case IOrder.enuOffsetDirection.odBelowPriorLow
+                    Case IOrder.enuOffsetDirection.enuBelowLowPrior
                         dPriceFromOffset = fLowPrior - fOffsetPrice
 
-                    Case IOrder.enuOffsetDirection.odBelowOpen
+                    Case IOrder.enuOffsetDirection.enuBelowOpen
                         dPriceFromOffset = fOpen - fOffsetPrice
 
-                    Case IOrder.enuOffsetDirection.odAboveOpen
+                    Case IOrder.enuOffsetDirection.enuAboveOpen
                         dPriceFromOffset = fOpen + fOffsetPrice
 
-                    Case IOrder.enuOffsetDirection.odImpactPoint
+                    Case IOrder.enuOffsetDirection.enuBidAskSpread
                         ' Long orders start at the ask and move down by the offset; shorts start
                         ' at the bid and move up. Example: bid 1.00, ask 1.20, 50 percent gives an
                         ' offset of 0.10, so long 1.10 and short 1.10.
                         dPriceFromOffset = CDbl(IIf(bLong, fAsk, fBid)) + CDbl(IIf(bLong, -1, 1)) * fOffsetPrice
 
-                    Case IOrder.enuOffsetDirection.odAboveFairValue
+                    Case IOrder.enuOffsetDirection.enuAboveFairValue
                         ' Fair-value offsets use the side-specific fair value computed above, not
                         ' dEntry as in the overload without an option.
                         dPriceFromOffset = dFairValue + fOffsetPrice
 
-                    Case IOrder.enuOffsetDirection.odBelowFairValue
+                    Case IOrder.enuOffsetDirection.enuBelowFairValue
                         dPriceFromOffset = dFairValue - fOffsetPrice
 
                 End Select
@@ -2253,7 +2253,7 @@ SkipHistValue:
 
             Select Case nOrderType
 
-                Case IOrder.enuOrderType.fdxMarket
+                Case IOrder.enuOrderType.enuMarket
 
                     ' A stop price of exactly 0 marks a plain market order. Strategies fill at the
                     ' bar's open and everything else at its close.
@@ -2327,8 +2327,8 @@ SkipHistValue:
                             dFillPrice = dStopPrice
 
                             ' Verify fill price selection
-                            If nOrderAction = IOrder.enuOrderAction.oaSell Or _
-                                nOrderAction = IOrder.enuOrderAction.oaShort Then
+                            If nOrderAction = IOrder.enuOrderAction.enuSell Or _
+                                nOrderAction = IOrder.enuOrderAction.enuSellShort Then
 
                                 ' Check to see if open was lower than the fillprice.
                                 If CompareDoubles(dOpenPrice, dFillPrice, 0.00001) <= 0 Then dFillPrice = dOpenPrice
@@ -2346,19 +2346,19 @@ SkipHistValue:
 
                     End If
 
-                Case IOrder.enuOrderType.fdxMarketOnOpen
+                Case IOrder.enuOrderType.enuMarketOpen
 
                     dFillPrice = dOpenPrice
 
-                Case IOrder.enuOrderType.fdxBarOnOpen
+                Case IOrder.enuOrderType.enuBarOpen
 
                     dFillPrice = dOpenPrice
 
-                Case IOrder.enuOrderType.fdxMarketOnClose
+                Case IOrder.enuOrderType.enuMarketClose
 
                     dFillPrice = dClosePrice
 
-                Case IOrder.enuOrderType.fdxStopMarket
+                Case IOrder.enuOrderType.enuStopMarket
 
                     ' Stop-market uses the same gap rule as a market entry stop. The stop price is
                     ' replaced by the open whenever the bar opened beyond it in the order's
@@ -2366,8 +2366,8 @@ SkipHistValue:
                     dFillPrice = dStopPrice
 
                     ' Verify fill price selection
-                    If nOrderAction = IOrder.enuOrderAction.oaSell Or _
-                        nOrderAction = IOrder.enuOrderAction.oaShort Then
+                    If nOrderAction = IOrder.enuOrderAction.enuSell Or _
+                        nOrderAction = IOrder.enuOrderAction.enuSellShort Then
 
                         ' Check to see if open was lower than the fillprice.
                         If CompareDoubles(dOpenPrice, dFillPrice, 0.00001) <= 0 Then dFillPrice = dOpenPrice
@@ -2378,7 +2378,7 @@ SkipHistValue:
 
                     End If
 
-                Case IOrder.enuOrderType.fdxLimit
+                Case IOrder.enuOrderType.enuLimit
 
                     ' A limit without a stop fills at the open when the open is already at or
                     ' better than the limit, and otherwise at the limit. The high and low are not
@@ -2387,9 +2387,9 @@ SkipHistValue:
 
                         ' Example: buy limit 20.00 with open 19.80 gives 19.80, and with open
                         ' 20.30 gives 20.00.
-                        If (nOrderAction = IOrder.enuOrderAction.oaBuy Or nOrderAction = IOrder.enuOrderAction.oaCover) And CompareDoubles(dOpenPrice, dLimitPrice, 0.00001) <= 0 Then
+                        If (nOrderAction = IOrder.enuOrderAction.enuBuy Or nOrderAction = IOrder.enuOrderAction.enuCover) And CompareDoubles(dOpenPrice, dLimitPrice, 0.00001) <= 0 Then
                             dFillPrice = dOpenPrice
-                        ElseIf (nOrderAction = IOrder.enuOrderAction.oaSell Or nOrderAction = IOrder.enuOrderAction.oaShort) And CompareDoubles(dOpenPrice, dLimitPrice, 0.00001) >= 0 Then
+                        ElseIf (nOrderAction = IOrder.enuOrderAction.enuSell Or nOrderAction = IOrder.enuOrderAction.enuSellShort) And CompareDoubles(dOpenPrice, dLimitPrice, 0.00001) >= 0 Then
                             dFillPrice = dOpenPrice
 
                         Else
@@ -2402,7 +2402,7 @@ SkipHistValue:
 
                         ' With a stop price set, buy and cover fill at the stop only when the
                         ' limit is at or above it. Otherwise dFillPrice stays 0 and 0 is returned.
-                        If nOrderAction = IOrder.enuOrderAction.oaBuy Or nOrderAction = IOrder.enuOrderAction.oaCover Then
+                        If nOrderAction = IOrder.enuOrderAction.enuBuy Or nOrderAction = IOrder.enuOrderAction.enuCover Then
 
                             If CompareDoubles(dLimitPrice, dStopPrice, 0.00001) >= 0 Then
                                 dFillPrice = dStopPrice
@@ -2420,16 +2420,16 @@ SkipHistValue:
 
                     End If
 
-                Case IOrder.enuOrderType.fdxLimitOnOpen
+                Case IOrder.enuOrderType.enuLimitOpen
 
                     ' This zero test goes through CompareDoubles with a 0.00001 tolerance, so a
                     ' stop within that distance of 0 counts as no stop. The fdxLimit case above
                     ' uses a plain <= 0.
                     If CompareDoubles(dStopPrice, 0, 0.00001) <= 0 Then
 
-                        If (nOrderAction = IOrder.enuOrderAction.oaBuy Or nOrderAction = IOrder.enuOrderAction.oaCover) And CompareDoubles(dOpenPrice, dLimitPrice, 0.00001) <= 0 Then
+                        If (nOrderAction = IOrder.enuOrderAction.enuBuy Or nOrderAction = IOrder.enuOrderAction.enuCover) And CompareDoubles(dOpenPrice, dLimitPrice, 0.00001) <= 0 Then
                             dFillPrice = dOpenPrice
-                        ElseIf (nOrderAction = IOrder.enuOrderAction.oaSell Or nOrderAction = IOrder.enuOrderAction.oaShort) And CompareDoubles(dOpenPrice, dLimitPrice, 0.00001) >= 0 Then
+                        ElseIf (nOrderAction = IOrder.enuOrderAction.enuSell Or nOrderAction = IOrder.enuOrderAction.enuSellShort) And CompareDoubles(dOpenPrice, dLimitPrice, 0.00001) >= 0 Then
                             dFillPrice = dOpenPrice
 
                         Else
@@ -2440,7 +2440,7 @@ SkipHistValue:
 
                     Else
 
-                        If nOrderAction = IOrder.enuOrderAction.oaBuy Or nOrderAction = IOrder.enuOrderAction.oaCover Then
+                        If nOrderAction = IOrder.enuOrderAction.enuBuy Or nOrderAction = IOrder.enuOrderAction.enuCover Then
 
                             If CompareDoubles(dLimitPrice, dStopPrice, 0.00001) >= 0 Then
                                 dFillPrice = dStopPrice
@@ -2457,11 +2457,11 @@ SkipHistValue:
                     End If
 
                 ' These three types, and every type without a Case, leave dFillPrice at 0.
-                Case IOrder.enuOrderType.fdxLimitOnClose
+                Case IOrder.enuOrderType.enuLimitClose
 
-                Case IOrder.enuOrderType.fdxLimitTrail
+                Case IOrder.enuOrderType.enuLimitTrail
 
-                Case IOrder.enuOrderType.fdxLimitTimeTriggered
+                Case IOrder.enuOrderType.enuLimitTTO
 
             End Select
 
@@ -2496,7 +2496,7 @@ SkipHistValue:
 
             Select Case nOrderType
 
-                Case IOrder.enuOrderType.fdxMarket
+                Case IOrder.enuOrderType.enuMarket
 
                     ' The fdxStopLimit case exists only in this overload. The overloads without an
                     ' order class return 0 for fdxStopLimit.
@@ -2521,7 +2521,7 @@ SkipHistValue:
                             bLong = (fCloseableQuantity > 0)
                             ' bOption is True for ocSymbol and ocCall only; ocPut and the spread
                             ' classes count as False in the parity test above.
-                            bOption = (nOrderClass = IOrder.enuOrderClass.ocSymbol OrElse nOrderClass = IOrder.enuOrderClass.ocCall)
+                            bOption = (nOrderClass = IOrder.enuOrderClass.enuStockFuture OrElse nOrderClass = IOrder.enuOrderClass.enuCall)
 
                             ' For position stops, the long condition below is True exactly when an
                             ' even number of bLong, bDirection, bLossStop and bOption are True.
@@ -2584,7 +2584,7 @@ SkipHistValue:
 
                                 ' Outside position stops, ocCall and ocPut orders fill at the stop
                                 ' price directly, without looking at the bar's open, high or low.
-                                If nOrderClass = IOrder.enuOrderClass.ocCall OrElse nOrderClass = IOrder.enuOrderClass.ocPut Then
+                                If nOrderClass = IOrder.enuOrderClass.enuCall OrElse nOrderClass = IOrder.enuOrderClass.enuPut Then
 
                                     dFillPrice = dStopPrice
 
@@ -2627,8 +2627,8 @@ SkipHistValue:
                             dFillPrice = dStopPrice
 
                             ' Verify fill price selection
-                            If nOrderAction = IOrder.enuOrderAction.oaSell Or _
-                                nOrderAction = IOrder.enuOrderAction.oaShort Then
+                            If nOrderAction = IOrder.enuOrderAction.enuSell Or _
+                                nOrderAction = IOrder.enuOrderAction.enuSellShort Then
 
                                 ' Check to see if open was lower than the fillprice.
                                 If CompareDoubles(dOpenPrice, dFillPrice, 0.00001) <= 0 Then dFillPrice = dOpenPrice
@@ -2643,25 +2643,25 @@ SkipHistValue:
 
                     End If
 
-                Case IOrder.enuOrderType.fdxMarketOnOpen
+                Case IOrder.enuOrderType.enuMarketOpen
 
                     dFillPrice = dOpenPrice
 
-                Case IOrder.enuOrderType.fdxBarOnOpen
+                Case IOrder.enuOrderType.enuBarOpen
 
                     dFillPrice = dOpenPrice
 
-                Case IOrder.enuOrderType.fdxMarketOnClose
+                Case IOrder.enuOrderType.enuMarketClose
 
                     dFillPrice = dClosePrice
 
-                Case IOrder.enuOrderType.fdxStopMarket
+                Case IOrder.enuOrderType.enuStopMarket
 
                     dFillPrice = dStopPrice
 
                     ' Verify fill price selection
-                    If nOrderAction = IOrder.enuOrderAction.oaSell Or _
-                        nOrderAction = IOrder.enuOrderAction.oaShort Then
+                    If nOrderAction = IOrder.enuOrderAction.enuSell Or _
+                        nOrderAction = IOrder.enuOrderAction.enuSellShort Then
 
                         ' Check to see if open was lower than the fillprice.
                         If CompareDoubles(dOpenPrice, dFillPrice, 0.00001) <= 0 Then dFillPrice = dOpenPrice
@@ -2672,13 +2672,13 @@ SkipHistValue:
 
                     End If
 
-                Case IOrder.enuOrderType.fdxLimit
+                Case IOrder.enuOrderType.enuLimit
 
                     If dStopPrice <= 0 Then
 
-                        If (nOrderAction = IOrder.enuOrderAction.oaBuy Or nOrderAction = IOrder.enuOrderAction.oaCover) And CompareDoubles(dOpenPrice, dLimitPrice, 0.00001) <= 0 Then
+                        If (nOrderAction = IOrder.enuOrderAction.enuBuy Or nOrderAction = IOrder.enuOrderAction.enuCover) And CompareDoubles(dOpenPrice, dLimitPrice, 0.00001) <= 0 Then
                             dFillPrice = dOpenPrice
-                        ElseIf (nOrderAction = IOrder.enuOrderAction.oaSell Or nOrderAction = IOrder.enuOrderAction.oaShort) And CompareDoubles(dOpenPrice, dLimitPrice, 0.00001) >= 0 Then
+                        ElseIf (nOrderAction = IOrder.enuOrderAction.enuSell Or nOrderAction = IOrder.enuOrderAction.enuSellShort) And CompareDoubles(dOpenPrice, dLimitPrice, 0.00001) >= 0 Then
                             dFillPrice = dOpenPrice
 
                         Else
@@ -2689,7 +2689,7 @@ SkipHistValue:
 
                     Else
 
-                        If nOrderAction = IOrder.enuOrderAction.oaBuy Or nOrderAction = IOrder.enuOrderAction.oaCover Then
+                        If nOrderAction = IOrder.enuOrderAction.enuBuy Or nOrderAction = IOrder.enuOrderAction.enuCover Then
 
                             If CompareDoubles(dLimitPrice, dStopPrice, 0.00001) >= 0 Then
                                 dFillPrice = dStopPrice
@@ -2705,13 +2705,13 @@ SkipHistValue:
 
                     End If
 
-                Case IOrder.enuOrderType.fdxLimitOnOpen
+                Case IOrder.enuOrderType.enuLimitOpen
 
                     If CompareDoubles(dStopPrice, 0, 0.00001) <= 0 Then
 
-                        If (nOrderAction = IOrder.enuOrderAction.oaBuy Or nOrderAction = IOrder.enuOrderAction.oaCover) And CompareDoubles(dOpenPrice, dLimitPrice, 0.00001) <= 0 Then
+                        If (nOrderAction = IOrder.enuOrderAction.enuBuy Or nOrderAction = IOrder.enuOrderAction.enuCover) And CompareDoubles(dOpenPrice, dLimitPrice, 0.00001) <= 0 Then
                             dFillPrice = dOpenPrice
-                        ElseIf (nOrderAction = IOrder.enuOrderAction.oaSell Or nOrderAction = IOrder.enuOrderAction.oaShort) And CompareDoubles(dOpenPrice, dLimitPrice, 0.00001) >= 0 Then
+                        ElseIf (nOrderAction = IOrder.enuOrderAction.enuSell Or nOrderAction = IOrder.enuOrderAction.enuSellShort) And CompareDoubles(dOpenPrice, dLimitPrice, 0.00001) >= 0 Then
                             dFillPrice = dOpenPrice
 
                         Else
@@ -2722,7 +2722,7 @@ SkipHistValue:
 
                     Else
 
-                        If nOrderAction = IOrder.enuOrderAction.oaBuy Or nOrderAction = IOrder.enuOrderAction.oaCover Then
+                        If nOrderAction = IOrder.enuOrderAction.enuBuy Or nOrderAction = IOrder.enuOrderAction.enuCover Then
 
                             If CompareDoubles(dLimitPrice, dStopPrice, 0.00001) >= 0 Then
                                 dFillPrice = dStopPrice
@@ -2738,9 +2738,9 @@ SkipHistValue:
 
                     End If
 
-                Case IOrder.enuOrderType.fdxStopLimit
+                Case IOrder.enuOrderType.enuStopLimit
 
-                    If nOrderAction = IOrder.enuOrderAction.oaBuy Or nOrderAction = IOrder.enuOrderAction.oaCover Then
+                    If nOrderAction = IOrder.enuOrderAction.enuBuy Or nOrderAction = IOrder.enuOrderAction.enuCover Then
 
                         ' Buy stop-limit: an open above the stop fills at the open, even when that
                         ' open is also above the limit. A stop inside the bar's low to high range
@@ -2753,7 +2753,7 @@ SkipHistValue:
                             dFillPrice = dLimitPrice
                         End If
 
-                    ElseIf nOrderAction = IOrder.enuOrderAction.oaSell Or nOrderAction = IOrder.enuOrderAction.oaShort Then
+                    ElseIf nOrderAction = IOrder.enuOrderAction.enuSell Or nOrderAction = IOrder.enuOrderAction.enuSellShort Then
 
                         ' Sell stop-limit mirrors the buy side: an open below the stop fills at
                         ' the open, a stop inside the bar fills at the stop, and otherwise the
@@ -2799,13 +2799,13 @@ SkipHistValue:
             Select Case nOrderEvent
                 ' Not-submitted, terminal and replace events count as not live. Every other event,
                 ' including any not listed, counts as live.
-                Case EldeLin.IOrder.enuOrderEvent.oeNotSubmitted, _
-                    EldeLin.IOrder.enuOrderEvent.oeExecuted, _
-                    EldeLin.IOrder.enuOrderEvent.oeCanceled, _
-                    EldeLin.IOrder.enuOrderEvent.oeCancelRejected, _
-                    EldeLin.IOrder.enuOrderEvent.oeReplacePlaced, _
-                    EldeLin.IOrder.enuOrderEvent.oeReplaceRejected, _
-                    EldeLin.IOrder.enuOrderEvent.oeRejected
+                Case EldeLin.IOrder.enuOrderEvent.enuOrderNotSubmitted, _
+                    EldeLin.IOrder.enuOrderEvent.enuOrderExecuted, _
+                    EldeLin.IOrder.enuOrderEvent.enuOrderCanceled, _
+                    EldeLin.IOrder.enuOrderEvent.enuOrderCancelRejected, _
+                    EldeLin.IOrder.enuOrderEvent.enuOrderReplacePlaced, _
+                    EldeLin.IOrder.enuOrderEvent.enuOrderReplaceRejected, _
+                    EldeLin.IOrder.enuOrderEvent.enuOrderRejected
 
                     Return False
 
@@ -2839,15 +2839,15 @@ SkipHistValue:
                 ' This is the list IsOrderLive uses plus oeSubmitted and oeEnter, so an order just
                 ' sent is live but not yet replaceable. ReplaceOrder does its own event check and
                 ' does not call this.
-                Case EldeLin.IOrder.enuOrderEvent.oeNotSubmitted, _
-                     EldeLin.IOrder.enuOrderEvent.oeExecuted, _
-                     EldeLin.IOrder.enuOrderEvent.oeCanceled, _
-                     EldeLin.IOrder.enuOrderEvent.oeCancelRejected, _
-                     EldeLin.IOrder.enuOrderEvent.oeReplacePlaced, _
-                     EldeLin.IOrder.enuOrderEvent.oeReplaceRejected, _
-                     EldeLin.IOrder.enuOrderEvent.oeRejected, _
-                     EldeLin.IOrder.enuOrderEvent.oeSubmitted, _
-                     EldeLin.IOrder.enuOrderEvent.oeEnter
+                Case EldeLin.IOrder.enuOrderEvent.enuOrderNotSubmitted, _
+                     EldeLin.IOrder.enuOrderEvent.enuOrderExecuted, _
+                     EldeLin.IOrder.enuOrderEvent.enuOrderCanceled, _
+                     EldeLin.IOrder.enuOrderEvent.enuOrderCancelRejected, _
+                     EldeLin.IOrder.enuOrderEvent.enuOrderReplacePlaced, _
+                     EldeLin.IOrder.enuOrderEvent.enuOrderReplaceRejected, _
+                     EldeLin.IOrder.enuOrderEvent.enuOrderRejected, _
+                     EldeLin.IOrder.enuOrderEvent.enuOrderSubmitted, _
+                     EldeLin.IOrder.enuOrderEvent.enuOrderEnter
                     Return False
                 Case Else
                     Return True

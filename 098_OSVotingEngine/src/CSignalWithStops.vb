@@ -220,7 +220,7 @@ Public Class CSignalWithStops
                 Dim abySettings As Object
                 Dim bDeleteStopsTable As Boolean
 
-                If moPicture.GetDefaultSettings(enuGraphType.SIGNAL_WITH_STOPS, abySettings) Then
+                If moPicture.GetDefaultSettings(enuGraphType.enuGraphTypeSignal, abySettings) Then
                     SetDefaultSettings(CType(abySettings, Byte()))
                 Else
                     bDeleteStopsTable = CreateAllTables()
@@ -313,15 +313,15 @@ Public Class CSignalWithStops
                 Case enuSignalProp.enuTag
                     Return mtSettings.nTag
 
-                Case enuGraphProp.enuChartZone
+                Case enuGraphProp.enuGraphPropChartZone
                     Return mtSettings.nChartZone
-                Case enuGraphProp.enuPeriodicity
+                Case enuGraphProp.enuGraphPropDataPeriod
                     Return mtSettings.nPeriodicity
-                Case enuGraphProp.enuCompression
+                Case enuGraphProp.enuGraphPropDataCompression
                     Return mtSettings.nCompression
-                Case enuGraphProp.enuTPExchange
+                Case enuGraphProp.enuGraphTPExchange
                     Return mtSettings.sTPExchange
-                Case enuGraphProp.enuShowAcrossTimeframes
+                Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
                     Return mtSettings.bShowAcrossTimeframes
 
 
@@ -354,15 +354,15 @@ Public Class CSignalWithStops
                 Case enuSignalProp.enuReal
                     mbRealSignal = Value
 
-                Case enuGraphProp.enuChartZone
+                Case enuGraphProp.enuGraphPropChartZone
                     mtSettings.nChartZone = Value
-                Case enuGraphProp.enuPeriodicity
+                Case enuGraphProp.enuGraphPropDataPeriod
                     mtSettings.nPeriodicity = Value
-                Case enuGraphProp.enuCompression
+                Case enuGraphProp.enuGraphPropDataCompression
                     mtSettings.nCompression = Convert.ToInt16(Value)
-                Case enuGraphProp.enuTPExchange
+                Case enuGraphProp.enuGraphTPExchange
                     mtSettings.sTPExchange = Value
-                Case enuGraphProp.enuShowAcrossTimeframes
+                Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
                     mtSettings.bShowAcrossTimeframes = Value
 
                 Case Else
@@ -399,7 +399,7 @@ Public Class CSignalWithStops
             Dim sDesc As String = String.Empty
 
             Try
-                Return enuGraphType.SIGNAL_WITH_STOPS
+                Return enuGraphType.enuGraphTypeSignal
             Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sDesc)
                 Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sDesc, False)
             End Try
@@ -527,7 +527,7 @@ Public Class CSignalWithStops
         ' Try the price area first
         '
 
-        nArea = enuPCDChartZone.enuPCDCZPrice
+        nArea = enuPCDChartZone.enuChartZonePricePlot
 
         If moPicture.WithinArea(nArea, X, Y, bIncludeBorder) Then
             GetChartArea = nArea
@@ -536,7 +536,7 @@ Public Class CSignalWithStops
             ' Try the volume area
             '
 
-            nArea = enuPCDChartZone.enuPCDCZVolume
+            nArea = enuPCDChartZone.enuChartZoneVolumePlot
 
             If moPicture.WithinArea(nArea, X, Y, bIncludeBorder) Then
                 GetChartArea = nArea
@@ -545,7 +545,7 @@ Public Class CSignalWithStops
                 ' Now try the other areas
                 '
 
-                For nArea = enuPCDChartZone.enuPCDCZIndicatorPlot1 To enuPCDChartZone.enuPCDCZLastIndicatorPlot
+                For nArea = enuPCDChartZone.enuChartZonePlot1 To enuPCDChartZone.enuChartZonePlot16
                     If moPicture.WithinArea(nArea, X, Y, bIncludeBorder) Then
                         GetChartArea = nArea
                         Exit Function
@@ -556,7 +556,7 @@ Public Class CSignalWithStops
                 ' No area found
                 '
 
-                GetChartArea = enuPCDChartZone.enuPCDCZNone
+                GetChartArea = enuPCDChartZone.enuChartZoneNone
             End If
         End If
     End Function
@@ -1791,7 +1791,7 @@ Public Class CSignalWithStops
 
             moPicture.DrawScale = 0
             moPicture.LineStyle = 0
-            nNewDrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuPCDXorPen, enuPCDDrawMode.enuPCDCopyPen), enuPCDDrawMode)
+            nNewDrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)
             moPicture.DrawMode = nNewDrawMode
             moPicture.UseClip = Not mtSettings.bNoClip
 
@@ -1808,7 +1808,7 @@ Public Class CSignalWithStops
             fDevWidth = mfDevX3 - mfDevX2
             fDevHeight = System.Math.Abs(mfDevY2 - mfDevY1)
 
-            If mPlotArea = enuPCDChartZone.enuPCDCZNone Then mPlotArea = enuPCDChartZone.enuPCDCZPrice
+            If mPlotArea = enuPCDChartZone.enuChartZoneNone Then mPlotArea = enuPCDChartZone.enuChartZonePricePlot
             nArea = mPlotArea
 
             moPicture.GetScaleInfo(nArea, False, fScaleOfx, fScaleOfy, fWidth2, fHeight2)
@@ -1836,7 +1836,7 @@ Public Class CSignalWithStops
                     afPointY(3) = afPointY(0)
                 End If
 
-                If (mtSettings.nSignal = enuSignals.enuSignalBuy) Or (mtSettings.nSignal = enuSignals.enuSignalSell) Then
+                If (mtSettings.nSignal = enuSignals.enuSignalsLong) Or (mtSettings.nSignal = enuSignals.enuSignalsShort) Then
                     nLineColor = &HFFFFFF
                 Else
                     nLineColor = Me.GetLineColor(mtSettings.nSignal)
@@ -1900,8 +1900,8 @@ Public Class CSignalWithStops
             '
             ' If the cursor is not within the price chart then exit
             '
-            If mPlotArea <> enuPCDChartZone.enuPCDCZPrice Then
-                mPlotArea = enuPCDChartZone.enuPCDCZPrice
+            If mPlotArea <> enuPCDChartZone.enuChartZonePricePlot Then
+                mPlotArea = enuPCDChartZone.enuChartZonePricePlot
                 Exit Function
             End If
 
@@ -2104,7 +2104,7 @@ Public Class CSignalWithStops
             oData = OSUtility.CADOConnection.ConnectTables("Parameters", oStops, "Stop", oParams, "Stop")
 
             frmSettings = New frmSignalWithStopsSettings
-            frmSettings.Initialize(Me, moPicture, CBlockStops.enumExitExecution.enuStopMarket, enuCalculationType.calcSignalsWithStops, oStops, oParams, oData)
+            frmSettings.Initialize(Me, moPicture, CBlockStops.enumExitExecution.enuStopMarket, enuCalculationType.enuCalculationTypeNetProfit, oStops, oParams, oData)
             If frmSettings.ShowDialog() = DialogResult.OK Then
                 '
                 ' Save new settings
@@ -2156,7 +2156,7 @@ Public Class CSignalWithStops
                 ' then always say that it's outdated so that it gets reloaded.
                 ' This will cause the stop-based signals to be run against a newly transformed bar
                 '
-                If .nPeriodicity = EldeLin.enuPeriodicity.enuUnknown Or .nPeriodicity = EldeLin.enuPeriodicity.enuNotTransformed Or .nCompression <= 0 Then
+                If .nPeriodicity = EldeLin.enuPeriodicity.enuPeriodInvalid Or .nPeriodicity = EldeLin.enuPeriodicity.enuPeriodInvalid Or .nCompression <= 0 Then
                     IsOutdated = True
                     Exit Function
                 End If
@@ -2209,7 +2209,7 @@ Public Class CSignalWithStops
         Try
             oReader.ReadInt32() 'Size    As DWORD
             nType = oReader.ReadByte() 'nType   As enuGraphType
-            If nType <> enuGraphType.SIGNAL_WITH_STOPS Then Return False
+            If nType <> enuGraphType.enuGraphTypeSignal Then Return False
 
             tSettings.FromBinary(oReader)
             '
@@ -2220,7 +2220,7 @@ Public Class CSignalWithStops
                 If Not dtStops.Columns.Contains("EntryCalcOption") Then
                     dtStops.Columns.Add(New DataColumn("EntryCalcOption", GetType(Integer)))
                     For Each drData As DataRow In dtStops.Rows
-                        drData("EntryCalcOption") = INSStops.enuEntryCalcOptions.enuSpecificEntryPrices
+                        drData("EntryCalcOption") = INSStops.enuEntryCalcOptions.enuEntry
                     Next
                 End If
             End If
@@ -2240,7 +2240,7 @@ Public Class CSignalWithStops
 
             Try
                 oWriter.Write(0)
-                oWriter.Write(CByte(enuGraphType.SIGNAL_WITH_STOPS))
+                oWriter.Write(CByte(enuGraphType.enuGraphTypeSignal))
 
                 tSettings.nVersion = CURRENT_VERSION
                 tSettings.ToBinary(oWriter)
@@ -2279,8 +2279,8 @@ Public Class CSignalWithStops
             '
             ' Prepare to draw selection box
             '
-            .DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuPCDXorPen, enuPCDDrawMode.enuPCDCopyPen)
-            .LineStyle = enuLineStyle.enuSolid
+            .DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
+            .LineStyle = enuLineStyle.enuLineStyleSolid
             .LineWidth = 1
             nColor = Me.HighLightColor(.BackColor)
             .ForeColor = nColor
@@ -2288,9 +2288,9 @@ Public Class CSignalWithStops
             '
             ' Draw selection box
             '
-            .Line(enuPCDPrimitives.Rectangle, mfDevX1 - BOX_DIM, mfDevY1 - BOX_DIM, mfDevX1 + BOX_DIM, mfDevY1 + BOX_DIM, 0, nColor)
-            .Line(enuPCDPrimitives.Rectangle, mfDevX2 - BOX_DIM, mfDevY2 - BOX_DIM, mfDevX2 + BOX_DIM, mfDevY2 + BOX_DIM, 0, nColor)
-            .Line(enuPCDPrimitives.Rectangle, mfDevX3 - BOX_DIM, mfDevY3 - BOX_DIM, mfDevX3 + BOX_DIM, mfDevY3 + BOX_DIM, 0, nColor)
+            .Line(22, mfDevX1 - BOX_DIM, mfDevY1 - BOX_DIM, mfDevX1 + BOX_DIM, mfDevY1 + BOX_DIM, 0, nColor)
+            .Line(22, mfDevX2 - BOX_DIM, mfDevY2 - BOX_DIM, mfDevX2 + BOX_DIM, mfDevY2 + BOX_DIM, 0, nColor)
+            .Line(22, mfDevX3 - BOX_DIM, mfDevY3 - BOX_DIM, mfDevX3 + BOX_DIM, mfDevY3 + BOX_DIM, 0, nColor)
 
             '
             ' Restore original settings
@@ -2322,11 +2322,11 @@ Public Class CSignalWithStops
 
     Private Function GetFillColor(ByVal nSignal As enuSignals) As Integer
         Select Case nSignal
-            Case enuSignals.enuSignalBuy
+            Case enuSignals.enuSignalsLong
                 GetFillColor = RGB(0, 192, 0) Or CInt(&HFF000000)
-            Case enuSignals.enuSignalSell
-                GetFillColor = moPicture.Palette(enuPCDPalette.enuPCDPalMagenta) Or CInt(&HFF000000)
-            Case enuSignals.enuSignalFlatBuy, enuSignals.enuSignalFlatSell
+            Case enuSignals.enuSignalsShort
+                GetFillColor = moPicture.Palette(enuPCDPalette.enuPalSysplot3) Or CInt(&HFF000000)
+            Case enuSignals.enuSignalsPendingLong, enuSignals.enuSignalsPendingShort
                 GetFillColor = Color.White.ToArgb
         End Select
     End Function
@@ -2335,22 +2335,22 @@ Public Class CSignalWithStops
         Dim nAlpha As Integer
 
         Select Case nSignal
-            Case enuSignals.enuSignalBuy, enuSignals.enuSignalSell
-                nAlpha = (moPicture.Palette(enuPCDPalette.enuPCDPalGrey20) And &HFF000000)
-                GetLineColor = (Not (moPicture.Palette(enuPCDPalette.enuPCDPalGrey20) And &HFFFFFF)) And &HFFFFFF Or nAlpha
-            Case enuSignals.enuSignalFlatBuy
-                GetLineColor = moPicture.Palette(enuPCDPalette.enuPCDPalRed) Or CInt(&HFF000000)
-            Case enuSignals.enuSignalFlatSell
-                GetLineColor = moPicture.Palette(enuPCDPalette.enuPCDPalMagenta) Or CInt(&HFF000000)
+            Case enuSignals.enuSignalsLong, enuSignals.enuSignalsShort
+                nAlpha = (moPicture.Palette(enuPCDPalette.enuPalGridlines) And &HFF000000)
+                GetLineColor = (Not (moPicture.Palette(enuPCDPalette.enuPalGridlines) And &HFFFFFF)) And &HFFFFFF Or nAlpha
+            Case enuSignals.enuSignalsPendingLong
+                GetLineColor = moPicture.Palette(enuPCDPalette.enuPalSigShort) Or CInt(&HFF000000)
+            Case enuSignals.enuSignalsPendingShort
+                GetLineColor = moPicture.Palette(enuPCDPalette.enuPalSysplot3) Or CInt(&HFF000000)
         End Select
     End Function
 
     Private Function GetVerticalLineColor(ByVal nSignal As enuSignals) As Integer
         Select Case nSignal
-            Case enuSignals.enuSignalBuy, enuSignals.enuSignalFlatBuy
+            Case enuSignals.enuSignalsLong, enuSignals.enuSignalsPendingLong
                 GetVerticalLineColor = RGB(0, 192, 0)
-            Case enuSignals.enuSignalSell, enuSignals.enuSignalFlatSell
-                GetVerticalLineColor = moPicture.Palette(enuPCDPalette.enuPCDPalMagenta)
+            Case enuSignals.enuSignalsShort, enuSignals.enuSignalsPendingShort
+                GetVerticalLineColor = moPicture.Palette(enuPCDPalette.enuPalSysplot3)
         End Select
     End Function
 
@@ -2384,7 +2384,7 @@ Public Class CSignalWithStops
     End Sub
 
     Private Function SigSign(ByVal nSignal As enuSignals) As Single
-        SigSign = IIf(nSignal = enuSignals.enuSignalBuy Or nSignal = enuSignals.enuSignalFlatBuy, 1, -1)
+        SigSign = IIf(nSignal = enuSignals.enuSignalsLong Or nSignal = enuSignals.enuSignalsPendingLong, 1, -1)
     End Function
 
     Private Function ConvertDateToTBO(ByVal dDate As Date) As Single
@@ -2453,10 +2453,10 @@ Public Class CSignalWithStops
         Dim nRec As Integer
         Dim tExitInfo As INSStops.TypeExitInfo
 
-        If mtSettings.nSignal = enuSignals.enuSignalBuy Or mtSettings.nSignal = enuSignals.enuSignalFlatBuy Then
-            nSignal = enuSignals.enuSignalBuy
+        If mtSettings.nSignal = enuSignals.enuSignalsLong Or mtSettings.nSignal = enuSignals.enuSignalsPendingLong Then
+            nSignal = enuSignals.enuSignalsLong
         Else
-            nSignal = enuSignals.enuSignalSell
+            nSignal = enuSignals.enuSignalsShort
         End If
 
         nRec = moDP.FindRecordByTBO(CInt(mfX1))
@@ -2474,7 +2474,7 @@ Public Class CSignalWithStops
                 '
                 ' Calculate stop for entire price series
                 '
-                oStops.oStop.CalculateExit(nSignal = enuSignals.enuSignalBuy, moDP, New OSIndi.CIndicatorLib, nRec + 1, moDP.Close(nRec), False, Nothing, Nothing, tExitInfo)
+                oStops.oStop.CalculateExit(nSignal = enuSignals.enuSignalsLong, moDP, New OSIndi.CIndicatorLib, nRec + 1, moDP.Close(nRec), False, Nothing, Nothing, tExitInfo)
                 If tExitInfo.nExitBar >= moDP.NumRec Then
                     tExitInfo.nExitBar = moDP.NumRec - 1
                 End If
@@ -2490,7 +2490,7 @@ Public Class CSignalWithStops
                 oStops.oSignals = New OSUtility.CSignals
                 If tExitInfo.nExitBar >= nRec Then
                     oStops.oSignals.AddSignal(nSignal, moDP.Close(nRec), nRec)
-                    oStops.oSignals.AddSignal(enuSignals.enuSignalFlatExit, tExitInfo.nExitBar)
+                    oStops.oSignals.AddSignal(enuSignals.enuSignalsExit, tExitInfo.nExitBar)
                 End If
             End If
         Next
@@ -2536,10 +2536,10 @@ Public Class CSignalWithStops
             If mcolStops.Count = 0 Then Exit Sub
 
             If moPlot Is Nothing Then
-                moPlot = CType(moGraphManager.CreateSystemPlot(moDP, moDP.Periodicity, moDP.Compression, "", "CSignalWithStops", enuPlotType.enuIndependentPlot, "CSignalWithStops", Me), CSystemPlotExBase)
+                moPlot = CType(moGraphManager.CreateSystemPlot(moDP, moDP.Periodicity, moDP.Compression, "", "CSignalWithStops", enuPlotType.enuPlotTypeIndicator, "CSignalWithStops", Me), CSystemPlotExBase)
                 moPlot.Terminate(False)
                 moPlot.ProgID = "CSignalWithStops"
-                moPlot.Initialize(Me, moDP, moDP.Periodicity, moDP.Compression, "", enuPlotType.enuIndependentPlot, -1)
+                moPlot.Initialize(Me, moDP, moDP.Periodicity, moDP.Compression, "", enuPlotType.enuPlotTypeIndicator, -1)
                 moPlot.Name = "CSignalWithStops"
             Else
                 moPlot.Terminate(True)
@@ -3012,7 +3012,7 @@ Public Class CSignalWithStops
             Dim sDesc As String = String.Empty
 
             Try
-                VBAScriptNotifyPriority = enumNotifyPriority.enumNotifyPriorityAfter
+                VBAScriptNotifyPriority = enumNotifyPriority.enuLowest
             Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sDesc)
                 Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sDesc, False)
             End Try

@@ -343,7 +343,7 @@ Public Class CStrategyMain
 			End If
 
 			' Compile
-			bCompiled = CIDE.GetInstance().Compile(enuVBACompileProject.Strategy, sStrategy, False, False, False, bForce, RoundDateToSeconds(SettingsDate), sErrors)
+			bCompiled = CIDE.GetInstance().Compile(enuVBACompileProject.enuCompileStrategies, sStrategy, False, False, False, bForce, RoundDateToSeconds(SettingsDate), sErrors)
 			' Try recover compile, if this fails, a message box lists the errors to the user
 			If Not bCompiled Then
 				' Recovery only runs when GA signal, scoring or consensus blocks exist. Each pass
@@ -354,10 +354,10 @@ Public Class CStrategyMain
 					Dim bAnyScriptsDeleted As Boolean
 					Do
 						' Or rather than OrElse, so both script types are deleted in every pass.
-						bAnyScriptsDeleted = CIDE.DeleteFailedScripts(CIDE.GetFailedFileVBAErrorMsg(sErrors), enumVBAScriptType.TradePlan, sStrategy) Or _
-							CIDE.DeleteFailedScripts(CIDE.GetFailedFileVBAErrorMsg(sErrors), enumVBAScriptType.Stop, sStrategy)
+						bAnyScriptsDeleted = CIDE.DeleteFailedScripts(CIDE.GetFailedFileVBAErrorMsg(sErrors), enumVBAScriptType.enuTradePlans, sStrategy) Or _
+							CIDE.DeleteFailedScripts(CIDE.GetFailedFileVBAErrorMsg(sErrors), enumVBAScriptType.enuStop, sStrategy)
 						lRetry = lRetry + 1
-						bCompiled = CIDE.GetInstance().Compile(enuVBACompileProject.Strategy, sStrategy, False, False, False, False, RoundDateToSeconds(SettingsDate), sErrors)
+						bCompiled = CIDE.GetInstance().Compile(enuVBACompileProject.enuCompileStrategies, sStrategy, False, False, False, False, RoundDateToSeconds(SettingsDate), sErrors)
 					Loop Until bCompiled Or (bAnyScriptsDeleted = False) Or (lRetry >= 10)
 				End If
 				If Not bCompiled Then
@@ -942,16 +942,16 @@ Public Class CStrategyMain
 			Dim sNativeMessage As String = String.Empty
 
 			Try
-				nValue = enuAITrain.None
+				nValue = enuAITrain.enuAITrainNone
 				oTrees = moTree.GetTreeCollection
 				For nIndex = 0 To oTrees.Count - 1
 					oChildTree = CType(oTrees.GetByIndex(nIndex), CVotingTree)
-					If oChildTree.moBlock.Trainable = enuAITrain.Mandatory Then
-						Trainable = enuAITrain.Mandatory
+					If oChildTree.moBlock.Trainable = enuAITrain.enuAITrainFull Then
+						Trainable = enuAITrain.enuAITrainFull
 
 						Exit Property
-					ElseIf oChildTree.moBlock.Trainable = enuAITrain.Optional Then
-						nValue = enuAITrain.Optional
+					ElseIf oChildTree.moBlock.Trainable = enuAITrain.enuAITrainResumeTraining Then
+						nValue = enuAITrain.enuAITrainResumeTraining
 					End If
 				Next
 
@@ -973,11 +973,11 @@ Public Class CStrategyMain
 			Dim sNativeMessage As String = String.Empty
 
 			Try
-				nValue = enuAITrain.None
+				nValue = enuAITrain.enuAITrainNone
 				oTrees = moTree.GetTreeCollection
 				For nIndex = 0 To oTrees.Count - 1
-					If CType(oTrees.GetByIndex(nIndex), CVotingTree).moBlock.GloballyOptimizable = enuAITrain.Mandatory Then
-						GloballyOptimizable = enuAITrain.Mandatory
+					If CType(oTrees.GetByIndex(nIndex), CVotingTree).moBlock.GloballyOptimizable = enuAITrain.enuAITrainFull Then
+						GloballyOptimizable = enuAITrain.enuAITrainFull
 
 						Exit Property
 					End If
@@ -1723,7 +1723,7 @@ Public Class CStrategyMain
 
 		Try
 			' With no data outside the network passes, an empty N/A signal set is returned.
-			If tSettings.nPass = enuNeuralNetworkPass.None AndAlso oDP Is Nothing Then
+			If tSettings.nPass = enuNeuralNetworkPass.enuAnalyze AndAlso oDP Is Nothing Then
 				oSignals = New CVotingSignals("N/A", False, False, False, 0)
 				Exit Sub
 			End If
@@ -1753,7 +1753,7 @@ Public Class CStrategyMain
 				' pass.
 				If (NoOptimization() = False) OrElse (MechanicalExits() = False) Then
 					If tSettings.bFloatingBacktest AndAlso tSettings.bDynamicBacktest Then
-						If tSettings.nPass = enuNeuralNetworkPass.None OrElse tSettings.nPass = enuNeuralNetworkPass.Forward Then
+						If tSettings.nPass = enuNeuralNetworkPass.enuAnalyze OrElse tSettings.nPass = enuNeuralNetworkPass.enuAnalyze Then
 							AnalyzeDynamicBacktest(moTree, tParams, tPrevParams, oSignals)
 						Else
 							AnalyzeTree(moTree, tParams, tPrevParams, oSignals)
@@ -1770,7 +1770,7 @@ Public Class CStrategyMain
 			End If
 
 			' Counted only in the normal pass.
-			If tSettings.nPass = enuNeuralNetworkPass.None Then
+			If tSettings.nPass = enuNeuralNetworkPass.enuAnalyze Then
 				oSignals.TickCount(nPeriodicity, nCompression) = oSignals.TickCount(nPeriodicity, nCompression) + 1
 			End If
 
@@ -1858,7 +1858,7 @@ Public Class CStrategyMain
 			Dim sNativeMessage As String = String.Empty
 
 			Try
-				VBAScriptNotifyPriority = enumNotifyPriority.AllLoadedUniqueID
+				VBAScriptNotifyPriority = enumNotifyPriority.enuMedium
 			Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeMessage)
 				LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeMessage, False)
 			End Try
@@ -2250,7 +2250,7 @@ Public Class CStrategyMain
 							' is forced.
 							tParams.bOptimize = tParamsOrig.tSettings.bForceFullOptimization
 							oPeriod = CProfile.GetPeriod(tParams.nPeriodicity, tParams.nCompression)
-							If tParams.nPeriodicity < enuPeriodicity.Daily Then
+							If tParams.nPeriodicity < enuPeriodicity.enuPeriodDaily Then
 								goProcess.ProcessMajor = TL("%1: %2 - Running analysis at %3...", tParams.oDP.Symbol, oPeriod.ShortDescriptionTL, tParams.tSettings.dBTEndDate.ToString)
 							Else
 								goProcess.ProcessMajor = TL("%1: Running analysis at %2...", tParams.oDP.Symbol, tParams.tSettings.dBTEndDate.ToShortDateString)
@@ -2345,9 +2345,9 @@ Public Class CStrategyMain
 
 		If oTree.moBlock Is Nothing Then Exit Sub
 
-		If tParams.tSettings.nPass = enuNeuralNetworkPass.Training1 Or tParams.tSettings.nPass = enuNeuralNetworkPass.Training2 Or _
-			tParams.tSettings.nPass = enuNeuralNetworkPass.Training3 Or _
-			tParams.tSettings.nPass = enuNeuralNetworkPass.Verification1 Then
+		If tParams.tSettings.nPass = enuNeuralNetworkPass.enuCollectDataInitialize Or tParams.tSettings.nPass = enuNeuralNetworkPass.enuCollectData Or _
+			tParams.tSettings.nPass = enuNeuralNetworkPass.enuTrain Or _
+			tParams.tSettings.nPass = enuNeuralNetworkPass.enuCollectDataFinalize Then
 
 			'Always analyze child systems during training1 and 2 and verification1
 			For nIndex = 0 To oTree.maoTree.Length - 1
@@ -2357,14 +2357,14 @@ Public Class CStrategyMain
 			Next
 
 			'Only optimize specified strategy blocks
-			If oTree.moBlock.Trainable <> enuAITrain.None OrElse oTree.moBlock.GloballyOptimizable <> enuAITrain.None Then
+			If oTree.moBlock.Trainable <> enuAITrain.enuAITrainNone OrElse oTree.moBlock.GloballyOptimizable <> enuAITrain.enuAITrainNone Then
 				' Blocks that are neither trainable nor globally optimizable have nothing to learn
 				' and are skipped.
 				Dim oTempDP As CNSDPBase
 				' In the first training pass the data is replaced by the series from the
 				' walk-forward object, and the record count follows it. nStartRec is left
 				' unchanged.
-				If tParams.tSettings.nPass = enuNeuralNetworkPass.Training1 AndAlso Not tParams.oDP Is Nothing Then
+				If tParams.tSettings.nPass = enuNeuralNetworkPass.enuCollectDataInitialize AndAlso Not tParams.oDP Is Nothing Then
 					oTempDP = CType(CreateObject("OS.CCtrlWalkforward", ""), IOTWalkForward).GetDP(tParams.oDP.Symbol, tParams.oDP.Country, tParams.oDP.Exchange, tParams.oDP.SymbolType)
 					tParams.oDP = oTempDP
 					tParams.nNumRec = oTempDP.NumRec
@@ -2428,7 +2428,7 @@ Public Class CStrategyMain
 				' analyze the Strategy block
 				' Only get new result from ResultsMgr if result has not been modified and set by ConvertData
 				If Not tParams.bSymbolChanged Then tParams.oResult = moResultsMgr.GetResult(oTree.moBlock.UniqueID, tParams.oDP.Symbol, tParams.oDP.Country, tParams.oDP.Exchange, tParams.oDP.SymbolType)
-				If TypeOf oTree.moBlock Is CBlockClassicConfirmation AndAlso CType(oTree.moBlock, CBlockClassicConfirmation).HigherTimeframesMethod = enuHigherTimeframesMethod.ConsiderOnlyAlignedSignals Then
+				If TypeOf oTree.moBlock Is CBlockClassicConfirmation AndAlso CType(oTree.moBlock, CBlockClassicConfirmation).HigherTimeframesMethod = enuHigherTimeframesMethod.enuAlign Then
 					PrepareAlignedDPs(oTree, tParams, tParams.oDP, tParams.nPeriodicity, tParams.nCompression, oSignals)
 				End If
 				oTree.moBlock.Analyze(tParams.oDP, tParams.nPeriodicity, tParams.nCompression, _
@@ -2722,7 +2722,7 @@ Public Class CStrategyMain
 	''' </summary>
 	Private Function MustPreventCheating(ByVal oBlock As CStrategyBlockBase) As Boolean
 		If TypeOf oBlock Is CBlockClassicConfirmation Then
-			If CType(oBlock, CBlockClassicConfirmation).HigherTimeframesMethod = enuHigherTimeframesMethod.ConsiderOnlyAlignedSignals OrElse CType(oBlock, CBlockClassicConfirmation).HigherTimeframesMethod = enuHigherTimeframesMethod.ConvertSignals Then
+			If CType(oBlock, CBlockClassicConfirmation).HigherTimeframesMethod = enuHigherTimeframesMethod.enuAlign OrElse CType(oBlock, CBlockClassicConfirmation).HigherTimeframesMethod = enuHigherTimeframesMethod.enuUsePreviousBar Then
 				Return True
 			End If
 		End If
@@ -2815,10 +2815,10 @@ Public Class CStrategyMain
 
             ' Example: window 100..149 mapping to bars 20..29 gives nStartRec 20 and nNumRec 10. A
             ' start before the first bar is clamped to 0.
-            nStartNew = CStrategyBlockUtils.ConvertRecord(tPrevParams.oDP, tParams.oDP, tParams.nStartRec, False, False)
+            nStartNew = CStrategyBlockUtils.ConvertRecord(CType(tPrevParams.oDP, COTDPBase), CType(tParams.oDP, COTDPBase), tParams.nStartRec, False, False)
             If nStartNew < 0 Then nStartNew = 0
 
-            nEndNew = CStrategyBlockUtils.ConvertRecord(tPrevParams.oDP, tParams.oDP, tParams.nStartRec + tParams.nNumRec - 1, False, False)
+            nEndNew = CStrategyBlockUtils.ConvertRecord(CType(tPrevParams.oDP, COTDPBase), CType(tParams.oDP, COTDPBase), tParams.nStartRec + tParams.nNumRec - 1, False, False)
             tParams.nStartRec = nStartNew
             tParams.nNumRec = nEndNew - nStartNew + 1
 			' A reversed window, or one that ends past the new series, becomes empty.
@@ -3087,8 +3087,8 @@ Public Class CStrategyMain
 			For Each oStep As ITradeStep In oTemplate.LongPlan.Steps
 				For Each oCondition As ITradeCondition In oStep.Conditions
 					For Each oOrder As ITradePlanOrder In oCondition.Orders
-						If oOrder.OrderType = IOrder.enuOrderType.MarketOrder Then
-							oOrder.OrderType = IOrder.enuOrderType.MarketOnOpenOrder
+						If oOrder.OrderType = IOrder.enuOrderType.enuMarket Then
+							oOrder.OrderType = IOrder.enuOrderType.enuMarketOpen
 						End If
 					Next
 				Next
@@ -3096,8 +3096,8 @@ Public Class CStrategyMain
 			For Each oStep As ITradeStep In oTemplate.ShortPlan.Steps
 				For Each oCondition As ITradeCondition In oStep.Conditions
 					For Each oOrder As ITradePlanOrder In oCondition.Orders
-						If oOrder.OrderType = IOrder.enuOrderType.MarketOrder Then
-							oOrder.OrderType = IOrder.enuOrderType.MarketOnOpenOrder
+						If oOrder.OrderType = IOrder.enuOrderType.enuMarket Then
+							oOrder.OrderType = IOrder.enuOrderType.enuMarketOpen
 						End If
 					Next
 				Next
@@ -3106,8 +3106,8 @@ Public Class CStrategyMain
 			For Each oStep As ITradeStep In oTemplate.LongPlan.Steps
 				For Each oCondition As ITradeCondition In oStep.Conditions
 					For Each oOrder As ITradePlanOrder In oCondition.Orders
-						If oOrder.OrderType = IOrder.enuOrderType.MarketOrder Then
-							oOrder.OrderType = IOrder.enuOrderType.MarketOnOpenOrder
+						If oOrder.OrderType = IOrder.enuOrderType.enuMarket Then
+							oOrder.OrderType = IOrder.enuOrderType.enuMarketOpen
 						End If
 					Next
 				Next
@@ -3115,8 +3115,8 @@ Public Class CStrategyMain
 			For Each oStep As ITradeStep In oTemplate.ShortPlan.Steps
 				For Each oCondition As ITradeCondition In oStep.Conditions
 					For Each oOrder As ITradePlanOrder In oCondition.Orders
-						If oOrder.OrderType = IOrder.enuOrderType.MarketOrder Then
-							oOrder.OrderType = IOrder.enuOrderType.MarketOnOpenOrder
+						If oOrder.OrderType = IOrder.enuOrderType.enuMarket Then
+							oOrder.OrderType = IOrder.enuOrderType.enuMarketOpen
 						End If
 					Next
 				Next
@@ -3173,7 +3173,7 @@ Public Class CStrategyMain
 		oWriter.WriteAttributeString("StrategyFile", strategyName)
 		oWriter.WriteAttributeString("SymbolsUsedInStrategyBlocks", sSymbolsUsedInStrategyBlocks)
 		' Any main periodicity other than Heikin-Ashi is reported as Daily.
-		oWriter.WriteAttributeString("Periodicity", If(goGlobals.MainPeriodicity = enuPeriodicity.HeikinAshi, "HeikinAshi", "Daily"))
+		oWriter.WriteAttributeString("Periodicity", If(goGlobals.MainPeriodicity = enuPeriodicity.enuPeriodHeikinAshi, "HeikinAshi", "Daily"))
 		oWriter.WriteAttributeString("Direction", sSystemDirection)
 		oWriter.WriteAttributeString("Type", sSystemType)
 		oWriter.WriteAttributeString("MechanicalExits", TIIf(bMechanicalExits, "1", "0"))
@@ -3201,7 +3201,7 @@ Public Class CStrategyMain
 	''' Every block is saved for daily data with compression 1, whatever the profile uses.
 	''' </summary>
 	Friend Shared Sub SaveStrategyAs(ByVal oTree As CVotingTree, ByVal sStrategyPath As String)
-		Dim aenuPeriodicity As enuPeriodicity() = {enuPeriodicity.Daily}
+		Dim aenuPeriodicity As enuPeriodicity() = {enuPeriodicity.enuPeriodDaily}
 		Dim anCompression As Short() = {1}
 
 		For Each oStrategyBlock As CStrategyBlockBase In oTree.GetStrategies.Values
@@ -3216,7 +3216,7 @@ Public Class CStrategyMain
 	''' </summary>
 	Friend Function GetVBAIndicatorsUsedInScripts() As HashSet(Of String)
 		Dim oIndicators As New HashSet(Of String)(System.StringComparer.OrdinalIgnoreCase)
-		Dim asFiles As String() = CIDE.GetScriptFilesForProject(enuVBACompileProject.Strategy, msUniqueID)
+		Dim asFiles As String() = CIDE.GetScriptFilesForProject(enuVBACompileProject.enuCompileStrategies, msUniqueID)
 
 		If asFiles.Length = 0 Then
 			Return oIndicators
@@ -3251,7 +3251,7 @@ Public Class CStrategyMain
 
 	Friend Function GetVBASystemsUsedInScripts() As HashSet(Of String)
 		Dim oSystems As New HashSet(Of String)(System.StringComparer.OrdinalIgnoreCase)
-		Dim asFiles As String() = CIDE.GetScriptFilesForProject(enuVBACompileProject.Strategy, msUniqueID)
+		Dim asFiles As String() = CIDE.GetScriptFilesForProject(enuVBACompileProject.enuCompileStrategies, msUniqueID)
 
 		If asFiles.Length = 0 Then
 			Return oSystems
@@ -3394,7 +3394,7 @@ Public Class CStrategyMain
 				If bDeleteTables Then
 					' Delete all tables except FocusList, _StrategyManager, Ini and PeriodSettings
 					Dim oDT As DataTable
-					oDT = oDB.Connection.GetOleDbSchemaTable(OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
+					oDT = oDB.GetSchemaTable(OleDbSchemaGuid.Tables, "Tables", New Object() {Nothing, Nothing, Nothing, "TABLE"})
 					For Each oRow As DataRow In oDT.Rows
 						sTable = CStr(oRow.Item("TABLE_NAME"))
 						' Table names are compared ignoring case.
@@ -3413,7 +3413,7 @@ Public Class CStrategyMain
 
 				If bExportSymbols Then
 					' List all symbols that equal sListName and save them in a textfile
-					If goProfile.ProfileType = enuProfileType.OmniScan Then
+					If goProfile.ProfileType = enuProfileType.enuStocks Then
 						' OmniScan profiles export only the symbols of the active list; other
 						' profiles export all symbols.
 						sSQL = String.Format("SELECT [Symbol] FROM [FocusList] WHERE [StaticLists] LIKE '*|{0}|*' ORDER BY [Symbol]", SQLFixup(goProfileIni.LoadData("LanraFen", "ActiveList", "0")))
@@ -3539,8 +3539,8 @@ Public Class CStrategyMain
 		For Each oStep As ITradeStep In oTradePlan.TradePlanTemplate.LongPlan.Steps
 			For Each oCondition As ITradeCondition In oStep.Conditions
 				For Each oOrder As ITradePlanOrder In oCondition.Orders
-					If oOrder.OrderType <> IOrder.enuOrderType.MarketOrder AndAlso _
-							oOrder.OrderType <> IOrder.enuOrderType.MarketOnOpenOrder Then Return True
+					If oOrder.OrderType <> IOrder.enuOrderType.enuMarket AndAlso _
+							oOrder.OrderType <> IOrder.enuOrderType.enuMarketOpen Then Return True
 
 				Next
 			Next
@@ -3549,8 +3549,8 @@ Public Class CStrategyMain
 		For Each oStep As ITradeStep In oTradePlan.TradePlanTemplate.ShortPlan.Steps
 			For Each oCondition As ITradeCondition In oStep.Conditions
 				For Each oOrder As ITradePlanOrder In oCondition.Orders
-					If oOrder.OrderType <> IOrder.enuOrderType.MarketOrder AndAlso _
-							oOrder.OrderType <> IOrder.enuOrderType.MarketOnOpenOrder Then Return True
+					If oOrder.OrderType <> IOrder.enuOrderType.enuMarket AndAlso _
+							oOrder.OrderType <> IOrder.enuOrderType.enuMarketOpen Then Return True
 
 				Next
 			Next

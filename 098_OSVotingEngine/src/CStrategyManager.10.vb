@@ -132,7 +132,7 @@ Partial Public Class CStrategyManager
         Get
             Dim sNativeInfo As String = String.Empty
             Try
-                Return EldeLin.enumNotifyPriority.EnumerateSiblingsNoDistant
+                Return EldeLin.enumNotifyPriority.enuMedium
             Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
@@ -159,7 +159,7 @@ Partial Public Class CStrategyManager
             ' Saves only when notifying the vote and ranking blocks turned this manager from clean
             ' to dirty; if it was already dirty, nothing is saved here.
             If bOldVote = False And Dirty = True Then
-                SaveSettings(msProfilePath)
+                SaveSettings(msProfilePath, False)
             End If
 
             For nIndex = 0 To mcolStrategies.Count - 1
@@ -169,7 +169,7 @@ Partial Public Class CStrategyManager
                     ' Each strategy is saved under its key in mcolStrategies, not under a name of
                     ' its own.
                     sStrategy = CStr(mcolStrategies.GetKey(nIndex))
-                    oStrategy.SaveSettings(sStrategy)
+                    oStrategy.SaveSettings(sStrategy, False)
                 End If
             Next
 
@@ -195,7 +195,7 @@ Partial Public Class CStrategyManager
             moRanking.VBAScriptChanged(anType, asProgID)
             ' Same clean-to-dirty rule as in VBAScriptDeleted.
             If bOldVote = False And Dirty = True Then
-                SaveSettings(msProfilePath)
+                SaveSettings(msProfilePath, False)
             End If
 
             For nIndex = 0 To mcolStrategies.Count - 1
@@ -203,7 +203,7 @@ Partial Public Class CStrategyManager
                 oStrategy.VBAScriptChanged(anType, asProgID)
                 If oStrategy.Dirty Then
                     sStrategy = CStr(mcolStrategies.GetKey(nIndex))
-                    oStrategy.SaveSettings(sStrategy)
+                    oStrategy.SaveSettings(sStrategy, False)
                 End If
             Next
 
@@ -229,7 +229,7 @@ Partial Public Class CStrategyManager
             moRanking.VBAScriptChangedFinalCall()
             ' Same clean-to-dirty rule as in VBAScriptDeleted.
             If bOldVote = False And Dirty = True Then
-                SaveSettings(msProfilePath)
+                SaveSettings(msProfilePath, False)
             End If
 
             For nIndex = 0 To mcolStrategies.Count - 1
@@ -237,7 +237,7 @@ Partial Public Class CStrategyManager
                 oStrategy.VBAScriptChangedFinalCall()
                 If oStrategy.Dirty Then
                     sStrategy = CStr(mcolStrategies.GetKey(nIndex))
-                    oStrategy.SaveSettings(sStrategy)
+                    oStrategy.SaveSettings(sStrategy, False)
                 End If
             Next
 
@@ -355,7 +355,7 @@ Partial Public Class CStrategyManager
                     MessageBox.Show(TL("The strategy %1 has a GA block and may not be uploaded if the convergence setting is set to ""Stop Manually.""", sStrategyName), _
                         TL("GA Strategy Doesn't Meet the Requirements"), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     Return False
-                ElseIf Not oGASignalsBlock.GADynamic AndAlso oGASignalsBlock.Trainable.HasFlag(enuAITrain.enuTrain) Then
+                ElseIf Not oGASignalsBlock.GADynamic AndAlso oGASignalsBlock.Trainable.HasFlag(enuAITrain.enuAITrainFull) Then
                     MessageBox.Show(TL("The strategy %1 has a GA block and may not be uploaded unless it has been trained first.", sStrategyName), _
                         TL("Strategy Doesn't Meet the Requirements"), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     Return False
@@ -366,7 +366,7 @@ Partial Public Class CStrategyManager
         oScoringBlock = CStrategyMain.GetScoringBlock(oStrategy.VotingTree)
         If (Not oScoringBlock Is Nothing) Then
             ' Any Trainable state other than enuNone blocks the upload.
-            If (oScoringBlock.Trainable <> enuAITrain.enuNone) Then
+            If (oScoringBlock.Trainable <> enuAITrain.enuAITrainNone) Then
                 MessageBox.Show(TL("Strategy %1 has a NN Score block may not be uploaded unless it has been trained first.", sStrategyName), _
                     TL("Strategy Doesn't Meet the Requirements"), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Return False
@@ -375,7 +375,7 @@ Partial Public Class CStrategyManager
 
         oConsensusBlock = CStrategyMain.GetConsensusBlock(oStrategy.VotingTree)
         If (Not oConsensusBlock Is Nothing) Then
-            If (oConsensusBlock.Trainable <> enuAITrain.enuNone) Then
+            If (oConsensusBlock.Trainable <> enuAITrain.enuAITrainNone) Then
                 MessageBox.Show(TL("Strategy %1 as a Consensus block may not be uploaded unless it has been trained first.", sStrategyName), _
                     TL("Strategy Doesn't Meet the Requirements"), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Return False
@@ -404,7 +404,7 @@ Partial Public Class CStrategyManager
         Dim nIndex As Integer
         Dim sLastName As String
 
-        asFiles = CIDE.GetScriptFilesForProject(enuVBACompileProject.VotingWizard, sStrategy)
+        asFiles = CIDE.GetScriptFilesForProject(enuVBACompileProject.enuCompileWizard, sStrategy)
         For nIndex = 0 To asFiles.Length - 1
             ' The segment after the last backslash is the file name used for matching.
             asName = Split(asFiles(nIndex), "\")
@@ -481,6 +481,14 @@ Partial Public Class CStrategyManager
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
+    End Function
+
+    ''' <summary>
+    ''' The file of the strategy named sStrategyName: UserAppPath\Strategies\<name>.ots, the key
+    ''' the manager keeps its loaded strategies under.
+    ''' </summary>
+    Private Function GetStrategyPath(ByVal sStrategyName As String) As String
+        Return UserAppPath & "\Strategies\" & sStrategyName & ".ots"
     End Function
 
 End Class

@@ -291,7 +291,7 @@ Partial Public Class CStrategyManager
 
 #Region "Strategy Info"
 
-    Public Function GetStrategiesInfo(ByRef atStrategyInfo() As TypeStrategyRecord, ByVal bIncludeServerStrategies As Boolean) As Integer
+    Public Function GetStrategiesInfo(ByRef atStrategyInfo() As TypeStrategyRecord, ByVal bIncludeServerStrategies As Boolean) As Integer Implements IStrategyManager.GetStrategiesInfo
 
         Dim atServerStrategies() As TypeStrategyRecord
         Dim asStrategyPaths() As String
@@ -389,7 +389,7 @@ Partial Public Class CStrategyManager
 
     End Function
 
-    Public Function IsTrainedGAStrategy(ByVal sStrategyName As String, ByVal bTrainedOnly As Boolean, ByRef oTrainedGA As CStrategyBlockBase) As Boolean
+    Public Function IsTrainedGAStrategy(ByVal sStrategyName As String, ByVal bTrainedOnly As Boolean, ByRef oTrainedGA As CStrategyBlockBase) As Boolean Implements IStrategyManager.IsTrainedGAStrategy
 
         Dim colGABlocks As List(Of CBlockGASignals)
         Dim bKBFlag As Boolean

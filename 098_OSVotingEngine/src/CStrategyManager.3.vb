@@ -232,7 +232,7 @@ Partial Public Class CStrategyManager
     End Sub
 
     'Return the list of all HSM strategy names
-    Public Function GetStrategyNames(ByRef asStrategyNames() As String) As Integer
+    Public Function GetStrategyNames(ByRef asStrategyNames() As String) As Integer Implements IStrategyManager.GetStrategyNames
         Dim lStrategyCount As Integer
         Dim nativeErrorInfo As String = String.Empty
         Dim oStrategy As CStrategyMain

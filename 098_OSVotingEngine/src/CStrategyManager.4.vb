@@ -86,7 +86,7 @@ Partial Public Class CStrategyManager
 
           ' The saved settings date is rounded to whole seconds before the IDE compares it with
           ' the compiled project. A False result means the strategy is added without compiling.
-          If goIDE.MustCompileProject(sStrategy, enuVBACompileProject.categStrategy_Script, True, RoundDateToSeconds(dScriptTimeSaved), New List(Of String)) Then
+          If goIDE.MustCompileProject(sStrategy, enuVBACompileProject.enuCompileStrategies, True, RoundDateToSeconds(dScriptTimeSaved), New List(Of String)) Then
             oStrategy = AddStrategy(sStrategyPath, oDB, oADOConn, True)
             oStrategy.CompileStrategy(sStrategy, True, False)
             bStrategyCompiled = True
@@ -203,7 +203,7 @@ Partial Public Class CStrategyManager
 
         ' Subscribers are notified only when no compile error was reported.
         If bCompileError = False Then
-          goIDE.NotifySubscribers(enuVBACompileProject.categStrategy_Script)
+          goIDE.NotifySubscribers(enuVBACompileProject.enuCompileStrategies)
         End If
 
         colStrategiesToLoad.Clear()
@@ -327,7 +327,7 @@ Partial Public Class CStrategyManager
           listTypeStrategyRecord.Add(oStrategyCachedInfo.StrategyRecord.sName)
         End If
       Next
-      goIDE.CleanupScriptFilesExcept(enuVBACompileProject.categSystem_Script, String.Empty, listTypeStrategyRecord)
+      goIDE.CleanupScriptFilesExcept(enuVBACompileProject.enuCompileUserDefined, String.Empty, listTypeStrategyRecord)
       goProcess.ProcessMajor = TL("Strategies - VBA cleanup completed.")
     Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sError)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
@@ -341,7 +341,7 @@ Partial Public Class CStrategyManager
     Const sPROC As String = "CleanStrategyScripts"
     Dim sError As String = ""
     Try
-      goIDE.DeleteProjectScripts(enuVBACompileProject.categStrategy_Script, sStrategy, Nothing)
+      goIDE.DeleteProjectScripts(enuVBACompileProject.enuCompileStrategies, sStrategy, Nothing)
       Return True
     Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sError)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
@@ -462,7 +462,7 @@ Partial Public Class CStrategyManager
     bALL = GetTimeFrameEnabled(sStrategy, "ALL", True)
     For Each ctPeriod In mcolPeriods.Values
       Dim ctProfile As CPeriod = ctPeriod
-      bIsDefault = (ctPeriod.Periodicity = enuPeriodicity.ELP_1DAY)
+      bIsDefault = (ctPeriod.Periodicity = enuPeriodicity.enuPeriodDaily)
       ' Entries are keyed by the period description, so renaming a description loses its saved
       ' state.
       If GetTimeFrameEnabled(sStrategy, ctPeriod.Description, bIsDefault) Then

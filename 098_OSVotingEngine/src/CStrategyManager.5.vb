@@ -15,6 +15,7 @@ Partial Public Class CStrategyManager
     Inherits CStrategyBlockBase
     Implements _CStrategyManager
     Implements IStrategyManager
+    Implements IStrategy
 
 #Region "UNMANAGED CODE For COM Interface"
 
@@ -41,7 +42,7 @@ Partial Public Class CStrategyManager
             ' The flag is passed only for a Minute timeframe when no loaded period is intraday.
             ' For example, if every period is Day or Week, a Minute request passes True; if any
             ' period is intraday, it passes False.
-            Dim bBestMinutePerformance As Boolean = Not bHasMinuteStrategy AndAlso oTimeFrame.Periodicity = enuPeriodicity.Minute
+            Dim bBestMinutePerformance As Boolean = Not bHasMinuteStrategy AndAlso oTimeFrame.Periodicity = enuPeriodicity.enuPeriodMinutes
 
             ' A timeframe is enabled when the strategy has an entry for its own description or an
             ' "ALL" entry. So "ALL" turns on every timeframe for that strategy whether or not the
@@ -73,7 +74,7 @@ Partial Public Class CStrategyManager
             ' Enabling compiles the profile's project first, and only then creates the MarketState
             ' function object.
             If mbMarketState Then
-                Call CIDE.GetInstance().Compile(enuVBACompileProject.eValue, goProfile.Name, False, False, False, False, Date.MinValue, sError)
+                Call CIDE.GetInstance().Compile(enuVBACompileProject.enuCompileUserDefined, goProfile.Name, False, False, False, False, Date.MinValue, sError)
                 moSWMarketState = New CVBAFuncBool("MarketState")
             Else
                 ' When the function was never created the field is Nothing, and the
@@ -138,7 +139,7 @@ Partial Public Class CStrategyManager
                        ByRef nProfitPerShare As enuCalculationMethod,
                        ByRef fSlippage As Single, ByRef fEntryCommission As Single, ByRef fExitCommission As Single,
                        ByRef bDontOptimize As Boolean, ByRef bOptimizedBackTest As Boolean) _
-                       Implements _CStrategyManager.LoadTestSettings, IStrategyManager.LoadTestSettings
+                       Implements _CStrategyManager.LoadTestSettings
 
         'CALLED BY OS PROGRAM
         Const PROCEDURE As String = "LoadTestSettings"
@@ -152,7 +153,7 @@ Partial Public Class CStrategyManager
             nForwardTestPeriod = goProfileIni.LoadData("Time Periods", "LenFT", 0)
 
             'Get Update Periodicity settings
-            Dim nUpdatePeriodicity As enuPeriodicity = goProfileIni.LoadData("Time Periods", "UpdatePeriodicity", enuPeriodicity.Day)
+            Dim nUpdatePeriodicity As enuPeriodicity = goProfileIni.LoadData("Time Periods", "UpdatePeriodicity", enuPeriodicity.enuPeriodDaily)
             Dim nUpdateCompression As Short = goProfileIni.LoadData("Time Periods", "UpdateCompression", 1)
             oFixedPeriod = New CPeriod(nUpdatePeriodicity, nUpdateCompression)
 
@@ -162,7 +163,7 @@ Partial Public Class CStrategyManager
 
             ' Missing profit entries default to true-profit calculation, with no slippage and no
             ' commissions.
-            nProfitPerShare = goProfileIni.LoadData("Profit Calculation", "CalculationMethod", enuCalculationMethod.eTrueProfit)
+            nProfitPerShare = goProfileIni.LoadData("Profit Calculation", "CalculationMethod", enuCalculationMethod.enuCalculationMethodNet)
             fSlippage = goProfileIni.LoadData("Profit Calculation", "Slippage", 0.0!)
             fEntryCommission = goProfileIni.LoadData("Profit Calculation", "EntryCommission", 0.0!)
             fExitCommission = goProfileIni.LoadData("Profit Calculation", "ExitCommission", 0.0!)
@@ -187,7 +188,7 @@ Partial Public Class CStrategyManager
                        ByVal nProfitPerShare As enuCalculationMethod,
                        ByVal fSlippage As Single, ByVal fEntryCommission As Single, ByVal fExitCommission As Single,
                        ByVal bDontOptimize As Boolean, ByVal bOptimizedBackTest As Boolean) _
-                       Implements _CStrategyManager.SaveTestSettings, IStrategyManager.SaveTestSettings
+                       Implements _CStrategyManager.SaveTestSettings
 
         'CALLED BY OS PROGRAM
 
@@ -222,7 +223,7 @@ Partial Public Class CStrategyManager
         End Try
     End Sub
 
-    Public Property ChangedBackTest() As Date Implements _CStrategyManager.ChangedBackTest, IStrategyManager.ChangedBackTest
+    Public Property ChangedBackTest() As Date Implements _CStrategyManager.ChangedBackTest
         Get
             Const PROCEDURE As String = "ChangedBackTest.Get"
 
@@ -252,7 +253,7 @@ Partial Public Class CStrategyManager
     End Property
 
 
-    Public Property DateTestPeriod() As Date Implements _CStrategyManager.DateTestPeriod, IStrategyManager.DateTestPeriod
+    Public Property DateTestPeriod() As Date Implements _CStrategyManager.DateTestPeriod
         Get
             Const PROCEDURE As String = "DateTestPeriod.Get"
             Dim dTemp As Date
@@ -293,7 +294,7 @@ Partial Public Class CStrategyManager
 
     End Sub
 
-    Public Function HasDynamicOptimizationSetings(ByVal nForwardTest As Int32) As Boolean Implements _CStrategyManager.HasDynamicOptimizationSetings, IStrategyManager.HasDynamicOptimizationSetings
+    Public Function HasDynamicOptimizationSetings(ByVal nForwardTest As Int32) As Boolean Implements _CStrategyManager.HasDynamicOptimizationSetings
         Const PROCEDURE As String = "HasDynamicOptimizationSetings"
         Dim sNativeErrInfo As String = String.Empty
         Dim oAnalyzeSetting As TypeAnalyzeSettings

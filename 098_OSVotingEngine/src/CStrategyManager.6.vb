@@ -51,7 +51,7 @@ Partial Public Class CStrategyManager
                 Dim nTrainMode As EldeLin.enuAITrain
                 Dim nTemp As EldeLin.enuAITrain
 
-                nTemp = enuAITrain.TrainNone
+                nTemp = enuAITrain.enuAITrainNone
 
                 Try
                     colStrat = mcolStrategies.Values.GetEnumerator()
@@ -60,10 +60,10 @@ Partial Public Class CStrategyManager
                         nTrainMode = oStrategy.Trainable
                         ' Return at once because no later strategy can outrank TrainForMain. The
                         ' Finally below still disposes the enumerator on this early return.
-                        If nTrainMode = enuAITrain.TrainForMain Then
-                            Return enuAITrain.TrainForMain
-                        ElseIf nTrainMode = enuAITrain.TrainForSupport Then
-                            nTemp = enuAITrain.TrainForSupport
+                        If nTrainMode = enuAITrain.enuAITrainFull Then
+                            Return enuAITrain.enuAITrainFull
+                        ElseIf nTrainMode = enuAITrain.enuAITrainResumeTraining Then
+                            nTemp = enuAITrain.enuAITrainResumeTraining
                         End If
                     Loop
                 Finally
@@ -76,7 +76,7 @@ Partial Public Class CStrategyManager
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeErrorInfo, False)
             End Try
 
-            Return enuAITrain.TrainNone
+            Return enuAITrain.enuAITrainNone
 
         End Get
     End Property
@@ -113,14 +113,14 @@ Partial Public Class CStrategyManager
                 Dim oStrategy As CStrategyMain
                 Dim colStrat As IEnumerator
 
-                Dim nTemp As EldeLin.enuAITrain = EldeLin.enuAITrain.TrainNone
+                Dim nTemp As EldeLin.enuAITrain = EldeLin.enuAITrain.enuAITrainNone
 
                 Try
                     colStrat = mcolStrategies.Values.GetEnumerator()
                     Do While colStrat.MoveNext() = True
                         oStrategy = colStrat.Current
-                        If oStrategy.GloballyOptimizable = EldeLin.enuAITrain.TrainForMain Then
-                            Return enuAITrain.TrainForMain
+                        If oStrategy.GloballyOptimizable = EldeLin.enuAITrain.enuAITrainFull Then
+                            Return enuAITrain.enuAITrainFull
                         End If
                     Loop
                 Finally
@@ -159,7 +159,7 @@ Partial Public Class CStrategyManager
     ''' Returns the latest of this manager's date and every strategy's date. If one strategy's
     ''' settings are newer than the manager's, that strategy's date is returned.
     ''' </summary>
-    Public Overrides ReadOnly Property SettingsDate() As Date
+    Public Overrides ReadOnly Property SettingsDate() As Date Implements IStrategyManager.SettingsDate
         Get
             Dim sNativeErrorInfo As String = String.Empty
             Try
@@ -266,10 +266,10 @@ Partial Public Class CStrategyManager
             ' belongs to this method, so only that database is closed at the end.
             If oDB Is Nothing Or oADOConn Is Nothing Then
                 oDB = goDBEngine.OpenDatabase(msProfilePath)
-                oIni = New CIni(sProfilePath, msUniqueID, , oDB)
+                oIni = New CIni(sProfilePath, msUniqueID, "", oDB)
                 bCloseDB = True
             Else
-                oIni = New CIni(msProfilePath, msUniqueID, , oDB)
+                oIni = New CIni(msProfilePath, msUniqueID, "", oDB)
             End If
 
             'Check the version number as it may be necessary to remove 
@@ -640,9 +640,9 @@ Partial Public Class CStrategyManager
         Try
             ' tSettings is overwritten with the settings for all periodicities before either
             ' branch, so a strategy plotting below receives them too.
-            If oPlot.PlotType = EldeLin.enuPlotType.PlotOrders Then
+            If oPlot.PlotType = EldeLin.enuPlotType.enuPlotTypeTradePlans Then
                 'Set the analyze settings for "All"
-                goWorld.GetAnalyzeSettings(Nothing, enuPeriodicity.NSPeriodicity_All, 0, tSettings)
+                goWorld.GetAnalyzeSettings(Nothing, enuPeriodicity.enuPeriodAll, 0, tSettings)
                 'No unique id means the strategy manager needs to plot
                 If Len(sUniqueID) = 0 Then
                     PlotOrders(sUniqueID, sName, oDP, nPeriodicity, nCompression, nStartRec, nNumRec, _

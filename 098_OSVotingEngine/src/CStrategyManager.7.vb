@@ -85,7 +85,7 @@ Partial Public Class CStrategyManager
             Dim nLastRec As Integer
             ' In live modes the last bar is the one holding OT_Now, which need not be the final
             ' record. If no such bar exists, the function returns False.
-            Dim bLiveMode As Boolean = goGlobals.Mode = enuMode.RealTime OrElse goGlobals.Mode = enuMode.EOD
+            Dim bLiveMode As Boolean = goGlobals.Mode = enuMode.REAL_MODE OrElse goGlobals.Mode = enuMode.LAB_MODE
             If bLiveMode Then
                 nLastRec = oDP.FindRecordByDate(goGlobals.OT_Now)
                 If nLastRec < 0 Then
@@ -248,7 +248,7 @@ ExitFunctionWithoutValue:
     ''' new combined oSignals. oSignals is replaced ByRef. During training passes no combined line
     ''' is built.
     ''' </summary>
-    Public Sub Analyze(ByVal oDP As EldeLin.CNSDPBase, ByVal nPeriodicity As EldeLin.enuPeriodicity, ByVal nCompression As Short, ByVal lStartRec As Integer, ByVal lNumRec As Integer, ByVal bOptimize As Boolean, ByRef tSettings As EldeLin.TypeAnalyzeSettings, ByVal oSymbol As EldeLin.INSSymbol, ByVal oResult As EldeLin.CVotingResultBase, ByRef oSignals As EldeLin.CVotingSignalsBase, ByRef oSignalsDSS As EldeLin.CVotingSignalsBase)
+    Public Overloads Sub Analyze(ByVal oDP As EldeLin.CNSDPBase, ByVal nPeriodicity As EldeLin.enuPeriodicity, ByVal nCompression As Short, ByVal lStartRec As Integer, ByVal lNumRec As Integer, ByVal bOptimize As Boolean, ByRef tSettings As EldeLin.TypeAnalyzeSettings, ByVal oSymbol As EldeLin.INSSymbol, ByVal oResult As EldeLin.CVotingResultBase, ByRef oSignals As EldeLin.CVotingSignalsBase, ByRef oSignalsDSS As EldeLin.CVotingSignalsBase) Implements IStrategyManager.Analyze
         Dim sSource As String = String.Empty
         Dim oStrategy As CStrategyMain
         Dim oPeriod As CPeriod
@@ -280,7 +280,7 @@ ExitFunctionWithoutValue:
                     System.Threading.Thread.CurrentThread.Priority = System.Threading.ThreadPriority.Highest
                 End If
 
-                bTrainingPass = tSettings.nPass = enuNeuralNetworkPass.TrainLong Or tSettings.nPass = enuNeuralNetworkPass.TrainShort Or tSettings.nPass = enuNeuralNetworkPass.Test Or tSettings.nPass = enuNeuralNetworkPass.Train
+                bTrainingPass = tSettings.nPass = enuNeuralNetworkPass.enuTrain Or tSettings.nPass = enuNeuralNetworkPass.enuTrain Or tSettings.nPass = enuNeuralNetworkPass.enuAnalyze Or tSettings.nPass = enuNeuralNetworkPass.enuTrain
 
                 ReDim atStrategies(mcolStrategies.Count - 1)
                 ReDim atStrategiesDSS(mcolStrategies.Count - 1)
@@ -290,11 +290,11 @@ ExitFunctionWithoutValue:
                     ' None analyzes strategies only during training passes. Selected matches
                     ' UniqueID case-insensitively.
                     Select Case tSettings.nAnalyzedStrategies
-                        Case enuAnalyzedStrategies.None
+                        Case enuAnalyzedStrategies.enuNone
                             bAnalyze = bTrainingPass
-                        Case enuAnalyzedStrategies.All
+                        Case enuAnalyzedStrategies.enuAll
                             bAnalyze = True
-                        Case enuAnalyzedStrategies.Selected
+                        Case enuAnalyzedStrategies.enuSpecified
                             bAnalyze = False
                             For j = 0 To tSettings.asStrategies.Length - 1
                                 If StrComp(tSettings.asStrategies(j), oStrategy.UniqueID, CompareMethod.Text) = 0 Then
@@ -306,7 +306,7 @@ ExitFunctionWithoutValue:
                     If bAnalyze Then
                         ' The timeframe check is skipped for all-timeframe strategies, training
                         ' passes and Predict.
-                        If oStrategy.TimeframeEnabled(oPeriod.Periodicity, oPeriod.Compression) OrElse oStrategy.AllTimeframes OrElse bTrainingPass OrElse tSettings.nPass = enuNeuralNetworkPass.Predict Then
+                        If oStrategy.TimeframeEnabled(oPeriod.Periodicity, oPeriod.Compression) OrElse oStrategy.AllTimeframes OrElse bTrainingPass OrElse tSettings.nPass = enuNeuralNetworkPass.enuAnalyze Then
                             atStrategies(nNumStrategies).moStrategy = oStrategy
                             atStrategiesDSS(nNumStrategies).moStrategy = oStrategy
                             nNumStrategies += 1

@@ -238,7 +238,7 @@ Partial Public Class CStrategyManager
                     ' the old mapped exit. If either mapped value is 0 or less, or there is no
                     ' kept order yet, the order passes.
                     If Not mbExitOnReversingSignals AndAlso Not bMechanicalExits Then
-                        oCalculationResults = CType(oDP, EldeLin.COTDPBase).GetDPCalculation(enuDPCalculationType.ctADX, enuTerm.ShortTerm, fDummyValue)
+                        oCalculationResults = CType(oDP, EldeLin.COTDPBase).GetDPCalculation(enuDPCalculationType.enuDPCalculationTypeVolatility, enuTerm.enuTermShort, fDummyValue)
                         nNewEntryRec = Math.Max(oCalculationResults.IntegerData(0, oOrder.nSigEntryRec), oCalculationResults.IntegerData(1, oOrder.nSigEntryRec))
                         If nNumOrders > 0 Then
                             CurOrder = aoOrders(nNumOrders - 1)
@@ -641,7 +641,7 @@ Partial Public Class CStrategyManager
                 End If
             Next
             ' Add the exit signals
-            If .nExitExecution <> enuExecutionTime.Never Then
+            If .nExitExecution <> 0 Then
                 If .nSigExitRec <= nPrevRec Then
                 Else
                     nNumDstRec = nNumDstRec + 1

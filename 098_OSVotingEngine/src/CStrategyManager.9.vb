@@ -162,7 +162,7 @@ Partial Public Class CStrategyManager
                 aoOrders.CopyTo(aoOrdersCopy, 0)
             End If
 
-            If oSignals.SymbolType = EldeLin.enuSymbolType.Cash Or oSignals.SymbolType = EldeLin.enuSymbolType.Currency Then
+            If oSignals.SymbolType = EldeLin.enuSymbolType.enuSymbolTypeForex Or oSignals.SymbolType = EldeLin.enuSymbolType.enuSymbolTypeForex Then
                 ' The currency symbol is only prefixed for cash and currency symbols; every other
                 ' type gets no prefix.
                 sCurrency = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencySymbol
@@ -250,7 +250,7 @@ Partial Public Class CStrategyManager
                     For J = 0 To oOrderNew.aoOrderTradePlan.Length - 1
                         ' The loop stops at the first Forex leg, so a later non-Forex leg cannot
                         ' clear the flag.
-                        bIsForex = Not oOrderNew.aoOrderTradePlan(J).oTradeOnSymbolX Is Nothing AndAlso oOrderNew.aoOrderTradePlan(J).oTradeOnSymbolX.nSymbolType = EldeLin.enuSymbolType.Forex
+                        bIsForex = Not oOrderNew.aoOrderTradePlan(J).oTradeOnSymbolX Is Nothing AndAlso oOrderNew.aoOrderTradePlan(J).oTradeOnSymbolX.nSymbolType = EldeLin.enuSymbolType.enuSymbolTypeForex
                         If bIsForex Then
                             Exit For
                         End If
@@ -259,18 +259,18 @@ Partial Public Class CStrategyManager
                     ' match is case-insensitive and is made against the first leg's condition
                     ' only.
                     bChangeToEntry = oOrderNew.nEntryExecution = EldeLin.enuOrderExecution.ExecutedAtMarket OrElse _
-                                   InStr(oOrderNew.aoOrderTradePlan(0).sCondition, COrderUtils.OrderTypeToString(EldeLin.IOrder.enuOrderType.MarketOnOpen), CompareMethod.Text) > 0
+                                   InStr(oOrderNew.aoOrderTradePlan(0).sCondition, COrderUtils.OrderTypeToString(EldeLin.IOrder.enuOrderType.enuMarketOpen), CompareMethod.Text) > 0
                 End If
 
                 If oOrderNew.bLong Then
-                    eNewSign = OSUtility.modSignals.enuSigSign.LONG
+                    eNewSign = OSUtility.modSignals.enuSigSign.enuLong
                     ' Headings and values are built line for line in two parallel strings that the
                     ' form shows side by side. Each heading added needs exactly one value line, or
                     ' later pairs shift.
                     sNewStrategyMessage = "LONG SIGNAL: " & vbCrLf
                     sNewAdviceText = oDP.Symbol & vbCrLf
                 Else
-                    eNewSign = OSUtility.modSignals.enuSigSign.SHORT
+                    eNewSign = OSUtility.modSignals.enuSigSign.enuShort
                     sNewStrategyMessage = "SHORT SIGNAL: " & vbCrLf
                     sNewAdviceText = oDP.Symbol & vbCrLf
                 End If
@@ -359,13 +359,13 @@ Partial Public Class CStrategyManager
                     bIsForex = False
                     bChangeToEntry = False
                     For J = 0 To oOrderExist.aoOrderTradePlan.Length - 1
-                        bIsForex = Not oOrderExist.aoOrderTradePlan(J).oTradeOnSymbolX Is Nothing AndAlso oOrderExist.aoOrderTradePlan(J).oTradeOnSymbolX.nSymbolType = EldeLin.enuSymbolType.Forex
+                        bIsForex = Not oOrderExist.aoOrderTradePlan(J).oTradeOnSymbolX Is Nothing AndAlso oOrderExist.aoOrderTradePlan(J).oTradeOnSymbolX.nSymbolType = EldeLin.enuSymbolType.enuSymbolTypeForex
                         If bIsForex Then
                             Exit For
                         End If
                     Next
                     bChangeToEntry = oOrderExist.nEntryExecution = EldeLin.enuOrderExecution.ExecutedAtMarket OrElse _
-                                    InStr(oOrderExist.aoOrderTradePlan(0).sCondition, COrderUtils.OrderTypeToString(EldeLin.IOrder.enuOrderType.MarketOnOpen), CompareMethod.Text) > 0
+                                    InStr(oOrderExist.aoOrderTradePlan(0).sCondition, COrderUtils.OrderTypeToString(EldeLin.IOrder.enuOrderType.enuMarketOpen), CompareMethod.Text) > 0
 
                     If oOrderExist.bLong Then
                         sExistingStrategyMessage = "LONG SIGNAL: " & vbCrLf

@@ -229,7 +229,7 @@ Partial Public Class CStrategyManager
             Call CType(loStrategy, IDisposable).Dispose()
             mcolStrategies.Remove(sPath)
 
-            CIDE.DeleteProjectScripts(enuVBACompileProject.enuStrategy, sStrategyID, Nothing)
+            CIDE.DeleteProjectScripts(enuVBACompileProject.enuCompileStrategies, sStrategyID, Nothing)
 
             ' The profile key is the bare file name: "...\Strategies\Trend.ots" disables "Trend".
             Call DisableStrategy(Path.GetFileNameWithoutExtension(sPath))
@@ -267,7 +267,7 @@ Partial Public Class CStrategyManager
                 Kill(sPath)
             End If
 
-            CIDE.DeleteProject(enuVBACompileProject.enuStrategy, sStrategy)
+            CIDE.DeleteProject(enuVBACompileProject.enuCompileStrategies, sStrategy)
 
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)

@@ -42,7 +42,7 @@ Public Class CTesting
 				' Counted before the throw, so the failure stays counted even when the catch below
 				' does not log it.
 				lNumFailed = lNumFailed + 1
-				Throw New Exception("The value of the focus list (" & nRating & ") for symbol " & CType(oSignals, CVoteLineBase).Symbol & " does not match the value of the advisor ( " & nDPadvisorRating & ").")
+				Throw New Exception("The value of the focus list (" & nRating & ") for symbol " & oSignals.Symbol & " does not match the value of the advisor ( " & nDPadvisorRating & ").")
 			End If
 		Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), sCallStack)
 			' The When filter runs before the stack unwinds, so FilterNativeException can still
@@ -139,13 +139,13 @@ Public Class CTesting
 				oSB.DeleteSettings(sPath)
 				' The same object is loaded again after Dispose, so blocks must stay usable after
 				' Dispose.
-				oSB.Dispose()
+				TryCast(oSB, IDisposable)?.Dispose()
 
 				' Timer counts seconds since midnight, so a timing that spans midnight logs a
 				' negative value.
-				dSeconds = Timer
+				dSeconds = DateAndTime.Timer
 				oSB.LoadSettings(sPath, sPath, UserAppPath & "\Results\default.otr", "")
-				Log("Load (new): " & sName & vbTab & ": " & Format(Timer - dSeconds, "0.000"))
+				Log("Load (new): " & sName & vbTab & ": " & Format(DateAndTime.Timer - dSeconds, "0.000"))
 
 			Next
 
@@ -153,29 +153,29 @@ Public Class CTesting
 			For Each oSB In colStrategies.Values
 				sName = oSB.GetType.ToString()
 
-				dSeconds = Timer
+				dSeconds = DateAndTime.Timer
 				oSB.SaveSettings(sPath, False)
-				Log("Save: " & sName & vbTab & ": " & Format(Timer - dSeconds, "0.000"))
-				oSB.Dispose()
+				Log("Save: " & sName & vbTab & ": " & Format(DateAndTime.Timer - dSeconds, "0.000"))
+				TryCast(oSB, IDisposable)?.Dispose()
 			Next
 
 			Log("")
 			For Each oSB In colStrategies.Values
 				sName = oSB.GetType.ToString()
 
-				dSeconds = Timer
+				dSeconds = DateAndTime.Timer
 				oSB.LoadSettings(sPath, sPath, UserAppPath & "\Results\default.otr", "")
-				Log("Load: " & sName & vbTab & ": " & Format(Timer - dSeconds, "0.000"))
+				Log("Load: " & sName & vbTab & ": " & Format(DateAndTime.Timer - dSeconds, "0.000"))
 			Next
 
 			Log("")
 			For Each oSB In colStrategies.Values
 				sName = oSB.GetType.ToString()
 
-				dSeconds = Timer
+				dSeconds = DateAndTime.Timer
 				oSB.DeleteSettings(sPath)
-				Log("Delete: " & sName & vbTab & ": " & Format(Timer - dSeconds, "0.000"))
-				oSB.Dispose()
+				Log("Delete: " & sName & vbTab & ": " & Format(DateAndTime.Timer - dSeconds, "0.000"))
+				TryCast(oSB, IDisposable)?.Dispose()
 			Next
 		Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), sCallStack)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbCrLf + vbCrLf + "NATIVE EXCEPTION INFO/STACK:" + vbCrLf + sCallStack, False)
@@ -194,9 +194,9 @@ Public Class CTesting
 
 		For Each sProgID In gcolAllStrategyBlocks.Values
 
-			dSeconds = Timer
+			dSeconds = DateAndTime.Timer
 			oSB = CVotingEngineLib.CreateStrategyBlock(sProgID)
-			Log("Creation: " & sProgID & vbTab & ": " & Format(Timer - dSeconds, "0.000"))
+			Log("Creation: " & sProgID & vbTab & ": " & Format(DateAndTime.Timer - dSeconds, "0.000"))
 
 			If Not TypeOf oSB Is CStrategyMain AndAlso Not TypeOf oSB Is CStrategyManager Then
 				' SortedList.Add raises on a duplicate Name, which ends creation of all remaining
@@ -308,14 +308,14 @@ Public Class CTesting
 			' The second delete runs against settings already removed and must not raise.
 			Call oSB.DeleteSettings(sPath)
 
-			oSB.Dispose()
+			TryCast(oSB, IDisposable)?.Dispose()
 
 			'Save settings for the very object.
 			'This new function ensures that LoadSettings is fully reset.
 			lNumTests = lNumTests + 1
 			Call oSB.LoadSettings(sPath, sPath, UserAppPath & "\Results\default.otr", "")
 			oSB.SaveSettings(sPath, False)
-			oSB.Dispose()
+			TryCast(oSB, IDisposable)?.Dispose()
 
 			'Now lets do a normal strategy block load.
 			Call oSB.LoadSettings(sPath, sPath, UserAppPath & "\Results\default.otr", "")
@@ -334,7 +334,7 @@ Public Class CTesting
 			' BinaryFormatter needs the block type to be serializable. A deserialized block is
 			' expected to be Dirty again.
 			aFormatter.Serialize(memstream, oSB)
-			oSB.Dispose()
+			TryCast(oSB, IDisposable)?.Dispose()
 			oSB = Nothing
 			memstream.Position = 0
 			'Bug 677
@@ -350,16 +350,16 @@ Public Class CTesting
 			' Compares Name, not the type, and ignores case.
 			If (StrComp(oSB.Name, "OSVotingEngine.CStrategyMain", CompareMethod.Text) = 0) Or (StrComp(oSB.Name, "OSVotingEngine.CStrategyManager", CompareMethod.Text) = 0) Then
 
-				oDP = oDP.GetDPEx("ZZZ", "US", "NYSE", enuSymbolType.SymTypeNormal, enuPeriodicity.Daily, 1)
+				oDP = oDP.GetDPEx("ZZZ", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, enuPeriodicity.enuPeriodDaily, 1)
 				objOTND2.dBTEndDate = Now.AddDays(-10)
 				objOTND2.nLenBT = 250
 				objOTND2.dMarketDate = Now
 				objOTND2.dStatsDate = Now
-				objOTND2.nPass = enuNeuralNetworkPass.NNPass1
+				objOTND2.nPass = enuNeuralNetworkPass.enuCollectDataInitialize
 				oSignals = Nothing
 
 				oSB.LoadSettings(sPath, sPath, UserAppPath & "\Results\default.otr", "")
-				oSB.Analyze(oDP, enuPeriodicity.Daily, 1, CType(0, enuCalculationTermType), 0, False, objOTND2, Nothing, Nothing, oSignals, Nothing, Nothing)
+				oSB.Analyze(oDP, enuPeriodicity.enuPeriodDaily, 1, 0, 0, False, objOTND2, Nothing, Nothing, oSignals, Nothing, Nothing)
 
 				If oSignals Is Nothing Then
 					lNumFailed = lNumFailed + 1
@@ -368,7 +368,7 @@ Public Class CTesting
 			End If
 
 			oData.Dispose()
-			oSB.Dispose()
+			TryCast(oSB, IDisposable)?.Dispose()
 
 			' lNumFailed is the caller's running total, not a count for this block alone.
 			CheckForErrors("Strategy Block - " & oSB.Name, lNumFailed, sResults)
@@ -593,19 +593,19 @@ Public Class CTesting
 		sCurrentProcedure = "CTesting.TestDataStoreBoolean"
 
 		'Boolean
-		oResult = oData.GetResult("Test", "CSCO", "US", "NASDAQ", enuSymbolType.SymTypeNormal)
+		oResult = oData.GetResult("Test", "CSCO", "US", "NASDAQ", enuSymbolType.enuSymbolTypeStock)
 		lNumTests = lNumTests + 1
-		oResult.DeleteItem(enuPeriodicity.Daily, 1, Now.Date, "TestB")
-		oResult2 = oData.GetResult("Test", "CSCO", "US", "NASDAQ", enuSymbolType.SymTypeNormal)
+		oResult.DeleteItem(enuPeriodicity.enuPeriodDaily, 1, Now.Date, "TestB")
+		oResult2 = oData.GetResult("Test", "CSCO", "US", "NASDAQ", enuSymbolType.enuSymbolTypeStock)
 
 		' A second handle from the same manager must not see the deleted item either.
-		If oResult.LoadBoolean(enuPeriodicity.Daily, 1, Now.Date, "TestB", bBoolean) Or oResult2.LoadBoolean(enuPeriodicity.Daily, 1, Now.Date, "TestB", bBoolean) Then
+		If oResult.LoadBoolean(enuPeriodicity.enuPeriodDaily, 1, Now.Date, "TestB", bBoolean) Or oResult2.LoadBoolean(enuPeriodicity.enuPeriodDaily, 1, Now.Date, "TestB", bBoolean) Then
 			lNumFailed = lNumFailed + 1
 			If bErrorOnFailure Then Err.Raise(-1, "CTesting.TestDataStore", "Item found after it got deleted.")
 		End If
 		bBoolean = Rnd() > 0.5
-		oResult.SaveBoolean(enuPeriodicity.Daily, 1, Now.Date, "TestB", bBoolean)
-		If oResult.LoadBoolean(enuPeriodicity.Daily, 1, Now.Date, "TestB", bBooleanReturned) Then
+		oResult.SaveBoolean(enuPeriodicity.enuPeriodDaily, 1, Now.Date, "TestB", bBoolean)
+		If oResult.LoadBoolean(enuPeriodicity.enuPeriodDaily, 1, Now.Date, "TestB", bBooleanReturned) Then
 			If bBoolean <> bBooleanReturned Then
 				lNumFailed = lNumFailed + 1
 				If bErrorOnFailure Then Err.Raise(-1, "CTesting.TestDataStore", "Load/Save single; data does not return original")
@@ -616,9 +616,9 @@ Public Class CTesting
 		End If
 
 		' A handle taken after the save must see the saved value.
-		oResult3 = oData.GetResult("Test", "CSCO", "US", "NASDAQ", enuSymbolType.SymTypeNormal)
+		oResult3 = oData.GetResult("Test", "CSCO", "US", "NASDAQ", enuSymbolType.enuSymbolTypeStock)
 
-		If oResult3.LoadBoolean(enuPeriodicity.Daily, 1, Now.Date, "TestB", bBooleanReturned) Then
+		If oResult3.LoadBoolean(enuPeriodicity.enuPeriodDaily, 1, Now.Date, "TestB", bBooleanReturned) Then
 			If bBoolean <> bBooleanReturned Then
 				lNumFailed = lNumFailed + 1
 				If bErrorOnFailure Then Err.Raise(-1, "CTesting.TestDataStore", "Load/Save single; data does not return original")
@@ -647,18 +647,18 @@ Public Class CTesting
 		sCurrentProcedure = "CTesting.TestDataStoreSingle"
 
 		'Single
-		oResult = oData.GetResult("Test", "CSCO", "US", "NASDAQ", enuSymbolType.SymTypeNormal)
+		oResult = oData.GetResult("Test", "CSCO", "US", "NASDAQ", enuSymbolType.enuSymbolTypeStock)
 		lNumTests = lNumTests + 1
-		oResult.DeleteItem(enuPeriodicity.Daily, 1, Now.Date, "TestF")
-		oResult2 = oData.GetResult("Test", "CSCO", "US", "NASDAQ", enuSymbolType.SymTypeNormal)
-		If oResult.LoadFloat(enuPeriodicity.Daily, 1, Now.Date, "TestF", fSingle) Or oResult2.LoadFloat(enuPeriodicity.Daily, 1, Now.Date, "TestF", fSingle) Then
+		oResult.DeleteItem(enuPeriodicity.enuPeriodDaily, 1, Now.Date, "TestF")
+		oResult2 = oData.GetResult("Test", "CSCO", "US", "NASDAQ", enuSymbolType.enuSymbolTypeStock)
+		If oResult.LoadFloat(enuPeriodicity.enuPeriodDaily, 1, Now.Date, "TestF", fSingle) Or oResult2.LoadFloat(enuPeriodicity.enuPeriodDaily, 1, Now.Date, "TestF", fSingle) Then
 			lNumFailed = lNumFailed + 1
 			If bErrorOnFailure Then Err.Raise(-1, "CTesting.TestDataStore", "Item found after it got deleted.")
 		End If
-		oResult.LoadFloat(enuPeriodicity.Daily, 1, Now.Date, "TestF", fSingle)
+		oResult.LoadFloat(enuPeriodicity.enuPeriodDaily, 1, Now.Date, "TestF", fSingle)
 		fSingle = fSingle + CType(1.5, Single)
-		oResult.SaveFloat(enuPeriodicity.Daily, 1, Now.Date, "TestF", fSingle)
-		If oResult.LoadFloat(enuPeriodicity.Daily, 1, Now.Date, "TestF", fSingleReturned) Then
+		oResult.SaveFloat(enuPeriodicity.enuPeriodDaily, 1, Now.Date, "TestF", fSingle)
+		If oResult.LoadFloat(enuPeriodicity.enuPeriodDaily, 1, Now.Date, "TestF", fSingleReturned) Then
 			If fSingle <> fSingleReturned Then
 				lNumFailed = lNumFailed + 1
 				If bErrorOnFailure Then Err.Raise(-1, "CTesting.TestDataStore", "Load/Save single; data does not return original")
@@ -668,9 +668,9 @@ Public Class CTesting
 			If bErrorOnFailure Then Err.Raise(-1, "CTesting.TestDataStore", "Load/Save single; data is not found")
 		End If
 
-		oResult3 = oData.GetResult("Test", "CSCO", "US", "NASDAQ", enuSymbolType.SymTypeNormal)
+		oResult3 = oData.GetResult("Test", "CSCO", "US", "NASDAQ", enuSymbolType.enuSymbolTypeStock)
 
-		If oResult3.LoadFloat(enuPeriodicity.Daily, 1, Now.Date, "TestF", fSingleReturned) Then
+		If oResult3.LoadFloat(enuPeriodicity.enuPeriodDaily, 1, Now.Date, "TestF", fSingleReturned) Then
 			If fSingle <> fSingleReturned Then
 				lNumFailed = lNumFailed + 1
 				If bErrorOnFailure Then Err.Raise(-1, "CTesting.TestDataStore", "Load/Save single; data does not return original")
@@ -699,7 +699,7 @@ Public Class CTesting
 		sCurrentProcedure = "CTesting.TestDataStoreSingleArray"
 
 		'Arrays
-		oResult = oData.GetResult("Test", "CSCO", "US", "NASDAQ", enuSymbolType.SymTypeNormal)
+		oResult = oData.GetResult("Test", "CSCO", "US", "NASDAQ", enuSymbolType.enuSymbolTypeStock)
 		lNumTests = lNumTests + 1
 		' DeleteAll also removes the TestB and TestF items saved by the tests before this one.
 		oResult.DeleteAll()
@@ -707,12 +707,12 @@ Public Class CTesting
 		fDataSet(1) = 2
 		fDataSet(2) = 3
 
-		If oResult.LoadFloatArray(enuPeriodicity.Daily, 1, Now.Date, "TestAF", fData) > 0 Then
+		If oResult.LoadFloatArray(enuPeriodicity.enuPeriodDaily, 1, Now.Date, "TestAF", fData) > 0 Then
 			lNumFailed = lNumFailed + 1
 			If bErrorOnFailure Then Err.Raise(-1, "CTesting.TestDataStore", "LoadDataArray delete did not actually delete!")
 		End If
-		oResult.SaveFloatArray(enuPeriodicity.Daily, 1, Now.Date, "TestAF", fDataSet)
-		If oResult.LoadFloatArray(enuPeriodicity.Daily, 1, Now.Date, "TestAF", fData) <> 3 Or fData.Length <> 3 Then
+		oResult.SaveFloatArray(enuPeriodicity.enuPeriodDaily, 1, Now.Date, "TestAF", fDataSet)
+		If oResult.LoadFloatArray(enuPeriodicity.enuPeriodDaily, 1, Now.Date, "TestAF", fData) <> 3 Or fData.Length <> 3 Then
 			lNumFailed = lNumFailed + 1
 			If bErrorOnFailure Then Err.Raise(-1, "CTesting.TestDataStore", "Load/Save returned different number of elements!")
 		End If
@@ -724,8 +724,8 @@ Public Class CTesting
 			If bErrorOnFailure Then Err.Raise(-1, "CTesting.TestDataStore", "Load/Save returned different values!")
 		End If
 
-		oResult2 = oData.GetResult("Test", "CSCO", "US", "NASDAQ", enuSymbolType.SymTypeNormal)
-		If oResult2.LoadFloatArray(enuPeriodicity.Daily, 1, Now.Date, "TestAF", fData) <> 3 Or fData.Length <> 3 Then
+		oResult2 = oData.GetResult("Test", "CSCO", "US", "NASDAQ", enuSymbolType.enuSymbolTypeStock)
+		If oResult2.LoadFloatArray(enuPeriodicity.enuPeriodDaily, 1, Now.Date, "TestAF", fData) <> 3 Or fData.Length <> 3 Then
 			lNumFailed = lNumFailed + 1
 			If bErrorOnFailure Then Err.Raise(-1, "CTesting.TestDataStore", "Load/Save returned different number of elements!")
 		End If
@@ -757,9 +757,9 @@ Public Class CTesting
 
 		For z = 0 To nNumSymbols - 1
 			For i = 0 To nNumSaveLoads - 1
-				oResult = oData.GetResult("Test", "CSCO" & z.ToString(), "US", "NASDAQ", enuSymbolType.SymTypeNormal)
-				oResult.SaveFloat(enuPeriodicity.Daily, 1, Now.Date, "RSI-C" & z.ToString(), 2)
-				oResult.LoadFloat(enuPeriodicity.Daily, 1, Now.Date, "RSI-C" & z.ToString(), fData)
+				oResult = oData.GetResult("Test", "CSCO" & z.ToString(), "US", "NASDAQ", enuSymbolType.enuSymbolTypeStock)
+				oResult.SaveFloat(enuPeriodicity.enuPeriodDaily, 1, Now.Date, "RSI-C" & z.ToString(), 2)
+				oResult.LoadFloat(enuPeriodicity.enuPeriodDaily, 1, Now.Date, "RSI-C" & z.ToString(), fData)
 				oResult.Dispose()
 			Next
 			If (z Mod 1000) = 0 Then CVotingEngineLib.ForceGCShared()
@@ -888,7 +888,7 @@ Public Class CTesting
 			Try
 
 				' A symbol with fewer than 1000 records is skipped in the timing loops below.
-				If Not SetupCalcObjectTest(oTestOT, 1000, nCalcType = enuDPCalculationType.DPCalcCOTData, oDPs) Then
+				If Not SetupCalcObjectTest(oTestOT, 1000, nCalcType = enuDPCalculationType.enuDPCalculationTypeCOTNetLongData, oDPs) Then
 					nNumFailed = nNumFailed + 1
 					Exit Sub
 				End If
@@ -949,7 +949,7 @@ Public Class CTesting
 		Try
 			nNumTests = nNumTests + 1
 
-			If Not SetupCalcObjectTest(oTestOT, 1000, nCalcType = enuDPCalculationType.DPCalcCOTData, oDPs) Then
+			If Not SetupCalcObjectTest(oTestOT, 1000, nCalcType = enuDPCalculationType.enuDPCalculationTypeCOTNetLongData, oDPs) Then
 				nNumFailed = nNumFailed + 1
 				Exit Sub
 			End If
@@ -1011,26 +1011,26 @@ Public Class CTesting
 		Dim i As Integer
 
 		Select Case nCalcType
-			Case enuDPCalculationType.DPCalcVolatility
+			Case enuDPCalculationType.enuDPCalculationTypeVolatility
 				oCalc = New OSIndi.CCalc_DPVolatility
-			Case enuDPCalculationType.DPCalcTrendLines
+			Case enuDPCalculationType.enuDPCalculationTypeTrendLines
 				oCalc = New OSIndi.CCalc_DPTrendLines
-			Case enuDPCalculationType.DPCalcZigZags
+			Case enuDPCalculationType.enuDPCalculationTypeTrendLines
 				oCalc = New OSIndi.CCalc_DPZigZags
-			Case enuDPCalculationType.DPCalcSimpleMovAvg
+			Case enuDPCalculationType.enuDPCalculationTypeSimpleMovAvg
 				oCalc = New OSIndi.CCalc_SimpleMovAvg
-			Case enuDPCalculationType.DPCalcMedian
+			Case enuDPCalculationType.enuDPCalculationTypeMedian
 				oCalc = New OSIndi.CCalc_DPMedian
-			Case enuDPCalculationType.DPCalcCOTData
+			Case enuDPCalculationType.enuDPCalculationTypeCOTNetLongData
 				oCalc = New OSIndi.CCalc_DPCOTData
-			Case enuDPCalculationType.DPCalcPointAndFigure
+			Case enuDPCalculationType.enuDPCalculationTypePointAndFigure
 				oCalc = New OSIndi.CCalc_PointAndFigure
 			Case Else
 				Log("Unknown calc type: " & CStr(CInt(nCalcType)))
 				oCalc = Nothing
 		End Select
 
-		oCalc.Term = enuTerm.Standard
+		oCalc.Term = enuTerm.enuTermMedium
 
 		For i = 0 To oCalc.NumParameters - 1
 			oCalc.ParameterValue(i) = oCalc.ParameterValueDefault(i)
@@ -1048,7 +1048,7 @@ Public Class CTesting
 		Dim i As Integer
 		Dim nNumSymbols As Integer
 
-		oTestOT.GetFocusListData(enuPeriodicity.Daily, 1, aoOTDP, nNumSymbols)
+		oTestOT.GetFocusListData(enuPeriodicity.enuPeriodDaily, 1, aoOTDP, nNumSymbols)
 
 		If aoOTDP Is Nothing Then
 			Return Nothing
@@ -1160,10 +1160,10 @@ Public Class CTesting
 					goProcess.ProcessMajor = "Testing Point&Figure (" & CStr(nDS) & ", " & CStr(nNumData) & ");  Anti-Cheat 1."
 
 					oDP = New CDP
-					oCalc = oDP.GetDPCalculation(enuDPCalculationType.DPCalcPointAndFigure, enuTerm.Standard, afParam(0))
+					oCalc = oDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationTypePointAndFigure, enuTerm.enuTermMedium, afParam(0))
 
 					' Fill data set
-					oTestOT.CreateDataSet(nDS, oDP, nNumData, enuPeriodicity.Daily, 1, False)
+					oTestOT.CreateDataSet(nDS, oDP, nNumData, enuPeriodicity.enuPeriodDaily, 1, False)
 
 					' Case 1 is NumRec - 250 but never below 99: 200 records give 99, 500 give
 					' 250. Case 2 is 250 but never past the last record: 200 records give 199.
@@ -1215,7 +1215,7 @@ Public Class CTesting
 
 		sCurrentProcedure = "CTesting.TestPointAndFigureAnticheatRealData"
 
-		oTestOT.GetFocusListData(enuPeriodicity.Daily, 1, aoDP, nNumDPs)
+		oTestOT.GetFocusListData(enuPeriodicity.enuPeriodDaily, 1, aoDP, nNumDPs)
 
 		If nNumDPs = 0 Then
 			sErr = "TestStrategyAnticheatRealData: no symbols to test."
@@ -1299,7 +1299,7 @@ Public Class CTesting
 
 		' The calculation object is created once with the first combination. Each set below
 		' overwrites all of its parameters, so the same object serves every set.
-		oCalc = oDP.GetDPCalculation(enuDPCalculationType.DPCalcPointAndFigure, enuTerm.Standard, afParam(0))
+		oCalc = oDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationTypePointAndFigure, enuTerm.enuTermMedium, afParam(0))
 
 		nEndRec = oDP.NumRec - 1
 		nStartRec = oDP.NumRec - 500
@@ -1368,7 +1368,7 @@ Public Class CTesting
 
 		For i = 0 To nNumColumns - 1
 			With atColumns(i)
-				If .nDirection <> enuDirection.SYD_DOWN And .nDirection <> enuDirection.SYD_UP Then
+				If .nDirection <> enuDirection.enuDirectionDown And .nDirection <> enuDirection.enuDirectionUp Then
 					sErr = String.Format("Columns {0} has invalid direction: {1}", i, .nDirection)
 					Return False
 				End If
@@ -1392,7 +1392,7 @@ Public Class CTesting
 
 		For i = 0 To nNumBoxes - 1
 			With atBoxes(i)
-				If .nDirection <> enuDirection.SYD_DOWN And .nDirection <> enuDirection.SYD_UP Then
+				If .nDirection <> enuDirection.enuDirectionDown And .nDirection <> enuDirection.enuDirectionUp Then
 					sErr = String.Format("Box {0} has invalid direction: {1}", i, .nDirection)
 					Return False
 				End If
@@ -1469,7 +1469,7 @@ Public Class CTesting
 			End If
 			' A falling column keeps its top index anBox(1) and may only lower its bottom index
 			' anBox(0). A rising column keeps anBox(0) and may only raise anBox(1).
-			If atCol.nDirection = enuDirection.SYD_DOWN Then
+			If atCol.nDirection = enuDirection.enuDirectionDown Then
 				If atCol.anBox(1) <> atPrevCol.anBox(1) Or atCol.anBox(0) > atPrevCol.anBox(0) Then
 					sErr = String.Format("Column {0}: data from the future has been used.", i)
 					Return False
@@ -1820,7 +1820,7 @@ Public Class CTesting
 
 			oDP = New CDP
 
-			CreateVBAStopDataSet(300, enuPeriodicity.Daily, 1, oDP, oTradePeriodPC, oDPMgr)
+			CreateVBAStopDataSet(300, enuPeriodicity.enuPeriodDaily, 1, oDP, oTradePeriodPC, oDPMgr)
 
 			' Expected exit bars are fixed per ProgID and are the same for every unit and close or
 			' high/low setting. StrComp here ignores case. Any other ProgID keeps entry 0 and
@@ -1844,7 +1844,7 @@ Public Class CTesting
 
 			' Runs every enum value from ATR to Points, so this relies on those two being the
 			' lowest and highest units.
-			For nUnit = enuPriceUnit.ATR To enuPriceUnit.Points
+			For nUnit = enuPriceUnit.enuPriceUnitATR To enuPriceUnit.enuPriceUnitPoints
 				oStop.Unit = nUnit
 
 				For nBasePercent = 0 To 1
@@ -1855,7 +1855,7 @@ Public Class CTesting
 					For nParNum = 0 To oPlottable.NumParameters - 1
 						' Every non-string parameter is set to 1, so the expected bars do not
 						' depend on defaults.
-						If oPlottable.ParameterType(nParNum) <> enuParamType.String Then
+						If oPlottable.ParameterType(nParNum) <> enuParamType.enuParamTypeString Then
 
 							oPlottable.ParameterValue(nParNum) = 1
 
@@ -1911,7 +1911,7 @@ Public Class CTesting
 		' Bars start nNumRec + 50 bars before today, so the last record falls about 50 bars before
 		' today.
 		nBaseTBO = oTradePeriodPC.ConvertDateToTBO(oTradePeriodPC.DateBarsAfter(Now, -(nNumRec + 50)))
-		oDP.Initialize("TestSymbol", "US", "NYSE", enuSymbolType.SymTypeNormal, 0.0#, New CPeriod(nPeriod, nCompression), oTradePeriodPC, oDPMgr, Nothing, Nothing)
+		oDP.Initialize("TestSymbol", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, 0.0#, New CPeriod(nPeriod, nCompression), oTradePeriodPC, oDPMgr, Nothing, Nothing)
 		oDP.SetNumRec(nNumRec)
 		fLevel4 = 1000
 		For nIndex = 0 To nNumRec - 1
@@ -1965,7 +1965,7 @@ Public Class CTesting
 			If oSystem Is Nothing Then Exit Sub
 
 			oDP = New CDP
-			CreateVBAStopDataSet(300, enuPeriodicity.Daily, 1, oDP, oTradePeriodPC, oDPMgr)
+			CreateVBAStopDataSet(300, enuPeriodicity.enuPeriodDaily, 1, oDP, oTradePeriodPC, oDPMgr)
 
 			' Only RisingPeriodSystem gets a record range. Other systems run with start and end
 			' both 0.
@@ -1977,7 +1977,7 @@ Public Class CTesting
 
 			' Set system parameters
 			For nParNum = 0 To oPlottable.NumParameters - 1
-				If oPlottable.ParameterType(nParNum) <> enuParamType.String Then
+				If oPlottable.ParameterType(nParNum) <> enuParamType.enuParamTypeString Then
 					oPlottable.ParameterValue(nParNum) = 1
 				End If
 			Next
@@ -1988,7 +1988,7 @@ Public Class CTesting
 			oSystem.CreateSignals(nBaseStartRec, nBaseEndRec, oDP, oSig, goIndiLib)
 			' Expected: the first signal Long, the last Short, and NumRec - 1 signals in total,
 			' which is 299 on the 300-record set.
-			If oSig.LastSignal <> enuSignals.Short OrElse CType(oSig, CSignals).ArrSignals(0) <> enuSignals.Long OrElse CType(oSig, CSignals).NumberOfSignals <> oDP.NumRec - 1 Then
+			If CType(oSig, CSignals).LastSignal <> enuSignals.enuSignalsShort OrElse CType(oSig, CSignals).ArrSignals(0) <> enuSignals.enuSignalsLong OrElse CType(oSig, CSignals).NumberOfSignals <> oDP.NumRec - 1 Then
 				lNumFailed = lNumFailed + 1
 				Log("TestVBASystem ( " & sProgID & "): Last signal changed for VBA system!")
 				If bErrorOnFailure Then Err.Raise(-1, "TestVBASystem", "Last signal changed for VBA system!")
@@ -2167,15 +2167,15 @@ Public Class CTesting
 		End If
 
 		oPosition.Quantity = 1
-		oPosition.SymbolType = enuSymbolType.SymTypeOption
+		oPosition.SymbolType = enuSymbolType.enuSymbolTypeOption
 
 		' Without a stock price, 5 is passed in its place when choosing the contract.
 		If fStockEntryValue > 0 Then
 			' The size of nITM and its sign go in as separate arguments, so 2 and -1 ask for
 			' different contracts.
-			oContract = oDP.OptionData.GetContractsByInTheMoney(Math.Abs(nITM), (nITM > 0), IOptionable.enuMoneyOffset.None, nDaysOut, nMonthsOut, bCall, fStockEntryValue, dEntryDate, oDP.Symbol, False, False, False)
+			oContract = oDP.OptionData.GetContractsByInTheMoney(Math.Abs(nITM), (nITM > 0), IOptionable.enuMoneyOffset.enuPoints, nDaysOut, nMonthsOut, bCall, fStockEntryValue, dEntryDate, oDP.Symbol, False, False, False)
 		Else
-			oContract = oDP.OptionData.GetContractsByInTheMoney(Math.Abs(nITM), (nITM > 0), IOptionable.enuMoneyOffset.None, nDaysOut, nMonthsOut, bCall, 5, dEntryDate, oDP.Symbol, False, False, False)
+			oContract = oDP.OptionData.GetContractsByInTheMoney(Math.Abs(nITM), (nITM > 0), IOptionable.enuMoneyOffset.enuPoints, nDaysOut, nMonthsOut, bCall, 5, dEntryDate, oDP.Symbol, False, False, False)
 		End If
 
 		If oContract Is Nothing Then
@@ -2183,7 +2183,7 @@ Public Class CTesting
 		End If
 
 		oPosition.Symbol = oContract.Contract.Symbol
-		oPosition.SymbolType = enuSymbolType.SymTypeOption
+		oPosition.SymbolType = enuSymbolType.enuSymbolTypeOption
 		oPosition.Contract = oContract.Contract
 		oPosition.StockPriceAtEntry = fStockEntryValue
 		CalculateOptionValue(oPosition.Contract.Call, fStockEntryValue, oPosition.Contract.StrikePrice, oPosition.Interest(nEntryRec), oPosition.IV(nEntryRec), oDP.Date(nEntryRec), oPosition.Contract.ExpirationDate, fOptionPrice)
@@ -2221,16 +2221,16 @@ Public Class CTesting
 		lTime = Now.Ticks
 		For nDataSet = 0 To 1
 			oDP = New CDP
-			oTesting.CreateDataSet(nDataSet, oDP, 500, enuPeriodicity.Daily, 1, True)
+			oTesting.CreateDataSet(nDataSet, oDP, 500, enuPeriodicity.enuPeriodDaily, 1, True)
 			' Re-initialised as CSCO so LoadOptionable below can attach option data. GetPositions
 			' needs that data for option legs.
-			CType(oDP, CDP).Initialize("CSCO", "US", "NASDAQ", enuSymbolType.SymTypeNormal, 0, oDP.Period, CType(oDP, CDP).TradePeriodPC, CType(oDP, CDP).GetDPMgr(), Nothing, Nothing, True)
+			CType(oDP, CDP).Initialize("CSCO", "US", "NASDAQ", enuSymbolType.enuSymbolTypeStock, 0, oDP.Period, CType(oDP, CDP).TradePeriodPC, CType(oDP, CDP).GetDPMgr(), Nothing, Nothing, True)
 			oDP.OptionData = goGlobals.goOptionsTelvoDexager.LoadOptionable(oDP.Symbol, oDP.Country, oDP.Exchange, oDP.SymbolType)
 			' Adds four zero-filled slots past the 500 records before the stops run.
 			ResizeDPArrays(oDP, 4)
 
 			For nUseClose = 0 To 1
-				For nUnit = enuPriceUnit.ATR To enuPriceUnit.Points
+				For nUnit = enuPriceUnit.enuPriceUnitATR To enuPriceUnit.enuPriceUnitPoints
 					For nPosTest = 0 To GetNumPositionTests(oStop.PositionBased) - 1
 						' -20 means "leave the parameter as it is". A parameter is only written
 						' for values above -20, and a stop with fewer parameters only does work on
@@ -2241,11 +2241,11 @@ Public Class CTesting
 							If oPlottable.NumParameters >= 1 Or nParam1 = -20 Then
 								For nParam2 = -20 To 50 Step 10
 									Select Case nUnit
-										Case enuPriceUnit.Points
+										Case enuPriceUnit.enuPriceUnitPoints
 											goProcess.ProcessMajor = sProgID & " (" & CStr(nDataSet) & ") - Points - " & CStr(IIf(oStop.UseClosePrice, "Close Price", "High/Low Price")) & ", " & CStr(nUseClose) & ", " & CStr(nPosTest) & ", " & CStr(nParam1) & ", " & CStr(nParam2)
-										Case enuPriceUnit.Percent
+										Case enuPriceUnit.enuPriceUnitPercent
 											goProcess.ProcessMajor = sProgID & " (" & CStr(nDataSet) & ") - Percent - " & CStr(IIf(oStop.UseClosePrice, "Close Price", "High/Low Price")) & ", " & CStr(nUseClose) & ", " & CStr(nPosTest) & ", " & CStr(nParam1) & ", " & CStr(nParam2)
-										Case enuPriceUnit.ATR
+										Case enuPriceUnit.enuPriceUnitATR
 											goProcess.ProcessMajor = sProgID & " (" & CStr(nDataSet) & ") - ATR - " & CStr(IIf(oStop.UseClosePrice, "Close Price", "High/Low Price")) & ", " & CStr(nUseClose) & ", " & CStr(nPosTest) & ", " & CStr(nParam1) & ", " & CStr(nParam2)
 									End Select
 									goProcess.DoEvents(False)
@@ -2309,14 +2309,14 @@ Public Class CTesting
 												If colPositions IsNot Nothing Then aoPositions = colPositions.ToArray()
 												If aoPositions IsNot Nothing Then
 													StopInfo.nExitBar = nExitRec
-													StopInfo.nSigExit = enuStops.None
+													StopInfo.nSigExit = enuStops.enuStopSystemDefined
 													oStop.CalculateExit(True, oDP, goIndiLib, nRec, oDP.Close(nRec), False, anSignals, anSignals, aoPositions, StopInfo)
 													If StopInfo.nExitBar > nExitRec Then
 														lNumFailed = lNumFailed + 1
 														If bErrorOnFailure Then Err.Raise(-1, "TestStop", "Exit record increased. Should decrease only!")
 														sErr = TL("Stop: %1; ", sProgID)
 														sErr &= TL("Error: A stop given a long signal has increased the exit record it was given.  This value should only decrease.")
-													ElseIf StopInfo.nExitBar < nExitRec AndAlso StopInfo.nSigExit = enuStops.None Then
+													ElseIf StopInfo.nExitBar < nExitRec AndAlso StopInfo.nSigExit = enuStops.enuStopSystemDefined Then
 														lNumFailed = lNumFailed + 1
 														If bErrorOnFailure Then Err.Raise(-1, "TestStop", "Exitrecord set, but not the exit signal!")
 														sErr = TL("Stop: %1; ", sProgID)
@@ -2324,14 +2324,14 @@ Public Class CTesting
 													End If
 
 													StopInfo.nExitBar = nExitRec
-													StopInfo.nSigExit = enuStops.None
+													StopInfo.nSigExit = enuStops.enuStopSystemDefined
 													oStop.CalculateExit(False, oDP, goIndiLib, nRec, oDP.Close(nRec), False, anSignals, anSignals, aoPositions, StopInfo)
 													If StopInfo.nExitBar > nExitRec Then
 														lNumFailed = lNumFailed + 1
 														If bErrorOnFailure Then Err.Raise(-1, "TestStop", "Exit record increased. Should decrease only!")
 														sErr = TL("Stop: %1; ", sProgID)
 														sErr &= TL("Error: A stop given a short signal has increased the exit record it was given.  This value should only decrease.")
-													ElseIf StopInfo.nExitBar < nExitRec AndAlso StopInfo.nSigExit = enuStops.None Then
+													ElseIf StopInfo.nExitBar < nExitRec AndAlso StopInfo.nSigExit = enuStops.enuStopSystemDefined Then
 														lNumFailed = lNumFailed + 1
 														If bErrorOnFailure Then Err.Raise(-1, "TestStop", "Exitrecord set, but not the exit signal!")
 														sErr = TL("Stop: %1; ", sProgID)
@@ -2392,11 +2392,11 @@ Public Class CTesting
 			Next
 
 			For i = 0 To oPlottable.NumParameters - 1
-				If oPlottable.ParameterType(i) = enuParamType.Number Then
+				If oPlottable.ParameterType(i) = enuParamType.enuParamTypeFloat Then
 					oPlottable.ParameterValue(i) = 2
 					' Every getter is read so that one that raises fails the test.
 					sValue = CStr(oPlottable.ParameterOptimized(i)) & CStr(oPlottable.ParameterMinValue(i)) & CStr(oPlottable.ParameterMaxValue(i)) & CStr(oPlottable.ParameterIncrementValue(i)) & CStr(oPlottable.ParameterFixedValue(i)) & oPlottable.ParameterName(i) & CStr(oPlottable.ParameterDisplayMin(i)) & CStr(oPlottable.ParameterDisplayMax(i)) & CStr(oPlottable.ParameterValue(i))
-				ElseIf oPlottable.ParameterType(i) = enuParamType.String Then
+				ElseIf oPlottable.ParameterType(i) = enuParamType.enuParamTypeString Then
 					' Round trip through an empty string and back, which must restore the original
 					' value.
 					sValue = oPlottable.ParameterValueString(i)
@@ -2408,7 +2408,7 @@ Public Class CTesting
 
 			lNumIterations = 1
 			For i = 0 To oPlottable.NumParameters - 1
-				If oPlottable.ParameterType(i) <> enuParamType.String AndAlso oPlottable.ParameterOptimized(i) Then
+				If oPlottable.ParameterType(i) <> enuParamType.enuParamTypeString AndAlso oPlottable.ParameterOptimized(i) Then
 					' The iteration count is the product, over optimized numeric parameters, of 1
 					' + Fix((max - min) / increment). Example: three parameters running 1 to 10 in
 					' steps of 1 give 10 x 10 x 10 = 1000, which is over the limit of 300.
@@ -2465,7 +2465,7 @@ Public Class CTesting
 			sParams = ""
 			oStop = CType(CVotingEngineLib.CreatePlottableObject(sProgID), CStopBase)
 			oSystemPlot = oPlot
-			oStop.Unit = enuPriceUnit.ATR
+			oStop.Unit = enuPriceUnit.enuPriceUnitATR
 
 			If CType(oStop, CPlottableBase).NumParameters > 0 Then
 				For i = 0 To CType(oStop, CPlottableBase).NumParameters - 1
@@ -2484,8 +2484,8 @@ Public Class CTesting
 					' Data sizes 0 to 50, including an empty set.
 					For nNumRec = 0 To 50
 						oDP = New CDP
-						oTesting.CreateDataSet(nDataSet, oDP, nNumRec, enuPeriodicity.Daily, 1, True)
-						CType(oDP, CDP).Initialize("CSCO", "US", "NASDAQ", enuSymbolType.SymTypeNormal, 0, oDP.Period, CType(oDP, CDP).TradePeriodPC, CType(oDP, CDP).GetDPMgr(), Nothing, Nothing, True)
+						oTesting.CreateDataSet(nDataSet, oDP, nNumRec, enuPeriodicity.enuPeriodDaily, 1, True)
+						CType(oDP, CDP).Initialize("CSCO", "US", "NASDAQ", enuSymbolType.enuSymbolTypeStock, 0, oDP.Period, CType(oDP, CDP).TradePeriodPC, CType(oDP, CDP).GetDPMgr(), Nothing, Nothing, True)
 						oDP.OptionData = goGlobals.goOptionsTelvoDexager.LoadOptionable(oDP.Symbol, oDP.Country, oDP.Exchange, oDP.SymbolType)
 
 						aoPositions = Nothing
@@ -2501,13 +2501,13 @@ Public Class CTesting
 							' Signals alternate Long and Short and end with ExitAll. Example: 4
 							' records give Long@0, Short@1, Long@2, ExitAll@3.
 							For nEntryRec = 0 To nNumRec - 2
-								oSignals.AddSignal(CType(IIf(nEntryRec Mod 2 = 0, enuSignals.Long, enuSignals.Short), enuSignals), nEntryRec, aoPositions)
+								oSignals.AddSignal(CType(IIf(nEntryRec Mod 2 = 0, enuSignals.enuSignalsLong, enuSignals.enuSignalsShort), enuSignals), nEntryRec, aoPositions)
 							Next
 							If nNumRec > 0 Then
-								oSignals.AddSignal(enuSignals.ExitAll, nNumRec - 1)
+								oSignals.AddSignal(enuSignals.enuSignalsExit, nNumRec - 1)
 							End If
 
-							oSystemPlot.Initialize(oChart, oDP, enuPeriodicity.Daily, 1, "", enuPlotType.SystemPlot, enuPCDChartZone.Auto)
+							oSystemPlot.Initialize(oChart, oDP, enuPeriodicity.enuPeriodDaily, 1, "", enuPlotType.enuPlotTypeSystem, enuPCDChartZone.enuChartZoneNone)
 							oSystemPlot.Name = CType(oStop, CPlottableBase).Name & " (" & sParams & ")"
 							oStop.Plot(oDP, oSignals, goIndiLib, CType(oSystemPlot, CSystemPlotBase), anSignals, anSignals)
 							oSystemPlot.Terminate(False)
@@ -2573,16 +2573,16 @@ Public Class CTesting
 
 			For nRec = 200 To 300
 				For nDataSet = 0 To 1
-					For nUnit = enuPriceUnit.ATR To enuPriceUnit.Points
+					For nUnit = enuPriceUnit.enuPriceUnitATR To enuPriceUnit.enuPriceUnitPoints
 						For nDir = 0 To 1
 							goProcess.DoEvents(False)
 
 							Select Case nUnit
-								Case enuPriceUnit.ATR
+								Case enuPriceUnit.enuPriceUnitATR
 									sUnit = "ATR"
-								Case enuPriceUnit.Percent
+								Case enuPriceUnit.enuPriceUnitPercent
 									sUnit = "Percent"
-								Case enuPriceUnit.Points
+								Case enuPriceUnit.enuPriceUnitPoints
 									sUnit = "Points"
 								Case Else
 									sUnit = ""
@@ -2602,7 +2602,7 @@ Public Class CTesting
 							Dim nMode As Integer = 0
 
 							oDP = New CDP
-							oTesting.CreateDataSet(nDataSet, oDP, 500, enuPeriodicity.Daily, 1, True)
+							oTesting.CreateDataSet(nDataSet, oDP, 500, enuPeriodicity.enuPeriodDaily, 1, True)
 
 							fEntryPrice = oDP.Close(nRec)
 							StopInfo.nExitBar = nRec
@@ -2715,16 +2715,16 @@ Public Class CTesting
 
 			For nRec = 200 To 300
 				For nDataSet = 0 To 1
-					For nUnit = enuPriceUnit.ATR To enuPriceUnit.Points
+					For nUnit = enuPriceUnit.enuPriceUnitATR To enuPriceUnit.enuPriceUnitPoints
 						For nUseClose = 0 To 1
 							goProcess.DoEvents(False)
 
 							Select Case nUnit
-								Case enuPriceUnit.ATR
+								Case enuPriceUnit.enuPriceUnitATR
 									sUnit = "ATR"
-								Case enuPriceUnit.Percent
+								Case enuPriceUnit.enuPriceUnitPercent
 									sUnit = "Percent"
-								Case enuPriceUnit.Points
+								Case enuPriceUnit.enuPriceUnitPoints
 									sUnit = "Points"
 								Case Else
 									sUnit = ""
@@ -2742,8 +2742,8 @@ Public Class CTesting
 							oStop.UseClosePrice = (nUseClose <> 0)
 
 							oDP = New CDP
-							oTesting.CreateDataSet(nDataSet, oDP, 500, enuPeriodicity.Daily, 1, True)
-							CType(oDP, CDP).Initialize("CSCO", "US", "NASDAQ", enuSymbolType.SymTypeNormal, 0, oDP.Period, CType(oDP, CDP).TradePeriodPC, CType(oDP, CDP).GetDPMgr(), Nothing, Nothing, True)
+							oTesting.CreateDataSet(nDataSet, oDP, 500, enuPeriodicity.enuPeriodDaily, 1, True)
+							CType(oDP, CDP).Initialize("CSCO", "US", "NASDAQ", enuSymbolType.enuSymbolTypeStock, 0, oDP.Period, CType(oDP, CDP).TradePeriodPC, CType(oDP, CDP).GetDPMgr(), Nothing, Nothing, True)
 							oDP.OptionData = goGlobals.goOptionsTelvoDexager.LoadOptionable(oDP.Symbol, oDP.Country, oDP.Exchange, oDP.SymbolType)
 
 							For nPosTest = 0 To GetNumPositionTests(oStop.PositionBased) - 1
@@ -2887,11 +2887,11 @@ Public Class CTesting
 						' each later pass keeps the arrays already in oDP with one record fewer,
 						' so every shorter set is the start of the 500-record set.
 						For nRec = 499 To 0 Step -1
-							CreateStopsData(nDataSet, oDP, oTradePeriodPC, nRec + 1, enuPeriodicity.Daily, 1, nRec = 499)
+							CreateStopsData(nDataSet, oDP, oTradePeriodPC, nRec + 1, enuPeriodicity.enuPeriodDaily, 1, nRec = 499)
 							goProcess.ProcessMajor = TL("Testing: %1 (%2); CalculateParams", sProgID, nRec)
 
 							For nLong = 0 To 1
-								For nUnit = enuPriceUnit.ATR To enuPriceUnit.Points
+								For nUnit = enuPriceUnit.enuPriceUnitATR To enuPriceUnit.enuPriceUnitPoints
 									For nUseClose = 0 To 1
 										For nPosTest = 0 To GetNumPositionTests(oStop.PositionBased) - 1
 											goProcess.DoEvents(False)
@@ -2989,7 +2989,7 @@ Public Class CTesting
 		Dim afOpenInt(lNumRec - 1) As Single
 		Dim adDates(lNumRec - 1) As Date
 
-		oDP.Initialize("CSCO", "US", "NASDAQ", enuSymbolType.SymTypeNormal, 0, New CPeriod(nPeriodicity, nCompression), oTradePeriodPC, Nothing, Nothing, Nothing, True)
+		oDP.Initialize("CSCO", "US", "NASDAQ", enuSymbolType.enuSymbolTypeStock, 0, New CPeriod(nPeriodicity, nCompression), oTradePeriodPC, Nothing, Nothing, Nothing, True)
 		oDP.SetNumRec(lNumRec)
 		oDP.OptionData = goGlobals.goOptionsTelvoDexager.LoadOptionable(oDP.Symbol, oDP.Country, oDP.Exchange, oDP.SymbolType)
 
@@ -3077,9 +3077,9 @@ Public Class CTesting
 
 		Try
 			oDP = New CDP
-			oTesting.CreateDataSet(0, oDP, 500, enuPeriodicity.Daily, 1, True)
+			oTesting.CreateDataSet(0, oDP, 500, enuPeriodicity.enuPeriodDaily, 1, True)
 
-			CType(oDP, CDP).Initialize("CSCO", "US", "NASDAQ", enuSymbolType.SymTypeNormal, 0, oDP.Period, CType(oDP, CDP).TradePeriodPC, CType(oDP, CDP).GetDPMgr(), Nothing, Nothing, True)
+			CType(oDP, CDP).Initialize("CSCO", "US", "NASDAQ", enuSymbolType.enuSymbolTypeStock, 0, oDP.Period, CType(oDP, CDP).TradePeriodPC, CType(oDP, CDP).GetDPMgr(), Nothing, Nothing, True)
 			oDP.OptionData = goGlobals.goOptionsTelvoDexager.LoadOptionable(oDP.Symbol, oDP.Country, oDP.Exchange, oDP.SymbolType)
 
 			ResizeDPArrays(oDP, 4)

@@ -4,8 +4,7 @@ Option Explicit On
 Imports OSUtility.CException
 Imports EldeLin.modOTError
 
-<System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None), _
-System.Runtime.InteropServices.Guid("F485BFA8-AB32-41D8-9645-5991903623B0"), Microsoft.VisualBasic.ComClass("F485BFA8-AB32-41D8-9645-5991903623B0", "4E5F07C1-215A-49FA-B9B5-95F00DED5DF2")> _
+<Microsoft.VisualBasic.ComClass("F485BFA8-AB32-41D8-9645-5991903623B0", "4E5F07C1-215A-49FA-B9B5-95F00DED5DF2")> _
 Public Class CVotingEngineLib
     Implements System.IDisposable, EldeLin.IOTVBAScriptNotify, EldeLin.IVotingEngineLib
 
@@ -19,7 +18,7 @@ Public Class CVotingEngineLib
     Private msLogFileName As String
     Protected moBaseLib As New EldeLin.CBaseLib
     Private moLanguageLib As New OSLanguage.CLanguageLib
-    Private moChannel As System.Runtime.Remoting.Channels.ipc.IpcClientChannel
+    Private moChannel As System.Runtime.Remoting.Channels.Tcp.TcpChannel
     Private Shared mcolStrategyBlocks As System.Collections.Generic.SortedList(Of String, EldeLin.CStrategyBlockBase)
 #End Region
 
@@ -340,13 +339,13 @@ Public Class CVotingEngineLib
             OSVBA.modSDKWrapper.Compile()
 
             If modMain.goSecurity.AuthorizedPRO() Then
-                AddVBAScript(EldeLin.enumVBAScriptType.Indicator, modSDK.gcolAllIndicators, modSDK.gcolAllIndicatorsPath, modSDK.gcolAllIndicatorObjects, "VBAIndicator.")
-                AddVBAScript(EldeLin.enumVBAScriptType.Filter, modSDK.gcolAllFilters, modSDK.gcolAllfiltersPath, Nothing, "VBAFilter.")
-                AddVBAScript(EldeLin.enumVBAScriptType.Stop, modSDK.gcolAllStops, modSDK.gcolAllStopsPath, modSDK.gcolAllStopObjects, "VBAStop.")
-                AddVBAScript(EldeLin.enumVBAScriptType.System, modSDK.gcolAllSystems, modSDK.gcolAllSystemsPath, modSDK.gcolAllSystemObjects, "VBASystem.")
+                AddVBAScript(EldeLin.enumVBAScriptType.enuIndicator, modSDK.gcolAllIndicators, modSDK.gcolAllIndicatorsPath, modSDK.gcolAllIndicatorObjects, "VBAIndicator.")
+                AddVBAScript(EldeLin.enumVBAScriptType.enuFilter, modSDK.gcolAllFilters, modSDK.gcolAllfiltersPath, Nothing, "VBAFilter.")
+                AddVBAScript(EldeLin.enumVBAScriptType.enuStop, modSDK.gcolAllStops, modSDK.gcolAllStopsPath, modSDK.gcolAllStopObjects, "VBAStop.")
+                AddVBAScript(EldeLin.enumVBAScriptType.enuSystem, modSDK.gcolAllSystems, modSDK.gcolAllSystemsPath, modSDK.gcolAllSystemObjects, "VBASystem.")
             End If
-            AddVBAScript(EldeLin.enumVBAScriptType.QuickIndicator, modSDK.gcolAllIndicators, modSDK.gcolAllIndicatorsPath, modSDK.gcolAllIndicatorObjects, "VBAQuickIndicator.")
-            AddVBAScript(EldeLin.enumVBAScriptType.InternalIndicator, modSDK.gcolAllIndicators, modSDK.gcolAllIndicatorsPath, modSDK.gcolAllIndicatorObjects, "VBAInternalIndicator.")
+            AddVBAScript(EldeLin.enumVBAScriptType.enuQuickIndicator, modSDK.gcolAllIndicators, modSDK.gcolAllIndicatorsPath, modSDK.gcolAllIndicatorObjects, "VBAQuickIndicator.")
+            AddVBAScript(EldeLin.enumVBAScriptType.enuInternalIndicator, modSDK.gcolAllIndicators, modSDK.gcolAllIndicatorsPath, modSDK.gcolAllIndicatorObjects, "VBAInternalIndicator.")
 
             sRes = ValidatePlugins(mcolPaths)
 
@@ -569,7 +568,7 @@ Public Class CVotingEngineLib
             Dim sNativeException As String = String.Empty
 
             Try
-                Return EldeLin.enumNotifyPriority.Medium
+                Return EldeLin.enumNotifyPriority.enuMedium
             Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeException)
                 EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + sNativeException, False)
             End Try
@@ -609,11 +608,11 @@ Public Class CVotingEngineLib
         Dim sNativeException As String = String.Empty
 
         Try
-            AddVBAScript(EldeLin.enumVBAScriptType.Indicator, gcolAllIndicators, gcolAllIndicatorsPath, gcolAllIndicatorObjects, "VBAIndicator.")
-            AddVBAScript(EldeLin.enumVBAScriptType.QuickIndicator, gcolAllIndicators, gcolAllIndicatorsPath, gcolAllIndicatorObjects, "VBAQuickIndicator.")
-            AddVBAScript(EldeLin.enumVBAScriptType.InternalIndicator, gcolAllIndicators, gcolAllIndicatorsPath, gcolAllIndicatorObjects, "VBAInternalIndicator.")
-            AddVBAScript(EldeLin.enumVBAScriptType.System, gcolAllSystems, gcolAllSystemsPath, gcolAllSystemObjects, "VBASystem.")
-            AddVBAScript(EldeLin.enumVBAScriptType.Stop, gcolAllStops, gcolAllStopsPath, gcolAllStopObjects, "VBAStop.")
+            AddVBAScript(EldeLin.enumVBAScriptType.enuIndicator, gcolAllIndicators, gcolAllIndicatorsPath, gcolAllIndicatorObjects, "VBAIndicator.")
+            AddVBAScript(EldeLin.enumVBAScriptType.enuQuickIndicator, gcolAllIndicators, gcolAllIndicatorsPath, gcolAllIndicatorObjects, "VBAQuickIndicator.")
+            AddVBAScript(EldeLin.enumVBAScriptType.enuInternalIndicator, gcolAllIndicators, gcolAllIndicatorsPath, gcolAllIndicatorObjects, "VBAInternalIndicator.")
+            AddVBAScript(EldeLin.enumVBAScriptType.enuSystem, gcolAllSystems, gcolAllSystemsPath, gcolAllSystemObjects, "VBASystem.")
+            AddVBAScript(EldeLin.enumVBAScriptType.enuStop, gcolAllStops, gcolAllStopsPath, gcolAllStopObjects, "VBAStop.")
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeException)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + sNativeException, False)
         End Try
@@ -626,45 +625,45 @@ Public Class CVotingEngineLib
 
         Try
             Select Case nType
-                Case EldeLin.enumVBAScriptType.Indicator
+                Case EldeLin.enumVBAScriptType.enuIndicator
                     DeleteVBAScript(sProgId, modSDK.gcolAllIndicators, modSDK.gcolAllIndicatorsPath, modSDK.gcolAllIndicatorObjects)
-                Case EldeLin.enumVBAScriptType.QuickIndicator
+                Case EldeLin.enumVBAScriptType.enuQuickIndicator
                     DeleteVBAScript(sProgId, modSDK.gcolAllIndicators, modSDK.gcolAllIndicatorsPath, modSDK.gcolAllIndicatorObjects)
-                Case EldeLin.enumVBAScriptType.InternalIndicator
+                Case EldeLin.enumVBAScriptType.enuInternalIndicator
                     DeleteVBAScript(sProgId, modSDK.gcolAllIndicators, modSDK.gcolAllIndicatorsPath, modSDK.gcolAllIndicatorObjects)
-                Case EldeLin.enumVBAScriptType.System
+                Case EldeLin.enumVBAScriptType.enuSystem
                     DeleteVBAScript(sProgId, modSDK.gcolAllSystems, modSDK.gcolAllSystemsPath, modSDK.gcolAllSystemObjects)
-                Case EldeLin.enumVBAScriptType.Stop
+                Case EldeLin.enumVBAScriptType.enuStop
                     DeleteVBAScript(sProgId, modSDK.gcolAllStops, modSDK.gcolAllStopsPath, modSDK.gcolAllStopObjects)
-                Case EldeLin.enumVBAScriptType.Filter
+                Case EldeLin.enumVBAScriptType.enuFilter
                     DeleteVBAScript(sProgId, modSDK.gcolAllFilters, modSDK.gcolAllfiltersPath, Nothing)
-                Case EldeLin.enumVBAScriptType.Base
+                Case EldeLin.enumVBAScriptType.enuInvalid
                     'nop
-                Case EldeLin.enumVBAScriptType.Canal
+                Case EldeLin.enumVBAScriptType.enuInvalid
                     'nop
-                Case EldeLin.enumVBAScriptType.CanalConfiguration
+                Case EldeLin.enumVBAScriptType.enuInvalid
                     'nop
-                Case EldeLin.enumVBAScriptType.Collector
+                Case EldeLin.enumVBAScriptType.enuInvalid
                     'nop
-                Case EldeLin.enumVBAScriptType.CollectorConfiguration
+                Case EldeLin.enumVBAScriptType.enuInvalid
                     'nop
-                Case EldeLin.enumVBAScriptType.N
+                Case EldeLin.enumVBAScriptType.enuInvalid
                     'nop
-                Case EldeLin.enumVBAScriptType.P
+                Case EldeLin.enumVBAScriptType.enuInvalid
                     'nop
-                Case EldeLin.enumVBAScriptType.StopPosition
+                Case EldeLin.enumVBAScriptType.enuStop
                     'nop
-                Case EldeLin.enumVBAScriptType.StopPriceBars
+                Case EldeLin.enumVBAScriptType.enuStop
                     'nop
-                Case EldeLin.enumVBAScriptType.FilterPriceBars
+                Case EldeLin.enumVBAScriptType.enuFilter
                     'nop
-                Case EldeLin.enumVBAScriptType.FilterPosition
+                Case EldeLin.enumVBAScriptType.enuFilter
                     'nop
-                Case EldeLin.enumVBAScriptType.IndicatorPriceBars
+                Case EldeLin.enumVBAScriptType.enuIndicator
                     'nop
-                Case EldeLin.enumVBAScriptType.SystemPosition
+                Case EldeLin.enumVBAScriptType.enuSystem
                     'nop
-                Case EldeLin.enumVBAScriptType.SystemPriceBars
+                Case EldeLin.enumVBAScriptType.enuSystem
                     'nop
             End Select
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeException)

@@ -47,7 +47,7 @@ Partial Public Class CVotingSignals
 			tStats = oSignal.tStats
 			If (oStrategy Is Nothing) = False Then
 				With EldeLin.modMain.goProcess
-					If OSUtility.modUtilityMain.goGlobals.Mode = EldeLin.enuMode.Indicators Then
+					If OSUtility.modUtilityMain.goGlobals.Mode = EldeLin.enuMode.SIGNALS_MODE Then
 						.ProcessMajor = OSUtility.modUtility.TIIf(tAnalyzeSettings.bDSSEnabled, EldeLin.modLocalize.TL("DSS: "), "") & EldeLin.modLocalize.TL("Saving orders for symbol.")
 					Else
 						.ProcessMajor = OSUtility.modUtility.TIIf(tAnalyzeSettings.bDSSEnabled, EldeLin.modLocalize.TL("DSS: "), "") & EldeLin.modLocalize.TL("Saving orders for: %1", msSymbol)

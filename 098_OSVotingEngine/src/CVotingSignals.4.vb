@@ -365,13 +365,13 @@ Partial Public Class CVotingSignals
             ' CLEAR SHORT SIGNALS
             For Each nLoopRec In oShortSignalRecs
                 ' Every index still in this list loses only its Short bits. All other bits stay.
-                tVoteLine.anSig(nLoopRec) = tVoteLine.anSig(nLoopRec) And (Not CInt(enuVoteCodes.Short))
+                tVoteLine.anSig(nLoopRec) = tVoteLine.anSig(nLoopRec) And (Not CInt(modSignals.SIG_SHORT))
             Next
 
             ' CLEAR LONG SIGNALS
             For Each nLoopRec In oLongSignalRecs
                 ' Every index still in this list loses ExitLong and OpenShort together.
-                tVoteLine.anSig(nLoopRec) = tVoteLine.anSig(nLoopRec) And (Not CInt(enuVoteCodes.ExitLong Or enuVoteCodes.OpenShort))
+                tVoteLine.anSig(nLoopRec) = tVoteLine.anSig(nLoopRec) And (Not CInt(modSignals.SIG_LONG))
             Next
 
             ' CLEANUP REMAINING SIGNALS WITHOUT ORDER

@@ -79,43 +79,43 @@ Partial Public Class CVotingSignals
                 End If
                 oOrders.AddOrderData(oData)
                 With tStats
-                    .bthr = CInt(oOrders.AverageHitRate("", enuTestPeriod.InSamplePeriod, enuTradeTypes.All))
-                    .btapr = oOrders.AverageAPR("", enuTestPeriod.InSamplePeriod, enuTradeTypes.All)
-                    .btnp = oOrders.AverageNetProfitPctSymbol("", enuTestPeriod.InSamplePeriod, enuTradeTypes.All)
-                    .fBTAvgPerTrade = oOrders.AverageNetProfitPct("", enuTestPeriod.InSamplePeriod, enuTradeTypes.All)
+                    .bthr = CInt(oOrders.AverageHitRate("", enuTestPeriod.enuBackTest, enuTradeTypes.enuBoth))
+                    .btapr = oOrders.AverageAPR("", enuTestPeriod.enuBackTest, enuTradeTypes.enuBoth)
+                    .btnp = oOrders.AverageNetProfitPctSymbol("", enuTestPeriod.enuBackTest, enuTradeTypes.enuBoth)
+                    .fBTAvgPerTrade = oOrders.AverageNetProfitPct("", enuTestPeriod.enuBackTest, enuTradeTypes.enuBoth)
 
-                    .btnl = oOrders.NumberofTrades("", enuTestPeriod.InSamplePeriod, enuTradeTypes.Long)
-                    .btns = oOrders.NumberofTrades("", enuTestPeriod.InSamplePeriod, enuTradeTypes.Short)
+                    .btnl = oOrders.NumberofTrades("", enuTestPeriod.enuBackTest, enuTradeTypes.enuLongs)
+                    .btns = oOrders.NumberofTrades("", enuTestPeriod.enuBackTest, enuTradeTypes.enuShorts)
                     .btnt = .btnl + .btns
-                    .btpl = oOrders.ProfitableTrades("", enuTestPeriod.InSamplePeriod, enuTradeTypes.Long)
-                    .btps = oOrders.ProfitableTrades("", enuTestPeriod.InSamplePeriod, enuTradeTypes.Short)
+                    .btpl = oOrders.ProfitableTrades("", enuTestPeriod.enuBackTest, enuTradeTypes.enuLongs)
+                    .btps = oOrders.ProfitableTrades("", enuTestPeriod.enuBackTest, enuTradeTypes.enuShorts)
                     .btpt = .btpl + .btps
                     ' The order path gives no significance rating, so it is rebuilt from trade
                     ' counts.
                     .btsr = CSng(TypeProfitStats.SignificanceRating(.btnt, .btpt))
-                    .bttdays = oOrders.NumberOfBarsInTrade("", enuTestPeriod.InSamplePeriod, enuTradeTypes.All)
-                    Dim SD As Single = oOrders.StandardDeviation("", enuTestPeriod.InSamplePeriod, enuTradeTypes.All)
+                    .bttdays = oOrders.NumberOfBarsInTrade("", enuTestPeriod.enuBackTest, enuTradeTypes.enuBoth)
+                    Dim SD As Single = oOrders.StandardDeviation("", enuTestPeriod.enuBackTest, enuTradeTypes.enuBoth)
                     If SD <> 0 Then
                         ' z-score = average per trade / SD * sqrt(trades). Example: 0.5 / 2 *
                         ' sqrt(16) = 1.0. When SD is 0, the previous value is kept.
                         .btzs = CSng(.fBTAvgPerTrade / SD * Math.Sqrt(.btnt))
                     End If
 
-                    .fthr = CInt(oOrders.AverageHitRate("", enuTestPeriod.OutSamplePeriod, enuTradeTypes.All))
-                    .ftapr = oOrders.AverageAPR("", enuTestPeriod.OutSamplePeriod, enuTradeTypes.All)
-                    .ftnp = oOrders.AverageNetProfitPctSymbol("", enuTestPeriod.OutSamplePeriod, enuTradeTypes.All)
-                    .fFTAvgPerTrade = oOrders.AverageNetProfitPct("", enuTestPeriod.OutSamplePeriod, enuTradeTypes.All)
+                    .fthr = CInt(oOrders.AverageHitRate("", enuTestPeriod.enuForwardTest, enuTradeTypes.enuBoth))
+                    .ftapr = oOrders.AverageAPR("", enuTestPeriod.enuForwardTest, enuTradeTypes.enuBoth)
+                    .ftnp = oOrders.AverageNetProfitPctSymbol("", enuTestPeriod.enuForwardTest, enuTradeTypes.enuBoth)
+                    .fFTAvgPerTrade = oOrders.AverageNetProfitPct("", enuTestPeriod.enuForwardTest, enuTradeTypes.enuBoth)
 
-                    .ftnl = oOrders.NumberofTrades("", enuTestPeriod.OutSamplePeriod, enuTradeTypes.Long)
-                    .ftns = oOrders.NumberofTrades("", enuTestPeriod.OutSamplePeriod, enuTradeTypes.Short)
+                    .ftnl = oOrders.NumberofTrades("", enuTestPeriod.enuForwardTest, enuTradeTypes.enuLongs)
+                    .ftns = oOrders.NumberofTrades("", enuTestPeriod.enuForwardTest, enuTradeTypes.enuShorts)
                     .ftnt = .ftnl + .ftns
-                    .ftpl = oOrders.ProfitableTrades("", enuTestPeriod.OutSamplePeriod, enuTradeTypes.Long)
-                    .ftps = oOrders.ProfitableTrades("", enuTestPeriod.OutSamplePeriod, enuTradeTypes.Short)
+                    .ftpl = oOrders.ProfitableTrades("", enuTestPeriod.enuForwardTest, enuTradeTypes.enuLongs)
+                    .ftps = oOrders.ProfitableTrades("", enuTestPeriod.enuForwardTest, enuTradeTypes.enuShorts)
                     .ftpt = .ftpl + .ftps
                     .ftsr = CSng(TypeProfitStats.SignificanceRating(.ftnt, .ftpt))
-                    .fttdays = oOrders.NumberOfBarsInTrade("", enuTestPeriod.OutSamplePeriod, enuTradeTypes.All)
+                    .fttdays = oOrders.NumberOfBarsInTrade("", enuTestPeriod.enuForwardTest, enuTradeTypes.enuBoth)
 
-                    Dim SD2 As Single = oOrders.StandardDeviation("", enuTestPeriod.OutSamplePeriod, enuTradeTypes.All)
+                    Dim SD2 As Single = oOrders.StandardDeviation("", enuTestPeriod.enuForwardTest, enuTradeTypes.enuBoth)
                     If SD2 <> 0 Then
                         .ftzs = CSng(.fFTAvgPerTrade / SD2 * Math.Sqrt(.ftnt))
                     End If

@@ -184,6 +184,22 @@ Partial Public Class CVotingTree
     Public msTemplate As String
     Public moBlock As CStrategyBlockBase
 
+    ''' <summary>
+    ''' A node with no block and no children yet (Load or LoadTree fills it).
+    ''' </summary>
+    Public Sub New()
+        maoTree = New CVotingTree() {}
+    End Sub
+
+    ''' <summary>
+    ''' A node for oBlock, known in the strategy as sUniqueID, with nNumChildren empty child slots.
+    ''' </summary>
+    Public Sub New(ByVal oBlock As CStrategyBlockBase, ByVal sUniqueID As String, ByVal nNumChildren As Integer)
+        moBlock = oBlock
+        moBlock.UniqueID = sUniqueID
+        ReDim maoTree(nNumChildren - 1)
+    End Sub
+
     '************************************************************
     ' Functions
     '************************************************************
@@ -471,10 +487,10 @@ Partial Public Class CVotingTree
             End If
 
             'Added for error log tracking
-            sProgID = ProgIDFixup(sProgID, "OSVotingEngine")
+            sProgID = CVotingEngineLib.ProgIDFixup(sProgID, "OSVotingEngine")
 
             ' Create the block.
-            oTree.moBlock = CreateStrategyBlock(sProgID)
+            oTree.moBlock = CVotingEngineLib.CreateStrategyBlock(sProgID)
             ' The section name becomes the UniqueID, so SaveTree writes the block back under
             ' the same section.
             oTree.moBlock.UniqueID = sSection

@@ -248,7 +248,7 @@ Partial Public Class ctlAIEditor
 
         ' Gene statistics text is used only when both conditions hold. CV is St Dev over Delta
         ' Fitness, e.g. 0.5 / 2 = 0.25.
-        If mnAIType = enuAIType.GEN_ALG_OPTIMIZER_AI AndAlso mbGADisplayGeneStats Then
+        If mnAIType = enuAIType.eGeneticAlgorithm AndAlso mbGADisplayGeneStats Then
             ToolTip1.SetToolTip(tdbAIEditor, TL("List of genes and statistics for the corresponding rules:\nIterations: Number of training iterations\nDelta Fitness: Effect of all rules using the gene on the average Fitness\nSt Dev: Standard Deviation of Delta Fitness\nCV: Coefficient of Variation (St Dev / DeltaFitness)"))
         Else
             ToolTip1.SetToolTip(Me.tdbAIEditor, TL("Enter input formulas and applicable symbol and signal type."))

@@ -44,7 +44,7 @@ Partial Public Class ctlAIEditor
 
 					bDisabled = IIf(mbShowLong, matInputs(nInput).bDisabledLong, matInputs(nInput).bDisabledShort)
 					bPreserve = IIf(mbShowLong, matInputs(nInput).bPreserveLong, matInputs(nInput).bPreserveShort)
-					If mnAIType = enuAIType.FFT Then
+					If mnAIType = enuAIType.eGeneticAlgorithm Then
 						If Not mbDataFilters Then
 							'Check if this input has any frequency domain components
 							mdvFrequencyDomain.RowFilter = "[FDParent] = " & CInt(oDR("Number"))
@@ -269,7 +269,7 @@ Partial Public Class ctlAIEditor
 				' "Input 5".
 				Dim asTooTip(2) As String
 				asTooTip(2) = sName
-				mdelAddParam(asTooTip, enuFieldType.Input, True, -1.0F, 0.0F, 1.0F)
+				mdelAddParam(asTooTip, enuFieldType.enuFieldTypeBoolean, True, -1.0F, 0.0F, 1.0F)
 			End If
 
 		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo)
@@ -389,7 +389,7 @@ Partial Public Class ctlAIEditor
 		Try
 			' Signal edits are handled only in the knowledge-base editor, after training, for FFT
 			' models.
-			If Not mbKBEditor Or Not mbPostTraining Or Not mnAIType = enuAIType.FFT Then Exit Sub
+			If Not mbKBEditor Or Not mbPostTraining Or Not mnAIType = enuAIType.eGeneticAlgorithm Then Exit Sub
 
 			sColName = e.Column.DataColumn.DataField
 			If Not sColName = "Signal" Then Exit Sub
@@ -424,9 +424,9 @@ Partial Public Class ctlAIEditor
 
 							'** Update the Input Signal
 							If sCurr = "Long" Then
-								matInputs(nInput).nSignal = enuAISignalType.Long
+								matInputs(nInput).nSignal = enuAISignalType.enuLong
 							ElseIf sCurr = "Short" Then
-								matInputs(nInput).nSignal = enuAISignalType.Short
+								matInputs(nInput).nSignal = enuAISignalType.enuShort
 							End If
 
 							bRefresh = True
@@ -475,7 +475,7 @@ Partial Public Class ctlAIEditor
 					' frequency-domain entry whose nFrequencyDomain equals the parent's number.
 					' Frequency-domain entries are never matched by their own nNumber in that
 					' mode.
-					If (mnAIType = enuAIType.FFT) AndAlso (Not mbDataFilters) AndAlso (matInputs(j).bFrequencyDomain) Then
+					If (mnAIType = enuAIType.eGeneticAlgorithm) AndAlso (Not mbDataFilters) AndAlso (matInputs(j).bFrequencyDomain) Then
 						If matInputs(j).nFrequencyDomain = nInput Then
 							'Copy the frequency domain component
 							ReDim Preserve anInputCopy(nCopy)

@@ -35,7 +35,7 @@ Partial Public Class ctlAIEditor
 
             ' AI INPUTS EDITOR
             '-------------------------------------------------------------------------------------
-            If mnAIType <> enuAIType.eGATool Then Exit Sub
+            If mnAIType <> enuAIType.eGeneticAlgorithm Then Exit Sub
             ' The check is greater than 220, so at exactly 220 the dialog still opens. The batch
             ' is then cut to fit further down.
             If matInputs.Length > 220 Then
@@ -144,7 +144,7 @@ Partial Public Class ctlAIEditor
             Dim nFrequencyDomain As Integer = nNumber
             ' Frequency domains and symbol, group and filter genes are accepted only for the GA
             ' tool without data filters. Otherwise the frequency-domain flag and text are cleared.
-            Dim bAllowFD As Boolean = (mnAIType = enuAIType.eGATool AndAlso Not mbDataFilters)
+            Dim bAllowFD As Boolean = (mnAIType = enuAIType.eGeneticAlgorithm AndAlso Not mbDataFilters)
 
             ' Go through each input
             '-------------------------------------------------------------------------------------
@@ -229,29 +229,29 @@ Partial Public Class ctlAIEditor
                     ' which the summary counts as "did not compile".
                     Select Case tInput.nType
 
-                        Case enuAIMeasurementType.eBoolean
+                        Case enuAIMeasurementType.enuBoolean
                             bOKToAdd = AddBoolean(tInput, False, 0, False, False, bSkipCompile, True, bRaiseIndividualAddEvent)
 
-                        Case enuAIMeasurementType.eMeasurement
+                        Case enuAIMeasurementType.enuMeasurement
                             bOKToAdd = AddMeasurement(tInput, False, 0, False, bSkipCompile, True, bRaiseIndividualAddEvent)
 
-                        Case enuAIMeasurementType.eSingleSystem, enuAIMeasurementType.eSystem
+                        Case enuAIMeasurementType.enuSystem, enuAIMeasurementType.enuSystem
                             AddSystem(tInput, False, 0, bRaiseIndividualAddEvent)
 
-                        Case enuAIMeasurementType.eSymbol
+                        Case enuAIMeasurementType.enuSymbol
                             If bAllowFD Then
                                 ' With multiple System Inputs or Genes, Symbol is confusing... 
-                                bOKToAdd = AddSymbolOrGroupOrFilter(tInput, enuAIMeasurementType.eSymbol, bRaiseIndividualAddEvent)
+                                bOKToAdd = AddSymbolOrGroupOrFilter(tInput, enuAIMeasurementType.enuSymbol, bRaiseIndividualAddEvent)
                             End If
 
-                        Case enuAIMeasurementType.eCommodityGroup
+                        Case enuAIMeasurementType.enuGroup
                             If bAllowFD Then
-                                bOKToAdd = AddSymbolOrGroupOrFilter(tInput, enuAIMeasurementType.eCommodityGroup, bRaiseIndividualAddEvent)
+                                bOKToAdd = AddSymbolOrGroupOrFilter(tInput, enuAIMeasurementType.enuGroup, bRaiseIndividualAddEvent)
                             End If
 
-                        Case enuAIMeasurementType.eFilter
+                        Case enuAIMeasurementType.enuFilter
                             If bAllowFD Then
-                                bOKToAdd = AddSymbolOrGroupOrFilter(tInput, enuAIMeasurementType.eFilter, bRaiseIndividualAddEvent)
+                                bOKToAdd = AddSymbolOrGroupOrFilter(tInput, enuAIMeasurementType.enuFilter, bRaiseIndividualAddEvent)
                             End If
 
                     End Select
@@ -281,7 +281,7 @@ Partial Public Class ctlAIEditor
             ' Only in batch mode, where individual events were not raised: the GA tool after
             ' training, when not dynamic, announces all added inputs in one event and then deletes
             ' the knowledge bases, in that order.
-            If Not bRaiseIndividualAddEvent AndAlso mnAIType = enuAIType.eGATool AndAlso mbPostTraining AndAlso Not mbDynamic Then
+            If Not bRaiseIndividualAddEvent AndAlso mnAIType = enuAIType.eGeneticAlgorithm AndAlso mbPostTraining AndAlso Not mbDynamic Then
                 RaiseEvent AddInput(aiInputsToAdd.ToArray)
                 RaiseEvent DeleteKBs(True, False)
             End If
@@ -317,9 +317,9 @@ Partial Public Class ctlAIEditor
             Dim frmFormulaEditor As New OSVBA.frmFormulaBuilder
             ' In the knowledge-base editor after GA training, the gene goes to one or more KBs
             ' through the event instead of into this list.
-            If mbKBEditor AndAlso mnAIType = enuAIType.eGATool AndAlso mbPostTraining Then
+            If mbKBEditor AndAlso mnAIType = enuAIType.eGeneticAlgorithm AndAlso mbPostTraining Then
                 ' Add to one or multiple KBs
-                RaiseEvent AddGeneToKBs(enuAIMeasurementType.eMeasurement)
+                RaiseEvent AddGeneToKBs(enuAIMeasurementType.enuMeasurement)
 
             Else
                 ' Initialize
@@ -348,7 +348,7 @@ Partial Public Class ctlAIEditor
                     If ParseMultiInput(frmFormulaEditor.FormulaText, aFormulas, sErrorMsg) Then
                         ' The frequency-domain prompt appears only for more than one formula, in
                         ' the GA tool without data filters.
-                        If mnAIType = enuAIType.eGATool AndAlso Not mbDataFilters AndAlso aFormulas.Length > 1 Then
+                        If mnAIType = enuAIType.eGeneticAlgorithm AndAlso Not mbDataFilters AndAlso aFormulas.Length > 1 Then
                             bFD = MsgBox(String.Format(FREQUENCY_DOMAIN_MESSAGE, "Measurement"), MsgBoxStyle.YesNo Or MsgBoxStyle.ApplicationModal, TL("AI")) = MsgBoxResult.Yes
                         End If
                         tInput.bFrequencyDomain = bFD
@@ -407,9 +407,9 @@ Partial Public Class ctlAIEditor
         Try
 
             Dim frmFormulaEditor As New OSVBA.frmFormulaBuilder
-            If mbKBEditor AndAlso mnAIType = enuAIType.eGATool AndAlso mbPostTraining Then
+            If mbKBEditor AndAlso mnAIType = enuAIType.eGeneticAlgorithm AndAlso mbPostTraining Then
                 ' Add to one or multiple KBs
-                RaiseEvent AddGeneToKBs(enuAIMeasurementType.eBoolean)
+                RaiseEvent AddGeneToKBs(enuAIMeasurementType.enuBoolean)
 
             Else
                 ' Initialize
@@ -438,7 +438,7 @@ Partial Public Class ctlAIEditor
                     ' Same flow as the measurement menu. The only difference is that required
                     ' follows the data-filter mode.
                     If ParseMultiInput(frmFormulaEditor.FormulaText, aFormulas, sErrorMsg) Then
-                        If mnAIType = enuAIType.eGATool AndAlso Not mbDataFilters AndAlso aFormulas.Length > 1 Then
+                        If mnAIType = enuAIType.eGeneticAlgorithm AndAlso Not mbDataFilters AndAlso aFormulas.Length > 1 Then
                             bFD = MsgBox(String.Format(FREQUENCY_DOMAIN_MESSAGE, "Boolean"), MsgBoxStyle.YesNo Or MsgBoxStyle.ApplicationModal, TL("AI")) = MsgBoxResult.Yes
                         End If
                         tInput.bFrequencyDomain = bFD
@@ -492,9 +492,9 @@ Partial Public Class ctlAIEditor
 
             Dim frmSelect As New frmAISystemSelection()
 
-            If mbKBEditor AndAlso mnAIType = enuAIType.eGATool AndAlso mbPostTraining Then
+            If mbKBEditor AndAlso mnAIType = enuAIType.eGeneticAlgorithm AndAlso mbPostTraining Then
                 ' Add to one or multiple KBs
-                RaiseEvent AddGeneToKBs(enuAIMeasurementType.eSystem)
+                RaiseEvent AddGeneToKBs(enuAIMeasurementType.enuSystem)
 
             Else
 
@@ -517,7 +517,7 @@ Partial Public Class ctlAIEditor
 
                     ' The frequency-domain prompt appears only when more than one system was
                     ' picked, in the GA tool without data filters.
-                    If mnAIType = enuAIType.eGATool AndAlso Not mbDataFilters AndAlso aoSystems.Length > 1 Then
+                    If mnAIType = enuAIType.eGeneticAlgorithm AndAlso Not mbDataFilters AndAlso aoSystems.Length > 1 Then
                         bFD = MsgBox(String.Format(FREQUENCY_DOMAIN_MESSAGE, "System"), MsgBoxStyle.YesNo Or MsgBoxStyle.ApplicationModal, TL("AI")) = MsgBoxResult.Yes
                     End If
                     tInput.bFrequencyDomain = bFD
@@ -571,7 +571,7 @@ Partial Public Class ctlAIEditor
 
             ' Outside the GA tool after training, removal is handed entirely to the event and the
             ' grid selection is not used here.
-            If mnAIType <> enuAIType.eGATool AndAlso mbPostTraining Then
+            If mnAIType <> enuAIType.eGeneticAlgorithm AndAlso mbPostTraining Then
                 RaiseEvent RemoveListOfInputs()
             Else
 
@@ -579,7 +579,7 @@ Partial Public Class ctlAIEditor
 
                     ' In the GA tool after training, the knowledge bases are deleted before the
                     ' selected inputs are removed.
-                    If mnAIType = enuAIType.eGATool AndAlso mbPostTraining Then
+                    If mnAIType = enuAIType.eGeneticAlgorithm AndAlso mbPostTraining Then
                         RaiseEvent DeleteKBs(True, False)
                     End If
 
@@ -614,11 +614,11 @@ Partial Public Class ctlAIEditor
 
             ' Symbol genes exist only in the GA tool without data filters. Elsewhere the menu does
             ' nothing.
-            If mnAIType <> enuAIType.eGATool OrElse mbDataFilters Then Exit Sub
+            If mnAIType <> enuAIType.eGeneticAlgorithm OrElse mbDataFilters Then Exit Sub
 
             ' Prevent having more than one Symbol Gene
             For i As Integer = 0 To matInputs.Length - 1
-                If matInputs(i).nType = enuAIMeasurementType.eSymbol Then
+                If matInputs(i).nType = enuAIMeasurementType.enuSymbol Then
                     MsgBox(TL("Ony one Symbol gene can be specified!"),
                    MsgBoxStyle.ApplicationModal Or MsgBoxStyle.Exclamation, TL("AI"))
                     Exit Sub
@@ -635,7 +635,7 @@ Partial Public Class ctlAIEditor
             tInput.sFrequencyDomain = ""
             ' The symbol gene gets its own group id, equal to the current input count.
             tInput.nFrequencyDomain = matInputs.Length
-            AddSymbolOrGroupOrFilter(tInput, enuAIMeasurementType.eSymbol, True)
+            AddSymbolOrGroupOrFilter(tInput, enuAIMeasurementType.enuSymbol, True)
 
         Catch exception As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sError)
 
@@ -653,11 +653,11 @@ Partial Public Class ctlAIEditor
 
             ' Same rule as the symbol menu: only the GA tool without data filters, and at most one
             ' Commodity Group gene.
-            If mnAIType <> enuAIType.eGATool OrElse mbDataFilters Then Exit Sub
+            If mnAIType <> enuAIType.eGeneticAlgorithm OrElse mbDataFilters Then Exit Sub
 
             ' Prevent having more than one Group Gene
             For i As Integer = 0 To matInputs.Length - 1
-                If matInputs(i).nType = enuAIMeasurementType.eCommodityGroup Then
+                If matInputs(i).nType = enuAIMeasurementType.enuGroup Then
                     MsgBox(TL("Ony one Commodity Group gene can be specified!"),
                    MsgBoxStyle.ApplicationModal Or MsgBoxStyle.Exclamation, TL("AI"))
                     Exit Sub
@@ -674,7 +674,7 @@ Partial Public Class ctlAIEditor
             tInput.sFrequencyDomain = ""
             ' The group gene gets its own group id, equal to the current input count.
             tInput.nFrequencyDomain = matInputs.Length
-            AddSymbolOrGroupOrFilter(tInput, enuAIMeasurementType.eCommodityGroup, True)
+            AddSymbolOrGroupOrFilter(tInput, enuAIMeasurementType.enuGroup, True)
 
         Catch exception As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sError)
 

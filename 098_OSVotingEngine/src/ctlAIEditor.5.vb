@@ -14,12 +14,12 @@ Partial Public Class ctlAIEditor
 
             ' Filters can only be added in the gene editor, and not when it is editing data
             ' filters.
-            If mnAIType <> enuAIType.Gene OrElse mbDataFilters Then Exit Sub
+            If mnAIType <> enuAIType.eGeneticAlgorithm OrElse mbDataFilters Then Exit Sub
 
             ' Only one Filter input is allowed in total, so the whole array is checked before
             ' adding.
             For i As Integer = 0 To matInputs.Length - 1
-                If matInputs(i).nType = enuAIMeasurementType.Filter Then
+                If matInputs(i).nType = enuAIMeasurementType.enuFilter Then
                     MsgBox(TL("Ony one Filter gene can be specified!"), MsgBoxStyle.Exclamation, TL("AI"))
                     Exit Sub
                 End If
@@ -40,7 +40,7 @@ Partial Public Class ctlAIEditor
                 .nFrequencyDomain = matInputs.Length
             End With
 
-            AddSymbolOrGroupOrFilter(typ, enuAIMeasurementType.Filter, True)
+            AddSymbolOrGroupOrFilter(typ, enuAIMeasurementType.enuFilter, True)
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sErrPosIn)
 
@@ -86,7 +86,7 @@ Partial Public Class ctlAIEditor
             Dim sErrText As String
             Dim isFrequencyDomain As Boolean
 
-            If mbKBEditor AndAlso mnAIType = enuAIType.Gene AndAlso mbPostTraining Then Exit Sub
+            If mbKBEditor AndAlso mnAIType = enuAIType.eGeneticAlgorithm AndAlso mbPostTraining Then Exit Sub
 
             If tdbAIEditor.SelectedRows.Count = 1 Then
 
@@ -102,10 +102,10 @@ Partial Public Class ctlAIEditor
 
                 Select Case typInput.nType
 
-                    Case enuAIMeasurementType.BooleanCondition
+                    Case enuAIMeasurementType.enuBoolean
 
                         frmAI = New OSVBA.frmFormulaBuilder
-                        frmAI.Initialize("Edit " & IIf(typInput.bFrequencyDomain, "Frequency Domain", "") & " Boolean Input " & iInputIndex, Editor.Enums.UserType.User)
+                        frmAI.Initialize("Edit " & IIf(typInput.bFrequencyDomain, "Frequency Domain", "") & " Boolean Input " & iInputIndex, Editor.Enums.UserType.NormalUser)
                         frmAI.ShowSaveToLibraryButton = False
                         ' A frequency-domain input is edited through its full original
                         ' multi-formula text, not its single formula.
@@ -123,7 +123,7 @@ Partial Public Class ctlAIEditor
                                     ' filter) editors with more than one formula. In every other
                                     ' case isFrequencyDomain stays False and each formula becomes
                                     ' an individual input.
-                                    If mnAIType = enuAIType.Gene AndAlso Not mbDataFilters AndAlso asFormulae.Length > 1 Then
+                                    If mnAIType = enuAIType.eGeneticAlgorithm AndAlso Not mbDataFilters AndAlso asFormulae.Length > 1 Then
                                         isFrequencyDomain = (MsgBox(String.Format(FREQUENCY_DOMAIN_MESSAGE, "Boolean"), MsgBoxStyle.YesNo, TL("AI")) = MsgBoxResult.Yes)
                                     End If
                                     Dim atyp(asFormulae.Length - 1) As TypeInput
@@ -155,10 +155,10 @@ Partial Public Class ctlAIEditor
                         ' Disposed only after FormulaText has been read for the last time.
                         frmAI.Dispose()
 
-                    Case enuAIMeasurementType.Measurement
+                    Case enuAIMeasurementType.enuMeasurement
 
                         frmAI = New OSVBA.frmFormulaBuilder
-                        frmAI.Initialize("Edit " & IIf(typInput.bFrequencyDomain, "Frequency Domain", "") & " Measurement Input " & iInputIndex, Editor.Enums.UserType.User)
+                        frmAI.Initialize("Edit " & IIf(typInput.bFrequencyDomain, "Frequency Domain", "") & " Measurement Input " & iInputIndex, Editor.Enums.UserType.NormalUser)
                         frmAI.ShowSaveToLibraryButton = False
                         Dim sFormula As String = IIf(typInput.bFrequencyDomain, typInput.sFrequencyDomain, typInput.sFormula)
                         frmAI.FormulaText = sFormula
@@ -169,7 +169,7 @@ Partial Public Class ctlAIEditor
                             If (sFormula <> frmAI.FormulaText) OrElse (typInput.sSymbol <> frmAI.Symbol) Then
                                 If ParseMultiInput(frmAI.FormulaText, asFormulae, sErrText) Then
                                     ' Same frequency-domain rules as for Boolean inputs.
-                                    If mnAIType = enuAIType.Gene AndAlso Not mbDataFilters AndAlso asFormulae.Length > 1 Then
+                                    If mnAIType = enuAIType.eGeneticAlgorithm AndAlso Not mbDataFilters AndAlso asFormulae.Length > 1 Then
                                         isFrequencyDomain = (MsgBox(String.Format(FREQUENCY_DOMAIN_MESSAGE, "Measurement"), MsgBoxStyle.YesNo, TL("AI")) = MsgBoxResult.Yes)
                                     End If
                                     Dim atyp(asFormulae.Length - 1) As TypeInput
@@ -193,7 +193,7 @@ Partial Public Class ctlAIEditor
 
                         frmAI.Dispose()
 
-                    Case enuAIMeasurementType.Performance, enuAIMeasurementType.NormalizedMeasure
+                    Case enuAIMeasurementType.enuSystem, enuAIMeasurementType.enuSystem
 
                         Dim aSystems() As EldeLin.CSystemBase
 
@@ -205,7 +205,7 @@ Partial Public Class ctlAIEditor
                             frmSysSel.GetValues(typInput.sFormula, aSystems, typInput.nTolerance, typInput.sSymbol)
                             ' Each system chosen becomes one input. More than one system brings up
                             ' the frequency-domain prompt under the same conditions as formulas.
-                            If mnAIType = enuAIType.Gene AndAlso Not mbDataFilters AndAlso aSystems.Length > 1 Then
+                            If mnAIType = enuAIType.eGeneticAlgorithm AndAlso Not mbDataFilters AndAlso aSystems.Length > 1 Then
                                 isFrequencyDomain = (MsgBox(String.Format(FREQUENCY_DOMAIN_MESSAGE, "System"), MsgBoxStyle.YesNo, TL("AI")) = MsgBoxResult.Yes)
                             End If
                             Dim atyp(aSystems.Length - 1) As TypeInput
@@ -223,9 +223,9 @@ Partial Public Class ctlAIEditor
 
                         frmSysSel.Dispose()
 
-                    Case enuAIMeasurementType.Symbol
+                    Case enuAIMeasurementType.enuSymbol
                         MsgBox(TL("You cannot edit a SYMBOL gene!"), MsgBoxStyle.Exclamation, TL("AI"))
-                    Case enuAIMeasurementType.Group
+                    Case enuAIMeasurementType.enuGroup
                         MsgBox(TL("You cannot edit a GROUP gene!"), MsgBoxStyle.Exclamation, TL("AI"))
 
                 End Select
@@ -322,9 +322,9 @@ Partial Public Class ctlAIEditor
 
             'set the column captions
             Select Case mnAIType
-                Case enuAIType.NeuralNetwork
+                Case enuAIType.eNeuralNet
                     sBoolText = "Input"
-                Case enuAIType.Gene
+                Case enuAIType.eGeneticAlgorithm
                     sBoolText = IIf(bDataFilters, "Data Filter", "Gene")
                 Case Else
                     sBoolText = "Variable"
@@ -332,11 +332,11 @@ Partial Public Class ctlAIEditor
 
             ' The # column is widened when the input array has more than 999 slots, so the larger
             ' numbers fit.
-            If mnAIType = enuAIType.Gene AndAlso Not mbDataFilters AndAlso matInputs.Length > 999 Then
+            If mnAIType = enuAIType.eGeneticAlgorithm AndAlso Not mbDataFilters AndAlso matInputs.Length > 999 Then
                 tdbAIEditor.Splits(0).DisplayColumns("#").Width += 5
             End If
 
-            If mnAIType = enuAIType.Condition And tdbAIEditor.Splits(0).DisplayColumns("Input").Width > 200 Then
+            If mnAIType = enuAIType.eConditionalLearning And tdbAIEditor.Splits(0).DisplayColumns("Input").Width > 200 Then
                 tdbAIEditor.Splits(0).DisplayColumns("Input").Width -= 66
             End If
 
@@ -345,9 +345,9 @@ Partial Public Class ctlAIEditor
             cmdDelete.Visible = (Not bDisplay)
             cmdEdit.Visible = (Not bDisplay)
             cmdAdd.Visible = (Not bDisplay)
-            cmdCondition.Visible = (Not bDisplay And mnAIType = enuAIType.Condition And Not bPostTraining)
+            cmdCondition.Visible = (Not bDisplay And mnAIType = enuAIType.eConditionalLearning And Not bPostTraining)
 
-            mnuImport.Visible = (mnAIType = enuAIType.Gene AndAlso Not bKBEditor)
+            mnuImport.Visible = (mnAIType = enuAIType.eGeneticAlgorithm AndAlso Not bKBEditor)
 
             'cmdCondition is used for Importing data in Genes, but for nothing else yet 
             If mnuImport.Visible AndAlso (Not bDisplay) Then
@@ -364,7 +364,7 @@ Partial Public Class ctlAIEditor
             End If
 
             ' remove the gene menuitem from the add button list if not mnAIType = gene
-            If (mnAIType <> enuAIType.Gene) OrElse (bDataFilters) Then
+            If (mnAIType <> enuAIType.eGeneticAlgorithm) OrElse (bDataFilters) Then
                 ' Symbol and group inputs are offered only in a gene editor that is not editing
                 ' data filters.
                 mnuAdd.MenuItems.Remove(mnuSymbol)
@@ -380,7 +380,7 @@ Partial Public Class ctlAIEditor
 
                 ' In display mode a gene grid still shows Req, but it is locked. Other AI types
                 ' hide Req and lock Signal, and the add menu items depend on bReset.
-                If mnAIType = enuAIType.Gene Then
+                If mnAIType = enuAIType.eGeneticAlgorithm Then
                     tdbAIEditor.Splits(0).DisplayColumns("Req").Locked = True
                     tdbAIEditor.Splits(0).DisplayColumns("Req").AllowFocus = False
                 Else
@@ -402,15 +402,15 @@ Partial Public Class ctlAIEditor
             End If
 
             'setup the disable checkbox which only appears for gene type AIs
-            chkDisable.Visible = Not bDisplay AndAlso bPostTraining AndAlso mnAIType = enuAIType.Gene
-            chkPreserveGene.Visible = Not bDisplay AndAlso bPostTraining AndAlso mnAIType = enuAIType.Gene
+            chkDisable.Visible = Not bDisplay AndAlso bPostTraining AndAlso mnAIType = enuAIType.eGeneticAlgorithm
+            chkPreserveGene.Visible = Not bDisplay AndAlso bPostTraining AndAlso mnAIType = enuAIType.eGeneticAlgorithm
             ' Disable needs exactly one selected row. Preserve Gene works with one or more.
             chkDisable.Enabled = tdbAIEditor.SelectedRows.Count = 1
             chkPreserveGene.Enabled = tdbAIEditor.SelectedRows.Count >= 1
 
             ' The frequency-domain grid is only used by gene editors that are not editing data
             ' filters.
-            If (mnAIType <> enuAIType.Gene) OrElse (mbDataFilters) Then
+            If (mnAIType <> enuAIType.eGeneticAlgorithm) OrElse (mbDataFilters) Then
                 tdbFrequencyDomain.Visible = False
             End If
 
@@ -440,6 +440,21 @@ Partial Public Class ctlAIEditor
         End Try
 
     End Sub
+
+    ''' <summary>
+    ''' The inputs with the grid's edits applied, keyed by their number.
+    ''' </summary>
+    Friend Function GetValues() As SortedList(Of Integer, TypeInput)
+        Dim colInputs As Collection
+        Dim ptInputs As New SortedList(Of Integer, TypeInput)
+
+        GetValues(colInputs)
+        For Each tInput As TypeInput In colInputs
+            ptInputs(tInput.nNumber) = tInput
+        Next
+
+        Return ptInputs
+    End Function
 
     Friend Sub GetValues(ByRef atInputs() As TypeInput)
 
@@ -475,7 +490,7 @@ Partial Public Class ctlAIEditor
                     ' In the gene editor (not data filters), a grid row is matched through
                     ' FDParent, so one row's settings go to every input sharing that frequency
                     ' domain. Everywhere else a row matches a single input by Number.
-                    If mnAIType = enuAIType.Gene AndAlso Not mbDataFilters Then
+                    If mnAIType = enuAIType.eGeneticAlgorithm AndAlso Not mbDataFilters Then
                         condition = CInt(drv.Item("FDParent")) = matInputs(i).nFrequencyDomain
                     Else
                         condition = CInt(drv.Item("Number")) = matInputs(i).nNumber
@@ -502,14 +517,14 @@ Partial Public Class ctlAIEditor
                         ' A Signal value other than these three leaves nSignal as it was.
                         Select Case CStr(drv.Item("Signal"))
                             Case "Both"
-                                matInputs(i).nSignal = enuAISignalType.Both
+                                matInputs(i).nSignal = enuAISignalType.enuBoth
                             Case "Long"
-                                matInputs(i).nSignal = enuAISignalType.Long
+                                matInputs(i).nSignal = enuAISignalType.enuLong
                             Case "Short"
-                                matInputs(i).nSignal = enuAISignalType.Short
+                                matInputs(i).nSignal = enuAISignalType.enuShort
                         End Select
 
-                        If mnAIType = enuAIType.Gene Then
+                        If mnAIType = enuAIType.eGeneticAlgorithm Then
                             ' ---> in the Gene editor you must select at least one required
                             If Not Convert.IsDBNull(drv.Item("Req")) Then
                                 matInputs(i).bRequired = drv.Item("Req")
@@ -520,7 +535,7 @@ Partial Public Class ctlAIEditor
                             End If
                         End If
 
-                        If matInputs(i).nType = enuAIMeasurementType.Performance Then
+                        If matInputs(i).nType = enuAIMeasurementType.enuSystem Then
                             ' Every read-back of a Performance input sets nIndexSystemMeas to -1,
                             ' whatever value it held before.
                             matInputs(i).nIndexSystemMeas = -1

@@ -22,7 +22,7 @@ Partial Public Class ctlAIEditor
 		'Lock columns
 		tdbAIEditor.Splits(0).DisplayColumns("#").Locked = True
 		tdbAIEditor.Splits(0).DisplayColumns("Input").Locked = True
-		If mnAIType = modAITypes.enuAIType.nConsensusMatrix Then
+		If mnAIType = OSUtility.enuAIType.eConditionalLearning Then
 			tdbAIEditor.Splits(0).DisplayColumns("Condition").Locked = True
 
 			With tdbAIEditor.Splits(0).DisplayColumns("Input")
@@ -44,7 +44,7 @@ Partial Public Class ctlAIEditor
 		tdbAIEditor.Splits(0).DisplayColumns("Signal").AllowFocus = Not mbDisplay
 
 		'nucleosome
-		If mnAIType = modAITypes.enuAIType.nGANN Then
+		If mnAIType = OSUtility.enuAIType.eGeneticAlgorithm Then
 			If Not mbDataFilters Then
 				tdbAIEditor.Splits(0).DisplayColumns("#").Width = 38
 				tdbAIEditor.Splits(0).DisplayColumns("Input").Width = 150
@@ -84,7 +84,7 @@ Partial Public Class ctlAIEditor
 		tdbAIEditor.Splits(0).DisplayColumns("Max").Visible = False
 		tdbAIEditor.Splits(0).DisplayColumns("BinsSize").Visible = False
 		tdbAIEditor.Splits(0).DisplayColumns("Custom").Visible = False
-		If mnAIType = modAITypes.enuAIType.nMLFF Then
+		If mnAIType = OSUtility.enuAIType.eNeuralNet Then
 			tdbAIEditor.Splits(0).DisplayColumns("Signal").Visible = False
 		End If
 		' These fixed indexes assume split 0 has at least 18 display columns.
@@ -107,15 +107,15 @@ Partial Public Class ctlAIEditor
 		tdbAIEditor.Splits(0).DisplayColumns(16).OwnerDraw = True
 		tdbAIEditor.Splits(0).DisplayColumns(17).OwnerDraw = True
 		If Not mbDisplay Then
-			If moGridAIEditor Is Nothing Then moGridAIEditor = New OSUtility.CGrid(tdbAIEditor, OSUtility.CGrid.enuMultiSelect.mulpSimpleMulti, mnAIType = modAITypes.enuAIType.nGANN AndAlso (mbPostTraining Or mbGADisplayGeneStats)) 'GA
+			If moGridAIEditor Is Nothing Then moGridAIEditor = New OSUtility.CGrid(tdbAIEditor, OSUtility.CGrid.enuMultiSelect.enuMultiSelectNoModify, mnAIType = OSUtility.enuAIType.eGeneticAlgorithm AndAlso (mbPostTraining Or mbGADisplayGeneStats)) 'GA
 		Else
-			If moGridAIEditor Is Nothing Then moGridAIEditor = New OSUtility.CGrid(tdbAIEditor, OSUtility.CGrid.enuMultiSelect.mulpOne, False)
+			If moGridAIEditor Is Nothing Then moGridAIEditor = New OSUtility.CGrid(tdbAIEditor, OSUtility.CGrid.enuMultiSelect.enuMultiSelectSimple, False)
 			tdbAIEditor.MarqueeStyle = MarqueeEnum.NoMarquee
 		End If
 		tdbAIEditor.AllowRowSelect = True
 
 		'Frequency Domain
-		If mnAIType = modAITypes.enuAIType.nGANN AndAlso Not mbDataFilters Then 'Nucleosome
+		If mnAIType = OSUtility.enuAIType.eGeneticAlgorithm AndAlso Not mbDataFilters Then 'Nucleosome
 			' Makes the grid raise FetchRowStyle for each row so rows can be styled individually.
 			tdbAIEditor.FetchRowStyles = True
 
@@ -126,7 +126,7 @@ Partial Public Class ctlAIEditor
 
 			'initialize the grid
 			tdbFrequencyDomain.AllowSort = False
-			moGridFrequencyDomain = New OSUtility.CGrid(tdbFrequencyDomain, OSUtility.CGrid.enuMultiSelect.mulpOne, False)
+			moGridFrequencyDomain = New OSUtility.CGrid(tdbFrequencyDomain, OSUtility.CGrid.enuMultiSelect.enuMultiSelectSimple, False)
 			moGridFrequencyDomain.PageOneRow = True
 			tdbFrequencyDomain.RecordSelectors = False
 			tdbFrequencyDomain.MarqueeStyle = MarqueeEnum.NoMarquee
@@ -151,7 +151,7 @@ Partial Public Class ctlAIEditor
 		' Number takes the array index, so an Int16 column limits the table to 32767 inputs.
 		mdtAIEditor.Columns.Add("Number", Type.GetType("System.Int16"))
 		mdtAIEditor.Columns.Add("Input", Type.GetType("System.String"))
-		If mnAIType = modAITypes.enuAIType.nConsensusMatrix Then
+		If mnAIType = OSUtility.enuAIType.eConditionalLearning Then
 			mdtAIEditor.Columns.Add("Condition", Type.GetType("System.String"))
 		End If
 		mdtAIEditor.Columns.Add("Symbol", Type.GetType("System.String"))
@@ -160,7 +160,7 @@ Partial Public Class ctlAIEditor
 		mdtAIEditor.Columns.Add("Signal", Type.GetType("System.String"))
 
 		' GA
-		If mnAIType = modAITypes.enuAIType.nGANN Then
+		If mnAIType = OSUtility.enuAIType.eGeneticAlgorithm Then
 			mdtAIEditor.Columns.Add("Req", Type.GetType("System.Boolean"))
 			mdtAIEditor.Columns.Add("DisabledLong", Type.GetType("System.Boolean"))
 			mdtAIEditor.Columns.Add("DisabledShort", Type.GetType("System.Boolean"))
@@ -176,7 +176,7 @@ Partial Public Class ctlAIEditor
 			End If
 		End If
 
-		If mnAIType = modAITypes.enuAIType.nMLFF Then
+		If mnAIType = OSUtility.enuAIType.eNeuralNet Then
 			mdtAIEditor.Columns.Add("Method", Type.GetType("System.Int16"))
 			mdtAIEditor.Columns.Add("BinsSamples", Type.GetType("System.Int16"))
 			mdtAIEditor.Columns.Add("Min", Type.GetType("System.Single"))
@@ -186,7 +186,7 @@ Partial Public Class ctlAIEditor
 		End If
 
 		' NUCLEOSOME 9.0
-		If mnAIType = modAITypes.enuAIType.nGANN AndAlso Not mbDataFilters Then
+		If mnAIType = OSUtility.enuAIType.eGeneticAlgorithm AndAlso Not mbDataFilters Then
 			'Frequency Domain
 			mdtFrequencyDomain = New DataTable
 			mdtFrequencyDomain.Columns.Add("Number", Type.GetType("System.Int16"))
@@ -205,7 +205,7 @@ Partial Public Class ctlAIEditor
 		tdbAIEditor.SetDataBinding(mdvAIEditor, "", True)
 
 		' NUCLEOSOME 9.0
-		If mnAIType = modAITypes.enuAIType.nGANN AndAlso Not mbDataFilters Then
+		If mnAIType = OSUtility.enuAIType.eGeneticAlgorithm AndAlso Not mbDataFilters Then
 			'Frequency Domain
 			mdvFrequencyDomain = New DataView(mdtFrequencyDomain)
 			mdvFrequencyDomain.Sort = "Number"
@@ -239,7 +239,7 @@ Partial Public Class ctlAIEditor
 	Public Sub InitData(ByVal bShowLong As Boolean)
 
 		Dim drAIEditor As DataRowView
-		Dim tTemp As OSUtility.modAITypes.TypeInput
+		Dim tTemp As OSUtility.TypeInput
 		Dim sTemp As String
 		Dim sNativeInfo As String = String.Empty
 
@@ -251,7 +251,7 @@ Partial Public Class ctlAIEditor
 			mdtAIEditor.Clear()
 
 			' NUCLEOSOME 9.0
-			If mnAIType = modAITypes.enuAIType.nGANN AndAlso Not mbDataFilters Then
+			If mnAIType = OSUtility.enuAIType.eGeneticAlgorithm AndAlso Not mbDataFilters Then
 				mdtFrequencyDomain.Clear()
 			End If
 
@@ -260,7 +260,7 @@ Partial Public Class ctlAIEditor
 
 				' Non-GANN models outside post-training show every input. Otherwise only Both
 				' inputs and inputs on the side chosen by mbShowLong are shown.
-				If (mnAIType <> modAITypes.enuAIType.nGANN And Not mbPostTraining) OrElse tTemp.nSignal = modAITypes.enuAISignalType.nBoth Or (mbShowLong And tTemp.nSignal = modAITypes.enuAISignalType.nLong) Or (Not mbShowLong And tTemp.nSignal = modAITypes.enuAISignalType.nShort) Then
+				If (mnAIType <> OSUtility.enuAIType.eGeneticAlgorithm And Not mbPostTraining) OrElse tTemp.nSignal = OSUtility.enuAISignalType.enuBoth Or (mbShowLong And tTemp.nSignal = OSUtility.enuAISignalType.enuLong) Or (Not mbShowLong And tTemp.nSignal = OSUtility.enuAISignalType.enuShort) Then
 					drAIEditor = mdvAIEditor.AddNew
 					'create the datarow
 					drAIEditor("Number") = i
@@ -268,21 +268,21 @@ Partial Public Class ctlAIEditor
 					' Frequency-domain inputs show their sFrequencyDomain text instead of the
 					' formula.
 					drAIEditor("Input") = CStr(IIf(tTemp.bFrequencyDomain, tTemp.sFrequencyDomain, sTemp))
-					If mnAIType = modAITypes.enuAIType.nConsensusMatrix Then
+					If mnAIType = OSUtility.enuAIType.eConditionalLearning Then
 						drAIEditor("Condition") = tTemp.sCondition
 					End If
 					drAIEditor("Symbol") = tTemp.sSymbol
 					drAIEditor("Timeframe") = TimeframeToString(tTemp.nTimeframe)
 					drAIEditor("Dynamic") = tTemp.bDynamic
 					Select Case tTemp.nSignal
-						Case modAITypes.enuAISignalType.nBoth
+						Case OSUtility.enuAISignalType.enuBoth
 							drAIEditor("Signal") = "Both"
-						Case modAITypes.enuAISignalType.nLong
+						Case OSUtility.enuAISignalType.enuLong
 							drAIEditor("Signal") = "Long"
-						Case modAITypes.enuAISignalType.nShort
+						Case OSUtility.enuAISignalType.enuShort
 							drAIEditor("Signal") = "Short"
 					End Select
-					If mnAIType = modAITypes.enuAIType.nGANN Then
+					If mnAIType = OSUtility.enuAIType.eGeneticAlgorithm Then
 						drAIEditor("Req") = tTemp.bRequired
 						drAIEditor("FrequencyDomain") = tTemp.bFrequencyDomain
 						drAIEditor("FDParent") = tTemp.nFrequencyDomain
@@ -310,7 +310,7 @@ Partial Public Class ctlAIEditor
 						End If
 					End If
 
-					If mnAIType = modAITypes.enuAIType.nMLFF Then
+					If mnAIType = OSUtility.enuAIType.eNeuralNet Then
 						drAIEditor("Method") = tTemp.tBinSettings.nBinningMethod
 						drAIEditor("BinsSamples") = tTemp.tBinSettings.nNumBinsSamples
 						drAIEditor("Min") = tTemp.tBinSettings.fMinBin
@@ -322,7 +322,7 @@ Partial Public Class ctlAIEditor
 					drAIEditor.EndEdit()
 
 					'NUCLEOSOME 9
-					If mnAIType = modAITypes.enuAIType.nGANN AndAlso Not mbDataFilters AndAlso tTemp.bFrequencyDomain AndAlso i < matInputs.Length AndAlso matInputs(i).bFrequencyDomain AndAlso tTemp.nNumber = matInputs(i).nFrequencyDomain Then
+					If mnAIType = OSUtility.enuAIType.eGeneticAlgorithm AndAlso Not mbDataFilters AndAlso tTemp.bFrequencyDomain AndAlso i < matInputs.Length AndAlso matInputs(i).bFrequencyDomain AndAlso tTemp.nNumber = matInputs(i).nFrequencyDomain Then
 						'loop through until next input isn't Freq Domain
 						Do While i < matInputs.Length AndAlso matInputs(i).bFrequencyDomain AndAlso tTemp.nNumber = matInputs(i).nFrequencyDomain
 							drAIEditor = mdvFrequencyDomain.AddNew
@@ -350,14 +350,14 @@ Partial Public Class ctlAIEditor
 	''' Puts atInputs where the input numbered atInputs(0).nNumber stands and drops that input.
 	''' Everything is then renumbered from 1 and the grid is rebuilt.
 	''' </summary>
-	Private Sub InsertInputs(ByVal atInputs() As OSUtility.modAITypes.TypeInput)
+	Private Sub InsertInputs(ByVal atInputs() As OSUtility.TypeInput)
 
 		Dim i As Integer
 		Dim j As Integer
-		Dim tInput As OSUtility.modAITypes.TypeInput
+		Dim tInput As OSUtility.TypeInput
 		Dim nNumber As Integer = atInputs(0).nNumber
 		Dim nIndex As Integer = 1
-		Dim tInputs() As modAITypes.TypeInput
+		Dim tInputs() As OSUtility.TypeInput
 		Dim nFrequencyDomain As Integer
 		Dim nFDParent As Integer
 		Dim colInputs As Collection
@@ -390,7 +390,7 @@ Partial Public Class ctlAIEditor
 					nFrequencyDomain = 0
 				Next j
 				'NUCLEOSOME - skip over remaining Freq Domain
-				If mnAIType = modAITypes.enuAIType.nGANN AndAlso Not mbDataFilters Then
+				If mnAIType = OSUtility.enuAIType.eGeneticAlgorithm AndAlso Not mbDataFilters Then
 					' Skip the rest of the replaced input's frequency-domain group so it is
 					' dropped together with that input.
 					For j = i To matInputs.Length - 1
@@ -430,12 +430,12 @@ Partial Public Class ctlAIEditor
 	''' appended. For example, formula F with parameters 14 and 3 and tolerance 2 gives "F(14,
 	''' 3)[2]".
 	''' </summary>
-	Private Function InputFormula(ByVal tInput As modAITypes.TypeInput) As String
+	Private Function InputFormula(ByVal tInput As OSUtility.TypeInput) As String
 		Dim sFormula As String
 
 		sFormula = tInput.sFormula
 		'NUCLEOSOME
-		If tInput.nType = modAITypes.enuAIMeasurementType.nTechnicalAnalysis Or tInput.nType = modAITypes.enuAIMeasurementType.nFinancialEnvironment Then
+		If tInput.nType = OSUtility.enuAIMeasurementType.enuSystem Or tInput.nType = OSUtility.enuAIMeasurementType.enuSystem Then
 			'get the parameters and add them
 			If Not tInput.oSystem Is Nothing Then
 				Dim i As Integer

@@ -16,14 +16,14 @@ Partial Public Class ctlAIEditor
     ''' <summary>
     ''' Adds a trading-system row, or with bEdit refreshes row nRow. No compile is done.
     ''' </summary>
-    Private Sub AddSystem(tInput As modAITypes.TypeInput, bEdit As Boolean, nRow As Integer, bRaiseIndividualAddEvent As Boolean)
+    Private Sub AddSystem(tInput As OSUtility.TypeInput, bEdit As Boolean, nRow As Integer, bRaiseIndividualAddEvent As Boolean)
 
         Dim dvr As DataRowView
         Dim nNumInputs As Integer
 
         If Not bEdit Then
 
-            tInput.nType = modAITypes.enuAIMeasurementType.System
+            tInput.nType = OSUtility.enuAIMeasurementType.enuSystem
 
             dvr = mdvAIEditor.AddNew()
 
@@ -86,9 +86,9 @@ Partial Public Class ctlAIEditor
             dvr("Dynamic") = tInput.bDynamic
 
             Select Case tInput.nSignal
-                Case modAITypes.enuAISignalType.Long
+                Case OSUtility.enuAISignalType.enuLong
                     dvr("Signal") = "Long"
-                Case modAITypes.enuAISignalType.Short
+                Case OSUtility.enuAISignalType.enuShort
                     dvr("Signal") = "Short"
                 Case Else
                     dvr("Signal") = "Both"
@@ -96,13 +96,13 @@ Partial Public Class ctlAIEditor
 
             ' Req, FrequencyDomain and FDParent exist only for Consensus Marginal; the binning
             ' columns exist only for Machine Learning.
-            If mnAIType = modAITypes.enuAIType.ConsensusMarginal Then
+            If mnAIType = OSUtility.enuAIType.eGeneticAlgorithm Then
                 dvr("Req") = tInput.bRequired
                 dvr("FrequencyDomain") = tInput.bFrequencyDomain
                 dvr("FDParent") = tInput.nFrequencyDomain
             End If
 
-            If mnAIType = modAITypes.enuAIType.MachineLearning Then
+            If mnAIType = OSUtility.enuAIType.eNeuralNet Then
                 dvr("Method") = tInput.tBinSettings.nBinningMethod
                 dvr("BinsSamples") = tInput.tBinSettings.nNumBinsSamples
                 dvr("Min") = tInput.tBinSettings.fMinBin
@@ -123,7 +123,7 @@ Partial Public Class ctlAIEditor
 
         'If we are in the Consensus Marginal AI od XBM and Post training, need to add to the chart directly instead
         'of re-initializing the chart
-        If mnAIType = modAITypes.enuAIType.ConsensusMarginal AndAlso mbPostTraining AndAlso Not mbDynamic Then
+        If mnAIType = OSUtility.enuAIType.eGeneticAlgorithm AndAlso mbPostTraining AndAlso Not mbDynamic Then
 
             ' This flag gates only the per-input events. The other branch raises AddNewInput(True)
             ' regardless.
@@ -132,7 +132,7 @@ Partial Public Class ctlAIEditor
             End If
 
             If bRaiseIndividualAddEvent Then
-                RaiseEvent AddInput(New modAITypes.TypeInput() {tInput})
+                RaiseEvent AddInput(New OSUtility.TypeInput() {tInput})
             End If
 
         Else
@@ -148,7 +148,7 @@ Partial Public Class ctlAIEditor
     ''' bCompileOnly is set. Returns False only on a compile error. With bSkipCompile nothing is
     ''' vetted and the result is True.
     ''' </summary>
-    Private Function AddMeasurement(tInput As modAITypes.TypeInput, bEdit As Boolean, nInput As Integer, bCompileOnly As Boolean, Optional bSkipCompile As Boolean = False, Optional bFailSilent As Boolean = False, Optional bRaiseIndividualAddEvent As Boolean = True) As Boolean
+    Private Function AddMeasurement(tInput As OSUtility.TypeInput, bEdit As Boolean, nInput As Integer, bCompileOnly As Boolean, Optional bSkipCompile As Boolean = False, Optional bFailSilent As Boolean = False, Optional bRaiseIndividualAddEvent As Boolean = True) As Boolean
 
         'Measurement
         Dim dvr As DataRowView
@@ -170,22 +170,22 @@ Partial Public Class ctlAIEditor
 
         If Not bSkipCompile Then
             ' Attempt to compile it.
-            If mnAIType = modAITypes.enuAIType.MachineLearning Then
+            If mnAIType = OSUtility.enuAIType.eNeuralNet Then
 
                 'Measurements do not matter for MachineLearning - just delete and re-create
                 ' Delete function script if previously vetted as a boolean.
-                OSVBA.CIDE.DeleteScript(sIndicatorBaseName, enumVBAScriptType.BooleanBinningFunction, msProject)
+                OSVBA.CIDE.DeleteScript(sIndicatorBaseName, enumVBAScriptType.enuBoolFunc, msProject)
                 ' Delete binning script previously vetted as Public or Private.
-                OSVBA.CIDE.DeleteScript(sIndicatorBaseName, enumVBAScriptType.NBinningFunction, msProject)
-                OSVBA.CIDE.SaveScript(enumVBAScriptType.NBinningFunction, msProject, sIndicatorBaseName, "Return " & tInput.sFormula, True)
+                OSVBA.CIDE.DeleteScript(sIndicatorBaseName, enumVBAScriptType.enuFloatFunc, msProject)
+                OSVBA.CIDE.SaveScript(enumVBAScriptType.enuFloatFunc, msProject, sIndicatorBaseName, "Return " & tInput.sFormula, True)
                 ' Machine Learning compiles the Default project; other types compile AITSSignals.
-                OSVBA.CIDE.GetInstance().Compile(enuVBACompileProject.Default, msProject, False, False, False, False, Date.MinValue, sFileNPROJ)
+                OSVBA.CIDE.GetInstance().Compile(enuVBACompileProject.enuCompileStrategies, msProject, False, False, False, False, Date.MinValue, sFileNPROJ)
             Else
                 If bEdit Then
-                    OSVBA.CIDE.DeleteScript(sIndicatorBaseName, enumVBAScriptType.Calculate, msProject)
+                    OSVBA.CIDE.DeleteScript(sIndicatorBaseName, enumVBAScriptType.enuFloatFunc, msProject)
                 End If
-                OSVBA.CIDE.SaveScript(enumVBAScriptType.Calculate, msProject, sIndicatorBaseName, "Return " & tInput.sFormula, True)
-                OSVBA.CIDE.GetInstance().Compile(enuVBACompileProject.AITSSignals, msProject, False, False, False, False, Date.MinValue, sFileNPROJ)
+                OSVBA.CIDE.SaveScript(enumVBAScriptType.enuFloatFunc, msProject, sIndicatorBaseName, "Return " & tInput.sFormula, True)
+                OSVBA.CIDE.GetInstance().Compile(enuVBACompileProject.enuCompileStrategies, msProject, False, False, False, False, Date.MinValue, sFileNPROJ)
             End If
 
             ' A non-blank sFileNPROJ after Compile is taken as a failure.
@@ -200,7 +200,7 @@ Partial Public Class ctlAIEditor
                 ' Report on errors and delete versions that did compile.
                 Dim aVBAErrors As OSVBA.CIDE.VBAErrorMsg() = OSVBA.CIDE.GetFailedFileVBAErrorMsg(sFileNPROJ)
 
-                OSVBA.CIDE.DeleteFailedScripts(aVBAErrors, enumVBAScriptType.Calculate, msProject)
+                OSVBA.CIDE.DeleteFailedScripts(aVBAErrors, enumVBAScriptType.enuFloatFunc, msProject)
                 sMsg = OSVBA.CIDE.ConvertErrorMsgIntoString(aVBAErrors, False, True, msProject)
                 MsgBox(TL("This measurement input has compiling errors: %1", vbNewLine & sMsg & vbNewLine), MsgBoxStyle.Exclamation, TL("Compile error"))
             End If
@@ -208,12 +208,12 @@ Partial Public Class ctlAIEditor
         ElseIf Not bCompileOnly Then
 
             tInput.nTolerance = -1 'Tolerance no longer used, but 'nTolerance' will still be saved to signal meta-data file under Combination & Consensus Matrix
-            tInput.nType = modAITypes.enuAIMeasurementType.Measurement
+            tInput.nType = OSUtility.enuAIMeasurementType.enuMeasurement
             dvr = mdvAIEditor.AddNew()
 
             dvr("Number") = nNumInputs + 1
             dvr("Input") = tInput.sFormula
-            If mnAIType = modAITypes.enuAIType.ConsensusBoolean Then
+            If mnAIType = OSUtility.enuAIType.eConditionalLearning Then
                 dvr("Condition") = tInput.sCondition
             End If
             If tInput.sSymbol Is Nothing Then
@@ -225,21 +225,21 @@ Partial Public Class ctlAIEditor
             dvr("Dynamic") = tInput.bDynamic
 
             Select Case tInput.nSignal
-                Case modAITypes.enuAISignalType.Long
+                Case OSUtility.enuAISignalType.enuLong
                     dvr("Signal") = "Long"
-                Case modAITypes.enuAISignalType.Short
+                Case OSUtility.enuAISignalType.enuShort
                     dvr("Signal") = "Short"
                 Case Else
                     dvr("Signal") = "Both"
             End Select
 
-            If mnAIType = modAITypes.enuAIType.ConsensusMarginal Then
+            If mnAIType = OSUtility.enuAIType.eGeneticAlgorithm Then
                 dvr("Req") = tInput.bRequired
                 dvr("FrequencyDomain") = tInput.bFrequencyDomain
                 dvr("FDParent") = tInput.nFrequencyDomain
             End If
 
-            If mnAIType = modAITypes.enuAIType.MachineLearning Then
+            If mnAIType = OSUtility.enuAIType.eNeuralNet Then
                 dvr("Method") = tInput.tBinSettings.nBinningMethod
                 dvr("BinsSamples") = tInput.tBinSettings.nNumBinsSamples
                 dvr("Min") = tInput.tBinSettings.fMinBin
@@ -257,14 +257,14 @@ Partial Public Class ctlAIEditor
 
             'If we are in the Consensus Marginal AI or XBM and Post training, need to add to the chart directly instead
             'of re-initializing the chart
-            If mnAIType = modAITypes.enuAIType.ConsensusMarginal AndAlso mbPostTraining AndAlso Not mbDynamic Then
+            If mnAIType = OSUtility.enuAIType.eGeneticAlgorithm AndAlso mbPostTraining AndAlso Not mbDynamic Then
 
                 If bRaiseIndividualAddEvent Then
                     RaiseEvent AddNewInput(False)
                 End If
 
                 If bRaiseIndividualAddEvent Then
-                    RaiseEvent AddInput(New modAITypes.TypeInput() {tInput})
+                    RaiseEvent AddInput(New OSUtility.TypeInput() {tInput})
                 End If
 
             Else
@@ -279,10 +279,10 @@ Partial Public Class ctlAIEditor
         If Not bSkipCompile Then
 
             ' Delete the script.
-            If mnAIType = modAITypes.enuAIType.MachineLearning Then
-                OSVBA.CIDE.DeleteScript(sIndicatorBaseName, enumVBAScriptType.NBinningFunction, msProject)
+            If mnAIType = OSUtility.enuAIType.eNeuralNet Then
+                OSVBA.CIDE.DeleteScript(sIndicatorBaseName, enumVBAScriptType.enuFloatFunc, msProject)
             Else
-                OSVBA.CIDE.DeleteScript(sIndicatorBaseName, enumVBAScriptType.Calculate, msProject)
+                OSVBA.CIDE.DeleteScript(sIndicatorBaseName, enumVBAScriptType.enuFloatFunc, msProject)
             End If
 
         End If
@@ -294,7 +294,7 @@ Partial Public Class ctlAIEditor
     ''' <summary>
     ''' No compile is done and the result is always True. Binning columns are not written.
     ''' </summary>
-    Private Function AddSymbolOrGroupOrFilter(tInput As modAITypes.TypeInput, nMeasurementType As modAITypes.enuAIMeasurementType, bRaiseIndividualAddEvent As Boolean) As Boolean
+    Private Function AddSymbolOrGroupOrFilter(tInput As OSUtility.TypeInput, nMeasurementType As OSUtility.enuAIMeasurementType, bRaiseIndividualAddEvent As Boolean) As Boolean
 
         'Symbol or Group or Filter
         Dim dvr As DataRowView
@@ -314,15 +314,15 @@ Partial Public Class ctlAIEditor
         dvr("Dynamic") = tInput.bDynamic
 
         Select Case tInput.nSignal
-            Case modAITypes.enuAISignalType.Long
+            Case OSUtility.enuAISignalType.enuLong
                 dvr("Signal") = "Long"
-            Case modAITypes.enuAISignalType.Short
+            Case OSUtility.enuAISignalType.enuShort
                 dvr("Signal") = "Short"
             Case Else
                 dvr("Signal") = "Both"
         End Select
 
-        If mnAIType = modAITypes.enuAIType.ConsensusMarginal Then
+        If mnAIType = OSUtility.enuAIType.eGeneticAlgorithm Then
             dvr("Req") = tInput.bRequired
             dvr("FrequencyDomain") = tInput.bFrequencyDomain
             dvr("FDParent") = tInput.nFrequencyDomain
@@ -336,14 +336,14 @@ Partial Public Class ctlAIEditor
 
         'If we are in the Consensus Marginal AI and Post training, need to add to the chart directly instead
         'of re-initializing the chart
-        If mnAIType = modAITypes.enuAIType.ConsensusMarginal AndAlso mbPostTraining AndAlso Not mbDynamic Then
+        If mnAIType = OSUtility.enuAIType.eGeneticAlgorithm AndAlso mbPostTraining AndAlso Not mbDynamic Then
 
             If bRaiseIndividualAddEvent Then
                 RaiseEvent AddNewInput(False)
             End If
 
             If bRaiseIndividualAddEvent Then
-                RaiseEvent AddInput(New modAITypes.TypeInput() {tInput})
+                RaiseEvent AddInput(New OSUtility.TypeInput() {tInput})
             End If
 
         Else
@@ -360,7 +360,7 @@ Partial Public Class ctlAIEditor
         Dim sStackTrace As String = String.Empty
 
         Try
-            If mnAIType = modAITypes.enuAIType.ConsensusBoolean Then
+            If mnAIType = OSUtility.enuAIType.eConditionalLearning Then
                 Dim s As String = TL("Select one variable to add a condition for")
                 If tdbAIEditor.SelectedRows.Count <> 1 Then
                     MsgBox(s, MsgBoxStyle.Exclamation, TL("Consensus"))
@@ -372,12 +372,12 @@ Partial Public Class ctlAIEditor
                         MsgBox(s, MsgBoxStyle.Exclamation, TL("Consensus"))
                         Exit Sub
                     Else
-                        Dim i As modAITypes.TypeInput = matInputs(nRow + 1)
+                        Dim i As OSUtility.TypeInput = matInputs(nRow + 1)
 
                         'Open Formula Builder
                         Dim ff As New OSVBA.frmFormulaBuilder
                         ' The title shows the 1-based input number.
-                        ff.Initialize("Edit Condition " & nRow + 1, Editor.Enums.UserType.AITrainBoolean)
+                        ff.Initialize("Edit Condition " & nRow + 1, Editor.Enums.UserType.NormalUser)
                         ff.ShowSaveToLibraryButton = False
                         ff.ShowSymbolButton = False
                         ff.FormulaText = i.sCondition
@@ -407,7 +407,7 @@ Partial Public Class ctlAIEditor
                     End If
                 End If
 
-            ElseIf mnAIType = modAITypes.enuAIType.ConsensusMarginal Then
+            ElseIf mnAIType = OSUtility.enuAIType.eGeneticAlgorithm Then
                 mnuImport_Click(Nothing, Nothing) 'Consensus Marginal AI Editor is used for triggers and filters
             End If
 
@@ -422,7 +422,7 @@ Partial Public Class ctlAIEditor
     ''' Like AddMeasurement, but for Boolean inputs, or for the Condition of an existing input when
     ''' bCondition is set. With bEdit, nInput is a 0-based grid row.
     ''' </summary>
-    Private Function AddBoolean(tInput As modAITypes.TypeInput, bEdit As Boolean, nInput As Integer, bCondition As Boolean, bCompileOnly As Boolean, Optional bSkipCompile As Boolean = False, Optional bFailSilent As Boolean = False, Optional bRaiseAddEvent As Boolean = True) As Boolean
+    Private Function AddBoolean(tInput As OSUtility.TypeInput, bEdit As Boolean, nInput As Integer, bCondition As Boolean, bCompileOnly As Boolean, Optional bSkipCompile As Boolean = False, Optional bFailSilent As Boolean = False, Optional bRaiseAddEvent As Boolean = True) As Boolean
 
         'Condition or Boolean
         Dim dvr As DataRowView
@@ -450,21 +450,21 @@ Partial Public Class ctlAIEditor
         Dim bCompileError As Boolean
 
         If Not bSkipCompile Then
-            If mnAIType = modAITypes.enuAIType.MachineLearning Then
+            If mnAIType = OSUtility.enuAIType.eNeuralNet Then
 
                 'Measurements do not matter for MachineLearning - just delete and re-create
                 ' Delete function script if previously vetted as a boolean.
-                OSVBA.CIDE.DeleteScript(sIndicatorBaseName, enumVBAScriptType.BooleanBinningFunction, msProject)
+                OSVBA.CIDE.DeleteScript(sIndicatorBaseName, enumVBAScriptType.enuBoolFunc, msProject)
                 ' Delete binning script previously vetted as Public or Private.
-                OSVBA.CIDE.DeleteScript(sIndicatorBaseName, enumVBAScriptType.NBinningFunction, msProject)
-                OSVBA.CIDE.SaveScript(enumVBAScriptType.BooleanBinningFunction, msProject, sIndicatorBaseName, "Return " & sFormula, True)
-                OSVBA.CIDE.GetInstance().Compile(enuVBACompileProject.Default, msProject, False, False, False, False, Date.MinValue, sFileNPROJ)
+                OSVBA.CIDE.DeleteScript(sIndicatorBaseName, enumVBAScriptType.enuFloatFunc, msProject)
+                OSVBA.CIDE.SaveScript(enumVBAScriptType.enuBoolFunc, msProject, sIndicatorBaseName, "Return " & sFormula, True)
+                OSVBA.CIDE.GetInstance().Compile(enuVBACompileProject.enuCompileStrategies, msProject, False, False, False, False, Date.MinValue, sFileNPROJ)
             Else
                 If bEdit Then
-                    OSVBA.CIDE.DeleteScript(sIndicatorBaseName, enumVBAScriptType.Boolean, msProject)
+                    OSVBA.CIDE.DeleteScript(sIndicatorBaseName, enumVBAScriptType.enuBoolFunc, msProject)
                 End If
-                OSVBA.CIDE.SaveScript(enumVBAScriptType.Boolean, msProject, sIndicatorBaseName, "Return " & sFormula, True)
-                OSVBA.CIDE.GetInstance().Compile(enuVBACompileProject.AITSSignals, msProject, False, False, False, False, Date.MinValue, sFileNPROJ)
+                OSVBA.CIDE.SaveScript(enumVBAScriptType.enuBoolFunc, msProject, sIndicatorBaseName, "Return " & sFormula, True)
+                OSVBA.CIDE.GetInstance().Compile(enuVBACompileProject.enuCompileStrategies, msProject, False, False, False, False, Date.MinValue, sFileNPROJ)
             End If
 
             bCompileError = sFileNPROJ IsNot Nothing AndAlso sFileNPROJ.Trim.Length > 0
@@ -475,7 +475,7 @@ Partial Public Class ctlAIEditor
                 ' Report on errors and delete versions that did compile.
                 Dim aVBAErrors As OSVBA.CIDE.VBAErrorMsg() = OSVBA.CIDE.GetFailedFileVBAErrorMsg(sFileNPROJ)
 
-                OSVBA.CIDE.DeleteFailedScripts(aVBAErrors, enumVBAScriptType.Boolean, msProject)
+                OSVBA.CIDE.DeleteFailedScripts(aVBAErrors, enumVBAScriptType.enuBoolFunc, msProject)
                 sMsg = OSVBA.CIDE.ConvertErrorMsgIntoString(aVBAErrors, False, True, msProject)
                 MsgBox(TL("This boolean input has compiling errors: %1", vbNewLine & sMsg & vbNewLine), MsgBoxStyle.Exclamation, TL("Compile error"))
             End If
@@ -488,7 +488,7 @@ Partial Public Class ctlAIEditor
                 ' values.
                 dvr = mdvAIEditor.Item(nInput)
                 dvr("Input") = tInput.sFormula
-                If mnAIType = modAITypes.enuAIType.ConsensusBoolean Then
+                If mnAIType = OSUtility.enuAIType.eConditionalLearning Then
                     dvr("Condition") = tInput.sCondition
                 End If
                 If tInput.sSymbol Is Nothing Then
@@ -503,7 +503,7 @@ Partial Public Class ctlAIEditor
             Else
 
                 tInput.nTolerance = -1 'Tolerance no longer used
-                tInput.nType = modAITypes.enuAIMeasurementType.Boolean
+                tInput.nType = OSUtility.enuAIMeasurementType.enuBoolean
                 dvr = mdvAIEditor.AddNew()
 
                 dvr("Number") = nNumInputs + 1
@@ -517,21 +517,21 @@ Partial Public Class ctlAIEditor
                 dvr("Dynamic") = tInput.bDynamic
 
                 Select Case tInput.nSignal
-                    Case modAITypes.enuAISignalType.Long
+                    Case OSUtility.enuAISignalType.enuLong
                         dvr("Signal") = "Long"
-                    Case modAITypes.enuAISignalType.Short
+                    Case OSUtility.enuAISignalType.enuShort
                         dvr("Signal") = "Short"
                     Case Else
                         dvr("Signal") = "Both"
                 End Select
 
-                If mnAIType = modAITypes.enuAIType.ConsensusMarginal Then
+                If mnAIType = OSUtility.enuAIType.eGeneticAlgorithm Then
                     dvr("Req") = tInput.bRequired
                     dvr("FrequencyDomain") = tInput.bFrequencyDomain
                     dvr("FDParent") = tInput.nFrequencyDomain
                 End If
 
-                If mnAIType = modAITypes.enuAIType.MachineLearning Then
+                If mnAIType = OSUtility.enuAIType.eNeuralNet Then
                     dvr("Method") = tInput.tBinSettings.nBinningMethod
                     dvr("BinsSamples") = tInput.tBinSettings.nNumBinsSamples
                     dvr("Min") = tInput.tBinSettings.fMinBin
@@ -551,14 +551,14 @@ Partial Public Class ctlAIEditor
 
             'If we are in the Consensus Marginal AI and Post training, need to add to the chart directly instead
             'of re-initializing the chart
-            If mnAIType = modAITypes.enuAIType.ConsensusMarginal AndAlso mbPostTraining AndAlso Not mbDynamic Then
+            If mnAIType = OSUtility.enuAIType.eGeneticAlgorithm AndAlso mbPostTraining AndAlso Not mbDynamic Then
 
                 If bRaiseAddEvent Then
                     RaiseEvent AddNewInput(False)
                 End If
 
                 If bRaiseAddEvent Then
-                    RaiseEvent AddInput(New modAITypes.TypeInput() {tInput})
+                    RaiseEvent AddInput(New OSUtility.TypeInput() {tInput})
                 End If
 
             Else
@@ -572,13 +572,13 @@ Partial Public Class ctlAIEditor
         If Not bSkipCompile Then
 
             ' Delete the script.
-            If mnAIType = modAITypes.enuAIType.MachineLearning Then
+            If mnAIType = OSUtility.enuAIType.eNeuralNet Then
 
-                OSVBA.CIDE.DeleteScript(sIndicatorBaseName, enumVBAScriptType.BooleanBinningFunction, msProject)
+                OSVBA.CIDE.DeleteScript(sIndicatorBaseName, enumVBAScriptType.enuBoolFunc, msProject)
 
             Else
 
-                OSVBA.CIDE.DeleteScript(sIndicatorBaseName, enumVBAScriptType.Boolean, msProject)
+                OSVBA.CIDE.DeleteScript(sIndicatorBaseName, enumVBAScriptType.enuBoolFunc, msProject)
 
             End If
 
@@ -607,7 +607,7 @@ Partial Public Class ctlAIEditor
 
         Dim anInputsGrid(anSelectedRows.Length - 1) As Integer
         ' Slot 0 is a placeholder, which keeps atInputs 1-based like matInputs.
-        Dim atInputs(0) As modAITypes.TypeInput
+        Dim atInputs(0) As OSUtility.TypeInput
         Dim nFrequencyDomainParent As Integer = 0
         Dim nPreviousFrequencyDomain As Integer = 0
         Dim colInputs As Collection
@@ -620,7 +620,7 @@ Partial Public Class ctlAIEditor
                 dvr = mdvAIEditor.Item(nRow)
                 ' In Consensus Marginal without data filters, selecting a frequency-domain row
                 ' marks its parent's number, so the whole group is deleted.
-                If mnAIType = modAITypes.enuAIType.ConsensusMarginal AndAlso Not mbDataFilters AndAlso CBool(dvr("FrequencyDomain")) Then
+                If mnAIType = OSUtility.enuAIType.eGeneticAlgorithm AndAlso Not mbDataFilters AndAlso CBool(dvr("FrequencyDomain")) Then
                     anInputsGrid(nInput) = CInt(dvr("FDParent"))
                 Else
                     anInputsGrid(nInput) = CInt(dvr("Number"))
@@ -630,7 +630,7 @@ Partial Public Class ctlAIEditor
 
         'Keep the inputs that are to be deleted and remove them from matInputs
         For nInput = 1 To matInputs.Length - 1
-            If matInputs(nInput).bFrequencyDomain AndAlso mnAIType = modAITypes.enuAIType.ConsensusMarginal AndAlso Not mbDataFilters Then
+            If matInputs(nInput).bFrequencyDomain AndAlso mnAIType = OSUtility.enuAIType.eGeneticAlgorithm AndAlso Not mbDataFilters Then
                 nInputNumber = matInputs(nInput).nFrequencyDomain
             Else
                 nInputNumber = matInputs(nInput).nNumber
@@ -672,7 +672,7 @@ Partial Public Class ctlAIEditor
 
         InitData(colInputs, mbShowLong)
 
-        If mnAIType = modAITypes.enuAIType.ConsensusMarginal AndAlso mbPostTraining AndAlso Not mbDynamic Then
+        If mnAIType = OSUtility.enuAIType.eGeneticAlgorithm AndAlso mbPostTraining AndAlso Not mbDynamic Then
             ' These are the old input numbers, from before renumbering.
             RaiseEvent DeleteInputs(anInputsGrid)
             RaiseEvent AddNewInput(True)

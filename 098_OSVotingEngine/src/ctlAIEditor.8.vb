@@ -11,28 +11,28 @@ Partial Public Class ctlAIEditor
 
 #Region " Events "
 
-    Friend Delegate Sub AddGeneToKBsEventHandler(ByVal nType As OSUtility.modAITypes.enuAIMeasurementType)
+    Public Delegate Sub AddGeneToKBsEventHandler(ByVal nType As OSUtility.enuAIMeasurementType)
 
-    Friend Delegate Sub AddInputEventHandler(ByVal anInputs() As OSUtility.modAITypes.TypeInput)
+    Public Delegate Sub AddInputEventHandler(ByVal anInputs() As OSUtility.TypeInput)
 
     Public Delegate Sub AddNewInputEventHandler(ByVal bSetDirtyFlag As Boolean)
 
-    Friend Delegate Sub DeleteInputsEventHandler(ByVal anDeleteInput() As Integer)
+    Public Delegate Sub DeleteInputsEventHandler(ByVal anDeleteInput() As Integer)
 
-    Friend Delegate Sub DeleteKBsEventHandler(ByVal bDeleteSamples As Boolean, ByVal bDeleteRules As Boolean)
+    Public Delegate Sub DeleteKBsEventHandler(ByVal bDeleteSamples As Boolean, ByVal bDeleteRules As Boolean)
 
     Friend Delegate Sub DisableFrequencyDomainEventHandler(ByRef anDisableGenes() As Integer)
 
-    Friend Delegate Sub EditInputEventHandler(ByVal nInput As Integer, ByVal tInput As OSUtility.modAITypes.TypeInput, _
-    ByVal nSignalNew As OSUtility.modAITypes.enuAISignalType)
+    Friend Delegate Sub EditInputEventHandler(ByVal nInput As Integer, ByVal tInput As OSUtility.TypeInput, _
+    ByVal nSignalNew As OSUtility.enuAISignalType)
 
-    Friend Delegate Sub GetCannedSettingsEventHandler(ByRef atCannedSettings As OSGeneticAlgorithmSolver.CGeneticAlgorithm.TypeGALookup)
+    Public Delegate Sub GetCannedSettingsEventHandler(ByRef atCannedSettings As OSGeneticAlgorithmSolver.CGeneticAlgorithm.TypeGALookup)
 
     Friend Delegate Sub IsTrainedEventHandler(ByRef bTrained As Boolean)
 
     Friend Delegate Sub RemoveGeneFromKBsEventHandler(ByVal nGene As Integer, ByVal bLong As Boolean)
 
-    Friend Delegate Sub RemoveListOfInputsEventHandler()
+    Public Delegate Sub RemoveListOfInputsEventHandler()
 
     Friend Delegate Sub SelectedInputChangedEventHandler()
 
@@ -65,7 +65,7 @@ Partial Public Class ctlAIEditor
 106:                ThisBM = tdbAIEditor.SelectedRows.Item(nRow)
 108:                If ThisBM >= 0 And ThisBM < mdvAIEditor.Count Then
 110:                    DrvCurrentRow = mdvAIEditor.Item(ThisBM)
-112:                    If mnAIType = OSUtility.modAITypes.enuAIType.SignalGenerator AndAlso Not mbDataFilters Then
+112:                    If mnAIType = OSUtility.enuAIType.eGeneticAlgorithm AndAlso Not mbDataFilters Then
 114:                        If DrvCurrentRow.Item("FrequencyDomain") Then
 116:                            bFrequencyDomain = True
 118:                            bRequired = DrvCurrentRow.Item("Req")
@@ -169,8 +169,8 @@ Partial Public Class ctlAIEditor
 100:        If anInputList Is Nothing Then Exit Sub
 102:        For nInput = 0 To anInputList.Length - 1
 104:            nOldIndex = anInputList(nInput) - nOffset
-106:            If matInputs(nOldIndex).nSignal = OSUtility.modAITypes.enuAISignalType.Both Then
-108:                matInputs(nOldIndex).nSignal = IIf(bLong, OSUtility.modAITypes.enuAISignalType.Long, OSUtility.modAITypes.enuAISignalType.Short)
+106:            If matInputs(nOldIndex).nSignal = OSUtility.enuAISignalType.enuBoth Then
+108:                matInputs(nOldIndex).nSignal = IIf(bLong, OSUtility.enuAISignalType.enuLong, OSUtility.enuAISignalType.enuShort)
                 Else
 110:                nOptionsEnd = matInputs.Length - 1
 112:                For i = nOldIndex To nOptionsEnd - 1

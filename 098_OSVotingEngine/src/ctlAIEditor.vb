@@ -49,7 +49,7 @@ Partial Public Class ctlAIEditor
     Private matInputs() As TypeInput
     Private msProject As String
     Private msVBABaseName As String
-    Private mnAIType As OSUtility.modAITypes.enuAIType
+    Private mnAIType As OSUtility.enuAIType
     Private mbDataFilters As Boolean
     Private mbDisplay As Boolean
     Private mbCopyPaste As Boolean

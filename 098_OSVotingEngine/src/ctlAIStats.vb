@@ -58,7 +58,7 @@ Friend Class ctlAIStats
         tdbStatistics.Splits(0).DisplayColumns("Lower Quartile").Locked = True
         tdbStatistics.Splits(0).DisplayColumns("St Dev").Locked = True
         tdbStatistics.Splits(0).DisplayColumns("Samples").Locked = True
-        moGridStatistics = New OSUtility.CGrid(tdbStatistics, OSUtility.CGrid.enuMultiSelect.Yes, False)
+        moGridStatistics = New OSUtility.CGrid(tdbStatistics, OSUtility.CGrid.enuMultiSelect.enuMultiSelectExtended, False)
         ' This overrides the designer's False so that rows can be selected.
         tdbStatistics.AllowRowSelect = True
     End Sub

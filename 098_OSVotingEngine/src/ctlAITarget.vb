@@ -104,11 +104,11 @@ Friend Class ctlAITarget
         ' If Term matches none of the three, no radio is checked. GetValues then leaves
         ' oStopNPP.Term as it was.
         Select Case oStopNPP.Term
-            Case EldeLin.enuTerm.Short
+            Case EldeLin.enuTerm.enuTermShort
                 optTermShort.Checked = True
-            Case EldeLin.enuTerm.Medium
+            Case EldeLin.enuTerm.enuTermMedium
                 optTermMedium.Checked = True
-            Case EldeLin.enuTerm.Long
+            Case EldeLin.enuTerm.enuTermLong
                 optTermLong.Checked = True
         End Select
 
@@ -195,11 +195,11 @@ Friend Class ctlAITarget
 
         Select Case True
             Case optTermShort.Checked
-                oStopNPP.Term = EldeLin.enuTerm.Short
+                oStopNPP.Term = EldeLin.enuTerm.enuTermShort
             Case optTermMedium.Checked
-                oStopNPP.Term = EldeLin.enuTerm.Medium
+                oStopNPP.Term = EldeLin.enuTerm.enuTermMedium
             Case optTermLong.Checked
-                oStopNPP.Term = EldeLin.enuTerm.Long
+                oStopNPP.Term = EldeLin.enuTerm.enuTermLong
         End Select
 
         nType = cmbFitness.SelectedIndex
@@ -299,12 +299,12 @@ Friend Class ctlAITarget
             sFormula = txtVBATargetShort.Text
         End If
 
-        OSVBA.CIDE.SaveScript(EldeLin.enumVBAScriptType.Target, msProject, msVBABaseName & sEnd, "Return " & sFormula, True)
-        OSVBA.CIDE.GetInstance.Compile(EldeLin.enuVBACompileProject.Strategy, msProject, False, False, False, True, Nothing, sTmp)
+        OSVBA.CIDE.SaveScript(EldeLin.enumVBAScriptType.enuFloatFunc, msProject, msVBABaseName & sEnd, "Return " & sFormula, True)
+        OSVBA.CIDE.GetInstance.Compile(EldeLin.enuVBACompileProject.enuCompileStrategies, msProject, False, False, False, True, Nothing, sTmp)
 
         If Not sTmp Is Nothing AndAlso sTmp.Trim.Length > 0 Then
             oErrors = OSVBA.CIDE.GetFailedFileVBAErrorMsg(sTmp)
-            OSVBA.CIDE.DeleteFailedScripts(oErrors, EldeLin.enumVBAScriptType.Target, msProject)
+            OSVBA.CIDE.DeleteFailedScripts(oErrors, EldeLin.enumVBAScriptType.enuFloatFunc, msProject)
             sErrMsg = OSVBA.CIDE.ConvertErrorMsgIntoString(oErrors, False, True, "AI")
 
             ' The localization key is built with Long or Short already inserted.
@@ -330,7 +330,7 @@ Friend Class ctlAITarget
 
         sEnd = CStr(IIf(bLong, "Long", "Short"))
 
-        oForm.Initialize(EldeLin.modLocalize.TL("Add " & sEnd & "Target Measurement"), Editor.Enums.UserType.AVant)
+        oForm.Initialize(EldeLin.modLocalize.TL("Add " & sEnd & "Target Measurement"), Editor.Enums.UserType.Master)
         oForm.ShowSaveToLibraryButton = False
 
         oForm.ShowSymbolButton = False
@@ -344,16 +344,16 @@ Friend Class ctlAITarget
         If oForm.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             If bLong Then
                 txtVBATargetLong.Text = oForm.FormulaText
-                OSVBA.CIDE.SaveScript(EldeLin.enumVBAScriptType.Target, msProject, msVBABaseName & sEnd, "Return " & txtVBATargetLong.Text, True)
+                OSVBA.CIDE.SaveScript(EldeLin.enumVBAScriptType.enuFloatFunc, msProject, msVBABaseName & sEnd, "Return " & txtVBATargetLong.Text, True)
             Else
                 txtVBATargetShort.Text = oForm.FormulaText
-                OSVBA.CIDE.SaveScript(EldeLin.enumVBAScriptType.Target, msProject, msVBABaseName & sEnd, "Return " & txtVBATargetShort.Text, True)
+                OSVBA.CIDE.SaveScript(EldeLin.enumVBAScriptType.enuFloatFunc, msProject, msVBABaseName & sEnd, "Return " & txtVBATargetShort.Text, True)
             End If
-            OSVBA.CIDE.GetInstance.Compile(EldeLin.enuVBACompileProject.Strategy, msProject, False, False, False, True, Nothing, sTmp)
+            OSVBA.CIDE.GetInstance.Compile(EldeLin.enuVBACompileProject.enuCompileStrategies, msProject, False, False, False, True, Nothing, sTmp)
 
             If Not sTmp Is Nothing AndAlso sTmp.Trim.Length > 0 Then
                 oErrors = OSVBA.CIDE.GetFailedFileVBAErrorMsg(sTmp)
-                OSVBA.CIDE.DeleteFailedScripts(oErrors, EldeLin.enumVBAScriptType.Target, msProject)
+                OSVBA.CIDE.DeleteFailedScripts(oErrors, EldeLin.enumVBAScriptType.enuFloatFunc, msProject)
                 sErrMsg = OSVBA.CIDE.ConvertErrorMsgIntoString(oErrors, False, True, "AI")
 
                 MsgBox(EldeLin.modLocalize.TL("The target has compiling errors: %1", New Object() {vbCrLf & sErrMsg & vbCrLf}), MsgBoxStyle.Exclamation, EldeLin.modLocalize.TL("Compile error"))
@@ -415,7 +415,7 @@ Friend Class ctlAITarget
                 Case sender Is chkRecencyWeighting : s = New String() {Nothing, Nothing, "Weighting"}
             End Select
 
-            mdelAddParam.Invoke(s, EldeLin.enuFieldType.Percent, True, -1, 0, 1)
+            mdelAddParam.Invoke(s, EldeLin.enuFieldType.enuFieldTypeSingle, True, -1, 0, 1)
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackTrace)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStackTrace, True)
         End Try
@@ -542,7 +542,7 @@ Friend Class ctlAITarget
                 Exit Sub
             End If
 
-            mdelAddParam.Invoke(New String() {Nothing, Nothing, "Target Calculation"}, EldeLin.enuFieldType.List, True, 0, 6, 1)
+            mdelAddParam.Invoke(New String() {Nothing, Nothing, "Target Calculation"}, EldeLin.enuFieldType.enuFieldTypeLong, True, 0, 6, 1)
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackTrace)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStackTrace, True)
         End Try
@@ -558,7 +558,7 @@ Friend Class ctlAITarget
                 Exit Sub
             End If
 
-            mdelAddParam.Invoke(New String() {Nothing, Nothing, "Target"}, EldeLin.enuFieldType.List, True, 0, 2, 1)
+            mdelAddParam.Invoke(New String() {Nothing, Nothing, "Target"}, EldeLin.enuFieldType.enuFieldTypeLong, True, 0, 2, 1)
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackTrace)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStackTrace, True)
         End Try
@@ -574,7 +574,7 @@ Friend Class ctlAITarget
                 Exit Sub
             End If
 
-            mdelAddParam.Invoke(New String() {Nothing, Nothing, "Target Number of Bars"}, EldeLin.enuFieldType.List, False, 0, 0, 0)
+            mdelAddParam.Invoke(New String() {Nothing, Nothing, "Target Number of Bars"}, EldeLin.enuFieldType.enuFieldTypeLong, False, 0, 0, 0)
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackTrace)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStackTrace, True)
         End Try
@@ -590,7 +590,7 @@ Friend Class ctlAITarget
                 Exit Sub
             End If
 
-            mdelAddParam.Invoke(New String() {Nothing, Nothing, "Penalty Multiplier"}, EldeLin.enuFieldType.Number, False, 0, 0, 0)
+            mdelAddParam.Invoke(New String() {Nothing, Nothing, "Penalty Multiplier"}, EldeLin.enuFieldType.enuFieldTypeSingle, False, 0, 0, 0)
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackTrace)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStackTrace, True)
         End Try
@@ -606,7 +606,7 @@ Friend Class ctlAITarget
                 Exit Sub
             End If
 
-            mdelAddParam.Invoke(New String() {Nothing, Nothing, "Weighting Coefficient"}, EldeLin.enuFieldType.Number, False, 0, 0, 0)
+            mdelAddParam.Invoke(New String() {Nothing, Nothing, "Weighting Coefficient"}, EldeLin.enuFieldType.enuFieldTypeSingle, False, 0, 0, 0)
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackTrace)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStackTrace, True)
         End Try
@@ -622,7 +622,7 @@ Friend Class ctlAITarget
                 Exit Sub
             End If
 
-            mdelAddParam.Invoke(New String() {Nothing, Nothing, "Target NPP Term"}, EldeLin.enuFieldType.List, True, 0, 2, 1)
+            mdelAddParam.Invoke(New String() {Nothing, Nothing, "Target NPP Term"}, EldeLin.enuFieldType.enuFieldTypeLong, True, 0, 2, 1)
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackTrace)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStackTrace, True)
         End Try

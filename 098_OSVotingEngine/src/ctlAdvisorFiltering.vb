@@ -94,9 +94,9 @@ Friend Class ctlAdvisorFiltering
                 If optAIScore.Enabled Then
                     ' The two calls differ only in the upper value: 2 when AI Score is enabled, 1
                     ' otherwise.
-                    mdelAddParam(New String() {Nothing, Nothing, "CutoffType"}, EldeLin.enuFieldType.enuAIScore, True, 0, 2, 1)
+                    mdelAddParam(New String() {Nothing, Nothing, "CutoffType"}, EldeLin.enuFieldType.enuFieldTypeLong, True, 0, 2, 1)
                 Else
-                    mdelAddParam(New String() {Nothing, Nothing, "CutoffType"}, EldeLin.enuFieldType.enuAIScore, True, 0, 1, 1)
+                    mdelAddParam(New String() {Nothing, Nothing, "CutoffType"}, EldeLin.enuFieldType.enuFieldTypeLong, True, 0, 1, 1)
                 End If
             End If
 
@@ -130,7 +130,7 @@ Friend Class ctlAdvisorFiltering
 
             If Not mdelAddParam Is Nothing Then
                 ' 0 and 100 match the range ValidateInput accepts.
-                mdelAddParam(New String() {Nothing, Nothing, "MinAdvisor"}, EldeLin.enuFieldType.enuColorNumberScheme, False, 0, 100, 10)
+                mdelAddParam(New String() {Nothing, Nothing, "MinAdvisor"}, EldeLin.enuFieldType.enuFieldTypeLong, False, 0, 100, 10)
             End If
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, strStackTrace)

@@ -11,7 +11,7 @@ Friend Class ctlBlockARM2R2Probe
     ''' </summary>
     Friend Sub SetupVoteProbe(ByVal oDP As EldeLin.CNSDPBase, ByVal oSignals As EldeLin.CVotingSignalsBase, ByVal nRec As Integer, ByVal tARM2Output As CARM2KB.ARM2_KBOutput, ByVal nVotedSignal As OSUtility.modSignals.enuSigSign)
         Dim oPeriod As New OSUtility.CPeriod(oDP.Periodicity, oDP.Compression)
-        Dim nSigSign As OSUtility.modSignals.enuSigSign = OSUtility.modSignals.enuSigSign.Neutral
+        Dim nSigSign As OSUtility.modSignals.enuSigSign = OSUtility.modSignals.enuSigSign.enuNone
         Dim oTracks As New CVotingSignals.TypeTrack(oSignals, oPeriod, Nothing, Nothing)
         ' Exits at the first track past nRec, so tracks must be in ascending record order; among
         ' nonzero signals on nRec the last one wins.
@@ -28,7 +28,7 @@ Friend Class ctlBlockARM2R2Probe
         Else
             ' A track sign with a neutral vote matches neither branch and leaves the label
             ' unchanged.
-            If nVotedSignal = OSUtility.modSignals.enuSigSign.Neutral And nSigSign = OSUtility.modSignals.enuSigSign.Neutral Then
+            If nVotedSignal = OSUtility.modSignals.enuSigSign.enuNone And nSigSign = OSUtility.modSignals.enuSigSign.enuNone Then
                 lblArm2R2.Text = "No signal."
             ElseIf CBool(nVotedSignal) And nSigSign = 0 Then
                 lblArm2R2.Text = "Unable to find a knowledgebase match."
@@ -37,13 +37,13 @@ Friend Class ctlBlockARM2R2Probe
 
         ' X marks a vote with no track signal; with both neutral the image keeps its previous
         ' value.
-        If nSigSign = OSUtility.modSignals.enuSigSign.Long Then
+        If nSigSign = OSUtility.modSignals.enuSigSign.enuLong Then
             Dim oRes As New OSVotingEngineResource.VotingEngineResource
             ' The name must match the embedded resource, or the stream is Nothing and FromStream
             ' fails.
             Dim oStream As IO.Stream = oRes.GetType.Assembly.GetManifestResourceStream("OSVotingEngineResource.Long.ico")
             picArm2R2.Image = System.Drawing.Image.FromStream(oStream)
-        ElseIf nSigSign = OSUtility.modSignals.enuSigSign.Short Then
+        ElseIf nSigSign = OSUtility.modSignals.enuSigSign.enuShort Then
             Dim oRes As New OSVotingEngineResource.VotingEngineResource
             Dim oStream As IO.Stream = oRes.GetType.Assembly.GetManifestResourceStream("OSVotingEngineResource.Short.ico")
             picArm2R2.Image = System.Drawing.Image.FromStream(oStream)

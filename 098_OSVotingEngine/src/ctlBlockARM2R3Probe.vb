@@ -15,7 +15,7 @@ Friend Class ctlBlockARM2R3Probe
     ''' </summary>
     Friend Sub SetupVoteProbe(ByVal oDP As EldeLin.CNSDPBase, ByVal oSignals As EldeLin.CVotingSignalsBase, ByVal nRec As Integer, ByVal tARM2Output As CARM2KB.ARM2_KBOutput, ByVal nVotedSignal As OSUtility.modSignals.enuSigSign)
         Dim oPeriod As New OSUtility.CPeriod(oDP.Periodicity, oDP.Compression)
-        Dim nSigSign As OSUtility.modSignals.enuSigSign = OSUtility.modSignals.enuSigSign.Neutral
+        Dim nSigSign As OSUtility.modSignals.enuSigSign = OSUtility.modSignals.enuSigSign.enuNone
         Dim oTracks As New CVotingSignals.TypeTrack(oSignals, oPeriod, Nothing, Nothing)
         ' The loop stops at the first track past nRec, which assumes ascending record order; if
         ' several nonzero signals fall on nRec, the last is kept.
@@ -32,7 +32,7 @@ Friend Class ctlBlockARM2R3Probe
         Else
             ' A track sign with a neutral vote fits neither branch, so the label keeps its earlier
             ' text.
-            If nVotedSignal = OSUtility.modSignals.enuSigSign.Neutral And nSigSign = OSUtility.modSignals.enuSigSign.Neutral Then
+            If nVotedSignal = OSUtility.modSignals.enuSigSign.enuNone And nSigSign = OSUtility.modSignals.enuSigSign.enuNone Then
                 lblArm2R3.Text = "No signal."
             ElseIf CBool(nVotedSignal) And nSigSign = 0 Then
                 lblArm2R3.Text = "Unable to find a knowledgebase match."
@@ -40,13 +40,13 @@ Friend Class ctlBlockARM2R3Probe
         End If
 
         ' X marks a vote without a track signal; when both are neutral the image is not touched.
-        If nSigSign = OSUtility.modSignals.enuSigSign.Long Then
+        If nSigSign = OSUtility.modSignals.enuSigSign.enuLong Then
             Dim oRes As New OSVotingEngineResource.VotingEngineResource
             ' A name that does not match the embedded resource gives a Nothing stream, and
             ' FromStream then fails.
             Dim oStream As IO.Stream = oRes.GetType.Assembly.GetManifestResourceStream("OSVotingEngineResource.Long.ico")
             picARM2R3.Image = System.Drawing.Image.FromStream(oStream)
-        ElseIf nSigSign = OSUtility.modSignals.enuSigSign.Short Then
+        ElseIf nSigSign = OSUtility.modSignals.enuSigSign.enuShort Then
             Dim oRes As New OSVotingEngineResource.VotingEngineResource
             Dim oStream As IO.Stream = oRes.GetType.Assembly.GetManifestResourceStream("OSVotingEngineResource.Short.ico")
             picARM2R3.Image = System.Drawing.Image.FromStream(oStream)

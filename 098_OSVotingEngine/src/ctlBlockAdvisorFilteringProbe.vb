@@ -32,7 +32,7 @@ Friend Class ctlBlockAdvisorFilteringProbe
         Dim oPeriod As New OSUtility.CPeriod(oDP.Periodicity, oDP.Compression)
 
         nAdvisor = Integer.MinValue
-        enuSigSign = OSUtility.modSignals.enuSigSign.NONE
+        enuSigSign = OSUtility.modSignals.enuSigSign.enuNone
 
         'get long and short signals 
         oSigType = New CVotingSignals.TypeTrack( _
@@ -45,9 +45,9 @@ Friend Class ctlBlockAdvisorFilteringProbe
         enuSigSign = oSigType.Item(nRec)
         ' Long and short bars use their own count. Otherwise the long count is used, or the short
         ' count when the long one is 0.
-        If OSUtility.modSignals.enuSigSign.Long = enuSigSign Then
+        If OSUtility.modSignals.enuSigSign.enuLong = enuSigSign Then
             nAdvisor = nLongSignals(nRec)
-        ElseIf OSUtility.modSignals.enuSigSign.Short = enuSigSign Then
+        ElseIf OSUtility.modSignals.enuSigSign.enuShort = enuSigSign Then
             nAdvisor = nShortSignals(nRec)
         Else
             nAdvisor = nLongSignals(nRec)
@@ -65,13 +65,13 @@ Friend Class ctlBlockAdvisorFilteringProbe
             lblAdvisorCutoff.Text = "Optimize advisor cutoff using "
 
             ' An unlisted method leaves no name, for example "Optimize advisor cutoff using : 3".
-            If nOptMethod = EldeLin.enuCalculationType.enuAPR Then
+            If nOptMethod = EldeLin.enuCalculationType.enuCalculationTypeAPR Then
                 lblAdvisorCutoff.Text &= "APR"
-            ElseIf nOptMethod = EldeLin.enuCalculationType.enuHitRate Then
+            ElseIf nOptMethod = EldeLin.enuCalculationType.enuCalculationTypeHitRate Then
                 lblAdvisorCutoff.Text &= "Hit Rate"
-            ElseIf nOptMethod = EldeLin.enuCalculationType.enuNetProfit Then
+            ElseIf nOptMethod = EldeLin.enuCalculationType.enuCalculationTypeNetProfit Then
                 lblAdvisorCutoff.Text &= "Net Profit"
-            ElseIf nOptMethod = EldeLin.enuCalculationType.enuNetProfitPerTrade Then
+            ElseIf nOptMethod = EldeLin.enuCalculationType.enuCalculationTypeAvgPerTrade Then
                 lblAdvisorCutoff.Text &= "Profit per Trade"
             End If
             ' Rounded to two places, so 3.456 shows as 3.46.
@@ -83,13 +83,13 @@ Friend Class ctlBlockAdvisorFilteringProbe
         End If
 
         ' With no signal sign, no image is set here.
-        If OSUtility.modSignals.enuSigSign.Long = enuSigSign Then
+        If OSUtility.modSignals.enuSigSign.enuLong = enuSigSign Then
             oKeys = New OSVotingEngineResource.VotingEngineResource
             ' The name must match an embedded resource. GetManifestResourceStream returns Nothing
             ' for an unknown name, and FromStream then throws.
             oStream = oKeys.GetType.Assembly.GetManifestResourceStream("OSVotingEngineResource.Long.ico")
             picAdvisorCutoff.Image = Drawing.Image.FromStream(oStream)
-        ElseIf OSUtility.modSignals.enuSigSign.Short = enuSigSign Then
+        ElseIf OSUtility.modSignals.enuSigSign.enuShort = enuSigSign Then
             oKeys = New OSVotingEngineResource.VotingEngineResource
             oStream = oKeys.GetType.Assembly.GetManifestResourceStream("OSVotingEngineResource.Short.ico")
             picAdvisorCutoff.Image = Drawing.Image.FromStream(oStream)

@@ -67,7 +67,7 @@ Friend Class ctlBlockConfirmation
             Else
                 ' In finder mode the click reports the method field and leaves the current
                 ' selection as it is.
-                mdelAddParam(New String() {Nothing, Nothing, "ConfirmMethod"}, enuFieldType.enuNumeric, True, Nothing, 2, 1)
+                mdelAddParam(New String() {Nothing, Nothing, "ConfirmMethod"}, enuFieldType.enuFieldTypeLong, True, Nothing, 2, 1)
             End If
             Exit Sub
         Catch ex As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
@@ -80,7 +80,7 @@ Friend Class ctlBlockConfirmation
         
         Try
             If (mdelAddParam Is Nothing) = False Then
-                mdelAddParam(New String() {Nothing, Nothing, "ToleranceBefore"}, enuFieldType.enuNumeric, False, Nothing, Nothing, Nothing)
+                mdelAddParam(New String() {Nothing, Nothing, "ToleranceBefore"}, enuFieldType.enuFieldTypeLong, False, Nothing, Nothing, Nothing)
             End If
             Exit Sub
         Catch ex As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
@@ -93,7 +93,7 @@ Friend Class ctlBlockConfirmation
         
         Try
             If (mdelAddParam Is Nothing) = False Then
-                mdelAddParam(New String() {Nothing, Nothing, "ToleranceAfter"}, enuFieldType.enuNumeric, False, Nothing, Nothing, Nothing)
+                mdelAddParam(New String() {Nothing, Nothing, "ToleranceAfter"}, enuFieldType.enuFieldTypeLong, False, Nothing, Nothing, Nothing)
             End If
             Exit Sub
         Catch ex As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
@@ -106,7 +106,7 @@ Friend Class ctlBlockConfirmation
         
         Try
             If (mdelAddParam Is Nothing) = False Then
-                mdelAddParam(New String() {Nothing, Nothing, "ConfirmPct"}, enuFieldType.enuPercentage, False, Nothing, Nothing, Nothing)
+                mdelAddParam(New String() {Nothing, Nothing, "ConfirmPct"}, enuFieldType.enuFieldTypeSingle, False, Nothing, Nothing, Nothing)
             End If
             Exit Sub
         Catch ex As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)

@@ -171,15 +171,15 @@ Friend Class ctlBlockConfirmationProbe
                     ' The cell codes here must match the Select Case in tdbSystems_OwnerDrawCell:
                     ' 1 is long, -1 is short and 2 is an X.
                     oNewRow(0) = "Result"
-                    If nVotedSignal = OSUtility.modSignals.enuSigSign.enuLongSig Then
+                    If nVotedSignal = OSUtility.modSignals.enuSigSign.enuLong Then
                         oNewRow(tdbConfirm.Columns.Count - 1) = 1
-                    ElseIf nVotedSignal = OSUtility.modSignals.enuSigSign.enuShortSig Then
+                    ElseIf nVotedSignal = OSUtility.modSignals.enuSigSign.enuShort Then
                         oNewRow(tdbConfirm.Columns.Count - 1) = -1
                     End If
 
                     'If the voted signal was not there, display the default signal from initial
                     'search and check box it yellow.
-                    If (nTrackSig <> 0 And nVotedSignal = OSUtility.modSignals.enuSigSign.enuNoSig) Then
+                    If (nTrackSig <> 0 And nVotedSignal = OSUtility.modSignals.enuSigSign.enuNone) Then
                         oNewRow(tdbConfirm.Columns.Count - 1) = 2
                     End If
                     moSystemsData.Rows.Add(oNewRow)
@@ -187,13 +187,13 @@ Friend Class ctlBlockConfirmationProbe
                     'Add the firing signals from the inputs to the grid
                     oNewRow = moSystemsData.NewRow()
                     oNewRow(0) = "Signal"
-                    If nTrackSig = OSUtility.modSignals.enuSigSign.enuLongSig Then
+                    If nTrackSig = OSUtility.modSignals.enuSigSign.enuLong Then
                         ' Column Count - (nRec - nVotedSigRec) - 1 is the column of nVotedSigRec.
                         ' Example: nRec = 100, nVotedSigRec = 98, nToleranceBefore = 3 gives 7
                         ' columns, and index 4 is record 98.
                         oNewRow(tdbConfirm.Columns.Count - (nRec - nVotedSigRec) - 1) = 1
                     End If
-                    If nTrackSig = OSUtility.modSignals.enuSigSign.enuShortSig Then
+                    If nTrackSig = OSUtility.modSignals.enuSigSign.enuShort Then
                         oNewRow(tdbConfirm.Columns.Count - (nRec - nVotedSigRec) - 1) = -1
                     End If
                     moSystemsData.Rows.Add(oNewRow)
@@ -284,7 +284,7 @@ Friend Class ctlBlockConfirmationProbe
 
             'get the last signal
             nGridRec = 0
-            nTrackSig = OSUtility.modSignals.enuSigSign.enuNoSig
+            nTrackSig = OSUtility.modSignals.enuSigSign.enuNone
             For lSigLoop = 0 To (oMainTrack.nNumSignals - 1)
 
                 nTrackSigRec = CInt(oMainTrack.anRec.GetValue(lSigLoop))
@@ -305,11 +305,11 @@ Friend Class ctlBlockConfirmationProbe
             Next lSigLoop
 
             'setup the left hand cell of the signal row
-            If nTrackSig = OSUtility.modSignals.enuSigSign.enuShortSig Then
+            If nTrackSig = OSUtility.modSignals.enuSigSign.enuShort Then
                 oNewRow(nGridRec) = -1
                 nShorts = nShorts + 1
             End If
-            If nTrackSig = OSUtility.modSignals.enuSigSign.enuLongSig Then
+            If nTrackSig = OSUtility.modSignals.enuSigSign.enuLong Then
                 oNewRow(nGridRec) = 1
                 nLongs = nLongs + 1
             End If
@@ -377,11 +377,11 @@ Friend Class ctlBlockConfirmationProbe
         Next nTrackSigLoop
 
         'setup the left hand cell of the signal row
-        If nTrackSig = OSUtility.modSignals.enuSigSign.enuShortSig Then
+        If nTrackSig = OSUtility.modSignals.enuSigSign.enuShort Then
             oNewRow(nGridRec) = -1
             nShorts = nShorts + 1
         End If
-        If nTrackSig = OSUtility.modSignals.enuSigSign.enuLongSig Then
+        If nTrackSig = OSUtility.modSignals.enuSigSign.enuLong Then
             oNewRow(nGridRec) = 1
             nLongs = nLongs + 1
         End If
@@ -410,7 +410,7 @@ Friend Class ctlBlockConfirmationProbe
             dt = oDP.Date((nFirstRec + nColLoop))
             ' Intrinsic periodicity shows the short time, since several records can share one day.
             ' Other periodicities show the short date.
-            If nPeriodicity = EldeLin.enuPeriodicity.intrinsic Then
+            If nPeriodicity = EldeLin.enuPeriodicity.enuPeriodMinutes Then
                 moSystemsData.Columns.Add _
                     (EldeLin.modLocalize.TL(dt.ToString("t")), System.Type.GetType("System.Int32"))
             Else
@@ -476,25 +476,25 @@ Friend Class ctlBlockConfirmationProbe
         ' Setup the label
         If nConfirmMethod = CBlockConfirmation.enuConfirmationMethod.enuAll Then
             lblMinSignals.Text = "All of the sources must fire long (or short)."
-            If nVotedSignal = OSUtility.modSignals.enuSigSign.enuLongSig Then
+            If nVotedSignal = OSUtility.modSignals.enuSigSign.enuLong Then
                 bFailed = (nLongs <> nSources)
             End If
-            If nVotedSignal = OSUtility.modSignals.enuSigSign.enuShortSig Then
+            If nVotedSignal = OSUtility.modSignals.enuSigSign.enuShort Then
                 bFailed = (nShorts <> nSources)
             End If
         ElseIf nConfirmMethod = CBlockConfirmation.enuConfirmationMethod.enuAny Then
             lblMinSignals.Text = "Any of the sources must fire long (or short)."
-            If nVotedSignal = OSUtility.modSignals.enuSigSign.enuLongSig Then
+            If nVotedSignal = OSUtility.modSignals.enuSigSign.enuLong Then
                 bFailed = (nLongs = 0)
             End If
-            If nVotedSignal = OSUtility.modSignals.enuSigSign.enuShortSig Then
+            If nVotedSignal = OSUtility.modSignals.enuSigSign.enuShort Then
                 bFailed = (nShorts = 0)
             End If
         ElseIf nConfirmMethod = CBlockConfirmation.enuConfirmationMethod.enuPercentage Then
             ' Example: fConfirmPct = 0.75 shows "75%". Three longs out of four sources then give
             ' 75%, which passes because the test is strictly less-than.
             lblMinSignals.Text = System.Math.Round(fConfirmPct * 100, 2) & "% of the sources must fire long (or short)."
-            If nVotedSignal = OSUtility.modSignals.enuSigSign.enuLongSig Then
+            If nVotedSignal = OSUtility.modSignals.enuSigSign.enuLong Then
                 ' With no sources, the share counts as 100%, so the percentage rule cannot fail on
                 ' an empty set.
                 If nSources = 0 Then
@@ -504,7 +504,7 @@ Friend Class ctlBlockConfirmationProbe
                 End If
                 lblMinSignals.Text &= System.Math.Round(fOccurence * 100, 2) & "% of the sources are long."
             End If
-            If nVotedSignal = OSUtility.modSignals.enuSigSign.enuShortSig Then
+            If nVotedSignal = OSUtility.modSignals.enuSigSign.enuShort Then
                 If nSources = 0 Then
                     fOccurence = 1
                 Else
@@ -519,14 +519,14 @@ Friend Class ctlBlockConfirmationProbe
         End If
 
         ' With no voted signal, picMinSignals is not changed and keeps any earlier image.
-        If nVotedSignal <> OSUtility.modSignals.enuSigSign.enuNoSig Then
+        If nVotedSignal <> OSUtility.modSignals.enuSigSign.enuNone Then
 
             ' Setup the X's
             If bFailed Then
                 picMinSignals.Image = moXImage
-            ElseIf nVotedSignal = OSUtility.modSignals.enuSigSign.enuLongSig Then
+            ElseIf nVotedSignal = OSUtility.modSignals.enuSigSign.enuLong Then
                 picMinSignals.Image = moLongImage
-            ElseIf nVotedSignal = OSUtility.modSignals.enuSigSign.enuShortSig Then
+            ElseIf nVotedSignal = OSUtility.modSignals.enuSigSign.enuShort Then
                 picMinSignals.Image = moShortImage
             End If
 

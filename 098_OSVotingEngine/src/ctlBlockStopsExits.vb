@@ -382,7 +382,7 @@ Partial Public Class ctlBlockStopsExits
 
                 If StrComp(e.Column.Name, "Enabled", CompareMethod.Text) = 0 Then
                     Dim sStopName As String = tdbStops.Columns("Stop").Text
-                    mdelAddParam.Invoke(New String() {Nothing, Nothing, sStopName, "Enabled"}, enuFieldType.infoCheckbox, True, -1, 0, 1)
+                    mdelAddParam.Invoke(New String() {Nothing, Nothing, sStopName, "Enabled"}, enuFieldType.enuFieldTypeBoolean, True, -1, 0, 1)
                 End If
             End If
 
@@ -471,7 +471,7 @@ Partial Public Class ctlBlockStopsExits
             Dim sStopParamFieldPair As String() = {Nothing, Nothing, sStopName, sParamName, "Default"}
             ' The field path is {Nothing, Nothing, stop, parameter, "Default"}. It matches the
             ' Enabled path registered from the stops grid, with the parameter name inserted.
-            mdelAddParam.Invoke(sStopParamFieldPair, enuFieldType.factNumber, False, 0, 0, 0)
+            mdelAddParam.Invoke(sStopParamFieldPair, enuFieldType.enuFieldTypeSingle, False, 0, 0, 0)
 
         Catch exc As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeError)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & "" & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeError, True)
@@ -715,8 +715,8 @@ Partial Public Class ctlBlockStopsExits
         InitGrid(tdbStops)
         InitGrid(tdbParameters)
 
-        moGridStops = New CGrid(tdbStops, enuMultiSelect.InOneColumn, True)
-        moGridParameters = New CGrid(tdbParameters, enuMultiSelect.InOneColumn, False)
+        moGridStops = New CGrid(tdbStops, enuMultiSelect.enuMultiSelectSimple, True)
+        moGridParameters = New CGrid(tdbParameters, enuMultiSelect.enuMultiSelectSimple, False)
 
         ' Stops grid
         tdbStops.Splits(0).DisplayColumns("Stop").Locked = True
@@ -861,8 +861,8 @@ Partial Public Class ctlBlockStopsExits
         For iIndex = 0 To stop1.NumParameters - 1
             ' Button and checkbox parameters get no row. Because the Parameter column stores the
             ' stop's own index, the indices can have gaps.
-            If Not stop1.ParameterType(iIndex) = enuParamType.infoButton And _
-                                    Not stop1.ParameterType(iIndex) = enuParamType.infoCheckbox Then
+            If Not stop1.ParameterType(iIndex) = enuParamType.enuParamTypeEnum And _
+                                    Not stop1.ParameterType(iIndex) = enuParamType.enuParamTypeBoolean Then
 
                 With mdvParameters.AddNew
                     .Item("Stop") = sName

@@ -198,10 +198,10 @@ Friend Class ctlBlockSystemRanking
             ' With an optimizer attached, the box stays as it is and its Boolean setting is
             ' registered under the field name in the third slot.
             Select Case True
-                Case sender Is chkMinHitRate : mdelAddParam(New String() {Nothing, Nothing, "EnableMinHitRate"}, EldeLin.enuFieldType.enuBoolean, True, -1, 0, 1)
-                Case sender Is chkMinAPR : mdelAddParam(New String() {Nothing, Nothing, "EnableMinAPR"}, EldeLin.enuFieldType.enuBoolean, True, -1, 0, 1)
-                Case sender Is chkMinNumSignals : mdelAddParam(New String() {Nothing, Nothing, "EnableMinSignals"}, EldeLin.enuFieldType.enuBoolean, True, -1, 0, 1)
-                Case sender Is chkMaxNumSystems : mdelAddParam(New String() {Nothing, Nothing, "EnableMaxActiveSystem"}, EldeLin.enuFieldType.enuBoolean, True, -1, 0, 1)
+                Case sender Is chkMinHitRate : mdelAddParam(New String() {Nothing, Nothing, "EnableMinHitRate"}, EldeLin.enuFieldType.enuFieldTypeBoolean, True, -1, 0, 1)
+                Case sender Is chkMinAPR : mdelAddParam(New String() {Nothing, Nothing, "EnableMinAPR"}, EldeLin.enuFieldType.enuFieldTypeBoolean, True, -1, 0, 1)
+                Case sender Is chkMinNumSignals : mdelAddParam(New String() {Nothing, Nothing, "EnableMinSignals"}, EldeLin.enuFieldType.enuFieldTypeBoolean, True, -1, 0, 1)
+                Case sender Is chkMaxNumSystems : mdelAddParam(New String() {Nothing, Nothing, "EnableMaxActiveSystem"}, EldeLin.enuFieldType.enuFieldTypeBoolean, True, -1, 0, 1)
             End Select
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sError)
@@ -228,7 +228,7 @@ Friend Class ctlBlockSystemRanking
             Else
                 ' Registers the ranking choice as one list parameter with values 1 to 5, one for
                 ' each option, whichever button was clicked.
-                mdelAddParam(New String() {Nothing, Nothing, "RateSystemsBy"}, EldeLin.enuFieldType.enuList, True, 1, 5, 1)
+                mdelAddParam(New String() {Nothing, Nothing, "RateSystemsBy"}, EldeLin.enuFieldType.enuFieldTypeLong, True, 1, 5, 1)
             End If
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sError)
@@ -256,7 +256,7 @@ Friend Class ctlBlockSystemRanking
 
         Try
             If Not mdelAddParam Is Nothing Then
-                mdelAddParam(New String() {Nothing, Nothing, "MinHitRate"}, EldeLin.enuFieldType.enuInteger, False, 0, 100, 10)
+                mdelAddParam(New String() {Nothing, Nothing, "MinHitRate"}, EldeLin.enuFieldType.enuFieldTypeLong, False, 0, 100, 10)
             End If
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sError)
@@ -270,7 +270,7 @@ Friend Class ctlBlockSystemRanking
 
         Try
             If Not mdelAddParam Is Nothing Then
-                mdelAddParam(New String() {Nothing, Nothing, "MinAPR"}, EldeLin.enuFieldType.enuInteger, False, 0, 100, 10)
+                mdelAddParam(New String() {Nothing, Nothing, "MinAPR"}, EldeLin.enuFieldType.enuFieldTypeLong, False, 0, 100, 10)
             End If
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sError)
@@ -284,7 +284,7 @@ Friend Class ctlBlockSystemRanking
 
         Try
             If Not mdelAddParam Is Nothing Then
-                mdelAddParam(New String() {Nothing, Nothing, "MinSignals"}, EldeLin.enuFieldType.enuInteger, False, 0, 100, 10)
+                mdelAddParam(New String() {Nothing, Nothing, "MinSignals"}, EldeLin.enuFieldType.enuFieldTypeLong, False, 0, 100, 10)
             End If
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sError)
@@ -300,7 +300,7 @@ Friend Class ctlBlockSystemRanking
             If Not mdelAddParam Is Nothing Then
                 ' Unlike the other three text boxes, this one registers with the numbers 0, 10, 1
                 ' rather than 0, 100, 10.
-                mdelAddParam(New String() {Nothing, Nothing, "MaxActiveSystem"}, EldeLin.enuFieldType.enuInteger, False, 0, 10, 1)
+                mdelAddParam(New String() {Nothing, Nothing, "MaxActiveSystem"}, EldeLin.enuFieldType.enuFieldTypeLong, False, 0, 10, 1)
             End If
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sError)

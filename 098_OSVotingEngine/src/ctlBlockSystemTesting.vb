@@ -345,7 +345,7 @@ Friend Class ctlBlockSystemTesting
                 If StrComp(e.Column.Name, "Enabled", vbTextCompare) = 0 Then
                     Dim sName As String
                     sName = tdbSystems.Columns("Name").Text
-                    Call mdelAddParam(New String() {Nothing, Nothing, sName, "Enabled"}, enuFieldType.DBool, True, -1, 0, 1)
+                    Call mdelAddParam(New String() {Nothing, Nothing, sName, "Enabled"}, enuFieldType.enuFieldTypeBoolean, True, -1, 0, 1)
 
                 End If
 
@@ -408,7 +408,7 @@ Friend Class ctlBlockSystemTesting
             saParams(2) = sName
             saParams(3) = sParam
             saParams(4) = "DefaultValue"
-            Call mdelAddParam(saParams, enuFieldType.DInputValue, False, 0, 0, 0)
+            Call mdelAddParam(saParams, enuFieldType.enuFieldTypeSingle, False, 0, 0, 0)
 
         Catch ex As System.Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo)
             Call EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
@@ -438,7 +438,7 @@ Friend Class ctlBlockSystemTesting
                 saParams(0) = Nothing
                 saParams(1) = Nothing
                 saParams(2) = "SignalDirection"
-                Call mdelAddParam(saParams, enuFieldType.DOption, True, 0, CSignalsBase.enumAcceptableSignals.Both, 1)
+                Call mdelAddParam(saParams, enuFieldType.enuFieldTypeLong, True, 0, CSignalsBase.enumAcceptableSignals.enuBoth, 1)
             End If
 
         Catch ex As System.Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo)
@@ -509,9 +509,9 @@ Friend Class ctlBlockSystemTesting
         ' the timeframe-method buttons.
         mbEnableAlignTimeframes = bEnableAlignTimeframes
         If bEnableAlignTimeframes Then
-            optAlignHigherTimeframes.Checked = (nHigherTimeframesMethod = enuHigherTimeframesMethod.AlignStrategy)
-            optUsePreviousFullBar.Checked = (nHigherTimeframesMethod = enuHigherTimeframesMethod.UsePreviousFullBar)
-            optFormingBar.Checked = (nHigherTimeframesMethod = enuHigherTimeframesMethod.UseFormingBar)
+            optAlignHigherTimeframes.Checked = (nHigherTimeframesMethod = enuHigherTimeframesMethod.enuAlign)
+            optUsePreviousFullBar.Checked = (nHigherTimeframesMethod = enuHigherTimeframesMethod.enuUsePreviousBar)
+            optFormingBar.Checked = (nHigherTimeframesMethod = enuHigherTimeframesMethod.enuUseCurrentBar)
         Else 'Hide this part of the UI
             ' The Forming Bar button is checked and then all three are cleared while
             ' mbUISetProgrammatic is True, so no warning appears. With none checked, GetValues
@@ -548,11 +548,11 @@ Friend Class ctlBlockSystemTesting
 
         ' A value outside these three leaves no button checked, and GetValues then reports Both.
         Select Case nAcceptableSignals
-            Case CSignalsBase.enumAcceptableSignals.Both
+            Case CSignalsBase.enumAcceptableSignals.enuBoth
                 optEnterBoth.Checked = True
-            Case CSignalsBase.enumAcceptableSignals.Longs
+            Case CSignalsBase.enumAcceptableSignals.enuLongs
                 optEnterLongs.Checked = True
-            Case CSignalsBase.enumAcceptableSignals.Shorts
+            Case CSignalsBase.enumAcceptableSignals.enuShorts
                 optEnterShorts.Checked = True
         End Select
 
@@ -644,8 +644,8 @@ Friend Class ctlBlockSystemTesting
         oINI.Dispose()
         oINI = Nothing
 
-        moGridSystems = New CGrid(tdbSystems, CGrid.enuMultiSelect.RowSelect, True)
-        moGridParameters = New CGrid(tdbParameters, CGrid.enuMultiSelect.SingleSelect, False)
+        moGridSystems = New CGrid(tdbSystems, CGrid.enuMultiSelect.enuMultiSelectExtended, True)
+        moGridParameters = New CGrid(tdbParameters, CGrid.enuMultiSelect.enuMultiSelectSimple, False)
 
         tdbSystems.Splits(0).DisplayColumns("Name").Locked = True
         tdbSystems.Splits(0).DisplayColumns("Description").Locked = True
@@ -682,23 +682,23 @@ Friend Class ctlBlockSystemTesting
         sSymbol = Trim(txtSymbol.Text)
         nTimeFrame = mnTimeFrame
         If optAlignHigherTimeframes.Checked Then
-            nHigherTimeframesMethod = EldeLin.enuHigherTimeframesMethod.AlignStrategy
+            nHigherTimeframesMethod = EldeLin.enuHigherTimeframesMethod.enuAlign
         ElseIf optUsePreviousFullBar.Checked Then
-            nHigherTimeframesMethod = EldeLin.enuHigherTimeframesMethod.UsePreviousFullBar
+            nHigherTimeframesMethod = EldeLin.enuHigherTimeframesMethod.enuUsePreviousBar
         Else
-            nHigherTimeframesMethod = EldeLin.enuHigherTimeframesMethod.UseFormingBar
+            nHigherTimeframesMethod = EldeLin.enuHigherTimeframesMethod.enuUseCurrentBar
         End If
         Call ctlOptimization.GetValues(oStopNBar, oStopNPP, bReversingSignals, nOptimizeBy)
         ' The first checked button wins, and no checked button gives Both.
         Select Case True
             Case optEnterBoth.Checked
-                nAcceptableSignals = EldeLin.CSignalsBase.enumAcceptableSignals.Both
+                nAcceptableSignals = EldeLin.CSignalsBase.enumAcceptableSignals.enuBoth
             Case optEnterLongs.Checked
-                nAcceptableSignals = EldeLin.CSignalsBase.enumAcceptableSignals.Longs
+                nAcceptableSignals = EldeLin.CSignalsBase.enumAcceptableSignals.enuLongs
             Case optEnterShorts.Checked
-                nAcceptableSignals = EldeLin.CSignalsBase.enumAcceptableSignals.Shorts
+                nAcceptableSignals = EldeLin.CSignalsBase.enumAcceptableSignals.enuShorts
             Case Else
-                nAcceptableSignals = EldeLin.CSignalsBase.enumAcceptableSignals.Both
+                nAcceptableSignals = EldeLin.CSignalsBase.enumAcceptableSignals.enuBoth
         End Select
 
     End Sub
@@ -762,7 +762,7 @@ Friend Class ctlBlockSystemTesting
         For nParam = 0 To oSystem.NumParameters - 1
             ' Parameters of these two types get no row. nParam is still stored as the system's own
             ' index, so Parameter values can have gaps.
-            If (oSystem.ParameterType(nParam) <> enuParamType.Dahl) And (oSystem.ParameterType(nParam) <> enuParamType.Tealeaf) Then 'Those are not Short/Long Dahl/TeaLeaf
+            If (oSystem.ParameterType(nParam) <> enuParamType.enuParamTypeEnum) And (oSystem.ParameterType(nParam) <> enuParamType.enuParamTypeBoolean) Then 'Those are not Short/Long Dahl/TeaLeaf
                 oRowView = mdvParameters.AddNew
                 oRowView("Name") = sName
                 oRowView("Parameter") = nParam

@@ -112,10 +112,10 @@ Friend Class ctlBlockSystemTestingProbe
                         nRow = moSystemsData.NewRow
                         nRow(0) = oTrack.sSystem
                         nRow(1) = ""
-                        If SigSign(oTrack.anSig(nSignal)) = enuSigSign.Plus Then
+                        If SigSign(oTrack.anSig(nSignal)) = enuSigSign.enuLong Then
                             nRow(1) = "1"
                         End If
-                        If SigSign(oTrack.anSig(nSignal)) = enuSigSign.Minus Then
+                        If SigSign(oTrack.anSig(nSignal)) = enuSigSign.enuShort Then
                             nRow(1) = "-1"
                         End If
                         If nLookBack <> 0 Then

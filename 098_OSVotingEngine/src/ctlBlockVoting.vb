@@ -100,7 +100,7 @@ Friend Class ctlBlockVoting
                 ' With a parameter delegate, the click registers VoteMethod through it and the
                 ' selection stays as it was. The span 0 to 4 covers five values, one per
                 ' vote-method button.
-                mdelAddParam({Nothing, Nothing, "VoteMethod"}, enuFieldType.Combo, True, 0, 4, 1)
+                mdelAddParam({Nothing, Nothing, "VoteMethod"}, enuFieldType.enuFieldTypeLong, True, 0, 4, 1)
             End If
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strError, True)
@@ -118,7 +118,7 @@ Friend Class ctlBlockVoting
                 optAtLeast.Checked = (sender Is (optAtLeast))
             Else
                 ' Same as for the vote method. The span 0 to 2 covers the three conflict buttons.
-                mdelAddParam({Nothing, Nothing, "ConflictResolution"}, enuFieldType.Combo, True, 0, 2, 1)
+                mdelAddParam({Nothing, Nothing, "ConflictResolution"}, enuFieldType.enuFieldTypeLong, True, 0, 2, 1)
             End If
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strError, True)
@@ -149,7 +149,7 @@ Friend Class ctlBlockVoting
             If mdelAddParam IsNot Nothing Then
                 ' With a delegate, clicking the box registers Tolerance and leaves the text
                 ' unchanged.
-                mdelAddParam({Nothing, Nothing, "Tolerance"}, enuFieldType.Numeric, False, 0, 10, 1)
+                mdelAddParam({Nothing, Nothing, "Tolerance"}, enuFieldType.enuFieldTypeLong, False, 0, 10, 1)
             End If
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strError, True)
@@ -162,7 +162,7 @@ Friend Class ctlBlockVoting
         Try
             '---------------------------------------------------------------------------------------------------------------------------------
             If mdelAddParam IsNot Nothing Then
-                mdelAddParam({Nothing, Nothing, "VotePct"}, enuFieldType.Numeric, False, 0, 100, 10)
+                mdelAddParam({Nothing, Nothing, "VotePct"}, enuFieldType.enuFieldTypeLong, False, 0, 100, 10)
             End If
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strError, True)
@@ -175,7 +175,7 @@ Friend Class ctlBlockVoting
         Try
             '---------------------------------------------------------------------------------------------------------------------------------
             If mdelAddParam IsNot Nothing Then
-                mdelAddParam({Nothing, Nothing, "ConflictPct"}, enuFieldType.Numeric, False, 0, 100, 10)
+                mdelAddParam({Nothing, Nothing, "ConflictPct"}, enuFieldType.enuFieldTypeLong, False, 0, 100, 10)
             End If
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strError, True)

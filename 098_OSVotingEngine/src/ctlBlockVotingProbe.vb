@@ -110,12 +110,12 @@ Friend Class ctlBlockVotingProbe
                     If tVotingProbe.atData(i).anLongScore IsNot Nothing Then
                         oNewRow(2) = tVotingProbe.atData(i).anLongScore(j)
                     End If
-                    If SigSign(tVotingProbe.atData(i).anSig(j)) = enuSigSign.Long Then
+                    If SigSign(tVotingProbe.atData(i).anSig(j)) = enuSigSign.enuLong Then
                         ' The strings "1" and "-1" must match the checks in
                         ' tdbSystems_OwnerDrawCell, which swap them for the long and short icons.
                         oNewRow(3) = "1"
                     End If
-                    If SigSign(tVotingProbe.atData(i).anSig(j)) = enuSigSign.Short Then
+                    If SigSign(tVotingProbe.atData(i).anSig(j)) = enuSigSign.enuShort Then
                         oNewRow(3) = "-1"
                     End If
                     oNewRow(4) = oDP.Date(tVotingProbe.atData(i).anRec(j))
@@ -153,18 +153,18 @@ Friend Class ctlBlockVotingProbe
             lblVotingMethod.Text = modLocalize.TL("Best signal according to Rank")
         ElseIf nVoteMethod = CBlockVoting.enuVoteMethod.enuBestScore Then
             lblVotingMethod.Text = modLocalize.TL("Best signal according to Score")
-        ElseIf nVoteMethod = CBlockVoting.enuVoteMethod.enuMajority Then
+        ElseIf nVoteMethod = CBlockVoting.enuVoteMethod.enuAny Then
             lblVotingMethod.Text = modLocalize.TL("Majority of Longs (or Shorts)")
         End If
 
 
-        If tVotingProbe.nVoteMethodSig = (OSUtility.modSignals.enuSigSign.Long) Then
+        If tVotingProbe.nVoteMethodSig = (OSUtility.modSignals.enuSigSign.enuLong) Then
 
             picVotingMethod.Image = moLongImage
-        ElseIf tVotingProbe.nVoteMethodSig = (OSUtility.modSignals.enuSigSign.Short) Then
+        ElseIf tVotingProbe.nVoteMethodSig = (OSUtility.modSignals.enuSigSign.enuShort) Then
 
             picVotingMethod.Image = moShortImage
-        ElseIf tVotingProbe.nVoteMethodSig = (OSUtility.modSignals.enuSigSign.Neutral) And _
+        ElseIf tVotingProbe.nVoteMethodSig = (OSUtility.modSignals.enuSigSign.enuNone) And _
             (tVotingProbe.nLongs <> 0 Or tVotingProbe.nShorts <> 0) Then
             picVotingMethod.Image = moXImage
         End If
@@ -174,7 +174,7 @@ Friend Class ctlBlockVotingProbe
         Dim fPercent As Single
         Dim sLongOrShort As String = ""
 
-        If nConflictRes = CBlockVoting.enuConflictResolution.enuSignalAnyway Then
+        If nConflictRes = CBlockVoting.enuConflictResolution.enuIgnore Then
             lblConflictResolution.Text = EldeLin.modLocalize.TL("Generate signals anyway (ignore the conflict)")
         ElseIf nConflictRes = CBlockVoting.enuConflictResolution.enuNoSignal Then
             lblConflictResolution.Text = EldeLin.modLocalize.TL("Do not generate a signal")
@@ -182,9 +182,9 @@ Friend Class ctlBlockVotingProbe
             ' The share is taken over all signals, not over sources. For example, 3 longs and 1
             ' short give 75% Long. A neutral result leaves sLongOrShort empty, so no share is
             ' shown.
-            If tVotingProbe.nConflictResSig = (OSUtility.modSignals.enuSigSign.Long) Then _
+            If tVotingProbe.nConflictResSig = (OSUtility.modSignals.enuSigSign.enuLong) Then _
                 fPercent = tVotingProbe.nLongs / (tVotingProbe.nLongs + tVotingProbe.nShorts) : sLongOrShort = "Long"
-            If tVotingProbe.nConflictResSig = (OSUtility.modSignals.enuSigSign.Short) Then _
+            If tVotingProbe.nConflictResSig = (OSUtility.modSignals.enuSigSign.enuShort) Then _
                 fPercent = tVotingProbe.nShorts / (tVotingProbe.nLongs + tVotingProbe.nShorts) : sLongOrShort = "Short"
             lblConflictResolution.Text = EldeLin.modLocalize.TL("At least " & Math.Round(fConflictPct * 100, 2) & "% ")
             If sLongOrShort <> "" Then _
@@ -194,12 +194,12 @@ Friend Class ctlBlockVotingProbe
                 " fire Long (or Short) in the direction of the signal")
         End If
 
-        If tVotingProbe.nConflictResSig = (OSUtility.modSignals.enuSigSign.Long) Then
+        If tVotingProbe.nConflictResSig = (OSUtility.modSignals.enuSigSign.enuLong) Then
             picConflictResolution.Image = moLongImage
-        ElseIf tVotingProbe.nConflictResSig = (OSUtility.modSignals.enuSigSign.Short) Then
+        ElseIf tVotingProbe.nConflictResSig = (OSUtility.modSignals.enuSigSign.enuShort) Then
             picConflictResolution.Image = moShortImage
-        ElseIf tVotingProbe.nConflictResSig = (OSUtility.modSignals.enuSigSign.Neutral) And _
-            (tVotingProbe.nVoteMethodSig <> OSUtility.modSignals.enuSigSign.Neutral) Then
+        ElseIf tVotingProbe.nConflictResSig = (OSUtility.modSignals.enuSigSign.enuNone) And _
+            (tVotingProbe.nVoteMethodSig <> OSUtility.modSignals.enuSigSign.enuNone) Then
             picConflictResolution.Image = moXImage
         End If
     End Sub

@@ -17,7 +17,7 @@ Friend Class ctlGAAccuracy
     ''' Leaving aoGAs as Nothing gives zero totals.
     ''' </summary>
     Public Event GetGAsFromStrategies(ByRef aoGAs() As CBlockGASignals)
-    Public Event ComputeGenes(ByVal bLong As Boolean, ByRef listAllGenes As System.Collections.Generic.List(Of OSUtility.modAITypes.TypeInput), ByRef listRules As System.Collections.Generic.SortedList(Of String, CChromosome()), ByRef listGenes As System.Collections.Generic.SortedList(Of String, Collection))
+    Public Event ComputeGenes(ByVal bLong As Boolean, ByRef listAllGenes As System.Collections.Generic.List(Of OSUtility.TypeInput), ByRef listRules As System.Collections.Generic.SortedList(Of String, CChromosome()), ByRef listGenes As System.Collections.Generic.SortedList(Of String, Collection))
     Public Event DisplayStats()
     ''' <summary>
     ''' The handler returns the tuned value in fAdjustedValue; 0 means nothing is applied.
@@ -363,14 +363,14 @@ Friend Class ctlGAAccuracy
             ' With automatic adjustment on, the field picked in lstAutoMetric and its adjust
             ' button are disabled, so the user cannot edit the value that calibration writes. All
             ' other fields stay enabled. With auto off, every field is enabled.
-            For nMetric = 0 To enuGALookupType.enuMaxBarsInTrade
+            For nMetric = 0 To enuGALookupType.enuMaxBIT
 
                 Select Case nMetric
 
                     Case enuGALookupType.enuPPT
                         txtProfitPerTrade.Enabled = (Not bAuto) OrElse (lstAutoMetric.SelectedIndex <> nMetric)
                         cmdPPT.Enabled = txtProfitPerTrade.Enabled
-                    Case enuGALookupType.enuHitRate
+                    Case enuGALookupType.enuHR
                         txtHitRate.Enabled = (Not bAuto) OrElse (lstAutoMetric.SelectedIndex <> nMetric)
                         cmdHR.Enabled = txtHitRate.Enabled
                     Case enuGALookupType.enuAPR
@@ -379,12 +379,12 @@ Friend Class ctlGAAccuracy
                     Case enuGALookupType.enuHits
                         txtHits.Enabled = (Not bAuto) OrElse (lstAutoMetric.SelectedIndex <> nMetric)
                         cmdHits.Enabled = txtHits.Enabled
-                    Case enuGALookupType.enuStdDeviation
+                    Case enuGALookupType.enuStDev
                         txtStdDeviation.Enabled = (Not bAuto) OrElse (lstAutoMetric.SelectedIndex <> nMetric)
                         cmdStDev.Enabled = txtStdDeviation.Enabled
                     ' enuAverageDD is the lookup type tied to the uniqueness field throughout this
                     ' control.
-                    Case enuGALookupType.enuAverageDD
+                    Case enuGALookupType.enuUniqueness
                         txtUniqueness.Enabled = (Not bAuto) OrElse (lstAutoMetric.SelectedIndex <> nMetric)
                         cmdUniqueness.Enabled = txtUniqueness.Enabled
                     Case enuGALookupType.enuSNR
@@ -402,10 +402,10 @@ Friend Class ctlGAAccuracy
                     Case enuGALookupType.enuMaxActiveGenes
                         txtMaxActiveGenes.Enabled = (Not bAuto) OrElse (lstAutoMetric.SelectedIndex <> nMetric)
                         cmdMaxActiveGenes.Enabled = txtMaxActiveGenes.Enabled
-                    Case enuGALookupType.enuMaxBarsInTrade
+                    Case enuGALookupType.enuMaxBIT
                         txtMaxBarsInTrade.Enabled = (Not bAuto) OrElse (lstAutoMetric.SelectedIndex <> nMetric)
                         cmdMaxBIT.Enabled = txtMaxBarsInTrade.Enabled
-                    Case enuGALookupType.enuMinBarsInTrade
+                    Case enuGALookupType.enuMinBIT
                         txtMinBarsInTrade.Enabled = (Not bAuto) OrElse (lstAutoMetric.SelectedIndex <> nMetric)
                         cmdMinBIT.Enabled = txtMinBarsInTrade.Enabled
 
@@ -644,15 +644,15 @@ Friend Class ctlGAAccuracy
             Select Case nLookup
                 Case enuGALookupType.enuPPT
                     txtProfitPerTrade.Text = fAdjustedValue.ToString
-                Case enuGALookupType.enuHitRate
+                Case enuGALookupType.enuHR
                     txtHitRate.Text = fAdjustedValue.ToString
                 Case enuGALookupType.enuAPR
                     txtAPR.Text = fAdjustedValue.ToString
                 Case enuGALookupType.enuHits
                     txtHits.Text = fAdjustedValue.ToString
-                Case enuGALookupType.enuStdDeviation
+                Case enuGALookupType.enuStDev
                     txtStdDeviation.Text = fAdjustedValue.ToString
-                Case enuGALookupType.enuAverageDD
+                Case enuGALookupType.enuUniqueness
                     txtUniqueness.Text = fAdjustedValue.ToString
                 Case enuGALookupType.enuSNR
                     txtSNR.Text = fAdjustedValue.ToString
@@ -664,9 +664,9 @@ Friend Class ctlGAAccuracy
                     txtMinActiveGenes.Text = fAdjustedValue.ToString
                 Case enuGALookupType.enuMaxActiveGenes
                     txtMaxActiveGenes.Text = fAdjustedValue.ToString
-                Case enuGALookupType.enuMaxBarsInTrade
+                Case enuGALookupType.enuMaxBIT
                     txtMaxBarsInTrade.Text = fAdjustedValue.ToString
-                Case enuGALookupType.enuMinBarsInTrade
+                Case enuGALookupType.enuMinBIT
                     txtMinBarsInTrade.Text = fAdjustedValue.ToString
             End Select
             DisplayRuleInfo(mdDate)
@@ -997,15 +997,15 @@ Friend Class ctlGAAccuracy
                 Case oButton Is cmdPPT
                     nMetric = enuGALookupType.enuPPT
                 Case oButton Is cmdHR
-                    nMetric = enuGALookupType.enuHitRate
+                    nMetric = enuGALookupType.enuHR
                 Case oButton Is cmdAPR
                     nMetric = enuGALookupType.enuAPR
                 Case oButton Is cmdHits
                     nMetric = enuGALookupType.enuHits
                 Case oButton Is cmdStDev
-                    nMetric = enuGALookupType.enuStdDeviation
+                    nMetric = enuGALookupType.enuStDev
                 Case oButton Is cmdUniqueness
-                    nMetric = enuGALookupType.enuAverageDD
+                    nMetric = enuGALookupType.enuUniqueness
                 Case oButton Is cmdSNR
                     nMetric = enuGALookupType.enuSNR
                 Case oButton Is cmdExcursion
@@ -1017,9 +1017,9 @@ Friend Class ctlGAAccuracy
                 Case oButton Is cmdMaxActiveGenes
                     nMetric = enuGALookupType.enuMaxActiveGenes
                 Case oButton Is cmdMaxBIT
-                    nMetric = enuGALookupType.enuMaxBarsInTrade
+                    nMetric = enuGALookupType.enuMaxBIT
                 Case oButton Is cmdMinBIT
-                    nMetric = enuGALookupType.enuMinBarsInTrade
+                    nMetric = enuGALookupType.enuMinBIT
             End Select
 
 
@@ -1079,13 +1079,13 @@ Friend Class ctlGAAccuracy
         Dim iNumOfBars As Integer
         Dim sInfo As String
         Dim iNumberOfGenes As Integer
-        Dim listAllGenes As System.Collections.Generic.List(Of OSUtility.modAITypes.TypeInput)
+        Dim listAllGenes As System.Collections.Generic.List(Of OSUtility.TypeInput)
         Dim listRules As System.Collections.Generic.SortedList(Of String, CChromosome())
         Dim listGenes As System.Collections.Generic.SortedList(Of String, Microsoft.VisualBasic.Collection)
 
         sInfo = ""
         If mbImportGenes Then
-            modMain.goMouse.Busy()
+            EldeLin.modMain.goMouse.Busy()
 
             RaiseEvent GetGAsFromStrategies(oGAs)
 
@@ -1140,7 +1140,7 @@ Friend Class ctlGAAccuracy
 
             lblSignalsPerBar.Text = sInfo
 
-            modMain.goMouse.Done()
+            EldeLin.modMain.goMouse.Done()
 
         ElseIf chkAutomaticAdjustment.Checked Then
             ' With an invalid target nothing is refreshed.
@@ -1171,7 +1171,7 @@ Friend Class ctlGAAccuracy
             If mdelAddParam Is Nothing Then Exit Sub
 
             sLevel(2) = "CannedLevel"
-            mdelAddParam(sLevel, enuFieldType.etEnum, True, 0, 4, 1)
+            mdelAddParam(sLevel, enuFieldType.enuFieldTypeLong, True, 0, 4, 1)
 
         Catch e_Error As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(e_Error, Err.Number, Err.Description, e_Error.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
@@ -1188,7 +1188,7 @@ Friend Class ctlGAAccuracy
             If mdelAddParam Is Nothing Then Exit Sub
 
             sLevel(2) = "FilterPPT"
-            mdelAddParam(sLevel, enuFieldType.etSingle, False, 0, 2, 0.1)
+            mdelAddParam(sLevel, enuFieldType.enuFieldTypeSingle, False, 0, 2, 0.1)
 
         Catch e_Error As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(e_Error, Err.Number, Err.Description, e_Error.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
@@ -1205,7 +1205,7 @@ Friend Class ctlGAAccuracy
             If mdelAddParam Is Nothing Then Exit Sub
 
             sLevel(2) = "FilterHitRate"
-            mdelAddParam(sLevel, enuFieldType.etSingle, False, 0, 100, 10)
+            mdelAddParam(sLevel, enuFieldType.enuFieldTypeSingle, False, 0, 100, 10)
 
         Catch e_Error As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(e_Error, Err.Number, Err.Description, e_Error.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
@@ -1222,7 +1222,7 @@ Friend Class ctlGAAccuracy
             If mdelAddParam Is Nothing Then Exit Sub
 
             sLevel(2) = "FilterAPR"
-            mdelAddParam(sLevel, enuFieldType.etSingle, False, 0, 100, 10)
+            mdelAddParam(sLevel, enuFieldType.enuFieldTypeSingle, False, 0, 100, 10)
 
         Catch e_Error As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(e_Error, Err.Number, Err.Description, e_Error.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
@@ -1239,7 +1239,7 @@ Friend Class ctlGAAccuracy
             If mdelAddParam Is Nothing Then Exit Sub
 
             sLevel(2) = "FilterHits"
-            mdelAddParam(sLevel, enuFieldType.etSingle, False, 0, 100, 10)
+            mdelAddParam(sLevel, enuFieldType.enuFieldTypeSingle, False, 0, 100, 10)
 
         Catch e_Error As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(e_Error, Err.Number, Err.Description, e_Error.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
@@ -1256,7 +1256,7 @@ Friend Class ctlGAAccuracy
             If mdelAddParam Is Nothing Then Exit Sub
 
             sLevel(2) = "FilterStDeviation"
-            mdelAddParam(sLevel, enuFieldType.etSingle, False, 0, 100, 10)
+            mdelAddParam(sLevel, enuFieldType.enuFieldTypeSingle, False, 0, 100, 10)
 
         Catch e_Error As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(e_Error, Err.Number, Err.Description, e_Error.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
@@ -1273,7 +1273,7 @@ Friend Class ctlGAAccuracy
             If mdelAddParam Is Nothing Then Exit Sub
 
             sLevel(2) = "FilterUniqueness"
-            mdelAddParam(sLevel, enuFieldType.etSingle, False, 0, 100, 10)
+            mdelAddParam(sLevel, enuFieldType.enuFieldTypeSingle, False, 0, 100, 10)
 
         Catch e_Error As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(e_Error, Err.Number, Err.Description, e_Error.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
@@ -1290,7 +1290,7 @@ Friend Class ctlGAAccuracy
             If mdelAddParam Is Nothing Then Exit Sub
 
             sLevel(2) = "FilterSNR"
-            mdelAddParam(sLevel, enuFieldType.etSingle, False, 0, 100, 10)
+            mdelAddParam(sLevel, enuFieldType.enuFieldTypeSingle, False, 0, 100, 10)
 
         Catch e_Error As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(e_Error, Err.Number, Err.Description, e_Error.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
@@ -1307,7 +1307,7 @@ Friend Class ctlGAAccuracy
             If mdelAddParam Is Nothing Then Exit Sub
 
             sLevel(2) = "FilterExcursion"
-            mdelAddParam(sLevel, enuFieldType.etSingle, False, 0, 100, 10)
+            mdelAddParam(sLevel, enuFieldType.enuFieldTypeSingle, False, 0, 100, 10)
 
         Catch e_Error As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(e_Error, Err.Number, Err.Description, e_Error.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
@@ -1324,7 +1324,7 @@ Friend Class ctlGAAccuracy
             If mdelAddParam Is Nothing Then Exit Sub
 
             sLevel(2) = "FilterWildersRisk"
-            mdelAddParam(sLevel, enuFieldType.etSingle, False, 0, 100, 10)
+            mdelAddParam(sLevel, enuFieldType.enuFieldTypeSingle, False, 0, 100, 10)
 
         Catch e_Error As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(e_Error, Err.Number, Err.Description, e_Error.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
@@ -1341,7 +1341,7 @@ Friend Class ctlGAAccuracy
             If mdelAddParam Is Nothing Then Exit Sub
 
             sLevel(2) = "FilterMinActiveGenes"
-            mdelAddParam(sLevel, enuFieldType.etSingle, False, 0, 100, 10)
+            mdelAddParam(sLevel, enuFieldType.enuFieldTypeSingle, False, 0, 100, 10)
 
         Catch e_Error As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(e_Error, Err.Number, Err.Description, e_Error.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
@@ -1358,7 +1358,7 @@ Friend Class ctlGAAccuracy
             If mdelAddParam Is Nothing Then Exit Sub
 
             sLevel(2) = "FilterMaxActiveGenes"
-            mdelAddParam(sLevel, enuFieldType.etSingle, False, 0, 100, 10)
+            mdelAddParam(sLevel, enuFieldType.enuFieldTypeSingle, False, 0, 100, 10)
 
         Catch e_Error As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(e_Error, Err.Number, Err.Description, e_Error.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
@@ -1375,7 +1375,7 @@ Friend Class ctlGAAccuracy
             If mdelAddParam Is Nothing Then Exit Sub
 
             sLevel(2) = "FilterMinBarsInTrade"
-            mdelAddParam(sLevel, enuFieldType.etSingle, False, 0, 100, 10)
+            mdelAddParam(sLevel, enuFieldType.enuFieldTypeSingle, False, 0, 100, 10)
 
         Catch e_Error As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(e_Error, Err.Number, Err.Description, e_Error.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
@@ -1392,7 +1392,7 @@ Friend Class ctlGAAccuracy
             If mdelAddParam Is Nothing Then Exit Sub
 
             sLevel(2) = "FilterMaxBarsInTrade"
-            mdelAddParam(sLevel, enuFieldType.etSingle, False, 0, 100, 10)
+            mdelAddParam(sLevel, enuFieldType.enuFieldTypeSingle, False, 0, 100, 10)
 
         Catch e_Error As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(e_Error, Err.Number, Err.Description, e_Error.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
@@ -1410,7 +1410,7 @@ Friend Class ctlGAAccuracy
 
             sLevel(2) = "FilterAutoAdjust"
             ' VB converts True to -1 and False to 0, the two bounds passed here.
-            mdelAddParam(sLevel, enuFieldType.etBoolean, False, -1, 0, 1)
+            mdelAddParam(sLevel, enuFieldType.enuFieldTypeBoolean, False, -1, 0, 1)
 
         Catch e_Error As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(e_Error, Err.Number, Err.Description, e_Error.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
@@ -1429,7 +1429,7 @@ Friend Class ctlGAAccuracy
             sLevel(2) = "FilterMetric"
             ' The 0 and 12 passed here match the first and last index of lstAutoMetric's 13
             ' entries.
-            mdelAddParam(sLevel, enuFieldType.etEnum, True, 0, 12, 1)
+            mdelAddParam(sLevel, enuFieldType.enuFieldTypeLong, True, 0, 12, 1)
 
         Catch e_Error As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(e_Error, Err.Number, Err.Description, e_Error.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
@@ -1446,7 +1446,7 @@ Friend Class ctlGAAccuracy
             If mdelAddParam Is Nothing Then Exit Sub
 
             sLevel(2) = "FilterDesiredSignals"
-            mdelAddParam(sLevel, enuFieldType.etSingle, False, 0, 100, 10)
+            mdelAddParam(sLevel, enuFieldType.enuFieldTypeSingle, False, 0, 100, 10)
 
         Catch e_Error As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(e_Error, Err.Number, Err.Description, e_Error.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)

@@ -77,7 +77,7 @@ Friend Class ctlOptimizationMetrics
         Try
 
             If mdelAddParam Is Nothing Then Exit Sub
-            mdelAddParam(New String() {Nothing, Nothing, "Performance"}, EldeLin.enuFieldType.ftOptimizer, True, 0, 1, 1)
+            mdelAddParam(New String() {Nothing, Nothing, "Performance"}, EldeLin.enuFieldType.enuFieldTypeLong, True, 0, 1, 1)
 
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strError, True)
@@ -90,7 +90,7 @@ Friend Class ctlOptimizationMetrics
         Try
 
             If Me.mdelAddParam Is Nothing Then Exit Sub
-            mdelAddParam(New String() {Nothing, Nothing, "OptimizeBy"}, EldeLin.enuFieldType.ftOptimizer, True, 0, 4, 1)
+            mdelAddParam(New String() {Nothing, Nothing, "OptimizeBy"}, EldeLin.enuFieldType.enuFieldTypeLong, True, 0, 4, 1)
 
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strError, True)
@@ -110,7 +110,7 @@ Friend Class ctlOptimizationMetrics
                 optTermMedium.Checked = (sender Is optTermMedium)
                 optTermShort.Checked = (sender Is optTermShort)
             Else
-                mdelAddParam(New String() {Nothing, Nothing, "Term"}, EldeLin.enuFieldType.ftOptimizer, True, 0, 2, 1)
+                mdelAddParam(New String() {Nothing, Nothing, "Term"}, EldeLin.enuFieldType.enuFieldTypeLong, True, 0, 2, 1)
             End If
 
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strError)
@@ -128,7 +128,7 @@ Friend Class ctlOptimizationMetrics
             If Me.mdelAddParam Is Nothing Then
                 chkReversingSignals.Checked = Not (chkReversingSignals.Checked)
             Else
-                mdelAddParam(New String() {Nothing, Nothing, "ReversingSignal"}, EldeLin.enuFieldType.ftBoolean, False, -1, 0, 1)
+                mdelAddParam(New String() {Nothing, Nothing, "ReversingSignal"}, EldeLin.enuFieldType.enuFieldTypeBoolean, False, -1, 0, 1)
             End If
 
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strError)
@@ -142,7 +142,7 @@ Friend Class ctlOptimizationMetrics
         Try
 
             If mdelAddParam Is Nothing Then Exit Sub
-            mdelAddParam(New String() {Nothing, Nothing, "NumBars"}, EldeLin.enuFieldType.ftOptimizer, False, -1, 5, 1)
+            mdelAddParam(New String() {Nothing, Nothing, "NumBars"}, EldeLin.enuFieldType.enuFieldTypeLong, False, -1, 5, 1)
 
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strError, True)
@@ -195,9 +195,9 @@ Friend Class ctlOptimizationMetrics
         ' A term other than the three listed leaves no button checked. GetStopsInformation then
         ' leaves Term unchanged.
         Select Case oStopNPP.Term
-            Case EldeLin.enuTerm.tSHORT : optTermShort.Checked = True
-            Case EldeLin.enuTerm.tMEDIUM : optTermMedium.Checked = True
-            Case EldeLin.enuTerm.tLONG : optTermLong.Checked = True
+            Case EldeLin.enuTerm.enuTermShort : optTermShort.Checked = True
+            Case EldeLin.enuTerm.enuTermMedium : optTermMedium.Checked = True
+            Case EldeLin.enuTerm.enuTermLong : optTermLong.Checked = True
         End Select
 
         chkReversingSignals.Checked = bReversingSignals
@@ -297,16 +297,16 @@ Friend Class ctlOptimizationMetrics
 
         cmbBox.Items.Clear()
         ' The insert positions 0 to 3 must match the indexes used in the Select Case below.
-        cmbBox.Items.Insert(0, New TypeOptimizeBy(EldeLin.enuCalculationType.HitRate, EldeLin.TL("Hit Rate")))
-        cmbBox.Items.Insert(1, New TypeOptimizeBy(EldeLin.enuCalculationType.APR, EldeLin.TL("APR")))
-        cmbBox.Items.Insert(2, New TypeOptimizeBy(EldeLin.enuCalculationType.NetProfit, EldeLin.TL("Net Profit")))
-        cmbBox.Items.Insert(3, New TypeOptimizeBy(EldeLin.enuCalculationType.ProfitPerTrade, EldeLin.TL("Profit per Trade")))
+        cmbBox.Items.Insert(0, New TypeOptimizeBy(EldeLin.enuCalculationType.enuCalculationTypeHitRate, EldeLin.TL("Hit Rate")))
+        cmbBox.Items.Insert(1, New TypeOptimizeBy(EldeLin.enuCalculationType.enuCalculationTypeAPR, EldeLin.TL("APR")))
+        cmbBox.Items.Insert(2, New TypeOptimizeBy(EldeLin.enuCalculationType.enuCalculationTypeNetProfit, EldeLin.TL("Net Profit")))
+        cmbBox.Items.Insert(3, New TypeOptimizeBy(EldeLin.enuCalculationType.enuCalculationTypeAvgPerTrade, EldeLin.TL("Profit per Trade")))
 
         Select Case nSelect
-            Case EldeLin.enuCalculationType.HitRate : cmbBox.SelectedIndex = 0
-            Case EldeLin.enuCalculationType.APR : cmbBox.SelectedIndex = 1
-            Case EldeLin.enuCalculationType.NetProfit : cmbBox.SelectedIndex = 2
-            Case EldeLin.enuCalculationType.ProfitPerTrade : cmbBox.SelectedIndex = 3
+            Case EldeLin.enuCalculationType.enuCalculationTypeHitRate : cmbBox.SelectedIndex = 0
+            Case EldeLin.enuCalculationType.enuCalculationTypeAPR : cmbBox.SelectedIndex = 1
+            Case EldeLin.enuCalculationType.enuCalculationTypeNetProfit : cmbBox.SelectedIndex = 2
+            Case EldeLin.enuCalculationType.enuCalculationTypeAvgPerTrade : cmbBox.SelectedIndex = 3
             ' Any stored value not in the list, such as a stale INI entry, falls back to APR.
             Case Else : cmbBox.SelectedIndex = 1
         End Select
@@ -332,7 +332,7 @@ Friend Class ctlOptimizationMetrics
         For nIndex = 0 To oStop.NumParameters - 1
             oStop.ParameterValue(nIndex) = oIni.LoadData(oStop.Name, "Param_" & nIndex, oStop.ParameterFixedValue(nIndex))
         Next
-        If oStop.TermUsed Then oStop.Term = oIni.LoadData(oStop.Name, "Term", CInt(EldeLin.enuTerm.tMEDIUM))
+        If oStop.TermUsed Then oStop.Term = oIni.LoadData(oStop.Name, "Term", CInt(EldeLin.enuTerm.enuTermMedium))
 
     End Sub
 
@@ -365,9 +365,9 @@ Friend Class ctlOptimizationMetrics
 
         oStopNPP.Enabled = (cmbPerformance.SelectedIndex = 1)
         Select Case True
-            Case optTermShort.Checked : oStopNPP.Term = EldeLin.enuTerm.tSHORT
-            Case optTermMedium.Checked : oStopNPP.Term = EldeLin.enuTerm.tMEDIUM
-            Case optTermLong.Checked : oStopNPP.Term = EldeLin.enuTerm.tLONG
+            Case optTermShort.Checked : oStopNPP.Term = EldeLin.enuTerm.enuTermShort
+            Case optTermMedium.Checked : oStopNPP.Term = EldeLin.enuTerm.enuTermMedium
+            Case optTermLong.Checked : oStopNPP.Term = EldeLin.enuTerm.enuTermLong
         End Select
 
     End Sub

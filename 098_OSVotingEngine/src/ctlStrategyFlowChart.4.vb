@@ -101,8 +101,8 @@ Partial Public Class ctlStrategyFlowChart
                 difBlock.LoadSettings(msStrategyPath, msProfilePath, msResultsPath, "")
 
                 'New - we need to recompile
-                If OSVBA.CIDE.GetInstance.Compile(EldeLin.enuVBACompileProject.prjBlock, IO.Path.GetFileNameWithoutExtension(msStrategyPath), False, False, True, True, difBlock.SettingsDate, sCompileError) Then
-                    OSVBA.CIDE.DeleteFailedScripts(OSVBA.CIDE.GetFailedFileVBAErrorMsg(sCompileError), EldeLin.enumVBAScriptType.ivStrategyBlock, IO.Path.GetFileNameWithoutExtension(msStrategyPath))
+                If OSVBA.CIDE.GetInstance.Compile(EldeLin.enuVBACompileProject.enuCompileStrategies, IO.Path.GetFileNameWithoutExtension(msStrategyPath), False, False, True, True, difBlock.SettingsDate, sCompileError) Then
+                    OSVBA.CIDE.DeleteFailedScripts(OSVBA.CIDE.GetFailedFileVBAErrorMsg(sCompileError), EldeLin.enumVBAScriptType.enuBoolFunc, IO.Path.GetFileNameWithoutExtension(msStrategyPath))
                 End If
                 UpdateBlockDescription(difBlock.UniqueID, difBlock.Description(), Not difBlock.MechanicalExits Or Not difBlock.NoOptimization)
 

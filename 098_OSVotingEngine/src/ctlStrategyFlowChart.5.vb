@@ -29,7 +29,7 @@ Partial Public Class ctlStrategyFlowChart
         Try
 
             Dim sFrom As String
-            Dim oCell As C1.Win.C1TrueDBGrid.C1DataColumn
+            Dim oCell As C1.Win.C1TrueDBGrid.C1DisplayColumn
 
             oCell = e.Column
             ' The grid field name indexes mdtTimeFrames, so every DataField must match a column
@@ -398,7 +398,7 @@ Partial Public Class ctlStrategyFlowChart
             oTriangleArr(2).X = .Left + .Width + nOffset + nHeight
 
             'Green UpArrow
-            If .FirstSignal = enuSignals.eBuy Or .SecondSignal = enuSignals.eBuyToCover Then
+            If .FirstSignal = enuSignals.enuSignalsLong Or .SecondSignal = enuSignals.enuSignalsExit Then
                 'YPoints
                 oTriangleArr(0).Y = .Top + .Height \ 2 - nOffset
                 oTriangleArr(1).Y = .Top + .Height \ 2 - nOffset - nHeight
@@ -410,7 +410,7 @@ Partial Public Class ctlStrategyFlowChart
             End If
             'Red downArrow
 
-            If .FirstSignal = enuSignals.eSell Or .SecondSignal = enuSignals.eSellShort Then
+            If .FirstSignal = enuSignals.enuSignalsShort Or .SecondSignal = enuSignals.enuSignalsShort Then
                 'YPoints
                 oTriangleArr(0).Y = .Top + .Height \ 2 + nOffset
                 oTriangleArr(1).Y = .Top + .Height \ 2 + nOffset + nHeight

@@ -10,15 +10,6 @@ Imports EldeLin.modOTError
 Partial Public Class ctlStrategyFlowChart
     Inherits EldeLin.ctlBase
 
-	''##########################################################################################
-	''# Flow Chart Drawing Constants
-
-	Private Const ZOutFactor As Single = 1 / 1.1
-	''' <summary>
-	''' ZOutFactor is the reciprocal, so one zoom out undoes one zoom in.
-	''' </summary>
-	Private Const ZInFactor As Single = 1.1
-
   'Data Provider
 
   'Drawing variables
@@ -137,6 +128,26 @@ Partial Public Class ctlStrategyFlowChart
         End If
 
 	End Sub
+
+	''' <summary>
+	''' The setup chosen for the strategy's signals, empty for (Default).
+	''' </summary>
+	Public ReadOnly Property Setup() As String
+		Get
+			If cmbSetup.SelectedIndex < 0 Then Return ""
+			Return CStr(CType(cmbSetup.SelectedItem, ListItem).oData)
+		End Get
+	End Property
+
+	''' <summary>
+	''' The chart template chosen for the strategy's signals.
+	''' </summary>
+	Public ReadOnly Property ChartTemplate() As String
+		Get
+			If cmbChartTemplate.SelectedIndex < 0 Then Return ""
+			Return CStr(CType(cmbChartTemplate.SelectedItem, ListItem).oData)
+		End Get
+	End Property
 
 	Private Sub InitializeChartTemplates(ByVal sCurrentTemplate As String)
         Dim nTemplate As Integer

@@ -3,7 +3,6 @@ Option Explicit On
 
 Imports OSVBA
 Imports System.ComponentModel
-Imports Interop.MicroPred
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class ctlStrategyFlowChart

@@ -23,6 +23,8 @@ Friend Class frmBlockConfirmation
 
 #Region " Member Variables "
 
+    Private Const CLASS_NAME As String = "frmBlockConfirmation"
+
     ''' <summary>
     ''' Created with the form, so it already exists when InitializeNSComponents sizes it.
     ''' </summary>

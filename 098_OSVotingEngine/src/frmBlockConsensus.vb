@@ -194,7 +194,7 @@ Friend Class frmBlockConsensus
             frmE.Initialize(msPath, msUniqueID, mcolInputs, moStopNBar, moStopNPP, mnTargetType, mbRetrain, moLongMatrix, moShortMatrix, msVBABaseName, mfParameter, msVBATargetLong, msVBATargetShort, mbResearch, mbCollect, mdelAddParam)
             If frmE.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                 frmE.GetValues(mcolInputs, moStopNBar, moStopNPP, mnTargetType, mbRetrain, moLongMatrix, moShortMatrix, mfParameter, msVBATargetLong, msVBATargetShort, mbCollect)
-                ctlAIEditor1.Initialize(mcolInputs, System.IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Input", True, OSUtility.modAITypes.enuAIType.AIType_Input, False, False, True, False, False, Nothing, Nothing)
+                ctlAIEditor1.Initialize(mcolInputs, System.IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Input", True, OSUtility.enuAIType.eConditionalLearning, False, False, True, False, False, Nothing, Nothing)
                 ' InitSymbols may change msSymbol, so it has to run before the info and curves are
                 ' redrawn.
                 If mcolInputs.Count > 0 Then InitSymbols(msSymbol)
@@ -237,7 +237,7 @@ Friend Class frmBlockConsensus
 
             frmV.Dispose()
 
-            ctlAIEditor1.Initialize(mcolInputs, IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Input", True, OSUtility.modAITypes.enuAIType.AIType_Input, False, False, True, False, False, Nothing, Nothing)
+            ctlAIEditor1.Initialize(mcolInputs, IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Input", True, OSUtility.enuAIType.eConditionalLearning, False, False, True, False, False, Nothing, Nothing)
 
             DisplayInfo()
             DisplayCurves()
@@ -280,7 +280,7 @@ Friend Class frmBlockConsensus
             arrValuePath(2) = "Long Cutoff"
 
             ' Cutoff boxes register as Numeric, while the filter type list registers as Attribute.
-            mdelAddParam(arrValuePath, EldeLin.enuFieldType.Numeric, False, 0, 0, 0)
+            mdelAddParam(arrValuePath, EldeLin.enuFieldType.enuFieldTypeSingle, False, 0, 0, 0)
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), Str)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" + vbNewLine + Str, True)
@@ -296,7 +296,7 @@ Friend Class frmBlockConsensus
             Dim arrValuePath(2) As String
             arrValuePath(2) = "Short Cutoff"
 
-            mdelAddParam(arrValuePath, EldeLin.enuFieldType.Numeric, False, 0, 0, 0)
+            mdelAddParam(arrValuePath, EldeLin.enuFieldType.enuFieldTypeSingle, False, 0, 0, 0)
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), Str)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" + vbNewLine + Str, True)
         End Try
@@ -311,7 +311,7 @@ Friend Class frmBlockConsensus
             Dim arrValuePath(2) As String
             arrValuePath(2) = "Ingore Samples"
 
-            mdelAddParam(arrValuePath, EldeLin.enuFieldType.Attribute, False, 0, 0, 0)
+            mdelAddParam(arrValuePath, EldeLin.enuFieldType.enuFieldTypeString, False, 0, 0, 0)
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), Str)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" + vbNewLine + Str, True)
         End Try
@@ -326,7 +326,7 @@ Friend Class frmBlockConsensus
             Dim arrValuePath(2) As String
             arrValuePath(2) = "Cluster Method"
 
-            mdelAddParam(arrValuePath, EldeLin.enuFieldType.Attribute, False, 0, 0, 0)
+            mdelAddParam(arrValuePath, EldeLin.enuFieldType.enuFieldTypeString, False, 0, 0, 0)
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), Str)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" + vbNewLine + Str, True)
         End Try
@@ -341,7 +341,7 @@ Friend Class frmBlockConsensus
             Dim arrValuePath(2) As String
             arrValuePath(2) = "Filter Type"
 
-            mdelAddParam(arrValuePath, EldeLin.enuFieldType.Attribute, False, 0, 0, 0)
+            mdelAddParam(arrValuePath, EldeLin.enuFieldType.enuFieldTypeString, False, 0, 0, 0)
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), Str)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" + vbNewLine + Str, True)
         End Try
@@ -397,7 +397,7 @@ Friend Class frmBlockConsensus
             Me.lstFilterType.Cursor = Cursors.Hand
         End If
 
-        ctlAIEditor1.Initialize(colInputs, System.IO.Path.GetFileNameWithoutExtension(Me.msPath), Me.msVBABaseName & "Variable", True, OSUtility.modAITypes.enuAIType.AIType_Input, False, False, True, False, False, Nothing, Nothing)
+        ctlAIEditor1.Initialize(colInputs, System.IO.Path.GetFileNameWithoutExtension(Me.msPath), Me.msVBABaseName & "Variable", True, OSUtility.enuAIType.eConditionalLearning, False, False, True, False, False, Nothing, Nothing)
         txtLongCutoff.Text = fLongCutoff.ToString
         txtShortCutoff.Text = fShortCutoff.ToString
         cmdDeleteLog.Visible = bLogScore

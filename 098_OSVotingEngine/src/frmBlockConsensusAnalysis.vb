@@ -89,7 +89,7 @@ Friend Class frmBlockConsensusAnalysis
             optLongs.Checked = True
             mbShowLong = True
         End If
-        ctlAIEditor1.Initialize(colVariables, System.IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Input", False, enuAIType.TYPE_OUTPUT, False, True, mbShowLong, False, False, Nothing, Nothing)
+        ctlAIEditor1.Initialize(colVariables, System.IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Input", False, enuAIType.eConditionalLearning, False, True, mbShowLong, False, False, Nothing, Nothing)
         ctlAIEditor1.EnableCopyPaste = False
         InitPlotList()
 
@@ -148,7 +148,7 @@ Friend Class frmBlockConsensusAnalysis
             ' matrix ranges 1 and 2 fill slots 1 and 3, and slot 2 stays at 0.
             j = 1
             For i = 1 To mafLongMinScore.Length - 1
-                If matVariables(i).nSignal <> enuAISignalType.SHORT_SIGNAL Then
+                If matVariables(i).nSignal <> enuAISignalType.enuShort Then
                     'get target range
                     moLongMatrix.GetMatrixRange(j, mafLongMinScore(i), mafLongMaxScore(i))
                     j += 1
@@ -170,7 +170,7 @@ Friend Class frmBlockConsensusAnalysis
 
             j = 1
             For i = 1 To mafShortMinScore.Length - 1
-                If matVariables(i).nSignal <> enuAISignalType.LONG_SIGNAL Then
+                If matVariables(i).nSignal <> enuAISignalType.enuLong Then
                     moShortMatrix.GetMatrixRange(j, mafShortMinScore(i), mafShortMaxScore(i))
                     j += 1
                 End If

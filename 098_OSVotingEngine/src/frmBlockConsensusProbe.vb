@@ -67,11 +67,11 @@ Friend Class frmBlockConsensusProbe
 
         ' Pick correct icon
         Select Case nSignal
-            Case EldeLin.enuSignals.Long
+            Case EldeLin.enuSignals.enuSignalsLong
                 ' GetManifestResourceStream returns Nothing for an unknown name, and
                 ' Image.FromStream would then fail. These names must match the embedded resources.
                 oMemStream = oRes.GetType.Assembly.GetManifestResourceStream("OSVotingEngineResource.Long.ico")
-            Case EldeLin.enuSignals.Short
+            Case EldeLin.enuSignals.enuSignalsShort
                 oMemStream = oRes.GetType.Assembly.GetManifestResourceStream("OSVotingEngineResource.Short.ico")
             Case Else
                 ' Any signal other than Long or Short gets the X icon.
@@ -199,7 +199,7 @@ Friend Class frmBlockConsensusProbe
             oInput = DirectCast(mcolInputs(nInput + 1), TypeInput)
 
             ' Make sure the input matches the decision
-            If (moProbe.LongSig And oInput.nSignal <> enuAISignalType.Short) Or (Not moProbe.LongSig And oInput.nSignal <> enuAISignalType.Long) Then
+            If (moProbe.LongSig And oInput.nSignal <> enuAISignalType.enuShort) Or (Not moProbe.LongSig And oInput.nSignal <> enuAISignalType.enuLong) Then
 
                 ' Get runtime value
                 sResult = ""
@@ -286,7 +286,7 @@ Friend Class frmBlockConsensusProbe
                 fScoreRescale = moMatrix.RescaleScore(fScore)
 
                 ' Check input type
-                If oInput.nType <> enuAIMeasurementType.Bound And oInput.nType <> enuAIMeasurementType.Discrete Then
+                If oInput.nType <> enuAIMeasurementType.enuMeasurement And oInput.nType <> enuAIMeasurementType.enuFrequency Then
 
                     ' Input is not dynamic write the current result
                     drv.Item("Bin Value") = sResult
@@ -330,19 +330,19 @@ Friend Class frmBlockConsensusProbe
 
         ' Set the consensus target type
         Select Case nTargetType
-            Case OSConsensusMatrixSolver.CMatrix.enuTargetType.EV
+            Case OSConsensusMatrixSolver.CMatrix.enuTargetType.enuTargetTypeProfitPerTrade
                 lblCalculation.Text = TL("Calculation: Profit per Trade")
-            Case OSConsensusMatrixSolver.CMatrix.enuTargetType.Return
+            Case OSConsensusMatrixSolver.CMatrix.enuTargetType.enuTargetTypeProfitPYear
                 lblCalculation.Text = TL("Calculation: APR")
-            Case OSConsensusMatrixSolver.CMatrix.enuTargetType.Direction
+            Case OSConsensusMatrixSolver.CMatrix.enuTargetType.enuTargetTypeProfitPerTradeBinary
                 lblCalculation.Text = TL("Calculation: Direction")
-            Case OSConsensusMatrixSolver.CMatrix.enuTargetType.SignalToNoise
+            Case OSConsensusMatrixSolver.CMatrix.enuTargetType.enuTargetTypeSignalToNoiseRatio
                 lblCalculation.Text = TL("Calculation: Signal To Noise Ratio")
-            Case OSConsensusMatrixSolver.CMatrix.enuTargetType.Excursion
+            Case OSConsensusMatrixSolver.CMatrix.enuTargetType.enuTargetTypeExcursion
                 lblCalculation.Text = TL("Calculation: Excursion")
-            Case OSConsensusMatrixSolver.CMatrix.enuTargetType.Wilders
+            Case OSConsensusMatrixSolver.CMatrix.enuTargetType.enuTargetTypeWildersRisk
                 lblCalculation.Text = TL("Calculation: Wilders Risk")
-            Case OSConsensusMatrixSolver.CMatrix.enuTargetType.Formula
+            Case OSConsensusMatrixSolver.CMatrix.enuTargetType.enuTargetTypeVBAScript
                 lblCalculation.Text = TL("Calculation: OmniLanguage Formula")
         End Select
 
@@ -358,11 +358,11 @@ Friend Class frmBlockConsensusProbe
         If oStopNPP.Enabled Then
             lblTarget.Text = TL("Target: Next Pivot Point")
             Select Case oStopNPP.Term
-                Case EldeLin.enuTerm.Short
+                Case EldeLin.enuTerm.enuTermShort
                     lblTargetInfo.Text = "Term: Short"
-                Case EldeLin.enuTerm.Medium
+                Case EldeLin.enuTerm.enuTermMedium
                     lblTargetInfo.Text = "Term: Medium"
-                Case EldeLin.enuTerm.Long
+                Case EldeLin.enuTerm.enuTermLong
                     lblTargetInfo.Text = "Term: Long"
             End Select
             Exit Sub

@@ -260,7 +260,7 @@ Friend Class frmBlockConsensusSettings
         moShortMatrix = oShortMatrix
         mbResearch = bResearch
 
-        ctlAIEditor1.Initialize(colInputs, System.IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Input", False, modAITypes.enuAIType.Consensus, False, False, True, False, False, Nothing, mdelAddParam)
+        ctlAIEditor1.Initialize(colInputs, System.IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Input", False, OSUtility.enuAIType.eConditionalLearning, False, False, True, False, False, Nothing, mdelAddParam)
         ctlAITarget1.Initialize(System.IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Target", oStopNBar, oStopNPP, CInt(nTargetType), False, True, fParameter, sVBATargetLong, sVBATargetShort, nBars, False, 0.0F, False, 0.0F, mdelAddParam)
         ctlMatrixSettings1.Initialize(oLongMatrix, True, mbResearch, mdelAddParam)
 

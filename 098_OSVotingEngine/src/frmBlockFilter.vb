@@ -216,7 +216,7 @@ Partial Friend Class frmBlockFilter
         'initial formula text, show save to library, set the Long or Short Condition
         'apply
 
-        oFrm.Initialize(TL("Edit Filter : %1", msCurrentFilterName), Editor.Enums.UserType.Filter)
+        oFrm.Initialize(TL("Edit Filter : %1", msCurrentFilterName), Editor.Enums.UserType.EndUser)
         oFrm.ShowSaveToLibraryButton = False
         oFrm.SetApplyButton = False
         oFrm.ShowSymbolButton = False
@@ -803,7 +803,7 @@ Partial Friend Class frmBlockFilter
                 sFilterName = tdbFilters.Columns("Filter").Text
 
                 If StrComp(e.Column.Name, "Enabled", CompareMethod.Text) = 0 Then
-                    mdelAddParam.Invoke(New String() {Nothing, Nothing, sFilterName, "Enabled"}, EldeLin.enuFieldType.Bool, True, -1, 0, 1)
+                    mdelAddParam.Invoke(New String() {Nothing, Nothing, sFilterName, "Enabled"}, EldeLin.enuFieldType.enuFieldTypeBoolean, True, -1, 0, 1)
                 End If
 
             End If
@@ -906,7 +906,7 @@ Partial Friend Class frmBlockFilter
             oParam(4) = "Default" ' 0 To 4 Elements
 
             'Use delegate to add this parameter right away
-            mdelAddParam.Invoke(oParam, EldeLin.enuFieldType.Single, False, 0, 0, 0)
+            mdelAddParam.Invoke(oParam, EldeLin.enuFieldType.enuFieldTypeSingle, False, 0, 0, 0)
 
         Catch ex As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeErrorMessage)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeErrorMessage, True)
@@ -959,9 +959,9 @@ Partial Friend Class frmBlockFilter
         End Select
 
         ' At most one option ends up checked; for a method not listed here none is.
-        optAlignHigherTimeframes.Checked = (nHigherTimeframesMethod = EldeLin.enuHigherTimeframesMethod.AlignHigherTimeframes)
-        optUsePreviousFullBar.Checked = (nHigherTimeframesMethod = EldeLin.enuHigherTimeframesMethod.UsePreviousFullBar)
-        optFormingBar.Checked = (nHigherTimeframesMethod = EldeLin.enuHigherTimeframesMethod.FormingBar)
+        optAlignHigherTimeframes.Checked = (nHigherTimeframesMethod = EldeLin.enuHigherTimeframesMethod.enuAlign)
+        optUsePreviousFullBar.Checked = (nHigherTimeframesMethod = EldeLin.enuHigherTimeframesMethod.enuUsePreviousBar)
+        optFormingBar.Checked = (nHigherTimeframesMethod = EldeLin.enuHigherTimeframesMethod.enuUseCurrentBar)
         fraHigherTimeframes.Visible = True
 
         ' Order matters here. InitGrids creates moGridFilters, which InitData uses to select the
@@ -1038,8 +1038,8 @@ Partial Friend Class frmBlockFilter
 
         ' Filters allow extended multi-select so Enable and Optimize apply to several at once;
         ' parameters allow simple selection.
-        moGridFilters = New CGrid(tdbFilters, CGrid.enuMultiSelect.Extended, True)
-        moGridParameters = New CGrid(tdbParameters, CGrid.enuMultiSelect.Simple, False)
+        moGridFilters = New CGrid(tdbFilters, CGrid.enuMultiSelect.enuMultiSelectExtended, True)
+        moGridParameters = New CGrid(tdbParameters, CGrid.enuMultiSelect.enuMultiSelectSimple, False)
 
         tdbFilters.Splits(0).DisplayColumns("Name").Locked = True
         tdbFilters.Splits(0).DisplayColumns("FilterBaseName").Visible = False
@@ -1096,11 +1096,11 @@ Partial Friend Class frmBlockFilter
         End Select
 
         If optAlignHigherTimeframes.Checked Then
-            nHigherTimeframesMethod = EldeLin.enuHigherTimeframesMethod.AlignHigherTimeframes
+            nHigherTimeframesMethod = EldeLin.enuHigherTimeframesMethod.enuAlign
         ElseIf optUsePreviousFullBar.Checked Then
-            nHigherTimeframesMethod = EldeLin.enuHigherTimeframesMethod.UsePreviousFullBar
+            nHigherTimeframesMethod = EldeLin.enuHigherTimeframesMethod.enuUsePreviousBar
         Else
-            nHigherTimeframesMethod = EldeLin.enuHigherTimeframesMethod.FormingBar
+            nHigherTimeframesMethod = EldeLin.enuHigherTimeframesMethod.enuUseCurrentBar
         End If
 
         fFilterPct = CSng(txtFilterPct.Text) / 100
@@ -1177,14 +1177,14 @@ Partial Friend Class frmBlockFilter
         ' The compiler only runs after an edit has set mbReCompile. If the user rejects the
         ' errors, mbReCompile stays True, so the next OK compiles again.
         If mbReCompile Then
-            OSVBA.CIDE.GetInstance().Compile(EldeLin.enuVBACompileProject.Strategy, sStrategyName, False, False, False, True, DateTime.MinValue, sErrors)
+            OSVBA.CIDE.GetInstance().Compile(EldeLin.enuVBACompileProject.enuCompileStrategies, sStrategyName, False, False, False, True, DateTime.MinValue, sErrors)
             If sErrors IsNot Nothing AndAlso sErrors.Trim().Length > 0 Then
                 aErrors = OSVBA.CIDE.GetFailedFileVBAErrorMsg(sErrors)
                 sErrorText = OSVBA.CIDE.ConvertErrorMsgIntoString(aErrors, False, True, "Filter")
                 If MsgBox(TL("The following files have compiling errors: %1 Do you still want to save them?", vbCrLf & sErrorText & vbCrLf), MsgBoxStyle.YesNo, TL("Compile errors")) = MsgBoxResult.No Then
                     ' On No the failed scripts are removed again, and the dialog stays open
                     ' because the function returns False.
-                    OSVBA.CIDE.DeleteFailedScripts(aErrors, EldeLin.enumVBAScriptType.FilterBlock, sStrategyName)
+                    OSVBA.CIDE.DeleteFailedScripts(aErrors, EldeLin.enumVBAScriptType.enuFilter, sStrategyName)
                     CBlockFilter.CleanPartCollection(aErrors, msNameRoot)
                     ValidateInput = False
                     Exit Function
@@ -1515,7 +1515,7 @@ Partial Friend Class frmBlockFilter
 
             'Commented out conditions are not saved
             If Not sScript.StartsWith("'") Then
-                CBlockFilter.SaveScript(sScriptName, sScript, sFullScript, EldeLin.enumVBAScriptType.Filter, System.IO.Path.GetFileNameWithoutExtension(msPath), True, bLong)
+                CBlockFilter.SaveScript(sScriptName, sScript, sFullScript, EldeLin.enumVBAScriptType.enuFilter, System.IO.Path.GetFileNameWithoutExtension(msPath), True, bLong)
             End If
         End If
 
@@ -1619,7 +1619,7 @@ Partial Friend Class frmBlockFilter
             Dim ofrmLibrary As New OSVBA.frmCriteriaLibrary
 
             AddHandler ofrmLibrary.InsertButtonClick, AddressOf InsertLibraryRuleClick
-            ofrmLibrary.Initialize(False, EldeLin.enumVBAScriptType.Criteria, False)
+            ofrmLibrary.Initialize(False, EldeLin.enumVBAScriptType.enuTechFormula, False)
             ofrmLibrary.LongCondition = True
             ofrmLibrary.ShowDialog()
             RemoveHandler ofrmLibrary.InsertButtonClick, AddressOf InsertLibraryRuleClick
@@ -1639,7 +1639,7 @@ Partial Friend Class frmBlockFilter
             Dim ofrmLibrary As New OSVBA.frmCriteriaLibrary
 
             AddHandler ofrmLibrary.InsertButtonClick, AddressOf InsertLibraryRuleClick
-            ofrmLibrary.Initialize(False, EldeLin.enumVBAScriptType.Criteria, False)
+            ofrmLibrary.Initialize(False, EldeLin.enumVBAScriptType.enuTechFormula, False)
             ofrmLibrary.LongCondition = False
             ofrmLibrary.ShowDialog()
             RemoveHandler ofrmLibrary.InsertButtonClick, AddressOf InsertLibraryRuleClick
@@ -1697,10 +1697,10 @@ Partial Friend Class frmBlockFilter
     Private Sub HandleClickDropDown(ByVal bLong As Boolean)
 
         Dim oFormulaMgr As OSVBA.CNamedFormulaMgr = OSVBA.CNamedFormulaMgr.GetInstance()
-        oFormulaMgr.Initialize(EldeLin.enumVBAScriptType.Criteria)
+        oFormulaMgr.Initialize(EldeLin.enumVBAScriptType.enuTechFormula)
 
         Dim oMenuItem As MenuItem
-        Dim oFormulas As SortedList = oFormulaMgr.TechnicalFormulaCollection(EldeLin.enumVBAScriptType.Criteria)
+        Dim oFormulas As SortedList = oFormulaMgr.TechnicalFormulaCollection(EldeLin.enumVBAScriptType.enuTechFormula)
         Dim i As Integer
 
         'Fill the menu with the named formulas

@@ -152,29 +152,29 @@ Friend Class frmBlockFilterProbe
             Dim imgX As System.Drawing.Image
             imgX = Image.FromStream(oRes.GetType.Assembly.GetManifestResourceStream("OSVotingEngineResource.X.ico"))
 
-            oTrack = New CVotingSignals.TypeTrack(oSignals, oPeriod)
+            oTrack = New CVotingSignals.TypeTrack(oSignals, oPeriod, Nothing, Nothing)
 
             ' An undefined result leaves this picture empty unless the check below replaces it.
-            Select Case oTrack.Item(nRec)
-                Case OSUtility.modSignals.enuSigSign.SIGSIGN_LONG
+            Select Case oTrack.Signal(nRec)
+                Case OSUtility.modSignals.enuSigSign.enuLong
                     picResultSig.Image = imgL
-                Case OSUtility.modSignals.enuSigSign.SIGSIGN_SHORT
+                Case OSUtility.modSignals.enuSigSign.enuShort
                     picResultSig.Image = imgS
             End Select
             'Now get the incomming signals.
             If oSignals.NumChildSignals > 0 Then
                 ' Only the first child signal is taken as the incoming signal.
-                oTrackChild = New CVotingSignals.TypeTrack(oSignals.ChildSignals(0), oPeriod)
-                Select Case oTrackChild.item(nRec)
-                    Case OSUtility.modSignals.enuSigSign.SIGSIGN_LONG
+                oTrackChild = New CVotingSignals.TypeTrack(oSignals.ChildSignals(0), oPeriod, Nothing, Nothing)
+                Select Case oTrackChild.Signal(nRec)
+                    Case OSUtility.modSignals.enuSigSign.enuLong
                         picIncommingSig.Image = imgL
-                    Case OSUtility.modSignals.enuSigSign.SIGSIGN_SHORT
+                    Case OSUtility.modSignals.enuSigSign.enuShort
                         picIncommingSig.Image = imgS
                 End Select
                 ' An X means an incoming signal existed on this bar but the resulting signal is
                 ' undefined.
-                If oTrackChild.Item(nRec) <> OSUtility.modSignals.enuSigSign.SIGSIGN_UNDEFINED Then
-                    If oTrack.Item(nRec) = OSUtility.modSignals.enuSigSign.SIGSIGN_UNDEFINED Then
+                If oTrackChild.Signal(nRec) <> OSUtility.modSignals.enuSigSign.enuNone Then
+                    If oTrack.Signal(nRec) = OSUtility.modSignals.enuSigSign.enuNone Then
                         picResultSig.Image = imgX
                     End If
                 End If

@@ -195,7 +195,7 @@ Public Class frmBlockFulgentAI
         Dim sName As String
         ' sName is used in the dialog title and as the script name suffix.
         sName = IIf(bLong, "Long", "Short")
-        frm.Initialize(TL("Add " & sName & "Filter Formula"), Editor.Enums.UserType.Trading)
+        frm.Initialize(TL("Add " & sName & "Filter Formula"), Editor.Enums.UserType.EndUser)
         frm.ShowSaveToLibraryButton = False
         frm.ShowSymbolButton = False
         If bLong Then
@@ -208,19 +208,19 @@ Public Class frmBlockFulgentAI
                 txtFilterLong.Text = frm.FormulaText
                 ' The script body is "Return " followed by the formula. For strategy "S1" and ID
                 ' "7", the name is ScriptNameFix("S1_7_FulgentFilter") followed by "Long".
-                OSVBA.CIDE.SaveScript(enumVBAScriptType.Block_VoteFulgentAI, msStrategy, OSVBA.CIDE.ScriptNameFix(msStrategy & "_" & msUniqueID & "_FulgentFilter") & sName, "Return " & txtFilterLong.Text, True)
+                OSVBA.CIDE.SaveScript(enumVBAScriptType.enuFilter, msStrategy, OSVBA.CIDE.ScriptNameFix(msStrategy & "_" & msUniqueID & "_FulgentFilter") & sName, "Return " & txtFilterLong.Text, True)
             Else
                 txtFilterShort.Text = frm.FormulaText
-                OSVBA.CIDE.SaveScript(enumVBAScriptType.Block_VoteFulgentAI, msStrategy, OSVBA.CIDE.ScriptNameFix(msStrategy & "_" & msUniqueID & "_FulgentFilter") & sName, "Return " & txtFilterShort.Text, True)
+                OSVBA.CIDE.SaveScript(enumVBAScriptType.enuFilter, msStrategy, OSVBA.CIDE.ScriptNameFix(msStrategy & "_" & msUniqueID & "_FulgentFilter") & sName, "Return " & txtFilterShort.Text, True)
             End If
 
             Dim strFailedFiles As String = Nothing
             ' This compiles the VoteExperts project of the whole strategy, not just this script.
-            OSVBA.CIDE.GetInstance.Compile(enuVBACompileProject.VoteExperts, msStrategy, False, False, False, True, Date.MinValue, strFailedFiles)
+            OSVBA.CIDE.GetInstance.Compile(enuVBACompileProject.enuCompileStrategies, msStrategy, False, False, False, True, Date.MinValue, strFailedFiles)
             If Not strFailedFiles Is Nothing AndAlso strFailedFiles.Trim.Length > 0 Then
                 Dim VBAErrorMsgs() As OSVBA.CIDE.VBAErrorMsg = OSVBA.CIDE.GetFailedFileVBAErrorMsg(strFailedFiles)
                 ' Failed scripts are deleted, but the text box keeps the formula that was entered.
-                OSVBA.CIDE.DeleteFailedScripts(VBAErrorMsgs, enumVBAScriptType.Block_VoteFulgentAI, msStrategy)
+                OSVBA.CIDE.DeleteFailedScripts(VBAErrorMsgs, enumVBAScriptType.enuFilter, msStrategy)
 
                 Dim strMsg = OSVBA.CIDE.ConvertErrorMsgIntoString(VBAErrorMsgs, False, True, "AI")
                 MsgBox(TL("The filter has compiling errors: %1", vbCrLf & strMsg & vbCrLf), vbOKOnly + vbExclamation, TL("Compile error"))

@@ -251,7 +251,7 @@ Partial Friend Class frmBlockGA
                     mcolGenes = colGenes
                 End If
 
-                ctlAIEditor1.Initialize(mcolGenes, IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Gene", True, modAITypes.enuAIType.GeneticAlgorithm, False, False, True, False, moGA.Dynamic, Nothing, Nothing)
+                ctlAIEditor1.Initialize(mcolGenes, IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Gene", True, OSUtility.enuAIType.eGeneticAlgorithm, False, False, True, False, moGA.Dynamic, Nothing, Nothing)
                 ' Dates are only listed when there are genes.
                 If mcolGenes.Count > 0 Then
                     InitDates(mdDate)
@@ -311,13 +311,13 @@ Partial Friend Class frmBlockGA
 
             Dim bSupportsRuleAdaptation As Boolean
             ' Rule adaptation is offered only for APR, hit-rate and profit-per-trade fitness.
-            bSupportsRuleAdaptation = (moGA.FitnessType = CGeneticAlgorithm.enuFitnessType.enuAPR Or moGA.FitnessType = CGeneticAlgorithm.enuFitnessType.enuHitRate Or moGA.FitnessType = CGeneticAlgorithm.enuFitnessType.enuProfitPerTrade)
+            bSupportsRuleAdaptation = (moGA.FitnessType = CGeneticAlgorithm.enuFitnessType.enuAPR Or moGA.FitnessType = CGeneticAlgorithm.enuFitnessType.enuHitRate Or moGA.FitnessType = CGeneticAlgorithm.enuFitnessType.enuProfit)
             Dim ofrmBlockGAKBEditor As New frmBlockGAKBEditor(moGA, mcolGenes, msPath, msUniqueID, bRulesExist, msVBABaseName, moGA.Discretization, moGA.ConstraintMinNumActiveGenes, mnCannedSetting, matCannedSettings, bSupportsRuleAdaptation)
             ofrmBlockGAKBEditor.ShowDialog()
             ofrmBlockGAKBEditor.GetValues(mcolGenes, mnCannedSetting, matCannedSettings)
 
             ' Dynamic is passed as False because this button is only visible for non-dynamic GAs.
-            ctlAIEditor1.Initialize(mcolGenes, IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Gene", True, modAITypes.enuAIType.GeneticAlgorithm, False, False, True, False, False, Nothing, Nothing)
+            ctlAIEditor1.Initialize(mcolGenes, IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Gene", True, OSUtility.enuAIType.eGeneticAlgorithm, False, False, True, False, False, Nothing, Nothing)
             ' No delegate is passed, since this point is only reached when mdelAddParam is
             ' Nothing.
             ctlGAAccuracy.Initialize(mnCannedSetting, matCannedSettings, True, moGA, mcolGenes, Nothing)
@@ -449,7 +449,7 @@ Partial Friend Class frmBlockGA
             ' In parameter mode, clicking a control registers it as a strategy-finder parameter
             ' through mdelAddParam instead of editing it. Here the gene count is passed for all
             ' three numeric arguments.
-            mdelAddParam.Invoke(sParam, EldeLin.enuFieldType.UpDownInteger, False, lDisabledCount, lDisabledCount, lDisabledCount)
+            mdelAddParam.Invoke(sParam, EldeLin.enuFieldType.enuFieldTypeLong, False, lDisabledCount, lDisabledCount, lDisabledCount)
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeCode)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" + vbNewLine + sNativeCode, True)
         End Try
@@ -462,7 +462,7 @@ Partial Friend Class frmBlockGA
             If mdelAddParam Is Nothing Then Exit Sub
 
             Dim sParam As String() = New String() {Nothing, Nothing, "AutoDisable"}
-            mdelAddParam.Invoke(sParam, EldeLin.enuFieldType.CheckBox, True, -1, 0, 1)
+            mdelAddParam.Invoke(sParam, EldeLin.enuFieldType.enuFieldTypeBoolean, True, -1, 0, 1)
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeCode)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" + vbNewLine + sNativeCode, True)
         End Try
@@ -475,7 +475,7 @@ Partial Friend Class frmBlockGA
 
             Dim sParam As String() = New String() {Nothing, Nothing, "PercentDisabled"}
             ' 0 and 100 match the range ValidateInput accepts.
-            mdelAddParam.Invoke(sParam, EldeLin.enuFieldType.TextBox, False, 0, 100, 10)
+            mdelAddParam.Invoke(sParam, EldeLin.enuFieldType.enuFieldTypeSingle, False, 0, 100, 10)
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeCode)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" + vbNewLine + sNativeCode, True)
         End Try
@@ -487,7 +487,7 @@ Partial Friend Class frmBlockGA
             If mdelAddParam Is Nothing Then Exit Sub
 
             Dim sParam As String() = New String() {Nothing, Nothing, "AutoDisableLowest"}
-            mdelAddParam.Invoke(sParam, EldeLin.enuFieldType.CheckBox, True, -1, 0, 1)
+            mdelAddParam.Invoke(sParam, EldeLin.enuFieldType.enuFieldTypeBoolean, True, -1, 0, 1)
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeCode)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" + vbNewLine + sNativeCode, True)
         End Try
@@ -500,7 +500,7 @@ Partial Friend Class frmBlockGA
 
             Dim sParam As String() = New String() {Nothing, Nothing, "AutoDisableMetric"}
             ' 0 and 11 match the first and last cmbMetric indexes filled by InitAutoDisableMetric.
-            mdelAddParam.Invoke(sParam, EldeLin.enuFieldType.ComboBox, False, 0, 11, 1)
+            mdelAddParam.Invoke(sParam, EldeLin.enuFieldType.enuFieldTypeLong, False, 0, 11, 1)
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeCode)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" + vbNewLine + sNativeCode, True)
         End Try
@@ -646,7 +646,7 @@ Partial Friend Class frmBlockGA
 
         goMouse.Busy()
 
-        ctlAIEditor1.Initialize(colGenes, IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Gene", True, modAITypes.enuAIType.GeneticAlgorithm, False, False, True, False, moGA.Dynamic, Nothing, Nothing)
+        ctlAIEditor1.Initialize(colGenes, IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Gene", True, OSUtility.enuAIType.eGeneticAlgorithm, False, False, True, False, moGA.Dynamic, Nothing, Nothing)
 
         ctlGAAccuracy.Initialize(nCannedSetting, atCannedSettings, True, oGA, colGenes, mdelAddParam)
         If mcolGenes.Count > 0 Then
@@ -918,7 +918,7 @@ Partial Friend Class frmBlockGA
                 moGA.DisabledGenes(mdDate, False, anDisabledGenes)
             End If
         End If
-        ctlAIEditor1.Initialize(mcolGenes, IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Gene", True, modAITypes.enuAIType.GeneticAlgorithm, False, False, optLongs.Checked, False, moGA.Dynamic, anDisabledGenes, Nothing)
+        ctlAIEditor1.Initialize(mcolGenes, IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Gene", True, OSUtility.enuAIType.eGeneticAlgorithm, False, False, optLongs.Checked, False, moGA.Dynamic, anDisabledGenes, Nothing)
 
 
         ' Resets the font and color that the modified-rules warning below may have changed on an
@@ -972,18 +972,18 @@ Partial Friend Class frmBlockGA
         For nInd = 1 To nNumGenes
             With CType(mcolGenes.Item(nInd), TypeInput)
                 Select Case .nType
-                    Case modAITypes.enuAIMeasurementType.BooleanType
+                    Case OSUtility.enuAIMeasurementType.enuBoolean
                         nNumPerms = nNumPerms * (2 + nDontCare)
 
-                    Case modAITypes.enuAIMeasurementType.FuzzyLogicType, modAITypes.enuAIMeasurementType.PercentileType
+                    Case OSUtility.enuAIMeasurementType.enuMeasurement, OSUtility.enuAIMeasurementType.enuMeasurement
                         nNumPerms = nNumPerms * (moGA.Discretization + nDontCare)
 
-                    Case modAITypes.enuAIMeasurementType.TrendCounterType
+                    Case OSUtility.enuAIMeasurementType.enuSystem
                         nNumPerms = nNumPerms * (3 + nDontCare)
 
                     ' Data-filter genes get no extra DontCare value, and they leave the count
                     ' unchanged when there are no data filters.
-                    Case modAITypes.enuAIMeasurementType.DataFilterType
+                    Case OSUtility.enuAIMeasurementType.enuFilter
                         If moGA.NumAllDataFilters() >= 1 Then nNumPerms = nNumPerms * moGA.NumAllDataFilters()
                 End Select
             End With
@@ -1016,17 +1016,17 @@ Partial Friend Class frmBlockGA
     Private Sub DisplayCurves()
         Dim sYLabel As String
         Select Case moGA.FitnessType
-            Case CGeneticAlgorithm.enuFitnessType.enuProfitPerTrade
+            Case CGeneticAlgorithm.enuFitnessType.enuProfit
                 sYLabel = modLocalize.TL("Profit per Trade")
             Case CGeneticAlgorithm.enuFitnessType.enuAPR
                 sYLabel = modLocalize.TL("APR")
             Case CGeneticAlgorithm.enuFitnessType.enuHitRate
                 sYLabel = modLocalize.TL("Hit Rate")
-            Case CGeneticAlgorithm.enuFitnessType.enuSignalToNoiseRatio
+            Case CGeneticAlgorithm.enuFitnessType.enuSignalToNoise
                 sYLabel = modLocalize.TL("Signal To Noise Ratio")
-            Case CGeneticAlgorithm.enuFitnessType.enuProfitVsRisk
+            Case CGeneticAlgorithm.enuFitnessType.enuExcursion
                 sYLabel = modLocalize.TL("Profit vs.Excursion")
-            Case CGeneticAlgorithm.enuFitnessType.enuProfitVsExcursion
+            Case CGeneticAlgorithm.enuFitnessType.enuWildersRisk
                 sYLabel = modLocalize.TL("Signal vs. Wilders Risk")
             Case CGeneticAlgorithm.enuFitnessType.enuOmniLanguageFormula
                 sYLabel = modLocalize.TL("OmniLanguage Formula")

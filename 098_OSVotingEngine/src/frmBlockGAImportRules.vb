@@ -92,7 +92,7 @@ Friend Class frmBlockGAImportRules
                             listGenes.Add(skey, strict_pos_inputs)
 
                             bOK = oGAs.GetGAObject.LoadRules(strict_pos_inputs, bLong, oGAs.UniqueID,
-                                CountInputs(strict_pos_inputs, bLong), Nothing, True, mtCannedSettings, False, enuGALookupByStrategy, Nothing, abrst)
+                                CountInputs(strict_pos_inputs, bLong), Nothing, True, mtCannedSettings, False, CGeneticAlgorithm.enuGALookupType.enuPPT, Nothing, abrst)
 
                             If bOK Then
                                 ' Rules are recorded only when LoadRules reports success.
@@ -110,7 +110,7 @@ Friend Class frmBlockGAImportRules
 
                             ' Inputs tagged for the other side of the market are skipped. An input
                             ' with nSignal 0 is generic and is kept for either side.
-                            If mbImportRules AndAlso ti.nSignal <> 0 AndAlso Not CBool(IIf(bLong, ti.nSignal = enuAISignalType.BuySignal, ti.nSignal = enuAISignalType.ShortSellSignal)) Then
+                            If mbImportRules AndAlso ti.nSignal <> 0 AndAlso Not CBool(IIf(bLong, ti.nSignal = enuAISignalType.enuLong, ti.nSignal = enuAISignalType.enuShort)) Then
 
                                 'skip this one because it's a different side of the market
 
@@ -122,7 +122,7 @@ Friend Class frmBlockGAImportRules
 
                                     If mbImportRules AndAlso ti.nSignal = 0 Then
                                         'Fix this for the old generic b/s/f/e rules
-                                        ti.nSignal = CType(IIf(bLong, enuAISignalType.BuySignal, enuAISignalType.ShortSellSignal), enuAISignalType)
+                                        ti.nSignal = CType(IIf(bLong, enuAISignalType.enuLong, enuAISignalType.enuShort), enuAISignalType)
                                     End If
 
                                     'add this one:
@@ -367,12 +367,12 @@ Friend Class frmBlockGAImportRules
                     tFitnessType = oIni.LoadData("FitnessType", "Value", 0)
 
                     Select Case tFitnessType
-                        Case CGeneticAlgorithm.enuFitnessType.enuProfitPerTrade : sGAType = TL("Profit per Trade")
+                        Case CGeneticAlgorithm.enuFitnessType.enuProfit : sGAType = TL("Profit per Trade")
                         Case CGeneticAlgorithm.enuFitnessType.enuAPR : sGAType = TL("APR")
                         Case CGeneticAlgorithm.enuFitnessType.enuHitRate : sGAType = TL("Hit Rate")
-                        Case CGeneticAlgorithm.enuFitnessType.enuSignalToNoiseRatio : sGAType = TL("Signal To Noise Ratio")
+                        Case CGeneticAlgorithm.enuFitnessType.enuSignalToNoise : sGAType = TL("Signal To Noise Ratio")
                         Case CGeneticAlgorithm.enuFitnessType.enuExcursion : sGAType = TL("Excursion")
-                        Case CGeneticAlgorithm.enuFitnessType.enuFitnessWildersRiskAdjustedProfit : sGAType = TL("Fitness: Wilders Risk")
+                        Case CGeneticAlgorithm.enuFitnessType.enuWildersRisk : sGAType = TL("Fitness: Wilders Risk")
                         Case CGeneticAlgorithm.enuFitnessType.enuOmniLanguageFormula : sGAType = TL("OmniLanguage Formula")
                         Case CGeneticAlgorithm.enuFitnessType.enuEquityCurve : sGAType = TL("Equity Curve")
                     End Select
@@ -382,7 +382,7 @@ Friend Class frmBlockGAImportRules
                     ' An enabled N-bars target takes precedence over an enabled NPP target; with
                     ' neither, the strategy's own exits are shown.
                     If (ictTargets.Enabled) Then
-                        sTarget = TL("N-bars (" & ictTargets.get_ParameterValue(0).ToString & ")")
+                        sTarget = TL("N-bars (" & ictTargets.ParameterValue(0).ToString & ")")
                     ElseIf (iptTargets.Enabled) Then
                         sTarget = TL("NPP ")
                         Select Case iptTargets.Term

@@ -301,7 +301,7 @@ Public Class frmBlockGAIniSettings
         If mdelAddParam IsNot Nothing Then
             ' The parameter name goes in the third slot. The first two are left as Nothing.
             Dim sVars() As String = {Nothing, Nothing, sParam}
-            mdelAddParam.Invoke(sVars, EldeLin.enuFieldType.ftNumeric, False, 0.0F, 0.0F, 0.0F)
+            mdelAddParam.Invoke(sVars, EldeLin.enuFieldType.enuFieldTypeSingle, False, 0.0F, 0.0F, 0.0F)
         End If
     End Sub
 
@@ -311,7 +311,7 @@ Public Class frmBlockGAIniSettings
     Private Sub AddStrategyWizardSingleParam(ByVal sParam As String)
         If mdelAddParam IsNot Nothing Then
             Dim sVars() As String = {Nothing, Nothing, sParam}
-            mdelAddParam.Invoke(sVars, EldeLin.enuFieldType.ftNumericSingle, False, 0.0F, 0.0F, 0.0F)
+            mdelAddParam.Invoke(sVars, EldeLin.enuFieldType.enuFieldTypeSingle, False, 0.0F, 0.0F, 0.0F)
         End If
     End Sub
 
@@ -322,7 +322,7 @@ Public Class frmBlockGAIniSettings
     Private Sub AddStrategyWizardBoolParam(ByVal sParam As String)
         If mdelAddParam IsNot Nothing Then
             Dim sVars() As String = {Nothing, Nothing, sParam}
-            mdelAddParam.Invoke(sVars, EldeLin.enuFieldType.ftBoolListbox, False, 0.0F, 0.0F, 0.0F)
+            mdelAddParam.Invoke(sVars, EldeLin.enuFieldType.enuFieldTypeBoolean, False, 0.0F, 0.0F, 0.0F)
         End If
     End Sub
 
@@ -497,7 +497,7 @@ Public Class frmBlockGAIniSettings
             ' The deletion method is offered as a numeric parameter with True and 0, 1, 1, unlike
             ' the zero arguments used by the helpers, so it is called directly rather than through
             ' one of them.
-            mdelAddParam.Invoke(sVars, EldeLin.enuFieldType.ftNumeric, True, 0.0F, 1.0F, 1.0F)
+            mdelAddParam.Invoke(sVars, EldeLin.enuFieldType.enuFieldTypeSingle, True, 0.0F, 1.0F, 1.0F)
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sErrMsg)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrMsg, True)

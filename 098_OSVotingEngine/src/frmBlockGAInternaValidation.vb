@@ -71,9 +71,9 @@ Public Class frmBlockGAInternaValidation
         ' Any other method leaves the list without a selection, so GetValues later returns
         ' enmDefault for the empty text.
         Select Case nDataSetValidationMethod
-            Case CGADataSet.EnumDataSetMethod.enmSymbol
+            Case CGADataSet.EnumDataSetMethod.enuSymbol
                 cmbValidationMethod.SelectedItem = "Symbol"
-            Case CGADataSet.EnumDataSetMethod.enmTimeSlice
+            Case CGADataSet.EnumDataSetMethod.enuTimeSlices
                 cmbValidationMethod.SelectedItem = "Time Slice"
         End Select
 
@@ -88,11 +88,11 @@ Public Class frmBlockGAInternaValidation
         ' strings added in DisplaySettings. Any other text leaves the ByRef method unchanged.
         Select Case CStr(cmbValidationMethod.Text.ToLower)
             Case ""
-                nDataSetValidationMethod = CGADataSet.EnumDataSetMethod.enmDefault
+                nDataSetValidationMethod = CGADataSet.EnumDataSetMethod.enuDefault
             Case "symbol"
-                nDataSetValidationMethod = CGADataSet.EnumDataSetMethod.enmSymbol
+                nDataSetValidationMethod = CGADataSet.EnumDataSetMethod.enuSymbol
             Case "time slice"
-                nDataSetValidationMethod = CGADataSet.EnumDataSetMethod.enmTimeSlice
+                nDataSetValidationMethod = CGADataSet.EnumDataSetMethod.enuTimeSlices
         End Select
 
         ' CInt throws on non-numeric text or values outside the Integer range, so call this only
@@ -144,19 +144,19 @@ Public Class frmBlockGAInternaValidation
 
     Private Sub AddStrategyWizardIntParam(ByVal sParam As String)
         If (mdelAddParam Is Nothing) = False Then
-            Call mdelAddParam(New String() {Nothing, Nothing, sParam}, enuFieldType.Integer, False, 0, 0, 0)
+            Call mdelAddParam(New String() {Nothing, Nothing, sParam}, enuFieldType.enuFieldTypeLong, False, 0, 0, 0)
         End If
     End Sub
 
     Private Sub AddStrategyWizardSingleParam(ByVal sParam As String)
         If (mdelAddParam Is Nothing) = False Then
-            Call mdelAddParam(New String() {Nothing, Nothing, sParam}, enuFieldType.Single, False, 0, 0, 0)
+            Call mdelAddParam(New String() {Nothing, Nothing, sParam}, enuFieldType.enuFieldTypeSingle, False, 0, 0, 0)
         End If
     End Sub
 
     Private Sub AddStrategyWizardBoolParam(ByVal sParam As String)
         If (mdelAddParam Is Nothing) = False Then
-            Call mdelAddParam(New String() {Nothing, Nothing, sParam}, enuFieldType.Boolean, False, 0, 0, 0)
+            Call mdelAddParam(New String() {Nothing, Nothing, sParam}, enuFieldType.enuFieldTypeBoolean, False, 0, 0, 0)
         End If
     End Sub
 
@@ -169,7 +169,7 @@ Public Class frmBlockGAInternaValidation
 
             ' Unlike the text boxes, the method field is registered with True and 1, 2, 1 rather
             ' than False and zeros. Two methods are listed.
-            Call mdelAddParam(New String() {Nothing, Nothing, "ValidationMethod"}, enuFieldType.Integer, True, 1, 2, 1)
+            Call mdelAddParam(New String() {Nothing, Nothing, "ValidationMethod"}, enuFieldType.enuFieldTypeLong, True, 1, 2, 1)
         Catch exception As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
             modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, True)
         End Try

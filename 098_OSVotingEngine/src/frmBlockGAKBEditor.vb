@@ -18,7 +18,7 @@ Friend Class frmBlockGAKBEditor
     ''' <summary>
     ''' Slot 0 is unused; genes run from 1 to UBound(matGenes).
     ''' </summary>
-    Private matGenes() As OSUtility.modAITypes.TypeInput
+    Private matGenes() As OSUtility.TypeInput
     Private mbShowLong As Boolean
     ''' <summary>
     ''' Keeps event handlers from running DisplayStats before construction ends or while the editor
@@ -69,8 +69,8 @@ Friend Class frmBlockGAKBEditor
         oINI = New OSUtility.CIni(msPath, msUniqueID)
         sSection = "KBEditor"
         mbShowLong = oINI.LoadData(sSection, "ShowLong", bShowLong)
-        ctlGAAccuracy.Initialize(nCannedSetting, atCannedSettings, False, oGA, colGenes)
-        ctlAIEditor1.Initialize(matGenes, System.IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Gene", False, OSUtility.modAITypes.enuAIType.GA, False, True, True, mbShowLong, False, False, True, Nothing)
+        ctlGAAccuracy.Initialize(nCannedSetting, atCannedSettings, False, oGA, colGenes, Nothing)
+        ctlAIEditor1.Initialize(matGenes, System.IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Gene", False, OSUtility.enuAIType.eGeneticAlgorithm, False, True, True, mbShowLong, False, False, True, Nothing, Nothing)
         If oINI.LoadData(sSection, "SelectedGene", True) Then
             optSelectedGene.Checked = True
         Else
@@ -233,7 +233,7 @@ Friend Class frmBlockGAKBEditor
             If mbShowLong <> optLongs.Checked Then
                 mbShowLong = optLongs.Checked
                 If mbInitialized Then
-                    ctlAIEditor1.Initialize(matGenes, System.IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Gene", False, OSUtility.modAITypes.enuAIType.GA, False, True, True, mbShowLong, False, False, True, Nothing)
+                    ctlAIEditor1.Initialize(matGenes, System.IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Gene", False, OSUtility.enuAIType.eGeneticAlgorithm, False, True, True, mbShowLong, False, False, True, Nothing, Nothing)
                     DisplayStats()
                 End If
             End If
@@ -281,7 +281,7 @@ Friend Class frmBlockGAKBEditor
 
         Try
             sBackupPath = AccuracyClause()
-            nOriginalRules = moGeneticAlgorithm.CountRules(matGenes, mbShowLong, , sBackupPath)
+            nOriginalRules = moGeneticAlgorithm.CountRules(matGenes, mbShowLong, Nothing, sBackupPath, 0)
             anGeneList = GetGeneList(nOriginalRules, bFrequencyDomain, bRequired)
 
             If anGeneList Is Nothing OrElse anGeneList.Count = 0 Then
@@ -352,7 +352,7 @@ Friend Class frmBlockGAKBEditor
 
             'Categorize anDeleteInput by FD and the rest
             sBackupPath = AccuracyClause()
-            anDeleteInput = GetGeneList(moGeneticAlgorithm.CountRules(matGenes, mbShowLong, , sBackupPath), bFD, bDC)
+            anDeleteInput = GetGeneList(moGeneticAlgorithm.CountRules(matGenes, mbShowLong, Nothing, sBackupPath, 0), bFD, bDC)
 
             ' bFD comes from GetGeneList. A selection touching a frequency domain is refused as a
             ' whole.
@@ -402,8 +402,8 @@ Friend Class frmBlockGAKBEditor
                                 ' column on the shown side only and becomes a gene of the other
                                 ' side, so it keeps its slot and nOffset does not change. The new
                                 ' signal is also written to the _GAGenes table.
-                                If matGenes(nTmpIndex).nSignal = OSUtility.modAITypes.enuAISignalType.DontCare Then
-                                    matGenes(nTmpIndex).nSignal = IIf(mbShowLong, OSUtility.modAITypes.enuAISignalType.Short, OSUtility.modAITypes.enuAISignalType.Long)
+                                If matGenes(nTmpIndex).nSignal = OSUtility.enuAISignalType.enuBoth Then
+                                    matGenes(nTmpIndex).nSignal = IIf(mbShowLong, OSUtility.enuAISignalType.enuShort, OSUtility.enuAISignalType.enuLong)
                                     EditGeneSignal(nTmpIndex, matGenes(nTmpIndex).nSignal)
                                 Else
                                     'Move rest of the genes up one spot in the list
@@ -423,7 +423,7 @@ Friend Class frmBlockGAKBEditor
                         ' their events do not run DisplayStats on a half-updated form.
                         ' DisplayStats then runs once.
                         mbInitialized = False
-                        ctlAIEditor1.Initialize(matGenes, System.IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName, False, OSUtility.modAITypes.enuAIType.GA, False, True, True, mbShowLong, False, False, True, Nothing)
+                        ctlAIEditor1.Initialize(matGenes, System.IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName, False, OSUtility.enuAIType.eGeneticAlgorithm, False, True, True, mbShowLong, False, False, True, Nothing, Nothing)
                         InitPlotList()
                         DisplayStats()
                         mbInitialized = True
@@ -438,15 +438,15 @@ Friend Class frmBlockGAKBEditor
         End Try
     End Sub
 
-    Private Sub ctlAIEditor1_AddGeneToKBs(ByVal nType As OSUtility.modAITypes.enuAIMeasurementType) Handles ctlAIEditor1.AddGeneToKBs
+    Private Sub ctlAIEditor1_AddGeneToKBs(ByVal nType As OSUtility.enuAIMeasurementType) Handles ctlAIEditor1.AddGeneToKBs
         Dim sOTErrorStack As String = String.Empty
         Try
             Select Case nType
-                Case OSUtility.modAITypes.enuAIMeasurementType.Measurement
+                Case OSUtility.enuAIMeasurementType.enuMeasurement
                     AddMeasurement()
-                Case OSUtility.modAITypes.enuAIMeasurementType.Boolean
+                Case OSUtility.enuAIMeasurementType.enuBoolean
                     AddBoolean()
-                Case OSUtility.modAITypes.enuAIMeasurementType.System
+                Case OSUtility.enuAIMeasurementType.enuSystem
                     AddSystem()
             End Select
             ' The plot list is rebuilt even when the input dialog was cancelled, which also resets
@@ -469,7 +469,7 @@ Friend Class frmBlockGAKBEditor
         End Try
     End Sub
 
-    Private Sub ctlAIEditor1_AddInput(ByVal anInputs() As OSUtility.modAITypes.TypeInput) Handles ctlAIEditor1.AddInput
+    Private Sub ctlAIEditor1_AddInput(ByVal anInputs() As OSUtility.TypeInput) Handles ctlAIEditor1.AddInput
         'Insert new input into existing Trace
         Dim sOTErrorStack As String = String.Empty
         Dim oINStruct As OSGeneticAlgorithmSolver.CInputTracking
@@ -485,7 +485,7 @@ Friend Class frmBlockGAKBEditor
             'instead of inserting new records. This will enable forward walk 
             'tests to analyze the added gene(s)
             If moGeneticAlgorithm.BackupTableExists = False Then
-                moGeneticAlgorithm.BackupTables()
+                moGeneticAlgorithm.BackupTables(True, True, True)
             End If
             For I = 0 To anInputs.Length - 1
                 oINStruct = New OSGeneticAlgorithmSolver.CInputTracking(anInputs(I))
@@ -504,7 +504,7 @@ Friend Class frmBlockGAKBEditor
     Private Sub ctlAIEditor1_GetCannedSettings(ByRef atCannedSettings As OSGeneticAlgorithmSolver.CGeneticAlgorithm.TypeGALookup) Handles ctlAIEditor1.GetCannedSettings
         Dim sOTErrorStack As String = String.Empty
         Try
-            ctlGAAccuracy.GetFilterValues(atCannedSettings)
+            ctlGAAccuracy.GetFilterValues(atCannedSettings, False)
         Catch ex As System.Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sOTErrorStack)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sOTErrorStack, True)
         End Try
@@ -515,7 +515,7 @@ Friend Class frmBlockGAKBEditor
 
     Private Sub AddMeasurement()
         Dim nIndex As Integer
-        Dim tNewInput As OSUtility.modAITypes.TypeInput
+        Dim tNewInput As OSUtility.TypeInput
         Dim sCompile As String
         Dim frmF As New OSVBA.frmFormulaBuilder
         Dim sAIScript As String
@@ -536,46 +536,46 @@ Friend Class frmBlockGAKBEditor
             frmF.Dispose()
 
             'compile to validate and check for errors
-            OSVBA.CIDE.SaveScript(EldeLin.enumVBAScriptType.AIMeasurement, sAIScript, sScriptName, "Return " & tNewInput.sFormula, True)
+            OSVBA.CIDE.SaveScript(EldeLin.enumVBAScriptType.enuFloatFunc, sAIScript, sScriptName, "Return " & tNewInput.sFormula, True)
             ' The script exists only to be compiled as a check. The formula was flattened to one
             ' line so that "Return " applies to all of it. The script is deleted after the check
             ' whether it compiled or not.
-            OSVBA.CIDE.GetInstance.Compile(EldeLin.enuVBACompileProject.MACGEN, sAIScript, vbFalse, vbFalse, vbFalse, True, Nothing, sVBAErrors)
+            OSVBA.CIDE.GetInstance.Compile(EldeLin.enuVBACompileProject.enuCompileStrategies, sAIScript, vbFalse, vbFalse, vbFalse, True, Nothing, sVBAErrors)
 
             ' On compile errors no gene is added and no KB table is touched.
             If Not sVBAErrors Is Nothing AndAlso sVBAErrors.Trim.Length > 0 Then
                 Dim oErrArr As OSVBA.CIDE.VBAErrorMsg() = OSVBA.CIDE.GetFailedFileVBAErrorMsg(sVBAErrors)
-                OSVBA.CIDE.DeleteFailedScripts(oErrArr, EldeLin.enumVBAScriptType.AIMeasurement, sAIScript)
-                sCompile = OSVBA.CIDE.ConvertErrorMsgIntoString(oErrArr, , , "AI block")
+                OSVBA.CIDE.DeleteFailedScripts(oErrArr, EldeLin.enumVBAScriptType.enuFloatFunc, sAIScript)
+                sCompile = OSVBA.CIDE.ConvertErrorMsgIntoString(oErrArr, False, True, "AI block")
                 MsgBox(EldeLin.modLocalize.TL("This measurement input has compiling errors: %1", New String() {vbCrLf & sCompile & vbCrLf}), MsgBoxStyle.Exclamation, EldeLin.modLocalize.TL("Compile error"))
             Else
                 tNewInput.nTolerance = -1
-                tNewInput.nType = OSUtility.modAITypes.enuAIMeasurementType.Measurement
+                tNewInput.nType = OSUtility.enuAIMeasurementType.enuMeasurement
                 ' The column is added to both sides' tables. AddGeneToKBs picks tables by
                 ' mbShowLong, so the flag is flipped for the second call and then flipped back.
                 ' Both calls take their index before matGenes grows, so GetInputIndex counts only
                 ' existing genes.
-                AddGeneToKBs(OSUtility.modMiningUtils.GetInputIndex(matGenes, nIndex, mbShowLong) + 1, OSUtility.modAITypes.enuAIMeasurementType.Measurement)
+                AddGeneToKBs(OSUtility.modMiningUtils.GetInputIndex(matGenes, nIndex, mbShowLong) + 1, OSUtility.enuAIMeasurementType.enuMeasurement)
                 mbShowLong = Not mbShowLong
-                AddGeneToKBs(OSUtility.modMiningUtils.GetInputIndex(matGenes, nIndex, mbShowLong) + 1, OSUtility.modAITypes.enuAIMeasurementType.Measurement)
+                AddGeneToKBs(OSUtility.modMiningUtils.GetInputIndex(matGenes, nIndex, mbShowLong) + 1, OSUtility.enuAIMeasurementType.enuMeasurement)
                 mbShowLong = Not mbShowLong
                 ' A new gene starts as DontCare, which DisplayStats and GetGeneList count on both
                 ' sides, matching the column added to both KBs.
-                tNewInput.nSignal = OSUtility.modAITypes.enuAISignalType.DontCare
+                tNewInput.nSignal = OSUtility.enuAISignalType.enuBoth
                 ReDim Preserve matGenes(nIndex + 1)
                 tNewInput.nNumber = nIndex + 1
                 matGenes(nIndex + 1) = tNewInput
-                ctlAIEditor1.Initialize(matGenes, sAIScript, msVBABaseName, False, OSUtility.modAITypes.enuAIType.GA, False, True, True, mbShowLong, False, False, True, Nothing)
+                ctlAIEditor1.Initialize(matGenes, sAIScript, msVBABaseName, False, OSUtility.enuAIType.eGeneticAlgorithm, False, True, True, mbShowLong, False, False, True, Nothing, Nothing)
                 DisplayStats()
             End If
 
-            OSVBA.CIDE.DeleteScript(sScriptName, EldeLin.enumVBAScriptType.AIMeasurement, sAIScript)
+            OSVBA.CIDE.DeleteScript(sScriptName, EldeLin.enumVBAScriptType.enuFloatFunc, sAIScript)
         End If
     End Sub
 
     Private Sub AddBoolean()
         Dim nIndex As Integer
-        Dim tNewInput As OSUtility.modAITypes.TypeInput
+        Dim tNewInput As OSUtility.TypeInput
         Dim sCompile As String
         Dim frmF As New OSVBA.frmFormulaBuilder
         Dim sAIScript As String
@@ -594,37 +594,37 @@ Friend Class frmBlockGAKBEditor
             frmF.Dispose()
 
             'compile to validate and check for errors
-            OSVBA.CIDE.SaveScript(EldeLin.enumVBAScriptType.AIBoolean, sAIScript, sScriptName, "Return " & tNewInput.sFormula, True)
-            OSVBA.CIDE.GetInstance.Compile(EldeLin.enuVBACompileProject.MACGEN, sAIScript, vbFalse, vbFalse, vbFalse, True, Nothing, sVBAErrors)
+            OSVBA.CIDE.SaveScript(EldeLin.enumVBAScriptType.enuBoolFunc, sAIScript, sScriptName, "Return " & tNewInput.sFormula, True)
+            OSVBA.CIDE.GetInstance.Compile(EldeLin.enuVBACompileProject.enuCompileStrategies, sAIScript, vbFalse, vbFalse, vbFalse, True, Nothing, sVBAErrors)
 
             If Not sVBAErrors Is Nothing AndAlso sVBAErrors.Trim.Length > 0 Then
                 Dim oErrArr As OSVBA.CIDE.VBAErrorMsg() = OSVBA.CIDE.GetFailedFileVBAErrorMsg(sVBAErrors)
-                OSVBA.CIDE.DeleteFailedScripts(oErrArr, EldeLin.enumVBAScriptType.AIBoolean, sAIScript)
-                sCompile = OSVBA.CIDE.ConvertErrorMsgIntoString(oErrArr, , , "AI block")
+                OSVBA.CIDE.DeleteFailedScripts(oErrArr, EldeLin.enumVBAScriptType.enuBoolFunc, sAIScript)
+                sCompile = OSVBA.CIDE.ConvertErrorMsgIntoString(oErrArr, False, True, "AI block")
                 MsgBox(EldeLin.modLocalize.TL("This boolean input has compiling errors: %1", New String() {vbCrLf & sCompile & vbCrLf}), MsgBoxStyle.Exclamation, EldeLin.modLocalize.TL("Compile error"))
             Else
                 tNewInput.nTolerance = -1
-                tNewInput.nType = OSUtility.modAITypes.enuAIMeasurementType.Boolean
+                tNewInput.nType = OSUtility.enuAIMeasurementType.enuBoolean
                 ' These are the same steps as AddMeasurement: a column on both sides, then a
                 ' DontCare gene appended as number nIndex + 1.
-                AddGeneToKBs(OSUtility.modMiningUtils.GetInputIndex(matGenes, nIndex, mbShowLong) + 1, OSUtility.modAITypes.enuAIMeasurementType.Boolean)
+                AddGeneToKBs(OSUtility.modMiningUtils.GetInputIndex(matGenes, nIndex, mbShowLong) + 1, OSUtility.enuAIMeasurementType.enuBoolean)
                 mbShowLong = Not mbShowLong
-                AddGeneToKBs(OSUtility.modMiningUtils.GetInputIndex(matGenes, nIndex, mbShowLong) + 1, OSUtility.modAITypes.enuAIMeasurementType.Boolean)
+                AddGeneToKBs(OSUtility.modMiningUtils.GetInputIndex(matGenes, nIndex, mbShowLong) + 1, OSUtility.enuAIMeasurementType.enuBoolean)
                 mbShowLong = Not mbShowLong
-                tNewInput.nSignal = OSUtility.modAITypes.enuAISignalType.DontCare
+                tNewInput.nSignal = OSUtility.enuAISignalType.enuBoth
                 ReDim Preserve matGenes(nIndex + 1)
                 tNewInput.nNumber = nIndex + 1
                 matGenes(nIndex + 1) = tNewInput
-                ctlAIEditor1.Initialize(matGenes, sAIScript, msVBABaseName, False, OSUtility.modAITypes.enuAIType.GA, False, True, True, mbShowLong, False, False, True, Nothing)
+                ctlAIEditor1.Initialize(matGenes, sAIScript, msVBABaseName, False, OSUtility.enuAIType.eGeneticAlgorithm, False, True, True, mbShowLong, False, False, True, Nothing, Nothing)
                 DisplayStats()
             End If
 
-            OSVBA.CIDE.DeleteScript(sScriptName, EldeLin.enumVBAScriptType.AIBoolean, sAIScript)
+            OSVBA.CIDE.DeleteScript(sScriptName, EldeLin.enumVBAScriptType.enuBoolFunc, sAIScript)
         End If
     End Sub
 
     Private Sub AddSystem()
-        Dim tNewInput As OSUtility.modAITypes.TypeInput
+        Dim tNewInput As OSUtility.TypeInput
         Dim frmS As New frmAISystemSelection
         'Get System parameters
         frmS.Initialize(False)
@@ -641,7 +641,7 @@ Friend Class frmBlockGAKBEditor
             tNewInput.oSystem = oSystems(0)
             frmS.Dispose()
 
-            tNewInput.nType = OSUtility.modAITypes.enuAIMeasurementType.System
+            tNewInput.nType = OSUtility.enuAIMeasurementType.enuSystem
 
             'Update fields
             nIndex = UBound(matGenes)
@@ -666,19 +666,19 @@ Friend Class frmBlockGAKBEditor
             End If
 
             'Update KB's
-            AddGeneToKBs(OSUtility.modMiningUtils.GetInputIndex(matGenes, nIndex, mbShowLong) + 1, OSUtility.modAITypes.enuAIMeasurementType.System)
+            AddGeneToKBs(OSUtility.modMiningUtils.GetInputIndex(matGenes, nIndex, mbShowLong) + 1, OSUtility.enuAIMeasurementType.enuSystem)
             ' As in AddMeasurement, the column goes into both sides' tables by flipping mbShowLong
             ' around the second call.
             mbShowLong = Not mbShowLong
-            AddGeneToKBs(OSUtility.modMiningUtils.GetInputIndex(matGenes, nIndex, mbShowLong) + 1, OSUtility.modAITypes.enuAIMeasurementType.System)
+            AddGeneToKBs(OSUtility.modMiningUtils.GetInputIndex(matGenes, nIndex, mbShowLong) + 1, OSUtility.enuAIMeasurementType.enuSystem)
             mbShowLong = Not mbShowLong
-            tNewInput.nSignal = OSUtility.modAITypes.enuAISignalType.DontCare
+            tNewInput.nSignal = OSUtility.enuAISignalType.enuBoth
 
             'Update Genes
             ReDim Preserve matGenes(nIndex + 1)
             tNewInput.nNumber = nIndex + 1
             matGenes(nIndex + 1) = tNewInput
-            ctlAIEditor1.Initialize(matGenes, System.IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName, False, OSUtility.modAITypes.enuAIType.GA, False, True, True, mbShowLong, False, False, True, Nothing)
+            ctlAIEditor1.Initialize(matGenes, System.IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName, False, OSUtility.enuAIType.eGeneticAlgorithm, False, True, True, mbShowLong, False, False, True, Nothing, Nothing)
             DisplayStats()
         End If
     End Sub
@@ -730,7 +730,7 @@ Friend Class frmBlockGAKBEditor
         'Get the current stats. This should be most current, but just in case Gene List has changed from the backup table.
         sFilterClause = AccuracyClause()
         ' Current figures cover all rules passing the accuracy filter, with no gene excluded.
-        nCurrentRules = moGeneticAlgorithm.CalculateStats(matGenes, mbShowLong, , sFilterClause, 0, True, _
+        nCurrentRules = moGeneticAlgorithm.CalculateStats(matGenes, mbShowLong, Nothing, sFilterClause, 0, True, _
                                                             fAvgCur, fFitnessCur, fStdDevCur, fAvgPPTCur, fAvgHRCur, fAvgAPRCur, _
                                                             fAvgSTNCur, fAvgSVERCur, fAvgPVECur, fAvgBITCur, fAvgUQCur)
 
@@ -742,11 +742,11 @@ Friend Class frmBlockGAKBEditor
             If bFrequencyDomain Then
                 'find the fittest frequency domain gene and get stats
                 FittestFrequencyDomainGene(anGeneList, bRequired, anFDGenes, nFDSurvivor)
-                nRemainingRules = moGeneticAlgorithm.CalculateStats(matGenes, mbShowLong, , sFilterClause, anFDGenes, bRequired, anGeneList(nFDSurvivor), True, fAvgRem, fFitnessRem, fStdDevRem, fAvgPPTRem, fAvgHRRem, fAvgAPRRem, fAvgSTNRem, fAvgSVERRem, fAvgPVERem, fAvgBITRem, fAvgUQRem)
-                nAffectedRules = moGeneticAlgorithm.CalculateStats(matGenes, mbShowLong, , sFilterClause, anFDGenes, bRequired, anGeneList(nFDSurvivor), False, fAvgDel, fFitnessDel, fStdDevDel, fAvgPPTDel, fAvgHRDel, fAvgAPRDel, fAvgSTNDel, fAvgSVERDel, fAvgPVEDel, fAvgBITDel, fAvgUQDel)
+                nRemainingRules = moGeneticAlgorithm.CalculateStats(matGenes, mbShowLong, Nothing, sFilterClause, anFDGenes, bRequired, anGeneList(nFDSurvivor), True, fAvgRem, fFitnessRem, fStdDevRem, fAvgPPTRem, fAvgHRRem, fAvgAPRRem, fAvgSTNRem, fAvgSVERRem, fAvgPVERem, fAvgBITRem, fAvgUQRem)
+                nAffectedRules = moGeneticAlgorithm.CalculateStats(matGenes, mbShowLong, Nothing, sFilterClause, anFDGenes, bRequired, anGeneList(nFDSurvivor), False, fAvgDel, fFitnessDel, fStdDevDel, fAvgPPTDel, fAvgHRDel, fAvgAPRDel, fAvgSTNDel, fAvgSVERDel, fAvgPVEDel, fAvgBITDel, fAvgUQDel)
             Else
-                nRemainingRules = moGeneticAlgorithm.CalculateStats(matGenes, mbShowLong, , sFilterClause, anGeneList, False, 0, True, fAvgRem, fFitnessRem, fStdDevRem, fAvgPPTRem, fAvgHRRem, fAvgAPRRem, fAvgSTNRem, fAvgSVERRem, fAvgPVERem, fAvgBITRem, fAvgUQRem)
-                nAffectedRules = moGeneticAlgorithm.CalculateStats(matGenes, mbShowLong, , sFilterClause, anGeneList, False, 0, False, fAvgDel, fFitnessDel, fStdDevDel, fAvgPPTDel, fAvgHRDel, fAvgAPRDel, fAvgSTNDel, fAvgSVERDel, fAvgPVEDel, fAvgBITDel, fAvgUQDel)
+                nRemainingRules = moGeneticAlgorithm.CalculateStats(matGenes, mbShowLong, Nothing, sFilterClause, anGeneList, False, 0, True, fAvgRem, fFitnessRem, fStdDevRem, fAvgPPTRem, fAvgHRRem, fAvgAPRRem, fAvgSTNRem, fAvgSVERRem, fAvgPVERem, fAvgBITRem, fAvgUQRem)
+                nAffectedRules = moGeneticAlgorithm.CalculateStats(matGenes, mbShowLong, Nothing, sFilterClause, anGeneList, False, 0, False, fAvgDel, fFitnessDel, fStdDevDel, fAvgPPTDel, fAvgHRDel, fAvgAPRDel, fAvgSTNDel, fAvgSVERDel, fAvgPVEDel, fAvgBITDel, fAvgUQDel)
             End If
         End If
 
@@ -802,12 +802,12 @@ Friend Class frmBlockGAKBEditor
 
     Private Function AccuracyClause() As String
         Dim tCannedLookup As OSGeneticAlgorithmSolver.CGeneticAlgorithm.TypeGALookup
-        ctlGAAccuracy.GetFilterValues(tCannedLookup)
+        ctlGAAccuracy.GetFilterValues(tCannedLookup, False)
 
         ' The SQL filter is built from the accuracy control's current values, and a new
         ' CGeneticAlgorithm is used only to build the text. Every count and stat here reads it
         ' fresh, so accuracy changes take effect on the next refresh.
-        Return New OSGeneticAlgorithmSolver.CGeneticAlgorithm().GetSQLFilter(tCannedLookup, , )
+        Return New OSGeneticAlgorithmSolver.CGeneticAlgorithm().GetSQLFilter(tCannedLookup, Nothing, False, OSGeneticAlgorithmSolver.CGeneticAlgorithm.enuGALookupType.enuPPT)
     End Function
 
     ''' <param name="anFDGenes">If called with Nothing, anFDGenes will be returned containing the top-scoring gene set. Otherwise, it should be passed in with the same value as when it was returned.</param>
@@ -837,7 +837,7 @@ Friend Class frmBlockGAKBEditor
             Next J
 
             'Get the stats for the frequency domain list.
-            moGeneticAlgorithm.CalculateStats(matGenes, mbShowLong, , AccuracyClause(), anFDGenes, bRequired, anGeneList(I), True, fAvgCur, fCurUsage, fStdDevCur, fAvgPPTCur, fAvgAPRCur, fAvgHRCur, fAvgSTNCur, fAvgPVECur, fAvgSVERCur, fAvgBITCur, fAvgUQ)
+            moGeneticAlgorithm.CalculateStats(matGenes, mbShowLong, Nothing, AccuracyClause(), anFDGenes, bRequired, anGeneList(I), True, fAvgCur, fCurUsage, fStdDevCur, fAvgPPTCur, fAvgAPRCur, fAvgHRCur, fAvgSTNCur, fAvgPVECur, fAvgSVERCur, fAvgBITCur, fAvgUQ)
             afResults(I) = fCurUsage
             If fCurUsage >= afResults(nFDSurvivor) Then
                 'the current one is better
@@ -1073,7 +1073,7 @@ Friend Class frmBlockGAKBEditor
                 ' rules give Floor(12000 / 5000) + 1 = 3 calls, numbered 1 to 3. oData stays
                 ' closed across the calls, which are given the database path rather than this
                 ' connection.
-                For I = 1 To System.Math.Floor(moGeneticAlgorithm.CountRules(matGenes, mbShowLong, , sAccuracyClause) / nLastIndex) + 1
+                For I = 1 To System.Math.Floor(moGeneticAlgorithm.CountRules(matGenes, mbShowLong, Nothing, sAccuracyClause, 0) / nLastIndex) + 1
                     modAIUtils.ReorderTable(sRulesTable, I, nLastIndex, msPath, False)
                 Next I
 
@@ -1244,7 +1244,7 @@ Friend Class frmBlockGAKBEditor
         ' A gene counts as disabled for longs when bDisabledLong is set and its signal is not
         ' Short, and the same with sides swapped for shorts.
         For I As Integer = 1 To UBound(matGenes)
-            If IIf(mbShowLong, matGenes(I).bDisabledLong AndAlso Not matGenes(I).nSignal = OSUtility.modAITypes.enuAISignalType.Short, matGenes(I).bDisabledShort AndAlso Not matGenes(I).nSignal = OSUtility.modAITypes.enuAISignalType.Long) Then
+            If IIf(mbShowLong, matGenes(I).bDisabledLong AndAlso Not matGenes(I).nSignal = OSUtility.enuAISignalType.enuShort, matGenes(I).bDisabledShort AndAlso Not matGenes(I).nSignal = OSUtility.enuAISignalType.enuLong) Then
                 sSQL &= " AND Gene" & OSUtility.modMiningUtils.GetInputIndex(matGenes, I, mbShowLong) & " = -1"
             End If
         Next I
@@ -1279,7 +1279,7 @@ Friend Class frmBlockGAKBEditor
         Dim afResultsFitness() As Single
         Dim fMaxY As Single
         Dim fMaxFitness As Single
-        Dim tInput As OSUtility.modAITypes.TypeInput
+        Dim tInput As OSUtility.TypeInput
         Dim nMaxIterations As Integer
         Dim nNumberOfBins As Integer
         Dim bFrequencyDomain As Boolean
@@ -1293,7 +1293,7 @@ Friend Class frmBlockGAKBEditor
         ' saved.
         ctlAIEditor1.GetValues(matGenes)
 
-        nCurrentRules = moGeneticAlgorithm.CountRules(matGenes, mbShowLong, , sFilterClause)
+        nCurrentRules = moGeneticAlgorithm.CountRules(matGenes, mbShowLong, Nothing, sFilterClause, 0)
 
         ' With no rules under the filter, neither the grid nor the plot is updated, so the
         ' previous figures stay on screen.
@@ -1316,9 +1316,9 @@ Friend Class frmBlockGAKBEditor
 
             ' A gene counts on the shown side when it is DontCare or its signal matches the side;
             ' other genes keep 0 in the plot.
-            If tInput.nSignal = OSUtility.modAITypes.enuAISignalType.DontCare Or _
-                    (mbShowLong And tInput.nSignal = OSUtility.modAITypes.enuAISignalType.Long) Or _
-                    (Not mbShowLong And tInput.nSignal = OSUtility.modAITypes.enuAISignalType.Short) Then
+            If tInput.nSignal = OSUtility.enuAISignalType.enuBoth Or _
+                    (mbShowLong And tInput.nSignal = OSUtility.enuAISignalType.enuLong) Or _
+                    (Not mbShowLong And tInput.nSignal = OSUtility.enuAISignalType.enuShort) Then
 
                 'Set the index of the gene whose histogram should be shown.
                 If nPlotType - 1 = I Then
@@ -1329,11 +1329,11 @@ Friend Class frmBlockGAKBEditor
 
                 If nCurrentRules > 0 And nPlotType = 0 Then
                     'Results will be in percent.
-                    afResults(I) = 100 * (1 - moGeneticAlgorithm.CountRules(matGenes, mbShowLong, , sFilterClause, I) / nCurrentRules)
+                    afResults(I) = 100 * (1 - moGeneticAlgorithm.CountRules(matGenes, mbShowLong, Nothing, sFilterClause, I) / nCurrentRules)
                     If afResults(I) > fMaxY Then
                         fMaxY = afResults(I)
                     End If
-                    moGeneticAlgorithm.CalculateStats(matGenes, mbShowLong, , sFilterClause, I, , , afResultsFitness(I))
+                    moGeneticAlgorithm.CalculateStats(matGenes, mbShowLong, Nothing, sFilterClause, I, False, 0, afResultsFitness(I), 0, 0, 0, 0, 0, 0, 0, 0, 0)
                     If afResultsFitness(I) > fMaxFitness Then
                         fMaxFitness = afResultsFitness(I)
                     End If
@@ -1355,13 +1355,13 @@ Friend Class frmBlockGAKBEditor
             'Bin info is grid or Discretization info
 
             Select Case matGenes(nPlotType - 1).nType
-                Case OSUtility.modAITypes.enuAIMeasurementType.Boolean
+                Case OSUtility.enuAIMeasurementType.enuBoolean
                     nNumberOfBins = 3
-                Case OSUtility.modAITypes.enuAIMeasurementType.Measurement, OSUtility.modAITypes.enuAIMeasurementType.Strategy
+                Case OSUtility.enuAIMeasurementType.enuMeasurement, OSUtility.enuAIMeasurementType.enuSystem
                     nNumberOfBins = mnDiscretization + 1
-                Case OSUtility.modAITypes.enuAIMeasurementType.System
+                Case OSUtility.enuAIMeasurementType.enuSystem
                     nNumberOfBins = 4
-                Case OSUtility.modAITypes.enuAIMeasurementType.Symbol, OSUtility.modAITypes.enuAIMeasurementType.Grouping
+                Case OSUtility.enuAIMeasurementType.enuSymbol, OSUtility.enuAIMeasurementType.enuGroup
                     'Get last row of grid table
                     Dim db As dao.Database
                     Dim rsStats As dao.Recordset
@@ -1369,7 +1369,7 @@ Friend Class frmBlockGAKBEditor
                     db = OSUtility.modUtility.goDBEngine.OpenDatabase(msPath)
 
                     sSQL = "SELECT COUNT(*) AS RecNum FROM [" & msUniqueID
-                    If matGenes(nPlotType - 1).nType = OSUtility.modAITypes.enuAIMeasurementType.Symbol Then
+                    If matGenes(nPlotType - 1).nType = OSUtility.enuAIMeasurementType.enuSymbol Then
                         sSQL &= "_Symbols]"
                     Else
                         'Grouping
@@ -1401,13 +1401,13 @@ Friend Class frmBlockGAKBEditor
             ctlPlotStats1.Initialize("Bin Distribution (Gene " & (nPlotType - 1) & ")", "Bin", afResults, mbShowLong, True, matGenes(nPlotType - 1).nType, True, 100)
 
         ElseIf nPlotType = 0 Then
-            ctlPlotStats1.Initialize("Usage", "Fitness", "Gene", afResults, afResultsFitness, mbShowLong, , , , mbPercentFitness, fMaxY, fMaxFitness)
+            ctlPlotStats1.Initialize("Usage", "Fitness", "Gene", afResults, afResultsFitness, mbShowLong, False, 0, False, mbPercentFitness, fMaxY, fMaxFitness, 0, 0, False, False)
 
         ElseIf nPlotType = 1 Then
-            ctlPlotStats1.Initialize("Iterations", "Gene", afResults, mbShowLong, , , False, nMaxIterations)
+            ctlPlotStats1.Initialize("Iterations", "Gene", afResults, mbShowLong, False, 0, False, nMaxIterations)
 
         Else
-            ctlPlotStats1.Initialize("Bin Distribution (Gene " & (nPlotType - 1) & ")", "Bin", Nothing, mbShowLong, True)
+            ctlPlotStats1.Initialize("Bin Distribution (Gene " & (nPlotType - 1) & ")", "Bin", Nothing, mbShowLong, True, 0, False, 0)
         End If
 
         ctlPlotStats1.Refresh()
@@ -1428,7 +1428,7 @@ Friend Class frmBlockGAKBEditor
         Dim nFitness As Single
 
         Dim I As Integer, J As Integer
-        Dim tInput As OSUtility.modAITypes.TypeInput
+        Dim tInput As OSUtility.TypeInput
         Dim fCurFitness As Single
         Dim sCustomWhere As String
 
@@ -1449,18 +1449,18 @@ Friend Class frmBlockGAKBEditor
             For I = 1 To UBound(matGenes)
                 tInput = matGenes(I)
 
-                If tInput.nSignal = OSUtility.modAITypes.enuAISignalType.DontCare Or _
-                        (mbShowLong And tInput.nSignal = OSUtility.modAITypes.enuAISignalType.Long) Or _
-                        (Not mbShowLong And tInput.nSignal = OSUtility.modAITypes.enuAISignalType.Short) Then
+                If tInput.nSignal = OSUtility.enuAISignalType.enuBoth Or _
+                        (mbShowLong And tInput.nSignal = OSUtility.enuAISignalType.enuLong) Or _
+                        (Not mbShowLong And tInput.nSignal = OSUtility.enuAISignalType.enuShort) Then
 
                     'Figure out what filters to apply
                     If chkUsage.Checked And chkFitness.Checked Then
                         ' With both boxes checked a gene must fall below both thresholds.
                         ' Comparisons are strict, so a gene exactly at a threshold is kept.
-                        moGeneticAlgorithm.CalculateStats(matGenes, mbShowLong, , sCustomWhere, I, , , fCurFitness)
+                        moGeneticAlgorithm.CalculateStats(matGenes, mbShowLong, Nothing, sCustomWhere, I, False, 0, fCurFitness, 0, 0, 0, 0, 0, 0, 0, 0, 0)
                         ' With nTotalRules = 0, '/' gives a Double infinity or NaN rather than
                         ' raising an error.
-                        If fCurFitness < nFitness And CSng(100 * (1 - moGeneticAlgorithm.CountRules(matGenes, mbShowLong, , sCustomWhere, I) / nTotalRules)) < nUsage Then
+                        If fCurFitness < nFitness And CSng(100 * (1 - moGeneticAlgorithm.CountRules(matGenes, mbShowLong, Nothing, sCustomWhere, I) / nTotalRules)) < nUsage Then
 
                             ' The list grows one entry at a time and stays Nothing when no gene
                             ' qualifies, so callers test for Nothing.
@@ -1477,7 +1477,7 @@ Friend Class frmBlockGAKBEditor
                         End If
 
                     ElseIf chkUsage.Checked Then
-                        If CSng(100 * (1 - moGeneticAlgorithm.CountRules(matGenes, mbShowLong, , sCustomWhere, I) / nTotalRules)) < nUsage Then
+                        If CSng(100 * (1 - moGeneticAlgorithm.CountRules(matGenes, mbShowLong, Nothing, sCustomWhere, I) / nTotalRules)) < nUsage Then
 
                             ReDim Preserve anGeneList(J)
                             anGeneList(J) = I
@@ -1490,7 +1490,7 @@ Friend Class frmBlockGAKBEditor
                         End If
 
                     ElseIf chkFitness.Checked Then
-                        moGeneticAlgorithm.CalculateStats(matGenes, mbShowLong, , sCustomWhere, I, , , fCurFitness)
+                        moGeneticAlgorithm.CalculateStats(matGenes, mbShowLong, Nothing, sCustomWhere, I, False, 0, fCurFitness, 0, 0, 0, 0, 0, 0, 0, 0, 0)
                         If fCurFitness < nFitness Then
                             ReDim Preserve anGeneList(J)
                             anGeneList(J) = I

@@ -195,7 +195,7 @@ Partial Friend Class frmBlockGASignals
                     ' The editor is re-initialized with the same genes after their KBs are
                     ' deleted. False goes in the position where the view handlers pass mbLong Or
                     ' mbShort.
-                    Call ctlAIEditor1.Initialize(colGenes, IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Gene", False, OSUtility.modAITypes.enuAIType.GeneticAlgorithm, False, False, True, Me.optViewLong.Checked, False, moGA.Dynamic, False, Nothing, Nothing)
+                    Call ctlAIEditor1.Initialize(colGenes, IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Gene", False, OSUtility.enuAIType.eGeneticAlgorithm, False, False, True, Me.optViewLong.Checked, False, moGA.Dynamic, False, Nothing, Nothing)
                     mbReset = True
                 End If
                 If bSamples Then Call moGA.DeleteSamples()
@@ -223,12 +223,12 @@ Partial Friend Class frmBlockGASignals
             ' The current genes and filters are read back and passed into Initialize, so edits
             ' survive the switch between the long and short view.
             Call ctlAIEditor1.GetValues(colTmpParams)
-            Call ctlAIEditor1.Initialize(colTmpParams, IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Gene", False, OSUtility.modAITypes.enuAIType.GeneticAlgorithm, False, mbLong Or mbShort, True, Me.optViewLong.Checked, False, moGA.Dynamic, False, Nothing, Nothing)
+            Call ctlAIEditor1.Initialize(colTmpParams, IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Gene", False, OSUtility.enuAIType.eGeneticAlgorithm, False, mbLong Or mbShort, True, Me.optViewLong.Checked, False, moGA.Dynamic, False, Nothing, Nothing)
             Call ctlAIDataFilters1.GetValues(colFltrs)
-            Call ctlAIDataFilters1.Initialize(colFltrs, IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Filter", False, OSUtility.modAITypes.enuAIType.GeneticAlgorithm, True, False, Me.optViewLong.Checked, False, False, Nothing, Nothing)
-            ' The count comes from NumGenes for the selected side, not from colTmpParams.Count. An
+            Call ctlAIDataFilters1.Initialize(colFltrs, IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Filter", False, OSUtility.enuAIType.eGeneticAlgorithm, True, False, Me.optViewLong.Checked, False, False, Nothing, Nothing)
+            ' The count comes from CountInputs for the selected side, not from colTmpParams.Count. An
             ' empty collection shows the plain caption.
-            If colTmpParams.Count = 0 Then tabGenes.Text = String.Format("Genes") Else tabGenes.Text = String.Format("Genes ({0})", NumGenes(colTmpParams, Me.optViewLong.Checked))
+            If colTmpParams.Count = 0 Then tabGenes.Text = String.Format("Genes") Else tabGenes.Text = String.Format("Genes ({0})", CountInputs(colTmpParams, Me.optViewLong.Checked))
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sDetails)
             Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sDetails, True)
         End Try
@@ -241,10 +241,10 @@ Partial Friend Class frmBlockGASignals
             ' Same guard as the long view: only the option that became checked does the work.
             If Not Me.optViewShort.Checked Then Exit Sub
             Call ctlAIEditor1.GetValues(colTmpParams)
-            Call ctlAIEditor1.Initialize(colTmpParams, IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Gene", False, OSUtility.modAITypes.enuAIType.GeneticAlgorithm, False, mbLong Or mbShort, Me.optViewLong.Checked, Me.optViewLong.Checked, False, moGA.Dynamic, False, Nothing, Nothing)
+            Call ctlAIEditor1.Initialize(colTmpParams, IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Gene", False, OSUtility.enuAIType.eGeneticAlgorithm, False, mbLong Or mbShort, Me.optViewLong.Checked, Me.optViewLong.Checked, False, moGA.Dynamic, False, Nothing, Nothing)
             Call ctlAIDataFilters1.GetValues(colFltrs)
-            Call ctlAIDataFilters1.Initialize(colFltrs, IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Filter", False, OSUtility.modAITypes.enuAIType.GeneticAlgorithm, True, False, Me.optViewLong.Checked, False, False, Nothing, Nothing)
-            If colTmpParams.Count = 0 Then tabGenes.Text = String.Format("Genes") Else tabGenes.Text = String.Format("Genes ({0})", NumGenes(colTmpParams, Me.optViewLong.Checked))
+            Call ctlAIDataFilters1.Initialize(colFltrs, IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Filter", False, OSUtility.enuAIType.eGeneticAlgorithm, True, False, Me.optViewLong.Checked, False, False, Nothing, Nothing)
+            If colTmpParams.Count = 0 Then tabGenes.Text = String.Format("Genes") Else tabGenes.Text = String.Format("Genes ({0})", CountInputs(colTmpParams, Me.optViewLong.Checked))
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sDetails)
             Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sDetails, True)
         End Try
@@ -285,7 +285,7 @@ Partial Friend Class frmBlockGASignals
                 CType(sender, System.Windows.Forms.CheckBox).Checked = Not CType(sender, System.Windows.Forms.CheckBox).Checked
                 Dim sAddParam(2) As String
                 sAddParam(2) = "Automatic"
-                Call mdelAddParam.Invoke(sAddParam, EldeLin.enuFieldType.BooleanArray, False, -1.0F, 0.0F, 1.0F)
+                Call mdelAddParam.Invoke(sAddParam, EldeLin.enuFieldType.enuFieldTypeBoolean, False, -1.0F, 0.0F, 1.0F)
             End If
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sDetails)
             Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sDetails, True)
@@ -309,7 +309,7 @@ Partial Friend Class frmBlockGASignals
                 CType(sender, System.Windows.Forms.CheckBox).Checked = Not CType(sender, System.Windows.Forms.CheckBox).Checked
                 Dim sAddParam(2) As String
                 sAddParam(2) = "DontCare"
-                Call mdelAddParam.Invoke(sAddParam, EldeLin.enuFieldType.BooleanArray, False, -1.0F, 0.0F, 1.0F)
+                Call mdelAddParam.Invoke(sAddParam, EldeLin.enuFieldType.enuFieldTypeBoolean, False, -1.0F, 0.0F, 1.0F)
             End If
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sDetails)
             Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sDetails, True)
@@ -326,7 +326,7 @@ Partial Friend Class frmBlockGASignals
                 CType(sender, System.Windows.Forms.CheckBox).Checked = Not CType(sender, System.Windows.Forms.CheckBox).Checked
                 Dim sAddParam(2) As String
                 sAddParam(2) = "ReqProfit"
-                Call mdelAddParam.Invoke(sAddParam, EldeLin.enuFieldType.BooleanArray, False, -1.0F, 0.0F, 1.0F)
+                Call mdelAddParam.Invoke(sAddParam, EldeLin.enuFieldType.enuFieldTypeBoolean, False, -1.0F, 0.0F, 1.0F)
             End If
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sDetails)
             Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sDetails, True)
@@ -346,7 +346,7 @@ Partial Friend Class frmBlockGASignals
                 CType(sender, System.Windows.Forms.CheckBox).Checked = Not CType(sender, System.Windows.Forms.CheckBox).Checked
                 Dim sAddParam(2) As String
                 sAddParam(2) = "ReqHitRate"
-                Call mdelAddParam.Invoke(sAddParam, EldeLin.enuFieldType.BooleanArray, False, -1.0F, 0.0F, 1.0F)
+                Call mdelAddParam.Invoke(sAddParam, EldeLin.enuFieldType.enuFieldTypeBoolean, False, -1.0F, 0.0F, 1.0F)
             End If
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sDetails)
             Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sDetails, True)
@@ -363,7 +363,7 @@ Partial Friend Class frmBlockGASignals
                 CType(sender, System.Windows.Forms.CheckBox).Checked = Not CType(sender, System.Windows.Forms.CheckBox).Checked
                 Dim sAddParam(2) As String
                 sAddParam(2) = "ReqAPR"
-                Call mdelAddParam.Invoke(sAddParam, EldeLin.enuFieldType.BooleanArray, False, -1.0F, 0.0F, 1.0F)
+                Call mdelAddParam.Invoke(sAddParam, EldeLin.enuFieldType.enuFieldTypeBoolean, False, -1.0F, 0.0F, 1.0F)
             End If
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sDetails)
             Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sDetails, True)

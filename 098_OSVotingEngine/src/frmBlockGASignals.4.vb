@@ -21,7 +21,7 @@ Partial Friend Class frmBlockGASignals
                 ' with the strategy-finder callback. This handler is wired to Click rather than
                 ' CheckedChanged, so this assignment does not re-enter it.
                 CType(sender, System.Windows.Forms.CheckBox).Checked = Not CType(sender, System.Windows.Forms.CheckBox).Checked
-                mdelAddParam(New String() {Nothing, Nothing, "ReqMinHits"}, enuFieldType.eCheckBox, False, -1, 0, 1)
+                mdelAddParam(New String() {Nothing, Nothing, "ReqMinHits"}, enuFieldType.enuFieldTypeBoolean, False, -1, 0, 1)
             End If
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sMethodName)
@@ -47,7 +47,7 @@ Partial Friend Class frmBlockGASignals
                 ' The box has already toggled by the time Click fires. This restores the prior
                 ' state so the click only forwards "ReqMaxHits" to the callback.
                 CType(sender, System.Windows.Forms.CheckBox).Checked = Not CType(sender, System.Windows.Forms.CheckBox).Checked
-                mdelAddParam(New String() {Nothing, Nothing, "ReqMaxHits"}, enuFieldType.eCheckBox, False, -1, 0, 1)
+                mdelAddParam(New String() {Nothing, Nothing, "ReqMaxHits"}, enuFieldType.enuFieldTypeBoolean, False, -1, 0, 1)
             End If
 
 
@@ -70,7 +70,7 @@ Partial Friend Class frmBlockGASignals
                 ' The box has already toggled by the time Click fires. This restores the prior
                 ' state so the click only forwards "MaxGenesEnabled" to the callback.
                 CType(sender, System.Windows.Forms.CheckBox).Checked = Not CType(sender, System.Windows.Forms.CheckBox).Checked
-                mdelAddParam(New String() {Nothing, Nothing, "MaxGenesEnabled"}, enuFieldType.eCheckBox, False, -1, 0, 1)
+                mdelAddParam(New String() {Nothing, Nothing, "MaxGenesEnabled"}, enuFieldType.enuFieldTypeBoolean, False, -1, 0, 1)
             End If
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sMethodName)
@@ -92,7 +92,7 @@ Partial Friend Class frmBlockGASignals
                 ' The box has already toggled by the time Click fires. This restores the prior
                 ' state so the click only forwards "ReqUniqueness" to the callback.
                 CType(sender, System.Windows.Forms.CheckBox).Checked = Not CType(sender, System.Windows.Forms.CheckBox).Checked
-                mdelAddParam(New String() {Nothing, Nothing, "ReqUniqueness"}, enuFieldType.eCheckBox, False, -1, 0, 1)
+                mdelAddParam(New String() {Nothing, Nothing, "ReqUniqueness"}, enuFieldType.enuFieldTypeBoolean, False, -1, 0, 1)
             End If
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sMethodName)
@@ -181,7 +181,7 @@ Partial Friend Class frmBlockGASignals
                     sParam = New String() {Nothing, Nothing, "CombineHits"}
             End Select
 
-            mdelAddParam(sParam, enuFieldType.eCheckBox, True, -1, 0, 1)
+            mdelAddParam(sParam, enuFieldType.enuFieldTypeBoolean, True, -1, 0, 1)
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sMethodName)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMethodName, True)
@@ -310,7 +310,7 @@ Partial Friend Class frmBlockGASignals
     ''' <summary>
     ''' Adds input(s) from the editor to the GA.
     ''' </summary>
-    Private Sub ctlAIEditor1_AddInput(ByVal anInputs() As OSUtility.modAITypes.TypeInput) Handles ctlAIEditor1.AddInput
+    Private Sub ctlAIEditor1_AddInput(ByVal anInputs() As OSUtility.TypeInput) Handles ctlAIEditor1.AddInput
         Dim sMethodName As String = String.Empty
 
         Try
@@ -340,7 +340,7 @@ Partial Friend Class frmBlockGASignals
 
             ' Every added input goes in as a conditional signal, with empty long and short delete
             ' lists.
-            moGA.ReplaceInputs(oInputs, Nothing, -1, -1, OSUtility.modAITypes.enuAISignalType.aisCond, New SortedList(Of Integer, Integer), New SortedList(Of Integer, Integer), nStartDate)
+            moGA.ReplaceInputs(oInputs, Nothing, -1, -1, OSUtility.enuAISignalType.enuBoth, New SortedList(Of Integer, Integer), New SortedList(Of Integer, Integer), nStartDate)
 
             goMouse.Done()
 
@@ -421,7 +421,7 @@ Partial Friend Class frmBlockGASignals
     ''' <summary>
     ''' Handles the user changing the name, signal type, or has no change for an input.
     ''' </summary>
-    Private Sub ctlAIEditor1_EditInput(ByVal nInput As Integer, ByVal tInput As OSUtility.modAITypes.TypeInput, ByVal nSignalNew As OSUtility.modAITypes.enuAISignalType) Handles ctlAIEditor1.EditInput
+    Private Sub ctlAIEditor1_EditInput(ByVal nInput As Integer, ByVal tInput As OSUtility.TypeInput, ByVal nSignalNew As OSUtility.enuAISignalType) Handles ctlAIEditor1.EditInput
         Dim sMethodName As String = String.Empty
 
         Try
@@ -431,7 +431,7 @@ Partial Friend Class frmBlockGASignals
             Dim colShortMap As Collections.Generic.SortedList(Of Integer, Integer) = New SortedList(Of Integer, Integer)
             Dim nStartDate As Date
             Dim oConn As OSUtility.CADOConnection
-            Dim nSignalOld As OSUtility.modAITypes.enuAISignalType
+            Dim nSignalOld As OSUtility.enuAISignalType
 
             nStartDate = #1/1/1970#
 
@@ -473,11 +473,11 @@ Partial Friend Class frmBlockGASignals
             ' before the deletions above, so they still reflect the state before the edit. An
             ' input on neither side is new and belongs to AddInput, so it throws.
             If colLongGeneMap.ContainsKey(nInput) AndAlso colShortGeneMap.ContainsKey(nInput) Then
-                nSignalOld = OSUtility.modAITypes.enuAISignalType.aisCond
+                nSignalOld = OSUtility.enuAISignalType.enuBoth
             ElseIf colLongGeneMap.ContainsKey(nInput) Then
-                nSignalOld = OSUtility.modAITypes.enuAISignalType.aisLong
+                nSignalOld = OSUtility.enuAISignalType.enuLong
             ElseIf colShortGeneMap.ContainsKey(nInput) Then
-                nSignalOld = OSUtility.modAITypes.enuAISignalType.aisShort
+                nSignalOld = OSUtility.enuAISignalType.enuShort
             Else
                 Throw New ArgumentException("Adding a new input should not call this function")
             End If
@@ -512,12 +512,12 @@ Partial Friend Class frmBlockGASignals
                 InitSettings(True)
             End If
 
-            ' The tab caption shows the count from NumGenes for the current long/short view, for
+            ' The tab caption shows the count from CountInputs for the current long/short view, for
             ' example "Genes (4)". It shows plain "Genes" when the list is empty.
             If colGenes.Count = 0 Then
                 tabGenes.Text = String.Format("Genes")
             Else
-                tabGenes.Text = String.Format("Genes ({0})", NumGenes(colGenes, optViewLong.Checked))
+                tabGenes.Text = String.Format("Genes ({0})", CountInputs(colGenes, optViewLong.Checked))
             End If
             If bSetDirtyFlag Then
                 mbDirty = True
@@ -566,7 +566,7 @@ Partial Friend Class frmBlockGASignals
             End If
             ' In strategy-finder mode a mouse release on the step list forwards "DynamicInterval"
             ' to the callback.
-            mdelAddParam(New String() {Nothing, Nothing, "DynamicInterval"}, enuFieldType.eCombobox, False, 0, 0, 0)
+            mdelAddParam(New String() {Nothing, Nothing, "DynamicInterval"}, enuFieldType.enuFieldTypeLong, False, 0, 0, 0)
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sMethodName)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMethodName, True)
@@ -581,7 +581,7 @@ Partial Friend Class frmBlockGASignals
                 Return
             End If
             ' Both the dynamic and static buttons forward the same "Dynamic" parameter.
-            mdelAddParam(New String() {Nothing, Nothing, "Dynamic"}, enuFieldType.eCheckBox, False, -1, 0, 1)
+            mdelAddParam(New String() {Nothing, Nothing, "Dynamic"}, enuFieldType.enuFieldTypeBoolean, False, -1, 0, 1)
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sMethodName)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMethodName, True)
@@ -595,7 +595,7 @@ Partial Friend Class frmBlockGASignals
             If mdelAddParam Is Nothing Then
                 Return
             End If
-            mdelAddParam(New String() {Nothing, Nothing, "BarsPrior"}, enuFieldType.eCombobox, False, 0, 0, 0)
+            mdelAddParam(New String() {Nothing, Nothing, "BarsPrior"}, enuFieldType.enuFieldTypeLong, False, 0, 0, 0)
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sMethodName)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMethodName, True)
@@ -611,7 +611,7 @@ Partial Friend Class frmBlockGASignals
                 Return
             End If
             ' Both the backtest and custom-date buttons forward the same "Backtest" parameter.
-            mdelAddParam(New String() {Nothing, Nothing, "Backtest"}, enuFieldType.eCheckBox, False, -1, 0, 1)
+            mdelAddParam(New String() {Nothing, Nothing, "Backtest"}, enuFieldType.enuFieldTypeBoolean, False, -1, 0, 1)
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sMethodName)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMethodName, True)
@@ -626,7 +626,7 @@ Partial Friend Class frmBlockGASignals
             If mdelAddParam Is Nothing Then
                 Return
             End If
-            mdelAddParam(New String() {Nothing, Nothing, "MinProfit"}, enuFieldType.eTextbox, False, 0, 0, 0)
+            mdelAddParam(New String() {Nothing, Nothing, "MinProfit"}, enuFieldType.enuFieldTypeSingle, False, 0, 0, 0)
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sMethodName)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMethodName, True)

@@ -27,7 +27,7 @@ Partial Friend Class frmBlockGASignals
         Dim strSource As String = String.Empty
         Try
             If mdelAddParam Is Nothing Then Exit Sub
-            mdelAddParam(New String() {Nothing, Nothing, "MinHitRate"}, enuFieldType.Number, False, 0, 0, 0)
+            mdelAddParam(New String() {Nothing, Nothing, "MinHitRate"}, enuFieldType.enuFieldTypeSingle, False, 0, 0, 0)
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strSource)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strSource, True)
         End Try
@@ -37,7 +37,7 @@ Partial Friend Class frmBlockGASignals
         Dim strSource As String = String.Empty
         Try
             If mdelAddParam Is Nothing Then Exit Sub
-            mdelAddParam(New String() {Nothing, Nothing, "MinHRProfit"}, enuFieldType.Number, False, 0, 0, 0)
+            mdelAddParam(New String() {Nothing, Nothing, "MinHRProfit"}, enuFieldType.enuFieldTypeSingle, False, 0, 0, 0)
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strSource)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strSource, True)
         End Try
@@ -47,7 +47,7 @@ Partial Friend Class frmBlockGASignals
         Dim strSource As String = String.Empty
         Try
             If mdelAddParam Is Nothing Then Exit Sub
-            mdelAddParam(New String() {Nothing, Nothing, "MinAPR"}, enuFieldType.Number, False, 0, 0, 0)
+            mdelAddParam(New String() {Nothing, Nothing, "MinAPR"}, enuFieldType.enuFieldTypeSingle, False, 0, 0, 0)
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strSource)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strSource, True)
         End Try
@@ -59,7 +59,7 @@ Partial Friend Class frmBlockGASignals
             If mdelAddParam Is Nothing Then Exit Sub
             ' Counts such as hits, genes, rules and iterations are registered as
             ' enuFieldType.Integer. Rates, profits and uniqueness use enuFieldType.Number.
-            mdelAddParam(New String() {Nothing, Nothing, "MinHits"}, enuFieldType.Integer, False, 0, 0, 0)
+            mdelAddParam(New String() {Nothing, Nothing, "MinHits"}, enuFieldType.enuFieldTypeLong, False, 0, 0, 0)
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strSource)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strSource, True)
         End Try
@@ -69,7 +69,7 @@ Partial Friend Class frmBlockGASignals
         Dim strSource As String = String.Empty
         Try
             If mdelAddParam Is Nothing Then Exit Sub
-            mdelAddParam(New String() {Nothing, Nothing, "MaxHits"}, enuFieldType.Integer, False, 0, 0, 0)
+            mdelAddParam(New String() {Nothing, Nothing, "MaxHits"}, enuFieldType.enuFieldTypeLong, False, 0, 0, 0)
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strSource)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strSource, True)
         End Try
@@ -79,7 +79,7 @@ Partial Friend Class frmBlockGASignals
         Dim strSource As String = String.Empty
         Try
             If mdelAddParam Is Nothing Then Exit Sub
-            mdelAddParam(New String() {Nothing, Nothing, "Uniqueness"}, enuFieldType.Number, False, 0, 0, 0)
+            mdelAddParam(New String() {Nothing, Nothing, "Uniqueness"}, enuFieldType.enuFieldTypeSingle, False, 0, 0, 0)
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strSource)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strSource, True)
         End Try
@@ -89,7 +89,7 @@ Partial Friend Class frmBlockGASignals
         Dim strSource As String = String.Empty
         Try
             If mdelAddParam Is Nothing Then Exit Sub
-            mdelAddParam(New String() {Nothing, Nothing, "MinGenes"}, enuFieldType.Integer, False, 0, 0, 0)
+            mdelAddParam(New String() {Nothing, Nothing, "MinGenes"}, enuFieldType.enuFieldTypeLong, False, 0, 0, 0)
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strSource)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strSource, True)
         End Try
@@ -99,7 +99,7 @@ Partial Friend Class frmBlockGASignals
         Dim strSource As String = String.Empty
         Try
             If mdelAddParam Is Nothing Then Exit Sub
-            mdelAddParam(New String() {Nothing, Nothing, "MaxGenes"}, enuFieldType.Integer, False, 0, 0, 0)
+            mdelAddParam(New String() {Nothing, Nothing, "MaxGenes"}, enuFieldType.enuFieldTypeLong, False, 0, 0, 0)
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strSource)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strSource, True)
         End Try
@@ -109,7 +109,7 @@ Partial Friend Class frmBlockGASignals
         Dim strSource As String = String.Empty
         Try
             If mdelAddParam Is Nothing Then Exit Sub
-            mdelAddParam(New String() {Nothing, Nothing, "NumRules"}, enuFieldType.Integer, False, 0, 0, 0)
+            mdelAddParam(New String() {Nothing, Nothing, "NumRules"}, enuFieldType.enuFieldTypeLong, False, 0, 0, 0)
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strSource)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strSource, True)
         End Try
@@ -119,7 +119,7 @@ Partial Friend Class frmBlockGASignals
         Dim strSource As String = String.Empty
         Try
             If mdelAddParam Is Nothing Then Exit Sub
-            mdelAddParam(New String() {Nothing, Nothing, "Discretization"}, enuFieldType.Integer, False, 0, 0, 0)
+            mdelAddParam(New String() {Nothing, Nothing, "Discretization"}, enuFieldType.enuFieldTypeLong, False, 0, 0, 0)
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strSource)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strSource, True)
         End Try
@@ -129,7 +129,7 @@ Partial Friend Class frmBlockGASignals
         Dim strSource As String = String.Empty
         Try
             If mdelAddParam Is Nothing Then Exit Sub
-            mdelAddParam(New String() {Nothing, Nothing, "PopulationSize"}, enuFieldType.Integer, False, 0, 0, 0)
+            mdelAddParam(New String() {Nothing, Nothing, "PopulationSize"}, enuFieldType.enuFieldTypeLong, False, 0, 0, 0)
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strSource)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strSource, True)
         End Try
@@ -139,7 +139,7 @@ Partial Friend Class frmBlockGASignals
         Dim strSource As String = String.Empty
         Try
             If mdelAddParam Is Nothing Then Exit Sub
-            mdelAddParam(New String() {Nothing, Nothing, "MutationRate"}, enuFieldType.Number, False, 0, 0, 0)
+            mdelAddParam(New String() {Nothing, Nothing, "MutationRate"}, enuFieldType.enuFieldTypeSingle, False, 0, 0, 0)
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strSource)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strSource, True)
         End Try
@@ -149,7 +149,7 @@ Partial Friend Class frmBlockGASignals
         Dim strSource As String = String.Empty
         Try
             If mdelAddParam Is Nothing Then Exit Sub
-            mdelAddParam(New String() {Nothing, Nothing, "ConsecutiveBars"}, enuFieldType.Integer, False, 0, 0, 0)
+            mdelAddParam(New String() {Nothing, Nothing, "ConsecutiveBars"}, enuFieldType.enuFieldTypeLong, False, 0, 0, 0)
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strSource)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strSource, True)
         End Try
@@ -159,7 +159,7 @@ Partial Friend Class frmBlockGASignals
         Dim strSource As String = String.Empty
         Try
             If mdelAddParam Is Nothing Then Exit Sub
-            mdelAddParam(New String() {Nothing, Nothing, "Iterations"}, enuFieldType.Integer, False, 0, 0, 0)
+            mdelAddParam(New String() {Nothing, Nothing, "Iterations"}, enuFieldType.enuFieldTypeLong, False, 0, 0, 0)
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strSource)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strSource, True)
         End Try
@@ -169,7 +169,7 @@ Partial Friend Class frmBlockGASignals
         Dim strSource As String = String.Empty
         Try
             If mdelAddParam Is Nothing Then Exit Sub
-            mdelAddParam(New String() {Nothing, Nothing, "ReInitPopulation"}, enuFieldType.Integer, False, 0, 0, 0)
+            mdelAddParam(New String() {Nothing, Nothing, "ReInitPopulation"}, enuFieldType.enuFieldTypeLong, False, 0, 0, 0)
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strSource)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strSource, True)
         End Try
@@ -321,10 +321,10 @@ Partial Friend Class frmBlockGASignals
         ' One base name serves all three editors. The "Gene", "Filter" and "Target" suffixes keep
         ' their generated VBA names apart.
         ctlAIEditor1.Initialize(colInputs, System.IO.Path.GetFileNameWithoutExtension(msPath), _
-                                msVBABaseName & "Gene", False, enuAIType.enuAITypeGene, False, _
+                                msVBABaseName & "Gene", False, enuAIType.eGeneticAlgorithm, False, _
                                 mbLong Or mbShort, True, optViewLong.Checked, False, oGA.Dynamic, False, Nothing, Nothing)
         ctlAIDataFilters1.Initialize(colFilters, System.IO.Path.GetFileNameWithoutExtension(msPath), _
-                              msVBABaseName & "Filter", False, enuAIType.enuAITypeGene, True, False, _
+                              msVBABaseName & "Filter", False, enuAIType.eGeneticAlgorithm, True, False, _
                               True, False, oGA.Dynamic, Nothing, Nothing)
         ' The target editor takes its fitness, weighting and penalty settings straight from oGA,
         ' along with both stops. It also gets the delegate so its own fields can register
@@ -340,7 +340,7 @@ Partial Friend Class frmBlockGASignals
         ' designer captions stay. For example, 3 filters give "Data Filters (3)". The gene count
         ' depends on whether the long or the short view is selected.
         If colInputs.Count <> 0 Then
-            tabGenes.Text = String.Format("Genes ({0})", NumGenes(colInputs, optViewLong.Checked))
+            tabGenes.Text = String.Format("Genes ({0})", CountInputs(colInputs, optViewLong.Checked))
         End If
         If colFilters.Count <> 0 Then
             tabFilters.Text = String.Format("Data Filters ({0})", colFilters.Count)

@@ -430,7 +430,7 @@ Partial Friend Class frmBlockGASignals
         Dim aTemp As TypeInputCopy() = ConvertIndicatorsToTypeInputCopy(oIndicators)
         If aTemp Is Nothing Then Return Nothing
         For i = 0 To aTemp.Length - 1
-            aTemp(i).nType = enuAIMeasurementType.Boolean
+            aTemp(i).nType = enuAIMeasurementType.enuBoolean
         Next
         Return aTemp
     End Function
@@ -446,9 +446,9 @@ Partial Friend Class frmBlockGASignals
             aTemp(nNext) = New TypeInputCopy
             With aTemp(nNext)
                 .sFormula = sIndicator
-                .nType = enuAIMeasurementType.Time_Series
+                .nType = enuAIMeasurementType.enuMeasurement
                 .bRequired = False
-                .nSignal = enuAISignalType.None
+                .nSignal = enuAISignalType.enuNone
                 .sSymbol = ""
                 .sCondition = ""
                 .nTimeframe = 0

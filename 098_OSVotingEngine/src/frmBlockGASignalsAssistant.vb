@@ -3,6 +3,16 @@ Imports EldeLin.modLocalize
 Public Class frmBlockGASignalsAssistant
     Inherits EldeLin.frmBase
 
+    ''' <summary>
+    ''' Shows what the GA Signals block of the strategy file sPath (block sUniqueID) has trained.
+    ''' </summary>
+    Public Sub New(ByVal sPath As String, ByVal sUniqueID As String)
+        InitializeComponent()
+
+        SetupInfo(sPath, sUniqueID)
+        AdjustLabelHeight(lblInformation.Width, lblInformation)
+    End Sub
+
 #Region "Private Methods"
 
     ''' <summary>

@@ -113,21 +113,21 @@ Partial Friend Class frmBlockGASignalsProbe
 
     Private Sub SetupFitness(ByVal nFitnessType As OSGeneticAlgorithmSolver.CGeneticAlgorithm.enuFitnessType, ByVal oStopNBar As CStopBase, ByVal oStopNPP As CStopBase)
         Select Case nFitnessType
-            Case OSGeneticAlgorithmSolver.CGeneticAlgorithm.enuFitnessType.eProfitPerTrade
+            Case OSGeneticAlgorithmSolver.CGeneticAlgorithm.enuFitnessType.enuProfit
                 lblFitness.Text = TL("Fitness: Profit per Trade")
-            Case OSGeneticAlgorithmSolver.CGeneticAlgorithm.enuFitnessType.eAPR
+            Case OSGeneticAlgorithmSolver.CGeneticAlgorithm.enuFitnessType.enuAPR
                 lblFitness.Text = TL("Fitness: APR")
-            Case OSGeneticAlgorithmSolver.CGeneticAlgorithm.enuFitnessType.eHitrate
+            Case OSGeneticAlgorithmSolver.CGeneticAlgorithm.enuFitnessType.enuHitRate
                 lblFitness.Text = TL("Fitness: Hit Rate")
-            Case OSGeneticAlgorithmSolver.CGeneticAlgorithm.enuFitnessType.eSignalToNoiseRatio
+            Case OSGeneticAlgorithmSolver.CGeneticAlgorithm.enuFitnessType.enuSignalToNoise
                 lblFitness.Text = TL("Fitness: Signal To Noise Ratio")
-            Case OSGeneticAlgorithmSolver.CGeneticAlgorithm.enuFitnessType.eExcursion
+            Case OSGeneticAlgorithmSolver.CGeneticAlgorithm.enuFitnessType.enuExcursion
                 lblFitness.Text = TL("Fitness: Excursion")
-            Case OSGeneticAlgorithmSolver.CGeneticAlgorithm.enuFitnessType.eJWWAIT
+            Case OSGeneticAlgorithmSolver.CGeneticAlgorithm.enuFitnessType.enuWildersRisk
                 lblFitness.Text = TL("Fitness: Wilders Risk")
-            Case OSGeneticAlgorithmSolver.CGeneticAlgorithm.enuFitnessType.eOmniLanguageFormula
+            Case OSGeneticAlgorithmSolver.CGeneticAlgorithm.enuFitnessType.enuOmniLanguageFormula
                 lblFitness.Text = TL("Fitness: OmniLanguage Formula")
-            Case OSGeneticAlgorithmSolver.CGeneticAlgorithm.enuFitnessType.eEquityCurve
+            Case OSGeneticAlgorithmSolver.CGeneticAlgorithm.enuFitnessType.enuEquityCurve
                 lblFitness.Text = TL("Fitness: Equity Curve")
         End Select
 
@@ -140,11 +140,11 @@ Partial Friend Class frmBlockGASignalsProbe
             lblTarget.Text = TL("Target: Next Pivot Point")
 
             Select Case oStopNPP.Term
-                Case enuTerm.eShort
+                Case enuTerm.enuTermShort
                     lblTargetInfo.Text = "Term: Short"
-                Case enuTerm.eMedium
+                Case enuTerm.enuTermMedium
                     lblTargetInfo.Text = "Term: Medium"
-                Case enuTerm.eLong
+                Case enuTerm.enuTermLong
                     lblTargetInfo.Text = "Term: Long"
             End Select
         Else
@@ -188,27 +188,27 @@ Partial Friend Class frmBlockGASignalsProbe
         Dim sMax As String
         Dim sReq As String
         Dim nGeneRow As Integer = 0
-        Dim oInput As OSUtility.modAITypes.TypeInput
+        Dim oInput As OSUtility.TypeInput
         Dim sTimeframe As String
 
         For i = 0 To mcolGenes.Count - 1
             ' The Collection is 1-based, hence i + 1.
-            oInput = CType(mcolGenes.Item(i + 1), OSUtility.modAITypes.TypeInput)
+            oInput = CType(mcolGenes.Item(i + 1), OSUtility.TypeInput)
             ' A long probe keeps every gene except sell genes, and a short probe keeps every gene
             ' except buy genes. And binds tighter than Or, so this reads as (long and not sell) or
             ' (short and not buy).
-            If (moProbe.LongSig And oInput.nSignal <> OSUtility.modAITypes.enuAISignalType.eSell) Or Not moProbe.LongSig And oInput.nSignal <> OSUtility.modAITypes.enuAISignalType.eBuy Then
+            If (moProbe.LongSig And oInput.nSignal <> OSUtility.enuAISignalType.enuShort) Or Not moProbe.LongSig And oInput.nSignal <> OSUtility.enuAISignalType.enuLong Then
                 sResult = ""
                 sMin = ""
                 sMax = ""
                 sReq = ""
                 If moProbe.AIResults(nGeneRow).BoolOperator Then
 
-                    If moProbe.RuleReqBin.Item(nGeneRow) = 0 Then
+                    If moProbe.RuleReqBin(nGeneRow) = 0 Then
                         sReq = "False"
-                    ElseIf moProbe.RuleReqBin.Item(nGeneRow) = 1 Then
+                    ElseIf moProbe.RuleReqBin(nGeneRow) = 1 Then
                         sReq = "True"
-                    ElseIf moProbe.RuleReqBin.Item(nGeneRow) = -1 Then
+                    ElseIf moProbe.RuleReqBin(nGeneRow) = -1 Then
                         sReq = TL("Don't Care")
                     End If
 
@@ -222,7 +222,7 @@ Partial Friend Class frmBlockGASignalsProbe
                         sMax = ""
                     End If
                 ElseIf moProbe.AIResults(nGeneRow).Symbol Or moProbe.AIResults(nGeneRow).Group Then
-                    If moProbe.RuleReqBin.Item(nGeneRow) = -1 Then
+                    If moProbe.RuleReqBin(nGeneRow) = -1 Then
                         sReq = TL("Don't Care")
                     ElseIf moProbe.AIResults(nGeneRow).Symbol Then
                         sReq = msSymbol
@@ -240,13 +240,13 @@ Partial Friend Class frmBlockGASignalsProbe
                     sMax = ""
                 ElseIf moProbe.AIResults(nGeneRow).SystemBased Then
                     If Not moProbe.RuleReqBin Is Nothing Then
-                        If moProbe.RuleReqBin.Item(nGeneRow) = 1 Then
+                        If moProbe.RuleReqBin(nGeneRow) = 1 Then
                             sReq = "Long"
-                        ElseIf moProbe.RuleReqBin.Item(nGeneRow) = 2 Then
+                        ElseIf moProbe.RuleReqBin(nGeneRow) = 2 Then
                             sReq = "Short"
-                        ElseIf moProbe.RuleReqBin.Item(nGeneRow) = -1 Then
+                        ElseIf moProbe.RuleReqBin(nGeneRow) = -1 Then
                             sReq = TL("Don't Care")
-                        ElseIf moProbe.RuleReqBin.Item(nGeneRow) = 0 Then
+                        ElseIf moProbe.RuleReqBin(nGeneRow) = 0 Then
                             sReq = TL("No Signal")
                         End If
                     End If
@@ -277,17 +277,17 @@ Partial Friend Class frmBlockGASignalsProbe
                         sMax = ""
                     End If
                     If Not moProbe.RuleReqBin Is Nothing Then
-                        If moProbe.RuleReqBin.Item(nGeneRow) = -1 Then
+                        If moProbe.RuleReqBin(nGeneRow) = -1 Then
                             sReq = TL("Don't Care")
                         Else
-                            sReq = moProbe.RuleReqBin.Item(nGeneRow)
+                            sReq = moProbe.RuleReqBin(nGeneRow)
                         End If
                     End If
                 End If
 
                 ' Genes whose required bin is -1 (don't care) get no grid row, so the grid lists
                 ' only the genes the rule constrains.
-                If Not moProbe.RuleReqBin.Item(nGeneRow) = -1 Then
+                If Not moProbe.RuleReqBin(nGeneRow) = -1 Then
                     Dim drv As DataRowView
 
                     drv = mdvGenes.AddNew

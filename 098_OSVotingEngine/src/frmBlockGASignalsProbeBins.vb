@@ -20,6 +20,23 @@ Public Class frmBlockGASignalsProbeBins
 
 #End Region
 
+    ''' <summary>
+    ''' A system gene lists its three signals, a boolean gene False and True, and an indicator
+    ''' gene the ranges between its bin boundaries.
+    ''' </summary>
+    Public Sub New(ByVal bSystemBased As Boolean, ByVal bBoolOperator As Boolean, ByVal afBins() As Single)
+        InitializeComponent()
+
+        mdtBins = New DataTable
+        If bSystemBased Then
+            SetupSystem()
+        ElseIf bBoolOperator Then
+            SetupBoolean()
+        Else
+            SetupIndicator(afBins)
+        End If
+    End Sub
+
 #Region " Private Functions "
 
     ''' <summary>

@@ -20,6 +20,23 @@ Public Class frmBlockGASignalsScatter
     Private mbInitializing As Boolean        'So set up happens faster.
 #End Region
 
+    ''' <summary>
+    ''' dtSamples holds one row per data sample: its Date and the statistics the combo offers.
+    ''' </summary>
+    Public Sub New(ByVal dtSamples As DataTable, ByVal bLong As Boolean)
+        InitializeComponent()
+
+        mdtSamples = dtSamples
+        mbLong = bLong
+
+        mbInitializing = True
+        cmbFitness.Items.AddRange(New Object() {modLocalize.TL("Profit"), modLocalize.TL("APR"), modLocalize.TL("SNR"), _
+            modLocalize.TL("Excursion"), modLocalize.TL("Wilders Risk"), modLocalize.TL("Bars in Trade")})
+        cmbFitness.SelectedIndex = 0
+        mbInitializing = False
+        DrawScatter()
+    End Sub
+
 #Region " Private Functions "
 
     ''' <summary>

@@ -130,9 +130,9 @@ Public Class frmBlockGATuning
 
         If Not mdelAddParam Is Nothing Then
             ' Only the third slot carries the setting name; the first two stay Nothing. The field
-            ' type is blank and the three numbers are zero because a bool setting sends no value
+            ' type is boolean and the three numbers are zero because a bool setting sends no value
             ' here.
-            mdelAddParam(New String() {Nothing, Nothing, sParam}, enuBlank, cFALSE_FLAG, 0, 0, 0)
+            mdelAddParam(New String() {Nothing, Nothing, sParam}, EldeLin.enuFieldType.enuFieldTypeBoolean, cFALSE_FLAG, 0, 0, 0)
         End If
 
     End Sub

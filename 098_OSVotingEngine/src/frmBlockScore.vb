@@ -203,7 +203,7 @@ Friend Class frmBlockScore
                 oScoreDlg.GetValues(mcolInputs, moStopNBar, moStopNPP, mnTargetType, mbRetrain, mbShowLong, moLongNN, moShortNN, mfParameter, msVBATargetLong, msVBATargetShort, mbCollect)
 
                 ' The editor is rebuilt because GetValues may have replaced the inputs collection.
-                ctlAIEditor1.Initialize(mcolInputs, System.IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Input", True, enuAIType.AIT_OSAI, False, False, True, False, False, Nothing, Nothing)
+                ctlAIEditor1.Initialize(mcolInputs, System.IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Input", True, enuAIType.eNeuralNet, False, False, True, False, False, Nothing, Nothing)
                 ' With no inputs the selection lists are not refreshed, and the previous selection
                 ' is kept.
                 If mcolInputs.Count > 0 Then
@@ -255,11 +255,11 @@ Friend Class frmBlockScore
             oBlockScoring.LoadINISettings(oLongNN, moIni, True)
             ' The True/False argument picks the long or short side, both for INI settings and for
             ' input types.
-            bResult1 = oLongNN.LoadNetwork(True, msUniqueID, msSymbol, mdDate, mnIndividual, GetInputTypes(mcolInputs, True), bLongHasNetwork)
+            bResult1 = oLongNN.LoadNetwork(True, msUniqueID, msSymbol, mdDate, mnIndividual, GetInputTypes(mcolInputs, True), bLongHasNetwork, False)
 
             oShortNN.Path = msPath
             oBlockScoring.LoadINISettings(oShortNN, moIni, False)
-            bResult2 = oShortNN.LoadNetwork(False, msUniqueID, msSymbol, mdDate, mnIndividual, GetInputTypes(mcolInputs, False), bShortHasNetwork)
+            bResult2 = oShortNN.LoadNetwork(False, msUniqueID, msSymbol, mdDate, mnIndividual, GetInputTypes(mcolInputs, False), bShortHasNetwork, False)
 
             ' The INI is closed before the analysis dialog opens and reopened afterwards to save
             ' input counts.
@@ -288,7 +288,7 @@ Friend Class frmBlockScore
             mbNNResetShort = mbNNResetShort Or moDlg(False)
             mbNNResetLong = mbNNResetLong Or moDlg(True)
 
-            ctlAIEditor1.Initialize(mcolInputs, System.IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Input", True, enuAIType.AIT_OSAI, False, False, True)
+            ctlAIEditor1.Initialize(mcolInputs, System.IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Input", True, enuAIType.eNeuralNet, False, False, True, False, False, Nothing, Nothing)
 
             moIni = New CIni(msPath, msUniqueID)
             ' The input count is saved only for a side flagged for reset. The flags are
@@ -381,7 +381,7 @@ Friend Class frmBlockScore
             Dim sSignal(2) As String
             sSignal(2) = "Long Cutoff"
             ' Only the third slot, the template name, is filled; the first two stay Nothing.
-            mdelAddParam(sSignal, enuFieldType.ftListCTL, False, 0, 0, 0)
+            mdelAddParam(sSignal, enuFieldType.enuFieldTypeString, False, 0, 0, 0)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sMsg)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMsg, True)
@@ -401,7 +401,7 @@ Friend Class frmBlockScore
             'sName3 - TemplateName
             Dim sSignal(2) As String
             sSignal(2) = "Short Cutoff"
-            mdelAddParam(sSignal, enuFieldType.ftListCTL, False, 0, 0, 0)
+            mdelAddParam(sSignal, enuFieldType.enuFieldTypeString, False, 0, 0, 0)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sMsg)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMsg, True)
@@ -421,7 +421,7 @@ Friend Class frmBlockScore
             'sName3 - TemplateName
             Dim sSignal(2) As String
             sSignal(2) = "Ingore Samples"
-            mdelAddParam(sSignal, enuFieldType.ftListPROV, False, 0, 0, 0)
+            mdelAddParam(sSignal, enuFieldType.enuFieldTypeString, False, 0, 0, 0)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sMsg)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMsg, True)
@@ -477,7 +477,7 @@ Friend Class frmBlockScore
             'sName3 - TemplateName
             Dim sSignal(2) As String
             sSignal(2) = "Cluster Method"
-            mdelAddParam(sSignal, enuFieldType.ftListPROV, False, 0, 0, 0)
+            mdelAddParam(sSignal, enuFieldType.enuFieldTypeString, False, 0, 0, 0)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sMsg)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMsg, True)
@@ -497,7 +497,7 @@ Friend Class frmBlockScore
             'sName3 - TemplateName
             Dim sSignal(2) As String
             sSignal(2) = "Filter Type"
-            mdelAddParam(sSignal, enuFieldType.ftListPROV, False, 0, 0, 0)
+            mdelAddParam(sSignal, enuFieldType.enuFieldTypeString, False, 0, 0, 0)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sMsg)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMsg, True)
@@ -580,7 +580,7 @@ Friend Class frmBlockScore
         txtTickMultiplier.Visible = False
         txtIgnore.Text = CStr(nIgnoreSamples)
 
-        ctlAIEditor1.Initialize(colInputs, System.IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Input", True, enuAIType.AIT_OSAI, False, False, True, False, False, Nothing, Nothing)
+        ctlAIEditor1.Initialize(colInputs, System.IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Input", True, enuAIType.eNeuralNet, False, False, True, False, False, Nothing, Nothing)
 
         txtLongCutoff.Text = fLongCutoff.ToString()
         txtShortCutoff.Text = fShortCutoff.ToString()
@@ -667,7 +667,7 @@ Friend Class frmBlockScore
                 oConn.Open()
                 lstSymbol.Items.Clear()
 
-                If moLongNN.GetTrainedNets(oConn, msUniqueID, enuNetworkType.NT_SYMBOL, asSymbols) Then
+                If moLongNN.GetTrainedNets(oConn, msUniqueID, enuNetworkType.enuSymbol, asSymbols, Nothing, Nothing) Then
                     msSymbol = sSelectedSymbol
                     If Not asSymbols Is Nothing Then
                         fraSymbol.Enabled = True
@@ -719,7 +719,7 @@ Friend Class frmBlockScore
                 oConn.Open()
                 lstDate.Items.Clear()
 
-                If moLongNN.GetTrainedNets(oConn, msUniqueID, enuNetworkType.NT_DATE, , adDates) Then
+                If moLongNN.GetTrainedNets(oConn, msUniqueID, enuNetworkType.enuDate, Nothing, adDates, Nothing) Then
                     mdDate = dSelectedDate
                     If Not adDates Is Nothing Then
                         fraDynamic.Enabled = True
@@ -771,7 +771,7 @@ Friend Class frmBlockScore
                 oConn.Open()
                 lstIndividual.Items.Clear()
 
-                If moLongNN.GetTrainedNets(oConn, msUniqueID, enuNetworkType.NT_INDIVIDUAL, , , anIndividuals) Then
+                If moLongNN.GetTrainedNets(oConn, msUniqueID, enuNetworkType.enuIndividual, Nothing, Nothing, anIndividuals) Then
                     mnIndividual = nSelectedIndividual
                     If Not anIndividuals Is Nothing Then
                         ' Sorted so the list shows individuals in ascending order whatever order

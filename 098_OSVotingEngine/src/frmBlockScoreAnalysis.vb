@@ -221,7 +221,7 @@ Friend Class frmBlockScoreAnalysis
         End If
 
         'Initialize Editor, Statistics and Plot List
-        ctlAIEditor1.Initialize(colInputs, System.IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Input", False, enuAIType.eNTher, False, True, Me.mbShowLong, IIf(mbShowLong, mbLongReset, mbShortReset), False, Nothing, Nothing)
+        ctlAIEditor1.Initialize(colInputs, System.IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName & "Input", False, enuAIType.eNeuralNet, False, True, Me.mbShowLong, IIf(mbShowLong, mbLongReset, mbShortReset), False, Nothing, Nothing)
         ' Copy and paste start disabled. The option handler enables them only once both networks
         ' are reset.
         ctlAIEditor1.EnableCopyPaste = False
@@ -698,7 +698,7 @@ Friend Class frmBlockScoreAnalysis
             If Me.mbShowLong <> Me.optLongs.Checked Then
                 'Reload editor
                 Me.mbShowLong = Me.optLongs.Checked
-                ctlAIEditor1.Initialize(mcolInputs, System.IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName, False, enuAIType.eNTher, False, True, Me.mbShowLong, IIf(mbShowLong, mbLongReset, mbShortReset), False, Nothing, Nothing)
+                ctlAIEditor1.Initialize(mcolInputs, System.IO.Path.GetFileNameWithoutExtension(msPath), msVBABaseName, False, enuAIType.eNeuralNet, False, True, Me.mbShowLong, IIf(mbShowLong, mbLongReset, mbShortReset), False, Nothing, Nothing)
                 ' Copy and paste are allowed only when both networks are reset.
                 ctlAIEditor1.EnableCopyPaste = mbLongReset And mbShortReset
 
@@ -796,7 +796,7 @@ Friend Class frmBlockScoreAnalysis
 
                 ' Inputs that belong only to the other side are skipped and keep 0 for both min
                 ' and max.
-                If IIf(mbShowLong, Not oInput.nSignal = enuAISignalType.eShort, Not oInput.nSignal = enuAISignalType.eLong) Then
+                If IIf(mbShowLong, Not oInput.nSignal = enuAISignalType.enuShort, Not oInput.nSignal = enuAISignalType.enuLong) Then
                     'Analyze this input
                     DisplayStats(nIndex, False)
                 End If
@@ -1270,7 +1270,7 @@ Friend Class frmBlockScoreAnalysis
                 For z = 1 To mcolInputs.Count
                     oInput = mcolInputs.Item(z)
 
-                    If IIf(mbShowLong, Not oInput.nSignal = enuAISignalType.eShort, Not oInput.nSignal = enuAISignalType.eLong) Then
+                    If IIf(mbShowLong, Not oInput.nSignal = enuAISignalType.enuShort, Not oInput.nSignal = enuAISignalType.enuLong) Then
                         ' The analyzed input reads row x and all the others read row y. The test
                         ' compares the collection index z with nInput, so nInput must be a
                         ' collection index, not a network position.
@@ -1513,7 +1513,7 @@ Friend Class frmBlockScoreAnalysis
         'Check all neurons for a match with the parameters
         For nIndex = 1 To mcolInputs.Count
             With CType(mcolInputs.Item(nIndex), TypeInput)
-                If IIf(mbShowLong, Not .nSignal = enuAISignalType.eShort, Not .nSignal = enuAISignalType.eLong) Then
+                If IIf(mbShowLong, Not .nSignal = enuAISignalType.enuShort, Not .nSignal = enuAISignalType.enuLong) Then
                     ' An input is listed if any test fails. Example with thresholds 40/60/20: min
                     ' 45 fails the first test; min 35, max 58 fails the second; min 35, max 65
                     ' (range 30) passes all three.
@@ -1540,7 +1540,7 @@ Friend Class frmBlockScoreAnalysis
 
         For nInput = 1 To mcolInputs.Count
             oInput = mcolInputs.Item(nInput)
-            If IIf(mbShowLong, Not oInput.nSignal = enuAISignalType.eShort, Not oInput.nSignal = enuAISignalType.eLong) Then
+            If IIf(mbShowLong, Not oInput.nSignal = enuAISignalType.enuShort, Not oInput.nSignal = enuAISignalType.enuLong) Then
                 If oInput.nNumber > nIndex Then
                     Return nUsefulIndex
                 End If

@@ -261,8 +261,8 @@ Friend Class frmBlockScoring
 
         Try
 
-            ' Only a network trained for nnEnterLong may be copied to the short side.
-            If moLongNN.TrainFor <> CNeuralNetwork.enuTrainFor.nnEnterLong Then
+            ' Only a network trained for longs (enuLong) may be copied to the short side.
+            If moLongNN.TrainFor <> CNeuralNetwork.enuTrainFor.enuLong Then
                 MsgBox(TL("Train the network for Longs only to use this feature!"), MsgBoxStyle.Exclamation, TL("NN Score Block"))
                 Exit Sub
             End If
@@ -414,7 +414,7 @@ Friend Class frmBlockScoring
 
         ctlAIEditor1.GetValues(colInputs)
 
-        ctlAITarget1.GetValues(oStopNBar, oStopNPP, nTargetType, fParameter, sVBATargetLong, sVBATargetShort)
+        ctlAITarget1.GetValues(oStopNBar, oStopNPP, nTargetType, fParameter, sVBATargetLong, sVBATargetShort, 0, False, 0, False, 0)
         ctlNNSettings1.GetValues(oLongNN, oShortNN, bShowLong)
 
         bRetrain = chkRetrain.Checked

@@ -68,9 +68,9 @@ Friend Class frmBlockScoringProbe
 
         ' Any signal other than a long or short entry shows the X icon.
         Select Case nSignal
-            Case enuSignals.LongEntrySignal
+            Case enuSignals.enuSignalsLong
                 oStream = oRes.GetType().Assembly.GetManifestResourceStream("OSVotingEngineResource.Long.ico")
-            Case enuSignals.ShortEntrySignal
+            Case enuSignals.enuSignalsShort
                 oStream = oRes.GetType().Assembly.GetManifestResourceStream("OSVotingEngineResource.Short.ico")
             Case Else
                 oStream = oRes.GetType().Assembly.GetManifestResourceStream("OSVotingEngineResource.X.ico")
@@ -161,8 +161,8 @@ Friend Class frmBlockScoringProbe
             ' Keeps inputs that fit the probe's direction: a long probe skips short-only inputs
             ' and a short probe skips long-only ones. nCount only advances for kept inputs, so
             ' AIResults must hold one entry per kept input, in collection order.
-            If (moProbe.LongSig And Not Input.nSignal = enuAISignalType.sigShort) Or _
-               (Not moProbe.LongSig And Not Input.nSignal = enuAISignalType.sigLong) Then
+            If (moProbe.LongSig And Not Input.nSignal = enuAISignalType.enuShort) Or _
+               (Not moProbe.LongSig And Not Input.nSignal = enuAISignalType.enuLong) Then
 
                 sValue = ""
                 ' Boolean results are coded 0 or 1; any other value leaves the cell empty.
@@ -222,46 +222,40 @@ Friend Class frmBlockScoringProbe
                             ByVal oStopNPP As CStopBase)
 
         Select Case nTargetType
-            Case CNeuralNetwork.enuTargetType.ProfitPerTrade
+            Case CNeuralNetwork.enuTargetType.enuProfit
                 lblCalculation.Text = TL("Calculation: Profit per Trade")
 
-            Case CNeuralNetwork.enuTargetType.CAGR
+            Case CNeuralNetwork.enuTargetType.enuAPR
                 lblCalculation.Text = TL("Calculation: APR")
 
-            Case CNeuralNetwork.enuTargetType.Direction
+            Case CNeuralNetwork.enuTargetType.enuDirection
                 lblCalculation.Text = TL("Calculation: Direction")
 
-            Case CNeuralNetwork.enuTargetType.SignalToNoiseRatio
+            Case CNeuralNetwork.enuTargetType.enuSignalToNoise
                 lblCalculation.Text = TL("Calculation: Signal To Noise Ratio")
 
-            Case CNeuralNetwork.enuTargetType.Excursion
+            Case CNeuralNetwork.enuTargetType.enuExcursion
                 lblCalculation.Text = TL("Calculation: Excursion")
 
-            Case CNeuralNetwork.enuTargetType.WildersRisk
+            Case CNeuralNetwork.enuTargetType.enuWildersRisk
                 lblCalculation.Text = TL("Calculation: Wilders Risk")
 
-            Case CNeuralNetwork.enuTargetType.EhlersHilbertCyclePhase
-                lblCalculation.Text = TL("Calculation: Ehlers Hilbert Cycle Phase")
-
-            Case CNeuralNetwork.enuTargetType.EhlersNoiseRemovalFilter
-                lblCalculation.Text = TL("Calculation: Ehlers Noise Removal Filter")
-
-            Case CNeuralNetwork.enuTargetType.Range
+            Case CNeuralNetwork.enuTargetType.enuRange
                 lblCalculation.Text = TL("Calculation: Range")
 
-            Case CNeuralNetwork.enuTargetType.NetRange
+            Case CNeuralNetwork.enuTargetType.enuNetRange
                 lblCalculation.Text = TL("Calculation: Net Range")
 
-            Case CNeuralNetwork.enuTargetType.RangeSignChanges
+            Case CNeuralNetwork.enuTargetType.enuRangeSignChanges
                 lblCalculation.Text = TL("Calculation: Range Sign Changes")
 
-            Case CNeuralNetwork.enuTargetType.DirectionChanges
+            Case CNeuralNetwork.enuTargetType.enuDirectionChanges
                 lblCalculation.Text = TL("Calculation: Direction Changes")
 
-            Case CNeuralNetwork.enuTargetType.HurstExponent
+            Case CNeuralNetwork.enuTargetType.enuHurstExponent
                 lblCalculation.Text = TL("Calculation: Hurst Exponent")
 
-            Case CNeuralNetwork.enuTargetType.OmniLanguage
+            Case CNeuralNetwork.enuTargetType.enuOmniLanguageFormula
                 lblCalculation.Text = TL("Calculation: OmniLanguage Formula")
 
         End Select
@@ -275,13 +269,13 @@ Friend Class frmBlockScoringProbe
         ElseIf oStopNPP.Enabled Then
             lblTarget.Text = TL("Target: Next Pivot Point")
             Select Case oStopNPP.Term
-                Case enuTerm.Short
+                Case enuTerm.enuTermShort
                     lblTargetInfo.Text = "Term: Short"
 
-                Case enuTerm.Medium
+                Case enuTerm.enuTermMedium
                     lblTargetInfo.Text = "Term: Medium"
 
-                Case enuTerm.Long
+                Case enuTerm.enuTermLong
                     lblTargetInfo.Text = "Term: Long"
 
             End Select

@@ -329,8 +329,8 @@ Friend Class frmBlockStops
         oIni.Dispose() 'Cleanup
 
         ' The wrappers are created after the layouts are loaded and the grids are initialized.
-        Me.moGridEntryParameters = New OSUtility.CGrid(Me.tdbEntryParameters, OSUtility.CGrid.enuMultiSelect.Simple, False)
-        Me.moGridReEntryParameters = New OSUtility.CGrid(Me.tdbReEntryParameters, OSUtility.CGrid.enuMultiSelect.Simple, False)
+        Me.moGridEntryParameters = New OSUtility.CGrid(Me.tdbEntryParameters, OSUtility.CGrid.enuMultiSelect.enuMultiSelectSimple, False)
+        Me.moGridReEntryParameters = New OSUtility.CGrid(Me.tdbReEntryParameters, OSUtility.CGrid.enuMultiSelect.enuMultiSelectSimple, False)
 
         ' Parameter holds the row's index, written by the reset methods; locking keeps it from
         ' being edited in the grid.
@@ -367,7 +367,7 @@ Friend Class frmBlockStops
         ' indicator parameter with Parameter = k, then a Time Limit row. With two indicator
         ' parameters the rows get Parameter 0, 1 and 2. If the indicator has no parameters the
         ' loop is skipped and only Time Limit is added, with Parameter 0.
-        oIndicator = CreateIndicatorObject(modSDK.gcolAllIndicators.Item("Highest High Price"))
+        oIndicator = CVotingEngineLib.CreateIndicatorObject(modSDK.gcolAllIndicators.Item("Highest High Price"))
 
         For k = 0 To oIndicator.NumParameters - 1
             rowParams = Me.mdvEntryParameters.AddNew()

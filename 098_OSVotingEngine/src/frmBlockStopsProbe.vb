@@ -295,12 +295,12 @@ Partial Friend Class frmBlockStopsProbe
         ' and tests at 14 and 17, with nRec 20, give nFirstRec 10, 2 re-entries and 10 bars
         ' ago.
         For i = iEntryRec - 1 To 0 Step -1
-            If (tTrack.anSig(i) And modSignals.enuSigFunc.enuTest) = 0 Then
-                If (tTrack.anSig(i) And modSignals.enuSigFunc.enuStartOnOpen) <> 0 Then
+            If (tTrack.anSig(i) And modSignals.SIG_ORDER_REENTRY) = 0 Then
+                If (tTrack.anSig(i) And modSignals.SIG_ORDER_MARKETONOPEN) <> 0 Then
                     nFirstRec = tTrack.anRec(i)
                     iCurSig = modSignals.SigSign(tTrack.anSig(i))
                     Exit For
-                ElseIf (tTrack.anSig(i) And (modSignals.enuSigFunc.enuStartOnClose Or modSignals.enuSigFunc.enuStartOnStop Or modSignals.enuSigFunc.enuStartOnLimitAfterStop Or modSignals.enuSigFunc.enuStartOnLimit)) <> 0 Then
+                ElseIf (tTrack.anSig(i) And (modSignals.SIG_ORDER_MARKETONCLOSE Or modSignals.SIG_ORDER_STOPMARKET Or modSignals.SIG_ORDER_STOPLIMIT Or modSignals.SIG_ORDER_LIMITRANGE)) <> 0 Then
                     Exit For
                 End If
             Else

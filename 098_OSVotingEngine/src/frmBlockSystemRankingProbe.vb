@@ -244,11 +244,11 @@ Friend Class frmBlockSystemRankingProbe
                     ' Only a signal dated exactly on bar nRec sets the Signal column. A buy gives
                     ' "1" and draws the long icon; a sell gives "-1" and draws the short icon. If
                     ' several fall on that bar, the last one wins.
-                    If OSUtility.modSignals.SigSign(CInt(nSystemSigSign.GetValue(nSignal))) = OSUtility.modSignals.enuSigSign.gclngBuySign Then
+                    If OSUtility.modSignals.SigSign(CInt(nSystemSigSign.GetValue(nSignal))) = OSUtility.modSignals.enuSigSign.enuLong Then
                         oNewRow.Item(2) = "1"
                     End If
 
-                    If OSUtility.modSignals.SigSign(CInt(nSystemSigSign.GetValue(nSignal))) = OSUtility.modSignals.enuSigSign.gclngSellSign Then
+                    If OSUtility.modSignals.SigSign(CInt(nSystemSigSign.GetValue(nSignal))) = OSUtility.modSignals.enuSigSign.enuShort Then
                         oNewRow.Item(2) = "-1"
                     End If
                 ElseIf CInt(nSystemSigEffDate.GetValue(nSignal)) > nRec Then

@@ -81,5 +81,5 @@ Partial Class frmBlockVoting
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents ctlBlockVoting1 As OSVotingEngine.ctlBlockVoting
+    Friend WithEvents ctlBlockVoting1 As New OSVotingEngine.ctlBlockVoting
 End Class

@@ -13,7 +13,7 @@ Public Class frmSignalWithStopsSettings
     ''' Set from ctlStops.DataChanged by SaveSettings and by Cancel.
     ''' </summary>
     Private mbSettingsChanged As Boolean
-    Private ctlStops As ctlBlockStopsExits
+    Private ctlStops As New ctlBlockStopsExits
 
 #Region "Form Methods"
 
@@ -57,7 +57,7 @@ Public Class frmSignalWithStopsSettings
             SaveSettings()
 
             'set the settings as default
-            moPicture.SetDefaultSettings(EldeLin.enuGraphType.otStop, moSignal.GetSettings)
+            moPicture.SetDefaultSettings(EldeLin.enuGraphType.enuGraphTypeSignal, moSignal.GetSettings)
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeException)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeException)
@@ -113,7 +113,7 @@ Public Class frmSignalWithStopsSettings
         ctlStops.Anchor = AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right
 
         'initialize the stops control
-        Call ctlStops.Initialize(nExitExecution, nOptimizeExitsBy, dtStops, dtParameters)
+        Call ctlStops.Initialize(nExitExecution, nOptimizeExitsBy, dtStops, dtParameters, False, True, Nothing)
 
     End Sub
     Friend Shadows Sub GetValues(ByRef nExitExecution As CBlockStops.enumExitExecution, ByRef nOptimizeExitsBy As EldeLin.enuCalculationType)

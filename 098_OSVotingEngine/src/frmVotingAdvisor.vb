@@ -270,9 +270,9 @@ Friend Class frmVotingAdvisor
                     oControl.Left = Me.lblPrice.Left
                     oControl.Top = nHeight
                     oControl.Size = Me.lblPrice.Size
-                    ' Ticket symbols show 5 decimals and all others show 2. The net column below
+                    ' Ticket (forex) symbols show 5 decimals and all others show 2. The net column below
                     ' follows the same rule.
-                    If aoOrderTradePlan(i).nSymbolType = enuSymbolType.Ticket Then
+                    If aoOrderTradePlan(i).nSymbolType = enuSymbolType.enuSymbolTypeForex Then
                         oControl.Text = sCurrency & Math.Round(aoOrderTradePlan(i).fPrice, 5).ToString
                     Else
                         oControl.Text = sCurrency & Math.Round(aoOrderTradePlan(i).fPrice, 2).ToString
@@ -285,7 +285,7 @@ Friend Class frmVotingAdvisor
                     oControl.Left = Me.lblNet.Left
                     oControl.Top = nHeight
                     oControl.Size = Me.lblNet.Size
-                    If aoOrderTradePlan(i).nSymbolType = enuSymbolType.Ticket Then
+                    If aoOrderTradePlan(i).nSymbolType = enuSymbolType.enuSymbolTypeForex Then
                         oControl.Text = sCurrency & Math.Round(fNet, 5).ToString
                     Else
                         oControl.Text = sCurrency & Math.Round(fNet, 2).ToString

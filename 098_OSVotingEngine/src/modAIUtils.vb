@@ -29,12 +29,12 @@ Public Module modAIUtils
     Public nTimeframe As Integer
     Public bDynamic As Boolean
     Public nTolerance As Integer
-    Public nSignal As modAITypes.enuAISignalType
+    Public nSignal As OSUtility.enuAISignalType
     Public bRequired As Boolean
     Public bFrequencyDomain As Boolean
     Public sFrequencyDomain As String
     Public nFrequencyDomain As Integer
-    Public nType As modAITypes.enuAIMeasurementType
+    Public nType As OSUtility.enuAIMeasurementType
   End Structure
 
 #End Region
@@ -45,7 +45,7 @@ Public Module modAIUtils
   ''' tolerates a null.
   ''' </summary>
   Public Sub InitInputs(ByVal dtInputs As DataTable, ByVal dtSystemParams As DataTable, _
-                        ByVal nAIType As OSUtility.modAITypes.enuAIType, ByVal bDataFilters As Boolean, _
+                        ByVal nAIType As OSUtility.enuAIType, ByVal bDataFilters As Boolean, _
                         ByRef colInputs As Collection)
     ' *******************************************************************************************
     ' Loads Inputs and all System parameters.
@@ -62,8 +62,8 @@ Public Module modAIUtils
     Dim oSystem As CSystemBase
     Dim dvParams As DataView
     Dim nIndexSystemMeas As Integer
-    Dim nSignal As modAITypes.enuAISignalType
-    Dim nType As modAITypes.enuAIMeasurementType
+    Dim nSignal As OSUtility.enuAISignalType
+    Dim nType As OSUtility.enuAIMeasurementType
     Dim bRequired As Boolean
     Dim bFrequencyDomain As Boolean
     Dim sFrequencyDomain As String, nFrequencyDomain As Integer, bDisabledLong As Boolean, bDisabledShort As Boolean
@@ -75,7 +75,7 @@ Public Module modAIUtils
     Dim dDeltaPPTLong As Double, dDeltaPPTShort As Double, dStdevPPTLong As Double, dStdevPPTShort As Double
     Dim dDeltaHRLong As Double, dDeltaHRShort As Double, dStdevHRLong As Double, dStdevHRShort As Double
     Dim dDeltaECLong As Double, dDeltaECShort As Double, dStdevECLong As Double, dStdevECShort As Double
-    Dim tBinSettings As modAITypes.TypeBinSettings
+    Dim tBinSettings As OSUtility.TypeBinSettings
 
     Try
 
@@ -90,13 +90,13 @@ Public Module modAIUtils
         nTimeframe = CInt(dtInputs.Rows(nInput).Item("Timeframe"))
         bDynamic = CBool(dtInputs.Rows(nInput).Item("Dynamic"))
         nTolerance = CInt(dtInputs.Rows(nInput).Item("Tolerance"))
-        nSignal = CType(dtInputs.Rows(nInput).Item("Signal"), modAITypes.enuAISignalType)
-        nType = CType(dtInputs.Rows(nInput).Item("Type"), modAITypes.enuAIMeasurementType)
+        nSignal = CType(dtInputs.Rows(nInput).Item("Signal"), OSUtility.enuAISignalType)
+        nType = CType(dtInputs.Rows(nInput).Item("Type"), OSUtility.enuAIMeasurementType)
         sMeasurement = CStr(dtInputs.Rows(nInput).Item("Measurement"))
         Select Case nAIType
-          Case modAITypes.enuAIType.eConditionalLearning
+          Case OSUtility.enuAIType.eConditionalLearning
             sCondition = CStr(dtInputs.Rows(nInput).Item("Condition"))
-          Case modAITypes.enuAIType.eGeneticAlgorithm
+          Case OSUtility.enuAIType.eGeneticAlgorithm
             bRequired = CBool(dtInputs.Rows(nInput).Item("Req"))
             ' Data-filter tables carry none of these columns, so their values stay at their
             ' defaults (False, 0, Nothing).
@@ -144,9 +144,9 @@ Public Module modAIUtils
                 dDFNormShort = 0.0
               End If
             End If
-          Case modAITypes.enuAIType.eNeuralNet
+          Case OSUtility.enuAIType.eNeuralNet
             With tBinSettings
-              .nBinningMethod = CType(dtInputs.Rows(nInput).Item("Method"), modAITypes.enuBinningMethod)
+              .nBinningMethod = CType(dtInputs.Rows(nInput).Item("Method"), OSUtility.enuBinningMethod)
               .nNumBinsSamples = CInt(dtInputs.Rows(nInput).Item("BinsSamples"))
               .fMinBin = CSng(dtInputs.Rows(nInput).Item("Min"))
               .fMaxBin = CSng(dtInputs.Rows(nInput).Item("Max"))
@@ -158,8 +158,8 @@ Public Module modAIUtils
         ' keep the previous row's split from carrying over.
         sProgID = ""
         sClassName = ""
-        If (nType = modAITypes.enuAIMeasurementType.eSystemMeasurement) Or _
-           (nType = modAITypes.enuAIMeasurementType.eIndicatorMeasurement) Then
+        If (nType = OSUtility.enuAIMeasurementType.enuSystem) Or _
+           (nType = OSUtility.enuAIMeasurementType.enuMeasurement) Then
           ' Passing the name as both arguments makes the match certain. The call serves to split a
           ' dotted name into the part before the last dot (sProgID) and the part after it
           ' (sClassName).
@@ -194,7 +194,7 @@ Public Module modAIUtils
             dvParams.RowFilter = "Number=" & CStr(nNumber)
             If Not oSystem Is Nothing Then
               For nParam = 0 To oSystem.NumParameters - 1
-                If (oSystem.ParameterType(nParam) <> enuParamType.eEnumeration) And (oSystem.ParameterType(nParam) <> enuParamType.eEnumerationFields) Then
+                If (oSystem.ParameterType(nParam) <> enuParamType.enuParamTypeEnum) And (oSystem.ParameterType(nParam) <> enuParamType.enuParamTypeEnum) Then
                   If nParam < dvParams.Count Then
                     oSystem.ParameterValue(nParam) = CSng(dvParams.Item(nParam).Item("Value"))
                   End If
@@ -244,7 +244,7 @@ Public Module modAIUtils
   Public Function SaveInputScripts(ByVal dtInputs As DataTable, _
                                    ByVal sVBATargetLong As String, ByVal sVBATargetShort As String, _
                                    ByVal sVBARootName As String, ByVal sBaseName As String, _
-                                   ByVal sProject As String, ByVal nType As modAITypes.enuAIType, ByVal bStrategy As Boolean, _
+                                   ByVal sProject As String, ByVal nType As OSUtility.enuAIType, ByVal bStrategy As Boolean, _
                                    ByVal bCompile As Boolean, ByVal colScriptFiles As HashSet(Of String)) As Boolean
     Dim sNativeInfo As String = String.Empty
     Dim nInput As Integer
@@ -260,30 +260,30 @@ Public Module modAIUtils
         ' CalculateInputForRecord rebuilds the same name from the collection position, so
         ' collection order must match row order.
         sScriptFile = sBaseName & (nInput + 1)
-        Select Case CType(dtInputs.Rows(nInput).Item("Type"), modAITypes.enuAIMeasurementType)
-          Case modAITypes.enuAIMeasurementType.eVBAScript
+        Select Case CType(dtInputs.Rows(nInput).Item("Type"), OSUtility.enuAIMeasurementType)
+          Case OSUtility.enuAIMeasurementType.enuMeasurement
             ' Neural nets outside a strategy get private script types; every other case gets
             ' public functions.
-            sScriptFile = CIDE.SaveScript(CType(IIf(nType = modAITypes.enuAIType.eNeuralNet AndAlso Not bStrategy, EldeLin.enumVBAScriptType.eMeasurementPrivate, EldeLin.enumVBAScriptType.eMeasurementFunction), enumVBAScriptType), sProject, sScriptFile, "Return " & sMeasurement, True)
+            sScriptFile = CIDE.SaveScript(CType(IIf(nType = OSUtility.enuAIType.eNeuralNet AndAlso Not bStrategy, EldeLin.enumVBAScriptType.enuMeasurement, EldeLin.enumVBAScriptType.enuMeasurement), enumVBAScriptType), sProject, sScriptFile, "Return " & sMeasurement, True)
             ' The name SaveScript returns is the one recorded, not the requested one.
             colScriptFiles.Add(sScriptFile)
-          Case modAITypes.enuAIMeasurementType.eVBAMeasurement
-            sScriptFile = CIDE.SaveScript(CType(IIf(nType = modAITypes.enuAIType.eNeuralNet AndAlso Not bStrategy, EldeLin.enumVBAScriptType.eIndicatorPrivate, EldeLin.enumVBAScriptType.eIndicatorFunction), enumVBAScriptType), sProject, sScriptFile, "Return " & sMeasurement, True)
+          Case OSUtility.enuAIMeasurementType.enuMeasurement
+            sScriptFile = CIDE.SaveScript(CType(IIf(nType = OSUtility.enuAIType.eNeuralNet AndAlso Not bStrategy, EldeLin.enumVBAScriptType.enuIndicator, EldeLin.enumVBAScriptType.enuIndicator), enumVBAScriptType), sProject, sScriptFile, "Return " & sMeasurement, True)
             colScriptFiles.Add(sScriptFile)
-          Case modAITypes.enuAIMeasurementType.eSystemMeasurement
+          Case OSUtility.enuAIMeasurementType.enuSystem
             ' Nothing to do
-          Case modAITypes.enuAIMeasurementType.eStartEndCount
+          Case OSUtility.enuAIMeasurementType.enuFrequency
             ' Nothing to do
-          Case modAITypes.enuAIMeasurementType.eBackwardsCount
+          Case OSUtility.enuAIMeasurementType.enuFrequency
             ' Nothing to do
         End Select
 
         'Save Input Condition
-        If nType = modAITypes.enuAIType.eConditionalLearning Then
+        If nType = OSUtility.enuAIType.eConditionalLearning Then
           sMeasurement = CStr(dtInputs.Rows(nInput).Item("Condition"))
           If sMeasurement <> "" Then
             sScriptFile = sBaseName.Remove(sBaseName.Length - 4) & "Condition" & CStr(nInput + 1)
-            sScriptFile = CIDE.SaveScript(enumVBAScriptType.eMeasurementFunction, sProject, sScriptFile, "Return " & sMeasurement, True)
+            sScriptFile = CIDE.SaveScript(enumVBAScriptType.enuMeasurement, sProject, sScriptFile, "Return " & sMeasurement, True)
             colScriptFiles.Add(sScriptFile)
           End If
         End If
@@ -293,13 +293,13 @@ Public Module modAIUtils
         If sVBATargetLong.Length > 0 Then
           ' Target scripts are named root + "TargetLong" or "TargetShort". VBATarget looks them up
           ' under the same pattern.
-          sScriptFile = CIDE.SaveScript(enumVBAScriptType.eIndicatorFunction, sProject, sVBARootName & "TargetLong", "Return " & sVBATargetLong, True)
+          sScriptFile = CIDE.SaveScript(enumVBAScriptType.enuIndicator, sProject, sVBARootName & "TargetLong", "Return " & sVBATargetLong, True)
           colScriptFiles.Add(sScriptFile)
         End If
       End If
       If Not sVBATargetShort Is Nothing Then
         If sVBATargetShort.Length > 0 Then
-          sScriptFile = CIDE.SaveScript(enumVBAScriptType.eIndicatorFunction, sProject, sVBARootName & "TargetShort", "Return " & sVBATargetShort, True)
+          sScriptFile = CIDE.SaveScript(enumVBAScriptType.enuIndicator, sProject, sVBARootName & "TargetShort", "Return " & sVBATargetShort, True)
           colScriptFiles.Add(sScriptFile)
         End If
       End If
@@ -336,21 +336,21 @@ Public Module modAIUtils
         ' removes at most ten failing rounds of scripts.
         Do
           ' - Compile
-          bCompiles = CIDE.GetInstance.Compile(enuVBACompileProject.eStrategy, sProject, False, False, False, False, Nothing, sVBAError)
+          bCompiles = CIDE.GetInstance.Compile(enuVBACompileProject.enuCompileStrategies, sProject, False, False, False, False, Nothing, sVBAError)
 
           ' - Remove offending file from the project, if an error was found
           If Not bCompiles Then
             ' Or is used rather than OrElse, so deletion is tried for both measurement and
             ' indicator scripts on every pass.
-            bDeleted = CIDE.DeleteFailedScripts(CIDE.GetFailedFileVBAErrorMsg(sVBAError), enumVBAScriptType.eMeasurementFunction, sProject) Or _
-                       CIDE.DeleteFailedScripts(CIDE.GetFailedFileVBAErrorMsg(sVBAError), enumVBAScriptType.eIndicatorFunction, sProject)
+            bDeleted = CIDE.DeleteFailedScripts(CIDE.GetFailedFileVBAErrorMsg(sVBAError), enumVBAScriptType.enuMeasurement, sProject) Or _
+                       CIDE.DeleteFailedScripts(CIDE.GetFailedFileVBAErrorMsg(sVBAError), enumVBAScriptType.enuIndicator, sProject)
           End If
 
           nCompile += 1
         Loop While Not bCompiles AndAlso bDeleted AndAlso nCompile < 10
       Else
         ' Add-in projects are compiled once, with no removal of failing scripts.
-        bCompiles = CIDE.GetInstance.Compile(enuVBACompileProject.eAddin, sProject, False, False, False, False, Nothing, sVBAError)
+        bCompiles = CIDE.GetInstance.Compile(enuVBACompileProject.enuCompileAllUserDefinedGlobal, sProject, False, False, False, False, Nothing, sVBAError)
       End If
 
       ' The result reflects only the error text of the last compile.
@@ -366,7 +366,7 @@ Public Module modAIUtils
 
   End Function
 
-  Public Sub UpdateAIDataTables(ByVal colInputs As Collection, ByVal nType As modAITypes.enuAIType, ByVal bDataFilters As Boolean, _
+  Public Sub UpdateAIDataTables(ByVal colInputs As Collection, ByVal nType As OSUtility.enuAIType, ByVal bDataFilters As Boolean, _
                                 ByRef dtInputs As DataTable, ByRef dtSystemParams As DataTable)
     ' *******************************************************************************************
     ' Updates all input and system parameter tables from the Inputs collection.
@@ -395,7 +395,7 @@ Public Module modAIUtils
         drNewInput.Item("Measurement") = tInput.sFormula
         ' Conditional, genetic and neural-net columns are written only for their own AI type,
         ' matching the columns InitInputs reads back.
-        If nType = OSUtility.modAITypes.enuAIType.eConditionalLearning Then
+        If nType = OSUtility.enuAIType.eConditionalLearning Then
           drNewInput.Item("Condition") = tInput.sCondition
         End If
         drNewInput.Item("Symbol") = tInput.sSymbol
@@ -405,7 +405,7 @@ Public Module modAIUtils
         drNewInput.Item("Signal") = tInput.nSignal
         drNewInput.Item("Type") = tInput.nType
 
-        If nType = OSUtility.modAITypes.enuAIType.eGeneticAlgorithm Then
+        If nType = OSUtility.enuAIType.eGeneticAlgorithm Then
           drNewInput.Item("Req") = tInput.bRequired
           If Not bDataFilters Then
             drNewInput.Item("FrequencyDomain") = tInput.bFrequencyDomain
@@ -440,7 +440,7 @@ Public Module modAIUtils
           End If
         End If
 
-        If nType = OSUtility.modAITypes.enuAIType.eNeuralNet Then
+        If nType = OSUtility.enuAIType.eNeuralNet Then
           drNewInput.Item("Method") = tInput.tBinSettings.nBinningMethod
           drNewInput.Item("BinsSamples") = tInput.tBinSettings.nNumBinsSamples
           drNewInput.Item("Min") = tInput.tBinSettings.fMinBin
@@ -455,12 +455,12 @@ Public Module modAIUtils
         If Not tInput.oSystem Is Nothing Then
           ' Writes one row per system parameter, enumerations included, numbered by position.
           ' InitInputs reads them back by that position.
-          For nParam = 0 To tInput.oSystem.NumParameters - 1
+          For nParam = 0 To CType(tInput.oSystem, CSystemBase).NumParameters - 1
             drNewInput = dvSystemParams.AddNew
             drNewInput.Item("Number") = tInput.nNumber
             drNewInput.Item("Parameter") = nParam
-            drNewInput.Item("ParameterName") = tInput.oSystem.ParameterName(nParam)
-            drNewInput.Item("Value") = tInput.oSystem.ParameterValue(nParam)
+            drNewInput.Item("ParameterName") = CType(tInput.oSystem, CSystemBase).ParameterName(nParam)
+            drNewInput.Item("Value") = CType(tInput.oSystem, CSystemBase).ParameterValue(nParam)
             drNewInput.EndEdit()
           Next nParam
         End If
@@ -536,7 +536,7 @@ Public Module modAIUtils
   Public Function UploadData(ByVal colInputs As Collection, ByVal sStrategy As String, _
                              ByVal oDP As EldeLin.CNSDPBase, ByVal nStartRec As Integer, ByVal nNumRec As Integer, _
                              ByVal sBaseName As String, ByRef afData(,) As Single, ByRef abData(,) As Boolean, _
-                             ByVal nType As OSUtility.modAITypes.enuAIType, ByVal bDataFilters As Boolean, _
+                             ByVal nType As OSUtility.enuAIType, ByVal bDataFilters As Boolean, _
                              ByVal colTimeFrames As SortedList) As Boolean
     ' *******************************************************************************************
     ' Uploads data from all Async DPs and System objects
@@ -554,11 +554,11 @@ Public Module modAIUtils
 
       ' Arrays are indexed by (collection position, absolute record number), so row 0 and the
       ' columns below nStartRec stay unused. ReDim discards whatever the caller passed in.
-      If nType = modAITypes.enuAIType.eConditionalLearning Then ReDim abData(nNumInputs, nLastRec)
+      If nType = OSUtility.enuAIType.eConditionalLearning Then ReDim abData(nNumInputs, nLastRec)
       ReDim afData(nNumInputs, nLastRec)
 
       For nInput = 1 To nNumInputs
-        tInput = DirectCast(colInputs(nInput), OSUtility.modAITypes.TypeInput)
+        tInput = DirectCast(colInputs(nInput), OSUtility.TypeInput)
 
         ' With data filters, only inputs marked Req are uploaded; the rest stay zero.
         If Not bDataFilters OrElse tInput.bRequired Then
@@ -574,9 +574,9 @@ Public Module modAIUtils
       Next nInput
 
       ' Conditions are uploaded in a second pass into abData, after all the values.
-      If nType = modAITypes.enuAIType.eConditionalLearning Then
+      If nType = OSUtility.enuAIType.eConditionalLearning Then
         For nInput = 1 To nNumInputs
-          tInput = DirectCast(colInputs(nInput), OSUtility.modAITypes.TypeInput)
+          tInput = DirectCast(colInputs(nInput), OSUtility.TypeInput)
 
           'Default is True in case the condition is blank
           If tInput.sCondition = "" Then
@@ -628,9 +628,9 @@ Public Module modAIUtils
       ' short genes those not Buy. Inputs Buy, Sell, NoSignal give long Gene1 and Gene2 for inputs
       ' 1 and 3, and short Gene1 and Gene2 for inputs 2 and 3.
       For nGene = 0 To colGenes.Count - 1
-        tInput = DirectCast(colGenes(nGene + 1), OSUtility.modAITypes.TypeInput)
+        tInput = DirectCast(colGenes(nGene + 1), OSUtility.TypeInput)
 
-        If tInput.nSignal <> modAITypes.enuAISignalType.eSellSignal Then
+        If tInput.nSignal <> OSUtility.enuAISignalType.enuShort Then
 
           If oGA.Dynamic AndAlso Not anDisabledLongInputs Is Nothing Then
             If anDisabledLongInputs.Contains(nGene + 1) Then
@@ -645,7 +645,7 @@ Public Module modAIUtils
           End If
 
         End If
-        If tInput.nSignal <> modAITypes.enuAISignalType.eBuySignal Then
+        If tInput.nSignal <> OSUtility.enuAISignalType.enuLong Then
 
           If oGA.Dynamic AndAlso Not anDisabledShortInputs Is Nothing Then
             If anDisabledShortInputs.Contains(nGene + 1) Then
@@ -797,7 +797,7 @@ Public Module modAIUtils
     Dim i As Integer
 
     ' Conditions always take the boolean script path, whatever the input's own type.
-    If tInput.nType = OSUtility.modAITypes.enuAIMeasurementType.eVBAScript Or bCondition Then
+    If tInput.nType = OSUtility.enuAIMeasurementType.enuMeasurement Or bCondition Then
 
       ' Boolean data already stored on the input is used instead of running the script.
       If Not tInput.abUserData Is Nothing Then
@@ -845,7 +845,7 @@ Public Module modAIUtils
         modMiningUtils.LogBadInput(tInput.sFormula, tInput.sSymbol, oDP, sStrategy, PROCEDURE_NAME, "VBA bool call failed")
       End If
 
-    ElseIf tInput.nType = OSUtility.modAITypes.enuAIMeasurementType.eVBAMeasurement Then
+    ElseIf tInput.nType = OSUtility.enuAIMeasurementType.enuMeasurement Then
       oVBAFloat = New OSVBA.CVBAFuncFloat(sBaseName & CStr(nInput))
       bRes = oVBAFloat.GetFloatData(oDP, DirectCast(oIndicators, EldeLin.CIndicatorLibBase), afData)
       oVBAFloat.Dispose()
@@ -864,10 +864,10 @@ Public Module modAIUtils
         modMiningUtils.LogBadInput(tInput.sFormula, tInput.sSymbol, oDP, sStrategy, PROCEDURE_NAME, "VBA float call failed")
       End If
 
-    ElseIf tInput.nType = OSUtility.modAITypes.enuAIMeasurementType.eSystemMeasurement Or tInput.nType = OSUtility.modAITypes.enuAIMeasurementType.eIndicatorMeasurement Then
+    ElseIf tInput.nType = OSUtility.enuAIMeasurementType.enuSystem Or tInput.nType = OSUtility.enuAIMeasurementType.enuMeasurement Then
       ' System inputs are loaded from record 0 over the whole DP, so afData is indexed by oDP
       ' record.
-      bRes = LoadSystem(tInput.oSystem, oDP, 0, oDP.NumRec, tInput.nIndexSystemMeas, tInput.nTolerance, oIndicators, afData)
+      bRes = LoadSystem(CType(tInput.oSystem, CSystemBase), oDP, 0, oDP.NumRec, tInput.nIndexSystemMeas, tInput.nTolerance, oIndicators, afData)
       If bRes Then
         If bReturnArray Then
           Return Single.MinValue
@@ -883,7 +883,7 @@ Public Module modAIUtils
         modMiningUtils.LogBadInput(tInput.sFormula, tInput.sSymbol, oDP, sStrategy, PROCEDURE_NAME, "SystemMeasurement call failed")
       End If
 
-    ElseIf tInput.nType = OSUtility.modAITypes.enuAIMeasurementType.eStartEndCount Or tInput.nType = OSUtility.modAITypes.enuAIMeasurementType.eBackwardsCount Then
+    ElseIf tInput.nType = OSUtility.enuAIMeasurementType.enuFrequency Or tInput.nType = OSUtility.enuAIMeasurementType.enuFrequency Then
       Return -1 'Backward count for Conditional Learning or GA Timer element
 
     End If
@@ -922,7 +922,7 @@ Public Module modAIUtils
         sp = oDP.Compression
       End If
 
-      oDP = oDP.GetDPExEx(sSymbol, vbNullString, vbNullString, EldeLin.enuSymbolType.Any, nPeriodicity, sp, True)
+      oDP = oDP.GetDPExEx(sSymbol, vbNullString, vbNullString, EldeLin.enuSymbolType.enuSymbolTypeNotSet, nPeriodicity, sp, True)
 
     End If
 
@@ -1153,8 +1153,8 @@ Public Module modAIUtils
 
       Dim anInputTypes() As Integer = Nothing
       For nInput = 1 To colInputs.Count
-        tInput = DirectCast(colInputs(nInput), modAITypes.TypeInput)
-        If CBool(IIf(bLong, Not tInput.nSignal = modAITypes.enuAISignalType.eSellSignal, Not tInput.nSignal = modAITypes.enuAISignalType.eBuySignal)) Then
+        tInput = DirectCast(colInputs(nInput), OSUtility.TypeInput)
+        If CBool(IIf(bLong, Not tInput.nSignal = OSUtility.enuAISignalType.enuShort, Not tInput.nSignal = OSUtility.enuAISignalType.enuLong)) Then
           ReDim Preserve anInputTypes(nNum)
           anInputTypes(nNum) = CInt(tInput.nType)
           nNum += 1
@@ -1183,7 +1183,7 @@ Public Module modAIUtils
       nIndex = Array.BinarySearch(anVotedRec, nRec)
 
       If nIndex >= 0 Then
-        Return CInt(anVotedSig.GetValue(nIndex)) = CInt(IIf(bLong, EldeLin.enuSignals.eLongOpen, EldeLin.enuSignals.eShortOpen))
+        Return CInt(anVotedSig.GetValue(nIndex)) = CInt(IIf(bLong, EldeLin.enuSignals.enuSignalsLong, EldeLin.enuSignals.enuSignalsShort))
       Else
         Return False
       End If
@@ -1206,7 +1206,7 @@ Public Module modAIUtils
       ReDim Preserve anRec(nSig)
       ReDim Preserve anSig(nSig)
       anRec(nSig) = nRec
-      anSig(nSig) = CInt(If(bLong, EldeLin.enuSignals.eLongOpen, EldeLin.enuSignals.eShortOpen))
+      anSig(nSig) = CInt(If(bLong, EldeLin.enuSignals.enuSignalsLong, EldeLin.enuSignals.enuSignalsShort))
       nSig += 1
 
     Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
@@ -1273,7 +1273,7 @@ Public Module modAIUtils
   End Function
 
   Public Function UpdateMeasurements(ByVal oConnection As OSUtility.CADOConnection, ByVal sUniqueID As String, _
-                                     ByVal nAIType As OSUtility.modAITypes.enuAIType, ByVal bDataFilters As Boolean) As Boolean
+                                     ByVal nAIType As OSUtility.enuAIType, ByVal bDataFilters As Boolean) As Boolean
     ' *****************************************************
     ' This checks to see whether all the parameters for a 
     ' System measurement have been properly stored in the
@@ -1284,7 +1284,7 @@ Public Module modAIUtils
     ' is no problem.
     ' *****************************************************
     Dim sNativeInfo As String = String.Empty
-    Dim oReader As System.Data.OleDb.OleDbDataReader, oSystem As EldeLin.CSystemBase
+    Dim oReader As System.Data.Common.DbDataReader, oSystem As EldeLin.CSystemBase
     Dim sSQL As String, sMeasurement As String, nNumParameters As Integer
     Dim bError As Boolean, sMeasTable As String, sParamTable As String, nID As Integer, nNumParam As Integer
     Dim nPos As Integer
@@ -1292,11 +1292,11 @@ Public Module modAIUtils
     Try
 
       Select Case nAIType
-        Case OSUtility.modAITypes.enuAIType.eConditionalLearning
+        Case OSUtility.enuAIType.eConditionalLearning
           sMeasTable = sUniqueID & "_Variables"
-        Case OSUtility.modAITypes.enuAIType.eGeneticAlgorithm
+        Case OSUtility.enuAIType.eGeneticAlgorithm
           sMeasTable = sUniqueID & CStr(IIf(bDataFilters, "_DataFilters", "_GAGenes"))
-        Case OSUtility.modAITypes.enuAIType.eNeuralNet
+        Case OSUtility.enuAIType.eNeuralNet
           sMeasTable = sUniqueID & "_NNInputs"
       End Select
       If bDataFilters Then
@@ -1378,7 +1378,7 @@ Public Module modAIUtils
     ReDim afParamValues(nNumParameters - 1)
 
     For nParam = 0 To nNumParameters - 1
-      If (oSystem.ParameterType(nParam) <> enuParamType.eEnumeration) And (oSystem.ParameterType(nParam) <> enuParamType.eEnumerationFields) Then
+      If (oSystem.ParameterType(nParam) <> enuParamType.enuParamTypeEnum) And (oSystem.ParameterType(nParam) <> enuParamType.enuParamTypeEnum) Then
         asParamNames(nParam) = oSystem.ParameterName(nParam)
         afParamValues(nParam) = oSystem.ParameterFixedValue(nParam)
       End If
@@ -1387,7 +1387,7 @@ Public Module modAIUtils
     For nParam = 0 To nNumParameters - 1
       ' Enumeration parameters get no row, but Parameter keeps the system index, so numbering has
       ' gaps where they are skipped.
-      If (oSystem.ParameterType(nParam) <> enuParamType.eEnumeration) And (oSystem.ParameterType(nParam) <> enuParamType.eEnumerationFields) Then
+      If (oSystem.ParameterType(nParam) <> enuParamType.enuParamTypeEnum) And (oSystem.ParameterType(nParam) <> enuParamType.enuParamTypeEnum) Then
         sSQL = "INSERT INTO [" & sUniqueID & "_SystemParams] ([Number], [Parameter], [ParameterName], [Value]) VALUES (" & _
           CStr(nNumber) & ", " & CStr(nParam) & ", '" & SQLFixup(asParamNames(nParam)) & "', " & NumericToUS(afParamValues(nParam)) & ")"
         oConnection.ExecuteNonQuery(sSQL)
@@ -1488,7 +1488,7 @@ Public Module modAIUtils
       For i = 0 To .NumParameters - 1
         .ParameterValue(i) = oIni.LoadData(.Name, "Param_" & CStr(i), .ParameterFixedValue(i))
       Next i
-      If .TermUsed Then .Term = CType(oIni.LoadData(.Name, "Term", EldeLin.enuTerm.eShort), EldeLin.enuTerm)
+      If .TermUsed Then .Term = CType(oIni.LoadData(.Name, "Term", EldeLin.enuTerm.enuTermShort), EldeLin.enuTerm)
     End With
 
   End Sub
@@ -1537,8 +1537,8 @@ Public Module modAIUtils
       ' The signal array spans all of oDP but holds a single entry signal at nRec, so the block
       ' evaluates just this one trade.
       ReDim anSig(oDP.NumRec - 1)
-      anSig(nRec) = CInt(IIf(bLong, EldeLin.enuSignals.eLongOpen, EldeLin.enuSignals.eShortOpen))
-      Dim nEntryType As EldeLin.ITradePlan.enuEntryType = CType(IIf(bLong, EldeLin.ITradePlan.enuEntryType.eEnterLong, EldeLin.ITradePlan.enuEntryType.eEnterShort), EldeLin.ITradePlan.enuEntryType)
+      anSig(nRec) = CInt(IIf(bLong, EldeLin.enuSignals.enuSignalsLong, EldeLin.enuSignals.enuSignalsShort))
+      Dim nEntryType As EldeLin.ITradePlan.enuEntryType = CType(IIf(bLong, EldeLin.ITradePlan.enuEntryType.enuLongs, EldeLin.ITradePlan.enuEntryType.enuShorts), EldeLin.ITradePlan.enuEntryType)
 
       If bTradePlan Then
         oTradePlans.GetStops(oDP, anSig, nRec, oSymbol, tSettings, oTradePlans.UniqueID, sStrategyName, nEntryType, aoOrders)
@@ -1989,8 +1989,8 @@ Public Module modAIUtils
     Dim oIndicator As EldeLin.CIndicatorBase, oIndicator2 As EldeLin.CIndicatorBase, oIndicator3 As EldeLin.CIndicatorBase
     Dim oSystem As EldeLin.CSystemBase, nPos As Integer, sCategory As String
     Dim sOperator As String
-    Dim nSignal As OSUtility.modAITypes.enuAISignalType
-    Dim nType As OSUtility.modAITypes.enuAIMeasurementType
+    Dim nSignal As OSUtility.enuAISignalType
+    Dim nType As OSUtility.enuAIMeasurementType
     Dim sBase As String
     Dim bChanged As Boolean, bChanged1 As Boolean, bChanged2 As Boolean, bChanged3 As Boolean
     Dim sShort1 As String, sShortSell1 As String, sShort2 As String, sShortSell2 As String, sShort3 As String, sShortSell3 As String
@@ -2132,7 +2132,7 @@ Public Module modAIUtils
               If nAgo1 <> 0 Then
                 sBase &= "[" & CStr(nAgo1) & "]"
               End If
-              nType = OSUtility.modAITypes.enuAIMeasurementType.eVBAMeasurement
+              nType = OSUtility.enuAIMeasurementType.enuMeasurement
               bPredicate = (CStr(dtInputs.Rows(nInput).Item("Measurement2")).Length > 0)
               If bPredicate Then
                 sMeasurement2 = CStr(dtInputs.Rows(nInput).Item("Measurement2"))
@@ -2178,7 +2178,7 @@ Public Module modAIUtils
 
                 ' A > or < comparison makes the input a boolean script rather than a value.
                 If sOperator = ">" Or sOperator = "<" Then
-                  nType = OSUtility.modAITypes.enuAIMeasurementType.eVBAScript
+                  nType = OSUtility.enuAIMeasurementType.enuMeasurement
                 End If
               End If
               bNormalization = (CStr(dtInputs.Rows(nInput).Item("Normalization")).Length > 0)
@@ -2225,7 +2225,7 @@ Public Module modAIUtils
               ' Buy row and a Sell row, each built from its own side's names. Otherwise one
               ' NoSignal row is written below.
               If bChanged Then
-                nSignal = OSUtility.modAITypes.enuAISignalType.eBuySignal
+                nSignal = OSUtility.enuAISignalType.enuLong
                 sBase = CStr(IIf(bChanged1, sShort1, oIndicator.ShortName))
                 sBase &= CStr(IIf(bFullCondition1, "", GetParameters(afParams1, bEnum1, asEnum1, anIndexEnum1, anRemoved1, IsIndicator(sBase)))) & _
                                     CStr(IIf(nAgo1 <> 0, "[" & CStr(nAgo1) & "]", ""))
@@ -2250,7 +2250,7 @@ Public Module modAIUtils
                         CStr(IIf(bGA, ", False, False, " & CStr(nIterationsLong) & ", " & CStr(0), "")) & ")"
                 oConn.ExecuteNonQuery(sSQL)
                 nID += 1
-                nSignal = OSUtility.modAITypes.enuAISignalType.eSellSignal
+                nSignal = OSUtility.enuAISignalType.enuShort
                 sBase = CStr(IIf(bChanged1, sShortSell1, oIndicator.ShortName))
                 sBase &= CStr(IIf(bFullConditionSell1, "", (GetParameters(afParams1, bEnum1, asEnum1, anIndexEnum1, anRemoved1, IsIndicator(sBase))))) & _
                                     CStr(IIf(nAgo1 <> 0, "[" & CStr(nAgo1) & "]", ""))
@@ -2283,9 +2283,9 @@ Public Module modAIUtils
               If nPos > 0 Then
                 sBase &= "." & Right(sMeasurement1, sMeasurement1.Length - nPos - 1)
                 sCategory = Left(sMeasurement1, nPos)
-                nType = OSUtility.modAITypes.enuAIMeasurementType.eSystemMeasurement
+                nType = OSUtility.enuAIMeasurementType.enuSystem
               Else
-                nType = OSUtility.modAITypes.enuAIMeasurementType.eIndicatorMeasurement
+                nType = OSUtility.enuAIMeasurementType.enuMeasurement
               End If
               nTolerance = CInt(dtInputs.Rows(nInput).Item("NumBarsAgo1"))
 
@@ -2315,7 +2315,7 @@ Public Module modAIUtils
             End If
           End If
           If Not bChanged Then
-            nSignal = OSUtility.modAITypes.enuAISignalType.eNoSignal
+            nSignal = OSUtility.enuAISignalType.enuNone
 
             sSQL = "INSERT INTO [" & sUniqueID & CStr(IIf(bGA, "_GAGenes", "_NNInputs")) & "] ([Number], [Measurement], [Symbol], [Tolerance], [Signal], [Type]" & _
                     CStr(IIf(bGA, ", [DisabledLong], [DisabledShort], [IterationsLong], [IterationsShort]", "")) & _
@@ -2855,7 +2855,7 @@ Public Module modAIUtils
       Dim dMinedDate As Date = #1/2/1970#
       ' The strategy's own table holds the sample end date. Without that row, dMinedDate keeps its
       ' default.
-      Using rs As OleDb.OleDbDataReader = oConn.GetDataReader("SELECT DataDate FROM [" & sUniqueID & "] WHERE [Section]='Samples' AND [Item]='EndDate'")
+      Using rs As Common.DbDataReader = oConn.GetDataReader("SELECT DataDate FROM [" & sUniqueID & "] WHERE [Section]='Samples' AND [Item]='EndDate'")
         If rs.Read() Then dMinedDate = CDate(rs.Item("DataDate"))
       End Using
 
@@ -2878,7 +2878,7 @@ Public Module modAIUtils
         End If
 
         values = New Object() {Nothing, Nothing, sTable}
-        dt = oConn.Connection.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Primary_Keys, values)
+        dt = oConn.GetSchemaTable(OleDb.OleDbSchemaGuid.Primary_Keys, Nothing, values)
         ' The schema returns one row per key column, so 2 rows means the two-column key is already
         ' there. Otherwise the old key is dropped (all its rows share the same PK_NAME) and
         ' rebuilt as (ID, Date), so one rule ID can be stored for several dates.
@@ -2906,7 +2906,7 @@ Public Module modAIUtils
         End If
 
         values = New Object() {Nothing, Nothing, sTable}
-        dt = oConn.Connection.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Primary_Keys, values)
+        dt = oConn.GetSchemaTable(OleDb.OleDbSchemaGuid.Primary_Keys, Nothing, values)
         If dt.Rows.Count <> 2 Then
           If dt.Rows.Count > 0 Then
             pk = CStr(dt.Rows(0).Item("PK_NAME"))
@@ -2927,7 +2927,7 @@ Public Module modAIUtils
         End If
 
         values = New Object() {Nothing, Nothing, sTable}
-        dt = oConn.Connection.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Primary_Keys, values)
+        dt = oConn.GetSchemaTable(OleDb.OleDbSchemaGuid.Primary_Keys, Nothing, values)
         If dt.Rows.Count <> 2 Then
           If dt.Rows.Count > 0 Then
             pk = CStr(dt.Rows(0).Item("PK_NAME"))
@@ -2948,7 +2948,7 @@ Public Module modAIUtils
         End If
 
         values = New Object() {Nothing, Nothing, sTable}
-        dt = oConn.Connection.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Primary_Keys, values)
+        dt = oConn.GetSchemaTable(OleDb.OleDbSchemaGuid.Primary_Keys, Nothing, values)
         If dt.Rows.Count <> 2 Then
           If dt.Rows.Count > 0 Then
             pk = CStr(dt.Rows(0).Item("PK_NAME"))
@@ -2969,7 +2969,7 @@ Public Module modAIUtils
         End If
 
         values = New Object() {Nothing, Nothing, sTable}
-        dt = oConn.Connection.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Primary_Keys, values)
+        dt = oConn.GetSchemaTable(OleDb.OleDbSchemaGuid.Primary_Keys, Nothing, values)
         If dt.Rows.Count <> 2 Then
           If dt.Rows.Count > 0 Then
             pk = CStr(dt.Rows(0).Item("PK_NAME"))
@@ -2990,7 +2990,7 @@ Public Module modAIUtils
         End If
 
         values = New Object() {Nothing, Nothing, sTable}
-        dt = oConn.Connection.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Primary_Keys, values)
+        dt = oConn.GetSchemaTable(OleDb.OleDbSchemaGuid.Primary_Keys, Nothing, values)
         If dt.Rows.Count <> 2 Then
           If dt.Rows.Count > 0 Then
             pk = CStr(dt.Rows(0).Item("PK_NAME"))
@@ -3011,7 +3011,7 @@ Public Module modAIUtils
         End If
 
         values = New Object() {Nothing, Nothing, sTable}
-        dt = oConn.Connection.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Primary_Keys, values)
+        dt = oConn.GetSchemaTable(OleDb.OleDbSchemaGuid.Primary_Keys, Nothing, values)
         If dt.Rows.Count <> 2 Then
           If dt.Rows.Count > 0 Then
             pk = CStr(dt.Rows(0).Item("PK_NAME"))
@@ -3032,7 +3032,7 @@ Public Module modAIUtils
         End If
 
         values = New Object() {Nothing, Nothing, sTable}
-        dt = oConn.Connection.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Primary_Keys, values)
+        dt = oConn.GetSchemaTable(OleDb.OleDbSchemaGuid.Primary_Keys, Nothing, values)
         If dt.Rows.Count <> 2 Then
           If dt.Rows.Count > 0 Then
             pk = CStr(dt.Rows(0).Item("PK_NAME"))
@@ -3052,7 +3052,7 @@ Public Module modAIUtils
         End If
 
         values = New Object() {Nothing, Nothing, sTable}
-        dt = oConn.Connection.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Primary_Keys, values)
+        dt = oConn.GetSchemaTable(OleDb.OleDbSchemaGuid.Primary_Keys, Nothing, values)
         If dt.Rows.Count <> 2 Then
           If dt.Rows.Count > 0 Then
             pk = CStr(dt.Rows(0).Item("PK_NAME"))
@@ -3072,7 +3072,7 @@ Public Module modAIUtils
         End If
 
         values = New Object() {Nothing, Nothing, sTable}
-        dt = oConn.Connection.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Primary_Keys, values)
+        dt = oConn.GetSchemaTable(OleDb.OleDbSchemaGuid.Primary_Keys, Nothing, values)
         If dt.Rows.Count <> 2 Then
           If dt.Rows.Count > 0 Then
             pk = CStr(dt.Rows(0).Item("PK_NAME"))

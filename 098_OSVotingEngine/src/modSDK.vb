@@ -163,7 +163,7 @@ Public Module modSDK
             oPlottable = CVotingEngineLib.CreatePlottableObject(sScripts(nIndex), sProgID)
 
             'For indicators the name is the short name
-            If (nType = enumVBAScriptType.Indicator) Then
+            If (nType = enumVBAScriptType.enuIndicator) Then
                 sKey = oPlottable.ShortName
             Else
                 sKey = oPlottable.Name
@@ -890,14 +890,14 @@ Public Module modSDK
 
             Select Case nType
 
-                Case EldeLin.enuPlotType.plotIndicator
+                Case EldeLin.enuPlotType.enuPlotTypeIndicator
 
                     If gcolAllIndicators.ContainsValue(sProgId) Then
                         sKey = gcolAllIndicators.GetKey(gcolAllIndicators.IndexOfValue(sProgId))
                         bFound = True
                     End If
 
-                Case EldeLin.enuPlotType.plotSystem
+                Case EldeLin.enuPlotType.enuPlotTypeSystem
 
                     If gcolAllSystems.ContainsValue(sProgId) Then
                         sKey = gcolAllSystems.GetKey(gcolAllSystems.IndexOfValue(sProgId))
@@ -933,14 +933,14 @@ Public Module modSDK
 
             Select Case nType
 
-                Case EldeLin.enuPlotType.plotIndicator
+                Case EldeLin.enuPlotType.enuPlotTypeIndicator
 
                     If gcolAllIndicators.ContainsKey(sName) Then
                         sKey = gcolAllIndicators.Item(sName)
                         bFound = True
                     End If
 
-                Case EldeLin.enuPlotType.plotSystem
+                Case EldeLin.enuPlotType.enuPlotTypeSystem
 
                     If gcolAllSystems.ContainsKey(sName) Then
                         sKey = gcolAllSystems.Item(sName)
@@ -1067,7 +1067,8 @@ Public Module modSDK
 
         If nNumEnabled > 0 Then EldeLin.modOTError.Log(sPath & ": ".PadRight(55) & EldeLin.modLocalize.TL("stategyblock-plugins: ").PadRight(25) & nNumEnabled)
 
-        Return sProgIDs.Length
+        ' The count found: a plug-in without strategy blocks leaves sProgIDs unset.
+        Return nIndex
 
     End Function
 

@@ -1,0 +1,45 @@
+Imports EldeLin
+
+''' <summary>
+''' Vote probe of the classic vote: the voting probe and the advisor filtering probe.
+''' </summary>
+Friend Class frmBlockClassicOTVotingProbe
+    Inherits EldeLin.frmBase
+
+    Private ctlBlockVotingProbe1 As ctlBlockVotingProbe = New ctlBlockVotingProbe
+    Private ctlBlockAdvisorFilteringProbe1 As ctlBlockAdvisorFilteringProbe = New ctlBlockAdvisorFilteringProbe
+
+    ''' <summary>
+    ''' The parameters are ByRef, so on return the caller's variables point at this form's own probe
+    ''' panels and the caller can fill them before showing the form.
+    ''' </summary>
+    Public Sub New(ByRef oBlockVotingProbe As ctlBlockVotingProbe, ByRef oBlockAdvisorFilteringProbe As ctlBlockAdvisorFilteringProbe)
+
+        ' This call is required by the Windows Form Designer.
+        InitializeComponent()
+        oBlockVotingProbe = ctlBlockVotingProbe1
+        oBlockAdvisorFilteringProbe = ctlBlockAdvisorFilteringProbe1
+
+    End Sub
+
+    Protected Overrides Sub InitializeNSComponents()
+        ctlBlockVotingProbe1.SetControlSize(lblctlBlockVotingProbe1)
+        ctlBlockAdvisorFilteringProbe1.SetControlSize(lblctlBlockAdvisorFilteringProbe1)
+    End Sub
+
+    Protected Overrides Sub TranslateForm()
+        Me.Text = TL("Vote Probe")
+        cmdOK.Text = TL("&OK")
+    End Sub
+
+    Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
+        Dim gsStackTrace As String = String.Empty
+        Try
+            ' Closes without setting a DialogResult, since this dialog only displays.
+            Me.Close()
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), gsStackTrace)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsStackTrace, True)
+        End Try
+    End Sub
+
+End Class
