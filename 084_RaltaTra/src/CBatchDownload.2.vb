@@ -16,7 +16,6 @@ Imports ICSharpCode
 Imports OSUtility.modUtilityMain
 Imports OSUtility.modAppUtils
 
-<ComClass("375C1F45-D0F6-44EE-B9F0-641B1F232395", "9D226A06-9D25-4942-97F2-092357CBFF98", "B92C8553-F1DD-4FCC-A87E-9334FB848A12")> _
 Partial Public Class CBatchDownload
     Implements IOmniDataBatchDownload
 
@@ -168,14 +167,14 @@ Partial Public Class CBatchDownload
                 ReDim abSubscriptionsDownloadedSymbols(Me.mnNumSymbolTypes - 1)
 
                 For nSymbolType = 0 To Me.mnNumSymbolTypes - 1
-                    If manSymbolType(nSymbolType) <> enuSymbolType.enuNotExisting Then
+                    If manSymbolType(nSymbolType) <> enuSymbolType.enuSymbolTypeInvalid Then
                         If goDBCD.IsDatabaseSetForPartialBatchDownload("US", manSymbolType(nSymbolType)) Then
                             bOneDBIsSetForCASOnly = True
                             AddSymbolHistoryRequestsforProfile("US", manSymbolType(nSymbolType), abSubscriptionsDownloadedSymbols(nSymbolType))
                         ElseIf goDBCD.IsDatabaseInstalled("US", manSymbolType(nSymbolType), True) = False Then
                             ' A database that is neither installed nor set for partial download is
                             ' dropped from every later loop by marking its slot enuNotExisting.
-                            manSymbolType(nSymbolType) = enuSymbolType.enuNotExisting
+                            manSymbolType(nSymbolType) = enuSymbolType.enuSymbolTypeInvalid
                         Else
                             bOneDBIsSetForCASOnly = True
                         End If
@@ -225,7 +224,7 @@ Partial Public Class CBatchDownload
 
             ' OmniScan entitlement requires a local install and a US stocks entitlement from the
             ' login. This single flag is then applied to every symbol type below.
-            gbOmniScanEntitled = gbOmniScanInstalled AndAlso oLoginResult.IsEntitledForLanraFen("US", enuSymbolType.enuStocks)
+            gbOmniScanEntitled = gbOmniScanInstalled AndAlso oLoginResult.IsEntitledForLanraFen("US", enuSymbolType.enuSymbolTypeStock)
 
             mbGuessUpdate = CalculateOverallProgressFractions(anProgressFraction, anSecondsRemainingFraction)
 
@@ -241,14 +240,14 @@ Partial Public Class CBatchDownload
 
                     ' Option types are skipped entirely when option modeling data is turned off,
                     ' which also skips the completion log line for that type.
-                    If anSymbolType(nSymbolType) = enuSymbolType.enuOption OrElse anSymbolType(nSymbolType) = enuSymbolType.enuFutureOption Then
+                    If anSymbolType(nSymbolType) = enuSymbolType.enuSymbolTypeOption OrElse anSymbolType(nSymbolType) = enuSymbolType.enuSymbolTypeOption Then
                         If Not goGlobals.DownloadOptionsModelingData Then
                             Log("DownloadBatch: Options modeling data download skipped, user option.")
                             Continue For
                         End If
                     End If
 
-                    If manSymbolType(nSymbolType) <> enuSymbolType.enuNotExisting Then
+                    If manSymbolType(nSymbolType) <> enuSymbolType.enuSymbolTypeInvalid Then
                         If bData = True Then
                             For nCurrExtensionFileIndex = 0 To enuStatusFileTypes.Length - 1
                                 goDBUpdates.GetFileInfo(enuStatusFileTypes(nCurrExtensionFileIndex), "US", manSymbolType(nSymbolType), Date.MinValue, False, aoInstructionSets, nNumInstructionSets)
@@ -299,7 +298,7 @@ Partial Public Class CBatchDownload
                             ' The dates come from the caller's arrays and are indexed by array
                             ' slot, not by enum value.
                             goDBCD.LastCompleteDate("US", manSymbolType(nSymbolType)) = madLastCompleteDate(nSymbolType)
-                            If manSymbolType(nSymbolType) = enuSymbolType.enuStocks Then
+                            If manSymbolType(nSymbolType) = enuSymbolType.enuSymbolTypeStock Then
                                 gdStocksLastCompleteDate = madLastCompleteDate(nSymbolType).Date
                             End If
                             goDBCD.LastUpdatedDate("US", manSymbolType(nSymbolType)) = madLastUpdatedDate(nSymbolType)
@@ -381,7 +380,7 @@ Partial Public Class CBatchDownload
             If bData = True Then
                 ' Check the symbols downloaded oon CAS only and set list
                 For nSymbolType = 0 To Me.mnNumSymbolTypes - 1
-                    If manSymbolType(nSymbolType) <> enuSymbolType.enuNotExisting AndAlso goDBCD.IsDatabaseSetForPartialBatchDownload("US", manSymbolType(nSymbolType)) Then
+                    If manSymbolType(nSymbolType) <> enuSymbolType.enuSymbolTypeInvalid AndAlso goDBCD.IsDatabaseSetForPartialBatchDownload("US", manSymbolType(nSymbolType)) Then
                         Dim oClientDBUS As CClientDatabase = goDBCD.GetSymbolsDatabase("US", manSymbolType(nSymbolType))
                         If Not oClientDBUS Is Nothing Then
                             ' Add the symbols to the local database on CAS only mode
@@ -401,15 +400,15 @@ Partial Public Class CBatchDownload
                         Exit For
                     End If
 
-                    If anSymbolType(nSymbolType) = enuSymbolType.enuOption OrElse anSymbolType(nSymbolType) = enuSymbolType.enuFutureOption Then
+                    If anSymbolType(nSymbolType) = enuSymbolType.enuSymbolTypeOption OrElse anSymbolType(nSymbolType) = enuSymbolType.enuSymbolTypeOption Then
                         If Not goGlobals.DownloadOptionsModelingData Then
                             Log("DownloadBatch: Options modeling data update skipped, user option.")
                             Continue For
                         End If
                     End If
 
-                    If manSymbolType(nSymbolType) <> enuSymbolType.enuNotExisting Then
-                        If manSymbolType(nSymbolType) = enuSymbolType.enuStocks Then
+                    If manSymbolType(nSymbolType) <> enuSymbolType.enuSymbolTypeInvalid Then
+                        If manSymbolType(nSymbolType) = enuSymbolType.enuSymbolTypeStock Then
                             If gbOmniScanEntitled AndAlso Not goDBCD.IsDatabaseSetForPartialBatchDownload("US", manSymbolType(nSymbolType)) Then
 
                                 If bData = False Then

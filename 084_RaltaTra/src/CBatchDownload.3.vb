@@ -8,7 +8,7 @@ Imports System.Runtime.InteropServices
 Imports EldeLin
 Imports OSUtility
 
-<Microsoft.VisualBasic.ComClass("375C1F45-D0F6-44EE-B9F0-641B1F232395", "9D226A06-9D25-4942-97F2-092357CBFF98", "B92C8553-F1DD-4FCC-A87E-9334FB848A12")> Partial Public Class CBatchDownload : Implements IOmniDataBatchDownload
+Partial Public Class CBatchDownload : Implements IOmniDataBatchDownload
 
 #Region " DOWNLOAD OBJECTS AND FUNCTIONS "
 
@@ -90,7 +90,7 @@ Imports OSUtility
 
             Dim sSQL As String = String.Format("SELECT [Symbol], [Name] FROM [Symbols] WHERE [Type]={0}", CInt(nSymbolType))
 
-            Dim oReader As OleDb.OleDbDataReader = oSymbolsDatabase.GetDataReaderEx(sSQL)
+            Dim oReader As System.Data.Common.DbDataReader = oSymbolsDatabase.GetDataReaderEx(sSQL)
 
             Try
                 Dim nSymbolCol As Integer = oReader.GetOrdinal("Symbol")
@@ -215,7 +215,7 @@ Imports OSUtility
                     Dim sFilename As String = sMetaStockPath + "\" + CFileDatabase.SymbolToPath(tSymbol.sSymbol)
 
                     Call ConvertBarsToArrays(tBars, nNumBars, adEvalDates, anOpens, anHighs, anLows, anCloses, anVolumes, anOpenInterests)
-                    Call oINSLoadSave.SaveData(tFilteredSymbols(nSymbolIndex2).sSymbol, tFilteredSymbols(nSymbolIndex2).sCountry, tFilteredSymbols(nSymbolIndex2).sExchange, tFilteredSymbols(nSymbolIndex2).nType, tFilteredSymbols(nSymbolIndex2).sName, sFilename, nProfileMode, EldeLin.enuPeriodicity.enuDaily, 1, False, nNumBars, adEvalDates, anOpens, anHighs, anLows, anCloses, anVolumes, anOpenInterests, nBaseFileDate, #1/1/1900#)
+                    Call oINSLoadSave.SaveData(tFilteredSymbols(nSymbolIndex2).sSymbol, tFilteredSymbols(nSymbolIndex2).sCountry, tFilteredSymbols(nSymbolIndex2).sExchange, tFilteredSymbols(nSymbolIndex2).nType, tFilteredSymbols(nSymbolIndex2).sName, sFilename, nProfileMode, EldeLin.enuPeriodicity.enuPeriodDaily, 1, False, nNumBars, adEvalDates, anOpens, anHighs, anLows, anCloses, anVolumes, anOpenInterests, nBaseFileDate, #1/1/1900#)
 
                 End If
 

@@ -8,7 +8,7 @@ Imports OSUtility.modAppUtils
 Imports OSUtility.modDBUtils
 
 ''' <include file='XMLDoc.src' path='docs/doc[@for="CBatchDownload"]/*' />
-<Global.Microsoft.VisualBasic.ComClass("375C1F45-D0F6-44EE-B9F0-641B1F232395", "9D226A06-9D25-4942-97F2-092357CBFF98", "B92C8553-F1DD-4FCC-A87E-9334FB848A12")> Partial Public Class CBatchDownload
+Partial Public Class CBatchDownload
     Implements EldeLin.IOmniDataBatchDownload
 
 #Region "Main entry point from Client"
@@ -17,7 +17,7 @@ Imports OSUtility.modDBUtils
                              ByVal abOmniScan() As Boolean, ByVal bSelectedScansOnly As Boolean, _
                              ByVal nNumSymbolTypes As Integer, ByVal bSilent As Boolean, _
                              ByVal bForceUpdate As Boolean, ByVal bMaintenanceMode As Boolean) _
-                             Implements EldeLin.IOmniDataBatchDownload.UpdateHistory
+
         CThreadPool.LastErrNumber = 0
         manSymbolType = anSymbolType
         mnNumSymbolTypes = nNumSymbolTypes
@@ -136,7 +136,7 @@ Imports OSUtility.modDBUtils
             dProgressFraction = moUpdateHistState.ProgressFraction
             EndUpdateHistory(moUpdateHistState, sCountry, nSymbolType)
 
-            If Not mbMaintenance AndAlso nSymbolType = enuSymbolType.enuStock Then
+            If Not mbMaintenance AndAlso nSymbolType = enuSymbolType.enuSymbolTypeStock Then
                 If Not goSymbolListManager Is Nothing AndAlso goSymbolListManager.IsInitialized Then
                     If mbListsUpdated Then goSymbolListManager.LoadAllLists()
                     If mbFieldsUpdated Then goFundamentalScans.RaiseFieldsUpdatedEvent()
@@ -434,7 +434,7 @@ Imports OSUtility.modDBUtils
             ' True only when OmniScan entitlement is present and compaction was required at the
             ' start, but the check with the normal margin no longer asks for it after the updates.
             bDatabaseCompacted = gbOmniScanEntitled AndAlso bMustCompactHistory AndAlso Not MustCompactHistory("US", moUpdateHistState.SymbolType, NUM_QUOTE_FILES_MARGIN)
-            If bDatabaseCompacted OrElse goDBUpdates.GetFileInfo(enuFileType.enuDatabaseCache, "US", moUpdateHistState.SymbolType, #1/1/1970#, True, Nothing, 0) Then
+            If bDatabaseCompacted OrElse goDBUpdates.GetFileInfo(enuFileType.enuCacheCorrections, "US", moUpdateHistState.SymbolType, #1/1/1970#, True, Nothing, 0) Then
                 TraceVerbose("SetStatusMessageMinor")
                 moFrm.SetStatusMessageMinor(TL("Loading the data files into memory..."))
                 TraceVerbose("RefreshCache1")

@@ -17,7 +17,6 @@ Imports EldeLin
 Imports EldeLin.modFormatUtils
 Imports System.Text.RegularExpressions
 
-<ComClass("375C1F45-D0F6-44EE-B9F0-641B1F232395", "9D226A06-9D25-4942-97F2-092357CBFF98", "B92C8553-F1DD-4FCC-A87E-9334FB848A12")> _
 Partial Public Class CBatchDownload
 	Implements EldeLin.IOmniDataBatchDownload
 

@@ -8,7 +8,6 @@ Imports EldeLin
 Imports OSUtility
 Imports OSVendorUtils
 ''' <exclude />
-<ComClass("375C1F45-D0F6-44EE-B9F0-641B1F232395", "9D226A06-9D25-4942-97F2-092357CBFF98", "B92C8553-F1DD-4FCC-A87E-9334FB848A12")>
 Partial Public Class CBatchDownload
     Implements EldeLin.IOmniDataBatchDownload
 
@@ -229,7 +228,7 @@ Partial Public Class CBatchDownload
                     EldeLin.modOTError.TraceInfo("{0}: Processing history updates ({1})...", sMessage, atFileInfo(nFile).sFileName)
                     ' Commodity file names are parsed with the futures parser, and the symbol is
                     ' then decoded from its encoded form.
-                    If nSymbolType = EldeLin.enuSymbolType.Commodity Then
+                    If nSymbolType = EldeLin.enuSymbolType.enuSymbolTypeCommodity Then
                         'for futures, we will check for the encoded names before throwing it into the database
                         dDate = Nothing
                         CFileDatabase.ParseHistoryUpdateFileFutures(atFileInfo(nFile).sFileName,
@@ -511,7 +510,7 @@ Partial Public Class CBatchDownload
             EldeLin.modOTError.TraceInfo("{0}: Pre-processing corrections ({1})...", sMessage, atFileInfo(nFile).sFileName)
             moFrm.SetStatusMessageMinor(EldeLin.modLocalize.TL("%1: Pre-processing corrections for  %2...", sMessage, atFileInfo(nFile).dFileDate.ToShortDateString))
             atCorrectionsForHist = Nothing
-            dHistLastCompleteDate = goDBCD("US", nSymbolType).Date
+            dHistLastCompleteDate = goDBCD.LastCompleteDate("US", nSymbolType).Date
             goDBUpdates.LoadCorrections("US", nSymbolType, False, atFileInfo(nFile).dFileDate, False, atCorrectionsForHist)
             For nSymbol = 0 To atCorrectionsForHist.Count - 1
                 CheckHistUpdateCanceled()

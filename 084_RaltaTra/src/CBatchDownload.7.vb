@@ -9,7 +9,7 @@ Imports System.Data.OleDb
 Imports System.Runtime.InteropServices
 
 
-<ComClass("375C1F45-D0F6-44EE-B9F0-641B1F232395", "9D226A06-9D25-4942-97F2-092357CBFF98", "B92C8553-F1DD-4FCC-A87E-9334FB848A12")> Partial Public Class CBatchDownload
+Partial Public Class CBatchDownload
 	Implements EldeLin.IOmniDataBatchDownload
 
 	''' <summary>
@@ -406,7 +406,7 @@ Imports System.Runtime.InteropServices
 				nSymbolDays = Now.Subtract(dLastCompleteDate).Days
 				' A stock whose quotes are current but whose fundamentals are older is counted as
 				' 5 days of work.
-				If nSymbolDays = 0 And manSymbolType(nSymbolType) = enuSymbolType.enuStock Then
+				If nSymbolDays = 0 And manSymbolType(nSymbolType) = enuSymbolType.enuSymbolTypeStock Then
 					dLastFundamentalsDate = madFundamentalsDate(nSymbolType)
 					nSymbolDays = Now.Subtract(dLastFundamentalsDate).Days
 					If nSymbolDays > 0 Then
@@ -525,12 +525,12 @@ Imports System.Runtime.InteropServices
 			End If
 
 			'-- authorization check
-			If tSymbol.nType = enuSymbolType.enuFutures AndAlso Not goDBCD.IsDatabaseInstalled("US", enuSymbolType.enuFutures, True) Then
+			If tSymbol.nType = enuSymbolType.enuSymbolTypeFuture AndAlso Not goDBCD.IsDatabaseInstalled("US", enuSymbolType.enuSymbolTypeFuture, True) Then
 				If Not goOmniDataDownload.Connected() AndAlso Not goOmniDataDownload.Connect() Then
 					DownloadSymbolInternal = False
 					Exit Function
 				End If
-				If Not CType(goOmniDataDownload, CEODNSData).LoginResult.IsEntitledForSymbolType(tSymbol.sCountry, enuSymbolType.enuFutures, False) Then
+				If Not CType(goOmniDataDownload, CEODNSData).LoginResult.IsEntitledForSymbolType(tSymbol.sCountry, enuSymbolType.enuSymbolTypeFuture, False) Then
 					MsgBox(TL("Not entitled for futures."), vbExclamation, TL("OmniData Login"))
 					DownloadSymbolInternal = False
 					Exit Function

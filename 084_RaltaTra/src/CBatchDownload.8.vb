@@ -27,7 +27,6 @@ Imports RaltaTra.modPrilaVikHoliday
 Imports RaltaTra.modPrilaVikReconstruct
 Imports System.IO
 
-<ComClass("375C1F45-D0F6-44EE-B9F0-641B1F232395", "9D226A06-9D25-4942-97F2-092357CBFF98", "B92C8553-F1DD-4FCC-A87E-9334FB848A12")> _
 Partial Public Class CBatchDownload
     Implements IOmniDataBatchDownload
 
@@ -44,7 +43,7 @@ Partial Public Class CBatchDownload
             End If
 
             goGlobals.OmniDataBatchDownloadFLSymbolsOnly = True
-            SetForPartialBatchDownload("US", enuSymbolType.enuStocks, True)
+            SetForPartialBatchDownload("US", enuSymbolType.enuSymbolTypeStock, True)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
@@ -65,14 +64,14 @@ Partial Public Class CBatchDownload
             Return False
         End If
 
-        If nSymbolType = enuSymbolType.enuOptionableV2 And LoadStringBooleanFromIni(gsDalrizaINI, "OmniData", "DontAskToInstallOptionsV2", False) Then Return False
-        If nSymbolType = enuSymbolType.enuFutures And LoadStringBooleanFromIni(gsDalrizaINI, "OmniData", "DontAskToInstallFutures", False) Then Return False
+        If nSymbolType = enuSymbolType.enuSymbolTypeOptionableEquityV2 And LoadStringBooleanFromIni(gsDalrizaINI, "OmniData", "DontAskToInstallOptionsV2", False) Then Return False
+        If nSymbolType = enuSymbolType.enuSymbolTypeFuture And LoadStringBooleanFromIni(gsDalrizaINI, "OmniData", "DontAskToInstallFutures", False) Then Return False
         If LoadStringBooleanFromIni(gsDalrizaINI, "OmniData", "DontAskToInstall", False) Then Return False
 
         goOTProcessCallback.ShowSplash(False)
         goOTProcessCallback.DownloadWEBIniFile(False)
 
-        If nSymbolType = enuSymbolType.enuAllTypes Then
+        If nSymbolType = enuSymbolType.enuSymbolTypeNotSet Then
             Dim nStocks As Long
             Dim nStocksFull As Long
             Dim nOptionsFull As Long
@@ -103,7 +102,7 @@ Partial Public Class CBatchDownload
                 bInstallOptionsFullV2 = oInstBox.chkOptionsFull.Checked
             End If
         Else
-            If nSymbolType = enuSymbolType.enuOptionableV2 Then
+            If nSymbolType = enuSymbolType.enuSymbolTypeOptionableEquityV2 Then
                 lResponse = frmNSMessageBox.Show(String.Format(TL("Options2 Modeling Data is {0}.") & vbNewLine & _
                     TL("Would you like to download and install it now?"), _
                     TIIf(bOutdated, TL("outdated"), TL("not installed"))), _
@@ -121,10 +120,10 @@ Partial Public Class CBatchDownload
                 Return False
             End If
 
-            bInstallStocksIndexesFull = nSymbolType = enuSymbolType.enuStocks
-            bInstallStocksIndexesSmall = nSymbolType = enuSymbolType.enuFunds
+            bInstallStocksIndexesFull = nSymbolType = enuSymbolType.enuSymbolTypeStock
+            bInstallStocksIndexesSmall = nSymbolType = enuSymbolType.enuSymbolTypeFund
             If bInstallStocksIndexesSmall Then bInstallStocksIndexesFull = True
-            bInstallOptionsFullV2 = nSymbolType = enuSymbolType.enuOptionableV2
+            bInstallOptionsFullV2 = nSymbolType = enuSymbolType.enuSymbolTypeOptionableEquityV2
         End If
 
         InstallHistory(sCountry, nSymbolType, bOutdated, bInstallStocksIndexesFull, bInstallStocksIndexesSmall, False)
@@ -149,8 +148,8 @@ Partial Public Class CBatchDownload
             Return False
         End If
 
-        If nSymbolType = enuSymbolType.enuOptionableV2 And LoadStringBooleanFromIni(gsDalrizaINI, "OmniData", "DontAskToInstallOptionsV2", False) Then Return False
-        If nSymbolType = enuSymbolType.enuFutures And LoadStringBooleanFromIni(gsDalrizaINI, "OmniData", "DontAskToInstallFutures", False) Then Return False
+        If nSymbolType = enuSymbolType.enuSymbolTypeOptionableEquityV2 And LoadStringBooleanFromIni(gsDalrizaINI, "OmniData", "DontAskToInstallOptionsV2", False) Then Return False
+        If nSymbolType = enuSymbolType.enuSymbolTypeFuture And LoadStringBooleanFromIni(gsDalrizaINI, "OmniData", "DontAskToInstallFutures", False) Then Return False
         If LoadStringBooleanFromIni(gsDalrizaINI, "OmniData", "DontAskToInstall", False) Then Return False
 
         If goGlobals.goIni IsNot Nothing Then
@@ -163,7 +162,7 @@ Partial Public Class CBatchDownload
         goOTProcessCallback.ShowSplash(False)
         goOTProcessCallback.DownloadWEBIniFile(False)
 
-        If nSymbolType = enuSymbolType.enuAllTypes Then
+        If nSymbolType = enuSymbolType.enuSymbolTypeNotSet Then
             Dim nStocks As Long
             Dim nStocksFull As Long
             Dim nMutualFunds As Long
@@ -207,7 +206,7 @@ Partial Public Class CBatchDownload
             End If
 
         Else
-            If nSymbolType = enuSymbolType.enuOptionableV2 Then
+            If nSymbolType = enuSymbolType.enuSymbolTypeOptionableEquityV2 Then
 
                 lResponse = frmNSMessageBox.Show(String.Format(TL("Options2 Modeling Data is {0}.") & vbNewLine & _
                     TL("Would you like to download and install it now?"), _
@@ -227,9 +226,9 @@ Partial Public Class CBatchDownload
             End If
 
             Dim bFullHistoryInstalled As Boolean = IsFullHistoryInstalled(sCountry, nSymbolType)
-            bInstallStocksIndexesFull = nSymbolType = enuSymbolType.enuStocks
-            bInstallMutualFundsFull = nSymbolType = enuSymbolType.enuFunds
-            bInstallOptionsFullV2 = nSymbolType = enuSymbolType.enuOptionableV2
+            bInstallStocksIndexesFull = nSymbolType = enuSymbolType.enuSymbolTypeStock
+            bInstallMutualFundsFull = nSymbolType = enuSymbolType.enuSymbolTypeFund
+            bInstallOptionsFullV2 = nSymbolType = enuSymbolType.enuSymbolTypeOptionableEquityV2
         End If
 
         InstallHistory(sCountry, nSymbolType, bOutdated, bInstallStocksIndexesFull, bInstallMutualFundsFull, False)
@@ -256,7 +255,7 @@ Partial Public Class CBatchDownload
         If Not System.IO.Directory.Exists(OSUtility.modAppUtils.UserAppPath & "\Downloads\") Then IO.Directory.CreateDirectory(OSUtility.modAppUtils.UserAppPath & "\Downloads\")
         sFullPackageFile = OSUtility.modAppUtils.UserAppPath & "\Downloads\" & "OmniDataPackage.exe"
         Try
-            bDownloadSuccess = DownloadFile(TIIf(nSymbolType = enuSymbolType.enuOptionableV2, TL("Downloading Options Modeling Data..."), TL("Downloading OmniData History...")), _
+            bDownloadSuccess = DownloadFile(TIIf(nSymbolType = enuSymbolType.enuSymbolTypeOptionableEquityV2, TL("Downloading Options Modeling Data..."), TL("Downloading OmniData History...")), _
                                             sURL, sFullPackageFile)
 
             If Not bDownloadSuccess Then
@@ -319,9 +318,9 @@ Partial Public Class CBatchDownload
     End Function
 
     Private Sub SetHistoryForcedDate(ByVal sCountry As String, ByVal bStocks As Boolean, ByVal bFunds As Boolean, ByVal bOptionablesV2 As Boolean, ByVal bFullInstall As Boolean)
-        If bStocks Then SetHistoryForcedDate(sCountry, enuSymbolType.enuStocks, bFullInstall)
-        If bFunds Then SetHistoryForcedDate(sCountry, enuSymbolType.enuFunds, bFullInstall)
-        If bOptionablesV2 Then SetHistoryForcedDate(sCountry, enuSymbolType.enuOptionableV2, bFullInstall)
+        If bStocks Then SetHistoryForcedDate(sCountry, enuSymbolType.enuSymbolTypeStock, bFullInstall)
+        If bFunds Then SetHistoryForcedDate(sCountry, enuSymbolType.enuSymbolTypeFund, bFullInstall)
+        If bOptionablesV2 Then SetHistoryForcedDate(sCountry, enuSymbolType.enuSymbolTypeOptionableEquityV2, bFullInstall)
 
     End Sub
 
@@ -403,7 +402,7 @@ Partial Public Class CBatchDownload
         Dim sError As String = String.Empty
 
         Try
-            Return IsFullHistoryInstalled("US", enuSymbolType.enuStocks)
+            Return IsFullHistoryInstalled("US", enuSymbolType.enuSymbolTypeStock)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
@@ -443,7 +442,7 @@ Partial Public Class CBatchDownload
         End Try
     End Function
 
-    Public Sub SetForPartialBatchDownload(ByVal sCountry As String, ByVal nSymbolType As enuSymbolType, ByVal bSet As Boolean) Implements IOmniDataBatchDownload.SetForPartialBatchDownload
+    Public Sub SetForPartialBatchDownload(ByVal sCountry As String, ByVal nSymbolType As enuSymbolType, ByVal bSet As Boolean)
         Dim sError As String = String.Empty
         Dim fdbDB As CFileDatabase = Nothing
 
@@ -455,7 +454,7 @@ Partial Public Class CBatchDownload
             Dim oSymbol As CClientDatabase
 
             Try
-                If nSymbolType = enuSymbolType.enuAllTypes Then : ReDim nTypeArray(1) : nTypeArray(0) = enuSymbolType.enuStocks : nTypeArray(1) = enuSymbolType.enuFunds
+                If nSymbolType = enuSymbolType.enuSymbolTypeNotSet Then : ReDim nTypeArray(1) : nTypeArray(0) = enuSymbolType.enuSymbolTypeStock : nTypeArray(1) = enuSymbolType.enuSymbolTypeFund
                 Else : nTypeArray(0) = nSymbolType
                 End If
 
@@ -481,8 +480,8 @@ Partial Public Class CBatchDownload
                             oSymbol.LastUpdatedDate = Now.Date
                             oSymbol.LastCompleteDate = Now.Date.AddDays(-1)
                         Else
-                            oSymbol.LastUpdatedDate = goTradePeriodMgr.DefaultTP(enuPeriodicity.enuEOD, 1).MakeTradeDate(DateTime.Now)
-                            oSymbol.LastCompleteDate = goTradePeriodMgr.DefaultTP(enuPeriodicity.enuEOD, 1).PrevTradeDate(DateTime.Now)
+                            oSymbol.LastUpdatedDate = goTradePeriodMgr.DefaultTP(enuPeriodicity.enuPeriodDaily, 1).MakeTradeDate(DateTime.Now)
+                            oSymbol.LastCompleteDate = goTradePeriodMgr.DefaultTP(enuPeriodicity.enuPeriodDaily, 1).PrevTradeDate(DateTime.Now)
                         End If
                         oSymbol.LastHistDate = oSymbol.LastCompleteDate
                         oSymbol.LastHistUpdateDate = Now
@@ -506,7 +505,7 @@ Partial Public Class CBatchDownload
 
 #Region "Methods"
 
-    Private Class CDownloadStatus
+    Partial Private Class CDownloadStatus
         Public Complete As Boolean
         Public Canceled As Boolean
         Public BytesReceived As Long

@@ -5,7 +5,6 @@ Imports EldeLin
 Imports OSUtility
 Imports OSUtility.CInet
 
-<ComClass("375C1F45-D0F6-44EE-B9F0-641B1F232395", "9D226A06-9D25-4942-97F2-092357CBFF98", "B92C8553-F1DD-4FCC-A87E-9334FB848A12")> _
 Partial Public Class CBatchDownload
 	Implements IOmniDataBatchDownload
 
@@ -33,14 +32,14 @@ Partial Public Class CBatchDownload
         If goSecurity.AuthorizedOptionsModule2 Then
             ' Make sure we include the options request type for the history file if we have the optn module....
             For iSymbolType As Integer = 0 To nNumSymbolTypes - 1
-                If anSymbolType(iSymbolType) = enuSymbolType.sytEquity Then
+                If anSymbolType(iSymbolType) = enuSymbolType.enuSymbolTypeStock Then
                     ' Upper bound nNumSymbolTypes gives one free slot at the end for the shift
                     ' below.
                     ReDim Preserve anSymbolType(nNumSymbolTypes)
                     ' Shifts the entries after the equity entry right by one to open the slot at
                     ' iSymbolType + 1.
                     Array.Copy(anSymbolType, iSymbolType + 1, anSymbolType, iSymbolType + 2, nNumSymbolTypes - iSymbolType - 1)
-                    anSymbolType(iSymbolType + 1) = enuSymbolType.sytOptionIndexHist
+                    anSymbolType(iSymbolType + 1) = enuSymbolType.enuSymbolTypeOptionableEquityV2
                     nNumSymbolTypes = nNumSymbolTypes + 1
                     Exit Sub
                 End If
@@ -67,9 +66,9 @@ Partial Public Class CBatchDownload
     Private Function AllowPartialBatchDownload(ByVal nSymbolType As enuSymbolType) As Boolean
         ' we don't allow partial batch downloads for downloads of an entire exchange,
         ' but we do allow partial batch downloads for equity securities
-        Return (nSymbolType = enuSymbolType.sytAll _
-            OrElse nSymbolType = enuSymbolType.sytEquity _
-            OrElse nSymbolType = enuSymbolType.sytIndex)
+        Return (nSymbolType = enuSymbolType.enuSymbolTypeNotSet _
+            OrElse nSymbolType = enuSymbolType.enuSymbolTypeStock _
+            OrElse nSymbolType = enuSymbolType.enuSymbolTypeIndex)
     End Function
 
     Private Sub AddSymbolHistoryRequestsforProfile(ByVal sCountry As String, ByVal nSymbolType As enuSymbolType, ByRef colSymbols As Specialized.StringCollection)
@@ -106,6 +105,14 @@ Partial Public Class CBatchDownload
     ' File server based batch download
 	Partial Private Class CASyncStateDownloadDalriza
 		Inherits CNSAsyncResult
+        Friend mnSymbolType As enuSymbolType
+        Private moGateConn As CGatewayConn
+        Private moDistrConn As CDistributionConn
+        Private mnStatus As enuTransferStatus
+        Friend mdProgressFraction As Double
+        Friend mnProgressInitial As Integer
+        Private moResult As CDistributionConn.CDownloadQuoteFilesResult
+        Private msDownloadPath As String = String.Empty
         Public Sub New(ByVal nSymbolType As enuSymbolType, _
                         ByVal oGateConn As CGatewayConn, ByVal oDistrConn As CDistributionConn, _
                         ByVal dProgressFraction As Double, ByVal nProgressInitial As Integer, _
@@ -155,8 +162,12 @@ Partial Public Class CBatchDownload
 		End Property
 	End Class
 
-	Partial Private Class CASyncStateHistUpdate
+	Partial Friend Class CASyncStateHistUpdate
         Inherits CNSAsyncResult
+        Private mnSymbolType As enuSymbolType
+        Private mbData As Boolean
+        Private mdProgressFraction As Double
+        Private mdUpdateDate As Date
 
         Public Sub New(ByVal oState As Object, ByVal oCallback As AsyncCallback, _
                         ByVal nSymbolType As enuSymbolType, ByVal bData As Boolean, ByVal dProgressFraction As Double, _
@@ -192,12 +203,16 @@ Partial Public Class CBatchDownload
         End Sub
     End Class
 
-    Private Class CDownloadStatus
+    Partial Private Class CDownloadStatus
         Public Sub New()
         End Sub
     End Class
 
 	Partial Private Class CMultiBars
+		Private mtSymbol As TypeSymbol
+		Private mnCapacity As Integer
+		Private mnNumBars As Integer
+		Private matBars() As TypeBar
 		''' <summary>
 		''' nCapacity is both the initial length and the growth step.
 		''' </summary>

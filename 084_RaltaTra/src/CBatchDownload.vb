@@ -240,8 +240,8 @@ Partial Public Class CBatchDownload
             If nSymbolType = CType(-1, enuSymbolType) Then
                 nNumSymbolTypes = 2
                 ReDim anSymbolTypes(1)
-                anSymbolTypes(0) = enuSymbolType.enuEquity
-                anSymbolTypes(1) = enuSymbolType.enuFutures
+                anSymbolTypes(0) = enuSymbolType.enuSymbolTypeStock
+                anSymbolTypes(1) = enuSymbolType.enuSymbolTypeFuture
             Else
                 nNumSymbolTypes = 1
                 ReDim anSymbolTypes(0)
@@ -284,8 +284,8 @@ Partial Public Class CBatchDownload
             If Not bInstalled Then
                 CheckInstallSymbolType(sCountry, nSymbolType, bUsingOmniDataFeed, False)
                 mbDataNotInstalledShown = True
-            ElseIf goSecurity.AuthorizedOptionsModule2 AndAlso oNSLoadSave.IsInstalled(enuSymbolType.enuOptionsGainers, False) = False Then
-                CheckInstallSymbolType(sCountry, enuSymbolType.enuOptionsGainers, bUsingOmniDataFeed, False)
+            ElseIf goSecurity.AuthorizedOptionsModule2 AndAlso oNSLoadSave.IsInstalled(enuSymbolType.enuSymbolTypeOptionableEquityV2, False) = False Then
+                CheckInstallSymbolType(sCountry, enuSymbolType.enuSymbolTypeOptionableEquityV2, bUsingOmniDataFeed, False)
                 mbDataNotInstalledShown = True
             End If
 
@@ -326,7 +326,7 @@ Partial Public Class CBatchDownload
     Private Function MustCompactHistory(ByVal sCountry As String, ByVal nSymbolTypes As enuSymbolType, ByVal nMargin As Integer) As Boolean
         Dim aFileInfo() As TypeFileInfo
         Dim nNumFiles As Integer
-        goDBUpdates.GetFileInfo(enuFileType.enuQuoteDB, "US", nSymbolTypes,
+        goDBUpdates.GetFileInfo(enuFileType.enuQuote, "US", nSymbolTypes,
            New Date(1970, 1, 1), False, aFileInfo, nNumFiles)
         ' Counts every quote file dated from 1970 onward. With MAX_NUM_QUOTE_FILES = 35 and a
         ' margin of 15, maintenance is due once there are 50 or more files.
@@ -396,7 +396,7 @@ Partial Public Class CBatchDownload
                 ' Market-group symbols skip the install check. So does a run that downloads
                 ' only FL symbols. Otherwise a missing database that is not flagged for
                 ' partial download returns False without downloading.
-                If Not IsMGSymbol(sSymbol) AndAlso nSymbolType <> enuSymbolType.enuMarketGroups AndAlso Not goDBCD.IsDatabaseInstalled("US", nSymbolType, True) Then
+                If Not IsMGSymbol(sSymbol) AndAlso nSymbolType <> enuSymbolType.enuSymbolTypeGroup AndAlso Not goDBCD.IsDatabaseInstalled("US", nSymbolType, True) Then
 
                     If Not goDBCD.IsDatabaseSetForPartialBatchDownload(sCountry,
                                                                        nSymbolType) Then

@@ -15,6 +15,11 @@ Imports OSVBA.VBAMain
 Partial Public Class CClientDatabase
 	Implements IDisposable
 
+	''' <summary>Closes the symbol databases and the info file.</summary>
+	Public Sub Dispose() Implements IDisposable.Dispose
+		CloseDatabases(True)
+	End Sub
+
 	Private mnType As enuSymbolType
 	Private msDbPath As String
 	Private moDB As CADOConnection
@@ -33,7 +38,7 @@ Partial Public Class CClientDatabase
 	''' </summary>
 	Public Sub GetSymbolListFullSQL(ByVal sSQL As String, ByRef atSymbols() As TypeSymbol, ByRef nNumSymbols As Integer)
 
-		Dim oRS As System.Data.OleDb.OleDbDataReader
+		Dim oRS As System.Data.Common.DbDataReader
 
 		nNumSymbols = 0
 		' An empty array rather than Nothing, so Length works and zero rows yield an empty
@@ -56,7 +61,7 @@ Partial Public Class CClientDatabase
 
 			Dim nSect25, nInd25, nSub25, nClass As Integer
 
-			If mnType = enuSymbolType.kStockType Then
+			If mnType = enuSymbolType.enuSymbolTypeStock Then
 				nClass = oRS.GetOrdinal("Classification")
 				nSect25 = oRS.GetOrdinal("OmniDataClass")
 				If goGlobals.ZacksGroupData Then
@@ -93,7 +98,7 @@ Partial Public Class CClientDatabase
 				' when it is present.
 				atSymbols(nNumSymbols).nClass = 1
 
-				If mnType = enuSymbolType.kStockType Then
+				If mnType = enuSymbolType.enuSymbolTypeStock Then
 					atSymbols(nNumSymbols).nClass = 0   ' Set it as a stock.
 					' Get the class type (stock, intl stock, fund)
 					If Not oRS.IsDBNull(nClass) Then
@@ -164,7 +169,7 @@ Partial Public Class CClientDatabase
 			End If
 		End If
 
-		Dim oRS As System.Data.OleDb.OleDbDataReader
+		Dim oRS As System.Data.Common.DbDataReader
 		oRS = moDB.GetDataReader(sSQL)
 
 		Try
@@ -226,7 +231,7 @@ Partial Public Class CClientDatabase
 			End If
 		End If
 
-		Dim oRS As System.Data.OleDb.OleDbDataReader
+		Dim oRS As System.Data.Common.DbDataReader
 		oRS = moDB.GetDataReader(sSQL)
 
 		Try
@@ -251,7 +256,7 @@ Partial Public Class CClientDatabase
 		nNumSymbols = 0
 		ReDim atSymbols(-1)
 
-		If mnType = enuSymbolType.kStockType Then
+		If mnType = enuSymbolType.enuSymbolTypeStock Then
 			If goGlobals.ZacksGroupData Then
 				sSQL = "SELECT Symbol, Country, Type, Exchange, ZGSector, ZGGroup, ZGSubgroup"
 			Else
@@ -280,7 +285,7 @@ Partial Public Class CClientDatabase
 				atSymbols(nNumSymbols).sExchange = ScreenForNull(oRS.Fields("Exchange").Value, "")
 
 				atSymbols(nNumSymbols).sName = ""
-				If mnType = enuSymbolType.kStockType Then
+				If mnType = enuSymbolType.enuSymbolTypeStock Then
 					If goGlobals.ZacksGroupData Then
 						atSymbols(nNumSymbols).sSector = ScreenForNull(oRS.Fields("ZGSector").Value, "")
 						' Unlike the SQL reader, any non-empty value is prefixed, including

@@ -279,7 +279,7 @@ Partial Public Class CClientDatabase
     Property IsSetForPartialBatchDownload() As Boolean
         Get
             ' This is only applicable to a Stock Reference Database
-            If mnType = enuSymbolType.Stock OrElse mnType = enuSymbolType.Future Then
+            If mnType = enuSymbolType.enuSymbolTypeStock OrElse mnType = enuSymbolType.enuSymbolTypeFuture Then
                 Return mbSetForPartialDownload
             Else
                 Return False
@@ -612,14 +612,14 @@ Partial Public Class CClientDatabase
                 If atSymbols(nNumSymbols).tSymbol.nType = nType AndAlso CStr(mdtSymbols.Rows(nRowIndex).Item("Status")) = "A" Then
                     ' Classification, family and category are read only for stock databases. For
                     ' other types these locals keep their initial values for every row.
-                    If mnType = enuSymbolType.Stock Then
-                        nClassification = CType(ScreenForNull(mdtSymbols.Rows(nRowIndex).Item("OmniDataClass"), enuSymbolClass.Stock), EldeLin.enuSymbolClass)
+                    If mnType = enuSymbolType.enuSymbolTypeStock Then
+                        nClassification = CType(ScreenForNull(mdtSymbols.Rows(nRowIndex).Item("OmniDataClass"), enuSymbolClass.enuDefault), EldeLin.enuSymbolClass)
                         nFam = ScreenForNull(mdtSymbols.Rows(nRowIndex).Item("FamilyID"), 0)
                         nCat = ScreenForNull(mdtSymbols.Rows(nRowIndex).Item("CategoryID"), 0)
                     End If
 
                     ' Without bETFFilter, every active row of the requested type is taken.
-                    If bETFFilter = False OrElse (nClassification = enuSymbolClass.Fund AndAlso
+                    If bETFFilter = False OrElse (nClassification = enuSymbolClass.enuETF AndAlso
                             (nFamilyID < 0 OrElse nFam = nFamilyID) AndAlso (nCategoryID < 0 OrElse nCat = nCategoryID)) Then
 
                         atSymbols(nNumSymbols).tSymbol.sSymbol = mdtSymbols.Rows(nRowIndex).Item("Symbol")
@@ -631,7 +631,7 @@ Partial Public Class CClientDatabase
                         ' A null Close or Volume becomes 0.
                         atSymbols(nNumSymbols).tLastBar.fClose = ScreenForNull(mdtSymbols.Rows(nRowIndex).Item("Close"), 0.0)
                         atSymbols(nNumSymbols).tLastBar.fVolume = ScreenForNull(mdtSymbols.Rows(nRowIndex).Item("Volume"), 0.0)
-                        If mnType = enuSymbolType.Stock Then
+                        If mnType = enuSymbolType.enuSymbolTypeStock Then
                             atSymbols(nNumSymbols).sInverseSymbol = ScreenForNull(mdtSymbols.Rows(nRowIndex).Item("InverseSymbol"), "")
                             atSymbols(nNumSymbols).fBeta = ScreenForNull(mdtSymbols.Rows(nRowIndex).Item("B36M"), 0.0)
 
@@ -663,10 +663,10 @@ Partial Public Class CClientDatabase
         End If
 
     End Sub
-    Public Function GetDataReader(ByVal sSQL As String) As OleDbDataReader
+    Public Function GetDataReader(ByVal sSQL As String) As System.Data.Common.DbDataReader
         Return moDB.GetDataReader(sSQL)
     End Function
-    Public Function GetDataReaderEx(ByVal sSQL As String) As OleDbDataReader
+    Public Function GetDataReaderEx(ByVal sSQL As String) As System.Data.Common.DbDataReader
         Return moDB.GetDataReaderEx(sSQL)
     End Function
 
@@ -721,7 +721,7 @@ Partial Public Class CClientDatabase
         Dim sSQL As String
 
         ' Only run query for stock databases.
-        If mnType = enuSymbolType.Stock Then
+        If mnType = enuSymbolType.enuSymbolTypeStock Then
             ' Both stock queries return the same columns. The user-list form only qualifies Symbol
             ' and Country with the table name.
             If bUserList Then

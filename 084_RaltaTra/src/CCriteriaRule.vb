@@ -291,11 +291,11 @@ Partial Public Class CCriteriaRule
                 ' appears only for other sessions.
                 Select Case mnTradingSession
 
-                    Case EldeLin.enuTradingSession.PreMarket
+                    Case EldeLin.enuTradingSession.enuPreMarket
 
                         Return "PreMarket"
 
-                    Case EldeLin.enuTradingSession.PostMarket
+                    Case EldeLin.enuTradingSession.enuPostMarket
 
                         Return "PostMarket"
 

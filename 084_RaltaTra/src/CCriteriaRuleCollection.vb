@@ -20,7 +20,7 @@ Public Class CCriteriaRuleCollection
     ''' Read errors go to the log only when the filter accepts them, and the getter then returns
     ''' Nothing. Any other error reaches the caller.
     ''' </summary>
-    Public Property Item(ByVal index As Integer) As CCriteriaRule
+    Default Public Property Item(ByVal index As Integer) As CCriteriaRule
         Get
 
             Dim sNATErrorInfo As String = String.Empty

@@ -62,7 +62,7 @@ Public Class CCriteriaRuleLibrary
             ' Opened on first use and then reused. Share Deny None lets other connections open the
             ' same database file.
             If moDBCriteriaLibrary Is Nothing Then
-                Dim sPath As String = goDBCD.GetSymbolsDatabaseName("US", enuSymbolType.CriteriaRuleLibrary)
+                Dim sPath As String = goDBCD.GetSymbolsDatabaseName("US", enuSymbolType.enuSymbolTypeStock)
                 moDBCriteriaLibrary = New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";" & _
                                                          "Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & sPath)
             End If
@@ -126,7 +126,7 @@ Public Class CCriteriaRuleLibrary
                                      oCriteriaRule.SymbolCount, _
                                      DateFormatToUS(Now))
 
-                If goSymbolListManager.UpdateDBWithListInfo(sSQL, ILanraFenList.enuListType.enuSymbolList) = False Then
+                If goSymbolListManager.UpdateDBWithListInfo(sSQL, ILanraFenList.enuListType.enuCustomList) = False Then
                     oCriteriaRule.Name = ""
                     Return False
                 End If
@@ -134,11 +134,12 @@ Public Class CCriteriaRuleLibrary
 
             With oCriteriaRule
                 'If the FormulaName Is a key in the Library name-value pair tree then it has already been added
-                oNamedFormula = New OSVBA.CNamedFormula(.Name, sFormulaText, .Description, .IsEditable, .IsDeletable, .IsClonable, .IsTechnicalRule)
+                oNamedFormula = New OSVBA.CNamedFormula("", .Name, sFormulaText, .Description, "")
+                oNamedFormula.IsEditable = .IsEditable : oNamedFormula.IsDeletable = .IsDeletable : oNamedFormula.IsClonable = .IsClonable : oNamedFormula.IsTechnical = .IsTechnicalRule
                 ' An existing named formula of the same name is kept as it is, but the rule is
                 ' still added to the collection below.
                 If moNamedFormulaMgr.NameExists(.Name) = False Then
-                    moNamedFormulaMgr.AddNamedFormula(enumVBAScriptType.enuCriteriaLibraryScript, oNamedFormula)
+                    moNamedFormulaMgr.AddNamedFormula(enumVBAScriptType.enuNamedFormulas, oNamedFormula)
                 End If
             End With
 
@@ -173,7 +174,7 @@ Public Class CCriteriaRuleLibrary
                                      SQLFixup(oCriteriaRule.Script), _
                                      DateFormatToUS(Now), _
                                      SQLFixup(sRuleName))
-                If goSymbolListManager.UpdateDBWithListInfo(sSQL, ILanraFenList.enuListType.enuSymbolList) = False Then
+                If goSymbolListManager.UpdateDBWithListInfo(sSQL, ILanraFenList.enuListType.enuCustomList) = False Then
                     Return False
                 End If
             End If
@@ -181,7 +182,7 @@ Public Class CCriteriaRuleLibrary
             'Now update it in the symbol list manager as well, mark as dirty for later save
             goSymbolListManager.UpdateSavedCriteriaRuleDescription(sRuleName, sDescription)
 
-            moNamedFormulaMgr.EditNamedFormula(sRuleName, oCriteriaRule.RuleText, oCriteriaRule.Symbol, oCriteriaRule.Description, enumVBAScriptType.enuCriteriaLibraryScript)
+            moNamedFormulaMgr.EditNamedFormula(sRuleName, oCriteriaRule.RuleText, oCriteriaRule.Symbol, oCriteriaRule.Description, enumVBAScriptType.enuNamedFormulas)
             Return True
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sProcName)
@@ -215,7 +216,7 @@ Public Class CCriteriaRuleLibrary
                                      oCriteriaRule.SymbolCount, _
                                      DateFormatToUS(Now), _
                                      SQLFixup(sOldName))
-                If goSymbolListManager.UpdateDBWithListInfo(sSQL, ILanraFenList.enuListType.enuSymbolList) = False Then
+                If goSymbolListManager.UpdateDBWithListInfo(sSQL, ILanraFenList.enuListType.enuCustomList) = False Then
                     oCriteriaRule.Name = ""
                     Return False
                 End If
@@ -229,7 +230,7 @@ Public Class CCriteriaRuleLibrary
             ' only technical rules here, and their change already came from the manager.
             If oCriteriaRule.IsTechnicalRule = False Then
                 'Update the named formula if changed
-                moNamedFormulaMgr.EditNamedFormula(sOldName, oCriteriaRule.RuleText, oCriteriaRule.Symbol, oCriteriaRule.Description, enumVBAScriptType.enuCriteriaLibraryScript)
+                moNamedFormulaMgr.EditNamedFormula(sOldName, oCriteriaRule.RuleText, oCriteriaRule.Symbol, oCriteriaRule.Description, enumVBAScriptType.enuNamedFormulas)
             End If
 
             RaiseEvent RefreshCurrentList()
@@ -293,12 +294,12 @@ Public Class CCriteriaRuleLibrary
                                      SQLFixup(oCriteriaRule.Script),
                                      DateFormatToUS(Now),
                                      SQLFixup(sOldName))
-                If goSymbolListManager.UpdateDBWithListInfo(sSQL, ILanraFenList.enuListType.enuSymbolList) = False Then
+                If goSymbolListManager.UpdateDBWithListInfo(sSQL, ILanraFenList.enuListType.enuCustomList) = False Then
                     Return False
                 End If
             End If
 
-            moNamedFormulaMgr.RenameNamedFormula(sOldName, sNewName, enumVBAScriptType.enuCriteriaLibraryScript)
+            moNamedFormulaMgr.RenameNamedFormula(sOldName, sNewName, enumVBAScriptType.enuNamedFormulas)
 
             RaiseEvent RefreshCurrentList()
             Return True
@@ -341,7 +342,7 @@ Public Class CCriteriaRuleLibrary
                 moCriteriaLibrary.Remove(oCriteriaRule)
                 If oCriteriaRule.IsTechnicalRule = False Then
                     sSQL = String.Format("DELETE FROM [{0}] WHERE [RuleName]='{1}'", msSQLCriteriaLibraryTable, SQLFixup(sRuleName))
-                    If goSymbolListManager.UpdateDBWithListInfo(sSQL, ILanraFenList.enuListType.enuSymbolList) = False Then
+                    If goSymbolListManager.UpdateDBWithListInfo(sSQL, ILanraFenList.enuListType.enuCustomList) = False Then
                         Return False
                     End If
                 End If
@@ -365,7 +366,7 @@ Public Class CCriteriaRuleLibrary
         Dim sProcName As String = ""
 
         Try
-            Dim oDataReader As OleDb.OleDbDataReader
+            Dim oDataReader As Common.DbDataReader
             Dim oCriteriaRule As CCriteriaRule
             Dim oNamedFormula As VBA.CNamedFormula
             Dim sXML As String
@@ -380,7 +381,7 @@ Public Class CCriteriaRuleLibrary
             If moNamedFormulaMgr Is Nothing Then
                 moNamedFormulaMgr = VBA.CNamedFormulaMgr.GetInstance()
             End If
-            moNamedFormulaMgr.Initialize(enumVBAScriptType.enuCriteriaLibraryScript)
+            moNamedFormulaMgr.Initialize(enumVBAScriptType.enuNamedFormulas)
 
             ' The collection is emptied before reading, so calling this again reloads rather than
             ' appends.
@@ -414,9 +415,10 @@ Public Class CCriteriaRuleLibrary
 
                             With oCriteriaRule
                                 'If the FormulaName is a key in the Library name-value pair tree then it has already been added
-                                oNamedFormula = New VBA.CNamedFormula(.Name, .RuleText, .Description, .IsEditable, .IsDeletable, .IsClonable, .IsTechnicalRule)
+                                oNamedFormula = New VBA.CNamedFormula("", .Name, .RuleText, .Description, "")
+                                oNamedFormula.IsEditable = .IsEditable : oNamedFormula.IsDeletable = .IsDeletable : oNamedFormula.IsClonable = .IsClonable : oNamedFormula.IsTechnical = .IsTechnicalRule
                                 If moNamedFormulaMgr.NameExists(.Name) = False Then
-                                    moNamedFormulaMgr.AddNamedFormula(enumVBAScriptType.enuCriteriaLibraryScript, oNamedFormula)
+                                    moNamedFormulaMgr.AddNamedFormula(enumVBAScriptType.enuNamedFormulas, oNamedFormula)
                                 End If
                             End With
                         End If
@@ -460,7 +462,7 @@ Public Class CCriteriaRuleLibrary
             ' rule wins.
             For Each oCriteriaRule In moCriteriaLibrary
                 If oCriteriaRule.IsTechnicalRule Then
-                    oBuildingBlock = New VBA.CFormulaBuildingBlock("Criteria Library", oCriteriaRule.Name, oCriteriaRule.Name, oCriteriaRule.RuleText, oCriteriaRule.RuleText, Editor.CProperty.enuLongsShorts.enuLongVariable, "", "", False, "", Reflection.MemberTypes.Method)
+                    oBuildingBlock = New VBA.CFormulaBuildingBlock("Criteria Library", oCriteriaRule.Name, oCriteriaRule.Name, oCriteriaRule.RuleText, oCriteriaRule.RuleText, Editor.CProperty.enuLongsShorts.Longs, "", "", False, "", Reflection.MemberTypes.Method)
                     If colTechnicalBlocks.Contains(oCriteriaRule.Name) = False Then
                         colTechnicalBlocks.Add(oCriteriaRule.Name, oBuildingBlock)
                     End If
@@ -502,7 +504,7 @@ Public Class CCriteriaRuleLibrary
             ' The form field is set only while the modal dialog is open, so its WithEvents
             ' handlers are wired for that time alone.
             mfrmCriteriaLibrary = New VBA.frmCriteriaLibrary
-            mfrmCriteriaLibrary.Initialize(False, enumVBAScriptType.enuCriteriaLibraryScript, True)
+            mfrmCriteriaLibrary.Initialize(False, enumVBAScriptType.enuNamedFormulas, True)
 
             mfrmCriteriaLibrary.ShowDialog()
             mfrmCriteriaLibrary = Nothing

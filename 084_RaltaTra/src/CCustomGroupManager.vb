@@ -367,7 +367,7 @@ Public Class CCustomGroupManager
             LoadOnDemand()
 
             ' The group file is deleted only for a symbol that is in the collection.
-            If mcolGroups.Contains(sSymbol) Then
+            If mcolGroups.ContainsSymbol(sSymbol) Then
                 mcolGroups.Item(sSymbol).Delete()
             End If
             mcolGroups.Remove(sSymbol)
@@ -418,7 +418,7 @@ Public Class CCustomGroupManager
             LoadOnDemand()
 
             ' An unknown symbol is ignored without error.
-            If Not mcolGroups.Contains(sSymbol) Then Exit Sub
+            If Not mcolGroups.ContainsSymbol(sSymbol) Then Exit Sub
 
             mcolGroups.Item(sSymbol).Rename(sNewName)
 

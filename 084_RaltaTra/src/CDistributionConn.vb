@@ -726,7 +726,7 @@ Public Class CDistributionConn
         oCmd.SetInt(12, mnSrvCookie)
 
         With oCmd
-            .SetByteArray(1, modCommGlobal.EncryptTripleDES(msUser))
+            .SetByteArray(1, modEncryptUtils.EncryptTripleDES(msUser))
             .SetString(3, OSUtility.modAppUtils.GetProductName())
             .SetString(4, OSUtility.modAppUtils.GetEXEVersion())
             .SetString(6, OSUtility.modAppUtils.GetAssemblyVersion())
@@ -1243,7 +1243,7 @@ Public Class CDistributionConn
 
             ' Volume and open-interest sums are present only for virtual symbols. For other types
             ' those fields stay zero.
-            If nSymbolType = enuSymbolType.enuVirtual Then
+            If nSymbolType = enuSymbolType.enuSymbolTypeComposite Then
                 afCallsVolSum = oResponse.GetSingleArray(24)
                 afCallsOISum = oResponse.GetSingleArray(26)
                 afPutsVolSum = oResponse.GetSingleArray(25)
@@ -1268,7 +1268,7 @@ Public Class CDistributionConn
                 .atHistory(nIndex).tParamsPuts.IVE = afPutsIVE(nIndex)
                 .atHistory(nIndex).tParamsPuts.IVAvg = afPutsIVAvg(nIndex)
 
-                If nSymbolType = enuSymbolType.enuVirtual Then
+                If nSymbolType = enuSymbolType.enuSymbolTypeComposite Then
                     .atHistory(nIndex).tParamsCalls.VolSum = afCallsVolSum(nIndex)
                     .atHistory(nIndex).tParamsCalls.OISum = afCallsOISum(nIndex)
                     .atHistory(nIndex).tParamsPuts.VolSum = afPutsVolSum(nIndex)
@@ -1340,7 +1340,7 @@ Public Class CDistributionConn
             .SetByte(1, CByte(oResult.nSymbolType))
 
             ' Non-option symbol types always send the complete date unchanged.
-            If (oResult.nSymbolType <> enuSymbolType.enuOption) Then
+            If (oResult.nSymbolType <> enuSymbolType.enuSymbolTypeOption) Then
                 ' Send complete date to all distribution servers
 
                 .SetDate(2, oResult.dQuotesCompleteDate)

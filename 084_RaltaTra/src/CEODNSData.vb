@@ -9,12 +9,9 @@ Imports OSUtility
 
 ''' <summary>
 ''' These GUIDs identify the class, its COM interface and its event interface to COM clients.
-''' ClassInterfaceType.None means COM clients reach the class only through its interfaces. Changing
-''' any GUID breaks clients registered against the current values.
+''' Changing any GUID breaks clients registered against the current values.
 ''' </summary>
-<Guid("CD7106C9-D07D-4E24-834A-A7AAC97575A5"), _
-ClassInterface(ClassInterfaceType.None), _
-ComClass("CD7106C9-D07D-4E24-834A-A7AAC97575A5", "BF285AFC-E9EB-494E-B72E-74456D9E311D", "393E7179-ED60-4E25-BD77-170DD6218BD0")> _
+<ComClass("CD7106C9-D07D-4E24-834A-A7AAC97575A5", "BF285AFC-E9EB-494E-B72E-74456D9E311D", "393E7179-ED60-4E25-BD77-170DD6218BD0")> _
 Public Class CEODNSData
     Implements IOTDownload, IOTProcessV2, IOmniDataDownload
 
@@ -80,7 +77,7 @@ Public Class CEODNSData
     '*             and thus cannot take new requests.
     '* Parameters:
     '********************************************************************************
-    Public ReadOnly Property Busy() As Boolean Implements IOTProcess.Busy
+    Public ReadOnly Property Busy() As Boolean Implements IOmniDataDownload.Busy
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -101,7 +98,7 @@ Public Class CEODNSData
     '* Purpose:    Indicates whether the component is connected
     '* Parameters:
     '********************************************************************************
-    Public ReadOnly Property Connected() As Boolean Implements IOTDNS.Connected
+    Public ReadOnly Property Connected() As Boolean Implements IOTDownload.Connected, IOmniDataDownload.Connected
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -114,7 +111,7 @@ Public Class CEODNSData
 
         End Get
     End Property
-    Public ReadOnly Property VendorName() As String Implements IOTDataDownload.VendorName
+    Public ReadOnly Property VendorName() As String Implements IOTDownload.VendorName, IOmniDataDownload.VendorName
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -143,7 +140,7 @@ Public Class CEODNSData
         nPort = manDistrPorts(nIndex)
         nCookie = manDistrCookies(nIndex)
     End Sub
-    Public ReadOnly Property QuotesSeperate() As Boolean
+    Public ReadOnly Property QuotesSeperate() As Boolean Implements IOTDownload.QuotesSeperate, IOmniDataDownload.QuotesSeperate
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -258,7 +255,7 @@ Public Class CEODNSData
                         ByRef afOpen() As Single, ByRef afHigh() As Single, _
                         ByRef afLow() As Single, ByRef afClose() As Single, _
                         ByRef afVolume() As Single, ByRef afOpenInt() As Single) As Boolean _
-                    Implements IOTDataDownload.GetHistory
+                    Implements IOTDownload.GetHistory
 
         Return GetHistoryEx(sSymbol, "US", sExchange, nType, dStartDate, dEndDate, _
                             nNumRecs, adDate, _
@@ -272,7 +269,7 @@ Public Class CEODNSData
                                  ByVal dStartDate As Date, ByVal dEndDate As Date, ByRef nNumRecs As Short, _
                                  ByRef adDate() As Date, ByRef afOpen() As Single, ByRef afHigh() As Single, _
                                  ByRef afLow() As Single, ByRef afClose() As Single, ByRef afVolume() As Single, _
-                                 ByRef afOpenInt() As Single) As Boolean Implements IOTDataDownloadV2.GetHistoryEx
+                                 ByRef afOpenInt() As Single) As Boolean Implements IOmniDataDownload.DownloaHistory
         Dim nTimeout As TimeSpan
 
         nTimeout = mnTimeout
@@ -340,7 +337,7 @@ Public Class CEODNSData
                                 ByVal dQuoteDate As Date, ByRef abSuccess() As Boolean, _
                                 ByRef afOpen() As Single, ByRef afHigh() As Single, ByRef afLow() As Single, _
                                 ByRef afClose() As Single, ByRef afVolume() As Single, ByRef afOpenInt() As Single) _
-                            As Boolean Implements IOTDataDownload.GetQuotes
+                            As Boolean Implements IOTDownload.GetQuote
 
         ' Every symbol gets country "US" and the same quote date. With nNumSymbols 0, both arrays
         ' are empty.
@@ -385,7 +382,7 @@ Public Class CEODNSData
                                 ByVal adQuoteDate() As Date, ByRef abSuccess() As Boolean, ByRef afOpen() As Single, _
                                 ByRef afHigh() As Single, ByRef afLow() As Single, ByRef afClose() As Single, _
                                 ByRef afVolume() As Single, ByRef afOpenInt() As Single, ByRef afBid() As Single, _
-                                ByRef afAsk() As Single) As Boolean Implements IOTDataDownloadV2.GetQuotesEx
+                                ByRef afAsk() As Single) As Boolean Implements IOmniDataDownload.DownloadQuotes
 
         Dim nTimeout As TimeSpan, nIndex As Integer
         ' Each quote attempt waits a fixed three minutes, not the configured timeout.
@@ -456,7 +453,7 @@ Public Class CEODNSData
     Public Function GetQuote(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, _
                                     ByVal dQuoteDate As Date, ByRef fOpen As Single, ByRef fHigh As Single, _
                                     ByRef fLow As Single, ByRef fClose As Single, ByRef fVolume As Single, _
-                                    ByRef fOpenInt As Single, ByRef fBid As Single, ByRef fAsk As Single) As Boolean Implements IOTDataDownloadV2.GetQuote
+                                    ByRef fOpenInt As Single, ByRef fBid As Single, ByRef fAsk As Single) As Boolean Implements IOmniDataDownload.DownloadQuote
         Dim nIndex As Integer
 
         If Not mbInitialized Then
@@ -515,7 +512,7 @@ Public Class CEODNSData
     '*    sExchange - Exchange
     '*    nSymbolType - Symbol type
     '********************************************************************************
-    Public Function VendorSymbol(ByVal sSymbol As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType) As String Implements IOTDataDownload.VendorSymbol, _
+    Public Function VendorSymbol(ByVal sSymbol As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType) As String Implements IOTDownload.VendorSymbol, _
                                                                                     IOmniDataDownload.VendorSymbol
         Dim sNativeInfo As String = String.Empty
         Try
@@ -535,7 +532,7 @@ Public Class CEODNSData
                              ByVal nNumTrials As Integer, ByRef nNumRecs As Integer, ByRef adDate() As Date, ByRef afOpen() As Single, _
                              ByRef afHigh() As Single, ByRef afLow() As Single, ByRef afClose() As Single, _
                              ByRef afVolume() As Single, ByRef afOpenInt() As Single, ByRef bReload As Boolean) _
-                             As Boolean Implements IOmniDataDownload.GetHistoryEx
+                             As Boolean
 
         If Not mbInitialized Then
             Throw New CNSException(enuNSError.enuNotInitialized, "OmniData Download Component Not Initialized")
@@ -657,7 +654,7 @@ Public Class CEODNSData
     '* Purpose:    Result of the last process 
     '* Parameters:
     '********************************************************************************
-    Public ReadOnly Property ProcessResult() As Object Implements IOTProcess.ProcessResult
+    Public ReadOnly Property ProcessResult() As Object Implements IOTProcessV2.ProcessResult
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -677,7 +674,7 @@ Public Class CEODNSData
     '* Purpose:    Textual status of the current (or last) process
     '* Parameters:
     '********************************************************************************
-    Public ReadOnly Property StatusMessage() As String Implements IOTProcess.StatusMessage
+    Public ReadOnly Property StatusMessage() As String Implements IOTProcessV2.StatusMessage
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -696,7 +693,7 @@ Public Class CEODNSData
     '* Purpose:    Percentage done for the current/last process
     '* Parameters:
     '********************************************************************************
-    Public ReadOnly Property PercentDone() As Short Implements IOTProcess.PercentDone
+    Public ReadOnly Property PercentDone() As Short Implements IOTProcessV2.PercentDone
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -717,7 +714,7 @@ Public Class CEODNSData
     '* Purpose:    Cancels the current process
     '* Parameters:
     '********************************************************************************
-    Public Sub Cancel() Implements IOTProcess.Cancel, IOTProcessV2.Cancel
+    Public Sub Cancel() Implements IOTProcessV2.Cancel
         Dim sNativeInfo As String = String.Empty
         Try
             ' Only sets a flag. WaitResult sees it on its next poll and throws enuUserAbort, which
@@ -737,7 +734,7 @@ Public Class CEODNSData
     '* Purpose:    Returns true if a process is pending
     '* Parameters:
     '********************************************************************************
-    Public Function ProcessIsPending() As Boolean Implements IOTProcess.ProcessIsPending, IOTProcessV2.ProcessIsPending
+    Public Function ProcessIsPending() As Boolean Implements IOTProcessV2.ProcessIsPending
 
         Dim sNativeInfo As String = String.Empty
         Try
@@ -1330,7 +1327,7 @@ Public Class CEODNSData
     Public Function DownloadOptionChain(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, _
                                     ByVal nSymbolType As enuSymbolType, ByRef dMarketDate As Date, ByRef dLastUpdated As Date, _
                                     ByRef tCallParams As TypeIVParamsDouble, ByRef tPutParams As TypeIVParamsDouble, _
-                                    ByRef fUnderlyingPrice As Single, ByRef fInterestRate As Single) As System.Collections.Generic.IList(Of IOptionContract)
+                                    ByRef fUnderlyingPrice As Single, ByRef fInterestRate As Single) As System.Collections.Generic.IList(Of IOptionContract) Implements IOmniDataDownload.DownloadOptionChain
 
         Dim sNativeInfo As String = String.Empty
 

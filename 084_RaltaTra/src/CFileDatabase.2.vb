@@ -249,7 +249,7 @@ Partial Public Class CFileDatabase
         End Select
     End Sub
 
-    Sub SaveInitialDataSet(dtDataRows As DataTable, ByVal oWriter As StreamWriter)
+    Shared Sub SaveInitialDataSet(dtDataRows As DataTable, ByVal oWriter As StreamWriter)
         'save the table content as icdata file
 
         Dim nBlock As Integer
@@ -272,7 +272,7 @@ Partial Public Class CFileDatabase
     End Sub
 
 
-    Sub SaveChangedDataSet(dtDataRows As DataTable, ByVal oWriter As StreamWriter, _
+    Shared Sub SaveChangedDataSet(dtDataRows As DataTable, ByVal oWriter As StreamWriter, _
                            anSortedColumns As Integer())
         'dtDataRows - datatable with edited columns
         'oWriter - set for edited column positions

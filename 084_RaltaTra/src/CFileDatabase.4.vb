@@ -152,7 +152,7 @@ Partial Public Class CFileDatabase
             sData = String.Empty
             ' Save User Key if not empty
             sMGTicker = CStr(drCurrRow("MGTICKER"))
-            nCurrSymbolType = IIf(IsMGSymbol(sMGTicker), enuSymbolType.stMGMutualFound, enuSymbolType.stStock)
+            nCurrSymbolType = IIf(IsMGSymbol(sMGTicker), enuSymbolType.enuSymbolTypeFund, enuSymbolType.enuSymbolTypeStock)
             ' True only for the second row of a ticker. A third row with the same ticker finds
             ' bNewRecord already cleared and is not compared.
             If sCurrMGTicker.CompareTo(sMGTicker) = 0 And bNewRecord = True Then
@@ -259,11 +259,11 @@ Partial Public Class CFileDatabase
 
         If Not sTSQL Is Nothing Then
             oTempDT = oServerDB.GetDataTable(sTSQL, sEntity)
-            SaveFundamentals("US", enuSymbolType.stStock, dUpdateDate, dLastUpdate, oTempDT, _
+            SaveFundamentals("US", enuSymbolType.enuSymbolTypeStock, dUpdateDate, dLastUpdate, oTempDT, _
                              asForcedUpdateColumn, nForceSymbolType)
             oTempDT.Dispose()
 
-            Dim sFileName As String = GetFundamentalsFileName("US", enuSymbolType.stStock, dLastUpdate)
+            Dim sFileName As String = GetFundamentalsFileName("US", enuSymbolType.enuSymbolTypeStock, dLastUpdate)
 
             ' Dates are formatted by String.Format, and at the where clauses by CStr, using the
             ' current culture, so the database must accept that format.
@@ -395,7 +395,7 @@ Partial Public Class CFileDatabase
     ''' client field is at 4. A table without DatePosted gives Nothing from the indexer, and reading
     ''' Ordinal then throws.
     ''' </summary>
-    Public Function GetLastClientFieldPosition(ByVal dccDataColumn As DataColumnCollection) As Integer
+    Public Shared Function GetLastClientFieldPosition(ByVal dccDataColumn As DataColumnCollection) As Integer
         ' Return the ordinal position of the last client field 
         Return dccDataColumn("DatePosted").Ordinal - 1
     End Function

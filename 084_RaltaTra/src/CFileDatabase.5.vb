@@ -584,7 +584,7 @@ Partial Public Class CFileDatabase
 		End If
 
 		' The fund grouping option must be set on the database before a fund list is queried.
-		If nType = enuSymbolType.enuFund Then
+		If nType = enuSymbolType.enuSymbolTypeFund Then
 			oSymbolsDB.FundsGroups = mnFundsGroups
 		End If
 

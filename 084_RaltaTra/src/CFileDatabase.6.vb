@@ -498,7 +498,7 @@ Partial Public Class CFileDatabase
             UnlockFile(sOrgFile)
         End Try
     End Sub
-    Private Function GetSymbolInfoFromFileInternal(ByVal sFile As String, ByVal nSymbolType As enuSymbolType, ByRef tInfo As EldeLin.TypeHistoryInfo) As Boolean
+    Private Function GetSymbolInfoFromFileInternal(ByVal sFile As String, ByVal nSymbolType As enuSymbolType, ByRef tInfo As TypeHistoryInfo) As Boolean
         Dim oReader As BinaryReader
         Dim oStream As Stream
 
@@ -526,11 +526,11 @@ Partial Public Class CFileDatabase
             ' A leading "$" marks an index, and a "ZG" or "MG" prefix followed by a digit marks a
             ' continuation future; both override the type taken from the directory.
             If tInfo.tSymbol.sSymbol(0) = "$"c Then
-                tInfo.tSymbol.nType = enuSymbolType.enuIndex
+                tInfo.tSymbol.nType = enuSymbolType.enuSymbolTypeIndex
             ElseIf (tInfo.tSymbol.sSymbol.Length > 2) Then
                 If tInfo.tSymbol.sSymbol.Substring(0, 2).ToUpper = "ZG" OrElse tInfo.tSymbol.sSymbol.Substring(0, 2).ToUpper = "MG" Then
                     If Char.IsDigit(tInfo.tSymbol.sSymbol(2)) Then
-                        tInfo.tSymbol.nType = enuSymbolType.enuContinuationFuture
+                        tInfo.tSymbol.nType = enuSymbolType.enuSymbolTypeCommodity
                     End If
                 End If
             End If

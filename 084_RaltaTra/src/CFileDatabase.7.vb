@@ -37,7 +37,7 @@ Partial Public Class CFileDatabase
         ' Only enuSpace symbols pick their folder from the text after the first ':' or its encoded
         ' form. Example: "X:ABC" goes to folder "A" instead of "X". The file name is still built
         ' from the full symbol.
-        If tSymbol.nType = enuSymbolType.enuSpace Then
+        If tSymbol.nType = enuSymbolType.enuSymbolTypeStockSpread Then
             nIndex = tSymbol.sSymbol.IndexOf(":")
             If nIndex >= 0 Then
                 sSymbol = sSymbol.Substring(nIndex + 1, sSymbol.Length - nIndex - 1)
@@ -577,7 +577,7 @@ Partial Public Class CFileDatabase
         Dim i As Integer
 
         ' there are no symbol databases for futures periods - symbols belong to the main database.
-        If nType = enuSymbolType.enuSpaceWatch Or nType = enuSymbolType.enuFutures Then nType = enuSymbolType.enuStocks
+        If nType = enuSymbolType.enuSymbolTypeFutureSpread Or nType = enuSymbolType.enuSymbolTypeFuture Then nType = enuSymbolType.enuSymbolTypeStock
 
         ' manAllTypes and madbSymbols are parallel arrays, and the same index refers to the same
         ' symbol type. The result is Nothing for a type that has no database.

@@ -65,7 +65,7 @@ Partial Public Class CFileDatabase
     ''' This is the ANSI profile API. lpReturnedString must be a preallocated buffer of at least
     ''' nSize characters, and the return value is the number of characters copied.
     ''' </summary>
-    Private Declare Function GPPS Lib "kernel32" Alias "GetPrivateProfileStringA" _
+    Private Declare Function NativeGPPS Lib "kernel32" Alias "GetPrivateProfileStringA" _
         (ByVal sSection As String, _
          ByVal sItem As String, _
          ByVal sDefault As String, _
@@ -73,7 +73,7 @@ Partial Public Class CFileDatabase
          ByVal nSize As Integer, _
          ByVal lpFileName As String) As Integer
 
-    Private Declare Function WPPS Lib "kernel32" Alias "WritePrivateProfileStringA" _
+    Private Declare Function NativeWPPS Lib "kernel32" Alias "WritePrivateProfileStringA" _
         (ByVal sSection As String, _
          ByVal sItem As String, _
          ByVal sValue As String, _
@@ -83,7 +83,7 @@ Partial Public Class CFileDatabase
     ''' This overload passes an Integer in place of the value string, so calls with a number bind
     ''' here.
     ''' </summary>
-    Private Declare Function WPPS Lib "kernel32" Alias "WritePrivateProfileStringA" _
+    Private Declare Function NativeWPPS Lib "kernel32" Alias "WritePrivateProfileStringA" _
         (ByVal sSection As String, _
          ByVal sItem As String, _
          ByVal nValue As Integer, _
@@ -133,11 +133,11 @@ Partial Public Class CFileDatabase
         '-------------------------------------------------------------------------------------------------------
         ReDim manAllTypes(4)
         ' This constructor always covers exactly these five types. News is not among them.
-        manAllTypes(0) = enuSymbolType.nseStock 'I'
-        manAllTypes(1) = enuSymbolType.nseOption 'O'
-        manAllTypes(2) = enuSymbolType.nseFuture 'F'
-        manAllTypes(3) = enuSymbolType.nseEquityMarketIndex 'X'
-        manAllTypes(4) = enuSymbolType.nseSpotFX
+        manAllTypes(0) = enuSymbolType.enuSymbolTypeStock 'I'
+        manAllTypes(1) = enuSymbolType.enuSymbolTypeOption 'O'
+        manAllTypes(2) = enuSymbolType.enuSymbolTypeFuture 'F'
+        manAllTypes(3) = enuSymbolType.enuSymbolTypeIndex 'X'
+        manAllTypes(4) = enuSymbolType.enuSymbolTypeForex
 
         ReDim madbSymbols(0 To manAllTypes.Length - 1)
 
@@ -207,7 +207,7 @@ Partial Public Class CFileDatabase
 
             'Make sure the database path needed for the client exists.
             '-----------------------------------------------------------
-            Dim bFundamental As Boolean = (manAllTypes(nCntr) <> enuSymbolType.nseFuture) AndAlso (manAllTypes(nCntr) <> enuSymbolType.nseNews) AndAlso (manAllTypes(nCntr) <> enuSymbolType.nseSpotFX)
+            Dim bFundamental As Boolean = (manAllTypes(nCntr) <> enuSymbolType.enuSymbolTypeFuture) AndAlso (manAllTypes(nCntr) <> enuSymbolType.enuSymbolTypeInvalid) AndAlso (manAllTypes(nCntr) <> enuSymbolType.enuSymbolTypeForex)
 
             sPath = GetQuotesPath(sCountry, manAllTypes(nCntr))
             If Not DirectoryExists(sPath) Then

@@ -22,6 +22,17 @@ Public Class CFundamentalScans
 
     Private mnSymbolType As enuSymbolType
     Private msFundamentalCriteriaTable As String
+
+    Public Sub New(ByVal nSymbolType As enuSymbolType)
+        mnSymbolType = nSymbolType
+        msFundamentalCriteriaTable = "FundamentalCriteria"
+        ' Industry group IDs: 0-9 sectors, 10-99 groups, 100-999 subgroups (ReadMGIndustryGroups and
+        ' ReadZacksIndustryGroups fill these and trim the name arrays to the IDs read).
+        maIndSectorID = New ArrayList : maIndGroupID = New ArrayList : maIndSubGroupID = New ArrayList
+        maIndSectorIDZacks = New ArrayList : maIndGroupIDZacks = New ArrayList : maIndSubGroupIDZacks = New ArrayList
+        ReDim maIndSectorName(9) : ReDim maIndGroupName(89) : ReDim maIndSubGroupName(899)
+        ReDim maIndSectorNameZacks(9) : ReDim maIndGroupNameZacks(89) : ReDim maIndSubGroupNameZacks(899)
+    End Sub
     Private matFields() As TypeOmniField
     Private mnNumFields As Integer
 
@@ -422,7 +433,7 @@ Public Class CFundamentalScans
         If Not (goSymbolListManager Is Nothing) Then
 
             'Retrieve all group symbols
-            sSQLText = String.Format("SELECT * FROM [Symbols] WHERE [Type]={0} AND Symbol LIKE 'ZG%'", CInt(enuSymbolType.Industry))
+            sSQLText = String.Format("SELECT * FROM [Symbols] WHERE [Type]={0} AND Symbol LIKE 'ZG%'", CInt(enuSymbolType.enuSymbolTypeGroup))
             rsIndustryGroups = goSymbolListManager.DBSystemLists.GetDataTable(sSQLText, "Symbols")
 
             For nIndex = 0 To rsIndustryGroups.Rows.Count - 1
@@ -732,19 +743,19 @@ Public Class CFundamentalScans
 
             Select Case dcColumn.DataType
                 Case GetType(DateTime)
-                    Return enuFieldType.DATETIME
+                    Return enuFieldType.enuFieldTypeDate
                 Case GetType(Boolean)
-                    Return enuFieldType.BOOLEAN
+                    Return enuFieldType.enuFieldTypeBoolean
                 Case GetType(String)
-                    Return enuFieldType.STRING
+                    Return enuFieldType.enuFieldTypeString
                 Case GetType(Int32)
-                    Return enuFieldType.LONG
+                    Return enuFieldType.enuFieldTypeLong
                 Case GetType(Single)
-                    Return enuFieldType.FLOAT
+                    Return enuFieldType.enuFieldTypeSingle
                 Case GetType(Double)
-                    Return enuFieldType.DOUBLE
+                    Return enuFieldType.enuFieldTypeDouble
                 Case GetType(Int16)
-                    Return enuFieldType.LONG
+                    Return enuFieldType.enuFieldTypeLong
                 Case Else
                     Throw New ApplicationException(String.Format("Column type not handled: {0}", dcColumn.DataType))
             End Select
@@ -797,7 +808,7 @@ Public Class CFundamentalScans
     Public Sub UpdateFieldDataPoints(ByVal tField As TypeOmniField)
         Dim sNativeStack As String = String.Empty
         Dim sSQLText As String
-        Dim rsTemp As OleDbDataReader
+        Dim rsTemp As System.Data.Common.DbDataReader
         Dim nInterval As Integer
         Dim nNumRows As Integer
         Dim nNumPoints As Integer
@@ -824,7 +835,7 @@ Public Class CFundamentalScans
                 sPoints = ""
             Else
                 'Handle numeric fields
-                sWhere = " WHERE ([" + tField.sAbbreviation + "] IS NOT NULL AND [Type]=" + NumericToUS(enuSymbolType.Stock) + " AND Right(Symbol,2) NOT IN ('.A','.B','C'))"
+                sWhere = " WHERE ([" + tField.sAbbreviation + "] IS NOT NULL AND [Type]=" + NumericToUS(enuSymbolType.enuSymbolTypeStock) + " AND Right(Symbol,2) NOT IN ('.A','.B','C'))"
 
                 'Get number of rows
                 sSQLText = "SELECT Count([" + tField.sAbbreviation + "]) FROM SYMBOLS " + sWhere

@@ -108,7 +108,7 @@ Public Class CGatewayConn
             Dim nItemCount As Integer
 
             bRealTime = False
-            If nSymbolType = enuSymbolType.enuMutualFund OrElse nSymbolType = enuSymbolType.enuEtf OrElse nSymbolType = enuSymbolType.enuNasdaqIndex Then nSymbolType = enuSymbolType.enuStock
+            If nSymbolType = enuSymbolType.enuSymbolTypeFund OrElse nSymbolType = enuSymbolType.enuSymbolTypeStock OrElse nSymbolType = enuSymbolType.enuSymbolTypeIndex Then nSymbolType = enuSymbolType.enuSymbolTypeStock
             Dim oSearchItem As TypeEntitlementItem = New TypeEntitlementItem(sCountry, nSymbolType, bRealTime)
 
             For nIdx = 0 To Me.asEntitlements.Length - 1
@@ -333,8 +333,8 @@ Public Class CGatewayConn
         oOutput.Type = enuBinaryDataType.enuBLogin
 
         Dim oMsg As CBinaryData = oOutput
-        Call oOutput.SetByteArray(1, modCommGlobal.EncryptTripleDES(sUser))
-        Call oOutput.SetByteArray(2, modCommGlobal.EncryptTripleDES(sPassword))
+        Call oOutput.SetByteArray(1, modEncryptUtils.EncryptTripleDES(sUser))
+        Call oOutput.SetByteArray(2, modEncryptUtils.EncryptTripleDES(sPassword))
 
         Call oMsg.SetShort(7, 1)
         Call oMsg.SetString(3, GetProductName)                'application
@@ -351,7 +351,7 @@ Public Class CGatewayConn
             GetInput(moConnection, nTimeout, moConnectThread, oInput)
 
             oError = CType(oInput.GetByte(20), enuNSError)
-            If oError = enuNSError.enuOK Then
+            If oError = enuNSError.enuNoError Then
                 mnCookie = oInput.GetInt(8)
 
                 With oResult
@@ -396,17 +396,17 @@ Public Class CGatewayConn
                         .nCustomerNumber = 0
                     End If
 
-                    goGlobals.EntitledForOptions = .IsEntitledForOptions("US", enuSymbolType.enuOptionCall)
-                    goGlobals.EntitledForOptionsHistory = .IsEntitledForOptionsHistory("US", enuSymbolType.enuOptionCall)
+                    goGlobals.EntitledForOptions = .IsEntitledForOptions("US", enuSymbolType.enuSymbolTypeOption)
+                    goGlobals.EntitledForOptionsHistory = .IsEntitledForOptionsHistory("US", enuSymbolType.enuSymbolTypeOption)
 
                     If goGlobals.OTXpress Then
                         goGlobals.EntitledForOmniDataDelayed = False
                     Else
-                        goGlobals.EntitledForOmniDataDelayed = .IsEntitledForOmniDataDelayed("US", enuSymbolType.enuStock)
+                        goGlobals.EntitledForOmniDataDelayed = .IsEntitledForOmniDataDelayed("US", enuSymbolType.enuSymbolTypeStock)
                     End If
-                    goGlobals.TradeViewFeature = .IsEntitledForTradeView("US", enuSymbolType.enuStock)
-                    goGlobals.EntitledForStrategyUpload = .IsEntitledForStrategyUpload("US", enuSymbolType.enuStock)
-                    goGlobals.EntitledForOmniFundsPro = .IsEntitledForOmniFundsPro("US", enuSymbolType.enuStock)
+                    goGlobals.TradeViewFeature = .IsEntitledForTradeView("US", enuSymbolType.enuSymbolTypeStock)
+                    goGlobals.EntitledForStrategyUpload = .IsEntitledForStrategyUpload("US", enuSymbolType.enuSymbolTypeStock)
+                    goGlobals.EntitledForOmniFundsPro = .IsEntitledForOmniFundsPro("US", enuSymbolType.enuSymbolTypeStock)
 
                 End With
                 Log("{0}: Successfully connected to the Gateway server ({1}). Entitled for Options={2}, OmniData Delayed={3}", nEODMode, moConnection.RemoteHost, goGlobals.EntitledForOptions, goGlobals.EntitledForOmniDataDelayed)

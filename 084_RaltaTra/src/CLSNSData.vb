@@ -90,7 +90,7 @@ Option Explicit On
 	End Property
 
 	' Provides availability mapping:Ds is provided  
-	Private ReadOnly Property Item(ByVal nSymbolType As EldeLin.enuSymbolType, ByVal bFuzzeAnswer As Boolean) As Boolean Implements EldeLin.INSLoadSave._Item
+	Private ReadOnly Property Item(ByVal nSymbolType As EldeLin.enuSymbolType, ByVal bFuzzeAnswer As Boolean) As Boolean Implements INSLoadSave.IsInstalled
 		Get
 			' Availability is always checked for "US". bFuzzeAnswer is ignored.
 			Return CBatchDownload.IsFullHistoryInstalled("US", nSymbolType)
@@ -127,7 +127,7 @@ Option Explicit On
 
 		InitializeInternal()
 		Select Case nSymbolType
-			Case EldeLin.enuSymbolType.enuAll
+			Case EldeLin.enuSymbolType.enuSymbolTypeNotSet
 				nNumLists = 4
 				' ETFs are appended as the last list only for authorized users. The count and the
 				' index used below must both follow the same check.
@@ -138,7 +138,7 @@ Option Explicit On
 				sLists(2) = "Funds"
 				sLists(3) = "Industry Groups"
 				If goSecurity.AuthorizedGroupTrader3() Then sLists(4) = "ETFs"
-			Case EldeLin.enuSymbolType.enuStock
+			Case EldeLin.enuSymbolType.enuSymbolTypeStock
 				nNumLists = 3
 				If goSecurity.AuthorizedGroupTrader3() Then nNumLists += 1
 				ReDim sLists(nNumLists - 1)
@@ -146,16 +146,16 @@ Option Explicit On
 				sLists(1) = "Indexes"
 				sLists(2) = "Industry Groups"
 				If goSecurity.AuthorizedGroupTrader3() Then sLists(3) = "ETFs"
-			Case EldeLin.enuSymbolType.enuFund
+			Case EldeLin.enuSymbolType.enuSymbolTypeFund
 				nNumLists = 1
 				ReDim sLists(nNumLists - 1)
 				' GetSymbols strips the "ALL " prefix from this name before resolving its type.
 				sLists(0) = "ALL Funds"
-			Case EldeLin.enuSymbolType.enuIndex
+			Case EldeLin.enuSymbolType.enuSymbolTypeIndex
 				nNumLists = 1
 				ReDim sLists(nNumLists - 1)
 				sLists(0) = "All Indexes"
-			Case EldeLin.enuSymbolType.enuFuture
+			Case EldeLin.enuSymbolType.enuSymbolTypeFuture
 				nNumLists = 2
 				ReDim sLists(nNumLists - 1)
 				sLists(0) = "Contracts"
@@ -229,7 +229,7 @@ Option Explicit On
 	End Function
 
 	'Provides path info.Actually we are not interested in this info. Specially not in smart network environment
-	Private ReadOnly Property Item(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As EldeLin.enuSymbolType, ByVal sPath As String, ByVal nPeriodicity As EldeLin.enuPeriodicity, ByVal nCompression As Short) As String Implements EldeLin.INSLoadSave._Item
+	Private ReadOnly Property Item(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As EldeLin.enuSymbolType, ByVal sPath As String, ByVal nPeriodicity As EldeLin.enuPeriodicity, ByVal nCompression As Short) As String Implements INSLoadSave.FullPath
 		Get
 			' not used
 			Return VendorName
@@ -262,7 +262,7 @@ Option Explicit On
 
 		' Intraday requests return -1 before any initialization. This keeps them apart from 0,
 		' which means the history load failed.
-		If nPeriodicity = EldeLin.enuPeriodicity.enuIntraday Then
+		If nPeriodicity = EldeLin.enuPeriodicity.enuPeriodMinutes Then
 			Return -1
 		End If
 
@@ -359,31 +359,31 @@ Option Explicit On
 
 		'Set symbol header strings
 		asCaption(0) = "Symbol"
-		anType(0) = EldeLin.enuFieldType.enuString
+		anType(0) = EldeLin.enuFieldType.enuFieldTypeString
 
 		asCaption(1) = "Name"
-		anType(1) = EldeLin.enuFieldType.enuString
+		anType(1) = EldeLin.enuFieldType.enuFieldTypeString
 
 		asCaption(2) = "Start Date"
-		anType(2) = EldeLin.enuFieldType.enuDate
+		anType(2) = EldeLin.enuFieldType.enuFieldTypeDate
 
 		asCaption(3) = "End Date"
-		anType(3) = EldeLin.enuFieldType.enuDate
+		anType(3) = EldeLin.enuFieldType.enuFieldTypeDate
 
 		asCaption(4) = "Last Price"
-		anType(4) = EldeLin.enuFieldType.enuReal
+		anType(4) = EldeLin.enuFieldType.enuFieldTypeSingle
 
 		asCaption(5) = "Volume"
-		anType(5) = EldeLin.enuFieldType.enuReal
+		anType(5) = EldeLin.enuFieldType.enuFieldTypeSingle
 
 		asCaption(6) = "Beta"
-		anType(6) = EldeLin.enuFieldType.enuReal
+		anType(6) = EldeLin.enuFieldType.enuFieldTypeSingle
 
 		asCaption(7) = "Optionable"
-		anType(7) = EldeLin.enuFieldType.enuBoolean
+		anType(7) = EldeLin.enuFieldType.enuFieldTypeBoolean
 
 		asCaption(8) = "Inverse Symbol"
-		anType(8) = EldeLin.enuFieldType.enuString
+		anType(8) = EldeLin.enuFieldType.enuFieldTypeString
 
 
 		' Redim the info array to the number of options and symbols found
@@ -439,7 +439,7 @@ Option Explicit On
 		Dim abIsCurrent() As Boolean
 		Dim oDBCD As CClientDatabase
 		Dim sSQL As String
-		Dim oDR As OleDb.OleDbDataReader
+		Dim oDR As System.Data.Common.DbDataReader
 		Dim nSymbolFiled As Integer, nNameFieldOrdinal As Integer, nStartDateFieldOrdinal As Integer, nEndDateFieldOrdinal As Integer, nMajorCommodityFieldOrdinal As Integer, nExchangeFieldOrdinal As Integer
 		Dim anSymbols() As TypeHistoryInfo
 		Dim bCurrent As Boolean
@@ -449,7 +449,7 @@ Option Explicit On
 		nNumSymbols = 0
 
 		' Get the futures symbols database
-		oDBCD = goDBCD.GetSymbolsDatabase(sCountry, EldeLin.enuSymbolType.enuFuture)
+		oDBCD = goDBCD.GetSymbolsDatabase(sCountry, EldeLin.enuSymbolType.enuSymbolTypeFuture)
 
 		' When there is no futures database, nNumSymbols stays 0 and the output arrays are left as
 		' passed.
@@ -504,7 +504,7 @@ Option Explicit On
 				' GetString and GetDateTime throw on DBNull, so Name, Exchange, StartDate and
 				' EndDate must be set in every row. Only Commodity is filtered for nulls in the
 				' query.
-				anSymbols(j).tSymbol = New TypeSymbol(oDR.GetString(nSymbolFiled), sCountry, oDR.GetString(nExchangeFieldOrdinal), EldeLin.enuSymbolType.enuFuture)
+				anSymbols(j).tSymbol = New TypeSymbol(oDR.GetString(nSymbolFiled), sCountry, oDR.GetString(nExchangeFieldOrdinal), EldeLin.enuSymbolType.enuSymbolTypeFuture)
 				anSymbols(j).tSymbol.sName = oDR.GetString(nNameFieldOrdinal)
 				anSymbols(j).dStartDate = oDR.GetDateTime(nStartDateFieldOrdinal)
 				anSymbols(j).dEndDate = oDR.GetDateTime(nEndDateFieldOrdinal)
@@ -531,22 +531,22 @@ Option Explicit On
 
 			'Set get header strings
 			asCaption(0) = "Symbol"
-			anType(0) = EldeLin.enuFieldType.enuString
+			anType(0) = EldeLin.enuFieldType.enuFieldTypeString
 
 			asCaption(1) = "Name"
-			anType(1) = EldeLin.enuFieldType.enuString
+			anType(1) = EldeLin.enuFieldType.enuFieldTypeString
 
 			asCaption(2) = "Start Date"
-			anType(2) = EldeLin.enuFieldType.enuDate
+			anType(2) = EldeLin.enuFieldType.enuFieldTypeDate
 
 			asCaption(3) = "End Date"
-			anType(3) = EldeLin.enuFieldType.enuDate
+			anType(3) = EldeLin.enuFieldType.enuFieldTypeDate
 
 			asCaption(4) = "Major"
-			anType(4) = EldeLin.enuFieldType.enuBoolean
+			anType(4) = EldeLin.enuFieldType.enuFieldTypeBoolean
 
 			asCaption(5) = "Current"
-			anType(5) = EldeLin.enuFieldType.enuBoolean
+			anType(5) = EldeLin.enuFieldType.enuFieldTypeBoolean
 
 			' avInfo is sized for every row read, but only the rows that pass the filter are
 			' filled. nNumSymbols counts the filled rows, and the rows after them stay Nothing.
@@ -779,10 +779,10 @@ Option Explicit On
 			Select Case nSymbolType
 
 				' Cash leaves nNumSymbols at 0 and the outputs untouched.
-				Case EldeLin.enuSymbolType.enuCash
+				Case EldeLin.enuSymbolType.enuSymbolTypeForexBase
 					' not supported
 
-				Case EldeLin.enuSymbolType.enuFuture
+				Case EldeLin.enuSymbolType.enuSymbolTypeFuture
 
 					' The list "Continuous Contracts" selects continuous rows. "Contracts" selects
 					' the individual contracts.
@@ -792,7 +792,7 @@ Option Explicit On
 				' still passed on.
 				Case Else
 					'just return the list of all symbols and all info
-					If nSymbolType = EldeLin.enuSymbolType.enuFund Then
+					If nSymbolType = EldeLin.enuSymbolType.enuSymbolTypeFund Then
 						' The marker must appear after the first character. A list name that
 						' starts with "A-L" or "M-Z" falls through to All.
 						If sList.IndexOf("A-L", StringComparison.CurrentCultureIgnoreCase) > 0 Then

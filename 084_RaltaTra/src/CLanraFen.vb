@@ -21,11 +21,12 @@ Imports OSVBA.modVBA
 ''' These GUIDs fix the COM identity of the class, its interface and its events. Changing them
 ''' breaks clients registered against the old values.
 ''' </summary>
-<System.Runtime.InteropServices.Guid("8543DE50-FBF7-4C01-BEA2-023807329AB3")> _
-<System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
 <Microsoft.VisualBasic.ComClass("8543DE50-FBF7-4C01-BEA2-023807329AB3", "0BC0DB56-76E2-4DE4-AC41-BF84B8C2B5BB", "C5F9B1C1-EAB0-4E3B-9FB4-FE98AF003FAE")> _
 Public Class CLanraFen
     Implements ILanraFen
+
+    ''' <summary>The first OmniScan database version (the one the symbols databases' OSVersion starts from).</summary>
+    Private Shared ReadOnly OMNISCAN_VERSION_1 As New Version("2006.1")
 
     ''' <summary>
     ''' One cache per instance. It is cleared through ResetFundamentalsCache.
@@ -216,7 +217,7 @@ Public Class CLanraFen
                     ' fundamentals date to 1 Jan 1900.
                     gbOmniScanInstalled = False
                     gbOmniScanEntitled = False
-                    goDBCD.FundamentalsDate("US", enuSymbolType.enuStock) = #1/1/1900#
+                    goDBCD.FundamentalsDate("US", enuSymbolType.enuSymbolTypeStock) = #1/1/1900#
                 End If
             Else
                 gbOmniScanEntitled = False
@@ -224,7 +225,7 @@ Public Class CLanraFen
 
             ' Scan imports need the US stock database files on disk, which CFileDatabase
             ' checks directly.
-            If ((gbOmniScanInstalled) AndAlso (CFileDatabase.IsDatabaseInstalled(gsRootPath, "US", enuSymbolType.enuStock, True))) Then
+            If ((gbOmniScanInstalled) AndAlso (CFileDatabase.IsDatabaseInstalled(gsRootPath, "US", enuSymbolType.enuSymbolTypeStock, True))) Then
                 Call ImportScansFromImportFolder(AppPath & "\ScanImports")
             End If
 
@@ -313,14 +314,14 @@ Public Class CLanraFen
                         ' The same name conversion must be used as when the script files were
                         ' created. Otherwise a list's own script would not be recognized as in
                         ' use.
-                        sValidFileName = CIDE.MakeValidVBAFileName(oList.ListName)
+                        sValidFileName = OSVBA.CIDE.MakeValidVBAFileName(oList.ListName)
                         If (Not colUsedFiles.Contains(sValidFileName)) Then colUsedFiles.Add(sValidFileName)
                     End If
                 Next
             Next
 
             'Remove subfolders that no longer have scripts or userdefined functions associated with them
-            CleanupScriptFilesExcept(enuVBACompileProject.enuCPScans, String.Empty, colUsedFiles)
+            CleanupScriptFilesExcept(enuVBACompileProject.enuCompileLists, String.Empty, colUsedFiles)
 
             goProcess.ProcessMajor = TL("LanraFen - VBA cleanup completed.")
 
@@ -632,7 +633,7 @@ Public Class CLanraFen
                 Return False
             End If
 
-            If (oList.ListType = ILanraFenList.enuListType.enuEditable) Then
+            If (oList.ListType = ILanraFenList.enuListType.enuCustomList) Then
                 MessageBox.Show(TL("This OmniScan list is already an editable list."), TL("Already an Editable List"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Return False
             End If
@@ -738,7 +739,7 @@ Public Class CLanraFen
         End Try
     End Function
 
-    Public Function GetETFFamilies(ByRef anIDs() As Integer, ByRef asNames() As String) As Integer
+    Public Function GetETFFamilies(ByRef anIDs() As Integer, ByRef asNames() As String) As Integer Implements ILanraFen.GetETFFamilies
         Dim sNativeStack As String = String.Empty
 
         Try
@@ -750,7 +751,7 @@ Public Class CLanraFen
         End Try
     End Function
 
-    Public Function GetETFCategories(ByRef anIDs() As Integer, ByRef asNames() As String) As Integer
+    Public Function GetETFCategories(ByRef anIDs() As Integer, ByRef asNames() As String) As Integer Implements ILanraFen.GetETFCategories
         Dim sNativeStack As String = String.Empty
 
         Try
@@ -791,7 +792,7 @@ Public Class CLanraFen
 #End Region
 
 #Region "Status"
-    Public ReadOnly Property IsInitialized() As Boolean
+    Public ReadOnly Property IsInitialized() As Boolean Implements ILanraFen.IsInitialized
         Get
             Dim sNativeStack As String = String.Empty
 
@@ -874,7 +875,7 @@ Public Class CLanraFen
         End Get
     End Property
 
-    Public ReadOnly Property ETFDataReady() As Boolean
+    Public ReadOnly Property ETFDataReady() As Boolean Implements ILanraFen.ETFDataReady
         Get
             Dim sNativeStack As String = String.Empty
 
@@ -989,13 +990,13 @@ Public Class CLanraFen
             ' Composites under GroupTrader 3 read their weights and group statistics from
             ' SymbolStats. Everything else reads the statistics from Symbols and reports a
             ' weight of 0.
-            If (goSecurity.AuthorizedGroupTrader3() AndAlso ((tInfo.tSymbol.nClass And enuSymbolClass.enuSCComposite) <> 0)) Then
+            If (goSecurity.AuthorizedGroupTrader3() AndAlso ((tInfo.tSymbol.nClass And enuSymbolClass.enuGroup) <> 0)) Then
                 sSQL = String.Format("SELECT [Symbols].[Symbol] As [Symbol], [Country], [Exchange], [Type], [Weight], [SymbolStats].[GCorr] AS [GCorr], [SymbolStats].[GBeta] AS [GBeta], [SymbolStats].[GRelStr] AS [GRelStr] FROM [Symbols] INNER JOIN [SymbolStats] ON [Symbols].[Symbol] = [SymbolStats].[Symbol] WHERE {0}", sFilter)
             Else
                 sSQL = String.Format("SELECT [Symbol], [Country], [Exchange], [Type], 0 As [Weight], [GCorr], [GBeta], [GRelStr] FROM [Symbols] WHERE {0}", sFilter)
             End If
 
-            Dim oReader As System.Data.OleDb.OleDbDataReader = oDB.GetDataReaderEx(sSQL)
+            Dim oReader As System.Data.Common.DbDataReader = oDB.GetDataReaderEx(sSQL)
             aoSymbols = New CNSSymbol() {}
             Try
                 Do While oReader.Read()
@@ -1064,10 +1065,10 @@ Public Class CLanraFen
 
         Try
             If (goSecurity.AuthorizedGroupTrader3()) Then
-                Return ((TypeSymbol.SymbolClassEnum(sClass) And (enuSymbolClass.enuSCGroup Or enuSymbolClass.enuSCComposite)) <> 0)
+                Return ((TypeSymbol.SymbolClassEnum(sClass) And (enuSymbolClass.enuGroup Or enuSymbolClass.enuGroup)) <> 0)
             End If
 
-            Return ((TypeSymbol.SymbolClassEnum(sClass) And enuSymbolClass.enuSCGroup) <> 0)
+            Return ((TypeSymbol.SymbolClassEnum(sClass) And enuSymbolClass.enuGroup) <> 0)
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
             Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStack, False)
         End Try
@@ -1085,19 +1086,19 @@ Public Class CLanraFen
         Try
             Call InitializeDataGlobals(False, False)
 
-            nSymbolClass = enuSymbolClass.enuSCStock
+            nSymbolClass = enuSymbolClass.enuDefault
             If (Not goDBCD.GetSymbolInfo(sCountry, sSymbol, tInfo)) Then Return False
 
             nSymbolClass = tInfo.tSymbol.nClass
-            If (tInfo.tSymbol.nType = enuSymbolType.enuIndex) Then
-                nSymbolClass = nSymbolClass Or enuSymbolClass.enuSCGroup
+            If (tInfo.tSymbol.nType = enuSymbolType.enuSymbolTypeIndex) Then
+                nSymbolClass = nSymbolClass Or enuSymbolClass.enuGroup
             End If
 
             If (goSecurity.AuthorizedGroupTrader3()) Then
-                Return ((nSymbolClass And enuSymbolClass.enuSCGroup) <> 0) Or ((nSymbolClass And enuSymbolClass.enuSCComposite) <> 0)
+                Return ((nSymbolClass And enuSymbolClass.enuGroup) <> 0) Or ((nSymbolClass And enuSymbolClass.enuGroup) <> 0)
             End If
 
-            Return ((nSymbolClass And enuSymbolClass.enuSCGroup) <> 0)
+            Return ((nSymbolClass And enuSymbolClass.enuGroup) <> 0)
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
             Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStack, False)
         End Try
@@ -1113,7 +1114,7 @@ Public Class CLanraFen
     Private Function GetComponentFilter(ByVal tSymbol As TypeSymbol) As String
         Dim sFilter As String = ""
 
-        If (tSymbol.nType = enuSymbolType.enuIndex) Then
+        If (tSymbol.nType = enuSymbolType.enuSymbolTypeIndex) Then
             ' Substring(0, 2) needs at least two characters in the symbol.
             Select Case tSymbol.sSymbol.Substring(0, 2).ToUpper()
                 ' ZG symbols carry three-digit fields starting at positions 2, 5 and 8, and
@@ -1146,13 +1147,13 @@ Public Class CLanraFen
                             sFilter = "[MGSECT]=" & tSymbol.sSymbol.Substring(2, 1)
                     End Select
             End Select
-        ElseIf ((tSymbol.nClass And enuSymbolClass.enuSCComposite) <> 0) Then
+        ElseIf ((tSymbol.nClass And enuSymbolClass.enuGroup) <> 0) Then
             ' Without GroupTrader 3 authorization a composite gets no filter, so callers treat
             ' it as having no members.
             If (goSecurity.AuthorizedGroupTrader3()) Then
                 sFilter = "[ParentSymbol]='" & SQLFixup(tSymbol.sSymbol) & "'"
             End If
-        ElseIf ((tSymbol.nClass And enuSymbolClass.enuSCGroup) <> 0) Then
+        ElseIf ((tSymbol.nClass And enuSymbolClass.enuGroup) <> 0) Then
             ' Membership is stored as symbols delimited by tildes, so wrapping the symbol in
             ' tildes stops "ABC" from matching "ABCD". SQLFixup is applied because the symbol
             ' is embedded in a quoted literal.
@@ -1241,7 +1242,7 @@ Public Class CLanraFen
     ''' the active SQL. When the list is missing, Nothing is returned and bStaticList is left
     ''' unchanged.
     ''' </summary>
-    Public Function GetListFilter(ByVal sListID As String, ByVal bAnalyzedOnly As Boolean, ByRef bStaticList As Boolean, ByRef bListExists As Boolean) As String
+    Public Function GetListFilter(ByVal sListID As String, ByVal bAnalyzedOnly As Boolean, ByRef bStaticList As Boolean, ByRef bListExists As Boolean) As String Implements ILanraFen.GetListFilter
         Dim sNativeStack As String = String.Empty
 
         Try
@@ -1282,7 +1283,7 @@ Public Class CLanraFen
         Dim sNativeStack As String = String.Empty
 
         Try
-            If (nSymbolType <> enuSymbolType.enuStock) OrElse (goDBCD Is Nothing) OrElse (Not goDBCD.IsDatabaseInstalled(sCountry, nSymbolType, False)) Then
+            If (nSymbolType <> enuSymbolType.enuSymbolTypeStock) OrElse (goDBCD Is Nothing) OrElse (Not goDBCD.IsDatabaseInstalled(sCountry, nSymbolType, False)) Then
                 Return New Single(nNumRec - 1) {}
             End If
 
@@ -1299,7 +1300,7 @@ Public Class CLanraFen
             sField = GetFundamentalFieldString(nFundamental)
             ' Zacks and industry ranks come from a separate subscription, so their freshness
             ' is judged by that subscription's stamp, not the fundamentals history stamp.
-            If (nFundamental = enuFundamentalHistoricalField.enuZacksRank) OrElse (nFundamental = enuFundamentalHistoricalField.enuIndustryRank) Then
+            If (nFundamental = enuFundamentalHistoricalField.enuZacksRank) OrElse (nFundamental = enuFundamentalHistoricalField.enuZacksIndustryRank) Then
                 dLastUpdated = goDBCD.SubscriptionLastUpdated(sCountry, nSymbolType, "ZacksRanking")
             Else
                 dLastUpdated = goDBCD.FundamentalsHistoryLastUpdated(sCountry, nSymbolType)
@@ -1315,7 +1316,7 @@ Public Class CLanraFen
             ' Quarter report dates become the number of days since the report. A report on 10
             ' Jan seen from 25 Jan gives 15. Entries with no report date (1 Jan 1900 or
             ' earlier) become Single.MinValue.
-            If (nFundamental = enuFundamentalHistoricalField.enuQuarterReportDate) Then
+            If (nFundamental = enuFundamentalHistoricalField.enuDaysFromQReport) Then
                 adFieldDates = oDB.GetFundamentalsQRepDate(sSymbol, adDates)
                 ' The result is sized from the returned field dates while the loop walks
                 ' adDates, so both arrays must have the same length.
@@ -1332,7 +1333,7 @@ Public Class CLanraFen
                         afData(i) = CInt(DateDiff(DateInterval.Day, adFieldDates(nDateIndex), adDates(i)))
                     End If
                 Next
-            ElseIf (Not (nFundamental = enuFundamentalHistoricalField.enuNextEarningsDate)) And (Not (nFundamental = enuFundamentalHistoricalField.enuLastEarningsDate)) Then
+            ElseIf (Not (nFundamental = enuFundamentalHistoricalField.enuEarningsDate)) And (Not (nFundamental = enuFundamentalHistoricalField.enuEarningsDate)) Then
                 afData = oDB.GetFundamentalsTypeSingle(sSymbol, nFundamental, sField, adDates, nQuartersBack)
             Else
                 ' Next and last earnings dates map to the same field and take this same
@@ -1369,7 +1370,7 @@ Public Class CLanraFen
         Dim sNativeStack As String = String.Empty
 
         Try
-            If (nSymbolType <> enuSymbolType.enuStock) OrElse (goDBCD Is Nothing) OrElse (Not goDBCD.IsDatabaseInstalled(sCountry, nSymbolType, False)) Then
+            If (nSymbolType <> enuSymbolType.enuSymbolTypeStock) OrElse (goDBCD Is Nothing) OrElse (Not goDBCD.IsDatabaseInstalled(sCountry, nSymbolType, False)) Then
                 Return New Date(nNumRec - 1) {}
             End If
 
@@ -1400,51 +1401,51 @@ Public Class CLanraFen
         Dim sField As String
 
         Select Case nFundamentalField
-            Case enuFundamentalHistoricalField.enuEPS
+            Case enuFundamentalHistoricalField.enuBasicEPS
                 sField = "EPS"
             Case enuFundamentalHistoricalField.enuNetIncome
                 sField = "NETINC"
             Case enuFundamentalHistoricalField.enuOperatingIncome
                 sField = "OPINC"
-            Case enuFundamentalHistoricalField.enuCashEquivalents
+            Case enuFundamentalHistoricalField.enuCashAndEquivalents
                 sField = "CASHEQ"
-            Case enuFundamentalHistoricalField.enuCashFlow
+            Case enuFundamentalHistoricalField.enuFreeCashFlow
                 sField = "CASHFLW"
-            Case enuFundamentalHistoricalField.enuCashFromOperations
+            Case enuFundamentalHistoricalField.enuNetCashFromOperatingActivities
                 sField = "CASHOP"
-            Case enuFundamentalHistoricalField.enuCurrentRatio
+            Case enuFundamentalHistoricalField.enuCurrentRatioQuarterlyReport
                 sField = "CURRQ"
-            Case enuFundamentalHistoricalField.enuDebtToEquity
+            Case enuFundamentalHistoricalField.enuTotalDebtEquityRatio
                 sField = "DEBTEQ"
-            Case enuFundamentalHistoricalField.enuEBIT
+            Case enuFundamentalHistoricalField.enuOperatingIncome
                 sField = "EBIT"
-            Case enuFundamentalHistoricalField.enuEBITDA
+            Case enuFundamentalHistoricalField.enuOperatingIncomeBeforeDepreciation
                 sField = "EBITDA"
             Case enuFundamentalHistoricalField.enuGrossMargin
                 sField = "GMRG"
-            Case enuFundamentalHistoricalField.enuLTMProfitMargin
+            Case enuFundamentalHistoricalField.enuLTMProfitMarginFromTotalOperations
                 sField = "LTMPMRG"
-            Case enuFundamentalHistoricalField.enuNextEarningsDate, enuFundamentalHistoricalField.enuLastEarningsDate
+            Case enuFundamentalHistoricalField.enuEarningsDate, enuFundamentalHistoricalField.enuEarningsDate
                 sField = "EarningsDate"
             Case enuFundamentalHistoricalField.enuEarningsEstimate
                 sField = "EarningsEstimate"
             Case enuFundamentalHistoricalField.enuZacksRank
                 sField = "ZacksRank"
-            Case enuFundamentalHistoricalField.enuIndustryRank
+            Case enuFundamentalHistoricalField.enuZacksIndustryRank
                 sField = "IndustryRank"
             Case enuFundamentalHistoricalField.enuEBITDAMargin
                 sField = "EBITDAM"
-            Case enuFundamentalHistoricalField.enuWeightedSharesOut
+            Case enuFundamentalHistoricalField.enuWeightedSharesOutstandingDiluted
                 sField = "WASOF"
-            Case enuFundamentalHistoricalField.enuSharesOutstanding
+            Case enuFundamentalHistoricalField.enuSharesOutstandingQuarterlyReport
                 sField = "SHRSQ"
-            Case enuFundamentalHistoricalField.enuTotalRevenue
+            Case enuFundamentalHistoricalField.enuTotalRevenues
                 sField = "TOTREV"
-            Case enuFundamentalHistoricalField.enuNormalizedEPSDiluted
+            Case enuFundamentalHistoricalField.enuNetEarningsPerShareDiluted
                 sField = "NEPSD"
             Case enuFundamentalHistoricalField.enuFreeCashFlowPerShare
                 sField = "FCFPS"
-            Case enuFundamentalHistoricalField.enuQuarterReportDate
+            Case enuFundamentalHistoricalField.enuDaysFromQReport
                 sField = "QREPDATE"
             Case Else
                 Throw New ApplicationException("Field " & CStr(CInt(nFundamentalField)) & " not supported.")
@@ -1467,7 +1468,7 @@ Public Class CLanraFen
             ' for today is returned.
             Dim nNumRec As Integer = 60
 
-            If (nSymbolType <> enuSymbolType.enuStock) Then Return 0
+            If (nSymbolType <> enuSymbolType.enuSymbolTypeStock) Then Return 0
 
             If (goDBCD Is Nothing) OrElse (Not goDBCD.IsDatabaseInstalled(sCountry, nSymbolType, False)) Then Return 0
 
@@ -1507,7 +1508,7 @@ Public Class CLanraFen
             Dim i As Integer
             Dim nNumRec As Integer = 60
 
-            If (nSymbolType <> enuSymbolType.enuStock) Then Return 0
+            If (nSymbolType <> enuSymbolType.enuSymbolTypeStock) Then Return 0
 
             If (goDBCD Is Nothing) OrElse (Not goDBCD.IsDatabaseInstalled(sCountry, nSymbolType, False)) Then Return 0
 
@@ -1526,7 +1527,7 @@ Public Class CLanraFen
             afData = moFundamentalsCache.GetDataArraySingle(sSymbol, sCountry, String.Empty, nSymbolType, sField, adDates, nNumRec, dCacheUpdated)
             If (dLastUpdated = dCacheUpdated) Then Return afData(nNumRec - 1)
 
-            afData = oDB.GetFundamentalsTypeSingle(sSymbol, enuFundamentalHistoricalField.enuIndustryRank, sField, adDates, 0)
+            afData = oDB.GetFundamentalsTypeSingle(sSymbol, enuFundamentalHistoricalField.enuZacksIndustryRank, sField, adDates, 0)
             moFundamentalsCache.AddDataArraySingle(sSymbol, sCountry, String.Empty, nSymbolType, sField, adDates, nNumRec, afData, dLastUpdated)
             Return afData(nNumRec - 1)
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
@@ -1638,7 +1639,7 @@ Public Class CLanraFen
             ' index nNumValid is not the member's original index.
             For i = 0 To nNumMembers - 1
                 If (aoMembersDP(i).NumRec > 0) Then
-                    atSymbols(nNumValid) = New TypeSymbol(aoMembersDP(i).Symbol, aoMembersDP(i).Country, aoMembersDP(i).Exchange, aoMembersDP(i).SymbolType)
+                    atSymbols(nNumValid) = New TypeSymbol(aoMembersDP(i).Symbol, CType(aoMembersDP(i), CNSDPBase).Country, CType(aoMembersDP(i), CNSDPBase).Exchange, aoMembersDP(i).SymbolType)
                     aadDates(nNumValid) = aoMembersDP(i).ArrDate
                     aafOpen(nNumValid) = aoMembersDP(i).ArrOpen
                     aafHigh(nNumValid) = aoMembersDP(i).ArrHigh
@@ -1654,7 +1655,7 @@ Public Class CLanraFen
             ' With no usable member, oGroupDP is left unchanged.
             If (nNumValid = 0) Then Return False
 
-            nNumBars = modGroupCalculations.CalculateGroupComposite(New TypeSymbol(oGroupDP.Symbol, oGroupDP.Country, oGroupDP.Exchange, oGroupDP.SymbolType), nNumValid, atSymbols, aadDates, aafOpen, aafHigh, aafLow, aafClose, aafVolume, aafOpenInt, anNumRec, adSharesOut, Nothing, atBars)
+            nNumBars = modGroupCalculations.CalculateGroupComposite(New TypeSymbol(oGroupDP.Symbol, CType(oGroupDP, CNSDPBase).Country, CType(oGroupDP, CNSDPBase).Exchange, oGroupDP.SymbolType), nNumValid, atSymbols, aadDates, aafOpen, aafHigh, aafLow, aafClose, aafVolume, aafOpenInt, anNumRec, adSharesOut, Nothing, atBars)
             Call ConvertBarsToArrays(atBars, nNumBars, adDate, afOpen, afHigh, afLow, afClose, afVolume, afOpenInt)
             ' oGroupDP must be a COTDPBase for the price arrays to be set.
             Call CType(oGroupDP, COTDPBase).SetPriceArr(nNumBars, afOpen, afHigh, afLow, afClose, afVolume, adDate, afOpenInt)
@@ -1693,13 +1694,13 @@ Public Class CLanraFen
 
             For i = 0 To oChildDP.NumRec - 1
                 atChildBars(i).dDate = oChildDP.Date(i)
-                atChildBars(i).tQuote.SetQuote(oChildDP.Open(i), oChildDP.High(i), oChildDP.Low(i), oChildDP.Close(i), oChildDP.Volume(i))
+                atChildBars(i).tQuote.SetQuote(oChildDP.ArrOpen(i), oChildDP.High(i), oChildDP.Low(i), oChildDP.Close(i), oChildDP.Volume(i))
             Next
 
             ReDim atParentBars(oParentDP.NumRec - 1)
             For i = 0 To oParentDP.NumRec - 1
                 atParentBars(i).dDate = oParentDP.Date(i)
-                atParentBars(i).tQuote.SetQuote(oParentDP.Open(i), oParentDP.High(i), oParentDP.Low(i), oParentDP.Close(i), oParentDP.Volume(i))
+                atParentBars(i).tQuote.SetQuote(oParentDP.ArrOpen(i), oParentDP.High(i), oParentDP.Low(i), oParentDP.Close(i), oParentDP.Volume(i))
             Next
 
             Return modGroupCalculations.GetClose(atChildBars, atParentBars, afChildClose, afParentClose)
@@ -1854,7 +1855,7 @@ Public Class CLanraFen
 
     Public Sub RunScanDynamically(ByVal sScanId As String, ByVal dStartDate As Date, ByVal dEndDate As Date, _
                                   ByVal bFullRun As Boolean, ByVal bCustomDates As Boolean, ByVal bCountsOnly As Boolean, _
-                                  ByRef dActualStartDate As Date)
+                                  ByRef dActualStartDate As Date) Implements ILanraFen.RunScanDynamically
     End Sub
 
     Private Function RunOneScanDynamically(ByVal oScan As CSymbolList, ByVal dStartDate As Date, ByVal dEndDate As Date, _
@@ -1870,7 +1871,7 @@ Public Class CLanraFen
         Dim sNativeStack As String = String.Empty
 
         Try
-            Dim eSymbolType() As enuSymbolType = New enuSymbolType() {enuSymbolType.enuStock}
+            Dim eSymbolType() As enuSymbolType = New enuSymbolType() {enuSymbolType.enuSymbolTypeStock}
             ' A separate instance runs UpdateLists, so its progress form and abort flag do not
             ' depend on this object.
             Dim oLanraFen As New CLanraFen
@@ -1905,7 +1906,7 @@ Public Class CLanraFen
                 goOmniDataBatchDownload.DownloadBatch(nParentWindow, False, eSymbolType, eSymbolType.Length, False, String.Empty, True, True, False, Nothing, Nothing)
 
                 'Update the lists now that the data has been updated.
-                oLanraFen.UpdateLists(enuSymbolType.enuStock, True, False, True)
+                oLanraFen.UpdateLists(enuSymbolType.enuSymbolTypeStock, True, False, True)
 
             Finally
                 oDB.SetOmniDataCurrentFeedFlag(bIsOmnidataCurrentFeedCurrent)

@@ -54,6 +54,13 @@ Imports System.Runtime.InteropServices
         mnErrorCode = nErrorCode
     End Sub
 
+    Public Sub New(ByVal nErrorCode As enuNSError, ByVal sMessage As String, ByVal oInnerException As Exception)
+        MyBase.New(sMessage, oInnerException)
+        mnClass = enuEventClass.enuNormal
+        mnCategory = enuEventCategory.enuOther
+        mnErrorCode = nErrorCode
+    End Sub
+
     ''' <summary>
     ''' Wrapping a CNSException copies its class, category and code, so the classification survives
     ''' the wrap. Any other inner exception, including Nothing, gives enuUnknown.

@@ -4,9 +4,7 @@ Imports System.Collections.Specialized
 Imports System.Runtime.InteropServices
 Imports EldeLin
 
-<ClassInterface(ClassInterfaceType.None),
-Guid("ED71580C-C07D-4C2B-9172-DACD611C54DF"),
-ComClass("ED71580C-C07D-4C2B-9172-DACD611C54DF", "30803157-72B9-444C-AC6C-7B38562DA5A7", "2B4859E2-18F2-4F1D-9678-A9CFEE1563D0")>
+<ComClass("ED71580C-C07D-4C2B-9172-DACD611C54DF", "30803157-72B9-444C-AC6C-7B38562DA5A7", "2B4859E2-18F2-4F1D-9678-A9CFEE1563D0")>
 Public Class CNSSymbol
     Private msSymbol As String
     Private msCountry As String
@@ -19,6 +17,13 @@ Public Class CNSSymbol
     Public GCorr As Single
     Public GBeta As Single
     Public GRelStr As Single
+
+    Public Sub New()
+    End Sub
+
+    Public Sub New(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType)
+        Initialize(sSymbol, sCountry, sExchange, nSymbolType)
+    End Sub
 
     Public Sub Initialize(ByVal sSymbol As String, ByVal sCountry As String, _
                             ByVal sExchange As String, _
@@ -156,9 +161,9 @@ Public Class CNSSymbol
         Dim sNativeInfo As String = String.Empty
         Try
             If sSymbol.StartsWith("$") Then
-                TypeFromSymbol = enuSymbolType.eIndexSymbol
+                TypeFromSymbol = enuSymbolType.enuSymbolTypeIndex
             ElseIf sSymbol.StartsWith(".") Then
-                TypeFromSymbol = enuSymbolType.eSymbolYield
+                TypeFromSymbol = enuSymbolType.enuSymbolTypeIndex
             Else
                 TypeFromSymbol = CCustomGroupManager.mnDefSymbolType
             End If

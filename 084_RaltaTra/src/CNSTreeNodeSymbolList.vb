@@ -10,6 +10,19 @@ Imports OSUtility
 Public Class CNSTreeNodeSymbolList
     Inherits CNSTreeNodeBase
 
+    Private ReadOnly moSymbolList As CSymbolList
+
+    Public Sub New(ByVal oSymbolList As CSymbolList)
+        MyBase.New(oSymbolList.ListName)
+        moSymbolList = oSymbolList
+    End Sub
+
+    Public ReadOnly Property SymbolList() As CSymbolList
+        Get
+            Return moSymbolList
+        End Get
+    End Property
+
     ''' <summary>
     ''' The stored text is value plus 2000 spaces, so a 4-character symbol list name becomes 2004
     ''' characters.

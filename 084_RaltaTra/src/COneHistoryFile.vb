@@ -36,6 +36,11 @@ Partial Public Class COneHistoryFile
         Public dEndDate As Date
         Public nCorrupted As enuCorruptedData
 
+        Public Sub New(ByVal nVersion As Short, ByVal nMaxNumBars As Integer)
+            Me.nVersion = nVersion
+            Me.nMaxNumBars = nMaxNumBars
+        End Sub
+
         ''' <summary>
         ''' Reads the five fields in the order listed above. ToBinary writes them in the same order.
         ''' </summary>

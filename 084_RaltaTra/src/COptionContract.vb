@@ -43,6 +43,23 @@ Public Class COptionContract
   Private mfGamma As Single
   Private mdLastUpdated As Date
 
+  Public Sub New()
+  End Sub
+
+  ''' <summary>A contract of the option symbol on the underlying given (call or put, expiry and strike read from the symbol).</summary>
+  Public Sub New(ByVal sOptionSymbol As String, ByVal sUnderlyingSymbol As String)
+    Dim oOption As IOption = New COption
+    Dim bCall As Boolean, sUnderlying As String = String.Empty, dExpiration As Date, fStrike As Single
+    oOption.Symbol = sOptionSymbol
+    If modOptionsUtils.ParseOptionSymbol(sOptionSymbol, bCall, sUnderlying, dExpiration, fStrike) Then
+      oOption.Call = bCall
+      oOption.ExpirationDate = dExpiration
+      oOption.StrikePrice = fStrike
+    End If
+    oOption.UnderlyingSymbol = sUnderlyingSymbol
+    moContract = oOption
+  End Sub
+
 
   ''' <summary>
   ''' Store the incoming data in this contract
@@ -515,7 +532,7 @@ Public Class COptionContract
   ''' If the exception filter accepts an exception, it is logged and Load returns the Boolean
   ''' default, False.
   ''' </summary>
-  Public Function Load(ByVal xmlNode As Xml.XmlNode, ByVal sUnderlyingSymbol As String) As Boolean Implements IOptionContract.Load
+  Public Function Load(ByVal xmlNode As Xml.XmlNode, ByVal sUnderlyingSymbol As String) As Boolean
     Dim sTemp As String = String.Empty
     Dim bTemp As Boolean
     Try
@@ -562,7 +579,7 @@ Public Class COptionContract
   ''' argument. Each attribute name here must match the key Load reads, or that value loads as
   ''' whatever the parser gives for a missing attribute.
   ''' </summary>
-  Public Sub Save(xmlWriter As Xml.XmlTextWriter) Implements IOptionContract.Save
+  Public Sub Save(xmlWriter As Xml.XmlTextWriter)
     Dim sTemp As String = String.Empty
     Try
       With xmlWriter

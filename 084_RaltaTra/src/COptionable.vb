@@ -22,8 +22,6 @@ Imports System.Math
 Imports OSUtility
 
 Imports EldeLin.enuMode
-Imports EldeLin.IOptionContract
-Imports EldeLin.IOptionable
 Imports EldeLin.IOptionable.enuMoneyOffset
 
 Imports EldeLin.modOTError
@@ -42,6 +40,15 @@ Public Class COptionable
     Private msSymbol As String
     Private msCountry As String
     Private msExchange As String
+
+    Public Sub New()
+    End Sub
+
+    Public Sub New(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String)
+        msSymbol = sSymbol
+        msCountry = sCountry
+        msExchange = sExchange
+    End Sub
     Private mbSupportOptions As Boolean
     Private mbHasWeeklyOptions As Boolean
 
@@ -86,7 +93,7 @@ Public Class COptionable
     Private mcolContracts As Dictionary(Of String, IOptionContract)
 
     'Current sort order
-    Private mnSortField As enuSortingField
+    Private mnSortField As IOptionable.enuSortingField
     ''' <summary>
     ''' The last explicit comparer passed to Sort, used to skip sorting again with the same one.
     ''' </summary>
@@ -165,7 +172,7 @@ Public Class COptionable
         End Get
     End Property
 
-    Public Function VolumeSum(ByVal bCall As Boolean, ByVal adDates() As Date) As Single()
+    Public Function VolumeSum(ByVal bCall As Boolean, ByVal adDates() As Date) As Single() Implements IOptionable.VolumeSum
         Const sPROCEDURE As String = "VolumeSum"
         Dim sSource As String = String.Empty
         Try
@@ -203,7 +210,7 @@ Public Class COptionable
         End Try
     End Function
 
-    Public Function OpenInterestSum(ByVal bCall As Boolean, ByVal adDates() As Date) As Single()
+    Public Function OpenInterestSum(ByVal bCall As Boolean, ByVal adDates() As Date) As Single() Implements IOptionable.OpenInterestSum
         Const sPROCEDURE As String = "OpenInterestSum"
         Dim sSource As String = String.Empty
         Try
@@ -236,7 +243,7 @@ Public Class COptionable
         End Try
     End Function
 
-    Public ReadOnly Property HistoryStartDate() As Date
+    Public ReadOnly Property HistoryStartDate() As Date Implements IOptionable.HistoryStartDate
         Get
             Const sPROCEDURE As String = "HistoryStartDate.Get"
             Dim sSource As String = String.Empty
@@ -253,7 +260,7 @@ Public Class COptionable
         End Get
     End Property
 
-    Public Property SortField() As enuSortingField Implements IOptionable.SortField
+    Public Property SortField() As IOptionable.enuSortingField Implements IOptionable.SortField
         Get
             Const sPROCEDURE As String = "SortField.Get"
             Dim sSource As String = String.Empty
@@ -263,7 +270,7 @@ Public Class COptionable
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
             End Try
         End Get
-        Set(ByVal value As enuSortingField)
+        Set(ByVal value As IOptionable.enuSortingField)
             ' Setting the same value clears mbResort, so a following Sort without bForceSort will
             ' not resort.
             If mnSortField <> value Then
@@ -278,7 +285,7 @@ Public Class COptionable
     ''' <summary>
     ''' A Nothing date means the latest record. On False, tModeledData is left unchanged.
     ''' </summary>
-    Public Function GetModeledDataRecord(ByVal dDate As Date, ByRef tModeledData As TypeOptionableHistoryRecord) As Boolean
+    Public Function GetModeledDataRecord(ByVal dDate As Date, ByRef tModeledData As TypeOptionableHistoryRecord) As Boolean Implements IOptionable.GetModeledDataRecord
         Const sPROCEDURE As String = "GetModeledDataRecord"
         Dim sSource As String = String.Empty
         Try
@@ -303,7 +310,7 @@ Public Class COptionable
         End Try
     End Function
 
-    Public Function GetIndexOf(ByVal fStrike As Single, ByVal dExpDate As Date, ByVal bCall As Boolean) As Integer
+    Public Function GetIndexOf(ByVal fStrike As Single, ByVal dExpDate As Date, ByVal bCall As Boolean) As Integer Implements IOptionable.GetIndexOf
         Const sPROCEDURE As String = "GetIndexOf"
         Dim sSource As String = String.Empty
         Try
@@ -343,7 +350,7 @@ Public Class COptionable
         Return -1
     End Function
 
-    Public Function BuildHistContractFromOptionSymbol(ByVal sOptionSymbol As String) As EldeLin.IOptionContract
+    Public Function BuildHistContractFromOptionSymbol(ByVal sOptionSymbol As String) As EldeLin.IOptionContract Implements IOptionable.BuildHistContractFromOptionSymbol
         Const sPROCEDURE As String = "BuildContractFromOptionSymbol"
         Dim sSource As String = String.Empty
         Try
@@ -436,16 +443,16 @@ Public Class COptionable
         Dim nOffset As Integer
         Dim oChain As SortedList(Of Date, IOptionContract())
         Dim oContracts As New List(Of IOptionContract)
-        ' With Level, fAmount is a count of strikes to step: positive toward in-the-money,
+        ' With enuStrike, fAmount is a count of strikes to step: positive toward in-the-money,
         ' negative toward out-of-the-money.
-        If nMoneyOffsetUnit = Level Then
+        If nMoneyOffsetUnit = enuStrike Then
             nOffset = CInt(TIIf(bITM, fAmount, -fAmount))
-        ElseIf nMoneyOffsetUnit = Percent OrElse nMoneyOffsetUnit = Point Then
+        ElseIf nMoneyOffsetUnit = enuATR OrElse nMoneyOffsetUnit = enuPoints Then
             fStockPrice += TIIf(bCall, -1, 1) * CInt(TIIf(bITM, fAmount, -fAmount))
             nOffset = TIIf(bITM, 1, -1)
         End If
         'Next, determine if we should retrieve historical data
-        If bForceModeledData OrElse (dDate.Date < Now.Date) OrElse goGlobals.Mode = enuMode.Historical OrElse goGlobals.Mode = enuMode.Optimized Then
+        If bForceModeledData OrElse (dDate.Date < Now.Date) OrElse goGlobals.Mode = enuMode.SIMULATION_MODE OrElse goGlobals.Mode = enuMode.LAB_MODE Then
             oContract = New COptionContract
             If BuildHistoricalContract(bCall, bITM, nOffsetToCurrentExpDate, nOffset, nMonthIncrement, fStockPrice, dDate, sUnderlyerSymbol, oContract) Then
                 ' As above, if the symbol is already in the historical chain, the returned
@@ -463,7 +470,7 @@ Public Class COptionable
         If Not HasChain Then Return Nothing
 
         'GET THE SORTED ARRAY OF OPTION BY CONTRACT
-        If mnSortField <> OTMITMStockPrice AndAlso mnSortField <> StrikeDate Then Return Nothing
+        If mnSortField <> IOptionable.enuSortingField.InTheMoney AndAlso mnSortField <> IOptionable.enuSortingField.Default Then Return Nothing
         oChain = GetSortedChainGroupedByDate(bCall, dDate)
         If oChain Is Nothing OrElse oChain.Count = 0 Then Return Nothing
 
@@ -489,7 +496,7 @@ Public Class COptionable
 
             If n + nMonthIncrement < oChain.Count Then
                 If bUseWeeklyOptions Then
-                    If mnSortField = StrikeDate AndAlso Not bCall Then
+                    If mnSortField = IOptionable.enuSortingField.Default AndAlso Not bCall Then
                         'Must clone, as it will be reversed.
                         ReDim oChainForDate(0 To oChain.Values.Item(n + nMonthIncrement).Length - 1)
                         Array.Copy(oChain.Values.Item(n + nMonthIncrement), oChainForDate, oChainForDate.Length)
@@ -506,7 +513,7 @@ Public Class COptionable
                     ' regular, weekly, regular, it stops on the third group.
                     Do While n < oChain.Count
 
-                        If mnSortField = StrikeDate AndAlso Not bCall Then
+                        If mnSortField = IOptionable.enuSortingField.Default AndAlso Not bCall Then
                             'Must clone, as it will be reversed.
                             ReDim oChainForDate(0 To oChain.Values.Item(n).Length - 1)
                             Array.Copy(oChain.Values.Item(n), oChainForDate, oChainForDate.Length)
@@ -535,7 +542,7 @@ Public Class COptionable
             ' starting from the first group kept when the grouping was built.
             If nMonthIncrement < oChain.Count Then
                 'SAME AS ABOVE
-                If mnSortField = StrikeDate AndAlso Not bCall Then
+                If mnSortField = IOptionable.enuSortingField.Default AndAlso Not bCall Then
                     ReDim oChainForDate(0 To oChain.Values.Item(nMonthIncrement).Length - 1)
                     Array.Copy(oChain.Values.Item(nMonthIncrement), oChainForDate, oChainForDate.Length)
                     Array.Reverse(oChainForDate)
@@ -560,13 +567,13 @@ Public Class COptionable
         Return GetOptionContract(oContract.Contract.Symbol)
     End Function
 
-    Public Function GetSortedChainGroupedByDate(ByVal bCall As Boolean, ByVal dCurrentDate As Date) As SortedList(Of Date, IOptionContract())
+    Public Function GetSortedChainGroupedByDate(ByVal bCall As Boolean, ByVal dCurrentDate As Date) As SortedList(Of Date, IOptionContract()) Implements IOptionable.GetSortedChainGroupedByDate
         Const sPROCEDURE As String = "GetSortedChainGroupedByDate"
         Dim sSource As String = String.Empty
         Try
             SyncLock moCallChain
                 ' An unsorted chain is sorted here with stock price 0, which is the price the
-                ' OTMITMStockPrice comparer then uses.
+                ' IOptionable.enuSortingField.InTheMoney comparer then uses.
                 If moSortedCall Is Nothing OrElse moSortedCall.Length = 0 Then Sort(0.0, Nothing, True)
                 If bCall Then
                     ' The grouping is built once and cached. Later calls reuse it whatever
@@ -583,7 +590,7 @@ Public Class COptionable
         End Try
     End Function
 
-    Public Function GetSortedHistChainGroupedByDate(ByVal bCall As Boolean, ByVal dNow As Date) As SortedList(Of Date, IOptionContract())
+    Public Function GetSortedHistChainGroupedByDate(ByVal bCall As Boolean, ByVal dNow As Date) As SortedList(Of Date, IOptionContract()) Implements IOptionable.GetSortedHistChainGroupedByDate
         Const sPROCEDURE As String = "GetSortedHistChainGroupedByDate"
         Dim sSource As String = String.Empty
         Try
@@ -602,13 +609,13 @@ Public Class COptionable
         End Try
     End Function
 
-    Public Function GetOptionContract(ByVal sOptionContractSymbol As String) As EldeLin.IOptionContract
+    Public Function GetOptionContract(ByVal sOptionContractSymbol As String) As EldeLin.IOptionContract Implements IOptionable.GetOptionContract
         Const sPROCEDURE As String = "GetOptionContract"
         Dim sSource As String = String.Empty
         Try
             ' Live mode reads only the live chains. Historical and Optimized read the historical
             ' chain and build from the symbol when it is missing. Any other mode gives Nothing.
-            If goGlobals.Mode = enuMode.Live Then
+            If goGlobals.Mode = enuMode.REAL_MODE Then
                 SyncLock moCallChain
                     If moCallChain.ContainsKey(sOptionContractSymbol) Then
                         Return moCallChain.Item(sOptionContractSymbol)
@@ -616,7 +623,7 @@ Public Class COptionable
                         Return moPutChain.Item(sOptionContractSymbol)
                     End If
                 End SyncLock
-            ElseIf goGlobals.Mode = enuMode.Optimized OrElse goGlobals.Mode = enuMode.Historical Then
+            ElseIf goGlobals.Mode = enuMode.LAB_MODE OrElse goGlobals.Mode = enuMode.SIMULATION_MODE Then
                 Return Me.GetHistOptionContract(sOptionContractSymbol)
             End If
             Return Nothing
@@ -625,7 +632,7 @@ Public Class COptionable
         End Try
     End Function
 
-    Public Function GetHistOptionContract(ByVal sOptionContractSymbol As String) As EldeLin.IOptionContract
+    Public Function GetHistOptionContract(ByVal sOptionContractSymbol As String) As EldeLin.IOptionContract Implements IOptionable.GetHistOptionContract
         Const sPROCEDURE As String = "GetHistOptionContract"
         Dim sSource As String = String.Empty
         Try
@@ -654,7 +661,7 @@ Public Class COptionable
     'to approximate the fair value of it, using a quadratic regression (using the
     'last, ask or bid of each previous (below or higher in strike order) two, ending with the
     'main contract the user wants to value.
-    Public Function GetFairValue(ByVal oContract As EldeLin.IOptionContract, ByVal bLong As Boolean) As Double
+    Public Function GetFairValue(ByVal oContract As EldeLin.IOptionContract, ByVal bLong As Boolean) As Double Implements IOptionable.GetFairValue
         Const sPROCEDURE As String = "GetFairValue"
         Dim sSource As String = String.Empty
         Dim nCount As Integer
@@ -784,7 +791,7 @@ Public Class COptionable
         End Try
     End Sub
 
-    Public Sub SortHistorical()
+    Public Sub SortHistorical() Implements IOptionable.SortHistorical
         Const sPROCEDURE As String = "SortHistorical"
         Dim sSource As String = String.Empty
         Try
@@ -849,16 +856,16 @@ Public Class COptionable
 
     Private Function GetComparer(ByVal fStock As Single) As IComparer
         Select Case mnSortField
-            Case StrikeDate
+            Case IOptionable.enuSortingField.Default
                 Return New COptionContractDateStrikeComparer
-            Case OTMITMStockPrice
+            Case IOptionable.enuSortingField.InTheMoney
                 Return New COptionContractITMComparer(fStock)
             Case Else
                 Return Nothing
         End Select
     End Function
 
-    Public Function ImpliedVolatilityUnderlier(ByVal dOnDate As Date) As Single
+    Public Function ImpliedVolatilityUnderlier(ByVal dOnDate As Date) As Single Implements IOptionable.ImpliedVolatilityUnderlier
         Const sPROCEDURE As String = "ImpliedVolatilityUnderlier"
         Dim sSource As String = String.Empty
         Try
@@ -881,7 +888,7 @@ Public Class COptionable
         End Try
     End Function
 
-    Public Function ImpliedVolatility(ByVal dOnDate As Date, ByVal bCall As Boolean, ByVal fStrikePrice As Single, ByVal dExpirationDate As Date, ByVal fStockPrice As Single) As Single
+    Public Function ImpliedVolatility(ByVal dOnDate As Date, ByVal bCall As Boolean, ByVal fStrikePrice As Single, ByVal dExpirationDate As Date, ByVal fStockPrice As Single) As Single Implements IOptionable.ImpliedVolatility
         Const sPROCEDURE As String = "ImpliedVolatility"
         Dim sSource As String = String.Empty
         Try
@@ -908,7 +915,7 @@ Public Class COptionable
         End Try
     End Function
 
-    Public Function OptionPrice(ByVal dOnDate As Date, ByVal bCall As Boolean, ByVal fStrikePrice As Single, ByVal dExpirationDate As Date, ByVal fStockPrice As Single) As Single
+    Public Function OptionPrice(ByVal dOnDate As Date, ByVal bCall As Boolean, ByVal fStrikePrice As Single, ByVal dExpirationDate As Date, ByVal fStockPrice As Single) As Single Implements IOptionable.OptionPrice
         Const sPROCEDURE As String = "OptionPrice"
         Dim sSource As String = String.Empty
         Try
@@ -941,7 +948,7 @@ Public Class COptionable
         End Try
     End Function
 
-    Public Function OptionPriceEx(ByVal dOnDate As Date, ByVal bCall As Boolean, ByVal fStrikePrice As Single, ByVal dExpirationDate As Date, ByVal fStockPrice As Single) As Single
+    Public Function OptionPriceEx(ByVal dOnDate As Date, ByVal bCall As Boolean, ByVal fStrikePrice As Single, ByVal dExpirationDate As Date, ByVal fStockPrice As Single) As Single Implements IOptionable.OptionPriceEx
         Const sPROCEDURE As String = "OptionPrice"
         Dim sSource As String = String.Empty
         Try
@@ -1047,7 +1054,7 @@ Public Class COptionable
         Return True
     End Function
 
-    Public Sub LoadHistChain(ByVal oHistCall As SortedList(Of Date, EldeLin.IOption()), ByVal oHistPut As SortedList(Of Date, EldeLin.IOption()))
+    Public Sub LoadHistChain(ByVal oHistCall As SortedList(Of Date, EldeLin.IOption()), ByVal oHistPut As SortedList(Of Date, EldeLin.IOption())) Implements IOptionable.LoadHistChain
         Const sPROCEDURE As String = "LoadHistChain"
         Dim sSource As String = String.Empty
         Try
@@ -1081,7 +1088,7 @@ Public Class COptionable
         End Try
     End Sub
 
-    Public ReadOnly Property Symbol() As String Implements IOptionable.Symbol
+    Public ReadOnly Property Symbol() As String
         Get
             Const sPROCEDURE As String = "Symbol.Get"
             Dim sSource As String = String.Empty
@@ -1095,7 +1102,7 @@ Public Class COptionable
         End Get
     End Property
 
-    Public ReadOnly Property Country() As String Implements IOptionable.Country
+    Public ReadOnly Property Country() As String
         Get
             Const sPROCEDURE As String = "Country.Get"
             Dim sSource As String = String.Empty
@@ -1109,7 +1116,7 @@ Public Class COptionable
         End Get
     End Property
 
-    Public ReadOnly Property Exchange() As String Implements IOptionable.Exchange
+    Public ReadOnly Property Exchange() As String
         Get
             Const sPROCEDURE As String = "Exchange.Get"
             Dim sSource As String = String.Empty
@@ -1158,7 +1165,7 @@ Public Class COptionable
     End Property
 
 
-    Public Property CallParams() As EldeLin.TypeIVParamsDouble Implements IOptionable.CallParams
+    Public Property CallParams() As EldeLin.TypeIVParamsDouble
         Get
             Const sPROCEDURE As String = "CallParams.Get"
             Dim sSource As String = String.Empty
@@ -1177,7 +1184,7 @@ Public Class COptionable
         End Set
     End Property
 
-    Public Property PutParams() As EldeLin.TypeIVParamsDouble Implements IOptionable.PutParams
+    Public Property PutParams() As EldeLin.TypeIVParamsDouble
         Get
             Const sPROCEDURE As String = "PutParams.Get"
             Dim sSource As String = String.Empty
@@ -1197,7 +1204,7 @@ Public Class COptionable
     End Property
 
 
-    Public Property UnderlyingPrice() As Single Implements IOptionable.UnderlyingPrice
+    Public Property UnderlyingPrice() As Single
         Get
             Const sPROCEDURE As String = "UnderlyingPrice.Get"
             Dim sSource As String = String.Empty
@@ -1214,7 +1221,7 @@ Public Class COptionable
         End Set
     End Property
 
-    Public Property InterestRate() As Single Implements IOptionable.InterestRate
+    Public Property InterestRate() As Single
         Get
             Const sPROCEDURE As String = "InterestRate.Get"
             Dim sSource As String = String.Empty
@@ -1232,7 +1239,7 @@ Public Class COptionable
     End Property
 
 
-    Public Sub ClearChain() Implements IOptionable.ClearChain
+    Public Sub ClearChain()
         Const sPROCEDURE As String = "ClearChain"
         Dim sSource As String = String.Empty
         Try
@@ -1284,7 +1291,7 @@ Public Class COptionable
         End Try
     End Sub
 
-    Public Sub AddContract(ByVal oContract As EldeLin.IOptionContract) Implements IOptionable.AddContract
+    Public Sub AddContract(ByVal oContract As EldeLin.IOptionContract)
         Const sPROCEDURE As String = "AddContract"
         Dim sSource As String = String.Empty
         Try
@@ -1307,7 +1314,7 @@ Public Class COptionable
         End Try
     End Sub
 
-    Public Sub UpdateContract(ByVal oUpdatedContract As EldeLin.IOptionContract) Implements IOptionable.UpdateContract
+    Public Sub UpdateContract(ByVal oUpdatedContract As EldeLin.IOptionContract)
         Const sPROCEDURE As String = "UpdateContract"
         Dim sSource As String = String.Empty
         Try
@@ -1390,7 +1397,7 @@ Public Class COptionable
         End Try
     End Sub
 
-    Public Function TryGetContract(ByVal sSymbol As String, ByRef oContract As EldeLin.IOptionContract) As Boolean Implements IOptionable.TryGetContract
+    Public Function TryGetContract(ByVal sSymbol As String, ByRef oContract As EldeLin.IOptionContract) As Boolean
         Const sPROCEDURE As String = "TryGetContract"
         Dim sSource As String = String.Empty
         Try
@@ -1406,7 +1413,7 @@ Public Class COptionable
         End Try
     End Function
 
-    Public Sub BeginAddHistory() Implements IOptionable.BeginAddHistory
+    Public Sub BeginAddHistory()
         Const sPROCEDURE As String = "BeginAddHistory"
         Dim sSource As String = String.Empty
         Try
@@ -1424,7 +1431,7 @@ Public Class COptionable
     ''' <summary>
     ''' Records must arrive in ascending date order, since every lookup binary searches matHistory.
     ''' </summary>
-    Public Sub AddHistoryRecord(ByVal tRecord As TypeOptionableHistoryRecord) Implements IOptionable.AddHistoryRecord
+    Public Sub AddHistoryRecord(ByVal tRecord As TypeOptionableHistoryRecord)
         Const sPROCEDURE As String = "AddHistoryRecord"
         Dim sSource As String = String.Empty
         Try
@@ -1438,7 +1445,7 @@ Public Class COptionable
         End Try
     End Sub
 
-    Public Sub EndAddHistory() Implements IOptionable.EndAddHistory
+    Public Sub EndAddHistory()
         Const sPROCEDURE As String = "EndAddHistory"
         Dim sSource As String = String.Empty
         Try
@@ -1453,7 +1460,7 @@ Public Class COptionable
         End Try
     End Sub
 
-    Public Sub BeginChainUpdate() Implements IOptionable.BeginChainUpdate
+    Public Sub BeginChainUpdate()
         Const sPROCEDURE As String = "BeginChainUpdate"
         Dim sSource As String = String.Empty
         Try
@@ -1465,7 +1472,7 @@ Public Class COptionable
         End Try
     End Sub
 
-    Public Sub EndChainUpdate() Implements IOptionable.EndChainUpdate
+    Public Sub EndChainUpdate()
         Const sPROCEDURE As String = "EndChainUpdate"
         Dim sSource As String = String.Empty
         Try
@@ -1475,7 +1482,7 @@ Public Class COptionable
         End Try
     End Sub
 
-    Public ReadOnly Property HasChain() As Boolean
+    Public ReadOnly Property HasChain() As Boolean Implements IOptionable.HasChain
         Get
             Const sPROCEDURE As String = "HasChain.Get"
             Dim sSource As String = String.Empty
@@ -1631,7 +1638,7 @@ Public Class COptionable
     End Function
 #Region "Data Storage Methods"
 
-    Public Sub Load(ByVal sFile As String) Implements EldeLin.IOptionable.Load
+    Public Sub Load(ByVal sFile As String)
         Const sPROCEDURE As String = "Load"
         Dim sSource As String = String.Empty
         Try
@@ -1694,7 +1701,7 @@ Public Class COptionable
         End Try
     End Sub
 
-    Public Sub Save(ByVal sFile As String) Implements EldeLin.IOptionable.Save
+    Public Sub Save(ByVal sFile As String)
         Const sPROCEDURE As String = "Save"
         Dim sSource As String = String.Empty
         Try

@@ -48,7 +48,7 @@ Public Class COptionsTelvoDexager
     ''' Only logs a missing or outdated options database; initialization continues either way
     ''' and nothing is disabled.
     ''' </summary>
-    Public Sub Initialize(ByVal sDatabasePath As String) Implements IOptionsTelvoDexager.Initialize
+    Public Sub Initialize(ByVal sDatabasePath As String)
         Dim sMsg As String = String.Empty
         Try
             'sDatabasePath is not needed for the implementation
@@ -58,14 +58,14 @@ Public Class COptionsTelvoDexager
             If goDBCD Is Nothing Then Exit Sub
             Dim oDB As CClientDatabase
             If goSecurity.AuthorizedOptionsModule2 Then
-                oDB = goDBCD.GetSymbolsDatabase("US", enuSymbolType.Optionable)
+                oDB = goDBCD.GetSymbolsDatabase("US", enuSymbolType.enuSymbolTypeOptionableEquityV2)
                 If oDB Is Nothing Then
                     modOTError.Log("Optionable V2 database not installed")
                 ElseIf oDB.DatabaseVersion < moDbVersionRequired Then
                     modOTError.Log("Incorrent version for Optionable V2 database: installed={0}, required={1}", oDB.DatabaseVersion.ToString, moDbVersionRequired.ToString)
                 End If
             Else
-                oDB = goDBCD.GetSymbolsDatabase("US", enuSymbolType.stOption)
+                oDB = goDBCD.GetSymbolsDatabase("US", enuSymbolType.enuSymbolTypeOption)
                 If oDB.DatabaseVersion < moDbVersionRequired Then
                     modOTError.Log("Incorrent version for options database: installed={0}, required={1}", oDB.DatabaseVersion.ToString, moDbVersionRequired.ToString)
                 End If
@@ -76,7 +76,7 @@ Public Class COptionsTelvoDexager
         End Try
     End Sub
 
-    Public Sub Terminate() Implements IOptionsTelvoDexager.Terminate
+    Public Sub Terminate()
         Dim sMsg As String = String.Empty
         Try
             If Me.moThreadSynch IsNot Nothing Then
@@ -132,12 +132,12 @@ Public Class COptionsTelvoDexager
             Dim oDB As CClientDatabase
             Dim tSymbol As TypeSymbol
             If goSecurity.AuthorizedOptionsModule2 Then
-                oDB = goDBCD.GetSymbolsDatabase("US", enuSymbolType.Optionable)
+                oDB = goDBCD.GetSymbolsDatabase("US", enuSymbolType.enuSymbolTypeOptionableEquityV2)
                 If Me.IsValidOptionableV2DB(oDB) = False Then
-                    oDB = goDBCD.GetSymbolsDatabase(sCountry, enuSymbolType.stOption)
+                    oDB = goDBCD.GetSymbolsDatabase(sCountry, enuSymbolType.enuSymbolTypeOption)
                 End If
             Else
-                oDB = goDBCD.GetSymbolsDatabase(sCountry, enuSymbolType.stOption)
+                oDB = goDBCD.GetSymbolsDatabase(sCountry, enuSymbolType.enuSymbolTypeOption)
             End If
             ' SupportsOptions is read from the database only when the selected database is a
             ' V2 database; otherwise it keeps its default until the fallback below.
@@ -145,7 +145,7 @@ Public Class COptionsTelvoDexager
                 oOptionable.SupportsOptions = Me.IsOptionableSymbol(oDB, sSymbol, sCountry, sExchange, nSymbolType)
             End If
 
-            tSymbol = New TypeSymbol(sSymbol, sCountry, sExchange, IIf(goSecurity.AuthorizedOptionsModule2, enuSymbolType.Optionable, enuSymbolType.stOptionable))
+            tSymbol = New TypeSymbol(sSymbol, sCountry, sExchange, IIf(goSecurity.AuthorizedOptionsModule2, enuSymbolType.enuSymbolTypeOptionableEquityV2, enuSymbolType.enuSymbolTypeOptionableEquity))
 
             Me.LoadOptionableChain(oOptionable, tSymbol)
             Me.LoadOptionableHistory(oOptionable)
@@ -295,7 +295,7 @@ Public Class COptionsTelvoDexager
         ' later, so the cached entry changes only during the merge.
         oOptionable = New COptionable(sSymbol, sCountry, sExchange)
 
-        tSymbol = New TypeSymbol(sSymbol, sCountry, sExchange, IIf(goSecurity.AuthorizedOptionsModule2, enuSymbolType.Optionable, enuSymbolType.stOptionable))
+        tSymbol = New TypeSymbol(sSymbol, sCountry, sExchange, IIf(goSecurity.AuthorizedOptionsModule2, enuSymbolType.enuSymbolTypeOptionableEquityV2, enuSymbolType.enuSymbolTypeOptionableEquity))
 
         If bChain = True Then
             oTimer.Restart()
@@ -448,12 +448,12 @@ Public Class COptionsTelvoDexager
             If bSaveChain Then
                 Dim oDB As CClientDatabase
                 If goSecurity.AuthorizedOptionsModule2 Then
-                    oDB = goDBCD.GetSymbolsDatabase(tSymbol.sCountry, enuSymbolType.Optionable)
+                    oDB = goDBCD.GetSymbolsDatabase(tSymbol.sCountry, enuSymbolType.enuSymbolTypeOptionableEquityV2)
                     If IsValidOptionableV2DB(oDB) = False Then
-                        oDB = goDBCD.GetSymbolsDatabase(tSymbol.sCountry, enuSymbolType.stOption)
+                        oDB = goDBCD.GetSymbolsDatabase(tSymbol.sCountry, enuSymbolType.enuSymbolTypeOption)
                     End If
                 Else
-                    oDB = goDBCD.GetSymbolsDatabase(tSymbol.sCountry, enuSymbolType.stOption)
+                    oDB = goDBCD.GetSymbolsDatabase(tSymbol.sCountry, enuSymbolType.enuSymbolTypeOption)
                 End If
                 ' The flag is written only to a V2 database; the chain file is saved either
                 ' way.
@@ -588,7 +588,7 @@ Public Class COptionsTelvoDexager
             End SyncLock
         Catch ex As Exception
             goOptionsDataTracing.TraceError(sSymbol & ": Update option data thread exception - " & ex.Message)
-            LogException(ex)
+            LogException(ex, False)
         End Try
     End Sub
 
@@ -628,12 +628,12 @@ Public Class COptionsTelvoDexager
                 Dim oMessaged(0) As Boolean
 
                 If goSecurity.AuthorizedOptionsModule2 Then
-                    aTypes(0) = enuSymbolType.Optionable
+                    aTypes(0) = enuSymbolType.enuSymbolTypeOptionableEquityV2
                 Else
-                    aTypes(0) = enuSymbolType.stOptionable
+                    aTypes(0) = enuSymbolType.enuSymbolTypeOptionableEquity
                 End If
 
-                If goGlobals.goLSNSData.IsInstalled(aTypes(0)) = False Then Return False
+                If goGlobals.goLSNSData.IsInstalled(aTypes(0), False) = False Then Return False
 
                 goProcess.ProcessIsCancelable = True
                 goProcess.ProcessMajor = TL("Downloading options modeled data...")
@@ -692,12 +692,12 @@ Public Class COptionsTelvoDexager
 
     ''' <summary>
     ''' Shared, so it uses no instance state. It always reads history under
-    ''' enuSymbolType.Optionable, whichever options module is authorized. Date.MaxValue and
+    ''' enuSymbolType.enuSymbolTypeOptionableEquityV2, whichever options module is authorized. Date.MaxValue and
     ''' Integer.MaxValue request every stored bar.
     ''' </summary>
     Friend Shared Function LoadOptionableHistory(ByVal oOptionable As COptionable) As Boolean
         Dim tSymbol As TypeSymbol
-        tSymbol = New TypeSymbol(oOptionable.Symbol, oOptionable.Country, oOptionable.Exchange, enuSymbolType.Optionable)
+        tSymbol = New TypeSymbol(oOptionable.Symbol, oOptionable.Country, oOptionable.Exchange, enuSymbolType.enuSymbolTypeOptionableEquityV2)
 
         Dim oBars() As TypeBar
         Dim nNumBars As Integer

@@ -314,7 +314,7 @@ Public Class CPatternPlotManager
         Try
 
             Select Case nPropID
-                Case enuGraphProp.EN_ChartZone
+                Case CShort(enuGraphProp.enuGraphPropChartZone)
                     GetProperties = mnChartZone
                 Case Else
                     Throw New ApplicationException("Invalid signal property: " & CType(nPropID, enuGraphProp).ToString)
@@ -333,7 +333,7 @@ Public Class CPatternPlotManager
         Try
 
             Select Case nPropID
-                Case enuGraphProp.EN_ChartZone
+                Case CShort(enuGraphProp.enuGraphPropChartZone)
                     mnChartZone = CType(Value, enuPCDChartZone)
                 Case Else
                     Throw New ApplicationException("Invalid signal property: " & CType(nPropID, enuGraphProp).ToString)
@@ -396,7 +396,7 @@ Public Class CPatternPlotManager
 
             Try
 
-                Type = enuGraphType.gtPATTERNPLOTMANAGER
+                Type = enuGraphType.enuGraphTypePatternAssistant
 
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), s)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & s, False)
@@ -657,8 +657,8 @@ Public Class CPatternPlotManager
         If moPicture Is Nothing _
         Then Exit Sub
 
-        sngPixelDistance = moPicture.XUserToDev(moPicture.RightTBO, enuPCDChartZone.enuPCDChartZoneTop) _
-                            - moPicture.XUserToDev(moPicture.RightTBO - 1, enuPCDChartZone.enuPCDChartZoneTop)
+        sngPixelDistance = moPicture.XUserToDev(moPicture.RightTBO, enuPCDChartZone.enuChartZonePricePlot) _
+                            - moPicture.XUserToDev(moPicture.RightTBO - 1, enuPCDChartZone.enuChartZonePricePlot)
 
         If sngPixelDistance > 25 _
         Then
@@ -695,13 +695,13 @@ Public Class CPatternPlotManager
         sGraphName = MakeGraphName(sPatternName, sPatternKey, dStartDate)
 
         oPlot = CType(moGraphManager.CreateSystemPlot(oDP, oDP.Periodicity, oDP.Compression, "", _
-                                                      sGraphName, enuPlotType.EN_LINE, sProgID, _
+                                                      sGraphName, enuPlotType.enuPlotTypePatterns, sProgID, _
                                                       CType(Me, Object)), CSystemPlotExBase)
 
         oPlot.Terminate(False)
         oPlot.ProgID = sProgID
 
-        oPlot.Initialize(Me, oDP, oDP.Periodicity, oDP.Compression, "", enuPlotType.EN_LINE, enuPCDChartZone.enuPCDChartZoneTop)
+        oPlot.Initialize(Me, oDP, oDP.Periodicity, oDP.Compression, "", enuPlotType.enuPlotTypePatterns, enuPCDChartZone.enuChartZonePricePlot)
 
         oPlot.Name = sGraphName
 
@@ -862,7 +862,7 @@ Public Class CPatternPlotManager
                 oAssist = matAssistantInfo(nLoop)
 
                 For nLoop2 = 0 To oAssist.Length - 1
-                    If oAssist(nLoop2).nPatternType = CPatternBase.enuPatternType.enuPatternTypeAssistant Then
+                    If oAssist(nLoop2).nPatternType = CPatternBase.enuPatternType.enuPatternForming Then
                         If mtPlotSettings.sPatternKey Is Nothing _
                         OrElse mtPlotSettings.sPatternKey.Length = 0 _
                         Then
@@ -879,7 +879,7 @@ Public Class CPatternPlotManager
                         Then
                             fMouseTBOX = moPicture.XUserToDev(oAssist(nLoop2).nEndTBO, mnScale)
 
-                            If oAssist(nLoop2).nDirection = enuPatternDirection.DIR_DOWN Then
+                            If oAssist(nLoop2).nDirection = enuPatternDirection.enuShortCurrent Then
                                 fMouseTBOY = moPicture.YUserToDev(oAssist(nLoop2).fPrice, mnScale) + CSng(mnYOffset + mnBulletSize / 2)
                             Else
                                 fMouseTBOY = moPicture.YUserToDev(oAssist(nLoop2).fPrice, mnScale) - CSng(mnYOffset + mnBulletSize / 2)
@@ -950,7 +950,7 @@ Public Class CPatternPlotManager
         For nLoop = nEndRec To nStartRec Step -1
             If matAssistantInfo(nLoop) IsNot Nothing Then
                 For Each tAssistantInfo As TypeAssistantInfo In matAssistantInfo(nLoop)
-                    If tAssistantInfo.nPatternType = CPatternBase.enuPatternType.enuPatternTypeAssistant Then
+                    If tAssistantInfo.nPatternType = CPatternBase.enuPatternType.enuPatternForming Then
                         If StrComp(tAssistantInfo.sPatternName, tAssistToCheck.sPatternName, CompareMethod.Text) = 0 Then
                             Return CBool(tAssistantInfo.nEndTBO = tAssistToCheck.nEndTBO)
                         End If
@@ -967,7 +967,7 @@ Public Class CPatternPlotManager
             Return CBool(False)
         Else
             For Each tAssistant As TypeAssistantInfo In atRecent
-                If tAssistant.nPatternType = CPatternBase.enuPatternType.enuPatternTypeAssistant Then
+                If tAssistant.nPatternType = CPatternBase.enuPatternType.enuPatternForming Then
                     If StrComp(tAssistant.sPatternKey, sPatternKey, CompareMethod.Text) = 0 _
                     And tAssistant.dStartDate = dStartDate _
                     And tAssistant.dEndDate = dEndDate _
@@ -1015,7 +1015,7 @@ Public Class CPatternPlotManager
         fX1buf = fX1 + (moPicture.XDevToUser(0, mnScale) - moPicture.XDevToUser(CSng(mnBulletSize / 2), mnScale))
         fX2buf = fX1buf + (moPicture.XDevToUser(mnBulletSize, mnScale) - moPicture.XDevToUser(0, mnScale))
 
-        If nDirection = enuPatternDirection.DIR_DOWN Then
+        If nDirection = enuPatternDirection.enuShortCurrent Then
             fY1buf = fY1 + (moPicture.YDevToUser(mnYOffset, mnScale) - moPicture.YDevToUser(0, mnScale))
         Else
             fY1buf = fY1 + (moPicture.YDevToUser(0, mnScale) - moPicture.YDevToUser(mnBulletSize + mnYOffset, mnScale))
@@ -1055,7 +1055,7 @@ Public Class CPatternPlotManager
             For nLoop = nBulletRec To nEndRec
                 If matAssistantInfo(nLoop) IsNot Nothing Then
                     For Each tAssistInfo In matAssistantInfo(nLoop)
-                        If tAssistInfo.nPatternType = CPatternBase.enuPatternType.enuPatternTypeAssistant _
+                        If tAssistInfo.nPatternType = CPatternBase.enuPatternType.enuPatternForming _
                         Then
                             If tAssistInfo.bSelected _
                             Then
@@ -1080,7 +1080,7 @@ Public Class CPatternPlotManager
                 If matAssistantInfo(nLoop) IsNot Nothing Then
                     For Each tAssistantInfo As TypeAssistantInfo In matAssistantInfo(nLoop)
                         If Not MostRecentFormed(tAssistantInfo, atAssistRecent) _
-                        AndAlso tAssistantInfo.nPatternType = CPatternBase.enuPatternType.enuPatternTypeAssistant Then
+                        AndAlso tAssistantInfo.nPatternType = CPatternBase.enuPatternType.enuPatternForming Then
                             If tAssistantInfo.bSelected _
                             Then
                                 bSelected = True
@@ -1124,7 +1124,7 @@ Public Class CPatternPlotManager
             If mtPlotSettings.nAssistantVisibility <> enuPatternVisibility.enuPatternVisibilityMostRecent _
             Then
                 For Each tAssistInfo In matAssistantInfo(moActivePattern.EndRec)
-                    If tAssistInfo.nPatternType = CPatternBase.enuPatternType.enuPatternTypeAssistant _
+                    If tAssistInfo.nPatternType = CPatternBase.enuPatternType.enuPatternForming _
                     And tAssistInfo.nDirection = moActivePattern.Direction _
                     Then
                         If mtPlotSettings.nPatternVisibility <> enuPatternVisibility.enuPatternVisibilityAll _
@@ -1138,7 +1138,7 @@ Public Class CPatternPlotManager
                 DrawAssistantText(sPatternNames)
             Else
                 For Each tAssistInfoToReturn In matAssistantInfo(moActivePattern.EndRec)
-                    If tAssistInfoToReturn.nPatternType = CPatternBase.enuPatternType.enuPatternTypeAssistant _
+                    If tAssistInfoToReturn.nPatternType = CPatternBase.enuPatternType.enuPatternForming _
                     And tAssistInfoToReturn.nDirection = moActivePattern.Direction _
                     Then
                         If MostRecentAssistant(tAssistInfoToReturn.sPatternKey, tAssistInfoToReturn.dStartDate, tAssistInfoToReturn.dEndDate, atAssistRecent) _
@@ -1169,7 +1169,7 @@ Public Class CPatternPlotManager
         sngRelBufferCoeff = 0.5! / mnBitmapSize
 
         If bSelected = False Then
-            If nDirection = enuPatternDirection.DIR_DOWN Then
+            If nDirection = enuPatternDirection.enuShortCurrent Then
                 fY1 = sngRelBufferCoeff
                 fY2 = 0.5! - sngRelBufferCoeff
             Else
@@ -1189,9 +1189,9 @@ Public Class CPatternPlotManager
         fX1Dev = moPicture.XUserToDev(fX, mnScale)
         fy1dev = moPicture.YUserToDev(fY, mnScale)
 
-        moPicture.DrawScale = enuPCDChartZone.enuPCDChartZoneBottom
+        moPicture.DrawScale = enuPCDChartZone.enuChartZoneVolumePlot
 
-        If nDirection = enuPatternDirection.DIR_DOWN Then
+        If nDirection = enuPatternDirection.enuShortCurrent Then
             fy1dev = fy1dev + mnYOffset
         Else
             fy1dev = fy1dev - (mnBulletSize + mnYOffset)
@@ -1210,9 +1210,9 @@ Public Class CPatternPlotManager
 
         If moPicture Is Nothing Then Exit Sub
 
-        moPicture.DrawScale = enuPCDChartZone.enuPCDChartZoneBottom
+        moPicture.DrawScale = enuPCDChartZone.enuChartZoneVolumePlot
 
-        If moActivePattern.Direction = enuPatternDirection.DIR_DOWN Then
+        If moActivePattern.Direction = enuPatternDirection.enuShortCurrent Then
             fYPrice = moPicture.YUserToDev(moActivePattern.PriceLevel, mnScale) + mnYOffset
         Else
             fYPrice = moPicture.YUserToDev(moActivePattern.PriceLevel, mnScale) - (mnBulletSize + mnYOffset)
@@ -1237,14 +1237,14 @@ Public Class CPatternPlotManager
                 enumTextFormat = enuTextFormat.enuTextFormatLeft
                 fOffSet = fOffsetLeft
             Else
-                enumTextFormat = enuTextFormat.enuTextFormatUpperLeft
+                enumTextFormat = enuTextFormat.enuTextFormatLeftTop
                 fOffSet = fOffsetRight
             End If
         Else
             If sngDistToLeft < 200 Then
                 ' The active pattern exists before the data check, so selection and drawing always
                 ' have an object to query.
-                enumTextFormat = enuTextFormat.enuTextFormatUpperLeft
+                enumTextFormat = enuTextFormat.enuTextFormatLeftTop
                 fOffSet = fOffsetRight
             Else
                 enumTextFormat = enuTextFormat.enuTextFormatLeft
@@ -1254,7 +1254,7 @@ Public Class CPatternPlotManager
             End If
         End If
 
-        moPicture.Text(sPatternDescs, fOffSet, fYPrice, , , mtPlotSettings.nAssistantTextColor, , enumTextFormat)
+        moPicture.Text(sPatternDescs, fOffSet, fYPrice, 0, 0, mtPlotSettings.nAssistantTextColor, Nothing, enumTextFormat)
 
     End Sub
 
@@ -1270,7 +1270,7 @@ Public Class CPatternPlotManager
             For nLoop = nPatternRec To nEndRec
                 If matAssistantInfo(nLoop) IsNot Nothing Then
                     For Each tAssistInfo In matAssistantInfo(nLoop)
-                        If tAssistInfo.nPatternType = CPatternBase.enuPatternType.enuPatternTypeAssistant Then
+                        If tAssistInfo.nPatternType = CPatternBase.enuPatternType.enuPatternForming Then
                             DrawPattern(tAssistInfo.oPlot, fOri_X, fOri_Y, fWidth, fHeight, nStartRec, nEndRec)
                         End If
                     Next
@@ -1280,7 +1280,7 @@ Public Class CPatternPlotManager
             For nLoop = nEndRec To nPatternRec Step -1
                 If matAssistantInfo(nLoop) IsNot Nothing Then
                     For Each tAssistInfo In matAssistantInfo(nLoop)
-                        If tAssistInfo.nPatternType = CPatternBase.enuPatternType.enuPatternTypeAssistant Then
+                        If tAssistInfo.nPatternType = CPatternBase.enuPatternType.enuPatternForming Then
                             If Not MostRecentFormed(tAssistInfo, atAssistRecent) Then
                                 DrawPattern(tAssistInfo.oPlot, fOri_X, fOri_Y, fWidth, fHeight, nStartRec, nEndRec)
 
@@ -1307,15 +1307,15 @@ Public Class CPatternPlotManager
                     For Each tAssistInfo In matAssistantInfo(nLoop)
                         If tAssistInfo.nFormRec >= nStartRec And tAssistInfo.nFormRec <= nEndRec Then
                             Select Case tAssistInfo.nPatternType
-                                Case CPatternBase.enuPatternType.enuPatternTypeAssistant
+                                Case CPatternBase.enuPatternType.enuPatternForming
                                     If tAssistInfo.nFormRec >= nStartRec And tAssistInfo.nFormRec <= nEndRec And tAssistInfo.nEndRec > nEndRec Then
                                         DrawPattern(tAssistInfo.oPlot, fOri_X, fOri_Y, fWidth, fHeight, nStartRec, nEndRec)
                                     End If
-                                Case CPatternBase.enuPatternType.enuPatternTypePattern
+                                Case CPatternBase.enuPatternType.enuPatternFormed
                                     If tAssistInfo.nFormRec >= nStartRec And tAssistInfo.nFormRec <= nEndRec And tAssistInfo.nEndRec >= nEndRec Then
                                         DrawPattern(tAssistInfo.oPlot, fOri_X, fOri_Y, fWidth, fHeight, nStartRec, nEndRec)
                                     End If
-                                Case CPatternBase.enuPatternType.enuPatternTypeCandleStick
+                                Case CPatternBase.enuPatternType.enuPatternExpired
                                     If tAssistInfo.nEndRec >= nEndRec And tAssistInfo.nFormRec <= nEndRec Then
                                         DrawPattern(tAssistInfo.oPlot, fOri_X, fOri_Y, fWidth, fHeight, nStartRec, nEndRec)
                                     End If
@@ -1336,12 +1336,12 @@ Public Class CPatternPlotManager
 
         If moPivotPlot IsNot Nothing _
         Then
-            DrawPattern(CType(moPivotPlot, IOTSystemPlotEx), fOri_X, fOri_Y, fWidth, fHeight, nStartRec, nEndRec)
+            DrawPattern(CType(moPivotPlot, CSystemPlotExBase), fOri_X, fOri_Y, fWidth, fHeight, nStartRec, nEndRec)
         End If
 
     End Sub
 
-    Private Sub DrawPattern(ByVal oPlot As IOTSystemPlotEx, ByVal fOri_X As Single, ByVal fOri_Y As Single, ByVal fWidth As Single, ByVal fHeight As Single, ByVal nStartRec As Integer, ByVal nEndRec As Integer)
+    Private Sub DrawPattern(ByVal oPlot As CSystemPlotExBase, ByVal fOri_X As Single, ByVal fOri_Y As Single, ByVal fWidth As Single, ByVal fHeight As Single, ByVal nStartRec As Integer, ByVal nEndRec As Integer)
         Const sPROC As String = "DrawPattern"
         Dim nLoop2 As Integer
 
@@ -1354,14 +1354,14 @@ Public Class CPatternPlotManager
     Private Function MostRecentFormed(ByVal tCompAssistInfo As TypeAssistantInfo, ByVal atRecent() As TypeAssistantInfo) As Boolean
         Const sPROC As String = "MostRecentFormed"
 
-        If tCompAssistInfo.nPatternType <> CPatternBase.enuPatternType.enuPatternTypeAssistant _
+        If tCompAssistInfo.nPatternType <> CPatternBase.enuPatternType.enuPatternForming _
         Then Return False
 
         If atRecent Is Nothing Then
             Return CBool(False)
         Else
             For Each tAssistantInfo As TypeAssistantInfo In atRecent
-                If tAssistantInfo.nPatternType = CPatternBase.enuPatternType.enuPatternTypeAssistant Then
+                If tAssistantInfo.nPatternType = CPatternBase.enuPatternType.enuPatternForming Then
                     If StrComp(tAssistantInfo.sPatternName, tCompAssistInfo.sPatternName, CompareMethod.Text) = 0 _
                     And tAssistantInfo.nTerm = tCompAssistInfo.nTerm _
                     Then
@@ -1400,7 +1400,7 @@ Public Class CPatternPlotManager
             ReDim fPivotPercent(0)
             fPivotPercent(0) = 1
 
-            If mtPlotSettings.nPivotTerm = enuTerm.EN_TERM_OFF _
+            If mtPlotSettings.nPivotTerm = enuTerm.enuTermNone _
             Then Exit Sub
 
             If moDP Is Nothing _
@@ -1409,7 +1409,7 @@ Public Class CPatternPlotManager
 
             moPivotPlot = SetupSystemPlot("PivotPoints", "None", moDP.Date(0), "CPatternPlotManager", moDP)
 
-            With moDP.GetDPCalculation(enuDPCalculationType.EN_STATS_PIVOT_POINTS, mtPlotSettings.nPivotTerm, fPivotPercent)
+            With moDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationTypePivotPoints, mtPlotSettings.nPivotTerm, fPivotPercent)
                 nUpPivot = .ArrayIntegerData(0)
                 nDownPivot = .ArrayIntegerData(1)
             End With
@@ -1491,7 +1491,7 @@ Public Class CPatternPlotManager
                 End If
             Next
 
-            moPivotPlot.PlotPricePolyLine(nPivots, fPivotPrices, nCount, RGB(0, 102, 153))
+            moPivotPlot.PlotPricePolyLine(nPivots, fPivotPrices, nCount, RGB(0, 102, 153), enuLineStyle.enuLineStyleSolid, 1)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), s)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & s, False)

@@ -33,6 +33,19 @@ Public Class CSubscription
     Private matEntitlements() As TypeEntitlementItem
 #End Region
 
+    Public Sub New()
+    End Sub
+
+    ''' <summary>A subscription from its entitlement string ("Name:..."), with its market and last-updated dates.</summary>
+    Public Sub New(ByVal sEntitlements As String, ByVal dMarketDate As Date, ByVal dLastUpdated As Date)
+        Dim bOneTime As Boolean
+        Dim sProduct As String = String.Empty
+        msEntitlements = sEntitlements
+        mdMarketDate = dMarketDate
+        mdLastUpdated = dLastUpdated
+        ParseEntitlements(sEntitlements, msName, msType, mbIntradayUpdates, bOneTime, sProduct, matEntitlements, mnNumEntitlements)
+    End Sub
+
 #Region "Public Properties"
 
     ''' <summary>

@@ -7,7 +7,6 @@ Imports EldeLin.modMain
 Imports EldeLin.modLocalize
 Imports EldeLin.modGeneral
 Imports EldeLin.OSDataBaseCursorConcurrencyEnum
-Imports EldeLin.ILanraFenList
 Imports EldeLin.ILanraFenList.enuListType
 Imports OSUtility.modAppUtils
 Imports OSUtility.modDBUtils
@@ -25,6 +24,51 @@ Partial Public Class CSymbolList
     Implements EldeLin.ILanraFenList
 
 #Region " Object Members "
+    Public Sub New()
+    End Sub
+
+    Public Sub New(ByVal sListName As String)
+        msListName = sListName
+    End Sub
+
+    Public Sub New(ByVal sListName As String, ByVal sFolderID As String)
+        msListName = sListName
+        msFolderID = sFolderID
+    End Sub
+
+    Private msListID As String = String.Empty
+    Private msListName As String = String.Empty
+    Private msParentListID As String = String.Empty
+    Private msFolderID As String = String.Empty
+    Private msFolderLookupID As String = String.Empty
+    Private msDescription As String = String.Empty
+    Private msProfile As String = String.Empty
+    Private msScript As String = String.Empty
+    Private msSQLText As String = String.Empty
+    Private msSortCriteria As String = String.Empty
+    Private msSortOrder As String = String.Empty
+    Private msTemplate As String = String.Empty
+    Private msVTGroupName As String = String.Empty
+    Private mcBasedOn As Char
+    Private mnListType As ILanraFenList.enuListType
+    Private mnPeriodicity As enuPeriodicity
+    Private mnCompression As Integer
+    Private mnUpdateInterval As Integer
+    Private mnTopSymbolsCount As Integer
+    Private mnPassedCount As Integer
+    Private mbIsAnalyzed As Boolean
+    Private mbIsAlwaysAnalyzed As Boolean
+    Private mbIsEditable As Boolean
+    Private mbIsViewable As Boolean
+    Private mbIsDeletable As Boolean
+    Private mbIsQueryBased As Boolean
+    Private mbDynamicScanList As Boolean
+    Private mbUpdatePeriodically As Boolean
+    Private mdLastCalculated As Date
+    Private mdLastEdited As Date
+    Private moSymbols As DataTable
+    Private mcolCriteriaRules As CCriteriaRuleCollection
+    Private mcolSubListColl As CSymbolListCollection
     Private moSortCriteria As CCriteriaRule      'sort criteria of the list
     Private maoStartListsInfo As New Generic.List(Of CStartListInfo)     'static list of lists information
     Private moStartLists As CSymbolListCollection    'static list of lists
@@ -73,7 +117,7 @@ Partial Public Class CSymbolList
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public ReadOnly Property Lists() As CSymbolListCollection Implements ILanraFenList.Lists
+    Public ReadOnly Property Lists() As CSymbolListCollection
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -94,7 +138,7 @@ Partial Public Class CSymbolList
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public ReadOnly Property StartLists() As CSymbolListCollection Implements ILanraFenList.StartLists
+    Public ReadOnly Property StartLists() As CSymbolListCollection
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -125,7 +169,7 @@ Partial Public Class CSymbolList
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property CriteriaRules() As CCriteriaRuleCollection Implements ILanraFenList.CriteriaRules
+    Public Property CriteriaRules() As CCriteriaRuleCollection
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -148,7 +192,7 @@ Partial Public Class CSymbolList
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks>A technical or fundamental rule for sorting symbols</remarks>
-    Public Property SortCriteria() As CCriteriaRule Implements ILanraFenList.SortCriteria
+    Public Property SortCriteria() As CCriteriaRule
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -169,7 +213,7 @@ Partial Public Class CSymbolList
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks>Can be moved to ILanraFenList</remarks>
-    Public ReadOnly Property HasSortCriteria() As Boolean Implements ILanraFenList.HasSortCriteria
+    Public ReadOnly Property HasSortCriteria() As Boolean
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -188,7 +232,7 @@ Partial Public Class CSymbolList
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property SortOrder() As String Implements ILanraFenList.SortOrder
+    Public Property SortOrder() As String
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -234,7 +278,7 @@ Partial Public Class CSymbolList
     ''' @Preconditions: None
     ''' @Postconditions: None
     ''' </remarks>
-    Public Property DynamicScanList() As Boolean Implements ILanraFenList.DynamicScanList
+    Public Property DynamicScanList() As Boolean
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -260,7 +304,7 @@ Partial Public Class CSymbolList
     ''' @Preconditions: None
     ''' @Postconditions: None
     ''' </remarks>
-    Public ReadOnly Property LastCriteriaRule() As CCriteriaRule Implements ILanraFenList.LastCriteriaRule
+    Public ReadOnly Property LastCriteriaRule() As CCriteriaRule
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -325,7 +369,7 @@ Partial Public Class CSymbolList
             ReDim aoSymbols(moStaticSymbols.Count - 1)
             For Each sSymbol As String In moStaticSymbols
                 ' The country comes from GlobalCountry and the exchange is left blank.
-                aoSymbols(nIndex) = New CNSSymbol(sSymbol, GlobalCountry, "", enuSymbolType.enuSecurity)
+                aoSymbols(nIndex) = New CNSSymbol(sSymbol, GlobalCountry, "", enuSymbolType.enuSymbolTypeStock)
                 nIndex += 1
             Next
             Return nIndex
@@ -410,7 +454,7 @@ Partial Public Class CSymbolList
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property ListName() As String Implements ILanraFenList.ListName
+    Public Property ListName() As String Implements ILanraFenList.Name
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -436,7 +480,7 @@ Partial Public Class CSymbolList
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks>Shortname consists of 1) the word "list" and an underscore ("_") prefix and the List ID(ScanList Property) postfix</remarks>
-    Public ReadOnly Property ListShortName() As String Implements ILanraFenList.ListShortName
+    Public ReadOnly Property ListShortName() As String
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -465,7 +509,7 @@ Partial Public Class CSymbolList
     ''' @Preconditions: Name is valid
     ''' @Postconditions: Valid List File Name is returned
     ''' </remarks>
-    Public ReadOnly Property ListFileName() As String Implements ILanraFenList.ListFileName
+    Public ReadOnly Property ListFileName() As String
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -527,7 +571,7 @@ Partial Public Class CSymbolList
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property ListID() As String Implements ILanraFenList.ListId
+    Public Property ListID() As String Implements ILanraFenList.Id
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -555,15 +599,15 @@ Partial Public Class CSymbolList
             Try
                 Dim sListTypeName As String = ""
                 Select Case ListType
-                    Case enuListType.enuSystem
+                    Case ILanraFenList.enuListType.enuSystemList
                         sListTypeName = "SysList"
-                    Case enuListType.enuUser
+                    Case ILanraFenList.enuListType.enuCustomList
                         sListTypeName = "CustList"
-                    Case enuListType.enuIGVSystem
+                    Case ILanraFenList.enuListType.enuIndustryGroupList
                         sListTypeName = "IGList"
-                    Case enuListType.enuCustomGroup
+                    Case ILanraFenList.enuListType.enuCustomGroup
                         sListTypeName = "CustGroup"
-                    Case enuListType.enuStatic
+                    Case ILanraFenList.enuListType.enuStaticSymbolList
                         sListTypeName = "StatList"
                 End Select
                 ' For example, a user list with ID "-5" gives "CustList-5". Types not listed
@@ -582,7 +626,7 @@ Partial Public Class CSymbolList
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property ParentListID() As String Implements ILanraFenList.ParentListId
+    Public Property ParentListID() As String
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -603,7 +647,7 @@ Partial Public Class CSymbolList
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks>CAN be MOVED to ILanraFenList</remarks>
-    Public Property FolderID() As String Implements ILanraFenList.FolderId
+    Public Property FolderID() As String
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -624,7 +668,7 @@ Partial Public Class CSymbolList
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks>CAN be MOVED to ILanraFenList</remarks>
-    Public Property FolderLookupID() As String Implements ILanraFenList.FolderLookupId
+    Public Property FolderLookupID() As String
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -645,7 +689,7 @@ Partial Public Class CSymbolList
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property Description() As String Implements ILanraFenList.Description
+    Public Property Description() As String
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -666,7 +710,7 @@ Partial Public Class CSymbolList
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property Profile() As String Implements ILanraFenList.Profile
+    Public Property Profile() As String
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -708,7 +752,7 @@ Partial Public Class CSymbolList
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks>Can be recycled into the program </remarks>
-    Public Property SortCriteriaText() As String Implements ILanraFenList.SortCriteriaText
+    Public Property SortCriteriaText() As String
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -780,7 +824,7 @@ Partial Public Class CSymbolList
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks>Can be moved to ILanraFen; This will be depreciated</remarks>
-    Public Property UpdatePeriodically() As Boolean Implements ILanraFenList.UpdatePeriodically
+    Public Property UpdatePeriodically() As Boolean
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -801,7 +845,7 @@ Partial Public Class CSymbolList
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property UpdateInterval() As Integer Implements ILanraFenList.UpdateInterval
+    Public Property UpdateInterval() As Integer
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -822,7 +866,7 @@ Partial Public Class CSymbolList
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public ReadOnly Property SQLTextActive() As String Implements ILanraFenList.SQLTextActive
+    Public ReadOnly Property SQLTextActive() As String
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -936,7 +980,7 @@ Partial Public Class CSymbolList
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property IsAnalyzed() As Boolean Implements ILanraFenList.IsAnalyzed
+    Public Property IsAnalyzed() As Boolean
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -1000,7 +1044,7 @@ Partial Public Class CSymbolList
     ''' @Preconditions: None
     ''' @Postconditions: None
     ''' </remarks>
-    Public Property IsAlwaysAnalyzed() As Boolean
+    Public Property IsAlwaysAnalyzed() As Boolean Implements ILanraFenList.IsAlwaysAnalyzed
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -1025,7 +1069,7 @@ Partial Public Class CSymbolList
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks>Can be moved to julian.</remarks>
-    Public Property IsQueryBased() As Boolean Implements ILanraFenList.IsQueryBased
+    Public Property IsQueryBased() As Boolean
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -1049,7 +1093,7 @@ Partial Public Class CSymbolList
     ''' This Property applies to any type of list. It is an inherited property dependent BasedOn symbol group
     ''' properties
     ''' </remarks>
-    Public Property BasedOn() As String Implements ILanraFenList.BasedOn
+    Public Property BasedOn() As String
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -1113,11 +1157,11 @@ Partial Public Class CSymbolList
     ''' <returns></returns>
     ''' <remarks>
     ''' </remarks>
-    Public ReadOnly Property IsStatic() As Boolean
+    Public ReadOnly Property IsStatic() As Boolean Implements ILanraFenList.IsStatic
         Get
             Dim sNativeInfo As String = String.Empty
             Try
-                Return ListType = enuListType.enuStatic
+                Return ListType = ILanraFenList.enuListType.enuStaticSymbolList
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
@@ -1136,7 +1180,7 @@ Partial Public Class CSymbolList
         Get
             Dim sNativeInfo As String = String.Empty
             Try
-                Return ListType = enuListType.enuCustomGroup
+                Return ListType = ILanraFenList.enuListType.enuCustomGroup
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
@@ -1155,7 +1199,7 @@ Partial Public Class CSymbolList
         Get
             Dim sNativeInfo As String = String.Empty
             Try
-                Return ListType = enuListType.enuPairTrader
+                Return ListType = ILanraFenList.enuListType.enuPairTrader
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
@@ -1174,7 +1218,7 @@ Partial Public Class CSymbolList
         Get
             Dim sNativeInfo As String = String.Empty
             Try
-                Return ListType = enuListType.enuOmniVest
+                Return ListType = ILanraFenList.enuListType.enuOmniVest
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
@@ -1193,7 +1237,7 @@ Partial Public Class CSymbolList
     ''' @Preconditions: None
     ''' @Postconditions: None
     ''' </remarks>
-    Public ReadOnly Property IsIndustryGroup() As Boolean
+    Public ReadOnly Property IsIndustryGroup() As Boolean Implements ILanraFenList.IsIndustryGroup
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -1222,7 +1266,7 @@ Partial Public Class CSymbolList
     ''' @Preconditions: at least one sort criteria rule exists
     ''' @Postconditions: list based on technical criteria will be returned
     ''' </remarks>
-    Public ReadOnly Property IsPureTechnical() As Boolean
+    Public ReadOnly Property IsPureTechnical() As Boolean Implements ILanraFenList.IsPureTechnical
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -1279,7 +1323,7 @@ Partial Public Class CSymbolList
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property ListType() As enuListType Implements ILanraFenList.ListType
+    Public Property ListType() As ILanraFenList.enuListType Implements ILanraFenList.ListType
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -1288,7 +1332,7 @@ Partial Public Class CSymbolList
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
-        Set(ByVal Value As enuListType)
+        Set(ByVal Value As ILanraFenList.enuListType)
             mnListType = Value
         End Set
     End Property
@@ -1338,7 +1382,7 @@ Partial Public Class CSymbolList
 
                 For Each oList In StartLists
                     ' True when any start list has a type other than user or system.
-                    If oList.ListType <> enuUser AndAlso oList.ListType <> enuSystem Then
+                    If oList.ListType <> enuCustomList AndAlso oList.ListType <> enuSystemList Then
                         Return True
                     End If
                 Next
@@ -1357,7 +1401,7 @@ Partial Public Class CSymbolList
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks> may want to move to MG_SYMNUM formula at some point in the future </remarks>
-    Public Property Count() As Integer Implements ILanraFenList.Count
+    Public Property Count() As Integer
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -1379,7 +1423,7 @@ Partial Public Class CSymbolList
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property Periodicity() As enuPeriodicity Implements ILanraFenList.Periodicity
+    Public Property Periodicity() As enuPeriodicity
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -1401,7 +1445,7 @@ Partial Public Class CSymbolList
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property Compression() As Integer Implements ILanraFenList.Compression
+    Public Property Compression() As Integer
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -1422,7 +1466,7 @@ Partial Public Class CSymbolList
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks>setting the passed counter property</remarks>
-    Public Property CountText() As String Implements ILanraFenList.CountString
+    Public Property CountText() As String
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -1446,7 +1490,7 @@ Partial Public Class CSymbolList
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property LastEdited() As Date Implements ILanraFenList.LastEdited
+    Public Property LastEdited() As Date
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -1576,7 +1620,7 @@ Partial Public Class CSymbolList
     ''' <param name="oSymbolList">List type object</param>
     ''' <returns>List type object</returns>
     ''' <remarks> may want to collapse into a passed collection count property in future if the symbols table is normalized </remarks>
-    Public Function AddList(ByVal oSymbolList As CSymbolList) As CSymbolList Implements ILanraFenList.AddList
+    Public Function AddList(ByVal oSymbolList As CSymbolList) As CSymbolList
         Dim sNativeInfo As String = String.Empty
         Try
             Lists.AddList(oSymbolList)
@@ -1728,7 +1772,7 @@ Partial Public Class CSymbolList
         Try
             ' Uses SQLText, so sorted query-based lists count only symbols with a stored sort
             ' value.
-            goDBCD.GetNumSymbolSQL(enuSymbolType.enuSecurity, SQLText, True, nNumSymbols)
+            goDBCD.GetNumSymbolSQL(enuSymbolType.enuSymbolTypeStock, SQLText, True, nNumSymbols)
             Return (nNumSymbols > 0)
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1746,7 +1790,7 @@ Partial Public Class CSymbolList
     ''' <remarks>
     ''' </remarks>
     Public Function GetSymbols(ByRef atSymbols() As tSymbol, ByRef nNumSymbols As Integer, _
-        ByVal bTopMembersOnly As Boolean) As Boolean
+        ByVal bTopMembersOnly As Boolean) As Boolean Implements ILanraFenList.GetSymbols
         Dim sNativeInfo As String = String.Empty
         Dim aoSymbols() As TypeSymbol
         Try
@@ -1783,7 +1827,7 @@ Partial Public Class CSymbolList
     ''' <remarks>
     ''' </remarks>
     Public Function GetSymbols(ByRef atSymbols() As TypeSymbol, _
-         ByRef nNumSymbols As Integer, ByVal bTopMembersOnly As Boolean) As Boolean Implements ILanraFenList.GetSymbols
+         ByRef nNumSymbols As Integer, ByVal bTopMembersOnly As Boolean) As Boolean
         Dim sNativeInfo As String = String.Empty
         Try
             ' Static lists are read through the list manager; all other lists query the
@@ -1793,7 +1837,7 @@ Partial Public Class CSymbolList
             Else
                 ' bTopMembersOnly chooses SQLText, which for sorted query-based lists adds the
                 ' ScanSortValues membership test. SQLTextBasic leaves that test out.
-                goDBCD.GetSymbolListSQL(GlobalCountry, enuSymbolType.enuSecurity, _
+                goDBCD.GetSymbolListSQL(GlobalCountry, enuSymbolType.enuSymbolTypeStock, _
                     If(bTopMembersOnly, SQLText, SQLTextBasic), Not IsQueryBased, True, _
                     atSymbols, nNumSymbols)
             End If
@@ -1814,7 +1858,7 @@ Partial Public Class CSymbolList
     ''' <remarks>
     ''' </remarks>
     'd4152 d4163
-    Public Function GetSymbolsUsedInVb60(ByRef atTSymbols() As tSymbol, ByRef nNumSymbols As Integer) As Boolean Implements ILanraFenList.GetSymbolsUsedInVb60
+    Public Function GetSymbolsUsedInVb60(ByRef atTSymbols() As tSymbol, ByRef nNumSymbols As Integer) As Boolean
         Dim sNativeInfo As String = String.Empty
         Dim aoSymbols() As TypeSymbol
         Try
@@ -1875,7 +1919,7 @@ Partial Public Class CSymbolList
                     sSQL = String.Format("SELECT [Symbols].[Symbol] AS [Symbol], [Symbols].[Country] AS [Country], [Symbols].[Exchange] AS [Exchange], [Symbols].[Type] AS [Type], [Symbols].[Name] AS [Name], [Classification], [OmniDataClass], [MGSECT], [MG_IG2], [MG_IG3], [ScanSortValues].[Value] AS [Value] FROM (([Symbols] LEFT JOIN [ScanSymbols] ON [Symbols].[Symbol] = [ScanSymbols].[Symbol]) LEFT JOIN [ScanSortValues] ON [Symbols].[Symbol] = [ScanSortValues].[Symbol]) WHERE [ListId]={0} AND ({1}) ORDER BY [Value] {2}, [Symbols].[Symbol] ASC", ListID, SQLTextActive, SortOrder)
                 End If
             End If
-            goDBCD.GetSymbolListFullSQL(GlobalCountry, enuSymbolType.enuSecurity, sSQL, aoSymbols, 0)
+            goDBCD.GetSymbolListFullSQL(GlobalCountry, enuSymbolType.enuSymbolTypeStock, sSQL, aoSymbols, 0)
 
             ' Sized for all rows. After duplicates are dropped, only the first nNumSymbols
             ' entries are filled.
@@ -2095,7 +2139,7 @@ Partial Public Class CSymbolList
                     End If
 
                     'create the new formula
-                    goTechnicalScans.SaveFormulaToVBAPath(ListFileName, If(mbDynamicScanList, CTechnicalScans.enuScanFormulaType.enuDefaultDynamic, CTechnicalScans.enuScanFormulaType.enuBoolean), ListFileName & "_" & (nRuleIndex + 1).ToString, sFormula)
+                    goTechnicalScans.SaveFormulaToVBAPath(ListFileName, If(mbDynamicScanList, CTechnicalScans.enuScanFormulaType.enuTechnicalFormula, CTechnicalScans.enuScanFormulaType.enuBoolArray), ListFileName & "_" & (nRuleIndex + 1).ToString, sFormula)
                 Else
                     goFundamentalScans.ParseScript(oRule, sErrors)
                 End If
@@ -2350,7 +2394,7 @@ Partial Public Class CSymbolList
     ''' This check may not be enough, some types of lists may not be
     ''' compatable with having priority (which is what turns on Is inAnalyzable
     ''' </remarks>
-    Public ReadOnly Property IsAnalyzable() As Boolean Implements ILanraFenList.IsAnalyzable
+    Public ReadOnly Property IsAnalyzable() As Boolean
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -2369,7 +2413,7 @@ Partial Public Class CSymbolList
     ''' <param name="bShowProgress">True for showing the progress bar otherwise False</param>
     ''' <returns></returns>
     ''' <remarks>ILanraFenListsMGR Code</remarks>
-    Public Function Evaluate(ByVal bShowProgress As Boolean) As Boolean Implements ILanraFenList.Evaluate
+    Public Function Evaluate(ByVal bShowProgress As Boolean) As Boolean
         Dim oFilterSymbol As TypeSymbol
         Dim oSortSymbols() As TypeSymbol, nNumSortSymbols As Integer
         Dim sSQL As String
@@ -2397,7 +2441,7 @@ Partial Public Class CSymbolList
             'reset the current list
             mnPassedCount = 0
 
-            oConn = goDBCD.GetSymbolsDatabase(GlobalCountry, enuSymbolType.enuSecurity)
+            oConn = goDBCD.GetSymbolsDatabase(GlobalCountry, enuSymbolType.enuSymbolTypeStock)
             goSymbolListManager.ResetList(Me)
 
             ' Query-based lists store no symbols here; only their matching count is computed.
@@ -2445,7 +2489,7 @@ Partial Public Class CSymbolList
                                 oPassed.Add(oSortSymbols(nSymbol).sSymbol, oSortSymbols(nSymbol))
 
                                 'make sure that the static symbol exists in the database
-                                If oStartList.IsStatic Then goDBCD.GetSymbolsDatabase(GlobalCountry, enuSymbolType.enuSecurity).CheckAddSymbol(oSortSymbols(nSymbol), False, 0)
+                                If oStartList.IsStatic Then goDBCD.GetSymbolsDatabase(GlobalCountry, enuSymbolType.enuSymbolTypeStock).CheckAddSymbol(oSortSymbols(nSymbol), False, 0)
                             Next nSymbol
 
                             ' Each start list that returned symbols adds its SQL followed by "
@@ -2641,7 +2685,7 @@ Partial Public Class CSymbolList
                             ' them.
                             If oStartList.GetSymbols(oSortSymbols, nNumSortSymbols, False) Then
                                 For nSymbol = 0 To nNumSortSymbols - 1
-                                    goDBCD.GetSymbolsDatabase(GlobalCountry, enuSymbolType.enuSecurity).CheckAddSymbol(oSortSymbols(nSymbol), False, 0)
+                                    goDBCD.GetSymbolsDatabase(GlobalCountry, enuSymbolType.enuSymbolTypeStock).CheckAddSymbol(oSortSymbols(nSymbol), False, 0)
                                 Next
                             End If
 
@@ -3106,27 +3150,27 @@ Partial Public Class CSymbolList
     ''' </summary>
     ''' <param name="nListType"></param>
     ''' <remarks></remarks>
-    Public Sub SetDefaultProperties(ByVal nListType As enuListType)
+    Public Sub SetDefaultProperties(ByVal nListType As ILanraFenList.enuListType)
         Dim sNativeInfo As String = String.Empty
         Try
             Select Case nListType
-                Case enuListType.enuPairTrader
+                Case ILanraFenList.enuListType.enuPairTrader
                     ' Pair trader lists get the custom-list defaults, which set enuUser, so
                     ' their own type is set again afterwards. Types not listed here leave the
                     ' properties unchanged.
                     SetDefaultCustomListProperties()
-                    ListType = enuListType.enuPairTrader
+                    ListType = ILanraFenList.enuListType.enuPairTrader
                     'LanraFen System Lists:
                     'for Intraday/IGV data
-                Case enuListType.enuUser
+                Case ILanraFenList.enuListType.enuCustomList
                     SetDefaultCustomListProperties()
-                Case enuListType.enuIGVSystem
+                Case ILanraFenList.enuListType.enuIndustryGroupList
                     SetDefaultSystemListProperties()
-                Case enuListType.enuSystem
+                Case ILanraFenList.enuListType.enuSystemList
                     SetDefaultSystemListProperties()
-                Case enuListType.enuStatic
+                Case ILanraFenList.enuListType.enuStaticSymbolList
                     SetDefaultStaticListProperties()
-                Case enuListType.enuCustomGroup
+                Case ILanraFenList.enuListType.enuCustomGroup
                     SetDefaultGroupListProperties()
             End Select
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
@@ -3187,13 +3231,13 @@ Partial Public Class CSymbolList
                             Return False
                         End If
                     Case enuTimeframeFilter.enuAllEndOfDay
-                        If oRule.Timeframe.Periodicity <> enuPeriodicity.enuMinute AndAlso oRule.Timeframe.Periodicity <> enuPeriodicity.enuTick Then
+                        If oRule.Timeframe.Periodicity <> enuPeriodicity.enuPeriodMinutes AndAlso oRule.Timeframe.Periodicity <> enuPeriodicity.enuPeriodTicks Then
                             bContains = True
                         ElseIf bOnlyThisTimeframe Then
                             Return False
                         End If
                     Case enuTimeframeFilter.enuAllIntraday
-                        If oRule.Timeframe.Periodicity = enuPeriodicity.enuMinute OrElse oRule.Timeframe.Periodicity = enuPeriodicity.enuTick Then
+                        If oRule.Timeframe.Periodicity = enuPeriodicity.enuPeriodMinutes OrElse oRule.Timeframe.Periodicity = enuPeriodicity.enuPeriodTicks Then
                             bContains = True
                         ElseIf bOnlyThisTimeframe Then
                             Return False
@@ -3269,7 +3313,7 @@ Partial Public Class CSymbolList
                 If oRule.Timeframe.TimeBased Then
                     ' enuNone means no timeframe has been picked yet. If no rule is time
                     ' based, the period is returned in its initial state.
-                    If oMinTimeframe.Periodicity = enuPeriodicity.enuNone OrElse oRule.Timeframe.CompareTo(oMinTimeframe) < 0 Then
+                    If oMinTimeframe.Periodicity = enuPeriodicity.enuPeriodInvalid OrElse oRule.Timeframe.CompareTo(oMinTimeframe) < 0 Then
                         oMinTimeframe.Initialize(oRule.Timeframe.Periodicity, oRule.Timeframe.Compression, oRule.Timeframe.Periodicity, oRule.Timeframe.Compression, "")
                     End If
                 End If
@@ -3296,7 +3340,7 @@ Partial Public Class CSymbolList
         ' "M" makes the list analyzable by Evaluate.
         BasedOn = "M"
         IsViewable = True
-        ListType = enuListType.enuUser
+        ListType = ILanraFenList.enuListType.enuCustomList
         Count = 0
         Description = ListName
         Script = ""
@@ -3346,7 +3390,7 @@ Partial Public Class CSymbolList
         IsQueryBased = True
         IsViewable = False
         BasedOn = "F"
-        ListType = enuListType.enuSystem
+        ListType = ILanraFenList.enuListType.enuSystemList
         Count = 0
         Description = ListName
         Script = ""
@@ -3379,7 +3423,7 @@ Partial Public Class CSymbolList
             IsQueryBased = True
             IsViewable = False
             BasedOn = "U"
-            ListType = enuListType.enuOmniVest
+            ListType = ILanraFenList.enuListType.enuOmniVest
             Count = 0
             Description = ListName
             Script = ""
@@ -3412,7 +3456,7 @@ Partial Public Class CSymbolList
         IsQueryBased = False
         IsViewable = True
         BasedOn = "M"
-        ListType = enuListType.enuSystem
+        ListType = ILanraFenList.enuListType.enuSystemList
         Count = 0
         Description = ListName
         Script = ""
@@ -3439,7 +3483,7 @@ Partial Public Class CSymbolList
         IsQueryBased = True
         IsViewable = False
         BasedOn = "U"
-        ListType = enuListType.enuStatic
+        ListType = ILanraFenList.enuListType.enuStaticSymbolList
         Count = 0
         Description = ListName
         Script = ""
@@ -3466,7 +3510,7 @@ Partial Public Class CSymbolList
         IsViewable = False
         ' BasedOn "G" makes the list not analyzable.
         BasedOn = "G"
-        ListType = enuListType.enuCustomGroup
+        ListType = ILanraFenList.enuListType.enuCustomGroup
         Count = 0
         Description = ListName
         Script = ""
@@ -3507,7 +3551,7 @@ Partial Public Class CSymbolList
             tResolved.FromOTSymbol(tResolvedMS)
 
             'only translate the related -specific symbols into vendor ones if the user chooses to
-            If bTranslate AndAlso (tResolved.nType = enuSymbolType.enuIndex Or tResolved.nType = enuSymbolType.enuASE) Then
+            If bTranslate AndAlso (tResolved.nType = enuSymbolType.enuSymbolTypeIndex Or tResolved.nType = enuSymbolType.enuSymbolTypeIndex) Then
                 tResolved.sSymbol = VendorSymbol(tResolved.sSymbol, tResolved.sSymbol, tResolved.sSymbol, tResolved.nType)
             End If
 
@@ -3540,7 +3584,7 @@ Partial Public Class CSymbolList
         ' Trimmed and upper-cased, so "$subgroup " also resolves.
         Select Case tToResolve.sSymbol.ToUpper.Trim
             Case "$INDEX"
-                tRes.nType = enuSymbolType.enuIndex
+                tRes.nType = enuSymbolType.enuSymbolTypeIndex
                 ' Exchange names must match exactly; any other exchange leaves $INDEX
                 ' unresolved.
                 Select Case tRefSymbol.sExchange
@@ -3553,13 +3597,13 @@ Partial Public Class CSymbolList
                 '<TRANSLATION REQUIRED>
             Case "$SECTOR"
                 tRes.sSymbol = tRefSymbol.sSector
-                tRes.nType = enuSymbolType.enuIndustryGroup
+                tRes.nType = enuSymbolType.enuSymbolTypeGroup
             Case "$GROUP"
                 tRes.sSymbol = tRefSymbol.sGroup
-                tRes.nType = enuSymbolType.enuIndustryGroup
+                tRes.nType = enuSymbolType.enuSymbolTypeGroup
             Case "$SUBGROUP"
                 tRes.sSymbol = tRefSymbol.sSubGroup
-                tRes.nType = enuSymbolType.enuIndustryGroup
+                tRes.nType = enuSymbolType.enuSymbolTypeGroup
                 'end translation section
             Case Else
                 bResolved = False

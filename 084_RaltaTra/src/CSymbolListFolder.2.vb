@@ -13,6 +13,13 @@ Public Class CSymbolListFolder
     Private mbIsViewable As Boolean
     Private moSymbolLists As CSymbolListCollection
 
+    Public Sub New()
+    End Sub
+
+    Public Sub New(ByVal sFolderName As String)
+        msFolderName = sFolderName
+    End Sub
+
     Public Property FolderName() As String
         Get
             Dim sError As String = String.Empty
@@ -324,7 +331,7 @@ Public Class CSymbolListFolder
 
         Try
             ' ALL returns True before the lists are touched, even for a folder with no lists.
-            If nTimeframeFilter = enuTimeframeFilter.ALL Then
+            If nTimeframeFilter = enuTimeframeFilter.enuAll Then
                 ContainsTimeframe = True
                 Exit Function
             End If

@@ -42,6 +42,11 @@ Public Class CNSTreeNodeFolder
 
     Private moFolder As CSymbolListFolder
 
+    Public Sub New(ByVal oFolder As CSymbolListFolder)
+        MyBase.New(oFolder.FolderName)
+        moFolder = oFolder
+    End Sub
+
     Public ReadOnly Property Folder() As CSymbolListFolder
         Get
             Dim sNativeInfo As String = String.Empty

@@ -48,7 +48,7 @@ Partial Public Class CSymbolListManager
 
                 'Set a new folder ID... This is needed because say that you export a user's folder to somebody else
                 'and the other user also has that number... That would give you a Dup on the backup file!!!
-                oFolder.FolderID = Convert.ToString(GetNewID_DAO(False, EldeLin.ILanraFenList.enuListType.enuListCustom))
+                oFolder.FolderID = Convert.ToString(GetNewID_DAO(False, EldeLin.ILanraFenList.enuListType.enuCustomList))
                 ' A folder that cannot be written to the database is skipped along with every list
                 ' in it.
                 If AddFolderToDB(oFolder) Then
@@ -67,7 +67,7 @@ Partial Public Class CSymbolListManager
 
                             '---------------------------------------------------------------------------------------------------------
                             'Get/Import custom lists using the same List ID they were exported/backed-up with.
-                            If oSymbolList.ListID.Length <= 0 OrElse Not Long.TryParse(oSymbolList.ListID, nListID) Then oSymbolList.ListID = Convert.ToString(GetNewID(True, EldeLin.ILanraFenList.enuListType.enuListCustom))
+                            If oSymbolList.ListID.Length <= 0 OrElse Not Long.TryParse(oSymbolList.ListID, nListID) Then oSymbolList.ListID = Convert.ToString(GetNewID(True, EldeLin.ILanraFenList.enuListType.enuCustomList))
                             oSymbolList.ParentListID = oSymbolList.ListID
                             oSymbolList.LastCalculated = Date.MinValue
                             ' ListID is numeric here, either accepted by TryParse or freshly
@@ -141,7 +141,7 @@ Partial Public Class CSymbolListManager
         If bForRestore Then
             oSymbolList.ListID = GetXMLValue(xmlSymbolListNode, "@listID")
         End If
-        oSymbolList.ListType = EldeLin.ILanraFenList.enuListType.enuListCustom
+        oSymbolList.ListType = EldeLin.ILanraFenList.enuListType.enuCustomList
         oSymbolList.Description = oSymbolList.ListName
         oSymbolList.Count = 0
         oSymbolList.BasedOn = GetXMLValue(xmlSymbolListNode, "@basedOn")
@@ -710,7 +710,7 @@ Partial Public Class CSymbolListManager
                     If CleanupListFields(asLostFields) Then
                         RemoveFields(asLostFields)
                     Else
-                        CompactSymbolsDatabase(GlobalCountry, EldeLin.enuSymbolType.enuStockSymbol)
+                        CompactSymbolsDatabase(GlobalCountry, EldeLin.enuSymbolType.enuSymbolTypeStock)
                     End If
                     ' Progress steps: 10 for cleanup, then 5 each for backup, removal and restore.
                     ' That gives 25 before recalculation, or 15 without cleanup.

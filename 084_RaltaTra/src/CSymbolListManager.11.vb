@@ -238,7 +238,7 @@ Partial Public Class CSymbolListManager
 		Dim sBackupManual As String
 
 		' files and folders
-		CopyDirectory(GetOmniScanApplicationDataPathV1(), False, GetOmniScanApplicationDataPath(), False, True, enuOverwriteMode.OverwriteAlways)
+		CopyDirectory(GetOmniScanApplicationDataPathV1(), False, GetOmniScanApplicationDataPath(), False, True, enuOverwriteMode.enuAlwaysOverwrite)
 		Directory.Delete(GetOmniScanApplicationDataPathV1(), True)
 
 		' rename the lists backup files

@@ -16,20 +16,6 @@ Imports SILUtil = OSUtility.modUtility
 
 Partial Public Class CSymbolListManager
 
-    ''' <summary>
-    ''' These names and IDs identify the fixed folders that cannot be deleted or edited.
-    ''' </summary>
-    Public Const MYSYMBOLS_LIST_NAME As String = "My Symbols"
-    Public Const MYSYMBOLS_FOLDER_NAME As String = "My Symbols Lists"
-    Public Const MYGROUPS_FOLDER_ID As String = "MYGROUPS"
-    Public Const MYGROUPS_FOLDER_NAME As String = "My Custom Groups"
-    Public Const OMNIVEST_FOLDER_ID As String = "OMNIVEST_ID"
-    Public Const OMNIVEST_FOLDER_NAME As String = "OmniVest"
-
-    Private moSymbolListFolders As CSymbolListFolderCollection
-    Private msSQLSymbolListTable As String
-    Private mnLastMySymbolsId As Int32
-
     Public Shared Function CreateMySymbolsFolderAndList() As CSymbolListFolder
         Dim oFolder As CSymbolListFolder
         Dim ExceptionMessage As String = String.Empty
@@ -40,7 +26,7 @@ Partial Public Class CSymbolListManager
             ' "|0|" static-list token.
             Dim oList As New CSymbolList(MYSYMBOLS_LIST_NAME, "0")
             oList.ListID = "0"
-            oList.SetDefaultProperties(EldeLin.ILanraFenList.enuListType.mySymbolsList)
+            oList.SetDefaultProperties(EldeLin.ILanraFenList.enuListType.enuStaticSymbolList)
             oList.IsAlwaysAnalyzed = True
             oList.IsDeletable = False
             oList.IsEditable = False
@@ -92,7 +78,7 @@ Partial Public Class CSymbolListManager
             Dim aoLists As New List(Of CSymbolList)
             Dim oList As New CSymbolList("Current Positions", "2")
             oList.ListID = "2"
-            oList.SetDefaultProperties(EldeLin.ILanraFenList.enuListType.systemList)
+            oList.SetDefaultProperties(EldeLin.ILanraFenList.enuListType.enuSystemList)
             ' SQLText is a WHERE fragment. GetStaticListSymbols prefixes it with a SELECT over
             ' FocusList, and CopySymbolsToStaticList joins FocusList with Symbols.
             oList.SQLText = "Stocks.Pos <> 0"
@@ -108,7 +94,7 @@ Partial Public Class CSymbolListManager
 
             oList = New CSymbolList("New Signals", "3")
             oList.ListID = "3"
-            oList.SetDefaultProperties(EldeLin.ILanraFenList.enuListType.systemList)
+            oList.SetDefaultProperties(EldeLin.ILanraFenList.enuListType.enuSystemList)
             oList.SQLText = "{p}SIG >= -4 AND {p}SIG <= -1"
             oList.IsAlwaysAnalyzed = True
             oList.IsDeletable = False
@@ -120,7 +106,7 @@ Partial Public Class CSymbolListManager
 
             oList = New CSymbolList("Flagged Symbols", "276")
             oList.ListID = "276"
-            oList.SetDefaultProperties(EldeLin.ILanraFenList.enuListType.systemList)
+            oList.SetDefaultProperties(EldeLin.ILanraFenList.enuListType.enuSystemList)
             oList.SQLText = "GOODOPPORTUNITY <> 0"
             oList.IsAlwaysAnalyzed = True
             oList.IsDeletable = False
@@ -153,7 +139,7 @@ Partial Public Class CSymbolListManager
             mnLastMySymbolsId -= 1
             oNewList.ListID = mnLastMySymbolsId.ToString()
             oNewList.FolderLookupID = oNewList.ListID
-            oNewList.SetDefaultProperties(EldeLin.ILanraFenList.enuListType.mySymbolsList)
+            oNewList.SetDefaultProperties(EldeLin.ILanraFenList.enuListType.enuStaticSymbolList)
             oNewList.IsDeletable = True
             oNewList.IsAlwaysAnalyzed = True
             oNewList.IsEditable = False
@@ -223,9 +209,9 @@ Partial Public Class CSymbolListManager
             If oGroup IsNot Nothing Then
                 'populate group's member symbols (in memory)
                 sSQL = oSourceList.SQLText & " AND " & "NOT ([FocusList].[StaticLists] LIKE '*|" & oDestList.ListID & "|*')"
-                GetSymbolsDAO(goGlobals.gdbProfile, enuSymbolType.otStock, sSQL, atSymbolMembers, nNumSymbolMembers)
+                GetSymbolsDAO(goGlobals.gdbProfile, enuSymbolType.enuSymbolTypeStock, sSQL, atSymbolMembers, nNumSymbolMembers)
                 For Each oMember In atSymbolMembers
-                    oGroup.AddSymbol(New CNSSymbol(oMember.sSymbol, oMember.sCountry, oMember.sExchange, enuSymbolType.otStock))
+                    oGroup.AddSymbol(New CNSSymbol(oMember.sSymbol, oMember.sCountry, oMember.sExchange, enuSymbolType.enuSymbolTypeStock))
                 Next
             End If
 
@@ -343,7 +329,7 @@ Partial Public Class CSymbolListManager
             nNumSymbols = 0
             atSymbols = New TypeSymbol(-1) {}
 
-            If nType = enuSymbolType.otStock Then
+            If nType = enuSymbolType.enuSymbolTypeStock Then
                 ' Stocks also take sector columns through a LEFT JOIN, so a stock with no
                 ' ScanSymbols row is still returned with empty sector fields.
                 sSQL = "SELECT Symbols.Symbol, Symbols.Country, Symbols.Type, Symbols.Exchange, MGSECT, MG_IG2, MG_IG3, ZGSector, ZGGroup, ZGSubGroup " & _
@@ -369,7 +355,7 @@ Partial Public Class CSymbolListManager
                     atSymbols(nNumSymbols).sExchange = ScreenForNull(oRS.Fields.Item("Exchange").Value, "")
                     atSymbols(nNumSymbols).sName = ""
 
-                    If nType = enuSymbolType.otStock Then
+                    If nType = enuSymbolType.enuSymbolTypeStock Then
                         If goGlobals.ZacksGroupData Then
                             atSymbols(nNumSymbols).sSector = ScreenForNull(oRS.Fields.Item("ZGSector").Value, "")
                             ' The "ZG" or "MG" prefix tells which classification a code came from.
@@ -419,7 +405,7 @@ Partial Public Class CSymbolListManager
                 For Each oList In oFolder.Lists
                     ' An empty branch means the list is skipped.
                     If bMarkedAnalyzeOnly AndAlso Not oList.IsAnalyzed Then
-                    ElseIf bCustomOnly AndAlso oList.ListType <> EldeLin.ILanraFenList.enuListType.CustomSymbolsList Then
+                    ElseIf bCustomOnly AndAlso oList.ListType <> EldeLin.ILanraFenList.enuListType.enuCustomList Then
                     Else
                         nNumLists += 1
                     End If
@@ -437,7 +423,7 @@ Partial Public Class CSymbolListManager
         For Each oFolder In moSymbolListFolders
             For Each oList In oFolder.Lists
                 If bMarkedAnalyzeOnly AndAlso Not oList.IsAnalyzed Then
-                ElseIf bCustomOnly AndAlso oList.ListType <> EldeLin.ILanraFenList.enuListType.CustomSymbolsList Then
+                ElseIf bCustomOnly AndAlso oList.ListType <> EldeLin.ILanraFenList.enuListType.enuCustomList Then
                 Else
                     SetStatusMessage(progressForm, TL("Calculating %1 list...", oList.ListName))
                     AnalyzeList(oList, True, True, False, "")
@@ -471,7 +457,7 @@ Partial Public Class CSymbolListManager
             If gbServerScans Then Return True
 
             Dim bResult As Boolean
-            Dim dtLastUpdated As Date = goDBCD.LastUpdatedDate(GlobalCountry(), enuSymbolType.otStock)
+            Dim dtLastUpdated As Date = goDBCD.LastUpdatedDate(GlobalCountry(), enuSymbolType.enuSymbolTypeStock)
 
             ' Unless forced, a list already calculated on or after the stock data's last update is
             ' left alone.

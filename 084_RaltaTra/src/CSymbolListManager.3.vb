@@ -100,7 +100,7 @@ Partial Public Class CSymbolListManager
     Public Function AddFolder(ByVal colFolders As CSymbolListFolderCollection) As CSymbolListFolder
         Dim sNativeExceptionStack As String = String.Empty
         Try
-            Return AddFolder(colFolders, FindNewFolderName(colFolders, ""), Convert.ToString(GetNewID(False, ILanraFenList.enuListType.olUserList)), True, True, True)
+            Return AddFolder(colFolders, FindNewFolderName(colFolders, ""), Convert.ToString(GetNewID(False, ILanraFenList.enuListType.enuCustomList)), True, True, True)
         Catch oEx As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionStack)
             modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace + vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" + vbNewLine + sNativeExceptionStack, False)
 
@@ -137,7 +137,7 @@ Partial Public Class CSymbolListManager
             ' without quotes, and the flags as their .NET text True or False.
             Dim sSQL As String = String.Format("INSERT INTO {0} ([FolderID],[FolderName],[IsEditable],[IsViewable],[IsDeletable],[Description]) VALUES ({1},'{2}',{3},{4},{5},'{2}')" _
                         , msSQLSymbolFolderTable, oFolder.FolderID, SQLFixup(oFolder.FolderName), oFolder.IsEditable, oFolder.IsViewable, oFolder.IsDeletable)
-            If Not UpdateDBWithListInfo(sSQL, ILanraFenList.enuListType.olNotAList) Then
+            If Not UpdateDBWithListInfo(sSQL, ILanraFenList.enuListType.enuCustomList) Then
                 Return False
             End If
             Return True
@@ -165,7 +165,7 @@ Partial Public Class CSymbolListManager
             ' is set.
             If Not gbServerScans AndAlso msUserDatabase.Length = 0 Then
                 'Addded to preserve functionality if for some odd reason a user is accessing profile lists from databases controlled by data profiles.
-                If SetProfileListAnalyzed(oSymbolList.ListID, oSymbolList.IsAnalyzed) Then
+                If Not SetProfileListAnalyzed(oSymbolList.ListID, oSymbolList.IsAnalyzed) Then
                     Return False
                 End If
             End If
@@ -188,14 +188,14 @@ Partial Public Class CSymbolListManager
             If oFolder Is Nothing Then Return Nothing
 
             Dim oSymbolList As New CSymbolList(FindNewListName(sListName, False), oFolder.FolderID)
-            If nListType = ILanraFenList.enuListType.olImportedList Then
+            If nListType = ILanraFenList.enuListType.enuCustomGroup Then
                 oSymbolList.ListID = sListId
             Else
                 oSymbolList.ListID = Convert.ToString(GetNewID(True, nListType))
             End If
 
             oSymbolList.SetDefaultProperties(nListType)
-            If nListType <> ILanraFenList.enuListType.olImportedList Then
+            If nListType <> ILanraFenList.enuListType.enuCustomGroup Then
                 If Not AddNewSymbolListToDB(oSymbolList) Then Return Nothing
             End If
             oFolder.Lists.AddList(oSymbolList)
@@ -210,12 +210,12 @@ Partial Public Class CSymbolListManager
     ''' </summary>
     Private Function GetDefaultListName(ByVal nListType As ILanraFenList.enuListType) As String
         Select Case nListType
-            Case ILanraFenList.enuListType.olUserList _
-                , ILanraFenList.enuListType.olFormulaList
+            Case ILanraFenList.enuListType.enuCustomList _
+                , ILanraFenList.enuListType.enuCustomList
                 Return "New List"
-            Case ILanraFenList.enuListType.olSymbolList
+            Case ILanraFenList.enuListType.enuStaticSymbolList
                 Return MYSYMBOLS_LIST_NAME
-            Case ILanraFenList.enuListType.olImportedList
+            Case ILanraFenList.enuListType.enuCustomGroup
                 Return "My Group"
         End Select
         Return ""

@@ -53,7 +53,7 @@ Partial Public Class CSymbolListManager
 
                 'the symbol list table must be cleared out
                 sSQL = String.Format("DELETE FROM {0} WHERE [FolderID]={1}", msSQLSymbolListTable, oFolder.FolderID)
-                UpdateDBWithListInfo(sSQL, EldeLin.ILanraFenList.enuListType.slCustom)
+                UpdateDBWithListInfo(sSQL, EldeLin.ILanraFenList.enuListType.enuCustomList)
 
                 'next, we must remove all records from other tables which have had their parent in the symbol list table removed
                 If oFolder.Lists.Count > 0 Then
@@ -73,7 +73,7 @@ Partial Public Class CSymbolListManager
                 sSQL = String.Format("DELETE FROM {0} WHERE [FolderID] = {1}", msSQLSymbolFolderTable, oFolder.FolderID)
                 ' The folder leaves the Folders collection only if its row was deleted. The
                 ' function still returns True once the delete was confirmed or bSilent was set.
-                If UpdateDBWithListInfo(sSQL, EldeLin.ILanraFenList.enuListType.slCustom) = True Then
+                If UpdateDBWithListInfo(sSQL, EldeLin.ILanraFenList.enuListType.enuCustomList) = True Then
                     Me.Folders.Remove(oFolder)
                 End If
 
@@ -108,7 +108,7 @@ Partial Public Class CSymbolListManager
                     'deleted when we clear this out through a DELETE query
 
                     For Each oSymbolList In oFolder.Lists
-                        If oSymbolList.ListType = EldeLin.ILanraFenList.enuListType.slOmniScan Then
+                        If oSymbolList.ListType = EldeLin.ILanraFenList.enuListType.enuSystemList Then
                             DeleteList(oSymbolList)
                         End If
                     Next
@@ -119,7 +119,7 @@ Partial Public Class CSymbolListManager
             ' Custom folders are the ones with negative IDs. This removes their folder rows in one
             ' statement.
             sSQL = String.Format("DELETE FROM {0} WHERE [FolderID] < 0", msSQLSymbolFolderTable)
-            DeleteCustomFolders = UpdateDBWithListInfo(sSQL, EldeLin.ILanraFenList.enuListType.slCustom)
+            DeleteCustomFolders = UpdateDBWithListInfo(sSQL, EldeLin.ILanraFenList.enuListType.enuCustomList)
 
         Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNSExcStack)
 
@@ -218,7 +218,7 @@ Partial Public Class CSymbolListManager
             ' Removes only the symbol-list rows with negative (custom) IDs. No other table is
             ' touched here.
             sSQL = String.Format("DELETE FROM {0} WHERE [ListID] < 0", msSQLSymbolListTable)
-            DeleteCustomLists = UpdateDBWithListInfo(sSQL, EldeLin.ILanraFenList.enuListType.slCustom)
+            DeleteCustomLists = UpdateDBWithListInfo(sSQL, EldeLin.ILanraFenList.enuListType.enuCustomList)
 
         Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNSExcStack)
 
@@ -407,7 +407,7 @@ Partial Public Class CSymbolListManager
 
                 ' On failure the function returns False (the default) and oFolder keeps its old
                 ' name. The object changes only after the database does.
-                If UpdateDBWithListInfo(sSQL, EldeLin.ILanraFenList.enuListType.slCustom) = False Then
+                If UpdateDBWithListInfo(sSQL, EldeLin.ILanraFenList.enuListType.enuCustomList) = False Then
                     'error occurred
                     Exit Function
                 End If

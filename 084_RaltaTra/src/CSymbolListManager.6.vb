@@ -8,7 +8,6 @@ Imports System.Runtime.InteropServices
 Imports System.Xml
 Imports System.ComponentModel
 Imports EldeLin.modOTError
-Imports EldeLin.ILanraFenList
 Imports EldeLin.modPerformanceOptimizer
 Imports EldeLin.CSymbol_0
 Imports EldeLin.CScan_0
@@ -355,7 +354,7 @@ Partial Public Class CSymbolListManager
                     Dim oList As New CSymbolList(oGroup.DisplayName, oFolder.FolderID)
                     ' A custom group's list ID is the group's Symbol, not a database ID.
                     oList.ListID = oGroup.Symbol
-                    oList.SetDefaultProperties(enuListType.lCustomGroup)
+                    oList.SetDefaultProperties(ILanraFenList.enuListType.enuCustomGroup)
                     oList.Count = oGroup.Count
                     oFolder.AddList(oList)
 
@@ -518,7 +517,7 @@ Partial Public Class CSymbolListManager
 
     End Sub
 
-    Friend Function UpdateDBWithListInfo(ByVal sSQLString As String, ByVal nListType As enuListType) As Boolean
+    Friend Function UpdateDBWithListInfo(ByVal sSQLString As String, ByVal nListType As ILanraFenList.enuListType) As Boolean
 
         Dim dbList As dao.Database = GetCorrectDAODatabase(nListType)
 
@@ -529,14 +528,14 @@ Partial Public Class CSymbolListManager
 
     End Function
 
-    Private Function GetCorrectDBConnection(ByVal nListType As enuListType) As OSUtility.CADOConnection
+    Private Function GetCorrectDBConnection(ByVal nListType As ILanraFenList.enuListType) As OSUtility.CADOConnection
 
         Select Case nListType
 
-            Case enuListType.lCustomNonEditable, enuListType.lCustom, enuListType.lSystemRows
+            Case ILanraFenList.enuListType.enuStaticSymbolList, ILanraFenList.enuListType.enuCustomList, ILanraFenList.enuListType.enuSystemList
                 Return DBSystemLists
 
-            Case enuListType.lScan
+            Case ILanraFenList.enuListType.enuOmniVest
                 'Added 7/5/2006...
                 Return DBProfileLists
 
@@ -549,16 +548,16 @@ Partial Public Class CSymbolListManager
 
     End Function
 
-    Private Function GetCorrectDAODatabase(ByVal nListType As enuListType) As dao.Database
+    Private Function GetCorrectDAODatabase(ByVal nListType As ILanraFenList.enuListType) As dao.Database
 
         Select Case nListType
 
             ' The DAO map also sends lMMA to the system lists, while the ADO connection map does
             ' not.
-            Case enuListType.lCustom, enuListType.lSystemRows, enuListType.lCustomNonEditable, enuListType.lMMA
+            Case ILanraFenList.enuListType.enuCustomList, ILanraFenList.enuListType.enuSystemList, ILanraFenList.enuListType.enuStaticSymbolList, ILanraFenList.enuListType.enuCustomGroup
                 Return DAOSystemLists
 
-            Case enuListType.lScan
+            Case ILanraFenList.enuListType.enuOmniVest
                 'Added 7/5/2006...
                 Return goGlobals.gdbProfile
 
@@ -570,15 +569,15 @@ Partial Public Class CSymbolListManager
 
     End Function
 
-    Private Function GetNewID(ByVal bForList As Boolean, ByVal nListType As enuListType) As Integer
+    Private Function GetNewID(ByVal bForList As Boolean, ByVal nListType As ILanraFenList.enuListType) As Integer
 
         Dim sSQL As String
         Dim rsIDs As dao.Recordset
         Dim dbList As dao.Database
 
         'Set global syntax...
-        If ((bForList = False) AndAlso (nListType = enuListType.lScan)) Then
-            dbList = GetCorrectDAODatabase(enuListType.lCustomNonEditable)
+        If ((bForList = False) AndAlso (nListType = ILanraFenList.enuListType.enuOmniVest)) Then
+            dbList = GetCorrectDAODatabase(ILanraFenList.enuListType.enuStaticSymbolList)
         Else
             dbList = GetCorrectDAODatabase(nListType)
         End If
@@ -591,7 +590,7 @@ Partial Public Class CSymbolListManager
         'Set specific syntax and get Id...
         Select Case nListType
 
-            Case enuListType.lCustom, enuListType.lMMA
+            Case ILanraFenList.enuListType.enuCustomList, ILanraFenList.enuListType.enuCustomGroup
 
                 sSQL = Replace(sSQL, "[MAX/MIN]", "MIN")
 
@@ -621,7 +620,7 @@ Partial Public Class CSymbolListManager
 
                 End Try
 
-            Case enuListType.lScan
+            Case ILanraFenList.enuListType.enuOmniVest
 
                 sSQL = Replace(sSQL, "[MAX/MIN]", "MIN")
 
@@ -643,7 +642,7 @@ Partial Public Class CSymbolListManager
 
                 End Try
 
-            Case enuListType.lCustomNonEditable, enuListType.lSystemRows
+            Case ILanraFenList.enuListType.enuStaticSymbolList, ILanraFenList.enuListType.enuSystemList
 
                 sSQL = Replace(sSQL, "[MAX/MIN]", "MAX")
 

@@ -46,7 +46,7 @@ Partial Public Class CSymbolListManager
         Dim vID As Object = System.DBNull.Value
         Dim nID As Integer = 0
 
-        sSQL = String.Format("SELECT {0}([{1}]) As NewID FROM [{2}]", CStr(IIf(nListType = EldeLin.ILanraFenList.enuListType.cnOmniScanGroup, "MIN", "MAX")), CStr(IIf(bForList, "ListID", "FolderID")), CStr(IIf(bForList, msSQLSymbolListTable, msSQLSymbolFolderTable)))
+        sSQL = String.Format("SELECT {0}([{1}]) As NewID FROM [{2}]", CStr(IIf(nListType = EldeLin.ILanraFenList.enuListType.enuCustomGroup, "MIN", "MAX")), CStr(IIf(bForList, "ListID", "FolderID")), CStr(IIf(bForList, msSQLSymbolListTable, msSQLSymbolFolderTable)))
         rs = DAOSystemLists.OpenRecordset(sSQL)
         Try
             Do Until rs.EOF
@@ -57,7 +57,7 @@ Partial Public Class CSymbolListManager
             rs.Close()
         End Try
 
-        If nListType = EldeLin.ILanraFenList.enuListType.cnOmniScanGroup Then
+        If nListType = EldeLin.ILanraFenList.enuListType.enuCustomGroup Then
             ' An empty table returns DBNull, and a table with no negative IDs yet returns a MIN of
             ' zero or more; either way the first group ID is -1.
             If IsDBNull(vID) OrElse CInt(vID) > -1 Then
@@ -286,7 +286,7 @@ Partial Public Class CSymbolListManager
 
         oMySymbolsList.ListID = sStartListID
 
-        oMySymbolsList.SetDefaultProperties(EldeLin.ILanraFenList.enuListType.cnMySymbols)
+        oMySymbolsList.SetDefaultProperties(EldeLin.ILanraFenList.enuListType.enuStaticSymbolList)
 
         oMySymbolsList.IsAlwaysAnalyzed = True
         oMySymbolsList.IsDeletable = False
@@ -567,8 +567,7 @@ Partial Public Class CSymbolListManager
 
         colDelFields = New StringCollection
 
-        Dim tblColumns As DataTable = DBSystemLists.Connection.GetOleDbSchemaTable( _
-                         OleDbSchemaGuid.Columns, restrictions)
+        Dim tblColumns As DataTable = DBSystemLists.Connection.GetSchema("Columns", Array.ConvertAll(restrictions, Function(o) CStr(o)))
 
         For Each oRow In tblColumns.Rows
             sColumn = CStr(oRow("COLUMN_NAME"))
@@ -615,7 +614,7 @@ Partial Public Class CSymbolListManager
 
             ' The shared database is released before ALTER TABLE and taken back in the outer
             ' Finally, even when a drop fails.
-            modDataGlobal.ReleaseDatabase(modDataGlobal.GlobalCountry, EldeLin.enuSymbolType.CompanySymbol, False, True, False)
+            modDataGlobal.ReleaseDatabase(modDataGlobal.GlobalCountry, EldeLin.enuSymbolType.enuSymbolTypeStock, False, True, False)
             Try
                 For Each sColumn In colDelFields
                     sSQL = "ALTER TABLE [Symbols] DROP " & SQLFixup(sColumn)
@@ -627,12 +626,12 @@ Partial Public Class CSymbolListManager
                 'this operation
                 ReleaseDatabaseObjects()
                 Try
-                    goDBCD.CompactDatabase(modDataGlobal.GlobalCountry, EldeLin.enuSymbolType.CompanySymbol)
+                    goDBCD.CompactDatabase(modDataGlobal.GlobalCountry, EldeLin.enuSymbolType.enuSymbolTypeStock)
                 Finally
                     OpenDatabaseObjects()
                 End Try
             Finally
-                modDataGlobal.AcquireDatabase(modDataGlobal.GlobalCountry, EldeLin.enuSymbolType.CompanySymbol, False, True, False)
+                modDataGlobal.AcquireDatabase(modDataGlobal.GlobalCountry, EldeLin.enuSymbolType.enuSymbolTypeStock, False, True, False)
             End Try
 
         Catch ex As OleDbException

@@ -43,7 +43,7 @@ Partial Class CSymbolListManager
                     oCriteriaRule.SymbolCount = IIf(IsNumeric(GetXMLValue(oXmlElement, "@count")), GetXMLValue(oXmlElement, "@count"), 0)
                     oCriteriaRule.Description = GetXMLValue(oXmlElement, "@desc")
                     oCriteriaRule.Symbol = GetXMLValue(oXmlElement, "@symbol")
-                    oCriteriaRule.Timeframe = New CPeriod(enuPeriodicity.CLng_Pd_DAY, CShort(1))
+                    oCriteriaRule.Timeframe = New CPeriod(enuPeriodicity.enuPeriodDaily, CShort(1))
 
                 Case enuCriteriaRuleType.enuTechnicalFormula
                     oCriteriaRule = New CCriteriaRule("")
@@ -56,7 +56,7 @@ Partial Class CSymbolListManager
                     If sTemp <> String.Empty Then
                         oCriteriaRule.Timeframe = New CPeriod(CType(CInt(Integer.Parse(sTemp)), EldeLin.enuPeriodicity), Short.Parse(GetXMLValue(oXmlElement, "@compression")))
                     Else
-                        oCriteriaRule.Timeframe = New CPeriod(enuPeriodicity.CLng_Pd_DAY, CShort(1))
+                        oCriteriaRule.Timeframe = New CPeriod(enuPeriodicity.enuPeriodDaily, CShort(1))
                     End If
                     sTemp = GetXMLValue(oXmlElement, "@currentSessionOnly")
                     If sTemp <> String.Empty Then
@@ -68,7 +68,7 @@ Partial Class CSymbolListManager
                     If sTemp <> String.Empty Then
                         oCriteriaRule.TradingSession = CType(CInt(Integer.Parse(sTemp)), EldeLin.enuTradingSession)
                     Else
-                        oCriteriaRule.TradingSession = EldeLin.enuTradingSession.enuTSRegular
+                        oCriteriaRule.TradingSession = EldeLin.enuTradingSession.enuRTH
                     End If
                     oCriteriaRule.SymbolCount = IIf(IsNumeric(GetXMLValue(oXmlElement, "@count")), GetXMLValue(oXmlElement, "@count"), 0)
 
@@ -105,7 +105,7 @@ Partial Class CSymbolListManager
                     If sTemp <> String.Empty Then
                         oCriteriaRule.Timeframe = New CPeriod(CType(CInt(Integer.Parse(sTemp)), EldeLin.enuPeriodicity), Short.Parse(GetXMLValue(oXmlElement, "@compression")))
                     Else
-                        oCriteriaRule.Timeframe = New CPeriod(enuPeriodicity.CLng_Pd_DAY, CShort(1))
+                        oCriteriaRule.Timeframe = New CPeriod(enuPeriodicity.enuPeriodDaily, CShort(1))
                     End If
                     sTemp = GetXMLValue(oXmlElement, "@currentSessionOnly")
                     If sTemp <> String.Empty Then
@@ -117,7 +117,7 @@ Partial Class CSymbolListManager
                     If sTemp <> String.Empty Then
                         oCriteriaRule.TradingSession = CType(CInt(Integer.Parse(sTemp)), EldeLin.enuTradingSession)
                     Else
-                        oCriteriaRule.TradingSession = EldeLin.enuTradingSession.enuTSRegular
+                        oCriteriaRule.TradingSession = EldeLin.enuTradingSession.enuRTH
                     End If
                     oCriteriaRule.SymbolCount = IIf(IsNumeric(GetXMLValue(oXmlElement, "@count")), GetXMLValue(oXmlElement, "@count"), 0)
 
@@ -132,7 +132,7 @@ Partial Class CSymbolListManager
                     oCriteriaRule.CriteriaRuleType = enuCriteriaRuleType.enuFundamentalRangeBoth
                     oCriteriaRule.Description = GetXMLValue(oXmlElement, "@desc")
                     oCriteriaRule.Symbol = GetXMLValue(oXmlElement, "@symbol")
-                    oCriteriaRule.Timeframe = New CPeriod(enuPeriodicity.CLng_Pd_DAY, CShort(1))
+                    oCriteriaRule.Timeframe = New CPeriod(enuPeriodicity.enuPeriodDaily, CShort(1))
                     oCriteriaRule.SymbolCount = IIf(IsNumeric(GetXMLValue(oXmlElement, "@count")), GetXMLValue(oXmlElement, "@count"), 0)
                 Case enuCriteriaRuleType.enuFundamentalRangeLowerOnly
                     dblLowValue = StringToDecimalUS(TIIf(IsNumeric(GetXMLValue(oXmlElement, "@lowerValue")), GetXMLValue(oXmlElement, "@lowerValue"), "0"))
@@ -144,7 +144,7 @@ Partial Class CSymbolListManager
                     oCriteriaRule.CriteriaRuleType = enuCriteriaRuleType.enuFundamentalRangeLowerOnly
                     oCriteriaRule.Description = GetXMLValue(oXmlElement, "@desc")
                     oCriteriaRule.Symbol = GetXMLValue(oXmlElement, "@symbol")
-                    oCriteriaRule.Timeframe = New CPeriod(enuPeriodicity.CLng_Pd_DAY, CShort(1))
+                    oCriteriaRule.Timeframe = New CPeriod(enuPeriodicity.enuPeriodDaily, CShort(1))
                     oCriteriaRule.SymbolCount = IIf(IsNumeric(GetXMLValue(oXmlElement, "@count")), GetXMLValue(oXmlElement, "@count"), 0)
 
                 Case enuCriteriaRuleType.enuFundamentalField
@@ -155,7 +155,7 @@ Partial Class CSymbolListManager
                     oCriteriaRule.CriteriaRuleType = enuCriteriaRuleType.enuFundamentalField
                     oCriteriaRule.Description = GetXMLValue(oXmlElement, "@desc")
                     oCriteriaRule.Symbol = GetXMLValue(oXmlElement, "@symbol")
-                    oCriteriaRule.Timeframe = New CPeriod(enuPeriodicity.CLng_Pd_DAY, CShort(1))
+                    oCriteriaRule.Timeframe = New CPeriod(enuPeriodicity.enuPeriodDaily, CShort(1))
 
                 Case enuCriteriaRuleType.enuFundamentalRangeUpperOnly
                     dblHighValue = StringToDecimalUS(TIIf(IsNumeric(GetXMLValue(oXmlElement, "@upperValue")), GetXMLValue(oXmlElement, "@upperValue"), "0"))
@@ -167,7 +167,7 @@ Partial Class CSymbolListManager
                     oCriteriaRule.CriteriaRuleType = enuCriteriaRuleType.enuFundamentalRangeUpperOnly
                     oCriteriaRule.Description = GetXMLValue(oXmlElement, "@desc")
                     oCriteriaRule.Symbol = GetXMLValue(oXmlElement, "@symbol")
-                    oCriteriaRule.Timeframe = New CPeriod(enuPeriodicity.CLng_Pd_DAY, CShort(1))
+                    oCriteriaRule.Timeframe = New CPeriod(enuPeriodicity.enuPeriodDaily, CShort(1))
                     oCriteriaRule.SymbolCount = IIf(IsNumeric(GetXMLValue(oXmlElement, "@count")), GetXMLValue(oXmlElement, "@count"), 0)
 
                 Case enuCriteriaRuleType.enuBlank
@@ -351,7 +351,7 @@ Partial Class CSymbolListManager
 
                     If Not oList Is Nothing Then
                         oList.FolderID = oFolder.FolderID
-                        oList.ListID = Convert.ToString(GetNewID(True, EldeLin.ILanraFenList.enuListType.OTScan))
+                        oList.ListID = Convert.ToString(GetNewID(True, EldeLin.ILanraFenList.enuListType.enuOmniVest))
                         oList.ParentListID = oList.ListID
                         oList.SQLText = "([Symbols].[Symbol] IN (SELECT [Symbol] FROM [ScanSymbols] WHERE [ScanId]=" & oList.ListID & "))"
                         oList.IsAnalyzed = True
@@ -423,7 +423,7 @@ Partial Class CSymbolListManager
 
                 If Not oList Is Nothing Then
                     oList.FolderID = oFolder.FolderID
-                    oList.ListID = Convert.ToString(GetNewID(True, EldeLin.ILanraFenList.enuListType.OTScan))
+                    oList.ListID = Convert.ToString(GetNewID(True, EldeLin.ILanraFenList.enuListType.enuOmniVest))
                     oList.ParentListID = oList.ListID
                     oList.SQLText = "([Symbols].[Symbol] IN (SELECT [Symbol] FROM [ScanSymbols] WHERE [ScanId]=" & oList.ListID & "))"
                     oList.IsAnalyzed = bSelectInProfile

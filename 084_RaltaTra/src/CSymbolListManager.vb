@@ -247,7 +247,7 @@ Partial Public Class CSymbolListManager
             msUserDatabase = "" 'No active user
             ' The working database here follows GlobalCountry, while UpdateContent always
             ' works on the US files.
-            msSystemDatabase = CFileDatabase.GetSymbolsDatabaseName(gsRootPath, GlobalCountry(), EldeLin.enuSymbolType.enuSecurities, CFileDatabase.enuDatabaseType.enuWorking)
+            msSystemDatabase = CFileDatabase.GetSymbolsDatabaseName(gsRootPath, GlobalCountry(), EldeLin.enuSymbolType.enuSymbolTypeStock, CFileDatabase.enuDatabaseType.enuWorking)
 
             If UpdateContent() Then
                 Threading.Thread.Sleep(5000)
@@ -413,10 +413,10 @@ Partial Public Class CSymbolListManager
         Dim nCurrentContentNumber As Integer
 
         'Copy files from inst to working
-        sSourceDB = CFileDatabase.GetSymbolsDatabaseName(gsRootPath, "US", EldeLin.enuSymbolType.enuSecurities, CFileDatabase.enuDatabaseType.enuInstall)
+        sSourceDB = CFileDatabase.GetSymbolsDatabaseName(gsRootPath, "US", EldeLin.enuSymbolType.enuSymbolTypeStock, CFileDatabase.enuDatabaseType.enuInstall)
         cADOSourceConnection = New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & sSourceDB)
 
-        sDestDB = CFileDatabase.GetSymbolsDatabaseName(gsRootPath, "US", EldeLin.enuSymbolType.enuSecurities, CFileDatabase.enuDatabaseType.enuWorking)
+        sDestDB = CFileDatabase.GetSymbolsDatabaseName(gsRootPath, "US", EldeLin.enuSymbolType.enuSymbolTypeStock, CFileDatabase.enuDatabaseType.enuWorking)
         cADODestConnection = New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & sDestDB)
 
         ' The source is opened before the outer Try, so its Finally only closes a connection

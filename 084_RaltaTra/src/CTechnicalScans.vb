@@ -23,6 +23,12 @@ Public Class CTechnicalScans
   Private moDP As COTDPBase ' used to evaluate technical criterias
 
   '---=== I N I T / T E R M I N A T E ===---
+  Public Sub New(ByVal nSymbolType As enuSymbolType)
+    mnSymbolType = nSymbolType
+    ' The lists' formula folders, where the IDE compiles the lists from (VBA\Lists\<list>).
+    msVBAPath = UserAppPath & "\VBA\Lists\"
+  End Sub
+
   Public Sub Initialize(bLoadCacheFile As Boolean)
 
     Dim sFunctName As String = String.Empty
@@ -44,7 +50,7 @@ Public Class CTechnicalScans
       If goDPMgr Is Nothing Then Exit Sub
       ' The symbol passed here only creates the provider. LoadDPData calls SetSymbol with the real
       ' symbol before each load.
-      Dim oDP As IOTDP = goDPMgr.CreateDP("DELL", "US", "NASDAQ", enuSymbolType.Stock, New CPeriod(enuPeriodicity.Day, 1))
+      Dim oDP As IOTDP = goDPMgr.CreateDP("DELL", "US", "NASDAQ", enuSymbolType.enuSymbolTypeStock, New CPeriod(enuPeriodicity.enuPeriodDaily, 1))
       moDP = oDP
       mbInitialized = True
 
@@ -127,7 +133,7 @@ Public Class CTechnicalScans
       ' LoadDPData guarantees NumRec > 0, which keeps NumRec - 1 a valid last index.
       If Not LoadDPData(tSymbol, goOneHistoryFile.MaxNumBars, False, oDP) Then Return False
 
-      Return oFormula.Evaluate(oDP, 0, oDP.NumRec - 1, goIndiLib)
+      Return oFormula.Evaluate(oDP, 0, oDP.NumRec - 1, goIndiLib, False)
 
     Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sFunctName)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & _
@@ -177,7 +183,7 @@ Public Class CTechnicalScans
 
       If goIDE Is Nothing Then Exit Sub
 
-      Call goIDE.Compile(enuVBACompileProject.enuVBAProjectTechnicalScans, sListName, False, False, True, False, Date.MinValue, sCompileErrors)
+      Call goIDE.Compile(enuVBACompileProject.enuCompileLists, sListName, False, False, True, False, Date.MinValue, sCompileErrors)
 
     Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sFunctName)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & _

@@ -25,6 +25,17 @@ Public Structure TypeSymbol : Implements IComparable
 	Public nClass As enuSymbolClass			' Class
 	Public bOptionable As Boolean			' True = Optionable
 
+	Public Sub New(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nType As enuSymbolType)
+		Me.sSymbol = If(sSymbol, String.Empty)
+		Me.sName = String.Empty
+		Me.sCountry = If(sCountry, String.Empty)
+		Me.sExchange = If(sExchange, String.Empty)
+		Me.sSector = String.Empty
+		Me.sGroup = String.Empty
+		Me.sSubGroup = String.Empty
+		Me.nType = nType
+	End Sub
+
 	Public Function Key() As String
 		Dim sError As String = String.Empty
 		Try
@@ -200,13 +211,13 @@ Public Structure TypeSymbol : Implements IComparable
 			' Matching ignores case, and this table must stay the inverse of SymbolTypeToChar.
 			' Any other character raises CNSException.
 			Select Case Char.ToUpper(cSymbolType)
-				Case "S"c : Return enuSymbolType.enuEquity
-				Case "I"c : Return enuSymbolType.enuIndex
-				Case "M"c : Return enuSymbolType.enuMutualFund
-				Case "F"c : Return enuSymbolType.enuFuture
-				Case "G"c : Return enuSymbolType.enuCurrency
-				Case "O"c : Return enuSymbolType.enuOption
-				Case "X"c : Return enuSymbolType.enuCompositeIndex
+				Case "S"c : Return enuSymbolType.enuSymbolTypeStock
+				Case "I"c : Return enuSymbolType.enuSymbolTypeIndex
+				Case "M"c : Return enuSymbolType.enuSymbolTypeFund
+				Case "F"c : Return enuSymbolType.enuSymbolTypeFuture
+				Case "G"c : Return enuSymbolType.enuSymbolTypeForex
+				Case "O"c : Return enuSymbolType.enuSymbolTypeOption
+				Case "X"c : Return enuSymbolType.enuSymbolTypeIndex
 				Case Else : Throw (New CNSException(enuNSError.enuInvalidArgument, "Invalid symbol type character"))
 			End Select
 
@@ -222,13 +233,13 @@ Public Structure TypeSymbol : Implements IComparable
 
 			' Must stay the inverse of CharToSymbolType.
 			Select Case nSymbolType
-				Case enuSymbolType.enuEquity : Return "S"c
-				Case enuSymbolType.enuIndex : Return "I"c
-				Case enuSymbolType.enuMutualFund : Return "M"c
-				Case enuSymbolType.enuFuture : Return "F"c
-				Case enuSymbolType.enuCurrency : Return "G"c
-				Case enuSymbolType.enuOption : Return "O"c
-				Case enuSymbolType.enuCompositeIndex : Return "X"c
+				Case enuSymbolType.enuSymbolTypeStock : Return "S"c
+				Case enuSymbolType.enuSymbolTypeIndex : Return "I"c
+				Case enuSymbolType.enuSymbolTypeFund : Return "M"c
+				Case enuSymbolType.enuSymbolTypeFuture : Return "F"c
+				Case enuSymbolType.enuSymbolTypeForex : Return "G"c
+				Case enuSymbolType.enuSymbolTypeOption : Return "O"c
+				Case enuSymbolType.enuSymbolTypeIndex : Return "X"c
 				Case Else : Throw (New CNSException(enuNSError.enuInvalidArgument, "Invalid symbol type enumeration value"))
 			End Select
 
@@ -303,12 +314,12 @@ Public Structure TypeSymbol : Implements IComparable
 			' With no marker the result stays enuIsStock. "~GRP~" and "~ETF~" are matched
 			' without regard to case and can both be set, e.g. "x~etf~" gives enuIsStock Or
 			' enuIsETF.
-			Dim nClass As enuSymbolClass = enuSymbolClass.enuIsStock
+			Dim nClass As enuSymbolClass = enuSymbolClass.enuDefault
 
 			If (sClass IsNot Nothing) AndAlso (sClass <> String.Empty) Then
 				sClass = sClass.ToUpper
-				If (sClass.IndexOf("~GRP~") >= 0) Then nClass = nClass Or enuSymbolClass.enuIsGroup
-				If (sClass.IndexOf("~ETF~") >= 0) Then nClass = nClass Or enuSymbolClass.enuIsETF
+				If (sClass.IndexOf("~GRP~") >= 0) Then nClass = nClass Or enuSymbolClass.enuGroup
+				If (sClass.IndexOf("~ETF~") >= 0) Then nClass = nClass Or enuSymbolClass.enuETF
 			End If
 
 			SymbolClassEnum = nClass

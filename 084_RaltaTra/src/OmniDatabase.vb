@@ -107,7 +107,7 @@ Public Structure TypeOmniField
 
             Try
                 ' Base26Number, Composite and Number are the only field types treated as numeric.
-                Return nType = enuFieldType.Base26Number OrElse nType = enuFieldType.Composite OrElse nType = enuFieldType.Number
+                Return nType = enuFieldType.enuFieldTypeLong OrElse nType = enuFieldType.enuFieldTypeSingle OrElse nType = enuFieldType.enuFieldTypeDouble
             Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sEx)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sEx, False)
             End Try

@@ -60,7 +60,7 @@ Partial Public Class ctlLanraFen
 #End Region
 
 #Region " Folder Menu Item Code "
-    Private Function SetListMenuProperties(ByVal oSymbolList As OSUtility.CSymbolList) As Boolean
+    Private Function SetListMenuProperties(ByVal oSymbolList As CSymbolList) As Boolean
 
         Dim bIsOmniScan As Boolean = oSymbolList.IsOmniScan
         ' A list counts as a user list here only when it is also an OmniScan list.
@@ -107,7 +107,7 @@ Partial Public Class ctlLanraFen
 
     End Function
 
-    Private Function SetFolderMenuProperties(ByVal oFolder As OSUtility.CSymbolListFolder) As Boolean
+    Private Function SetFolderMenuProperties(ByVal oFolder As CSymbolListFolder) As Boolean
 
         mnuFolder_NewFolder.Enabled = True
 
@@ -141,7 +141,7 @@ Partial Public Class ctlLanraFen
         If IsProcessing Then Exit Sub
 
         Dim oSymbolList As CNSTreeNodeSymbolList = CType(moTreeView.SelectedNode, CNSTreeNodeSymbolList)
-        Dim oFolder As OSUtility.CSymbolListFolder
+        Dim oFolder As CSymbolListFolder
 
         ' The folder is created before the list is moved. The tree is changed only if the manager
         ' reports that the move succeeded.
@@ -173,7 +173,7 @@ Partial Public Class ctlLanraFen
         OnRenameFolder(Nothing, Nothing)
     End Sub
 
-    Private Sub MoveListToFolder(ByVal oNewFolder As OSUtility.CSymbolListFolder)
+    Private Sub MoveListToFolder(ByVal oNewFolder As CSymbolListFolder)
         Dim oFolder As TreeNode
         Dim oExistingFolder As CNSTreeNodeSymbolList
         Dim oFolderNode As TreeNode = Nothing
@@ -377,9 +377,9 @@ Partial Public Class ctlLanraFen
                 mfrmTechFormulaEditor = New frmFormulaBuilder
 
                 If gbServerScans Then
-                    mfrmTechFormulaEditor.InitializeWithTimeframes("CysaTro Formula Builder", "", True, moListTimeframes, oCriteriaRule.Timeframe, oCriteriaRule.UseCurrentSessionOnly, oCriteriaRule.TradingSession, Editor.Enums.UserType.Regular)
+                    mfrmTechFormulaEditor.InitializeWithTimeframes("CysaTro Formula Builder", "", True, moListTimeframes, oCriteriaRule.Timeframe, oCriteriaRule.UseCurrentSessionOnly, oCriteriaRule.TradingSession, Editor.Enums.UserType.NormalUser)
                 Else
-                    mfrmTechFormulaEditor.Initialize("OmniScan Formula Builder", "", True, False, Editor.Enums.UserType.Regular)
+                    mfrmTechFormulaEditor.Initialize("OmniScan Formula Builder", "", True, False, Editor.Enums.UserType.NormalUser)
                 End If
                 With mfrmTechFormulaEditor
                     .ChangeToRegularUI()

@@ -396,7 +396,7 @@ Partial Public Class ctlLanraFen
 
             ' New lists are not started while IsProcessing is set by another add.
             If Not IsProcessing Then
-                OnAddNewList(oFolderTreeNode, EldeLin.ILanraFenList.enuListType.enuPairTraderList)
+                OnAddNewList(oFolderTreeNode, EldeLin.ILanraFenList.enuListType.enuPairTrader)
             End If
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sMsg)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMsg, True)
@@ -414,7 +414,7 @@ Partial Public Class ctlLanraFen
             End If
 
             If Not IsProcessing Then
-                OnAddNewList(oFolderTreeNode, EldeLin.ILanraFenList.enuListType.enuScanList)
+                OnAddNewList(oFolderTreeNode, EldeLin.ILanraFenList.enuListType.enuCustomList)
             End If
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sMsg)
@@ -454,7 +454,7 @@ Partial Public Class ctlLanraFen
             End If
 
             If Not IsProcessing Then
-                OnAddNewList(oFolderTreeNode, EldeLin.ILanraFenList.enuListType.enuGroupList)
+                OnAddNewList(oFolderTreeNode, EldeLin.ILanraFenList.enuListType.enuCustomGroup)
             End If
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sMsg)
@@ -486,7 +486,7 @@ Partial Public Class ctlLanraFen
                 ' A group list needs its group first, because the group's Symbol is passed to
                 ' AddSymbolList. If CreateGroup returns Nothing, IsProcessing is cleared and no
                 ' list is created.
-                If nListType = ILanraFenList.enuListType.enuGroupList Then
+                If nListType = ILanraFenList.enuListType.enuCustomGroup Then
                     oGroup = goGroupsManager.CreateGroup()
                     If oGroup Is Nothing Then
                         IsProcessing = False
@@ -504,7 +504,7 @@ Partial Public Class ctlLanraFen
                 If Not oList Is Nothing Then
                     mbUserListsChanged = (mbUserListsChanged Or oList.IsUserList)
 
-                    If nListType = ILanraFenList.enuListType.enuGroupList Then
+                    If nListType = ILanraFenList.enuListType.enuCustomGroup Then
                         ' Group lists take their name from the group, and the rename prompt below
                         ' is skipped for them.
                         oList.ListName = oGroup.DisplayName
@@ -538,7 +538,7 @@ Partial Public Class ctlLanraFen
                     IsProcessing = False
 
                     '  Dont make the user rename Groups lists. Just let them add the symbols
-                    If nListType <> ILanraFenList.enuListType.enuGroupList Then
+                    If nListType <> ILanraFenList.enuListType.enuCustomGroup Then
                         OnRenameList(Nothing, Nothing)
                     End If
 

@@ -38,9 +38,9 @@ Partial Public Class ctlLanraFen
         ' The target folder depends on the source list type. Static lists go to the static folder,
         ' custom groups to the groups folder, and any other type to the first editable folder.
         Select Case SelectedList.ListType
-            Case ILanraFenList.enuListType.StaticListType
+            Case ILanraFenList.enuListType.enuStaticSymbolList
                 oFolderNode = FindStaticFolderNode()
-            Case ILanraFenList.enuListType.CustomGroupListType
+            Case ILanraFenList.enuListType.enuCustomGroup
                 oFolderNode = FindGroupsFolderNode()
             Case Else
                 oFolderNode = FindFirstEditableFolderNode(True)
@@ -80,13 +80,13 @@ Partial Public Class ctlLanraFen
             If SelectedList.IsCustomGroup Then
                 ' oGroup is set here because the custom-group branch above returns when
                 ' DuplicateGroup yields Nothing.
-                oSymbolList = goSymbolListManager.AddSymbolList(oFolder, ILanraFenList.enuListType.CustomGroupListType, oGroup.Symbol)
+                oSymbolList = goSymbolListManager.AddSymbolList(oFolder, ILanraFenList.enuListType.enuCustomGroup, oGroup.Symbol)
                 oSymbolList.ListName = oGroup.DisplayName
             Else
                 ' A clone placed in a pair-trader folder becomes a PairTraderSearchListType; any
                 ' other folder gets SearchListType. The clone's type follows the destination
                 ' folder, not the source list.
-                oSymbolList = goSymbolListManager.CloneList(SelectedList, IIf(oFolder.IsPairTraderFolder, ILanraFenList.enuListType.PairTraderSearchListType, ILanraFenList.enuListType.SearchListType), oFolder)
+                oSymbolList = goSymbolListManager.CloneList(SelectedList, IIf(oFolder.IsPairTraderFolder, ILanraFenList.enuListType.enuPairTrader, ILanraFenList.enuListType.enuCustomList), oFolder)
             End If
 
             If Not oSymbolList Is Nothing Then
@@ -119,7 +119,7 @@ Partial Public Class ctlLanraFen
                 ' IsProcessing was cleared just above because OnRenameList does nothing while it
                 ' is set. Custom groups take their name from the group's DisplayName instead, so
                 ' they skip the inline rename.
-                If oSymbolList.ListType <> ILanraFenList.enuListType.CustomGroupListType Then
+                If oSymbolList.ListType <> ILanraFenList.enuListType.enuCustomGroup Then
                     Call OnRenameList(Nothing, Nothing)
                 End If
             End If

@@ -311,7 +311,7 @@ Partial Public Class ctlLanraFen
 		Dim sOrg As String = String.Empty
 		Try
 			Dim oNamedFormulaMgr As OSVBA.CNamedFormulaMgr = OSVBA.CNamedFormulaMgr.GetInstance()
-			oNamedFormulaMgr.Initialize(EldeLin.enumVBAScriptType.enuLibraryScript)
+			oNamedFormulaMgr.Initialize(EldeLin.enumVBAScriptType.enuNamedFormulas)
 			Dim slNamedFormulas As SortedList = oNamedFormulaMgr.NamedFormulaCollection
 			If Not slNamedFormulas Is Nothing Then
 				For lIdx As Integer = 0 To slNamedFormulas.Count - 1

@@ -29,7 +29,7 @@ Partial Public Class ctlLanraFen
             For Each oNode In oParent.Nodes
                 If oNode IsNot oExceptThisNode Then
                     CType(oNode, CNSTreeNodeBase).CheckBoxState = enuCheckBoxState.enuUnchecked
-                    ctlNSTreeview.SetTreeNodeState(oNode, ctlNSTreeview.enuNodeStates.Unchecked)
+                    ctlNSTreeview.SetTreeNodeState(oNode, enuCheckBoxState.enuUnchecked)
                 End If
                 UncheckAllNodes(oNode, oExceptThisNode)
             Next oNode
@@ -150,14 +150,14 @@ Partial Public Class ctlLanraFen
                     'Initialize with defaults
                     mfrmTechFormulaEditorSort.InitializeWithTimeframes( _
                         TL("CysaTro Formula Builder"), _
-                        "", True, moListTimeframes, New OSUtility.CPeriod(EldeLin.enuPeriodicity.DAILY, 1), False, EldeLin.enuTradingSession.CURRENT_SESSION, Editor.Enums.UserType.Advanced)
+                        "", True, moListTimeframes, New OSUtility.CPeriod(EldeLin.enuPeriodicity.enuPeriodDaily, 1), False, EldeLin.enuTradingSession.enuRTH, Editor.Enums.UserType.Master)
                 Else
                     mfrmTechFormulaEditorSort.InitializeWithTimeframes( _
                         TL("CysaTro Formula Builder"), _
-                        "", True, moListTimeframes, oList.SortCriteria.Timeframe, oList.SortCriteria.UseCurrentSessionOnly, oList.SortCriteria.TradingSession, Editor.Enums.UserType.Advanced)
+                        "", True, moListTimeframes, oList.SortCriteria.Timeframe, oList.SortCriteria.UseCurrentSessionOnly, oList.SortCriteria.TradingSession, Editor.Enums.UserType.Master)
                 End If
             Else
-                mfrmTechFormulaEditorSort.Initialize(TL("OmniScan Formula Builder"), "", False, False, Editor.Enums.UserType.Advanced)
+                mfrmTechFormulaEditorSort.Initialize(TL("OmniScan Formula Builder"), "", False, False, Editor.Enums.UserType.Master)
             End If
 
 
@@ -174,13 +174,13 @@ Partial Public Class ctlLanraFen
                         .Symbol = oList.SortCriteria.Symbol
                         .Timeframe = New CPeriod(oList.SortCriteria.Timeframe.Periodicity, oList.SortCriteria.Timeframe.Compression)
                     Else
-                        .Timeframe = New CPeriod(EldeLin.enuPeriodicity.DAILY, 1)
+                        .Timeframe = New CPeriod(EldeLin.enuPeriodicity.enuPeriodDaily, 1)
                         .FormulaText = ""
                         .Description = ""
                         .Symbol = ""
                     End If
                 Else
-                    .Timeframe = New CPeriod(EldeLin.enuPeriodicity.DAILY, 1)
+                    .Timeframe = New CPeriod(EldeLin.enuPeriodicity.enuPeriodDaily, 1)
                     .FormulaText = ""
                     .Description = ""
                     .Symbol = ""

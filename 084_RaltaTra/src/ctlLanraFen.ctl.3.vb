@@ -614,8 +614,8 @@ Partial Public Class ctlLanraFen
                 If oRule.Name = mnuItem.Text Then
                     ' The dialog opens at 15 minute intraday with all trading sessions, not
                     ' restricted to the current session.
-                    Dim oPeriod As New CPeriod(enuPeriodicity.Intraday, enuIntradayCPeriod.Minutes15)
-                    Dim nTradingSession As enuTradingSession = enuTradingSession.enuAll
+                    Dim oPeriod As New CPeriod(enuPeriodicity.enuPeriodMinutes, enuIntradayCPeriod.Minutes15)
+                    Dim nTradingSession As enuTradingSession = enuTradingSession.enuInvalid
                     Dim bUseCurrentSessionOnly As Boolean = False
 
                     If frmSelectTimeframeAndTradingSession.GetTimeframeAndTradingSession(moListTimeframes, oPeriod, nTradingSession, bUseCurrentSessionOnly) Then

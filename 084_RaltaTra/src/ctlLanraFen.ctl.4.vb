@@ -319,7 +319,7 @@ Partial Public Class ctlLanraFen
             oFrm = New frmSaveToLibrary
 
             ' RuleText and SQLText both start as the raw formula text.
-            oNewCriteriaRule = New RaltaTra.CCriteriaRule(e.FormulaText, e.FormulaText, RaltaTra.enuCriteriaRuleType.enuTechnicalFormula)
+            oNewCriteriaRule = New RaltaTra.CCriteriaRule(e.FormulaText, e.FormulaText, Editor.Enums.enuCriteriaRuleType.enuTechnicalFormula)
             oNewCriteriaRule.Description = e.Description
             oNewCriteriaRule.Symbol = e.Symbol
             oNewCriteriaRule.Timeframe = New OSUtility.CPeriod(e.Timeframe.Periodicity, e.Timeframe.Compression)
@@ -344,7 +344,7 @@ Partial Public Class ctlLanraFen
                         Call oLibrary.DeleteRule(mfrmSaveAsDlg.SelectedName)
                         Call oLibrary.AddSavedRule(mfrmSaveAsDlg.SelectedName, oNewCriteriaRule, e.FormulaText)
                     Else
-                        Call oNamedFormulaMgr.EditNamedFormula(mfrmSaveAsDlg.SelectedName, e.FormulaText, String.Empty, e.Description, EldeLin.enumVBAScriptType.CriteriaRule)
+                        Call oNamedFormulaMgr.EditNamedFormula(mfrmSaveAsDlg.SelectedName, e.FormulaText, String.Empty, e.Description, EldeLin.enumVBAScriptType.enuNamedFormulas)
                     End If
 
                 Else
@@ -422,13 +422,13 @@ Partial Public Class ctlLanraFen
             ' If no named formula exists under the rule's name, one is created; otherwise the
             ' existing one is edited.
             If oNamedFormulaMgr.GetNamedFormula(oCriteriaRule.Name) Is Nothing Then
-                If oNamedFormulaMgr.AddNamedFormula(oCriteriaRule.Name, e.FormulaText, e.Description, "", EldeLin.enumVBAScriptType.CriteriaRule) Then
+                If oNamedFormulaMgr.AddNamedFormula(oCriteriaRule.Name, e.FormulaText, e.Description, "", EldeLin.enumVBAScriptType.enuNamedFormulas) Then
                     Call oNamedFormulaMgr.GetNamedFormula(oCriteriaRule.Name)
                 Else
                     Call NSMsgBox("Unable to save changes to the current Criteria Rule.", MsgBoxStyle.OkOnly + MsgBoxStyle.Information, "Criteria Library")
                 End If
             Else
-                Call oNamedFormulaMgr.EditNamedFormula(oCriteriaRule.Name, e.FormulaText, String.Empty, e.Description, EldeLin.enumVBAScriptType.CriteriaRule)
+                Call oNamedFormulaMgr.EditNamedFormula(oCriteriaRule.Name, e.FormulaText, String.Empty, e.Description, EldeLin.enumVBAScriptType.enuNamedFormulas)
             End If
             ' The wait cursor is restored on both normal exit paths below.
             Cursor.Current = Cursors.WaitCursor

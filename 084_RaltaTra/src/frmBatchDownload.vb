@@ -14,6 +14,7 @@ Partial Friend Class frmBatchDownload
     Friend Delegate Sub DelegateCancelable(ByVal bCancelable As Boolean)
     Friend Delegate Sub DelegateCancelVisible(ByVal bCancelVisible As Boolean)
     Friend Delegate Sub DelegateEnableAutoCloseTimer(ByVal bEnable As Boolean)
+    Private mnStatus As CBatchDownload.enuTransferStatus
     Private mdelStatusMessage As DelegateStatusMessage
     Private mdelStatusMessageMinor As DelegateStatusMessage
     Private mdelProgressOverall As DelegateProgressOverall

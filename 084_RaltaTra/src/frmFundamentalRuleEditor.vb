@@ -311,7 +311,7 @@ Public Class frmFundamentalRuleEditor
 
             oFormula = OSVBA.CNamedFormulaMgr.GetInstance
             ' Must run before the default name and the list of taken names are read.
-            oFormula.Initialize(EldeLin.enumVBAScriptType.vbe_Formulae)
+            oFormula.Initialize(EldeLin.enumVBAScriptType.enuTechFormula)
             UpdateRule(moCurrentCriteriaRule)
 
             mfrmSaveAsDlg = New OSVBA.frmSaveAs

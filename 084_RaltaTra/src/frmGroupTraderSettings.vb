@@ -11,8 +11,8 @@ Imports EldeLin.modOTError
 Public Class frmGroupTraderSettings
 	Inherits EldeLin.frmBase
 
-	Friend ctlGroupSettings1 As ctlGroupTraderSettings
-	Friend ctlETFSettings1 As ctlGroupTraderSettings
+	Friend ctlGroupSettings1 As New ctlGroupTraderSettings
+	Friend ctlETFSettings1 As New ctlGroupTraderSettings
 
 	Protected Overrides Sub TranslateForm()
 		Me.Text = TL("Group Trader Settings")
@@ -141,7 +141,7 @@ Public Class frmGroupTraderSettings
 				For i As Integer = 0 To nNumSymbols - 1
 					If GetSymbolInfo(sSymbols(i).sCountry, sSymbols(i).sSymbol, tSymInfo) = True Then
 						' The ETF test is a bit test on nClass; any nonzero result counts as true.
-						If tSymInfo.tSymbol.nType = EldeLin.enuSymbolType.Group OrElse (tSymInfo.tSymbol.nClass And tSymbolClass.isETF) Then
+						If tSymInfo.tSymbol.nType = EldeLin.enuSymbolType.enuSymbolTypeGroup OrElse (tSymInfo.tSymbol.nClass And enuSymbolClass.enuETF) Then
 							' The count rises before components are fetched, so a group or ETF
 							' with no components still counts and the success message appears even
 							' if only the header was written.
@@ -163,7 +163,7 @@ Public Class frmGroupTraderSettings
 									If(uComponentSymbols(ii).GCorr <> 0.0, Math.Round(uComponentSymbols(ii).GCorr, 2).ToString(), String.Empty), _
 									If(uComponentSymbols(ii).GBeta <> 0.0, Math.Round(uComponentSymbols(ii).GBeta, 2).ToString(), String.Empty), _
 									If(uComponentSymbols(ii).GRelStr <> 0.0, Math.Round(uComponentSymbols(ii).GRelStr, 2).ToString(), String.Empty), _
-									If(tSymInfo.tSymbol.nType <> EldeLin.enuSymbolType.Group, Math.Round(uComponentSymbols(ii).Weight, 2).ToString(), String.Empty)))
+									If(tSymInfo.tSymbol.nType <> EldeLin.enuSymbolType.enuSymbolTypeGroup, Math.Round(uComponentSymbols(ii).Weight, 2).ToString(), String.Empty)))
 							Next ii
 						End If
 					End If

@@ -633,7 +633,7 @@ Partial Friend Class frmPatternCriteria
 
     Private Sub InitPatternsGrid(ByVal oIni As OSUtility.CIni)
         OSUtility.CGrid.InitGrid(tdbPatterns)
-        moGridPatterns = New OSUtility.CGrid(tdbPatterns, OSUtility.CGrid.enuMultiSelect.AllowMultiSelect, False)
+        moGridPatterns = New OSUtility.CGrid(tdbPatterns, OSUtility.CGrid.enuMultiSelect.enuMultiSelectSimple, False)
         tdbPatterns.Splits(0).DisplayColumns("Pattern").Locked = True
         tdbPatterns.Splits(0).DisplayColumns("Index").Locked = True
         tdbPatterns.Splits(0).DisplayColumns("Index").Visible = False
@@ -642,7 +642,7 @@ Partial Friend Class frmPatternCriteria
 
         OSUtility.CGrid.InitGrid(tdbSubPatterns)
         ' Extended multi-select lets one checkbox change several subpattern rows at once.
-        moGridSubPatterns = New OSUtility.CGrid(tdbSubPatterns, OSUtility.CGrid.enuMultiSelect.AllowExtendedMultiSelect, False)
+        moGridSubPatterns = New OSUtility.CGrid(tdbSubPatterns, OSUtility.CGrid.enuMultiSelect.enuMultiSelectExtended, False)
         tdbSubPatterns.Splits(0).DisplayColumns("Pattern").Locked = True
         tdbSubPatterns.Splits(0).DisplayColumns("Index").Locked = True
         tdbSubPatterns.Splits(0).DisplayColumns("Code").Locked = True

@@ -13,6 +13,8 @@ Partial Public Class frmSelectSymbolList
     Private masClearedStartLists As ArrayList
     Private masAllNames As ArrayList
     Private msDefaultFolder As String
+    Private moCurrentList As CSymbolList
+    Private moSelectedLists() As CSymbolList
 
     Public ReadOnly Property SelectedLists() As CSymbolList()
         Get

@@ -154,7 +154,7 @@ Module modDataGlobal
 			If Not Directory.Exists(gsRootPath & "\" & GlobalCountry()) Then
 				Directory.CreateDirectory(gsRootPath & "\" & GlobalCountry())
 			End If
-			Dim sDefaultDBFilename As String = gsRootPath & "\" & GlobalCountry() & "\Stocks.otd"
+			Dim sDefaultDBFilename As String = CFileDatabase.GetSymbolsDatabaseName(gsRootPath, GlobalCountry(), enuSymbolType.enuSymbolTypeStock, CFileDatabase.enuDatabaseType.enuWorking)
 			' A new country folder starts from the template database in the application
 			' folder.
 			If Not File.Exists(sDefaultDBFilename) Then
@@ -172,12 +172,12 @@ Module modDataGlobal
 			'--------------------------------------------------------------------------------------------------
 			'determine whether we are running full lanrafen
 			'--------------------------------------------------------------------------------------------------
-			mbIsFullOmniScan = GlobalCountry() = "US" AndAlso goDBCD.IsDatabaseInstalled("US", enuSymbolType.enuStock, True) AndAlso goGlobals.OmniDataFeedSelected
+			mbIsFullOmniScan = GlobalCountry() = "US" AndAlso goDBCD.IsDatabaseInstalled("US", enuSymbolType.enuSymbolTypeStock, True) AndAlso goGlobals.OmniDataFeedSelected
 
 			If Not bMaintenance Then
-				If goDBCD.IsDatabaseInstalled(GlobalCountry(), enuSymbolType.enuStock, False) Then
-					gdStocksLastCompleteDate = goDBCD.LastCompleteDate(GlobalCountry(), enuSymbolType.enuStock).Date
-					gbOmniScanInstalled = CLanraFen.IsInstalled(goDBCD.GetSymbolsDatabase(GlobalCountry(), enuSymbolType.enuStock))
+				If goDBCD.IsDatabaseInstalled(GlobalCountry(), enuSymbolType.enuSymbolTypeStock, False) Then
+					gdStocksLastCompleteDate = goDBCD.LastCompleteDate(GlobalCountry(), enuSymbolType.enuSymbolTypeStock).Date
+					gbOmniScanInstalled = CLanraFen.IsInstalled(goDBCD.GetSymbolsDatabase(GlobalCountry(), enuSymbolType.enuSymbolTypeStock))
 				End If
 			End If
 
@@ -296,7 +296,7 @@ Module modDataGlobal
 
 		Try
 			' Index and industry symbols share the stock cache.
-			If nSymbolType = enuSymbolType.enuIndex Or nSymbolType = enuSymbolType.enuIndustry Then nSymbolType = enuSymbolType.enuStock
+			If nSymbolType = enuSymbolType.enuSymbolTypeIndex Or nSymbolType = enuSymbolType.enuSymbolTypeGroup Then nSymbolType = enuSymbolType.enuSymbolTypeStock
 			If Not moListCachedTypes.Contains(nSymbolType) Then
 				' Always loads US files, whatever GlobalCountry returns.
 				LoadAllDataFiles("US", nSymbolType)
@@ -310,7 +310,7 @@ Module modDataGlobal
 		Dim sNativeErrorInfo As String = String.Empty
 
 		Try
-			If nSymbolType = enuSymbolType.enuIndex Or nSymbolType = enuSymbolType.enuIndustry Then nSymbolType = enuSymbolType.enuStock
+			If nSymbolType = enuSymbolType.enuSymbolTypeIndex Or nSymbolType = enuSymbolType.enuSymbolTypeGroup Then nSymbolType = enuSymbolType.enuSymbolTypeStock
 			If moListCachedTypes.Contains(nSymbolType) Then
 				moListCachedTypes.Remove(nSymbolType)
 				ForceGC()
@@ -335,7 +335,7 @@ Module modDataGlobal
 		Dim sNativeErrorInfo As String = String.Empty
 
 		Try
-			If nSymbolType = enuSymbolType.enuIndex Or nSymbolType = enuSymbolType.enuIndustry Then nSymbolType = enuSymbolType.enuStock
+			If nSymbolType = enuSymbolType.enuSymbolTypeIndex Or nSymbolType = enuSymbolType.enuSymbolTypeGroup Then nSymbolType = enuSymbolType.enuSymbolTypeStock
 			' Reloads even when already cached; only changed, new or newest files are read
 			' again.
 			LoadAllDataFiles("US", nSymbolType)
@@ -996,9 +996,9 @@ Module modDataGlobal
 			Next I
 
 			'split adjustment
-			If goGlobals.OmniDataSplitAdjustment OrElse tSymbol.nType = enuSymbolType.enuFutureCont Then ApplySplits(tSymbol, atBars, nNumBars)
-			If (tSymbol.nType = enuSymbolType.enuStock And goGlobals.OmniDataDividendsAdjustment) OrElse
-				(tSymbol.nType = enuSymbolType.enuFund And goGlobals.OmniDataDistributionsAdjustment) Then ApplyDividends(tSymbol, atBars, nNumBars)
+			If goGlobals.OmniDataSplitAdjustment OrElse tSymbol.nType = enuSymbolType.enuSymbolTypeCommodity Then ApplySplits(tSymbol, atBars, nNumBars)
+			If (tSymbol.nType = enuSymbolType.enuSymbolTypeStock And goGlobals.OmniDataDividendsAdjustment) OrElse
+				(tSymbol.nType = enuSymbolType.enuSymbolTypeFund And goGlobals.OmniDataDistributionsAdjustment) Then ApplyDividends(tSymbol, atBars, nNumBars)
 
 			'apply corrections
 			ApplyCorrections(tSymbol, False, Date.MinValue, atBars, nNumBars)
@@ -1073,7 +1073,7 @@ Module modDataGlobal
 
 			If bApplyCachedData Then
 				'split adjustment
-				If goGlobals.OmniDataSplitAdjustment OrElse tSymbol.nType = enuSymbolType.enuFutureCont Then ApplySplits(tSymbol, atBars, nNumBars)
+				If goGlobals.OmniDataSplitAdjustment OrElse tSymbol.nType = enuSymbolType.enuSymbolTypeCommodity Then ApplySplits(tSymbol, atBars, nNumBars)
 				' Dividends are applied for any symbol type when either dividends or
 				' distributions adjustment is on.
 				If goGlobals.OmniDataDividendsAdjustment OrElse goGlobals.OmniDataDistributionsAdjustment Then ApplyDividends(tSymbol, atBars, nNumBars)
@@ -1161,7 +1161,7 @@ Module modDataGlobal
 
 			If bApplyCachedData Then
 				'split adjustment
-				If goGlobals.OmniDataSplitAdjustment OrElse tSymbol.nType = enuSymbolType.enuFutureCont Then ApplySplits(tSymbol, atBars, nNumBars)
+				If goGlobals.OmniDataSplitAdjustment OrElse tSymbol.nType = enuSymbolType.enuSymbolTypeCommodity Then ApplySplits(tSymbol, atBars, nNumBars)
 				If goGlobals.OmniDataDividendsAdjustment OrElse goGlobals.OmniDataDistributionsAdjustment Then ApplyDividends(tSymbol, atBars, nNumBars)
 
 				'apply corrections

@@ -4,6 +4,9 @@ Imports OSIndicators
 
 Public Module modEntitlementsUtils
 
+    ' Prefix of the procedure names its log entries carry.
+    Private Const NAME_SPACE As String = "RaltaTra.modEntitlementsUtils."
+
     Public Function IsEntitledForSubscription(asEntitlements() As String, sSubscription As String, sProduct As String, sCountry As String, nSymbolType As EldeLin.enuSymbolType, bRealTime As Boolean) As Boolean
         Const PROCEDURE_NAME As String = NAME_SPACE & "IsEntitledForSubscription"
         Dim sStack As String = String.Empty
@@ -69,23 +72,23 @@ Public Module modEntitlementsUtils
             ' These names are the ones EntitlementStringToSymbolType accepts, so every listed type
             ' converts back to itself, while "N/A" converts back to -1.
             Select Case nSymbolType
-                Case EldeLin.enuSymbolType.sytStock
+                Case EldeLin.enuSymbolType.enuSymbolTypeStock
                     SymbolTypeToEntitlementString = "Stock"
-                Case EldeLin.enuSymbolType.sytIndex
+                Case EldeLin.enuSymbolType.enuSymbolTypeIndex
                     SymbolTypeToEntitlementString = "Index"
-                Case EldeLin.enuSymbolType.sytFund
+                Case EldeLin.enuSymbolType.enuSymbolTypeFund
                     SymbolTypeToEntitlementString = "Fund"
-                Case EldeLin.enuSymbolType.sytFuture
+                Case EldeLin.enuSymbolType.enuSymbolTypeFuture
                     SymbolTypeToEntitlementString = "Future"
-                Case EldeLin.enuSymbolType.sytGroup
+                Case EldeLin.enuSymbolType.enuSymbolTypeGroup
                     SymbolTypeToEntitlementString = "Group"
-                Case EldeLin.enuSymbolType.sytCustomGroup
+                Case EldeLin.enuSymbolType.enuSymbolTypeComposite
                     SymbolTypeToEntitlementString = "CustomGroup"
-                Case EldeLin.enuSymbolType.sytOption
+                Case EldeLin.enuSymbolType.enuSymbolTypeOption
                     SymbolTypeToEntitlementString = "Option"
-                Case EldeLin.enuSymbolType.sytOptionable
+                Case EldeLin.enuSymbolType.enuSymbolTypeOptionableEquity
                     SymbolTypeToEntitlementString = "Optionable"
-                Case EldeLin.enuSymbolType.sytOptionableV2
+                Case EldeLin.enuSymbolType.enuSymbolTypeOptionableEquityV2
                     SymbolTypeToEntitlementString = "OptionableV2"
                 Case Else
                     'shouldn't happen
@@ -110,23 +113,23 @@ Public Module modEntitlementsUtils
             ' error, the function returns the enum's zero value, not -1.
             Select Case sEntitlement.ToUpper()
                 Case "STOCK"
-                    EntitlementStringToSymbolType = EldeLin.enuSymbolType.sytStock
+                    EntitlementStringToSymbolType = EldeLin.enuSymbolType.enuSymbolTypeStock
                 Case "INDEX"
-                    EntitlementStringToSymbolType = EldeLin.enuSymbolType.sytIndex
+                    EntitlementStringToSymbolType = EldeLin.enuSymbolType.enuSymbolTypeIndex
                 Case "FUND"
-                    EntitlementStringToSymbolType = EldeLin.enuSymbolType.sytFund
+                    EntitlementStringToSymbolType = EldeLin.enuSymbolType.enuSymbolTypeFund
                 Case "FUTURE"
-                    EntitlementStringToSymbolType = EldeLin.enuSymbolType.sytFuture
+                    EntitlementStringToSymbolType = EldeLin.enuSymbolType.enuSymbolTypeFuture
                 Case "GROUP"
-                    EntitlementStringToSymbolType = EldeLin.enuSymbolType.sytGroup
+                    EntitlementStringToSymbolType = EldeLin.enuSymbolType.enuSymbolTypeGroup
                 Case "CUSTOMGROUP"
-                    EntitlementStringToSymbolType = EldeLin.enuSymbolType.sytCustomGroup
+                    EntitlementStringToSymbolType = EldeLin.enuSymbolType.enuSymbolTypeComposite
                 Case "OPTION"
-                    EntitlementStringToSymbolType = EldeLin.enuSymbolType.sytOption
+                    EntitlementStringToSymbolType = EldeLin.enuSymbolType.enuSymbolTypeOption
                 Case "OPTIONABLE"
-                    EntitlementStringToSymbolType = EldeLin.enuSymbolType.sytOptionable
+                    EntitlementStringToSymbolType = EldeLin.enuSymbolType.enuSymbolTypeOptionableEquity
                 Case "OPTIONABLEV2"
-                    EntitlementStringToSymbolType = EldeLin.enuSymbolType.sytOptionableV2
+                    EntitlementStringToSymbolType = EldeLin.enuSymbolType.enuSymbolTypeOptionableEquityV2
                 Case Else
                     EntitlementStringToSymbolType = CType(-1, EldeLin.enuSymbolType)
             End Select
@@ -267,6 +270,12 @@ Public Module modEntitlementsUtils
         Dim Country As String
         Dim SymbolType As EldeLin.enuSymbolType
         Dim RealTime As Boolean
+
+        Public Sub New(ByVal sCountry As String, ByVal nSymbolType As EldeLin.enuSymbolType, ByVal bRealTime As Boolean)
+            Country = sCountry
+            SymbolType = nSymbolType
+            RealTime = bRealTime
+        End Sub
 
         ''' <summary>
         ''' Orders by country, then symbol type, then real-time flag. EntitlementExists does not use

@@ -27,7 +27,7 @@ Public Module modGeneral
 
 #Region "DALRIZA.INI functions"
 
-	Private Declare Function GPPS Lib "kernel32" _
+	Private Declare Function NativeGPPS Lib "kernel32" _
 				Alias "GetPrivateProfileStringA" _
 				(ByVal sSection As String, _
 					ByVal sItem As String, _
@@ -37,14 +37,14 @@ Public Module modGeneral
 					ByVal lpFileName As String) As Integer
 
 
-	Private Declare Function WPPS Lib "kernel32" _
+	Private Declare Function NativeWPPS Lib "kernel32" _
 				Alias "WritePrivateProfileStringA" _
 				(ByVal sSection As String, _
 					ByVal sItem As String, _
 					ByVal sValue As String, _
 					ByVal sFileName As String) As Integer
 
-	Private Declare Function GPPI Lib "kernel32" _
+	Private Declare Function NativeGPPI Lib "kernel32" _
 				Alias "GetPrivateProfileIntA" _
 				(ByVal sSection As String, _
 					ByVal sItem As String, _
@@ -236,7 +236,7 @@ Public Module modGeneral
 			If mnTranslation <> CType(0, enuVendor) Then Exit Sub
 
 			'get vendors util instance
-			moTranslation = CVendorsUtils.GetInstance
+			moTranslation = OSVendorUtils.CVendorsUtils.GetInstance
 
 			'init vendor translation database
 			sTranDB = gsPath & "\Database\Vendors.otd"
@@ -328,7 +328,7 @@ Public Module modGeneral
 			If Not (moTranslation Is Nothing) Then
 				' TSX symbols go through vendor 14 with no source name. All other types go
 				' through vendor 11 with "PrilaVik".
-				If nSymbolType = enuSymbolType.enuTsxSymbol Then
+				If nSymbolType = enuSymbolType.enuSymbolTypeStock Then
 					VendorSymbol = moTranslation.VendorSymbol(CInt("14"), _
 						String.Empty, sSymbol, sCountry, sExchange, nSymbolType)
 				Else

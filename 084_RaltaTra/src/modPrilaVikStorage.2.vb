@@ -103,3 +103,40 @@ ErrorHandler:
 #End Region
 
 End Module
+
+Partial Public Module modPrilaVikStorage
+	' Element names of the symbols XML (SymbolsToXML, SymbolToXML).
+	Public Const XMLTAG_SYMBOLS_ARRAY As String = "Symbols"
+	Public Const XMLTAG_EMPTY_SYMBOLS_ARRAY As String = "EmptySymbols"
+	Public Const XMLTAG_ENTRY As String = "Symbol"
+	Public Const XMLTAG_SYMBOL As String = "Ticker"
+	Public Const XMLTAG_COUNTRY As String = "Country"
+	Public Const XMLTAG_EXCHANGE As String = "Exchange"
+	Public Const XMLTAG_TYPE As String = "Type"
+	Public Const XMLTAG_NAME As String = "Name"
+
+	''' <summary>Writes one element holding a text value.</summary>
+	Public Sub XMLTaggedData(ByVal oXML As Xml.XmlTextWriter, ByVal sTag As String, ByVal sValue As String)
+		oXML.WriteElementString(sTag, If(sValue, String.Empty))
+	End Sub
+
+	''' <summary>A symbol type as the symbols XML writes it: its list name (Stocks, Funds...).</summary>
+	Public Function XLSSymbolType(ByVal nType As enuSymbolType) As String
+		Return SymbolTypeToListEx(nType)
+	End Function
+End Module
+
+Partial Public Module modPrilaVikStorage
+	''' <summary>
+	''' A symbol as the data feed writes it, in the database's form: a continuous futures contract ("/ES" or "ES.CC")
+	''' becomes "ES..", an OSI option symbol the Dalriza option symbol; anything else is unchanged.
+	''' </summary>
+	Public Function SymbolPrimateToDalriza(ByVal sSymbol As String, ByVal nSymbolType As enuSymbolType) As String
+		If nSymbolType = enuSymbolType.enuSymbolTypeFuture AndAlso IsPrimateContinuousContract(sSymbol) Then
+			Return GetPrimateContinuousContractBase(sSymbol) & ".."
+		ElseIf nSymbolType = enuSymbolType.enuSymbolTypeOption Then
+			Return OSUtility.modOptionsUtils.OptionSymbolOSIToDalriza(sSymbol)
+		End If
+		Return sSymbol
+	End Function
+End Module

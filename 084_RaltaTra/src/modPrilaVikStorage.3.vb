@@ -142,19 +142,19 @@ Public Module modPrilaVikStorage
     Dim sNativeInfo As String = String.Empty
     Try
       Select Case nType
-        Case enuSymbolType.enuStock, enuSymbolType.enuIndex, enuSymbolType.enuGroup, enuSymbolType.enuContinuousFuture, enuSymbolType.enuCustomGroup
+        Case enuSymbolType.enuSymbolTypeStock, enuSymbolType.enuSymbolTypeIndex, enuSymbolType.enuSymbolTypeGroup, enuSymbolType.enuSymbolTypeCommodity, enuSymbolType.enuSymbolTypeComposite
           Return "Stocks"
-        Case enuSymbolType.enuFund
+        Case enuSymbolType.enuSymbolTypeFund
           Return "Funds"
-        Case enuSymbolType.enuFuture, enuSymbolType.enuIndividualFuture
+        Case enuSymbolType.enuSymbolTypeFuture, enuSymbolType.enuSymbolTypeFuture
           Return "Futures"
-        Case enuSymbolType.enuFOREX
+        Case enuSymbolType.enuSymbolTypeForex
           Return "FOREX"
-        Case enuSymbolType.enuOptionRoot
+        Case enuSymbolType.enuSymbolTypeOption
           Return "Options"
-        Case enuSymbolType.enuOptionableFolder
+        Case enuSymbolType.enuSymbolTypeOptionableEquity
           Return "Optionables"
-        Case enuSymbolType.enuOptionableFolderV2
+        Case enuSymbolType.enuSymbolTypeOptionableEquityV2
           Return "OptionablesV2"
         Case Else
           Throw New Exception("Invalid symbol type.")
@@ -172,25 +172,25 @@ Public Module modPrilaVikStorage
     Dim sNativeInfo As String = String.Empty
     Try
       Select Case nType
-        Case enuSymbolType.enuStock
+        Case enuSymbolType.enuSymbolTypeStock
           Return "Stocks"
-        Case enuSymbolType.enuIndex
+        Case enuSymbolType.enuSymbolTypeIndex
           Return "Indexes"
-        Case enuSymbolType.enuFund
+        Case enuSymbolType.enuSymbolTypeFund
           Return "Funds"
-        Case enuSymbolType.enuFuture
+        Case enuSymbolType.enuSymbolTypeFuture
           Return "Futures"
-        Case enuSymbolType.enuGroup
+        Case enuSymbolType.enuSymbolTypeGroup
           Return "Groups"
-        Case enuSymbolType.enuCustomGroup
+        Case enuSymbolType.enuSymbolTypeComposite
           Return "CustomGroups"
-        Case enuSymbolType.enuFOREX
+        Case enuSymbolType.enuSymbolTypeForex
           Return "FOREX"
-        Case enuSymbolType.enuOptionRoot
+        Case enuSymbolType.enuSymbolTypeOption
           Return "Options"
-        Case enuSymbolType.enuOptionableFolder
+        Case enuSymbolType.enuSymbolTypeOptionableEquity
           Return "Optionables"
-        Case enuSymbolType.enuOptionableFolderV2
+        Case enuSymbolType.enuSymbolTypeOptionableEquityV2
           Return "OptionablesV2"
         Case Else
           Throw New Exception("Invalid symbol type.")
@@ -207,23 +207,23 @@ Public Module modPrilaVikStorage
       ' them under "Stocks".
       Select Case sList.ToUpper()
         Case "STOCKS"
-          Return enuSymbolType.enuStock
+          Return enuSymbolType.enuSymbolTypeStock
         Case "INDEXES"
-          Return enuSymbolType.enuStock
+          Return enuSymbolType.enuSymbolTypeStock
         Case "FUNDS"
-          Return enuSymbolType.enuFund
+          Return enuSymbolType.enuSymbolTypeFund
         Case "FUTURES"
-          Return enuSymbolType.enuFuture
+          Return enuSymbolType.enuSymbolTypeFuture
         Case "OPTIONS"
-          Return enuSymbolType.enuOptionRoot
+          Return enuSymbolType.enuSymbolTypeOption
         Case "OPTIONABLES"
-          Return enuSymbolType.enuOptionableFolder
+          Return enuSymbolType.enuSymbolTypeOptionableEquity
         Case "OPTIONABLESV2"
-          Return enuSymbolType.enuOptionableFolderV2
+          Return enuSymbolType.enuSymbolTypeOptionableEquityV2
         Case "GROUPS"
-          Return enuSymbolType.enuStock
+          Return enuSymbolType.enuSymbolTypeStock
         Case "FOREX"
-          Return enuSymbolType.enuFOREX
+          Return enuSymbolType.enuSymbolTypeForex
         Case Else
           Throw New Exception("Invalid symbol type.")
       End Select
@@ -239,33 +239,33 @@ Public Module modPrilaVikStorage
       ' This version also accepts folder-style names such as "OPTIONS\CONTRACTS".
       Select Case sList.ToUpper()
         Case "STOCKS", "ETFS"
-          Return enuSymbolType.enuStock
+          Return enuSymbolType.enuSymbolTypeStock
         Case "INDEXES"
-          Return enuSymbolType.enuIndex
+          Return enuSymbolType.enuSymbolTypeIndex
         Case "FUNDS"
-          Return enuSymbolType.enuFund
+          Return enuSymbolType.enuSymbolTypeFund
         Case "FUTURES", "CONTRACTS", "CONTINUOUS CONTRACTS"
-          Return enuSymbolType.enuFuture
+          Return enuSymbolType.enuSymbolTypeFuture
         Case "OPTIONS", "OPTIONS\CONTRACTS"
-          Return enuSymbolType.enuOptionRoot
+          Return enuSymbolType.enuSymbolTypeOption
         Case "OPTIONABLES", "OPTIONS\OPTIONABLES"
-          Return enuSymbolType.enuOptionableFolder
+          Return enuSymbolType.enuSymbolTypeOptionableEquity
         Case "OPTIONABLESV2", "OPTIONS\OPTIONABLESV2"
-          Return enuSymbolType.enuOptionableFolderV2
+          Return enuSymbolType.enuSymbolTypeOptionableEquityV2
         Case "COMMODITIES"
-          Return enuSymbolType.enuCommodityFolder
+          Return enuSymbolType.enuSymbolTypeCommodity
         Case "GROUPS", "SECTORS"
-          Return enuSymbolType.enuGroup
+          Return enuSymbolType.enuSymbolTypeGroup
         Case "CUSTOMGROUPS"
-          Return enuSymbolType.enuCustomGroup
+          Return enuSymbolType.enuSymbolTypeComposite
         Case "FOREX"
-          Return enuSymbolType.enuFOREX
+          Return enuSymbolType.enuSymbolTypeForex
         Case Else
           ' This is checked only after the exact names above, so "CUSTOMGROUPS" still maps to the
           ' custom group type. Any other name containing "group" in any case maps to the group
           ' type.
           If InStr(sList, "GROUP", CompareMethod.Text) > 0 Then
-            Return enuSymbolType.enuGroup
+            Return enuSymbolType.enuSymbolTypeGroup
           Else
             Throw New Exception("Invalid symbol type.")
           End If
@@ -283,15 +283,15 @@ Public Module modPrilaVikStorage
     Dim sNativeInfo As String = String.Empty
     Try
       Select Case nType
-        Case enuSymbolType.enuStock, enuSymbolType.enuIndex, enuSymbolType.enuGroup, enuSymbolType.enuContinuousFuture, enuSymbolType.enuCustomGroup
+        Case enuSymbolType.enuSymbolTypeStock, enuSymbolType.enuSymbolTypeIndex, enuSymbolType.enuSymbolTypeGroup, enuSymbolType.enuSymbolTypeCommodity, enuSymbolType.enuSymbolTypeComposite
           Return "Stocks"
-        Case enuSymbolType.enuFund
+        Case enuSymbolType.enuSymbolTypeFund
           Return "Funds"
-        Case enuSymbolType.enuFuture, enuSymbolType.enuIndividualFuture
+        Case enuSymbolType.enuSymbolTypeFuture, enuSymbolType.enuSymbolTypeFuture
           Return "Futures"
-        Case enuSymbolType.enuFOREX
+        Case enuSymbolType.enuSymbolTypeForex
           Return "FOREX"
-        Case enuSymbolType.enuOptionRoot, enuSymbolType.enuOptionableFolder, enuSymbolType.enuOptionableFolderV2
+        Case enuSymbolType.enuSymbolTypeOption, enuSymbolType.enuSymbolTypeOptionableEquity, enuSymbolType.enuSymbolTypeOptionableEquityV2
           Return "Options"
         Case Else
           Throw New Exception("Invalid symbol type.")
@@ -309,11 +309,11 @@ Public Module modPrilaVikStorage
     Dim sNativeInfo As String = String.Empty
     Try
       Dim sPath As String = SymbolTypeToRootPath(nType)
-      If nType = enuSymbolType.enuOptionableFolder Then
+      If nType = enuSymbolType.enuSymbolTypeOptionableEquity Then
         sPath += "\Optionables"
-      ElseIf nType = enuSymbolType.enuOptionableFolderV2 Then
+      ElseIf nType = enuSymbolType.enuSymbolTypeOptionableEquityV2 Then
         sPath += "\OptionablesV2"
-      ElseIf nType = enuSymbolType.enuOptionRoot Then
+      ElseIf nType = enuSymbolType.enuSymbolTypeOption Then
         sPath += "\Contracts"
       End If
       Return sPath
@@ -326,19 +326,19 @@ Public Module modPrilaVikStorage
     Dim sNativeInfo As String = String.Empty
     Try
       Select Case nType
-        Case enuSymbolType.enuStock, enuSymbolType.enuIndex, enuSymbolType.enuGroup, enuSymbolType.enuContinuousFuture, enuSymbolType.enuCustomGroup
+        Case enuSymbolType.enuSymbolTypeStock, enuSymbolType.enuSymbolTypeIndex, enuSymbolType.enuSymbolTypeGroup, enuSymbolType.enuSymbolTypeCommodity, enuSymbolType.enuSymbolTypeComposite
           Return "Stocks"
-        Case enuSymbolType.enuFund
+        Case enuSymbolType.enuSymbolTypeFund
           Return "Funds"
-        Case enuSymbolType.enuFuture, enuSymbolType.enuIndividualFuture
+        Case enuSymbolType.enuSymbolTypeFuture, enuSymbolType.enuSymbolTypeFuture
           Return "Futures"
-        Case enuSymbolType.enuFOREX
+        Case enuSymbolType.enuSymbolTypeForex
           Return "FOREX"
-        Case enuSymbolType.enuOptionRoot
+        Case enuSymbolType.enuSymbolTypeOption
           Return "Options"
-        Case enuSymbolType.enuOptionableFolder
+        Case enuSymbolType.enuSymbolTypeOptionableEquity
           Return "Options Modeling Data"
-        Case enuSymbolType.enuOptionableFolderV2
+        Case enuSymbolType.enuSymbolTypeOptionableEquityV2
           Return "Options 2 Modeling Data "
         Case Else
           Throw New Exception("Invalid symbol type.")
@@ -354,9 +354,9 @@ Public Module modPrilaVikStorage
   Public Function SymbolTypeToFileType(ByVal nType As enuSymbolType) As enuSymbolType
     Dim sNativeInfo As String = String.Empty
     Try
-      If nType = enuSymbolType.enuIndex OrElse _
-                  nType = enuSymbolType.enuGroup Then
-        Return enuSymbolType.enuStock
+      If nType = enuSymbolType.enuSymbolTypeIndex OrElse _
+                  nType = enuSymbolType.enuSymbolTypeGroup Then
+        Return enuSymbolType.enuSymbolTypeStock
       End If
       Return nType
     Catch e As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
@@ -492,15 +492,15 @@ Public Module modPrilaVikStorage
     Dim sNativeInfo As String = String.Empty
     Try
       Select Case nType
-        Case enuSymbolType.enuFund
+        Case enuSymbolType.enuSymbolTypeFund
           Return enuPriceType.enuClose
-        Case enuSymbolType.enuStock
+        Case enuSymbolType.enuSymbolTypeStock
           Return enuPriceType.enuOHLC
-        Case enuSymbolType.enuOptionRoot
+        Case enuSymbolType.enuSymbolTypeOption
           Return enuPriceType.enuOptionQuote
-        Case enuSymbolType.enuOptionableFolder
+        Case enuSymbolType.enuSymbolTypeOptionableEquity
           Return enuPriceType.enuOptionableStats
-        Case enuSymbolType.enuOptionableFolderV2
+        Case enuSymbolType.enuSymbolTypeOptionableEquityV2
           Return enuPriceType.enuOptionableStatsV2
         Case Else
           ' Every type without its own case, including indexes and futures, is treated as open,
@@ -889,7 +889,7 @@ Public Module modPrilaVikStorage
     Dim sNativeInfo As String = String.Empty
     Try
       ' Only future-type symbols ending in two dots qualify.
-      Return tSymbol.nType = enuSymbolType.enuFuture AndAlso tSymbol.sSymbol.ToUpper.EndsWith("..")
+      Return tSymbol.nType = enuSymbolType.enuSymbolTypeFuture AndAlso tSymbol.sSymbol.ToUpper.EndsWith("..")
     Catch e As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
       LogError(e, Err.Number, Err.Description, e.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
     End Try

@@ -1,0 +1,27 @@
+''' <summary>
+''' Bars in the file database: written to a symbol's history file the way the history update writes them, read back
+''' through the host's INSLoadSave (CLSNSData).
+''' </summary>
+Public Class FileDatabaseTests
+
+    <Fact>
+    Public Sub BarsWrittenToTheHistoryFileAreReadBackByTheHost()
+        Dim oEngine As New EngineSetup("AAA", "BBB")
+        Dim tSymbol As New TypeSymbol("AAA", "US", "NYSE", enuSymbolType.enuSymbolTypeStock)
+        goDBUpdates.SaveHistory(tSymbol, EngineSetup.MakeBars(#1/5/2026#, 5), 5, False)
+
+        Dim oLoadSave As INSLoadSave = New CLSNSData
+        Dim adDate() As Date = Nothing, afOpen() As Single = Nothing, afHigh() As Single = Nothing, afLow() As Single = Nothing
+        Dim afClose() As Single = Nothing, afVolume() As Single = Nothing, afOpenInt() As Single = Nothing
+        Dim nBars As Integer = oLoadSave.LoadData("AAA", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, oEngine.DataRoot, enuProfileMode.enuEOD, 100,
+                                                  #1/31/2026#, enuPeriodicity.enuPeriodDaily, 1, adDate, afOpen, afHigh, afLow, afClose, afVolume, afOpenInt, Nothing, Nothing)
+
+        Assert.Equal(5, nBars)
+        Assert.Equal(#1/5/2026#, adDate(0))
+        Assert.Equal(#1/9/2026#, adDate(4))
+        Assert.Equal(104.0F, afClose(4))
+        Assert.Equal(103.5F, afOpen(4))
+        Assert.Equal(5000.0F, afVolume(4))
+    End Sub
+
+End Class

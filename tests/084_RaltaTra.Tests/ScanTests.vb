@@ -1,0 +1,66 @@
+''' <summary>
+''' Scans as the scan-list tree runs them: a list started from the query list "All Stocks", given rules, then
+''' analyzed through CLanraFen.AnalyzeList (compile, evaluate, store the passing symbols).
+''' </summary>
+Public Class ScanTests
+
+    <Fact>
+    Public Sub FundamentalScanKeepsTheStocksInsideThePERange()
+        Dim oEngine As New EngineSetup("AAA", "BBB", "CCC", "DDD")
+        Dim oLanraFen As New CLanraFen
+        oLanraFen.Initialize("", enuSymbolType.enuSymbolTypeStock, False)
+        Dim oSymbolsDB As CClientDatabase = goDBCD.GetSymbolsDatabase("US", enuSymbolType.enuSymbolTypeStock)
+        oSymbolsDB.Execute("UPDATE [Symbols] SET [PE] = 10 WHERE [Symbol] = 'AAA'")
+        oSymbolsDB.Execute("UPDATE [Symbols] SET [PE] = 25 WHERE [Symbol] = 'BBB'")
+        oSymbolsDB.Execute("UPDATE [Symbols] SET [PE] = 14.5 WHERE [Symbol] = 'CCC'")
+        oSymbolsDB.Execute("UPDATE [Symbols] SET [PE] = 3 WHERE [Symbol] = 'DDD'")
+
+        Dim oList As CSymbolList = goSymbolListManager.AddSymbolList(goSymbolListManager.Folders.Item(0), ILanraFenList.enuListType.enuCustomList, "")
+        Assert.True(goSymbolListManager.AddStartList(oList, "2"))
+        oList.CriteriaRules.AddRule_Range("PE", "Price/Earnings", 5D, 15D)
+        ' No sort rule (the list form's blank sort rule): only the range decides.
+        oList.SortCriteria = Nothing
+        Dim sErrors As String = ""
+        Assert.True(oLanraFen.AnalyzeList(oList, True, sErrors), sErrors)
+
+        Dim atSymbols() As TypeSymbol = Nothing
+        Dim nNumSymbols As Integer
+        Assert.True(oList.GetSymbols(atSymbols, nNumSymbols, True))
+        Dim asPassed As New List(Of String)
+        For nIndex As Integer = 0 To nNumSymbols - 1
+            asPassed.Add(atSymbols(nIndex).sSymbol)
+        Next
+        asPassed.Sort()
+        Assert.Equal(New String() {"AAA", "CCC"}, asPassed.ToArray())
+        Assert.Equal(2, oList.CriteriaRules.Item(0).SymbolCount)
+    End Sub
+
+    ''' <summary>Each rule's count covers the stocks that pass it and every rule above it; the list keeps those passing all.</summary>
+    <Fact>
+    Public Sub EachRuleCountsTheStocksThatPassItAndTheRulesAboveIt()
+        Dim oEngine As New EngineSetup("AAA", "BBB", "CCC")
+        Dim oLanraFen As New CLanraFen
+        oLanraFen.Initialize("", enuSymbolType.enuSymbolTypeStock, False)
+        Dim oSymbolsDB As CClientDatabase = goDBCD.GetSymbolsDatabase("US", enuSymbolType.enuSymbolTypeStock)
+        oSymbolsDB.Execute("UPDATE [Symbols] SET [PE] = 10, [Sales] = 500 WHERE [Symbol] = 'AAA'")
+        oSymbolsDB.Execute("UPDATE [Symbols] SET [PE] = 12, [Sales] = 2500 WHERE [Symbol] = 'BBB'")
+        oSymbolsDB.Execute("UPDATE [Symbols] SET [PE] = 40, [Sales] = 9000 WHERE [Symbol] = 'CCC'")
+
+        Dim oList As CSymbolList = goSymbolListManager.AddSymbolList(goSymbolListManager.Folders.Item(0), ILanraFenList.enuListType.enuCustomList, "")
+        Assert.True(goSymbolListManager.AddStartList(oList, "2"))
+        oList.CriteriaRules.AddRule_Range("PE", "Price/Earnings", 5D, 15D)
+        oList.CriteriaRules.AddRule_LowerRange("Sales", "Sales", 1000D)
+        oList.SortCriteria = Nothing
+        Dim sErrors As String = ""
+        Assert.True(oLanraFen.AnalyzeList(oList, True, sErrors), sErrors)
+
+        Assert.Equal(2, oList.CriteriaRules.Item(0).SymbolCount)
+        Assert.Equal(1, oList.CriteriaRules.Item(1).SymbolCount)
+        Dim atSymbols() As TypeSymbol = Nothing
+        Dim nNumSymbols As Integer
+        Assert.True(oList.GetSymbols(atSymbols, nNumSymbols, True))
+        Assert.Equal(1, nNumSymbols)
+        Assert.Equal("BBB", atSymbols(0).sSymbol)
+    End Sub
+
+End Class
