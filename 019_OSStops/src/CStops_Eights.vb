@@ -16,7 +16,7 @@ Public Class CStops_Eights
 
     Public Sub New()
         MyBase.InitializeStop(False, True, enuPriceUnit.enuPriceUnitATR, True, True, False, INSStops.enuEntryCalcOptions.enuEntry, False)
-        MyBase.InitializeDescription("Rule of Eights exit", "R8", "Exits when price leaves a band around the entry price.")
+        MyBase.InitializeDescription("Eights Stop", "R8", "Exits when price leaves a band around the entry price.")
         MyBase.InitializeDisplaySettings(2, New String() {"Stop Level", "Band"}, New System.Drawing.Color() {System.Drawing.Color.Red, System.Drawing.Color.DarkGray}, New enuLineStyle() {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleDot}, New Short() {1, 1})
         MyBase.InitializeParameters(4, New String() {"Band Width", "ATR Periods", "Max Bars", "Adjustment"}, New enuParamType() {enuParamType.enuParamTypeFloat, enuParamType.enuParamTypePeriod, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat}, New Single() {1, 14, 0, 0})
     End Sub

@@ -291,13 +291,51 @@ Partial Public Class CADOConnection
         If TypeOf moConnection Is OleDb.OleDbConnection Then
             Return CType(moConnection, OleDb.OleDbConnection).GetOleDbSchemaTable(oSchema, aosRestrictions)
         End If
+        ' The key's columns are those SQLite's column schema marks as primary key.
+        If sCollection Is Nothing AndAlso oSchema = OleDb.OleDbSchemaGuid.Primary_Keys Then
+            Dim dtKeys As DataTable = GetSchemaTable(OleDb.OleDbSchemaGuid.Columns, "Columns", {Nothing, Nothing, aosRestrictions(2), Nothing})
+            For Each oRow As DataRow In dtKeys.Select("PRIMARY_KEY = False")
+                dtKeys.Rows.Remove(oRow)
+            Next
+            Return dtKeys
+        End If
         If sCollection Is Nothing Then Throw New NotSupportedException("This schema needs OLE DB.")
         Dim asRestrictions(aosRestrictions.Length - 1) As String
         For i As Integer = 0 To aosRestrictions.Length - 1
             If aosRestrictions(i) IsNot Nothing Then asRestrictions(i) = CStr(aosRestrictions(i))
         Next
         If sCollection = "Tables" AndAlso asRestrictions(3) = "TABLE" Then asRestrictions(3) = "table"
-        Return moConnection.GetSchema(sCollection, asRestrictions)
+        If sCollection <> "Columns" Then Return moConnection.GetSchema(sCollection, asRestrictions)
+
+        ' SQLite names a column's declared type (DATA_TYPE "text"); OLE DB gives the type's number, as Jet reports it.
+        Dim dtColumns As DataTable = moConnection.GetSchema(sCollection, asRestrictions)
+        Dim dtJet As DataTable = dtColumns.Clone()
+        dtJet.Columns("DATA_TYPE").DataType = GetType(Integer)
+        For Each oRow As DataRow In dtColumns.Rows
+            Dim aoValues() As Object = oRow.ItemArray
+            aoValues(dtColumns.Columns.IndexOf("DATA_TYPE")) = CInt(JetColumnType(CStr(oRow("DATA_TYPE"))))
+            ' The empty value stubs/dao gives a required column left out stands for Jet's own, no declared default.
+            If oRow("COLUMN_DEFAULT").ToString() = "0" OrElse oRow("COLUMN_DEFAULT").ToString() = "''" Then aoValues(dtColumns.Columns.IndexOf("COLUMN_HASDEFAULT")) = False
+            dtJet.Rows.Add(aoValues)
+        Next
+        Return dtJet
+    End Function
+
+    Private Shared Function JetColumnType(ByVal sDeclared As String) As OleDb.OleDbType
+        Select Case System.Text.RegularExpressions.Regex.Replace(sDeclared.ToUpperInvariant(), "\(.*$", "").Trim()
+            Case "BIT", "YESNO", "LOGICAL", "BOOLEAN", "BOOL" : Return OleDb.OleDbType.Boolean
+            Case "BYTE", "TINYINT" : Return OleDb.OleDbType.UnsignedTinyInt
+            Case "SHORT", "SMALLINT" : Return OleDb.OleDbType.SmallInt
+            Case "LONG", "INT", "INTEGER", "COUNTER", "AUTOINCREMENT", "IDENTITY" : Return OleDb.OleDbType.Integer
+            Case "CURRENCY", "MONEY" : Return OleDb.OleDbType.Currency
+            Case "SINGLE", "REAL", "FLOAT4" : Return OleDb.OleDbType.Single
+            Case "DOUBLE", "FLOAT", "NUMBER" : Return OleDb.OleDbType.Double
+            Case "NUMERIC", "DECIMAL" : Return OleDb.OleDbType.Numeric
+            Case "DATETIME", "DATE", "TIME", "TIMESTAMP" : Return OleDb.OleDbType.Date
+            Case "BINARY", "VARBINARY", "LONGBINARY", "IMAGE", "OLEOBJECT", "GENERAL", "BLOB" : Return OleDb.OleDbType.Binary
+            Case "GUID", "UNIQUEIDENTIFIER" : Return OleDb.OleDbType.Guid
+            Case Else : Return OleDb.OleDbType.WChar
+        End Select
     End Function
 
     Private Shared Function HidePassword(ByVal sConnectionString As String) As String

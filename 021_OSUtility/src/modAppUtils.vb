@@ -897,6 +897,10 @@ Public Module modAppUtils
         Dim sPath As String = String.Empty
         Try
             Return IsWindowVisibleAPI(nWnd.ToInt32()) <> 0
+        Catch ex As Exception When TypeOf ex Is EntryPointNotFoundException OrElse TypeOf ex Is DllNotFoundException
+            ' Without user32 (Mono on Linux): a window is visible when it is a visible form or control of this process.
+            Dim oControl As Control = Control.FromHandle(nWnd)
+            Return oControl IsNot Nothing AndAlso oControl.Visible
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sPath)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sPath, False)
         End Try

@@ -12,7 +12,7 @@ Public NotInheritable Class CHighestHigh
   Public Sub New()
       MyBase.New()
       Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
-      Call InitializeDescription("Highest High", "HHV", "Highest high over the periods")
+      Call InitializeDescription("Highest High Price", "HHV", "Highest high over the periods")
       Call InitializeDisplaySettings(1, New String() {"HHV"}, New Color() {Color.Blue})
       Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {20})
       Call InitializeParameterDisplaySettings(New Single() {1}, New Single() {200})

@@ -14,7 +14,7 @@ Public NotInheritable Class CLowestLow
     Public Sub New()
         MyBase.New()
         Call InitializeIndicator(enuIndicatorType.enuIndicatorTypePriceBased)
-        Call InitializeDescription("Lowest Low", "LLV", "Lowest low over the periods")
+        Call InitializeDescription("Lowest Low Price", "LLV", "Lowest low over the periods")
         Call InitializeDisplaySettings(1, New String() {"LLV"}, New Color() {Color.Blue})
         Call InitializeParameters(1, New String() {"Periods"}, New enuParamType() {enuParamType.enuParamTypeInteger}, New Single() {20})
         Call InitializeParameterDisplaySettings(New Single() {1}, New Single() {200})

@@ -21,7 +21,7 @@ Public Class CIndicatorCBScore
         ' style and width arrays.
         Dim asParam() As String = {"Long Score", "Short Score"}
         Dim alParamColor() As System.Drawing.Color = {Drawing.Color.Green, Drawing.Color.Red}
-        Dim alParamStyle() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.Histogram, EldeLin.enuLineStyle.Histogram}
+        Dim alParamStyle() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid, EldeLin.enuLineStyle.enuLineStyleSolid}
         Dim anParamWidth() As Short = {1, 1}
 
         '------------------------
@@ -31,7 +31,7 @@ Public Class CIndicatorCBScore
         Dim sParamNameGeneralGUI() As String = {"Consensus ID", "Strategy"}
         ' Parameter 0 is the numeric block ID and parameter 1 the strategy name; only the numeric
         ' one has a value, range and step.
-        Dim aenuParamTypeGeneralGUI() As EldeLin.enuParamType = {EldeLin.enuParamType.Integer, EldeLin.enuParamType.String}
+        Dim aenuParamTypeGeneralGUI() As EldeLin.enuParamType = {EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeString}
         Dim afParamValueGeneralGUI() As Single = {0}
 
         Dim afParamMinGeneralGui() As Single = {0}
@@ -54,7 +54,7 @@ Public Class CIndicatorCBScore
         ' Both output arrays are filled for every record, which GetEntryFilterData also reports
         ' through bSeperateArrays.
         Me.SeparateArrays = True
-        Me.InitializeIndicator(EldeLin.enuIndicatorType.Indicator)
+        Me.InitializeIndicator(EldeLin.enuIndicatorType.enuIndicatorTypeZeroBased)
         Me.InitializeDescription(sName, "CBS", sUniqueName)
         Me.InitializeDisplaySettings(2, asParam, alParamColor, alParamStyle, anParamWidth)
         Me.InitializeParameters(sParamNameGeneralGUI.Length, sParamNameGeneralGUI, aenuParamTypeGeneralGUI, afParamValueGeneralGUI)

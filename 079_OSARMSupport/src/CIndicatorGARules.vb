@@ -20,7 +20,7 @@ Public Class CIndicatorGARules
 
         Dim asParam() As String = {"Long Rules", "Short Rules"}
         Dim alParamColor() As System.Drawing.Color = {Drawing.Color.Green, Drawing.Color.Red}
-        Dim alParamStyle() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.Histogram, EldeLin.enuLineStyle.Histogram}
+        Dim alParamStyle() As EldeLin.enuLineStyle = {EldeLin.enuLineStyle.enuLineStyleSolid, EldeLin.enuLineStyle.enuLineStyleSolid}
         Dim anParamWidth() As Short = {1, 1}
 
         '------------------------
@@ -28,7 +28,7 @@ Public Class CIndicatorGARules
         '------------------------
         '{ParamName, ParamType, Value}
         Dim sParamNameGeneralGUI() As String = {"GA Signals ID", "Strategy"}
-        Dim aenuParamTypeGeneralGUI() As EldeLin.enuParamType = {EldeLin.enuParamType.Integer, EldeLin.enuParamType.String}
+        Dim aenuParamTypeGeneralGUI() As EldeLin.enuParamType = {EldeLin.enuParamType.enuParamTypeInteger, EldeLin.enuParamType.enuParamTypeString}
         Dim afParamValueGeneralGUI() As Single = {0}
 
         Dim afParamMinGeneralGui() As Single = {0}
@@ -49,7 +49,7 @@ Public Class CIndicatorGARules
         Dim abParamVisibleOptGui() As Boolean = {False}  'Do NOT make the internal parameters available for optimization
 
         Me.SeparateArrays = True
-        Me.InitializeIndicator(EldeLin.enuIndicatorType.Indicator)
+        Me.InitializeIndicator(EldeLin.enuIndicatorType.enuIndicatorTypeZeroBased)
         Me.InitializeDescription(sName, "GAR", sUniqueName)
         Me.InitializeDisplaySettings(2, asParam, alParamColor, alParamStyle, anParamWidth)
         Me.InitializeParameters(sParamNameGeneralGUI.Length, sParamNameGeneralGUI, aenuParamTypeGeneralGUI, afParamValueGeneralGUI)

@@ -22,11 +22,11 @@ Public Class CIndicatorGAValue
         Dim sDescription = "GA Value Indicator"
         Dim aasDisplayValuesNames = {"Long Value", "Short Value"}
         Dim aoDisplayColor = {Color.Green, Color.Red}
-        Dim aoDisplayLineStyle = {enuLineStyle.Line, enuLineStyle.Line}
+        Dim aoDisplayLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
         Dim aiDisplayLineWidth = {CShort(1), CShort(1)}
         Dim iNumParameters = 4
         Dim asParametersNames = {"Statistic", "Calculation", "GA Signals ID", "Strategy"}
-        Dim aoTypes = {enuParamType.List, enuParamType.List, enuParamType.NUM, enuParamType.String}
+        Dim aoTypes = {enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeString}
         Dim afInitialData() As Single = {0, 0, 0}
         Dim afParamIncrement() As Single = {0, 1, 0}
         Dim afParamStartValue() As Single = {11, 10, 5}
@@ -67,7 +67,7 @@ Public Class CIndicatorGAValue
         aasParamValuesNames(2) = New String() {"", "", ""}
 
         MyBase.SeparateArrays = True
-        MyBase.InitializeIndicator(enuIndicatorType.Filter)
+        MyBase.InitializeIndicator(enuIndicatorType.enuIndicatorTypeCustomFilter)
         MyBase.InitializeDescription(sName, sShortName, sDescription)
         MyBase.InitializeDisplaySettings(aasDisplayValuesNames.Length, aasDisplayValuesNames, aoDisplayColor, aoDisplayLineStyle, aiDisplayLineWidth)
         MyBase.InitializeParameters(iNumParameters, asParametersNames, aoTypes, afInitialData)
@@ -256,7 +256,7 @@ Public Class CIndicatorGAValue
                 moGABlock = New CBlockGASignals
 
                 moGABlock.UniqueID = sGASignalsName
-                moGABlock.LoadSettings(sStrategyFullPath)
+                moGABlock.LoadSettings(sStrategyFullPath, "", "", "")
 
                 ' The time is read after loading and stored with the cache entry, so the next call
                 ' with an unchanged file matches and reuses it.

@@ -25,10 +25,10 @@ Public Class CIndicatorNNScore
         Dim sDescription As String = "NN Score Indicator"
         Dim aasDisplayValuesNames() As String = {"Long Score", "Short Score"}
         Dim aoDisplayColor() As System.Drawing.Color = {Color.Green, Color.Red}
-        Dim aoDisplayLineStyle() As enuLineStyle = {enuLineStyle.Line, enuLineStyle.Line}
+        Dim aoDisplayLineStyle() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid}
         Dim aiDisplayLineWidth() As Short = {1, 1}
         Dim asParametersNames() As String = New String() {"NN Score ID", "Strategy"}
-        Dim aoTypes() As EldeLin.enuParamType = {enuParamType.NUM, enuParamType.String}
+        Dim aoTypes() As EldeLin.enuParamType = {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeString}
         Dim afInitialData() As Single = {0}
         Dim afParamIncrement() As Single = {0}
         Dim afParamStartValue() As Single = {5}
@@ -42,7 +42,7 @@ Public Class CIndicatorNNScore
         Dim abDisplayParamString() As Boolean = {False}
 
         MyBase.SeparateArrays = True
-        MyBase.InitializeIndicator(enuIndicatorType.Filter)
+        MyBase.InitializeIndicator(enuIndicatorType.enuIndicatorTypeCustomFilter)
         MyBase.InitializeDescription(sName, sShortName, sDescription)
         MyBase.InitializeDisplaySettings(aasDisplayValuesNames.Length, aasDisplayValuesNames, aoDisplayColor, aoDisplayLineStyle, aiDisplayLineWidth)
         ' The parameter count comes from the names array: one numeric ID and one strategy string.
@@ -221,7 +221,7 @@ Public Class CIndicatorNNScore
                 moNNBlock = New OSVotingEngine.CBlockScoring
 
                 moNNBlock.UniqueID = sNNScoreName
-                moNNBlock.LoadSettings(sStrategyFullPath)
+                moNNBlock.LoadSettings(sStrategyFullPath, "", "", "")
 
                 ' The time is read after loading and stored with the cache entry, so an unchanged
                 ' file is reused next time.

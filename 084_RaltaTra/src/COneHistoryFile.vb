@@ -178,6 +178,13 @@ Partial Public Class COneHistoryFile
 #Region "Public Methods"
 
     ''' <summary>
+    ''' The cache of sCountry's nSymbolType history under sPath, nMaxNumBars bars a symbol.
+    ''' </summary>
+    Public Sub New(ByVal sPath As String, ByVal sCountry As String, ByVal nSymbolType As enuSymbolType, ByVal nMaxNumBars As Integer)
+        CommonConstruct(sPath, sCountry, nSymbolType, nMaxNumBars)
+    End Sub
+
+    ''' <summary>
     ''' Creates the country folder and stores the settings. If the existing cache was built with a
     ''' different bar limit, it is moved aside here.
     ''' </summary>
@@ -195,6 +202,7 @@ Partial Public Class COneHistoryFile
 
             ' Only these three symbol types are listed for the cache.
             msListSQL = String.Format("[Type] IN ({0},{1},{2})", 1, 2, 3)
+            msFileName = sFullPath & "\" & GetCacheFileName(nSymbolType)
             msCountry = sCountry
             mnSymbolType = nSymbolType
             mnMaxNumBars = nMaxNumBars

@@ -2139,7 +2139,7 @@ Partial Public Class CSymbolList
                     End If
 
                     'create the new formula
-                    goTechnicalScans.SaveFormulaToVBAPath(ListFileName, If(mbDynamicScanList, CTechnicalScans.enuScanFormulaType.enuTechnicalFormula, CTechnicalScans.enuScanFormulaType.enuBoolArray), ListFileName & "_" & (nRuleIndex + 1).ToString, sFormula)
+                    goTechnicalScans.SaveFormulaToVBAPath(ListFileName, If(mbDynamicScanList, CTechnicalScans.enuScanFormulaType.enuBoolArray, CTechnicalScans.enuScanFormulaType.enuTechnicalFormula), ListFileName & "_" & (nRuleIndex + 1).ToString, sFormula)
                 Else
                     goFundamentalScans.ParseScript(oRule, sErrors)
                 End If

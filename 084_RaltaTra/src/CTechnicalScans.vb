@@ -201,12 +201,12 @@ Public Class CTechnicalScans
     Try
       If Not mbInitialized Then Call Initialize(False)
 
-      ' Layout is msVBAPath\<list>\<formula>.TXT. An existing file of that name is overwritten,
+      ' Layout is msVBAPath\<list>\<formula>.txt. An existing file of that name is overwritten,
       ' not appended to.
       Dim sPathName As String = msVBAPath & "\" & sListName
       If Not Directory.Exists(sPathName) Then Call Directory.CreateDirectory(sPathName)
 
-      oStreamWriter = New StreamWriter(sPathName & "\" & sFormulaName & ".TXT", False)
+      oStreamWriter = New StreamWriter(sPathName & "\" & sFormulaName & ".txt", False)
 
       Dim sText As String
       ' Line breaks become spaces so the whole formula is one Return expression: "A >" & vbNewLine
@@ -240,9 +240,9 @@ Public Class CTechnicalScans
       Dim oDirInfo As New DirectoryInfo(msVBAPath & oList.ListFileName & "\")
       If Not oDirInfo.Exists Then Exit Sub
 
-      ' Only files named <ListFileName>_*.TXT are deleted. Other files in the folder are left in
+      ' Only files named <ListFileName>_*.txt are deleted. Other files in the folder are left in
       ' place.
-      Dim oFileInfo() As FileInfo = oDirInfo.GetFiles(oList.ListFileName & "_*.TXT")
+      Dim oFileInfo() As FileInfo = oDirInfo.GetFiles(oList.ListFileName & "_*.txt")
       For LoopIndex As Integer = 0 To oFileInfo.Length - 1
         File.Delete(oFileInfo(LoopIndex).FullName)
       Next LoopIndex
@@ -261,9 +261,9 @@ Public Class CTechnicalScans
       Dim oDirInfo As New DirectoryInfo(msVBAPath)
       If Not oDirInfo.Exists Then Exit Sub
 
-      ' GetFiles without a search option lists only the top folder, so .TXT files in list
+      ' GetFiles without a search option lists only the top folder, so .txt files in list
       ' subfolders are not deleted here.
-      Dim oFileInfo() As FileInfo = oDirInfo.GetFiles("*.TXT")
+      Dim oFileInfo() As FileInfo = oDirInfo.GetFiles("*.txt")
       For LoopIndex As Integer = 0 To oFileInfo.Length - 1
         ' A file that cannot be deleted for lack of access is skipped. Any other exception ends
         ' the loop and is handled by the outer Catch.

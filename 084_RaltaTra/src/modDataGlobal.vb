@@ -236,6 +236,9 @@ Module modDataGlobal
 				InitializeCache(nSymbolType)
 				TraceInfo("Initialize OmniData cache complete.")
 
+				' The price-history cache the technical scans read (the US files, as InitializeCache).
+				goOneHistoryFile = New COneHistoryFile(gsRootPath, "US", nSymbolType, ONEFILE_MAX_BARS)
+
 				goTechnicalScans = New CTechnicalScans(nSymbolType)
 				goFundamentalScans = New CFundamentalScans(nSymbolType)
 

@@ -501,7 +501,7 @@ Partial Public Class CBlockGASignals
                         Call DBCompact(msStrategyPath)
                     End If
 
-                Case EldeLin.enuNeuralNetworkPass.enuAnalyze 'rule testing pass
+                Case EldeLin.enuNeuralNetworkPass.enuReplaceInputs 'rule testing pass
                     If Not (modMain.goSecurity.AuthorizedARM3Stocks() _
                         Or modMain.goSecurity.AuthorizedARM3Funds() _
                             Or modMain.goSecurity.AuthorizedARM3Futures() _

@@ -1227,7 +1227,7 @@ Partial Public Class CBlockScoring
                         InitializeDataCollection()
                     Case enuNeuralNetworkPass.enuTrainPerSymbol
                         TrainPerSymbol(oSymbol)
-                    Case enuNeuralNetworkPass.enuAnalyze ' Optimize
+                    Case enuNeuralNetworkPass.enuCollectData ' Optimize
                         PerformDataCollection(oDP, lStartRec, lNumRec, tSettings, oSymbol, oResult, oSignals)
                     Case enuNeuralNetworkPass.enuCollectDataFinalize
                         Train()

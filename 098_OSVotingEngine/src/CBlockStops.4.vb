@@ -14,7 +14,7 @@ Partial Public Class CBlockStops
 
 #Region "UpdateDatabase"
     Private Function UpdateStops(ByVal oConnection As CADOConnection, ByVal bNewlyCreating As Boolean) As Boolean
-        Dim oRead As OleDbDataReader
+        Dim oRead As System.Data.Common.DbDataReader
         Dim adtStops As DataTable
         Dim advStops As DataView
         Dim advParameters As DataView

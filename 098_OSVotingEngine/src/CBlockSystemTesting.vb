@@ -1933,7 +1933,7 @@ Partial Public Class CBlockSystemTesting
     ''' database gets every non-proprietary system, disabled, and always returns True.
     ''' </summary>
     Private Function UpdateSystems(ByVal oConnection As OSUtility.CADOConnection, ByVal bNewlyCreating As Boolean) As Boolean
-        Dim oOleDbDataReader As System.Data.OleDb.OleDbDataReader
+        Dim oOleDbDataReader As System.Data.Common.DbDataReader
         Dim sSystemName As String
         Dim sSystemClass As String
         Dim nIndex As Integer

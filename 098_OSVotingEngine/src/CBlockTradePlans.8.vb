@@ -321,7 +321,7 @@ Partial Public Class CBlockTradePlans
     Private Sub LoadTradePlanData(ByVal sUniqueID As String, ByVal oConn As CADOConnection, ByRef sTemplateBase As String, ByRef anTradePlanData As Byte())
         anTradePlanData = Nothing
 
-        Dim oReader As OleDbDataReader
+        Dim oReader As System.Data.Common.DbDataReader
         Dim nBytesRead As Integer
         Dim nOffset As Integer
         Dim nBufferStart As Integer
@@ -478,7 +478,7 @@ Partial Public Class CBlockTradePlans
 
     Private Sub UpdateTo2006PR4K(ByVal oConn As CADOConnection, ByRef sVersion As String)
         Dim oTemplate As ITradePlanTemplate
-        Dim oReader As OleDbDataReader
+        Dim oReader As System.Data.Common.DbDataReader
         Dim sSQL As String
         Dim sTemplateName As String = Nothing
 

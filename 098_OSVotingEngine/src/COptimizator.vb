@@ -134,8 +134,9 @@ Friend Class COptimizator
         Dim anIncParams() As Single
         Dim arrParamsVotesData() As SortedList(Of Single, Integer)
 
-        ' Global data collecting
-        If tSettings.nPass = enuNeuralNetworkPass.enuAnalyze OrElse tSettings.nPass = enuNeuralNetworkPass.enuCollectDataFinalize Then
+        ' Global data collecting (the final-results pass is the one pass member the others leave: enuAnalyze is the
+        ' ordinary analysis, which runs the systems)
+        If tSettings.nPass = enuNeuralNetworkPass.enuReplaceInputs OrElse tSettings.nPass = enuNeuralNetworkPass.enuCollectDataFinalize Then
             Return (False)
         ElseIf tSettings.nPass = enuNeuralNetworkPass.enuCollectDataInitialize Then
             ' The load-settings pass discards earlier collected data, so each run starts from

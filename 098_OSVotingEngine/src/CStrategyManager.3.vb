@@ -445,7 +445,7 @@ Partial Public Class CStrategyManager
 
     Private Function ValidateStrategy(ByVal sUniqueID As String, ByVal oConnection As CADOConnection, Optional ByVal bSilent As Boolean = False) As Boolean
         Dim bOK As Boolean
-        Dim oReader As OleDb.OleDbDataReader
+        Dim oReader As System.Data.Common.DbDataReader
         Dim sSQL As String
         Dim sSystem As String
         Dim sName As String

@@ -8,7 +8,8 @@
 ''' symbol are built from its bars (each bar stamped with the time of its first bar); other
 ''' symbols are read from SYMBOL.csv beside the bars file and a pair's second leg from
 ''' NAME.pair.csv. Data the files do not hold is not found (Nothing) or not supplied
-''' (NotSupportedException); the bars are read-only.
+''' (NotSupportedException); the bars are read-only. A provider the data provider manager creates
+''' (CHostDPMgr.CreateDP) starts empty, and its caller fills it: SetSymbol, SetNumRec, AddBarsToDP.
 ''' </summary>
 Public Class CBarsDP
     Inherits COTDPBase
@@ -37,6 +38,25 @@ Public Class CBarsDP
     ''' <summary>The usual session of intraday bars: the earliest first and the latest last time of a day.</summary>
     Friend SessionOpenTime As TimeSpan
     Friend SessionCloseTime As TimeSpan
+    ''' <summary>True for a provider CreateDP made, which its caller fills with bars.</summary>
+    Private mbFillable As Boolean
+
+    ''' <summary>An empty provider of sSymbol in oTimeframe, for the caller to fill.</summary>
+    Friend Shared Function Empty(ByVal sSymbol As String, ByVal oTimeframe As IPeriod, ByVal sFolder As String) As CBarsDP
+        Dim oDP As New CBarsDP()
+        ReDim oDP.madDate(-1), oDP.mafOpen(-1), oDP.mafHigh(-1), oDP.mafLow(-1), oDP.mafClose(-1), oDP.mafVolume(-1), oDP.mafOpenInt(-1), oDP.manTBO(-1)
+        oDP.madCloseDate = oDP.madDate
+        oDP.msSymbol = sSymbol
+        oDP.msFolder = sFolder
+        oDP.moBase = oDP
+        If oTimeframe IsNot Nothing Then
+            oDP.mnPeriodicity = oTimeframe.Periodicity
+            oDP.mnCompression = oTimeframe.Compression
+        End If
+        oDP.moPeriod = New OSUtility.CPeriod(oDP.mnPeriodicity, oDP.mnCompression)
+        oDP.mbFillable = True
+        Return oDP
+    End Function
 
     Public Shared Function FromCsv(ByVal sPath As String) As CBarsDP
         If Not File.Exists(sPath) Then Throw New HostException("bars file not found: " & sPath)
@@ -610,8 +630,24 @@ Public Class CBarsDP
     Public Overrides Sub AddBar(ByVal dDate As Date, ByVal lTBO As Integer, ByVal fOpen As Single, ByVal fHigh As Single, ByVal fLow As Single, ByVal fClose As Single, ByVal fVolume As Single, ByVal fOpenInt As Single, ByVal bLastBar As Boolean)
         Throw New NotSupportedException(READ_ONLY)
     End Sub
+    ''' <summary>A created provider appends the bars (open interest 0 where afOpenInt is Nothing) and returns its bar count.</summary>
     Public Overrides Function AddBarsToDP(ByVal nNumBars As Integer, ByRef afOpen() As Single, ByRef afHigh() As Single, ByRef afLow() As Single, ByRef afClose() As Single, ByRef afVolume() As Single, ByRef adDate() As Date, ByRef afOpenInt() As Single, ByVal bAdjustDailyData As Boolean, ByVal bUseRawData As Boolean) As Integer
-        Throw New NotSupportedException(READ_ONLY)
+        If Not mbFillable Then Throw New NotSupportedException(READ_ONLY)
+        Dim nFirst As Integer = NumRec
+        SetNumRec(nFirst + nNumBars)
+        For nBar As Integer = 0 To nNumBars - 1
+            madDate(nFirst + nBar) = adDate(nBar)
+            mafOpen(nFirst + nBar) = afOpen(nBar)
+            mafHigh(nFirst + nBar) = afHigh(nBar)
+            mafLow(nFirst + nBar) = afLow(nBar)
+            mafClose(nFirst + nBar) = afClose(nBar)
+            mafVolume(nFirst + nBar) = afVolume(nBar)
+            If afOpenInt IsNot Nothing Then mafOpenInt(nFirst + nBar) = afOpenInt(nBar)
+            manTBO(nFirst + nBar) = nFirst + nBar
+        Next
+        moTimeframes.Clear()
+        If NumRec > 0 Then Ready()
+        Return NumRec
     End Function
     Public Overrides Function Copy() As IOTDP
         Throw New NotSupportedException(READ_ONLY)
@@ -631,14 +667,20 @@ Public Class CBarsDP
     Public Overrides Sub SetPriceArr(ByVal lNumRec As Integer, ByRef afOpen() As Single, ByRef afHigh() As Single, ByRef afLow() As Single, ByRef afClose() As Single, ByRef afVolume() As Single, ByRef adDate() As Date, ByRef afOpenInt() As Single)
         Throw New NotSupportedException(READ_ONLY)
     End Sub
+    ''' <summary>A created provider keeps its first lNumRec bars (new ones empty).</summary>
     Public Overrides Sub SetNumRec(ByVal lNumRec As Integer)
-        Throw New NotSupportedException(READ_ONLY)
+        If Not mbFillable Then Throw New NotSupportedException(READ_ONLY)
+        ReDim Preserve madDate(lNumRec - 1), mafOpen(lNumRec - 1), mafHigh(lNumRec - 1), mafLow(lNumRec - 1), mafClose(lNumRec - 1)
+        ReDim Preserve mafVolume(lNumRec - 1), mafOpenInt(lNumRec - 1), manTBO(lNumRec - 1)
+        madCloseDate = madDate
     End Sub
     Public Overrides Sub ProcessDP(ByVal bCalcTBO As Boolean, ByVal bValidate As Boolean, ByVal lStartRec As Integer, ByVal bTraceData As Boolean)
         Throw New NotSupportedException(READ_ONLY)
     End Sub
+    ''' <summary>A created provider takes the symbol its next bars belong to.</summary>
     Public Overrides Sub SetSymbol(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType)
-        Throw New NotSupportedException(READ_ONLY)
+        If Not mbFillable Then Throw New NotSupportedException(READ_ONLY)
+        msSymbol = sSymbol
     End Sub
     Public Overrides Sub UpdateCOTData(ByVal oCOTData As CCOTCommodityDataBase)
         Throw New NotSupportedException(READ_ONLY)

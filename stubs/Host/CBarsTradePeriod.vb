@@ -225,8 +225,21 @@ Public Class CBarsTradePeriod
             Throw New NotSupportedException(NO_SESSIONS)
         End Get
     End Property
+    ''' <summary>
+    ''' The bars of a year of the calendar above: every weekday (261 a year), with the usual session's bars on each for
+    ''' intraday bars; 52 weeks, 12 months, 4 quarters.
+    ''' </summary>
     Public ReadOnly Property NumBarsPerYear() As Integer Implements INSTradePeriodPC.NumBarsPerYear
         Get
+            Select Case moDP.Periodicity
+                Case enuPeriodicity.enuPeriodMinutes
+                    Return 261 * (CInt((moDP.SessionCloseTime - moDP.SessionOpenTime).TotalMinutes) \ moDP.Compression + 1)
+                Case enuPeriodicity.enuPeriodDaily : Return 261
+                Case enuPeriodicity.enuPeriodWeekly : Return 52
+                Case enuPeriodicity.enuPeriodMonthly : Return 12
+                Case enuPeriodicity.enuPeriodQuarterly : Return 4
+                Case enuPeriodicity.enuPeriodYearly : Return 1
+            End Select
             Throw New NotSupportedException(NO_SESSIONS)
         End Get
     End Property

@@ -62,13 +62,14 @@ End Class
 
 ''' <summary>
 ''' The host's data provider manager, as far as the plug-ins use it: symbol lists. A list is the
-''' file LIST.txt beside the bars file, one symbol a line. Symbol lookups, symbol objects and
-''' fundamentals are not supplied.
+''' file LIST.txt beside the bars file, one symbol a line. CreateDP makes an empty provider that
+''' its caller fills with bars (the scans do). Symbol lookups, symbol objects and fundamentals are
+''' not supplied.
 ''' </summary>
 Public Class CHostDPMgr
     Implements IOTDPMgr
 
-    Private Const NOT_SUPPLIED As String = "the host stand-in's data provider manager holds symbol lists only"
+    Private Const NOT_SUPPLIED As String = "the host stand-in's data provider manager holds symbol lists and creates empty providers only"
     Private ReadOnly msFolder As String
 
     Public Sub New(ByVal sFolder As String)
@@ -106,7 +107,7 @@ Public Class CHostDPMgr
         Throw New NotSupportedException(NOT_SUPPLIED)
     End Function
     Public Function CreateDP(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, ByVal oTimeframe As IPeriod) As IOTDP Implements IOTDPMgr.CreateDP
-        Throw New NotSupportedException(NOT_SUPPLIED)
+        Return CBarsDP.Empty(sSymbol, oTimeframe, msFolder)
     End Function
     Public Function ResolveSymbol(ByRef tSymbolToResolve As tSymbol, ByRef tRefSymbol As tSymbol, ByRef tSymbolResolved As tSymbol) As Boolean Implements IOTDPMgr.ResolveSymbol
         Throw New NotSupportedException(NOT_SUPPLIED)

@@ -6,7 +6,8 @@
 ' INSIndicator, INSStops, CPatternBase, CSimulationMethodBase) with OSIndi's CIndicatorLib,
 ' OSUtility's CSignals and OSGraphs' CSystemPlot, whose
 ' drawing calls it records in place of a chart (CPlotRecorder), on a chart that answers only
-' the geometry plug-ins ask of it (CHostChart). It authorizes no product and leaves CSecurity
+' the geometry plug-ins ask of it (CHostChart). Strategy blocks it runs as a strategy through
+' their library's own voting engine (StrategyRun). It authorizes no product and leaves CSecurity
 ' as it is.
 '
 '   Host.exe list <assembly>
@@ -106,12 +107,14 @@ Public Module Program
             asArgs = sClass.Substring(sClass.IndexOf("("c) + 1, sClass.Length - sClass.IndexOf("("c) - 2).Split(","c)
             sClass = sClass.Substring(0, sClass.IndexOf("("c))
         End If
+        ' Strategy blocks (one, or several joined by "+") run as a strategy through their library's voting engine.
+        If asArgs Is Nothing AndAlso sClass.Split("+"c).All(Function(s) KindOf(FindClass(oAssembly, s.Trim())) = "strategy block") Then
+            Return StrategyRun.Run(oAssembly, sClass.Split("+"c), sBars, asParams)
+        End If
         Dim oType As Type = If(asArgs Is Nothing, FindClass(oAssembly, sClass), FindClassWith(oAssembly, sClass, asArgs.Length))
         Dim sKind As String = KindOf(oType)
         If sKind = "form" OrElse sKind = "control" Then Throw New HostException(oType.Name & " is a " & sKind & "; use show")
         If sKind = "library" Then Throw New HostException(oType.Name & " is the library; list shows its classes")
-        ' A strategy block's Analyze needs the voting signals and results of a strategy run, which this host does not hold.
-        If sKind = "strategy block" Then Throw New HostException(oType.Name & " is a strategy block; this host runs systems, indicators, stops, patterns and simulation methods")
 
         Dim oDP As CBarsDP = CBarsDP.FromCsv(sBars)
         InitLibraries(oAssembly)
@@ -409,6 +412,11 @@ Public Module Program
             If String.IsNullOrEmpty(OSUtility.modAppUtils.UserAppPath) Then OSUtility.modAppUtils.UserAppPath = Path.Combine(OSUtility.modAppUtils.AppPath, "User")
             ' The host's data engine, which settings files (CIni) are kept through.
             Call New OSUtility.CUtility().SetDBEngine(New DAO.DBEngine())
+            ' The host's globals, whose utility caches the strategy blocks indicators load.
+            If OSUtility.modUtilityMain.goGlobals Is Nothing Then
+                OSUtility.modUtilityMain.goGlobals = New OSUtility.CGlobals()
+                OSUtility.modUtilityMain.goGlobals.Utility = New OSUtility.CUtility()
+            End If
             mbHostReady = True
         End If
         Try

@@ -437,8 +437,8 @@ Public Class Database
         Dim oKey As Match = Regex.Match(sSQL, "^\s*ALTER\s+TABLE\s+(\[[^\]]+\]|\w+)\s+ADD\s+CONSTRAINT\s+(\[[^\]]+\]|\w+)\s+(?:PRIMARY\s+KEY|UNIQUE)\s*(\(.*\))\s*$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
         If oKey.Success Then Return "CREATE UNIQUE INDEX [" & oKey.Groups(1).Value.Trim("["c, "]"c) & "_" & oKey.Groups(2).Value.Trim("["c, "]"c) & "] ON " & oKey.Groups(1).Value & " " & oKey.Groups(3).Value
         Dim oAdd As Match = Regex.Match(sSQL, "^(\s*ALTER\s+TABLE\s+(?:\[[^\]]+\]|\w+)\s+ADD\s+(?:COLUMN\s+)?)(?!CONSTRAINT|PRIMARY)(.*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
-        If oAdd.Success Then ' SQLite adds a NOT NULL column only with a default
-            Return oAdd.Groups(1).Value & ColumnDef(CStr(IIf(oAdd.Groups(2).Value.ToUpperInvariant().Contains("DEFAULT"), oAdd.Groups(2).Value, Regex.Replace(oAdd.Groups(2).Value, "\bNOT\s+NULL\b", "", RegexOptions.IgnoreCase))), Nothing)
+        If oAdd.Success Then ' SQLite adds a NOT NULL column only with a default: the rows it is added to hold the type's empty value
+            Return oAdd.Groups(1).Value & ColumnDef(oAdd.Groups(2).Value, Nothing, True)
         End If
         ' A column's type binds no values in SQLite, so changing it (as TEXT to MEMO) has nothing to do.
         If Regex.IsMatch(sSQL, "^\s*ALTER\s+TABLE\s+(\[[^\]]+\]|\w+)\s+ALTER\s+COLUMN\b", RegexOptions.IgnoreCase) Then Return "SELECT 0"
@@ -466,11 +466,17 @@ Public Class Database
         Return "CREATE TABLE " & oCreate.Groups(1).Value & " (" & String.Join(",", asParts) & ")"
     End Function
 
-    Private Shared Function ColumnDef(ByVal sDef As String, ByRef sCounter As String) As String
+    Private Shared Function ColumnDef(ByVal sDef As String, ByRef sCounter As String, Optional ByVal bAdded As Boolean = False) As String
         Dim oColumn As Match = Regex.Match(sDef, "^(\s*(\[[^\]]+\]|\w+)\s+)(\w+)(\s*\([\d\s,]*\))?(.*)$", RegexOptions.Singleline)
         If Not oColumn.Success OrElse Regex.IsMatch(oColumn.Groups(2).Value, "^(CONSTRAINT|PRIMARY|UNIQUE|FOREIGN|CHECK)$", RegexOptions.IgnoreCase) Then Return sDef
         Dim sType As String = oColumn.Groups(3).Value.ToUpperInvariant()
         Dim sRest As String = oColumn.Groups(5).Value
+        ' A required column with no default gets the type's empty value as one: Jet's No for a Yes/No column left out of an
+        ' insert, and the value of the rows a required column is added to.
+        If Not sRest.ToUpperInvariant().Contains("DEFAULT") AndAlso sType <> "COUNTER" AndAlso sType <> "AUTOINCREMENT" AndAlso sType <> "IDENTITY" AndAlso
+           (FieldType(sType) = DataTypeEnum.dbBoolean OrElse (bAdded AndAlso Regex.IsMatch(sRest, "\bNOT\s+NULL\b", RegexOptions.IgnoreCase))) Then
+            sRest &= CStr(IIf(FieldType(sType) = DataTypeEnum.dbText OrElse FieldType(sType) = DataTypeEnum.dbMemo, " DEFAULT ('')", " DEFAULT (0)"))
+        End If
         If sType = "COUNTER" OrElse sType = "AUTOINCREMENT" OrElse sType = "IDENTITY" Then
             sCounter = oColumn.Groups(2).Value.Trim("["c, "]"c)
             sRest = Regex.Replace(sRest, "\bNOT\s+NULL\b", "", RegexOptions.IgnoreCase)

@@ -12,7 +12,7 @@ Public Class HostRunTests
         Assert.Matches("indicator\s+OSARMSupport.CMarketIndicator\s+""Market Timing Indicator"" \(MTI\)", sOut)
         Assert.Matches("stop\s+OSARMSupport.CStopsNSP_NNTrailingProfit\s+""NN NSP Trailing Profit Stop"" \(NN NSP Trailing Profit Stop\)\s+Threshold = 4\s+Mid Cushion \(NN = 50\) = 2", sOut)
         Assert.Equal(5, Text.RegularExpressions.Regex.Matches(sOut, "(?m)^system ").Count)
-        Assert.Equal(4, Text.RegularExpressions.Regex.Matches(sOut, "(?m)^indicator ").Count)
+        Assert.Equal(8, Text.RegularExpressions.Regex.Matches(sOut, "(?m)^indicator ").Count)
     End Sub
 
     <Fact>
