@@ -38,7 +38,7 @@ namespace LanraFen
 
       [OperationContract(IsOneWay = true)]
       [DataContractFormat]
-      void DataFieldsChanged(List<NDS.SymbolDataFieldUpdates> updates);
+      void DataFieldsChanged(List<SymbolDataFieldUpdates> updates);
 
       [OperationContract(IsOneWay = true)]
       [DataContractFormat]

@@ -537,7 +537,7 @@ namespace LanraFen
                 try
                 {
                     //Attempt to authenticate with the gateway
-                    gateway.Connect(RaltaTra.modCommDataFeed.enuDataMode.netTCP, m_user, m_password, this.m_timeout, true, ref vLoginRes);
+                    gateway.Connect(RaltaTra.modCommDataFeed.enuDataMode.enuRTScans, m_user, m_password, this.m_timeout, true, ref vLoginRes);
                     if (((CNSAsyncResult)vLoginRes).Exception != null)
                     {
                         throw new ApplicationException(((CNSAsyncResult)vLoginRes).Exception.Message, ((CNSAsyncResult)vLoginRes).Exception);
@@ -634,11 +634,11 @@ namespace LanraFen
 
             //Setup entitlements
             string[] entitlements = vLoginRes.Entitlements.Split(",".ToCharArray());
-            this.m_entitledForCysaTroRealTime = modEntitlementsUtils.IsEntitledForSubscription(entitlements, "OmniScanRTLowFreq", "", "US", enuSymbolType.Stock) ||
-                                                    modEntitlementsUtils.IsEntitledForSubscription(entitlements, "OmniScanRTHighFreq", "", "US", enuSymbolType.Stock);
+            this.m_entitledForCysaTroRealTime = modEntitlementsUtils.IsEntitledForSubscription(entitlements, "OmniScanRTLowFreq", "", "US", enuSymbolType.enuSymbolTypeStock, true) ||
+                                                    modEntitlementsUtils.IsEntitledForSubscription(entitlements, "OmniScanRTHighFreq", "", "US", enuSymbolType.enuSymbolTypeStock, true);
 
-            this.m_entitledForCysaTroEOD = modEntitlementsUtils.IsEntitledForSubscription(entitlements, "CysaTroEOD", "", "US", enuSymbolType.Stock, false);
-            this.m_entitledForOmniDataRealTime = modEntitlementsUtils.IsEntitledForSubscription(entitlements, "US_Stocks", "", "US", enuSymbolType.Stock);
+            this.m_entitledForCysaTroEOD = modEntitlementsUtils.IsEntitledForSubscription(entitlements, "CysaTroEOD", "", "US", enuSymbolType.enuSymbolTypeStock, false);
+            this.m_entitledForOmniDataRealTime = modEntitlementsUtils.IsEntitledForSubscription(entitlements, "US_Stocks", "", "US", enuSymbolType.enuSymbolTypeStock, true);
 
             this.mbConnected = true;
         }
@@ -970,7 +970,7 @@ namespace LanraFen
         {
             try
             {
-                enuNSError sErrCode = enuNSError.NoError;
+                enuNSError sErrCode = enuNSError.enuNoError;
                 // The checks use exact type matches, so derived types such as FaultException<T> or
                 // ActionNotSupportedException do not count, unless the NS error check accepts
                 // them.
@@ -999,15 +999,15 @@ namespace LanraFen
         {
             try
             {
-                enuNSError sErrCode = enuNSError.NoError;
+                enuNSError sErrCode = enuNSError.enuNoError;
                 string sMessage = exception.Message.ToUpper();
                 // Besides the NS codes, any message containing USER, PASSWORD, ACCOUNT or ENTITL
                 // in any case is treated as a credentials problem, so a message that merely
                 // mentions "user" also matches.
                 return (CNSException.IsNSError(exception, ref sErrCode) &&
                     (
-                        (sErrCode == enuNSError.BadUser || sErrCode == enuNSError.BadPassword) ||
-                        (sErrCode == enuNSError.NoDemo || sErrCode == enuNSError.NotEntitled)
+                        (sErrCode == enuNSError.enuInvalidUserPassword || sErrCode == enuNSError.enuInvalidUserPassword) ||
+                        (sErrCode == enuNSError.enuAccessDenied || sErrCode == enuNSError.enuNotEntitled)
                     )) ||
                     sMessage.Contains("USER") || sMessage.Contains("PASSWORD") || sMessage.Contains("ACCOUNT") ||
                     sMessage.Contains("ENTITL");

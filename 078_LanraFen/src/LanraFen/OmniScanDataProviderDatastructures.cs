@@ -11,7 +11,7 @@ namespace LanraFen
    public enum enuFieldId : short
    {
       /// <summary>
-      /// Zero means no field, a value the client copy of this enum lacks.
+      /// Zero means no field.
       /// </summary>
       enuNotSet = 0,
       enuAsk = 1,
@@ -69,7 +69,7 @@ namespace LanraFen
    }
 
    /// <summary>
-   /// Numbers must stay equal to the client enuScanDataType so values convert by integer cast.
+   /// The numbers are the wire values of the column types.
    /// </summary>
    public enum enuScanDataType : int
    {

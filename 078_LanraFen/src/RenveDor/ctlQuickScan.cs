@@ -61,7 +61,7 @@ namespace RenveDor {
 
 			objParamsForm.Initialize(
 				objIndicator,
-				EldeLin.enuPeriodicity.None,
+				EldeLin.enuPeriodicity.enuPeriodInvalid,
 				0,
 				true,
 				true,

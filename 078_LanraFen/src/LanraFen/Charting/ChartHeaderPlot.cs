@@ -26,7 +26,7 @@ namespace LanraFen.Charting
                 string dateStr = string.Empty;
                 // Daily bars show only the date. Intraday bars show only the time when the last
                 // bar is from today, or the full date and time otherwise.
-                if (area.Chart.Data.Timeframe.Periodicity != enuPeriodicity.Minute)
+                if (area.Chart.Data.Timeframe.Periodicity != enuPeriodicity.enuPeriodMinutes)
                     dateStr = date.ToShortDateString();
                 else
                 {

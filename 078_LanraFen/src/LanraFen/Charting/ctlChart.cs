@@ -148,27 +148,65 @@ namespace LanraFen.Charting
                 m_chart.Resize(this.Size);
         }
         /// <summary>
+        /// Shows the data's timeframe in the combo, or "(Auto)" in auto mode, without raising
+        /// TimeframeChanged.
+        /// </summary>
+        private void SetTimeframeCombo()
+        {
+            int index = 0;
+            if (!this.m_chart.AutoTimeframe() && this.m_chart.Data != null && this.m_chart.Data.Timeframe != null)
+            {
+                for (int i = 1; i < this.cmbTimeframe.Items.Count; i++)
+                {
+                    CPeriod period = (CPeriod)((modAppUtils.ListItem)this.cmbTimeframe.Items[i]).oData;
+                    if (period.Periodicity == this.m_chart.Data.Timeframe.Periodicity && period.Compression == this.m_chart.Data.Timeframe.Compression)
+                    {
+                        index = i;
+                        break;
+                    }
+                }
+            }
+            this.m_programmaticSet = true;
+            try
+            {
+                this.cmbTimeframe.SelectedIndex = index;
+            }
+            finally
+            {
+                this.m_programmaticSet = false;
+            }
+        }
+        private void cmbTimeframe_SelectedIndexChanged(object sender, EventArgs e)
+        {
+            if (this.m_programmaticSet || this.cmbTimeframe.SelectedIndex < 0)
+                return;
+            CPeriod period = (CPeriod)((modAppUtils.ListItem)this.cmbTimeframe.SelectedItem).oData;
+            this.m_chart.SetAutoTimeframe(this.cmbTimeframe.SelectedIndex == 0);
+            if (this.TimeframeChanged != null)
+                this.TimeframeChanged(period);
+        }
+        /// <summary>
         /// Item 0 is "(Auto)", with periodicity All and length -1. Selecting index 0 at the end
         /// puts the combo back into auto mode. The items built here replace the designer's list.
         /// </summary>
         private void InitializeTimeframesCombo(bool dailyOnly)
         {
             this.cmbTimeframe.Items.Clear();
-            CPeriod m_period = new CPeriod(enuPeriodicity.All, -1);
+            CPeriod m_period = new CPeriod(enuPeriodicity.enuPeriodAll, -1);
             this.cmbTimeframe.Items.Add(new modAppUtils.ListItem(m_period, "(Auto)"));
-            m_period = new CPeriod(enuPeriodicity.Daily, 1);
+            m_period = new CPeriod(enuPeriodicity.enuPeriodDaily, 1);
             this.cmbTimeframe.Items.Add(new modAppUtils.ListItem(m_period, m_period.ShortDescriptionTL));
             if (!dailyOnly)
             {
-                m_period = new CPeriod(enuPeriodicity.Minute, 1);
+                m_period = new CPeriod(enuPeriodicity.enuPeriodMinutes, 1);
                 this.cmbTimeframe.Items.Add(new modAppUtils.ListItem(m_period, m_period.ShortDescriptionTL));
-                m_period = new CPeriod(enuPeriodicity.Minute, 5);
+                m_period = new CPeriod(enuPeriodicity.enuPeriodMinutes, 5);
                 this.cmbTimeframe.Items.Add(new modAppUtils.ListItem(m_period, m_period.ShortDescriptionTL));
-                m_period = new CPeriod(enuPeriodicity.Minute, 15);
+                m_period = new CPeriod(enuPeriodicity.enuPeriodMinutes, 15);
                 this.cmbTimeframe.Items.Add(new modAppUtils.ListItem(m_period, m_period.ShortDescriptionTL));
-                m_period = new CPeriod(enuPeriodicity.Minute, 30);
+                m_period = new CPeriod(enuPeriodicity.enuPeriodMinutes, 30);
                 this.cmbTimeframe.Items.Add(new modAppUtils.ListItem(m_period, m_period.ShortDescriptionTL));
-                m_period = new CPeriod(enuPeriodicity.Minute, 60);
+                m_period = new CPeriod(enuPeriodicity.enuPeriodMinutes, 60);
                 this.cmbTimeframe.Items.Add(new modAppUtils.ListItem(m_period, m_period.ShortDescriptionTL));
             }
             this.cmbTimeframe.SelectedIndex = 0;

@@ -14,7 +14,7 @@ namespace LanraFen.Data
             try
             {
                 UsePrePostMarketData = false;
-                Timeframe = new CPeriod(enuPeriodicity.Undefined, 0);
+                Timeframe = new CPeriod(enuPeriodicity.enuPeriodInvalid, 0);
                 Symbol = string.Empty;
                 StartDate = DateTime.MinValue;
                 EndDate = DateTime.MinValue;

@@ -68,7 +68,7 @@ namespace LanraFen.Data
                 {
                     // Only intraday bars are dropped when they fall outside the session; other
                     // periodicities keep every bar.
-                    if ((Timeframe.Periodicity == enuPeriodicity.Intraday) && !tp.InSession(ArrDateTime[i]))
+                    if ((Timeframe.Periodicity == enuPeriodicity.enuPeriodMinutes) && !tp.InSession(ArrDateTime[i]))
                         continue;
 
                     arrDateTime[j] = ArrDateTime[i];
