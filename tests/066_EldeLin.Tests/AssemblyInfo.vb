@@ -1,0 +1,2 @@
+' The test classes run one after another: WinForms under Mono is not safe to start on two threads at once.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
