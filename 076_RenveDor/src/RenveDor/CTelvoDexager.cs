@@ -21,7 +21,7 @@ namespace RenveDor
         private Dictionary<string, DataProviderInfo> m_dataProviders;
         private CTradePeriodMgr m_tpManager;
         private RTManager m_rtTelvoDexager;
-        private enuErrorCode m_rtStatus = enuErrorCode.Success;
+        private enuErrorCode m_rtStatus = enuErrorCode.enuSuccess;
         private Dictionary<string,HistoricalData> m_cache;
 
         // **************************************************************************
@@ -63,7 +63,7 @@ namespace RenveDor
                     return false;
                 }
 
-                return m_rtTelvoDexager.Connected(enuService.All);
+                return m_rtTelvoDexager.Connected(enuService.enuServiceAll);
             }
         }
 
@@ -75,11 +75,11 @@ namespace RenveDor
             {
                 // Lists only the statuses treated as login or account problems; timeouts and other
                 // errors are excluded.
-                return (m_rtStatus == enuErrorCode.LogonFailed ||
-                        m_rtStatus == enuErrorCode.ContractExpired ||
-                        m_rtStatus == enuErrorCode.AccountExpired ||
-                        m_rtStatus == enuErrorCode.ActivationRequired ||
-                        m_rtStatus == enuErrorCode.AccountDisabled);
+                return (m_rtStatus == enuErrorCode.enuErrorWrongUserNamePassword ||
+                        m_rtStatus == enuErrorCode.enuErrorNotEntitled ||
+                        m_rtStatus == enuErrorCode.enuErrorPasswordExpired ||
+                        m_rtStatus == enuErrorCode.enuErrorAccessDenied ||
+                        m_rtStatus == enuErrorCode.enuErrorPasswordLockedTooManyLoginFailures);
             }
         }
 
@@ -90,7 +90,7 @@ namespace RenveDor
                 m_tpManager.DefaultCountry,
                 m_tpManager.DefaultExchange,
                 periodicity, compression,
-                enuNSTimeZone.NSLocal,
+                enuNSTimeZone.enuTZSystem,
                 null);
         }
 
@@ -101,7 +101,7 @@ namespace RenveDor
                            country,
                            exchange,
                            periodicity, compression,
-                           enuNSTimeZone.NSLocal,
+                           enuNSTimeZone.enuTZSystem,
                            null);
         }
 
@@ -159,7 +159,7 @@ namespace RenveDor
             // provider is created from its registered library and ProgId.
             if (UserSettings.IsOmnidataFeedSelected())
             {
-                var rtNanex = new RTNanexx(m_tpManager);
+                var rtNanex = new OmniDataRT.RTNanexx(m_tpManager);
                 rtNanex.HistoryOnlyMode = true;
                 rtNanex.UseTradeSessions = true;
                 m_rtTelvoDexager.SetRTObject(rtNanex);
@@ -184,13 +184,13 @@ namespace RenveDor
 
             // Clears any status left over from an earlier session before the wait begins. Without
             // this, an old failure code would end the new attempt at once.
-            m_rtStatus = enuErrorCode.Success;
+            m_rtStatus = enuErrorCode.enuSuccess;
             // Start of the wait for a connection; the 30-second limit below is measured from here.
             DateTime timeoutAt = DateTime.Now;
             // Blocks the caller until every service reports connected. Application.DoEvents keeps
             // the UI thread pumping messages so that feed events such as OnLogon, OnError and
             // OnDisconnect can arrive and change m_rtStatus.
-            while (!m_rtTelvoDexager.Connected(enuService.All))
+            while (!m_rtTelvoDexager.Connected(enuService.enuServiceAll))
             {
                 Application.DoEvents();
                 if (DateTime.Now.Subtract(timeoutAt).TotalSeconds > 30)
@@ -201,7 +201,7 @@ namespace RenveDor
                 // Any non-success code sent by an event during the wait ends the attempt.
                 // BadCredentials reads the same field afterwards to tell a login problem apart
                 // from other errors.
-                if (m_rtStatus != enuErrorCode.Success)
+                if (m_rtStatus != enuErrorCode.enuSuccess)
                 {
                     string desc = m_rtStatus.ToString();
                     // Drops the first eight characters of the enum name, so the enum names are
@@ -254,7 +254,7 @@ namespace RenveDor
             // passed to GetTP below, so the bars are processed with the matching session
             // definition.
             string exchange = requestInfo.UsePrePostMarketData ? "NASDAQ_ALL" : "NASDAQ";
-            int iSymbolHandle = m_rtTelvoDexager.OpenSymbol(requestInfo.Symbol, "US", exchange, enuSymbolType.Stock, true);
+            int iSymbolHandle = m_rtTelvoDexager.OpenSymbol(requestInfo.Symbol, "US", exchange, enuSymbolType.enuSymbolTypeStock, true);
 
             try
             {

@@ -71,12 +71,14 @@ namespace RenveDor
                     MessageBox.Show("Failed to check Microsoft.Net framework installation:\n" + e.Message + "\nPlease make sure Microsoft.Net framework 3.5 is installed on your machine.", "Registry Access Error");
                 }
 
-                if (DotNetFX == null)
+                // Only Windows keeps this key; on other systems (Mono) the run-time running this program is the framework.
+                if (DotNetFX == null && Environment.OSVersion.Platform == PlatformID.Win32NT)
                 {
                     throw new ApplicationException(".Net Framework 3.5 is not installed.");
                 }
 
-                DotNetFX.Close();
+                if (DotNetFX != null)
+                    DotNetFX.Close();
 
                 if (!CheckForUpdates())
                 {
@@ -103,7 +105,7 @@ namespace RenveDor
             }
             catch (Exception e) //pass on error to log
             {
-                EldeLin.modOTError.LogError(e);
+                EldeLin.modOTError.LogError(e, -1, e.Message, e.StackTrace, true);
             }
             finally
             {
@@ -125,13 +127,13 @@ namespace RenveDor
                 string sPath = null;
                 OSUtility.CWebUtility webUtility = new OSUtility.CWebUtility();
                 string buildIniFile = OSUtility.modAppUtils.AppPath + @"\Database\MSWeb.INI";
-                string m_runURL = "http://www.scanupdates.example";
-                string m_buildURL = "http://www.scanupdates.example/Bin_Settings/MSWeb.ini";
+                string m_runURL = Properties.Settings.Default.UpdateSiteURL;
+                string m_buildURL = Properties.Settings.Default.UpdateWebIniURL;
                 Application.UseWaitCursor = true;
 
                 //Check for newer build
                 EldeLin.modOTError.Log("Checking for CysaTro updates.");
-                webUtility.GetWebINIFile(buildIniFile, m_runURL, m_buildURL);
+                webUtility.GetWebINIFile(buildIniFile, m_runURL, m_buildURL, false);
                 Version WebAppVersion = new Version(OSUtility.CIni.LoadStringFromIni(buildIniFile, "Version", "Version", "0"));
                 Version AppVersion = new Version("1.1.65.0");
                 if (WebAppVersion > AppVersion)
@@ -143,7 +145,7 @@ namespace RenveDor
                     sPath = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetEntryAssembly().Location);
                     sFileName = sPath + @"\ValbeTo.exe";
                     OSUtility.CUtility.StartInstance(sFileName, "", sPath);
-                    EldeLin.modOTError.Log("User logging in to CysaTro server.");
+                    EldeLin.modOTError.Log("Starting the CysaTro updater.");
                     return false;
                 }
                 return true;

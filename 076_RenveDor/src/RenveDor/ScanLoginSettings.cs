@@ -258,7 +258,7 @@ namespace RenveDor
         public static void LoadAlertSettings(out AlertSettings alertSettings)
         {
             alertSettings = new AlertSettings();
-            alertSettings.AlertsEnabled = OSUtility.CIni.LoadStringBooleanFromIni(Globals.SettingsFile, "Alerts", "Enabled");
+            alertSettings.AlertsEnabled = OSUtility.CIni.LoadStringBooleanFromIni(Globals.SettingsFile, "Alerts", "Enabled", false);
             alertSettings.AlertsSpeakSymbols = OSUtility.CIni.LoadStringBooleanFromIni(Globals.SettingsFile, "Alerts", "SpeakSymbols", true);
             alertSettings.AlertsSpeakVoice = OSUtility.CIni.LoadStringFromIni(Globals.SettingsFile, "Alerts", "AlertsSpeakVoice", "Microsoft Zira Desktop");
             alertSettings.AlertsSpeakScan = OSUtility.CIni.LoadStringBooleanFromIni(Globals.SettingsFile, "Alerts", "AlertsSpeakScan", true);

@@ -88,7 +88,7 @@ namespace RenveDor
             }
 
             ProcessMajor = "Initializing CysaTro engine...";
-            m_lanraFen.Initialize("", enuSymbolType.stkUSA, false);
+            m_lanraFen.Initialize("", enuSymbolType.enuSymbolTypeStock, false);
             Application.DoEvents();
             if (m_closing)
                 return false;
@@ -98,11 +98,11 @@ namespace RenveDor
 
             ctlLanraFen.Initialize(IntPtr.Zero);
             // Without the real-time entitlement, the saved timeframe filter is ignored and
-            // taoRT_EOD is forced, with true as the last argument.
+            // enuAllEndOfDay is forced, with true as the last argument.
             if (m_omniScanAPI.IsEntitledForCysaTroRealTime)
                 ctlLanraFen.SetTimeframeFilter(m_timeFrameFilter.TimeframeFilter, m_timeFrameFilter.Timeframe, false);
             else
-                ctlLanraFen.SetTimeframeFilter(enuTimeframeFilter.taoRT_EOD, null, true);
+                ctlLanraFen.SetTimeframeFilter(enuTimeframeFilter.enuAllEndOfDay, null, true);
             // Handlers are attached only after ctlLanraFen.Initialize, and only once per
             // successful InitializeOmniScan.
             ctlLanraFen.ListSelected += new ctlLanraFen.ListSelectedEventHandler(ctlLanraFen_ListSelected);
@@ -313,14 +313,14 @@ namespace RenveDor
             var newScanMenuItem = new MenuItem("Time In Scan", MenuAddColumn_Click);
             var scanDataColumn = new ScanDataColumn();
             scanDataColumn.Name = "In At";
-            scanDataColumn.Type = enuScanDataType.sdtDateTime;
+            scanDataColumn.Type = enuScanDataType.DateTime;
             newScanMenuItem.Tag = scanDataColumn;
             addScanColumnsMenuItem.MenuItems.Add(newScanMenuItem);
 
             newScanMenuItem = new MenuItem("Time Out of Scan", MenuAddColumn_Click);
             scanDataColumn = new ScanDataColumn();
             scanDataColumn.Name = "Out At";
-            scanDataColumn.Type = enuScanDataType.sdtDateTime;
+            scanDataColumn.Type = enuScanDataType.DateTime;
             newScanMenuItem.Tag = scanDataColumn;
             addScanColumnsMenuItem.MenuItems.Add(newScanMenuItem);
 
@@ -580,7 +580,7 @@ namespace RenveDor
                 CPeriod period = list.GetMinimumTimeframe();
                 // Bar periodicity is rejected like a missing timeframe, and the preview is left
                 // unchanged.
-                if (period == null || period.Periodicity == TimeframeInterval.Bar)
+                if (period == null || period.Periodicity == enuPeriodicity.enuPeriodInvalid)
                 {
                     ExitWaitState();
                     modOTError.Log("List {0} didn't returned a valid minimum timeframe", list.ListName);
@@ -647,7 +647,7 @@ namespace RenveDor
             }
             else if (GetEXEPath("OT2020") != "")
             {
-                OTControl2020.CCTRLLanbeTro control = new OTControl2020.CCTRLLanbeTro();
+                OTControl2021.CCTRLLanbeTro control = new OTControl2021.CCTRLLanbeTro();
                 try
                 {
                     control.ReplaceChart(tdbSymbols.Columns["Symbol"].CellText(rowIndex), false, ModifierKeys == Keys.Control);
@@ -659,7 +659,7 @@ namespace RenveDor
             }
             else if (GetEXEPath("OT2019") != "")
             {
-                OTControl2019.CCTRLLanbeTro control = new OTControl2019.CCTRLLanbeTro();
+                OTControl2021.CCTRLLanbeTro control = new OTControl2021.CCTRLLanbeTro();
                 try
                 {
                     control.ReplaceChart(tdbSymbols.Columns["Symbol"].CellText(rowIndex), false, ModifierKeys == Keys.Control);
@@ -671,7 +671,7 @@ namespace RenveDor
             }
             else if (GetEXEPath("OT2018") != "")
             {
-                OTControl2018.CCTRLLanbeTro control = new OTControl2018.CCTRLLanbeTro();
+                OTControl2021.CCTRLLanbeTro control = new OTControl2021.CCTRLLanbeTro();
                 try
                 {
                     control.ReplaceChart(tdbSymbols.Columns["Symbol"].CellText(rowIndex), false, ModifierKeys == Keys.Control);
@@ -683,7 +683,7 @@ namespace RenveDor
             }
             else if (GetEXEPath("OT2017") != "")
             {
-                OTControl2017.CCTRLLanbeTro control = new OTControl2017.CCTRLLanbeTro();
+                OTControl2021.CCTRLLanbeTro control = new OTControl2021.CCTRLLanbeTro();
                 try
                 {
                     control.ReplaceChart(tdbSymbols.Columns["Symbol"].CellText(rowIndex), false, ModifierKeys == Keys.Control);
@@ -695,7 +695,7 @@ namespace RenveDor
             }
             else if (GetEXEPath("OT2016") != "")
             {
-                OTControl2016.CCTRLLanbeTro control = new OTControl2016.CCTRLLanbeTro();
+                OTControl2021.CCTRLLanbeTro control = new OTControl2021.CCTRLLanbeTro();
                 try
                 {
                     control.ReplaceChart(tdbSymbols.Columns["Symbol"].CellText(rowIndex), false, ModifierKeys == Keys.Control);
@@ -707,7 +707,7 @@ namespace RenveDor
             }
             else if (GetEXEPath("OT2015") != "")
             {
-                OTControl2015.CCTRLLanbeTro control = new OTControl2015.CCTRLLanbeTro();
+                OTControl2021.CCTRLLanbeTro control = new OTControl2021.CCTRLLanbeTro();
                 try
                 {
                     control.ReplaceChart(tdbSymbols.Columns["Symbol"].CellText(rowIndex), false, ModifierKeys == Keys.Control);
@@ -719,7 +719,7 @@ namespace RenveDor
             }
             else if (GetEXEPath("OT2014") != "")
             {
-                OTControl2014.CCTRLLanbeTro control = new OTControl2014.CCTRLLanbeTro();
+                OTControl2021.CCTRLLanbeTro control = new OTControl2021.CCTRLLanbeTro();
                 try
                 {
                     control.ReplaceChart(tdbSymbols.Columns["Symbol"].CellText(rowIndex), false, ModifierKeys == Keys.Control);
@@ -731,7 +731,7 @@ namespace RenveDor
             }
             else if (GetEXEPath("OT2013") != "")
             {
-                OTControl2013.CCTRLLanbeTro control = new OTControl2013.CCTRLLanbeTro();
+                OTControl2021.CCTRLLanbeTro control = new OTControl2021.CCTRLLanbeTro();
                 try
                 {
                     control.ReplaceChart(tdbSymbols.Columns["Symbol"].CellText(rowIndex), false, ModifierKeys == Keys.Control);
@@ -743,7 +743,7 @@ namespace RenveDor
             }
             else if (GetEXEPath("OT2012") != "")
             {
-                WelriTo.CCTRLLanbeTro control = new WelriTo.CCTRLLanbeTro();
+                OTControl2021.CCTRLLanbeTro control = new OTControl2021.CCTRLLanbeTro();
                 try
                 {
                     control.ReplaceChart(tdbSymbols.Columns["Symbol"].CellText(rowIndex), false, ModifierKeys == Keys.Control);
@@ -755,7 +755,7 @@ namespace RenveDor
             }
             else if (GetEXEPath("OT2011") != "")
             {
-                OTControl2011.CCTRLLanbeTro control = new OTControl2011.CCTRLLanbeTro();
+                OTControl2010.CCTRLLanbeTro control = new OTControl2010.CCTRLLanbeTro();
                 try
                 {
                     control.ReplaceChart(tdbSymbols.Columns["Symbol"].CellText(rowIndex), false, ModifierKeys == Keys.Control);

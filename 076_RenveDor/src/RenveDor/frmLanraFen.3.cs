@@ -12,11 +12,7 @@ using System.Linq;
 using System.Reflection;
 using System.Threading;
 using System.Windows.Forms;
-using VTBase100;
-using VTBase110;
 using DorbeTor;
-using VTBase70;
-using VTBase80;
 using VTBase90;
 
 #endregion
@@ -74,12 +70,10 @@ namespace RenveDor
 					// event VT is stopped after the above IsVTRunning function call.
 					try
 					{
-						// Holding Ctrl while charting sets the third argument. Only VisualTrader
-						// 12 takes a fourth argument.
+						// Holding Ctrl while charting sets the third argument.
 						m_ctrlVT12.ReplaceChart(tdbSymbols.Columns["Symbol"].CellText(iBookmark)
 												, false
-												, ModifierKeys == Keys.Control
-												, false);
+												, ModifierKeys == Keys.Control);
 					}
 					catch (Exception ex)
 					{
@@ -381,7 +375,7 @@ namespace RenveDor
 		/// sDiagnosticMsg. StartVT8 through StartVT12 follow the same steps with their own
 		/// interface versions.
 		/// </summary>
-		private bool StartVT7(string sEXEPath, string sProgID, ref string sDiagnosticMsg, ref VTBase70.IOTLanbeTro oLanbeTro)
+		private bool StartVT7(string sEXEPath, string sProgID, ref string sDiagnosticMsg, ref EldeLin.IOTLanbeTro oLanbeTro)
 		{
 			System.Reflection.Assembly asm = null;
 			Type[] types = null;
@@ -391,7 +385,7 @@ namespace RenveDor
 			DateTime dateStart = new DateTime();
 			bool bStarted = false;
 			bool bEnabled = false;
-			VTBase70.IVTWalkForward oWalkForward = null;
+			VTBase90.IVTWalkForward oWalkForward = null;
 			oLanbeTro = null;
 			bool bWithin = false;
 			bool bTimedOut = false;
@@ -419,7 +413,7 @@ namespace RenveDor
 				if (sProgID.EndsWith("40"))
 				{
 					// Use new COM interfaces
-					oWalkForward = (VTBase70.IVTWalkForward)CreateCOMObject(sProgID + ".CCTRLWalkforward");
+					oWalkForward = (VTBase90.IVTWalkForward)CreateCOMObject(sProgID + ".CCTRLWalkforward");
 				}
 				else
 				{
@@ -432,9 +426,9 @@ namespace RenveDor
 					for (int i = 0; i <= types.Length - 1; i++)
 					{
 						if (types[i].IsClass && string.Compare(types[i].Name, "CCtrlWalkForward", true) == 0)
-							oWalkForward = (VTBase70.IVTWalkForward)Activator.GetObject(types[i], "HTTP://localhost:2001/CCtrlWalkForward");
+							oWalkForward = (VTBase90.IVTWalkForward)Activator.GetObject(types[i], "HTTP://localhost:2001/CCtrlWalkForward");
 						if (types[i].IsClass && string.Compare(types[i].Name, "CCtrlLanbeTro", true) == 0)
-							oLanbeTro = (VTBase70.IOTLanbeTro)Activator.GetObject(types[i], "HTTP://localhost:2001/CCtrlLanbeTro");
+							oLanbeTro = (EldeLin.IOTLanbeTro)Activator.GetObject(types[i], "HTTP://localhost:2001/CCtrlLanbeTro");
 					}
 				}
 
@@ -500,9 +494,9 @@ namespace RenveDor
 			return bStarted;
 		}
 
-		private bool StartVT8(string sEXEPath, string sProgID, ref string sDiagnosticMsg, ref VTBase80.IOTLanbeTro oLanbeTro)
+		private bool StartVT8(string sEXEPath, string sProgID, ref string sDiagnosticMsg, ref EldeLin.IOTLanbeTro oLanbeTro)
 		{
-			// Same steps as StartVT7, with the VTBase80 interfaces.
+			// Same steps as StartVT7.
 			System.Reflection.Assembly asm = null;
 			Type[] types = null;
 			string sExeFolderPath = Path.GetDirectoryName(sEXEPath);
@@ -511,7 +505,7 @@ namespace RenveDor
 			DateTime dateStart = new DateTime();
 			bool bStarted = false;
 			bool bEnabled = false;
-			VTBase80.IVTWalkForward oWalkForward = null;
+			VTBase90.IVTWalkForward oWalkForward = null;
 			oLanbeTro = null;
 			bool bWithin = false;
 			bool bTimedOut = false;
@@ -529,7 +523,7 @@ namespace RenveDor
 				if (sProgID.EndsWith("40"))
 				{
 					// Use new COM interfaces
-					oWalkForward = (VTBase80.IVTWalkForward)CreateCOMObject(sProgID + ".CCTRLWalkforward");
+					oWalkForward = (VTBase90.IVTWalkForward)CreateCOMObject(sProgID + ".CCTRLWalkforward");
 				}
 				else
 				{
@@ -540,9 +534,9 @@ namespace RenveDor
 					for (int i = 0; i <= types.Length - 1; i++)
 					{
 						if (types[i].IsClass && string.Compare(types[i].Name, "CCtrlWalkForward", true) == 0)
-							oWalkForward = (VTBase80.IVTWalkForward)Activator.GetObject(types[i], "HTTP://localhost:2001/CCtrlWalkForward");
+							oWalkForward = (VTBase90.IVTWalkForward)Activator.GetObject(types[i], "HTTP://localhost:2001/CCtrlWalkForward");
 						if (types[i].IsClass && string.Compare(types[i].Name, "CCtrlLanbeTro", true) == 0)
-							oLanbeTro = (VTBase80.IOTLanbeTro)Activator.GetObject(types[i], "HTTP://localhost:2001/CCtrlLanbeTro");
+							oLanbeTro = (EldeLin.IOTLanbeTro)Activator.GetObject(types[i], "HTTP://localhost:2001/CCtrlLanbeTro");
 					}
 				}
 
@@ -597,7 +591,7 @@ namespace RenveDor
 			return bStarted;
 		}
 
-		private bool StartVT9(string sEXEPath, string sProgID, ref string sDiagnosticMsg, ref VTBase90.IOTLanbeTro oLanbeTro)
+		private bool StartVT9(string sEXEPath, string sProgID, ref string sDiagnosticMsg, ref EldeLin.IOTLanbeTro oLanbeTro)
 		{
 			// Same steps as StartVT7, with the VTBase90 interfaces.
 			System.Reflection.Assembly asm = null;
@@ -639,7 +633,7 @@ namespace RenveDor
 						if (types[i].IsClass && string.Compare(types[i].Name, "CCtrlWalkForward", true) == 0)
 							oWalkForward = (VTBase90.IVTWalkForward)Activator.GetObject(types[i], "HTTP://localhost:2001/CCtrlWalkForward");
 						if (types[i].IsClass && string.Compare(types[i].Name, "CCtrlLanbeTro", true) == 0)
-							oLanbeTro = (VTBase90.IOTLanbeTro)Activator.GetObject(types[i], "HTTP://localhost:2001/CCtrlLanbeTro");
+							oLanbeTro = (EldeLin.IOTLanbeTro)Activator.GetObject(types[i], "HTTP://localhost:2001/CCtrlLanbeTro");
 					}
 				}
 
@@ -694,7 +688,7 @@ namespace RenveDor
 			return bStarted;
 		}
 
-		private bool StartVT12(string sEXEPath, string sProgID, ref string sDiagnosticMsg, ref DorbeTor.IOTLanbeTro oLanbeTro)
+		private bool StartVT12(string sEXEPath, string sProgID, ref string sDiagnosticMsg, ref EldeLin.IOTLanbeTro oLanbeTro)
 		{
 			// Same steps as StartVT7, with the DorbeTor interfaces.
 			System.Reflection.Assembly asm = null;
@@ -736,7 +730,7 @@ namespace RenveDor
 						if (types[i].IsClass && string.Compare(types[i].Name, "CCtrlWalkForward", true) == 0)
 							oWalkForward = (DorbeTor.IVTWalkForward)Activator.GetObject(types[i], "HTTP://localhost:2001/CCtrlWalkForward");
 						if (types[i].IsClass && string.Compare(types[i].Name, "CCtrlLanbeTro", true) == 0)
-							oLanbeTro = (DorbeTor.IOTLanbeTro)Activator.GetObject(types[i], "HTTP://localhost:2001/CCtrlLanbeTro");
+							oLanbeTro = (EldeLin.IOTLanbeTro)Activator.GetObject(types[i], "HTTP://localhost:2001/CCtrlLanbeTro");
 					}
 				}
 
@@ -791,9 +785,9 @@ namespace RenveDor
 			return bStarted;
 		}
 
-		private bool StartVT11(string sEXEPath, string sProgID, ref string sDiagnosticMsg, ref VTBase110.IOTLanbeTro oLanbeTro)
+		private bool StartVT11(string sEXEPath, string sProgID, ref string sDiagnosticMsg, ref EldeLin.IOTLanbeTro oLanbeTro)
 		{
-			// Same steps as StartVT7, with the VTBase110 interfaces.
+			// Same steps as StartVT7.
 			System.Reflection.Assembly asm = null;
 			Type[] types = null;
 			string sExeFolderPath = Path.GetDirectoryName(sEXEPath);
@@ -802,7 +796,7 @@ namespace RenveDor
 			DateTime dateStart = new DateTime();
 			bool bStarted = false;
 			bool bEnabled = false;
-			VTBase110.IVTWalkForward oWalkForward = null;
+			VTBase90.IVTWalkForward oWalkForward = null;
 			oLanbeTro = null;
 			bool bWithin = false;
 			bool bTimedOut = false;
@@ -820,7 +814,7 @@ namespace RenveDor
 				if (sProgID.EndsWith("40"))
 				{
 					// Use new COM interfaces
-					oWalkForward = (VTBase110.IVTWalkForward)CreateCOMObject(sProgID + ".CCTRLWalkforward");
+					oWalkForward = (VTBase90.IVTWalkForward)CreateCOMObject(sProgID + ".CCTRLWalkforward");
 				}
 				else
 				{
@@ -831,9 +825,9 @@ namespace RenveDor
 					for (int i = 0; i <= types.Length - 1; i++)
 					{
 						if (types[i].IsClass && string.Compare(types[i].Name, "CCtrlWalkForward", true) == 0)
-							oWalkForward = (VTBase110.IVTWalkForward)Activator.GetObject(types[i], "HTTP://localhost:2001/CCtrlWalkForward");
+							oWalkForward = (VTBase90.IVTWalkForward)Activator.GetObject(types[i], "HTTP://localhost:2001/CCtrlWalkForward");
 						if (types[i].IsClass && string.Compare(types[i].Name, "CCtrlLanbeTro", true) == 0)
-							oLanbeTro = (VTBase110.IOTLanbeTro)Activator.GetObject(types[i], "HTTP://localhost:2001/CCtrlLanbeTro");
+							oLanbeTro = (EldeLin.IOTLanbeTro)Activator.GetObject(types[i], "HTTP://localhost:2001/CCtrlLanbeTro");
 					}
 				}
 
@@ -888,9 +882,9 @@ namespace RenveDor
 			return bStarted;
 		}
 
-		private bool StartVT10(string sEXEPath, string sProgID, ref string sDiagnosticMsg, ref VTBase100.IOTLanbeTro oLanbeTro)
+		private bool StartVT10(string sEXEPath, string sProgID, ref string sDiagnosticMsg, ref EldeLin.IOTLanbeTro oLanbeTro)
 		{
-			// Same steps as StartVT7, with the VTBase100 interfaces.
+			// Same steps as StartVT7.
 			System.Reflection.Assembly asm = null;
 			Type[] types = null;
 			string sExeFolderPath = Path.GetDirectoryName(sEXEPath);
@@ -899,7 +893,7 @@ namespace RenveDor
 			DateTime dateStart = new DateTime();
 			bool bStarted = false;
 			bool bEnabled = false;
-			VTBase100.IVTWalkForward oWalkForward = null;
+			VTBase90.IVTWalkForward oWalkForward = null;
 			oLanbeTro = null;
 			bool bWithin = false;
 			bool bTimedOut = false;
@@ -917,7 +911,7 @@ namespace RenveDor
 				if (sProgID.EndsWith("40"))
 				{
 					// Use new COM interfaces
-					oWalkForward = (VTBase100.IVTWalkForward)CreateCOMObject(sProgID + ".CCTRLWalkforward");
+					oWalkForward = (VTBase90.IVTWalkForward)CreateCOMObject(sProgID + ".CCTRLWalkforward");
 				}
 				else
 				{
@@ -928,9 +922,9 @@ namespace RenveDor
 					for (int i = 0; i <= types.Length - 1; i++)
 					{
 						if (types[i].IsClass && string.Compare(types[i].Name, "CCtrlWalkForward", true) == 0)
-							oWalkForward = (VTBase100.IVTWalkForward)Activator.GetObject(types[i], "HTTP://localhost:2001/CCtrlWalkForward");
+							oWalkForward = (VTBase90.IVTWalkForward)Activator.GetObject(types[i], "HTTP://localhost:2001/CCtrlWalkForward");
 						if (types[i].IsClass && string.Compare(types[i].Name, "CCtrlLanbeTro", true) == 0)
-							oLanbeTro = (VTBase100.IOTLanbeTro)Activator.GetObject(types[i], "HTTP://localhost:2001/CCtrlLanbeTro");
+							oLanbeTro = (EldeLin.IOTLanbeTro)Activator.GetObject(types[i], "HTTP://localhost:2001/CCtrlLanbeTro");
 					}
 				}
 

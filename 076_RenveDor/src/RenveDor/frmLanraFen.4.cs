@@ -884,7 +884,7 @@ namespace RenveDor
 			UpdateList(scanResult);
 			SaveListCount(scanResult.ListId);
 			m_listCountsDirty = true;
-			ctlLanraFen.RefreshSelectedSymbolCount(true);
+			ctlLanraFen.RefreshSelectedSymbolCount(true, false);
 			ctlLanraFen.RefreshCriteriaRuleDisplay();
 
 			ExitWaitState();

@@ -6,9 +6,7 @@ using System.Data;
 using System.Linq;
 using System.ServiceModel;
 using System.Windows.Forms;
-using VTBase30;
 using System.Drawing;
-using VTBase30.VTAlerts;
 using EldeLin;
 using OSUtility;
 using RaltaTra;
@@ -95,7 +93,7 @@ namespace RenveDor
                         // whole seconds before display.
                         if (values[i].GetType() == typeof(DateTime))
                         {
-                            addedRow[sFieldName] = modDateTimeUtils.RoundDateToSeconds(ConvertDateTimeESTToLocal((DateTime)values[i]));
+                            addedRow[sFieldName] = CUtility.RoundDateToSecond(ConvertDateTimeESTToLocal((DateTime)values[i]));
                         }
                         else
                         {
@@ -206,7 +204,7 @@ namespace RenveDor
 
                             row.BeginEdit();
                             row["Status"] = "D";
-                            row["ExitedAt"] = modDateTimeUtils.RoundDateToSeconds(ConvertDateTimeESTToLocal(tradeTime));
+                            row["ExitedAt"] = CUtility.RoundDateToSecond(ConvertDateTimeESTToLocal(tradeTime));
                             row.EndEdit();
 
                             // Commits each edited row at once.
@@ -280,7 +278,7 @@ namespace RenveDor
 
                                     if (fieldUpdate.Value.GetType() == typeof(DateTime))
                                     {
-                                        row[column.Name] = modDateTimeUtils.RoundDateToSeconds(ConvertDateTimeESTToLocal((DateTime)fieldUpdate.Value));
+                                        row[column.Name] = CUtility.RoundDateToSecond(ConvertDateTimeESTToLocal((DateTime)fieldUpdate.Value));
                                     }
                                     else
                                     {
@@ -695,7 +693,7 @@ namespace RenveDor
                         {
                             if (newRow[i].GetType() == typeof(DateTime))
                             {
-                                DateTime dtValue = modDateTimeUtils.RoundDateToSeconds((DateTime)newRow[i]);
+                                DateTime dtValue = CUtility.RoundDateToSecond((DateTime)newRow[i]);
                                 // When a timestamp is not from today, the column's NumberFormat is
                                 // cleared so the date is shown as well as the time. A MinValue
                                 // timestamp means no time and does not trigger this.
@@ -767,7 +765,7 @@ namespace RenveDor
                             {
                                 if (newRow[i].GetType() == typeof(DateTime))
                                 {
-                                    DateTime dtValue = modDateTimeUtils.RoundDateToSeconds(ConvertDateTimeESTToLocal((DateTime)newRow[i]));
+                                    DateTime dtValue = CUtility.RoundDateToSecond(ConvertDateTimeESTToLocal((DateTime)newRow[i]));
                                     if (dtValue != DateTime.MinValue && dtValue.Date != DateTime.Now.Date)
                                     {
                                         //set display format to local time date instead of month/day/time

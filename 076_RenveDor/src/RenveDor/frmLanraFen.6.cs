@@ -387,7 +387,11 @@ namespace RenveDor
 
 		private void mnuHelpManual_Click(object eventSender, EventArgs eventArgs)
 		{
-			Process.Start("hh.exe", modAppUtils.AppPath + "\\Help\\CysaTro_Help.chm");
+			// hh.exe is Windows' help viewer; elsewhere the system opens the file with the viewer it has for it.
+			if (Environment.OSVersion.Platform == PlatformID.Win32NT)
+				Process.Start("hh.exe", modAppUtils.AppPath + "\\Help\\CysaTro_Help.chm");
+			else
+				Process.Start(modAppUtils.AppPath + "/Help/CysaTro_Help.chm");
 		}
 
 		private ScanListData GetListData(long listId)
@@ -495,7 +499,7 @@ namespace RenveDor
 		{
 			// Tick periodicity clears the user timeframe. The redraw is posted with BeginInvoke so
 			// it runs on the UI thread.
-			if (newTimeframe.Periodicity == CPeriod.enuPeriodicity.enuPeriodicityIntraDailyTicks)
+			if (newTimeframe.Periodicity == enuPeriodicity.enuPeriodTicks)
 			{
 				m_userTimeframe = null;
 			}
@@ -523,8 +527,8 @@ namespace RenveDor
 				{
 					if (i < 2)
 					{
-						IniFile iniFile = new IniFile(Globals.SettingsFile);
-						iniFile.DeleteSection("Columns");
+						// A null item removes the whole section.
+						CIni.SaveStringToIni(Globals.SettingsFile, "Columns", null, null);
 					}
 					else
 					{
@@ -602,20 +606,20 @@ namespace RenveDor
 			// These columns are needed by the code below (formats, owner draw, sorting), so they
 			// are always added even if the saved layout omits them.
 			if (!GridColumnExists("%Change"))
-				AddGridColumn("%Change", enuFieldId.enuFieldIdPercentChange, typeof(double), false, 50);
+				AddGridColumn("%Change", enuFieldId.enuChangePct, typeof(double), false, 50);
 
 			if (!GridColumnExists("TradeTime"))
-				AddGridColumn("TradeTime", enuFieldId.enuFieldIdTradeTime, typeof(DateTime), false, 50);
+				AddGridColumn("TradeTime", enuFieldId.enuTradeTime, typeof(DateTime), false, 50);
 
 			tdbSymbols.Columns["TradeTime"].NumberFormat = "hh:mm:ss tt";
 
 			if (!GridColumnExists("Halted"))
-				AddGridColumn("Halted", enuFieldId.enuFieldIdTradingHalted, typeof(bool), false, 0);
+				AddGridColumn("Halted", enuFieldId.enuTradingHalted, typeof(bool), false, 0);
 
 			tdbSymbols.Splits[0].DisplayColumns["Halted"].OwnerDraw = true;
 
 			if (!GridColumnExists("In At"))
-				AddGridColumn("EnteredAt", "In At", enuFieldId.enuFieldIdEnteredAt, typeof(DateTime), !visibleColumns.Contains("In At"), 50);
+				AddGridColumn("EnteredAt", "In At", enuFieldId.enuEnteredAt, typeof(DateTime), !visibleColumns.Contains("In At"), 50);
 
 			tdbSymbols.Columns["EnteredAt"].NumberFormat = "hh:mm:ss tt";
 
@@ -679,10 +683,10 @@ namespace RenveDor
 		/// </summary>
 		private void SaveGridColumns()
 		{
-			IniFile iniFile = new IniFile(Globals.SettingsFile);
 			int visibleCount = 0;
 
-			iniFile.DeleteSection("Columns");
+			// A null item removes the whole section.
+			CIni.SaveStringToIni(Globals.SettingsFile, "Columns", null, null);
 
 			for (int i = 0; i < tdbSymbols.Splits[0].DisplayColumns.Count; i++)
 			{
@@ -852,7 +856,7 @@ namespace RenveDor
 				dataColumn = new ScanDataColumn();
 				dataColumn.Name = name;
 				dataColumn.Field = "EnteredAt";
-				dataColumn.Type = enuScanDataType.dtDateTime;
+				dataColumn.Type = enuScanDataType.DateTime;
 				dataColumn.Id = 126;
 			}
 			else if (string.Compare(name, "Out At", true) == 0)
@@ -860,7 +864,7 @@ namespace RenveDor
 				dataColumn = new ScanDataColumn();
 				dataColumn.Name = name;
 				dataColumn.Field = "ExitedAt";
-				dataColumn.Type = enuScanDataType.dtDateTime;
+				dataColumn.Type = enuScanDataType.DateTime;
 				dataColumn.Id = 0;
 			}
 			else if (!m_omniScanAPI.TryGetDataColumn(name, ref dataColumn))

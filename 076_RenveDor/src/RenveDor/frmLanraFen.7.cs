@@ -302,7 +302,7 @@ namespace RenveDor
 
                 // incoming data is EOD only for both data live and charting
                 ctlChartPreview.InitializeTimeframes(true);
-                ctlLanraFen.Timeframes = new List<CPeriod>() { new CPeriod(enuPeriodicity.Daily, 1) };
+                ctlLanraFen.Timeframes = new List<CPeriod>() { new CPeriod(enuPeriodicity.enuPeriodDaily, 1) };
 
                 // hide the Summary grid section
                 panChartGridRowsCols.Visible = false;
@@ -338,7 +338,8 @@ namespace RenveDor
                     // Downloads through the shared TelvoDexager are serialized across callers.
                     lock (TelvoDexager.Instance)
                     {
-                        TelvoDexager.Instance.DownloadHistory(info, force, out data);
+                        if (!TelvoDexager.Instance.DownloadHistory(info, force, out data))
+                            return false;
                     }
                 }
                 else
@@ -425,16 +426,5 @@ namespace RenveDor
         }
 
         #endregion
-
-        protected override void Dispose(bool disposing)
-        {
-            // The designer components are released only on explicit disposal, not from a
-            // finalizer.
-            if (disposing && components != null)
-            {
-                components.Dispose();
-            }
-            base.Dispose(disposing);
-        }
     }
 }

@@ -3,16 +3,9 @@ using System.Collections.Generic;
 using System.Windows.Forms;
 using LanraFen;
 using EldeLin;
-using OmniCommon;
-using MSScanner;
 using System.Xml.Schema;
 using OSUtility;
-using OSAdvanceChart;
-using OSOmniData;
-using OSAPI;
 using RaltaTra;
-using OSLocalData;
-using RenveDor.Utility;
 
 namespace RenveDor
 {

@@ -13,7 +13,6 @@ using System.Windows.Forms;
 using System.Windows.Forms.VisualStyles;
 using CommandProcessing;
 using C1.Win.C1TrueDBGrid;
-using DAO;
 using LanraFen;
 using LanraFen.Charting;
 using RenveDor.Properties;
@@ -21,7 +20,7 @@ using EldeLin;
 using OSExchangeMgr;
 using OSUtility;
 using RaltaTra;
-using OSIndicators;
+using OSIndi;
 using OSVBA;
 using OSVotingEngine;
 using System.Speech.Synthesis;
@@ -52,12 +51,12 @@ namespace RenveDor
 
 		private CSecurity				      m_securityVotingEngine;
 
-		private VTBase70.IOTLanbeTro		      m_ctrlVT7 = null;
-		private VTBase80.IOTLanbeTro		      m_ctrlVT8 = null;
-		private VTBase90.IOTLanbeTro		      m_ctrlVT9 = null;
-		private VTBase100.IOTLanbeTro	      m_ctrlVT10 = null;
-		private VTBase110.IOTLanbeTro	      m_ctrlVT11 = null;
-		private DorbeTor.IOTLanbeTro	      m_ctrlVT12 = null;
+		private EldeLin.IOTLanbeTro		      m_ctrlVT7 = null;
+		private EldeLin.IOTLanbeTro		      m_ctrlVT8 = null;
+		private EldeLin.IOTLanbeTro		      m_ctrlVT9 = null;
+		private EldeLin.IOTLanbeTro	      m_ctrlVT10 = null;
+		private EldeLin.IOTLanbeTro	      m_ctrlVT11 = null;
+		private EldeLin.IOTLanbeTro	      m_ctrlVT12 = null;
 
 		private LanraFen.LanraFenAPI.ScanSymbolAddedDelegate		m_delScanSymbolAdded;
 		private LanraFen.LanraFenAPI.ScanSymbolRemovedDelegate		m_delScanSymbolRemoved;
@@ -163,78 +162,6 @@ namespace RenveDor
 
 		private IntPtr							m_prevMsgLParam = IntPtr.Zero;
 
-		#region Controls
-		private System.ComponentModel.IContainer components;
-		private System.Windows.Forms.StatusStrip statusBar;
-		private System.Windows.Forms.ToolStripStatusLabel Status;
-		private System.Windows.Forms.ToolStripProgressBar Progress;
-		private System.Windows.Forms.ToolStrip tbMain;
-		private System.Windows.Forms.ToolStripSplitButton tbExport;
-		private System.Windows.Forms.SplitContainer splitGridScans;
-		private System.Windows.Forms.Button btnColapse;
-		private System.Windows.Forms.Button btnExpand;
-		private System.Windows.Forms.CheckBox chkKeepAllSymbols;
-		private System.Windows.Forms.ComboBox cmbScanList;
-		private System.Windows.Forms.SaveFileDialog saveFileDialog;
-		private System.Windows.Forms.ToolStripStatusLabel ConnectionStatus;
-		private System.Windows.Forms.Timer tmrCheckConnection;
-		private System.Windows.Forms.ToolStripSplitButton tbChart;
-		private System.Windows.Forms.ToolStripMenuItem tbChartOT;
-		private System.Windows.Forms.ToolStripMenuItem tbChartVT;
-		private System.Windows.Forms.TabControl tabMain;
-		private System.Windows.Forms.TabPage tabScans;
-		private RaltaTra.ctlLanraFen ctlLanraFen;
-		private System.Windows.Forms.TabPage tabCharts;
-		private System.Windows.Forms.ComboBox cmbScanTimeframe;
-		private System.Windows.Forms.Label lblShowScansFor;
-		private System.Windows.Forms.SplitContainer splitGridChart;
-		internal C1.Win.C1TrueDBGrid.C1TrueDBGrid tdbSymbols;
-		private System.Windows.Forms.CheckBox chkChartPreview;
-		private System.Windows.Forms.CheckBox chkAutoChartPreview;
-		private System.Windows.Forms.CheckBox chkLiquidOnly;
-		private System.Windows.Forms.Label lblSymbolsCount;
-		private System.Windows.Forms.Panel panChartGridRowsCols;
-		private System.Windows.Forms.Label lblChartColumns;
-		private System.Windows.Forms.Label lblChartRows;
-		private System.Windows.Forms.NumericUpDown numUpDownChartColumns;
-		private System.Windows.Forms.NumericUpDown numUpDownChartRows;
-		private System.Windows.Forms.ToolStripButton tbSettings;
-		private LanraFen.Charting.ctlChart ctlChartPreview;
-		private System.Windows.Forms.Button cmdChartPageGoToBegin;
-		private System.Windows.Forms.ImageList imgListChartPagesNavigation;
-		private System.Windows.Forms.Button cmdChartPageOnePageLeft;
-		private System.Windows.Forms.TextBox txtCurrentChartPage;
-		private System.Windows.Forms.Label lblFirstChartPage;
-		private System.Windows.Forms.Label lblNumChartPages;
-		private System.Windows.Forms.Button cmdChartPageGoToEnd;
-		private System.Windows.Forms.Button cmdChartPageOnePageRight;
-		private System.Windows.Forms.ToolStripDropDownButton tbHelp;
-		private System.Windows.Forms.ContextMenuStrip mnuGridRightClick;
-		private System.Windows.Forms.ToolStripMenuItem mnuCopyToClipboard;
-		private System.Windows.Forms.ToolStripMenuItem copyEntireListToClipboardToolStripMenuItem;
-		private System.Windows.Forms.ToolStripMenuItem tbNoExternalCharting;
-		private System.Windows.Forms.ContextMenuStrip mnuHelp;
-		private System.Windows.Forms.ToolStripMenuItem mnuHelpManual;
-		private System.Windows.Forms.ToolStripSeparator toolStripSeparator1;
-		private System.Windows.Forms.ToolStripMenuItem mnuHelpAbout;
-		private System.Windows.Forms.ToolStripButton tbAutoSyncLists;
-		private System.Windows.Forms.ImageList imgListToolbar;
-		private System.Windows.Forms.TabPage tabQuickScan;
-		private System.Windows.Forms.GroupBox groupBox2;
-		private System.Windows.Forms.GroupBox groupBox1;
-		private System.Windows.Forms.ComboBox cmbSymbolList;
-		private ctlQuickScan ctlScanCondition1;
-		private System.Windows.Forms.GroupBox grpBox3;
-		private ctlQuickScan ctlScanCondition3;
-		private System.Windows.Forms.GroupBox groupBox3;
-		private ctlQuickScan ctlScanCondition2;
-		private System.Windows.Forms.GroupBox groupBox5;
-		private ctlQuickScan ctlScanCondition5;
-		private System.Windows.Forms.GroupBox groupBox4;
-		private ctlQuickScan ctlScanCondition4;
-		private System.Windows.Forms.CheckBox chkKeepMostRecentEntry;
-		#endregion
-
 		public frmLanraFen() 
 		{
 			InitializeComponent();
@@ -245,12 +172,12 @@ namespace RenveDor
 
          ctlLanraFen.Timeframes = new List<OSUtility.CPeriod>()
             {
-               new CPeriod(enuPeriodicity.DayPeriodicity, 1), 
-               new CPeriod(enuPeriodicity.MinutePeriodicity, 1), 
-               new CPeriod(enuPeriodicity.MinutePeriodicity, 5), 
-               new CPeriod(enuPeriodicity.MinutePeriodicity, 15), 
-               new CPeriod(enuPeriodicity.MinutePeriodicity, 30), 
-               new CPeriod(enuPeriodicity.MinutePeriodicity, 60) 
+               new CPeriod(enuPeriodicity.enuPeriodDaily, 1), 
+               new CPeriod(enuPeriodicity.enuPeriodMinutes, 1), 
+               new CPeriod(enuPeriodicity.enuPeriodMinutes, 5), 
+               new CPeriod(enuPeriodicity.enuPeriodMinutes, 15), 
+               new CPeriod(enuPeriodicity.enuPeriodMinutes, 30), 
+               new CPeriod(enuPeriodicity.enuPeriodMinutes, 60) 
             };
 
 			m_delScanCompleted = ScanCompleted;
@@ -268,9 +195,15 @@ namespace RenveDor
 		   m_delRefreshChartPage = RefreshChartPage;
 		   m_delGetDataRequestInfoFromGrid = GetDataRequestInfoFromGrid;
 
-			// Throws TimeZoneNotFoundException if the system has no time zone with this id, which
-			// would stop the form from being constructed.
-			m_tzEastern = TimeZoneInfo.FindSystemTimeZoneById("Eastern Standard Time");
+			// Windows' id; systems without it (Mono on Linux) know the zone by its IANA id.
+			try
+			{
+				m_tzEastern = TimeZoneInfo.FindSystemTimeZoneById("Eastern Standard Time");
+			}
+			catch (TimeZoneNotFoundException)
+			{
+				m_tzEastern = TimeZoneInfo.FindSystemTimeZoneById("America/New_York");
+			}
 
 			m_checkedLists = new Dictionary<long, ScanListData>();
 			m_selectedLists = new Dictionary<long, ScanListData>();
@@ -369,7 +302,7 @@ namespace RenveDor
 				{
 					// Waits up to 15000 ms for a running timer callback before going on, so the
 					// preview work does not touch controls being disposed.
-					global::RTUtils.DisposeTimer("AutoChartPreviwTimer", m_autoChartPreviewTimer, 15000);
+					OmniDataRT.RTUtils.DisposeTimer("AutoChartPreviwTimer", m_autoChartPreviewTimer, 15000);
 					m_autoChartPreviewTimer = null;
 				}
 
@@ -513,8 +446,8 @@ namespace RenveDor
 		{
 			// The enum casts do not check range, so an edited INI value becomes an undefined enum
 			// member; a non-numeric value throws FormatException.
-			enuTimeframeFilter filter = (enuTimeframeFilter)int.Parse(CIni.LoadStringFromIni(Globals.SettingsFile, "TimeframeFilter", "Method", ((int)enuTimeframeFilter.TF_ANY).ToString()));
-			enuPeriodicity periodicity = (enuPeriodicity)int.Parse(CIni.LoadStringFromIni(Globals.SettingsFile, "TimeframeFilter", "Periodicity", ((int)enuPeriodicity.PeriodicityNone).ToString()));
+			enuTimeframeFilter filter = (enuTimeframeFilter)int.Parse(CIni.LoadStringFromIni(Globals.SettingsFile, "TimeframeFilter", "Method", ((int)enuTimeframeFilter.enuAll).ToString()));
+			enuPeriodicity periodicity = (enuPeriodicity)int.Parse(CIni.LoadStringFromIni(Globals.SettingsFile, "TimeframeFilter", "Periodicity", ((int)enuPeriodicity.enuPeriodInvalid).ToString()));
 			// Int16.Parse throws OverflowException outside -32768..32767.
 			Int16 compression = Int16.Parse(CIni.LoadStringFromIni(Globals.SettingsFile, "TimeframeFilter", "Compression", "0"));
 			OSUtility.CPeriod timeframe = new OSUtility.CPeriod(periodicity, compression);
@@ -650,7 +583,7 @@ namespace RenveDor
 		private void InitializeVBA() 
 		{
 			modUtilityMain.goGlobals = new CGlobals();
-			modMain.goProcess = this;
+			EldeLin.modMain.goProcess = this;
 			CVotingEngineLib votingEngine = new CVotingEngineLib();
 			m_securityVotingEngine = new CSecurity();
 			votingEngine.InitError(modAppUtils.UserAppPath, ProductName + ".log");

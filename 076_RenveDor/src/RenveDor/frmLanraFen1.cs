@@ -12,6 +12,7 @@ using System.Speech.Synthesis;
 using System.Media;
 using System.ServiceModel;
 using System.Drawing;
+using System.Data;
 
 using C1.Win.C1TrueDBGrid;
 
@@ -513,17 +514,17 @@ namespace RenveDor
 
 			cmbScanTimeframe.Items.Clear();
 
-			CPeriod noPeriod = new CPeriod(enuPeriodicity.None, 0);
+			CPeriod noPeriod = new CPeriod(enuPeriodicity.enuPeriodInvalid, 0);
 
 			// Without the real-time entitlement, only the end-of-day entry is offered, and a saved
 			// intraday filter cannot be restored.
 			if(m_omniScanAPI.IsEntitledForCysaTroRealTime == true){
-				cmbScanTimeframe.Items.Add(new TimeframeItem(enuTimeframeFilter.All, noPeriod , "(All Timeframes)"));
-				cmbScanTimeframe.Items.Add(new TimeframeItem(enuTimeframeFilter.EndOfDay, noPeriod , "(All End-of-Day)"));
-				cmbScanTimeframe.Items.Add(new TimeframeItem(enuTimeframeFilter.Intraday, noPeriod, "(All Intraday)"));
+				cmbScanTimeframe.Items.Add(new TimeframeItem(enuTimeframeFilter.enuAll, noPeriod , "(All Timeframes)"));
+				cmbScanTimeframe.Items.Add(new TimeframeItem(enuTimeframeFilter.enuAllEndOfDay, noPeriod , "(All End-of-Day)"));
+				cmbScanTimeframe.Items.Add(new TimeframeItem(enuTimeframeFilter.enuAllIntraday, noPeriod, "(All Intraday)"));
 
 				foreach(CPeriod period in modPrilaVikMain.goSymbolListManager.Timeframes){
-					cmbScanTimeframe.Items.Add(new TimeframeItem(enuTimeframeFilter.Specific, period, period.DescriptionTL));
+					cmbScanTimeframe.Items.Add(new TimeframeItem(enuTimeframeFilter.enuSpecific, period, period.DescriptionTL));
 				}
 
 				TimeframeItem item;
@@ -538,7 +539,7 @@ namespace RenveDor
 					}
 				}
 			} else {
-				cmbScanTimeframe.Items.Add(new TimeframeItem(enuTimeframeFilter.EndOfDay, noPeriod , "(All End-of-Day)"));
+				cmbScanTimeframe.Items.Add(new TimeframeItem(enuTimeframeFilter.enuAllEndOfDay, noPeriod , "(All End-of-Day)"));
 			}
 			cmbScanTimeframe.SelectedIndex = selectedIndex;
 		}
@@ -551,7 +552,7 @@ namespace RenveDor
 				ctlLanraFen.SetTimeframeFilter(timeframeItem.TimeframeFilter, timeframeItem.Timeframe, false);
 			} else {
 				// No entitlement to cysatro real time so show EOD only.
-				ctlLanraFen.SetTimeframeFilter(enuTimeframeFilter.EndOfDay, null, true);
+				ctlLanraFen.SetTimeframeFilter(enuTimeframeFilter.enuAllEndOfDay, null, true);
 			}
 
 			SaveTimeframeFilterSettings();
@@ -612,7 +613,7 @@ namespace RenveDor
 
 					// Lists with only pre/post-market criteria chart 15-minute bars, 50 of them,
 					// instead of the list's own minimum timeframe.
-					timeFrame = new CPeriod(enuPeriodicity.Minute, 15);
+					timeFrame = new CPeriod(enuPeriodicity.enuPeriodMinutes, 15);
 					info.NumRecs = 50; // pre/post market period
 				} else {
 					info.NumRecs = 100; // Default for EOD
@@ -620,7 +621,7 @@ namespace RenveDor
 					timeFrame = symbolList.GetMinimumTimeframe();
 				}
 
-			if(timeFrame == null || timeFrame .Periodicity == enuPeriodicity.None){
+			if(timeFrame == null || timeFrame .Periodicity == enuPeriodicity.enuPeriodInvalid){
 				modOTError.Log("List {0} didn't returned a valid minimum timeframe", symbolList.ListName);
 				return null;
 			}
@@ -628,7 +629,7 @@ namespace RenveDor
 			// daily. This also changes m_userTimeframe or the list's returned period if that is
 			// the object used.
 			if(m_omniScanAPI.IsEntitledForCysaTroRealTime == false && timeFrame.Intraday){
-				timeFrame.Initialize(enuPeriodicity.Daily, 1, enuPeriodicity.Daily, 1, string.Empty);
+				timeFrame.Initialize(enuPeriodicity.enuPeriodDaily, 1, enuPeriodicity.enuPeriodDaily, 1, string.Empty);
 			}
 
 			info.DynamicUpdate = dynamicUpdate;
