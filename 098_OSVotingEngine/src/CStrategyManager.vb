@@ -69,6 +69,25 @@ Partial Public Class CStrategyManager
 
     Private mbAIStrategy As Boolean
 
+    ''' <summary>
+    ''' A new manager holds no strategies, periods or symbols. Its own ranking, vote and stops blocks are new ones, each
+    ''' known by its block name, as the flowchart names a new block.
+    ''' </summary>
+    Public Sub New()
+        mcolStrategies = New SortedList
+        mcolServerStrategies = New SortedList
+        mcolStrategyInfoCache = New Dictionary(Of String, CCachedStrategyInfo)
+        mcolPeriods = New SortedList(New CPeriod)
+        ReDim matSymbols(-1)
+
+        moRanking = New CBlockSystemRanking
+        moRanking.UniqueID = moRanking.Name()
+        moVote = New CBlockVoting
+        moVote.UniqueID = moVote.Name()
+        moStops = New CBlockStops
+        moStops.UniqueID = moStops.Name()
+    End Sub
+
     Public WriteOnly Property ProfilePath() As String
         Set(ByVal Value As String)
             Dim sNativeInfo As String = String.Empty

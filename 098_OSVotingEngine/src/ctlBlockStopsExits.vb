@@ -31,6 +31,10 @@ Partial Public Class ctlBlockStopsExits
     Private mdtParameters As DataTable
     Private mdvParameters As DataView
 
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
     '*****************************************************************
     '* Name:TranslateForm
     '* Type:Sub

@@ -13,8 +13,21 @@ Namespace C1.Win.C1TrueDBGrid.BaseGrid
 
         Public Property FlatStyle As FlatModeEnum = FlatModeEnum.Standard
         Public ReadOnly Property Images As New List(Of Image)
-        ''' <summary>Layout saved by the designer; kept as given, the stand-in builds its columns from the data.</summary>
+        Private msPropBag As String
+
+        ''' <summary>Layout saved by the designer: the stand-in builds the columns it defines (DataCols) from it.</summary>
         Public Property PropBag As String
+            Get
+                Return msPropBag
+            End Get
+            Set(value As String)
+                msPropBag = value
+                LoadLayout(value)
+            End Set
+        End Property
+
+        Protected Overridable Sub LoadLayout(sPropBag As String)
+        End Sub
 
         Public Property AllowSort As Boolean
             Get
@@ -109,6 +122,7 @@ Namespace C1.Win.C1TrueDBGrid
         Private mbColDirty As Boolean
         Private mbColCancelled As Boolean
         Private moOldValue As Object
+        Private mbLayout As Boolean
 
         Public Event BeforeColUpdate As BeforeColUpdateEventHandler
         Public Event AfterColUpdate As ColEventHandler
@@ -296,8 +310,41 @@ Namespace C1.Win.C1TrueDBGrid
             ' Holding the fields keeps the columns already defined and binds them by DataField.
             AutoGenerateColumns = Not (bHoldFields AndAlso MyBase.Columns.Count > 0)
             DataSource = Nothing
+            Dim oFields As ComponentModel.ITypedList = TryCast(ListBindingHelper.GetList(oDataSource, sDataMember), ComponentModel.ITypedList)
+            If Not AutoGenerateColumns AndAlso oFields IsNot Nothing Then HoldColumns(oFields.GetItemProperties(Nothing))
             DataMember = sDataMember
             DataSource = oDataSource
+        End Sub
+
+        ''' <summary>The designer's columns (Caption, DataField of each C1DataColumn under DataCols).</summary>
+        Protected Overrides Sub LoadLayout(sPropBag As String)
+            If String.IsNullOrEmpty(sPropBag) Then Exit Sub
+            Dim oLayout As New Xml.XmlDocument()
+            oLayout.LoadXml(sPropBag)
+            For Each oCol As Xml.XmlElement In oLayout.SelectNodes("//DataCols/C1DataColumn")
+                Columns.Add(New C1DataColumn(oCol.GetAttribute("Caption"), oCol.GetAttribute("DataField"), Nothing))
+                mbLayout = True
+            Next
+        End Sub
+
+        ''' <summary>Columns for binding with held fields: the held ones, then the source's other fields; a column bound to a Boolean field shows a check box, as the grid shows Booleans.</summary>
+        Private Sub HoldColumns(oFields As ComponentModel.PropertyDescriptorCollection)
+            ' Without a layout, the source's other fields follow the held columns, as the lost layouts listed them.
+            For Each oField As ComponentModel.PropertyDescriptor In If(mbLayout, New ComponentModel.PropertyDescriptorCollection(Nothing), oFields)
+                If Not MyBase.Columns.Cast(Of DataGridViewColumn).Any(Function(c) String.Equals(c.DataPropertyName, oField.Name, StringComparison.OrdinalIgnoreCase)) Then
+                    AddColumn(-1, New C1DataColumn(oField.Name, oField.Name, Nothing))
+                End If
+            Next
+            For Each oCol As DataGridViewColumn In MyBase.Columns.Cast(Of DataGridViewColumn).ToList()
+                Dim oField As ComponentModel.PropertyDescriptor = oFields.Find(oCol.DataPropertyName, True)
+                If TypeOf oCol Is DataGridViewCheckBoxColumn OrElse oField Is Nothing OrElse oField.PropertyType IsNot GetType(Boolean) Then Continue For
+                Dim oData As C1DataColumn = Wrap(oCol)
+                Dim nIndex As Integer = oCol.Index
+                MyBase.Columns.RemoveAt(nIndex)
+                oData.GridColumn = New DataGridViewCheckBoxColumn With {.Name = oCol.Name, .HeaderText = oCol.HeaderText, .DataPropertyName = oCol.DataPropertyName,
+                    .Width = oCol.Width, .Visible = oCol.Visible, .ReadOnly = oCol.ReadOnly}
+                AddColumn(nIndex, oData)
+            Next
         End Sub
 
         Public Function RowContaining(nY As Integer) As Integer
@@ -377,6 +424,21 @@ Namespace C1.Win.C1TrueDBGrid
             For Each oCol As DataGridViewColumn In MyBase.Columns
                 If String.Equals(oCol.DataPropertyName, sName, StringComparison.OrdinalIgnoreCase) OrElse String.Equals(oCol.Name, sName, StringComparison.OrdinalIgnoreCase) Then Return oCol
             Next
+            ' A caption in words names the field of those words run together ("Min Value", MinValue): the column takes
+            ' the caption the layout gave it.
+            For Each oCol As DataGridViewColumn In MyBase.Columns
+                If String.Equals(oCol.DataPropertyName, sName.Replace(" ", ""), StringComparison.OrdinalIgnoreCase) Then
+                    oCol.HeaderText = sName
+                    Return oCol
+                End If
+            Next
+            ' Before the grid is bound, a column the code names is one of the designer's layout (whose saved layout the
+            ' suite lacks): it is made for the data field of that name, and binding with held fields binds it.
+            If DataSource Is Nothing AndAlso Not String.IsNullOrEmpty(sName) Then
+                Dim oData As New C1DataColumn(sName, sName, Nothing)
+                AddColumn(-1, oData)
+                Return oData.GridColumn
+            End If
             Throw New ArgumentException("No column named '" & sName & "'.", NameOf(sName))
         End Function
 
@@ -482,6 +544,8 @@ Namespace C1.Win.C1TrueDBGrid
             ElseIf mbColDirty Then
                 mbColDirty = False
                 RaiseEvent AfterColUpdate(Me, New ColEventArgs(e.ColumnIndex, oColumn))
+                ' The row is written to the data source before AfterUpdate, as the grid updates its source.
+                If DataSource IsNot Nothing AndAlso BindingContext IsNot Nothing Then BindingContext(DataSource, DataMember).EndCurrentEdit()
                 RaiseEvent AfterUpdate(Me, EventArgs.Empty)
             End If
             RaiseEvent AfterColEdit(Me, New ColEventArgs(e.ColumnIndex, oColumn))
@@ -548,7 +612,7 @@ Namespace C1.Win.C1TrueDBGrid
     End Class
 
     Public Class C1DataColumn
-        Friend ReadOnly GridColumn As DataGridViewColumn
+        Friend GridColumn As DataGridViewColumn
         Private moDisplay As C1DisplayColumn
         Private msFilterText As String = String.Empty
         Private meSortDirection As SortDirEnum
