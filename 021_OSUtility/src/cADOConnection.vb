@@ -316,6 +316,8 @@ Partial Public Class CADOConnection
             aoValues(dtColumns.Columns.IndexOf("DATA_TYPE")) = CInt(JetColumnType(CStr(oRow("DATA_TYPE"))))
             ' The empty value stubs/dao gives a required column left out stands for Jet's own, no declared default.
             If oRow("COLUMN_DEFAULT").ToString() = "0" OrElse oRow("COLUMN_DEFAULT").ToString() = "''" Then aoValues(dtColumns.Columns.IndexOf("COLUMN_HASDEFAULT")) = False
+            ' Jet gives a MEMO column (stubs/dao's LONGTEXT) no maximum length: 0.
+            If System.Text.RegularExpressions.Regex.IsMatch(CStr(oRow("DATA_TYPE")), "^(MEMO|LONGTEXT|LONGCHAR|NOTE|NTEXT)$", System.Text.RegularExpressions.RegexOptions.IgnoreCase) Then aoValues(dtColumns.Columns.IndexOf("CHARACTER_MAXIMUM_LENGTH")) = 0
             dtJet.Rows.Add(aoValues)
         Next
         Return dtJet
@@ -1426,6 +1428,7 @@ Partial Public Class CADOConnection
                 If oCmd.DeleteCommand IsNot Nothing Then oCmd.DeleteCommand.Transaction = oTransaction
                 If oCmd.InsertCommand IsNot Nothing Then oCmd.InsertCommand.Transaction = oTransaction
                 If oCmd.UpdateCommand IsNot Nothing Then oCmd.UpdateCommand.Transaction = oTransaction
+                If mbNoOleDb Then UnknownNamesToParameters(oCmd.SelectCommand, sSQL)
 
                 'Update the base table data
                 oCmd.Update(dtData)
@@ -1445,6 +1448,36 @@ Partial Public Class CADOConnection
         End Try
     End Sub
 
+
+    ''' <summary>
+    ''' Jet takes a name of a query that is no column for a parameter, and the builder only reads the SELECT's
+    ''' columns (it never runs it), so a sort on such a name does no harm there. SQLite names the column it does
+    ''' not know: each becomes a parameter as in Jet, without a value (Null) as the SELECT is not run.
+    ''' </summary>
+    Private Shared Sub UnknownNamesToParameters(ByVal oSelect As Common.DbCommand, ByVal sSQL As String)
+        Dim asParams As New List(Of String)
+        Dim bOpen As Boolean = (oSelect.Connection.State = ConnectionState.Closed)
+        If bOpen Then oSelect.Connection.Open()
+        Try
+            Do
+                Try
+                    oSelect.ExecuteReader(CommandBehavior.SchemaOnly Or CommandBehavior.KeyInfo).Dispose()
+                    Exit Do
+                Catch oEx As Common.DbException
+                    Dim oName As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(oEx.Message, "no such column: ([\w.]+)")
+                    If Not oName.Success OrElse asParams.Contains(oName.Groups(1).Value) Then Throw
+                    asParams.Add(oName.Groups(1).Value)
+                    oSelect.CommandText = dao.Database.JetToSqlite(sSQL, asParams)
+                    Dim oParam As Common.DbParameter = oSelect.CreateParameter()
+                    oParam.ParameterName = "@p" & (asParams.Count - 1)
+                    oParam.Value = DBNull.Value
+                    oSelect.Parameters.Add(oParam)
+                End Try
+            Loop
+        Finally
+            If bOpen Then oSelect.Connection.Close()
+        End Try
+    End Sub
 
     ''' <summary>
     ''' Matches only objects of type TABLE, so views and system tables are not found. The

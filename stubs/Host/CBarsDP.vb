@@ -479,14 +479,17 @@ Public Class CBarsDP
     Public Overrides Property SpreadOperation() As enuSpreadOperation
     Public Overrides Property PairDP1() As IOTDP
     Public Overrides Property PairDP2() As IOTDP
+    ''' <summary>0 for a symbol that is no pair, as the engine's own data provider gives without legs.</summary>
     Public Overrides ReadOnly Property PairPrice1(ByVal nPriceType As enuPrice, ByVal dDate As Date) As Single
         Get
-            Throw New NotSupportedException("a bars file holds no pair")
+            If Not IsPairTrader Then Return 0
+            Throw New NotSupportedException("the host gives no leg prices of a pair")
         End Get
     End Property
     Public Overrides ReadOnly Property PairPrice2(ByVal nPriceType As enuPrice, ByVal dDate As Date) As Single
         Get
-            Throw New NotSupportedException("a bars file holds no pair")
+            If Not IsPairTrader Then Return 0
+            Throw New NotSupportedException("the host gives no leg prices of a pair")
         End Get
     End Property
     Public Overrides ReadOnly Property PairWeight1(ByVal nRec As Integer) As Single

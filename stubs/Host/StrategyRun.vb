@@ -6,7 +6,7 @@
 ''' strategy, each block taking the signals of the one before it; the strategy file is NAME.ots beside the bars file
 ''' NAME.csv (made when missing), each block keeping its settings there under its ID B1, B2... Parameters are the names of a
 ''' block's parameter list joined by dots ("MV2C.Enabled=True", "MV2C.Periods 1.DefaultValue=5"). Each block's tracks and
-''' voted signals are printed.
+''' voted signals are printed, and the trades of an orders block.
 ''' </summary>
 Friend Module StrategyRun
 
@@ -35,7 +35,11 @@ Friend Module StrategyRun
 
             Dim oSignals As CVotingSignalsBase = CType(Activator.CreateInstance(oAssembly.GetType(tEngine.Namespace & ".CVotingSignals"),
                                                         New Object() {oBlock.UniqueID, oBlock.HasVote, oBlock.HasTracks, oBlock.HasFilters, If(oBefore Is Nothing, 0, 1)}), CVotingSignalsBase)
-            If oBefore IsNot Nothing Then oSignals.ChildSignals(0) = oBefore
+            ' As the engine runs a block (CStrategyMain.AnalyzeTree): its first child's signals seed its own.
+            If oBefore IsNot Nothing Then
+                oBefore.CopyTo(oSignals, True, True, True)
+                oSignals.ChildSignals(0) = oBefore
+            End If
             oBlock.Analyze(oDP, oDP.Periodicity, oDP.Compression, 0, oDP.NumRec, False, tSettings, Nothing, Nothing, oSignals, Nothing, Nothing)
             PrintSignals(oBlock, oSignals, oDP, tSettings.dBTEndDate)
             oBefore = oSignals
@@ -67,6 +71,8 @@ Friend Module StrategyRun
         OSUtility.modAppUtils.UserAppPath = Path.Combine(sApp, "User")
         ' The profile the host has open.
         OSUtility.modUtilityMain.goProfileIni = New OSUtility.CIni(Path.Combine(sApp, "User", "Host.otp"), "INI")
+        ' The profile's strategy manager (which the blocks ask about their strategy), where none is open: it holds no strategy.
+        If OSUtility.modUtilityMain.goVote Is Nothing Then OSUtility.modUtilityMain.goVote = CType(Activator.CreateInstance(oAssembly.GetType(tEngine.Namespace & ".CStrategyManager")), OSUtility.IStrategyManager)
 
         Dim oEngine As Object = Activator.CreateInstance(tEngine)
         oEngine.InitError(Path.GetTempPath(), "Host.log")
@@ -127,7 +133,8 @@ Friend Module StrategyRun
         Dim nPeriodicity As enuPeriodicity = oDP.Periodicity
         Dim nCompression As Short = oDP.Compression
         Console.WriteLine("block {0} {1} ""{2}"" ({3}):", oBlock.UniqueID, oBlock.GetType().Name, oBlock.Name(), String.Join("; ", oBlock.Description().Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)))
-        For nTrack As Integer = 0 To oSignals.NumTracks(nPeriodicity, nCompression) - 1
+        ' A block without tracks of its own holds those of its first child.
+        For nTrack As Integer = 0 To If(oBlock.HasTracks, oSignals.NumTracks(nPeriodicity, nCompression), 0) - 1
             Dim sName As String = Nothing
             Dim bPassed, bForced As Boolean
             Dim nTrackPeriodicity As enuPeriodicity
@@ -149,6 +156,16 @@ Friend Module StrategyRun
             Console.WriteLine("  voted: {0} signals", Math.Max(nNum, 0))
             For nItem As Integer = 0 To nNum - 1
                 Console.WriteLine("    {0}  rec {1,4}  {2}", oDP.DateText(anRec(nItem)), anRec(nItem), SignalText(anSig(nItem)))
+            Next
+            ' The trades of an orders block: each entry and exit bar with its price.
+            Dim aoOrders() As COrderStrategy = Nothing
+            Dim nOrders As Integer = CType(oSignals, CVoteLineBase).GetOrders(nPeriodicity, nCompression, aoOrders)
+            If nOrders > 0 Then Console.WriteLine("  trades: {0}", nOrders)
+            For nItem As Integer = 0 To nOrders - 1
+                With aoOrders(nItem)
+                    Console.WriteLine("    {0,-5}  entry {1}  rec {2,4}  {3}  exit {4}  rec {5,4}  {6}", If(.bLong, "Long", "Short"), oDP.DateText(.nEntryRec), .nEntryRec,
+                                      .fEntryValue.ToString(CultureInfo.InvariantCulture), oDP.DateText(.nExitRec), .nExitRec, .fExitValue.ToString(CultureInfo.InvariantCulture))
+                End With
             Next
         End If
     End Sub

@@ -406,8 +406,13 @@ Public Class Database
     ''' the statements to run, joined by ";".
     ''' </summary>
     Public Shared Function JetToSqlite(ByVal sSQL As String) As String
+        Return JetToSqlite(sSQL, Nothing)
+    End Function
+
+    ''' <summary>As JetToSqlite, the names in asParams (Jet's parameters) made @p0, @p1... in their order.</summary>
+    Public Shared Function JetToSqlite(ByVal sSQL As String, ByVal asParams As IList(Of String)) As String
         Dim asPost As New List(Of String)
-        asPost.Insert(0, TranslateCreate(Translate(sSQL, Nothing), asPost))
+        asPost.Insert(0, TranslateCreate(Translate(sSQL, asParams), asPost))
         Return String.Join("; ", asPost)
     End Function
 
