@@ -20,6 +20,12 @@ Friend Module StrategyRun
 
         Dim sStrategy As String = Path.ChangeExtension(Path.GetFullPath(sBars), ".ots")
         Dim tSettings As TypeAnalyzeSettings
+        ' The back test the strategy is rated on (the Performance block's ranking) runs over all the bars, with no forward test.
+        tSettings.dBTFixedStartDate = oDP.Date(0)
+        tSettings.dBTFixedEndDate = oDP.Date(oDP.NumRec - 1)
+        tSettings.dBTEndDate = tSettings.dBTFixedEndDate
+        tSettings.dStatsDate = tSettings.dBTFixedEndDate
+        tSettings.bFloatingForwadTest = True
         Dim oBefore As CVotingSignalsBase = Nothing
         Dim colUsed As New HashSet(Of String)
         Console.WriteLine("strategy {0} on {1}: {2} bars {3}..{4}", Path.GetFileName(sStrategy), Path.GetFileName(sBars), oDP.NumRec, oDP.DateText(0), oDP.DateText(oDP.NumRec - 1))
