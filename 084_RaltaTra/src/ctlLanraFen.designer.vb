@@ -1,3 +1,4 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class ctlLanraFen
 	Inherits EldeLin.ctlVB6UserControlBase
 #Region "Windows Form Designer generated code "

@@ -68,7 +68,7 @@ Partial Public Class ctlLanraFen
     ''' StringCollection.Contains compares strings exactly, so a field name only matches when its
     ''' case also matches.
     ''' </summary>
-    Private mcolIgnoreFundFields As System.Collections.Specialized.StringCollection
+    Private mcolIgnoreFundFields As New System.Collections.Specialized.StringCollection
     Private mbVisible As Boolean
 
     Friend WithEvents mnuList_RestoreOTListsManual As System.Windows.Forms.MenuItem

@@ -12,7 +12,8 @@
 // A scan (the OmniScript XML of a scan list) keeps the symbols of its start lists whose last daily bar passes every range
 // rule (types 5 lower only, 6 upper only, 7 both: field between lowerValue and upperValue). Other rule types (formulas,
 // patterns) are not evaluated here: the scan fails with a message saying so. Field values come from the last two daily
-// bars: Last/Close, Open, High, Low, Volume, PrevClose, Change, ChangePct, TradeTime. The matching symbols go to the
+// bars: Last/Close, Open, High, Low, Volume, PrevClose, Change, %Change (the change in percent, named as the program names it), TradeTime,
+// Halted (always false), EnteredAt (the last bar's date), Name (from names.txt: SYMBOL<TAB>name a line, optional). The matching symbols go to the
 // client in one ScanProgress callback (a DataTable of the session's columns) before the scan's result returns.
 // Refusals and failures come back as SOAP faults (FaultException with the reason): Mono cannot serialize a FaultException
 // inside a result (its FaultException.GetObjectData is not implemented), so results never carry one.
@@ -89,8 +90,11 @@ namespace LanraFenServer
             Column(enuFieldId.enuClose, "Close", enuScanDataType.Double),
             Column(enuFieldId.enuPrevClose, "PrevClose", enuScanDataType.Double),
             Column(enuFieldId.enuChange, "Change", enuScanDataType.Double),
-            Column(enuFieldId.enuChangePct, "ChangePct", enuScanDataType.Double),
-            Column(enuFieldId.enuVolume, "Volume", enuScanDataType.Double) };
+            Column(enuFieldId.enuChangePct, "%Change", enuScanDataType.Double),
+            Column(enuFieldId.enuVolume, "Volume", enuScanDataType.Double),
+            Column(enuFieldId.enuTradingHalted, "Halted", enuScanDataType.Boolean),
+            Column(enuFieldId.enuEnteredAt, "EnteredAt", enuScanDataType.DateTime),
+            Column(enuFieldId.enuName, "Name", enuScanDataType.String) };
 
         private static ScanDataColumn Column(enuFieldId id, string name, enuScanDataType type)
         {
@@ -194,11 +198,27 @@ namespace LanraFenServer
             return float.Parse(s, CultureInfo.InvariantCulture);
         }
 
+        /// <summary>The symbol's name from names.txt (SYMBOL<TAB>name a line); DBNull where it has none.</summary>
+        private static object Name(string symbol)
+        {
+            string file = Path.Combine(Folder, "names.txt");
+            if (File.Exists(file))
+                foreach (string line in File.ReadAllLines(file))
+                {
+                    string[] parts = line.Split('\t');
+                    if (parts.Length > 1 && string.Equals(parts[0].Trim(), symbol, StringComparison.OrdinalIgnoreCase))
+                        return parts[1].Trim();
+                }
+            return DBNull.Value;
+        }
+
         /// <summary>A field's value for a symbol from its last two daily bars; DBNull where it has none.</summary>
         public static object FieldValue(string symbol, List<Bar> bars, short id)
         {
             if ((enuFieldId)id == enuFieldId.enuSymbol)
                 return symbol;
+            if ((enuFieldId)id == enuFieldId.enuName)
+                return Name(symbol);
             if (bars.Count == 0)
                 return DBNull.Value;
             Bar last = bars[bars.Count - 1];
@@ -206,6 +226,9 @@ namespace LanraFenServer
             switch ((enuFieldId)id)
             {
                 case enuFieldId.enuTradeTime: return last.Date;
+                // The files hold no trading halts; a symbol in a scan's result entered it on its last bar.
+                case enuFieldId.enuTradingHalted: return false;
+                case enuFieldId.enuEnteredAt: return last.Date;
                 case enuFieldId.enuLast:
                 case enuFieldId.enuClose: return (double)last.Close;
                 case enuFieldId.enuOpen: return (double)last.Open;

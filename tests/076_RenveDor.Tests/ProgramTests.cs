@@ -55,6 +55,9 @@ namespace RenveDor.Tests
             File.WriteAllText(Path.Combine(m_app, "RenveDor.exe.config"), File.ReadAllText(Path.Combine(bin, "RenveDor.exe.config"))
                 .Replace("127.0.0.1:8052", "127.0.0.1:" + UPDATE_PORT).Replace("127.0.0.1:8078", "127.0.0.1:" + SCAN_PORT));
             File.WriteAllText(Path.Combine(m_app, "Database", "MSWeb.INI"), "[Version]\r\nVersion=1.1.65.0\r\n");
+            // The install's indicator library, where the voting engine loads it from (the suite's is 054's OSIndi).
+            Directory.CreateDirectory(Path.Combine(m_app, "Dlls"));
+            File.Copy(Path.Combine(bin, "OSIndi.dll"), Path.Combine(m_app, "Dlls", "OSIndicators.dll"));
 
             m_scanData = Path.Combine(m_app, "scanserver");
             Directory.CreateDirectory(m_scanData);
@@ -112,11 +115,11 @@ namespace RenveDor.Tests
                 return output.ToString();
         }
 
-        private void WriteSettings(string user, string password)
+        private void WriteSettings(string user, string password, string more = "")
         {
             File.WriteAllText(Path.Combine(m_app, "CysaTro.INI"),
                 "[LoginInfo]\r\nUserId=" + user + "\r\nPassword=" + password + "\r\nAutoLogin=True\r\n" +
-                "[Charts]\r\nDataProvider=None\r\n");
+                "[Charts]\r\nDataProvider=None\r\n" + more);
         }
 
         private Process StartProgram()
@@ -174,9 +177,7 @@ namespace RenveDor.Tests
             Assert.Contains("Starting the CysaTro updater.", Log());
         }
 
-        private const string WAITS_ON_084 = "Waits on 084: its ctlLanraFen never runs InitializeComponent (the designer part lacks DesignerGenerated), and once it does, its ImageList1 has no images for the names it sets; the main window cannot be made before the login";
-
-        [Fact(Skip = WAITS_ON_084)]
+        [Fact]
         public void AKnownUserLogsInToTheScanServerWithTheProgramsNameAndVersion()
         {
             ServeWebIni("1.1.65.0");
@@ -203,7 +204,7 @@ namespace RenveDor.Tests
             Assert.Contains("Version=1.1.65.0", File.ReadAllText(Path.Combine(m_app, "Database", "MSWeb.INI")));
         }
 
-        [Fact(Skip = WAITS_ON_084)]
+        [Fact]
         public void TheScanServerRefusesAnUnknownUser()
         {
             ServeWebIni("1.1.65.0");
@@ -215,7 +216,7 @@ namespace RenveDor.Tests
             {
                 try
                 {
-                    WaitForLog(program, "Connect/login failed", 120);
+                    WaitForLog(program, "Invalid user name or password.", 120);
                 }
                 finally
                 {
@@ -225,7 +226,50 @@ namespace RenveDor.Tests
             }
             Assert.Contains("Login refused: intruder", Text(server));
             Assert.DoesNotContain("Login: intruder", Text(server));
-            Assert.Contains("Connect/login failed", Log());
+            // The refusal reaches the program as the server's reason, which it logs before asking to change the login settings.
+            Assert.Contains("Error -1: Invalid user name or password.", Log());
+        }
+
+        [Fact]
+        public void ACheckedScanListIsScannedOnTheServerAndItsGridRowsAreExportedToAFile()
+        {
+            ServeWebIni("1.1.65.0");
+            ProgramDatabases.Make(m_app, "AAA", "BBB");
+            // Up 1% or more on the last day, started from All Stocks.
+            ProgramDatabases.AddScanList(m_app, 3, "Gainers",
+                "<OmniScript name=\"Gainers\" id=\"3\" updateInterval=\"60\" updatePeriodically=\"0\" sortOrder=\"\" topMembers=\"0\">" +
+                "<StartLists><StartList listID=\"2\" listName=\"All Stocks\" /></StartLists><CriteriaRules>" +
+                "<CriteriaRule name=\"Up 1%\" type=\"5\" count=\"0\" desc=\"\" symbol=\"\" periodicity=\"2\" compression=\"1\" currentSessionOnly=\"0\" " +
+                "tradingSession=\"0\" field=\"%Change\" fieldDisplay=\"% Change\" usePercent=\"0\" lowerValue=\"1\" /></CriteriaRules></OmniScript>");
+            // AAA closes 10.5 then 11 (+4.76%), BBB 20 then 19.8 (-1%).
+            File.WriteAllText(Path.Combine(m_scanData, "AAA.csv"), "Date,Open,High,Low,Close,Volume\n2024-03-04,10,10.6,9.9,10.5,1000\n2024-03-05,10.5,11.2,10.4,11,1500\n");
+            File.WriteAllText(Path.Combine(m_scanData, "BBB.csv"), "Date,Open,High,Low,Close,Volume\n2024-03-04,20,20.5,19.5,20,2000\n2024-03-05,20,20.2,19.6,19.8,2500\n");
+            File.WriteAllText(Path.Combine(m_scanData, "All Stocks.txt"), "AAA\nBBB\n");
+            File.WriteAllText(Path.Combine(m_scanData, "names.txt"), "AAA\tAlpha Inc\nBBB\tBeta Corp\n");
+            StringBuilder server = StartScanServer("trader\tsecret\tCysaTroEOD:Stock\n");
+            // The list was checked in the last session, and the automatic export of the scans is on.
+            WriteSettings("trader", "secret", "[Lists]\r\nCount=1\r\nList_1=3\r\nLastUsed=3\r\n[Sync]\r\nEnabled=True\r\n");
+            string export = Path.Combine(m_app, "AutoExportScans", "Scans", "Gainers#3.txt");
+
+            using (Process program = StartProgram())
+            {
+                try
+                {
+                    for (int i = 0; i < 1200 && !File.Exists(export) && !program.HasExited; i++)
+                        Thread.Sleep(100);
+                    Thread.Sleep(1000);
+                }
+                finally
+                {
+                    if (!program.HasExited)
+                        program.Kill();
+                }
+            }
+            Assert.Contains("Scan 3 'Gainers': 1 symbols", Text(server));
+            Assert.Equal(new[] { "Symbol:S,InAt:D,OutAt:D,Halted:B,Name:S", "AAA,03/05/2024 00:00:00,01/01/1900 00:00:00,0,Alpha Inc" },
+                File.ReadAllLines(export));
+            Assert.Equal(File.ReadAllLines(export),
+                File.ReadAllLines(Path.Combine(m_app, "AutoExportScans", "Summary Lists", "All Analyzed Symbols#999999999.txt")));
         }
     }
 }

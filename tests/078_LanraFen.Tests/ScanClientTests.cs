@@ -107,7 +107,7 @@ public class ScanClientTests : IClassFixture<ScanServerFixture>
 			oApi.Scan_Progress += (s, e) => { oArgs = e; oProgress.Set(); };
 			ScanListResult oResult = null;
 			string sError = null;
-			string sRule = "<CriteriaRule name=\"Up 1%\" type=\"5\" count=\"0\" desc=\"\" symbol=\"\" periodicity=\"2\" compression=\"1\" currentSessionOnly=\"0\" tradingSession=\"0\" field=\"ChangePct\" fieldDisplay=\"% Change\" usePercent=\"0\" lowerValue=\"1\" />";
+			string sRule = "<CriteriaRule name=\"Up 1%\" type=\"5\" count=\"0\" desc=\"\" symbol=\"\" periodicity=\"2\" compression=\"1\" currentSessionOnly=\"0\" tradingSession=\"0\" field=\"%Change\" fieldDisplay=\"% Change\" usePercent=\"0\" lowerValue=\"1\" />";
 			Assert.True(oApi.ScanList(Script(77, "Tech", sRule), true, ref oResult, ref sError), sError);
 
 			Assert.True(oResult.Succeeded);
@@ -121,7 +121,7 @@ public class ScanClientTests : IClassFixture<ScanServerFixture>
 			DataRow oRow = oArgs.Symbols.Rows[0];
 			Assert.Equal("AAA", oRow["Symbol"]);
 			Assert.Equal(11.0, (double)oRow["Last"]);
-			Assert.Equal(4.7619, (double)oRow["ChangePct"]);
+			Assert.Equal(4.7619, (double)oRow["%Change"]);
 			Assert.Equal(1500.0, (double)oRow["Volume"]);
 			Assert.Equal(new DateTime(2024, 3, 5), (DateTime)oRow["TradeTime"]);
 		}
