@@ -24,7 +24,11 @@ Public Class CBlockFulgentAI
     ''' The service's address: the application setting "FulgentAI" (appSettings of the program's
     ''' config), else the service on this machine.
     ''' </summary>
-    Private Shared ReadOnly URL As String = If(System.Configuration.ConfigurationManager.AppSettings("FulgentAI"), "http://127.0.0.1/fulgent/")
+    Private Shared ReadOnly Property URL As String
+        Get
+            Return If(System.Configuration.ConfigurationManager.AppSettings("FulgentAI"), "http://127.0.0.1/fulgent/")
+        End Get
+    End Property
     Private Const WARMUP As Integer = 500
 
     ''' <summary>
@@ -500,7 +504,7 @@ Public Class CBlockFulgentAI
                         ' collected only once until the user enables training again.
                         mbTrain = False
                         SaveSettings(msPath, False)
-                    Case enuNeuralNetworkPass.enuCollectData
+                    Case enuNeuralNetworkPass.enuAnalyze
                         AnalyzePC(oDP, lStartRec, lNumRec, oSignals, tSettings)
                 End Select
             End With
@@ -558,7 +562,7 @@ Public Class CBlockFulgentAI
         Dim profileUri As String = URL & "Strategies/{0}"
 
         If moWebClient Is Nothing Then
-            moWebClient = New WebClient
+            moWebClient = New CTimeoutWebClient
         End If
 
         Dim sPrefix As String
@@ -1059,6 +1063,18 @@ Public Class CBlockFulgentAI
             atOrders(nNumOrders) = oOrder
         End If
     End Sub
+
+    ''' <summary>
+    ''' A web client whose requests give up after TIMEOUT when the service does not answer.
+    ''' </summary>
+    Private Class CTimeoutWebClient
+        Inherits WebClient
+
+        Protected Overrides Function GetWebRequest(address As Uri) As WebRequest
+            GetWebRequest = MyBase.GetWebRequest(address)
+            GetWebRequest.Timeout = TIMEOUT
+        End Function
+    End Class
 
     Private Sub DoAssistant()
         'Do nothing here
