@@ -12,8 +12,10 @@ Public Class FulgentAITests
     Public Sub FulgentAIVotesTheServiceSignalsOnTheBars()
         HostEngine.Bars()
         Dim sFolder As String = Path.Combine(HostEngine.Root, "Fulgent")
-        Directory.CreateDirectory(sFolder)
+        Directory.CreateDirectory(Path.Combine(sFolder, "Plugins"))
         File.Copy(Path.Combine(HostEngine.Root, "bars.csv"), Path.Combine(sFolder, "bars.csv"), True)
+        ' The host starts its engine once per process, with the plug-ins beside the first bars it runs: the other tests' too.
+        File.Copy(GetType(OSTurtle.CTurtleDualSMA).Assembly.Location, Path.Combine(sFolder, "Plugins", "OSTurtle.nsl.dll"), True)
         Dim oPort As New TcpListener(IPAddress.Loopback, 0)
         oPort.Start()
         Dim nPort As Integer = CType(oPort.LocalEndpoint, IPEndPoint).Port
