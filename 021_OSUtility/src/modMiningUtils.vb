@@ -222,47 +222,14 @@ Public Structure TypeInput
                   ByVal dStDevECLong As Double, ByVal dStDevECShort As Double, _
                   ByVal dCVLong As Double, ByVal dCVShort As Double, _
                   ByVal tBinSettings As TypeBinSettings)
-      Me.nNumber = nNumber
-      Me.sFormula = sFormula
-      Me.sCondition = sCondition
-      Me.sSymbol = sSymbol
-      Me.nTimeframe = nTimeframe
-      Me.bDynamic = bDynamic
-      Me.nSignal = nSignal
+      ' The system input's set-up with no system object, then the input's own kind.
+      Me.New(nNumber, sFormula, sCondition, Nothing, 0, sSymbol, nTimeframe, bDynamic, 0, nSignal, bRequired, _
+             bFrequencyDomain, sFrequencyDomain, nFrequencyDomain, bDisabledLong, bDisabledShort, bPreserveLong, bPreserveShort, _
+             nIterationsLong, nIterationsShort, nUsedLong, nUsedShort, nRemovedLong, nRemovedShort, _
+             dDeltaFitnessLong, dDeltaFitnessShort, dDeltaPPTLong, dDeltaPPTShort, dDeltaHRLong, dDeltaHRShort, _
+             dDeltaECLong, dDeltaECShort, dDFStDevLong, dDFStDevShort, dStDevPPTLong, dStDevPPTShort, _
+             dStDevHRLong, dStDevHRShort, dStDevECLong, dStDevECShort, dCVLong, dCVShort, tBinSettings)
       Me.nType = nType
-      Me.bRequired = bRequired
-      Me.bFrequencyDomain = bFrequencyDomain
-      Me.sFrequencyDomain = sFrequencyDomain
-      Me.nFrequencyDomain = nFrequencyDomain
-      Me.bDisabledLong = bDisabledLong
-      Me.bDisabledShort = bDisabledShort
-      Me.bPreserveLong = bPreserveLong
-      Me.bPreserveShort = bPreserveShort
-      Me.nIterationsLong = nIterationsLong
-      Me.nIterationsShort = nIterationsShort
-      Me.nUsedLong = nUsedLong
-      Me.nUsedShort = nUsedShort
-      Me.nRemovedLong = nRemovedLong
-      Me.nRemovedShort = nRemovedShort
-      Me.dDeltaFitnessLong = dDeltaFitnessLong
-      Me.dDeltaFitnessShort = dDeltaFitnessShort
-      Me.dDeltaPPTLong = dDeltaPPTLong
-      Me.dDeltaPPTShort = dDeltaPPTShort
-      Me.dDeltaHRLong = dDeltaHRLong
-      Me.dDeltaHRShort = dDeltaHRShort
-      Me.dDeltaECLong = dDeltaECLong
-      Me.dDeltaECShort = dDeltaECShort
-      Me.dDFStDevLong = dDFStDevLong
-      Me.dDFStDevShort = dDFStDevShort
-      Me.dStDevPPTLong = dStDevPPTLong
-      Me.dStDevPPTShort = dStDevPPTShort
-      Me.dStDevHRLong = dStDevHRLong
-      Me.dStDevHRShort = dStDevHRShort
-      Me.dStDevECLong = dStDevECLong
-      Me.dStDevECShort = dStDevECShort
-      Me.dCVLong = dCVLong
-      Me.dCVShort = dCVShort
-      Me.tBinSettings = tBinSettings
    End Sub
 End Structure
 
