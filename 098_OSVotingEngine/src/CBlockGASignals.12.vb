@@ -36,6 +36,9 @@ Partial Public Class CBlockGASignals
         Dim nRec As Integer, nWindow As Integer
 
         If nNumRec <= 0 OrElse matGA Is Nothing OrElse matGA.Length = 0 Then Exit Sub
+        ' A side the rules are not run for (or that has no genes) scores 0 on every record.
+        ReDim anScoresLong(nEnd - 1)
+        ReDim anScoresShort(nEnd - 1)
 
         If Not UploadData(mcolGenes, msStrategyPath, oDP, nStartRec, nNumRec, msVBARootName & "Gene", afInputData, Nothing, enuAIType.eGeneticAlgorithm, False, mcolTimeframes) Then Exit Sub
         If Not UploadData(mcolDataFilters, msStrategyPath, oDP, nStartRec, nNumRec, msVBARootName & "Filter", afFilterData, Nothing, enuAIType.eGeneticAlgorithm, True, mcolTimeframes) Then Exit Sub

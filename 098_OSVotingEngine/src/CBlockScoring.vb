@@ -2859,7 +2859,8 @@ Partial Public Class CBlockScoring
             Dim bSignalsOK As Boolean
 
             If Not goSecurity.AuthorizedARM2(oDP.SymbolType) Then
-                oSignals.SetVoteLine(nPeriodicity, oDP.Compression, oDP.NumRec, 0, Nothing, Nothing, Nothing, Nothing, Nothing)
+                ' Without a licence the scores stay 0 and a vote line (when one is asked for) is empty.
+                If oSignals IsNot Nothing Then oSignals.SetVoteLine(nPeriodicity, oDP.Compression, oDP.NumRec, 0, Nothing, Nothing, Nothing, Nothing, Nothing)
                 Exit Sub
             End If
 

@@ -236,7 +236,7 @@ Partial Public Class CBlockTradePlans
                                     fLastOrderPrice = 0
                                 End If
 
-                                If oTPOrder.OrderClass = EldeLin.IOrder.enuOrderClass.enuCall Or oTPOrder.OrderClass = EldeLin.IOrder.enuOrderClass.enuSpread Then
+                                If oTPOrder.OrderClass = EldeLin.IOrder.enuOrderClass.enuCall Or oTPOrder.OrderClass = EldeLin.IOrder.enuOrderClass.enuPut Or oTPOrder.OrderClass = EldeLin.IOrder.enuOrderClass.enuSpread Then
                                     oOption = CreateOptionContractInOrder(oTPOrder, oData.oDP, nStartRec, False)
                                     ' We have to create option contract here    
                                     If oOption Is Nothing Then
@@ -287,7 +287,7 @@ Partial Public Class CBlockTradePlans
             If oOrder.OrderType = EldeLin.IOrder.enuOrderType.enuStopTTO AndAlso _
               dStopPrice <> 0 Then
                 ' The entry process should automatically save the order's stop price
-                If oOrder.OrderClass = EldeLin.IOrder.enuOrderClass.enuCall Or oOrder.OrderClass = EldeLin.IOrder.enuOrderClass.enuSpread Then
+                If oOrder.OrderClass = EldeLin.IOrder.enuOrderClass.enuCall Or oOrder.OrderClass = EldeLin.IOrder.enuOrderClass.enuPut Or oOrder.OrderClass = EldeLin.IOrder.enuOrderClass.enuSpread Then
                     With oOption.Contract
                         If OSUtility.modOptionsUtils.CalculateOptionValue(.Call,
                                 CSng(dStopPrice), .StrikePrice, oOption.HistInterest(oDP, nRec),
@@ -645,8 +645,8 @@ Partial Public Class CBlockTradePlans
 
             ' A close order against a flat position (zero closable quantity) is routed through
             ' ProcessEntry.
-            If oTPOrder.OrderAction = EldeLin.IOrder.enuOrderAction.enuNoAction Or _
-                    oTPOrder.OrderAction = EldeLin.IOrder.enuOrderAction.enuNoAction Or _
+            If oTPOrder.OrderAction = EldeLin.IOrder.enuOrderAction.enuBuy Or _
+                    oTPOrder.OrderAction = EldeLin.IOrder.enuOrderAction.enuCover Or _
                     oPosition.fClosableQuantity = 0 Then
                 ProcessEntry(oData, oTPOrder, oOption, oPosition, nStartRec, nRec, fMarketConditionPrice, dFillPrice, dCurrentDate)
             Else
@@ -696,7 +696,7 @@ Partial Public Class CBlockTradePlans
                 With oTPOrder
                     oWriter.WriteLine(String.Format("{0},{1},{2},{3},{4}",
                                                     oPosition.sSymbol, .DateExecuted,
-                                                    IIf(.OrderAction = IOrder.enuOrderAction.enuNoAction Or .OrderAction = IOrder.enuOrderAction.enuNoAction, "Buy", "Sell"),
+                                                    IIf(.OrderAction = IOrder.enuOrderAction.enuBuy Or .OrderAction = IOrder.enuOrderAction.enuCover, "Buy", "Sell"),
                                                     .Quantity, .ExecutedPrice))
                     oWriter.Flush()
                     oWriter.Close()
@@ -801,7 +801,7 @@ Partial Public Class CBlockTradePlans
         ' price get equal numbers.
         oTPOrder.OrderNumber = oData.oDP.Symbol & "-" & nRec & "-" & dFillPrice
 
-        If oTPOrder.OrderAction = EldeLin.IOrder.enuOrderAction.enuNoAction Or oTPOrder.OrderAction = EldeLin.IOrder.enuOrderAction.enuNoAction Then
+        If oTPOrder.OrderAction = EldeLin.IOrder.enuOrderAction.enuBuy Or oTPOrder.OrderAction = EldeLin.IOrder.enuOrderAction.enuCover Then
             fTradeQuantity = oTPOrder.Quantity
         Else
             fTradeQuantity = -oTPOrder.Quantity  ' reverse for closing trade

@@ -176,7 +176,7 @@ Partial Public Class CBlockTradePlans
 
         For Each oOrder As ITradePlanOrder In oCondition.Orders
             If oOrder.OrderClass = IOrder.enuOrderClass.enuStockFuture OrElse _
-            oOrder.OrderClass = IOrder.enuOrderClass.enuCall OrElse oOrder.OrderClass = IOrder.enuOrderClass.enuStockFuture Then
+            oOrder.OrderClass = IOrder.enuOrderClass.enuCall OrElse oOrder.OrderClass = IOrder.enuOrderClass.enuPut Then
                 'set current rec to calc period
                 If oDP.Period.Calculated Then
                     oDP_sym = oDP.GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, oDP.Period.BasePeriodicity, oDP.Period.BaseCompression)
@@ -194,7 +194,7 @@ Partial Public Class CBlockTradePlans
             Dim oPosData = New CPositionInfo(oDP_sym, True)
             Dim bBuy As Boolean
 
-            If oOrder.OrderClass = IOrder.enuOrderClass.enuStockFuture OrElse oOrder.OrderClass = IOrder.enuOrderClass.enuCall Then
+            If oOrder.OrderClass = IOrder.enuOrderClass.enuPut OrElse oOrder.OrderClass = IOrder.enuOrderClass.enuCall Then
                 oOption = CreateOptionContractInOrder(oOrder, oDP, nStartRec, False)
                 If oOption Is Nothing Then Return False
 
@@ -223,7 +223,7 @@ Partial Public Class CBlockTradePlans
                     fHigh = oDP_sym.High(nCurrentRec)
                     fLow = oDP_sym.Low(nCurrentRec)
                     fClose = oDP_sym.Close(nCurrentRec)
-                Case IOrder.enuOrderClass.enuCall, IOrder.enuOrderClass.enuStockFuture
+                Case IOrder.enuOrderClass.enuCall, IOrder.enuOrderClass.enuPut
                     fHigh = oOption.HistHigh(oDP_sym, nCurrentRec)
                     fLow = oOption.HistLow(oDP_sym, nCurrentRec)
                     fClose = oOption.HistClose(oDP_sym, nCurrentRec)
@@ -275,7 +275,7 @@ Partial Public Class CBlockTradePlans
         If Not GetUseableRecords(oDP, nStartRec, nCurrentRec, nSigRec, False, nUseableRec, nUseableSigRec, dCurrDate, nOrderType) Then Return False
 
         If oOrder.OrderClass = IOrder.enuOrderClass.enuStockFuture OrElse oOrder.OrderClass = IOrder.enuOrderClass.enuCall OrElse _
-            oOrder.OrderClass = IOrder.enuOrderClass.enuStockFuture Then
+            oOrder.OrderClass = IOrder.enuOrderClass.enuPut Then
 
             'set current rec to calc period
             If oDP.Period.Calculated Then bTradePlan = True Else bTradePlan = False
@@ -297,7 +297,7 @@ Partial Public Class CBlockTradePlans
 
         'Futures are stored as option contracts but combired into one underlying bar
         Select Case oOrder.OrderClass
-            Case IOrder.enuOrderClass.enuCall, IOrder.enuOrderClass.enuStockFuture
+            Case IOrder.enuOrderClass.enuCall, IOrder.enuOrderClass.enuPut
                 fHighUnderlying = oOption.HistHigh(oDP_sym, nCurrentRec)
                 fLowUnderlying = oOption.HistLow(oDP_sym, nCurrentRec)
                 fCloseUnderlying = oOption.HistClose(oDP_sym, nCurrentRec)
@@ -502,7 +502,7 @@ Partial Public Class CBlockTradePlans
         dCurrentDate = dFill
 
         If oOrder.OrderClass = IOrder.enuOrderClass.enuStockFuture OrElse oOrder.OrderClass = IOrder.enuOrderClass.enuCall OrElse _
-            oOrder.OrderClass = IOrder.enuOrderClass.enuStockFuture Then
+            oOrder.OrderClass = IOrder.enuOrderClass.enuPut Then
             'set current rec to calc period
             If oDP.Period.Calculated Then bTradePlan = True Else bTradePlan = False
             If bTradePlan Then
@@ -526,7 +526,7 @@ Partial Public Class CBlockTradePlans
 
         'Futures are stored as option contracts but combired into one underlying bar
         Select Case oOrder.OrderClass
-            Case IOrder.enuOrderClass.enuCall, IOrder.enuOrderClass.enuStockFuture
+            Case IOrder.enuOrderClass.enuCall, IOrder.enuOrderClass.enuPut
                 ' fClose comes from the start record, while open, high, low and current close come
                 ' from the fill bar.
                 fClose = oOption.HistClose(oFillDP, nFillStartRec)

@@ -618,9 +618,9 @@ Error_Renamed:
                 ' Only buy and sell orders get a contract; any other order class returns Nothing.
                 ' The buy flag and the close and date at nRec are passed to the contract
                 ' selection.
-                If .OrderClass = IOrder.enuOrderClass.enuStockFuture OrElse .OrderClass = IOrder.enuOrderClass.enuStockFuture Then
+                If .OrderClass = IOrder.enuOrderClass.enuCall OrElse .OrderClass = IOrder.enuOrderClass.enuPut Then
 
-                    oContract = oDp.OptionData.GetContractsByInTheMoney(.OptionOffsetAmount, .OptionITM, .OptionOffset, .OptionRoll, .OptionExpiration, CBool(IIf(.OrderClass = IOrder.enuOrderClass.enuStockFuture, True, False)), oDp.Close(nRec), oDp.Date(nRec), oDp.Symbol, False, False, bForceModeledData)
+                    oContract = oDp.OptionData.GetContractsByInTheMoney(.OptionOffsetAmount, .OptionITM, .OptionOffset, .OptionRoll, .OptionExpiration, CBool(IIf(.OrderClass = IOrder.enuOrderClass.enuCall, True, False)), oDp.Close(nRec), oDp.Date(nRec), oDp.Symbol, False, False, bForceModeledData)
 
                 End If
             End With

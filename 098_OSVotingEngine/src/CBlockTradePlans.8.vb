@@ -214,11 +214,15 @@ Partial Public Class CBlockTradePlans
 
         If anTradePlanData IsNot Nothing AndAlso oTemplate.TemplateName IsNot Nothing Then
             Dim sSQL As String = "Insert Into [" & sUniqueID & "_Data] ([TemplateBase], [TradePlanData]) Values(@TemplateBase, @TradePlanData)"
-            Dim oCommand As New OleDbCommand(sSQL, oConn.Connection)
-            oCommand.Parameters.Add("@TemplateBase", OleDbType.WChar, 255, "TemplateBase")
-            oCommand.Parameters.Add("@TradePlanData", OleDbType.Binary, anTradePlanData.Length, "TradePlanData")
-            oCommand.Parameters("@TemplateBase").Value = oTemplate.TemplateName
-            oCommand.Parameters("@TradePlanData").Value = anTradePlanData
+            ' The command of the connection's own provider (Jet through OLE DB, or the file's SQLite where there is no OLE DB).
+            Dim oCommand As System.Data.Common.DbCommand = oConn.Connection.CreateCommand()
+            oCommand.CommandText = sSQL
+            Dim oName As System.Data.Common.DbParameter = oCommand.CreateParameter()
+            oName.ParameterName = "@TemplateBase" : oName.DbType = DbType.String : oName.Size = 255 : oName.Value = oTemplate.TemplateName
+            Dim oData As System.Data.Common.DbParameter = oCommand.CreateParameter()
+            oData.ParameterName = "@TradePlanData" : oData.DbType = DbType.Binary : oData.Size = anTradePlanData.Length : oData.Value = anTradePlanData
+            oCommand.Parameters.Add(oName)
+            oCommand.Parameters.Add(oData)
             ' The transaction covers only the insert; the delete above has already been executed.
             oCommand.Transaction = oConn.Connection.BeginTransaction()
             oCommand.ExecuteNonQuery()

@@ -145,6 +145,9 @@ Public Module modAIUtils
               End If
             End If
           Case OSUtility.enuAIType.eNeuralNet
+            ' The NN Score block's inputs table (its 8 fields) holds no binning columns: its
+            ' networks bin every input alike (the block's Preprocessing NumBins).
+            If dtInputs.Columns.Contains("Method") Then
             With tBinSettings
               .nBinningMethod = CType(dtInputs.Rows(nInput).Item("Method"), OSUtility.enuBinningMethod)
               .nNumBinsSamples = CInt(dtInputs.Rows(nInput).Item("BinsSamples"))
@@ -153,13 +156,14 @@ Public Module modAIUtils
               .nNumBinsSize = CInt(dtInputs.Rows(nInput).Item("BinsSize"))
               .sCustomBoundaries = CStr(dtInputs.Rows(nInput).Item("Custom"))
             End With
+            End If
         End Select
         ' IsMeasurement leaves its ByRef outputs untouched when the name has no dot. These resets
         ' keep the previous row's split from carrying over.
         sProgID = ""
         sClassName = ""
         If (nType = OSUtility.enuAIMeasurementType.enuSystem) Or _
-           (nType = OSUtility.enuAIMeasurementType.enuMeasurement) Then
+           (nType = OSUtility.enuAIMeasurementType.enuSystem) Then
           ' Passing the name as both arguments makes the match certain. The call serves to split a
           ' dotted name into the part before the last dot (sProgID) and the part after it
           ' (sClassName).
@@ -261,14 +265,14 @@ Public Module modAIUtils
         ' collection order must match row order.
         sScriptFile = sBaseName & (nInput + 1)
         Select Case CType(dtInputs.Rows(nInput).Item("Type"), OSUtility.enuAIMeasurementType)
-          Case OSUtility.enuAIMeasurementType.enuMeasurement
+          Case OSUtility.enuAIMeasurementType.enuBoolean
             ' Neural nets outside a strategy get private script types; every other case gets
             ' public functions.
-            sScriptFile = CIDE.SaveScript(CType(IIf(nType = OSUtility.enuAIType.eNeuralNet AndAlso Not bStrategy, EldeLin.enumVBAScriptType.enuMeasurement, EldeLin.enumVBAScriptType.enuMeasurement), enumVBAScriptType), sProject, sScriptFile, "Return " & sMeasurement, True)
+            sScriptFile = CIDE.SaveScript(CType(IIf(nType = OSUtility.enuAIType.eNeuralNet AndAlso Not bStrategy, EldeLin.enumVBAScriptType.enuBoolFunc, EldeLin.enumVBAScriptType.enuBoolFunc), enumVBAScriptType), sProject, sScriptFile, "Return " & sMeasurement, True)
             ' The name SaveScript returns is the one recorded, not the requested one.
             colScriptFiles.Add(sScriptFile)
           Case OSUtility.enuAIMeasurementType.enuMeasurement
-            sScriptFile = CIDE.SaveScript(CType(IIf(nType = OSUtility.enuAIType.eNeuralNet AndAlso Not bStrategy, EldeLin.enumVBAScriptType.enuIndicator, EldeLin.enumVBAScriptType.enuIndicator), enumVBAScriptType), sProject, sScriptFile, "Return " & sMeasurement, True)
+            sScriptFile = CIDE.SaveScript(CType(IIf(nType = OSUtility.enuAIType.eNeuralNet AndAlso Not bStrategy, EldeLin.enumVBAScriptType.enuFloatFunc, EldeLin.enumVBAScriptType.enuFloatFunc), enumVBAScriptType), sProject, sScriptFile, "Return " & sMeasurement, True)
             colScriptFiles.Add(sScriptFile)
           Case OSUtility.enuAIMeasurementType.enuSystem
             ' Nothing to do
@@ -283,7 +287,7 @@ Public Module modAIUtils
           sMeasurement = CStr(dtInputs.Rows(nInput).Item("Condition"))
           If sMeasurement <> "" Then
             sScriptFile = sBaseName.Remove(sBaseName.Length - 4) & "Condition" & CStr(nInput + 1)
-            sScriptFile = CIDE.SaveScript(enumVBAScriptType.enuMeasurement, sProject, sScriptFile, "Return " & sMeasurement, True)
+            sScriptFile = CIDE.SaveScript(enumVBAScriptType.enuBoolFunc, sProject, sScriptFile, "Return " & sMeasurement, True)
             colScriptFiles.Add(sScriptFile)
           End If
         End If
@@ -293,13 +297,13 @@ Public Module modAIUtils
         If sVBATargetLong.Length > 0 Then
           ' Target scripts are named root + "TargetLong" or "TargetShort". VBATarget looks them up
           ' under the same pattern.
-          sScriptFile = CIDE.SaveScript(enumVBAScriptType.enuIndicator, sProject, sVBARootName & "TargetLong", "Return " & sVBATargetLong, True)
+          sScriptFile = CIDE.SaveScript(enumVBAScriptType.enuFloatFunc, sProject, sVBARootName & "TargetLong", "Return " & sVBATargetLong, True)
           colScriptFiles.Add(sScriptFile)
         End If
       End If
       If Not sVBATargetShort Is Nothing Then
         If sVBATargetShort.Length > 0 Then
-          sScriptFile = CIDE.SaveScript(enumVBAScriptType.enuIndicator, sProject, sVBARootName & "TargetShort", "Return " & sVBATargetShort, True)
+          sScriptFile = CIDE.SaveScript(enumVBAScriptType.enuFloatFunc, sProject, sVBARootName & "TargetShort", "Return " & sVBATargetShort, True)
           colScriptFiles.Add(sScriptFile)
         End If
       End If
@@ -340,10 +344,10 @@ Public Module modAIUtils
 
           ' - Remove offending file from the project, if an error was found
           If Not bCompiles Then
-            ' Or is used rather than OrElse, so deletion is tried for both measurement and
-            ' indicator scripts on every pass.
-            bDeleted = CIDE.DeleteFailedScripts(CIDE.GetFailedFileVBAErrorMsg(sVBAError), enumVBAScriptType.enuMeasurement, sProject) Or _
-                       CIDE.DeleteFailedScripts(CIDE.GetFailedFileVBAErrorMsg(sVBAError), enumVBAScriptType.enuIndicator, sProject)
+            ' Or is used rather than OrElse, so deletion is tried for both boolean and
+            ' float scripts on every pass.
+            bDeleted = CIDE.DeleteFailedScripts(CIDE.GetFailedFileVBAErrorMsg(sVBAError), enumVBAScriptType.enuBoolFunc, sProject) Or _
+                       CIDE.DeleteFailedScripts(CIDE.GetFailedFileVBAErrorMsg(sVBAError), enumVBAScriptType.enuFloatFunc, sProject)
           End If
 
           nCompile += 1
@@ -393,8 +397,8 @@ Public Module modAIUtils
         drNewInput = dvInputs.AddNew()
         drNewInput.Item("Number") = tInput.nNumber
         drNewInput.Item("Measurement") = tInput.sFormula
-        ' Conditional, genetic and neural-net columns are written only for their own AI type,
-        ' matching the columns InitInputs reads back.
+        ' Conditional, genetic and neural-net columns are written only for their own AI type
+        ' (binning only where the table holds it), matching the columns InitInputs reads back.
         If nType = OSUtility.enuAIType.eConditionalLearning Then
           drNewInput.Item("Condition") = tInput.sCondition
         End If
@@ -440,7 +444,7 @@ Public Module modAIUtils
           End If
         End If
 
-        If nType = OSUtility.enuAIType.eNeuralNet Then
+        If nType = OSUtility.enuAIType.eNeuralNet AndAlso dtInputs.Columns.Contains("Method") Then
           drNewInput.Item("Method") = tInput.tBinSettings.nBinningMethod
           drNewInput.Item("BinsSamples") = tInput.tBinSettings.nNumBinsSamples
           drNewInput.Item("Min") = tInput.tBinSettings.fMinBin
@@ -797,7 +801,7 @@ Public Module modAIUtils
     Dim i As Integer
 
     ' Conditions always take the boolean script path, whatever the input's own type.
-    If tInput.nType = OSUtility.enuAIMeasurementType.enuMeasurement Or bCondition Then
+    If tInput.nType = OSUtility.enuAIMeasurementType.enuBoolean Or bCondition Then
 
       ' Boolean data already stored on the input is used instead of running the script.
       If Not tInput.abUserData Is Nothing Then
@@ -864,7 +868,7 @@ Public Module modAIUtils
         modMiningUtils.LogBadInput(tInput.sFormula, tInput.sSymbol, oDP, sStrategy, PROCEDURE_NAME, "VBA float call failed")
       End If
 
-    ElseIf tInput.nType = OSUtility.enuAIMeasurementType.enuSystem Or tInput.nType = OSUtility.enuAIMeasurementType.enuMeasurement Then
+    ElseIf tInput.nType = OSUtility.enuAIMeasurementType.enuSystem Or tInput.nType = OSUtility.enuAIMeasurementType.enuSystem Then
       ' System inputs are loaded from record 0 over the whole DP, so afData is indexed by oDP
       ' record.
       bRes = LoadSystem(CType(tInput.oSystem, CSystemBase), oDP, 0, oDP.NumRec, tInput.nIndexSystemMeas, tInput.nTolerance, oIndicators, afData)
@@ -2178,7 +2182,7 @@ Public Module modAIUtils
 
                 ' A > or < comparison makes the input a boolean script rather than a value.
                 If sOperator = ">" Or sOperator = "<" Then
-                  nType = OSUtility.enuAIMeasurementType.enuMeasurement
+                  nType = OSUtility.enuAIMeasurementType.enuBoolean
                 End If
               End If
               bNormalization = (CStr(dtInputs.Rows(nInput).Item("Normalization")).Length > 0)
@@ -2285,7 +2289,7 @@ Public Module modAIUtils
                 sCategory = Left(sMeasurement1, nPos)
                 nType = OSUtility.enuAIMeasurementType.enuSystem
               Else
-                nType = OSUtility.enuAIMeasurementType.enuMeasurement
+                nType = OSUtility.enuAIMeasurementType.enuSystem
               End If
               nTolerance = CInt(dtInputs.Rows(nInput).Item("NumBarsAgo1"))
 

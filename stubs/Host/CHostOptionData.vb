@@ -157,11 +157,25 @@ Public Class CHostOptionData
     Public Function GetIndexOf(ByVal fStrike As Single, ByVal dExpDate As Date, ByVal bCall As Boolean) As Integer Implements IOptionable.GetIndexOf
         Throw New NotSupportedException(NOT_SUPPLIED)
     End Function
+    ''' <summary>Nothing: there is no live chain to hold the contract (its history is GetHistOptionContract's).</summary>
     Public Function GetOptionContract(ByVal sOptionSymbol As String) As IOptionContract Implements IOptionable.GetOptionContract
-        Throw New NotSupportedException(NOT_SUPPLIED)
+        Return Nothing
     End Function
+    ''' <summary>
+    ''' The historical contract an OSI option symbol names (as GetContractsByInTheMoney builds it); Nothing for another symbol.
+    ''' </summary>
     Public Function GetHistOptionContract(ByVal sOptionSymbol As String) As IOptionContract Implements IOptionable.GetHistOptionContract
-        Throw New NotSupportedException(NOT_SUPPLIED)
+        Dim bCall As Boolean, sUnderlying As String = Nothing, dExpiration As Date, fStrike As Single
+        If Not OSUtility.modOptionsUtils.ParseOptionSymbolOSI(sOptionSymbol, bCall, sUnderlying, dExpiration, fStrike) Then Return Nothing
+        Dim oOption As IOption = New COption()
+        oOption.Call = bCall
+        oOption.ExpirationDate = dExpiration
+        oOption.StrikePrice = fStrike
+        oOption.Unit = 100
+        oOption.Symbol = sOptionSymbol
+        oOption.UnderlyingSymbol = sUnderlying
+        oOption.IsFromRealChain = False
+        Return New CHostOptionContract(Me) With {.Contract = oOption}
     End Function
     Public Function BuildHistContractFromOptionSymbol(ByVal sOptionSymbol As String) As IOptionContract Implements IOptionable.BuildHistContractFromOptionSymbol
         Throw New NotSupportedException(NOT_SUPPLIED)
@@ -228,12 +242,16 @@ Public Class CHostOptionContract
         End Get
     End Property
 
-#Region "Not supplied: quotes and greeks"
+    ''' <summary>The day's interest rate of the option data.</summary>
     Public ReadOnly Property HistInterest(ByVal oDp As CNSDPBase, ByVal nRec As Integer) As Single Implements IOptionContract.HistInterest
         Get
-            Throw New NotSupportedException(NO_QUOTES)
+            Dim fRate, fIV As Single
+            moData.GetOptionStats(oDp.Date(nRec), Contract.Call, Contract.StrikePrice, Contract.ExpirationDate, oDp.Close(nRec), fRate, fIV)
+            Return fRate
         End Get
     End Property
+
+#Region "Not supplied: quotes and greeks"
     Public ReadOnly Property HistDelta(ByVal oDp As CNSDPBase, ByVal nRec As Integer) As Single Implements IOptionContract.HistDelta
         Get
             Throw New NotSupportedException(NO_QUOTES)

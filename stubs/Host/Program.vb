@@ -172,7 +172,9 @@ Public Module Program
         Dim afShort() As Single = Nothing
         Dim bSeparate As Boolean
 
-        If oIndicator.GetEntryFilterData(oDP, oIndicators, afLong, afShort, bSeparate) Then
+        Dim oData As COTDPBase = StrategyRun.PluginDP(oIndicator, oDP)
+
+        If oIndicator.GetEntryFilterData(oData, oIndicators, afLong, afShort, bSeparate) Then
             Console.WriteLine("GetEntryFilterData: " & If(bSeparate, "long, short", "one array for long and short"))
             For nRec As Integer = 0 To oDP.NumRec - 1
                 Console.WriteLine("  {0}  {1}{2}", oDP.DateText(nRec), Num(afLong(nRec)), If(bSeparate, "  " & Num(afShort(nRec)), ""))
@@ -181,7 +183,7 @@ Public Module Program
             Console.WriteLine("GetEntryFilterData: returned False")
         End If
 
-        oIndicator.Plot(oDP, oIndicators, oPlot, Nothing)
+        oIndicator.Plot(oData, oIndicators, oPlot, Nothing)
         Console.WriteLine("Plot:")
     End Sub
 

@@ -3,7 +3,8 @@
 ''' CVotingEngineLib), which the host starts (error log, licence object, InitVotingEngine / WaitInitVotingEngine) on its
 ''' installation: the libraries the engine loads in Dlls (those beside the blocks' library, the indicator library as
 ''' OSIndicators.dll) and the plug-ins of a Plugins folder beside the bars. The blocks named (joined by "+") form one
-''' strategy, each block taking the signals of the one before it; the strategy file is NAME.ots beside the bars file
+''' strategy, each block taking the signals of the one before it, or of the blocks "ID.Inputs=" names in their order (a
+''' branch of the flowchart: "B3.Inputs=B2,B1"); the strategy file is NAME.ots beside the bars file
 ''' NAME.csv (made when missing), each block keeping its settings there under its ID B1, B2... Parameters are the names of a
 ''' block's parameter list joined by dots ("MV2C.Enabled=True", "MV2C.Periods 1.DefaultValue=5"). Each block's tracks and
 ''' voted signals are printed, and the trades of an orders block.
@@ -14,11 +15,20 @@ Friend Module StrategyRun
         Dim tEngine As Type = oAssembly.GetTypes().FirstOrDefault(Function(t) t.Name = "CVotingEngineLib")
         If tEngine Is Nothing Then Throw New HostException(oAssembly.GetName().Name & " holds no voting engine (CVotingEngineLib) to run its strategy blocks")
         Dim oDP As CBarsDP = CBarsDP.FromCsv(sBars)
+        ' No one is at the screen: the blocks' message boxes are written out and answered.
+        CHostMessageBoxes.Answer()
         ' One point of the bars is one unit of profit.
         oDP.ProfitData = New OSUtility.CProfitData() With {.PriceFactor = 1}
         StartEngine(oAssembly, tEngine, Path.GetDirectoryName(Path.GetFullPath(sBars)))
+        ' The option data of the symbols, from the files beside the bars.
+        OSUtility.modUtilityMain.goOptionsTelvoDexager = CHostOptionsManager.Create(Path.GetDirectoryName(Path.GetFullPath(sBars)))
+        ' The blocks get the bars as the host's data provider for a strategy: the engine's own.
+        Dim oEngineDP As COTDPBase = EngineDP(tEngine, oDP)
 
         Dim sStrategy As String = Path.ChangeExtension(Path.GetFullPath(sBars), ".ots")
+        ' The strategy's results (what its blocks keep per symbol, such as a system's optimised parameters), as the engine
+        ' keeps them (CStrategyMain: its results manager on the host's results database).
+        Dim oResults As Object = ResultsManager(tEngine, sStrategy)
         Dim tSettings As TypeAnalyzeSettings
         ' The back test the strategy is rated on (the Performance block's ranking) runs over all the bars, with no forward test.
         tSettings.dBTFixedStartDate = oDP.Date(0)
@@ -28,6 +38,14 @@ Friend Module StrategyRun
         tSettings.bFloatingForwadTest = True
         Dim oBefore As CVotingSignalsBase = Nothing
         Dim colUsed As New HashSet(Of String)
+        ' The blocks' signals by ID, and the inputs of a block that takes more than the block before it, in the order the
+        ' flowchart links them (the first input first): "B4.Inputs=B2,B1".
+        Dim colDone As New Dictionary(Of String, CVotingSignalsBase)(StringComparer.OrdinalIgnoreCase)
+        Dim colInputs As New Dictionary(Of String, String())(StringComparer.OrdinalIgnoreCase)
+        For Each sPair As String In asParams.Where(Function(s) Text.RegularExpressions.Regex.IsMatch(s, "^\s*B\d+\s*\.\s*Inputs\s*=", Text.RegularExpressions.RegexOptions.IgnoreCase))
+            colInputs(sPair.Substring(0, sPair.IndexOf("."c)).Trim()) = sPair.Substring(sPair.IndexOf("="c) + 1).Split(","c).Select(Function(s) s.Trim()).ToArray()
+            colUsed.Add(sPair)
+        Next
         Console.WriteLine("strategy {0} on {1}: {2} bars {3}..{4}", Path.GetFileName(sStrategy), Path.GetFileName(sBars), oDP.NumRec, oDP.DateText(0), oDP.DateText(oDP.NumRec - 1))
         For nBlock As Integer = 0 To asBlocks.Length - 1
             Dim sProgID As String = tEngine.Namespace & "." & asBlocks(nBlock).Trim()
@@ -39,25 +57,80 @@ Friend Module StrategyRun
             oBlock.LoadSettings(sStrategy, "", "", "")
             SetParameters(oBlock, asParams, colUsed)
 
-            Dim oSignals As CVotingSignalsBase = CType(Activator.CreateInstance(oAssembly.GetType(tEngine.Namespace & ".CVotingSignals"),
-                                                        New Object() {oBlock.UniqueID, oBlock.HasVote, oBlock.HasTracks, oBlock.HasFilters, If(oBefore Is Nothing, 0, 1)}), CVotingSignalsBase)
-            ' As the engine runs a block (CStrategyMain.AnalyzeTree): its first child's signals seed its own.
-            If oBefore IsNot Nothing Then
-                oBefore.CopyTo(oSignals, True, True, True)
-                oSignals.ChildSignals(0) = oBefore
+            Dim aoInputs() As CVotingSignalsBase = If(oBefore Is Nothing, {}, {oBefore})
+            If colInputs.ContainsKey(oBlock.UniqueID) Then
+                aoInputs = colInputs(oBlock.UniqueID).Select(Function(s) If(colDone.ContainsKey(s), colDone(s), Nothing)).ToArray()
+                If aoInputs.Contains(Nothing) Then Throw New HostException("the inputs of " & oBlock.UniqueID & " are blocks before it: " & String.Join(", ", colDone.Keys))
             End If
-            oBlock.Analyze(oDP, oDP.Periodicity, oDP.Compression, 0, oDP.NumRec, False, tSettings, Nothing, Nothing, oSignals, Nothing, Nothing)
+            Dim oSignals As CVotingSignalsBase = CType(Activator.CreateInstance(oAssembly.GetType(tEngine.Namespace & ".CVotingSignals"),
+                                                        New Object() {oBlock.UniqueID, oBlock.HasVote, oBlock.HasTracks, oBlock.HasFilters, aoInputs.Length}), CVotingSignalsBase)
+            ' As the engine runs a block (CStrategyMain.AnalyzeTree): its first child's signals seed its own.
+            For nInput As Integer = 0 To aoInputs.Length - 1
+                If nInput = 0 Then aoInputs(0).CopyTo(oSignals, True, True, True)
+                oSignals.ChildSignals(nInput) = aoInputs(nInput)
+            Next
+            Dim oResult As CVotingResultBase = CType(oResults.GetResult(oBlock.UniqueID, oDP.Symbol, oDP.Country, oDP.Exchange, oDP.SymbolType), CVotingResultBase)
+            oBlock.Analyze(oEngineDP, oDP.Periodicity, oDP.Compression, 0, oDP.NumRec, False, tSettings, Nothing, oResult, oSignals, Nothing, Nothing)
             PrintSignals(oBlock, oSignals, oDP, tSettings.dBTEndDate)
             oBefore = oSignals
+            colDone(oBlock.UniqueID) = oSignals
         Next
         Dim asUnused() As String = asParams.Where(Function(s) Not colUsed.Contains(s)).ToArray()
         If asUnused.Length > 0 Then Throw New HostException("no block has the parameter " & String.Join(", ", asUnused))
         Return 0
     End Function
 
+    ''' <summary>
+    ''' The bars as the voting engine's data provider (its CDP), made as the engine clones one
+    ''' (CVotingEngineLib.CloneDP): set up on the bars' symbol, timeframe, trade calendar and data
+    ''' provider manager, then given copies of the bars as they are.
+    ''' </summary>
+    Friend Function EngineDP(ByVal tEngine As Type, ByVal oBars As CBarsDP) As COTDPBase
+        Dim oDP As COTDPBase = CType(Activator.CreateInstance(tEngine.Assembly.GetType(tEngine.Namespace & ".CDP")), COTDPBase)
+        oDP.Initialize(oBars.Symbol, oBars.Country, oBars.Exchange, oBars.SymbolType, oBars.TickSize, oBars.Period, oBars.TradePeriodPC, oBars.GetDPMgr(), oBars.COTCmdtyData(), oBars.SeasonalityData(), True)
+        oDP.ProfitData = oBars.ProfitData
+        oDP.OptionData = oBars.OptionData
+        oDP.AddBarsToDP(oBars.NumRec, CType(oBars.ArrOpen().Clone(), Single()), CType(oBars.ArrHigh().Clone(), Single()), CType(oBars.ArrLow().Clone(), Single()),
+                        CType(oBars.ArrClose().Clone(), Single()), CType(oBars.ArrVolume().Clone(), Single()), CType(oBars.ArrDate().Clone(), Date()),
+                        CType(oBars.ArrOpenInt.Clone(), Single()), False, True)
+        Return oDP
+    End Function
+
+    ''' <summary>
+    ''' The bars as the host gives them to a plug-in whose library is built on the voting engine (references the
+    ''' assembly of CVotingEngineLib): the engine's data provider, which such plug-ins may cast to; else the bars as read.
+    ''' The host runs such a plug-in with its engine started (unless one is already), the library among the engine's
+    ''' plug-ins.
+    ''' </summary>
+    Friend Function PluginDP(ByVal oPlugin As Object, ByVal oBars As CBarsDP) As COTDPBase
+        Dim oLibrary As Assembly = oPlugin.GetType().Assembly
+        For Each oName As AssemblyName In oLibrary.GetReferencedAssemblies()
+            Dim tEngine As Type = Nothing
+            Try
+                tEngine = Assembly.Load(oName).GetType(oName.Name & ".CVotingEngineLib")
+            Catch ex As FileNotFoundException
+            End Try
+            If tEngine IsNot Nothing Then
+                If modMain.goIVotingEngineLib Is Nothing Then StartEngine(tEngine.Assembly, tEngine, Nothing, oLibrary)
+                Return EngineDP(tEngine, oBars)
+            End If
+        Next
+        Return oBars
+    End Function
+
+    ''' <summary>
+    ''' The engine's results manager (OSDataStoreAPI's CResultsMgr, beside the engine's library) for the strategy, on the
+    ''' results database of the host's profile (User\Results\Host.otr), which the host opens once.
+    ''' </summary>
+    Private Function ResultsManager(ByVal tEngine As Type, ByVal sStrategy As String) As Object
+        If OSUtility.modUtility.goDBResults() Is Nothing Then Call New OSUtility.CUtility().InitializeResults("Host")
+        Dim tManager As Type = Assembly.LoadFrom(Path.Combine(Path.GetDirectoryName(tEngine.Assembly.Location), "OSDataStoreAPI.dll")).GetType("OSDataStoreAPI.CResultsMgr")
+        Return Activator.CreateInstance(tManager, New Object() {Path.Combine(OSUtility.modAppUtils.UserAppPath, "Results"), Path.GetFileNameWithoutExtension(sStrategy), OSUtility.modUtility.goDBResults()})
+    End Function
+
     Private mbEngineStarted As Boolean
 
-    Private Sub StartEngine(ByVal oAssembly As Assembly, ByVal tEngine As Type, ByVal sBarsFolder As String)
+    Private Sub StartEngine(ByVal oAssembly As Assembly, ByVal tEngine As Type, ByVal sBarsFolder As String, Optional ByVal oPlugin As Assembly = Nothing)
         If mbEngineStarted Then Return
         Dim sApp As String = Path.Combine(Path.GetTempPath(), "Host." & Process.GetCurrentProcess().Id)
         Dim sLibraries As String = Path.GetDirectoryName(oAssembly.Location)
@@ -68,13 +141,15 @@ Friend Module StrategyRun
             File.Copy(sDll, Path.Combine(sApp, "Dlls", Path.GetFileName(sDll)), True)
         Next
         If File.Exists(Path.Combine(sLibraries, "OSIndi.dll")) Then File.Copy(Path.Combine(sLibraries, "OSIndi.dll"), Path.Combine(sApp, "Dlls", "OSIndicators.dll"), True)
-        If Directory.Exists(Path.Combine(sBarsFolder, "Plugins")) Then
+        If oPlugin IsNot Nothing Then File.Copy(oPlugin.Location, Path.Combine(sApp, "Plugins", oPlugin.GetName().Name & ".nsl.dll"), True)
+        If sBarsFolder IsNot Nothing AndAlso Directory.Exists(Path.Combine(sBarsFolder, "Plugins")) Then
             For Each sPlugin As String In Directory.GetFiles(Path.Combine(sBarsFolder, "Plugins"))
                 File.Copy(sPlugin, Path.Combine(sApp, "Plugins", Path.GetFileName(sPlugin)), True)
             Next
         End If
         OSUtility.modAppUtils.AppPath = sApp
-        OSUtility.modAppUtils.UserAppPath = Path.Combine(sApp, "User")
+        ' A plug-in keeps the host's user folder (where its strategies are).
+        If oPlugin Is Nothing Then OSUtility.modAppUtils.UserAppPath = Path.Combine(sApp, "User")
         ' The profile the host has open.
         OSUtility.modUtilityMain.goProfileIni = New OSUtility.CIni(Path.Combine(sApp, "User", "Host.otp"), "INI")
         ' The profile's strategy manager (which the blocks ask about their strategy), where none is open: it holds no strategy.
@@ -87,6 +162,10 @@ Friend Module StrategyRun
         oEngine.Initialize()
         oEngine.InitVotingEngine(sApp)
         oEngine.WaitInitVotingEngine()
+        ' The host's trade-plan and fulcrum managers, and its brokerage folder (the blocks make Brokerage.otd there).
+        Directory.CreateDirectory(Path.Combine(OSUtility.modAppUtils.UserAppPath, "Brokerage"))
+        oEngine.SetTradePlanManager(CHostTradePlanManager.Create())
+        oEngine.SetFulcrumManager(CHostFulcrumManager.Create())
         mbEngineStarted = True
     End Sub
 
@@ -172,6 +251,15 @@ Friend Module StrategyRun
                     Console.WriteLine("    {0,-5}  entry {1}  rec {2,4}  {3}  exit {4}  rec {5,4}  {6}", If(.bLong, "Long", "Short"), oDP.DateText(.nEntryRec), .nEntryRec,
                                       .fEntryValue.ToString(CultureInfo.InvariantCulture), oDP.DateText(.nExitRec), .nExitRec, .fExitValue.ToString(CultureInfo.InvariantCulture))
                 End With
+            Next
+            ' The orders that made the trades (a trade plan's): each fill with its trade, step, quantity, price and what filled it.
+            Dim nFills As Integer = If(aoOrders, {}).Take(Math.Max(nOrders, 0)).Sum(Function(o) If(o.aoOrderTradePlan Is Nothing, 0, o.aoOrderTradePlan.Length))
+            If nFills > 0 Then Console.WriteLine("  orders: {0}", nFills)
+            For nItem As Integer = 0 To nOrders - 1
+                For Each oFill As COrderTradePlan In If(aoOrders(nItem).aoOrderTradePlan, {})
+                    Console.WriteLine("    trade {0}  step {1}  {2}  {3,3}  {4}  {5}", nItem + 1, oFill.nStep + 1, oFill.dDate.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture),
+                                      oFill.fQuantity.ToString(CultureInfo.InvariantCulture), oFill.fPrice.ToString(CultureInfo.InvariantCulture), oFill.sCondition)
+                Next
             Next
         End If
     End Sub

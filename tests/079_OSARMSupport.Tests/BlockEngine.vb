@@ -20,6 +20,8 @@ Friend Module BlockEngine
             For Each sDll As String In {"OSStops.dll", "WelmeLor.dll", "OSVotingEngine.dll", "EldeLin.dll", "OSLanguage.dll"}
                 File.Copy(Path.Combine(sBin, sDll), Path.Combine(Root, "App", "Dlls", sDll), True)
             Next
+            ' This library as a plug-in of the engine: its systems are inputs the AI blocks can read.
+            File.Copy(Path.Combine(sBin, "OSARMSupport.dll"), Path.Combine(Root, "App", "Plugins", "OSARMSupport.nsl.dll"), True)
             OSUtility.modAppUtils.AppPath = Path.Combine(Root, "App")
             OSUtility.modAppUtils.UserAppPath = Path.Combine(Root, "User")
             EldeLin.modMain.goMouse = New Global.Host.CHostMouse()

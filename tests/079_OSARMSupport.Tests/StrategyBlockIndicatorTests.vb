@@ -15,7 +15,7 @@ Public Class StrategyBlockIndicatorTests
     ''' A strategy holding one block of the class, made by the block itself: its tables and its settings (with the date
     ''' the indicators look for).
     ''' </summary>
-    Private Shared Function MakeStrategy(ByVal sStrategy As String, ByVal sClass As String, ByVal sUniqueID As String) As String
+    Friend Shared Function MakeStrategy(ByVal sStrategy As String, ByVal sClass As String, ByVal sUniqueID As String) As String
         BlockEngine.Start()
         Dim sPath As String = StrategyPath(sStrategy)
         If File.Exists(sPath) Then File.Delete(sPath)

@@ -46,4 +46,33 @@ Public Class FulgentAITests
                        "    2024-01-11  rec    8  enuSignalsLong \(1\)", oOut.ToString())
     End Sub
 
+    <Fact>
+    Public Sub WithNoServiceTheBlockSaysSoAndVotesNothing()
+        HostEngine.Bars()
+        Dim sFolder As String = Path.Combine(HostEngine.Root, "FulgentDown")
+        Directory.CreateDirectory(Path.Combine(sFolder, "Plugins"))
+        File.Copy(Path.Combine(HostEngine.Root, "bars.csv"), Path.Combine(sFolder, "bars.csv"), True)
+        File.Copy(GetType(OSTurtle.CTurtleDualSMA).Assembly.Location, Path.Combine(sFolder, "Plugins", "OSTurtle.nsl.dll"), True)
+        ' A port of this machine where nothing listens.
+        Dim oPort As New TcpListener(IPAddress.Loopback, 0)
+        oPort.Start()
+        Dim nPort As Integer = CType(oPort.LocalEndpoint, IPEndPoint).Port
+        oPort.Stop()
+        Dim oSystem As Object = GetType(ConfigurationManager).GetField("configSystem", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+        Dim oConfig As Configuration = CType(oSystem.GetType().GetProperty("Configuration", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(oSystem), Configuration)
+        oConfig.AppSettings.Settings.Add("FulgentAI", "http://127.0.0.1:" & nPort & "/fulgent/")
+        Dim oOut As New StringWriter()
+        Dim oOld As TextWriter = Console.Out
+        Console.SetOut(oOut)
+        Try
+            Assert.Equal(0, Host.Program.Main({"run", GetType(CVotingEngineLib).Assembly.Location, "CBlockSystemTesting+CBlockFulgentAI", Path.Combine(sFolder, "bars.csv")}))
+        Finally
+            Console.SetOut(oOld)
+            oConfig.AppSettings.Settings.Remove("FulgentAI")
+        End Try
+        ' The block's own error box is shown (the host answers it) and the run goes on: no profile, no vote.
+        Assert.Matches("message box ""Fulgent AI Connection Error"": Could not connect to Fulgent\. Please ensure that the Fulgent AI app is running\.\r?\n" &
+                       "(message box .*\r?\n)*block B2 CBlockFulgentAI ""Fulgent AI"" \(\):\r?\n  voted: 0 signals", oOut.ToString())
+    End Sub
+
 End Class
