@@ -3,6 +3,8 @@ using System.CodeDom.Compiler;
 using System.Diagnostics;
 using System.IO;
 using System.Linq;
+using System.Net;
+using System.Net.Sockets;
 using System.Text;
 using System.Threading;
 using Xunit;
@@ -18,14 +20,22 @@ namespace RenveDor.Tests
     /// </summary>
     public class ProgramTests : IDisposable
     {
-        private const int UPDATE_PORT = 18076;
-        private const int SCAN_PORT = 18078;
         private static readonly object s_serverLock = new object();
         private static string s_served;
+        private static int s_updatePort;
+        // The scan server's port, free when the test starts.
+        private readonly int m_scanPort = FreePort();
 
         private readonly string m_app = Path.Combine(Path.GetTempPath(), "renvedor_" + Guid.NewGuid().ToString("N"));
         private readonly string m_scanData;
         private Process m_scanServer;
+
+        /// <summary>A user scan list: up 1% or more on the last day, started from All Stocks.</summary>
+        private const string GAINERS =
+            "<OmniScript name=\"Gainers\" id=\"3\" updateInterval=\"60\" updatePeriodically=\"0\" sortOrder=\"\" topMembers=\"0\">" +
+            "<StartLists><StartList listID=\"2\" listName=\"All Stocks\" /></StartLists><CriteriaRules>" +
+            "<CriteriaRule name=\"Up 1%\" type=\"5\" count=\"0\" desc=\"\" symbol=\"\" periodicity=\"2\" compression=\"1\" currentSessionOnly=\"0\" " +
+            "tradingSession=\"0\" field=\"%Change\" fieldDisplay=\"% Change\" usePercent=\"0\" lowerValue=\"1\" /></CriteriaRules></OmniScript>";
 
         public ProgramTests()
         {
@@ -36,7 +46,8 @@ namespace RenveDor.Tests
                     s_served = Path.Combine(Path.GetTempPath(), "renvedor_served_" + Guid.NewGuid().ToString("N"));
                     Directory.CreateDirectory(Path.Combine(s_served, "Bin_Settings"));
                     File.WriteAllText(Path.Combine(s_served, "index.html"), "<html><body>CysaTro</body></html>");
-                    Thread server = new Thread(() => UpdateServer.Program.Main(new[] { s_served, UPDATE_PORT.ToString() }));
+                    s_updatePort = FreePort();
+                    Thread server = new Thread(() => UpdateServer.Program.Main(new[] { s_served, s_updatePort.ToString() }));
                     server.IsBackground = true;
                     server.Start();
                     Thread.Sleep(500);
@@ -53,14 +64,28 @@ namespace RenveDor.Tests
                     File.Copy(file, Path.Combine(m_app, Path.GetFileName(file)));
             }
             File.WriteAllText(Path.Combine(m_app, "RenveDor.exe.config"), File.ReadAllText(Path.Combine(bin, "RenveDor.exe.config"))
-                .Replace("127.0.0.1:8052", "127.0.0.1:" + UPDATE_PORT).Replace("127.0.0.1:8078", "127.0.0.1:" + SCAN_PORT));
+                .Replace("127.0.0.1:8052", "127.0.0.1:" + s_updatePort).Replace("127.0.0.1:8078", "127.0.0.1:" + m_scanPort));
             File.WriteAllText(Path.Combine(m_app, "Database", "MSWeb.INI"), "[Version]\r\nVersion=1.1.65.0\r\n");
-            // The install's indicator library, where the voting engine loads it from (the suite's is 054's OSIndi).
+            // The install's libraries, where the voting engine loads its plug-ins from at start, on a worker thread (the
+            // suite's indicator library is 054's OSIndi). Where one is missing or refused, that thread reports it in a dialog,
+            // which under Mono can stall the window's own start while it builds the scan-list tree.
             Directory.CreateDirectory(Path.Combine(m_app, "Dlls"));
             File.Copy(Path.Combine(bin, "OSIndi.dll"), Path.Combine(m_app, "Dlls", "OSIndicators.dll"));
+            foreach (string library in new[] { "OSStops.dll", "WelmeLor.dll", "OSVotingEngine.dll", "EldeLin.dll", "OSLanguage.dll" })
+                File.Copy(Path.Combine(bin, library), Path.Combine(m_app, "Dlls", library));
 
             m_scanData = Path.Combine(m_app, "scanserver");
             Directory.CreateDirectory(m_scanData);
+        }
+
+        /// <summary>A port of this machine that nothing listens on now (the system picks it).</summary>
+        private static int FreePort()
+        {
+            TcpListener free = new TcpListener(IPAddress.Loopback, 0);
+            free.Start();
+            int port = ((IPEndPoint)free.LocalEndpoint).Port;
+            free.Stop();
+            return port;
         }
 
         public void Dispose()
@@ -83,7 +108,7 @@ namespace RenveDor.Tests
         private void ServeWebIni(string version)
         {
             File.WriteAllText(Path.Combine(s_served, "Bin_Settings", "MSWeb.ini"),
-                "[DalrizaHome]\r\nURL=http://127.0.0.1:" + UPDATE_PORT + "/index.html\r\n[Version]\r\nVersion=" + version + "\r\n");
+                "[DalrizaHome]\r\nURL=http://127.0.0.1:" + s_updatePort + "/index.html\r\n[Version]\r\nVersion=" + version + "\r\n");
         }
 
         /// <summary>The scan-server stand-in as a process of its own; what it prints (logins, refusals) is kept.</summary>
@@ -91,7 +116,7 @@ namespace RenveDor.Tests
         {
             File.WriteAllText(Path.Combine(m_scanData, "users.txt"), users);
             StringBuilder output = new StringBuilder();
-            ProcessStartInfo info = new ProcessStartInfo("mono", "LanraFenServer.exe \"" + m_scanData + "\" " + SCAN_PORT);
+            ProcessStartInfo info = new ProcessStartInfo("mono", "LanraFenServer.exe \"" + m_scanData + "\" " + m_scanPort);
             info.WorkingDirectory = m_app;
             info.UseShellExecute = false;
             info.RedirectStandardOutput = true;
@@ -115,11 +140,52 @@ namespace RenveDor.Tests
                 return output.ToString();
         }
 
-        private void WriteSettings(string user, string password, string more = "")
+        private void WriteSettings(string user, string password, string more = "", string chartProvider = "None")
         {
             File.WriteAllText(Path.Combine(m_app, "CysaTro.INI"),
                 "[LoginInfo]\r\nUserId=" + user + "\r\nPassword=" + password + "\r\nAutoLogin=True\r\n" +
-                "[Charts]\r\nDataProvider=None\r\n" + more);
+                "[Charts]\r\nDataProvider=" + chartProvider + "\r\n" + more);
+        }
+
+        /// <summary>
+        /// The program started with a user beside it (ProgramDriver): a small program compiled into the program folder under
+        /// the program's name and version runs the program's start, clicks the grid's first row (where click is set) and writes
+        /// what the chart preview holds to the result file.
+        /// </summary>
+        private Process StartProgramWithUser(string resultFile, bool click)
+        {
+            using (Microsoft.CSharp.CSharpCodeProvider compiler = new Microsoft.CSharp.CSharpCodeProvider())
+            {
+                CompilerParameters options = new CompilerParameters();
+                options.GenerateExecutable = true;
+                options.OutputAssembly = Path.Combine(m_app, "CysaTroUser.exe");
+                options.ReferencedAssemblies.Add(Path.Combine(m_app, "076_RenveDor.Tests.dll"));
+                CompilerResults result = compiler.CompileAssemblyFromSource(options,
+                    "[assembly: System.Reflection.AssemblyProduct(\"CysaTro\")] [assembly: System.Reflection.AssemblyVersion(\"1.1.65.0\")] " +
+                    "class P { [System.STAThread] static void Main(string[] a) { RenveDor.Tests.ProgramDriver.Run(a); } }");
+                Assert.Empty(result.Errors);
+            }
+            File.Copy(Path.Combine(m_app, "RenveDor.exe.config"), Path.Combine(m_app, "CysaTroUser.exe.config"));
+            ProcessStartInfo info = new ProcessStartInfo("mono", "CysaTroUser.exe \"" + resultFile + "\"" + (click ? "" : " noclick"));
+            info.WorkingDirectory = m_app;
+            info.UseShellExecute = false;
+            info.EnvironmentVariables["MONO_IOMAP"] = "all";
+            return Process.Start(info);
+        }
+
+        /// <summary>The last n weekdays before today, oldest first.</summary>
+        private static DateTime[] LastWeekdays(int n)
+        {
+            DateTime[] days = new DateTime[n];
+            DateTime day = DateTime.Today;
+            for (int i = n - 1; i >= 0; i--)
+            {
+                do
+                    day = day.AddDays(-1);
+                while (day.DayOfWeek == DayOfWeek.Saturday || day.DayOfWeek == DayOfWeek.Sunday);
+                days[i] = day;
+            }
+            return days;
         }
 
         private Process StartProgram()
@@ -198,7 +264,7 @@ namespace RenveDor.Tests
                         program.Kill();
                 }
             }
-            Assert.Contains("Connect to 127.0.0.1:" + SCAN_PORT + " succeeded.", Log());
+            Assert.Contains("Connect to 127.0.0.1:" + m_scanPort + " succeeded.", Log());
             Assert.Contains("Login: trader (CysaTro 1.1.65.0)", Text(server));
             // The same build is installed, so the update check let the program go on.
             Assert.Contains("Version=1.1.65.0", File.ReadAllText(Path.Combine(m_app, "Database", "MSWeb.INI")));
@@ -230,17 +296,12 @@ namespace RenveDor.Tests
             Assert.Contains("Error -1: Invalid user name or password.", Log());
         }
 
-        [Fact(Skip = "The saved list is not always scanned at start (timing, cause not found); runs by hand as the README says")]
+        [Fact]
         public void ACheckedScanListIsScannedOnTheServerAndItsGridRowsAreExportedToAFile()
         {
             ServeWebIni("1.1.65.0");
             ProgramDatabases.Make(m_app, "AAA", "BBB");
-            // Up 1% or more on the last day, started from All Stocks.
-            ProgramDatabases.AddScanList(m_app, 3, "Gainers",
-                "<OmniScript name=\"Gainers\" id=\"3\" updateInterval=\"60\" updatePeriodically=\"0\" sortOrder=\"\" topMembers=\"0\">" +
-                "<StartLists><StartList listID=\"2\" listName=\"All Stocks\" /></StartLists><CriteriaRules>" +
-                "<CriteriaRule name=\"Up 1%\" type=\"5\" count=\"0\" desc=\"\" symbol=\"\" periodicity=\"2\" compression=\"1\" currentSessionOnly=\"0\" " +
-                "tradingSession=\"0\" field=\"%Change\" fieldDisplay=\"% Change\" usePercent=\"0\" lowerValue=\"1\" /></CriteriaRules></OmniScript>");
+            ProgramDatabases.AddScanList(m_app, 3, "Gainers", GAINERS);
             // AAA closes 10.5 then 11 (+4.76%), BBB 20 then 19.8 (-1%).
             File.WriteAllText(Path.Combine(m_scanData, "AAA.csv"), "Date,Open,High,Low,Close,Volume\n2024-03-04,10,10.6,9.9,10.5,1000\n2024-03-05,10.5,11.2,10.4,11,1500\n");
             File.WriteAllText(Path.Combine(m_scanData, "BBB.csv"), "Date,Open,High,Low,Close,Volume\n2024-03-04,20,20.5,19.5,20,2000\n2024-03-05,20,20.2,19.6,19.8,2500\n");
@@ -270,6 +331,54 @@ namespace RenveDor.Tests
                 File.ReadAllLines(export));
             Assert.Equal(File.ReadAllLines(export),
                 File.ReadAllLines(Path.Combine(m_app, "AutoExportScans", "Summary Lists", "All Analyzed Symbols#999999999.txt")));
+        }
+
+        /// <summary>
+        /// The scan list checked in the last session over two symbols with daily bars of the last three weekdays (AAA closes
+        /// up 4.76% on the last one and is the grid's only row, BBB down 1%), the charts from the scan server (chart data
+        /// provider CysaTro) and the program started with a user beside it; returns AAA's bars as the preview should hold them.
+        /// </summary>
+        private string[] RunThePreview(string preview, string charting, bool click)
+        {
+            ServeWebIni("1.1.65.0");
+            ProgramDatabases.Make(m_app, "AAA", "BBB");
+            ProgramDatabases.AddScanList(m_app, 3, "Gainers", GAINERS);
+            DateTime[] days = LastWeekdays(3);
+            string[] aaa = new[] {
+                days[0].ToString("yyyy-MM-dd") + ",9.5,10.2,9.4,10,800",
+                days[1].ToString("yyyy-MM-dd") + ",10,10.6,9.9,10.5,1000",
+                days[2].ToString("yyyy-MM-dd") + ",10.5,11.2,10.4,11,1500" };
+            File.WriteAllText(Path.Combine(m_scanData, "AAA.csv"), "Date,Open,High,Low,Close,Volume\n" + string.Join("\n", aaa) + "\n");
+            File.WriteAllText(Path.Combine(m_scanData, "BBB.csv"), "Date,Open,High,Low,Close,Volume\n" +
+                days[1].ToString("yyyy-MM-dd") + ",20,20.5,19.5,20,2000\n" + days[2].ToString("yyyy-MM-dd") + ",20,20.2,19.6,19.8,2500\n");
+            File.WriteAllText(Path.Combine(m_scanData, "All Stocks.txt"), "AAA\nBBB\n");
+            StartScanServer("trader\tsecret\tCysaTroEOD:Stock\n");
+            WriteSettings("trader", "secret", "[Lists]\r\nCount=1\r\nList_1=3\r\nLastUsed=3\r\n" + charting, "CysaTro");
+
+            using (Process program = StartProgramWithUser(preview, click))
+            {
+                if (!program.WaitForExit(120000))
+                    program.Kill();
+            }
+            return aaa;
+        }
+
+        [Fact]
+        public void AClickedGridRowShowsItsSymbolsBarsFromTheScanServerInTheChartPreview()
+        {
+            string preview = Path.Combine(m_app, "preview.txt");
+            string[] aaa = RunThePreview(preview, string.Empty, true);
+
+            Assert.Equal(new[] { "AAA,Gainers" }.Concat(aaa), File.ReadAllLines(preview));
+        }
+
+        [Fact]
+        public void WithAutoPreviewOnThePreviewTimerChartsTheFirstRowWithoutAClick()
+        {
+            string preview = Path.Combine(m_app, "preview.txt");
+            string[] aaa = RunThePreview(preview, "[Charting]\r\nAutoChartPreview=True\r\n", false);
+
+            Assert.Equal(new[] { "AAA,Gainers" }.Concat(aaa), File.ReadAllLines(preview));
         }
     }
 }

@@ -497,9 +497,9 @@ namespace RenveDor
 
 		private void ChartTimeframeChanged(CPeriod newTimeframe)
 		{
-			// Tick periodicity clears the user timeframe. The redraw is posted with BeginInvoke so
-			// it runs on the UI thread.
-			if (newTimeframe.Periodicity == enuPeriodicity.enuPeriodTicks)
+			// The "(Auto)" item (periodicity All) clears the user timeframe, so the list's own
+			// timeframe is charted. The redraw is posted with BeginInvoke so it runs on the UI thread.
+			if (newTimeframe.Periodicity == enuPeriodicity.enuPeriodAll)
 			{
 				m_userTimeframe = null;
 			}
