@@ -476,9 +476,10 @@ Partial Public Class CIDE
                     ' grandparent as the project name. For "<root>\VBA\Strategies\P1\Float\a.txt"
                     ' the grandparent "P1" rebuilds "\Strategies\P1\Float". TECHNICALFORMULA is
                     ' skipped here, so list scripts resolve only by header.
+                    ' GetFullPath puts the folder in the form GetDirectoryName gives (on Mono, with '/').
                     If StrComp("\" + sProjectDirParent, GetScriptDirectory(nScriptType, String.Empty), vbTextCompare) = 0 OrElse
-                        StrComp(GetDirectoryName(sPath), sProjectDir + GetScriptDirectory(nScriptType, sProjectDirParent), vbTextCompare) = 0 OrElse
-                        StrComp(GetDirectoryName(sPath), sProjectDir + GetScriptDirectory(nScriptType, sProjectDirGrandParent), vbTextCompare) = 0 Then
+                        StrComp(GetDirectoryName(sPath), GetFullPath(sProjectDir + GetScriptDirectory(nScriptType, sProjectDirParent)), vbTextCompare) = 0 OrElse
+                        StrComp(GetDirectoryName(sPath), GetFullPath(sProjectDir + GetScriptDirectory(nScriptType, sProjectDirGrandParent)), vbTextCompare) = 0 Then
 
                         Return nScriptType
                     End If

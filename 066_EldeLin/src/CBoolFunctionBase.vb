@@ -25,6 +25,8 @@ Public MustInherit Class CBoolFunctionBase
     ' Protected Constructors
     Protected Sub New()
         MyBase.New()
+        ' No lines until the function's init names them (a script's InitLineNames reads the empty colour list).
+        ResetLines()
     End Sub
 
 End Class

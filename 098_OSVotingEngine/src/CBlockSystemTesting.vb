@@ -854,7 +854,7 @@ Partial Public Class CBlockSystemTesting
                 afParams = tMatchSystemInfo.afDefParam
             End If
             For nCnt = 0 To oSystem.NumParameters - 1
-                If oSystem.ParameterType(nCnt) <> enuParamType.enuParamTypeFloat Then
+                If oSystem.ParameterType(nCnt) <> enuParamType.enuParamTypeString Then
                     oSystem.ParameterValue(nCnt) = afParams(nCnt)
                 End If
             Next
@@ -1143,10 +1143,10 @@ Partial Public Class CBlockSystemTesting
 
     ''' <summary>
     ''' Returns True when nothing in this block can be optimized. It returns False when an enabled,
-    ''' optimize-flagged, compiled system has a flagged parameter that is neither enumNone nor
-    ''' enumChoice. It also returns False when the NPP stop is enabled without reversing signals,
-    ''' when higher timeframes are interpolated for a positive timeframe, or when mdtSystems is not
-    ''' loaded.
+    ''' optimize-flagged, compiled system has a flagged parameter that is neither a text nor a
+    ''' choice (enumeration) parameter. It also returns False when the NPP stop is enabled without
+    ''' reversing signals, when higher timeframes are interpolated for a positive timeframe, or when
+    ''' mdtSystems is not loaded.
     ''' </summary>
     Public Overrides Function NoOptimization() As Boolean
         Dim sNativeInfo As String = String.Empty
@@ -1172,7 +1172,7 @@ Partial Public Class CBlockSystemTesting
 
                         If oSystem.Compiled Then
                             For nParam As Integer = 0 To oSystem.NumParameters - 1
-                                If oSystem.ParameterType(nParam) <> EldeLin.enuParamType.enuParamTypeFloat And oSystem.ParameterType(nParam) <> enuParamType.enuParamTypeEnum Then
+                                If oSystem.ParameterType(nParam) <> EldeLin.enuParamType.enuParamTypeString And oSystem.ParameterType(nParam) <> enuParamType.enuParamTypeEnum Then
                                     ' Parameter rows are taken by position, as in InitSystems.
                                     If tDataRow.GetChildRows("Systems")(nParam).Item("Optimize") Then
                                         NoOptimization = False
@@ -1631,10 +1631,10 @@ Partial Public Class CBlockSystemTesting
 
                 ' The system object is shared with SystemOptimizator, which leaves its last
                 ' candidate values in it. Parameters are therefore set again just before signals
-                ' are generated. enumNone entries are skipped, and afParams must hold at least
+                ' are generated. Text parameters are skipped, and afParams must hold at least
                 ' NumParameters values.
                 For nParam As Integer = 0 To oSystem.NumParameters - 1
-                    If oSystem.ParameterType(nParam) <> EldeLin.enuParamType.enuParamTypeFloat Then
+                    If oSystem.ParameterType(nParam) <> EldeLin.enuParamType.enuParamTypeString Then
                         oSystem.ParameterValue(nParam) = afParams(nParam)
                     End If
                 Next nParam
@@ -1833,7 +1833,7 @@ Partial Public Class CBlockSystemTesting
         'Set parameters
         For nParam = 0 To tSystemInfo.oSystem.NumParameters - 1
             ' These values are set on the shared system object and stay there after the call.
-            If oSystem.ParameterType(nParam) <> EldeLin.enuParamType.enuParamTypeFloat Then
+            If oSystem.ParameterType(nParam) <> EldeLin.enuParamType.enuParamTypeString Then
                 oSystem.ParameterValue(nParam) = afParams(nParam)
             End If
         Next
@@ -2134,11 +2134,11 @@ Partial Public Class CBlockSystemTesting
                 ReDim tSystemInfo.afMaxParam(nNumParam - 1)
                 ReDim tSystemInfo.afIncParam(nNumParam - 1)
 
-                ' Values stay 0 for systems that are not compiled and for parameters of type
-                ' enumNone or enumChoice.
+                ' Values stay 0 for systems that are not compiled and for text or choice
+                ' (enumeration) parameters.
                 If oSystem.Compiled Then
                     For nParam = 0 To nNumParam - 1
-                        If Not (oSystem.ParameterType(nParam) = enuParamType.enuParamTypeFloat) And Not (oSystem.ParameterType(nParam) = EldeLin.enuParamType.enuParamTypeEnum) Then
+                        If Not (oSystem.ParameterType(nParam) = enuParamType.enuParamTypeString) And Not (oSystem.ParameterType(nParam) = EldeLin.enuParamType.enuParamTypeEnum) Then
                             ' Child rows are taken by position. This relies on LoadSystemsData
                             ' sorting them by Parameter and on AddSystemParameters numbering them
                             ' from 0 to NumParameters - 1.

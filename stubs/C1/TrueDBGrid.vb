@@ -473,6 +473,21 @@ Namespace C1.Win.C1TrueDBGrid
             ApplyExtendRight()
         End Sub
 
+        ' A grid bound before its window is made keeps the columns it made then (their widths and drawing) when the
+        ' window comes and the view binds again, as the grid does: each old column takes back the place of its new twin.
+        Protected Overrides Sub OnHandleCreated(e As EventArgs)
+            Dim colOld As Dictionary(Of DataGridViewColumn, C1DataColumn) = mdictColumns.Where(Function(p) p.Key.IsDataBound).ToDictionary(Function(p) p.Key, Function(p) p.Value)
+            MyBase.OnHandleCreated(e)
+            For Each oOld As KeyValuePair(Of DataGridViewColumn, C1DataColumn) In colOld
+                If MyBase.Columns.Contains(oOld.Key) Then Continue For
+                Dim oNew As DataGridViewColumn = MyBase.Columns.Cast(Of DataGridViewColumn)().FirstOrDefault(Function(c) c.DataPropertyName = oOld.Key.DataPropertyName AndAlso Not colOld.ContainsKey(c))
+                If oNew Is Nothing Then Continue For
+                Dim nIndex As Integer = oNew.Index
+                MyBase.Columns.RemoveAt(nIndex)
+                AddColumn(nIndex, oOld.Value)
+            Next
+        End Sub
+
         Protected Overrides Sub OnColumnRemoved(e As DataGridViewColumnEventArgs)
             MyBase.OnColumnRemoved(e)
             mdictColumns.Remove(e.Column)

@@ -143,4 +143,34 @@ Public Class AIDataTests
         End With
     End Sub
 
+    ''' <summary>
+    ''' A measurement input (a float formula) and a boolean one, as an AI block keeps them: their scripts saved and compiled in
+    ''' the strategy's project (SaveInputScripts), the inputs loaded (InitInputs) and their values uploaded over the engine's
+    ''' data provider of HostEngine's bars (UploadData), as the GA Signals and NN Score blocks collect and score them.
+    ''' </summary>
+    <Fact>
+    Public Sub MeasurementInputIsComputedByItsFloatScriptOnTheBars()
+        Dim oBars As Host.CBarsDP = HostEngine.Bars()
+        Dim oDP As New CDP()
+        oDP.Initialize(oBars.Symbol, oBars.Country, oBars.Exchange, oBars.SymbolType, oBars.TickSize, oBars.Period, oBars.TradePeriodPC, oBars.GetDPMgr(), oBars.COTCmdtyData(), oBars.SeasonalityData(), True)
+        oDP.AddBarsToDP(oBars.NumRec, oBars.ArrOpen(), oBars.ArrHigh(), oBars.ArrLow(), oBars.ArrClose(), oBars.ArrVolume(), oBars.ArrDate(), oBars.ArrOpenInt(), False, True)
+        Dim dtInputs As DataTable = NNInputsTable()
+        dtInputs.Rows.Add(1, "(C + C[1]) / 2", "", 0, False, 0, CInt(enuAISignalType.enuBoth), CInt(enuAIMeasurementType.enuMeasurement))
+        dtInputs.Rows.Add(2, "C > C[1]", "", 0, False, 0, CInt(enuAISignalType.enuBoth), CInt(enuAIMeasurementType.enuBoolean))
+        Dim sRoot As String = OSVBA.CIDE.ScriptNameFix("AIData_NN1_")
+        Assert.True(modAIUtils.SaveInputScripts(dtInputs, "", "", sRoot, sRoot & "Input", "AIData", enuAIType.eNeuralNet, True, True, New HashSet(Of String)))
+
+        Dim colInputs As Collection = Nothing
+        modAIUtils.InitInputs(dtInputs, SystemParamsTable(), enuAIType.eNeuralNet, False, colInputs)
+        ' The measurement stays a measurement: it has no system to read.
+        Assert.Equal(enuAIMeasurementType.enuMeasurement, CType(colInputs(1), TypeInput).nType)
+        Assert.Null(CType(colInputs(1), TypeInput).oSystem)
+        Dim afData(,) As Single = Nothing
+        Assert.True(modAIUtils.UploadData(colInputs, "AIData", oDP, 1, oDP.NumRec - 1, sRoot & "Input", afData, Nothing, enuAIType.eNeuralNet, False, New SortedList()))
+
+        ' Closes 10 11 12 13 12 11 10 9 10 11: the mean of each close and the one before it, and whether it rose (1) or not.
+        Assert.Equal({10.5F, 11.5F, 12.5F, 12.5F, 11.5F, 10.5F, 9.5F, 9.5F, 10.5F}, Enumerable.Range(1, 9).Select(Function(n) afData(1, n)).ToArray())
+        Assert.Equal({1.0F, 1, 1, 0, 0, 0, 0, 1, 1}, Enumerable.Range(1, 9).Select(Function(n) afData(2, n)).ToArray())
+    End Sub
+
 End Class
