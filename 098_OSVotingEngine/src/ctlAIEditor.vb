@@ -76,6 +76,13 @@ Partial Public Class ctlAIEditor
 
 #Region " Windows Form Designer generated code "
 
+    Public Sub New()
+        MyBase.New()
+
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+    End Sub
 
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
