@@ -55,11 +55,11 @@ Public Enum enuTSTATS_Signal
 End Enum
 
 ''' <summary>
-''' The direction a voting advisor shows.
+''' The direction a voting advisor shows: the sign of the new order's signal (OSUtility enuSigSign), as the strategy manager hands it.
 ''' </summary>
 Public Enum enuAdvisorTypes
     ADVISOR_TYPE_BULLISH = 1
-    ADVISOR_TYPE_BEARISH = 2
+    ADVISOR_TYPE_BEARISH = -1
 End Enum
 
 ''' <summary>

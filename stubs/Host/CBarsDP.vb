@@ -610,8 +610,9 @@ Public Class CBarsDP
         Return Nothing
     End Function
 
+    ''' <summary>The symbol of the bars file, as the host hands it to a strategy's run.</summary>
     Public Overrides Function GetSymbolObject() As INSSymbol
-        Throw New NotSupportedException("the host stand-in has no symbol database")
+        Return New CHostSymbol(Me)
     End Function
     Public Overrides Function GetDPMgr() As IOTDPMgr
         Return New CHostDPMgr(msFolder)

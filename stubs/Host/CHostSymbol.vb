@@ -86,9 +86,10 @@ Public Class CHostSymbol
             Throw New NotSupportedException("the host stand-in has no symbol database")
         End Get
     End Property
+    ''' <summary>A stock is no commodity.</summary>
     Public ReadOnly Property Commodity() As String Implements INSSymbol.Commodity
         Get
-            Throw New NotSupportedException("the host stand-in has no symbol database")
+            Return String.Empty
         End Get
     End Property
     Public ReadOnly Property PriceFactor() As Double Implements INSSymbol.PriceFactor

@@ -11,12 +11,14 @@ Public Class HostRunTests
         Dim oOldErr As TextWriter = Console.Error
         Console.SetOut(oOut)
         Console.SetError(oOut)
+        Dim nResult As Integer
         Try
-            Assert.Equal(nExpected, Host.Program.Main(asArgs))
+            nResult = Host.Program.Main(asArgs)
         Finally
             Console.SetOut(oOld)
             Console.SetError(oOldErr)
         End Try
+        Assert.True(nExpected = nResult, "the host returned " & nResult & ": " & oOut.ToString())
         Return oOut.ToString()
     End Function
 
