@@ -57,13 +57,11 @@ Friend Class ctlBlockConfirmation
         
         Try
             If mdelAddParam Is Nothing Then
-                If Not CType(sender, RadioButton).Checked Then
-                    ' For the clicked button, which is unchecked here, this yields True; for the
-                    ' other two the sender test yields False.
-                    optAll.Checked = Not optAll.Checked AndAlso sender Is optAll
-                    optAny.Checked = Not optAny.Checked AndAlso sender Is optAny
-                    optPercent.Checked = Not optPercent.Checked AndAlso sender Is optPercent
-                End If
+                ' Set from the sender alone: Mono toggles a button with AutoCheck off before its
+                ' Click, so its Checked state says nothing here.
+                optAll.Checked = sender Is optAll
+                optAny.Checked = sender Is optAny
+                optPercent.Checked = sender Is optPercent
             Else
                 ' In finder mode the click reports the method field and leaves the current
                 ' selection as it is.

@@ -149,7 +149,7 @@ Friend Module StrategyRun
         End If
         OSUtility.modAppUtils.AppPath = sApp
         ' A plug-in keeps the host's user folder (where its strategies are).
-        If oPlugin Is Nothing Then OSUtility.modAppUtils.UserAppPath = Path.Combine(sApp, "User")
+        If oPlugin Is Nothing Then OSUtility.modAppUtils.UserAppPath = Path.Combine(sApp, "User") Else Directory.CreateDirectory(OSUtility.modAppUtils.UserAppPath)
         ' The profile the host has open.
         OSUtility.modUtilityMain.goProfileIni = New OSUtility.CIni(Path.Combine(sApp, "User", "Host.otp"), "INI")
         ' The profile's strategy manager (which the blocks ask about their strategy), where none is open: it holds no strategy.
