@@ -25,7 +25,9 @@ Public Class SystemsOptimizeTests
             End If
             dDate = dDate.AddDays(1)
         Loop
-        Directory.CreateDirectory(sFolder)
+        ' The plug-ins beside the bars, as the other tests have them: the first run starts the engine with them.
+        Directory.CreateDirectory(Path.Combine(sFolder, "Plugins"))
+        File.Copy(GetType(OSTurtle.CTurtleDualSMA).Assembly.Location, Path.Combine(sFolder, "Plugins", "OSTurtle.nsl.dll"), True)
         Dim sBars As String = Path.Combine(sFolder, "bars.csv")
         File.WriteAllLines(sBars, asLines)
         Return sBars
