@@ -11,37 +11,6 @@ Public Class BlockFormsTests
 
     Private Const DAILY As enuPeriodicity = enuPeriodicity.enuPeriodDaily
 
-    Private Shared mexDialog As Exception
-
-    ''' <summary>
-    ''' Runs oAction on the first shown form of class sClass once the message loop of a modal dialog goes idle (as
-    ''' FormsTests.WhenShown). A window still open after 20 seconds is closed, and the test fails with what it said.
-    ''' </summary>
-    Private Shared Sub WhenShown(ByVal sClass As String, ByVal oAction As Action(Of Form))
-        Dim oHandler As EventHandler = Nothing
-        Dim oTimer As New Timer With {.Interval = 20000}
-        oHandler = Sub(sender As Object, e As EventArgs)
-                       Dim oForm As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = sClass)
-                       If oForm Is Nothing Then Exit Sub
-                       RemoveHandler Application.Idle, oHandler
-                       AddHandler oForm.FormClosed, Sub() oTimer.Stop()
-                       Try
-                           oAction(oForm)
-                       Catch ex As Exception
-                           mexDialog = ex
-                           oForm.Close()
-                       End Try
-                   End Sub
-        AddHandler oTimer.Tick, Sub()
-                                    oTimer.Stop()
-                                    For Each oOpen As Form In Application.OpenForms.Cast(Of Form)().Reverse().ToList()
-                                        If mexDialog Is Nothing Then mexDialog = New TimeoutException(oOpen.GetType().Name & " left open: " & oOpen.Text & ": " & Convert.ToString(oOpen.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)?.GetValue(oOpen)) & " " & String.Join(" ", oOpen.Controls.Cast(Of Control)().Select(Function(c) c.Text)))
-                                        oOpen.Close()
-                                    Next
-                                End Sub
-        AddHandler Application.Idle, oHandler
-        oTimer.Start()
-    End Sub
     Private Shared moProfileDB As DAO.Database
     Private Shared moManager As CStrategyManager
 
@@ -136,13 +105,13 @@ Public Class BlockFormsTests
     ''' sDialog; the editor is closed with OK (its blocks' settings saved). Returns what the editor's EditSettingsEx returned.
     ''' </summary>
     Private Shared Function EditBlock(ByVal sStrategy As String, ByVal sBlock As String, ByVal sDialog As String, ByVal oAction As Action(Of Form)) As Boolean
-        mexDialog = Nothing
-        WhenShown("frmStrategyMain", Sub(oForm)
-                                                    WhenShown(sDialog, Sub(oDialog)
+        FormsTests.mexDialog = Nothing
+        FormsTests.WhenShown("frmStrategyMain", 20000, Sub(oForm)
+                                                    FormsTests.WhenShown(sDialog, 20000, Sub(oDialog)
                                                                                       Try
                                                                                           oAction(oDialog)
                                                                                       Catch ex As Exception
-                                                                                          mexDialog = ex
+                                                                                          FormsTests.mexDialog = ex
                                                                                           oDialog.Close()
                                                                                       End Try
                                                                                   End Sub)
@@ -150,7 +119,7 @@ Public Class BlockFormsTests
                                                     FormsTests.Find(Of Button)(oForm, "cmdOK").PerformClick()
                                                 End Sub)
         Dim bOK As Boolean = LoadStrategy(sStrategy).EditSettingsEx("Test", sStrategy, Nothing, Nothing)
-        If mexDialog IsNot Nothing Then Throw New Exception("dialog failed", mexDialog)
+        If FormsTests.mexDialog IsNot Nothing Then Throw New Exception("dialog failed", FormsTests.mexDialog)
         Return bOK
     End Function
 
@@ -189,9 +158,9 @@ Public Class BlockFormsTests
         Dim oSymbol As New Host.CHostSymbol(oBars)
         oStrategy.Analyze(oDP, DAILY, 1, 0, oDP.NumRec, False, tSettings, oSymbol, Nothing, oSignals, Nothing, Nothing)
         Dim asProbe() As String = Nothing
-        mexDialog = Nothing
-        WhenShown("frmStrategyMain", Sub(oForm)
-                                                    WhenShown(sProbe, Sub(oProbe)
+        FormsTests.mexDialog = Nothing
+        FormsTests.WhenShown("frmStrategyMain", 20000, Sub(oForm)
+                                                    FormsTests.WhenShown(sProbe, 20000, Sub(oProbe)
                                                                                      asProbe = Shown(oProbe).ToArray()
                                                                                      oProbe.Close()
                                                                                  End Sub)
@@ -199,7 +168,7 @@ Public Class BlockFormsTests
                                                     oForm.Close()
                                                 End Sub)
         oStrategy.ClickVote(1, 1, Path.GetFileNameWithoutExtension(sStrategy), "", oDP, Nothing, oSignals, tSettings, oSymbol, DAILY, 1, nRec, sStrategy)
-        If mexDialog IsNot Nothing Then Throw New Exception("probe failed", mexDialog)
+        If FormsTests.mexDialog IsNot Nothing Then Throw New Exception("probe failed", FormsTests.mexDialog)
         Return asProbe
     End Function
 

@@ -9,11 +9,16 @@ Public Class FormsTests
 
     ''' <summary>
     ''' Runs oAction on the first shown form of class sClass once the message loop of a modal dialog goes idle. A window
-    ''' still open after a minute (a message nobody answers) is closed, and the test fails with what it said.
+    ''' still open after nTimeout milliseconds (a minute where none is given; a message nobody answers) is closed, and the
+    ''' test fails with what it said.
     ''' </summary>
     Friend Shared Sub WhenShown(ByVal sClass As String, ByVal oAction As Action(Of Form))
+        WhenShown(sClass, 60000, oAction)
+    End Sub
+
+    Friend Shared Sub WhenShown(ByVal sClass As String, ByVal nTimeout As Integer, ByVal oAction As Action(Of Form))
         Dim oHandler As EventHandler = Nothing
-        Dim oTimer As New Timer With {.Interval = 60000}
+        Dim oTimer As New Timer With {.Interval = nTimeout}
         oHandler = Sub(sender As Object, e As EventArgs)
                        Dim oForm As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = sClass)
                        If oForm Is Nothing Then Exit Sub
@@ -37,7 +42,7 @@ Public Class FormsTests
         oTimer.Start()
     End Sub
 
-    Private Shared mexDialog As Exception
+    Friend Shared mexDialog As Exception
 
     Private Shared Manager As CStrategyManager
 
