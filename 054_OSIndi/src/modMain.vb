@@ -164,21 +164,27 @@ Friend Module modMain
     End Function
 
     ' TRIX: the one-bar rate of change in percent of the triple exponential average (EMA of EMA
-    ' of EMA, each over nPeriods), as indTrixMomentumCPP gives it.
+    ' of EMA, each over nPeriods).
     Friend Function indTrixCPP(ByRef fClose As Single, ByVal nPeriods As Integer, ByRef fTrix As Single, ByVal nNumRec As Integer) As Integer
-        Return indTrixMomentumCPP(fClose, nPeriods, fTrix, nNumRec)
+        If nNumRec <= 0 Or nPeriods <= 0 Then Return 0
+        Store(RateOfChange(EMA(EMA(EMA(Slice(fClose, nNumRec), nPeriods), nPeriods), nPeriods)), fTrix)
+        Return 1
     End Function
 
-    ' 100 * (T - T[1]) / T[1] of the triple exponential average T.
+    ' Momentum of the TRIX line: 100 * (TRIX - TRIX[1]) / TRIX[1].
     Friend Function indTrixMomentumCPP(ByRef fClose As Single, ByVal nPeriods As Integer, ByRef fTrixMomentum As Single, ByVal nNumRec As Integer) As Integer
         If nNumRec <= 0 Or nPeriods <= 0 Then Return 0
-        Dim afT() As Single = EMA(EMA(EMA(Slice(fClose, nNumRec), nPeriods), nPeriods), nPeriods)
-        Dim afOut(nNumRec - 1) As Single
-        For i As Integer = 1 To nNumRec - 1
+        Store(RateOfChange(RateOfChange(EMA(EMA(EMA(Slice(fClose, nNumRec), nPeriods), nPeriods), nPeriods))), fTrixMomentum)
+        Return 1
+    End Function
+
+    ' 100 * (T - T[1]) / T[1]; 0 on the first bar and where T[1] is 0.
+    Private Function RateOfChange(ByVal afT() As Single) As Single()
+        Dim afOut(afT.Length - 1) As Single
+        For i As Integer = 1 To afT.Length - 1
             If afT(i - 1) <> 0 Then afOut(i) = 100 * (afT(i) - afT(i - 1)) / afT(i - 1)
         Next
-        Store(afOut, fTrixMomentum)
-        Return 1
+        Return afOut
     End Function
 #End Region
 
@@ -442,7 +448,9 @@ Friend Module modMain
         Return VolumeIndex(fClose, fVolume, fPosVolume, nNumRec, 1)
     End Function
 
-    ' ((C - O) / (H - L)) * V summed over nPeriods; nType 1 gives the simple average instead.
+    ' The accumulation as a percentage of the period's volume, -100..100: 100 * sum of
+    ' ((C - O) / (H - L)) * V over sum of V, over nPeriods. nType 1 (the simple averages of both)
+    ' gives the same ratio.
     Friend Function indVolAccumulationCPP(ByRef fOpen As Single, ByRef fClose As Single, ByRef fHigh As Single, ByRef fLow As Single, ByRef fVolume As Single, ByVal nPeriods As Integer, ByRef fVolAccumulation As Single, ByVal nNumRec As Integer, ByVal nType As Integer) As Integer
         If nNumRec <= 0 Or nPeriods <= 0 Then Return 0
         Dim afO() As Single = Slice(fOpen, nNumRec), afC() As Single = Slice(fClose, nNumRec), afH() As Single = Slice(fHigh, nNumRec), afL() As Single = Slice(fLow, nNumRec), afV() As Single = Slice(fVolume, nNumRec)
@@ -450,12 +458,10 @@ Friend Module modMain
         For i As Integer = 0 To nNumRec - 1
             If afH(i) <> afL(i) Then afVac(i) = (afC(i) - afO(i)) / (afH(i) - afL(i)) * afV(i)
         Next
-        Dim afOut() As Single = SMA(afVac, nPeriods)
-        If nType <> 1 Then
-            For i As Integer = 0 To nNumRec - 1
-                afOut(i) *= nPeriods
-            Next
-        End If
+        Dim afOut() As Single = SMA(afVac, nPeriods), afVol() As Single = SMA(afV, nPeriods)
+        For i As Integer = 0 To nNumRec - 1
+            afOut(i) = If(afVol(i) = 0, 0, 100 * afOut(i) / afVol(i))
+        Next
         Store(afOut, fVolAccumulation)
         Return 1
     End Function

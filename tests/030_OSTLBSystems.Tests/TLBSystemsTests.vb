@@ -5,12 +5,13 @@
 ''' from 100 up to falling peaks (130, 126 ... 114, on records 5, 15 ... 45) and back, then a climb of
 ''' 3 a bar to 142 (records 50-64); five teeth from 142 down to rising troughs (110, 116 ... 134, on
 ''' records 70, 80 ... 110) and back, then a fall of 3 a bar. Each bar opens at the prior close and
-''' spans half a point past both; volume 10. So the peaks make a falling resistance line that the
-''' climb breaks upward, and the troughs a rising support line that the fall breaks downward.
+''' spans half a point past both; volume 10 unless given. So the peaks make a falling resistance
+''' line that the climb breaks upward, and the troughs a rising support line that the fall breaks
+''' downward.
 ''' </summary>
 Public Class TLBSystemsTests
 
-    Private Shared Function MakeBars() As String
+    Private Shared Function MakeBars(Optional ByVal nVolume As Integer = 10) As String
         Dim sPath As String = Path.Combine(Path.GetTempPath(), "OSTLBSystemsTests.bars.csv")
         Dim afClose As New List(Of Single)
         Dim fPrev, fOpen As Single
@@ -30,8 +31,8 @@ Public Class TLBSystemsTests
         For i As Integer = 0 To afClose.Count - 1
             fOpen = fPrev
             fPrev = afClose(i)
-            oLines.Add(String.Format(Globalization.CultureInfo.InvariantCulture, "{0:yyyy-MM-dd},{1:0.00},{2:0.00},{3:0.00},{4:0.00},10",
-                                     New Date(2020, 1, 1).AddDays(i), fOpen, Math.Max(fOpen, afClose(i)) + 0.5, Math.Min(fOpen, afClose(i)) - 0.5, afClose(i)))
+            oLines.Add(String.Format(Globalization.CultureInfo.InvariantCulture, "{0:yyyy-MM-dd},{1:0.00},{2:0.00},{3:0.00},{4:0.00},{5}",
+                                     New Date(2020, 1, 1).AddDays(i), fOpen, Math.Max(fOpen, afClose(i)) + 0.5, Math.Min(fOpen, afClose(i)) - 0.5, afClose(i), nVolume))
         Next
         File.WriteAllLines(sPath, oLines)
         Return sPath
@@ -116,11 +117,15 @@ Public Class TLBSystemsTests
 
     <Fact>
     Public Sub VolumeAccumulationSignalsBreaksOfLinesThatCrossZero()
-        Dim sOut As String = Run(New CSystemVACCTLB(), 10)
+        ' On a million a bar, the accumulation is a percentage of the period's volume. Records
+        ' 15-24: one rise of 5.2 on a range of 6.2, five such falls, four rises of 4.4 on 5.4:
+        ' 100 * (0.8387 - 4.1935 + 3.2593) / 10 = -0.9558.
+        Dim sOut As String = Host(0, "run", GetType(CSystemsLib).Assembly.Location, "CSystemVACCTLB", MakeBars(1000000), "Periods=10")
         Assert.Contains("CreateSignals: 3 signals", sOut)
-        Assert.Contains("rec   24  enuSignalsLong", sOut)
+        Assert.Contains("2020-01-25  rec   24  enuSignalsLong", sOut)
         Assert.Contains("rec   90  enuSignalsShort", sOut)
         Assert.Contains("rec   92  enuSignalsShort", sOut)
+        Assert.Contains("2020-01-25  -0.9558", sOut)
     End Sub
 
 End Class

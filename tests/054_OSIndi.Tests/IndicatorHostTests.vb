@@ -6,7 +6,7 @@ Public Class IndicatorHostTests
     ''' <summary>
     ''' Runs Host.exe with these arguments and returns what it printed; the exit code must be 0.
     ''' </summary>
-    Private Shared Function Host(ByVal ParamArray asArgs() As String) As String
+    Friend Shared Function Host(ByVal ParamArray asArgs() As String) As String
         Dim oOut As New IO.StringWriter()
         Dim oOld As IO.TextWriter = Console.Out
         Console.SetOut(oOut)
@@ -62,6 +62,26 @@ Public Class IndicatorHostTests
         ' 10.6875 ...; TRIX = 100 * (T - T[1]) / T[1]: 1.25, 3.0864, 2.3952.
         Dim sOut As String = Host("run", GetType(CTrix).Assembly.Location, "CTrix", EightBars(), "Periods=3").Replace(vbCrLf, vbLf)
         Assert.Contains("2020-01-01  0" & vbLf & "  2020-01-02  1.25" & vbLf & "  2020-01-03  3.0864" & vbLf & "  2020-01-04  2.3952" & vbLf, sOut)
+    End Sub
+
+    <Fact>
+    Public Sub TrixMomentumIsTheRateOfChangeOfTheTrixLine()
+        ' TRIX 0, 1.25, 3.0864, 2.3952 (above): 100 * (3.0864 - 1.25) / 1.25 = 146.9136, then
+        ' 100 * (2.3952 - 3.0864) / 3.0864 = -22.3952; the bar after a TRIX of 0 gets 0.
+        Dim sOut As String = Host("run", GetType(CTrixMomentum).Assembly.Location, "CTrixMomentum", EightBars(), "Periods=3").Replace(vbCrLf, vbLf)
+        Assert.Contains("2020-01-02  0" & vbLf & "  2020-01-03  146.9136" & vbLf & "  2020-01-04  -22.3952" & vbLf, sOut)
+    End Sub
+
+    <Fact>
+    Public Sub VolumeAccumulationIsAPercentageOfThePeriodsVolume()
+        ' (C - O) / (H - L) * V per bar: 1000, -1500, 1000, -1333.3, 5000 on volumes 1000, 3000,
+        ' 2000, 4000, 5000; over 3 bars 500 / 6000, -1833.3 / 9000, 4666.7 / 11000 in percent.
+        Dim sBars As String = IO.Path.Combine(IO.Path.GetTempPath(), "OSIndiTests.vacc.csv")
+        IO.File.WriteAllLines(sBars, {"Date,Open,High,Low,Close,Volume", "2020-01-01,10,12,10,12,1000", "2020-01-02,12,13,11,11,3000",
+                                      "2020-01-03,11,12,10,12,2000", "2020-01-04,11.5,12.5,11,11,4000", "2020-01-05,11,13,11,13,5000"})
+        Dim sOut As String = Host("run", GetType(CVolAccumulation).Assembly.Location, "CVolAccumulation", sBars, "Periods=3").Replace(vbCrLf, vbLf)
+        Assert.Contains("PlotFullIndicator recs 0..4" & vbLf & "    2020-01-01  0" & vbLf & "    2020-01-02  0" & vbLf & "    2020-01-03  8.3333" & vbLf &
+                        "    2020-01-04  -20.3704" & vbLf & "    2020-01-05  42.4242" & vbLf, sOut)
     End Sub
 
     <Fact>

@@ -181,6 +181,25 @@ Public Class SystemsTests
         Assert.Contains("CreateSignals: 0 signals", sOut)
     End Sub
 
+    <Fact>
+    Public Sub VolumeAccumulationBreakoutSignalsBeyondFiftyPercentOfThePeriodsVolume()
+        ' Bars of 100-101 closing at the high (+1) or the low (-1): ten alternating on 1000, five
+        ' up on 3000, ten down on 2000. Over 5 bars: +-20, then rec 10 3000 / 7000 = 42.9, rec 11
+        ' 5000 / 9000 = 55.6 (long), ... rec 18 -5000 / 11000 = -45.5, rec 19 -100 (short).
+        Dim sBars As String = Path.Combine(Path.GetTempPath(), "WelmeLorTests.vapb.csv")
+        Dim oLines As New List(Of String) From {"Date,Open,High,Low,Close,Volume"}
+        For i As Integer = 0 To 24
+            Dim bUp As Boolean = If(i < 10, i Mod 2 = 0, i < 15)
+            oLines.Add(String.Format(Globalization.CultureInfo.InvariantCulture, "{0:yyyy-MM-dd},{1},101,100,{2},{3}",
+                                     New Date(2020, 1, 1).AddDays(i), If(bUp, 100, 101), If(bUp, 101, 100), If(i < 10, 1000, If(i < 15, 3000, 2000))))
+        Next
+        File.WriteAllLines(sBars, oLines)
+        Dim sOut As String = Host("run", GetType(CSystemsLib).Assembly.Location, "CSystemVAPB", sBars, "Periods=5").Replace(vbCrLf, vbLf)
+        Assert.Matches("CreateSignals: 2 signals[^\n]*\n  2020-01-12  rec   11  enuSignalsLong\n  2020-01-20  rec   19  enuSignalsShort\n", sOut)
+        Assert.Contains("2020-01-10  -20" & vbLf & "    2020-01-11  42.8571" & vbLf & "    2020-01-12  55.5556" & vbLf, sOut)
+        Assert.Contains("2020-01-19  -45.4545" & vbLf & "    2020-01-20  -100" & vbLf, sOut)
+    End Sub
+
     ''' <summary>
     ''' Every other system the host can run on these bars gets through CreateSignals and CreatePlot.
     ''' </summary>
