@@ -40,6 +40,10 @@ Public Class CBarsDP
     Friend SessionCloseTime As TimeSpan
     ''' <summary>True for a provider CreateDP made, which its caller fills with bars.</summary>
     Private mbFillable As Boolean
+    ''' <summary>The files beside the bars file (see CHostSymbolFacts, CHostSeasonality, CHostCOTData); kept by the base bars.</summary>
+    Private moFacts As CHostSymbolFacts = CHostSymbolFacts.Stock
+    Private moSeasonality As CSeasonalityBase
+    Private moCOT As CCOTCommodityDataBase
 
     ''' <summary>An empty provider of sSymbol in oTimeframe, for the caller to fill.</summary>
     Friend Shared Function Empty(ByVal sSymbol As String, ByVal oTimeframe As IPeriod, ByVal sFolder As String) As CBarsDP
@@ -103,6 +107,11 @@ Public Class CBarsDP
         oDP.Ready()
         Dim sOptions As String = Path.Combine(oDP.msFolder, oDP.msSymbol & ".options.csv")
         If File.Exists(sOptions) Then oDP.OptionData = CHostOptionData.FromCsv(sOptions)
+        Dim sBeside As String = Path.Combine(oDP.msFolder, oDP.msSymbol)
+        If File.Exists(sBeside & ".symbol.txt") Then oDP.moFacts = CHostSymbolFacts.FromFile(sBeside & ".symbol.txt")
+        If File.Exists(sBeside & ".seasonality.csv") Then oDP.moSeasonality = CHostSeasonality.FromCsv(sBeside & ".seasonality.csv", oDP.msSymbol)
+        If File.Exists(sBeside & ".cot.csv") Then oDP.moCOT = CHostCOTData.FromCsv(sBeside & ".cot.csv", oDP.msSymbol)
+        If File.Exists(sBeside & ".positions.csv") Then OSUtility.modUtilityMain.goBrokerManager = CHostBroker.Manager(oDP, sBeside & ".positions.csv")
         Dim sPair As String = Path.Combine(oDP.msFolder, oDP.msSymbol & ".pair.csv")
         If File.Exists(sPair) Then
             oDP.IsPairTrader = True
@@ -251,7 +260,13 @@ Public Class CBarsDP
     End Property
     Public Overrides ReadOnly Property SymbolType() As enuSymbolType
         Get
-            Return enuSymbolType.enuSymbolTypeStock
+            Return moBase.moFacts.SymbolType
+        End Get
+    End Property
+    ''' <summary>The symbol's type, margin and price factor (NAME.symbol.txt).</summary>
+    Friend ReadOnly Property Facts() As CHostSymbolFacts
+        Get
+            Return moBase.moFacts
         End Get
     End Property
     Public Overrides ReadOnly Property Periodicity() As enuPeriodicity
@@ -601,13 +616,14 @@ Public Class CBarsDP
     End Sub
 
     ''' <summary>
-    ''' A bars file holds no COT or seasonality data.
+    ''' The COT reports of NAME.cot.csv and the seasonal curve of NAME.seasonality.csv beside the
+    ''' bars file; Nothing without the file.
     ''' </summary>
     Public Overrides Function COTCmdtyData() As CCOTCommodityDataBase
-        Return Nothing
+        Return moBase.moCOT
     End Function
     Public Overrides Function SeasonalityData() As CSeasonalityBase
-        Return Nothing
+        Return moBase.moSeasonality
     End Function
 
     ''' <summary>The symbol of the bars file, as the host hands it to a strategy's run.</summary>

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' The symbol of a bars file (INSSymbol), as the host hands it to a strategy's run: its name, country, exchange and type
-''' are the bars'. A stock traded in whole shares at its price (price factor, lot size, leverage and currency rate 1).
-''' The host stand-in has no symbol database, so the other members fail.
+''' are the bars', its margin and price factor those NAME.symbol.txt gives (CHostSymbolFacts; else a stock: price factor
+''' 1, no margin); lot size, leverage and currency rate 1. The host stand-in has no symbol database, so the other members fail.
 ''' </summary>
 Public Class CHostSymbol
     Implements INSSymbol
@@ -94,7 +94,7 @@ Public Class CHostSymbol
     End Property
     Public ReadOnly Property PriceFactor() As Double Implements INSSymbol.PriceFactor
         Get
-            Return 1
+            Return moDP.Facts.PriceFactor
         End Get
     End Property
     Public ReadOnly Property LotSize() As Double Implements INSSymbol.LotSize
@@ -104,7 +104,8 @@ Public Class CHostSymbol
     End Property
     Public ReadOnly Property Margin() As Double Implements INSSymbol.Margin
         Get
-            Throw New NotSupportedException("the host stand-in has no symbol database")
+            If moDP.Facts.Margin.HasValue Then Return moDP.Facts.Margin.Value
+            Throw New NotSupportedException("no margin of " & moDP.Symbol & " is given (" & moDP.Symbol & ".symbol.txt)")
         End Get
     End Property
     Public ReadOnly Property TypicalPrice() As Single Implements INSSymbol.TypicalPrice

@@ -142,7 +142,7 @@ Public Module Program
             Case "pattern"
                 RunPattern(CType(oObject, CPatternBase), oDP, oIndicators, oPlot)
             Case "simulation method"
-                RunSimulation(CType(oObject, CSimulationMethodBase), oDP, sBars)
+                CHostEquityRun.Run(CType(oObject, CSimulationMethodBase), oDP, sBars)
         End Select
         oPlot.Print(oDP)
         Return 0
@@ -176,7 +176,8 @@ Public Module Program
 
         If oIndicator.GetEntryFilterData(oData, oIndicators, afLong, afShort, bSeparate) Then
             Console.WriteLine("GetEntryFilterData: " & If(bSeparate, "long, short", "one array for long and short"))
-            For nRec As Integer = 0 To oDP.NumRec - 1
+            ' An indicator's data may end before the last bar (COT data ends with its last report).
+            For nRec As Integer = 0 To Math.Min(oDP.NumRec, afLong.Length) - 1
                 Console.WriteLine("  {0}  {1}{2}", oDP.DateText(nRec), Num(afLong(nRec)), If(bSeparate, "  " & Num(afShort(nRec)), ""))
             Next
         Else
@@ -256,49 +257,6 @@ Public Module Program
     Private Function DateText(ByVal oDP As CBarsDP, ByVal dDate As Date) As String
         Return dDate.ToString(If(oDP.Periodicity = enuPeriodicity.enuPeriodMinutes, "yyyy-MM-dd HH:mm", "yyyy-MM-dd"), CultureInfo.InvariantCulture)
     End Function
-
-    ''' <summary>
-    ''' The equity run's starting balance.
-    ''' </summary>
-    Private Const SIMULATION_EQUITY As Double = 100000
-
-    ''' <summary>
-    ''' As the host's equity run asks a simulation method to size each order in turn: the orders
-    ''' are the lines Date[,Time],Long|Short of NAME.orders.csv beside the bars file NAME.csv, each
-    ''' priced at its bar's close; the equity is the starting balance and the cash falls by what
-    ''' each order invests.
-    ''' </summary>
-    Private Sub RunSimulation(ByVal oMethod As CSimulationMethodBase, ByVal oDP As CBarsDP, ByVal sBars As String)
-        Dim sOrders As String = Path.Combine(Path.GetDirectoryName(Path.GetFullPath(sBars)), Path.GetFileNameWithoutExtension(sBars) & ".orders.csv")
-        If Not File.Exists(sOrders) Then Throw New HostException("orders file not found: " & sOrders)
-        Dim aoOrders As New List(Of CEquityOrder)
-        For Each sLine As String In File.ReadAllLines(sOrders).Where(Function(s) s.Trim() <> "")
-            Dim asField() As String = sLine.Split(","c)
-            Dim dDate As Date
-            Dim sSide As String = asField(asField.Length - 1).Trim().ToLowerInvariant()
-            If Not Date.TryParse(String.Join(" ", asField.Take(asField.Length - 1)), CultureInfo.InvariantCulture, DateTimeStyles.None, dDate) OrElse (sSide <> "long" AndAlso sSide <> "short") Then
-                Throw New HostException(sOrders & ": expected Date[,Time],Long|Short, not '" & sLine & "'")
-            End If
-            Dim nRec As Integer = oDP.FindRecordByDate(dDate)
-            If nRec < 0 OrElse oDP.Date(nRec) <> dDate Then Throw New HostException(sOrders & ": no bar at " & DateText(oDP, dDate))
-            aoOrders.Add(New CEquityOrder With {.nTradeID = aoOrders.Count + 1, .sSymbol = oDP.Symbol, .nSymbolType = oDP.SymbolType, .dDate = dDate, .dSigDate = dDate,
-                                                .bLong = (sSide = "long"), .bNewPosition = True, .fCurrentPrice = oDP.Close(nRec)})
-        Next
-
-        Dim aoAll() As CEquityOrder = aoOrders.ToArray()
-        Dim oParameters As New CEquityParameters With {.dblStartingBalance = SIMULATION_EQUITY, .sSymbol = oDP.Symbol, .nPeriodicity = oDP.Periodicity, .nCompression = oDP.Compression}
-        Dim oRun As New CEquityRunDetails With {.dCurrentEquity = SIMULATION_EQUITY, .dCurrentCash = SIMULATION_EQUITY, .dCurrentBP = SIMULATION_EQUITY}
-        Console.WriteLine("CalculateInvestment ({0} orders, equity {1}, position unit {2}):", aoAll.Length, Num(CSng(SIMULATION_EQUITY)), oMethod.PositionUnit)
-        For nOrder As Integer = 0 To aoAll.Length - 1
-            oRun.nEquityIndex = nOrder
-            oRun.dCurrentDate = aoAll(nOrder).dDate
-            Dim dInvestment As Double = oMethod.CalculateInvestment(oDP, oParameters, oRun, {aoAll(nOrder)}, 0, aoAll)
-            aoAll(nOrder).fInvestment = CSng(dInvestment)
-            oRun.dCurrentCash -= dInvestment
-            oRun.dCurrentInvested += dInvestment
-            Console.WriteLine("  order {0} {1} {2} at {3}: {4}", nOrder + 1, DateText(oDP, aoAll(nOrder).dDate), If(aoAll(nOrder).bLong, "long", "short"), Num(aoAll(nOrder).fCurrentPrice), dInvestment.ToString("0.##", CultureInfo.InvariantCulture))
-        Next
-    End Sub
 
     Private Sub PrintNoExitRun(ByVal nFirstEntry As Integer, ByVal nLastEntry As Integer)
         If nFirstEntry >= 0 AndAlso nLastEntry > nFirstEntry Then

@@ -1,46 +1,29 @@
 ''' <summary>
 ''' The seasonality data base of 027 (and 029, 074, 075, 100, 101) is built once, in EldeLin. The
-''' host derives its seasonal curve from it and hands it out with the bars (COTDPBase.SeasonalityData);
-''' OSIndi's Seasonality indicator reads the curve through it. The host's bars are a mock here,
-''' since the host stand-in's bars files hold no seasonal curve.
+''' host derives its seasonal curve from it (stubs/Host CHostSeasonality: NAME.seasonality.csv beside
+''' the bars) and hands it out with the bars (COTDPBase.SeasonalityData); OSIndi's Seasonality
+''' indicator reads the curve through it, run as the host runs it (Host.exe run).
 ''' </summary>
 Public Class SeasonalityTests
 
-    ''' <summary>A seasonal curve as the host keeps it for a commodity.</summary>
-    Private Class CSeasonCurve
-        Inherits CSeasonalityBase
-
-        Private ReadOnly mafData() As Single
-
-        Public Sub New(ByVal afData() As Single)
-            mafData = afData
-        End Sub
-
-        Public Overrides ReadOnly Property Data() As Single()
-            Get
-                Return mafData
-            End Get
-        End Property
-
-        Public Overrides ReadOnly Property NumRecs() As Integer
-            Get
-                Return mafData.Length
-            End Get
-        End Property
-
-        Public Overrides ReadOnly Property Commodity() As String
-            Get
-                Return "CORN"
-            End Get
-        End Property
-    End Class
-
-    Private Shared Function Bars(ByVal oSeason As CSeasonalityBase, ByVal adDates() As Date) As COTDPBase
-        Dim oDP As New Mock(Of COTDPBase)
-        oDP.Setup(Function(d) d.SeasonalityData()).Returns(oSeason)
-        oDP.SetupGet(Function(d) d.NumRec).Returns(adDates.Length)
-        oDP.Setup(Function(d) d.ArrDate()).Returns(adDates)
-        Return oDP.Object
+    ''' <summary>The indicator through the host on five bars, with the curve asCurve (Nothing: no curve file).</summary>
+    Private Shared Function Run(ByVal asCurve() As String) As String
+        Dim sDir As String = IO.Path.Combine(IO.Path.GetTempPath(), "VTBase80Seasonality")
+        IO.Directory.CreateDirectory(sDir)
+        Dim sBars As String = IO.Path.Combine(sDir, "CORN.csv")
+        IO.File.WriteAllLines(sBars, {"Date,Open,High,Low,Close,Volume"}.Concat(
+            {"2023-01-01", "2023-07-02", "2023-10-01", "2023-12-31", "2024-04-01"}.Select(Function(s) s & ",1,1,1,1,1")))
+        Dim sCurve As String = IO.Path.Combine(sDir, "CORN.seasonality.csv")
+        If asCurve Is Nothing Then IO.File.Delete(sCurve) Else IO.File.WriteAllLines(sCurve, asCurve)
+        Dim oOut As New IO.StringWriter()
+        Dim oOld As IO.TextWriter = Console.Out
+        Console.SetOut(oOut)
+        Try
+            Assert.Equal(0, Host.Program.Main({"run", GetType(OSIndi.CSeasonalityIndicator).Assembly.Location, "CSeasonalityIndicator", sBars}))
+        Finally
+            Console.SetOut(oOld)
+        End Try
+        Return oOut.ToString().Replace(vbCrLf, vbLf)
     End Function
 
     ''' <summary>
@@ -51,32 +34,14 @@ Public Class SeasonalityTests
     ''' </summary>
     <Fact>
     Public Sub TheIndicatorReadsTheHostsSeasonalCurveAtEachBarsDayOfTheYear()
-        Dim oSeason As New CSeasonCurve({10, 20, 30, 40, 50})
-        Dim oDP As COTDPBase = Bars(oSeason, {#1/1/2023#, #7/2/2023#, #10/1/2023#, #12/31/2023#, #4/1/2024#})
-        Dim oIndicator As INSIndicator = New OSIndi.CSeasonalityIndicator
-        Dim afLong() As Single = Nothing, afShort() As Single = Nothing
-        Dim bSeparate As Boolean = True
-
-        Assert.True(oIndicator.GetEntryFilterData(oDP, Nothing, afLong, afShort, bSeparate))
-
-        Assert.Equal({10.0F, 30.0F, 40.0F, 50.0F, 20.0F, 0.0F}, afLong)
-        Assert.Same(afLong, afShort)
-        Assert.False(bSeparate)
-        Dim oData As IOTSeasonalityData = oDP.SeasonalityData()
-        Assert.Equal("CORN", oData.Commodity)
-        Assert.Equal(5, oData.NumRecs)
+        Assert.Contains("one array for long and short" & vbLf & "  2023-01-01  10" & vbLf & "  2023-07-02  30" & vbLf &
+                        "  2023-10-01  40" & vbLf & "  2023-12-31  50" & vbLf & "  2024-04-01  20" & vbLf, Run({"Curve", "10", "20", "30", "40", "50"}))
     End Sub
 
     <Fact>
     Public Sub WithoutACurveOrWithAnEmptyOneThereIsNoIndicator()
-        Dim adDates() As Date = {#1/3/2023#, #1/4/2023#}
-        Dim afLong() As Single = {7}, afShort() As Single = {8}
-        Dim oIndicator As INSIndicator = New OSIndi.CSeasonalityIndicator
-
-        Assert.False(oIndicator.GetEntryFilterData(Bars(Nothing, adDates), Nothing, afLong, afShort, False))
-        Assert.False(oIndicator.GetEntryFilterData(Bars(New CSeasonCurve({}), adDates), Nothing, afLong, afShort, False))
-        Assert.Equal({7.0F}, afLong)
-        Assert.Equal({8.0F}, afShort)
+        Assert.Contains("GetEntryFilterData: returned False" & vbLf & "Plot:" & vbLf & "  (nothing plotted)", Run(Nothing))
+        Assert.Contains("GetEntryFilterData: returned False", Run({"Curve"}))
     End Sub
 
 End Class

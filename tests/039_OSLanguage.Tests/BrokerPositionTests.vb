@@ -1,49 +1,34 @@
-Imports Moq
-
 ' The position functions read the default broker of the broker manager that the host hands to
-' OSUtility (goBrokerManager); here the host's broker is a mock holding two open positions.
+' OSUtility (goBrokerManager): the host stand-in's paper broker, holding the positions of
+' NAME.positions.csv beside the bars, each priced at the last close of its symbol's bars.
 Public Class BrokerPositionTests
-
-    Private Shared Function Position(ByVal sSymbol As String, ByVal fQuantity As Single, ByVal dEntry As Double, ByVal dLast As Double, ByVal dPL As Double) As IPosition
-        Dim oPosition As New Mock(Of IPosition)
-        oPosition.SetupGet(Function(p) p.Symbol).Returns(sSymbol)
-        oPosition.SetupGet(Function(p) p.AggregateQuantity).Returns(fQuantity)
-        oPosition.SetupGet(Function(p) p.EntryPrice).Returns(dEntry)
-        oPosition.SetupGet(Function(p) p.LastPrice).Returns(dLast)
-        oPosition.SetupGet(Function(p) p.CurrentPL).Returns(dPL)
-        oPosition.SetupGet(Function(p) p.PriceFactor).Returns(1)
-        Return oPosition.Object
-    End Function
-
-    Private Shared Sub HostBroker(ByVal oPositions As List(Of IPosition))
-        Dim oAccount As New Mock(Of IAccount)
-        oAccount.SetupGet(Function(a) a.AccountName).Returns("Main")
-        Dim oCollection As New Mock(Of IPositionCollection)
-        oCollection.SetupGet(Function(c) c.SubPositionsByAccount("Main")).Returns(oPositions)
-        Dim oBroker As New Mock(Of IBrokerClient)
-        oBroker.SetupGet(Function(b) b.DefaultAccount).Returns(oAccount.Object)
-        oBroker.SetupGet(Function(b) b.OpenPositionCollection).Returns(oCollection.Object)
-        Dim oManager As New Mock(Of IBrokerManager)
-        oManager.SetupGet(Function(m) m.DefaultBroker).Returns(oBroker.Object)
-        OSUtility.modUtilityMain.goBrokerManager = oManager.Object
-    End Sub
 
     <Fact>
     Public Sub PositionFunctionsReadTheHostsDefaultBroker()
-        HostBroker(New List(Of IPosition) From {Position("IBM", 100, 50, 52.5, 250), Position("MSFT", -20, 300, 290, 200)})
+        Dim sDir As String = Path.GetTempPath()
+        ' MSFT39: a future (price factor 50, margin 5000) closing at 290.
+        File.WriteAllLines(Path.Combine(sDir, "MSFT39.csv"), {"2021-02-12,300,301,289,290,100"})
+        File.WriteAllLines(Path.Combine(sDir, "MSFT39.symbol.txt"), {"Type=Future", "Margin=5000", "PriceFactor=50"})
+        File.WriteAllLines(Path.Combine(sDir, "TST39.positions.csv"), {"Symbol,Quantity,EntryPrice", "TST39,100,50", "MSFT39,-20,300"})
+        OSUtility.modUtilityMain.goBrokerManager = Nothing
         Try
+            ' TST39 closes at 129 on its last bar.
+            LanguageTests.MakeBars()
             Assert.Equal(2, _modMain.PositionsTotal())
             Assert.Equal(1, _modMain.PositionsLong())
             Assert.Equal(1, _modMain.PositionsShort())
-            Assert.Equal("MSFT", _modMain.PositionsSymbol(1))
+            Assert.Equal("MSFT39", _modMain.PositionsSymbol(1))
             Assert.Equal(-20.0F, _modMain.PositionQuantity(1))
             Assert.Equal(50.0#, _modMain.PositionEntryPrice(0))
-            Assert.Equal(52.5#, _modMain.PositionLastPrice(0))
-            Assert.Equal(250.0#, _modMain.PositionCurrentPL(0))
-            ' 250 / 100 / 50 for the long one; the short one's gain of 200 on 20 at 300 stays positive.
-            Assert.Equal(0.05#, _modMain.PositionCurrentPLPerc(0), 10)
-            Assert.Equal(200.0# / 20 / 300, _modMain.PositionCurrentPLPerc(1), 10)
+            Assert.Equal(129.0#, _modMain.PositionLastPrice(0))
+            ' 100 x (129 - 50); 20 contracts x (300 - 290) x 50.
+            Assert.Equal(7900.0#, _modMain.PositionCurrentPL(0))
+            Assert.Equal(10000.0#, _modMain.PositionCurrentPL(1))
+            ' 7900 / 100 / 50 for the stock; the future's gain on its margin, 10000 / 20 / 5000, stays positive.
+            Assert.Equal(1.58#, _modMain.PositionCurrentPLPerc(0), 10)
+            Assert.Equal(0.1#, _modMain.PositionCurrentPLPerc(1), 10)
         Finally
+            File.Delete(Path.Combine(sDir, "TST39.positions.csv"))
             OSUtility.modUtilityMain.goBrokerManager = Nothing
         End Try
     End Sub

@@ -1,5 +1,5 @@
 // Runs the stand-in for the data vendor's stream and history servers: NanexxServer.exe <folder> <port>
-// serves the folder's files (see NanexxServer.cs) on 127.0.0.1 until Enter is pressed or the input ends.
+// serves the folder's files (see NanexxServer.cs) on 127.0.0.1 until it is stopped (killed).
 using System;
 
 static class Program
@@ -14,8 +14,7 @@ static class Program
 		NanexxServer oServer = new NanexxServer(asArgs[0], int.Parse(asArgs[1]));
 		oServer.Start();
 		Console.WriteLine("Serving {0} on 127.0.0.1:{1}", asArgs[0], oServer.Port);
-		Console.ReadLine();
-		oServer.Stop();
+		System.Threading.Thread.Sleep(System.Threading.Timeout.Infinite);
 		return 0;
 	}
 }
