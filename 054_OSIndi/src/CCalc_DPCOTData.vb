@@ -265,6 +265,10 @@ Public NotInheritable Class CCalc_DPCOTData
                             lNewWeeklyRec = lNewWeeklyRec + 1
                         End If
 
+                    ElseIf (dDate(lDPRec).Date < oData.Date(lDataRec).Date) Then
+                        ' A bar before the current report gets no value; the report waits for the
+                        ' bars that fall on or after its date.
+                        Exit Do
                     Else
                         lDataRec = lDataRec + 1
                     End If

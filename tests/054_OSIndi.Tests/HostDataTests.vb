@@ -21,7 +21,7 @@ Public Class HostDataTests
     End Function
 
     ''' <summary>
-    ''' Reports on the Tuesdays 2, 9, 16 and 23 Jan; each holds until the next, the last only ends the
+    ''' Reports on 3 Jan (the bar of 2 Jan, before it, gets none) and the Tuesdays 9, 16 and 23 Jan; each holds until the next, the last only ends the
     ''' one before, so the bar of 23 Jan has none. Net long commercial 100 - 250 = -150, 200 - 100 = 100,
     ''' 150 - 100 = 50; the COT index over 2 reports scales commercial - non-commercial - unreportable
     ''' (-150 - 180 + 10 = -320, 100 + 50 - 30 = 120, 50 + 10 + 10 = 70) between its low and high:
@@ -31,8 +31,9 @@ Public Class HostDataTests
     Public Sub COTIndicatorsReadTheReportsBesideTheBars()
         Dim sBars As String = Bars("WHEAT54", 16)
         IO.File.WriteAllLines(IO.Path.ChangeExtension(sBars, ".cot.csv"), {"Date,CommLong,CommShort,NonCommLong,NonCommShort,UnrepLong,UnrepShort",
-            "2024-01-02,100,250,300,120,50,60", "2024-01-09,200,100,100,150,70,40", "2024-01-16,150,100,90,100,10,20", "2024-01-23,1,1,1,1,1,1"})
+            "2024-01-03,100,250,300,120,50,60", "2024-01-09,200,100,100,150,70,40", "2024-01-16,150,100,90,100,10,20", "2024-01-23,1,1,1,1,1,1"})
         Dim sOut As String = IndicatorHostTests.Host("run", GetType(CCOTNetLongs).Assembly.Location, "CCOTNetLongs", sBars).Replace(vbCrLf, vbLf)
+        Assert.Contains("  2024-01-02  0" & vbLf & "  2024-01-03  -150" & vbLf, sOut)
         Assert.Contains("  2024-01-08  -150" & vbLf & "  2024-01-09  100" & vbLf, sOut)
         Assert.Contains("  2024-01-15  100" & vbLf & "  2024-01-16  50" & vbLf, sOut)
         Assert.Contains("  2024-01-22  50" & vbLf & "Plot:", sOut)
