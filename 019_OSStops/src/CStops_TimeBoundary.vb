@@ -127,8 +127,10 @@ Public Class CStops_TimeBoundary
 			bGot = oSignals.GetNextTrade(0, lTradeEnterRec, lTradeExitRec, lTradeVersion, nEntryBar, 0.0F, bLong)
 			While (bGot)
 				nExitRecNumber = -1
-				tExInfo.nExitBar = nExitRecNumber
+				tExInfo = New EldeLin.INSStops.TypeExitInfo
+				tExInfo.nExitBar = lTradeExitRec
 				Call CalculateExit(bLong, oDP, oIndicators, lTradeEnterRec, 0.0F, False, anLongAdvisor, anShortAdvisor, tExInfo)
+				If tExInfo.nSigExit = EldeLin.enuStops.enuStopTimeBoundary Then nExitRecNumber = tExInfo.nExitBar
 				If nExitRecNumber > 0 Then
 					Call PlotLine(nExitRecNumber, oDP.Close(lTradeEnterRec), nExitRecNumber, oDP.Close(nExitRecNumber), 0, arrPlotLines, arrPlotPrices, arrPlotCounts, arrPlotColors, lNumPlotLines)
 				End If

@@ -385,6 +385,19 @@ Partial Public Class CUtility
 
     End Sub
 
+    ''' <summary>
+    ''' Opens the address with its default handler: through shell32's ShellExecute (no verb) on
+    ''' Windows; where shell32 is missing (Mono on Linux, as CIni tells kernel32's absence) through
+    ''' the system's default handler, xdg-open.
+    ''' </summary>
+    Private Shared Sub OpenAddress(ByVal sAddress As String)
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then
+            ShellExecute(0, Nothing, sAddress, Nothing, Nothing, 1)
+        Else
+            Process.Start(New ProcessStartInfo("xdg-open", """" & sAddress & """") With {.UseShellExecute = False}).Dispose()
+        End If
+    End Sub
+
     ' *********************************************************************
     ' *********************************************************************
     Public Shared Sub JumpToWeb(ByVal sCustNumber As String, _
@@ -397,7 +410,6 @@ Partial Public Class CUtility
 
         Try
             Dim sAddress As String
-            Dim Ret As Integer
 
             sAddress = CIni.LoadStringFromIni(sPath, sSection, sItem, sDefault)
             ' The customer number is added only when the stored address ends in "custnum=", in any
@@ -407,8 +419,7 @@ Partial Public Class CUtility
                 sAddress = sAddress & sCustNumber
             End If
 
-            ' With no verb, ShellExecute opens the address with its default handler.
-            Ret = ShellExecute(0, Nothing, sAddress, Nothing, Nothing, 1)
+            OpenAddress(sAddress)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sErr)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sErr, False)
@@ -428,14 +439,13 @@ Partial Public Class CUtility
 
         Try
             Dim sAddress As String
-            Dim Ret As Integer
 
             sAddress = CIni.LoadStringFromIni(sPath, sSection, sItem, sDefault)
             ' sPage is always appended, so the stored address must end where the page name
             ' belongs.
             sAddress = sAddress & sPage
 
-            Ret = ShellExecute(0, Nothing, sAddress, Nothing, Nothing, 1)
+            OpenAddress(sAddress)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sErr)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sErr, False)
@@ -455,7 +465,6 @@ Partial Public Class CUtility
 
         Try
             Dim sAddress As String
-            Dim Ret As Integer
 
             sAddress = CIni.LoadStringFromIni(sPath, sSection, sItem, sDefault)
             ' The symbol is added only when the address ends in "symbol=", in any case.
@@ -463,7 +472,7 @@ Partial Public Class CUtility
                 sAddress = sAddress & sSymbol
             End If
 
-            Ret = ShellExecute(0, Nothing, sAddress, Nothing, Nothing, 1)
+            OpenAddress(sAddress)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sErr)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sErr, False)

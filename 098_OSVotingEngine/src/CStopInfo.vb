@@ -18,7 +18,7 @@ Public Class CStopInfo
     Private manEntryCalcOptions() As EldeLin.INSStops.enuEntryCalcOptions
     Private mabStopClose() As Boolean
     Private manStopNumParams() As Integer
-    Private mcolStopParams As ArrayList
+    Private mcolStopParams As New ArrayList
 
     Public Overrides Sub Dispose()
         Dim e As String = String.Empty

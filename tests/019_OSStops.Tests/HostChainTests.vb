@@ -53,8 +53,10 @@ Public Class HostChainTests
     End Sub
 
     ''' <summary>
-    ''' 5-minute bars 09:30..16:00 on Mon 2024-03-04 and Tue 03-05 (79 a day): with Minutes 5 each
-    ''' trade is closed at 15:55, five minutes before its session's close; the next one opens at 16:00.
+    ''' 5-minute bars 09:30..16:00 on Mon 2024-03-04 and Tue 03-05 (79 a day), closing 100 up 0.1 a
+    ''' bar: with Minutes 5 each trade is closed at 15:55, five minutes before its session's close; the
+    ''' next one opens at 16:00. The plot draws each closed trade's line at its exit bar, from the
+    ''' entry's close to the exit's.
     ''' </summary>
     <Fact>
     Public Sub TimeBoundaryClosesBeforeTheSessionEnds()
@@ -62,11 +64,14 @@ Public Class HostChainTests
         Dim oLines As New List(Of String) From {"Date,Time,Open,High,Low,Close,Volume"}
         For nRec As Integer = 0 To 157
             Dim dBar As Date = New Date(2024, 3, 4 + nRec \ 79, 9, 30, 0).AddMinutes(5 * (nRec Mod 79))
-            oLines.Add(String.Format(Globalization.CultureInfo.InvariantCulture, "{0:yyyy-MM-dd},{0:HH:mm},100,101,99,100,1000", dBar))
+            oLines.Add(String.Format(Globalization.CultureInfo.InvariantCulture, "{0:yyyy-MM-dd},{0:HH:mm},{1},{2},{3},{1},1000", dBar, 100 + nRec / 10, 101 + nRec / 10, 99 + nRec / 10))
         Next
         File.WriteAllLines(sPath, oLines)
-        Assert.Contains("  long  entry 2024-03-04 11:10 (rec 20) at 100: exit 2024-03-04 15:55 (rec 77) at level 0 [enuStopTimeBoundary]" & vbLf &
-                        "  short entry 2024-03-04 16:00 (rec 78) at 100: exit 2024-03-05 15:55 (rec 156) at level 0 [enuStopTimeBoundary]" & vbLf, Run("CStops_TimeBoundary", sPath))
+        Dim sOut As String = Run("CStops_TimeBoundary", sPath)
+        Assert.Contains("  long  entry 2024-03-04 11:10 (rec 20) at 102: exit 2024-03-04 15:55 (rec 77) at level 0 [enuStopTimeBoundary]" & vbLf &
+                        "  short entry 2024-03-04 16:00 (rec 78) at 107.8: exit 2024-03-05 15:55 (rec 156) at level 0 [enuStopTimeBoundary]" & vbLf, sOut)
+        Assert.Contains("Plot:" & vbLf & "  PlotPriceMultiPolyLine rec 77 at 102 to rec 77 at 107.7" & vbLf &
+                        "  PlotPriceMultiPolyLine rec 156 at 107.8 to rec 156 at 115.6" & vbLf, sOut)
     End Sub
 
 End Class

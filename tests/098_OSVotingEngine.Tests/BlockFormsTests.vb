@@ -134,7 +134,7 @@ Public Class BlockFormsTests
     End Sub
 
     ''' <summary>The bars as the engine's own data provider (its CDP), made as the host makes it for a strategy run (stubs/Host StrategyRun.EngineDP).</summary>
-    Private Shared Function EngineDP(ByVal oBars As Host.CBarsDP) As CDP
+    Friend Shared Function EngineDP(ByVal oBars As Host.CBarsDP) As CDP
         Dim oDP As New CDP()
         oDP.Initialize(oBars.Symbol, oBars.Country, oBars.Exchange, oBars.SymbolType, oBars.TickSize, oBars.Period, oBars.TradePeriodPC, oBars.GetDPMgr(), oBars.COTCmdtyData(), oBars.SeasonalityData(), True)
         oDP.ProfitData = oBars.ProfitData
