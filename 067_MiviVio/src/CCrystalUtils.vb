@@ -75,7 +75,7 @@ Public Class CCrystalUtils
     End Function
 
     ''' <summary>
-    ''' The schema must be embedded as a manifest resource named "&lt;assembly
+    ''' The schema must be embedded in this assembly as a manifest resource named "&lt;its
     ''' name&gt;.&lt;sSchemaName&gt;"; a different name gives no stream to read.
     ''' </summary>
     Friend Shared Sub SetFromXMLSchema(ByVal oDataset As DataSet, ByVal sSchemaName As String)
@@ -84,7 +84,7 @@ Public Class CCrystalUtils
         Dim oAssem As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly
         Dim objStream As Stream
 
-        Dim sResource As String = My.Application.Info.AssemblyName & "." & sSchemaName
+        Dim sResource As String = oAssem.GetName().Name & "." & sSchemaName
         objStream = oAssem.GetManifestResourceStream(sResource)
 
         oDataset.ReadXmlSchema(objStream)

@@ -72,15 +72,8 @@ Partial Public Class CSymbolList
     Private moSortCriteria As CCriteriaRule      'sort criteria of the list
     Private maoStartListsInfo As New Generic.List(Of CStartListInfo)     'static list of lists information
     Private moStartLists As CSymbolListCollection    'static list of lists
-    ''' <summary>
-    ''' Read without a Nothing check by CopyTo, the static-symbol methods and
-    ''' GetStaticSymbolsVB6.
-    ''' </summary>
-    Private moStaticSymbols As Generic.HashSet(Of String) 'static list of symbols
-    ''' <summary>
-    ''' CopyTo reads this without a Nothing check, so it must exist before a copy.
-    ''' </summary>
-    Private moCysaTroSymbols As Generic.Dictionary(Of String, TypeCysaTroSymbol)
+    Private moStaticSymbols As New Generic.HashSet(Of String) 'static list of symbols
+    Private moCysaTroSymbols As New Generic.Dictionary(Of String, TypeCysaTroSymbol)
 #End Region
 
 #Region " Shared Members "

@@ -202,6 +202,7 @@ Partial Public Class CSymbolListManager
                     oSymbolList.StartLists.Clear()
                     oSymbolList.StartListsInfo.Clear()
                     oSymbolList.CriteriaRules.Clear()
+                    oSymbolList.StaticSymbols.Clear()
 
                     ' Read the basic symbol list and script attributes from the root OmniScript node
                     Dim xmlOmniScriptNode As System.Xml.XmlNode = xmlOmniScript.SelectSingleNode("/OmniScript")
@@ -269,6 +270,11 @@ Partial Public Class CSymbolListManager
 
                     ' Read any saved criteria rules
                     LoadOmniScriptCriteriaRules(xmlOmniScript.SelectSingleNode("OmniScript/CriteriaRules"), oSymbolList, False)
+
+                    ' Read the static symbols the user added
+                    For Each xmlStaticSymbol As System.Xml.XmlElement In xmlOmniScript.SelectNodes("OmniScript/StaticSymbols/StaticSymbol[@symbol]")
+                        oSymbolList.StaticSymbols.Add(GetXMLValue(xmlStaticSymbol, "@symbol"))
+                    Next
 
                     ' Read any saved sort criteria
                     LoadOmniScriptSortCriteria(xmlOmniScript.SelectSingleNode("OmniScript/SortCriterias"), oSymbolList, False)

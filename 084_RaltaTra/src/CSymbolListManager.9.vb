@@ -250,6 +250,15 @@ Partial Class CSymbolListManager
                     AddSortCriteriaXML(oSymbolList.SortCriteria, oXmlStream)
                 End If
 
+                'Static symbols
+                .WriteStartElement("StaticSymbols")
+                For Each sSymbol As String In oSymbolList.StaticSymbols
+                    .WriteStartElement("StaticSymbol")
+                    .WriteAttributeString("symbol", sSymbol)
+                    .WriteEndElement() 'StaticSymbol Element
+                Next
+                .WriteEndElement() 'StaticSymbols Element
+
                 .WriteEndElement() 'SymbolList Element
 
                 If bIncludeStartDoc Then .WriteEndDocument()

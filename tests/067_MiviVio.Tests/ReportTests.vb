@@ -64,4 +64,46 @@ Public Class ReportTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The reports' data sets (their schemas embedded in the reporting engine) built in a process that a .NET program
+    ''' started: an application domain whose entry program is the host stand-in, which has loaded the reporting engine.
+    ''' </summary>
+    <Fact>
+    Public Sub TheSummaryAndDetailAreBuiltWhenTheHostStartedTheProcess()
+        Dim oDomain As AppDomain = AppDomain.CreateDomain("Host", Nothing, AppDomain.CurrentDomain.SetupInformation)
+        Try
+            ' What the host lists is not looked at.
+            oDomain.DoCallBack(AddressOf Quiet)
+            Assert.Equal(0, oDomain.ExecuteAssembly(GetType(Host.Program).Assembly.Location, {"list", GetType(CPerformanceSummary).Assembly.Location}))
+            oDomain.DoCallBack(AddressOf BuildReports)
+            Assert.Equal("Host", oDomain.GetData("entry"))
+            Assert.Equal("""Long"",""2"",""1"",""50"",""2.5"",""2.5"",""10"",""1"",""1"",""100"",""10"",""10"",""10"",""longs""", oDomain.GetData("summary"))
+            Assert.Equal(3, oDomain.GetData("detail trades"))
+        Finally
+            AppDomain.Unload(oDomain)
+        End Try
+    End Sub
+
+    Private Shared Sub Quiet()
+        Console.SetOut(TextWriter.Null)
+    End Sub
+
+    Private Shared Sub BuildReports()
+        AppDomain.CurrentDomain.SetData("entry", Reflection.Assembly.GetEntryAssembly().GetName().Name)
+        Using oDB As New ResultsDB("AAA", "BBB")
+            OrdersTests.SaveTrend(oDB)
+            Dim oSummary As New CPerformanceSummary(oDB.Results)
+            If oSummary.Initialize(enuScanList.enuScanListAll, ResultsDB.PROFILE, {"Trend"}, "Trend", enuPeriodicity.enuPeriodDaily, 1, oDB.Settings) Then
+                oSummary.LogStrategySummaryPerformance(Path.Combine(oDB.Dir, "summary.csv"), "Trend", enuTradeTypes.enuLongs, "longs")
+                AppDomain.CurrentDomain.SetData("summary", File.ReadAllText(Path.Combine(oDB.Dir, "summary.csv")).Trim())
+            End If
+            Dim oDetail As New CPerformanceDetail(oDB.Results)
+            If oDetail.Initialize(ResultsDB.PROFILE, "Trend", enuPeriodicity.enuPeriodDaily, 1, oDB.Settings) Then
+                Dim oSFData As New CSFData()
+                oDetail.GetReportData(oSFData)
+                AppDomain.CurrentDomain.SetData("detail trades", CType(oSFData.GetReportData()("BT Both"), SortedList)("NumberofTrades"))
+            End If
+        End Using
+    End Sub
+
 End Class

@@ -26,4 +26,53 @@ Public Class SymbolListTests
         Assert.Equal(oFolder.FolderID, oReloaded.FolderID)
     End Sub
 
+    <Fact>
+    Public Sub StaticSymbolsAddedAndRemovedAreThereWhenTheEngineStartsAgain()
+        Dim oEngine As New EngineSetup("AAA", "BBB", "CCC")
+        Dim oLanraFen As New CLanraFen
+        oLanraFen.Initialize("", enuSymbolType.enuSymbolTypeStock, False)
+        Dim oList As CSymbolList = goSymbolListManager.AddSymbolList(goSymbolListManager.AddFolder(goSymbolListManager.Folders), ILanraFenList.enuListType.enuCustomList, "")
+        Assert.True(goSymbolListManager.AddStaticSymbol(oList, {"AAA", "BBB", "CCC"}))
+        Assert.True(goSymbolListManager.DeleteStaticSymbol(oList, {"BBB"}))
+
+        oLanraFen.Initialize("", enuSymbolType.enuSymbolTypeStock, False)
+        Dim oReloaded As CSymbolList = goSymbolListManager.FindListByID(goSymbolListManager.Folders, oList.ListID)
+        Assert.NotSame(oList, oReloaded)
+        Assert.Equal(New String() {"AAA", "CCC"}, oReloaded.StaticSymbols.OrderBy(Function(s) s).ToArray())
+    End Sub
+
+    ''' <summary>
+    ''' A list comes back from the scan engine as a copy (its name, start list and static symbols; a change to the copy
+    ''' leaves the list); with analyzed lists only, each folder comes back with its analyzed lists alone.
+    ''' </summary>
+    <Fact>
+    Public Sub ListsComeBackAsCopiesAndAnalyzedOnlyLeavesOutTheOthers()
+        Dim oEngine As New EngineSetup("AAA", "BBB")
+        Dim oLanraFen As New CLanraFen
+        oLanraFen.Initialize("", enuSymbolType.enuSymbolTypeStock, False)
+        Dim oFolder As CSymbolListFolder = goSymbolListManager.AddFolder(goSymbolListManager.Folders)
+        Dim oList As CSymbolList = goSymbolListManager.AddSymbolList(oFolder, ILanraFenList.enuListType.enuCustomList, "")
+        Assert.True(goSymbolListManager.RenameList(oList, "Breakouts"))
+        Assert.True(goSymbolListManager.AddStartList(oList, "2"))
+        Assert.True(goSymbolListManager.AddStaticSymbol(oList, {"AAA"}))
+        goSymbolListManager.AddSymbolList(oFolder, ILanraFenList.enuListType.enuCustomList, "").IsAnalyzed = False
+
+        Dim oCopy As CSymbolList = oLanraFen.GetList(oList.ListID, False)
+        Assert.NotSame(oList, oCopy)
+        Assert.Equal("Breakouts", oCopy.ListName)
+        Assert.Equal("All Stocks", oCopy.StartLists.Item(0).ListName)
+        Assert.Equal(New String() {"AAA"}, oCopy.StaticSymbols.ToArray())
+        oCopy.AddStaticSymbol("BBB")
+        Assert.Equal(New String() {"AAA"}, oList.StaticSymbols.ToArray())
+
+        ' All Stocks and the second new list are not analyzed.
+        Dim asLists As New List(Of String)
+        For Each oAnalyzed As CSymbolListFolder In oLanraFen.GetLists(True)
+            For Each oAnalyzedList As CSymbolList In oAnalyzed.Lists
+                asLists.Add(oAnalyzed.FolderName & "/" & oAnalyzedList.ListName)
+            Next
+        Next
+        Assert.Equal(New String() {"My Symbols Lists/My Symbols", "Scans/All Scans", "New Folder/Breakouts"}, asLists.ToArray())
+    End Sub
+
 End Class
