@@ -159,8 +159,8 @@ Partial Public Class CIDE
         ' array.
         Try
 
-            ' Go through all directories
-            If nType = enumVBAScriptType.enuInvalid Then
+            ' Go through all directories (enuAny: the callers' "all scripts")
+            If nType = enumVBAScriptType.enuInvalid OrElse nType = enumVBAScriptType.enuAny Then
 
                 ' Go through all general directories
                 ReDim sFiles(-1)
@@ -169,16 +169,16 @@ Partial Public Class CIDE
                 If Directory.Exists(OSUtility.modAppUtils.UserAppPath & VBA_DIRECTORY) = False Then Return sFiles
 
                 ' GetDirectories returns full paths, so the Temp test below compares against the
-                ' full Temp path, ignoring case. StrComp gives 0 on a match, and any nonzero
-                ' result counts as True with Option Strict Off, so every folder except Temp is
-                ' read.
+                ' full Temp path, ignoring case, both in GetFullPath's form (on Mono, with '/').
+                ' StrComp gives 0 on a match, and any nonzero result counts as True with Option
+                ' Strict Off, so every folder except Temp is read.
                 sDirectories = Directory.GetDirectories(OSUtility.modAppUtils.UserAppPath & VBA_DIRECTORY)
 
                 ' Loop through the directories and get the general files
                 For nCount = 0 To sDirectories.Length - 1
 
                     ' On EVERY directory that is NOT the temp directory
-                    If StrComp(sDirectories(nCount), OSUtility.modAppUtils.UserAppPath & VBA_DIRECTORY & VBA_TEMPDIRECTORY, CompareMethod.Text) Then
+                    If StrComp(Path.GetFullPath(sDirectories(nCount)), Path.GetFullPath(OSUtility.modAppUtils.UserAppPath & VBA_DIRECTORY & VBA_TEMPDIRECTORY), CompareMethod.Text) Then
 
                         ' Get all the files, including the .vb files
                         sFilesLocal = GetScriptFiles(sDirectories(nCount), True)

@@ -22,7 +22,7 @@ Public Class frmIDE
     ''' Keyed by bare file name, so each name maps to only one path across all projects.
     ''' CreateNewFile refuses any name already present here.
     ''' </summary>
-    Private moFilePathTable As SortedList       ' full path is the value, and file name is the key
+    Private moFilePathTable As New SortedList   ' full path is the value, and file name is the key
     Private msSelectedNode As String
     ''' <summary>
     ''' Set to True whenever code is written to disk, a file is deleted, or Save As runs. Set back
@@ -33,7 +33,7 @@ Public Class frmIDE
     ''' An empty string means no file is loaded. Menu and key handlers read Length directly, so this
     ''' must be a string and not Nothing by the time they run.
     ''' </summary>
-    Private msFileName As String                ' name of the .vba file currently in the editor
+    Private msFileName As String = ""           ' name of the .vba file currently in the editor
     ''' <summary>
     ''' Baseline text for SaveCode's change test, updated on every load and save.
     ''' </summary>
@@ -1037,11 +1037,11 @@ Public Class frmIDE
             ' A folder is left out if it equals any script directory, equals Temp, or is a parent
             ' of a script directory. The trailing "\" in the StartsWith test keeps "...\Ab" from
             ' counting as the parent of "...\Abc\...". StartsWith is case-sensitive here, unlike
-            ' the StrComp tests.
+            ' the StrComp tests. Both sides are compared in GetFullPath's form (on Mono, with '/').
             For nScriptType = 1 To 30
-                bIgnore = bIgnore OrElse (StrComp(sPaths(i), sPath & CIDE.GetScriptDirectory(nScriptType, ""), CompareMethod.Text) = 0) _
-                    OrElse (StrComp(sPaths(i), sPath & "\Temp", CompareMethod.Text) = 0) _
-                    OrElse ((sPath & CIDE.GetScriptDirectory(nScriptType, "")).StartsWith(sPaths(i) & "\"))
+                bIgnore = bIgnore OrElse (StrComp(Path.GetFullPath(sPaths(i)), Path.GetFullPath(sPath & CIDE.GetScriptDirectory(nScriptType, "")), CompareMethod.Text) = 0) _
+                    OrElse (StrComp(Path.GetFullPath(sPaths(i)), Path.GetFullPath(sPath & "\Temp"), CompareMethod.Text) = 0) _
+                    OrElse (Path.GetFullPath(sPath & CIDE.GetScriptDirectory(nScriptType, "")).StartsWith(Path.GetFullPath(sPaths(i) & "\")))
             Next
 
             If Not bIgnore Then

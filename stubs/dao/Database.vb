@@ -93,6 +93,18 @@ Friend Class JetPlus
     End Function
 End Class
 
+''' <summary>Jet's reading of text put in a date column: a date as Jet's SQL writes it ('1/1/1970') becomes a stored date.</summary>
+<SqliteFunction(Name:="JETDATE", Arguments:=1, FuncType:=FunctionType.Scalar)>
+Friend Class JetDate
+    Inherits SqliteFunction
+    Public Overrides Function Invoke(ByVal args() As Object) As Object
+        Dim dValue As Date
+        If TypeOf args(0) Is String AndAlso Not Regex.IsMatch(CStr(args(0)), "^\d{4}-") AndAlso
+           Date.TryParse(CStr(args(0)), CultureInfo.GetCultureInfo("en-US"), DateTimeStyles.None, dValue) Then Return Database.FormatDate(dValue)
+        Return args(0)
+    End Function
+End Class
+
 Public Class DBEngineClass
     Inherits DBEngine
 End Class
@@ -112,6 +124,7 @@ Public Class Database
     Shared Sub New()
         SqliteFunction.RegisterFunction(GetType(JetLeft))
         SqliteFunction.RegisterFunction(GetType(JetPlus))
+        SqliteFunction.RegisterFunction(GetType(JetDate))
     End Sub
 
     Friend Sub New(ByVal sName As String, ByVal bReadOnly As Boolean)
@@ -416,7 +429,7 @@ Public Class Database
         Return String.Join("; ", asPost)
     End Function
 
-    ''' <summary>Makes Jet's functions (JETLEFT, JETPLUS) known to the SQLite connections opened after this call.</summary>
+    ''' <summary>Makes Jet's functions (JETLEFT, JETPLUS, JETDATE) known to the SQLite connections opened after this call.</summary>
     Public Shared Sub RegisterJetFunctions()
         ' The Shared Sub New has registered them once this runs.
     End Sub
@@ -432,7 +445,8 @@ Public Class Database
 
     ''' <summary>
     ''' CREATE TABLE and ALTER TABLE ADD: text columns compare without case as in Jet; a COUNTER column loses NOT NULL
-    ''' and an insert trigger (in asPost) numbers it. CREATE INDEX loses Jet's WITH options.
+    ''' and an insert trigger (in asPost) numbers it; a date column gets triggers that store text as Jet's dates (JETDATE).
+    ''' CREATE INDEX loses Jet's WITH options.
     ''' </summary>
     Private Shared Function TranslateCreate(ByVal sSQL As String, ByVal asPost As List(Of String)) As String
         Dim oIndex As Match = Regex.Match(sSQL, "^(\s*CREATE\s+(UNIQUE\s+)?INDEX\b.*?\))\s*WITH\b.*$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
@@ -441,9 +455,12 @@ Public Class Database
         ' the table and the constraint (SQLite's index names are the file's, Jet's the table's).
         Dim oKey As Match = Regex.Match(sSQL, "^\s*ALTER\s+TABLE\s+(\[[^\]]+\]|\w+)\s+ADD\s+CONSTRAINT\s+(\[[^\]]+\]|\w+)\s+(?:PRIMARY\s+KEY|UNIQUE)\s*(\(.*\))\s*$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
         If oKey.Success Then Return "CREATE UNIQUE INDEX [" & oKey.Groups(1).Value.Trim("["c, "]"c) & "_" & oKey.Groups(2).Value.Trim("["c, "]"c) & "] ON " & oKey.Groups(1).Value & " " & oKey.Groups(3).Value
-        Dim oAdd As Match = Regex.Match(sSQL, "^(\s*ALTER\s+TABLE\s+(?:\[[^\]]+\]|\w+)\s+ADD\s+(?:COLUMN\s+)?)(?!CONSTRAINT|PRIMARY)(.*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+        Dim oAdd As Match = Regex.Match(sSQL, "^(\s*ALTER\s+TABLE\s+(\[[^\]]+\]|\w+)\s+ADD\s+(?:COLUMN\s+)?)(?!CONSTRAINT|PRIMARY)(.*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
         If oAdd.Success Then ' SQLite adds a NOT NULL column only with a default: the rows it is added to hold the type's empty value
-            Return oAdd.Groups(1).Value & ColumnDef(oAdd.Groups(2).Value, Nothing, True)
+            Dim sDate As String = Nothing
+            TranslateCreate = oAdd.Groups(1).Value & ColumnDef(oAdd.Groups(3).Value, Nothing, sDate, True)
+            AddDateTriggers(oAdd.Groups(2).Value.Trim("["c, "]"c), sDate, asPost)
+            Return TranslateCreate
         End If
         ' A column's type binds no values in SQLite, so changing it (as TEXT to MEMO) has nothing to do.
         If Regex.IsMatch(sSQL, "^\s*ALTER\s+TABLE\s+(\[[^\]]+\]|\w+)\s+ALTER\s+COLUMN\b", RegexOptions.IgnoreCase) Then Return "SELECT 0"
@@ -454,10 +471,11 @@ Public Class Database
         Dim sBody As String = oCreate.Groups(2).Value
         For n As Integer = 0 To sBody.Length
             If n = sBody.Length OrElse (sBody(n) = ","c AndAlso nDepth = 0) Then
-                Dim sCounter As String = Nothing
-                asParts.Add(ColumnDef(sBody.Substring(nStart, n - nStart), sCounter))
+                Dim sCounter As String = Nothing, sDate As String = Nothing
+                asParts.Add(ColumnDef(sBody.Substring(nStart, n - nStart), sCounter, sDate))
+                Dim sTable As String = oCreate.Groups(1).Value.Trim("["c, "]"c)
+                AddDateTriggers(sTable, sDate, asPost)
                 If sCounter IsNot Nothing Then
-                    Dim sTable As String = oCreate.Groups(1).Value.Trim("["c, "]"c)
                     asPost.Add("CREATE TRIGGER [" & sTable & "_" & sCounter & "_COUNTER] AFTER INSERT ON [" & sTable & "] WHEN NEW.[" & sCounter & "] IS NULL BEGIN " &
                                "UPDATE [" & sTable & "] SET [" & sCounter & "] = (SELECT IFNULL(MAX([" & sCounter & "]), 0) + 1 FROM [" & sTable & "]) WHERE rowid = NEW.rowid; END")
                 End If
@@ -471,7 +489,17 @@ Public Class Database
         Return "CREATE TABLE " & oCreate.Groups(1).Value & " (" & String.Join(",", asParts) & ")"
     End Function
 
-    Private Shared Function ColumnDef(ByVal sDef As String, ByRef sCounter As String, Optional ByVal bAdded As Boolean = False) As String
+    ''' <summary>After an insert, and an update of the column, text that JETDATE reads as a date is stored as one.</summary>
+    Private Shared Sub AddDateTriggers(ByVal sTable As String, ByVal sColumn As String, ByVal asPost As List(Of String))
+        If sColumn Is Nothing Then Return
+        For Each sEvent As String In {"INSERT", "UPDATE"}
+            asPost.Add("CREATE TRIGGER [" & sTable & "_" & sColumn & "_" & sEvent & "_DATE] AFTER " & sEvent & CStr(IIf(sEvent = "UPDATE", " OF [" & sColumn & "]", "")) &
+                       " ON [" & sTable & "] WHEN JETDATE(NEW.[" & sColumn & "]) IS NOT NEW.[" & sColumn & "] BEGIN " &
+                       "UPDATE [" & sTable & "] SET [" & sColumn & "] = JETDATE(NEW.[" & sColumn & "]) WHERE rowid = NEW.rowid; END")
+        Next
+    End Sub
+
+    Private Shared Function ColumnDef(ByVal sDef As String, ByRef sCounter As String, ByRef sDate As String, Optional ByVal bAdded As Boolean = False) As String
         Dim oColumn As Match = Regex.Match(sDef, "^(\s*(\[[^\]]+\]|\w+)\s+)(\w+)(\s*\([\d\s,]*\))?(.*)$", RegexOptions.Singleline)
         If Not oColumn.Success OrElse Regex.IsMatch(oColumn.Groups(2).Value, "^(CONSTRAINT|PRIMARY|UNIQUE|FOREIGN|CHECK)$", RegexOptions.IgnoreCase) Then Return sDef
         Dim sType As String = oColumn.Groups(3).Value.ToUpperInvariant()
@@ -482,6 +510,7 @@ Public Class Database
            (FieldType(sType) = DataTypeEnum.dbBoolean OrElse (bAdded AndAlso Regex.IsMatch(sRest, "\bNOT\s+NULL\b", RegexOptions.IgnoreCase))) Then
             sRest &= CStr(IIf(FieldType(sType) = DataTypeEnum.dbText OrElse FieldType(sType) = DataTypeEnum.dbMemo, " DEFAULT ('')", " DEFAULT (0)"))
         End If
+        If FieldType(sType) = DataTypeEnum.dbDate Then sDate = oColumn.Groups(2).Value.Trim("["c, "]"c)
         If sType = "COUNTER" OrElse sType = "AUTOINCREMENT" OrElse sType = "IDENTITY" Then
             sCounter = oColumn.Groups(2).Value.Trim("["c, "]"c)
             sRest = Regex.Replace(sRest, "\bNOT\s+NULL\b", "", RegexOptions.IgnoreCase)

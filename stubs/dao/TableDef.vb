@@ -75,7 +75,11 @@ Public Class Fields
     End Sub
 
     Public Overrides Sub Delete(ByVal Name As String)
-        If moTable IsNot Nothing AndAlso moTable.moDB IsNot Nothing Then moTable.moDB.Run("ALTER TABLE [" & moTable.Name & "] DROP COLUMN [" & Name & "]", Nothing)
+        If moTable IsNot Nothing AndAlso moTable.moDB IsNot Nothing Then
+            ' A date column's triggers (Database.AddDateTriggers) go first: SQLite drops no column a trigger names.
+            moTable.moDB.Run("DROP TRIGGER IF EXISTS [" & moTable.Name & "_" & Name & "_INSERT_DATE]; DROP TRIGGER IF EXISTS [" & moTable.Name & "_" & Name & "_UPDATE_DATE]", Nothing)
+            moTable.moDB.Run("ALTER TABLE [" & moTable.Name & "] DROP COLUMN [" & Name & "]", Nothing)
+        End If
         MyBase.Delete(Name)
     End Sub
 End Class

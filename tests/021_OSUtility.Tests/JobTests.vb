@@ -187,6 +187,41 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub JetDateTextInADateColumnIsStoredAndReadAsADate()
+        SetDBEngine()
+        Dim sPath As String = TempPath("Dates.otd")
+        File.WriteAllBytes(sPath, New Byte() {})
+        Using oConn As New CADOConnection(CADOConnection.FormatDSNJET(sPath))
+            oConn.Open()
+            oConn.ExecuteNonQuery("CREATE TABLE [T] ([N] INT, [Tested] DATE NOT NULL, [Note] TEXT(50))")
+            oConn.ExecuteNonQuery("INSERT INTO [T] ([N], [Tested], [Note]) VALUES (1, '1/1/1970', '1/1/1970')")
+            oConn.ExecuteNonQuery("INSERT INTO [T] ([N], [Tested], [Note]) VALUES (2, '1/1/1970', '')")
+            oConn.ExecuteNonQuery("UPDATE [T] SET [Tested] = '2/3/2021 4:05:06 PM' WHERE [N] = 2")
+            Using oReader As Common.DbDataReader = oConn.GetDataReader("SELECT [Tested], [Note] FROM [T] ORDER BY [N]")
+                Assert.True(oReader.Read())
+                Assert.Equal(#1/1/1970#, oReader("Tested"))
+                ' A text column keeps the text.
+                Assert.Equal("1/1/1970", oReader("Note"))
+                Assert.True(oReader.Read())
+                Assert.Equal(#2/3/2021 4:05:06 PM#, oReader("Tested"))
+            End Using
+            oConn.Close()
+        End Using
+
+        ' The date column made again through DAO (deleted, then appended) takes such text as dates too.
+        Dim oDB As DAO.Database = New DAO.DBEngine().OpenDatabase(sPath)
+        modDBUtils.DAOCreateField(oDB, "T", "Tested", DAO.DataTypeEnum.dbDate, False, Nothing)
+        oDB.Execute("UPDATE [T] SET [Tested] = '12/31/1999'")
+        oDB.Close()
+        Using oConn As New CADOConnection(CADOConnection.FormatDSNJET(sPath))
+            oConn.Open()
+            Dim dtRows As DataTable = oConn.GetDataTable("SELECT [Tested] FROM [T]", "T")
+            Assert.Equal({#12/31/1999#, #12/31/1999#}, dtRows.Rows.Cast(Of DataRow)().Select(Function(r) CDate(r("Tested"))))
+            oConn.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub InetGetsPostsAndDownloadsFromALocalServer()
         Dim nPort As Integer = 18000 + New Random().Next(2000)
         Dim sBase As String = "http://127.0.0.1:" & nPort & "/"

@@ -64,7 +64,7 @@ Public Class GAServerTests
     End Sub
 
     <Fact>
-    Public Sub RunUploadsInputStatsThatAutoInputsDownload()
+    Public Sub RunUploadsInputStatsThatAutoInputsDownloadAndPickByRank()
         Dim colGenes As Collection = Nothing
         ' The inputs are of the kinds whose statistics are shared (the dynamic ones).
         Dim sPath As String = GARunTests.MakeStrategy("GA1", colGenes, enuAIMeasurementType.enuDynamicComb)
@@ -84,16 +84,30 @@ Public Class GAServerTests
             Next
             Assert.Equal(New String() {"X1", "X2", "X3"}, moServer.InputStats.Select(Function(o) o.Input).OrderBy(Function(x) x).ToArray())
 
-            ' Automatic inputs first download the shared inputs into the strategy's tracking
-            ' table; replacing inputs then needs OSVBA (060), which does not build yet.
-            Assert.ThrowsAny(Of Exception)(Sub() oGA.DoAutoInputs(colGenes, Sub(sStrategy As String, sUniqueID As String, colInputs As SortedList(Of String, CInputTracking)) Return))
+            ' Other runs shared three inputs this GA lacks (no two alike). The GA's own inputs have no
+            ' scripts, so all are replaced on the long side; with room for two and none to explore,
+            ' automatic inputs try the two ranked best (profit change) and add them.
+            For Each oInput In {Tuple.Create("ADX", 0.5), Tuple.Create("CCI", 2.0), Tuple.Create("RSI", 1.0)}
+                moServer.InputStats.Add(New Global.GaltaTo.CGaltaToServer.CInputStats With {.TableID = 2, .RunID = 2, .IsLong = True, .Input = oInput.Item1,
+                    .Symbol = "", .Condition = "", .InputType = CInt(enuAIMeasurementType.enuDynamicComb), .DeltaPPT = oInput.Item2})
+            Next
+            oGA.AutoInputsMaxInputs = 2
+            oGA.AutoInputsNumInputReplacement = 0
+            Dim asTried() As String = Nothing
+            oGA.DoAutoInputs(colGenes, Sub(sStrategy As String, sUniqueID As String, colInputs As SortedList(Of String, CInputTracking)) asTried = colInputs.Values.Select(Function(o) o.msInput).ToArray())
+
+            Assert.Equal(New String() {"CCI", "RSI"}, asTried.OrderBy(Function(x) x).ToArray())
             Using oConn As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Data Source=" & sPath)
                 oConn.Open()
-                Dim dtTracking As DataTable = oConn.GetDataTable("SELECT [Input], [InputHash], [ServerNumRunsPPT] FROM [GA1" & CInputTracking.INPUT_TRACKING_TABLE & "] ORDER BY [Input]", "GA1" & CInputTracking.INPUT_TRACKING_TABLE)
-                Assert.Equal(3, dtTracking.Rows.Count)
-                Assert.Equal("X1", CStr(dtTracking.Rows(0)("Input")))
-                Assert.Equal(1, CInt(dtTracking.Rows(0)("ServerNumRunsPPT")))
-                Assert.Equal(CInputTracking.CalculateInputHash("X1", "", "", enuAIMeasurementType.enuDynamicComb, True), CStr(dtTracking.Rows(0)("InputHash")))
+                Dim dtTracking As DataTable = oConn.GetDataTable("SELECT [Input], [InputHash], [ServerNumRunsPPT], [DateTested] FROM [GA1" & CInputTracking.INPUT_TRACKING_TABLE & "] ORDER BY [Input]", "GA1" & CInputTracking.INPUT_TRACKING_TABLE)
+                Assert.Equal(6, dtTracking.Rows.Count)
+                Assert.Equal("X1", CStr(dtTracking.Rows(3)("Input")))
+                Assert.Equal(1, CInt(dtTracking.Rows(3)("ServerNumRunsPPT")))
+                Assert.Equal(CInputTracking.CalculateInputHash("X1", "", "", enuAIMeasurementType.enuDynamicComb, True), CStr(dtTracking.Rows(3)("InputHash")))
+                ' An input not yet tested holds DateTested 1/1/1970, read back as a date.
+                Assert.Equal(#1/1/1970#, CDate(dtTracking.Rows(0)("DateTested")))
+                Dim dtGenes As DataTable = oConn.GetDataTable("SELECT [Measurement] FROM [GA1" & CGeneticAlgorithm.GENES_TABLE & "]", "GA1" & CGeneticAlgorithm.GENES_TABLE)
+                Assert.Equal(New String() {"CCI", "RSI", "X1", "X2", "X3"}, dtGenes.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("Measurement"))).OrderBy(Function(x) x).ToArray())
                 oConn.Close()
             End Using
         Finally
