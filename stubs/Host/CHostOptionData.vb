@@ -130,6 +130,12 @@ Public Class CHostOptionData
         End Get
     End Property
     Public Property SortField() As IOptionable.enuSortingField Implements IOptionable.SortField
+    ''' <summary>
+    ''' The engine sorts the chain at the last price whenever its data provider takes bars (a copy of it too); the
+    ''' host holds no chain (HasChain False), so there is nothing to sort.
+    ''' </summary>
+    Public Sub Sort(ByVal fStockPrice As Single, ByVal oComparer As IComparer, ByVal bForceSort As Boolean) Implements IOptionable.Sort
+    End Sub
     Public Property LastUpdated() As Date Implements IOptionable.LastUpdated
     Public Property MostRecentQuoteTime() As Date Implements IOptionable.MostRecentQuoteTime
 
@@ -140,9 +146,6 @@ Public Class CHostOptionData
         End Get
     End Property
     Public Sub LoadHistChain(ByVal oCallList As SortedList(Of Date, IOption()), ByVal oPutList As SortedList(Of Date, IOption())) Implements IOptionable.LoadHistChain
-        Throw New NotSupportedException(NOT_SUPPLIED)
-    End Sub
-    Public Sub Sort(ByVal fStockPrice As Single, ByVal oComparer As IComparer, ByVal bForceSort As Boolean) Implements IOptionable.Sort
         Throw New NotSupportedException(NOT_SUPPLIED)
     End Sub
     Public Sub SortHistorical() Implements IOptionable.SortHistorical

@@ -21,6 +21,7 @@ Public Class CPlotRecorder
 
     Private ReadOnly moCalls As New List(Of CPlotCall)
     Private ReadOnly moChart As IOTGraphManager
+    Private ReadOnly moDP As CBarsDP
 
     Public Sub New()
     End Sub
@@ -30,6 +31,7 @@ Public Class CPlotRecorder
     ''' </summary>
     Public Sub New(ByVal oDP As CBarsDP)
         moChart = CHostChart.Create(oDP)
+        moDP = oDP
     End Sub
 
     Public Overrides ReadOnly Property GraphManager() As IOTGraphManager
@@ -100,6 +102,22 @@ Public Class CPlotRecorder
             For k As Integer = 0 To anNumPoints(i) - 2
                 RecordLine("PlotPriceMultiPolyLine", CInt(afX(i, k)), afY(i, k), CInt(afX(i, k + 1)), afY(i, k + 1))
             Next
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The signals of the price panel as the plot places them: a buy (its bit set) at its bar's low, else a sell at its bar's high.
+    ''' </summary>
+    Public Overrides Sub PlotPriceSignals(ByVal oSignals As CSignalsExBase)
+        Dim anRecs() As Integer = oSignals.ArrRecordNumbers
+        Dim anSignals() As enuSignals = oSignals.ArrSignals
+        Dim anZones() As enuPCDChartZone = oSignals.ArrZone
+        For i As Integer = 0 To oSignals.NumberOfSignals - 1
+            If anZones(i) <> enuPCDChartZone.enuChartZonePricePlot Then Continue For
+            Dim nSignal As enuSignals = If((anSignals(i) And enuSignals.enuSignalsLong) = enuSignals.enuSignalsLong, enuSignals.enuSignalsLong, enuSignals.enuSignalsShort)
+            If (anSignals(i) And nSignal) <> nSignal Then Continue For
+            moCalls.Add(New CPlotCall With {.Name = "PlotPriceSignals", .StartRec = anRecs(i), .Text = nSignal.ToString(),
+                                            .Values = {If(nSignal = enuSignals.enuSignalsLong, moDP.Low(anRecs(i)), moDP.High(anRecs(i)))}})
         Next
     End Sub
 

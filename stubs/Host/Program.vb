@@ -7,7 +7,8 @@
 ' OSUtility's CSignals and OSGraphs' CSystemPlot, whose
 ' drawing calls it records in place of a chart (CPlotRecorder), on a chart that answers only
 ' the geometry plug-ins ask of it (CHostChart). Strategy blocks it runs as a strategy through
-' their library's own voting engine (StrategyRun). It authorizes no product and leaves CSecurity
+' their library's own voting engine (StrategyRun), and an indicator it hands the vote line of the
+' chart's strategy run so ("Chart Strategy="). It authorizes no product and leaves CSecurity
 ' as it is.
 '
 '   Host.exe list <assembly>
@@ -123,6 +124,8 @@ Public Module Program
         Dim oPlottable As CPlottableBase = CType(oObject, CPlottableBase)
         ' No symbol of its own: the plug-in works on the chart's bars.
         oPlottable.SetSymbol("", "", "", enuSymbolType.enuSymbolTypeNotSet)
+        ' An indicator is handed the vote line of the chart's strategy ("Chart Strategy=<engine assembly>:<blocks>").
+        Dim oVoteLine As CVoteLineBase = If(sKind = "indicator", StrategyRun.ChartVoteLine(oPlottable, sBars, asParams), Nothing)
         SetParameters(oPlottable, asParams)
 
         Console.WriteLine("{0} ""{1}"" ({2}) on {3}: {4} bars {5}..{6}", sKind, oPlottable.Name, oType.FullName,
@@ -136,7 +139,7 @@ Public Module Program
             Case "system"
                 RunSystem(CType(oObject, IOTSystem), oDP, oIndicators, oPlot)
             Case "indicator"
-                RunIndicator(CType(oObject, INSIndicator), oDP, oIndicators, oPlot)
+                RunIndicator(CType(oObject, INSIndicator), oDP, oIndicators, oPlot, oVoteLine)
             Case "stop"
                 RunStop(CType(oObject, INSStops), oDP, oIndicators, oPlot)
             Case "pattern"
@@ -167,7 +170,7 @@ Public Module Program
         Console.WriteLine("CreatePlot:")
     End Sub
 
-    Private Sub RunIndicator(ByVal oIndicator As INSIndicator, ByVal oDP As CBarsDP, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotExBase)
+    Private Sub RunIndicator(ByVal oIndicator As INSIndicator, ByVal oDP As CBarsDP, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotExBase, ByVal oVoteLine As CVoteLineBase)
         Dim afLong() As Single = Nothing
         Dim afShort() As Single = Nothing
         Dim bSeparate As Boolean
@@ -184,7 +187,7 @@ Public Module Program
             Console.WriteLine("GetEntryFilterData: returned False")
         End If
 
-        oIndicator.Plot(oData, oIndicators, oPlot, Nothing)
+        oIndicator.Plot(oData, oIndicators, oPlot, oVoteLine)
         Console.WriteLine("Plot:")
     End Sub
 
@@ -360,7 +363,7 @@ Public Module Program
     ''' <summary>
     ''' Loads a plug-in library after setting up what the host owns.
     ''' </summary>
-    Private Function LoadLibrary(ByVal sPath As String) As Assembly
+    Friend Function LoadLibrary(ByVal sPath As String) As Assembly
         If Not File.Exists(sPath) Then Throw New HostException("assembly not found: " & sPath)
         If Not mbHostReady Then
             modMain.goMouse = New CHostMouse()

@@ -6,26 +6,66 @@
 ''' strategy, each block taking the signals of the one before it, or of the blocks "ID.Inputs=" names in their order (a
 ''' branch of the flowchart: "B3.Inputs=B2,B1"); the strategy file is NAME.ots beside the bars file
 ''' NAME.csv (made when missing), each block keeping its settings there under its ID B1, B2... Parameters are the names of a
-''' block's parameter list joined by dots ("MV2C.Enabled=True", "MV2C.Periods 1.DefaultValue=5"). Each block's tracks and
-''' voted signals are printed, and the trades of an orders block.
+''' block's parameter list joined by dots ("MV2C.Enabled=True", "MV2C.Periods 1.DefaultValue=5"). As the strategy manager
+''' loads a strategy, the host's script IDE compiles its scripts (a Filter block's conditions). Each block's tracks and
+''' voted signals are printed, and the trades of an orders block. The last block's signals are the vote line the host
+''' hands a chart's indicators (ChartVoteLine) and the voting signals the host application answers (VotingSignals).
 ''' </summary>
-Friend Module StrategyRun
+Public Module StrategyRun
 
     Friend Function Run(ByVal oAssembly As Assembly, ByVal asBlocks() As String, ByVal sBars As String, ByVal asParams() As String) As Integer
+        RunStrategy(oAssembly, asBlocks, CBarsDP.FromCsv(sBars), Path.GetDirectoryName(Path.GetFullPath(sBars)), Path.ChangeExtension(Path.GetFullPath(sBars), ".ots"), asParams, True)
+        Return 0
+    End Function
+
+    ''' <summary>
+    ''' The voting signals of the strategy (the blocks joined by "+", with the settings of the strategy file sStrategy and
+    ''' the parameters asParams, as Run takes them) run on the bars (the files beside them in sFolder) by the voting engine
+    ''' of sEngine, as Run runs it: the last block's signals. Nothing is printed.
+    ''' </summary>
+    Public Function VotingSignals(ByVal sEngine As String, ByVal sBlocks As String, ByVal oDP As CBarsDP, ByVal sFolder As String, ByVal sStrategy As String, ByVal asParams() As String) As CVotingSignalsBase
+        Return RunStrategy(LoadLibrary(sEngine), sBlocks.Split("+"c), oDP, sFolder, sStrategy, asParams, False)
+    End Function
+
+    ''' <summary>
+    ''' The vote line of the chart's strategy, which the host hands the indicators of the chart: the strategy named by the
+    ''' parameter "Chart Strategy=&lt;engine assembly&gt;:&lt;blocks&gt;" (the blocks joined by "+", as Run takes them), run on
+    ''' the bars as Run runs it, is the last block's signals. The plug-in's parameters are those of asParams it has; the
+    ''' others are the strategy's. Nothing where no chart strategy is named.
+    ''' </summary>
+    Friend Function ChartVoteLine(ByVal oPlottable As CPlottableBase, ByVal sBars As String, ByRef asParams() As String) As CVoteLineBase
+        Const CHART_STRATEGY As String = "Chart Strategy="
+        Dim sStrategy As String = asParams.FirstOrDefault(Function(s) s.Trim().StartsWith(CHART_STRATEGY, StringComparison.OrdinalIgnoreCase))
+        If sStrategy Is Nothing Then Return Nothing
+        sStrategy = sStrategy.Trim().Substring(CHART_STRATEGY.Length)
+        Dim nColon As Integer = sStrategy.LastIndexOf(":"c)
+        If nColon <= 0 Then Throw New HostException("expected Chart Strategy=<engine assembly>:<blocks>, not '" & sStrategy & "'")
+        Dim sEngine As String = sStrategy.Substring(0, nColon).Trim()
+
+        Dim asNames() As String = Enumerable.Range(0, oPlottable.NumParameters).Select(Function(i) oPlottable.ParameterName(i)).ToArray()
+        Dim asOwn() As String = asParams.Where(Function(s) s.LastIndexOf("="c) > 0 AndAlso asNames.Contains(s.Substring(0, s.LastIndexOf("="c)).Trim(), StringComparer.OrdinalIgnoreCase)).ToArray()
+        Dim asStrategy() As String = asParams.Where(Function(s) Not asOwn.Contains(s) AndAlso Not s.Trim().StartsWith(CHART_STRATEGY, StringComparison.OrdinalIgnoreCase)).ToArray()
+        asParams = asOwn
+        Return RunStrategy(LoadLibrary(sEngine), sStrategy.Substring(nColon + 1).Split("+"c), CBarsDP.FromCsv(sBars), Path.GetDirectoryName(Path.GetFullPath(sBars)), Path.ChangeExtension(Path.GetFullPath(sBars), ".ots"), asStrategy, True)
+    End Function
+
+    ''' <summary>
+    ''' Runs the blocks as a strategy on the bars (the files beside them in sFolder), printing what each produced where
+    ''' bPrint; the last block's signals.
+    ''' </summary>
+    Private Function RunStrategy(ByVal oAssembly As Assembly, ByVal asBlocks() As String, ByVal oDP As CBarsDP, ByVal sFolder As String, ByVal sStrategy As String, ByVal asParams() As String, ByVal bPrint As Boolean) As CVotingSignalsBase
         Dim tEngine As Type = oAssembly.GetTypes().FirstOrDefault(Function(t) t.Name = "CVotingEngineLib")
         If tEngine Is Nothing Then Throw New HostException(oAssembly.GetName().Name & " holds no voting engine (CVotingEngineLib) to run its strategy blocks")
-        Dim oDP As CBarsDP = CBarsDP.FromCsv(sBars)
         ' No one is at the screen: the blocks' message boxes are written out and answered.
         CHostMessageBoxes.Answer()
         ' One point of the bars is one unit of profit.
         oDP.ProfitData = New OSUtility.CProfitData() With {.PriceFactor = 1}
-        StartEngine(oAssembly, tEngine, Path.GetDirectoryName(Path.GetFullPath(sBars)))
+        StartEngine(oAssembly, tEngine, sFolder)
         ' The option data of the symbols, from the files beside the bars.
-        OSUtility.modUtilityMain.goOptionsTelvoDexager = CHostOptionsManager.Create(Path.GetDirectoryName(Path.GetFullPath(sBars)))
+        OSUtility.modUtilityMain.goOptionsTelvoDexager = CHostOptionsManager.Create(sFolder)
         ' The blocks get the bars as the host's data provider for a strategy: the engine's own.
         Dim oEngineDP As COTDPBase = EngineDP(tEngine, oDP)
 
-        Dim sStrategy As String = Path.ChangeExtension(Path.GetFullPath(sBars), ".ots")
         ' The strategy's results (what its blocks keep per symbol, such as a system's optimised parameters), as the engine
         ' keeps them (CStrategyMain: its results manager on the host's results database).
         Dim oResults As Object = ResultsManager(tEngine, sStrategy)
@@ -46,7 +86,10 @@ Friend Module StrategyRun
             colInputs(sPair.Substring(0, sPair.IndexOf("."c)).Trim()) = sPair.Substring(sPair.IndexOf("="c) + 1).Split(","c).Select(Function(s) s.Trim()).ToArray()
             colUsed.Add(sPair)
         Next
-        Console.WriteLine("strategy {0} on {1}: {2} bars {3}..{4}", Path.GetFileName(sStrategy), Path.GetFileName(sBars), oDP.NumRec, oDP.DateText(0), oDP.DateText(oDP.NumRec - 1))
+        If bPrint Then Console.WriteLine("strategy {0} on {1}: {2} bars {3}..{4}", Path.GetFileName(sStrategy), oDP.Symbol & ".csv", oDP.NumRec, oDP.DateText(0), oDP.DateText(oDP.NumRec - 1))
+        ' The host has the script IDE up: a block's scripts (a Filter block's conditions) are made as it loads.
+        Dim oIDE As ICIDE = ScriptIDE(tEngine)
+        Dim aoBlocks As New List(Of CStrategyBlockBase)
         For nBlock As Integer = 0 To asBlocks.Length - 1
             Dim sProgID As String = tEngine.Namespace & "." & asBlocks(nBlock).Trim()
             Dim oBlock As CStrategyBlockBase = CType(tEngine.InvokeMember("CreateStrategyBlock", BindingFlags.InvokeMethod Or BindingFlags.Public Or BindingFlags.Static, Nothing, Nothing, New Object() {oAssembly.Location, sProgID}), CStrategyBlockBase)
@@ -56,7 +99,10 @@ Friend Module StrategyRun
             Call New OSUtility.CIni(sStrategy, oBlock.UniqueID).Dispose()
             oBlock.LoadSettings(sStrategy, "", "", "")
             SetParameters(oBlock, asParams, colUsed)
-
+            aoBlocks.Add(oBlock)
+        Next
+        CompileStrategy(oIDE, sStrategy, aoBlocks)
+        For Each oBlock As CStrategyBlockBase In aoBlocks
             Dim aoInputs() As CVotingSignalsBase = If(oBefore Is Nothing, {}, {oBefore})
             If colInputs.ContainsKey(oBlock.UniqueID) Then
                 aoInputs = colInputs(oBlock.UniqueID).Select(Function(s) If(colDone.ContainsKey(s), colDone(s), Nothing)).ToArray()
@@ -71,14 +117,40 @@ Friend Module StrategyRun
             Next
             Dim oResult As CVotingResultBase = CType(oResults.GetResult(oBlock.UniqueID, oDP.Symbol, oDP.Country, oDP.Exchange, oDP.SymbolType), CVotingResultBase)
             oBlock.Analyze(oEngineDP, oDP.Periodicity, oDP.Compression, 0, oDP.NumRec, False, tSettings, Nothing, oResult, oSignals, Nothing, Nothing)
-            PrintSignals(oBlock, oSignals, oDP, tSettings.dBTEndDate)
+            If bPrint Then PrintSignals(oBlock, oSignals, oDP, tSettings.dBTEndDate)
             oBefore = oSignals
             colDone(oBlock.UniqueID) = oSignals
         Next
         Dim asUnused() As String = asParams.Where(Function(s) Not colUsed.Contains(s)).ToArray()
         If asUnused.Length > 0 Then Throw New HostException("no block has the parameter " & String.Join(", ", asUnused))
-        Return 0
+        Return oBefore
     End Function
+
+    ''' <summary>
+    ''' The script IDE of the engine's library (OSVBA's CIDE.GetInstance, which compiles the user's scripts as it comes up);
+    ''' Nothing where the engine uses none.
+    ''' </summary>
+    Private Function ScriptIDE(ByVal tEngine As Type) As ICIDE
+        Dim oName As AssemblyName = tEngine.Assembly.GetReferencedAssemblies().FirstOrDefault(Function(n) n.Name = "OSVBA")
+        If oName Is Nothing Then Return Nothing
+        Return CType(Assembly.Load(oName).GetType("OSVBA.CIDE").InvokeMember("GetInstance", BindingFlags.InvokeMethod Or BindingFlags.Public Or BindingFlags.Static, Nothing, Nothing, Nothing), ICIDE)
+    End Function
+
+    ''' <summary>
+    ''' As the strategy manager loads a strategy: its scripts' project (the strategy's name) is compiled when the IDE finds it
+    ''' older than the blocks' settings (the latest, to the second), and the scripts bind to the new build. Compile errors
+    ''' are the user's and stop the run.
+    ''' </summary>
+    Private Sub CompileStrategy(ByVal oIDE As ICIDE, ByVal sStrategy As String, ByVal aoBlocks As List(Of CStrategyBlockBase))
+        If oIDE Is Nothing Then Return
+        Dim sName As String = Path.GetFileNameWithoutExtension(sStrategy)
+        Dim dSettings As Date = OSUtility.modDBUtils.RoundDateToSeconds(aoBlocks.Max(Function(o) o.SettingsDate))
+        Dim sErrors As String = ""
+        If Not CBool(CObj(oIDE).MustCompileProject(sName, enuVBACompileProject.enuCompileStrategies, True, dSettings, New List(Of String))) Then Return
+        If Not oIDE.Compile(enuVBACompileProject.enuCompileStrategies, sName, False, False, False, False, dSettings, sErrors) Then
+            Throw New HostException("compile errors in strategy " & sName & ": " & sErrors)
+        End If
+    End Sub
 
     ''' <summary>
     ''' The bars as the voting engine's data provider (its CDP), made as the engine clones one

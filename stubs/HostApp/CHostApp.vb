@@ -4,11 +4,12 @@
 ''' CHostWalkForward), both work on this one running application. It keeps what the controls ask
 ''' of it and no more: the open profile (a file Profiles\NAME.ini under the application folder:
 ''' [Profile] Date, Mode, Periodicity, Compression, ChartBars, FloatingBackTestPeriod,
-''' LimitDataToFTBTPeriod; [Symbols] one SYMBOL= line each), its charts, the mode, the focus-list
-''' filter, a weekday trade calendar, INI files, the queue of commands, and the bars of each symbol
-''' read from Data\SYMBOL.csv under the application folder by the host stand-in's CBarsDP. It
-''' downloads, analyzes and trades nothing: a command runs by being taken off the queue, and a
-''' data service is only noted.
+''' LimitDataToFTBTPeriod; [Symbols] one SYMBOL= line each; [Strategy NAME] its strategies), its
+''' charts, the mode, the focus-list filter, a weekday trade calendar, INI files, the queue of
+''' commands, and the bars of each symbol read from Data\SYMBOL.csv under the application folder by
+''' the host stand-in's CBarsDP. A strategy of the profile runs through the voting engine as the host
+''' stand-in runs it (RunStrategy). It downloads and trades nothing: a command runs by being taken
+''' off the queue, and a data service is only noted.
 ''' </summary>
 Public Class CHostApp
 
@@ -232,6 +233,25 @@ Public Class CHostApp
             Case Else : Return ""
         End Select
         Return fValue.ToString(Globalization.CultureInfo.InvariantCulture)
+    End Function
+
+    ''' <summary>
+    ''' Runs a strategy of the open profile on the symbol's bars in that timeframe through the voting engine the
+    ''' application keeps in Dlls (OSVotingEngine.dll), as the host stand-in's run runs strategy blocks, and returns the
+    ''' voting signals of its last block. The profile names a strategy's blocks and their parameters in its section
+    ''' [Strategy NAME]: Blocks=Block+Block..., then name=value lines as the host stand-in's run takes them; the strategy's
+    ''' settings are kept in Strategies\NAME.ots under the application folder, and the plug-ins and option data beside the
+    ''' bars in Data. Nothing with no profile open, no such strategy or no bars.
+    ''' </summary>
+    Public Function RunStrategy(ByVal sStrategy As String, ByVal sSymbol As String, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As CVotingSignalsBase
+        If ProfileName = "" Then Return Nothing
+        Dim oSection As KeyDataCollection = New FileIniDataParser().ReadFile(ProfilePath(ProfileName)).Sections("Strategy " & sStrategy)
+        Dim oDP As CBarsDP = GetDP(sSymbol, nPeriodicity, nCompression)
+        If oSection Is Nothing OrElse oSection("Blocks") Is Nothing OrElse oDP Is Nothing Then Return Nothing
+        Dim asParams() As String = oSection.Where(Function(k) k.KeyName <> "Blocks").Select(Function(k) k.KeyName & "=" & k.Value).ToArray()
+        Directory.CreateDirectory(Path.Combine(AppPath, "Strategies"))
+        Return StrategyRun.VotingSignals(Path.Combine(AppPath, "Dlls", "OSVotingEngine.dll"), oSection("Blocks"), oDP, Path.Combine(AppPath, "Data"),
+                                         Path.Combine(AppPath, "Strategies", sStrategy & ".ots"), asParams)
     End Function
 
     ''' <summary>

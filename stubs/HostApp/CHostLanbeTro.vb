@@ -67,8 +67,11 @@ Public Class CHostLanbeTro
         moApp.Compression = nCompression
     End Sub
 
+    ''' <summary>
+    ''' The voting signals of the open profile's strategy run on the symbol's bars in that timeframe (see CHostApp.RunStrategy).
+    ''' </summary>
     Public Function GetVotingSignals(ByVal sStrategy As String, ByVal sSymbol As String, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As INSVotingSignals Implements IOTLanbeTro.GetVotingSignals
-        Throw New NotSupportedException("GetVotingSignals")
+        Return moApp.RunStrategy(sStrategy, sSymbol, nPeriodicity, nCompression)
     End Function
 
     Public Sub ReplaceChart(ByVal sSymbol As String, ByVal bRequireInProfile As Boolean, ByVal bAddIfNotInProfile As Boolean) Implements IOTLanbeTro.ReplaceChart

@@ -84,6 +84,44 @@ Public Class IndicatorHostTests
                         "    2020-01-04  -20.3704" & vbLf & "    2020-01-05  42.4242" & vbLf, sOut)
     End Sub
 
+    ''' <summary>
+    ''' Runs the indicator on ten daily bars (open = close, high and low half a point off) with the chart's strategy named (the voting engine's
+    ''' blocks): MV2C at periods 1 and 3 goes short on 2024-01-05 (12), long on 2024-01-11 (10) and exits on 2024-01-12.
+    ''' </summary>
+    Private Shared Function WithChartStrategy(ByVal sIndicator As String, ByVal sBlocks As String, ByVal ParamArray asParams() As String) As String
+        Dim sDir As String = IO.Path.Combine(IO.Path.GetTempPath(), "OSIndiTests.strategy." & sIndicator)
+        IO.Directory.CreateDirectory(sDir)
+        IO.File.WriteAllLines(IO.Path.Combine(sDir, "bars.csv"), {"Date,Open,High,Low,Close,Volume"}.Concat({10, 11, 12, 13, 12, 11, 10, 9, 10, 11}.Select(
+                              Function(n, i) String.Format("{0:yyyy-MM-dd},{1},{1}.5,{2}.5,{1},100", New Date(2024, 1, 1).AddDays(i + 2 * (i \ 5)), n, n - 1))))
+        Return Host({"run", GetType(CSimpleMovAvg).Assembly.Location, sIndicator, IO.Path.Combine(sDir, "bars.csv"),
+                     "Chart Strategy=" & GetType(OSVotingEngine.CVotingEngineLib).Assembly.Location & ":" & sBlocks,
+                     "MV2C.Enabled=True", "MV2C.Periods 1.DefaultValue=1", "MV2C.Periods 2.DefaultValue=3"}.Concat(asParams).ToArray())
+    End Function
+
+    <Fact>
+    Public Sub EquityCurveFollowsTheOrdersOfTheChartStrategy()
+        Dim sOut As String = WithChartStrategy("CEquityCurve", "CBlockSystemTesting+CBlockVoting+CBlockStops", "Opening Balance=1000")
+        Dim sCurve As String = sOut.Substring(sOut.IndexOf("PlotFullIndicator recs 0..9"))
+        Assert.Contains("2024-01-05  1000" & vbLf, sCurve.Replace(vbCrLf, vbLf))
+        ' All the equity goes into each trade: at its exit a long has made it exit / entry times itself, a short 2 - exit / entry.
+        Dim oTrades = Text.RegularExpressions.Regex.Matches(sOut, "(Long|Short)\s+entry \S+\s+rec\s+\d+\s+(\S+)\s+exit (\S+)\s+rec\s+\d+\s+(\S+)")
+        Assert.Equal(2, oTrades.Count)
+        Dim fEquity As Double = 1000
+        For Each oTrade As Text.RegularExpressions.Match In oTrades
+            Dim fRatio As Double = Double.Parse(oTrade.Groups(4).Value, Globalization.CultureInfo.InvariantCulture) / Double.Parse(oTrade.Groups(2).Value, Globalization.CultureInfo.InvariantCulture)
+            fEquity *= If(oTrade.Groups(1).Value = "Long", fRatio, 2 - fRatio)
+            Dim sAtExit As String = Text.RegularExpressions.Regex.Match(sCurve, oTrade.Groups(3).Value & "  (\S+)").Groups(1).Value
+            Assert.InRange(Double.Parse(sAtExit, Globalization.CultureInfo.InvariantCulture), fEquity - 0.001, fEquity + 0.001)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub VotedSignalsMarkTheVoteOfTheChartStrategy()
+        ' The short at the high of its bar, the long at the low of its; the exit is not marked.
+        Dim sOut As String = WithChartStrategy("CVotedSignalsInd", "CBlockSystemTesting+CBlockVoting").Replace(vbCrLf, vbLf)
+        Assert.EndsWith("Plot:" & vbLf & "  PlotPriceSignals rec 4 at 12.5: enuSignalsShort" & vbLf & "  PlotPriceSignals rec 8 at 9.5: enuSignalsLong" & vbLf, sOut)
+    End Sub
+
     <Fact>
     Public Sub BollingerBandsThroughTheHostMatchAHandComputation()
         ' The last five closes 13 7 11 9 10: the mean is 10 and the deviations 3 -3 1 -1 0 give a

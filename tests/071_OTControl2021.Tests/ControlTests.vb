@@ -59,6 +59,35 @@ Public Class ControlTests
     End Sub
 
     <Fact>
+    Public Sub TheChartControlGetsTheVotingSignalsOfAProfileStrategy()
+        ' The application keeps the voting engine and the suite's libraries in Dlls; the profile names the strategy's
+        ' blocks: MV2C at periods 1 and 3 (the close against its 3-bar EMA), voted.
+        Directory.CreateDirectory(Path.Combine(msAppPath, "Dlls"))
+        For Each sDll As String In Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory, "*.dll")
+            File.Copy(sDll, Path.Combine(msAppPath, "Dlls", Path.GetFileName(sDll)))
+        Next
+        File.AppendAllText(Path.Combine(msAppPath, "Profiles", "Demo.ini"), "[Strategy Trend]" & vbLf & "Blocks=CBlockSystemTesting+CBlockVoting" & vbLf &
+                           "MV2C.Enabled=True" & vbLf & "MV2C.Periods 1.DefaultValue=1" & vbLf & "MV2C.Periods 2.DefaultValue=3" & vbLf)
+        File.WriteAllLines(Path.Combine(msAppPath, "Data", "TREND.csv"), {"Date,Open,High,Low,Close,Volume",
+                           "2024-01-01,10,10,10,10,100", "2024-01-02,11,11,11,11,100", "2024-01-03,12,12,12,12,100", "2024-01-04,13,13,13,13,100",
+                           "2024-01-05,12,12,12,12,100", "2024-01-08,11,11,11,11,100", "2024-01-09,10,10,10,10,100", "2024-01-10,9,9,9,9,100",
+                           "2024-01-11,10,10,10,10,100", "2024-01-12,11,11,11,11,100"})
+        Dim oControl As New CCTRLLanbeTro()
+        oControl.OpenProfile("Demo", False)
+
+        ' The close falls below its EMA on 2024-01-05 (12 < 12.0625) and climbs back over it on 2024-01-11 (10 > 9.9414);
+        ' the long still open on the last bar is closed there.
+        Dim oSignals As INSVotingSignals = oControl.GetVotingSignals("Trend", "TREND", enuPeriodicity.enuPeriodDaily, 1)
+        Dim anSig() As Integer = Nothing, anRec() As Integer = Nothing
+        Dim atPattern() As TypePatternSystemInfo = Nothing, anLong() As Short = Nothing, anShort() As Short = Nothing
+        Assert.Equal(3, oSignals.VotedSignals(enuPeriodicity.enuPeriodDaily, 1, anSig, anRec, atPattern, anLong, anShort))
+        Assert.Equal({4, 8, 9}, anRec.Take(3).ToArray())
+        Assert.Equal({CInt(enuSignals.enuSignalsShort), CInt(enuSignals.enuSignalsLong), CInt(enuSignals.enuSignalsExit)}, anSig.Take(3).ToArray())
+        ' A strategy the profile does not name gives none.
+        Assert.Null(oControl.GetVotingSignals("Other", "TREND", enuPeriodicity.enuPeriodDaily, 1))
+    End Sub
+
+    <Fact>
     Public Sub TheWalkForwardControlRunsTheToDoListAndShutsTheHostDown()
         Dim oControl As New CCTRLWalkForward()
 

@@ -9,7 +9,8 @@ Public Class BlockStepTests
                                          "    2024-01-11  rec    8  enuSignalsLong \(1\)\r?\n    2024-01-12  rec    9  enuSignalsExit \(4\)"
 
     ''' <summary>
-    ''' Runs the blocks on a copy of the bars in a folder of its own (a new strategy file), MV2C enabled at periods 1, 3.
+    ''' Runs the blocks on a copy of the bars in a folder of its own, named after it (a new strategy file, whose scripts the
+    ''' host's IDE keeps under its name), MV2C enabled at periods 1, 3.
     ''' </summary>
     Private Shared Function RunStrategy(ByVal sFolder As String, ByVal sBlocks As String, ByVal ParamArray asParams() As String) As String
         HostEngine.Bars()
@@ -17,8 +18,8 @@ Public Class BlockStepTests
         ' The plug-ins beside the bars, as HostRunTests has them: the first run starts the engine with them.
         Directory.CreateDirectory(Path.Combine(sDir, "Plugins"))
         File.Copy(GetType(OSTurtle.CTurtleDualSMA).Assembly.Location, Path.Combine(sDir, "Plugins", "OSTurtle.nsl.dll"), True)
-        File.Copy(Path.Combine(HostEngine.Root, "bars.csv"), Path.Combine(sDir, "bars.csv"), True)
-        Dim asArgs As New List(Of String) From {"run", GetType(CVotingEngineLib).Assembly.Location, sBlocks, Path.Combine(sDir, "bars.csv"),
+        File.Copy(Path.Combine(HostEngine.Root, "bars.csv"), Path.Combine(sDir, sFolder & ".csv"), True)
+        Dim asArgs As New List(Of String) From {"run", GetType(CVotingEngineLib).Assembly.Location, sBlocks, Path.Combine(sDir, sFolder & ".csv"),
                                                 "MV2C.Enabled=True", "MV2C.Periods 1.DefaultValue=1", "MV2C.Periods 2.DefaultValue=3"}
         asArgs.AddRange(asParams)
         Dim oOut As New StringWriter()
@@ -50,6 +51,50 @@ Public Class BlockStepTests
         ' Its new tables pass its schema check (the conditions' MEMO column included); with no filter every vote passes.
         Assert.Matches("block B3 CBlockFilter ""Filter"" \(0 Filters\):\r?\n" & MV2C_VOTED,
                        RunStrategy("Filter", "CBlockSystemTesting+CBlockVoting+CBlockFilter"))
+    End Sub
+
+    ''' <summary>
+    ''' Runs the Filter block after the vote once, which makes its tables, and adds a filter to them with a condition for
+    ''' each side (long, short): scripts the host's IDE compiles as the strategy loads.
+    ''' </summary>
+    Private Shared Sub AddFilter(ByVal sFolder As String, ByVal ParamArray asConditions() As String)
+        RunStrategy(sFolder, "CBlockSystemTesting+CBlockVoting+CBlockFilter")
+        Using oConn As New OSUtility.CADOConnection(OSUtility.CADOConnection.FormatDSNJET(Path.Combine(HostEngine.Root, sFolder, sFolder & ".ots")))
+            oConn.Open()
+            For Each aoRow As Object() In {New Object() {"B3_Filters06", "Up", True, False}}.Concat(asConditions.Select(Function(s, i) New Object() {"B3_Conditions06", "Up", i = 0, s}))
+                Dim sSQL As String = "SELECT * FROM [" & CStr(aoRow(0)) & "]"
+                Dim dtRows As DataTable = oConn.GetDataTable(sSQL, CStr(aoRow(0)))
+                dtRows.Rows.Add(aoRow.Skip(1).ToArray())
+                oConn.Update(dtRows, sSQL)
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FilterPassesTheVoteWhereItsConditionsHold()
+        ' A long where the close is over 10, a short where it is over 11: the long of 2024-01-11 (close 10) goes, the short
+        ' of 2024-01-05 (12) and the exit stay.
+        AddFilter("FilterConditions", "C > 10", "C > 11")
+        Assert.Matches("block B3 CBlockFilter ""Filter"" \(Up\):\r?\n  voted: 2 signals\r?\n    2024-01-05  rec    4  enuSignalsShort \(2\)\r?\n" &
+                       "    2024-01-12  rec    9  enuSignalsExit \(4\)\r?\n?$", RunStrategy("FilterConditions", "CBlockSystemTesting+CBlockVoting+CBlockFilter"))
+    End Sub
+
+    <Fact>
+    Public Sub AFilterConditionThatDoesNotCompileStopsTheRun()
+        AddFilter("FilterError", "C > ) 10")
+        ' The compiler's errors are the user's: the host says what they are and ends with exit code 2.
+        Dim oErr As New StringWriter()
+        Dim oOld As TextWriter = Console.Out
+        Dim oOldErr As TextWriter = Console.Error
+        Console.SetOut(TextWriter.Null)
+        Console.SetError(oErr)
+        Try
+            Assert.Equal(2, Host.Program.Main({"run", GetType(CVotingEngineLib).Assembly.Location, "CBlockSystemTesting+CBlockVoting+CBlockFilter", Path.Combine(HostEngine.Root, "FilterError", "FilterError.csv")}))
+        Finally
+            Console.SetOut(oOld)
+            Console.SetError(oOldErr)
+        End Try
+        Assert.StartsWith("error: compile errors in strategy FilterError: FileName: __FilterError__B3__Up_Long.txt; Line: ", oErr.ToString())
     End Sub
 
     <Fact>

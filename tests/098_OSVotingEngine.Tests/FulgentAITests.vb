@@ -70,9 +70,9 @@ Public Class FulgentAITests
             Console.SetOut(oOld)
             oConfig.AppSettings.Settings.Remove("FulgentAI")
         End Try
-        ' The block's own error box is shown (the host answers it) and the run goes on: no profile, no vote.
+        ' The block's own error box is shown as the strategy loads (the host answers it) and the run goes on: no profile, no vote.
         Assert.Matches("message box ""Fulgent AI Connection Error"": Could not connect to Fulgent\. Please ensure that the Fulgent AI app is running\.\r?\n" &
-                       "(message box .*\r?\n)*block B2 CBlockFulgentAI ""Fulgent AI"" \(\):\r?\n  voted: 0 signals", oOut.ToString())
+                       "(.*\r?\n)*block B2 CBlockFulgentAI ""Fulgent AI"" \(\):\r?\n  voted: 0 signals", oOut.ToString())
     End Sub
 
 End Class

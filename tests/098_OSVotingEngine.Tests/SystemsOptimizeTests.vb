@@ -70,6 +70,16 @@ Public Class SystemsOptimizeTests
     End Sub
 
     <Fact>
+    Public Sub OptimisationRunsWithOptionDataBesideTheBars()
+        HostEngine.Bars()
+        ' The engine's copies of the data provider for each try take its option data along (and sort its chain, none here).
+        Dim sBars As String = WriteBars(Path.Combine(HostEngine.Root, "SystemsOptimizeOptions"))
+        File.WriteAllLines(Path.ChangeExtension(sBars, ".options.csv"), {"Date,CallVolume,PutVolume,CallOI,PutOI,CallIV,PutIV,Rate"}.Concat(
+                           File.ReadAllLines(sBars).Skip(1).Select(Function(s) s.Split(","c)(0) & ",100,100,1000,1000,0.3,0.3,0.02")))
+        Assert.Matches("track MV2C-D: 7 signals, parameters 8, 30\r?\n    2024-03-20  rec   57  enuSignalsLong ", HostRun(sBars, masOptimize))
+    End Sub
+
+    <Fact>
     Public Sub WithNoParameterToOptimiseTheSystemKeepsItsDefaults()
         HostEngine.Bars()
         ' The system's Optimize flag alone: none of its parameters is flagged, so the search tries only the defaults.
