@@ -124,7 +124,7 @@ Partial Public Class CBlockStops
                         'loop thru all the stop's parameters
                         For j = 0 To oStop.NumParameters - 1
                             ' Boolean and Button parameters have no numeric range and are skipped.
-                            If oStop.ParameterType(j) <> enuParamType.enuParamTypeBoolean And oStop.ParameterType(j) <> enuParamType.enuParamTypeBoolean Then
+                            If oStop.ParameterType(j) <> enuParamType.enuParamTypeBoolean And oStop.ParameterType(j) <> enuParamType.enuParamTypeEnum Then
                                 If colStopParam.Contains(oStop.ParameterName(j)) Then
                                     Dim colParam As SortedList = CType(colStopParam.Item(oStop.ParameterName(j)), SortedList)
                                     If colParam.Contains("Default") Then

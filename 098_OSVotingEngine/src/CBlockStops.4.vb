@@ -295,7 +295,7 @@ Partial Public Class CBlockStops
 
             ' Only enabled stops were added above, so an entry found here comes from an enabled
             ' row.
-            stStopInfo = mcolStops("Reversing Signals")
+            stStopInfo = mcolStops("Reversing Signals Exit")
             mbReversingSignals = stStopInfo.bEnabled
         End If
     End Sub

@@ -211,11 +211,11 @@ Partial Public Class CBlockStops
     Private Function StopOptimizator(ByRef anSig() As Integer, ByRef nNumSig As Integer, ByVal oDP As CNSDPBase, ByVal nStartRec As Integer, ByVal nNumRec As Integer, ByVal oListArgs As SortedList, ByVal afParams() As Single) As Boolean
         Dim i As Integer
         ' Optimizer callback: writes each candidate straight into the shared stop object, skipping
-        ' constant and dependent parameters, and always reports success.
+        ' list and Boolean parameters (no numeric range), and always reports success.
         Dim oStop As CStopBase = CType(oListArgs("Stop"), CStopBase)
 
         For i = 0 To CType(oStop, CPlottableBase).NumParameters - 1
-            If CType(oStop, CPlottableBase).ParameterType(i) <> enuParamType.enuParamTypeFloat And CType(oStop, CPlottableBase).ParameterType(i) <> enuParamType.enuParamTypePeriod Then
+            If CType(oStop, CPlottableBase).ParameterType(i) <> enuParamType.enuParamTypeEnum And CType(oStop, CPlottableBase).ParameterType(i) <> enuParamType.enuParamTypeBoolean Then
                 CType(oStop, CPlottableBase).ParameterValue(i) = afParams(i)
             End If
         Next i
@@ -224,13 +224,13 @@ Partial Public Class CBlockStops
     End Function
 
     ''' <summary>
-    ''' Same rule as StopOptimizator: constant and dependent parameters are never overwritten.
+    ''' Same rule as StopOptimizator: list and Boolean parameters are never overwritten.
     ''' </summary>
     Private Sub SetStopParams(ByVal oStop As CStopBase, ByVal afParam() As Single)
         Dim i As Integer
 
         For i = 0 To CType(oStop, CPlottableBase).NumParameters - 1
-            If CType(oStop, CPlottableBase).ParameterType(i) <> enuParamType.enuParamTypeFloat And CType(oStop, CPlottableBase).ParameterType(i) <> enuParamType.enuParamTypePeriod Then
+            If CType(oStop, CPlottableBase).ParameterType(i) <> enuParamType.enuParamTypeEnum And CType(oStop, CPlottableBase).ParameterType(i) <> enuParamType.enuParamTypeBoolean Then
                 CType(oStop, CPlottableBase).ParameterValue(i) = afParam(i)
             End If
         Next i

@@ -6,7 +6,8 @@ Public Class StopInfoTests
 
     ''' <summary>
     ''' On the ten bars of HostEngine the vote is long on rec 2 and short on rec 8, so the short is open on the last bar. The
-    ''' orders block exits at the close, so its table's stops work: its defaults, Eights Stop and Fixed Loss Stop, in ATRs.
+    ''' orders block exits at the close, so its table's stops work: its defaults, Eights Stop and Fixed Loss Stop, in ATRs,
+    ''' the Fixed Loss Stop's stop (a Float parameter) set on the strategy to 3.
     ''' </summary>
     <Fact>
     Public Sub OrdersBlockListsTheStopsOfTheOpenTrade()
@@ -22,6 +23,7 @@ Public Class StopInfoTests
             oIni.SaveData("Execution", "ExitExecution", CInt(CBlockStops.enumExitExecution.enuMarketOnClose))
         End Using
         oBlock.LoadSettings(sStrategy, "", "", "")
+        oBlock.SetParameters(New SortedList From {{"Fixed Loss Stop", New SortedList From {{"Stop", New SortedList From {{"Default", 3.0F}}}}}}, False)
 
         Dim oVote As New CVotingSignals("Vote", True, False, False, 0)
         Dim anLong(9), anShort(9) As Short
@@ -39,9 +41,9 @@ Public Class StopInfoTests
         Assert.Equal(2, oInfo.NumStops)
         Assert.Equal({"Eights Stop", "Fixed Loss Stop"}, {oInfo(0), oInfo(1)})
         Assert.Equal({enuPriceUnit.enuPriceUnitATR, enuPriceUnit.enuPriceUnitATR}, {oInfo.Unit(0), oInfo.Unit(1)})
-        ' Eights: a band of 1 ATR of 14 bars, no bar limit or adjustment; Fixed Loss: 2 ATRs of 14 bars, no bar limit.
+        ' Eights: a band of 1 ATR of 14 bars, no bar limit or adjustment; Fixed Loss: 3 ATRs of 14 bars, no bar limit.
         Assert.Equal({4, 3}, {oInfo.NumParams(0), oInfo.NumParams(1)})
-        Assert.Equal({1.0F, 14.0F, 0.0F, 0.0F, 2.0F, 14.0F, 0.0F}, {0, 1, 2, 3}.Select(Function(n) oInfo.ParamValue(0, n)).Concat({0, 1, 2}.Select(Function(n) oInfo.ParamValue(1, n))).ToArray())
+        Assert.Equal({1.0F, 14.0F, 0.0F, 0.0F, 3.0F, 14.0F, 0.0F}, {0, 1, 2, 3}.Select(Function(n) oInfo.ParamValue(0, n)).Concat({0, 1, 2}.Select(Function(n) oInfo.ParamValue(1, n))).ToArray())
     End Sub
 
     ''' <summary>

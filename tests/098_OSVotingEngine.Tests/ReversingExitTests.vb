@@ -1,0 +1,58 @@
+''' <summary>
+''' The orders block of a strategy run by the host (stubs/Host run) exiting at the close with the stops library's Reversing
+''' Signals Exit as its only stop, as the settings dialog saves it into the strategy: each trade exits on the opposite
+''' voted signal.
+''' </summary>
+Public Class ReversingExitTests
+
+    <Fact>
+    Public Sub ReversingSignalsExitClosesEachTradeOnTheOppositeSignal()
+        HostEngine.Bars()
+        If OSUtility.modUtilityMain.goVote Is Nothing Then OSUtility.modUtilityMain.goVote = New CStrategyManager()
+        Dim sFolder As String = Path.Combine(HostEngine.Root, "Reversing")
+        ' The host starts its engine once, with the plug-ins beside the first bars it runs: those HostRunTests runs with.
+        Directory.CreateDirectory(Path.Combine(sFolder, "Plugins"))
+        File.Copy(GetType(OSTurtle.CTurtleDualSMA).Assembly.Location, Path.Combine(sFolder, "Plugins", "OSTurtle.nsl.dll"), True)
+        ' Closes 10 11 12 13 12 11 10 9 10 11 12 13 12 11; each bar opens 0.5 below its close.
+        Dim asBars As New List(Of String) From {"Date,Open,High,Low,Close,Volume"}
+        Dim dDate As Date = #1/1/2024#
+        For Each nClose As Integer In {10, 11, 12, 13, 12, 11, 10, 9, 10, 11, 12, 13, 12, 11}
+            If dDate.DayOfWeek = DayOfWeek.Saturday Then dDate = dDate.AddDays(2)
+            asBars.Add(String.Format("{0:yyyy-MM-dd},{1}.5,{2},{3},{4},100", dDate, nClose - 1, nClose + 1, nClose - 1, nClose))
+            dDate = dDate.AddDays(1)
+        Next
+        File.WriteAllLines(Path.Combine(sFolder, "bars.csv"), asBars)
+        Dim sStrategy As String = Path.Combine(sFolder, "bars.ots")
+        File.Delete(sStrategy)
+        Using oIni As New OSUtility.CIni(sStrategy, "B3")
+            oIni.SaveData("Execution", "ExitExecution", CInt(CBlockStops.enumExitExecution.enuMarketOnClose))
+        End Using
+        Dim oBlock As CStrategyBlockBase = VotingTests.CreateBlock("CBlockStops")
+        oBlock.UniqueID = "B3"
+        oBlock.LoadSettings(sStrategy, "", "", "")
+        oBlock.SetParameters(New SortedList From {{"Eights Stop", New SortedList From {{"Enabled", False}}}, {"Fixed Loss Stop", New SortedList From {{"Enabled", False}}},
+                                                  {"Reversing Signals Exit", New SortedList From {{"Enabled", True}}}}, False)
+        oBlock.SaveSettings(sStrategy, False)
+
+        Dim oOut As New StringWriter()
+        Dim oOld As TextWriter = Console.Out
+        Console.SetOut(oOut)
+        Try
+            ' MV2C at periods 1 and 3 (the close against its 3-bar EMA): short on rec 4, long on rec 8, short on rec 12.
+            Assert.Equal(0, Host.Program.Main({"run", GetType(CVotingEngineLib).Assembly.Location, "CBlockSystemTesting+CBlockVoting+CBlockStops",
+                                               Path.Combine(sFolder, "bars.csv"), "MV2C.Enabled=True", "MV2C.Periods 1.DefaultValue=1", "MV2C.Periods 2.DefaultValue=3"}))
+        Finally
+            Console.SetOut(oOld)
+        End Try
+
+        ' The short of 12 covered at 10 on the long signal, the long of 10 sold at 12 on the next short; the last short is
+        ' still open on the last bar.
+        Assert.Matches("block B3 CBlockStops ""Orders"" \(Market on Close; Reversing Signals Exit\):\r?\n(.*\r?\n)*  trades: 3\r?\n" &
+                       "    Short  entry 2024-01-08  rec    5  12  exit 2024-01-11  rec    8  10\r?\n" &
+                       "    Long   entry 2024-01-12  rec    9  10  exit 2024-01-17  rec   12  12\r?\n" &
+                       "    Short  entry 2024-01-18  rec   13  12  exit 2024-01-18  rec   13  11\r?\n(.*\r?\n)*" &
+                       "    trade 1  step 2  2024-01-11    1  10  Reversing Signal\r?\n(.*\r?\n)*" &
+                       "    trade 2  step 2  2024-01-17   -1  12  Reversing Signal\r?\n", oOut.ToString())
+    End Sub
+
+End Class
