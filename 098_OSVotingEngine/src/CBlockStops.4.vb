@@ -249,11 +249,11 @@ Partial Public Class CBlockStops
         End If
 
         mbMechanicalExits = True
-        ' With market-reversal exits the saved stop table is ignored. Only "Next Pivot Point" is
+        ' With market-reversal exits the saved stop table is ignored. Only "Next Pivot Point exit" is
         ' installed, working in points from closing prices.
         If mtExitExecution.mnExecution = enumExitExecution.enuMarketReversal Then
             mcolStops = New SortedList(2)
-            sStop = "Next Pivot Point"
+            sStop = "Next Pivot Point exit"
             If gcolAllStops.Contains(sStop) Then
                 sProgID = CStr(gcolAllStops.Item(sStop))
                 oStop = CVotingEngineLib.CreateStopObject(sProgID)

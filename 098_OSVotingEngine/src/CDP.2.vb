@@ -342,7 +342,7 @@ Partial Public Class CDP
                         oCalc = New OSIndi.CCalc_DPVolatility
                     Case enuDPCalculationType.enuDPCalculationTypeTrendLines
                         oCalc = New OSIndi.CCalc_DPTrendLines
-                    Case enuDPCalculationType.enuDPCalculationTypeTrendLines
+                    Case enuDPCalculationType.enuDPCalculationTypePivotPoints
                         oCalc = New OSIndi.CCalc_DPZigZags
                     Case enuDPCalculationType.enuDPCalculationTypeSimpleMovAvg
                         oCalc = New OSIndi.CCalc_SimpleMovAvg

@@ -55,4 +55,46 @@ Public Class ReversingExitTests
                        "    trade 2  step 2  2024-01-17   -1  12  Reversing Signal\r?\n", oOut.ToString())
     End Sub
 
+    ''' <summary>
+    ''' With market-reversal exits the orders block installs the stops library's Next Pivot Point exit alone: on a zigzag
+    ''' of closes 10 to 20 and back, each trade exits at the pivot the pivot-point calculation finds after its entry.
+    ''' </summary>
+    <Fact>
+    Public Sub MarketReversalExitsAtTheNextPivotPoint()
+        HostEngine.Bars()
+        If OSUtility.modUtilityMain.goVote Is Nothing Then OSUtility.modUtilityMain.goVote = New CStrategyManager()
+        Dim sFolder As String = Path.Combine(HostEngine.Root, "Pivot")
+        Directory.CreateDirectory(Path.Combine(sFolder, "Plugins"))
+        File.Copy(GetType(OSTurtle.CTurtleDualSMA).Assembly.Location, Path.Combine(sFolder, "Plugins", "OSTurtle.nsl.dll"), True)
+        Dim asBars As New List(Of String) From {"Date,Open,High,Low,Close,Volume"}
+        Dim dDate As Date = #1/1/2024#
+        For nBar As Integer = 0 To 59
+            Dim nClose As Integer = 10 + If(nBar Mod 20 < 10, nBar Mod 20, 20 - nBar Mod 20)
+            If dDate.DayOfWeek = DayOfWeek.Saturday Then dDate = dDate.AddDays(2)
+            asBars.Add(String.Format("{0:yyyy-MM-dd},{1}.5,{2},{3},{4},100", dDate, nClose - 1, nClose + 1, nClose - 1, nClose))
+            dDate = dDate.AddDays(1)
+        Next
+        File.WriteAllLines(Path.Combine(sFolder, "bars.csv"), asBars)
+        Dim sStrategy As String = Path.Combine(sFolder, "bars.ots")
+        File.Delete(sStrategy)
+        Using oIni As New OSUtility.CIni(sStrategy, "B3")
+            oIni.SaveData("Execution", "ExitExecution", CInt(CBlockStops.enumExitExecution.enuMarketReversal))
+        End Using
+
+        Dim oOut As New StringWriter()
+        Dim oOld As TextWriter = Console.Out
+        Console.SetOut(oOut)
+        Try
+            Assert.Equal(0, Host.Program.Main({"run", GetType(CVotingEngineLib).Assembly.Location, "CBlockSystemTesting+CBlockVoting+CBlockStops",
+                                               Path.Combine(sFolder, "bars.csv"), "MV2C.Enabled=True", "MV2C.Periods 1.DefaultValue=1", "MV2C.Periods 2.DefaultValue=3"}))
+        Finally
+            Console.SetOut(oOld)
+        End Try
+        ' MV2C at periods 1 and 3 turns on the bar after each pivot: the short of 19 (rec 11) covered at the low of 10 (rec 20),
+        ' the long of 11 sold at the high of 20 (rec 30), the next short covered at 10 (rec 40).
+        Assert.Matches("    trade 1  step 2  2024-01-29    1  10  Next Pivot Point\r?\n(.*\r?\n)*" &
+                       "    trade 2  step 2  2024-02-12   -1  20  Next Pivot Point\r?\n(.*\r?\n)*" &
+                       "    trade 3  step 2  2024-02-26    1  10  Next Pivot Point\r?\n", oOut.ToString())
+    End Sub
+
 End Class
