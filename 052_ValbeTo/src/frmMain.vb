@@ -242,7 +242,7 @@ Friend Class frmMain
     Private Function InitGlobals() As Boolean
         Dim ver As System.Version
         Dim verRequired As System.Version
-        Dim sFile As String = OSUtility.modAppUtils.AppPath & "\\Database\MSWeb.ini"
+        Dim sFile As String = OSUtility.modAppUtils.AppPath & "\\Database\MSWeb.INI"
         ver = New System.Version(OSUtility.CIni.LoadStringFromIni(sFile, "Version", "Current", "0"))
         verRequired = New System.Version(OSUtility.CIni.LoadStringFromIni(sFile, "Version", "Required", "0"))
         If ver <= New System.Version("1.1.65.0") Then
@@ -254,10 +254,10 @@ Friend Class frmMain
 
             msProduct = OSUtility.CAppConfig.GetString("UpdaterSettings", "Product", "")
             msLocalFile = OSUtility.modAppUtils.AppPath & "\" & UPDATES_FOLDER & "\" & OSUtility.CAppConfig.GetString("UpdaterSettings", "LocalFile", "")
-            msReleaseNotesURL = OSUtility.CIni.LoadStringFromIni(OSUtility.modAppUtils.AppPath & "\\Database\MSWeb.ini", "CysaTro_URLs", "ReleaseNotesURL", "")
+            msReleaseNotesURL = OSUtility.CIni.LoadStringFromIni(OSUtility.modAppUtils.AppPath & "\\Database\MSWeb.INI", "CysaTro_URLs", "ReleaseNotesURL", "")
             msLocalFolder = OSUtility.modAppUtils.AppPath & "\" & UPDATES_FOLDER
 
-            msUpdateURL = OSUtility.CIni.LoadStringFromIni(OSUtility.modAppUtils.AppPath & "\\Database\MSWeb.ini", "CysaTro_URLs", "UpdateURL", "")
+            msUpdateURL = OSUtility.CIni.LoadStringFromIni(OSUtility.modAppUtils.AppPath & "\\Database\MSWeb.INI", "CysaTro_URLs", "UpdateURL", "")
             msUpdateURL = Replace(msUpdateURL, "%ReleaseType%", "Release")
             msUpdateURL = Replace(msUpdateURL, "%BuildNumber%", iHotFixMinor.ToString)
 
@@ -265,7 +265,7 @@ Friend Class frmMain
                 lblUpdateNotice.Text = EldeLin.modLocalize.TL("Your version of %1 is outdated.  Click the 'Download' button below to begin the update process.", msProduct)
             End If
 
-            Dim sUpdateVersion = OSUtility.CIni.LoadStringFromIni(OSUtility.modAppUtils.AppPath & "\\Database\MSWeb.ini", "Version", "Current", "0")
+            Dim sUpdateVersion = OSUtility.CIni.LoadStringFromIni(OSUtility.modAppUtils.AppPath & "\\Database\MSWeb.INI", "Version", "Current", "0")
             lblUpdateVersion.Text = sUpdateVersion
 
             mdelDownloadStarted = AddressOf DownloadStarted

@@ -7,7 +7,7 @@ Module modMain
     Friend Const PROJECT_NAME = "Client Updater"
     Friend Const PRODUCT_EXE = "ValbeTo"
     Friend Const INI_SECTION_VERSION = "Version"
-    Friend Const WEB_INI = "\Database\MSWeb.ini"
+    Friend Const WEB_INI = "\Database\MSWeb.INI"
     Friend Const INI_SECTION_URLS = "CysaTro_URLs"
 
     Friend Const INI_ITEM_VERSION = "Current"

@@ -87,7 +87,7 @@ Public Module modOTError
   ''' <summary>
   ''' On success the writer lock stays held and the stream stays open; the caller must close
   ''' moLogFile and release the lock in a Finally. On failure the lock is released here and
-  ''' moLogFile keeps its previous value.
+  ''' moLogFile writes nowhere, so the callers' writes and Close do not fail in turn.
   ''' </summary>
   Private Sub InitLogWriter()
 
@@ -99,6 +99,7 @@ Public Module modOTError
                                       IO.FileAccess.Write, IO.FileShare.ReadWrite))
       moLogFile.AutoFlush = True
     Catch e As Exception
+      moLogFile = IO.StreamWriter.Null
       moLogLock.ReleaseWriterLock()
       TraceError("InitLogWriter - Failed to create the log file: {0}\{1} - {2}", msLogPath, msLogFileName, e.ToString())
     End Try

@@ -462,7 +462,10 @@ Namespace C1.Win.C1TrueDBGrid
         Private Sub ApplyExtendRight()
             Dim oLast As DataGridViewColumn = Nothing
             For Each oCol As DataGridViewColumn In MyBase.Columns
-                If oCol.AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill Then oCol.AutoSizeMode = DataGridViewAutoSizeColumnMode.NotSet
+                If oCol.AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill Then
+                    oCol.AutoSizeMode = DataGridViewAutoSizeColumnMode.NotSet
+                    If Wrap(oCol).Display.SetWidth > 0 Then oCol.Width = Wrap(oCol).Display.SetWidth
+                End If
                 If oCol.Visible AndAlso (oLast Is Nothing OrElse oCol.DisplayIndex > oLast.DisplayIndex) Then oLast = oCol
             Next
             If mbExtendRight AndAlso oLast IsNot Nothing Then oLast.AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
@@ -471,6 +474,12 @@ Namespace C1.Win.C1TrueDBGrid
         Protected Overrides Sub OnDataBindingComplete(e As DataGridViewBindingCompleteEventArgs)
             MyBase.OnDataBindingComplete(e)
             ApplyExtendRight()
+        End Sub
+
+        ' The column extended to the right is the last visible one, also after columns are shown or hidden.
+        Protected Overrides Sub OnColumnStateChanged(e As DataGridViewColumnStateChangedEventArgs)
+            MyBase.OnColumnStateChanged(e)
+            If e.StateChanged = DataGridViewElementStates.Visible Then ApplyExtendRight()
         End Sub
 
         ' A grid bound before its window is made keeps the columns it made then (their widths and drawing) when the
@@ -511,11 +520,25 @@ Namespace C1.Win.C1TrueDBGrid
             MyBase.OnCellPainting(e)
             If e.Handled OrElse e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Exit Sub
             Dim oData As C1DataColumn = Wrap(MyBase.Columns(e.ColumnIndex))
-            If Not oData.Display.OwnerDraw Then Exit Sub
-            Dim oArgs As New OwnerDrawCellEventArgs(e.RowIndex, e.ColumnIndex, oData.Display, e.CellBounds, e.Graphics, New Style(e.CellStyle), If(e.FormattedValue, "").ToString())
-            RaiseEvent OwnerDrawCell(Me, oArgs)
-            ' Not handled: the grid paints the cell with the style the handler left.
-            e.Handled = oArgs.Handled
+            If oData.Display.OwnerDraw Then
+                Dim oArgs As New OwnerDrawCellEventArgs(e.RowIndex, e.ColumnIndex, oData.Display, e.CellBounds, e.Graphics, New Style(e.CellStyle), If(e.FormattedValue, "").ToString())
+                RaiseEvent OwnerDrawCell(Me, oArgs)
+                ' Not handled: the grid paints the cell with the style the handler left.
+                e.Handled = oArgs.Handled
+            End If
+            ' A text cell of a row lower than its font's line: the grid shows the text cut at the row's edge, where
+            ' DataGridView on Mono draws none (it draws whole lines only).
+            If e.Handled OrElse Not TypeOf MyBase.Columns(e.ColumnIndex) Is DataGridViewTextBoxColumn OrElse e.CellBounds.Height >= e.CellStyle.Font.Height + 6 Then Exit Sub
+            e.Paint(e.ClipBounds, e.PaintParts And Not DataGridViewPaintParts.ContentForeground)
+            Dim eFlags As TextFormatFlags = TextFormatFlags.VerticalCenter Or TextFormatFlags.EndEllipsis Or TextFormatFlags.NoPrefix
+            If e.CellStyle.Alignment.ToString().EndsWith("Center") Then eFlags = eFlags Or TextFormatFlags.HorizontalCenter
+            If e.CellStyle.Alignment.ToString().EndsWith("Right") Then eFlags = eFlags Or TextFormatFlags.Right
+            Dim oClip As Region = e.Graphics.Clip
+            e.Graphics.SetClip(e.CellBounds, Drawing2D.CombineMode.Intersect)
+            TextRenderer.DrawText(e.Graphics, If(e.FormattedValue, "").ToString(), e.CellStyle.Font, Rectangle.Inflate(e.CellBounds, -2, 0),
+                                  If(e.State.HasFlag(DataGridViewElementStates.Selected), e.CellStyle.SelectionForeColor, e.CellStyle.ForeColor), eFlags)
+            e.Graphics.Clip = oClip
+            e.Handled = True
         End Sub
 
         ' Change: each change of the text being edited, or of a cell edited without a text box (check boxes).
@@ -783,8 +806,12 @@ Namespace C1.Win.C1TrueDBGrid
             End Get
             Set(value As Integer)
                 GridColumn.Width = Math.Max(value, GridColumn.MinimumWidth)
+                SetWidth = GridColumn.Width
             End Set
         End Property
+
+        ''' <summary>The width last given, which the column takes back when it no longer extends to the right edge.</summary>
+        Friend SetWidth As Integer
 
         Public Property Visible As Boolean
             Get

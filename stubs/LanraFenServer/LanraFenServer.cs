@@ -15,6 +15,10 @@
 // bars: Last/Close, Open, High, Low, Volume, PrevClose, Change, %Change (the change in percent, named as the program names it), TradeTime,
 // Halted (always false), EnteredAt (the last bar's date), Name (from names.txt: SYMBOL<TAB>name a line, optional). The matching symbols go to the
 // client in one ScanProgress callback (a DataTable of the session's columns) before the scan's result returns.
+// A scan the client asks to run on the server is followed until it unsubscribes: when the folder's files change (checked
+// each second), the server scans again and sends ScanSymbolAdded for each symbol that entered the result (the values of
+// the session's columns that it has), ScanSymbolRemoved for each that left it (with its last bar's date) and one
+// DataFieldsChanged with the changed values of the symbols that stayed.
 // Refusals and failures come back as SOAP faults (FaultException with the reason): Mono cannot serialize a FaultException
 // inside a result (its FaultException.GetObjectData is not implemented), so results never carry one.
 using System;
@@ -145,6 +149,13 @@ namespace LanraFenServer
             return new string[] { "1.1.65.0", "1.1.0.0" };
         }
 
+        /// <summary>The names, times and sizes of the folder's files: it changes when a file does.</summary>
+        public static string FilesStamp()
+        {
+            return string.Join("|", Directory.GetFiles(Folder).OrderBy(f => f, StringComparer.Ordinal)
+                .Select(f => f + "," + File.GetLastWriteTimeUtc(f).Ticks + "," + new FileInfo(f).Length));
+        }
+
         public static List<string> AllSymbols()
         {
             return Directory.GetFiles(Folder, "*.csv").Select(f => Path.GetFileName(f))
@@ -251,7 +262,12 @@ namespace LanraFenServer
         private string m_user;
         private List<short> m_columns = new List<short>(new short[] { (short)enuFieldId.enuSymbol, (short)enuFieldId.enuTradeTime,
             (short)enuFieldId.enuLast, (short)enuFieldId.enuChangePct, (short)enuFieldId.enuVolume });
-        private HashSet<long> m_scans = new HashSet<long>();
+        // The followed scans: their OmniScript and the values of the session's columns of each symbol of their last result.
+        private Dictionary<long, XmlElement> m_scans = new Dictionary<long, XmlElement>();
+        private Dictionary<long, Dictionary<string, object[]>> m_results = new Dictionary<long, Dictionary<string, object[]>>();
+        private ILanraFenerverCallback m_callback;
+        private System.Threading.Timer m_watch;
+        private string m_files;
 
         public bool Connect(out string latestAPIVersion, out string requiredAPIVersion)
         {
@@ -313,6 +329,43 @@ namespace LanraFenServer
             if (script == null)
                 throw new FaultException("Not a scan list.");
             result.ListId = long.Parse(script.GetAttribute("id"), CultureInfo.InvariantCulture);
+            Dictionary<string, List<Bar>> bars;
+            List<string> symbols = Evaluate(script, result, out bars);
+
+            DataTable table = new DataTable("Symbols");
+            short[] columns;
+            lock (m_columns)
+                columns = m_columns.ToArray();
+            foreach (short id in columns)
+            {
+                ScanDataColumn c = Store.FindColumn(id.ToString());
+                table.Columns.Add(c.Name, c.SystemType);
+            }
+            foreach (string s in symbols)
+                table.Rows.Add(columns.Select(id => Store.FieldValue(s, bars[s], id)).ToArray());
+
+            if (runOnServer)
+                lock (m_scans)
+                {
+                    m_scans[result.ListId] = script;
+                    m_results[result.ListId] = symbols.ToDictionary(s => s, s => columns.Select(id => Store.FieldValue(s, bars[s], id)).ToArray());
+                    m_callback = OperationContext.Current.GetCallbackChannel<ILanraFenerverCallback>();
+                    if (m_watch == null)
+                    {
+                        m_files = Store.FilesStamp();
+                        m_watch = new System.Threading.Timer(Watch, null, 1000, 1000);
+                    }
+                }
+            result.SymbolsCount = symbols.Count;
+            result.Succeeded = true;
+            Console.WriteLine("Scan {0} '{1}': {2} symbols", result.ListId, script.GetAttribute("name"), symbols.Count);
+            OperationContext.Current.GetCallbackChannel<ILanraFenerverCallback>().ScanProgress(result.ListId, table, 1.0f);
+            return result;
+        }
+
+        /// <summary>The symbols of the scan's start lists (all symbols where it names none) that pass its rules, with their bars.</summary>
+        private static List<string> Evaluate(XmlElement script, ScanListResult result, out Dictionary<string, List<Bar>> bars)
+        {
             result.StartListCounts = new Dictionary<long, int>();
             result.CriteriaCounts = new List<int>();
 
@@ -328,29 +381,89 @@ namespace LanraFenServer
             if (script.SelectNodes("StartLists/StartList").Count == 0)
                 symbols = Store.AllSymbols();
 
-            Dictionary<string, List<Bar>> bars = symbols.ToDictionary(s => s, s => Store.ReadBars(s, false));
+            Dictionary<string, List<Bar>> read = symbols.ToDictionary(s => s, s => Store.ReadBars(s, false));
             foreach (XmlElement rule in script.SelectNodes("CriteriaRules/CriteriaRule"))
             {
-                symbols = symbols.Where(s => Passes(rule, s, bars[s])).ToList();
+                symbols = symbols.Where(s => Passes(rule, s, read[s])).ToList();
                 result.CriteriaCounts.Add(symbols.Count);
             }
+            bars = read;
+            return symbols;
+        }
 
-            DataTable table = new DataTable("Symbols");
-            foreach (short id in m_columns)
+        /// <summary>Scans the followed scans again when the folder's files changed and sends the client what changed.</summary>
+        private void Watch(object state)
+        {
+            lock (m_scans)
             {
-                ScanDataColumn c = Store.FindColumn(id.ToString());
-                table.Columns.Add(c.Name, c.SystemType);
+                string files = Store.FilesStamp();
+                if (files == m_files)
+                    return;
+                m_files = files;
+                short[] columns;
+                lock (m_columns)
+                    columns = m_columns.ToArray();
+                Dictionary<string, SymbolDataFieldUpdates> changed = new Dictionary<string, SymbolDataFieldUpdates>();
+                try
+                {
+                    foreach (long scanId in m_scans.Keys.ToList())
+                    {
+                        Dictionary<string, List<Bar>> bars;
+                        List<string> symbols = Evaluate(m_scans[scanId], new ScanListResult(), out bars);
+                        Dictionary<string, object[]> before = m_results[scanId];
+                        Dictionary<string, object[]> now = symbols.ToDictionary(s => s, s => columns.Select(id => Store.FieldValue(s, bars[s], id)).ToArray());
+                        m_results[scanId] = now;
+                        foreach (string s in before.Keys.Where(s => !now.ContainsKey(s)))
+                        {
+                            List<Bar> last = Store.ReadBars(s, false);
+                            Console.WriteLine("Scan {0}: {1} removed", scanId, s);
+                            m_callback.ScanSymbolRemoved(scanId, s, last.Count > 0 ? last[last.Count - 1].Date : DateTime.Now);
+                        }
+                        foreach (KeyValuePair<string, object[]> entry in now)
+                        {
+                            object[] old;
+                            if (!before.TryGetValue(entry.Key, out old))
+                            {
+                                int[] held = Enumerable.Range(0, columns.Length).Where(i => entry.Value[i] != DBNull.Value).ToArray();
+                                Console.WriteLine("Scan {0}: {1} added", scanId, entry.Key);
+                                m_callback.ScanSymbolAdded(scanId, held.Select(i => entry.Value[i]).ToArray(), held.Select(i => columns[i]).ToArray());
+                                continue;
+                            }
+                            for (int i = 0; i < columns.Length && i < old.Length; i++)
+                                if (!Equals(old[i], entry.Value[i]) && entry.Value[i] != DBNull.Value)
+                                {
+                                    if (!changed.ContainsKey(entry.Key))
+                                        changed[entry.Key] = new SymbolDataFieldUpdates(entry.Key, columns.Length);
+                                    if (!changed[entry.Key].FieldUpdates.Any(u => u.Id == columns[i]))
+                                        changed[entry.Key].FieldUpdates.Add(new DataFieldUpdate(columns[i], entry.Value[i]));
+                                }
+                        }
+                    }
+                    if (changed.Count > 0)
+                    {
+                        Console.WriteLine("Fields changed: {0}", string.Join(",", changed.Keys));
+                        m_callback.DataFieldsChanged(changed.Values.ToList());
+                    }
+                }
+                catch (Exception ex)
+                {
+                    // The client is gone (or a scan failed): the session follows nothing more.
+                    Console.WriteLine("Rescan stopped: {0}", ex.Message);
+                    StopFollowing();
+                }
             }
-            foreach (string s in symbols)
-                table.Rows.Add(m_columns.Select(id => Store.FieldValue(s, bars[s], id)).ToArray());
+        }
 
-            if (script.GetAttribute("updatePeriodically") == "1")
-                lock (m_scans) m_scans.Add(result.ListId);
-            result.SymbolsCount = symbols.Count;
-            result.Succeeded = true;
-            Console.WriteLine("Scan {0} '{1}': {2} symbols", result.ListId, script.GetAttribute("name"), symbols.Count);
-            OperationContext.Current.GetCallbackChannel<ILanraFenerverCallback>().ScanProgress(result.ListId, table, 1.0f);
-            return result;
+        private void StopFollowing()
+        {
+            lock (m_scans)
+            {
+                if (m_watch != null)
+                    m_watch.Dispose();
+                m_watch = null;
+                m_scans.Clear();
+                m_results.Clear();
+            }
         }
 
         private static bool Passes(XmlElement rule, string symbol, List<Bar> bars)
@@ -376,7 +489,11 @@ namespace LanraFenServer
 
         public ScanResult UnsubscribeFromScan(long scanId)
         {
-            lock (m_scans) m_scans.Remove(scanId);
+            lock (m_scans)
+            {
+                m_scans.Remove(scanId);
+                m_results.Remove(scanId);
+            }
             return Done(scanId);
         }
 
@@ -445,6 +562,7 @@ namespace LanraFenServer
         {
             Console.WriteLine("Disconnect: {0}", m_user);
             m_user = null;
+            StopFollowing();
             return true;
         }
 

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The updater's main window driven through its own handlers: it reads the update's version and address from
-''' Database\MSWeb.ini, downloads the update from the update-server stand-in on 127.0.0.1 and starts it, and reports
+''' Database\MSWeb.INI, downloads the update from the update-server stand-in on 127.0.0.1 and starts it, and reports
 ''' a failed download as a failure.
 ''' </summary>
 Public Class UpdaterTests
@@ -23,7 +23,7 @@ Public Class UpdaterTests
             End If
         End SyncLock
         Directory.CreateDirectory(Path.Combine(msApp, "Database"))
-        File.WriteAllText(Path.Combine(msApp, "Database", "MSWeb.ini"), "[Version]" & vbCrLf & "Current=1.1.67.0" & vbCrLf & "Required=1.1.60.0" & vbCrLf &
+        File.WriteAllText(Path.Combine(msApp, "Database", "MSWeb.INI"), "[Version]" & vbCrLf & "Current=1.1.67.0" & vbCrLf & "Required=1.1.60.0" & vbCrLf &
             "[CysaTro_URLs]" & vbCrLf & "UpdateURL=http://127.0.0.1:" & PORT & "/%ReleaseType%/%BuildNumber%/CysaTroSetup.exe" & vbCrLf)
     End Sub
 
@@ -93,7 +93,7 @@ Public Class UpdaterTests
 
     <Fact>
     Public Sub NoUpdateWhenTheWebVersionIsNotNewer()
-        File.WriteAllText(Path.Combine(msApp, "Database", "MSWeb.ini"), "[Version]" & vbCrLf & "Current=1.1.65.0" & vbCrLf & "Required=1.1.60.0" & vbCrLf)
+        File.WriteAllText(Path.Combine(msApp, "Database", "MSWeb.INI"), "[Version]" & vbCrLf & "Current=1.1.65.0" & vbCrLf & "Required=1.1.60.0" & vbCrLf)
         Dim oForm As Form = CType(Activator.CreateInstance(GetType(ValbeTo.CWebUtility).Assembly.GetType("ValbeTo.frmMain"), True), Form)
         OSUtility.modAppUtils.AppPath = msApp
         Assert.False(CBool(CallPrivate(oForm, "InitGlobals")))

@@ -69,6 +69,7 @@ Public Class FeedbackTests
         oInfo.EnvironmentVariables("http_proxy") = "http://127.0.0.1:" & CType(oListener.LocalEndpoint, IPEndPoint).Port & "/"
         Using oProcess As Process = Process.Start(oInfo)
             Assert.True(oProcess.WaitForExit(60000), "the program did not end")
+            Assert.Equal(0, oProcess.ExitCode)
         End Using
         oListener.Stop()
         oServer.Join(5000)
@@ -102,6 +103,16 @@ Public Class FeedbackTests
         RunProgram(sDir, "/AutoSubmit", "False" & vbCrLf)
 
         Assert.Contains("Unable to send log. Result: False", ProgramLog(sDir))
+    End Sub
+
+    ' A log of its own that cannot be opened (no Logs folder) leaves the program's later logging quiet: it still sends the log and ends.
+    <Fact>
+    Public Sub WithoutItsLogsFolderTheProgramStillSendsTheLogAndEnds()
+        Dim sDir As String = MakeAppFolder()
+        Directory.Delete(Path.Combine(sDir, "Logs"))
+        File.WriteAllText(Path.Combine(sDir, "CysaTro.log"), "Error 5" & vbCrLf)
+
+        Assert.EndsWith(vbLf & "Error 5" & vbCrLf, RunProgram(sDir, "/AutoSubmit", "False" & vbCrLf))
     End Sub
 
     <Fact>

@@ -10,9 +10,10 @@ namespace RenveDor.Tests
 {
     /// <summary>
     /// Runs inside a program process that a test starts: the program's own start (Program.Main) on the main thread, and a
-    /// user beside it who, once the main window's grid holds rows, clicks the first row (unless the second argument is
-    /// "noclick") and waits for the chart preview. What the preview then holds (symbol, scan, and each bar: date, open, high,
-    /// low, close, volume) is written to the file named by the first argument, and the window is closed. The process is a small program the test compiles into the
+    /// user beside it who, once the main window has started and its grid holds rows (within the start's time,
+    /// ProgramTests.StartSeconds), clicks the first row (unless the second argument is "noclick") and waits for the chart
+    /// preview (up to 30 s more). What the preview then holds (symbol, scan, and each bar: date, open, high, low, close,
+    /// volume) is written to the file named by the first argument, and the window is closed. The process is a small program the test compiles into the
     /// program folder (its name and version are the program's), so the program finds its files beside it as it does.
     /// </summary>
     public static class ProgramDriver
@@ -41,7 +42,7 @@ namespace RenveDor.Tests
             Form form = null;
             try
             {
-                DateTime end = DateTime.Now.AddSeconds(150);
+                DateTime end = DateTime.Now.AddSeconds(ProgramTests.StartSeconds);
                 for (; form == null && DateTime.Now < end; Thread.Sleep(200))
                 {
                     try
@@ -56,7 +57,8 @@ namespace RenveDor.Tests
                 }
                 C1.Win.C1TrueDBGrid.C1TrueDBGrid grid = (C1.Win.C1TrueDBGrid.C1TrueDBGrid)Field(form, "tdbSymbols");
                 LanraFen.Charting.ctlChart preview = (LanraFen.Charting.ctlChart)Field(form, "ctlChartPreview");
-                while (OnForm(form, () => grid.RowCount) == 0 && DateTime.Now < end)
+                // As a user, who can click only once the window's start is over (input is held until then).
+                while (OnForm(form, () => grid.RowCount == 0 || (bool)Field(form, "m_initializing")) && DateTime.Now < end)
                     Thread.Sleep(200);
 
                 // The user clicks the first row of the grid.

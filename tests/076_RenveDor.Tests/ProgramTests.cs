@@ -14,12 +14,15 @@ using Xunit;
 namespace RenveDor.Tests
 {
     /// <summary>
-    /// The scanner program started as a user starts it (mono RenveDor.exe in a program folder made here), its update
-    /// check against the update-server stand-in and its login against the scan-server stand-in, both on 127.0.0.1
-    /// where the program's settings point them.
+    /// The scanner program started as a user starts it (mono RenveDor.exe in a copy of its build folder, laid out as an
+    /// install), its update check against the update-server stand-in and its login against the scan-server stand-in,
+    /// both on 127.0.0.1 where the program's settings point them.
     /// </summary>
     public class ProgramTests : IDisposable
     {
+        /// <summary>The longest a start may take to reach what a test waits for (login, the grid's rows, an export).</summary>
+        internal const int StartSeconds = 180;
+
         private static readonly object s_serverLock = new object();
         private static string s_served;
         private static int s_updatePort;
@@ -30,9 +33,9 @@ namespace RenveDor.Tests
         private readonly string m_scanData;
         private Process m_scanServer;
 
-        /// <summary>A user scan list: up 1% or more on the last day, started from All Stocks.</summary>
+        /// <summary>A user scan list: up 1% or more on the last day, started from All Stocks ({0}: updated automatically, 1 or 0).</summary>
         private const string GAINERS =
-            "<OmniScript name=\"Gainers\" id=\"3\" updateInterval=\"60\" updatePeriodically=\"0\" sortOrder=\"\" topMembers=\"0\">" +
+            "<OmniScript name=\"Gainers\" id=\"3\" updateInterval=\"60\" updatePeriodically=\"{0}\" sortOrder=\"\" topMembers=\"0\">" +
             "<StartLists><StartList listID=\"2\" listName=\"All Stocks\" /></StartLists><CriteriaRules>" +
             "<CriteriaRule name=\"Up 1%\" type=\"5\" count=\"0\" desc=\"\" symbol=\"\" periodicity=\"2\" compression=\"1\" currentSessionOnly=\"0\" " +
             "tradingSession=\"0\" field=\"%Change\" fieldDisplay=\"% Change\" usePercent=\"0\" lowerValue=\"1\" /></CriteriaRules></OmniScript>";
@@ -54,28 +57,38 @@ namespace RenveDor.Tests
                 }
             }
 
-            // The program folder: the built program and its libraries, its settings pointed at the stand-ins' ports.
-            string bin = Path.GetDirectoryName(typeof(ProgramTests).Assembly.Location);
-            Directory.CreateDirectory(Path.Combine(m_app, "Database"));
-            foreach (string file in Directory.GetFiles(bin))
-            {
-                string ext = Path.GetExtension(file).ToLowerInvariant();
-                if ((ext == ".dll" || ext == ".exe") && !Path.GetFileName(file).StartsWith("xunit", StringComparison.OrdinalIgnoreCase))
-                    File.Copy(file, Path.Combine(m_app, Path.GetFileName(file)));
-            }
-            File.WriteAllText(Path.Combine(m_app, "RenveDor.exe.config"), File.ReadAllText(Path.Combine(bin, "RenveDor.exe.config"))
+            // The program folder: the program's build folder as it is (its databases, Dlls, Logs, updater and feedback
+            // sender), its settings pointed at the stand-ins' ports, and this library for the user beside the program.
+            Copy(Path.Combine(s_bin, "..", "..", "..", "076_RenveDor", "src", "bin", "Debug"), m_app);
+            File.Copy(Path.Combine(s_bin, "076_RenveDor.Tests.dll"), Path.Combine(m_app, "076_RenveDor.Tests.dll"));
+            File.WriteAllText(Path.Combine(m_app, "RenveDor.exe.config"), File.ReadAllText(Path.Combine(m_app, "RenveDor.exe.config"))
                 .Replace("127.0.0.1:8052", "127.0.0.1:" + s_updatePort).Replace("127.0.0.1:8078", "127.0.0.1:" + m_scanPort));
-            File.WriteAllText(Path.Combine(m_app, "Database", "MSWeb.INI"), "[Version]\r\nVersion=1.1.65.0\r\n");
-            // The install's libraries, where the voting engine loads its plug-ins from at start, on a worker thread (the
-            // suite's indicator library is 054's OSIndi). Where one is missing or refused, that thread reports it in a dialog,
-            // which under Mono can stall the window's own start while it builds the scan-list tree.
-            Directory.CreateDirectory(Path.Combine(m_app, "Dlls"));
-            File.Copy(Path.Combine(bin, "OSIndi.dll"), Path.Combine(m_app, "Dlls", "OSIndicators.dll"));
-            foreach (string library in new[] { "OSStops.dll", "WelmeLor.dll", "OSVotingEngine.dll", "EldeLin.dll", "OSLanguage.dll" })
-                File.Copy(Path.Combine(bin, library), Path.Combine(m_app, "Dlls", library));
 
             m_scanData = Path.Combine(m_app, "scanserver");
             Directory.CreateDirectory(m_scanData);
+        }
+
+        private static readonly string s_bin = Path.GetDirectoryName(typeof(ProgramTests).Assembly.Location);
+
+        private static void Copy(string from, string to)
+        {
+            Directory.CreateDirectory(to);
+            foreach (string file in Directory.GetFiles(from))
+                File.Copy(file, Path.Combine(to, Path.GetFileName(file)));
+            foreach (string folder in Directory.GetDirectories(from))
+                Copy(folder, Path.Combine(to, Path.GetFileName(folder)));
+        }
+
+        /// <summary>A user scan list in the scan folder of the scan database (and of its installed copy): its OmniScript as the list editor stores it.</summary>
+        private void AddScanList(int id, string name, string script)
+        {
+            foreach (string file in new[] { Path.Combine(m_app, "Database", "Stocks.otd"), Path.Combine(m_app, "Database", "US", "Stocks_Install.OTD") })
+            {
+                dao.Database stocks = new dao.DBEngine().OpenDatabase(file);
+                stocks.Execute(string.Format("INSERT INTO [Lists] VALUES ({0}, 1, 1, {0}, '{1}', '', True, True, True, True, True, False, 'C', 0, 2, 1, #1/1/2026#, '', '{2}', '', #1/1/2026#)",
+                    id, name, script.Replace("'", "''")));
+                stocks.Close();
+            }
         }
 
         /// <summary>A port of this machine that nothing listens on now (the system picks it).</summary>
@@ -108,7 +121,7 @@ namespace RenveDor.Tests
         private void ServeWebIni(string version)
         {
             File.WriteAllText(Path.Combine(s_served, "Bin_Settings", "MSWeb.ini"),
-                "[DalrizaHome]\r\nURL=http://127.0.0.1:" + s_updatePort + "/index.html\r\n[Version]\r\nVersion=" + version + "\r\n");
+                "[DalrizaHome]\r\nURL=http://127.0.0.1:" + s_updatePort + "/index.html\r\n[Version]\r\nVersion=" + version + "\r\nCurrent=" + version + "\r\nRequired=" + version + "\r\n");
         }
 
         /// <summary>The scan-server stand-in as a process of its own; what it prints (logins, refusals) is kept.</summary>
@@ -116,15 +129,13 @@ namespace RenveDor.Tests
         {
             File.WriteAllText(Path.Combine(m_scanData, "users.txt"), users);
             StringBuilder output = new StringBuilder();
-            ProcessStartInfo info = new ProcessStartInfo("mono", "LanraFenServer.exe \"" + m_scanData + "\" " + m_scanPort);
-            info.WorkingDirectory = m_app;
+            ProcessStartInfo info = new ProcessStartInfo("mono", "\"" + Path.Combine(s_bin, "LanraFenServer.exe") + "\" \"" + m_scanData + "\" " + m_scanPort);
             info.UseShellExecute = false;
             info.RedirectStandardOutput = true;
             m_scanServer = Process.Start(info);
             m_scanServer.OutputDataReceived += (sender, e) => { lock (output) output.AppendLine(e.Data); };
             m_scanServer.BeginOutputReadLine();
-            for (int i = 0; i < 100 && !Printed(output, "Scan server on"); i++)
-                Thread.Sleep(100);
+            Wait(() => Printed(output, "Scan server on"), 10);
             return output;
         }
 
@@ -132,6 +143,13 @@ namespace RenveDor.Tests
         {
             lock (output)
                 return output.ToString().Contains(text);
+        }
+
+        /// <summary>Waits until the condition holds or the seconds have passed.</summary>
+        private static void Wait(Func<bool> done, int seconds)
+        {
+            for (DateTime end = DateTime.Now.AddSeconds(seconds); !done() && DateTime.Now < end; )
+                Thread.Sleep(100);
         }
 
         private static string Text(StringBuilder output)
@@ -188,13 +206,21 @@ namespace RenveDor.Tests
             return days;
         }
 
-        private Process StartProgram()
+        /// <summary>The program started as a user starts it; what it writes to its standard output (spoken alerts) is kept.</summary>
+        private Process StartProgram(StringBuilder output = null)
         {
             ProcessStartInfo info = new ProcessStartInfo("mono", "RenveDor.exe");
             info.WorkingDirectory = m_app;
             info.UseShellExecute = false;
+            info.RedirectStandardOutput = output != null;
             info.EnvironmentVariables["MONO_IOMAP"] = "all";
-            return Process.Start(info);
+            Process program = Process.Start(info);
+            if (output != null)
+            {
+                program.OutputDataReceived += (sender, e) => { lock (output) output.AppendLine(e.Data); };
+                program.BeginOutputReadLine();
+            }
+            return program;
         }
 
         private string Log()
@@ -207,39 +233,64 @@ namespace RenveDor.Tests
                 return reader.ReadToEnd();
         }
 
-        private string WaitForLog(Process program, string text, int seconds)
+        /// <summary>The program's run until the condition holds, it ends, or the start's time is up; then it is ended.</summary>
+        private static void RunUntil(Process program, Func<bool> done)
         {
-            for (int i = 0; i < seconds * 10 && !Log().Contains(text) && !program.HasExited; i++)
-                Thread.Sleep(100);
-            return Log();
+            try
+            {
+                Wait(() => done() || program.HasExited, StartSeconds);
+            }
+            finally
+            {
+                if (!program.HasExited)
+                    program.Kill();
+            }
+        }
+
+        /// <summary>The updaters running from the program folder (under Mono each process is named after the runtime).</summary>
+        private Process[] Updaters()
+        {
+            string updater = Path.Combine(m_app, "ValbeTo.exe");
+            return Process.GetProcesses().Where(p =>
+            {
+                try
+                {
+                    return File.ReadAllText("/proc/" + p.Id + "/cmdline").Contains(updater);
+                }
+                catch (Exception)
+                {
+                    return false;
+                }
+            }).ToArray();
         }
 
         [Fact]
         public void ANewerBuildOnTheUpdateServerStartsTheUpdaterInsteadOfTheProgram()
         {
             ServeWebIni("1.1.66.0");
-            string marker = Path.Combine(m_app, "updater.txt");
-            // The updater is a small program that leaves a marker file in its working folder when it runs.
-            using (Microsoft.CSharp.CSharpCodeProvider compiler = new Microsoft.CSharp.CSharpCodeProvider())
-            {
-                CompilerParameters options = new CompilerParameters();
-                options.GenerateExecutable = true;
-                options.OutputAssembly = Path.Combine(m_app, "ValbeTo.exe");
-                CompilerResults result = compiler.CompileAssemblyFromSource(options,
-                    "class P { static void Main() { System.IO.File.WriteAllText(\"updater.txt\", System.Environment.CurrentDirectory); } }");
-                Assert.Empty(result.Errors);
-            }
             WriteSettings("trader", "secret");
 
             using (Process program = StartProgram())
             {
-                Assert.True(program.WaitForExit(60000), "the program did not stop after starting the updater");
+                Assert.True(program.WaitForExit(StartSeconds * 1000), "the program did not stop after starting the updater");
             }
-            for (int i = 0; i < 100 && !File.Exists(marker); i++)
-                Thread.Sleep(100);
-
-            Assert.Equal(m_app.TrimEnd('/'), File.ReadAllText(marker).TrimEnd('/'));
-            Assert.Contains("Version=1.1.66.0", File.ReadAllText(Path.Combine(m_app, "Database", "MSWeb.INI")));
+            // The install's updater beside the program reads the web INI the program fetched: it stays open, offering the
+            // newer build (with no newer build there it closes at once, and one that cannot load its libraries dies).
+            Process[] updaters = new Process[0];
+            Wait(() => (updaters = Updaters()).Length > 0, 30);
+            Thread.Sleep(5000);
+            try
+            {
+                Assert.NotEmpty(updaters);
+                Assert.All(updaters, updater => Assert.False(updater.HasExited, "the updater ended"));
+            }
+            finally
+            {
+                foreach (Process updater in updaters)
+                    if (!updater.HasExited)
+                        updater.Kill();
+            }
+            Assert.Contains("Current=1.1.66.0", File.ReadAllText(Path.Combine(m_app, "Database", "MSWeb.INI")));
             Assert.Contains("Starting the CysaTro updater.", Log());
         }
 
@@ -247,23 +298,11 @@ namespace RenveDor.Tests
         public void AKnownUserLogsInToTheScanServerWithTheProgramsNameAndVersion()
         {
             ServeWebIni("1.1.65.0");
-            ProgramDatabases.Make(m_app);
             StringBuilder server = StartScanServer("trader\tsecret\tCysaTroEOD:Stock\n");
             WriteSettings("trader", "secret");
 
             using (Process program = StartProgram())
-            {
-                try
-                {
-                    for (int i = 0; i < 900 && !Printed(server, "Login:") && !program.HasExited; i++)
-                        Thread.Sleep(100);
-                }
-                finally
-                {
-                    if (!program.HasExited)
-                        program.Kill();
-                }
-            }
+                RunUntil(program, () => Printed(server, "Login:"));
             Assert.Contains("Connect to 127.0.0.1:" + m_scanPort + " succeeded.", Log());
             Assert.Contains("Login: trader (CysaTro 1.1.65.0)", Text(server));
             // The same build is installed, so the update check let the program go on.
@@ -274,22 +313,11 @@ namespace RenveDor.Tests
         public void TheScanServerRefusesAnUnknownUser()
         {
             ServeWebIni("1.1.65.0");
-            ProgramDatabases.Make(m_app);
             StringBuilder server = StartScanServer("trader\tsecret\tCysaTroEOD:Stock\n");
             WriteSettings("intruder", "guess");
 
             using (Process program = StartProgram())
-            {
-                try
-                {
-                    WaitForLog(program, "Invalid user name or password.", 120);
-                }
-                finally
-                {
-                    if (!program.HasExited)
-                        program.Kill();
-                }
-            }
+                RunUntil(program, () => Log().Contains("Invalid user name or password."));
             Assert.Contains("Login refused: intruder", Text(server));
             Assert.DoesNotContain("Login: intruder", Text(server));
             // The refusal reaches the program as the server's reason, which it logs before asking to change the login settings.
@@ -300,8 +328,7 @@ namespace RenveDor.Tests
         public void ACheckedScanListIsScannedOnTheServerAndItsGridRowsAreExportedToAFile()
         {
             ServeWebIni("1.1.65.0");
-            ProgramDatabases.Make(m_app, "AAA", "BBB");
-            ProgramDatabases.AddScanList(m_app, 3, "Gainers", GAINERS);
+            AddScanList(3, "Gainers", string.Format(GAINERS, 0));
             // AAA closes 10.5 then 11 (+4.76%), BBB 20 then 19.8 (-1%).
             File.WriteAllText(Path.Combine(m_scanData, "AAA.csv"), "Date,Open,High,Low,Close,Volume\n2024-03-04,10,10.6,9.9,10.5,1000\n2024-03-05,10.5,11.2,10.4,11,1500\n");
             File.WriteAllText(Path.Combine(m_scanData, "BBB.csv"), "Date,Open,High,Low,Close,Volume\n2024-03-04,20,20.5,19.5,20,2000\n2024-03-05,20,20.2,19.6,19.8,2500\n");
@@ -313,19 +340,8 @@ namespace RenveDor.Tests
             string export = Path.Combine(m_app, "AutoExportScans", "Scans", "Gainers#3.txt");
 
             using (Process program = StartProgram())
-            {
-                try
-                {
-                    for (int i = 0; i < 1200 && !File.Exists(export) && !program.HasExited; i++)
-                        Thread.Sleep(100);
-                    Thread.Sleep(1000);
-                }
-                finally
-                {
-                    if (!program.HasExited)
-                        program.Kill();
-                }
-            }
+                RunUntil(program, () => File.Exists(export) && File.Exists(Path.Combine(m_app, "AutoExportScans", "Summary Lists", "All Analyzed Symbols#999999999.txt")));
+            Thread.Sleep(1000);
             Assert.Contains("Scan 3 'Gainers': 1 symbols", Text(server));
             Assert.Equal(new[] { "Symbol:S,InAt:D,OutAt:D,Halted:B,Name:S", "AAA,03/05/2024 00:00:00,01/01/1900 00:00:00,0,Alpha Inc" },
                 File.ReadAllLines(export));
@@ -341,8 +357,7 @@ namespace RenveDor.Tests
         private string[] RunThePreview(string preview, string charting, bool click)
         {
             ServeWebIni("1.1.65.0");
-            ProgramDatabases.Make(m_app, "AAA", "BBB");
-            ProgramDatabases.AddScanList(m_app, 3, "Gainers", GAINERS);
+            AddScanList(3, "Gainers", string.Format(GAINERS, 0));
             DateTime[] days = LastWeekdays(3);
             string[] aaa = new[] {
                 days[0].ToString("yyyy-MM-dd") + ",9.5,10.2,9.4,10,800",
@@ -355,9 +370,10 @@ namespace RenveDor.Tests
             StartScanServer("trader\tsecret\tCysaTroEOD:Stock\n");
             WriteSettings("trader", "secret", "[Lists]\r\nCount=1\r\nList_1=3\r\nLastUsed=3\r\n" + charting, "CysaTro");
 
+            // The user waits for the grid up to the start's time, then for the chart (ProgramDriver).
             using (Process program = StartProgramWithUser(preview, click))
             {
-                if (!program.WaitForExit(120000))
+                if (!program.WaitForExit((StartSeconds + 60) * 1000))
                     program.Kill();
             }
             return aaa;
@@ -379,6 +395,30 @@ namespace RenveDor.Tests
             string[] aaa = RunThePreview(preview, "[Charting]\r\nAutoChartPreview=True\r\n", false);
 
             Assert.Equal(new[] { "AAA,Gainers" }.Concat(aaa), File.ReadAllLines(preview));
+        }
+    
+        [Fact]
+        public void ASymbolEnteringAnAutomaticallyUpdatedScanIsSpokenAsAnAlert()
+        {
+            ServeWebIni("1.1.65.0");
+            AddScanList(3, "Gainers", string.Format(GAINERS, 1));
+            // AAA closes up 4.76%, BBB down 1% (out of the scan) until its last bar changes to a close up 2.5%.
+            File.WriteAllText(Path.Combine(m_scanData, "AAA.csv"), "Date,Open,High,Low,Close,Volume\n2024-03-04,10,10.6,9.9,10.5,1000\n2024-03-05,10.5,11.2,10.4,11,1500\n");
+            File.WriteAllText(Path.Combine(m_scanData, "BBB.csv"), "Date,Open,High,Low,Close,Volume\n2024-03-04,20,20.5,19.5,20,2000\n2024-03-05,20,20.2,19.6,19.8,2500\n");
+            File.WriteAllText(Path.Combine(m_scanData, "All Stocks.txt"), "AAA\nBBB\n");
+            StringBuilder server = StartScanServer("trader\tsecret\tCysaTroEOD:Stock\n");
+            WriteSettings("trader", "secret", "[Lists]\r\nCount=1\r\nList_1=3\r\nLastUsed=3\r\n[Alerts]\r\nEnabled=True\r\nOnlyAlertWhenAppIsNotActive=False\r\n");
+            StringBuilder spoken = new StringBuilder();
+
+            using (Process program = StartProgram(spoken))
+                RunUntil(program, () =>
+                {
+                    if (Printed(server, "Scan 3 'Gainers': 1 symbols") && !File.ReadAllText(Path.Combine(m_scanData, "BBB.csv")).Contains("20.5,2500"))
+                        File.WriteAllText(Path.Combine(m_scanData, "BBB.csv"), "Date,Open,High,Low,Close,Volume\n2024-03-04,20,20.5,19.5,20,2000\n2024-03-05,20,20.6,19.6,20.5,2500\n");
+                    return Printed(spoken, "BBB");
+                });
+            Assert.Contains("Scan 3: BBB added", Text(server));
+            Assert.Equal("BBB in Gainers", Text(spoken).Trim());
         }
     }
 }

@@ -143,7 +143,7 @@ namespace RenveDor
                         OSUtility.CUtility.KillInstance("ValbeTo.exe");
                     }
                     sPath = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetEntryAssembly().Location);
-                    sFileName = sPath + @"\ValbeTo.exe";
+                    sFileName = System.IO.Path.Combine(sPath, "ValbeTo.exe");
                     OSUtility.CUtility.StartInstance(sFileName, "", sPath);
                     EldeLin.modOTError.Log("Starting the CysaTro updater.");
                     return false;

@@ -534,19 +534,21 @@ namespace RenveDor
 
 				ProcessMajor = string.Format("Scanning {0}...", symbolList.ListName);
 
+				// Any command still pending for this list is cancelled first, so at most one
+				// scan command per list is queued. It is queued before the scan begins, since the
+				// server's answer can come before BeginScanList returns.
+				m_scanCommands.CancelCommand(listId);
+				CommandProcessing.Command cmd = new CommandProcessing.ServerCommand("Scan Request for " + symbolList.ListName, m_scanTimeout);
+				cmd.Key = listId;
+				m_scanCommands.QueueCommand(cmd);
+
 				//	Begin the scan
 				System.IAsyncResult oAR = BeginScanList(symbolList, runOnServer && symbolList.UpdatePeriodically);
-				if (oAR != null)
+				cmd.UserData = oAR;
+				if (oAR == null)
+					m_scanCommands.CompleteCommand(listId);
+				else
 				{
-					// Any command still pending for this list is cancelled first, so at most one
-					// scan command per list is queued.
-					m_scanCommands.CancelCommand(listId);
-					CommandProcessing.Command cmd = new CommandProcessing.ServerCommand("Scan Request for " + symbolList.ListName, m_scanTimeout);
-					cmd.Key = listId;
-					cmd.UserData = oAR;
-
-					m_scanCommands.QueueCommand(cmd);
-
 					//	Wait for the server completion
 					if (waitComplete)
 					{
@@ -607,16 +609,18 @@ namespace RenveDor
 		{
 			try
 			{
+				// Queued before the request is sent, since the server's answer can come before it returns.
+				m_unsubscribeCommands.CancelCommand(listId);
+				CommandProcessing.Command cmd = new CommandProcessing.ServerCommand("Unsubscribe request for " + listId, m_scanTimeout);
+				cmd.Key = listId;
+				m_unsubscribeCommands.QueueCommand(cmd);
+
 				System.IAsyncResult oAR = BeginUnsubscribeFromList(listId);
-				if (oAR != null)
+				cmd.UserData = oAR;
+				if (oAR == null)
+					m_unsubscribeCommands.CompleteCommand(listId);
+				else
 				{
-					m_unsubscribeCommands.CancelCommand(listId);
-					CommandProcessing.Command cmd = new CommandProcessing.ServerCommand("Unsubscribe request for " + listId, m_scanTimeout);
-					cmd.Key = listId;
-					cmd.UserData = oAR;
-
-					m_unsubscribeCommands.QueueCommand(cmd);
-
 					//	Wait until the server has returned
 					if (waitComplete)
 						m_unsubscribeCommands.WaitComplete(m_scanTimeout);

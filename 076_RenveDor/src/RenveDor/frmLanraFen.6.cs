@@ -775,17 +775,20 @@ namespace RenveDor
 
 			try
 			{
+				// cancel out any previous commands for the same list; the new one is queued before the request is sent,
+				// since the server's answer can come before it returns
+				m_unsubscribeCommands.CancelCommand(listId);
+
+				var dataUpdateRequest = new ServerCommand("Update data fields request for " + listId, m_scanTimeout);
+				dataUpdateRequest.Key = listId;
+				m_unsubscribeCommands.QueueCommand(dataUpdateRequest);
+
 				IAsyncResult iResult = BeginUpdateDataFields(listId, symbolList, columnsId);
-				if (iResult != null)
+				dataUpdateRequest.UserData = iResult;
+				if (iResult == null)
+					m_unsubscribeCommands.CompleteCommand(listId);
+				else
 				{
-					// cancel out any previous commands for the same list
-					m_unsubscribeCommands.CancelCommand(listId);
-
-					var dataUpdateRequest = new ServerCommand("Update data fields request for " + listId, m_scanTimeout);
-					dataUpdateRequest.Key = listId;
-					dataUpdateRequest.UserData = iResult;
-					m_unsubscribeCommands.QueueCommand(dataUpdateRequest);
-
 					if (waitComplete)
 					{
 						m_unsubscribeCommands.WaitComplete(m_scanTimeout);
@@ -822,17 +825,20 @@ namespace RenveDor
 
 			try
 			{
+				// cancel out any previous commands for the same list; the new one is queued before the request is sent,
+				// since the server's answer can come before it returns
+				m_unsubscribeCommands.CancelCommand(listId);
+
+				var unsubscribeRequest = new ServerCommand("Unsubscribe request for " + listId, m_scanTimeout);
+				unsubscribeRequest.Key = listId;
+				m_unsubscribeCommands.QueueCommand(unsubscribeRequest);
+
 				IAsyncResult iResult = BeginSetDataColumns(listId, serverColumns, refresh);
-				if (iResult != null)
+				unsubscribeRequest.UserData = iResult;
+				if (iResult == null)
+					m_unsubscribeCommands.CompleteCommand(listId);
+				else
 				{
-					// cancel out any previous commands for the same list
-					m_unsubscribeCommands.CancelCommand(listId);
-
-					var unsubscribeRequest = new ServerCommand("Unsubscribe request for " + listId, m_scanTimeout);
-					unsubscribeRequest.Key = listId;
-					unsubscribeRequest.UserData = iResult;
-					m_unsubscribeCommands.QueueCommand(unsubscribeRequest);
-
 					if (waitComplete)
 					{
 						m_unsubscribeCommands.WaitComplete(m_scanTimeout);
