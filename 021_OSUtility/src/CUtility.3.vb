@@ -390,7 +390,7 @@ Partial Public Class CUtility
     ''' Windows; where shell32 is missing (Mono on Linux, as CIni tells kernel32's absence) through
     ''' the system's default handler, xdg-open.
     ''' </summary>
-    Private Shared Sub OpenAddress(ByVal sAddress As String)
+    Public Shared Sub OpenAddress(ByVal sAddress As String)
         If Environment.OSVersion.Platform = PlatformID.Win32NT Then
             ShellExecute(0, Nothing, sAddress, Nothing, Nothing, 1)
         Else

@@ -108,7 +108,7 @@ Public Class CWebUtility
 
 			sURL = sURL & sPage
 
-			ShellExecute(0, vbNullString, sURL, vbNullString, vbNullString, vbNormalFocus)
+			OSUtility.CUtility.OpenAddress(sURL)
 
 		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sError)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
@@ -121,7 +121,7 @@ Public Class CWebUtility
 
 		Try
 
-			ShellExecute(0, vbNullString, sURL, vbNullString, vbNullString, vbNormalFocus)
+			OSUtility.CUtility.OpenAddress(sURL)
 
 		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sError)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)

@@ -98,5 +98,28 @@ Public Class UpdaterTests
         OSUtility.modAppUtils.AppPath = msApp
         Assert.False(CBool(CallPrivate(oForm, "InitGlobals")))
     End Sub
+    ''' <summary>
+    ''' The release notes link opens the address MSWeb.INI names with the system's default handler (xdg-open here, a
+    ''' script of the test that writes down what it was given).
+    ''' </summary>
+    <Fact>
+    Public Sub TheReleaseNotesLinkOpensItsAddress()
+        File.AppendAllText(Path.Combine(msApp, "Database", "MSWeb.INI"), "ReleaseNotesURL=http://notes.example/67" & vbCrLf)
+        File.WriteAllText(Path.Combine(msApp, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" > """ & msApp & "/opened.txt""" & vbLf)
+        Process.Start("chmod", "+x """ & Path.Combine(msApp, "xdg-open") & """").WaitForExit()
+        Dim sPath As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", msApp & ":" & sPath)
+        Try
+            CallPrivate(OpenUpdater(), "lblReleaseNotes_LinkClicked", Nothing, Nothing)
+            Dim sFile As String = Path.Combine(msApp, "opened.txt")
+            For i As Integer = 1 To 100
+                If File.Exists(sFile) AndAlso File.ReadAllText(sFile).EndsWith(vbLf) Then Exit For
+                Threading.Thread.Sleep(50)
+            Next
+            Assert.Equal("http://notes.example/67", File.ReadAllText(sFile).Trim())
+        Finally
+            Environment.SetEnvironmentVariable("PATH", sPath)
+        End Try
+    End Sub
 
 End Class
