@@ -240,7 +240,7 @@ Friend Class frmVALLELIO
                 ElseIf bKBArticle Then
                     sLink = OSUtility.CIni.LoadStringFromIni(AppPath & "\Database\OSWeb.ini", "OT_URLs", "KBURL", "http://www.vendor.example/KB/") & sKBPage
                     If MsgBox("Thank you for your feedback!" & Chr(13) & Chr(10) & Chr(13) & Chr(10) & "Our database indicates that a knowledge base article exists for this item. " & Chr(13) & Chr(10) & "It is available at '" & sLink & "'." & Chr(13) & Chr(10) & "Would you like to view this knowledge base article now?", MsgBoxStyle.YesNo, "") = MsgBoxResult.Yes Then
-                        Call JumpToWebEx(sKBPage, AppPath & "\Database\OSWeb.ini", "OT_URLs", "KBURL", "http://www.vendor.example/support/updater/passthru.asp?custsys=")
+                        Call JumpToWebEx(sKBPage, AppPath & "\Database\OSWeb.ini", "OT_URLs", "KBURL", "http://www.vendor.example/KB/")
                     End If
                 Else
                     MsgBox("Thank you for helping us improve " + MyProductName() + "!", MsgBoxStyle.OkOnly, "Thank you")
