@@ -169,10 +169,11 @@ Public Class AdvisorFormsTests
         ' The long signalled on the 11th enters at 10, dated the next bar; the short entered at 12 on the 8th.
         Assert.Contains("lblAdvisorValues=bars" & vbCrLf & "Orders" & vbCrLf & "Thu Jan 11, 2024" & vbCrLf & "Fri Jan 12, 2024" & vbCrLf & "10" & vbCrLf & vbCrLf & vbCrLf & vbCrLf &
                         "bars" & vbCrLf & "Orders" & vbCrLf & "Fri Jan 5, 2024" & vbCrLf & "Mon Jan 8, 2024" & vbCrLf & "12" & vbCrLf, asShown)
-        ' The advisor's rating of the long, and the closed short's order plan: shorted at 12, covered at 10 on the reversing signal, net 2.
+        ' The advisor's rating of the long, and the closed short's order plan: shorted at 12, covered at 10 on the reversing signal, net 2;
+        ' then the long's active stop, the next pivot point exit, which has no level yet.
         Assert.Contains("lblLong=20", asShown)
         Dim sPlan As String = String.Join("|", asShown.SkipWhile(Function(x) Not x.StartsWith("lblAdvisorValues=")).Skip(1))
-        Assert.Equal("=1|=Market Close|=bars|=01/08/2024|=Short 100%|=12|=12|=2|=Reversing Signal|=bars|=01/11/2024|=Cover 100%|=10|=2", sPlan)
+        Assert.Equal("=1|=Market Close|=bars|=01/08/2024|=Short 100%|=12|=12|=2|=Reversing Signal|=bars|=01/11/2024|=Cover 100%|=10|=2|=Next Pivot Point exit|=N/A", sPlan)
 
         ' On the 5th, where MV2C goes short: the bearish rating is shown.
         asShown = oRun.Click(0, "", 4, "frmVotingAdvisor")
