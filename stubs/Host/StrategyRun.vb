@@ -208,7 +208,9 @@ Public Module StrategyRun
         Dim sLibraries As String = Path.GetDirectoryName(oAssembly.Location)
         Directory.CreateDirectory(Path.Combine(sApp, "Dlls"))
         Directory.CreateDirectory(Path.Combine(sApp, "Plugins"))
-        Directory.CreateDirectory(Path.Combine(sApp, "User"))
+        ' The user folder as installed, with its scripts' folder (the script IDE, which may have come up on another user
+        ' folder, compiles there).
+        Directory.CreateDirectory(Path.Combine(sApp, "User", "VBA", "Temp"))
         For Each sDll As String In Directory.GetFiles(sLibraries, "*.dll")
             File.Copy(sDll, Path.Combine(sApp, "Dlls", Path.GetFileName(sDll)), True)
         Next
