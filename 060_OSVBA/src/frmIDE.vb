@@ -1038,10 +1038,12 @@ Public Class frmIDE
             ' of a script directory. The trailing "\" in the StartsWith test keeps "...\Ab" from
             ' counting as the parent of "...\Abc\...". StartsWith is case-sensitive here, unlike
             ' the StrComp tests. Both sides are compared in GetFullPath's form (on Mono, with '/').
+            Dim sFolder As String = Path.GetFullPath(sPaths(i))
+            Dim sFolderAsParent As String = Path.GetFullPath(sPaths(i) & "\")
+            bIgnore = (StrComp(sFolder, Path.GetFullPath(sPath & "\Temp"), CompareMethod.Text) = 0)
             For nScriptType = 1 To 30
-                bIgnore = bIgnore OrElse (StrComp(Path.GetFullPath(sPaths(i)), Path.GetFullPath(sPath & CIDE.GetScriptDirectory(nScriptType, "")), CompareMethod.Text) = 0) _
-                    OrElse (StrComp(Path.GetFullPath(sPaths(i)), Path.GetFullPath(sPath & "\Temp"), CompareMethod.Text) = 0) _
-                    OrElse (Path.GetFullPath(sPath & CIDE.GetScriptDirectory(nScriptType, "")).StartsWith(Path.GetFullPath(sPaths(i) & "\")))
+                Dim sScriptFolder As String = Path.GetFullPath(sPath & CIDE.GetScriptDirectory(nScriptType, ""))
+                bIgnore = bIgnore OrElse (StrComp(sFolder, sScriptFolder, CompareMethod.Text) = 0) OrElse sScriptFolder.StartsWith(sFolderAsParent)
             Next
 
             If Not bIgnore Then

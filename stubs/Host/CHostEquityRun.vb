@@ -33,7 +33,7 @@ Friend Class CHostEquityRun
                 Throw New HostException(sOrders & ": expected Date[,Time],Long|Short[,Rating], not '" & sLine & "'")
             End If
             Dim nRec As Integer = oDP.FindRecordByDate(dDate)
-            If nRec < 0 OrElse oDP.Date(nRec) <> dDate Then Throw New HostException(sOrders & ": no bar at " & dDate.ToString("yyyy-MM-dd HH:mm", CultureInfo.InvariantCulture))
+            If nRec < 0 OrElse oDP.Date(nRec) <> dDate Then Throw New HostException(sOrders & ": no bar at " & DateText(oDP, dDate))
             aoOrders.Add(New CEquityOrder With {.nTradeID = aoOrders.Count + 1, .sSymbol = oDP.Symbol, .nSymbolType = oDP.SymbolType, .dDate = dDate, .dSigDate = dDate,
                                                 .bLong = (sSide = "long"), .bNewPosition = True, .fCurrentPrice = oDP.Close(nRec), .nADV = nRating})
             anRecs.Add(nRec)

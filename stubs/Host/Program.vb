@@ -257,7 +257,7 @@ Public Module Program
         Console.WriteLine("PlotAllPatterns:")
     End Sub
 
-    Private Function DateText(ByVal oDP As CBarsDP, ByVal dDate As Date) As String
+    Friend Function DateText(ByVal oDP As CBarsDP, ByVal dDate As Date) As String
         Return dDate.ToString(If(oDP.Periodicity = enuPeriodicity.enuPeriodMinutes, "yyyy-MM-dd HH:mm", "yyyy-MM-dd"), CultureInfo.InvariantCulture)
     End Function
 

@@ -14,8 +14,13 @@
 Public Module StrategyRun
 
     Friend Function Run(ByVal oAssembly As Assembly, ByVal asBlocks() As String, ByVal sBars As String, ByVal asParams() As String) As Integer
-        RunStrategy(oAssembly, asBlocks, CBarsDP.FromCsv(sBars), Path.GetDirectoryName(Path.GetFullPath(sBars)), Path.ChangeExtension(Path.GetFullPath(sBars), ".ots"), asParams, True)
+        RunOnBarsFile(oAssembly, asBlocks, sBars, asParams)
         Return 0
+    End Function
+
+    ''' <summary>The blocks run and printed on the bars of the file sBars, with the strategy NAME.ots beside it.</summary>
+    Private Function RunOnBarsFile(ByVal oAssembly As Assembly, ByVal asBlocks() As String, ByVal sBars As String, ByVal asParams() As String) As CVotingSignalsBase
+        Return RunStrategy(oAssembly, asBlocks, CBarsDP.FromCsv(sBars), Path.GetDirectoryName(Path.GetFullPath(sBars)), Path.ChangeExtension(Path.GetFullPath(sBars), ".ots"), asParams, True)
     End Function
 
     ''' <summary>
@@ -46,7 +51,7 @@ Public Module StrategyRun
         Dim asOwn() As String = asParams.Where(Function(s) s.LastIndexOf("="c) > 0 AndAlso asNames.Contains(s.Substring(0, s.LastIndexOf("="c)).Trim(), StringComparer.OrdinalIgnoreCase)).ToArray()
         Dim asStrategy() As String = asParams.Where(Function(s) Not asOwn.Contains(s) AndAlso Not s.Trim().StartsWith(CHART_STRATEGY, StringComparison.OrdinalIgnoreCase)).ToArray()
         asParams = asOwn
-        Return RunStrategy(LoadLibrary(sEngine), sStrategy.Substring(nColon + 1).Split("+"c), CBarsDP.FromCsv(sBars), Path.GetDirectoryName(Path.GetFullPath(sBars)), Path.ChangeExtension(Path.GetFullPath(sBars), ".ots"), asStrategy, True)
+        Return RunOnBarsFile(LoadLibrary(sEngine), sStrategy.Substring(nColon + 1).Split("+"c), sBars, asStrategy)
     End Function
 
     ''' <summary>

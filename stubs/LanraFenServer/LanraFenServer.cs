@@ -341,14 +341,15 @@ namespace LanraFenServer
                 ScanDataColumn c = Store.FindColumn(id.ToString());
                 table.Columns.Add(c.Name, c.SystemType);
             }
+            Dictionary<string, object[]> values = FieldValues(symbols, bars, columns);
             foreach (string s in symbols)
-                table.Rows.Add(columns.Select(id => Store.FieldValue(s, bars[s], id)).ToArray());
+                table.Rows.Add(values[s]);
 
             if (runOnServer)
                 lock (m_scans)
                 {
                     m_scans[result.ListId] = script;
-                    m_results[result.ListId] = symbols.ToDictionary(s => s, s => columns.Select(id => Store.FieldValue(s, bars[s], id)).ToArray());
+                    m_results[result.ListId] = values;
                     m_callback = OperationContext.Current.GetCallbackChannel<ILanraFenerverCallback>();
                     if (m_watch == null)
                     {
@@ -391,6 +392,12 @@ namespace LanraFenServer
             return symbols;
         }
 
+        /// <summary>The values of the columns of each symbol, from its bars.</summary>
+        private static Dictionary<string, object[]> FieldValues(List<string> symbols, Dictionary<string, List<Bar>> bars, short[] columns)
+        {
+            return symbols.ToDictionary(s => s, s => columns.Select(id => Store.FieldValue(s, bars[s], id)).ToArray());
+        }
+
         /// <summary>Scans the followed scans again when the folder's files changed and sends the client what changed.</summary>
         private void Watch(object state)
         {
@@ -411,7 +418,7 @@ namespace LanraFenServer
                         Dictionary<string, List<Bar>> bars;
                         List<string> symbols = Evaluate(m_scans[scanId], new ScanListResult(), out bars);
                         Dictionary<string, object[]> before = m_results[scanId];
-                        Dictionary<string, object[]> now = symbols.ToDictionary(s => s, s => columns.Select(id => Store.FieldValue(s, bars[s], id)).ToArray());
+                        Dictionary<string, object[]> now = FieldValues(symbols, bars, columns);
                         m_results[scanId] = now;
                         foreach (string s in before.Keys.Where(s => !now.ContainsKey(s)))
                         {

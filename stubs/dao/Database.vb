@@ -458,9 +458,9 @@ Public Class Database
         Dim oAdd As Match = Regex.Match(sSQL, "^(\s*ALTER\s+TABLE\s+(\[[^\]]+\]|\w+)\s+ADD\s+(?:COLUMN\s+)?)(?!CONSTRAINT|PRIMARY)(.*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
         If oAdd.Success Then ' SQLite adds a NOT NULL column only with a default: the rows it is added to hold the type's empty value
             Dim sDate As String = Nothing
-            TranslateCreate = oAdd.Groups(1).Value & ColumnDef(oAdd.Groups(3).Value, Nothing, sDate, True)
+            Dim sAdd As String = oAdd.Groups(1).Value & ColumnDef(oAdd.Groups(3).Value, Nothing, sDate, True)
             AddDateTriggers(oAdd.Groups(2).Value.Trim("["c, "]"c), sDate, asPost)
-            Return TranslateCreate
+            Return sAdd
         End If
         ' A column's type binds no values in SQLite, so changing it (as TEXT to MEMO) has nothing to do.
         If Regex.IsMatch(sSQL, "^\s*ALTER\s+TABLE\s+(\[[^\]]+\]|\w+)\s+ALTER\s+COLUMN\b", RegexOptions.IgnoreCase) Then Return "SELECT 0"
@@ -469,11 +469,11 @@ Public Class Database
         Dim asParts As New List(Of String)
         Dim nDepth, nStart As Integer
         Dim sBody As String = oCreate.Groups(2).Value
+        Dim sTable As String = oCreate.Groups(1).Value.Trim("["c, "]"c)
         For n As Integer = 0 To sBody.Length
             If n = sBody.Length OrElse (sBody(n) = ","c AndAlso nDepth = 0) Then
                 Dim sCounter As String = Nothing, sDate As String = Nothing
                 asParts.Add(ColumnDef(sBody.Substring(nStart, n - nStart), sCounter, sDate))
-                Dim sTable As String = oCreate.Groups(1).Value.Trim("["c, "]"c)
                 AddDateTriggers(sTable, sDate, asPost)
                 If sCounter IsNot Nothing Then
                     asPost.Add("CREATE TRIGGER [" & sTable & "_" & sCounter & "_COUNTER] AFTER INSERT ON [" & sTable & "] WHEN NEW.[" & sCounter & "] IS NULL BEGIN " &
