@@ -161,16 +161,16 @@ Public NotInheritable Class CCOTIndex
                         'calc min and max since this index is gaining control
                         fltMinimum = FLT_CEILING
                         fltMaximum = FLT_FLOOR
-                        For j = nTempIndex To (nCalcIndex - 1)
+                        For j = anIndex(nStart - nPeriods + 1) To (nCalcIndex - 1)
                             fltTempBasis = afSpot(j) - afDelivery(j) - afStorage(j)
                             fltMinimum = System.Math.Min(fltMinimum, fltTempBasis)
                             fltMaximum = System.Math.Max(fltMaximum, fltTempBasis)
                         Next
-
-                        'get the min/max with current values
-                        fltMinimum = System.Math.Min(fltMinimum, fltBasis)
-                        fltMaximum = System.Math.Max(fltMaximum, fltBasis)
                     End If
+
+                    'get the min/max with current values
+                    fltMinimum = System.Math.Min(fltMinimum, fltBasis)
+                    fltMaximum = System.Math.Max(fltMaximum, fltBasis)
                 End If
 
                 'calc range and ensure no div by zero

@@ -43,6 +43,21 @@ Public Class HostDataTests
     End Sub
 
     ''' <summary>
+    ''' Daily reports, commercial net long 5, 0, 10, 20, 15 (the others 0), over 3 reports: 20 comes
+    ''' in as 5 leaves (neither low nor high), in (0, 20) = 100; 15 comes in as 0 (the low) leaves,
+    ''' in (10, 20) = 50.
+    ''' </summary>
+    <Fact>
+    Public Sub COTIndexSpansTheLastPeriodsReports()
+        Dim sBars As String = Bars("CORN54", 7)
+        IO.File.WriteAllLines(IO.Path.ChangeExtension(sBars, ".cot.csv"), {"Date,CommLong,CommShort,NonCommLong,NonCommShort,UnrepLong,UnrepShort",
+            "2024-01-02,105,100,0,0,0,0", "2024-01-03,100,100,0,0,0,0", "2024-01-04,110,100,0,0,0,0", "2024-01-05,120,100,0,0,0,0",
+            "2024-01-08,115,100,0,0,0,0", "2024-01-09,1,1,1,1,1,1"})
+        Dim sOut As String = IndicatorHostTests.Host("run", GetType(CCOTIndex).Assembly.Location, "CCOTIndex", sBars, "Periods=3").Replace(vbCrLf, vbLf)
+        Assert.Contains("  2024-01-05  100" & vbLf & "  2024-01-08  50" & vbLf, sOut)
+    End Sub
+
+    ''' <summary>
     ''' Closes rising by 1 with high and low 1 off: true range 2, ADXR 100 once warmed up, so
     ''' 100 x 2 x (50 / Sqrt(2500) / 150) x 100 = 133.3333. Bars without the file are a stock's,
     ''' which the index is not for.
