@@ -266,7 +266,7 @@ Public NotInheritable Class CCalc_DPCOTData
                         End If
 
                     ElseIf (dDate(lDPRec).Date < oData.Date(lDataRec).Date) Then
-                        ' A bar before the current report gets no value; the report waits for the
+                        ' A bar before the current report is matched to none (its entries keep 0); the report waits for the
                         ' bars that fall on or after its date.
                         Exit Do
                     Else
