@@ -45,8 +45,8 @@ Public Class CParser
     End Function
 
     ''' <summary>
-    ''' The output is sHeader &amp; sCode &amp; sFooter. colLineNumbers maps each 0-based output
-    ''' line to a script line, or to -1 for generated lines.
+    ''' The output is sHeader &amp; sCode &amp; sFooter. colLineNumbers maps each 1-based output
+    ''' line to a 1-based script line, or to -1 for generated lines.
     ''' </summary>
     Private Shared Function ParseInternal(ByVal oInfo As CParseInfo, ByVal sModuleName As String, ByVal sScript As String, ByVal sProcDeclaration As String, ByVal sProcName As String, ByVal sParamID As String, ByVal sPlotFlags As String, ByVal bCreateWrapper As Boolean, ByVal bAddLineNumbers As Boolean, ByVal bPlot As Boolean, ByRef colLineNumbers As SortedList(Of Integer, Integer), ByRef sTokenized As String) As String
         Dim oVBA As CStatements
@@ -280,8 +280,9 @@ Public Class CParser
     End Sub
 
     ''' <summary>
-    ''' Keys are 0-based output line numbers covering header, code and footer. Example: 5 header
-    ''' lines and anLineNumbers {7, -1, 9} give 5→7, 6→8, 7→9.
+    ''' Keys are 1-based output line numbers covering header, code and footer, as the compiler
+    ''' reports them; values are 1-based script lines. Example: 5 header lines and anLineNumbers
+    ''' {7, -1, 9} give 6→8, 7→9, 8→10.
     ''' </summary>
     Private Shared Sub CreateLineNumbers(ByVal colLineNumbers As SortedList(Of Integer, Integer), ByVal anLineNumbers() As Integer, ByVal sHeader As String, ByVal sCode As String, ByVal sFooter As String)
         Dim nNumHeaderLines As Integer = NumLines(sHeader, False)
@@ -293,15 +294,15 @@ Public Class CParser
         For nLine As Integer = 0 To nNumHeaderLines + nNumCodeLines + nNumFooterLines - 1
             If nLine >= nNumHeaderLines AndAlso nLine - nNumHeaderLines < anLineNumbers.Length Then
                 If anLineNumbers(nLine - nNumHeaderLines) >= 0 Then
-                    nLineNumber = anLineNumbers(nLine - nNumHeaderLines)
-                    colLineNumbers.Add(nLine, nLineNumber)
+                    nLineNumber = anLineNumbers(nLine - nNumHeaderLines) + 1
+                    colLineNumbers.Add(nLine + 1, nLineNumber)
                 Else 'use as line number the line number of the next line.
-                    ' A -1 entry gets one more than the last non-negative number seen. Before any
-                    ' such number it gets 1.
-                    colLineNumbers.Add(nLine, nLineNumber + 1)
+                    ' A -1 entry gets the script line after the last one seen. Before any such
+                    ' line it gets 1.
+                    colLineNumbers.Add(nLine + 1, nLineNumber + 1)
                 End If
             Else
-                colLineNumbers.Add(nLine, -1)
+                colLineNumbers.Add(nLine + 1, -1)
             End If
         Next
     End Sub

@@ -9,6 +9,7 @@ Partial Public Class ScriptTests
         EldeLin.modMain.goMouse = New Host.CHostMouse()
         EldeLin.modMain.goProcess = New Host.CHostProcess()
         Dim sBad As String = Path.Combine(Path.GetDirectoryName(msIndicator), "Broken.txt")
+        Dim sUndef As String = Path.Combine(Path.GetDirectoryName(msSystem), "Undef.txt")
         File.WriteAllText(sBad, "#Indicator" & vbCrLf & "Dim f As Single" & vbCrLf & "f = C *" & vbCrLf & "Return f" & vbCrLf)
         Dim oIDE As CIDE = CIDE.GetInstance()
         oIDE.InitializeEditorControl()
@@ -29,11 +30,19 @@ Partial Public Class ScriptTests
             Assert.Contains("FileName: Broken.txt; Line: 3;", txtBuild.Text)
             Assert.Contains("Build failed.", txtBuild.Text)
 
+            ' A call to an undeclared name in an If's condition, which the translation puts on a line of its own.
             File.Delete(sBad)
+            File.WriteAllText(sUndef, "#System" & vbCrLf & "Dim g As Single" & vbCrLf & "g = C * 2" & vbCrLf & "If g > Undefd Then" & vbCrLf &
+                              "    Signal = LongSignal" & vbCrLf & "End If" & vbCrLf)
+            cmdCompile.PerformClick()
+            Assert.Contains("FileName: Undef.txt; Line: 4;", txtBuild.Text)
+
+            File.Delete(sUndef)
             cmdCompile.PerformClick()
             Assert.Contains("Build completed.", txtBuild.Text)
         Finally
             File.Delete(sBad)
+            File.Delete(sUndef)
             oIDE.HideIDE()
         End Try
     End Sub
