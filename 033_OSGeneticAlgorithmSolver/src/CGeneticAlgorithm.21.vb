@@ -194,6 +194,7 @@ Partial Public Class CGeneticAlgorithm
         Next
         sInsert &= ") VALUES (" & String.Join(", ", Enumerable.Repeat("?", asColumns.Count + colNew.Count)) & ")"
 
+        Dim colKept As New HashSet(Of String)
         For Each oOld As DataRow In dtOld.Rows
             Dim nActive As Integer = 0
             Dim anGenes(colNew.Count - 1) As Integer
@@ -205,6 +206,8 @@ Partial Public Class CGeneticAlgorithm
                 anGenes(colNew(nNumber) - 1) = nValue
                 If nValue <> -1 Then nActive += 1
             Next
+            ' Rules that the remap makes equal (on one date in dynamic mode) are kept once, the first of them.
+            If Not colKept.Add(If(mbDynamic, CStr(oOld("Date")) & ":", "") & String.Join(",", anGenes)) Then Continue For
             Using oCmd As System.Data.Common.DbCommand = oConn.Connection.CreateCommand()
                 oCmd.CommandText = sInsert
                 For Each sColumn As String In asColumns

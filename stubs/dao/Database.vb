@@ -298,7 +298,7 @@ Public Class Database
         Using oCmd As SqliteCommand = Command("PRAGMA index_list([" & sTable & "])", Nothing), oRd As SqliteDataReader = oCmd.ExecuteReader()
             Do While oRd.Read()
                 Dim bPrimary As Boolean = CStr(oRd("origin")) = "pk"
-                Dim oIndex As New Index With {.Name = CStr(IIf(bPrimary, "PrimaryKey", oRd("name")))}
+                Dim oIndex As New Index With {.Name = CStr(IIf(bPrimary, "PrimaryKey", Regex.Replace(CStr(oRd("name")), "^" & Regex.Escape(sTable) & "_", "", RegexOptions.IgnoreCase)))}
                 Using oInfo As SqliteCommand = Command("PRAGMA index_info([" & CStr(oRd("name")) & "])", Nothing), oFields As SqliteDataReader = oInfo.ExecuteReader()
                     Do While oFields.Read()
                         oIndex.Fields.moItems.Add(New Field With {.Name = CStr(oFields("name"))})
@@ -449,10 +449,11 @@ Public Class Database
     ''' CREATE INDEX loses Jet's WITH options.
     ''' </summary>
     Private Shared Function TranslateCreate(ByVal sSQL As String, ByVal asPost As List(Of String)) As String
-        Dim oIndex As Match = Regex.Match(sSQL, "^(\s*CREATE\s+(UNIQUE\s+)?INDEX\b.*?\))\s*WITH\b.*$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
-        If oIndex.Success Then Return oIndex.Groups(1).Value
+        ' An index is named after its table and its name (SQLite's index names are the file's, Jet's the table's).
+        Dim oIndex As Match = Regex.Match(sSQL, "^(\s*CREATE\s+(?:UNIQUE\s+)?INDEX\s+)(\[[^\]]+\]|\w+)(\s+ON\s+(\[[^\]]+\]|\w+)\s*\(.*?\))(?:\s*WITH\b.*|\s*;?\s*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+        If oIndex.Success Then Return oIndex.Groups(1).Value & "[" & oIndex.Groups(4).Value.Trim("["c, "]"c) & "_" & oIndex.Groups(2).Value.Trim("["c, "]"c) & "]" & oIndex.Groups(3).Value
         ' SQLite adds no constraint to a table: a primary key or unique constraint becomes a unique index named after
-        ' the table and the constraint (SQLite's index names are the file's, Jet's the table's).
+        ' the table and the constraint.
         Dim oKey As Match = Regex.Match(sSQL, "^\s*ALTER\s+TABLE\s+(\[[^\]]+\]|\w+)\s+ADD\s+CONSTRAINT\s+(\[[^\]]+\]|\w+)\s+(?:PRIMARY\s+KEY|UNIQUE)\s*(\(.*\))\s*$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
         If oKey.Success Then Return "CREATE UNIQUE INDEX [" & oKey.Groups(1).Value.Trim("["c, "]"c) & "_" & oKey.Groups(2).Value.Trim("["c, "]"c) & "] ON " & oKey.Groups(1).Value & " " & oKey.Groups(3).Value
         Dim oAdd As Match = Regex.Match(sSQL, "^(\s*ALTER\s+TABLE\s+(\[[^\]]+\]|\w+)\s+ADD\s+(?:COLUMN\s+)?)(?!CONSTRAINT|PRIMARY)(.*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)

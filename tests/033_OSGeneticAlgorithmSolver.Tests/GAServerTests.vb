@@ -117,6 +117,61 @@ Public Class GAServerTests
     End Sub
 
     <Fact>
+    Public Sub AutoInputsKeepOnceTheRulesThatTheInputsTakenOffMakeEqual()
+        Dim colGenes As Collection = Nothing
+        Dim sPath As String = GARunTests.MakeStrategy("GA1", colGenes, enuAIMeasurementType.enuDynamicComb)
+        Try
+            Dim oGA As CGeneticAlgorithm = GARunTests.NewGA("GA1", sPath)
+            ' Two rules a side. The GA's inputs have no scripts, so all leave the long side, where
+            ' both rules then use no input; on the short side they stay.
+            AddRules(oGA, True, {3, 0, -1}, {2, -1, 1})
+            AddRules(oGA, False, {1, 2, -1}, {0, -1, 3})
+            moServer.InputStats.Add(New Global.GaltaTo.CGaltaToServer.CInputStats With {.TableID = 2, .RunID = 2, .IsLong = True, .Input = "CCI",
+                .Symbol = "", .Condition = "", .InputType = CInt(enuAIMeasurementType.enuDynamicComb), .DeltaPPT = 2.0})
+            oGA.AutoInputsMaxInputs = 1
+            oGA.AutoInputsNumInputReplacement = 0
+            oGA.DoAutoInputs(colGenes, Sub(sStrategy As String, sUniqueID As String, colInputs As SortedList(Of String, CInputTracking)) Return)
+
+            ' The long side holds CCI alone, the short side X1 to X3; the long rules, now equal, are kept once.
+            Assert.Equal(4S, oGA.Genes)
+            Assert.Equal(New String() {"1,-1"}, RulesGenes(sPath, "GA1_Rules-L"))
+            Assert.Equal(New String() {"1,1,2,-1", "2,0,-1,3"}, RulesGenes(sPath, "GA1_Rules-S"))
+        Finally
+            IO.File.Delete(sPath)
+        End Try
+    End Sub
+
+    Private Shared Sub AddRules(ByVal oGA As CGeneticAlgorithm, ByVal bLong As Boolean, ByVal ParamArray aanGenes()() As Integer)
+        oGA.CreateRulesTable(bLong, 3, True)
+        Dim sTable As String = "GA1" & If(bLong, CGeneticAlgorithm.LONG_RULES_TABLE, CGeneticAlgorithm.SHORT_RULES_TABLE)
+        Using oConn As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Data Source=" & oGA.Path)
+            oConn.Open()
+            Dim dtRules As DataTable = oConn.GetDataTable("SELECT * FROM [" & sTable & "]", sTable)
+            For Each anGenes As Integer() In aanGenes
+                Dim oRow As DataRow = dtRules.NewRow()
+                For Each oColumn As DataColumn In dtRules.Columns
+                    oRow(oColumn) = If(oColumn.ColumnName.StartsWith("Gene"), anGenes(CInt(oColumn.ColumnName.Substring(4)) - 1), 0)
+                Next
+                oRow("ID") = dtRules.Rows.Count + 1
+                oRow("NumActiveGenes") = anGenes.Count(Function(n) n <> -1)
+                dtRules.Rows.Add(oRow)
+            Next
+            oConn.Update(dtRules, "SELECT * FROM [" & sTable & "]")
+            oConn.Close()
+        End Using
+    End Sub
+
+    ''' <summary>Each rule of a rules table as "ID,Gene1,Gene2,...".</summary>
+    Private Shared Function RulesGenes(ByVal sPath As String, ByVal sTable As String) As String()
+        Using oConn As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Data Source=" & sPath)
+            oConn.Open()
+            Dim dtRules As DataTable = oConn.GetDataTable("SELECT * FROM [" & sTable & "] ORDER BY [ID]", sTable)
+            oConn.Close()
+            Return dtRules.Rows.Cast(Of DataRow)().Select(Function(r) String.Join(",", dtRules.Columns.Cast(Of DataColumn)().Where(Function(c) c.ColumnName = "ID" OrElse c.ColumnName.StartsWith("Gene")).Select(Function(c) CStr(r(c))))).ToArray()
+        End Using
+    End Function
+
+    <Fact>
     Public Sub ClubMembershipIsNotGranted()
         Assert.False(CGAServer.NCLubServerEnabled())
     End Sub
