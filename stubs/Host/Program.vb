@@ -368,8 +368,8 @@ Public Module Program
         If Not mbHostReady Then
             modMain.goMouse = New CHostMouse()
             modMain.goProcess = New CHostProcess()
-            ' The host's own error log; a console host shows no error dialogs.
-            modOTError.InitError(Path.GetTempPath(), "Host.log")
+            ' The host's own error log (OSUtility's, with the form run-time errors of scripts reach the IDE through); a console host shows no error dialogs.
+            OSUtility.modUtility.InitError(Path.GetTempPath(), "Host.log")
             modOTError.SilentReport = True
             ' The user's folder of the host: scripts and settings a plug-in keeps there.
             If String.IsNullOrEmpty(OSUtility.modAppUtils.UserAppPath) Then OSUtility.modAppUtils.UserAppPath = Path.Combine(OSUtility.modAppUtils.AppPath, "User")

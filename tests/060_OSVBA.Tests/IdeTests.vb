@@ -47,4 +47,17 @@ Partial Public Class ScriptTests
         End Try
     End Sub
 
+    ' A script that fails as it runs (a division by zero): the error goes to the IDE and the host's run goes on.
+    <Fact>
+    Public Sub ARuntimeErrorInAScriptIsReportedAndTheRunGoesOn()
+        Dim sBad As String = Path.Combine(Path.GetDirectoryName(msIndicator), "DivZero.txt")
+        File.WriteAllText(sBad, "#Indicator" & vbCrLf & "Dim n As Integer" & vbCrLf & "Dim f As Single" & vbCrLf & "f = C \ n" & vbCrLf & "Return f" & vbCrLf)
+        Try
+            Dim sOut As String = HostMain(0, "run", Library, "CVBAIndicator(" & sBad & ",False,False)", msBars)
+            Assert.Contains("GetEntryFilterData: returned False" & Environment.NewLine & "Plot:", sOut)
+        Finally
+            File.Delete(sBad)
+        End Try
+    End Sub
+
 End Class
