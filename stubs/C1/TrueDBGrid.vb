@@ -762,6 +762,8 @@ Namespace C1.Win.C1TrueDBGrid
         End Function
 
         Public Function CellText(nRow As Integer) As String
+            ' A row the grid does not hold has no text.
+            If nRow < 0 OrElse nRow >= Grid.Rows.Count Then Return String.Empty
             Dim oText As Object = Grid.Rows(nRow).Cells(GridColumn.Index).FormattedValue
             Return If(oText Is Nothing, String.Empty, oText.ToString())
         End Function

@@ -213,6 +213,10 @@ Public Module StrategyRun
         Dim sLibraries As String = Path.GetDirectoryName(oAssembly.Location)
         Directory.CreateDirectory(Path.Combine(sApp, "Dlls"))
         Directory.CreateDirectory(Path.Combine(sApp, "Plugins"))
+        ' The folder is the run's: it goes when the process (or the test's application domain) that ran the engine ends.
+        Dim oRemove As EventHandler = Sub() If Directory.Exists(sApp) Then Directory.Delete(sApp, True)
+        AddHandler AppDomain.CurrentDomain.ProcessExit, oRemove
+        AddHandler AppDomain.CurrentDomain.DomainUnload, oRemove
         ' The user folder as installed, with its scripts' folder (the script IDE, which may have come up on another user
         ' folder, compiles there).
         Directory.CreateDirectory(Path.Combine(sApp, "User", "VBA", "Temp"))

@@ -396,6 +396,33 @@ namespace RenveDor.Tests
 
             Assert.Equal(new[] { "AAA,Gainers" }.Concat(aaa), File.ReadAllLines(preview));
         }
+
+        /// <summary>
+        /// The list checked in the last session finds nothing (BBB closes down 1%), the charts from the scan server: the
+        /// preview timer (after 5 s, then every 3 s) asks for the first row of the empty grid, finds no symbol and charts
+        /// nothing, with no error logged.
+        /// </summary>
+        [Fact]
+        public void ThePreviewTimerChartsNothingForAScanThatFindsNothing()
+        {
+            ServeWebIni("1.1.65.0");
+            AddScanList(3, "Gainers", string.Format(GAINERS, 0));
+            File.WriteAllText(Path.Combine(m_scanData, "BBB.csv"), "Date,Open,High,Low,Close,Volume\n2024-03-04,20,20.5,19.5,20,2000\n2024-03-05,20,20.2,19.6,19.8,2500\n");
+            File.WriteAllText(Path.Combine(m_scanData, "All Stocks.txt"), "BBB\n");
+            StringBuilder server = StartScanServer("trader\tsecret\tCysaTroEOD:Stock\n");
+            WriteSettings("trader", "secret", "[Lists]\r\nCount=1\r\nList_1=3\r\nLastUsed=3\r\n", "CysaTro");
+
+            DateTime end = DateTime.MaxValue;
+            using (Process program = StartProgram())
+                RunUntil(program, () =>
+                {
+                    if (end == DateTime.MaxValue && Printed(server, "Scan 3 'Gainers': 0 symbols"))
+                        end = DateTime.Now.AddSeconds(15);
+                    return DateTime.Now > end;
+                });
+            Assert.Contains("Scan 3 'Gainers': 0 symbols", Text(server));
+            Assert.DoesNotContain("ArgumentOutOfRangeException", Log());
+        }
     
         [Fact]
         public void ASymbolEnteringAnAutomaticallyUpdatedScanIsSpokenAsAnAlert()
