@@ -25,7 +25,7 @@ Public Class HostDataTests
     ''' one before, so the bar of 23 Jan has none. Net long commercial 100 - 250 = -150, 200 - 100 = 100,
     ''' 150 - 100 = 50; the COT index over 2 reports scales commercial - non-commercial - unreportable
     ''' (-150 - 180 + 10 = -320, 100 + 50 - 30 = 120, 50 + 10 + 10 = 70) between its low and high:
-    ''' 0 (one report), 100, (70 + 320) / 440 x 100 = 88.6364.
+    ''' 0 (one report), 100, then 70 in (70, 120) once -320 has left = 0.
     ''' </summary>
     <Fact>
     Public Sub COTIndicatorsReadTheReportsBesideTheBars()
@@ -39,7 +39,7 @@ Public Class HostDataTests
         Assert.Contains("  2024-01-22  50" & vbLf & "Plot:", sOut)
         sOut = IndicatorHostTests.Host("run", GetType(CCOTIndex).Assembly.Location, "CCOTIndex", sBars, "Periods=2").Replace(vbCrLf, vbLf)
         Assert.Contains("  2024-01-08  0" & vbLf & "  2024-01-09  100" & vbLf, sOut)
-        Assert.Contains("  2024-01-15  100" & vbLf & "  2024-01-16  88.6364" & vbLf, sOut)
+        Assert.Contains("  2024-01-15  100" & vbLf & "  2024-01-16  0" & vbLf, sOut)
     End Sub
 
     ''' <summary>
