@@ -443,19 +443,24 @@ Public Class Database
         Return sAsIs
     End Function
 
+    ''' <summary>The index's name in the file: its table's and its own (SQLite's index names are the file's, Jet's the table's).</summary>
+    Private Shared Function IndexName(ByVal sTable As String, ByVal sIndex As String) As String
+        Return "[" & sTable.Trim("["c, "]"c) & "_" & sIndex.Trim("["c, "]"c) & "]"
+    End Function
+
     ''' <summary>
     ''' CREATE TABLE and ALTER TABLE ADD: text columns compare without case as in Jet; a COUNTER column loses NOT NULL
     ''' and an insert trigger (in asPost) numbers it; a date column gets triggers that store text as Jet's dates (JETDATE).
     ''' CREATE INDEX loses Jet's WITH options.
     ''' </summary>
     Private Shared Function TranslateCreate(ByVal sSQL As String, ByVal asPost As List(Of String)) As String
-        ' An index is named after its table and its name (SQLite's index names are the file's, Jet's the table's).
+        ' An index is named after its table and its name.
         Dim oIndex As Match = Regex.Match(sSQL, "^(\s*CREATE\s+(?:UNIQUE\s+)?INDEX\s+)(\[[^\]]+\]|\w+)(\s+ON\s+(\[[^\]]+\]|\w+)\s*\(.*?\))(?:\s*WITH\b.*|\s*;?\s*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
-        If oIndex.Success Then Return oIndex.Groups(1).Value & "[" & oIndex.Groups(4).Value.Trim("["c, "]"c) & "_" & oIndex.Groups(2).Value.Trim("["c, "]"c) & "]" & oIndex.Groups(3).Value
+        If oIndex.Success Then Return oIndex.Groups(1).Value & IndexName(oIndex.Groups(4).Value, oIndex.Groups(2).Value) & oIndex.Groups(3).Value
         ' SQLite adds no constraint to a table: a primary key or unique constraint becomes a unique index named after
         ' the table and the constraint.
         Dim oKey As Match = Regex.Match(sSQL, "^\s*ALTER\s+TABLE\s+(\[[^\]]+\]|\w+)\s+ADD\s+CONSTRAINT\s+(\[[^\]]+\]|\w+)\s+(?:PRIMARY\s+KEY|UNIQUE)\s*(\(.*\))\s*$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
-        If oKey.Success Then Return "CREATE UNIQUE INDEX [" & oKey.Groups(1).Value.Trim("["c, "]"c) & "_" & oKey.Groups(2).Value.Trim("["c, "]"c) & "] ON " & oKey.Groups(1).Value & " " & oKey.Groups(3).Value
+        If oKey.Success Then Return "CREATE UNIQUE INDEX " & IndexName(oKey.Groups(1).Value, oKey.Groups(2).Value) & " ON " & oKey.Groups(1).Value & " " & oKey.Groups(3).Value
         Dim oAdd As Match = Regex.Match(sSQL, "^(\s*ALTER\s+TABLE\s+(\[[^\]]+\]|\w+)\s+ADD\s+(?:COLUMN\s+)?)(?!CONSTRAINT|PRIMARY)(.*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
         If oAdd.Success Then ' SQLite adds a NOT NULL column only with a default: the rows it is added to hold the type's empty value
             Dim sDate As String = Nothing
