@@ -279,7 +279,7 @@ Partial Public Class CADOConnection
     ''' </summary>
     Private Shared Function NewCommand(ByVal sSQL As String, ByVal oConn As Common.DbConnection, ByVal oTransaction As Common.DbTransaction) As Common.DbCommand
         NewCommand = oConn.CreateCommand()
-        NewCommand.CommandText = CStr(IIf(mbNoOleDb, dao.Database.JetToSqlite(sSQL), sSQL))
+        NewCommand.CommandText = CStr(IIf(mbNoOleDb, dao.Database.JetToSqlite(sSQL, Nothing, oConn), sSQL))
         NewCommand.Transaction = oTransaction
     End Function
 

@@ -172,26 +172,40 @@ Public Class Database
         _RecordsAffected = RunAction(Translate(Query, Nothing), Nothing, Options)
     End Sub
 
-    ''' <summary>
-    ''' Runs a translated action query. Without dbFailOnError, rows that break a key are skipped as Jet does.
-    ''' SELECT * INTO makes the new table with the source's columns; another SELECT ... INTO uses CREATE TABLE AS.
-    ''' </summary>
+    ''' <summary>Runs a translated action query. Without dbFailOnError, rows that break a key are skipped as Jet does.</summary>
     Friend Function RunAction(ByVal sSQL As String, ByVal aoParams As IList(Of Object), ByVal oOptions As Object) As Integer
         If Not IsNumeric(oOptions) OrElse (CInt(oOptions) And RecordsetOptionEnum.dbFailOnError) = 0 Then
             sSQL = Regex.Replace(sSQL, "^\s*(INSERT|UPDATE)\b", "$1 OR IGNORE", RegexOptions.IgnoreCase)
         End If
+        Dim asSQL As List(Of String) = SelectInto(sSQL, moConn)
+        For n As Integer = 0 To asSQL.Count - 2
+            Run(asSQL(n), Nothing)
+        Next
+        Return Run(asSQL(asSQL.Count - 1), aoParams)
+    End Function
+
+    ''' <summary>
+    ''' A translated statement as SQLite's statements: SELECT * INTO makes the new table with the source's columns (read
+    ''' on oConn), then fills it; another SELECT ... INTO uses CREATE TABLE AS; any other statement stays as it is.
+    ''' </summary>
+    Private Shared Function SelectInto(ByVal sSQL As String, ByVal oConn As Common.DbConnection) As List(Of String)
         Dim oInto As Match = Regex.Match(sSQL, "^SELECT\s+(.*?)\s+INTO\s+(\[[^\]]+\]|\w+)\s+(FROM\s+(\[[^\]]+\]|\w+).*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
         If oInto.Success AndAlso Regex.IsMatch(oInto.Groups(1).Value, "^(\[?\w+\]?\.)?\*$") Then
             Dim asColumns As New List(Of String)
-            For Each oField As Field In New TableDef(Me, oInto.Groups(4).Value.Trim("["c, "]"c)).Fields
-                asColumns.Add("[" & oField.Name & "] " & oField.Declared)
-            Next
-            Run("CREATE TABLE " & oInto.Groups(2).Value & " (" & String.Join(", ", asColumns) & ")", Nothing)
-            sSQL = "INSERT INTO " & oInto.Groups(2).Value & " SELECT " & oInto.Groups(1).Value & " " & oInto.Groups(3).Value
+            Using oCmd As Common.DbCommand = oConn.CreateCommand()
+                oCmd.CommandText = "PRAGMA table_info([" & oInto.Groups(4).Value.Trim("["c, "]"c) & "])"
+                Using oRd As Common.DbDataReader = oCmd.ExecuteReader()
+                    Do While oRd.Read()
+                        asColumns.Add("[" & CStr(oRd("name")) & "] " & CStr(oRd("type")))
+                    Loop
+                End Using
+            End Using
+            Return New List(Of String) From {"CREATE TABLE " & oInto.Groups(2).Value & " (" & String.Join(", ", asColumns) & ")",
+                                             "INSERT INTO " & oInto.Groups(2).Value & " SELECT " & oInto.Groups(1).Value & " " & oInto.Groups(3).Value}
         ElseIf oInto.Success Then
-            sSQL = "CREATE TABLE " & oInto.Groups(2).Value & " AS SELECT " & oInto.Groups(1).Value & " " & oInto.Groups(3).Value
+            Return New List(Of String) From {"CREATE TABLE " & oInto.Groups(2).Value & " AS SELECT " & oInto.Groups(1).Value & " " & oInto.Groups(3).Value}
         End If
-        Return Run(sSQL, aoParams)
+        Return New List(Of String) From {sSQL}
     End Function
 
     Public Function CreateTableDef(Optional ByVal Name As Object = Nothing, Optional ByVal Attributes As Object = Nothing, Optional ByVal SourceTableName As Object = Nothing, Optional ByVal Connect As Object = Nothing) As TableDef
@@ -416,17 +430,17 @@ Public Class Database
 
     ''' <summary>
     ''' Jet SQL as SQLite runs it, for other connections to the same files (OSUtility's CADOConnection under Mono):
-    ''' the statements to run, joined by ";".
+    ''' the statements to run, joined by ";". The names in asParams (Jet's parameters) are made @p0, @p1... in their
+    ''' order; a SELECT * INTO reads its source's columns on oConn.
     ''' </summary>
-    Public Shared Function JetToSqlite(ByVal sSQL As String) As String
-        Return JetToSqlite(sSQL, Nothing)
-    End Function
-
-    ''' <summary>As JetToSqlite, the names in asParams (Jet's parameters) made @p0, @p1... in their order.</summary>
-    Public Shared Function JetToSqlite(ByVal sSQL As String, ByVal asParams As IList(Of String)) As String
-        Dim asPost As New List(Of String)
-        asPost.Insert(0, TranslateCreate(Translate(sSQL, asParams), asPost))
-        Return String.Join("; ", asPost)
+    Public Shared Function JetToSqlite(ByVal sSQL As String, ByVal asParams As IList(Of String), Optional ByVal oConn As Common.DbConnection = Nothing) As String
+        Dim asOut As New List(Of String)
+        For Each sStatement As String In SelectInto(Translate(sSQL, asParams), oConn)
+            Dim asPost As New List(Of String)
+            asOut.Add(TranslateCreate(sStatement, asPost))
+            asOut.AddRange(asPost)
+        Next
+        Return String.Join("; ", asOut)
     End Function
 
     ''' <summary>Makes Jet's functions (JETLEFT, JETPLUS, JETDATE) known to the SQLite connections opened after this call.</summary>
@@ -451,9 +465,11 @@ Public Class Database
     ''' <summary>
     ''' CREATE TABLE and ALTER TABLE ADD: text columns compare without case as in Jet; a COUNTER column loses NOT NULL
     ''' and an insert trigger (in asPost) numbers it; a date column gets triggers that store text as Jet's dates (JETDATE).
-    ''' CREATE INDEX loses Jet's WITH options.
+    ''' CREATE INDEX loses Jet's WITH options; DROP INDEX name ON table drops the index by its name in the file.
     ''' </summary>
     Private Shared Function TranslateCreate(ByVal sSQL As String, ByVal asPost As List(Of String)) As String
+        Dim oDrop As Match = Regex.Match(sSQL, "^\s*DROP\s+INDEX\s+(\[[^\]]+\]|\w+)\s+ON\s+(\[[^\]]+\]|\w+)\s*$", RegexOptions.IgnoreCase)
+        If oDrop.Success Then Return "DROP INDEX " & IndexName(oDrop.Groups(2).Value, oDrop.Groups(1).Value)
         ' An index is named after its table and its name.
         Dim oIndex As Match = Regex.Match(sSQL, "^(\s*CREATE\s+(?:UNIQUE\s+)?INDEX\s+)(\[[^\]]+\]|\w+)(\s+ON\s+(\[[^\]]+\]|\w+)\s*\(.*?\))(?:\s*WITH\b.*|\s*;?\s*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
         If oIndex.Success Then Return oIndex.Groups(1).Value & IndexName(oIndex.Groups(4).Value, oIndex.Groups(2).Value) & oIndex.Groups(3).Value

@@ -1,5 +1,5 @@
 ' Stands in for DAO (the Jet/Access COM data objects): Recordset and Field. A recordset reads its rows when opened; rows
-' of a single-table query carry their SQLite rowid, so Edit, AddNew, Update and Delete write back to the table.
+' of a single-table query (not an aggregate's) carry their SQLite rowid, so Edit, AddNew, Update and Delete write back to the table.
 
 ''' <summary>A column: of a table definition or index, or of a recordset, whose current record's value Value reads.</summary>
 Public Class Field
@@ -75,7 +75,7 @@ Public Class Recordset
                      (IsNumeric(oOptions) AndAlso (CInt(oOptions) And RecordsetOptionEnum.dbReadOnly) <> 0)
         Dim oSingle As Match = Regex.Match(sSQL, "^\s*SELECT\s+(?!.*\b(JOIN|GROUP\s+BY|UNION|DISTINCT)\b)(.*?)\s+FROM\s+(\[[^\]]+\]|\w+)\s*((WHERE|ORDER\s+BY|LIMIT)\b.*)?$",
                                            RegexOptions.IgnoreCase Or RegexOptions.Singleline)
-        If oSingle.Success AndAlso Not moDB.Exists(oSingle.Groups(3).Value.Trim("["c, "]"c), True) Then
+        If oSingle.Success AndAlso Not Regex.IsMatch(oSingle.Groups(2).Value, "\b(COUNT|SUM|AVG|MIN|MAX)\s*\(", RegexOptions.IgnoreCase) AndAlso Not moDB.Exists(oSingle.Groups(3).Value.Trim("["c, "]"c), True) Then
             msTable = oSingle.Groups(3).Value.Trim("["c, "]"c)
             msList = oSingle.Groups(2).Value
         End If

@@ -256,16 +256,21 @@ Public Class AIFormsTests
         Assert.Equal("Assistant for Genetic Algorithm: The Genetic Algorithm was not run yet.", sInformation)
     End Sub
 
+    Private Shared Sub RunGA(ByVal sStrategy As String)
+        TrainGA(sStrategy, OSGeneticAlgorithmSolver.CGeneticAlgorithm.enuRunFor.enuLongs, 2, Nothing)
+    End Sub
+
     ''' <summary>
     ''' The GA Signals block's two inputs and a run of 001's genetic algorithm on their samples (600 days of one symbol; a
     ''' long made when input 1 is in its top quarter and input 2 in its bottom quarter gains 6%, any other loses 1%), as
-    ''' the block's training runs it with the block's discretization (8 bins): 12 iterations for longs.
+    ''' the block's training runs it with the block's discretization (8 bins): 12 iterations for the sides nRunFor names.
+    ''' Returns the algorithm, and its genes in colGenes.
     ''' </summary>
-    Private Shared Sub RunGA(ByVal sStrategy As String)
+    Private Shared Function TrainGA(ByVal sStrategy As String, ByVal nRunFor As OSGeneticAlgorithmSolver.CGeneticAlgorithm.enuRunFor, ByVal nMinGenes As Integer, ByRef colGenes As Collection) As OSGeneticAlgorithmSolver.CGeneticAlgorithm
         AddInputs(sStrategy, "GA", "GAGenes")
         Dim oGA As New OSGeneticAlgorithmSolver.CGeneticAlgorithm("GA", 2, sStrategy) With {.PopulationSize = 30, .NoOfRules = 10, .Iterations = 12, .Reinitialize = 1000,
-            .Discretization = 8, .RunFor = OSGeneticAlgorithmSolver.CGeneticAlgorithm.enuRunFor.enuLongs, .FitnessType = OSGeneticAlgorithmSolver.CGeneticAlgorithm.enuFitnessType.enuProfit,
-            .AutomaticConstraintTuning = False, .ConstraintMinNumActiveGenes = 2, .UploadInputStatsEnabled = False}
+            .Discretization = 8, .RunFor = nRunFor, .FitnessType = OSGeneticAlgorithmSolver.CGeneticAlgorithm.enuFitnessType.enuProfit,
+            .AutomaticConstraintTuning = False, .ConstraintMinNumActiveGenes = nMinGenes, .UploadInputStatsEnabled = False}
         ' The samples, in the table the algorithm makes for them.
         oGA.CreateDataTable(2)
         Dim oRandom As New Random(7)
@@ -286,9 +291,10 @@ Public Class AIFormsTests
                 oRow("TargetDateLong") = #1/1/2020#.AddDays(nDay + 1)
                 oRow("TargetDateShort") = #1/1/2020#.AddDays(nDay + 1)
                 oRow("ProfitLong") = fProfit
-                oRow("ProfitShort") = -fProfit
+                Dim fShort As Single = If(afGene(1) > 0.75F, 6.0F, -1.0F)
+                oRow("ProfitShort") = fShort
                 oRow("APRLong") = fProfit * 10
-                oRow("APRShort") = -fProfit * 10
+                oRow("APRShort") = fShort * 10
                 oRow("BarsInTradeLong") = 1
                 oRow("BarsInTradeShort") = 1
                 oRow("Gene1") = afGene(0)
@@ -299,7 +305,7 @@ Public Class AIFormsTests
             ' The flags as Jet holds True.
             oConn.ExecuteNonQuery("UPDATE [GA_Data] SET [FilterLong] = True, [FilterShort] = True")
         End Using
-        Dim colGenes As New Collection()
+        colGenes = New Collection()
         For nGene As Integer = 1 To 2
             colGenes.Add(New OSUtility.TypeInput With {.nNumber = nGene, .nSignal = OSUtility.enuAISignalType.enuBoth, .nType = OSUtility.enuAIMeasurementType.enuSystem,
                                                        .sFormula = "MV2C", .sSymbol = "", .sCondition = "", .nFrequencyDomain = nGene})
@@ -314,9 +320,11 @@ Public Class AIFormsTests
             ' No message: the run window stays open while the run goes on.
             Dim oKeep As New Dictionary(Of String, Action(Of Form)) From {{"frmGARun", Sub(f)
                                                                                        End Sub}}
-            Assert.DoesNotContain(Watch(oKeep, Sub() oForm.Run(oGA, Nothing, colGenes, False, 0, "GA0Prepared")), Function(x) x.Contains(":"))
+            Dim colRun As Collection = colGenes
+            Assert.DoesNotContain(Watch(oKeep, Sub() oForm.Run(oGA, Nothing, colRun, False, 0, "GA0Prepared")), Function(x) x.Contains(":"))
         End Using
-    End Sub
+        Return oGA
+    End Function
 
     <Fact>
     Public Sub GASignalsAssistantTellsTheGARun()
@@ -329,6 +337,101 @@ Public Class AIFormsTests
         Assert.Equal({"frmBlockGASignalsAssistant"}, ClickVote("CBlockGASignals", "GA", 0, oActions, AddressOf RunGA))
         ' The run's long side: its date, its 12 iterations, the fitness and the rules it ended with.
         Assert.Matches("^A Genetic Algorithm for longs was run on [^\r]+\.\r\nNumber of Iterations: 12\. \r\nFinal fitness: 5\.16 %\. \r\nTotal number of rules found: 2\. \r\n", sInformation)
+    End Sub
+
+    ''' <summary>The genes of each rule of one side (L or S) of the GA's KB, in ID order, then the columns of its UniqueGenes index.</summary>
+    Private Shared Function Rules(ByVal sStrategy As String, ByVal sSide As String) As String()
+        Using oConn As New OSUtility.CADOConnection(OSUtility.CADOConnection.FormatDSNJET(sStrategy))
+            oConn.Open()
+            Dim dtRules As DataTable = oConn.GetDataTable("SELECT * FROM [GA_Rules-" & sSide & "] ORDER BY [ID]", "Rules")
+            Dim asGenes() As String = dtRules.Columns.Cast(Of DataColumn)().Select(Function(c) c.ColumnName).Where(Function(n) n.StartsWith("Gene")).ToArray()
+            Dim dtIndex As DataTable = oConn.GetDataTable("SELECT sql FROM sqlite_master WHERE type = 'index' AND sql IS NOT NULL AND tbl_name = 'GA_Rules-" & sSide & "'", "Index")
+            Return dtRules.Rows.Cast(Of DataRow)().Select(Function(r) String.Join(",", asGenes.Select(Function(g) CStr(r(g))))).
+                Concat(dtIndex.Rows.Cast(Of DataRow)().Select(Function(r) Text.RegularExpressions.Regex.Match(CStr(r(0)), "\(.*\)").Value)).ToArray()
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' The KB editor of a GA trained for longs and shorts, opened with the arguments that frmBlockGA's Edit KBs gives it:
+    ''' Add > Measurement (C - O), then Delete of the grid's second input, Show Shorts and Close.
+    ''' </summary>
+    <Fact>
+    Public Sub GAKBEditorAddsAndDeletesAnInputOnBothSides()
+        Dim colGenes As Collection = Nothing
+        Dim sStrategy As String = MakeStrategy("GAKB", "CBlockGASignals", "GA")
+        Dim oGA As OSGeneticAlgorithmSolver.CGeneticAlgorithm = TrainGA(sStrategy, OSGeneticAlgorithmSolver.CGeneticAlgorithm.enuRunFor.enuBoth, 1, colGenes)
+        Dim aasRules As New List(Of String()) From {Rules(sStrategy, "L"), Rules(sStrategy, "S")}
+        ' The host has the script IDE up: the editor compiles a new measurement with it.
+        OSVBA.CIDE.GetInstance()
+        Dim bLong, bShort As Boolean
+        oGA.CheckKBs(Nothing, bLong, bShort, False, Nothing, Nothing, Nothing, 0, 0)
+        Dim oBlock As CStrategyBlockBase = LoadStrategy(sStrategy).GetStrategyBlocks().Single(Function(b) b.UniqueID = "GA")
+        Dim eFlags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+        Dim oEditor As Form = CType(Activator.CreateInstance(GetType(CBlockGASignals).Assembly.GetType("OSVotingEngine.frmBlockGAKBEditor"),
+            {oGA, colGenes, sStrategy, "GA", bLong, OSVBA.CIDE.ScriptNameFix("GAKB_GA_"), oGA.Discretization, oGA.ConstraintMinNumActiveGenes,
+             oBlock.GetType().GetField("mnCannedSetting", eFlags).GetValue(oBlock), oBlock.GetType().GetField("matCannedSettings", eFlags).GetValue(oBlock), True}), Form)
+        Dim ctlEditor As ctlAIEditor = CType(oEditor.GetType().GetProperty("ctlAIEditor1", eFlags).GetValue(oEditor), ctlAIEditor)
+        Dim oActions As New Dictionary(Of String, Action(Of Form))
+        oActions("frmFormulaBuilder") = Sub(oForm)
+                                            CType(oForm, OSVBA.frmFormulaBuilder).FormulaText = "C - O"
+                                            FormsTests.Find(Of Button)(oForm, "cmdOK").PerformClick()
+                                        End Sub
+        oActions("frmBlockGAKBEditor") = Sub(oForm)
+                                             CType(ctlEditor.GetType().GetProperty("mnuMeasurement", eFlags).GetValue(ctlEditor), MenuItem).PerformClick()
+                                             aasRules.Add(Rules(sStrategy, "L")) : aasRules.Add(Rules(sStrategy, "S"))
+                                             CType(ctlEditor.GetType().GetProperty("tdbAIEditor", eFlags).GetValue(ctlEditor), C1.Win.C1TrueDBGrid.C1TrueDBGrid).SelectedRows.Add(0)
+                                             FormsTests.Find(Of Button)(ctlEditor, "cmdDelete").PerformClick()
+                                             aasRules.Add(Rules(sStrategy, "L")) : aasRules.Add(Rules(sStrategy, "S"))
+                                             FormsTests.Find(Of RadioButton)(oForm, "optShorts").Checked = True
+                                             FormsTests.Find(Of Button)(oForm, "cmdClose").PerformClick()
+                                         End Sub
+        Assert.Equal({"frmBlockGAKBEditor", "frmFormulaBuilder"}, Watch(oActions, Sub() oEditor.ShowDialog()))
+        ' The trained KB: longs where input 1 is high and input 2 low (rules on both genes), shorts where input 2 is high
+        ' (rules on input 2 alone among them).
+        Assert.NotEmpty(aasRules(0).Where(Function(r) Not r.StartsWith("(") AndAlso Not r.StartsWith("-1,")))
+        Assert.Contains(aasRules(1), Function(r) r.StartsWith("-1,"))
+        For nSide As Integer = 0 To 1
+            Dim asRules() As String = aasRules(nSide).Take(aasRules(nSide).Length - 1).ToArray()
+            Assert.Equal("(Gene1, Gene2)", aasRules(nSide).Last())
+            ' Add: a third gene that no rule uses, in the index again.
+            Assert.Equal(asRules.Select(Function(r) r & ",-1").Concat({"(Gene1, Gene2, Gene3)"}), aasRules(nSide + 2))
+            ' Delete of input 1: the rules that use it are gone, the genes to its right move left, the index is rebuilt.
+            Assert.Equal(asRules.Where(Function(r) r.StartsWith("-1,")).Select(Function(r) r.Substring(3) & ",-1").Concat({"(Gene1, Gene2)"}), aasRules(nSide + 4))
+        Next
+        ' Show Shorts, saved by Close.
+        Using oIni As New OSUtility.CIni(sStrategy, "GA")
+            Assert.False(oIni.LoadData("KBEditor", "ShowLong", True))
+        End Using
+    End Sub
+
+    ''' <summary>A table's columns with their types, then its rows.</summary>
+    Private Shared Function Table(ByVal oDB As DAO.Database, ByVal sTable As String) As String()
+        Dim rsTable As DAO.Recordset = oDB.OpenRecordset(sTable)
+        Dim aoFields() As DAO.Field = rsTable.Fields.Cast(Of DAO.Field)().ToArray()
+        Dim asTable As New List(Of String) From {String.Join(",", aoFields.Select(Function(f) f.Name & " " & f.Type.ToString()))}
+        Do While Not rsTable.EOF
+            asTable.Add(String.Join(",", aoFields.Select(Function(f) CStr(f.Value))))
+            rsTable.MoveNext()
+        Loop
+        rsTable.Close()
+        Return asTable.ToArray()
+    End Function
+
+    ''' <summary>The backup that the GA forms make before they change a trained GA's inputs (033's BackupTables).</summary>
+    <Fact>
+    Public Sub GABackupCopiesTheGenesGridsAndRules()
+        Dim sStrategy As String = MakeStrategy("GABackup", "CBlockGASignals", "GA")
+        Dim oGA As OSGeneticAlgorithmSolver.CGeneticAlgorithm = TrainGA(sStrategy, OSGeneticAlgorithmSolver.CGeneticAlgorithm.enuRunFor.enuBoth, 1, Nothing)
+        Assert.False(oGA.BackupTableExists())
+        oGA.BackupTables(True, True, True)
+        Dim oDB As DAO.Database = New DAO.DBEngine().OpenDatabase(sStrategy)
+        For Each sTable As String In {"GA_GAGenes", "GA_Grid-L", "GA_Grid-S", "GA_Rules-L", "GA_Rules-S"}
+            Assert.Equal(Table(oDB, sTable), Table(oDB, sTable & "_Copy"))
+        Next
+        ' The two inputs, and rules on both sides.
+        Assert.Equal(3, Table(oDB, "GA_GAGenes_Copy").Length)
+        Assert.True(Table(oDB, "GA_Rules-L_Copy").Length > 1 AndAlso Table(oDB, "GA_Rules-S_Copy").Length > 1)
+        oDB.Close()
     End Sub
 
     <Fact>
