@@ -12,7 +12,6 @@ Public Class Field
     Public Property Required As Boolean
     Public Property AllowZeroLength As Boolean
     Public Property DefaultValue As Object
-    Friend Declared As String
     Public ReadOnly Property Properties As New DaoCollection(Of [Property])(Function(o) o.Name)
 
     Public Property Value() As Object

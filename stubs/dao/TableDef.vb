@@ -115,7 +115,7 @@ Public Class TableDef
                         Do While oRd.Read()
                             Dim sType As String = CStr(oRd("type"))
                             Dim oSize As Match = Regex.Match(sType, "\((\d+)")
-                            moFields.moItems.Add(New Field With {.Name = CStr(oRd("name")), .Type = Database.FieldType(sType), .Required = CLng(oRd("notnull")) <> 0, .Declared = sType,
+                            moFields.moItems.Add(New Field With {.Name = CStr(oRd("name")), .Type = Database.FieldType(sType), .Required = CLng(oRd("notnull")) <> 0,
                                                  .Size = CInt(IIf(oSize.Success, oSize.Groups(1).Value, 0)), .DefaultValue = oRd("dflt_value")})
                         Loop
                     End Using
