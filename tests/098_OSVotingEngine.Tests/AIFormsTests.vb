@@ -262,8 +262,9 @@ Public Class AIFormsTests
 
     ''' <summary>
     ''' The GA Signals block's two inputs and a run of 001's genetic algorithm on their samples (600 days of one symbol; a
-    ''' long made when input 1 is in its top quarter and input 2 in its bottom quarter gains 6%, any other loses 1%), as
-    ''' the block's training runs it with the block's discretization (8 bins): 12 iterations for the sides nRunFor names.
+    ''' long made when input 1 is in its top quarter and input 2 in its bottom quarter gains 6%, any other loses 1%; a short
+    ''' made when input 2 is in its top quarter gains 6%, any other loses 1%), as the block's training runs it with the
+    ''' block's discretization (8 bins): 12 iterations for the sides nRunFor names, rules on nMinGenes inputs or more.
     ''' Returns the algorithm, and its genes in colGenes.
     ''' </summary>
     Private Shared Function TrainGA(ByVal sStrategy As String, ByVal nRunFor As OSGeneticAlgorithmSolver.CGeneticAlgorithm.enuRunFor, ByVal nMinGenes As Integer, ByRef colGenes As Collection) As OSGeneticAlgorithmSolver.CGeneticAlgorithm
@@ -353,7 +354,7 @@ Public Class AIFormsTests
 
     ''' <summary>
     ''' The KB editor of a GA trained for longs and shorts, opened with the arguments that frmBlockGA's Edit KBs gives it:
-    ''' Add > Measurement (C - O), then Delete of the grid's second input, Show Shorts and Close.
+    ''' Add > Measurement (C - O), then Delete of the grid's first input, Show Shorts and Close.
     ''' </summary>
     <Fact>
     Public Sub GAKBEditorAddsAndDeletesAnInputOnBothSides()
@@ -425,13 +426,15 @@ Public Class AIFormsTests
         Assert.False(oGA.BackupTableExists())
         oGA.BackupTables(True, True, True)
         Dim oDB As DAO.Database = New DAO.DBEngine().OpenDatabase(sStrategy)
+        Dim oCopies As New Dictionary(Of String, String())
         For Each sTable As String In {"GA_GAGenes", "GA_Grid-L", "GA_Grid-S", "GA_Rules-L", "GA_Rules-S"}
-            Assert.Equal(Table(oDB, sTable), Table(oDB, sTable & "_Copy"))
+            oCopies(sTable) = Table(oDB, sTable & "_Copy")
+            Assert.Equal(Table(oDB, sTable), oCopies(sTable))
         Next
-        ' The two inputs, and rules on both sides.
-        Assert.Equal(3, Table(oDB, "GA_GAGenes_Copy").Length)
-        Assert.True(Table(oDB, "GA_Rules-L_Copy").Length > 1 AndAlso Table(oDB, "GA_Rules-S_Copy").Length > 1)
         oDB.Close()
+        ' The two inputs, and rules on both sides.
+        Assert.Equal(3, oCopies("GA_GAGenes").Length)
+        Assert.True(oCopies("GA_Rules-L").Length > 1 AndAlso oCopies("GA_Rules-S").Length > 1)
     End Sub
 
     <Fact>
