@@ -123,6 +123,9 @@ Namespace C1.Win.C1TrueDBGrid
         Private mbColCancelled As Boolean
         Private moOldValue As Object
         Private mbLayout As Boolean
+        Private moManager As CurrencyManager
+        Private moChildGrid As C1TrueDBGrid
+        Private moParentGrid As C1TrueDBGrid
 
         Public Event BeforeColUpdate As BeforeColUpdateEventHandler
         Public Event AfterColUpdate As ColEventHandler
@@ -180,7 +183,19 @@ Namespace C1.Win.C1TrueDBGrid
         Public Property GroupByAreaVisible As Boolean = True
         Public Property AllowVerticalSplit As Boolean
         Public Property GroupByCaption As String
+
+        ''' <summary>Drops down under this grid's selected row while it holds rows; it is not shown over this grid.</summary>
         Public Property ChildGrid As C1TrueDBGrid
+            Get
+                Return moChildGrid
+            End Get
+            Set(value As C1TrueDBGrid)
+                moChildGrid = value
+                If value IsNot Nothing Then value.moParentGrid = Me
+                PlaceChildGrid()
+            End Set
+        End Property
+
         ' Rows keep their height and columns their order: the grid is made so and no caller allows either.
         Public Property AllowRowSizing As RowSizingEnum = RowSizingEnum.None
         Public Property AllowColMove As Boolean
@@ -474,6 +489,40 @@ Namespace C1.Win.C1TrueDBGrid
         Protected Overrides Sub OnDataBindingComplete(e As DataGridViewBindingCompleteEventArgs)
             MyBase.OnDataBindingComplete(e)
             ApplyExtendRight()
+            ' The grid has just bound to its list manager: the stand-in's handler follows the grid's on each binding.
+            If moManager IsNot Nothing Then RemoveHandler moManager.ListChanged, AddressOf ListRowsChanged
+            moManager = If(DataSource Is Nothing OrElse BindingContext Is Nothing, Nothing, TryCast(BindingContext(DataSource, DataMember), CurrencyManager))
+            If moManager IsNot Nothing Then AddHandler moManager.ListChanged, AddressOf ListRowsChanged
+            moParentGrid?.PlaceChildGrid()
+        End Sub
+
+        ' The grid shows the rows of its list: DataGridView on Mono adds a row for each ItemAdded, and Mono's DataView
+        ' raises it twice for a row added with AddNew then EndEdit, so the rows are read again when their count parts.
+        Private Sub ListRowsChanged(sender As Object, e As ComponentModel.ListChangedEventArgs)
+            If e.ListChangedType <> ComponentModel.ListChangedType.Reset AndAlso MyBase.Rows.Count <> moManager.Count Then
+                moManager.Refresh()
+            Else
+                PlaceChildGrid()
+                moParentGrid?.PlaceChildGrid()
+            End If
+        End Sub
+
+        ''' <summary>Shows the child grid under the one selected row while the child holds rows, and hides it otherwise.</summary>
+        Friend Sub PlaceChildGrid()
+            If moChildGrid Is Nothing OrElse moChildGrid.Parent Is Nothing Then Exit Sub
+            Dim oRow As Rectangle = Rectangle.Empty
+            If IsHandleCreated AndAlso SelectedRows.Count = 1 AndAlso SelectedRows(0) < MyBase.Rows.Count Then oRow = GetRowDisplayRectangle(SelectedRows(0), False)
+            Dim bShow As Boolean = oRow.Height > 0 AndAlso moChildGrid.RowCount > 0
+            If bShow Then
+                moChildGrid.Location = moChildGrid.Parent.PointToClient(PointToScreen(New Point(oRow.Left, oRow.Bottom)))
+                moChildGrid.BringToFront()
+            End If
+            moChildGrid.Visible = bShow
+        End Sub
+
+        Protected Overrides Sub OnScroll(e As ScrollEventArgs)
+            MyBase.OnScroll(e)
+            PlaceChildGrid()
         End Sub
 
         ' The column extended to the right is the last visible one, also after columns are shown or hidden.
@@ -1152,17 +1201,20 @@ Namespace C1.Win.C1TrueDBGrid
         Public Function Add(nRow As Integer) As Integer
             moRows.Add(nRow)
             moGrid.Invalidate()
+            moGrid.PlaceChildGrid()
             Return moRows.Count - 1
         End Function
 
         Public Sub RemoveAt(nIndex As Integer)
             moRows.RemoveAt(nIndex)
             moGrid.Invalidate()
+            moGrid.PlaceChildGrid()
         End Sub
 
         Public Sub Clear()
             moRows.Clear()
             moGrid.Invalidate()
+            moGrid.PlaceChildGrid()
         End Sub
 
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator

@@ -354,7 +354,8 @@ Public Class AIFormsTests
 
     ''' <summary>
     ''' The KB editor of a GA trained for longs and shorts, opened with the arguments that frmBlockGA's Edit KBs gives it:
-    ''' Add > Measurement (C - O), then Delete of the grid's first input, Show Shorts and Close.
+    ''' Add > Measurement (C - O), then Delete of the grid's first input, Show Shorts and Close. The shown inputs grid holds
+    ''' its view's rows after the add and the delete.
     ''' </summary>
     <Fact>
     Public Sub GAKBEditorAddsAndDeletesAnInputOnBothSides()
@@ -372,6 +373,14 @@ Public Class AIFormsTests
             {oGA, colGenes, sStrategy, "GA", bLong, OSVBA.CIDE.ScriptNameFix("GAKB_GA_"), oGA.Discretization, oGA.ConstraintMinNumActiveGenes,
              oBlock.GetType().GetField("mnCannedSetting", eFlags).GetValue(oBlock), oBlock.GetType().GetField("matCannedSettings", eFlags).GetValue(oBlock), True}), Form)
         Dim ctlEditor As ctlAIEditor = CType(oEditor.GetType().GetProperty("ctlAIEditor1", eFlags).GetValue(oEditor), ctlAIEditor)
+        Dim tdbAIEditor As C1.Win.C1TrueDBGrid.C1TrueDBGrid = CType(ctlEditor.GetType().GetProperty("tdbAIEditor", eFlags).GetValue(ctlEditor), C1.Win.C1TrueDBGrid.C1TrueDBGrid)
+        ' The inputs the shown grid holds once painted, then those of the control's view.
+        Dim aasInputs As New List(Of String())
+        Dim oShown As Action = Sub()
+                                   Application.DoEvents()
+                                   aasInputs.Add(Enumerable.Range(0, tdbAIEditor.Splits(0).Rows.Count).Select(Function(n) tdbAIEditor.Columns("Input").CellText(n)).ToArray())
+                                   aasInputs.Add(CType(ctlEditor.GetType().GetField("mdvAIEditor", eFlags).GetValue(ctlEditor), DataView).Cast(Of DataRowView)().Select(Function(r) CStr(r("Input"))).ToArray())
+                               End Sub
         Dim oActions As New Dictionary(Of String, Action(Of Form))
         oActions("frmFormulaBuilder") = Sub(oForm)
                                             CType(oForm, OSVBA.frmFormulaBuilder).FormulaText = "C - O"
@@ -380,13 +389,24 @@ Public Class AIFormsTests
         oActions("frmBlockGAKBEditor") = Sub(oForm)
                                              CType(ctlEditor.GetType().GetProperty("mnuMeasurement", eFlags).GetValue(ctlEditor), MenuItem).PerformClick()
                                              aasRules.Add(Rules(sStrategy, "L")) : aasRules.Add(Rules(sStrategy, "S"))
-                                             CType(ctlEditor.GetType().GetProperty("tdbAIEditor", eFlags).GetValue(ctlEditor), C1.Win.C1TrueDBGrid.C1TrueDBGrid).SelectedRows.Add(0)
+                                             oShown()
+                                             tdbAIEditor.SelectedRows.Add(0)
                                              FormsTests.Find(Of Button)(ctlEditor, "cmdDelete").PerformClick()
                                              aasRules.Add(Rules(sStrategy, "L")) : aasRules.Add(Rules(sStrategy, "S"))
+                                             oShown()
+                                             ' The frequency-domain grid, the inputs grid's child, holds no rows: it is not shown.
+                                             aasInputs.Add({CType(ctlEditor.GetType().GetProperty("tdbFrequencyDomain", eFlags).GetValue(ctlEditor), Control).Visible.ToString()})
                                              FormsTests.Find(Of RadioButton)(oForm, "optShorts").Checked = True
                                              FormsTests.Find(Of Button)(oForm, "cmdClose").PerformClick()
                                          End Sub
         Assert.Equal({"frmBlockGAKBEditor", "frmFormulaBuilder"}, Watch(oActions, Sub() oEditor.ShowDialog()))
+        ' The grid shows its view's rows once each: the two inputs and C - O after the add, two after the delete.
+        Assert.Equal(3, aasInputs(1).Length)
+        Assert.Equal("C - O", aasInputs(1).Last())
+        Assert.Equal(aasInputs(1), aasInputs(0))
+        Assert.Equal(aasInputs(1).Skip(1), aasInputs(3))
+        Assert.Equal(aasInputs(3), aasInputs(2))
+        Assert.Equal({"False"}, aasInputs(4))
         ' The trained KB: longs where input 1 is high and input 2 low (rules on both genes), shorts where input 2 is high
         ' (rules on input 2 alone among them).
         Assert.NotEmpty(aasRules(0).Where(Function(r) Not r.StartsWith("(") AndAlso Not r.StartsWith("-1,")))

@@ -172,6 +172,29 @@ Public Class BlockFormsTests
         Return asProbe
     End Function
 
+    ''' <summary>Defaults in the systems block's settings, answered Yes, puts back the selected system's parameters; OK saves them.</summary>
+    <Fact>
+    Public Sub SystemsSettingsResetASystemsParameters()
+        Dim sStrategy As String = MakeStrategy("SystemsReset", "CBlockSystemTesting:Systems", "CBlockClassicOTVoting:Vote", "CBlockStops:Orders")
+        Dim asShown() As String = Nothing
+        Assert.True(EditBlock(sStrategy, "Systems", "frmBlockSystemTesting", Sub(oDialog)
+                                                                               ' The first system (selected), its ADX periods 10, then reset on the shown grid.
+                                                                               FormsTests.EditCell(FormsTests.Find(Of DataGridView)(oDialog, "tdbParameters"), "ParameterName", "ADX Periods", "DefaultValue", 10)
+                                                                               FormsTests.WhenShown("MessageBoxForm", Sub(oBox) oBox.Controls.OfType(Of Button)().First(Function(b) b.Text.Contains("Yes")).PerformClick())
+                                                                               FormsTests.Find(Of Button)(oDialog, "cmdDefault").PerformClick()
+                                                                               Application.DoEvents()
+                                                                               asShown = Shown(oDialog).Where(Function(x) x.StartsWith("tdbParameters:")).ToArray()
+                                                                               FormsTests.Find(Of Button)(oDialog, "cmdOK").PerformClick()
+                                                                           End Sub))
+        ' One row a parameter, with BOLT's defaults.
+        Assert.Equal({"tdbParameters:0|BOLT|ADX Periods|False|1|100|25|14", "tdbParameters:1|BOLT|EMA Periods|False|1|100|25|20",
+                      "tdbParameters:2|BOLT|ADX Level|False|1|100|25|30", "tdbParameters:3|BOLT|Deviation Factor|False|1|50|10|2"}, asShown)
+        Using oConn As New OSUtility.CADOConnection(OSUtility.CADOConnection.FormatDSNJET(sStrategy))
+            oConn.Open()
+            Assert.Equal(14.0, CDbl(oConn.GetDataTable("SELECT [DefaultValue] FROM [Systems_Parameters] WHERE [Name] = 'BOLT' AND [Parameter] = 0", "P").Rows(0)(0)))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub SystemsSettingsListTheSystemsAndSaveTheirParameters()
         Dim sStrategy As String = MakeStrategy("SystemsEdit", "CBlockSystemTesting:Systems", "CBlockClassicOTVoting:Vote", "CBlockStops:Orders")
@@ -179,14 +202,14 @@ Public Class BlockFormsTests
         Dim bOK As Boolean = EditBlock(sStrategy, "Systems", "frmBlockSystemTesting", Sub(oDialog)
                                                                                asShown = Shown(oDialog).ToArray()
                                                                                ' The first system (selected) on, its ADX periods 10.
-                                                                               FormsTests.EditCell(FormsTests.Find(Of DataGridView)(oDialog, "tdbSystems"), "Name", "BOLT", "Enabled", True)
+                                                                               FormsTests.EditCell(FormsTests.Find(Of DataGridView)(oDialog, "tdbSystems"), "System", "BOLT", "Enabled", True)
                                                                                FormsTests.EditCell(FormsTests.Find(Of DataGridView)(oDialog, "tdbParameters"), "ParameterName", "ADX Periods", "DefaultValue", 10)
                                                                                FormsTests.Find(Of Button)(oDialog, "cmdOK").PerformClick()
                                                                            End Sub)
         Assert.True(bOK)
         ' The engine's systems (OSIndicators.dll and the Turtle plug-in), none enabled in a new block; the first one's parameters.
-        Assert.Contains("tdbSystems:MV2C|Two EMA Crossover||False|MV2C|False|False|(Collection)", asShown)
-        Assert.Contains("tdbSystems:TT-2SMA|Turtle Dual SMA||False|TT-2SMA|False|False|(Collection)", asShown)
+        Assert.Contains("tdbSystems:MV2C|Two EMA Crossover|False|False|MV2C|False", asShown)
+        Assert.Contains("tdbSystems:TT-2SMA|Turtle Dual SMA|False|False|TT-2SMA|False", asShown)
         Assert.Contains("tdbParameters:0|BOLT|ADX Periods|False|1|100|25|14", asShown)
         Assert.Contains("tdbParameters:3|BOLT|Deviation Factor|False|1|50|10|2", asShown)
 
@@ -271,13 +294,13 @@ Public Class BlockFormsTests
         Dim asShown() As String = Nothing
         Dim bOK As Boolean = EditBlock(sStrategy, "Confirm", "frmBlockClassicConfirmation", Sub(oDialog)
                                                                                                asShown = Shown(oDialog).Where(Function(x) Not x.StartsWith("tdbSystems:") OrElse x.Contains("MV2C")).ToArray()
-                                                                                               FormsTests.EditCell(FormsTests.Find(Of DataGridView)(oDialog, "tdbSystems"), "Name", "MV2C", "Enabled", True)
+                                                                                               FormsTests.EditCell(FormsTests.Find(Of DataGridView)(oDialog, "tdbSystems"), "System", "MV2C", "Enabled", True)
                                                                                                FormsTests.Find(Of TextBox)(oDialog, "txtToleranceBefore").Text = "0"
                                                                                                FormsTests.Find(Of Button)(oDialog, "cmdOK").PerformClick()
                                                                                            End Sub)
         Assert.True(bOK)
         ' Its own systems (none enabled in a new block) with the first one's parameters, and the confirmation's tolerances.
-        Assert.Contains("tdbSystems:MV2C|Two EMA Crossover||False|MV2C|False|False|(Collection)", asShown)
+        Assert.Contains("tdbSystems:MV2C|Two EMA Crossover|False|False|MV2C|False", asShown)
         Assert.Contains("tdbParameters:0|BOLT|ADX Periods|False|1|100|25|14", asShown)
         Assert.Contains("txtToleranceAfter=1", asShown)
         Assert.Contains("optAny=True", asShown)
