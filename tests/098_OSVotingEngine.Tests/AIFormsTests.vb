@@ -376,6 +376,7 @@ Public Class AIFormsTests
         Dim tdbAIEditor As C1.Win.C1TrueDBGrid.C1TrueDBGrid = CType(ctlEditor.GetType().GetProperty("tdbAIEditor", eFlags).GetValue(ctlEditor), C1.Win.C1TrueDBGrid.C1TrueDBGrid)
         ' The inputs the shown grid holds once painted, then those of the control's view.
         Dim aasInputs As New List(Of String())
+        Dim bChildShown As Boolean = True
         Dim oShown As Action = Sub()
                                    Application.DoEvents()
                                    aasInputs.Add(Enumerable.Range(0, tdbAIEditor.Splits(0).Rows.Count).Select(Function(n) tdbAIEditor.Columns("Input").CellText(n)).ToArray())
@@ -395,7 +396,7 @@ Public Class AIFormsTests
                                              aasRules.Add(Rules(sStrategy, "L")) : aasRules.Add(Rules(sStrategy, "S"))
                                              oShown()
                                              ' The frequency-domain grid, the inputs grid's child, holds no rows: it is not shown.
-                                             aasInputs.Add({CType(ctlEditor.GetType().GetProperty("tdbFrequencyDomain", eFlags).GetValue(ctlEditor), Control).Visible.ToString()})
+                                             bChildShown = CType(ctlEditor.GetType().GetProperty("tdbFrequencyDomain", eFlags).GetValue(ctlEditor), Control).Visible
                                              FormsTests.Find(Of RadioButton)(oForm, "optShorts").Checked = True
                                              FormsTests.Find(Of Button)(oForm, "cmdClose").PerformClick()
                                          End Sub
@@ -406,7 +407,7 @@ Public Class AIFormsTests
         Assert.Equal(aasInputs(1), aasInputs(0))
         Assert.Equal(aasInputs(1).Skip(1), aasInputs(3))
         Assert.Equal(aasInputs(3), aasInputs(2))
-        Assert.Equal({"False"}, aasInputs(4))
+        Assert.False(bChildShown)
         ' The trained KB: longs where input 1 is high and input 2 low (rules on both genes), shorts where input 2 is high
         ' (rules on input 2 alone among them).
         Assert.NotEmpty(aasRules(0).Where(Function(r) Not r.StartsWith("(") AndAlso Not r.StartsWith("-1,")))
