@@ -34,10 +34,14 @@ Public Class CGrid
     Dim mbScrollUp As Boolean
     Dim mbPageOneRow As Boolean
     Dim mcolNoSelectCols As ArrayList ' Collection of column index that should not be selected
+    ''' <summary>
+    ''' The last mouse press handled; an owner that forwards the grid's MouseDown hands the same one again.
+    ''' </summary>
+    Dim moLastMouseDown As System.Windows.Forms.MouseEventArgs
 
     ''' <summary>
-    ''' Mouse moves and key releases on oGrid drive the selection from here; MouseDown and
-    ''' MouseUp are forwarded by the owner. Drag scrolling runs at 20 rows per second.
+    ''' Mouse presses, moves and releases and key releases on oGrid drive the selection from here;
+    ''' a press that the owner also forwards counts once. Drag scrolling runs at 20 rows per second.
     ''' </summary>
     Public Sub New(ByVal oGrid As C1TrueDBGrid, ByVal nMultiSelect As enuMultiSelect, ByVal bAllowSort As Boolean)
         moGrid = oGrid
@@ -48,7 +52,9 @@ Public Class CGrid
         mcolNoSelectCols = New ArrayList
         mnRowsPerSecond = 20
         moTimer = New Timers.Timer
+        AddHandler moGrid.MouseDown, AddressOf MouseDown
         AddHandler moGrid.MouseMove, AddressOf MouseMove
+        AddHandler moGrid.MouseUp, AddressOf MouseUp
         AddHandler moGrid.KeyUp, AddressOf KeyUp
     End Sub
 
@@ -582,6 +588,8 @@ Public Class CGrid
             bShift = (Control.ModifierKeys And Keys.Shift) = Keys.Shift
             bControl = (Control.ModifierKeys And Keys.Control) = Keys.Control
 
+            If e Is moLastMouseDown Then Exit Sub
+            moLastMouseDown = e
             If moGrid.DataSource Is Nothing Then Exit Sub
             ' No action should occur if a right click happens on a row that is already selected.
             If moGrid.CellContaining(e.X, e.Y, nRow, nCol) = False Then Exit Sub

@@ -354,8 +354,8 @@ Public Class AIFormsTests
 
     ''' <summary>
     ''' The KB editor of a GA trained for longs and shorts, opened with the arguments that frmBlockGA's Edit KBs gives it:
-    ''' Add > Measurement (C - O), then Delete of the grid's first input, Show Shorts and Close. The shown inputs grid holds
-    ''' its view's rows after the add and the delete.
+    ''' Add > Measurement (C - O), then a click on the grid's first input and Delete, Show Shorts and Close. The shown inputs
+    ''' grid holds its view's rows after the add and the delete.
     ''' </summary>
     <Fact>
     Public Sub GAKBEditorAddsAndDeletesAnInputOnBothSides()
@@ -377,6 +377,7 @@ Public Class AIFormsTests
         ' The inputs the shown grid holds once painted, then those of the control's view.
         Dim aasInputs As New List(Of String())
         Dim bChildShown As Boolean = True
+        Dim asNumbers() As String = Nothing
         Dim oShown As Action = Sub()
                                    Application.DoEvents()
                                    aasInputs.Add(Enumerable.Range(0, tdbAIEditor.Splits(0).Rows.Count).Select(Function(n) tdbAIEditor.Columns("Input").CellText(n)).ToArray())
@@ -391,7 +392,8 @@ Public Class AIFormsTests
                                              CType(ctlEditor.GetType().GetProperty("mnuMeasurement", eFlags).GetValue(ctlEditor), MenuItem).PerformClick()
                                              aasRules.Add(Rules(sStrategy, "L")) : aasRules.Add(Rules(sStrategy, "S"))
                                              oShown()
-                                             tdbAIEditor.SelectedRows.Add(0)
+                                             asNumbers = Enumerable.Range(0, tdbAIEditor.Splits(0).Rows.Count).Select(Function(n) tdbAIEditor.Columns("#").CellText(n)).ToArray()
+                                             FormsTests.ClickCell(tdbAIEditor, 0, "Input")
                                              FormsTests.Find(Of Button)(ctlEditor, "cmdDelete").PerformClick()
                                              aasRules.Add(Rules(sStrategy, "L")) : aasRules.Add(Rules(sStrategy, "S"))
                                              oShown()
@@ -408,6 +410,8 @@ Public Class AIFormsTests
         Assert.Equal(aasInputs(1).Skip(1), aasInputs(3))
         Assert.Equal(aasInputs(3), aasInputs(2))
         Assert.False(bChildShown)
+        ' The "#" column numbers the inputs.
+        Assert.Equal({"1", "2", "3"}, asNumbers)
         ' The trained KB: longs where input 1 is high and input 2 low (rules on both genes), shorts where input 2 is high
         ' (rules on input 2 alone among them).
         Assert.NotEmpty(aasRules(0).Where(Function(r) Not r.StartsWith("(") AndAlso Not r.StartsWith("-1,")))

@@ -195,6 +195,27 @@ Public Class BlockFormsTests
         End Using
     End Sub
 
+    ''' <summary>A click on a system in the systems block's settings selects it, and its parameters are listed.</summary>
+    <Fact>
+    Public Sub SystemsSettingsClickASystemToListItsParameters()
+        Dim sStrategy As String = MakeStrategy("SystemsClick", "CBlockSystemTesting:Systems", "CBlockClassicOTVoting:Vote", "CBlockStops:Orders")
+        Dim asShown() As String = Nothing
+        Dim anSelected() As Integer = Nothing
+        EditBlock(sStrategy, "Systems", "frmBlockSystemTesting", Sub(oDialog)
+                                                                        Dim tdbSystems As C1.Win.C1TrueDBGrid.C1TrueDBGrid = FormsTests.Find(Of C1.Win.C1TrueDBGrid.C1TrueDBGrid)(oDialog, "tdbSystems")
+                                                                        FormsTests.ClickCell(tdbSystems, 2, "Description")
+                                                                        Application.DoEvents()
+                                                                        anSelected = Enumerable.Range(0, tdbSystems.SelectedRows.Count).Select(Function(n) tdbSystems.SelectedRows(n)).ToArray()
+                                                                        asShown = Shown(oDialog).ToArray()
+                                                                        FormsTests.Find(Of Button)(oDialog, "cmdCancel").PerformClick()
+                                                                    End Sub)
+        ' The third system, CCID, is selected and its three parameters are listed.
+        Assert.Equal({2}, anSelected)
+        Assert.Contains("tdbSystems:CCID|CCI Divergence|False|False|CCID|False", asShown)
+        Assert.Equal({"tdbParameters:0|CCID|Periods|False|1|100|25|14", "tdbParameters:1|CCID|Low Level|False|0|1|0.25|0",
+                      "tdbParameters:2|CCID|High Level|False|0|1|0.25|0"}, asShown.Where(Function(x) x.StartsWith("tdbParameters:")))
+    End Sub
+
     <Fact>
     Public Sub SystemsSettingsListTheSystemsAndSaveTheirParameters()
         Dim sStrategy As String = MakeStrategy("SystemsEdit", "CBlockSystemTesting:Systems", "CBlockClassicOTVoting:Vote", "CBlockStops:Orders")

@@ -239,6 +239,15 @@ Public Class FormsTests
         oGrid.EndEdit()
     End Sub
 
+    ''' <summary>Presses and releases the left button on the cell of column sColumn in row nRow of a shown grid, as the user clicks a row.</summary>
+    Friend Shared Sub ClickCell(ByVal oGrid As DataGridView, ByVal nRow As Integer, ByVal sColumn As String)
+        Dim oCell As Rectangle = oGrid.GetCellDisplayRectangle(oGrid.Columns(sColumn).Index, nRow, False)
+        Dim oArgs As New MouseEventArgs(MouseButtons.Left, 1, oCell.Left + oCell.Width \ 2, oCell.Top + oCell.Height \ 2, 0)
+        For Each sEvent As String In {"OnMouseDown", "OnMouseUp"}
+            GetType(DataGridView).GetMethod(sEvent, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oGrid, {oArgs})
+        Next
+    End Sub
+
     <Fact>
     Public Sub OrdersBlockSettingsListTheEnginesStops()
         Dim sStrategy As String = MakeStrategy("Stops")
