@@ -374,13 +374,14 @@ Public Class AIFormsTests
              oBlock.GetType().GetField("mnCannedSetting", eFlags).GetValue(oBlock), oBlock.GetType().GetField("matCannedSettings", eFlags).GetValue(oBlock), True}), Form)
         Dim ctlEditor As ctlAIEditor = CType(oEditor.GetType().GetProperty("ctlAIEditor1", eFlags).GetValue(oEditor), ctlAIEditor)
         Dim tdbAIEditor As C1.Win.C1TrueDBGrid.C1TrueDBGrid = CType(ctlEditor.GetType().GetProperty("tdbAIEditor", eFlags).GetValue(ctlEditor), C1.Win.C1TrueDBGrid.C1TrueDBGrid)
-        ' The inputs the shown grid holds once painted, then those of the control's view.
+        ' The texts of one column of the shown grid; the inputs it holds once painted, then those of the control's view.
+        Dim oColumn As Func(Of String, String()) = Function(sColumn) Enumerable.Range(0, tdbAIEditor.Splits(0).Rows.Count).Select(Function(n) tdbAIEditor.Columns(sColumn).CellText(n)).ToArray()
         Dim aasInputs As New List(Of String())
         Dim bChildShown As Boolean = True
         Dim asNumbers() As String = Nothing
         Dim oShown As Action = Sub()
                                    Application.DoEvents()
-                                   aasInputs.Add(Enumerable.Range(0, tdbAIEditor.Splits(0).Rows.Count).Select(Function(n) tdbAIEditor.Columns("Input").CellText(n)).ToArray())
+                                   aasInputs.Add(oColumn("Input"))
                                    aasInputs.Add(CType(ctlEditor.GetType().GetField("mdvAIEditor", eFlags).GetValue(ctlEditor), DataView).Cast(Of DataRowView)().Select(Function(r) CStr(r("Input"))).ToArray())
                                End Sub
         Dim oActions As New Dictionary(Of String, Action(Of Form))
@@ -392,7 +393,7 @@ Public Class AIFormsTests
                                              CType(ctlEditor.GetType().GetProperty("mnuMeasurement", eFlags).GetValue(ctlEditor), MenuItem).PerformClick()
                                              aasRules.Add(Rules(sStrategy, "L")) : aasRules.Add(Rules(sStrategy, "S"))
                                              oShown()
-                                             asNumbers = Enumerable.Range(0, tdbAIEditor.Splits(0).Rows.Count).Select(Function(n) tdbAIEditor.Columns("#").CellText(n)).ToArray()
+                                             asNumbers = oColumn("#")
                                              FormsTests.ClickCell(tdbAIEditor, 0, "Input")
                                              FormsTests.Find(Of Button)(ctlEditor, "cmdDelete").PerformClick()
                                              aasRules.Add(Rules(sStrategy, "L")) : aasRules.Add(Rules(sStrategy, "S"))

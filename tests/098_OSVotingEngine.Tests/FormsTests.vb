@@ -143,9 +143,9 @@ Public Class FormsTests
         Assert.Equal({"Orders:Market on Close" & vbCrLf & "Market Reversal", "Systems:0 Systems" & vbCrLf, "Vote:Any" & vbCrLf & "Ignore Conflict"}, asBlocks)
     End Sub
 
-    ''' <summary>Presses and releases the left button on oControl, as the user drags a palette block and drops it.</summary>
-    Private Shared Sub Drop(ByVal oControl As Control)
-        Dim oArgs As New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)
+    ''' <summary>Presses and releases the left button on oControl at (nX, nY), as the user drags a palette block and drops it, or clicks.</summary>
+    Private Shared Sub Drop(ByVal oControl As Control, Optional ByVal nX As Integer = 5, Optional ByVal nY As Integer = 5)
+        Dim oArgs As New MouseEventArgs(MouseButtons.Left, 1, nX, nY, 0)
         For Each sEvent As String In {"OnMouseDown", "OnMouseUp"}
             GetType(Control).GetMethod(sEvent, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oControl, {oArgs})
         Next
@@ -242,10 +242,7 @@ Public Class FormsTests
     ''' <summary>Presses and releases the left button on the cell of column sColumn in row nRow of a shown grid, as the user clicks a row.</summary>
     Friend Shared Sub ClickCell(ByVal oGrid As DataGridView, ByVal nRow As Integer, ByVal sColumn As String)
         Dim oCell As Rectangle = oGrid.GetCellDisplayRectangle(oGrid.Columns(sColumn).Index, nRow, False)
-        Dim oArgs As New MouseEventArgs(MouseButtons.Left, 1, oCell.Left + oCell.Width \ 2, oCell.Top + oCell.Height \ 2, 0)
-        For Each sEvent As String In {"OnMouseDown", "OnMouseUp"}
-            GetType(DataGridView).GetMethod(sEvent, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oGrid, {oArgs})
-        Next
+        Drop(oGrid, oCell.Left + oCell.Width \ 2, oCell.Top + oCell.Height \ 2)
     End Sub
 
     <Fact>
