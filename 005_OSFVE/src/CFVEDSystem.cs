@@ -104,6 +104,10 @@ namespace OSFVE
             int lStop = lStartRec + lNumRec - 1;
 
             CFVEOscillator.indFVEOscillator(lStartRec, lNumRec, ref oDP, (int)Math.Round(mafParamValue[0]), ref afAvg);
+            if (afAvg == null)
+            {
+                return;
+            }
             // The regression runs from 0 to lStop, so afAvg must span index 0. This holds because
             // the oscillator array always starts at index 0.
             RegLine(0, lStop, afAvg, (int)Math.Round(mafParamValue[1]), ref afSlope);
@@ -151,7 +155,7 @@ namespace OSFVE
     private static void RegLine(int lStart, int lEnd, float[] afValues, int lPeriod, ref float[] afSlope)
     {
         bool bStart;
-        float lsumX = 0, lsumXX = 0, lsumXY = 0, lsumY = 0;
+        double lsumX = 0, lsumXX = 0, lsumXY = 0, lsumY = 0;
         bStart = false;
         afSlope = new float[lEnd + 1];
         for (int l = lStart; l <= lEnd; l++)
@@ -167,7 +171,7 @@ namespace OSFVE
                     {
                         lsumX = lsumX + (l - l1);
                         lsumY = lsumY + afValues[l - l1];
-                        lsumXY = lsumXY + (l - l1) * afValues[l - l1];
+                        lsumXY = lsumXY + (double)(l - l1) * afValues[l - l1];
                         lsumXX = lsumXX + (l - l1) * (l - l1);
                     }
                 }
@@ -176,14 +180,14 @@ namespace OSFVE
                     // Sliding the window drops x = l - lPeriod and adds x = l.
                     lsumX = lsumX - (l - lPeriod) + l;
                     lsumY = lsumY - (afValues[l - lPeriod]) + afValues[l];
-                    // Sums are float, so large indices times prices lose precision as the window
-                    // slides.
-                    lsumXY = lsumXY - (l - lPeriod) * (afValues[l - lPeriod]) + l * (afValues[l]);
+                    // Sums are double, so large indices times prices keep their precision as the
+                    // window slides.
+                    lsumXY = lsumXY - (double)(l - lPeriod) * (afValues[l - lPeriod]) + (double)l * (afValues[l]);
                     lsumXX = lsumXX - (l - lPeriod) * (l - lPeriod) + l * l;
                 }
                 // The slope is (n·Σxy − Σx·Σy) / (n·Σx² − (Σx)²). For lPeriod 1 the denominator is
                 // 0, and the float result is infinity or NaN.
-                afSlope[l] = (lPeriod * (lsumXY) - lsumX * (lsumY)) / (lPeriod * (lsumXX) - lsumX * lsumX);
+                afSlope[l] = (float)((lPeriod * (lsumXY) - lsumX * (lsumY)) / (lPeriod * (lsumXX) - lsumX * lsumX));
             }
         }
     }

@@ -77,6 +77,8 @@ namespace OSFVE.Tests
             Assert.Contains("CreateSignals: 4 signals", sOut);
             Assert.Contains("rec   86  enuSignalsLong", sOut);
             Assert.Contains("rec  108  enuSignalsShort", sOut);
+            // An FVE period longer than the bars leaves no oscillator to regress: no signals, and no failure.
+            Assert.Contains("CreateSignals: 0 signals", Run(0, "CFVEDSystem", "FVE period=400", "FVE Reg line period=10"));
         }
 
         [Fact]
