@@ -73,7 +73,7 @@ namespace OSTrendBreak
             if (indTBIndicator(0, oDP.NumRec, ref oDP, checked((int)Math.Round((double)mafParamValue[0])), ref afTB))
             {
                 CSystemPlotBase specificSubroutine = oPlot;
-                int nStartRec = 0;
+                int nStartRec = checked((int)Math.Round((double)mafParamValue[0]) - 1);
                 int nEndRec = checked(oDP.NumRec - 1);
                 float[] afIndicator = afTB;
                 int color = manLineColor[0];

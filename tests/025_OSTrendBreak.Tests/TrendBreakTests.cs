@@ -46,6 +46,8 @@ namespace OSTrendBreak.Tests
             string sOut = Run(0, "CTBIndicator", "Periods=2");
             Assert.Contains("2021-03-02  10\n  2021-03-03  11\n  2021-03-04  12.5\n  2021-03-05  12.5\n" +
                             "  2021-03-08  12.5\n  2021-03-09  12\n  2021-03-10  10.5\n", sOut);
+            // The plotted line starts at the seed, with no zero before it.
+            Assert.Contains("PlotPriceIndicator recs 1..7\n    2021-03-02  10\n", sOut);
         }
 
         [Fact]
