@@ -460,7 +460,7 @@ namespace OSHurstCycleTrader
                     // for nUp2.
                     fMinA = afDistA[i + 1 - nInterpolPeriods - nShiftPeriods];
                     fMinB = afDistB[i + 1 - nInterpolPeriods - nShiftPeriods];
-                    nInnerEnd = i - nShiftPeriods;
+                    nInnerEnd = i - nShiftPeriods - 1;
                     j = i - nInterpolPeriods - nShiftPeriods;
                     while (j <= nInnerEnd)
                     {
@@ -484,7 +484,7 @@ namespace OSHurstCycleTrader
                     // stays within the array.
                     fMinA = afDistA[i + 2 - nInterpolPeriods - nShiftPeriods];
                     fMinB = afDistB[i + 2 - nInterpolPeriods - nShiftPeriods];
-                    nInnerEnd = i - nShiftPeriods;
+                    nInnerEnd = i - nShiftPeriods - 1;
                     j = i - nInterpolPeriods - nShiftPeriods;
                     while (j <= nInnerEnd)
                     {
