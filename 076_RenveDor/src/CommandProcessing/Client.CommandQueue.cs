@@ -61,7 +61,7 @@ namespace CommandProcessing
         {
             lock (m_commandsQueue)
             {
-                return m_commandsQueue.Values.ToArray()[0];
+                return m_commandsQueue.Values.ToArray()[index];
             }
         }
 
@@ -93,7 +93,7 @@ namespace CommandProcessing
         {
             lock (m_commandsQueue)
             {
-                if (m_commandsQueue.Count > 1000)
+                if (m_commandsQueue.Count >= m_commandsArray.Length)
                     throw new ApplicationException("Too many commands in the queue.");
 
                 command.StartedAt = DateTime.Now;
