@@ -310,6 +310,20 @@ namespace RenveDor.Tests
         }
 
         [Fact]
+        public void WithNoBuildVersionToCompareTheProgramStillStartsAndLogsIn()
+        {
+            // The update server has no web INI and the install's copy is gone, so the update check reads no version.
+            File.Delete(Path.Combine(s_served, "Bin_Settings", "MSWeb.ini"));
+            File.Delete(Path.Combine(m_app, "Database", "MSWeb.INI"));
+            StringBuilder server = StartScanServer("trader\tsecret\tCysaTroEOD:Stock\n");
+            WriteSettings("trader", "secret");
+
+            using (Process program = StartProgram())
+                RunUntil(program, () => Printed(server, "Login:"));
+            Assert.Contains("Login: trader (CysaTro 1.1.65.0)", Text(server));
+        }
+
+        [Fact]
         public void TheScanServerRefusesAnUnknownUser()
         {
             ServeWebIni("1.1.65.0");

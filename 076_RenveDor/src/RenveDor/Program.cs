@@ -134,7 +134,7 @@ namespace RenveDor
                 //Check for newer build
                 EldeLin.modOTError.Log("Checking for CysaTro updates.");
                 webUtility.GetWebINIFile(buildIniFile, m_runURL, m_buildURL, false);
-                Version WebAppVersion = new Version(OSUtility.CIni.LoadStringFromIni(buildIniFile, "Version", "Version", "0"));
+                Version WebAppVersion = new Version(OSUtility.CIni.LoadStringFromIni(buildIniFile, "Version", "Version", "0.0"));
                 Version AppVersion = new Version("1.1.65.0");
                 if (WebAppVersion > AppVersion)
                 {
