@@ -37,6 +37,7 @@ namespace RenveDor
 					// disconnect and reconnect.
 					tmrCheckConnection.Enabled = false;
 					Application.DoEvents();
+				retryConnect:
 					EnterWaitState();
 					try
 					{
@@ -83,6 +84,7 @@ namespace RenveDor
 							ShowSettingsForm(selectTab, connectOmniScan, connectDataFeed);
 							return;
 						}
+						goto retryConnect;
 					}
 				}
 			}
