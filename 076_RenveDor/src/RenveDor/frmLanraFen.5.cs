@@ -1100,12 +1100,12 @@ namespace RenveDor
                 return;
 
             int curRow = tdbSymbols.Row;
-            int nextRow = 0;
+            int nextRow = curRow;
 
             switch (e.KeyCode)
             {
                 // Next and Prior move one row and reuse Space's handling. At either end of the
-                // grid the key does nothing. For Space itself nextRow stays 0.
+                // grid the key does nothing. For Space itself nextRow stays on the current row.
                 case Keys.Next:
                     nextRow = curRow + 1;
                     if (nextRow >= tdbSymbols.RowCount)
