@@ -480,7 +480,8 @@ namespace RenveDor
 			foreach (ScanListData l in m_checkedLists.Values)
 			{
 				// At most one checked list is left marked to run on the server.
-				l.RunOnServer = (l.ListId == listId);
+				if (runOnServer || l.ListId == listId)
+					l.RunOnServer = runOnServer && (l.ListId == listId);
 			}
 		}
 
