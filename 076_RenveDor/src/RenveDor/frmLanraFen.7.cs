@@ -191,7 +191,7 @@ namespace RenveDor
                                             // A missing exit time is written as 1 January 1900.
                                             DateTime ticv1 = row["ExitedAt"] != DBNull.Value ? (DateTime)row["ExitedAt"] : new DateTime(1900, 1, 1);
                                             DateTime ticv2 = row["EnteredAt"] != DBNull.Value ? (DateTime)row["EnteredAt"] : new DateTime(1900, 1, 1);
-                                            summarylist.Add(symbol, new SymbolExportInfo(symbol, name, (DateTime)row["EnteredAt"], ticv1, (bool)row["Halted"]));
+                                            summarylist.Add(symbol, new SymbolExportInfo(symbol, name, ticv2, ticv1, (bool)row["Halted"]));
                                         }
                                     }
 
@@ -216,12 +216,12 @@ namespace RenveDor
                                             string name = ((string)row["Name"]).Replace(",", ""); // remove commas from name just in case
                                             DateTime ticv1 = row["ExitedAt"] != DBNull.Value ? (DateTime)row["ExitedAt"] : new DateTime(1900, 1, 1);
                                             DateTime ticv2 = row["EnteredAt"] != DBNull.Value ? (DateTime)row["EnteredAt"] : new DateTime(1900, 1, 1);
-                                            w.WriteLine(String.Format("{0},{1},{2},{3},{4}", symbol, modDBUtils.DateFormatToUS((DateTime)row["EnteredAt"]),
+                                            w.WriteLine(String.Format("{0},{1},{2},{3},{4}", symbol, modDBUtils.DateFormatToUS(ticv2),
                                                 modDBUtils.DateFormatToUS(ticv1), (bool)row["Halted"] ? "1" : "0", name));
 
                                             // build summary list
                                             if (!summarylist.ContainsKey(symbol))
-                                                summarylist.Add(symbol, new SymbolExportInfo(symbol, name, (DateTime)row["EnteredAt"], ticv1, (bool)row["Halted"]));
+                                                summarylist.Add(symbol, new SymbolExportInfo(symbol, name, ticv2, ticv1, (bool)row["Halted"]));
 
                                             // keep track of unique symbols
                                             if (!uniqueSymbols.Contains(symbol))
