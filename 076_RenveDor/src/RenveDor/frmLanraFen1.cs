@@ -115,9 +115,9 @@ namespace RenveDor
 				}
 			}
 
-			// The combo always holds the "(All Scans)" entry by this point, so its count is never
-			// 0 here and the first-run defaults below are skipped.
-			if(cmbScanList.Items.Count == 0 
+			// The combo always holds the "(All Scans)" entry by this point, so a count of 1 means
+			// no saved list was loaded and the first-run defaults below may apply.
+			if(cmbScanList.Items.Count <= 1 
 				&& CIni.LoadStringBooleanFromIni(Globals.SettingsFile, "General", "FirstRun", true )){
 				long [ ] firstRunListsIDs =  { 30000, 30001 };
 				foreach(long firstId in firstRunListsIDs){
