@@ -102,10 +102,9 @@ namespace LanraFen.Charting
                 m_chartViews[i].CreateControl();
                 m_chartViews[i].DoubleClick += new EventHandler(DoubleClickEventHandler);
             }
-            // Set to the last slot, so the next Chart call hits an index that is not 0 only when
-            // the grid has more than one cell. The caller usually calls Reset first to restart at
-            // 0.
-            m_currentChart = m_chartViews.Length - 1;
+            // Restart at slot 0, so the next Chart call starts a new page. The caller usually
+            // calls Reset first as well.
+            m_currentChart = 0;
         }
         /// <summary>
         /// Clear the grid and display an empty grid
