@@ -92,7 +92,7 @@ namespace LanraFen.Charting
 			// Calculate top left for candle
 			float xCandle=area.ScaleX(area.Chart.Data.ArrTBO[bar],area.Chart.MinTBO,area.Chart.MaxTBO);
 			float yCandle=area.ScaleY(area.Chart.Data.ArrVolume[bar],area.Chart.MinVolume,area.Chart.MaxVolume);
-			float maxY2=area.ScaleY(area.Chart.MaxVolume,area.Chart.MinVolume,area.Chart.MaxVolume);
+			float maxY2=area.ScaleY(area.Chart.MinVolume,area.Chart.MinVolume,area.Chart.MaxVolume)-yCandle;
 			Brush b=area.Chart.Data.ArrOpen[bar]>area.Chart.Data.ArrClose[bar]?Brushes.Red:Brushes.Green;
 			// Width is reduced by one pixel so neighbouring bars keep a gap.
 			graphics.FillRectangle(b,xCandle,yCandle,volumeWidth-1,maxY2+1);
