@@ -144,9 +144,7 @@ public class ScanClientTests : IClassFixture<ScanServerFixture>
 			Assert.False(oApi.ScanList(Script(78, null, sRule), true, ref oResult, ref sError));
 			Assert.Equal("Communication Fault Exception", sError);
 			Assert.Null(oResult);
-			// The reconnect opens a new session, not logged in: the server refuses scans on it until a login.
-			Assert.False(oApi.ScanList(Script(79, null, ""), true, ref oResult, ref sError));
-			oApi.Login();
+			// The reconnect logs the new session in, so the server serves the next scan.
 			Assert.True(oApi.ScanList(Script(79, null, ""), true, ref oResult, ref sError), sError);
 			Assert.Equal(3L, oResult.SymbolsCount);
 		}

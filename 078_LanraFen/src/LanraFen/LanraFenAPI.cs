@@ -575,6 +575,22 @@ namespace LanraFen
         }
 
         /// <summary>
+        /// Replaces the channel after a failed call: the old proxy is aborted without raising its
+        /// close or fault handlers, and the new one is logged in. The keep-alive thread goes on.
+        /// </summary>
+        private void Reconnect()
+        {
+            if (this.moProxy != null)
+            {
+                this.moProxy.InnerDuplexChannel.Closed -= new EventHandler(this.InnerDuplexChannel_Closed);
+                this.moProxy.InnerDuplexChannel.Faulted -= new EventHandler(this.InnerDuplexChannel_Faulted);
+                this.moProxy.Abort();
+            }
+            this.ConnectInternal();
+            this.LoginInternal();
+        }
+
+        /// <summary>
         /// Completes an Authentication request for this client
         /// </summary>
         public void Login()
@@ -792,9 +808,7 @@ namespace LanraFen
                     else
                         sErrorMessage = exception.Message;
 
-                    // The reconnect only reopens the channel. It does not log in again or restart
-                    // the keep-alive thread.
-                    this.ConnectInternal();
+                    this.Reconnect();
                     return false;
                 }
             }
@@ -875,7 +889,7 @@ namespace LanraFen
                     else
                         sErrorMessage = exception.Message;
 
-                    this.ConnectInternal();
+                    this.Reconnect();
                     return false;
                 }
             }
@@ -930,7 +944,7 @@ namespace LanraFen
                     else
                         sErrorMessage = exception.Message;
 
-                    this.ConnectInternal();
+                    this.Reconnect();
                     return false;
                 }
             }
