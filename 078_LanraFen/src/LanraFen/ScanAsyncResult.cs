@@ -6,8 +6,8 @@ using OSUtility;
 namespace LanraFen
 {
     /// <summary>
-    /// Wraps a request of type T as an IAsyncResult. Completion is signalled once through an
-    /// AutoResetEvent, and the callback is invoked separately, so a caller must call both
+    /// Wraps a request of type T as an IAsyncResult. Completion is signalled once through a
+    /// ManualResetEvent, and the callback is invoked separately, so a caller must call both
     /// SignalCompletion and InvokeCallback.
     /// </summary>
     [DataContractAttribute()]
@@ -43,7 +43,7 @@ namespace LanraFen
         /// <summary>
         /// Handle for waiting until asynchronous process is complete.
         /// </summary>
-        private AutoResetEvent moWaitHandle;
+        private ManualResetEvent moWaitHandle;
 
 
         /// <summary>
@@ -78,10 +78,10 @@ namespace LanraFen
                 this.moSyncLock.AcquireWriterLock();
                 try
                 {
-                    // The event starts unsignalled. Being auto-reset, one Set releases a single
-                    // waiter and then resets, so two threads waiting on AsyncWaitHandle for the
-                    // same completion will not both wake.
-                    this.moWaitHandle = new AutoResetEvent(false);
+                    // The event starts unsignalled. Being manual-reset, once Set it stays
+                    // signalled, so every thread waiting on AsyncWaitHandle for the same
+                    // completion wakes, including later waiters.
+                    this.moWaitHandle = new ManualResetEvent(false);
                     this.mbCompleted = false;
                 }
                 finally
