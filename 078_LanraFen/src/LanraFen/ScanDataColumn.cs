@@ -30,7 +30,7 @@ namespace LanraFen
         public bool Intraday;
 
         /// <summary>
-        /// Decimal counts as numeric here even though ScanDataTypeToSystemType has no case for it.
+        /// Decimal counts as numeric here and maps to decimal in ScanDataTypeToSystemType.
         /// </summary>
         public bool IsNumeric()
         {
@@ -45,7 +45,7 @@ namespace LanraFen
         }
 
         /// <summary>
-        /// Bit and Boolean both map to bool. Any other value, including Decimal, throws.
+        /// Bit and Boolean both map to bool. Any value without a case below throws.
         /// </summary>
         public static Type ScanDataTypeToSystemType(enuScanDataType scanType)
         {
@@ -67,6 +67,8 @@ namespace LanraFen
                     return typeof(float);
                 case enuScanDataType.Double:
                     return typeof(double);
+                case enuScanDataType.Decimal:
+                    return typeof(decimal);
                 case enuScanDataType.String:
                     return typeof(string);
                 case enuScanDataType.DateTime:
@@ -127,7 +129,7 @@ namespace LanraFen
         }
 
         /// <summary>
-        /// Throws for types that ScanDataTypeToSystemType does not map, such as Decimal.
+        /// Throws for types that ScanDataTypeToSystemType does not map.
         /// </summary>
         public Type SystemType
         {
