@@ -228,6 +228,20 @@ public class FeedTests : IDisposable
 		Assert.Contains("Bar " + nHandle + " 2026-09-21 00:00 5049 5049 5049 5049 100", listBars);
 		Assert.Equal("Bar " + nHandle + " 2026-12-11 00:00 5130 5130 5130 5130 100", listBars[listBars.Count - 1]);
 		Assert.Equal(74, listBars.Count);
+
+		// With no later contract held, September's own bars run to its expiration.
+		File.Delete(Path.Combine(msData, "_ES26Z.daily.csv"));
+		File.Delete(Path.Combine(msData, "_ES27H.daily.csv"));
+		oClient = new Client();
+		oFeed = Connected(oClient, "secret");
+		nHandle = oFeed.OpenContinuousContractSymbol("ES..", "US", "CME", "HMUZ", "3rd Fri contract", "", "3rd Fri contract");
+		oFeed.RequestData(nHandle, new DateTime(2026, 9, 1), new DateTime(2026, 12, 11), 0, enuPeriodicity.enuPeriodDaily, 1, 1, false);
+		WaitFor(() => oClient.Has("EndOfData " + nHandle));
+		oFeed.Terminate();
+		listBars = oClient.Events.FindAll(s => s.StartsWith("Bar " + nHandle + " "));
+		Assert.Equal("Bar " + nHandle + " 2026-09-01 00:00 4000 4000 4000 4000 100", listBars[0]);
+		Assert.Equal("Bar " + nHandle + " 2026-09-18 00:00 4000 4000 4000 4000 100", listBars[listBars.Count - 1]);
+		Assert.Equal(14, listBars.Count);
 	}
 
 	[Fact]

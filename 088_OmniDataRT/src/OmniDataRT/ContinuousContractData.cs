@@ -250,7 +250,7 @@ namespace OmniDataRT
 						while (mlistContractsData.ContainsKey(contractNext.Symbol) == false)
 						{
 							nShift++;
-							if (i + nShift < mlistContracts.Count - 1)
+							if (i + nShift < mlistContracts.Count)
 								contractNext = mlistContracts[i+nShift];
 							else
 							{
@@ -268,8 +268,8 @@ namespace OmniDataRT
 					// 18th gives the 13th.
 					dDate = contract.RolloverDate < contract.FirstNotice.AddDays(-7) ? contract.RolloverDate : contract.FirstNotice.AddDays(-7);
 
-					// Every branch that runs fills slot nNumBars. A bar that matches no branch
-					// still advances nNumBars, which leaves a slot that was not filled on this
+					// Every branch that runs fills slot nNumBars. A bar that is not stored is
+					// skipped without advancing nNumBars, so no slot is left unfilled on this
 					// pass.
 					for (int n = 0; n < history.NumBarsReceived; n++)
 					{
@@ -381,7 +381,11 @@ namespace OmniDataRT
 								matBars[nNumBars].tQuote.fClose = historyNext.Close[nHistoryIndex];
 								matBars[nNumBars].tQuote.fVolume = historyNext.Volume[nHistoryIndex];
 							}
+							else
+								continue;
 						}
+						else
+							continue;
 
 						nNumBars++;
 
@@ -442,6 +446,9 @@ namespace OmniDataRT
 			// matches the date passed in the dDate parameter
 
 			// nSTart is used to start looking in a specific part of the array
+
+			if (request == null)
+				return -1;
 
 			if (nStart < 0)
 				nStart = 0;
