@@ -1923,9 +1923,9 @@ namespace OmniDataRT
 				modUtilityMain.goRTTracing.TraceVerbose("{0}: ProcessTrade - TRADE CANCEL price flag: {1}, Last={2}, Price={3}.",
 					sSymbol, tradeTime, tTrade.Last, tTrade.Price);
 			}
-			// The running volume is overwritten here. For indexes, the delta below then compares
-			// Size with the value just stored.
-			serverSymbol.Volume = (uint)tTrade.TotalVolume;
+			// The running volume is overwritten here for non-index symbols. Indexes keep the last
+			// cumulative value, which the delta below compares with Size.
+			if (sSymbol[0] != '$') serverSymbol.Volume = (uint)tTrade.TotalVolume;
 			if (sSymbol[0] == '$')
 			{
 				// An index value with NOLAST and a volume type other than total carries no price,
@@ -4131,13 +4131,16 @@ namespace OmniDataRT
 								}
 								// An entry is removed on success or a hard error, but kept after a
 								// timeout so it is retried. If it was re-queued during the pass,
-								// the newer entry is removed too.
+								// the newer entry is kept.
 								if (bRelease)
 								{
 									moSetDelInterestLock.AcquireWriterLock();
 									try
 									{
-										moSetInterestSymbolsBySymbolId.Remove(symbol.Symbol.SymbolId);
+										SymbolSetInterest queued;
+										if (moSetInterestSymbolsBySymbolId.TryGetValue(symbol.Symbol.SymbolId, out queued) &&
+											queued.Priority == symbol.Priority)
+											moSetInterestSymbolsBySymbolId.Remove(symbol.Symbol.SymbolId);
 									}
 									finally
 									{
