@@ -89,8 +89,8 @@ namespace OmniDataRT
 			LocalPort = Int32.Parse(sValue);
 			
 			sItem     = msPrefix + "StackSize";
-			// The default here is 5000, not the stack size given to the constructor.
-			sValue    = OSUtility.CIni.LoadStringFromIni(sIniFile, "DalrizaRT", sItem, "5000");
+			// The default here is the stack size given to the constructor.
+			sValue    = OSUtility.CIni.LoadStringFromIni(sIniFile, "DalrizaRT", sItem, mnDefaultStackSize.ToString ());
 			StackSize = Int32.Parse (sValue);
 		}
 		
