@@ -301,7 +301,7 @@ namespace OmniDataRT
 			mlockData.AcquireReaderLock();
 			try {
 				foreach (Symbol oSymbol in mlistClientSymbols) {
-					oSymbol.PublishFields (oClient, oSymbol.ClientId, nNumFields, anTradeFieldIds, aoTradeFieldValues, false);         				
+					oSymbol.PublishFields (oClient, oSymbol.ClientId, nNumFields, anTradeFieldIds, aoTradeFieldValues, bCorrection);         				
 				}
 			}
 			finally {
