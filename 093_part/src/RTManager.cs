@@ -278,6 +278,7 @@ public class RTManager : EldeLin.IOTRealTimeClient
 			// cleared so SendEventDelegate and ProcessEvents stop skipping work.
 			Terminate();
 			mbTerminating = false;
+			moDelSendEvent = SendEventDelegate;
 			// First drain after 500 ms, then every 100 ms on a thread-pool thread.
 			// ProcessEventsTimer guards against overlapping runs.
 			moProcessEventsTimer = new Timer(ProcessEventsTimer, null, 500, 100);
@@ -511,6 +512,7 @@ public class RTManager : EldeLin.IOTRealTimeClient
 	}
 	
 	private long m_dataRequestPending;
+	private int m_dataRequestSymbolHandle;
 	private DateTime[] m_adDate;
 	private float[] m_afOpen;
 	private float[] m_afHigh;
@@ -541,6 +543,7 @@ public class RTManager : EldeLin.IOTRealTimeClient
 			
 			// Set before RequestData so OnDataChange, if it fires synchronously, stores the result
 			// instead of queuing an event.
+			m_dataRequestSymbolHandle = nSymbolHandle;
 			System.Threading.Interlocked.Exchange(ref m_dataRequestPending, 1);
 			
 			try
@@ -761,9 +764,9 @@ public class RTManager : EldeLin.IOTRealTimeClient
 			maListEventsLock[mnPriorityHighest].AcquireWriterLock();
 			try
 			{
-			    // A pending blocking download claims the next history callback whatever its symbol
+			    // A pending blocking download claims the next history callback for its symbol
 			    // handle, and that callback is not queued for the subscriber.
-			    if (System.Threading.Interlocked.Read(ref m_dataRequestPending) != 0)
+			    if (System.Threading.Interlocked.Read(ref m_dataRequestPending) != 0 && nSymbolHandle == m_dataRequestSymbolHandle)
 			    {
 			        m_adDate = new DateTime[nNumRecs];
 			        // Vendor dates arrive as OLE Automation doubles, so 0 maps to 1899-12-30

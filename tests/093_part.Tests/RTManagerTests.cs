@@ -105,14 +105,23 @@ public class RTManagerTests
 		oManager.OnConnect();
 		oManager.OnStatusMessage("Connected to 127.0.0.1");
 		oManager.RequestData(nHandle, new DateTime(2026, 12, 1), new DateTime(2026, 12, 11), 0, enuPeriodicity.enuPeriodDaily, 1, 1, false);
-		DateTime dStop = DateTime.Now.AddSeconds(10);
-		while (oSubscriber.Events.Count < 3 && DateTime.Now < dStop)
+		Action<int> oWaitFor = nEvents =>
 		{
-			System.Windows.Forms.Application.DoEvents();
-			Thread.Sleep(10);
-		}
+			DateTime dStop = DateTime.Now.AddSeconds(10);
+			while (oSubscriber.Events.Count < nEvents && DateTime.Now < dStop)
+			{
+				System.Windows.Forms.Application.DoEvents();
+				Thread.Sleep(10);
+			}
+		};
+		oWaitFor(3);
+		// Stopped and started again, the manager hands on the feed's events as before.
+		oManager.Terminate();
+		oManager.Initialize("127.0.0.1", "user", "", 10);
+		oManager.OnConnect();
+		oWaitFor(4);
 		oManager.DestroyObject();
-		Assert.Equal(new[] { "Connect", "Connected to 127.0.0.1", "Bars 7 2026-12-11 3" }, oSubscriber.Events);
+		Assert.Equal(new[] { "Connect", "Connected to 127.0.0.1", "Bars 7 2026-12-11 3", "Connect" }, oSubscriber.Events);
 		Assert.Equal(Thread.CurrentThread.ManagedThreadId, oSubscriber.ThreadId);
 	}
 }
