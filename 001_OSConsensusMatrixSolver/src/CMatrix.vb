@@ -11,7 +11,7 @@ Imports System.Runtime.Serialization
 ''' votes of the inputs whose condition holds (the consensus, in target units), and RescaleScore
 ''' places that prediction on the 101-point output grid, giving a score from 0 to 100.
 ''' The 098 Consensus block and 079's Market Timing indicator use it; training, statistics and
-''' persistence are in CMatrix.2.vb and CMatrix.3.vb.
+''' persistence are in CMatrix.Training.vb and CMatrix.Persistence.vb.
 ''' </summary>
 <Serializable()> _
 Partial Public Class CMatrix
