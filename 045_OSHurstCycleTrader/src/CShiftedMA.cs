@@ -1,7 +1,6 @@
 namespace OSHurstCycleTrader
 {
     using Microsoft.VisualBasic;
-    using Microsoft.VisualBasic.CompilerServices;
 
     using EldeLin;
     using OSTLBSystems;
@@ -10,10 +9,6 @@ namespace OSHurstCycleTrader
     using System.Diagnostics;
     using System.Drawing;
     using System.Linq;
-
-    using static Microsoft.VisualBasic.CompilerServices.ProjectData;
-    using static Microsoft.VisualBasic.CompilerServices.Utils;
-    using Conversion = Microsoft.VisualBasic.Conversion;
 
     /// <summary>
     /// Envelope indicator: upper and lower bands of a moving average shifted back in time and
@@ -79,21 +74,21 @@ namespace OSHurstCycleTrader
             InitializeDisplaySettings(asID.Length, asID, alLineColor, aiLineStyle, aiLineWidth);
             asParamDesc = new string[] { "Periods", "Shift (%)", "Offset", "Interpolation Bars", "Type", "Show Projection" };
             asCmbDPList = new string[] { "Exponential", "Simple", "Triangular", "Weighted", "Zero Lag Exponential" };
-            aiCmbDPValueList = new int[] { (int)Conversion.Int(0), (int)Conversion.Int(1), (int)Conversion.Int(2), 3, 4 };
+            aiCmbDPValueList = new int[] { 0, 1, 2, 3, 4 };
             aiParamType = new enuParamType[] { enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeFloat, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeEnum, enuParamType.enuParamTypeBoolean };
             // Type defaults to 1, the simple average. Show Projection defaults to 0, which selects
             // the plain shifted envelope.
-            afDefault = new float[] { 14, 50, 5, 15, 1, (float)Conversion.Fix(0) };
+            afDefault = new float[] { 14, 50, 5, 15, 1, 0 };
             // Interpolation Bars has a minimum of 12, so each fitting window holds at least that
             // many bars.
-            afMin = new float[] { 1, 1, 0, 12, Conversion.Fix(0), -1 };
-            afMax = new float[] { 100, 100, 10, 100, 4, (float)Conversion.Fix(0) };
-            afOptMin = new float[] { 1, 1, 0, 12, Conversion.Fix(0), -1 };
-            afOptMax = new float[] { 100, 100, 10, 100, 4, (float)Conversion.Fix(0) };
+            afMin = new float[] { 1, 1, 0, 12, 0, -1 };
+            afMax = new float[] { 100, 100, 10, 100, 4, 0 };
+            afOptMin = new float[] { 1, 1, 0, 12, 0, -1 };
+            afOptMax = new float[] { 100, 100, 10, 100, 4, 0 };
             afOptStep = new float[] { 1, 10, 1, 10, 1, 1 };
             abNoOpt = new bool[] { false, false, false, false, false, false };
             abNoMin = new bool[] { false, false, false, false, false, false };
-            aiDPDecimals = new int[] { (int)Conversion.Int(0), (int)Conversion.Int(0), (int)Conversion.Int(0), (int)Conversion.Int(0), (int)Conversion.Int(5), (int)Conversion.Int(0) };
+            aiDPDecimals = new int[] { 0, 0, 0, 0, 5, 0 };
             aryCmbDPValueList = new int[][] { null, null, null, null, aiCmbDPValueList, null };
             aryCmbDPList = new string[][] { null, null, null, null, asCmbDPList, null };
             InitializeParameters(asParamDesc.Length, asParamDesc, aiParamType, afDefault);
@@ -116,14 +111,14 @@ namespace OSHurstCycleTrader
         /// </summary>
         public override void Plot(CNSDPBase oDP, CIndicatorLibBase oIndicators, CSystemPlotExBase oPlot, CVoteLineBase oSignals)
         {
-            var afArrOut = new float[Conversions.ToInteger(Operators.SubtractObject(oDP.NumRec, 1)) + 1];
-            var afArrOut2 = new float[Conversions.ToInteger(Operators.SubtractObject(oDP.NumRec, 1)) + 1];
+            var afArrOut = new float[oDP.NumRec];
+            var afArrOut2 = new float[oDP.NumRec];
             bool bSeperateArrays = false;
             if (GetEntryFilterData(oDP, oIndicators,
                 ref afArrOut, ref afArrOut2, ref bSeperateArrays))
             {
-                oPlot.PlotPriceIndicator(0, Conversions.ToInteger(Operators.SubtractObject(oDP.NumRec, 1)), ref afArrOut, ArrLineColor[0], ArrLineStyle[0], ArrLineWidth[0]);
-                oPlot.PlotPriceIndicator(0, Conversions.ToInteger(Operators.SubtractObject(oDP.NumRec, 1)), ref afArrOut2, ArrLineColor[1], ArrLineStyle[1], ArrLineWidth[1]);
+                oPlot.PlotPriceIndicator(0, oDP.NumRec - 1, ref afArrOut, ArrLineColor[0], ArrLineStyle[0], ArrLineWidth[0]);
+                oPlot.PlotPriceIndicator(0, oDP.NumRec - 1, ref afArrOut2, ArrLineColor[1], ArrLineStyle[1], ArrLineWidth[1]);
             }
         }
 
@@ -134,7 +129,7 @@ namespace OSHurstCycleTrader
         public override bool GetEntryFilterData(CNSDPBase oDP, CIndicatorLibBase oIndicators, ref float[] afLongIndicator, ref float[] afShortIndicator, ref bool bSeperateArrays)
         {
             bSeperateArrays = true;
-            return Conversions.ToDouble(this.get_ParameterValue(5)) == 0.0 ? CalculateShiftedMA(oDP, oIndicators, ref afLongIndicator, ref afShortIndicator) : CalculateBands(oDP, oIndicators, ref afLongIndicator, ref afShortIndicator);
+            return this.get_ParameterValue(5) == 0 ? CalculateShiftedMA(oDP, oIndicators, ref afLongIndicator, ref afShortIndicator) : CalculateBands(oDP, oIndicators, ref afLongIndicator, ref afShortIndicator);
         }
 
         /// <summary>
@@ -156,11 +151,11 @@ namespace OSHurstCycleTrader
             float fC2;
             float fY2;
             float fX2;
-            var afMA = new float[Conversions.ToInteger(Operators.SubtractObject(oDP.NumRec, 1)) + 1];
-            var afOpen = new float[Conversions.ToInteger(Operators.SubtractObject(oDP.NumRec, 1)) + 1];
-            var afClose = new float[Conversions.ToInteger(Operators.SubtractObject(oDP.NumRec, 1)) + 1];
-            var afDistA = new float[Conversions.ToInteger(Operators.SubtractObject(oDP.NumRec, 1)) + 1];
-            var afDistB = new float[Conversions.ToInteger(Operators.SubtractObject(oDP.NumRec, 1)) + 1];
+            var afMA = new float[oDP.NumRec];
+            var afOpen = new float[oDP.NumRec];
+            var afClose = new float[oDP.NumRec];
+            var afDistA = new float[oDP.NumRec];
+            var afDistB = new float[oDP.NumRec];
             bool bCramerUp;
             bool bCramerDn;
             float fMinA;
@@ -170,12 +165,12 @@ namespace OSHurstCycleTrader
                  j;
             int nLoopStart;
             int nLoopEnd;
-            var nMAPeriods = (int)Math.Round((double)this.get_ParameterValue(0));
-            float fAtrs = Conversions.ToSingle(this.get_ParameterValue(2));
+            var nMAPeriods = (int)Math.Round(this.get_ParameterValue(0));
+            float fAtrs = this.get_ParameterValue(2);
             // Shift is a percentage of Periods. With the defaults, 50% of 14 gives 7 bars; with 1
             // period at 1%, Math.Round gives 0 and the method returns false.
-            var nShiftPeriods = (int)Math.Round((double)(Conversions.ToSingle(this.get_ParameterValue(1)) / 100.0f * nMAPeriods));
-            var nInterpolPeriods = (int)Math.Round((double)this.get_ParameterValue(3));
+            var nShiftPeriods = (int)Math.Round(this.get_ParameterValue(1) / 100.0f * nMAPeriods);
+            var nInterpolPeriods = (int)Math.Round(this.get_ParameterValue(3));
             int nTestPrjMA1Low;
             int nTestPrjMA2High;
             int nTestPrjMA3End;
@@ -187,9 +182,9 @@ namespace OSHurstCycleTrader
             }
             else
             {
-                afLongIndicator = new float[Conversions.ToInteger(Operators.SubtractObject(oDP.NumRec, 1)) + 1];
-                afShortIndicator = new float[Conversions.ToInteger(Operators.SubtractObject(oDP.NumRec, 1)) + 1];
-                switch (Conversions.ToInteger(this.get_ParameterValue(4)))
+                afLongIndicator = new float[oDP.NumRec];
+                afShortIndicator = new float[oDP.NumRec];
+                switch ((int)Math.Round(this.get_ParameterValue(4)))
                 {
                     case (int)enuMAType.enuExponential:
                         {
@@ -236,14 +231,14 @@ namespace OSHurstCycleTrader
                 }
 
                 nLoopStart = 0;
-                nLoopEnd = Conversions.ToInteger(Operators.SubtractObject(oDP.NumRec, 1));
+                nLoopEnd = oDP.NumRec - 1;
                 i = nLoopStart;
                 while (i <= nLoopEnd)
                 {
                     // Bar i is written at i - shift, so each band value sits nShiftPeriods bars
                     // earlier than the average it comes from. Slots from NumRec - shift onward
                     // remain zero until the projection fills them.
-                    if (Conversions.ToBoolean(Operators.CompareObjectGreaterEqual(i, nShiftPeriods, false)))
+                    if (i >= nShiftPeriods)
                     {
                         afLongIndicator[i - nShiftPeriods] = afMA[i] + oDP.get_ATREx(i, nMAPeriods) * fAtrs;
                         afShortIndicator[i - nShiftPeriods] = afMA[i] - oDP.get_ATREx(i, nMAPeriods) * fAtrs;
@@ -257,7 +252,7 @@ namespace OSHurstCycleTrader
                 }
 
                 nLoopStart = 0;
-                nLoopEnd = Conversions.ToInteger(Operators.SubtractObject(Operators.SubtractObject(oDP.NumRec, 1), nShiftPeriods));
+                nLoopEnd = oDP.NumRec - 1 - nShiftPeriods;
                 i = nLoopStart;
                 while (i <= nLoopEnd)
                 {
@@ -269,20 +264,20 @@ namespace OSHurstCycleTrader
                 // Three fit points for each band: point 1 starts at the window start, point 2 at
                 // the next bar, and point 3 is the last shifted value. With NumRec 100, shift 7
                 // and 15 interpolation bars, these are 77, 78 and 92.
-                nTestPrjMA1Low = Conversions.ToInteger(Operators.SubtractObject(Operators.SubtractObject(Operators.SubtractObject(oDP.NumRec, 1), nShiftPeriods), nInterpolPeriods));
-                nTestPrjMA2High = Conversions.ToInteger(Operators.SubtractObject(Operators.SubtractObject(oDP.NumRec, nShiftPeriods), nInterpolPeriods));
-                nTestPrjMA3End = Conversions.ToInteger(Operators.SubtractObject(Operators.SubtractObject(oDP.NumRec, 1), nShiftPeriods));
+                nTestPrjMA1Low = oDP.NumRec - 1 - nShiftPeriods - nInterpolPeriods;
+                nTestPrjMA2High = oDP.NumRec - nShiftPeriods - nInterpolPeriods;
+                nTestPrjMA3End = oDP.NumRec - 1 - nShiftPeriods;
                 int nShortPrjMA1Low = nTestPrjMA1Low;
                 int nShortPrjMA2High = nTestPrjMA2High;
                 int nShortPrjMA3End = nTestPrjMA3End;
 
                 // Starts the search at the window's second bar. A strict "<" keeps the earliest
                 // bar on ties.
-                fMinA = afDistA[Conversions.ToInteger(Operators.SubtractObject(Operators.SubtractObject(oDP.NumRec, nInterpolPeriods), nShiftPeriods))];
-                fMinB = afDistB[Conversions.ToInteger(Operators.SubtractObject(Operators.SubtractObject(oDP.NumRec, nInterpolPeriods), nShiftPeriods))];
+                fMinA = afDistA[oDP.NumRec - nInterpolPeriods - nShiftPeriods];
+                fMinB = afDistB[oDP.NumRec - nInterpolPeriods - nShiftPeriods];
 
                 nLoopStart = oDP.NumRec - 1 - nInterpolPeriods - nShiftPeriods;
-                nLoopEnd = Conversions.ToInteger(Operators.SubtractObject(Operators.SubtractObject(Operators.SubtractObject(oDP.NumRec, 1), nShiftPeriods), 1));
+                nLoopEnd = oDP.NumRec - 1 - nShiftPeriods - 1;
                 i = nLoopStart;
                 // Point 2 becomes the bar in the window where price came closest to the band.
                 while (i <= nLoopEnd)
@@ -304,11 +299,11 @@ namespace OSHurstCycleTrader
 
                 // Restarts the minimum from the window's second bar. On the first pass point 2 was
                 // already seeded there, so the exclusion below keeps point 1 apart from point 2.
-                fMinA = afDistA[Conversions.ToInteger(Operators.AddObject(Operators.SubtractObject(Operators.SubtractObject(oDP.NumRec, nShiftPeriods), nInterpolPeriods), 1))];
-                fMinB = afDistB[Conversions.ToInteger(Operators.AddObject(Operators.SubtractObject(Operators.SubtractObject(oDP.NumRec, nShiftPeriods), nInterpolPeriods), 1))];
+                fMinA = afDistA[oDP.NumRec - nShiftPeriods - nInterpolPeriods + 1];
+                fMinB = afDistB[oDP.NumRec - nShiftPeriods - nInterpolPeriods + 1];
 
                 nLoopStart = oDP.NumRec - 1 - nInterpolPeriods - nShiftPeriods;
-                nLoopEnd = Conversions.ToInteger(Operators.SubtractObject(Operators.SubtractObject(Operators.SubtractObject(oDP.NumRec, 1), nShiftPeriods), 1));
+                nLoopEnd = oDP.NumRec - 1 - nShiftPeriods - 1;
                 i = nLoopStart;
                 while (i <= nLoopEnd)
                 {
@@ -358,8 +353,8 @@ namespace OSHurstCycleTrader
                 }
 
                 // make projection an extrapolation since it does not always forward project
-                nLoopStart = Conversions.ToInteger(Operators.SubtractObject(oDP.NumRec, nShiftPeriods));
-                nLoopEnd = Conversions.ToInteger(Operators.SubtractObject(oDP.NumRec, 1));
+                nLoopStart = oDP.NumRec - nShiftPeriods;
+                nLoopEnd = oDP.NumRec - 1;
                 j = nLoopStart;
                 // Extrapolates the fitted curves over the empty tail, from index NumRec - shift to
                 // the end.
@@ -393,10 +388,10 @@ namespace OSHurstCycleTrader
         public bool CalculateBands(CNSDPBase oDP, CIndicatorLibBase oIndicators, ref float[] afLongIndicator, ref float[] afShortIndicator)
         {
             bool bResult = false;
-            var afShiftedUpper = new float[Conversions.ToInteger(Operators.SubtractObject(oDP.NumRec, 1)) + 1];
-            var afShiftedLower = new float[Conversions.ToInteger(Operators.SubtractObject(oDP.NumRec, 1)) + 1];
-            var afDistA = new float[Conversions.ToInteger(Operators.SubtractObject(oDP.NumRec, 1)) + 1];
-            var afDistB = new float[Conversions.ToInteger(Operators.SubtractObject(oDP.NumRec, 1)) + 1];
+            var afShiftedUpper = new float[oDP.NumRec];
+            var afShiftedLower = new float[oDP.NumRec];
+            var afDistA = new float[oDP.NumRec];
+            var afDistB = new float[oDP.NumRec];
             bool bCramerUp;
             bool bCramerDn;
             float fUpA = 0;
@@ -423,10 +418,10 @@ namespace OSHurstCycleTrader
             int nDn1;
             int nDn2;
             int nDn3;
-            var nMAPeriods = (int)Math.Round((double)this.get_ParameterValue(0));
-            float fAtrs = Conversions.ToSingle(this.get_ParameterValue(2));
-            var nShiftPeriods = (int)Math.Round((double)(Conversions.ToSingle(this.get_ParameterValue(1)) / 100.0f * nMAPeriods));
-            var nInterpolPeriods = (int)Math.Round((double)this.get_ParameterValue(3));
+            var nMAPeriods = (int)Math.Round(this.get_ParameterValue(0));
+            float fAtrs = this.get_ParameterValue(2);
+            var nShiftPeriods = (int)Math.Round(this.get_ParameterValue(1) / 100.0f * nMAPeriods);
+            var nInterpolPeriods = (int)Math.Round(this.get_ParameterValue(3));
 
             // The shifted bands are only the input here. Their tail already holds projected
             // values, but the distance and window indices below stop at NumRec - 1 - shift.
@@ -436,16 +431,16 @@ namespace OSHurstCycleTrader
             }
             else
             {
-                afLongIndicator = new float[Conversions.ToInteger(Operators.SubtractObject(oDP.NumRec, 1)) + 1];
-                afShortIndicator = new float[Conversions.ToInteger(Operators.SubtractObject(oDP.NumRec, 1)) + 1];
-                nEnd = Conversions.ToInteger(Operators.SubtractObject(Operators.SubtractObject(oDP.NumRec, 1), nShiftPeriods));
+                afLongIndicator = new float[oDP.NumRec];
+                afShortIndicator = new float[oDP.NumRec];
+                nEnd = oDP.NumRec - 1 - nShiftPeriods;
                 for (i = 0; i <= nEnd; i++)
                 {
                     afDistA[i] = (float)Math.Abs(afShiftedUpper[i] - (float)((double)(oDP.get_Open(i) + oDP.get_Close(i)) / 2.0f));
                     afDistB[i] = (float)Math.Abs(afShiftedLower[i] - (float)((double)(oDP.get_Open(i) + oDP.get_Close(i)) / 2.0f));
                 }
 
-                nEnd = Conversions.ToInteger(Operators.SubtractObject(oDP.NumRec, 1));
+                nEnd = oDP.NumRec - 1;
                 // The first bar is shift + interpolation so that the window start, i - shift -
                 // interpolation, is never negative.
                 for (i = nShiftPeriods + nInterpolPeriods; i <= nEnd; i++)
