@@ -72,13 +72,9 @@ namespace OSTrendBreak
             // seed, and the line is filled from lPeriods onwards.
             if (indTBIndicator(0, oDP.NumRec, ref oDP, checked((int)Math.Round((double)mafParamValue[0])), ref afTB))
             {
-                CSystemPlotBase specificSubroutine = oPlot;
                 int nStartRec = checked((int)Math.Round((double)mafParamValue[0]) - 1);
                 int nEndRec = checked(oDP.NumRec - 1);
-                float[] afIndicator = afTB;
-                int color = manLineColor[0];
-                enuLineStyle style = manLineStyle[0];
-                specificSubroutine.PlotPriceIndicator(nStartRec, nEndRec, ref afIndicator, color, style, manLineWidth[0]);
+                oPlot.PlotPriceIndicator(nStartRec, nEndRec, ref afTB, manLineColor[0], manLineStyle[0], manLineWidth[0]);
             }
         }
 
