@@ -213,14 +213,20 @@ public class FeedTests : IDisposable
 	[Fact]
 	public void ContinuousContractRollsToTheNextContractAtFirstNotice()
 	{
-		Client oClient = new Client();
-		RTNanexx oFeed = Connected(oClient, "secret");
-		int nHandle = oFeed.OpenContinuousContractSymbol("ES..", "US", "CME", "HMUZ", "3rd Fri contract", "", "3rd Fri contract");
-		oFeed.RequestData(nHandle, new DateTime(2026, 9, 1), new DateTime(2026, 12, 11), 0, enuPeriodicity.enuPeriodDaily, 1, 1, false);
-		WaitFor(() => oClient.Has("EndOfData " + nHandle));
-		oFeed.Terminate();
+		int nHandle = 0;
+		// The continuous series from 9/1 to 12/11 on a new connection, as "Bar" lines.
+		Func<List<string>> fBars = () =>
+		{
+			Client oClient = new Client();
+			RTNanexx oFeed = Connected(oClient, "secret");
+			nHandle = oFeed.OpenContinuousContractSymbol("ES..", "US", "CME", "HMUZ", "3rd Fri contract", "", "3rd Fri contract");
+			oFeed.RequestData(nHandle, new DateTime(2026, 9, 1), new DateTime(2026, 12, 11), 0, enuPeriodicity.enuPeriodDaily, 1, 1, false);
+			WaitFor(() => oClient.Has("EndOfData " + nHandle));
+			oFeed.Terminate();
+			return oClient.Events.FindAll(s => s.StartsWith("Bar " + nHandle + " "));
+		};
 
-		List<string> listBars = oClient.Events.FindAll(s => s.StartsWith("Bar " + nHandle + " "));
+		List<string> listBars = fBars();
 		// September's contract until its first notice on Friday 9/18, priced back by the December
 		// contract's close that day (5046 / 4000); then December's own closes.
 		Assert.Equal("Bar " + nHandle + " 2026-09-01 00:00 5046 5046 5046 5046 100", listBars[0]);
@@ -232,13 +238,7 @@ public class FeedTests : IDisposable
 		// With no later contract held, September's own bars run to its expiration.
 		File.Delete(Path.Combine(msData, "_ES26Z.daily.csv"));
 		File.Delete(Path.Combine(msData, "_ES27H.daily.csv"));
-		oClient = new Client();
-		oFeed = Connected(oClient, "secret");
-		nHandle = oFeed.OpenContinuousContractSymbol("ES..", "US", "CME", "HMUZ", "3rd Fri contract", "", "3rd Fri contract");
-		oFeed.RequestData(nHandle, new DateTime(2026, 9, 1), new DateTime(2026, 12, 11), 0, enuPeriodicity.enuPeriodDaily, 1, 1, false);
-		WaitFor(() => oClient.Has("EndOfData " + nHandle));
-		oFeed.Terminate();
-		listBars = oClient.Events.FindAll(s => s.StartsWith("Bar " + nHandle + " "));
+		listBars = fBars();
 		Assert.Equal("Bar " + nHandle + " 2026-09-01 00:00 4000 4000 4000 4000 100", listBars[0]);
 		Assert.Equal("Bar " + nHandle + " 2026-09-18 00:00 4000 4000 4000 4000 100", listBars[listBars.Count - 1]);
 		Assert.Equal(14, listBars.Count);
