@@ -52,7 +52,7 @@ Public Class frmMatrixReset
             End If
 
             ' Answering No leaves the dialog open so the choices can be changed.
-            If MsgBox(TL("You are about to delete the " & sMsg & TL(". Are you sure?")), MsgBoxStyle.YesNo, TL("Reset")) = MsgBoxResult.Yes Then
+            If MsgBox(TL("You are about to delete the ") & sMsg & TL(". Are you sure?"), MsgBoxStyle.YesNo, TL("Reset")) = MsgBoxResult.Yes Then
                 Me.DialogResult = Windows.Forms.DialogResult.OK
                 Me.Close()
             End If
