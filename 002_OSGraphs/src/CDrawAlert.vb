@@ -221,9 +221,9 @@ Public Class CDrawAlert
             Dim sNative As String = String.Empty
 
             Try
-                ' The getter reads mnSelect, not mbSelected. MouseUp resets mnSelect to none, so
-                ' this reads False after a drag ends even while mbSelected is still True.
-                Selected = mnSelect <> enuSelect.enuSelectNone
+                ' The getter reads mbSelected, so it reports the value last set, including after a
+                ' drag ends.
+                Selected = mbSelected
 
             Catch exc As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNative)
                 'Write the Native CallStack to the OTError.Exceptions log stream
@@ -599,6 +599,7 @@ Public Class CDrawAlert
             frmTrendLineSet.Text = TL("Alert Settings")
             frmTrendLineSet.ShowDialog()
             DoSettings = frmTrendLineSet.SettingsChanged
+            frmTrendLineSet.Dispose()
 
         Catch exc As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNative)
             'Write the Native CallStack to the OTError.Exceptions log stream
