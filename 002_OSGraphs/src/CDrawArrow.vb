@@ -474,8 +474,8 @@ Inherits CGraphBase
             Dim sNativePrefix As String = String.Empty
 
             Try
-                ' True only while a part is picked for dragging; MouseUp resets mnSelect to none.
-                Return (mnSelect <> enuSelect.enuSelectNone)
+                ' Reports mbSelected, the value last set, also after MouseUp ends a drag.
+                Return mbSelected
 
             Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativePrefix)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf + sNativePrefix, False)
@@ -610,11 +610,12 @@ Inherits CGraphBase
 
         Try
             ' Modal dialog; the result is whether the dialog reports changed settings.
-            Dim oForm As New frmTrendLineSet
-            oForm.Initialize(Me, moPCD)
-            oForm.Text = TL("Arrow Settings")
-            oForm.ShowDialog()
-            DoSettings = oForm.SettingsChanged
+            Using oForm As New frmTrendLineSet
+                oForm.Initialize(Me, moPCD)
+                oForm.Text = TL("Arrow Settings")
+                oForm.ShowDialog()
+                DoSettings = oForm.SettingsChanged
+            End Using
 
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativePrefix)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf + sNativePrefix, False)
