@@ -67,7 +67,11 @@ Public Class CDrawCycleLines : Inherits CGraphBase
 
       CalculateCycleLines()
 
-      If mfDistance = 0 Then Exit Sub
+      If mfDistance = 0 Then
+        moPCD.DrawScale = 0
+        moPCD.DrawMode = nDrawMode
+        Exit Sub
+      End If
 
       Dim xPosition As Single
       Dim lCalculatedStartRec As Single
@@ -397,7 +401,7 @@ Public Class CDrawCycleLines : Inherits CGraphBase
       Dim sSource As String = String.Empty
 
       Try
-        Return (mnSelect <> 0)
+        Return mbSelected
       Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
         LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
       End Try
@@ -527,7 +531,8 @@ Public Class CDrawCycleLines : Inherits CGraphBase
       frmSettings.Text = TL("Cycle Lines Study Settings")
       frmSettings.ShowDialog()
 
-      Return frmSettings.SettingsChanged
+      DoSettings = frmSettings.SettingsChanged
+      frmSettings.Dispose()
 
     Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
@@ -618,22 +623,21 @@ Public Class CDrawCycleLines : Inherits CGraphBase
       dMaxY = fOri_Y + fHeight
 
       ' mfRec1, mfRec2 and mfDistance are only computed by Draw. Hit testing uses the values from
-      ' the last paint, and before the first paint nothing is hit.
-      If mfDistance = 0 Then Exit Function
+      ' the last paint, and while the distance is zero only the point handles can be hit.
 
       If x >= Min(dMinX, dMaxX) And x <= Max(dMinX, dMaxX) And y >= Min(dMinY, dMaxY) And y <= Max(dMinY, dMaxY) Then
         If bBoxes And Abs(x - fX1) <= 3 And Abs(y - fY1) <= 3 Then
           DoSelection = enuSelect.enuSelectPoint1
         ElseIf bBoxes And Abs(x - fX2) <= 3 And Abs(y - fY2) <= 3 Then
           DoSelection = enuSelect.enuSelectPoint2
-        Else
-          yTop = moPCD.YDevToUser(0, mlScale)
+        ElseIf mfDistance <> 0 Then
+          yTop = moPCD.YUserToDev(0, mlScale)
           ' Lines after point 2 grow in x, so the scan stops at the first line right of the
-          ' cursor. The backward scan below stops at the first line left of it.
+          ' cursor beyond the hit tolerance. The backward scan below does the same to the left.
           For lRec = mfRec2 To moDP.NumRec - 1 Step mfDistance
             fX2 = ConvertDateToTBO(moDP.Date(lRec), moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
             fY1 = moPCD.XUserToDev(fX2, mlScale)
-            If x < fY1 Then Exit For
+            If x < fY1 - 4 Then Exit For
             ' A line is hit within 4 device units of the cursor.
             If PointOnLine(x, y, fY1, 0, fY1, yTop, 4) Then
               DoSelection = enuSelect.enuSelectAll
@@ -643,7 +647,7 @@ Public Class CDrawCycleLines : Inherits CGraphBase
           For lRec = mfRec1 To 0 Step -mfDistance
             fX2 = ConvertDateToTBO(moDP.Date(lRec), moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
             fY1 = moPCD.XUserToDev(fX2, mlScale)
-            If x > fY1 Then Exit For
+            If x > fY1 + 4 Then Exit For
             If PointOnLine(x, y, fY1, 0, fY1, yTop, 4) Then
               DoSelection = enuSelect.enuSelectAll
               Exit For
@@ -669,7 +673,10 @@ Public Class CDrawCycleLines : Inherits CGraphBase
       mfRec2 = 0
     End If
 
-    If mfRec1 = mfRec2 Then Exit Sub
+    If mfRec1 = mfRec2 Then
+      mfDistance = 0
+      Exit Sub
+    End If
 
     ' The cycle length is counted in records, not in time. Example: points on records 3 and 8 give
     ' 5, so lines fall on 8, 13, 18 and so on forward, and on 3 going back.
