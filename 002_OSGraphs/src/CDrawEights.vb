@@ -221,10 +221,8 @@ Public Class CDrawEights
             Dim sNativeExceptInfo As String = String.Empty
 
             Try
-                ' This reports whether a handle is currently grabbed (mnSelect), not the stored
-                ' mbSelected flag. It reads False after MouseUp even while handles are still
-                ' shown.
-                Selected = mnSelect <> enuSelect.enuSelectNone
+                ' This reports the stored mbSelected flag, also after MouseUp ends a drag.
+                Selected = mbSelected
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptInfo, False)
             End Try
@@ -629,8 +627,8 @@ CheckAlert:
 
             If mfX1Orig <> mfX1 Or mfX2Orig <> mfX2 Or mfY1Orig <> mfY1 Or mfY2Orig <> mfY2 Or mfWidthOrig <> moSettings.fWidth Then
                 'Set the alert line to always being the closest to the highest point
-                'with numbers closer to zero being higher up the scale.
-                moSettings.nAlertLine = CType(IIf(mfX1 <= mfX2, 0, moSettings.nDivideBy), Short)
+                'where 0 is the level at point 1 and nDivideBy the level at point 2.
+                moSettings.nAlertLine = CType(IIf(mfY1 >= mfY2, 0, moSettings.nDivideBy), Short)
                 moPCD.GraphChange(Me)
             End If
 
@@ -653,6 +651,8 @@ CheckAlert:
             DoSettings = oDlg.SettingsChanged
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptInfo, False)
+        Finally
+            If oDlg IsNot Nothing Then oDlg.Dispose()
         End Try
     End Function
     ''' <summary>
