@@ -754,9 +754,8 @@ Option Explicit On
             Dim sNativeStack As String = String.Empty
 
             Try
-                ' Reads the grabbed part, not mbSelected. It is True only while a part is held
-                ' between mouse down and mouse up.
-                Selected = mnSelect
+                ' Reads mbSelected, the value last set, also after mouse up.
+                Selected = mbSelected
 
             Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
                 EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, False)
@@ -974,6 +973,7 @@ Option Explicit On
 
             ' The caller uses this to decide whether to redraw or save.
             DoSettings = oFrmSet.SettingsChanged
+            oFrmSet.Dispose()
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, False)
