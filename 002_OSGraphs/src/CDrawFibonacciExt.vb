@@ -551,7 +551,7 @@ Public Class CDrawFibonacciExt
 
             Try
 
-                Selected = CBool(mnSelect)
+                Selected = mbSelected
 
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sError)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
@@ -560,8 +560,7 @@ Public Class CDrawFibonacciExt
         Set(ByVal Value As Boolean)
             Dim bChanged As Boolean
 
-            ' Handles are redrawn only when the state actually changes. The getter reports the
-            ' current drag target (mnSelect), which is separate from mbSelected.
+            ' Handles are redrawn only when the state actually changes.
             bChanged = Not (mbSelected = Value)
             mbSelected = Value
             If bChanged Then DrawSelection()
@@ -666,6 +665,7 @@ Public Class CDrawFibonacciExt
                 mfY1 = moSettings.fY1
                 mfY2 = moSettings.fY2
                 mfY3 = moSettings.fY3
+                mbEditing = True
             End If
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sError)
@@ -731,6 +731,7 @@ Public Class CDrawFibonacciExt
             frmSettings.Text = TL("Fibonacci Extensions Study Settings")
             frmSettings.ShowDialog()
             DoSettings = frmSettings.SettingsChanged
+            frmSettings.Dispose()
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
