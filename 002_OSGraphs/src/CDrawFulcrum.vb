@@ -238,6 +238,7 @@ Public Class CDrawFulcrum
         Try
             'date and price values are set thru the "pass on" accessors, 
             'but when passed back to the user they must be returned from the settings object (which are always in date value).
+            bChanged = True
             Select Case nPropID
                 Case GRAPH_PROP.enuTradingCushionWidth
                     moSettings.nTradingCushionWidth = CShort(Value)
@@ -385,15 +386,14 @@ Public Class CDrawFulcrum
     End Property
 
     ''' <summary>
-    ''' The getter reports whether a part is picked (mnSelect), which MouseUp clears, while the
-    ''' setter stores mbSelected, so the two can differ. The setter redraws the handles only when
-    ''' the stored value changes.
+    ''' The getter reports mbSelected, which the setter stores. The setter redraws the handles only
+    ''' when the stored value changes.
     ''' </summary>
     Public Overrides Property Selected() As Boolean
         Get
             Dim sNativeInfo As String = String.Empty
             Try
-                Selected = (mnSelect <> enuSelect.enuSelectNone)
+                Selected = mbSelected
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
@@ -907,6 +907,7 @@ NonClick:
 
             'SettingsChanged is set by the settings dialog
             DoSettings = frmSetGraph.SettingsChanged
+            frmSetGraph.Dispose()
 
 EditingTradeParams:
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
