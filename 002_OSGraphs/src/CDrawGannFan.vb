@@ -655,9 +655,9 @@ Public Class CDrawGannFan
             Dim sSource As String = String.Empty
 
             Try
-                ' The getter reads mnSelect, which MouseUp resets to none. mbSelected, which
-                ' controls the handles and the label, is kept by the setter.
-                Selected = Not mnSelect = enuSelect.enuSelectNone
+                ' The getter reads mbSelected, which controls the handles and the label and is
+                ' kept by the setter.
+                Selected = mbSelected
             Catch e As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sSource)
                 modOTError.LogError(e, Err.Number, Err.Description, e.StackTrace & _
                 vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
@@ -838,6 +838,7 @@ Public Class CDrawGannFan
             oFrmTrendLineSet.Text = TL("Gann Fan Study Settings")
             oFrmTrendLineSet.ShowDialog()
             DoSettings = oFrmTrendLineSet.SettingsChanged
+            oFrmTrendLineSet.Dispose()
 
         Catch e As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sSource)
             modOTError.LogError(e, Err.Number, Err.Description, e.StackTrace & _
