@@ -492,7 +492,7 @@ Public Class CDrawOutsideRange
                     ' The first corner drags YR1 along by the same price delta, so the move is
                     ' refused if YR1 would come within fMinHeight of YR2. Example: YR1 = 105.5,
                     ' YR2 = 104.5, with fMinHeight 0.2, allows a downward move of at most 0.8.
-                    If mfYR1 + (dY - mfY) < mfYR2 + fMinHeight Then Exit Function
+                    If mfYR1 + (dY - mfY) < mfYR2 + fMinHeight Then Draw(mfOri_X, mfOri_Y, mfWidth, mfHeight, 0, 0) : Exit Function
 
                     mfX1 = dX
                     mfY1 = dY
@@ -504,7 +504,7 @@ Public Class CDrawOutsideRange
 
                     ' The mirror rule for the second corner: YR2 moves with Y2 and must stay at
                     ' least fMinHeight below YR1.
-                    If mfYR2 + (dY - mfY) >= mfYR1 - fMinHeight Then Exit Function
+                    If mfYR2 + (dY - mfY) >= mfYR1 - fMinHeight Then Draw(mfOri_X, mfOri_Y, mfWidth, mfHeight, 0, 0) : Exit Function
 
                     mfX2 = dX
                     mfY2 = dY
@@ -513,15 +513,15 @@ Public Class CDrawOutsideRange
 
                 ' YR1 is limited to the band from YR2 + fMinHeight up to Y1 - fMinHeight.
                 Case enuSelect.enuSelectPointRange1
-                    If dY > mfY1 - fMinHeight Then Exit Function
-                    If dY < mfYR2 + fMinHeight Then Exit Function
+                    If dY > mfY1 - fMinHeight Then Draw(mfOri_X, mfOri_Y, mfWidth, mfHeight, 0, 0) : Exit Function
+                    If dY < mfYR2 + fMinHeight Then Draw(mfOri_X, mfOri_Y, mfWidth, mfHeight, 0, 0) : Exit Function
 
                     mfYR1 = dY
 
                 ' YR2 is limited to the band from Y2 + fMinHeight up to YR1 - fMinHeight.
                 Case enuSelect.enuSelectPointRange2
-                    If dY < mfY2 + fMinHeight Then Exit Function
-                    If dY > mfYR1 - fMinHeight Then Exit Function
+                    If dY < mfY2 + fMinHeight Then Draw(mfOri_X, mfOri_Y, mfWidth, mfHeight, 0, 0) : Exit Function
+                    If dY > mfYR1 - fMinHeight Then Draw(mfOri_X, mfOri_Y, mfWidth, mfHeight, 0, 0) : Exit Function
 
                     mfYR2 = dY
 
@@ -628,7 +628,7 @@ Public Class CDrawOutsideRange
             Dim e As String = String.Empty
             Try
 
-                Selected = (mnSelect <> enuSelect.enuSelectNone)
+                Selected = mbSelected
 
             Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), e)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & e, False)
@@ -900,12 +900,13 @@ Public Class CDrawOutsideRange
 
             ' The trend line settings form is reused, with its own title. The result is whether
             ' that form reports changed settings.
-            Dim frm As New frmTrendLineSet
+            Using frm As New frmTrendLineSet
 
             frm.Initialize(Me, moPCD)
             frm.Text = EldeLin.modLocalize.TL("Outside Range Settings")
             frm.ShowDialog()
             DoSettings = frm.SettingsChanged
+            End Using
 
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), e)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & e, False)
