@@ -510,7 +510,7 @@ Public Class CDrawParallelLines
             sSource = String.Empty
 
             Try
-                Selected = mnSelect <> enuSelect.enuSelectNone
+                Selected = mbSelected
 
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
@@ -687,6 +687,7 @@ Public Class CDrawParallelLines
             frmSet.Text = TL("Parallel Lines Settings")
             frmSet.ShowDialog()
             DoSettings = frmSet.SettingsChanged
+            frmSet.Dispose()
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
