@@ -543,7 +543,7 @@ Public Class CDrawPitchfork
 			Dim sEL As String = ""
 			
 			Try
-				Selected = (mnSelect <> enuSelect.enuSelectNone)
+				Selected = mbSelected
 			Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sEL)
 				modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sEL, False)
 			End Try
@@ -719,6 +719,7 @@ Public Class CDrawPitchfork
 			oSettings.ShowDialog()
 			
 			DoSettings = oSettings.SettingsChanged
+			oSettings.Dispose()
 		Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sEL)
 			modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sEL, False)
 		End Try
@@ -732,7 +733,7 @@ Public Class CDrawPitchfork
 				' Empty only with a data provider and when not selected. It also requires a point
 				' at or left of bar 0, or two coincident points. Each And pair binds before the
 				' Ors.
-				IsEmpty = Not (moDP Is Nothing) And (Not mbSelected) And (mfX1 <= 0 Or mfX2 <= 0 Or mfX3 < 0 Or mfX1 = mfX2 And mfY1 = mfY2 Or mfX2 = mfX3 And mfY2 = mfY3 Or mfX1 = mfX3 And mfY1 = mfY3)
+				IsEmpty = Not (moDP Is Nothing) And (Not mbSelected) And (mfX1 <= 0 Or mfX2 <= 0 Or mfX3 <= 0 Or mfX1 = mfX2 And mfY1 = mfY2 Or mfX2 = mfX3 And mfY2 = mfY3 Or mfX1 = mfX3 And mfY1 = mfY3)
 			Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sEL)
 				modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sEL, False)
 			End Try
