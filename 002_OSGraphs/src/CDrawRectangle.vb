@@ -541,7 +541,7 @@ Public Class CDrawRectangle
             Dim sNativeInfo As String = String.Empty
             Try
 
-                Selected = (mnSelect <> enuSelect.enuSelectNone)
+                Selected = mbSelected
 
             Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeInfo)
 
@@ -584,8 +584,8 @@ Public Class CDrawRectangle
                 Case enuProperty.enuPropTag
                     moSettings.lTag = Value
                 Case enuProperty.enuPropInRange
-                    mbInRange = True
-                    moSettings.InRange = True
+                    mbInRange = Value
+                    moSettings.InRange = Value
                     ' Added for VERSION 1.1,  BugID: 86, Date: 22 May 2014
                 Case enuProperty.enuPropGraphType
                     moSettings.GraphType = Value
@@ -716,6 +716,7 @@ Public Class CDrawRectangle
             End If
             frmX.ShowDialog()
             DoSettings = frmX.SettingsChanged
+            frmX.Dispose()
 #End If
 
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeInfo)
