@@ -95,9 +95,9 @@ Public Class CDrawRegressionChannel
             mfWidth = fWidth
             mfHeight = fHeight
 
-            ' Handles are drawn before the collapse test, so a freshly placed point still shows
-            ' them.
-            If mbSelected Then DrawSelection()
+            ' A collapsed channel gets its handles here, so a freshly placed point still shows
+            ' them. Otherwise they are drawn at the fitted prices after the lines.
+            If mbSelected And mfX1 = mfX2 And mfY1 = mfY2 Then DrawSelection()
 
             ' Both ends at the same spot means the channel has not been stretched yet, so there is
             ' nothing to fit.
@@ -119,10 +119,10 @@ Public Class CDrawRegressionChannel
             moPCD.LineStyle = eLineStylePrev
             moPCD.LineWidth = CShort(moSettings.lLineWidth)
 
-            Dim fYVal1 As Single
-            Dim fYval2 As Single
-            Dim fHigh As Single
-            Dim fLow As Single
+            Dim fYVal1 As Single = mfY1
+            Dim fYval2 As Single = mfY2
+            Dim fHigh As Single = mfDHigh
+            Dim fLow As Single = mfDLow
 
             CalculateRegressionLines(fYVal1, fYval2, fHigh, fLow)
 
@@ -141,6 +141,8 @@ Public Class CDrawRegressionChannel
 
             moPCD.DrawScale = 0
             moPCD.DrawMode = eDrawModePrev
+
+            If mbSelected Then DrawSelection()
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sErrDesc)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrDesc, False)
@@ -734,9 +736,8 @@ Public Class CDrawRegressionChannel
             sErrDesc = ""
 
             Try
-                ' The getter reports the element picked in MouseDown until MouseUp clears it, not
-                ' the value last assigned.
-                Selected = CBool(mnSelect)
+                ' The getter reports the value last assigned.
+                Selected = mbSelected
 
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sErrDesc)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrDesc, False)
@@ -931,6 +932,7 @@ Public Class CDrawRegressionChannel
             oFormSettings.Text = TL("Regression Channel Study Settings")
             oFormSettings.ShowDialog()
             DoSettings = oFormSettings.SettingsChanged
+            oFormSettings.Dispose()
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sErrDesc)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrDesc, False)
@@ -1082,6 +1084,7 @@ Public Class CDrawRegressionChannel
         Dim fDStep As Single
         Dim fY As Single
         Dim fRetVal As Single
+        Dim bSwap As Boolean
 
         nIndex1 = moDP.FindRecordByTBO(CInt(mfX1))
         nIndex2 = moDP.FindRecordByTBO(CInt(mfX2))
@@ -1096,9 +1099,9 @@ Public Class CDrawRegressionChannel
         If nIndex1 >= moDP.NumRec Then nIndex1 = moDP.NumRec - 1
         If nIndex2 >= moDP.NumRec Then nIndex2 = moDP.NumRec - 1
 
-        ' A span is only fitted left to right. If point 1 lies after point 2, the span shrinks to
-        ' the single record at point 1.
-        If nIndex1 > nIndex2 Then nIndex2 = nIndex1
+        ' A span is only fitted left to right. If point 1 lies after point 2, the ends are swapped
+        ' for the fit and the fitted prices are swapped back at the end.
+        If nIndex1 > nIndex2 Then bSwap = True : K = nIndex1 : nIndex1 = nIndex2 : nIndex2 = K
 
         'Determine the regression TPC
         J = nIndex2 - nIndex1 + 1
@@ -1117,7 +1120,7 @@ Public Class CDrawRegressionChannel
         fASlope = CSng(IIf(J <> 0, fSigmaXSq - fSigmaX * fSigmaX / J, 0))
         fA = TIIf(fASlope <> 0, fAIntercept / fASlope, 0)
 
-        fB = CSng(IIf(fA <> 0, (fSigmaY - fA * fSigmaX) / J, 0))
+        fB = CSng(IIf(J <> 0, (fSigmaY - fA * fSigmaX) / J, 0))
 
         ' These are the fitted prices at x = 1 and x = J. In the example fN = 10 and fD = 14,
         ' giving fDStep = 2 per bar.
@@ -1143,8 +1146,8 @@ Public Class CDrawRegressionChannel
             End If
         Next
 
-        fY1 = fN
-        fY2 = fD
+        fY1 = CSng(IIf(bSwap, fD, fN))
+        fY2 = CSng(IIf(bSwap, fN, fD))
         fHighVal = fRetVal
         fLowVal = fRetVal
 
