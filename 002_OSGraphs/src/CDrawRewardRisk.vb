@@ -296,7 +296,7 @@ Public Class CDrawRewardRisk
 
             Try
 
-                Selected = mnSelect
+                Selected = mbSelected
 
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
 
@@ -846,6 +846,7 @@ Public Class CDrawRewardRisk
             oSettingsUI.ShowDialog()
 
             DoSettings = oSettingsUI.SettingsChanged
+            oSettingsUI.Dispose()
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
 
@@ -924,10 +925,10 @@ Public Class CDrawRewardRisk
 
             'If the trendline is redrawn during resize of pane, set the new values into the setting buffer
 
-            With oP1Tmp : .dX = fXLeft : End With
+            With oP1Tmp : .dX = fXLeft : .dY = oP1.dY : End With
             ' P1 is moved to the pane's left offset and P2 keeps its bar distance. P1 at 50, P2 at
             ' 58 and left 100 give 100 and 108.
-            With oP2Tmp : .dX = fXLeft + (oP2.dX - oP1.dX) : End With
+            With oP2Tmp : .dX = fXLeft + (oP2.dX - oP1.dX) : .dY = oP2.dY : End With
 
             With moSettings
                 If .bShowAcrossTimeframes Then
