@@ -43,7 +43,7 @@ Public Class CDrawSettingsTarget : Inherits CDrawSettingsLineBase
         oWriter.Write(lTag)
         oWriter.Write(CInt(nChartZone))
         oWriter.Write(nCompression)
-        oWriter.Write(sTPExchange)
+        oWriter.Write(If(sTPExchange, String.Empty))
         oWriter.Write(CShort(bShowAcrossTimeframes))
     End Sub
 
