@@ -233,11 +233,12 @@ Public Class CDrawStrategyFinderCurve
         lPriceScale = moPicture.GetScale(enuPCDChartZone.enuChartZonePricePlot)
         fLocalUserX = moPicture.XDevToUser(fX, lPriceScale)
         fLocalUserY = moPicture.YDevToUser(fY, lPriceScale)
-        If Not moPicture.PointVisible(fLocalUserX, fLocalUserY, lPriceScale) Then Exit Function
+        If Not moPicture.PointVisible(fLocalUserX, fLocalUserY, lPriceScale) Then Return -1
 
         'now check each polyline
         Dim nNumPoints As Integer
         For nIdx = 0 To mnNumStrategies - 1
+            If Not mtRunResults.abPlot(nIdx) Then Continue For
             nNumPoints = GetPolyValues(nIdx, moDP.NumRec - 1, afTBO, afBinValues)
             'check the x,y to see if it's near the polyline
             If CloseToPolyline(fX, fY, afTBO, afBinValues, nNumPoints) Then
