@@ -429,7 +429,7 @@ Public Class CDrawTarget
 
             Select Case mnSelect
 
-                Case enuSelect.enuSelectPoint1
+                Case enuSelect.enuSelectPoint1, enuSelect.enuselectpoint2
 
                     mfX1 = fCurrentX
                     mfY1 = fCurrentY
@@ -525,8 +525,8 @@ Public Class CDrawTarget
 
             Try
 
-                ' Reads the hit state of the last mouse down, not the value stored by the setter.
-                Selected = mnSelect
+                ' Reads the value stored by the setter.
+                Selected = mbSelected
 
             Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeException)
 
@@ -718,6 +718,7 @@ Public Class CDrawTarget
 
             ' Returns whether the dialog reported changed settings.
             DoSettings = oForm.SettingsChanged
+            oForm.Dispose()
 
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeException)
 
