@@ -835,9 +835,9 @@ Public Class CDrawTironeLevels : Inherits CGraphBase
 
             Try
 
-                ' The getter reports the drag state (mnSelect), not mbSelected. It becomes False
-                ' again after MouseUp, even while the handles are still shown.
-                Selected = mnSelect <> enuSelect.enuSelectNone
+                ' The getter reports mbSelected, which stays set after MouseUp while the handles
+                ' are shown.
+                Selected = mbSelected
 
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sFileName)
                 LogError(ex, _
@@ -1086,11 +1086,12 @@ Public Class CDrawTironeLevels : Inherits CGraphBase
 
             ' The trend-line settings form is reused, with its caption changed. The result reports
             ' whether the user changed anything.
-            Dim f As New OSGraphs.frmTrendLineSet
-            f.Initialize(Me, moPCD)
-            f.Text = TL("Tirone Levels Study Settings")
-            f.ShowDialog()
-            DoSettings = f.SettingsChanged
+            Using f As New OSGraphs.frmTrendLineSet
+                f.Initialize(Me, moPCD)
+                f.Text = TL("Tirone Levels Study Settings")
+                f.ShowDialog()
+                DoSettings = f.SettingsChanged
+            End Using
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sFileName)
             LogError(ex, _
