@@ -294,9 +294,9 @@ Public Class CDrawTrendline
 
             Try
 
-                ' The getter reports mnSelect, which is set only by a left press. The setter
-                ' stores mbSelected, which drives the selection marks and IsEmpty.
-                Return mnSelect <> enuSelect.enuSelectNone
+                ' The getter reports mbSelected, which the setter stores and which also drives
+                ' the selection marks and IsEmpty.
+                Return mbSelected
 
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNATIVEEXCEPTIONINFO)
 
@@ -770,11 +770,12 @@ Public Class CDrawTrendline
         Try
 
             ' The dialog is modal; the return value reports whether it changed any settings.
-            Dim oSetDlg As New frmTrendLineSet
-            oSetDlg.Initialize(CType(Me, IOTGraph), moPCD)
-            oSetDlg.Text = TL("TrendLine Settings")
-            oSetDlg.ShowDialog()
-            DoSettings = oSetDlg.SettingsChanged
+            Using oSetDlg As New frmTrendLineSet
+                oSetDlg.Initialize(CType(Me, IOTGraph), moPCD)
+                oSetDlg.Text = TL("TrendLine Settings")
+                oSetDlg.ShowDialog()
+                DoSettings = oSetDlg.SettingsChanged
+            End Using
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNATIVEEXCEPTIONINFO)
 
