@@ -501,9 +501,8 @@ Dim sNativeErrInfo As String
             sNativeErrInfo = String.Empty
 
             Try
-                ' Reports mnSelect, which MouseUp resets to none. The setter changes mbSelected,
-                ' which controls the box.
-                Selected = mnSelect <> enuSelect.enuSelectNone
+                ' Reports mbSelected, which the setter changes and which controls the box.
+                Selected = mbSelected
 
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeErrInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & _
@@ -687,6 +686,7 @@ Dim sNativeErrInfo As String
             ' Modal dialog. The result reflects only what the form reports as changed.
             frmTemp.ShowDialog()
             DoSettings = frmTemp.SettingsChanged
+            frmTemp.Dispose()
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeErrInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & _
