@@ -2412,7 +2412,7 @@ Imports EldeLin
         Dim nNumRec As Integer
         Dim afValues() As Single
 
-        Call GetTBOInfo(afTBO, nStartRec, nEndRec, nNumRec, afValues, True, afMinScaleValue, afMaxScaleValue, bScale)
+        Call GetTBOInfo(afTBO, nStartRec, nEndRec, nNumRec, afValues, False, afMinScaleValue, afMaxScaleValue, bScale)
         If nNumRec = 0 Then Exit Sub
 
         'Add the CalculatedDots graph
@@ -2509,6 +2509,7 @@ Imports EldeLin
                             ' are packed to the front of row nNewNumLines, which never runs ahead
                             ' of row i.
                             afX(nNewNumLines, h) = afTBO(nRecord)
+                            afY(nNewNumLines, h) = afY(i, j)
                             h = h + 1
                         End If
                     Next j
@@ -2519,6 +2520,9 @@ Imports EldeLin
                         ' and last record of the line it came from.
                         anFirstRec(nNewNumLines) = anFirstRec(i)
                         anLastRec(nNewNumLines) = anLastRec(i)
+                        anNumPoints(nNewNumLines) = h
+                        anBox(nNewNumLines) = anBox(i)
+                        anStyleIndex(nNewNumLines) = anStyleIndex(i)
                         nNewNumLines = nNewNumLines + 1
                     End If
                 End If
@@ -2798,7 +2802,8 @@ Imports EldeLin
                     If StrComp(moDP.Symbol, oMe.Symbol, CompareMethod.Text) <> 0 Then
                         oDP = oDP.GetDPEx(oMe.Symbol, oMe.Country, oMe.Exchange, oMe.SymbolType, mnPeriodicity, mnCompression)
                         bAdjusted = True
-                        msCaption = msCaption & " [" & oMe.Symbol & "]"
+                        If Not msCaption.EndsWith(" [" & oMe.Symbol & "]") Then _
+                            msCaption = msCaption & " [" & oMe.Symbol & "]"
                     End If
                 End If
             End If
@@ -3051,6 +3056,9 @@ Imports EldeLin
             End If
 
             'Only plot if already have a DP assigned
+            If moDP Is Nothing Then
+                Exit Sub
+            End If
             If moDP.NumRec = 0 Then
                 Exit Sub
             End If
@@ -3093,6 +3101,9 @@ Imports EldeLin
             End If
 
             'Only plot if already have a DP assigned
+            If moDP Is Nothing Then
+                Exit Sub
+            End If
             If moDP.NumRec = 0 Then
                 Exit Sub
             End If
@@ -3125,6 +3136,9 @@ Imports EldeLin
             End If
 
             'Only plot if already have a DP assigned
+            If moDP Is Nothing Then
+                Exit Sub
+            End If
             If (moDP.NumRec = 0) Then
                 Exit Sub
             End If
