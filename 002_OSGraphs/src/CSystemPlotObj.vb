@@ -543,6 +543,10 @@ Inherits EldeLin.CGraphBase
 				
 				mnType = enuPlotObjType.enuDotsWithColors
 			ElseIf alColor.Length = 1 Then 
+				malColor = New Integer(nEndRec - nStartRec){}
+				For lIdx As Integer = 0 To nEndRec - nStartRec
+					malColor(lIdx) = alColor(0)
+				Next 
 				InitializeDots(sName, nStartRec, nEndRec, fLevel, afX, afValue, nGraphZone, nPlotScale, alColor(0), nLineWidth, afMinScaleValue, afMaxScaleValue)
 			Else
 				'Do nor draw anything
@@ -1276,6 +1280,8 @@ Inherits EldeLin.CGraphBase
         End If
 
         'Determine Min and Max values to be plotted
+        fMin = FLRVALUE
+        fMax = FLRVALUE
         Call DetermineMinAndMaxValues(mafMinScaleValue, mafMaxScaleValue, nStartRec, nEndRec, fMin, fMax)
 
         ' The same 1% padding as SetCurrentScale, so the labels line up with objects drawn on a
@@ -1714,7 +1720,7 @@ Inherits EldeLin.CGraphBase
         fTBO = Fix(moPicture.XDevToUser(fX, mlCurrentScale))
         lIndex = moDP.FindRecordByTBO(CInt(fTBO))
 
-        If mafValue Is Nothing OrElse lIndex > (mafValue.Length - 1) Then Exit Function 'Out of map
+        If mafValue Is Nothing OrElse lIndex - mnStartRec > (mafValue.Length - 1) Then Exit Function 'Out of map
 
         lIndex = lIndex - mnStartRec
 
@@ -2262,6 +2268,8 @@ Inherits EldeLin.CGraphBase
             Case Else
 
                 'Determine Min and Max values to be plotted
+                fMin = FLRVALUE
+                fMax = FLRVALUE
                 Call DetermineMinAndMaxValues(mafMinScaleValue, mafMaxScaleValue, nStartRec, nEndRec, fMin, fMax)
                 If Not (fMin > -1.0E+20 And fMin < 1.0E+20 And fMax > -1.0E+20 And fMax < 1.0E+20) Then
                     Return False
