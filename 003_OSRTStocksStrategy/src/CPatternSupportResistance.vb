@@ -530,9 +530,9 @@ Public Class CPatternSupportResistance
                End If
             Next
 
-            ' Or is used, not OrElse, so ProcessLine always runs. A break or reversal can
-            ' therefore be recorded for a line that the look-back test has just rejected.
-            If ProcessLine(nBar, oTLData, tPattern, slPatternData, slFormingData) Or bContinueTest = False Then
+            ' OrElse is used, so ProcessLine runs only for lines that pass the look-back test. No
+            ' break or reversal is recorded for a line that the look-back test has just rejected.
+            If bContinueTest = False OrElse ProcessLine(nBar, oTLData, tPattern, slPatternData, slFormingData) Then
                slFormingData.RemoveAt(nLoop)
                tBlob = CType(tPattern.oBlob, CBlob)
                'If we removed the pattern with the earliest high / low, then find the next one
