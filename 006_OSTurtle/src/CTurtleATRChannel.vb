@@ -101,9 +101,9 @@ Public Class CTurtleATRChannel : Inherits CSystemBase
     'Defines the highest period
     '--------------------------------------------------------------------------
     Overrides Function WarmupPeriod(ByRef afMaxParam() As Single) As Integer
-        ' Only the maximum of the first parameter (Periods) counts, and the Single is rounded
+        ' The larger of the maxima of Periods and ATR Periods counts, and the Single is rounded
         ' to an Integer on return.
-        Return afMaxParam(0)
+        Return Math.Max(afMaxParam(0), afMaxParam(3))
     End Function
 
 
@@ -152,12 +152,13 @@ Public Class CTurtleATRChannel : Inherits CSystemBase
         If oIndicators.indSimpleMovAvg(nStartRec, nRange, oDP.ArrClose,
             nPeriods, afSMA) = False Then Exit Sub
 
-        ' The loop starts one past the longest lookback, so index i - 1 is always inside the
-        ' arrays and already calculated.
-        For i = (Math.Max(nPeriods, nATRPeriods) + 1) To nEndRec
+        ' The loop starts at the longest lookback after nStartRec and tests from the bar after,
+        ' so index i - 1 is always inside the arrays and already calculated.
+        For i = (nStartRec + Math.Max(nPeriods, nATRPeriods)) To nEndRec
             ' For example, SMA 100, ATR 2, upper 7 and lower 3 give bands at 114 and 94.
             afUBand(i) = afSMA(i) + (fUpper * afATR(i))
             afLBand(i) = afSMA(i) - (fLower * afATR(i))
+            If i = nStartRec + Math.Max(nPeriods, nATRPeriods) Then Continue For
             ' determine the signals
             If oDP.ArrClose(i) > afUBand(i) And oDP.ArrClose(i - 1) <= afUBand(i - 1) Then
                 ' This is a crossing test: a prior close of 104 at or under a band of 105,
@@ -170,13 +171,13 @@ Public Class CTurtleATRChannel : Inherits CSystemBase
         Next
 
         If bPlot = True Then
-            ' Drawing starts at the loop's first index, so unfilled leading entries are not
+            ' Drawing starts at the first bar the loop tests, so unfilled leading entries are not
             ' drawn.
-            oPlot.PlotPriceIndicator(Math.Max(nPeriods, nATRPeriods) + 1, nEndRec,
+            oPlot.PlotPriceIndicator(nStartRec + Math.Max(nPeriods, nATRPeriods) + 1, nEndRec,
                                 afSMA, anColor(0), anStyle(0), anWidth(0))
-            oPlot.PlotPriceIndicator(Math.Max(nPeriods, nATRPeriods) + 1, nEndRec,
+            oPlot.PlotPriceIndicator(nStartRec + Math.Max(nPeriods, nATRPeriods) + 1, nEndRec,
                                 afUBand, anColor(1), anStyle(1), anWidth(1))
-            oPlot.PlotPriceIndicator(Math.Max(nPeriods, nATRPeriods) + 1, nEndRec,
+            oPlot.PlotPriceIndicator(nStartRec + Math.Max(nPeriods, nATRPeriods) + 1, nEndRec,
                                 afLBand, anColor(2), anStyle(2), anWidth(2))
         End If
 
