@@ -145,11 +145,13 @@ Public Class CTurtleBollingerBreak
         If oIndicators.indSimpleMovAvg(nStartRec, nRange, oDP.ArrClose,
                                                    nPeriods, afSMA) = False Then Exit Sub
 
-        ' Starting one past the window keeps index i - 1 valid and already calculated.
-        For i = (nPeriods + 1) To nEndRec
+        ' Starting at the window past nStartRec and testing from the bar after keeps index i - 1
+        ' valid and already calculated.
+        For i = (nStartRec + nPeriods) To nEndRec
             ' For example, SMA 100, SD 4 and Bandwidth 2.5 give bands at 110 and 90.
             afUBand(i) = afSMA(i) + (fBandWidth * afSD(i))
             afLBand(i) = afSMA(i) - (fBandWidth * afSD(i))
+            If i = nStartRec + nPeriods Then Continue For
 
             ' determine the signals
             If oDP.ArrClose(i) > afUBand(i) And oDP.ArrClose(i - 1) <= afUBand(i - 1) Then
@@ -162,12 +164,13 @@ Public Class CTurtleBollingerBreak
         Next
 
         If bPlot = True Then
-            ' Drawing starts where the loop starts, so unfilled leading entries are not drawn.
-            oPlot.PlotPriceIndicator(nPeriods + 1, nEndRec,
+            ' Drawing starts at the first bar the loop tests, so unfilled leading entries are not
+            ' drawn.
+            oPlot.PlotPriceIndicator(nStartRec + nPeriods + 1, nEndRec,
                                 afSMA, anColor(0), anStyle(0), anWidth(0))
-            oPlot.PlotPriceIndicator(nPeriods + 1, nEndRec,
+            oPlot.PlotPriceIndicator(nStartRec + nPeriods + 1, nEndRec,
                                 afUBand, anColor(1), anStyle(1), anWidth(1))
-            oPlot.PlotPriceIndicator(nPeriods + 1, nEndRec,
+            oPlot.PlotPriceIndicator(nStartRec + nPeriods + 1, nEndRec,
                                 afLBand, anColor(2), anStyle(2), anWidth(2))
         End If
 
