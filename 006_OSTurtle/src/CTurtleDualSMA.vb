@@ -98,9 +98,9 @@ Public Class CTurtleDualSMA
     'Defines the highest period
     '--------------------------------------------------------------------------
     Overrides Function WarmupPeriod(ByRef afMaxParam() As Single) As Integer
-        ' This returns the maximum of the first parameter (Fast Periods), rounded from Single
+        ' This returns the larger of the maxima of both periods, rounded from Single
         ' to Integer.
-        Return afMaxParam(0)
+        Return Math.Max(afMaxParam(0), afMaxParam(1))
     End Function
 
     '-------------------------------------------------------------------------------
@@ -124,9 +124,9 @@ Public Class CTurtleDualSMA
 
         nRange = nEndRec - nStartRec + 1                 'Calc the range
 
-        ' The range length is checked against the slow window only. For example, 250 slow
+        ' The range length is checked against the longer window. For example, 250 slow
         ' periods need 251 records.
-        If (nRange < nSPeriods + 1) Then Exit Sub
+        If (nRange < Math.Max(nFPeriods, nSPeriods) + 1) Then Exit Sub
         ' The arrays are indexed by absolute record number up to nEndRec.
         ReDim afFastSMA(0 To nEndRec + 1)                  'Allocate both sma arrays
         ReDim afSlowSMA(0 To nEndRec + 1)
@@ -138,8 +138,8 @@ Public Class CTurtleDualSMA
         If oIndicators.indSimpleMovAvg(nStartRec, nRange, oDP.ArrClose,
                                        nSPeriods, afSlowSMA) = False Then Exit Sub
 
-        ' The start is tied to the slow window, so index i - 1 is always inside the arrays.
-        For i = (nSPeriods + 1) To nEndRec
+        ' The start is tied to the longer window past the start record, so index i - 1 is always inside the arrays.
+        For i = (nStartRec + Math.Max(nFPeriods, nSPeriods) + 1) To nEndRec
 
             ' determine the signals
             If afFastSMA(i) > afSlowSMA(i) And afFastSMA(i - 1) <= afSlowSMA(i - 1) Then
@@ -156,9 +156,9 @@ Public Class CTurtleDualSMA
         If bPlot = True Then
             ' Both lines start at the slow window, so the fast line is not drawn over its
             ' earlier bars either.
-            oPlot.PlotPriceIndicator(nSPeriods + 1, nEndRec,
+            oPlot.PlotPriceIndicator(nStartRec + nSPeriods + 1, nEndRec,
                                 afFastSMA, anColor(0), anStyle(0), anWidth(0))
-            oPlot.PlotPriceIndicator(nSPeriods + 1, nEndRec,
+            oPlot.PlotPriceIndicator(nStartRec + nSPeriods + 1, nEndRec,
                                 afSlowSMA, anColor(1), anStyle(1), anWidth(1))
         End If
     End Sub
