@@ -135,7 +135,13 @@ Public Class CRhinoSynapse
         Alphaz = Math.Cos(2 * Math.PI / CInt(ParameterValue(0)))
         Betaz = Math.Cos(ParameterValue(2) * 2 * Math.PI / CInt(ParameterValue(0)))
         ' Guards the division when Betaz is zero, for example Period 2 with Bandwidth 0.5.
-        If Betaz = 0 Then Gammaz = 0.0 Else Gammaz = 1.0 / Betaz - Math.Sqrt(1.0 / (Betaz * Betaz) - 1.0)
+        If Betaz = 0 Then
+            Gammaz = 0.0
+        ElseIf Betaz > 0 Then
+            Gammaz = Betaz / (1.0 + Math.Sqrt(1.0 - Betaz * Betaz))
+        Else
+            Gammaz = 1.0 / Betaz - Math.Sqrt(1.0 / (Betaz * Betaz) - 1.0)
+        End If
         ' The history weights (i + 1) / lagger add up to (lagger + 1) / 2, which is one less than
         ' weight. At lagger 30 that is 15.5 against 16.5.
         weight = (3 + lagger) / 2.0
