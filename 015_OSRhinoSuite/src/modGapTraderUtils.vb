@@ -11,6 +11,9 @@ Module modGapTraderUtils
             Return 0.0
         End If
         If (oDP.Periodicity = enuPeriodicity.eDaily) Then
+            If (nRec < 1) Then
+                Return 0.0
+            End If
             Return oDP.Close(nRec - 1)
         End If
         Dim oTP As INSTradePeriodPC = oDP.TradePeriod(enuPeriodicity.eDaily, 1)
