@@ -72,11 +72,11 @@ Public Class CBitEncoder
     ''' <param name="nInt"></param>
     ''' <remarks></remarks>
     Public Sub Encode(ByVal nNumBits As Integer, ByVal nInt As Integer)
-        Dim lMaxVal As Integer
+        Dim lMaxVal As Long
 
 
         ' The largest value that fits, e.g. 3 bits gives 7.
-        lMaxVal = (1 << nNumBits) - 1
+        lMaxVal = (1L << nNumBits) - 1
 
         If mbHasError = True Then
         Else
