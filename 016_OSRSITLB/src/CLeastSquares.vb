@@ -110,7 +110,7 @@ Public Class CLeastSquares
                 fY = afData(nIndex)
                 nNumPnts += 1
                 fSumX += nLabel
-                fSumXSqr += nLabel * nLabel
+                fSumXSqr += CDbl(nLabel) * nLabel
                 fSumY += fY
                 fSumYSqr += fY * fY
                 fSumXY += nLabel * fY
