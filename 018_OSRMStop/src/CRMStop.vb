@@ -429,7 +429,7 @@ Public Class CRMStop
         If mnUnit = enuPriceUnit.enuPriceUnitATR Then
 
             ' Calculate the correspondign cushion parameter
-            fATREx = oDP.ATREx(lEntryRec - 1, CInt(mafParamValue(c_nATRBars)))
+            fATREx = oDP.ATREx(lEndRec - 1, CInt(mafParamValue(c_nATRBars)))
             ' An ATR outside plus or minus 1e38, or not above zero, leaves the cushion unchanged.
             If fATREx > -1.0E+38 And fATREx < 1.0E+38 And fATREx > 0 Then
                 mafParamValue(c_nCushion) = fDiff / fATREx
