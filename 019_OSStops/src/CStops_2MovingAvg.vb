@@ -400,7 +400,7 @@ Public Class CStops_2MovingAvg
                 ReDim afStop(oDP.NumRec - 1)
                 lActiveRec = -1
 
-                If mafParamValue(2) > 0 AndAlso lExitRec > lEntryRec + mafParamValue(2) Then Exit Do
+                If mafParamValue(2) > 0 AndAlso lExitRec > lEntryRec + mafParamValue(2) Then lExitRec = lEntryRec + CInt(mafParamValue(2))
 
                 ' Trades that exit within the first averaging periods are not drawn.
                 If lExitRec > mafParamValue(1) And lExitRec > mafParamValue(0) Then
