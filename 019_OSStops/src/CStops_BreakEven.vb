@@ -401,10 +401,10 @@ Public Class CStops_BreakEven
             Dim nNumPoints As Integer
             Dim bGotTrade As Boolean = oSignals.GetNextTrade(0, nEntryRec, nExitRec, nNextEntryRec, nNextExitRec, fEntryValue, bIsLong)
             While (bGotTrade And nEntryRec > 0)
-                ' This leaves the loop, so this trade and every later trade go undrawn. Trades
-                ' after the first over-long one are not merely skipped.
+                ' A trade longer than the max-bars parameter is drawn only up to entry plus that
+                ' many bars, matching the cap in CalculateExit.
                 If mafParamValue(3) > 0.0 AndAlso nExitRec > nEntryRec + mafParamValue(3) Then
-                    Exit While
+                    nExitRec = nEntryRec + CInt(mafParamValue(3))
                 End If
 
                 'What is the entry value for this bar?
