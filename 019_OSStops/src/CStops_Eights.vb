@@ -258,6 +258,7 @@ Public Class CStops_Eights
 		End Select
 
 		fStop = GetStop(oDP, oIndicators, lEntryRec, fEntryValue)
+		If fStop <= 0 Then Exit Sub
 		' This is the base stop with no adjustment and no tick rounding. The user's dragged level
 		' is measured against it.
 		fEntryPrice = CSng(IIf(bLong, fEntryValue - fStop, fEntryValue + fStop))
@@ -404,9 +405,8 @@ Public Class CStops_Eights
 
 			' If the max trade length constraint is greater than zero then it is "active"
 			If mafParamValue(2) > 0 Then
-				' A trade longer than the cap ends plotting for that trade and for every later
-				' trade.
-				If lExitRec > (lEntryRec + mafParamValue(2)) Then Exit While
+				' A trade longer than the cap is drawn only up to the capped bar.
+				If lExitRec > (lEntryRec + mafParamValue(2)) Then lExitRec = CInt(lEntryRec + mafParamValue(2))
 			End If
 
 			Select Case mnEntryCalcOption
@@ -438,10 +438,10 @@ Public Class CStops_Eights
 			' Keep track of the current curve
 			lStartLine = lEntryRec
 			bLineBroken = False
-			' Unlike CalculateExit, a long bar touching the boundary counts as a crossing here,
+			' As in CalculateExit, a long bar must clear the boundary to count as a crossing,
 			' and the new level is drawn from the crossing bar itself.
 			For lRecNum = lEntryRec To lExitRec
-				If (bLong And fExtreme(lRecNum) >= fBandBoundary) Or (Not bLong And fPrice(lRecNum) <= fBandBoundary) Then
+				If (bLong And fExtreme(lRecNum) > fBandBoundary) Or (Not bLong And fPrice(lRecNum) <= fBandBoundary) Then
 					' Finish last curve and start a new one
 					lEndLine = lRecNum
 					fLastStop = fEntryPrice
