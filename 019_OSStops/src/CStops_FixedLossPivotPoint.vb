@@ -69,11 +69,7 @@ Public Class CStops_FixedLossPivotPoint
 
     Try
       If lEntryRec <= 0 Then Exit Sub
-      ' Parameter 1 is the ATR period; any unit needs it positive, since CalculateParam also uses
-      ' it to detect early bars.
-      If mafParamValue(1) <= 0 Then
-        Exit Sub
-      End If
+      ' Parameter 1 is the ATR period; only the ATR unit needs it positive.
       If mafParamValue(1) <= 0 And mnUnit = enuPriceUnit.enuPriceUnitATR Then
         Exit Sub
       End If
@@ -381,7 +377,7 @@ Public Class CStops_FixedLossPivotPoint
       Do While bOK = True And lTradeEntryRec > 0
         If mafParamValue(2) > 0 Then
           If lTradeExitRec > (lTradeEntryRec + mafParamValue(2)) Then
-            Exit Do
+            lTradeExitRec = lTradeEntryRec + CInt(mafParamValue(2))
           End If
         End If
 
