@@ -272,7 +272,7 @@ Public Class CStops_Inactivity
 				If manParamType(nParamLoop) = enuParamType.enuParamTypeInteger Then
 					' Integer parameters must be whole numbers from 0 to Int32.MaxValue, so
 					' 2.5 fails. All other parameters only need to be non-negative.
-					If mafParamValue(nParamLoop) < 0 Or mafParamValue(nParamLoop) > Int32.MaxValue Or Math.Abs(mafParamValue(nParamLoop) - CInt(mafParamValue(nParamLoop))) > 0 Then
+					If mafParamValue(nParamLoop) < 0 OrElse CDbl(mafParamValue(nParamLoop)) > Int32.MaxValue OrElse Math.Abs(mafParamValue(nParamLoop) - CInt(mafParamValue(nParamLoop))) > 0 Then
 						bValidParams = False
 					End If
 				Else
