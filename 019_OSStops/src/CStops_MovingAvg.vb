@@ -426,7 +426,7 @@ Public Class CStops_MovingAvg
 				lActive = -1
 
 				' Determine last bar to search for activation
-				If mafParamValue(1) > 0 AndAlso lEndRec > lGStart + mafParamValue(1) Then Exit Do
+				If mafParamValue(1) > 0 AndAlso lEndRec > lGStart + mafParamValue(1) Then lEndRec = lGStart + CInt(mafParamValue(1))
 
 				' Trades ending within the first parameter 0 bars are skipped.
 				If lEndRec > mafParamValue(0) Then
