@@ -83,8 +83,8 @@ Public Class CStops_NBar
 				' Every parameter must be a whole number from 0 to Integer.MaxValue: 7 passes,
 				' 3.5 and -1 fail.
 				If mafParamValue(nTemp) < 0 _
-				Or mafParamValue(nTemp) > Integer.MaxValue _
-				Or Abs(mafParamValue(nTemp) - CInt(mafParamValue(nTemp))) > 0 Then
+				OrElse CDbl(mafParamValue(nTemp)) > Integer.MaxValue _
+				OrElse Abs(mafParamValue(nTemp) - CInt(mafParamValue(nTemp))) > 0 Then
 					bValid = False
 				End If
 			Next
