@@ -78,7 +78,6 @@ Public Class CStops_ProfitPivotPoint
 			' The entry bar must be at least 1, because the entry options and the pivot lookup
 			' read the bar before it.
 			If lEntryRec <= 0 Then Exit Sub
-			If ParameterValue(1) <= 0 Then Exit Sub
 			' In ATR units parameter 1 is passed to ATREx, so a non-positive value leaves the exit
 			' unchanged.
 			If mafParamValue(1) <= 0 AndAlso mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR Then Exit Sub
@@ -343,10 +342,9 @@ Public Class CStops_ProfitPivotPoint
 
 			bGot = oSignals.GetNextTrade(0, lTradeEnterRec, lTradeExitRec, lTradeVersion, nEntryBar, fEntryLevel, bLong)
 			While (bGot) And (lTradeEnterRec > 0)
-				' The first trade held longer than parameter 2 bars ends the loop, so no later
-				' trade is drawn.
+				' A trade held longer than parameter 2 bars is drawn only up to the capped bar.
 				If mafParamValue(2) > 0 Then
-					If lTradeExitRec > lTradeEnterRec + mafParamValue(2) Then Exit While
+					If lTradeExitRec > lTradeEnterRec + mafParamValue(2) Then lTradeExitRec = lTradeEnterRec + CInt(mafParamValue(2))
 				End If
 
 				Select Case mnEntryCalcOption
@@ -385,9 +383,9 @@ Public Class CStops_ProfitPivotPoint
 		Get
 			Dim sNativeErrorInfo As String = String.Empty
 			Try
-				' Only index 1 reports true. The cushion at index 0 and the bar cap at index 2
-				' report false.
-				ParamAdjustable = (nParamIndex = 1)
+				' Only index 0, the cushion, reports true. The ATR period at index 1 and the bar cap
+				' at index 2 report false.
+				ParamAdjustable = (nParamIndex = 0)
 			Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeErrorInfo)
 				Call EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeErrorInfo, False)
 			End Try
