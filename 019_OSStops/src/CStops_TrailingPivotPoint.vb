@@ -221,7 +221,7 @@ Public Class CStops_TrailingPivotPoint
                     tExitInfo.fCurrentLossLevel = tExitInfo.fNextLossLevel
                     'has a new pivot high formed?
                     If nZZ(lCushion) > nZZ(lEntryRec) Then
-                        If afHigh(lCushion) >= tExitInfo.fCurrentLossLevel Then
+                        If tExitInfo.fCurrentLossLevel > 0 AndAlso afHigh(lCushion) >= tExitInfo.fCurrentLossLevel Then
                             'exit
                             tExitInfo.nExitBar = lCushion
                             tExitInfo.nSigExit = EldeLin.enuStops.enuStopTrailPivot
@@ -231,14 +231,14 @@ Public Class CStops_TrailingPivotPoint
                             fSwingPrice = GetPrice(oDP, nZZ(lCushion), False) + fNextLevel
                             ' For a short the stop only ever moves down. This mirrors the long
                             ' side.
-                            If fSwingPrice <= tExitInfo.fCurrentLossLevel Then
+                            If fSwingPrice <= tExitInfo.fCurrentLossLevel OrElse tExitInfo.fCurrentLossLevel = 0 Then
                                 'trail the stop
                                 tExitInfo.fNextLossLevel = RoundLevel(fSwingPrice, oDP.TickSize)
                                 nZZOld = nZZ(lCushion)
                             End If
                         End If
                     Else
-                        If afHigh(lCushion) >= tExitInfo.fCurrentLossLevel Then
+                        If tExitInfo.fCurrentLossLevel > 0 AndAlso afHigh(lCushion) >= tExitInfo.fCurrentLossLevel Then
                             'exit
                             tExitInfo.nExitBar = lCushion
                             tExitInfo.nSigExit = EldeLin.enuStops.enuStopTrailPivot
@@ -501,10 +501,10 @@ Public Class CStops_TrailingPivotPoint
             ' Plotting stops at the first trade with no bar before its entry.
             Do While bInTrade And lEntryRec > 0
 
-                'exit if cushion is set and it has been exceeded.
+                'cap the trade if max bars is set and it has been exceeded.
                 If mafParamValue(2) > 0 AndAlso lExitRec > (lEntryRec + mafParamValue(2)) Then
-                    ' This leaves the loop, so no later trade is drawn either, not only this one.
-                    Exit Do
+                    ' The trade is drawn only up to the capped bar, as CalculateExit scans.
+                    lExitRec = lEntryRec + CInt(mafParamValue(2))
                 End If
 
                 ' The entry price follows the same rule as CalculateExit, so the drawn steps match
