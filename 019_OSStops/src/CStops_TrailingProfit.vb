@@ -628,15 +628,15 @@ Public Class CStops_TrailingProfit
 
             While bTrade And nEntryBar > 0
 
-                ' The fixed exit check below ends the whole loop, so once a next entry lies more
-                ' than param 3 bars after its entry, no later trade is drawn.
+                ' The fixed exit check below ends a trade's lines param 3 bars after its entry, as
+                ' in CalculateExit.
                 nStopBar = 0
 
 
                 'CHECK FOR FIXED EXIT BAR
                 If mafParamValue(3) > 0 _
                     AndAlso _
-                    nNextEntryBar > nEntryBar + mafParamValue(3) Then Exit While
+                    nNextEntryBar > nEntryBar + mafParamValue(3) Then nNextEntryBar = nEntryBar + CInt(mafParamValue(3))
 
 
                 Select Case mnEntryCalcOption
