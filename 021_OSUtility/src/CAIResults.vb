@@ -61,7 +61,7 @@ Public Class CAIResults
 
             ' Goes through the single-object Add, so the same type checks apply.
             oCAIResult = New CAIResult(bSystem, fValue)
-            Add(oCAIResult)
+            Return Add(oCAIResult)
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
@@ -77,7 +77,7 @@ Public Class CAIResults
             Dim oCAIResult As CAIResult
 
             oCAIResult = New CAIResult(bSystem, fValue, bCondition)
-            Add(oCAIResult)
+            Return Add(oCAIResult)
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
