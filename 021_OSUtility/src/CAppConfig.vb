@@ -60,6 +60,7 @@ Public Class CAppConfig
 
       Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError)
          LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeError, False)
+         Return nDefValue
       End Try
    End Function
 
@@ -88,6 +89,7 @@ Public Class CAppConfig
 
       Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError)
          LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeError, False)
+         Return fDefValue
       End Try
    End Function
 
@@ -116,6 +118,7 @@ Public Class CAppConfig
 
       Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError)
          LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeError, False)
+         Return bDefValue
       End Try
    End Function
 
@@ -216,7 +219,7 @@ Public Class CAppConfig
 
          anArray = GetIntArray(sSection, sItemMask)
 
-         If anArray.Length > 0 Then
+         If anArray IsNot Nothing AndAlso anArray.Length > 0 Then
             ReDim abyArray(anArray.Length - 1)
             For i = 0 To anArray.Length - 1
                abyArray(i) = CByte(anArray(i))
@@ -243,7 +246,7 @@ Public Class CAppConfig
 
          anArray = GetIntArray(sSection, sItemMask)
 
-         If anArray.Length > 0 Then
+         If anArray IsNot Nothing AndAlso anArray.Length > 0 Then
             ReDim anShortArray(anArray.Length - 1)
             For i = 0 To anArray.Length - 1
                anShortArray(i) = CShort(anArray(i))
