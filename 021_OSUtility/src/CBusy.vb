@@ -38,6 +38,8 @@ Public Class CBusy
 
     Private mbDragging As Boolean
     Private mbDropSupported As Boolean
+    ' Drag cursor created by this object; it is disposed when its level is popped.
+    Private moDragCursor As Cursor
     Private mbLocked As Boolean
     ''' <summary>
     ''' Keyed by the caller's string, so one key holds at most one listener.
@@ -135,6 +137,10 @@ Public Class CBusy
                 With Me.maMouse(mnIndex)
                     ' Clearing the icon drops this object's reference to the popped Cursor; the
                     ' pointer value stays and is overwritten by the next push.
+                    If Not .icMouseIcon Is Nothing AndAlso .icMouseIcon Is moDragCursor Then
+                        moDragCursor.Dispose()
+                        moDragCursor = Nothing
+                    End If
                     .icMouseIcon = Nothing
                     Me.mnIndex = Me.mnIndex - 1
                 End With
@@ -250,7 +256,8 @@ Public Class CBusy
                 If bDragging Then
                     If mbDropSupported Then
                         ms = New MemoryStream(My.Resources.FL_DragSymbolCursor)
-                        Me.MouseIcon = New Cursor(ms)
+                        moDragCursor = New Cursor(ms)
+                        Me.MouseIcon = moDragCursor
                         ms.Dispose()
                     Else
                         Pointer = enuMousePointers.enuSizeNS
@@ -286,7 +293,8 @@ Public Class CBusy
                 done()
                 If bDropSupported Then
                     ms = New MemoryStream(My.Resources.FL_DragSymbolCursor)
-                    Me.MouseIcon = New Cursor(ms)
+                    moDragCursor = New Cursor(ms)
+                    Me.MouseIcon = moDragCursor
                     ms.Dispose()
                 Else
                     Pointer = enuMousePointers.enuSizeNS
