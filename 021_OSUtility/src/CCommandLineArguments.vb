@@ -118,8 +118,8 @@ Partial Public Class CCommandLineArguments
 
                     sRegex = sRegex _
                         & "[\-/]" & Regex.Escape(masArguments(nArg)) & "\s+ ([^""\r\n\s]+)" _
-                        & "(?<!" & sHasNoData & ")" _
-                        & "\s+" & _
+                        & "\s(?<!" & sHasNoData & ")" _
+                        & "\s*" & _
                         "|" & vbTab & vbTab & "(?#Argument with data, not enclosed in quotes. Data cannot contain CRLF, quote, or white space)" & vbCrLf
                 End If
                     'Match an argument with no data
