@@ -60,7 +60,7 @@ Public Class CCompactMessageElement
 
       Get
 
-         Return GetType(CCompactMessageElement)
+         Return GetType(CCompactMessageBindingElement)
 
       End Get
 
