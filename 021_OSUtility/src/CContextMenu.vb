@@ -100,6 +100,10 @@ Public Class CContextMenu
                 moMenuItem.Dispose()
                 moMenuItem = Nothing
             End If
+            If moDummyCtl IsNot Nothing Then
+                moDummyCtl.Dispose()
+                moDummyCtl = Nothing
+            End If
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sPD)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sPD, False)
         End Try
