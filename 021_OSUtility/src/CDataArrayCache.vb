@@ -147,8 +147,8 @@ Public Class CDataArrayCache
             End If
 
             If mbCacheDisabled = False Then
-                If moDataLock.TryEnterReadLock(TIMEOUT) = False Then
-                    Throw New ApplicationException(oDP.Symbol & ";" & sDataKey & ": Data Cache Read Lock Timeout.")
+                If moDataLock.TryEnterWriteLock(TIMEOUT) = False Then
+                    Throw New ApplicationException(oDP.Symbol & ";" & sDataKey & ": Data Cache Write Lock Timeout.")
                 End If
                 Try
                     Dim sKeySymbol As String = oDP.Symbol & "-" & oDP.Country & "-" & oDP.Exchange & "-" & CStr(oDP.SymbolType) & "-" & sDataKey
@@ -194,7 +194,7 @@ Public Class CDataArrayCache
                     ' kept alongside but GetData never checks it.
                     oDataArrays.SetDataArray(afData, oDP.LastUpdated)
                 Finally
-                    moDataLock.ExitReadLock()
+                    moDataLock.ExitWriteLock()
                 End Try
             End If
 
