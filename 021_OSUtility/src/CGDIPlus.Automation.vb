@@ -45,9 +45,9 @@ Partial Public Class CGDIPlus
             'Delete graph from the collection
             nGraph = CInt(vGraph)
             'If it doesn't exist you'll get an error.
-            oGraph = mcolGraphs.Item(nGraph)
+            oGraph = mcolGraphs.GetByIndex(nGraph)
             TerminateGraphObj(oGraph)
-            mcolGraphs.Remove(nGraph)
+            mcolGraphs.RemoveAt(nGraph)
             Exit Sub
         End If
 
@@ -625,20 +625,23 @@ Partial Public Class CGDIPlus
         Else
             oGraphics = moSurface.CreateGraphics
         End If
-        If TypeOf vFont Is System.Drawing.Font Then
-            oFont = CType(vFont, System.Drawing.Font)
-            nHeight = oGraphics.MeasureString(sText, oFont, New System.Drawing.PointF(0, 0), oStringFormat).Height
-        Else
-            Throw New ArgumentException("Invalid font type")
-        End If
-        'Done
-        oStringFormat.Dispose()
+        Try
+            If TypeOf vFont Is System.Drawing.Font Then
+                oFont = CType(vFont, System.Drawing.Font)
+                nHeight = oGraphics.MeasureString(sText, oFont, New System.Drawing.PointF(0, 0), oStringFormat).Height
+            Else
+                Throw New ArgumentException("Invalid font type")
+            End If
+        Finally
+            'Done
+            oStringFormat.Dispose()
 
-        If moGraphics IsNot oGraphics Then
-            'we created the local graphics object, so dispose is needed.
-            oGraphics.Dispose()
-        End If
-        oGraphics = Nothing
+            If moGraphics IsNot oGraphics Then
+                'we created the local graphics object, so dispose is needed.
+                oGraphics.Dispose()
+            End If
+            oGraphics = Nothing
+        End Try
 
         Return nHeight
     End Function
@@ -662,20 +665,23 @@ Partial Public Class CGDIPlus
         Else
             oGraphics = moSurface.CreateGraphics
         End If
-        If TypeOf vFont Is System.Drawing.Font Then
-            oFont = CType(vFont, System.Drawing.Font)
-            nWidth = oGraphics.MeasureString(sText, oFont, New System.Drawing.PointF(0, 0), oStringFormat).Width
-        Else
-            Throw New ArgumentException("Invalid font type")
-        End If
-        'Done
-        oStringFormat.Dispose()
+        Try
+            If TypeOf vFont Is System.Drawing.Font Then
+                oFont = CType(vFont, System.Drawing.Font)
+                nWidth = oGraphics.MeasureString(sText, oFont, New System.Drawing.PointF(0, 0), oStringFormat).Width
+            Else
+                Throw New ArgumentException("Invalid font type")
+            End If
+        Finally
+            'Done
+            oStringFormat.Dispose()
 
-        If moGraphics IsNot oGraphics Then
-            'we created the local graphics object, so dispose is needed.
-            oGraphics.Dispose()
-        End If
-        oGraphics = Nothing
+            If moGraphics IsNot oGraphics Then
+                'we created the local graphics object, so dispose is needed.
+                oGraphics.Dispose()
+            End If
+            oGraphics = Nothing
+        End Try
 
         Return nWidth
     End Function
