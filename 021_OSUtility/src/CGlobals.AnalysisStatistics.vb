@@ -327,8 +327,10 @@ Partial Public Class CGlobals
                 ' example, with a stored time of 10:00:00, a call at 10:00:50 gives 0.83 minutes
                 ' and skips the reset, while a call at 10:01:30 gives 1.5 and resets. Because only
                 ' the time of day is compared, a stored 23:59:30 and a call at 00:00:20 give about
-                ' -1439 minutes, which also skips the reset.
-                If Now.TimeOfDay.Subtract(modUtilityMain.goGlobals.StatisticsResetTime).TotalMinutes <= 1 Then Exit Sub
+                ' -1439 minutes, so a negative difference is moved forward by one day.
+                Dim dElapsedMinutes As Double = Now.TimeOfDay.Subtract(modUtilityMain.goGlobals.StatisticsResetTime).TotalMinutes
+                If dElapsedMinutes < 0 Then dElapsedMinutes += TimeSpan.FromDays(1).TotalMinutes
+                If dElapsedMinutes <= 1 Then Exit Sub
             End If
             ' Only these three pairs are cleared; the FL and PS update counters keep their values.
             mdTotalTimeSignals = 0
