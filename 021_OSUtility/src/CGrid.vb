@@ -217,6 +217,7 @@ Public Class CGrid
                 End If
             ElseIf nDataType Is GetType(Boolean) Then
                 If Not IsBool(sData) Then
+                    e.Cancel = True
                     MsgBox(TL("'%1' is not a valid value for '%2'.", sData, e.Column.Name), MsgBoxStyle.OkOnly, TL("Invalid Data"))
                     ValidateGridData = False
                     Exit Function
@@ -428,11 +429,11 @@ Public Class CGrid
 
             ' Only a sort on a single column can be mapped. The text left after removing the
             ' direction and brackets must be a display column name.
-            If (InStr(dvDataView.Sort.ToUpper, "DESC") > 0) Then
+            If dvDataView.Sort.Trim.ToUpper.EndsWith(" DESC") Then
                 eSort = C1.Win.C1TrueDBGrid.SortDirEnum.Descending
-                ' Replace with CompareMethod.Text removes " Desc" in any letter case. Example:
-                ' "[Name] DESC" becomes "Name" after the brackets are stripped.
-                sCol = Replace(dvDataView.Sort, " Desc", "", 1, -1, CompareMethod.Text)
+                ' Only the trailing " DESC" is cut, so a column name holding "desc" stays whole.
+                ' Example: "[Name] DESC" becomes "Name" after the brackets are stripped.
+                sCol = Left(dvDataView.Sort.Trim, dvDataView.Sort.Trim.Length - 5)
             Else
                 eSort = C1.Win.C1TrueDBGrid.SortDirEnum.Ascending
                 sCol = Replace(dvDataView.Sort, " Asc", "", 1, -1, CompareMethod.Text)
