@@ -151,6 +151,7 @@ Public Class CInet
 	Private mnTimeout As Integer
 	Private mbEncoding As Boolean
 	Private mbDisableDSLCertificate As Boolean
+	Private mbReadFailed As Boolean
 	Private sslFailureCallback As System.Net.Security.RemoteCertificateValidationCallback
 
 #End Region
@@ -219,6 +220,7 @@ Public Class CInet
 			Dim nTimeOut As Int32 = Math.Max(mnTimeout, gnInternetTimeOut)
 
 			msResponse = Nothing
+			mbReadFailed = False
 
 			AddHandler oClient.DownloadStringCompleted, AddressOf DownloadStringAsyncCallback
 
@@ -243,8 +245,8 @@ Public Class CInet
 					End If
 				End While
 
-				'Read was successful
-				bError = False
+				'Report whether the read failed
+				bError = mbReadFailed
 
 			Catch ex As Exception
 				Log("ReadURL failed: " & ex.Message & vbNewLine & "Error URL=" & sURL)
@@ -284,8 +286,10 @@ Public Class CInet
 		Dim s As String = String.Empty
 		Try
 			If e.Cancelled Then
+				mbReadFailed = True
 				msResponse = ""
 			ElseIf e.Error IsNot Nothing Then
+				mbReadFailed = True
 				msResponse = ""
 			ElseIf e.Result Is Nothing Then
 				msResponse = ""
@@ -467,7 +471,7 @@ Public Class CInet
 			If TypeOf ex Is WebException Then
 				' do we care if a post fails
 
-			Else : Throw ex
+			Else : Log("PostData response failed: " & ex.Message)
 
 			End If
 
@@ -501,9 +505,7 @@ Public Class CInet
 				oState.RequestData.Append(System.Text.Encoding.ASCII.GetString(oState.ReadBuffer, 0, nBytesRead))
 				oResponseStream.BeginRead(oState.ReadBuffer, oState.Offset, oState.BufferSize, New AsyncCallback(AddressOf ReadResponseCallback), oState)
 			Else
-				If oState.RequestData.Length > 1 Then
-					msResponse = oState.RequestData.ToString
-				End If
+				msResponse = oState.RequestData.ToString
 				oResponseStream.Close()
 			End If
 
@@ -514,7 +516,7 @@ Public Class CInet
 			If TypeOf ex Is WebException Then
 				' do we care if a post fails
 
-			Else : Throw ex
+			Else : Log("PostData response failed: " & ex.Message)
 
 			End If
 
@@ -794,7 +796,7 @@ Public Class CInet
 
 			Dim oReq As WebRequest = WebRequest.Create(sURL)
 			oReq.Method = "HEAD"
-			oReq.Timeout = nTimeout * 5000
+			oReq.Timeout = nTimeout * 1000
 
 			oFS = oReq.GetResponse
 
