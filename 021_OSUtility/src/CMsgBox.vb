@@ -56,7 +56,19 @@ Public Class CMsgBox
             If (sTitle Is Nothing) OrElse (sTitle.Length = 0) Then _
                 sTitle = "Message"
             
+            Dim delHook As MsgBoxHookCB = Nothing
+            If oWindow IsNot Nothing Then
+                Try
+                    delHook = New MsgBoxHookCB(AddressOf MsgBoxHookProc)
+                    mtMBoxParams.oWindow = oWindow
+                    mtMBoxParams.lHook = SetWindowsHookEx(WH_CBT, delHook, IntPtr.Zero, GetCurrentThreadId())
+                Catch ex As Exception When TypeOf ex Is DllNotFoundException OrElse TypeOf ex Is EntryPointNotFoundException
+                    ' Without the Win32 hook the box still shows, where the system places it.
+                End Try
+            End If
+            
             MessageBox = CType(MsgBox(sPrompt, CType(lStyle, MsgBoxStyle), sTitle), Int32)
+            GC.KeepAlive(delHook)
             
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sEH)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sEH, False)
