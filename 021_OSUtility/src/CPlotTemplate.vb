@@ -202,7 +202,7 @@ Partial Public Class CPlotTemplate
     End Property
 
     ''' <summary>
-    ''' Clears every value except the plot type, which is set to nType. msProgName is not cleared.
+    ''' Clears every value except the plot type, which is set to nType. msProgName is cleared too.
     ''' </summary>
     Public Sub Reset(ByVal nType As EldeLin.enuPlotType)
         Const cProc As String = "Reset"
@@ -219,6 +219,7 @@ Partial Public Class CPlotTemplate
                 .mnSubProgId = 0
                 .mnTabIndex = 0
                 .msScale = String.Empty
+                .msProgName = Nothing
             End With
         Catch xGeneralException As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionMsg)
             EldeLin.modOTError.LogError(xGeneralException, Err.Number, Err.Description, xGeneralException.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionMsg, False)
