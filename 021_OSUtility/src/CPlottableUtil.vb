@@ -146,6 +146,7 @@ Public Class CPlottableUtil
         Const cProc As String = "SavePlottable"
         Dim lParamIndex As Integer, lLineIndex As Integer
         Dim sNativeExceptionMsg As String = String.Empty
+        Dim sBaseSection As String = sSection
 
         Try
             If oPlottable.HeatMap Then
@@ -177,12 +178,12 @@ Public Class CPlottableUtil
             ' holds True. A False is therefore also written to the prefixed section, overriding a
             ' True left there by an earlier save.
             If oPlottable.HeatMap = False Then
-                oIni.SaveData("Heatmap_" & sSection, "HeatMap", False)
+                oIni.SaveData("Heatmap_" & sBaseSection, "HeatMap", False)
             End If
 
             oIni.SaveData(sSection, "MarketVision", oPlottable.MarketVision)
             If oPlottable.MarketVision = False Then
-                oIni.SaveData("MarketVision_" & sSection, "MarketVision", False)
+                oIni.SaveData("MarketVision_" & sBaseSection, "MarketVision", False)
             End If
 
             If oPlottable.HeatMap = True Then
