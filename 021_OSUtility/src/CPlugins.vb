@@ -51,8 +51,8 @@ Public Class CPlugins
             Dim pluginPath As String
 
             ' Database services come first and each non-empty plugin folder is appended after a
-            ' comma. If the Database folder lists none, the string starts with a comma and Split
-            ' yields an empty first element.
+            ' comma. If the Database folder lists none, the first plugin list starts the string
+            ' without a leading comma.
             sServIDs = GetServices(AppPath & "\Database\")
             pluginPath = AppPath & "\PLUGINS\"
             ' Dir() keeps a single enumeration state for the process. Nothing inside this loop may
@@ -65,7 +65,11 @@ Public Class CPlugins
                     If (GetAttr(pluginPath & sServIDs2) And FileAttribute.Directory) = FileAttribute.Directory Then
                         Dim strGetService As String = GetServices(pluginPath & sServIDs2)
                         If strGetService <> String.Empty Then
-                            sServIDs = sServIDs & "," & strGetService
+                            If Len(sServIDs) > 0 Then
+                                sServIDs = sServIDs & "," & strGetService
+                            Else
+                                sServIDs = strGetService
+                            End If
                         End If
                     End If
                 End If
