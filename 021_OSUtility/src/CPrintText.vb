@@ -74,6 +74,7 @@ Public Class CPrintText
         Try
             Dim oPrintDialog As New System.Windows.Forms.PrintDialog
             Dim oPrintDocument As New System.Drawing.Printing.PrintDocument
+            Try
 
             ' Neither title may be Nothing, because Trim would throw.
             msTitleLeft = sTitleLeft.Trim
@@ -102,8 +103,10 @@ Public Class CPrintText
                 End Try
             End If
 
+            Finally
             oPrintDialog.Dispose()
             oPrintDocument.Dispose()
+            End Try
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeMessage)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeMessage, False)
         End Try
@@ -193,6 +196,7 @@ Public Class CPrintText
             Dim sString As Drawing.SizeF
             Dim sDummy As Drawing.SizeF
             Dim rect As Drawing.RectangleF
+            Dim fTop As Single = fY
 
             ' Measuring against the margin width makes long lines wrap, and the measured height
             ' includes the wrapped lines.
@@ -202,13 +206,14 @@ Public Class CPrintText
             ' are kept free at the bottom for the footer.
             sDummy = pGR.MeasureString(text:="Dummy_pPqQW", font:=pFont)
 
-            While (mnLine < masLines.Length - 1 AndAlso
+            While (mnLine < masLines.Length AndAlso
                 (fY + sString.Height < e.MarginBounds.Bottom - sDummy.Height * 2)
             )
                 sString = pGR.MeasureString(text:=masLines(mnLine), font:=pFont, layoutArea:=sSpacer)
-                ' A line that does not fit is not drawn and mnLine does not move, so it becomes
-                ' the first line of the next page. fY still advances, which ends the loop.
-                If fY + sString.Height <= e.MarginBounds.Bottom - sDummy.Height * 2 Then
+                ' A line that does not fit, unless it starts the page, is not drawn and mnLine does
+                ' not move, so it becomes the first line of the next page. fY still advances, which
+                ' ends the loop.
+                If fY + sString.Height <= e.MarginBounds.Bottom - sDummy.Height * 2 OrElse fY = fTop Then
                     rect.X = fX
                     rect.Y = fY
                     rect.Width = e.MarginBounds.Width
@@ -225,7 +230,7 @@ Public Class CPrintText
             End While
 
             ' True makes PrintPage fire again, resuming from mnLine.
-            e.HasMorePages = mnLine < masLines.Length - 1
+            e.HasMorePages = mnLine < masLines.Length
 
             pFont.Dispose()
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeMessage)
@@ -258,7 +263,7 @@ Public Class CPrintText
             pGR.DrawString(s:="Page " & mnPageNumber, font:=pFont, brush:=Drawing.Brushes.Black, x:=fX, y:=fY)
             fXR = e.MarginBounds.Left + e.MarginBounds.Width
             size = pGR.MeasureString(ProductName, pFont)
-            fXR = (fXR - size.Width) / 2
+            fXR = e.MarginBounds.Left + (e.MarginBounds.Width - size.Width) / 2
             pGR.DrawString(ProductName, pFont, Drawing.Brushes.Black, fXR, fY)
             ' Uses the current culture's default date and time format.
             sDate = mdDate.ToString()
