@@ -141,7 +141,7 @@ Partial Public Class CProfile
 
         Set(ByVal bValue As Boolean)
             Const cSource As String = "CProfile.RunPortfolioSimulation#Set"
-            goProfileIni.SaveData(INI_SECT_TASK_LIST, "RunPortfolioSimulation", bValue)
+            moIni.SaveData(INI_SECT_TASK_LIST, "RunPortfolioSimulation", bValue)
         End Set
     End Property
 
