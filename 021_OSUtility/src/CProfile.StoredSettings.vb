@@ -23,6 +23,7 @@ Partial Public Class CProfile
         Dim sSQL As String
 
         Dim rs As DAO.Recordset
+        Dim dbConfig As DAO.Database
         Dim sField As String
         Dim sBasePFName As String
 
@@ -74,10 +75,16 @@ Partial Public Class CProfile
                     If bSignalPercent And (UCase(sBasePFName) = "SIGNALPERCENTAGE") Then
                         ' Signal columns are the configuration rows of class 'S' that are enabled
                         ' for the current SymbolType in either the FL or FLEasy column.
-                        rs = goDBEngine.OpenDatabase(goProfile.ConfigurationDatabase, True).OpenRecordset( _
+                        dbConfig = goDBEngine.OpenDatabase(goProfile.ConfigurationDatabase, True)
+                        rs = dbConfig.OpenRecordset( _
                              "SELECT * FROM columns WHERE (" & SymbolType & "FL > 0 OR " & SymbolType & "FLEasy > 0) and Class = 'S' ", _
                              DAO.RecordsetTypeEnum.dbOpenDynaset)
-                        sSigCountText = GetMasterSignalCount_SQL(nPeriodicity, nCompression, sPrefixTable, rs, bQueryParameter)
+                        Try
+                            sSigCountText = GetMasterSignalCount_SQL(nPeriodicity, nCompression, sPrefixTable, rs, bQueryParameter)
+                        Finally
+                            rs.Close()
+                            dbConfig.Close()
+                        End Try
                         sSQL = sSQL & sSigCountText & ", "
                     End If
                 End If
