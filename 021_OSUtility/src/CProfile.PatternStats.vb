@@ -45,9 +45,9 @@ Partial Public Class CProfile
                 ' does not create duplicates.
                 If rs.EOF Then
                     rs.AddNew()
-                    rs.Fields("Symbol").Value = SQLFixup(oDP.Symbol)
-                    rs.Fields("Country").Value = SQLFixup(oDP.Country)
-                    rs.Fields("Exchange").Value = SQLFixup(oDP.Exchange)
+                    rs.Fields("Symbol").Value = oDP.Symbol
+                    rs.Fields("Country").Value = oDP.Country
+                    rs.Fields("Exchange").Value = oDP.Exchange
                     rs.Fields("SymbolType").Value = oDP.SymbolType
                     rs.Fields("Periodicity").Value = oDP.Periodicity
                     rs.Fields("Compression").Value = oDP.Compression
@@ -251,6 +251,9 @@ Partial Public Class CProfile
             Return True
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), xcode)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & xcode, False)
+        Finally
+            If rsCols IsNot Nothing Then rsCols.Close()
+            If rsCols2 IsNot Nothing Then rsCols2.Close()
         End Try
     End Function
 
