@@ -46,13 +46,14 @@ Partial Public Class CProfile
         Dim sSQL As String
         Dim i As Integer = 0
 
-        ' Both cache fields are replaced before the query runs, so after a failed load they are no
-        ' longer Nothing and are not reloaded. This method has no handler of its own, so errors
-        ' reach the caller.
+        ' Both cache fields are replaced before the query runs and are set back to Nothing if the
+        ' load fails, so a later call loads them again. Errors are passed on to the caller.
         ReDim masIndicatorColumns(-1)
         ReDim masIndicatorColumnsSettings(-1)
 
         sSQL = "SELECT * From [Columns] WHERE [Class]=0"
+        rsTemp = Nothing
+        Try
         rsTemp = goGlobals.gdbProfile.OpenRecordset(sSQL)
 
         Do While rsTemp.EOF = False
@@ -70,6 +71,13 @@ Partial Public Class CProfile
             i += 1
             rsTemp.MoveNext()
         Loop
+        Catch
+            masIndicatorColumns = Nothing
+            masIndicatorColumnsSettings = Nothing
+            Throw
+        Finally
+            If rsTemp IsNot Nothing Then rsTemp.Close()
+        End Try
 
         ' ReDim takes an upper bound, so (i - 1) leaves exactly i entries. With no rows both
         ' arrays already have length 0 and are left as they are.
@@ -106,6 +114,7 @@ Partial Public Class CProfile
                 rsTemp = goGlobals.gdbProfile.OpenRecordset(sSQL)
             End If
 
+            Try
             Do While (rsTemp.EOF = False)
                 'if array is full, Redim Preserve it with room for more elements.
                 If asFields.Length <= i Then
@@ -121,6 +130,9 @@ Partial Public Class CProfile
                 i = i + 1
                 rsTemp.MoveNext()
             Loop
+            Finally
+                rsTemp.Close()
+            End Try
 
             If asFields.Length <> i Then
                 ReDim Preserve asFields(i - 1)
@@ -154,6 +166,7 @@ Partial Public Class CProfile
             ' DAO's RecordCount only counts rows already visited, so the cursor moves to the end
             ' first and returns with MoveFirst below. An empty result makes MoveLast raise an
             ' error, so that case ends in the catch block instead of giving a count of 0 here.
+            Try
             rsTemp.MoveLast(0)
             nCount = rsTemp.RecordCount
 
@@ -174,6 +187,9 @@ Partial Public Class CProfile
                 i += 1
                 rsTemp.MoveNext()
             Loop
+            Finally
+                rsTemp.Close()
+            End Try
 
             Return nCount
 
@@ -338,10 +354,10 @@ Partial Public Class CProfile
             With oIndicator
                 Dim nCount As Integer = 0
 
-                ' The loop runs to the indicator's own NumParameters, so each array must hold at
-                ' least that many entries. The indicator is changed in place and the same object
-                ' is returned.
-                For nCount = 0 To .NumParameters - 1
+                ' The loop runs to the smaller of the indicator's own NumParameters and
+                ' nNumParameters, so each array must hold at least that many entries. The
+                ' indicator is changed in place and the same object is returned.
+                For nCount = 0 To Math.Min(.NumParameters, nNumParameters) - 1
                     If anParameterType(nCount) = enuParamType.enuParamTypeString Then
                         .ParameterValueString(nCount) = asParameterString(nCount)
                     Else
@@ -427,13 +443,16 @@ Partial Public Class CProfile
                 rsIndicators = goGlobals.gdbProfile.OpenRecordset(sSQL)
             End If
 
+            Try
             Do While rsIndicators.EOF = False
                 aoColIndicatorNames.Add(i, CStr(rsIndicators.Fields("Column").Value).ToUpper)
                 i += 1
                 rsIndicators.MoveNext()
             Loop
 
-            rsIndicators.Close()
+            Finally
+                rsIndicators.Close()
+            End Try
 
             Return i
 
