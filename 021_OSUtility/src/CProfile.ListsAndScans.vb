@@ -148,7 +148,7 @@ Partial Public Class CProfile
 
         Set(ByVal Value As Date)
 
-            moIni.SaveData("DynamicScan", sScanId & "_LastRunDate", Date.Now)
+            moIni.SaveData("DynamicScan", sScanId & "_LastRunDate", Value)
         End Set
     End Property
 
