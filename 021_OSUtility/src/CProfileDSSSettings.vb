@@ -307,10 +307,12 @@ Public Class CProfileDSSSettings
             ' Leftover keys from a longer earlier list would otherwise be read back.
             oIni.DeleteSection("DSSMBPriority")
 
-            For nLoop = 0 To mcolMarketFiltersPriority.Count - 1
-                ' Written inverted, with the key being "P" plus the priority and the value the
-                ' filter name. Keys and Values enumerate in matching order.
-                oIni.SaveData("DSSMBPriority", "P" & NumericToUS(mcolMarketFiltersPriority.Values(nLoop)), mcolMarketFiltersPriority.Keys(nLoop))
+            Dim colPriorities As List(Of KeyValuePair(Of String, Integer)) = mcolMarketFiltersPriority.OrderBy(Function(kvp As KeyValuePair(Of String, Integer)) kvp.Value).ToList()
+
+            For nLoop = 0 To colPriorities.Count - 1
+                ' Written inverted, with the key being "P" plus the position in priority order,
+                ' numbered from 1 without gaps, and the value the filter name.
+                oIni.SaveData("DSSMBPriority", "P" & NumericToUS(nLoop + 1), colPriorities(nLoop).Key)
             Next
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeMessage)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeMessage, False)
