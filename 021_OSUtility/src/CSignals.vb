@@ -290,10 +290,10 @@ Public Class CSignals
         Try
 
             If manZone Is Nothing Then
-                ReDim manZone(anZones.Length - 1)
+                ReDim manZone(Math.Max(anZones.Length, mnNumAlloc) - 1)
             Else
-                If manZone.Length <> anZones.Length Then
-                    ReDim manZone(anZones.Length - 1)
+                If manZone.Length <> Math.Max(anZones.Length, mnNumAlloc) Then
+                    ReDim manZone(Math.Max(anZones.Length, mnNumAlloc) - 1)
                 End If
             End If
 
