@@ -499,7 +499,7 @@ Public Class CTradeStats
 					dMarginPerContract = oPosition.EntryPrice + Math.Max(dObOptValue, dOption10Protection)
 				End If
 			Case Else
-				dMarginPerContract = Math.Abs(oPosition.Quantity) * oPosition.EntryPrice
+				dMarginPerContract = oPosition.EntryPrice
 		End Select
 
 		dMargin = Math.Abs(oPosition.Quantity) * dMarginPerContract
@@ -543,10 +543,10 @@ Public Class CTradeStats
 			If oPosition.Symbol <> oOption.Contract.UnderlyingSymbol Then
 				Return False
 			ElseIf (oPosition.Quantity > 0 AndAlso oOption.Contract.Call AndAlso oOption.Quantity < 0) OrElse _
-					(oPosition.Quantity < 0 AndAlso Not oOption.Contract.Call AndAlso oOption.Quantity > 0) Then
+					(oPosition.Quantity < 0 AndAlso Not oOption.Contract.Call AndAlso oOption.Quantity < 0) Then
 				'https://host.trade-on-demand.com/mgnreq.php
 				dStockObProtection = Math.Max(0, TIIf(oOption.Contract.Call, 1, -1) * (oOption.Contract.StrikePrice - oOption.StockPriceAtEntry))
-				' Long stock with a short call, or short stock with a long put: stock margin plus
+				' Long stock with a short call, or short stock with a short put: stock margin plus
 				' the option's out-of-the-money amount per unit. Example: 100 shares at 50 with
 				' leverage 2 is 2500. A short 55 call with the underlier at 50 adds 500, for 3000.
 				MarginEx1(New List(Of EldeLin.CPositionInfo) From {oPosition}, fStockLeverage, dMargin)
@@ -667,7 +667,7 @@ Public Class CTradeStats
 		If oOption1.Contract.ExpirationDate <> oOption2.Contract.ExpirationDate Then Return False
 		If oOption1.Contract.UnderlyingSymbol <> oOption2.Contract.UnderlyingSymbol OrElse _
 			oOption1.Contract.UnderlyingSymbol <> oPosition.Symbol Then Return False
-		If oPosition.Quantity <> oOption1.Quantity OrElse oPosition.Quantity <> oOption2.Quantity Then Return False
+		If Math.Abs(oPosition.Quantity) <> Math.Abs(oOption1.Quantity) OrElse Math.Abs(oPosition.Quantity) <> Math.Abs(oOption2.Quantity) Then Return False
 
 		If oOption1.Quantity > 0 AndAlso oOption2.Quantity < 0 Then
 			oLongOption = oOption1
@@ -698,7 +698,7 @@ Public Class CTradeStats
 
 	''' <summary>
 	''' Tests four option legs. False is returned if any leg is not an option, or if expiries,
-	''' underliers or signed quantities differ.
+	''' underliers or absolute quantities differ.
 	''' </summary>
 	Private Shared Function MarginEx4(ByVal colPositions As List(Of EldeLin.CPositionInfo), ByVal fStockLeverage As Single, ByRef dMargin As Double) As Boolean
 
@@ -714,8 +714,8 @@ Public Class CTradeStats
 		If colPositions(0).Contract.UnderlyingSymbol <> colPositions(1).Contract.UnderlyingSymbol OrElse _
 			colPositions(0).Contract.UnderlyingSymbol <> colPositions(2).Contract.UnderlyingSymbol OrElse _
 			colPositions(0).Contract.UnderlyingSymbol <> colPositions(3).Contract.UnderlyingSymbol Then Return False
-		If colPositions(0).Quantity <> colPositions(1).Quantity OrElse colPositions(0).Quantity <> colPositions(2).Quantity OrElse _
-			colPositions(0).Quantity <> colPositions(3).Quantity Then Return False
+		If Math.Abs(colPositions(0).Quantity) <> Math.Abs(colPositions(1).Quantity) OrElse Math.Abs(colPositions(0).Quantity) <> Math.Abs(colPositions(2).Quantity) OrElse _
+			Math.Abs(colPositions(0).Quantity) <> Math.Abs(colPositions(3).Quantity) Then Return False
 		For nLoop1 As Integer = 0 To colPositions.Count - 1
 			If colPositions(nLoop1).Quantity > 0 Then
 				If oOption1 Is Nothing Then
@@ -754,7 +754,7 @@ Public Class CTradeStats
 				If oOption1.Contract.StrikePrice - oOption3.Contract.StrikePrice = _
 					oOption4.Contract.StrikePrice - oOption1.Contract.StrikePrice Then
 					'https://www.interactivebrokers.com/pdfs/StrategyTypesReqsWLinks.pdf
-					dMargin = Math.Abs(oOption1.Contract.StrikePrice - oOption3.Contract.StrikePrice) + oOption1.Quantity * oOption1.EntryPrice + oOption2.Quantity * oOption2.EntryPrice + _
+					dMargin = oOption1.Quantity * Math.Abs(oOption1.Contract.StrikePrice - oOption3.Contract.StrikePrice) + oOption1.Quantity * oOption1.EntryPrice + oOption2.Quantity * oOption2.EntryPrice + _
 						oOption3.Quantity * oOption3.EntryPrice + oOption4.Quantity * oOption4.EntryPrice
 					Return True
 				End If
@@ -814,7 +814,7 @@ Public Class CTradeStats
 				' legs, and 302 becomes three 100 legs with the last 2 dropped.
 				Do While fQuantityAbs >= fMinQuantity * 0.05F
 					oPosition = colPositionsSrc(nPosition).Clone
-					oPosition.Quantity = TIIf(fQuantityAbs > fMinQuantity * 0.95, TIIf(fQuantitySign > 0, fMinQuantity, -fMinQuantity), fQuantitySign)
+					oPosition.Quantity = TIIf(fQuantityAbs > fMinQuantity * 0.95, TIIf(fQuantitySign > 0, fMinQuantity, -fMinQuantity), TIIf(fQuantitySign > 0, fQuantityAbs, -fQuantityAbs))
 					colPositionsEx.Add(oPosition)
 					fQuantityAbs -= fMinQuantity
 					' More than 10 pieces abandons flattening and leaves the list as it was, which
@@ -1202,7 +1202,8 @@ Public Class CTradeStats
 					' and leaves IV unscaled.
 					If fIV = 0 Then
 						fIV = oPosition.IV(nDPRec)
-					ElseIf dCurrentDate < dMultiplierDate And dDate < dMultiplierDate Then
+					End If
+					If dCurrentDate < dMultiplierDate And dDate < dMultiplierDate Then
 						'Still in IV multiplier period
 						'Calculate the IV multiplier impact: more of a multiplier at shorter days target, less a multiplier at longer days target
 						dMultiplierDays = (dMultiplierDate - dDate).TotalSeconds / (dMultiplierDate - dCurrentDate).TotalSeconds
@@ -1263,7 +1264,7 @@ Public Class CTradeStats
 		Try
 
 			' Theoretical value with no IV multiplier and no commissions, minus the entry value.
-			ErrorAtEntry = PositionValueWithIV(colPositions, nDPRec, 0, dCurrentDate, dDate, Nothing, fPriceUnderlier, 0, 0) - _
+			ErrorAtEntry = PositionValueWithIV(colPositions, nDPRec, 0, dCurrentDate, dDate, Nothing, fPriceUnderlier, fPriceUnderlier, 0) - _
 				CSng(PositionValueAtEntry(colPositions))
 
 		Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeErrorPt)
@@ -1293,7 +1294,7 @@ Public Class CTradeStats
 		Try
 
 			' Theoretical value with no IV multiplier and no commissions, minus the bid/ask value.
-			ErrorCurrent = PositionValueWithIV(colPositions, nDPRec, 0, dCurrentDate, dDate, Nothing, fPriceUnderlier, 0, 0) - _
+			ErrorCurrent = PositionValueWithIV(colPositions, nDPRec, 0, dCurrentDate, dDate, Nothing, fPriceUnderlier, fPriceUnderlier, 0) - _
 				CSng(PositionValueAtBidAsk(colPositions, nDPRec, dDate, fPriceUnderlier))
 
 		Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeErrorPt)
