@@ -20,6 +20,7 @@ Partial Public Class CUtility
     Private Const HOT_STRATEGY_FINDER_PROFILE As String = "StrategyFinder"
 
     Private moTimer As System.Threading.Timer
+    Private ReadOnly moTimers As New Dictionary(Of CCallbackData, System.Threading.Timer)
 
 #Region "Public Methods"
     Public Shared Function NiceCase(ByVal sStr As String) As String
@@ -260,6 +261,9 @@ Partial Public Class CUtility
                 End If
             Catch
                 GetAssociatedProgram = ""
+            Finally
+                If oTypeStr IsNot Nothing Then oTypeStr.Close()
+                If oShellStr IsNot Nothing Then oShellStr.Close()
             End Try
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -319,6 +323,9 @@ Partial Public Class CUtility
                     sFile = Path.GetFileNameWithoutExtension(asNewFiles(l))
                     ' Version.txt is left out of the list of replaced files shown to the user.
                     If StrComp(sFile, "Version", CompareMethod.Text) = 0 Then
+                        GoTo NextFile
+                    End If
+                    If bReplaceOnlyIfExists AndAlso Not File.Exists(sRootPath & Path.GetFileName(asNewFiles(l))) Then
                         GoTo NextFile
                     End If
 
@@ -413,10 +420,14 @@ NextFile2:
             oCallbackData.moFunction = oFunction
             oCallbackData.mnID = nID
 
-            ' A period of -1 makes the timer fire once, nDelay milliseconds from now. The field
+            ' A period of -1 makes the timer fire once, nDelay milliseconds from now. The dictionary
             ' keeps the timer referenced until it fires, and the callback runs on a thread-pool
             ' thread, not the UI thread.
-            moTimer = New System.Threading.Timer(AddressOf NotifyTimer, oCallbackData, nDelay, -1)
+            Dim oTimer As New System.Threading.Timer(AddressOf NotifyTimer, oCallbackData, System.Threading.Timeout.Infinite, -1)
+            SyncLock moTimers
+                moTimers(oCallbackData) = oTimer
+            End SyncLock
+            oTimer.Change(nDelay, -1)
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
@@ -434,8 +445,11 @@ NextFile2:
         oCallbackData.moFunction.MyCallback(oCallbackData.mnID)
 
         ' The timer is only disposed after the callback returns.
-        moTimer.Dispose()
-        moTimer = Nothing
+        Dim oTimer As System.Threading.Timer = Nothing
+        SyncLock moTimers
+            If moTimers.TryGetValue(oCallbackData, oTimer) Then moTimers.Remove(oCallbackData)
+        End SyncLock
+        If oTimer IsNot Nothing Then oTimer.Dispose()
 
     End Sub
 
