@@ -83,7 +83,12 @@ Partial Public Class CUtility
                     n = sDate.IndexOf(CultureInfo.CurrentCulture.DateTimeFormat.DateSeparator, n + 1)
                     If n > 0 Then
                         'just the date without year to prevent to many characters
-                        sDate = sDate.Substring(0, n) & " "
+                        If CultureInfo.CurrentCulture.DateTimeFormat.ShortDatePattern.StartsWith("y", StringComparison.OrdinalIgnoreCase) Then
+                            ' Year comes first, so the month and day follow the first separator.
+                            sDate = sDate.Substring(sDate.IndexOf(CultureInfo.CurrentCulture.DateTimeFormat.DateSeparator) + 1) & " "
+                        Else
+                            sDate = sDate.Substring(0, n) & " "
+                        End If
                     Else
                         ' With fewer than two separators the date part is dropped and only the
                         ' time is returned.
