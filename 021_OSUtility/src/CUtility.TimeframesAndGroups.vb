@@ -771,21 +771,21 @@ Partial Public Class CUtility
           Return False
         End If
         lDayRec = oDayDP.FindRecordByDate(oDP.Date(lRec))
-        If lDayRec > 0 AndAlso oDayDP.Date(lDayRec).Date = oDP.Date(lRec).Date Then
+        If lDayRec >= 0 AndAlso oDayDP.Date(lDayRec).Date = oDP.Date(lRec).Date Then
           lDayRec -= 1
         End If
       Else
         oDayDP = oDP
         ' For daily data the previous close is the prior record.
-        lDayRec = lRec
+        lDayRec = lRec - 1
       End If
 
-      If lDayRec < 1 Then
+      If lDayRec < 0 Then
         Return False
       End If
 
       fCurClose = oDP.Close(lRec)
-      fPrevClose = oDayDP.Close(lDayRec - 1)
+      fPrevClose = oDayDP.Close(lDayRec)
 
       ' A zero close returns False, which also keeps the division below off zero.
       If fPrevClose = 0 Or fCurClose = 0 Then Return False
