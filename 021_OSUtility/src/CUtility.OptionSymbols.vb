@@ -102,7 +102,7 @@ ByRef dExpirationDate As Date, ByRef fStrikePrice As Single) As Boolean
 
         Dim sProcName As String = String.Empty
         Try
-            BuildOptionSymbolOSI = modOptionsUtils.BuildOptionSymbolDalriza(bCall, sUnderlyingSymbol, _
+            BuildOptionSymbolOSI = modOptionsUtils.BuildOptionSymbolOSI(bCall, sUnderlyingSymbol, _
                                         dExpirationDate, fStrikePrice)
 
             Exit Function
