@@ -519,7 +519,7 @@ Partial Public Class CUtility
                             bFixed = (Len(sVersion) > 0)
                             sKBPage = ExtractData("KBArticle;", ControlChars.CrLf, sHTTPResponse)
                             bKBArticle = (Len(sKBPage) > 0)
-                            If StrComp(Mid$(sHTTPResponse, 1, 5), "False", vbTextCompare) <> 0 Then
+                            If StrComp(Mid$(sHTTPResponse, 1, 5), "False", vbTextCompare) = 0 Then
                                 modOTError.Log("Unable to send log. Result: " & sHTTPResponse)
                             End If
                         Else
