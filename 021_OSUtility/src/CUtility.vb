@@ -167,6 +167,10 @@ Partial Public Class CUtility
             ' Returns as soon as the process is created and does not wait for it. Handles are not
             ' inherited by the child.
             StartInstance = CreateProcess(sPath, sCommandLine, oSecAttr1, oSecAttr2, False, 0, IntPtr.Zero, sWorkingDirectory, oStartupInfo, oProcessInfo)
+            If StartInstance Then
+                CloseHandle(oProcessInfo.hProcess)
+                CloseHandle(oProcessInfo.hThread)
+            End If
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeStackInfo)
         End Try
@@ -371,9 +375,9 @@ Partial Public Class CUtility
                                 sPath = New String(Chr(0), MAX_PATH)
                                 lStep = 12
                                 lRetVal = GetModuleFileNameExA(hProcess, alProcessIDs(0), sPath, sPath.Length)
-                                ' One failing process ends the whole scan. The outer Catch then
-                                ' resets the count to 0.
-                                If lRetVal = 0 Then Throw New ApplicationException("GetModuleFileNameEx failed.")
+                                ' A process whose name cannot be read, such as one exiting during
+                                ' the scan, returns 0: sPath is then empty, matches nothing and the
+                                ' handle is closed below like any other.
                                 lStep = 13
                                 ' The return value is the number of characters copied, so this
                                 ' drops the trailing null padding.
