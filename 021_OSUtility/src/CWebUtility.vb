@@ -42,7 +42,15 @@ Public Class CWebUtility
                 ' written, and any existing file stays as it was.
                 If InStr(1, sResult, "DalrizaHome", vbTextCompare) <> 0 Then
                     ' Write the web.ini we just grabbed
-                    m_bGotWebIni = True
+                    Dim sTempFile As String = sWebIniFile & ".tmp"
+                    Dim oFile As StreamWriter
+                    oFile = File.CreateText(sTempFile)
+                    Try
+                        oFile.Write(sResult)
+                    Finally
+                        oFile.Close()
+                    End Try
+                    oFile = Nothing
                     Try
                         ' Clears attributes such as read-only so the delete can proceed. Any
                         ' exception here is swallowed, so a missing file does not stop the write.
@@ -55,11 +63,8 @@ Public Class CWebUtility
                     If FileInfo1.Exists Then
                         FileInfo1.Delete()
                     End If
-                    Dim oFile As StreamWriter
-                    oFile = File.CreateText(sWebIniFile)
-                    oFile.Write(sResult)
-                    oFile.Close()
-                    oFile = Nothing
+                    File.Move(sTempFile, sWebIniFile)
+                    m_bGotWebIni = True
                 End If
             End If
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfoStack)
