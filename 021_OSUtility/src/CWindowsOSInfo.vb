@@ -212,10 +212,10 @@ Public Class CWindowsOSInfo
             Case enuOSVersion.enuOSVersionWin2000 : GetOSVersionName = "Windows 2000"
             Case enuOSVersion.enuOSVersionWin2000AdvancedServer : GetOSVersionName = "Windows 2000 Advanced Server"
             Case enuOSVersion.enuOSVersionWin2003Server : GetOSVersionName = "Windows 2003 Server"
-            ' The whole mask is compared for equality, so &H200 alone gives Home. Any other value,
-            ' including &H200 combined with other bits, gives Professional. IIf returns Object,
+            ' Only the &H200 bit is tested, so any mask with it set gives Home. Any other value
+            ' gives Professional. IIf returns Object,
             ' hence the CStr under Option Strict.
-            Case enuOSVersion.enuOSVersionWinXP : GetOSVersionName = "Windows XP " & CStr(IIf(nSuiteMask = &H200, "Home", "Professional")) '&H100=Professional, &H200=Home
+            Case enuOSVersion.enuOSVersionWinXP : GetOSVersionName = "Windows XP " & CStr(IIf((nSuiteMask And &H200) <> 0, "Home", "Professional")) '&H100=Professional, &H200=Home
             Case enuOSVersion.enuOSVersionWinXP64 : GetOSVersionName = "Windows XP Professional x64-bit"
             Case enuOSVersion.enuOSVersionWinLonghorn : GetOSVersionName = "Windows Server Longhorn"
             Case enuOSVersion.enuOSVersionWinVista : GetOSVersionName = "Windows Vista"
@@ -338,14 +338,15 @@ Public Class CWindowsOSInfo
                             Case Else : GetOSVersion = enuOSVersion.enuOSVersionWinNTx
                         End Select
                     Case 6
-                        ' Only minor version 0 is mapped here; 6.1 and higher keep the
-                        ' enuOSVersionError default.
+                        ' Only minor version 0 is mapped to a named version; 6.1 and higher
+                        ' are reported as enuOSVersionWinNTx.
                         Select Case nMinorVersion
                             Case 0
                                 Select Case uOSInfoEx.wProductType
                                     Case 1 : GetOSVersion = enuOSVersion.enuOSVersionWinVista
                                     Case Else : GetOSVersion = enuOSVersion.enuOSVersionWinLonghorn
                                 End Select
+                            Case Else : GetOSVersion = enuOSVersion.enuOSVersionWinNTx
                         End Select
                     ' Major versions below 3 or above 6 land here.
                     Case Else : GetOSVersion = enuOSVersion.enuOSVersionWinNTx
