@@ -422,19 +422,33 @@ Partial Public Class CADOConnection
                 If bSQLDB Then
                     BuildSQLServerTableColumn(asValues, lStartField, sColumn)
                 Else
-                    BuildJETColumnStmt(asValues, lStartField, sColumn, Nothing)
+                    ' Create-table lines always carry a length slot; for non-text types the
+                    ' modifier is moved next to the type, where the Jet builder reads it.
+                    Dim asColumn() As String = CType(asValues.Clone(), String())
+                    Dim sType As String = asColumn(lStartField + 1).Trim.ToUpper
+                    If Not (sType.StartsWith("S") OrElse sType.StartsWith("T")) Then
+                        asColumn(lStartField + 2) = If(asColumn.Length > lStartField + 3, asColumn(lStartField + 3), "")
+                    End If
+                    BuildJETColumnStmt(asColumn, lStartField, sColumn, Nothing)
                 End If
 
                 sColumnList &= (" " & sColumn & ",")
                 ' Every column is added to the key list, so with a "P" flag the key spans all
                 ' columns of the new table.
-                sConstraint = sConstraint & "[" & asValues(lStartField).Trim() & "]" & ","
+                If sConstraint.Length > 0 Then
+                    sConstraint = sConstraint & "[" & asValues(lStartField).Trim() & "]" & ","
+                End If
             Next
 
             sColumnList = "( " & sColumnList
             ' Drops the comma after the last key column and closes both the key list and the
             ' column list opened just above.
-            sConstraint = sConstraint.Substring(0, sConstraint.Length - 1) & " ))"
+            ' Without a key, the column list's trailing comma is dropped and the list is closed.
+            If sConstraint.Length > 0 Then
+                sConstraint = sConstraint.Substring(0, sConstraint.Length - 1) & " ))"
+            Else
+                sColumnList = sColumnList.Substring(0, sColumnList.Length - 1) & " )"
+            End If
         End If
 
         sSQL = "CREATE TABLE " & sTable & " " & sColumnList & " " & sConstraint
@@ -456,13 +470,12 @@ Partial Public Class CADOConnection
     ''' letter throws ApplicationException.
     ''' </summary>
     Private Function BuildJETDefaultValue(ByVal sColumnType As String, ByRef sDefault As String) As Boolean
-        Dim sColumnTypeShort As String = sColumnType.Substring(0, 1)
+        Dim sColumnTypeShort As String = sColumnType.Trim.ToUpper.Substring(0, 1)
 
         Select Case sColumnTypeShort
             Case "B" : sDefault &= " DEFAULT 0 "
-            ' The date literal becomes text through string concatenation, so its format follows
-            ' the current culture.
-            Case "D" : sDefault &= " DEFAULT " & #1/2/1900#
+            ' The date is written as a Jet date literal in month/day/year form.
+            Case "D" : sDefault &= " DEFAULT #1/2/1900# "
             Case "F" : sDefault &= " DEFAULT 0 "
             Case "M" : sDefault &= " DEFAULT NULL "
             Case "S", "T" : sDefault &= " DEFAULT NULL "
@@ -588,7 +601,7 @@ Partial Public Class CADOConnection
             sColumnModifier = asValues(nPos + 3).Substring(0, 1).ToUpper
             Select Case sColumnModifier
                 'Column Modifiers:
-                Case "A" : sConstraints = "AUTOINCREMENT"
+                Case "A" : sConstraints = "IDENTITY"
                 Case "F" : sConstraints = "FOREIGN KEY"
                 Case "U" : sConstraints = "UNIQUE"
                 Case "N" : sConstraints = "NOT NULL"
@@ -762,7 +775,7 @@ Partial Public Class CADOConnection
                                 ' Existing columns are redefined with ALTER and missing ones are
                                 ' added, so "M" also works for new columns.
                                 If FieldExists(sTable, sColumn) Then
-                                    sSQL = "ALTER TABLE " & sTable & " ALTER " & sColumnStmt
+                                    sSQL = "ALTER TABLE " & sTable & " ALTER COLUMN " & sColumnStmt
                                 Else
                                     sSQL = "ALTER TABLE " & sTable & " ADD " & sColumnStmt
                                 End If
@@ -1177,7 +1190,12 @@ Partial Public Class CADOConnection
                 'Open the connection.
                 oConn.Open()
 
-                Return oCmd.ExecuteReader(CommandBehavior.CloseConnection)
+                Try
+                    Return oCmd.ExecuteReader(CommandBehavior.CloseConnection)
+                Catch
+                    oConn.Dispose()
+                    Throw
+                End Try
 
             Catch oEx As OleDb.OleDbException
                 DumpException(oEx, sSQL)
