@@ -75,6 +75,7 @@ Partial Public Class ctlCmbPC
                 Case Windows.Forms.ComboBoxStyle.Simple
                     DropDownStyle = Windows.Forms.ComboBoxStyle.DropDown
             End Select
+            MyBase.OnDropDownStyleChanged(e)
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeError, True)
         End Try
@@ -89,6 +90,7 @@ Partial Public Class ctlCmbPC
 
         Try
             Dim oPeriod As CPeriod
+            MyBase.OnKeyPress(e)
             If Not mbEditable Then
                 e.Handled = True
                 Exit Sub
@@ -374,6 +376,7 @@ Partial Public Class ctlCmbPC
     ''' </summary>
     Private Sub ReloadPeriods(ByVal oPeriod As CPeriod)
         Items.Clear()
+        If mcolPeriods Is Nothing Then Exit Sub
         Dim oTempPeriod As CPeriod
         For Each oTempPeriod In mcolPeriods.Values
             If mbShort Then
@@ -390,6 +393,7 @@ Partial Public Class ctlCmbPC
     ''' is selected or the text matches no label.
     ''' </summary>
     Private Function GetSelectedPeriod() As CPeriod
+        If mcolPeriods Is Nothing Then Return Nothing
         For Each oPeriod As CPeriod In mcolPeriods.Values
             If mbShort Then
                 If oPeriod.ShortDescription <> CStr(SelectedItem) Then
@@ -580,7 +584,8 @@ Partial Public Class ctlCmbPC
         Try
             Dim KeyCode As Short
             KeyCode = CShort(e.KeyCode)
-            If Not mbEditable Then If KeyCode = 46 Or KeyCode = 8 Then KeyCode = 0
+            MyBase.OnKeyDown(e)
+            If Not mbEditable Then If KeyCode = 46 Or KeyCode = 8 Then e.Handled = True
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeError, True)
         End Try
