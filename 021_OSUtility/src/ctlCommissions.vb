@@ -78,9 +78,9 @@ Public Class ctlCommissions
                 Case enuCalculationMethod.enuCalculationMethodPercent
                     optStocksPercent.Checked = True
             End Select
-            ' The stock reference is set before chkIncremental is loaded, because switching to
-            ' Trade fires optStocksShare_CheckedChanged, which clears chkIncremental; in this
-            ' order the stored flag at the next step is what remains.
+            ' The stock reference is set before chkIncremental is loaded, and the reference handler
+            ' is run again after the stored flag, so a per-trade reference clears and disables
+            ' chkIncremental whatever the stored flag says.
             Select Case oCommissions.CommissionReferenceStocks
                 Case enuCommissionReference.enuShareContract
                     optStocksShare.Checked = True
@@ -88,6 +88,7 @@ Public Class ctlCommissions
                     optStocksTrade.Checked = True
             End Select
             chkIncremental.Checked = oCommissions.IncrementalCommissionEnabled
+            optStocksShare_CheckedChanged(optStocksShare, EventArgs.Empty)
             Select Case oCommissions.IncrementalCommissionType
                 Case enuCalculationMethod.enuCalculationMethodNet
                     optIncrementalDollar.Checked = True
