@@ -101,6 +101,10 @@ Public Class ctlCurvePlot
                     For nCount = 0 To mafY2Long.Length - 1
                         mafY2Long(nCount) = Math.Max(0, mafY2Long(nCount) / 100.0!)
                     Next
+                Else
+                    For nCount = 0 To mafY2Long.Length - 1
+                        mafY2Long(nCount) = Math.Max(0, mafY2Long(nCount))
+                    Next
                 End If
             End If
 
