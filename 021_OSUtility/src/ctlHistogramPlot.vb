@@ -224,6 +224,10 @@ Public Class ctlHistogramPlot
             ' mfMaxScale is 0 and no plotted value is positive.
             If fScale = 0 Then
 
+                oPen.Dispose()
+                oBrush.Dispose()
+                oFont.Dispose()
+                oStringFormat.Dispose()
                 Exit Sub
             End If
 
@@ -274,6 +278,7 @@ Public Class ctlHistogramPlot
                             nRight + 35, 100 - oTextSize.Width / 2, oStringFormat)
 
                     'make the dash larger
+                    oFont.Dispose()
                     oFont = New Font("Arial", 12)
                     ' A large dash beside each caption works as a legend: black by the right
                     ' caption for the second set, and green or red by the left one, matching the
@@ -282,6 +287,7 @@ Public Class ctlHistogramPlot
                     oGraphics.DrawString(sDashed, oFont, oBrush, _
                             nRight + 34, 100 - oTextSize.Width / 2, oStringFormat)
 
+                    oBrush.Dispose()
                     oBrush = New System.Drawing.SolidBrush(CType(IIf(mbShowlong, Color.Green, Color.Red), Color))
 
                     oTextSize = oGraphics.MeasureString(sDashed & msYAxisCaption, oFont)
@@ -318,11 +324,12 @@ Public Class ctlHistogramPlot
                 End If
             End If
 
-            oPen.Dispose()
-            oBrush.Dispose()
-            oFont.Dispose()
-            oStringFormat.Dispose()
         End If
+
+        oPen.Dispose()
+        oBrush.Dispose()
+        oFont.Dispose()
+        oStringFormat.Dispose()
 
     End Sub
 
@@ -347,8 +354,8 @@ Public Class ctlHistogramPlot
 
         ' This lowers the field itself, so the clamp stays in effect for later drawing until the
         ' next Initialize.
-        If afData.Length < mnNumX Then
-            mnNumX = afData.Length
+        If afData.Length <= mnNumX Then
+            mnNumX = afData.Length - 1
         End If
 
         'Can't plot with only One sample
@@ -448,8 +455,8 @@ Public Class ctlHistogramPlot
             Exit Sub
         End If
 
-        If afData.Length < nNumSamples Then
-            nNumSamples = afData.Length
+        If afData.Length <= nNumSamples Then
+            nNumSamples = afData.Length - 1
         End If
 
         'Can't plot with only One sample
@@ -467,9 +474,9 @@ Public Class ctlHistogramPlot
         dPixelsPerSample = (nRight - mnXLeft) / (mnNumX - 0) 'Horizontal spacing
         dPixelsPerPoint = (nBottom - mnYTop) / (fMax - fMin)
 
-        ReDim anPoints(mnNumX - 1)
+        ReDim anPoints(nNumSamples - 1)
 
-        For i = 1 To mnNumX
+        For i = 1 To nNumSamples
 
             fTemp = afData(i)
 
@@ -506,12 +513,12 @@ Public Class ctlHistogramPlot
             Exit Sub
         End If
 
-        If afDataMin.Length < mnNumX Then
-            mnNumX = afDataMin.Length
+        If afDataMin.Length <= mnNumX Then
+            mnNumX = afDataMin.Length - 1
         End If
 
-        If afDataMax.Length < mnNumX Then
-            mnNumX = afDataMax.Length
+        If afDataMax.Length <= mnNumX Then
+            mnNumX = afDataMax.Length - 1
         End If
 
         'Can't plot with only One sample
