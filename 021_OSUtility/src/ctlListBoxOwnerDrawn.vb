@@ -80,9 +80,8 @@
                             nColumns = 1
                         Else
                             ' With widths set, the number of columns drawn is the number of
-                            ' widths. Every text row must therefore hold at least that many
-                            ' strings, or masText(nIndex) goes out of range.
-                            nColumns = anColumnWidth.Length
+                            ' widths, but never more than the number of strings the row holds.
+                            nColumns = Math.Min(anColumnWidth.Length, masText.Length)
                         End If
                         ' Columns are laid side by side from the left margin. For example, with a
                         ' left margin of 10 and widths 100 and 150, column 0 starts at X + 10 and
