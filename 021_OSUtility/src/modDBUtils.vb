@@ -102,6 +102,7 @@ Public Module modDBUtils
                     If DBCompact(sDBPath) Then
                         oINI = New CIni(sDBPath, sINITable)
                         UpdateCompactedStatistics(oINI, INI_SECT_COMPACT, sDBPath)
+                        oINI.Dispose()
                     End If
                 Else
                     oINI.Dispose()
@@ -1317,7 +1318,7 @@ Public Module modDBUtils
             ' string or Null from here. Non-text Nulls become 0.
             If rsSource.Fields.Item(sSourceField).Type = dao.DataTypeEnum.dbText Then
                 If rsSource.Fields.Item(sSourceField).Size > rsDest.Fields.Item(sDestField).Size Then
-                    sText = ScreenForNull(Left(CStr(rsSource.Fields.Item(sSourceField).Value), rsDest.Fields.Item(sDestField).Size), "")
+                    sText = ScreenForNull(Left(CStr(ScreenForNull(rsSource.Fields.Item(sSourceField).Value, "")), rsDest.Fields.Item(sDestField).Size), "")
                 Else
                     sText = ScreenForNull(rsSource.Fields.Item(sSourceField).Value, "")
                 End If
