@@ -183,7 +183,7 @@ Public Module modEncryptUtils
 
         Try
 
-            abData = System.Text.Encoding.ASCII.GetBytes(sData)
+            abData = System.Text.Encoding.UTF8.GetBytes(sData)
 
             ' Compute hash and convert to string
             abHash = New SHA256Managed().ComputeHash(abData)
