@@ -63,11 +63,11 @@ Public Module modFileUtils
             ' copy all files from the source dir. to the destination one,
             ' including directories if bRecursive = true
             For Each sFile In Directory.GetFileSystemEntries(sSrc)
-                If sFile.EndsWith(sExtension) Then
+                If Directory.Exists(sFile) OrElse sFile.EndsWith(sExtension) Then
                     If Directory.Exists(sFile) = True Then
                         ' this is a directory
                         If bRecursive = True Then
-                            CopyDirectory(sFile, bErrorIfSrcNotFound, sDst & Path.GetFileName(sFile), bErrorIfDstFound, bRecursive, nOverwriteMode)
+                            CopyDirectory(sFile, bErrorIfSrcNotFound, sDst & Path.GetFileName(sFile), bErrorIfDstFound, bRecursive, nOverwriteMode, sExtension)
                         End If
                     Else
                         ' this is a file
