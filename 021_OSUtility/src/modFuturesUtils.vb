@@ -245,6 +245,7 @@ Public Module modFuturesUtils
             If Not (bFound) Then
 
                 iMonth  = dCont.Month
+                iYear   = dCont.Year
                 cLetter = ALL_MONTHS.Chars(iMonth - 1) ' letters array is base 0
 
             End If
@@ -981,11 +982,11 @@ Public Module modFuturesUtils
                 Return enuGlobalCurrencyIndicator.enuInvalid
             End If
 
-            ' Compares characters 3 to 5, then 0 to 2, ignoring case. For "USDCAD", a global
+            ' Compares the last three characters, then 0 to 2, ignoring case. For "USDCAD", a global
             ' currency of "CAD" gives Secondary and "USD" gives Primary. The second code is tested
             ' first, so it wins if both match. An empty sGlobalCurrency matches neither and gives
             ' Crossed.
-            If String.Compare(sCrossRate.Substring(3, 3), sGlobalCurrency, True) = 0 Then
+            If String.Compare(sCrossRate.Substring(sCrossRate.Length - 3, 3), sGlobalCurrency, True) = 0 Then
                 Return enuGlobalCurrencyIndicator.enuGlobalCurrencyCounter
 
             ElseIf String.Compare(sCrossRate.Substring(0, 3), sGlobalCurrency, True) = 0 Then
