@@ -63,6 +63,12 @@ Public Module modGraphUtils
             yCenter = (yTOp + yBottom) / 2
             xRad = Math.Abs(xCenter - xLeft)
             yRad = Math.Abs(yCenter - yTOp)
+            ' Directly above or below the centre the slope is undefined, so the two vertical
+            ' extremes of the ellipse are tested instead.
+            If x = xCenter Then
+                PointOnArc = Math.Abs(Math.Abs(y - yCenter) - yRad) <= fTolerance
+                Exit Function
+            End If
             ' Slope of the ray from the centre through (x,y). The ellipse is tested at the two
             ' points where that line meets it.
             fSlope = (yCenter - y) / (xCenter - x)
@@ -223,7 +229,7 @@ Public Module modGraphUtils
             ' An over-long string is cut to UBound-1 characters. Example: a 10-byte array and a
             ' 12-character string give 8 bytes plus a zero at index 8, and index 9 is left
             ' untouched.
-            If Len(sVal) > UBound(abyVal) + 1 Then sVal = Mid$(sVal, 1, UBound(abyVal) - 1)
+            If Len(sVal) > UBound(abyVal) Then sVal = Mid$(sVal, 1, UBound(abyVal) - 1)
 
             For lCount = 1 To Len(sVal)
                 abyVal(lCount - 1) = CByte(Asc(Mid$(sVal, lCount, 1)))
@@ -452,7 +458,7 @@ Public Module modGraphUtils
                 dDisMin = FLT_CEIL
                 For i = 0 To 3
                     If abPI(i) Then
-                        dDistance = DisTypePoints(tyP1, atyR(i))
+                        dDistance = DisTypePoints(tyP1, atyPI(i))
                         If dDistance < dDisMin Then
                             dDisMin = dDistance
                             tyPI1.dX = atyPI(i).dX
@@ -473,7 +479,7 @@ Public Module modGraphUtils
                 For i = 0 To 3
                     ' With a single hit edge, both ends may use the same intersection.
                     If abPI(i) And (iIntersectCount = 1 Or i <> iLastIntersect) Then
-                        dDistance = DisTypePoints(tyP2, atyR(i))
+                        dDistance = DisTypePoints(tyP2, atyPI(i))
                         If dDistance < dDisMin Then
                             dDisMin = dDistance
                             tyPI2.dX = atyPI(i).dX
