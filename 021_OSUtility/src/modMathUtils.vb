@@ -402,10 +402,10 @@ Public Module modMathUtils
       Dim nCnt As Integer
 
       Try
-         ' The floor is rounded to Single, which holds integers exactly only up to 16,777,216.
-         ' Once the scaled value passes that, the gap may not close, and the cap of 8 ends the
+         ' The floor is kept as a Double, so large scaled values are compared with their own
+         ' integer part. If the gap does not close, the cap of 8 ends the
          ' loop.
-         Do While nCnt < 8 And (Math.Abs(fNumber - CSng(Math.Floor(fNumber))) > 0.00000001)
+         Do While nCnt < 8 And (Math.Abs(fNumber - Math.Floor(fNumber)) > 0.00000001)
             fNumber *= 10
             nCnt += 1
          Loop
