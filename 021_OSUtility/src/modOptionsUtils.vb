@@ -562,9 +562,9 @@ Public Module modOptionsUtils
         End Try
     End Function
     ''' <summary>
-    ''' Compares dExpDate, including any time of day, with the date 15 days after the month's first
-    ''' Friday, which is the Saturday after the third Friday. If the first Friday is the 3rd, only
-    ''' midnight on the 18th returns False.
+    ''' Compares dExpDate, including any time of day, with the date 14 days after the month's first
+    ''' Friday, which is the third Friday. If the first Friday is the 3rd, only
+    ''' midnight on the 17th returns False.
     ''' </summary>
     Public Function IsWeeklyOptionFromExpirationDate(dExpDate As Date) As Boolean
 
@@ -574,7 +574,7 @@ Public Module modOptionsUtils
             Do While (firstThirdFriday.DayOfWeek <> DayOfWeek.Friday)
                 firstThirdFriday = firstThirdFriday.AddDays(1)
             Loop
-            firstThirdFriday = firstThirdFriday.AddDays(15)
+            firstThirdFriday = firstThirdFriday.AddDays(14)
             Return dExpDate <> firstThirdFriday
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & _
