@@ -685,9 +685,9 @@ Public Module modProfit
                 Dim fProfitRatio As Double
 
                 ' The first term's numerator is the product of the integers from nTotalTrades down
-                ' to nMaxTrades - 1, where nMaxTrades is the larger of the winning and losing
+                ' to nMaxTrades + 1, where nMaxTrades is the larger of the winning and losing
                 ' counts.
-                For i = nTotalTrades To nMaxTrades - 1 Step -1
+                For i = nTotalTrades To nMaxTrades + 1 Step -1
                     fNumerator *= i
                 Next i
 
