@@ -1048,7 +1048,7 @@ Public Module modSignals
 
             End If
 
-            If (lSig And SIG_CLOAKED_LONG) = SIG_CLOAKED_LONG Then
+            If (lSig And SIG_EXIT_MASK) = SIG_CLOAKED_LONG Then
 
                 sName = sName & "CLOAKED-LONG "
 
@@ -1084,7 +1084,7 @@ Public Module modSignals
 
             End If
 
-            If (lSig And SIG_CLOAKED_SHORT) = SIG_CLOAKED_SHORT Then
+            If (lSig And SIG_EXIT_MASK) = SIG_CLOAKED_SHORT Then
 
                 sName = sName & "CLOAKED-SHORT "
 
