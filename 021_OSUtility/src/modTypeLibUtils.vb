@@ -278,6 +278,7 @@ Public Function CheckRegistryProgId(ByVal sProgID As String, ByRef tGUID As Guid
         End If
 
         sName = CStr(hSubKey.GetValue(""))
+        hSubKey.Close()
         If Len(sName) = 0 Then
             Log("CheckRegistryProgId: CLSID value not set (empty) in registry." & vbCrLf & _
                                     vbTab & sProgID & ", GUID={{" & tGUID.ToString.ToUpper() & "}}")
@@ -292,7 +293,9 @@ Public Function CheckRegistryProgId(ByVal sProgID As String, ByRef tGUID As Guid
             CheckRegistryProgId = False: Exit Function
         End If
 
-        sFile = System.IO.Path.GetFileName(CStr(hSubKey.GetValue("")))
+        sFile = CStr(hSubKey.GetValue(""))
+        hSubKey.Close()
+        sFile = System.IO.Path.GetFileName(sFile)
         hKey = Nothing
 
         ' A component served by VB6DEBUG.DLL is accepted without comparing GUIDs.
@@ -476,8 +479,13 @@ Private Function IsVersionValid(ByVal sCheckVer As String, ByVal sOldVer As Stri
     
     'Parse `sOldver` string to `lower` and `higher` versions
     nSepPos = sOldVer.LastIndexOf("-"c)
-    sLowerVer = sOldVer.Substring(0, nSepPos)
-    sHigherVer = sOldVer.Substring(nSepPos + 1, sOldVer.Length - nSepPos - 1)
+    If nSepPos < 0 Then
+        sLowerVer = sOldVer
+        sHigherVer = sOldVer
+    Else
+        sLowerVer = sOldVer.Substring(0, nSepPos)
+        sHigherVer = sOldVer.Substring(nSepPos + 1, sOldVer.Length - nSepPos - 1)
+    End If
     
     'If wildcards are in the version, do not try to compare
     If sLowerVer.IndexOf("*"c) >= 0 Or sHigherVer.IndexOf("*"c) >= 0 Then
@@ -1068,6 +1076,7 @@ Private Function GetProgIdNET(ByVal tyType As Type) As String
             End If
             i = 2
             utiCoClass = CType(Marshal.GetObjectForIUnknown(pInterface), UCOMITypeInfo)
+            Marshal.Release(pInterface)
             i = 3
             ' From The ITypeInfo get the TypeAttr that has the
             '   information of the class.
@@ -1078,6 +1087,7 @@ Private Function GetProgIdNET(ByVal tyType As Type) As String
             ' If the class is not TKIND_COCLASS, isn't a class in
             '   COM+ metadata.
             If taCoclass.typekind <> ComTypes.TYPEKIND.TKIND_COCLASS Then
+                utiCoClass.ReleaseTypeAttr(pTypeAttr)
                 Return False
             End If
             i = 4
