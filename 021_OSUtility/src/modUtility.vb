@@ -269,8 +269,8 @@ Public Module modUtility
 
         Try
 
-            ' The length is tested on the trimmed value, but the lookup below uses the untrimmed
-            ' one. " US" passes this check, matches no code and so returns the "ZZ" name.
+            ' The length is tested on the trimmed value, and the lookup below also uses the
+            ' trimmed one, so " US" passes this check and matches "US".
             If Len(Trim(sCountryCode)) <> 2 Then
                 ConvertISOCountryCodeToName = sCountryCode
                 ' Err.Raise throws at once, so Exit Function below is never reached. If the Catch
@@ -288,7 +288,7 @@ Public Module modUtility
                 ' the bound is evaluated once. The match ignores case, so "us" finds "US", and the
                 ' first matching entry wins. An unknown two-letter code falls through to a lookup
                 ' of "ZZ", which is in the table, so the recursion is one level deep.
-                If StrComp(sCountryCode, asCountryCodes(lIndex), CompareMethod.Text) = 0 Then
+                If StrComp(Trim(sCountryCode), asCountryCodes(lIndex), CompareMethod.Text) = 0 Then
                     ConvertISOCountryCodeToName = asCountries(lIndex)
                     Exit Function
                 End If
