@@ -117,263 +117,264 @@ Public Class CAccount
                     oAccount = CType(oObject, IAccount)
                     ' String.CompareTo is culture-sensitive. The string setters turn Nothing into
                     ' "", so once a value has been set there is always a string on both sides.
-                    vResults = oAccount.AccountName.CompareTo(msAccountName)
+                    vResults = -oAccount.AccountName.CompareTo(msAccountName)
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.AccountNumber.CompareTo(msAccountNumber))
+                    vResults = -(oAccount.AccountNumber.CompareTo(msAccountNumber))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.AccountType.CompareTo(mnAccountType))
+                    vResults = -(oAccount.AccountType.CompareTo(mnAccountType))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.Bank.CompareTo(msBank))
+                    vResults = -(oAccount.Bank.CompareTo(msBank))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.Branch.CompareTo(msBranch))
+                    vResults = -(oAccount.Branch.CompareTo(msBranch))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
                     ' Both accounts must have a commissions object, because every commission
                     ' comparison from here on calls into it.
-                    vResults = (oAccount.Commissions.IncrementalCommissionEnabled.CompareTo(moCommissions.IncrementalCommissionEnabled))
+                    vResults = -(oAccount.Commissions.IncrementalCommissionEnabled.CompareTo(moCommissions.IncrementalCommissionEnabled))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.Commissions.MaxCommissionEnabled.CompareTo(moCommissions.MaxCommissionEnabled))
+                    vResults = -(oAccount.Commissions.MaxCommissionEnabled.CompareTo(moCommissions.MaxCommissionEnabled))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.Commissions.MinCommissionEnabled.CompareTo(moCommissions.MinCommissionEnabled))
+                    vResults = -(oAccount.Commissions.MinCommissionEnabled.CompareTo(moCommissions.MinCommissionEnabled))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.Commissions.CommissionFunds.CompareTo(moCommissions.CommissionFunds))
+                    vResults = -(oAccount.Commissions.CommissionFunds.CompareTo(moCommissions.CommissionFunds))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.Commissions.CommissionFutures.CompareTo(moCommissions.CommissionFutures))
+                    vResults = -(oAccount.Commissions.CommissionFutures.CompareTo(moCommissions.CommissionFutures))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.Commissions.CommissionOptionsPerContract.CompareTo(moCommissions.CommissionOptionsPerContract)) + (oAccount.Commissions.CommissionOptionsPerTrade.CompareTo(moCommissions.CommissionOptionsPerTrade))
+                    vResults = -(oAccount.Commissions.CommissionOptionsPerContract.CompareTo(moCommissions.CommissionOptionsPerContract))
+                    If vResults = 0 Then vResults = -(oAccount.Commissions.CommissionOptionsPerTrade.CompareTo(moCommissions.CommissionOptionsPerTrade))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.Commissions.CommissionStocks.CompareTo(moCommissions.CommissionStocks))
+                    vResults = -(oAccount.Commissions.CommissionStocks.CompareTo(moCommissions.CommissionStocks))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.Commissions.IncrementalCommission.CompareTo(moCommissions.IncrementalCommission))
+                    vResults = -(oAccount.Commissions.IncrementalCommission.CompareTo(moCommissions.IncrementalCommission))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.Commissions.MaxCommission.CompareTo(moCommissions.MaxCommission))
+                    vResults = -(oAccount.Commissions.MaxCommission.CompareTo(moCommissions.MaxCommission))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.Commissions.MinCommission.CompareTo(moCommissions.MinCommission))
+                    vResults = -(oAccount.Commissions.MinCommission.CompareTo(moCommissions.MinCommission))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.Commissions.CommissionReferenceFutures.CompareTo(moCommissions.CommissionReferenceFutures))
+                    vResults = -(oAccount.Commissions.CommissionReferenceFutures.CompareTo(moCommissions.CommissionReferenceFutures))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.Commissions.CommissionReferenceStocks.CompareTo(moCommissions.CommissionReferenceStocks))
+                    vResults = -(oAccount.Commissions.CommissionReferenceStocks.CompareTo(moCommissions.CommissionReferenceStocks))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.Commissions.CommissionTypeFunds.CompareTo(moCommissions.CommissionTypeFunds))
+                    vResults = -(oAccount.Commissions.CommissionTypeFunds.CompareTo(moCommissions.CommissionTypeFunds))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.Commissions.CommissionTypeFutures.CompareTo(moCommissions.CommissionTypeFutures))
+                    vResults = -(oAccount.Commissions.CommissionTypeFutures.CompareTo(moCommissions.CommissionTypeFutures))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.Commissions.CommissionTypeStocks.CompareTo(moCommissions.CommissionTypeStocks))
+                    vResults = -(oAccount.Commissions.CommissionTypeStocks.CompareTo(moCommissions.CommissionTypeStocks))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.Commissions.IncrementalCommissionLimit.CompareTo(moCommissions.IncrementalCommissionLimit))
+                    vResults = -(oAccount.Commissions.IncrementalCommissionLimit.CompareTo(moCommissions.IncrementalCommissionLimit))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.Commissions.IncrementalCommissionType.CompareTo(moCommissions.IncrementalCommissionType))
+                    vResults = -(oAccount.Commissions.IncrementalCommissionType.CompareTo(moCommissions.IncrementalCommissionType))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.Commissions.MaxCommissionType.CompareTo(moCommissions.MaxCommissionType))
+                    vResults = -(oAccount.Commissions.MaxCommissionType.CompareTo(moCommissions.MaxCommissionType))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.Credit.CompareTo(mdCredit))
+                    vResults = -(oAccount.Credit.CompareTo(mdCredit))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.CurrentBP.CompareTo(mdCurrentBP))
+                    vResults = -(oAccount.CurrentBP.CompareTo(mdCurrentBP))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.CurrentCash.CompareTo(mdCurrentCash))
+                    vResults = -(oAccount.CurrentCash.CompareTo(mdCurrentCash))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.CurrentEquity.CompareTo(mdCurrentEquity))
+                    vResults = -(oAccount.CurrentEquity.CompareTo(mdCurrentEquity))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.CurrentExcess.CompareTo(mdCurrentExcess))
+                    vResults = -(oAccount.CurrentExcess.CompareTo(mdCurrentExcess))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.ExchangeRate.CompareTo(mdExchangeRate))
+                    vResults = -(oAccount.ExchangeRate.CompareTo(mdExchangeRate))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.CustomerInfo.CompareTo(msCustomerInfo))
+                    vResults = -(oAccount.CustomerInfo.CompareTo(msCustomerInfo))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
                     ' Boolean.CompareTo orders False before True, so this and the later flag
                     ' comparisons return -1, 0 or 1.
-                    vResults = (oAccount.DefaultAccount.CompareTo(mbDefaultAccount))
+                    vResults = -(oAccount.DefaultAccount.CompareTo(mbDefaultAccount))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.PermedForEquities.CompareTo(mbPermedForEquities))
+                    vResults = -(oAccount.PermedForEquities.CompareTo(mbPermedForEquities))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.PermedForFutures.CompareTo(mbPermedForFutures))
+                    vResults = -(oAccount.PermedForFutures.CompareTo(mbPermedForFutures))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.PermedForForex.CompareTo(mbPermedForForex))
+                    vResults = -(oAccount.PermedForForex.CompareTo(mbPermedForForex))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.PermedForOptions.CompareTo(mbPermedForOptions))
+                    vResults = -(oAccount.PermedForOptions.CompareTo(mbPermedForOptions))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.Margin.CompareTo(mdMargin))
+                    vResults = -(oAccount.Margin.CompareTo(mdMargin))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.MorningBP.CompareTo(mdMorningBP))
+                    vResults = -(oAccount.MorningBP.CompareTo(mdMorningBP))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.MorningCash.CompareTo(mdMorningCash))
+                    vResults = -(oAccount.MorningCash.CompareTo(mdMorningCash))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.MorningEquity.CompareTo(mdMorningEquity))
+                    vResults = -(oAccount.MorningEquity.CompareTo(mdMorningEquity))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.MorningExcess.CompareTo(mdMorningExcess))
+                    vResults = -(oAccount.MorningExcess.CompareTo(mdMorningExcess))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.MorningOvernightBP.CompareTo(mdMorningOvernightBP))
+                    vResults = -(oAccount.MorningOvernightBP.CompareTo(mdMorningOvernightBP))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.QuantityToday.CompareTo(mfQuantityToday))
+                    vResults = -(oAccount.QuantityToday.CompareTo(mfQuantityToday))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.RealizedPL.CompareTo(mdRealizedPL))
+                    vResults = -(oAccount.RealizedPL.CompareTo(mdRealizedPL))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.UnrealizedPL.CompareTo(mdUnrealizedPL))
+                    vResults = -(oAccount.UnrealizedPL.CompareTo(mdUnrealizedPL))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.OpeningBalance.CompareTo(mdOpeningBalance))
+                    vResults = -(oAccount.OpeningBalance.CompareTo(mdOpeningBalance))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.LongPositionsValue.CompareTo(mdLongPositionsValue))
+                    vResults = -(oAccount.LongPositionsValue.CompareTo(mdLongPositionsValue))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.ShortPositionsValue.CompareTo(mdShortPositionsValue))
+                    vResults = -(oAccount.ShortPositionsValue.CompareTo(mdShortPositionsValue))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.TaxType.CompareTo(mnTaxType))
+                    vResults = -(oAccount.TaxType.CompareTo(mnTaxType))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.RequireNotificationConfirmation.CompareTo(mbRequireNotificationConfirmation))
+                    vResults = -(oAccount.RequireNotificationConfirmation.CompareTo(mbRequireNotificationConfirmation))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    vResults = (oAccount.TradesToday.CompareTo(mnTradesToday))
+                    vResults = -(oAccount.TradesToday.CompareTo(mnTradesToday))
                     If vResults <> 0 Then
                         CompareTo = vResults
                         Return CompareTo
                     End If
-                    ' Loaded is the last field, so its result is returned as-is, 0 when every
+                    ' Loaded is the last field, so its result is returned directly, 0 when every
                     ' field compared matched.
-                    vResults = (oAccount.Loaded.CompareTo(mbLoaded))
+                    vResults = -(oAccount.Loaded.CompareTo(mbLoaded))
                     CompareTo = vResults
                     Return CompareTo
                 Else
@@ -630,9 +631,10 @@ Public Class CAccount
         mnTradesToday = oReader.ReadInt32 'CB53940
         mbRequireNotificationConfirmation = oReader.ReadBoolean
 
-        ' A count of zero or less leaves the current transaction array untouched rather than
-        ' clearing it.
+        ' The current transaction array is cleared first, so a count of zero or less leaves it
+        ' empty.
         lCount = oReader.ReadInt32
+        ReDim matTransactions(-1)
         If lCount > 0 Then
             ' Replaces the array without Preserve, so any transactions already held are discarded
             ' and only the stream's records remain.
