@@ -104,7 +104,7 @@ Public Class CAccountCollection
   ''' </summary>
   Private Function IAccountCollection_SetDefaultAccount(ByVal sAccountName As String) As Boolean Implements IAccountCollection.SetDefaultAccount
 
-    moAccountsLock.EnterReadLock()
+    moAccountsLock.EnterWriteLock()
 
     Try
       If mcolAccounts.ContainsKey(sAccountName) Then
@@ -118,7 +118,7 @@ Public Class CAccountCollection
 
       Return False
     Finally
-      moAccountsLock.ExitReadLock()
+      moAccountsLock.ExitWriteLock()
     End Try
   End Function
 
