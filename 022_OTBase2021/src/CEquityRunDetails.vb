@@ -109,7 +109,7 @@ Public Class CEquityRunDetails
       If Not aoEntryDetails Is Nothing AndAlso aoEntryDetails.Length > 0 Then
         nTotalEntryDetails = aoEntryDetails.Length
       End If
-      oBin.Write(0)
+      oBin.Write(nTotalEntryDetails)
 
       Dim i As Integer
       ' Each record is 20 bytes: an 8-byte date plus three 4-byte Singles. For example, 250 dates
@@ -119,6 +119,10 @@ Public Class CEquityRunDetails
         oBin.Write(afEquity(i))
         oBin.Write(afPercentInvested(i))
         oBin.Write(afOptionHedge(i))
+      Next
+
+      For i = 0 To nTotalEntryDetails - 1
+        aoEntryDetails(i).ToBinary(oBin)
       Next
 
       ' Written last, so it is read only after every date and entry detail record.
