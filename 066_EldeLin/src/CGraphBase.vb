@@ -377,7 +377,6 @@ Public MustInherit Class CGraphBase
                 Case enuGraphType.enuGraphTypeSupport
                     fX10 = fPZoom
                     fY10 = fDX
-                    fY20 = fY2
 
                 Case enuGraphType.enuGraphTypeLine
 
