@@ -79,10 +79,11 @@ Public Class CMultiLeg
                 End If
             End If
 
-            ' When exactly one leg has an option, the result is -1 whichever side it is on.
-            If (((Not oCompareMultiLeg.OptionContract Is Nothing) AndAlso (moOption Is Nothing)) OrElse
-                (Not moOption Is Nothing) AndAlso (oCompareMultiLeg.OptionContract Is Nothing)) Then
+            ' When exactly one leg has an option, the result is -1 if the other leg has it and 1 if this leg has it.
+            If ((Not oCompareMultiLeg.OptionContract Is Nothing) AndAlso (moOption Is Nothing)) Then
                 nReturn = -1
+            ElseIf ((Not moOption Is Nothing) AndAlso (oCompareMultiLeg.OptionContract Is Nothing)) Then
+                nReturn = 1
             End If
 
             CompareTo = nReturn
@@ -118,7 +119,6 @@ Public Class CMultiLeg
         Me.mnOrderAction = oMultiLegSource.OrderAction
         Me.mfQuantity = oMultiLegSource.Quantity
         If (Me.mnSymbolType = enuSymbolType.enuSymbolTypeOption) Then
-            If (Me.moOption Is Nothing) Then _
             Me.moOption = New COption
             moOption.CopyProperties(oMultiLegSource.OptionContract)
 
