@@ -402,7 +402,7 @@ Public Class COrder
                moOption IsNot Nothing AndAlso oOrder.OptionContract Is Nothing Then
                 'this order isn't what the other order is
                 'one has an option contract, the other doesn't
-                i = -1
+                i = If(moOption Is Nothing, 1, -1)
                 CompareTo = i
                 Exit Function
             End If
@@ -667,7 +667,7 @@ Public Class COrder
             ' ========================================
             '   CREATE A NEW OPTION IF NECESSARY
             ' ========================================
-            If moOption Is Nothing Then moOption = New COption
+            If moOption Is Nothing OrElse moOption Is oOrderSource.OptionContract Then moOption = New COption
 
             moOption.CopyProperties(oOrderSource.OptionContract)
 
@@ -680,11 +680,12 @@ Public Class COrder
 
             ' Reads the source legs by index from 0 to NumMultiLegs - 1. The source list must hold
             ' at least that many legs.
+            mlistMultiLegs.Clear()
             For nMultiLeg = 0 To mnNumMultiLegs - 1
                 oMultiLeg = New CMultiLeg
                 oMultiLeg.CopyProperties(oOrderSource.MultiLegs.Item(nMultiLeg))
-                ' Copied legs are appended, so any legs already in this order's list stay in front
-                ' of them.
+                ' Legs already in this order's list are cleared first, so the list holds only
+                ' the copied legs.
                 mlistMultiLegs.Add(oMultiLeg)
             Next nMultiLeg
             msMultiLegDescription = oOrderSource.MultiLegDescription
@@ -867,9 +868,9 @@ Public Class COrder
         mnNumMultiLegs = oReader.ReadInt32
 
         'read any multilegs
+        mlistMultiLegs.Clear()
         If mbMultiLeg Then
-            ' Reads exactly NumMultiLegs legs. They are appended, so legs already in the list are
-            ' kept ahead of the ones read.
+            ' Reads exactly NumMultiLegs legs into the list cleared above.
             For nMultiLeg = 0 To mnNumMultiLegs - 1
                 oMultiLeg = New CMultiLeg()
                 oMultiLeg.FromBinary(oReader)
