@@ -56,6 +56,7 @@ Public Class COrderHistoryList
         Try
             ' Appended at the end, so existing indexes stay valid. There is no duplicate check.
             mlistOrders.Add(oHistOrder)
+            Return mlistOrders.Count - 1
         Finally
             moOrdersLock.ExitWriteLock()
         End Try
@@ -154,7 +155,7 @@ Public Class COrderHistoryList
                 For Each oOrder As IOrder In mlistOrders
                     ' Scans in list order, first match wins, ignoring case. The Return inside Try
                     ' still runs Finally and releases the lock.
-                    If StrComp(oOrder.OrderNumber, sOrderNumber, CompareMethod.Text) = 0 Then
+                    If oOrder IsNot Nothing AndAlso StrComp(oOrder.OrderNumber, sOrderNumber, CompareMethod.Text) = 0 Then
                         Return oOrder
                     End If
                 Next oOrder
@@ -187,7 +188,7 @@ Public Class COrderHistoryList
             ' ToList runs the query under the read lock, so the list is not enumerated after the
             ' lock is released.
             listOrders = (From IOrder In mlistOrders _
-                        Where StrComp(IOrder.AccountName, sAccountName, CompareMethod.Text) = 0 _
+                        Where IOrder IsNot Nothing AndAlso StrComp(IOrder.AccountName, sAccountName, CompareMethod.Text) = 0 _
                         Select IOrder).ToList()
         Finally
             moOrdersLock.ExitReadLock()
