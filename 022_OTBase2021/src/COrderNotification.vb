@@ -110,7 +110,11 @@ Public Class COrderNotification
             AccountName = msAccountName
         End Get
         Set(ByVal sAccountName As String)
-            msAccountName = sAccountName
+            If sAccountName Is Nothing Then
+                msAccountName = ""
+            Else
+                msAccountName = sAccountName
+            End If
         End Set
     End Property
 
