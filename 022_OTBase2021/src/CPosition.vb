@@ -108,7 +108,7 @@ Public Class CPosition
         Dim nComp As Integer
         Dim sEx As String = ""
 
-        ' Fields are compared in the fixed order below, each as the passed position against this
+        ' Fields are compared in the fixed order below, each as this position against the passed
         ' one, and the first nonzero result is returned; transactions and OptionChainLastUpdated
         ' never take part.
         Try
@@ -131,231 +131,231 @@ Public Class CPosition
             oPos = CType(oObject, IPosition)
 
             ' manager
-            nComp = oPos.ManagerID.CompareTo(msManagerID)
+            nComp = msManagerID.CompareTo(oPos.ManagerID)
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' account name
-            nComp = oPos.AccountName.CompareTo(msAccountName)
+            nComp = msAccountName.CompareTo(oPos.AccountName)
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' aggregate quantity
-            nComp = oPos.AggregateQuantity.CompareTo(mfAggregateQuantity)
+            nComp = mfAggregateQuantity.CompareTo(oPos.AggregateQuantity)
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' bar entry date
-            nComp = (oPos.BarEntryDate.CompareTo(mdBarEntryDate))
+            nComp = (mdBarEntryDate.CompareTo(oPos.BarEntryDate))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' bar exit date
-            nComp = (oPos.BarExitDate.CompareTo(mdBarExitDate))
+            nComp = (mdBarExitDate.CompareTo(oPos.BarExitDate))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' bars in trade
-            nComp = (oPos.BarsInTrade.CompareTo(mnBarsInTrade))
+            nComp = (mnBarsInTrade.CompareTo(oPos.BarsInTrade))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' closeable quantity
-            nComp = (oPos.CloseableQuantity.CompareTo(mfCloseableQuantity))
+            nComp = (mfCloseableQuantity.CompareTo(oPos.CloseableQuantity))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' chart
-            nComp = (oPos.Compression.CompareTo(mnCompression))
+            nComp = (mnCompression.CompareTo(oPos.Compression))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' country
-            nComp = (oPos.Country.CompareTo(msCountry))
+            nComp = (msCountry.CompareTo(oPos.Country))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' current commission
-            nComp = (oPos.CurrentCommission.CompareTo(mdCurrentCommission))
+            nComp = (mdCurrentCommission.CompareTo(oPos.CurrentCommission))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' current p/l
-            nComp = (oPos.CurrentPL.CompareTo(mdCurrentPL))
+            nComp = (mdCurrentPL.CompareTo(oPos.CurrentPL))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' current p/l percent
-            nComp = (oPos.CurrentPLPercent.CompareTo(mdCurrentPLPercent))
+            nComp = (mdCurrentPLPercent.CompareTo(oPos.CurrentPLPercent))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' investment
-            nComp = (oPos.Investment.CompareTo(mdInvestment))
+            nComp = (mdInvestment.CompareTo(oPos.Investment))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' entry date
-            nComp = (oPos.EntryDate.CompareTo(mdEntryDate))
+            nComp = (mdEntryDate.CompareTo(oPos.EntryDate))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' entry price
-            nComp = (oPos.EntryPrice.CompareTo(mdEntryPrice))
+            nComp = (mdEntryPrice.CompareTo(oPos.EntryPrice))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' exchange
-            nComp = (oPos.Exchange.CompareTo(msExchange))
+            nComp = (msExchange.CompareTo(oPos.Exchange))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' exit date
-            nComp = (oPos.ExitDate.CompareTo(mdExitDate))
+            nComp = (mdExitDate.CompareTo(oPos.ExitDate))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' exit price
-            nComp = (oPos.ExitPrice.CompareTo(mdExitPrice))
+            nComp = (mdExitPrice.CompareTo(oPos.ExitPrice))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' last price
-            nComp = (oPos.LastPrice.CompareTo(mdLastPrice))
+            nComp = (mdLastPrice.CompareTo(oPos.LastPrice))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' margin
-            nComp = (oPos.Margin.CompareTo(mdMargin))
+            nComp = (mdMargin.CompareTo(oPos.Margin))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' memo
-            nComp = (oPos.Memo.CompareTo(msMemo))
+            nComp = (msMemo.CompareTo(oPos.Memo))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' method
-            nComp = (oPos.Advisor.CompareTo(mnAdvisor))
+            nComp = (mnAdvisor.CompareTo(oPos.Advisor))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' pending buy quantity
-            nComp = (oPos.PendingBuyQuantity.CompareTo(mfPendingBuyQuantity))
+            nComp = (mfPendingBuyQuantity.CompareTo(oPos.PendingBuyQuantity))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' pending sell quantity
-            nComp = (oPos.PendingSellQuantity.CompareTo(mfPendingSellQuantity))
+            nComp = (mfPendingSellQuantity.CompareTo(oPos.PendingSellQuantity))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' periodicity
-            nComp = (oPos.Periodicity.CompareTo(mnPeriodicity))
+            nComp = (mnPeriodicity.CompareTo(oPos.Periodicity))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' price factor
-            nComp = (oPos.PriceFactor.CompareTo(mdPriceFactor))
+            nComp = (mdPriceFactor.CompareTo(oPos.PriceFactor))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' realized p/l
-            nComp = (oPos.RealizedPL.CompareTo(mdRealizedPL))
+            nComp = (mdRealizedPL.CompareTo(oPos.RealizedPL))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' symbol
-            nComp = (oPos.Symbol.CompareTo(msSymbol))
+            nComp = (msSymbol.CompareTo(oPos.Symbol))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' symbol type
-            nComp = (oPos.SymbolType.CompareTo(mnSymbolType))
+            nComp = (mnSymbolType.CompareTo(oPos.SymbolType))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' underlyer country
-            nComp = (oPos.UnderlyerCountry.CompareTo(msUnderlyerCountry))
+            nComp = (msUnderlyerCountry.CompareTo(oPos.UnderlyerCountry))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' underlyer exchange
-            nComp = (oPos.UnderlyerExchange.CompareTo(msUnderlyerExchange))
+            nComp = (msUnderlyerExchange.CompareTo(oPos.UnderlyerExchange))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' underlyer symbol
-            nComp = (oPos.UnderlyerSymbol.CompareTo(msUnderlyerSymbol))
+            nComp = (msUnderlyerSymbol.CompareTo(oPos.UnderlyerSymbol))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
             End If
 
             ' underlyer symbol type
-            nComp = (oPos.UnderlyerSymbolType.CompareTo(mnUnderlyerSymbolType))
+            nComp = (mnUnderlyerSymbolType.CompareTo(oPos.UnderlyerSymbolType))
             If nComp <> 0 Then
                 CompareTo = nComp
                 Exit Function
@@ -364,15 +364,15 @@ Public Class CPosition
             ' option if present
             If oPos.OptionContract Is Nothing = False AndAlso moOption Is Nothing = False Then
                 ' Option contracts are compared only when both positions have one.
-                nComp = (oPos.OptionContract.CompareTo(moOption))
+                nComp = (moOption.CompareTo(oPos.OptionContract))
                 If nComp <> 0 Then
                     CompareTo = nComp
                     Exit Function
                 End If
             End If
-            ' If exactly one side has an option contract the result is -1, whichever side it is.
+            ' If exactly one side has an option contract, the side without one sorts first.
             If (oPos.OptionContract Is Nothing = False AndAlso moOption Is Nothing = True) OrElse (moOption Is Nothing = False AndAlso oPos.OptionContract Is Nothing = True) Then
-                nComp = -1
+                nComp = If(moOption Is Nothing, -1, 1)
             End If
 
             ' When neither side has an option this is the result of the last field comparison, 0
@@ -643,6 +643,7 @@ Public Class CPosition
             ' The count written by ToBinary controls how many transactions are read; a count of 0
             ' skips the loop.
             nTransCount = oReader.ReadInt32
+            ReDim matTransactions(-1)
             For nIndex = 0 To nTransCount - 1
                 sTrans.sOrderNumber = CBinaryUtils.StringFromBinary(oReader)
                 sTrans.dTransDate = Date.FromOADate(oReader.ReadDouble)
@@ -669,9 +670,8 @@ Public Class CPosition
                     mdExitDate = sTrans.dTransDate
                 End If
 
-                ' Loaded transactions are appended to whatever the array already holds and are
-                ' re-sorted, so load into a fresh position; blank-order-number entries can also be
-                ' shifted by one second here.
+                ' Loaded transactions are added to the array cleared above and re-sorted;
+                ' blank-order-number entries can be shifted by one second here.
                 IPosition_AddTransaction(sTrans.sOrderNumber, sTrans.dTransDate, sTrans.nOrderAction, sTrans.nOrderType, sTrans.bMultiLeg, sTrans.fQuantity, sTrans.dPrice, sTrans.dCommission, sTrans.dFees, sTrans.dAmount)
             Next nIndex
 
@@ -771,9 +771,9 @@ Public Class CPosition
 
         Dim typeTransaction As IPosition.TypePositionTransaction
 
-        ' bMultiLeg and dFees are not parameters, so an edited transaction always has bMultiLeg
-        ' False and dFees 0.
-        typeTransaction = New IPosition.TypePositionTransaction
+        ' bMultiLeg and dFees are not parameters, so an edited transaction keeps its existing
+        ' bMultiLeg and dFees values.
+        typeTransaction = matTransactions(nTransNumber)
 
         If sOrderNumber Is Nothing = True Then
             typeTransaction.sOrderNumber = ""
