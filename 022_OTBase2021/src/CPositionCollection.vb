@@ -65,7 +65,7 @@ Public Class CPositionCollection
         Try
             oRet = (From IPositionManager In mcolPositions.Values
                 Where StrComp(IPositionManager.ID, sID) = 0
-                Select IPositionManager)
+                Select IPositionManager).ToList()
         Finally
             moPositionsLock.ExitReadLock()
         End Try
@@ -220,7 +220,7 @@ Public Class CPositionCollection
             Try
                 oRetArr = (From IPositionManager In mcolPositions.Values
                     Where StrComp(IPositionManager.ID, sID) = 0
-                    Select IPositionManager)
+                    Select IPositionManager).ToList()
             Finally
                 moPositionsLock.ExitReadLock()
             End Try
