@@ -42,7 +42,7 @@ Partial Public Class CPositionInfo
     Private mfPairWt2 As Single
 
     ''' <summary>
-    ''' Copies fields one by one through the property setters. IVActual and the four pair fields are
+    ''' Copies fields one by one through the property setters. The four pair fields are
     ''' not set here, so the copy holds zero for them. Contract is assigned as a reference, so both
     ''' objects point at the same option contract.
     ''' </summary>
@@ -68,6 +68,7 @@ Partial Public Class CPositionInfo
                 .Bid = mfBid,
                 .Last = mfLast,
                 .Volume = mfVolume,
+                .IVActual = mfIV,
                 .Margin = mdMargin,
                 .Contract = moContract,
                 .TheoValueAdjustment = mfTheoValueAdjustment,
