@@ -76,8 +76,9 @@ Public Structure TypeBarInfo
             nRet = CompareDates(dDate, tBar.dDate)
             If nRet <> 0 Then Return nRet
 
-            ' Dates equal to the second fall through to an exact comparison of all six quote
-            ' fields.
+            ' When bQuotes is set, dates equal to the second fall through to an exact comparison
+            ' of all six quote fields.
+            If Not bQuotes Then Return 0
             Return tQuote.CompareTo(tBar.tQuote)
 
 
@@ -479,7 +480,7 @@ Public Structure TypeHotStrategyFinderSettings
 
             Select Case True
                 ' When both are set, String.CompareTo uses the current culture. Both Nothing
-                ' counts as equal. Exactly one Nothing gives -1 whichever side it is on.
+                ' counts as equal. A Nothing side sorts before a side that is set.
                 Case sRankBy IsNot Nothing And tSettings.sRankBy IsNot Nothing
                     nRet = sRankBy.CompareTo(tSettings.sRankBy)
                 Case sRankBy Is Nothing And tSettings.sRankBy Is Nothing
@@ -487,7 +488,7 @@ Public Structure TypeHotStrategyFinderSettings
                 Case sRankBy Is Nothing And tSettings.sRankBy IsNot Nothing
                     nRet = -1
                 Case sRankBy IsNot Nothing And tSettings.sRankBy Is Nothing
-                    nRet = -1
+                    nRet = 1
             End Select
             If nRet <> 0 Then Return nRet
 
