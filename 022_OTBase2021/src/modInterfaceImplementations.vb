@@ -47,6 +47,7 @@ Public Class CConditionManager
 
 			' we only need to resolve a new condition index if the condition string is not empty
 			If ((Not sCondition Is Nothing) AndAlso (sCondition.Length > 0)) Then
+				mnConditionIndex = -1
 				msCondition = sCondition
 				' now that the string is filled, fill in the index for this filter
 				mnConditionIndex = GetConditionIndex()
@@ -184,6 +185,14 @@ Public Class CConditionManager
 					.Execute()
 				End With
 
+				If Not mcolConditions Is Nothing Then
+					Dim nPos As Integer = mcolConditions.IndexOfValue(msCondition)
+					Do While nPos >= 0
+						mcolConditions.RemoveAt(nPos)
+						nPos = mcolConditions.IndexOfValue(msCondition)
+					Loop
+				End If
+
 				DeleteConditionInfo = True
 
 			End If
@@ -196,7 +205,7 @@ Public Class CConditionManager
 
 
 	''' <summary>
-	''' Holds -1 after SetCondition received Nothing or "".
+	''' Holds -1 after SetCondition received Nothing or "", or when its lookup did not complete.
 	''' </summary>
 	ReadOnly Property ConditionIndex() As Integer
 		' returns the ConditionIndex of the current condition.
@@ -324,13 +333,13 @@ Public Class COption
 			If i <> 0 Then Return i
 			i = oOption.ExpirationDate.CompareTo(mdExpirationDate)
 			If i <> 0 Then Return i
-			i = oOption.OldSymbol.CompareTo(msOldSymbol)
+			i = String.Compare(oOption.OldSymbol, msOldSymbol)
 			If i <> 0 Then Return i
 			i = oOption.StrikePrice.CompareTo(mfStrikePrice)
 			If i <> 0 Then Return i
 			i = oOption.Symbol.CompareTo(msSymbol)
 			If i <> 0 Then Return i
-			i = oOption.UnderlyingSymbol.CompareTo(msUnderlyingSymbol)
+			i = String.Compare(oOption.UnderlyingSymbol, msUnderlyingSymbol)
 			If i <> 0 Then Return i
 			i = oOption.Unit.CompareTo(mnUnit)
 			Return i
