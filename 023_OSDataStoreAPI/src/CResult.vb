@@ -339,9 +339,19 @@ Friend Class CResult
 			Call oQueryDef.Execute(RecordsetOptionEnum.dbFailOnError)
 		Next 
 		
+		' Rows left over from a longer array saved earlier are removed, so LoadFloatArray stops
+		' at the new length.
+		nIndex = afValues.Length
+		mrsData.Seek("=", msUniqueID, msSymbol, msCountry, msExchange, mnSymbolType, nPeriodicity, nCompression, dDate, sItem, nIndex, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value)
+		Do While Not mrsData.NoMatch
+			mrsData.Delete()
+			nIndex = nIndex + 1
+			mrsData.Seek("=", msUniqueID, msSymbol, msCountry, msExchange, mnSymbolType, nPeriodicity, nCompression, dDate, sItem, nIndex, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value)
+		Loop
+		
 		' Runs only if every element was written. A failure part way leaves the earlier rows
 		' written and the cache unchanged.
-		moResultsMgr.Cache.UpdateItem(MakeKey(sItem, nPeriodicity, nCompression, dDate), CType(afValue, System.Array))
+		moResultsMgr.Cache.UpdateItem(MakeKey(sItem, nPeriodicity, nCompression, dDate), CType(afValues, System.Array))
 	End Sub
 	
 	Public Overrides Function LoadResults(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByVal dDate As Date, ByVal sItem As String, ByRef atResults() As TypeResult) As Integer
@@ -442,7 +452,7 @@ Friend Class CResult
 		mrsData.Fields("DataBlob").Value = abyData
 		mrsData.Update(UpdateTypeEnum.dbUpdateRegular, False)
 		
-		moResultsMgr.Cache.UpdateItem(MakeKey(sItem, nPeriodicity, nCompression, dDate), CType(abyData, System.Array))
+		moResultsMgr.Cache.UpdateItem(MakeKey(sItem, nPeriodicity, nCompression, dDate), CType(abyData?.Clone(), System.Array))
 	End Sub
 	
 	Public Overrides Sub DeleteAll()
