@@ -457,14 +457,16 @@ Public Class CResultSymbolMgr
             End If
 
 
-            ' With dbFailOnError a failed delete rolls back and throws. The throw skips the
-            ' link removal below.
-            moDBResults.Execute(sSQL, DAO.RecordsetOptionEnum.dbFailOnError)
-
-            DAODeleteTable(moDBResults, "FocusList")
-            If bDynamicScanSymbolsExist Then
-                DAODeleteTable(moDBResults, "DynamicScanSymbols")
-            End If
+            ' With dbFailOnError a failed delete rolls back and throws. The links are
+            ' still removed below.
+            Try
+                moDBResults.Execute(sSQL, DAO.RecordsetOptionEnum.dbFailOnError)
+            Finally
+                DAODeleteTable(moDBResults, "FocusList")
+                If bDynamicScanSymbolsExist Then
+                    DAODeleteTable(moDBResults, "DynamicScanSymbols")
+                End If
+            End Try
         Catch exc As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcStack)
             modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcStack, False)
         End Try
@@ -516,13 +518,15 @@ Public Class CResultSymbolMgr
                 & " WHERE (NOT (" & sKeepFilter & ")) OR [" & sTable & "].[Symbol] IS NULL"
 
             ' Delete multiple symbols at once
-            moDBResults.Execute(sSQL, DAO.RecordsetOptionEnum.dbFailOnError)
-
-            ' Only a link created by this call is removed. A table that was already there is
-            ' left in place.
-            If bTempTableCreated Then
-                DAODeleteTable(moDBResults, sTable)
-            End If
+            Try
+                moDBResults.Execute(sSQL, DAO.RecordsetOptionEnum.dbFailOnError)
+            Finally
+                ' Only a link created by this call is removed. A table that was already there is
+                ' left in place.
+                If bTempTableCreated Then
+                    DAODeleteTable(moDBResults, sTable)
+                End If
+            End Try
         Catch exc As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcStack)
             modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcStack, False)
         End Try
