@@ -168,10 +168,13 @@ Public Class CResultsMgr
                 "ON [" & sResultsTable & "].[Symbol] = [FocusList].[Symbol] " & _
                 "WHERE [FocusList].[Symbol] IS NULL"
 
-            moDBResults.Execute(sSQL)
-            If bResultsJustAdded Then
-                Call DAODeleteTable(moDBResults, "FocusList")
-            End If
+            Try
+                moDBResults.Execute(sSQL)
+            Finally
+                If bResultsJustAdded Then
+                    Call DAODeleteTable(moDBResults, "FocusList")
+                End If
+            End Try
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sErrStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrStack, False)
@@ -212,10 +215,13 @@ Public Class CResultsMgr
                 "FROM [" & sResultsTable & "] LEFT JOIN [" & sDBOTable & "] ON [" & sResultsTable & "].[Symbol] = [" & sDBOTable & "].[Symbol] " & _
                 "WHERE NOT (" & sKeepFilter & ") OR [" & sDBOTable & "].[Symbol] IS NULL"
 
-            moDBResults.Execute(sSQL)
-            If bResultsJustAdded Then
-                Call DAODeleteTable(moDBResults, sDBOTable)
-            End If
+            Try
+                moDBResults.Execute(sSQL)
+            Finally
+                If bResultsJustAdded Then
+                    Call DAODeleteTable(moDBResults, sDBOTable)
+                End If
+            End Try
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sErrStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrStack, False)
@@ -268,12 +274,14 @@ Public Class CResultsMgr
 
             dbResults = goDBEngine.OpenDatabase(sResultsPath)
 
-            If DAOTableExists(dbResults, sResultTable) Then
-                sSql = "DROP TABLE [" & sResultTable & "]"
-                dbResults.Execute(sSql)
-            End If
-
-            dbResults.Close()
+            Try
+                If DAOTableExists(dbResults, sResultTable) Then
+                    sSql = "DROP TABLE [" & sResultTable & "]"
+                    dbResults.Execute(sSql)
+                End If
+            Finally
+                dbResults.Close()
+            End Try
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sErrStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrStack, False)
         End Try
@@ -447,7 +455,7 @@ Public Class CResultsMgr
 ErrHandler:
         Log("CResultsMgr SetUpQueryDefs" & nCode)
         Log("CResultsMgr SetUpQueryDefs sTableName" & sTableName)
-        Log("CResultsMgr SetUpQueryDefs QueryDef Name" & moDBResults.QueryDefs(lIndex).Name)
+        If lIndex < moDBResults.QueryDefs.Count Then Log("CResultsMgr SetUpQueryDefs QueryDef Name" & moDBResults.QueryDefs(lIndex).Name)
         Log("CResultsMgr SetUpQueryDefs " & moDBResults.Name)
         Log("CResultsMgr SetUpQueryDefs " & lIndex)
 
