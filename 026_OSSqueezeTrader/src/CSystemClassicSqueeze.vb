@@ -36,10 +36,11 @@ Public Class CSystemClassicSqueeze
     End Sub
 
     ''' <summary>
-    ''' Largest lookback among the parameters. With defaults it is max(20, 120, 20, 20) = 120.
+    ''' Largest lookback among the parameters, with ATR Periods and ATR Lookback counted together.
+    ''' With defaults it is max(20, 120 + 20, 20) = 140.
     ''' </summary>
     Public Overrides Function WarmupPeriod(ByRef afMaxParm() As Single) As Integer
-        Return Math.Max(Math.Max(ParameterValue(0), ParameterValue(2)), Math.Max(ParameterValue(3), ParameterValue(5)))
+        Return Math.Max(Math.Max(ParameterValue(0), ParameterValue(2) + ParameterValue(3)), ParameterValue(5))
 
     End Function
 
