@@ -155,8 +155,8 @@ Public Class CDBTrailingStop
 
                 tExitInfo.fCurrentLossLevel = tExitInfo.fNextLossLevel
 
-                ' For shorts, a high at or above the level exits.
-                If afHigh(x) >= tExitInfo.fCurrentLossLevel Then
+                ' For shorts, a high at or above the level exits. A level of 0 means no box yet.
+                If tExitInfo.fCurrentLossLevel > 0 AndAlso afHigh(x) >= tExitInfo.fCurrentLossLevel Then
                     tExitInfo.nExitBar = x
                     tExitInfo.nSigExit = enuStops.enuStopTrailPivot
                     Exit Sub
@@ -209,7 +209,8 @@ Public Class CDBTrailingStop
         Dim x As Integer
 
         ' Entries on bar 0 are skipped, matching CalculateExit, which gives no stop there.
-        Do While bFound And lEntry > 0
+        Do While bFound
+          If lEntry > 0 Then
             ' ****************************************************
             ' Get the current fStopValue
             ' ****************************************************
@@ -318,6 +319,8 @@ Public Class CDBTrailingStop
 
             End If
 
+
+          End If
 
             ' ****************************************************
             ' Get the next entry/exit
