@@ -282,7 +282,7 @@ Public Class CMultiLines
 
 
         'If any are Nothing or ean
-        If (mnNumLines <= 0) Or (mnNumLines <= nHandle) Then Return -1
+        If (nHandle < 0) Or (mnNumLines <= 0) Or (mnNumLines <= nHandle) Then Return -1
 
         'retrieve data
         anX = CType(manX(nHandle).Clone, Integer())
@@ -689,11 +689,11 @@ Public Class CMultiLines
         Dim n As Integer
         Dim nSt As Integer = nStart
 
-        Dim ms As New MemoryStream(oDYObj), reader As New BinaryReader(ms)
+        Dim ms As New MemoryStream(If(oDYObj, New Byte() {})), reader As New BinaryReader(ms)
 
         Try
             'Size set for number of lines(1) + Line data
-            If oDYObj Is Nothing Or oDYObj.Length < 1 Then
+            If oDYObj Is Nothing OrElse oDYObj.Length < 1 Then
                 bError = True
             Else
                 nNumLines = CShort(0 - reader.ReadInt16)
@@ -741,7 +741,7 @@ Public Class CMultiLines
 
 
                 'read Strings
-                nNumStrings = CInt(reader.ReadInt16)
+                If Not bError Then nNumStrings = CInt(reader.ReadInt16)
                 n = nNumStrings - 1
                 nSt += 1
 
