@@ -504,6 +504,12 @@ Public Class CTrendline
         ' We are done! The line is valid if enough pivots were found
         '
         mnNumPivots = lCount
+        ' Keep the fitted pivots as the touches, oldest first.
+        manTouches.Clear()
+        For nCount = lCount - 1 To 0 Step -1
+            manTouches.Add(lLags(nCount))
+        Next
+        mnNumTouches = lCount
         ' The oldest kept pivot, since lLags runs newest first.
         mnNdxFirst = lLags(lCount - 1)    ' this is now the first rec
         mnNdxFirstFound = mnNdxFirst
