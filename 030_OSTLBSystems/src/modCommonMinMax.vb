@@ -68,7 +68,7 @@ Public Module modCommonMinMax
 				Else
 					If (afDataHi(nPrevRecord) = fStartMaxima) Then
 						If (nTempDI = -1) Then
-							nTempDI = nPrevRecord - 1
+							nTempDI = nFlatEndMaxima
 						End If
 						afDataHi(nPrevRecord) = FLT_FLOOR
 						
@@ -147,7 +147,7 @@ Public Module modCommonMinMax
 				Else
 					If (afDataLo(nPrevRecord) = fStartMinima) Then
 						If (nTempDI = -1) Then
-							nTempDI = nPrevRecord - 1
+							nTempDI = nFlatEndMinima
 						End If
 						afDataLo(nPrevRecord) = FLT_FLOOR
 						
