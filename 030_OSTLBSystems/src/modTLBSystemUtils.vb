@@ -202,9 +202,10 @@ Public Module modTLBSystemUtils
         tSdLn.oBlob = CPatternTrendlines.CBlob.DecodeBlob(tResult.anBlobData, tSdLn.tKey.nStartRec, _
                                                           tSdLn.tKey.nEndRec, oDP.NumRec)
         bErr = bErr Or DirectCast(tSdLn.oBlob, CPatternTrendlines.CBlob).bHasError
-        ' On a rebuild or decode error the function ends without a Return, so VB yields 0. The
-        ' filters compare that 0 like any other line value.
+        ' On a rebuild or decode error the function returns NaN. Every filter comparison with NaN
+        ' is False, so the result is dropped.
         If bErr Then
+            Return Single.NaN
         Else
             nStartIndex = tSdLn.tKey.nStartRec
             dB = afInd(nStartIndex)
