@@ -38,6 +38,8 @@ Partial Public Class CGeneticAlgorithm
 
             'Create a new connection
             oConn = New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & msPath)
+            Try
+
             oConn.Open()
 
             'Build table name
@@ -75,6 +77,12 @@ Partial Public Class CGeneticAlgorithm
             oConn.Close()
             oConn.Dispose()
             oConn = Nothing
+
+            Finally
+                If Not oConn Is Nothing Then
+                    oConn.Dispose()
+                End If
+            End Try
 
         Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), e)
             'Critical error.
@@ -331,6 +339,8 @@ Partial Public Class CGeneticAlgorithm
             adt = oConn.GetDataTable(sSQL, sTable)
 
             If adt Is Nothing Then
+                oConn.Close()
+                oConn.Dispose()
                 Return
             End If
 
