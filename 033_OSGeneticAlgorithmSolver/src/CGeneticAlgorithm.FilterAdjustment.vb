@@ -314,7 +314,7 @@ Partial Public Class CGeneticAlgorithm
 					anNumRules(nIteration) = r.Rows(nII)("RulesFound")
 				Next nII
 			End If
-			r.Dispose()
+			If r IsNot Nothing Then r.Dispose()
 			r = Nothing
 			cn.Close()
 			cn.Dispose()
@@ -422,7 +422,7 @@ Partial Public Class CGeneticAlgorithm
                         mlistSymbols.Add(sSymbol, nID)
                     Next i
                 End If
-                r.Dispose()
+                If r IsNot Nothing Then r.Dispose()
                 r = Nothing
             End If
 
@@ -441,7 +441,7 @@ Partial Public Class CGeneticAlgorithm
                         mlistGroups.Add(sGroup, nID)
                     Next i
                 End If
-                r.Dispose()
+                If r IsNot Nothing Then r.Dispose()
                 r = Nothing
             End If
 
