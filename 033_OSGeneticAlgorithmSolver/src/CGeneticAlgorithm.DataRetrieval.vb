@@ -14,8 +14,9 @@ Partial Public Class CGeneticAlgorithm
     Public Function GetRuleDataSamples(ByVal nRule As Integer, ByVal bLong As Boolean, ByVal anSigTypes() As Integer, ByVal bDynamic As Boolean, ByVal dStartDate As Date, ByVal dEndDate As Date, ByRef dsResults As DataSet) As DataTable
         Dim sFunc As String = String.Empty
 
+        Dim conDailyInfo As OSUtility.CADOConnection = Nothing
         Try
-            Dim conDailyInfo As New OSUtility.CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & msPath)
+            conDailyInfo = New OSUtility.CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & msPath)
             Dim dtRules As Data.DataTable
             Dim dtSamples As DataTable
             Dim sRules As String = msName & "_Rules-" & If(bLong, "L", "S")
@@ -90,7 +91,7 @@ Partial Public Class CGeneticAlgorithm
             Next
 
             ' Drops the trailing " And " (five characters) left by the last condition.
-            sWhere = sWhere.Substring(0, sWhere.Length - 5)
+            If sWhere.Length > 0 Then sWhere = sWhere.Substring(0, sWhere.Length - 5)
 
             sSQL = "SELECT Symbol, [Date], BarsInTrade" & sSuffix & " As BarsInTrade, " &
                 "Profit" & sSuffix & " As Profit, " &
@@ -100,7 +101,7 @@ Partial Public Class CGeneticAlgorithm
                 "Excursion" & sSuffix & " As Excursion " &
                 "FROM [" & msName & DATA_TABLE & "] " &
                 "WHERE ([SignalType] = 0 Or [SignalType] = " & If(bLong, enuAISignalType.enuLong, enuAISignalType.enuShort) & ") And " &
-                "Filter" & sSuffix & " = True And " & sWhere
+                "Filter" & sSuffix & " = True" & If(sWhere.Length > 0, " And " & sWhere, "")
 
             ' In dynamic mode a sample is returned only if its target date for this side falls
             ' before dEndDate and its own date is on or after dStartDate.
@@ -126,6 +127,7 @@ Partial Public Class CGeneticAlgorithm
 
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sFunc)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sFunc, False)
+            If conDailyInfo IsNot Nothing Then conDailyInfo.Dispose()
         End Try
 
     End Function
@@ -190,11 +192,11 @@ Partial Public Class CGeneticAlgorithm
                                    ByVal bGetAllSamples As Boolean) As Integer
         Dim sFunc As String = String.Empty
 
+        Dim conData As OleDb.OleDbConnection = Nothing
+        Dim cmdData As OleDb.OleDbCommand = Nothing
         Try
             Dim sSQL As String = ""
             Dim sData As String
-            Dim conData As OleDb.OleDbConnection
-            Dim cmdData As OleDb.OleDbCommand
             Dim nStartDate As Integer
             Dim nCount As Integer
             Dim bLong As Boolean = False
@@ -237,6 +239,8 @@ Partial Public Class CGeneticAlgorithm
 
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sFunc)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sFunc, False)
+            If cmdData IsNot Nothing Then cmdData.Dispose()
+            If conData IsNot Nothing Then conData.Dispose()
         End Try
 
     End Function
@@ -357,7 +361,7 @@ Partial Public Class CGeneticAlgorithm
                 '***********
                 'SYMBOLS TABLE
                 '***********
-                If nCount > 0 Then
+                If nCount >= 0 Then
                     sSymbol = asInfo(0, 0)
                     'Update symbol list if necessary
                     If Not mlistSymbols.ContainsKey(sSymbol) Then
@@ -415,8 +419,9 @@ Partial Public Class CGeneticAlgorithm
     Public Sub GetDataTables(ByRef adtRulesL() As DataTable, ByRef adtRulesS() As DataTable, ByRef dtInfoL As DataTable, ByRef dtInfoS As DataTable, ByRef dtGridL As DataTable, ByRef dtGridS As DataTable, ByRef dtStatsL As DataTable, ByRef dtStatsS As DataTable, ByRef dtDisabledGenesL As DataTable, ByRef dtDisabledGenesS As DataTable, ByRef dtSymbols As DataTable, ByRef dtGroups As DataTable)
 
         Dim sFunc As String = String.Empty
+        Dim conDB As OSUtility.CADOConnection = Nothing
         Try
-            Dim conDB As New OSUtility.CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & msPath)
+            conDB = New OSUtility.CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & msPath)
 
             Dim sSQL As String
             Dim bLong As Boolean
@@ -525,6 +530,7 @@ Partial Public Class CGeneticAlgorithm
 
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sFunc)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sFunc, False)
+            If conDB IsNot Nothing Then conDB.Dispose()
         End Try
 
     End Sub
