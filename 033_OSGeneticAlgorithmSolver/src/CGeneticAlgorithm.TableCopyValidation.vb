@@ -205,6 +205,7 @@ Partial Public Class CGeneticAlgorithm
         Const sPROC_NAME As String = "ValidateGATables"
 
         Dim sNativeStack As String = String.Empty
+        Dim cn As OSUtility.CADOConnection = Nothing
         Try
             Dim bIsOK As Boolean
             Dim bHasL As Boolean
@@ -212,7 +213,6 @@ Partial Public Class CGeneticAlgorithm
             Dim bHasL_Grid As Boolean
             Dim bHasS_Grid As Boolean
             Dim bDynamic As Boolean
-            Dim cn As OSUtility.CADOConnection
             Dim i As Integer, nLen As Integer
 
             ' Every check is chained with AndAlso, so after the first failure the remaining checks
@@ -466,9 +466,11 @@ Partial Public Class CGeneticAlgorithm
                     AndAlso cn.NumFieldCheck(msName & SHORT_INFO_TABLE, nLen)
             End If
 
-            ' The connection is closed only when every check completes without throwing.
+            ' The connection is closed here when every check completes without throwing, and is
+            ' otherwise disposed in the Finally block.
             cn.Close()
             cn.Dispose()
+            cn = Nothing
 
             If bIsOK = False Then
                 ' Err.Raise throws inside the Try. The schema error therefore goes through the
@@ -478,6 +480,11 @@ Partial Public Class CGeneticAlgorithm
             End If
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, False)
+        Finally
+            If Not (cn Is Nothing) Then
+                cn.Dispose()
+                cn = Nothing
+            End If
         End Try
     End Sub
 
