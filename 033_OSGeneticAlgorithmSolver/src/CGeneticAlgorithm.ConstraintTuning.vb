@@ -94,7 +94,7 @@ Partial Public Class CGeneticAlgorithm
             ' Upload failures are swallowed so the local tracking save below still runs.
             Try
                 CGAServer.SaveInputStatsToServer(mnAutoInputs_SaveToTable, nRunID, veInputsAll, bLong, IO.Path.GetFileNameWithoutExtension(msPath), sPeriody, mnFitnessType.ToString, "", mnConstraintMinHits, mfConstraintMinProfit,
-                                                 mfConstraintMinHitRate, dtStartDate, dtEndDate, mlistSymbols.Count, nNumIterations, adDates.Count, nNumRules, AddressOf Me.DisplayStatus)
+                                                 mfConstraintMinHitRate, dtStartDate, dtEndDate, mlistSymbols.Count, nNumIterations, If(adDates Is Nothing, 0, adDates.Count), nNumRules, AddressOf Me.DisplayStatus)
             Catch ex As Exception
             End Try
 
@@ -123,8 +123,8 @@ Partial Public Class CGeneticAlgorithm
                                                               mnConstraintMinNumActiveGenes, mnDiscretization)
 
                             Call CalculateFitnessByIndividual(oChrom, Nothing, False, True, False, nRevisedFailedHits,
-                                                             oDataSetAll, nNumGenes, mnECMaxPositions, True, adDates(0),
-                                                             adDates(adDates.Length - 1))
+                                                             oDataSetAll, nNumGenes, mnECMaxPositions, True, dtStartDate,
+                                                             dtEndDate)
                         Else
                             oChrom = Nothing
                         End If
