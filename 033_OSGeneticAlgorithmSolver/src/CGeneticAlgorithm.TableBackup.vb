@@ -128,11 +128,19 @@ Partial Public Class CGeneticAlgorithm
                   bFound = CopyTable(oConn, msName & CGeneticAlgorithm.LONG_RULES_TABLE & If(nRole > 1, nRole.ToString(), ""), msName & CGeneticAlgorithm.LONG_RULES_TABLE & If(nRole > 1, nRole.ToString(), "") & "_Copy", True)
                   nRole = nRole + 1
                Loop While bFound
+               nRole = nRole - 1
+               While DeleteTable(msName & CGeneticAlgorithm.LONG_RULES_TABLE & If(nRole > 1, nRole.ToString(), "") & "_Copy")
+                  nRole = nRole + 1
+               End While
                nRole = 1
                Do
                   bFound = CopyTable(oConn, msName & CGeneticAlgorithm.SHORT_RULES_TABLE & If(nRole > 1, nRole.ToString(), ""), msName & CGeneticAlgorithm.SHORT_RULES_TABLE & If(nRole > 1, nRole.ToString(), "") & "_Copy", True)
                   nRole = nRole + 1
                Loop While bFound
+               nRole = nRole - 1
+               While DeleteTable(msName & CGeneticAlgorithm.SHORT_RULES_TABLE & If(nRole > 1, nRole.ToString(), "") & "_Copy")
+                  nRole = nRole + 1
+               End While
             End If
             oConn.Close()
          End Using
@@ -156,7 +164,7 @@ Partial Public Class CGeneticAlgorithm
 
          Using oConn As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & msPath)
             oConn.Open()
-            If bGenes Then
+            If bGenes AndAlso oConn.TableExists(msName & "_GAGenes_Copy") Then
                ' The live table is dropped and recreated, so the copy below inserts into the
                ' schema from CreateGAGenesTable rather than copying the backup's schema.
                sSQL = "DROP TABLE [" & modDBUtils.SQLFixup(msName & CGeneticAlgorithm.GENES_TABLE) & "]"
