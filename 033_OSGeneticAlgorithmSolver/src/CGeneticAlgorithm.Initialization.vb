@@ -204,7 +204,7 @@ Partial Public Class CGeneticAlgorithm
 
 			' Only keys whose value differs from the baseline are written, so unchanged
 			' options keep their existing text in the file.
-			If mfGeneReduction_MinDeltaFitnessPerc <> oDefaultGA.mfGeneReduction_MinDeltaFitnessPerc Then CIni.SaveStringToIni(sINIPath, "InputReduction", "MinDeltaFitnessPercent", CInt(mfGeneReduction_MinDeltaFitnessPerc * 100).ToString)
+			If mfGeneReduction_MinDeltaFitnessPerc <> oDefaultGA.mfGeneReduction_MinDeltaFitnessPerc Then CIni.SaveStringToIni(sINIPath, "InputReduction", "MinDeltaFitnessPercent", (mfGeneReduction_MinDeltaFitnessPerc * 100).ToString)
 			If mbGeneReduction_Log <> oDefaultGA.mbGeneReduction_Log Then CIni.SaveStringBooleanToIni(sINIPath, "InputReduction", "Dump", mbGeneReduction_Log)
 
 			If mbAutoInputs_Log <> oDefaultGA.mbAutoInputs_Log Then CIni.SaveStringBooleanToIni(sINIPath, "AutoInputs", "DebugAutoInput", mbAutoInputs_Log)
