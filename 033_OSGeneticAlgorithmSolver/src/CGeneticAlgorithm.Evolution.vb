@@ -492,12 +492,14 @@ Partial Public Class CGeneticAlgorithm
                     rsRules.MoveNext()
                 Loop
                 rsRules.Close()
+                rsRules = Nothing
                 dbRules.Close()
                 dbRules = Nothing
             End If
 
             odb.Close()
             odb.Dispose()
+            odb = Nothing
 
             ' The divisor comes from CountRules, not from the rows summed above, so both must
             ' select the same rules for the results to be true averages.
@@ -527,6 +529,10 @@ Partial Public Class CGeneticAlgorithm
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeErrInfo)
             ' After a logged exception the function returns 0.
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbCrLf + vbCrLf & "NATIVE EXCEPTION INFO/STACK:" + vbCrLf + sNativeErrInfo, False)
+        Finally
+            If rsRules IsNot Nothing Then rsRules.Close()
+            If dbRules IsNot Nothing Then dbRules.Close()
+            If odb IsNot Nothing Then odb.Dispose()
         End Try
     End Function
 
