@@ -21,15 +21,16 @@ Partial Public Class CGeneticAlgorithm
         Const PROCEDURE As String = "CountRules"
         Dim sSQL As String = vbNullString
         Dim oRS As dao.Recordset
-        Dim oDB As dao.Database
+        Dim oDB As dao.Database = Nothing
         Dim i As Integer
         Dim bSwap As Boolean
         Dim nNumRecords As Integer = 0
         Dim sNativeExceptionInfo As String = String.Empty
+        Dim oCADOConn As CADOConnection = Nothing
 
         Try
 
-            Dim oCADOConn = New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & msPath)
+            oCADOConn = New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & msPath)
             Dim sTableName As String = SQLFixup(msName) & If(bLong, LONG_RULES_TABLE, SHORT_RULES_TABLE)
 
             oCADOConn.Open()
@@ -66,6 +67,11 @@ Partial Public Class CGeneticAlgorithm
 
         Catch Except As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
             LogError(Except, Err.Number, Err.Description, Except.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
+            If Not oDB Is Nothing Then oDB.Close()
+            If Not oCADOConn Is Nothing Then
+                oCADOConn.Close()
+                oCADOConn.Dispose()
+            End If
         End Try
 
     End Function
@@ -186,10 +192,14 @@ Partial Public Class CGeneticAlgorithm
         Next nGene
 
 
-		' At least one gene must be active here. Scanning the rarest gene's records and testing
-		' only the other genes keeps the inner loop shortest.
-		oFirstHits = oDataSet.anLookup(oGenes.Values(0), oChromosome.Genes(oGenes.Values(0)))
-		oGenes.RemoveAt(0) 'first key always has the min number of hits, no need to check those days
+		' With no active gene every record matches. Otherwise, scanning the rarest gene's records
+		' and testing only the other genes keeps the inner loop shortest.
+		If oGenes.Count = 0 Then
+			oFirstHits = New List(Of Integer)(Enumerable.Range(0, oDataSet.anDataSet(0).Length))
+		Else
+			oFirstHits = oDataSet.anLookup(oGenes.Values(0), oChromosome.Genes(oGenes.Values(0)))
+			oGenes.RemoveAt(0) 'first key always has the min number of hits, no need to check those days
+		End If
 
 
 		For Each nRecordLoop As Integer In oFirstHits
