@@ -533,7 +533,7 @@ Partial Public Class CGeneticAlgorithm
         Next
 
         ' Populate array from start date to end date
-        ReDim afCurEquity(CInt(dEndDate.Subtract(dStartDate).TotalDays))
+        ReDim afCurEquity(Math.Max(1, CInt(dEndDate.Date.Subtract(dStartDate.Date).TotalDays)))
         ' Index 0 holds the starting equity, so the first visited date lands at index 1 and the
         ' curve has one more point than visited dates.
         afCurEquity(0) = fCurEquity
