@@ -384,6 +384,7 @@ Partial Public Class CGeneticAlgorithm
         If (bLong And mnRunFor = enuRunFor.enuShorts) Or (Not bLong And mnRunFor = enuRunFor.enuLongs) Then Exit Sub
 
         osConn.Open()
+        Try
 
         sTable = sUniqueID & If(bLong, LONG_INFO_TABLE, SHORT_INFO_TABLE)
         ' Only the first iteration row of each training run is read, giving one row per trained
@@ -409,9 +410,11 @@ Partial Public Class CGeneticAlgorithm
         oDT.Dispose()
         oDT = Nothing
 
+        Finally
         osConn.Close()
         osConn.Dispose()
         osConn = Nothing
+        End Try
     End Sub
 
     ''' <summary>
@@ -537,7 +540,7 @@ Partial Public Class CGeneticAlgorithm
         Try
             Dim i As Integer = 2
 
-            Dim osConn As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & msPath)
+            Using osConn As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & msPath)
             With osConn
                 .Open()
                 ' The unsuffixed table is the first block; continuations are numbered from 2.
@@ -555,6 +558,7 @@ Partial Public Class CGeneticAlgorithm
                 .Close()
                 .Dispose()
             End With
+            End Using
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, False)
@@ -622,7 +626,7 @@ Partial Public Class CGeneticAlgorithm
         Dim sNativeStack As String = String.Empty
 
         Try
-            Dim osConn As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & msPath)
+            Using osConn As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & msPath)
 
             With osConn
                 .Open()
@@ -630,6 +634,7 @@ Partial Public Class CGeneticAlgorithm
                 .Close()
                 .Dispose()
             End With
+            End Using
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, False)
