@@ -155,6 +155,7 @@ Partial Public Class CGeneticAlgorithm
             strSQL = strSQL & "Primary Key ([Rec]))"
 
             adoDatabase.Open()
+            Try
             adoDatabase.ExecuteNonQuery(strSQL)
 
             ' create additional tables if necessary for > 220 genes
@@ -182,7 +183,9 @@ Partial Public Class CGeneticAlgorithm
             Loop
 
             adoDatabase.Close()
+            Finally
             adoDatabase.Dispose()
+            End Try
 
             ' Symbols and groups tables are created only after every data table exists. A failure
             ' here propagates into this method's handler.
@@ -210,14 +213,17 @@ Partial Public Class CGeneticAlgorithm
 
         adoDatabase.Open()
 
-        ' Like the data table, this is created without a drop, so an existing _Symbols table for
-        ' this name makes it throw.
-        strSQL = "CREATE TABLE [" & msName & "_Symbols] ([ID]                 INT Not NULL, " &
-                              "[Symbol]              TEXT(255) Not NULL, Primary Key ([ID]))"
-        adoDatabase.ExecuteNonQuery(strSQL)
+        Try
+            ' Like the data table, this is created without a drop, so an existing _Symbols table for
+            ' this name makes it throw.
+            strSQL = "CREATE TABLE [" & msName & "_Symbols] ([ID]                 INT Not NULL, " &
+                                  "[Symbol]              TEXT(255) Not NULL, Primary Key ([ID]))"
+            adoDatabase.ExecuteNonQuery(strSQL)
 
-        adoDatabase.Close()
-        adoDatabase.Dispose()
+            adoDatabase.Close()
+        Finally
+            adoDatabase.Dispose()
+        End Try
 
 
     End Sub
@@ -229,13 +235,16 @@ Partial Public Class CGeneticAlgorithm
 
         adoDatabase.Open()
 
-        ' Same rule as _Symbols: an existing _Groups table makes the CREATE throw.
-        strSQL = "CREATE TABLE [" & msName & "_Groups] ([ID]                 INT Not NULL, " &
-                              "[Group]               TEXT(255) Not NULL, Primary Key ([ID]))"
-        adoDatabase.ExecuteNonQuery(strSQL)
+        Try
+            ' Same rule as _Symbols: an existing _Groups table makes the CREATE throw.
+            strSQL = "CREATE TABLE [" & msName & "_Groups] ([ID]                 INT Not NULL, " &
+                                  "[Group]               TEXT(255) Not NULL, Primary Key ([ID]))"
+            adoDatabase.ExecuteNonQuery(strSQL)
 
-        adoDatabase.Close()
-        adoDatabase.Dispose()
+            adoDatabase.Close()
+        Finally
+            adoDatabase.Dispose()
+        End Try
 
 
     End Sub
