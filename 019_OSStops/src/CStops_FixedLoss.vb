@@ -412,10 +412,9 @@ NormalExit:
                 'Check for trade length limit
 
                 If mafParamValue(2) > 0 Then
-                    ' The first trade that runs longer than mafParamValue(2) bars ends the
-                    ' whole loop. Later trades are not drawn, but lines already gathered are
-                    ' still plotted at NormalExit.
-                    If lEndRec > lEntryRec + mafParamValue(2) Then GoTo NormalExit
+                    ' A trade that runs longer than mafParamValue(2) bars is drawn only up to
+                    ' the capped bar, as CalculateExit scans.
+                    If lEndRec > lEntryRec + mafParamValue(2) Then lEndRec = lEntryRec + CInt(mafParamValue(2))
                 End If
 
                 'Set entry value
