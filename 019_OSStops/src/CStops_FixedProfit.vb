@@ -314,7 +314,7 @@ Public Class CStops_FixedProfit
 			' Trades entering on bar 0 end the loop, matching the guard in CalculateExit.
 			While bDone And lEntryBar > 0
 				If mafParamValue(2) > 0 AndAlso lExitBar > lEntryBar + mafParamValue(2) Then
-					Exit While
+					lExitBar = lEntryBar + CInt(mafParamValue(2))
 				End If
 
 				Select Case mnEntryCalcOption
