@@ -162,11 +162,8 @@ Public Class CStops_TimeBoundary
 			'+ the value must be a positive whole number
 			'+ (much) less than 2^31
 			For nParam = 0 To mafParamValue.Length - 1
-				' Or evaluates all three tests, so CInt runs even on an out-of-range value. A
-				' value beyond Integer range throws and is logged, and the function returns False
-				' without setting sErrorDescription.
-				If mafParamValue(nParam) < 0 Or _
-				 mafParamValue(nParam) > 2147483647 Or _
+				If mafParamValue(nParam) < 0 OrElse _
+				 CDbl(mafParamValue(nParam)) > 2147483647 OrElse _
 				 (Math.Abs(mafParamValue(nParam) - CInt(mafParamValue(nParam))) > 0) Then
 					bValid = False
 				End If
