@@ -105,4 +105,67 @@ Public Class StopsTests
         Assert.Equal(CInt(enuStops.enuStopLossPivot), tExit.nSigExit)
     End Sub
 
+    ''' <summary>
+    ''' A trade longer than Max Bars (rec 20 to 40, cap 5) is drawn up to the cap, and the later
+    ''' short from rec 45 is drawn too.
+    ''' </summary>
+    <Theory>
+    <InlineData(GetType(CStops_BreakEven), 3)>
+    <InlineData(GetType(CStops_Eights), 2)>
+    <InlineData(GetType(CStops_TrailingProfit), 3)>
+    <InlineData(GetType(CStops_FixedLoss), 2)>
+    <InlineData(GetType(CStops_FixedProfit), 2)>
+    Public Sub PlotDrawsTradesAfterOneLongerThanMaxBars(ByVal tStop As Type, ByVal nMaxBars As Integer)
+        Dim oDP As Global.Host.CBarsDP = Global.Host.CBarsDP.FromCsv(MakeBars())
+        Dim oStop As CStopBase = CType(Activator.CreateInstance(tStop), CStopBase)
+        Dim oSignals As New OSUtility.CSignals()
+        oSignals.AddSignal(enuSignals.enuSignalsLong, oDP.Close(20), 20)
+        oSignals.AddSignal(enuSignals.enuSignalsExit, 40)
+        oSignals.AddSignal(enuSignals.enuSignalsShort, oDP.Close(45), 45)
+        oSignals.AddSignal(enuSignals.enuSignalsExit, 50)
+        oStop.ParameterValue(nMaxBars) = 5
+        Dim afX()() As Single = Nothing, afY()() As Single = Nothing, anStyle() As Short = Nothing, anPoints() As Integer = Nothing
+        Dim nCurves As Integer = oStop.GetPlotInfo(oDP, oSignals, New OSIndi.CIndicatorLib(), Nothing, Nothing, afX, afY, anStyle, anPoints)
+        Assert.Contains(25.0F, afX.Take(nCurves).SelectMany(Function(a) a))
+        Assert.Contains(45.0F, afX.Take(nCurves).SelectMany(Function(a) a))
+    End Sub
+
+    <Theory>
+    <InlineData(GetType(CStops_NBar))>
+    <InlineData(GetType(CStops_Inactivity))>
+    <InlineData(GetType(CStops_TimeBoundary))>
+    Public Sub IntegerParameterOfTwoToThe31IsRejected(ByVal tStop As Type)
+        Dim oStop As CPlottableBase = CType(Activator.CreateInstance(tStop), CPlottableBase)
+        Dim sError As String = ""
+        oStop.ParameterValue(0) = 2147483648.0F
+        Assert.False(oStop.ValidParameters(sError))
+        Assert.Equal("Invalid Parameter", sError)
+    End Sub
+
+    <Fact>
+    Public Sub EightsCalculateParamEndsOnANegativeBand()
+        Dim oDP As Global.Host.CBarsDP = Global.Host.CBarsDP.FromCsv(MakeBars())
+        Dim oStop As New CStops_Eights()
+        oStop.Unit = enuPriceUnit.enuPriceUnitPoints
+        oStop.ParameterValue(0) = -1
+        Assert.True(Threading.Tasks.Task.Run(Sub() oStop.CalculateParam(124, 120, oDP, New OSIndi.CIndicatorLib(), 20, 40, True)).Wait(10000))
+    End Sub
+
+    ''' <summary>
+    ''' A short from rec 25, before the zig-zag knows a peak, is not stopped out on its entry bar:
+    ''' once the peak of rec 22 (high 128.5) is known, the stop sits half an ATR above it, 129.76,
+    ''' first reached by the high of 130.5 on rec 41.
+    ''' </summary>
+    <Fact>
+    Public Sub TrailingPivotPointShortBeforeAnyPivot()
+        Dim oDP As Global.Host.CBarsDP = Global.Host.CBarsDP.FromCsv(MakeBars())
+        Dim oStop As INSStops = New CStops_TrailingPivotPoint()
+        Dim tExit As New INSStops.TypeExitInfo
+        Dim anAdvisor(oDP.NumRec - 1) As Short
+        tExit.nExitBar = oDP.NumRec - 1
+        oStop.CalculateExit(False, oDP, New OSIndi.CIndicatorLib(), 25, oDP.Close(25), False, anAdvisor, anAdvisor, tExit)
+        Assert.Equal(41, tExit.nExitBar)
+        Assert.Equal(129.76F, tExit.fCurrentLossLevel, 2)
+    End Sub
+
 End Class
