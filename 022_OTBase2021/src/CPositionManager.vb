@@ -58,13 +58,13 @@ Public Class CPositionManager
     mnSymbolType = CType(oReader.ReadInt16(), enuSymbolType)
 
     Dim i As Int32
+    mcolPositions.Clear()
     ' VB evaluates the For bound once, so the count is read from the stream exactly once, before
     ' the first position.
     For i = 0 To oReader.ReadInt32 - 1
       Dim oPosition As IPosition = New CPosition
       oPosition.FromBinary(oReader)
-      ' Existing entries are not cleared first, and a loaded position whose key is already present
-      ' is dropped.
+      ' Existing entries were cleared above; a second loaded position with the same key is dropped.
       IPositionManager_AddPosition(oPosition)
     Next
 
