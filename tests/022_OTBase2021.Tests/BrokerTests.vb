@@ -397,6 +397,66 @@ Public Class BrokerTests
         Assert.Equal({"S2", "S9"}, oHistory.SubPositionsByAccountAndInterval(ACCOUNT, #3/1/2026#, #3/10/2026#, True).Select(Function(o) o.Symbol).OrderBy(Function(s) s).ToArray())
     End Sub
 
+    <Fact>
+    Public Sub LoadingARecordReplacesWhatWasHeld()
+        ' Each object is written, gains an item, and is loaded back from its record.
+        Dim oAccount As IAccount = New CAccount, oPosition As IPosition = New CPosition
+        Dim oOrder As IOrder = NewOrder("6001", "KO/PEP", IOrder.enuOrderAction.enuBuy, 10, 0.35)
+        oPosition.AddTransaction("1", #3/2/2026#, IOrder.enuOrderAction.enuBuy, IOrder.enuOrderType.enuMarket, False, 10, 60, 0, 0, 600)
+        Dim oKO As IMultiLeg = New CMultiLeg : oKO.Symbol = "KO"
+        oOrder.MultiLegs = New List(Of IMultiLeg) From {oKO}
+        oOrder.MultiLeg = True : oOrder.NumMultiLegs = 1
+        Using oStream As New MemoryStream()
+            Dim oWriter As New BinaryWriter(oStream)
+            oAccount.ToBinary(oWriter) : oPosition.ToBinary(oWriter) : oOrder.ToBinary(oWriter)
+            oStream.Position = 0
+            oAccount.AddTransaction(#3/1/2026#, IAccount.enuTransactionType.enuDeposit, 25000, "not in the record")
+            Dim oReader As New BinaryReader(oStream)
+            oAccount.FromBinary(oReader) : oPosition.FromBinary(oReader) : oOrder.FromBinary(oReader)
+        End Using
+        Assert.Equal(0, oAccount.NumTransactions)
+        Assert.Equal(1, oPosition.NumTransactions)
+        Assert.Equal(1, oOrder.MultiLegs.Count)
+    End Sub
+
+    <Fact>
+    Public Sub ACopiedOrderHasItsOwnLegsAndContracts()
+        Dim oSource As IOrder = NewOrder("7001", "KO", IOrder.enuOrderAction.enuBuy, 1, 2.5)
+        oSource.SymbolType = enuSymbolType.enuSymbolTypeOption : oSource.OptionContract = New COption
+        Dim oLeg As IMultiLeg = New CMultiLeg
+        oLeg.Symbol = "KO" : oLeg.SymbolType = enuSymbolType.enuSymbolTypeOption : oLeg.OptionContract = New COption
+        oLeg.OptionContract.StrikePrice = 60
+        oSource.MultiLegs = New List(Of IMultiLeg) From {oLeg}
+        oSource.MultiLeg = True : oSource.NumMultiLegs = 1
+
+        ' Copied twice, as a status update does: one leg, and contracts of its own.
+        Dim oCopy As IOrder = New COrder
+        oCopy.CopyProperties(oSource) : oCopy.CopyProperties(oSource)
+        Assert.Equal(1, oCopy.MultiLegs.Count)
+        Assert.NotSame(oSource.OptionContract, oCopy.OptionContract)
+        oCopy.MultiLegs(0).OptionContract.StrikePrice = 65
+        Assert.Equal(60.0F, oLeg.OptionContract.StrikePrice)
+    End Sub
+
+    <Fact>
+    Public Sub TheHistoryGivesPositionsAndSkipsEmptyEntries()
+        Dim oHistory As IOrderHistoryList = New COrderHistoryList
+        oHistory.AddOrder(Nothing)
+        Assert.Equal(1, oHistory.AddOrder(NewOrder("8001", "KO", IOrder.enuOrderAction.enuBuy, 10, 60)))
+        Assert.Equal("8001", oHistory.GetOrderByNumber("8001").OrderNumber)
+        Assert.Equal("8001", oHistory.OrdersByAccount(ACCOUNT).Single().OrderNumber)
+    End Sub
+
+    <Fact>
+    Public Sub AnEditedTransactionKeepsItsFeesAndLegFlag()
+        Dim oPosition As IPosition = New CPosition
+        oPosition.AddTransaction("1", #3/2/2026#, IOrder.enuOrderAction.enuBuy, IOrder.enuOrderType.enuLimit, True, 10, 60, 1, 2.5, 600)
+        oPosition.EditTransaction(0, "1", #3/2/2026#, IOrder.enuOrderAction.enuBuy, IOrder.enuOrderType.enuLimit, 12, 61, 1, 732)
+        Assert.Equal(12.0F, oPosition(0).fQuantity)
+        Assert.Equal(2.5, oPosition(0).dFees)
+        Assert.True(oPosition(0).bMultiLeg)
+    End Sub
+
 #End Region
 
     ''' <summary>An order-event subscriber that writes down what it hears.</summary>
