@@ -501,9 +501,8 @@ Imports OSUtility
 			Dim sNativeExceptionInfo As String = String.Empty
 
 			Try
-				' Reading returns whether a drag target is set (mnSelect); writing sets the marker
-				' flag mbSelected.
-				Selected = CBool(mnSelect)
+				' Reading and writing both use the marker flag mbSelected.
+				Selected = mbSelected
 
 			Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 				Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
@@ -675,6 +674,7 @@ Imports OSUtility
 			frmNewSettings.ShowDialog()
 
 			DoSettings = frmNewSettings.SettingsChanged
+			frmNewSettings.Dispose()
 
 		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 			Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
