@@ -249,16 +249,15 @@ Public Class CDrawSignal
         Get
             Dim sStack As String = String.Empty
             Try
-                Selected = (mnSelect <> enuSelect.enuSelectNone)
+                Selected = mbSelected
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
 
         Set(ByVal Value As Boolean)
-            ' DrawSelection runs only when the value changes. The getter reads mnSelect, which
-            ' MouseUp resets to none; this setter writes mbSelected, which decides whether Draw
-            ' shows handles.
+            ' DrawSelection runs only when the value changes. The setter writes mbSelected, which
+            ' the getter reads and which decides whether Draw shows handles.
             Dim bRedraw As Boolean = (mbSelected <> Value)
             mbSelected = Value
             If bRedraw Then DrawSelection()
