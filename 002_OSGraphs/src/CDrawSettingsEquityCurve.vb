@@ -107,7 +107,7 @@ Public Class CDrawSettingsEquityCurve
         oWriter.Write(nChartZone)
         oWriter.Write(Me.nPeriodicity)
         oWriter.Write(nCompression)
-        oWriter.Write(sTPExchange)
+        oWriter.Write(If(sTPExchange, String.Empty))
         Dim n As Integer
         ' Each method writes 10 bytes: Int32 colour, Int32 style, Int16 width. Three methods add
         ' 30 bytes.
