@@ -59,7 +59,7 @@ Public Class CDrawSettingsFibonacciExt
         oWriter.Write(Me.lTag)
         oWriter.Write(Me.nChartZone)
         oWriter.Write(Me.nCompression)
-        oWriter.Write(Me.sTPExchange)
+        oWriter.Write(If(Me.sTPExchange, String.Empty))
         oWriter.Write(Me.lColor)
         oWriter.Write(Me.lLineStyle)
         oWriter.Write(Me.lLineWidth)
