@@ -37,7 +37,7 @@ Public Class CDrawSettingsGannFan
         oWriter.Write(Me.lTag)
         oWriter.Write(Me.nChartZone)
         oWriter.Write(nCompression)
-        oWriter.Write(sTPExchange)
+        oWriter.Write(If(sTPExchange, String.Empty))
         oWriter.Write(CShort(Me.bShowAcrossTimeframes))
     End Sub
 
