@@ -63,7 +63,7 @@ Public Class CDrawSettingsPitchfork : Inherits CDrawSettingsBase
 
         oWriter.Write(PeriodicityToByte(nPeriod))
         oWriter.Write(nCompression)
-        oWriter.Write(sTPExchange)
+        oWriter.Write(If(sTPExchange, String.Empty))
         oWriter.Write(nRealLine)
         oWriter.Write(CInt(nChartZone))
         oWriter.Write(lTag)
