@@ -45,7 +45,7 @@ Public Class CDrawSettingsRectangle : Inherits CDrawSettingsLineBase
         oWriter.Write(lTag)
         oWriter.Write(CInt(nChartZone))
         oWriter.Write(nCompression)
-        oWriter.Write(sTPExchange)
+        oWriter.Write(If(sTPExchange, String.Empty))
         oWriter.Write(CShort(bShowAcrossTimeframes))
     End Sub
 
