@@ -159,7 +159,7 @@ Public Class CDrawSettingsStrategyFinderCurve : Inherits CDrawSettingsBase
         oWriter.Write(CInt(nChartZone))
         oWriter.Write(CInt(nPeriodicity))
         oWriter.Write(nCompression)
-        oWriter.Write(sTPExchange)
+        oWriter.Write(If(sTPExchange, String.Empty))
 
         ' Nothing is written per strategy when mnNumStrategies is zero or less.
         For n = 0 To mnNumStrategies - 1
