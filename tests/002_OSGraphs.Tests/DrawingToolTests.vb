@@ -83,6 +83,83 @@ Public Class DrawingToolTests
         Assert.Equal(3, CInt(oCopy.GetProperties(GRAPH_PROP.enuCompression)))
     End Sub
 
+    ' Places a tool by a left press at (2, 101), a drag to (nX, fY) and the release there.
+    Private Shared Sub Place(ByVal oTool As CGraphBase, ByVal oDP As CTestDP, ByVal nX As Integer, ByVal fY As Single, Optional ByVal nFromX As Integer = 2)
+        oTool.Initialize(New CTestPicture(), Nothing, oDP)
+        oTool.MouseDown(enuMouseButtons.enuLeftButton, 0, nFromX, 101, 0, 0, 100, 200)
+        oTool.MouseMove(enuMouseButtons.enuLeftButton, 0, nX, fY, 0, 0, 100, 200)
+        oTool.MouseUp(enuMouseButtons.enuLeftButton, 0, nX, fY, 0, 0, 100, 200)
+    End Sub
+
+    ' Closes 100 + fSlope * bar; dragged from bar 6 to bar 2 the ends take the fit at their bars.
+    <Theory>
+    <InlineData(1.0F, 106.0F, 102.0F)>
+    <InlineData(0.0F, 100.0F, 100.0F)>
+    Public Sub RegressionChannel_DraggedRightToLeft_EndsTakeTheFitOfTheCloses(ByVal fSlope As Single, ByVal fY1 As Single, ByVal fY2 As Single)
+        Dim oTool As New CDrawRegressionChannel()
+        Place(oTool, New CTestDP(Enumerable.Range(0, 20).Select(Function(i) 100.0F + fSlope * i).ToArray()), 2, 85, 6)
+
+        Assert.Equal(fY1, CSng(oTool.GetProperties(enuGraphProps.enuGraphPropY1)), 3)
+        Assert.Equal(fY2, CSng(oTool.GetProperties(enuGraphProps.enuGraphPropY2)), 3)
+    End Sub
+
+    <Fact>
+    Public Sub Target_FollowsTheDragThatPlacesIt()
+        Dim oTarget As New CDrawTarget()
+        Place(oTarget, NewDP(20), 6, 105)
+
+        Assert.Equal(START.AddDays(6), oTarget.GetProperties(enuGraphProperties.enuX1))
+        Assert.Equal(105.0F, CSng(oTarget.GetProperties(enuGraphProperties.enuY1)))
+    End Sub
+
+    <Fact>
+    Public Sub FibonacciExt_LoadedOnAChart_KeepsItsThirdPointWhenDrawn()
+        Dim oDP As CTestDP = NewDP(20)
+        Dim oTool As New CDrawFibonacciExt()
+        Place(oTool, oDP, 6, 85)
+        oTool.SetProperties(enuPCDPropertyID.enuPCDGraphY3, 90.0F)
+
+        Dim oCopy As New CDrawFibonacciExt()
+        oCopy.Initialize(New CTestPicture(), Nothing, oDP)
+        oCopy.SetSettings(oTool.GetSettings())
+        oCopy.Draw(0, 0, 100, 200, 0, 19)
+
+        Assert.Equal(90.0F, CSng(oCopy.GetProperties(enuPCDPropertyID.enuPCDGraphY3)))
+    End Sub
+
+    ' The alert line goes to the level nearest the higher point: point 2 (level nDivideBy) here.
+    <Fact>
+    Public Sub Eights_DrawnUpward_PutsTheAlertOnTheTopLevel()
+        Dim oTool As New CDrawEights()
+        Place(oTool, NewDP(20), 6, 117)
+
+        Assert.Equal(8, CInt(oTool.GetProperties(CDrawEights.enuEightsProp.enuEightsPropAlertLine)))
+    End Sub
+
+    <Fact>
+    Public Sub CycleLines_PlacedWithoutADrag_CanBePickedAgainByItsHandle()
+        Dim oTool As New CDrawCycleLines()
+        Place(oTool, NewDP(20), 2, 101)
+
+        Assert.True(oTool.MouseDown(enuMouseButtons.enuLeftButton, 0, 2, 101, 0, 0, 100, 200))
+    End Sub
+
+    ' Panned so that both ends are left of the pane but their prices are on its scale: the saved
+    ' ends move into the pane and keep their prices.
+    <Fact>
+    Public Sub RewardRisk_ReplacedIntoThePane_KeepsItsPrices()
+        Dim oDP As CTestDP = NewDP(20)
+        Dim oTool As New CDrawRewardRisk()
+        Place(oTool, oDP, 6, 85)
+        Dim oSaved As New CDrawRewardRisk()
+        oSaved.SetSettings(oTool.GetSettings())
+
+        Assert.False(oSaved.IsOutdated(oDP, START, START.AddDays(19), 10, 80, 19, 120))
+        oSaved.Initialize(New CTestPicture(), Nothing, oDP)
+        Assert.Equal(101.0F, CSng(oSaved.GetProperties(enuGraphProps.enuGraphPropY1)))
+        Assert.Equal(85.0F, CSng(oSaved.GetProperties(enuGraphProps.enuGraphPropY2)))
+    End Sub
+
 End Class
 
 Public Class DrawingToolBinaryTests
