@@ -174,4 +174,71 @@ Public Class GARulesTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A rule that uses no input matches every sample: scored as a voting set over one day, and
+    ''' when its samples are read back (all 600 of the strategy's long samples).
+    ''' </summary>
+    <Fact>
+    Public Sub RuleOfNoActiveInputMatchesEverySample()
+        Dim nAll As Integer = 20
+        Dim anLookup(0, 1) As List(Of Integer)
+        anLookup(0, 0) = New List(Of Integer)(Enumerable.Range(0, nAll))
+        anLookup(0, 1) = New List(Of Integer)
+        Dim adDates() As Date = Enumerable.Repeat(#1/1/2020#, nAll).ToArray()
+        Dim asSymbols() As String = Enumerable.Range(0, nAll).Select(Function(n) "S" & n).ToArray()
+        Dim afProfit() As Single = Enumerable.Repeat(1.0F, nAll).ToArray()
+        Dim oSet As New CGADataSet(anLookup, New Single()() {New Single(nAll - 1) {}}, Enumerable.Range(1, nAll).ToArray(), asSymbols, adDates, adDates, New Integer(nAll - 1) {}, afProfit, afProfit, afProfit, afProfit, afProfit, afProfit, nAll)
+        Dim oGA As New CGeneticAlgorithm("GA1", 1, "")
+        Dim oResult As CChromosome = CType(GetType(CGeneticAlgorithm).GetMethod("EvaluateGARules", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oGA,
+            New Object() {New List(Of CChromosome) From {Rule(New Integer() {-1}, 0, 0, 0)}, oSet, True, 1, #1/1/2020#, #1/1/2020#}), CChromosome)
+        Assert.Equal(nAll, oResult.Hits)
+
+        Dim colGenes As Collection = Nothing
+        Dim sPath As String = GARunTests.MakeStrategy("GA1", colGenes)
+        Try
+            oGA = GARunTests.NewGA("GA1", sPath)
+            oGA.CreateRulesTable(True, 3, True)
+            Using oConn As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Data Source=" & sPath)
+                oConn.Open()
+                Dim dtRules As DataTable = oConn.GetDataTable("SELECT * FROM [GA1_Rules-L]", "GA1_Rules-L")
+                Dim oRow As DataRow = dtRules.NewRow()
+                For Each oColumn As DataColumn In dtRules.Columns
+                    oRow(oColumn) = If(oColumn.ColumnName.StartsWith("Gene"), -1, If(oColumn.ColumnName = "ID", 1, 0))
+                Next
+                dtRules.Rows.Add(oRow)
+                oConn.Update(dtRules, "SELECT * FROM [GA1_Rules-L]")
+                oConn.Close()
+            End Using
+            Dim dsResults As DataSet = Nothing
+            Dim dtSamples As DataTable = oGA.GetRuleDataSamples(1, True, New Integer() {0, 3, 3, 3}, False, #1/1/2020#, #1/1/2021#, dsResults)
+            Assert.Equal(600, dtSamples.Rows.Count)
+        Finally
+            IO.File.Delete(sPath)
+        End Try
+    End Sub
+
+    ''' <summary>A new backup of the rules leaves no copy of a rules table that is gone since the last one.</summary>
+    <Fact>
+    Public Sub RulesBackupDropsTheCopiesOfTablesNoLongerThere()
+        Dim sPath As String = IO.Path.Combine(IO.Path.GetTempPath(), "bak" & Guid.NewGuid().ToString("N") & ".ots")
+        IO.File.WriteAllBytes(sPath, New Byte() {})
+        Try
+            Dim oGA As New CGeneticAlgorithm("GA1", 3, sPath)
+            Using oConn As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Data Source=" & sPath)
+                oConn.Open()
+                oConn.ExecuteNonQuery("CREATE TABLE [GA1_Rules-L] ([ID] INT)")
+                oConn.ExecuteNonQuery("CREATE TABLE [GA1_Rules-L2] ([ID] INT)")
+                oGA.BackupTables(False, False, True)
+                Assert.True(oConn.TableExists("GA1_Rules-L2_Copy"))
+                oConn.ExecuteNonQuery("DROP TABLE [GA1_Rules-L2]")
+                oGA.BackupTables(False, False, True)
+                Assert.True(oConn.TableExists("GA1_Rules-L_Copy"))
+                Assert.False(oConn.TableExists("GA1_Rules-L2_Copy"))
+                oConn.Close()
+            End Using
+        Finally
+            IO.File.Delete(sPath)
+        End Try
+    End Sub
+
 End Class
