@@ -54,7 +54,7 @@ Public Class CPositionInfo
 
     Public Overloads Function Clone() As CPositionInfo
 
-        ' The clone shares the same data provider and the same Contract object. IVActual and the
+        ' The clone shares the same data provider and the same Contract object. The
         ' pair prices and weights are not copied.
         Dim oClone As CPositionInfo = New CPositionInfo(moDP, mbHistorical) With {
             .Open = Me.mbOpen,
@@ -70,6 +70,7 @@ Public Class CPositionInfo
             .Bid = Me.mfBid,
             .Last = Me.mfLast,
             .Volume = Me.mfVolume,
+            .IVActual = Me.mfIV,
             .Margin = Me.mdMargin,
             .Contract = Me.moContract,
             .TheoValueAdjustment = Me.mfTheoValueAdjustment,
