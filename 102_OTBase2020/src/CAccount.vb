@@ -16,9 +16,9 @@ Public Class CAccount
     '================================================================================
     Public Function CompareTo(ByVal oObject As Object) As Integer Implements IComparable.CompareTo
         ' Orders accounts field by field, and the first field that differs decides. Each
-        ' comparison calls the argument's value against this account's, so a positive result means
-        ' the argument sorts after this account. The order of the blocks below is the sort
-        ' precedence.
+        ' comparison calls the argument's value against this account's and negates it, so a
+        ' positive result means this account sorts after the argument. The order of the blocks
+        ' below is the sort precedence.
         Const PROCEDURE_NAME As String = "CompareTo"
         ' This is handed to the exception filter and then goes into the logged text.
         Dim sNativeStack As String = String.Empty
@@ -44,7 +44,7 @@ Public Class CAccount
 
                 ' String.CompareTo follows current culture rules. A Nothing field on this account
                 ' compares as less than any string.
-                nResult = oAccount.AccountName.CompareTo(msAccountName)
+                nResult = -oAccount.AccountName.CompareTo(msAccountName)
                 ' Any non-zero Integer counts as True here, so the first difference is returned
                 ' unchanged. Zero moves on to the next field.
                 If nResult Then
@@ -52,25 +52,25 @@ Public Class CAccount
                     Exit Function
                 End If
 
-                nResult = oAccount.AccountNumber.CompareTo(msAccountNumber)
+                nResult = -oAccount.AccountNumber.CompareTo(msAccountNumber)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.AccountType.CompareTo(mnAccountType)
+                nResult = -oAccount.AccountType.CompareTo(mnAccountType)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.Bank.CompareTo(msBank)
+                nResult = -oAccount.Bank.CompareTo(msBank)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.Branch.CompareTo(msBranch)
+                nResult = -oAccount.Branch.CompareTo(msBranch)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
@@ -78,272 +78,273 @@ Public Class CAccount
 
                 ' From here on, both accounts must have a Commissions object. Boolean CompareTo
                 ' puts False before True.
-                nResult = oAccount.Commissions.IncrementalCommissionEnabled.CompareTo(moCommissions.IncrementalCommissionEnabled)
+                nResult = -oAccount.Commissions.IncrementalCommissionEnabled.CompareTo(moCommissions.IncrementalCommissionEnabled)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.Commissions.MaxCommissionEnabled.CompareTo(moCommissions.MaxCommissionEnabled)
+                nResult = -oAccount.Commissions.MaxCommissionEnabled.CompareTo(moCommissions.MaxCommissionEnabled)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.Commissions.MinCommissionEnabled.CompareTo(moCommissions.MinCommissionEnabled)
+                nResult = -oAccount.Commissions.MinCommissionEnabled.CompareTo(moCommissions.MinCommissionEnabled)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.Commissions.CommissionFunds.CompareTo(moCommissions.CommissionFunds)
+                nResult = -oAccount.Commissions.CommissionFunds.CompareTo(moCommissions.CommissionFunds)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.Commissions.CommissionFutures.CompareTo(moCommissions.CommissionFutures)
+                nResult = -oAccount.Commissions.CommissionFutures.CompareTo(moCommissions.CommissionFutures)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.Commissions.CommissionOptionsPerContract.CompareTo(moCommissions.CommissionOptionsPerContract) + oAccount.Commissions.CommissionOptionsPerTrade.CompareTo(moCommissions.CommissionOptionsPerTrade)
+                nResult = -oAccount.Commissions.CommissionOptionsPerContract.CompareTo(moCommissions.CommissionOptionsPerContract)
+                If nResult = 0 Then nResult = -oAccount.Commissions.CommissionOptionsPerTrade.CompareTo(moCommissions.CommissionOptionsPerTrade)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.Commissions.CommissionStocks.CompareTo(moCommissions.CommissionStocks)
+                nResult = -oAccount.Commissions.CommissionStocks.CompareTo(moCommissions.CommissionStocks)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.Commissions.IncrementalCommission.CompareTo(moCommissions.IncrementalCommission)
+                nResult = -oAccount.Commissions.IncrementalCommission.CompareTo(moCommissions.IncrementalCommission)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.Commissions.MaxCommission.CompareTo(moCommissions.MaxCommission)
+                nResult = -oAccount.Commissions.MaxCommission.CompareTo(moCommissions.MaxCommission)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.Commissions.MinCommission.CompareTo(moCommissions.MinCommission)
+                nResult = -oAccount.Commissions.MinCommission.CompareTo(moCommissions.MinCommission)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.Commissions.CommissionReferenceFutures.CompareTo(moCommissions.CommissionReferenceFutures)
+                nResult = -oAccount.Commissions.CommissionReferenceFutures.CompareTo(moCommissions.CommissionReferenceFutures)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.Commissions.CommissionReferenceStocks.CompareTo(moCommissions.CommissionReferenceStocks)
+                nResult = -oAccount.Commissions.CommissionReferenceStocks.CompareTo(moCommissions.CommissionReferenceStocks)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.Commissions.CommissionTypeFunds.CompareTo(moCommissions.CommissionTypeFunds)
+                nResult = -oAccount.Commissions.CommissionTypeFunds.CompareTo(moCommissions.CommissionTypeFunds)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.Commissions.CommissionTypeFutures.CompareTo(moCommissions.CommissionTypeFutures)
+                nResult = -oAccount.Commissions.CommissionTypeFutures.CompareTo(moCommissions.CommissionTypeFutures)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.Commissions.CommissionTypeStocks.CompareTo(moCommissions.CommissionTypeStocks)
+                nResult = -oAccount.Commissions.CommissionTypeStocks.CompareTo(moCommissions.CommissionTypeStocks)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.Commissions.IncrementalCommissionLimit.CompareTo(moCommissions.IncrementalCommissionLimit)
+                nResult = -oAccount.Commissions.IncrementalCommissionLimit.CompareTo(moCommissions.IncrementalCommissionLimit)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.Commissions.IncrementalCommissionType.CompareTo(moCommissions.IncrementalCommissionType)
+                nResult = -oAccount.Commissions.IncrementalCommissionType.CompareTo(moCommissions.IncrementalCommissionType)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.Commissions.MaxCommissionType.CompareTo(moCommissions.MaxCommissionType)
+                nResult = -oAccount.Commissions.MaxCommissionType.CompareTo(moCommissions.MaxCommissionType)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
                 ' Double.CompareTo treats NaN as less than any number and equal to another NaN.
-                nResult = oAccount.Credit.CompareTo(mdCredit)
+                nResult = -oAccount.Credit.CompareTo(mdCredit)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.CurrentBP.CompareTo(mdCurrentBP)
+                nResult = -oAccount.CurrentBP.CompareTo(mdCurrentBP)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.CurrentCash.CompareTo(mdCurrentCash)
+                nResult = -oAccount.CurrentCash.CompareTo(mdCurrentCash)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.CurrentEquity.CompareTo(mdCurrentEquity)
+                nResult = -oAccount.CurrentEquity.CompareTo(mdCurrentEquity)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.CurrentExcess.CompareTo(mdCurrentExcess)
+                nResult = -oAccount.CurrentExcess.CompareTo(mdCurrentExcess)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.ExchangeRate.CompareTo(mdExchangeRate)
+                nResult = -oAccount.ExchangeRate.CompareTo(mdExchangeRate)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.CustomerInfo.CompareTo(msCustomerInfo)
+                nResult = -oAccount.CustomerInfo.CompareTo(msCustomerInfo)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.DefaultAccount.CompareTo(mbDefaultAccount)
+                nResult = -oAccount.DefaultAccount.CompareTo(mbDefaultAccount)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.PermedForEquities.CompareTo(mbPermedForEquities)
+                nResult = -oAccount.PermedForEquities.CompareTo(mbPermedForEquities)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.PermedForFutures.CompareTo(mbPermedForFutures)
+                nResult = -oAccount.PermedForFutures.CompareTo(mbPermedForFutures)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.PermedForForex.CompareTo(mbPermedForForex)
+                nResult = -oAccount.PermedForForex.CompareTo(mbPermedForForex)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.PermedForOptions.CompareTo(mbPermedForOptions)
+                nResult = -oAccount.PermedForOptions.CompareTo(mbPermedForOptions)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.Margin.CompareTo(mdMargin)
+                nResult = -oAccount.Margin.CompareTo(mdMargin)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.MorningBP.CompareTo(mdMorningBP)
+                nResult = -oAccount.MorningBP.CompareTo(mdMorningBP)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.MorningCash.CompareTo(mdMorningCash)
+                nResult = -oAccount.MorningCash.CompareTo(mdMorningCash)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.MorningEquity.CompareTo(mdMorningEquity)
+                nResult = -oAccount.MorningEquity.CompareTo(mdMorningEquity)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.MorningExcess.CompareTo(mdMorningExcess)
+                nResult = -oAccount.MorningExcess.CompareTo(mdMorningExcess)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.MorningOvernightBP.CompareTo(mdMorningOvernightBP)
+                nResult = -oAccount.MorningOvernightBP.CompareTo(mdMorningOvernightBP)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.QuantityToday.CompareTo(mfQuantityToday)
+                nResult = -oAccount.QuantityToday.CompareTo(mfQuantityToday)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.RealizedPL.CompareTo(mdRealizedPL)
+                nResult = -oAccount.RealizedPL.CompareTo(mdRealizedPL)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.UnrealizedPL.CompareTo(mdUnrealizedPL)
+                nResult = -oAccount.UnrealizedPL.CompareTo(mdUnrealizedPL)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.OpeningBalance.CompareTo(mdOpeningBalance)
+                nResult = -oAccount.OpeningBalance.CompareTo(mdOpeningBalance)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.LongPositionsValue.CompareTo(mdLongPositionsValue)
+                nResult = -oAccount.LongPositionsValue.CompareTo(mdLongPositionsValue)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.ShortPositionsValue.CompareTo(mdShortPositionsValue)
+                nResult = -oAccount.ShortPositionsValue.CompareTo(mdShortPositionsValue)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.TaxType.CompareTo(mnTaxType)
+                nResult = -oAccount.TaxType.CompareTo(mnTaxType)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.RequireNotificationConfirmation.CompareTo(mbRequireNotificationConfirmation)
+                nResult = -oAccount.RequireNotificationConfirmation.CompareTo(mbRequireNotificationConfirmation)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
                 End If
 
-                nResult = oAccount.TradesToday.CompareTo(mnTradesToday)
+                nResult = -oAccount.TradesToday.CompareTo(mnTradesToday)
                 If nResult Then
                     CompareTo = nResult
                     Exit Function
@@ -352,7 +353,7 @@ Public Class CAccount
                 ' The last field's result is returned even when it is zero, and 0 means every
                 ' compared field matched. Transactions, buying powers, unsettled funds and the
                 ' statistics fields are not compared.
-                CompareTo = oAccount.Loaded.CompareTo(mbLoaded)
+                CompareTo = -oAccount.Loaded.CompareTo(mbLoaded)
 
             End If
 
@@ -683,9 +684,10 @@ Public Class CAccount
         mnTradesToday = oReader.ReadInt32
         mbRequireNotificationConfirmation = oReader.ReadBoolean
 
-        ' A count of zero or less leaves the current transaction array as it was rather than
-        ' clearing it.
+        ' The current transaction array is cleared first, so a count of zero or less leaves it
+        ' empty.
         nNumTrans = oReader.ReadInt32
+        ReDim matTransactions(-1)
         If nNumTrans > 0 Then
             ' The upper bound is the count minus one, so a count of 3 gives slots 0 to 2.
             ReDim matTransactions(nNumTrans - 1)
