@@ -84,7 +84,7 @@ Public Class CAccountCollection
     Private Function SetDefaultAccount(sAccountName As String) As Boolean Implements IAccountCollection.SetDefaultAccount
         Dim oAcct As IAccount
 
-        moAccountsLock.EnterReadLock()
+        moAccountsLock.EnterWriteLock()
         Try
             If mcolAccounts.ContainsKey(sAccountName) Then
                 For Each oAcct In mcolAccounts.Values
@@ -95,7 +95,7 @@ Public Class CAccountCollection
                 Return True
             End If
         Finally
-            moAccountsLock.ExitReadLock()
+            moAccountsLock.ExitWriteLock()
         End Try
 
     End Function
