@@ -51,14 +51,17 @@ End Structure
     End Function
 
     ''' <summary>
-    ''' Dates are matched to the whole second first. A tie then falls to the exact field-by-field
-    ''' quote comparison, because the one-argument call binds to the IComparable overload.
+    ''' Dates are matched to the whole second first. When bQuotes is set, a tie then falls to the
+    ''' exact field-by-field quote comparison, because the one-argument call binds to the
+    ''' IComparable overload.
     ''' </summary>
     Public Function CompareTo(ByVal tBar As TypeBarInfo, ByVal bQuotes As Boolean) As Integer
         Dim nCmp As Integer
         nCmp = CompareDates(dDate, tBar.dDate)
         If nCmp <> 0 Then
             Return nCmp
+        ElseIf Not bQuotes Then
+            Return 0
         Else
             Return tQuote.CompareTo(tBar.tQuote)
         End If
