@@ -43,7 +43,7 @@
     End Function
 
     ''' <summary>
-    ''' bQuotes is not used. Dates are compared to the second, and equal dates fall back to
+    ''' Dates are compared to the second, and when bQuotes is set equal dates fall back to
     ''' comparing quotes.
     ''' </summary>
     Public Function CompareTo(ByVal tBar As TypeBarInfo, ByVal bQuotes As Boolean) As Integer
@@ -51,6 +51,7 @@
         Dim nResult As Integer = CompareDates(dDate, tBar.dDate)
 
         If nResult <> 0 Then Return nResult
+        If Not bQuotes Then Return 0
         Return tQuote.CompareTo(tBar.tQuote)
 
     End Function
