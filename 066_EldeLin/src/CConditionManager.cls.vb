@@ -48,7 +48,7 @@ Public Class CConditionManager
         Dim oRS As Recordset
 
         ' Results are cached for the object's lifetime, including "" for an index with no row.
-        ' Later database changes are not seen.
+        ' Later database changes, other than DeleteConditionInfo's, are not seen.
         If mcolConditions.Contains(nConditionIndex) Then
             Return mcolConditions(nConditionIndex)
         End If
@@ -100,6 +100,12 @@ Public Class CConditionManager
         oQueryDef = moDBResults.QueryDefs(CONDITION_INFO_TABLE & QUERYDEF_DELETE)
         oQueryDef.Parameters("parCondition").Value = msCondition
         oQueryDef.Execute()
+
+        Dim nPos As Integer = mcolConditions.IndexOfValue(msCondition)
+        Do While nPos >= 0
+            mcolConditions.RemoveAt(nPos)
+            nPos = mcolConditions.IndexOfValue(msCondition)
+        Loop
 
         Return True
     End Function
