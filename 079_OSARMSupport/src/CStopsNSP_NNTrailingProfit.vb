@@ -415,7 +415,7 @@ Public Class CStopsNSP_NNTrailingProfit
             Dim lTemp As Integer
 
             If mafParamValue(3) > 0 Then
-                If lExitRec > lEntryRec + mafParamValue(3) Then Exit Do
+                If lExitRec > lEntryRec + mafParamValue(3) Then lExitRec = lEntryRec + CInt(mafParamValue(3))
             End If
 
             'Find Threshold and Initial Stop.
