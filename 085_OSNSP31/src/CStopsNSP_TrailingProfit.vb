@@ -613,9 +613,8 @@ Public Class CStopsNSP_TrailingProfit
 
             ' Return if time limit is up
             If mafParamValue(3) > 0 Then
-                ' Exit Do skips all remaining trades, not just this one, once a trade outlasts the
-                ' limit.
-                If lEndRec > lStartExit + mafParamValue(3) Then Exit Do
+                ' A trade that outlasts the limit is drawn only up to the capped bar.
+                If lEndRec > lStartExit + mafParamValue(3) Then lEndRec = lStartExit + CInt(mafParamValue(3))
             End If
 
             Select Case mnEntryCalcOption
