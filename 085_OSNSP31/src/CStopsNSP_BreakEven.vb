@@ -292,7 +292,7 @@ Public Class CStopsNSP_BreakEven
         ' A non-positive entry also ends the loop, because entry options read the previous bar.
         Do Until bValid = False OrElse lEntryRec <= 0
             If mafParamValue(3) > 0 AndAlso lExitRec > lEntryRec + mafParamValue(3) Then
-                Exit Do
+                lExitRec = lEntryRec + CInt(mafParamValue(3))
             End If
 
             Select Case mnEntryCalcOption
