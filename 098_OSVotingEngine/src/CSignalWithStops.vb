@@ -411,7 +411,7 @@ Public Class CSignalWithStops
             Dim sDesc As String = String.Empty
 
             Try
-                Selected = (mnSelect <> enuSelect.enuSelectNone)
+                Selected = mbSelected
             Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sDesc)
                 Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sDesc, False)
             End Try
@@ -3103,7 +3103,7 @@ Public Class CSignalWithStops
             oWriter.Write(fWidth)
             oWriter.Write(Convert.ToInt16(nPeriodicity))
             oWriter.Write(Convert.ToInt16(nCompression))
-            oWriter.Write(sTPExchange)
+            oWriter.Write(If(sTPExchange, String.Empty))
             oWriter.Write(CByte(bNoClip))
             oWriter.Write(Convert.ToInt32(nTag))
             oWriter.Write(Convert.ToInt16(nChartZone))
