@@ -129,4 +129,29 @@ Public Class NSP31Tests
         Assert.Contains("long  entry 2020-01-21 (rec 20) at 124: exit 2020-03-08 (rec 67) at level 131 [enuStopProfitTrail]", sOut)
     End Sub
 
+    ''' <summary>
+    ''' A trade longer than Time Limit (long rec 20 to 40, limit 5) is drawn up to rec 25, and the
+    ''' short from rec 45 after it is drawn too.
+    ''' </summary>
+    <Theory>
+    <InlineData(GetType(CStopsNSP_BreakEven))>
+    <InlineData(GetType(CStopsNSP_TrailingProfit))>
+    Public Sub PlotDrawsTradesAfterOneLongerThanTheTimeLimit(ByVal tStop As Type)
+        Dim oDP As Global.Host.CBarsDP = Global.Host.CBarsDP.FromCsv(SwingBars())
+        Dim oStop As EldeLin.CStopBase = CType(Activator.CreateInstance(tStop), EldeLin.CStopBase)
+        Dim oSignals As New OSUtility.CSignals(), anAdvisor(oDP.NumRec - 1) As Short
+        oSignals.AddSignal(EldeLin.enuSignals.enuSignalsLong, oDP.Close(20), 20)
+        oSignals.AddSignal(EldeLin.enuSignals.enuSignalsExit, 40)
+        oSignals.AddSignal(EldeLin.enuSignals.enuSignalsShort, oDP.Close(45), 45)
+        oSignals.AddSignal(EldeLin.enuSignals.enuSignalsExit, 50)
+        oStop.ParameterValue(3) = 5
+        Dim oPlot As New Global.Host.CPlotRecorder(oDP), oOut As New StringWriter(), oOld As TextWriter = Console.Out
+        oStop.Plot(oDP, oSignals, New OSIndi.CIndicatorLib(), oPlot, anAdvisor, anAdvisor)
+        Console.SetOut(oOut)
+        oPlot.Print(oDP)
+        Console.SetOut(oOld)
+        Assert.Contains("to rec 25 at", oOut.ToString())
+        Assert.Contains("rec 45 at", oOut.ToString())
+    End Sub
+
 End Class
