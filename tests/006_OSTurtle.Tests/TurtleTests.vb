@@ -76,6 +76,33 @@ Public Class TurtleTests
     End Sub
 
     <Fact>
+    Public Sub SystemsRunFromALaterStartRecordGiveTheSignalsOfAFullRun()
+        ' From rec 40 on, each system warms up again and then signals as on all the bars.
+        Dim oDP As Global.Host.CBarsDP = Global.Host.CBarsDP.FromCsv(MakeBars())
+        Dim oIndicators As New OSIndi.CIndicatorLib()
+        For Each oCase In {Tuple.Create(CType(New CTurtleDualSMA(), CSystemBase), New Single() {5, 20}),
+                           Tuple.Create(CType(New CTurtleBollingerBreak(), CSystemBase), New Single() {20, 1}),
+                           Tuple.Create(CType(New CTurtleATRChannel(), CSystemBase), New Single() {20, 1, 1, 5})}
+            For i As Integer = 0 To oCase.Item2.Length - 1
+                oCase.Item1.ParameterValue(i) = oCase.Item2(i)
+            Next
+            Dim asFull As New List(Of String), asLater As New List(Of String)
+            For Each nStart As Integer In {0, 40}
+                Dim oSignals As New OSUtility.CSignals()
+                oCase.Item1.CreateSignals(nStart, oDP.NumRec - 1, oDP, oSignals, oIndicators)
+                For n As Integer = 0 To oSignals.NumberOfSignals - 1
+                    If oSignals.ArrRecordNumbers(n) > 60 Then
+                        If nStart = 0 Then asFull.Add(oSignals.ArrRecordNumbers(n) & " " & oSignals.ArrSignals(n).ToString())
+                    End If
+                    If nStart = 40 Then asLater.Add(oSignals.ArrRecordNumbers(n) & " " & oSignals.ArrSignals(n).ToString())
+                Next
+            Next
+            Assert.NotEmpty(asFull)
+            Assert.Equal(asFull, asLater)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub StopExitsAtThePriorTenBarLowOrHigh()
         Dim sOut As String = Run("CTurtleStop")
         Assert.Contains("entry 2020-01-31 (rec 30) at 101: exit 2020-03-05 (rec 64) at level 124.5", sOut)
