@@ -100,6 +100,23 @@ Public Class DBoxTests
     End Sub
 
     <Fact>
+    Public Sub TrailingStopWithNoBrokenBoxYetLeavesTheShortOpen()
+        ' Bars rising half a point a day complete no box, so no level is set for either side.
+        Dim sPath As String = Path.Combine(Path.GetTempPath(), "OSDBoxTests.up.csv")
+        File.WriteAllLines(sPath, {"Date,Open,High,Low,Close,Volume"}.Concat(Enumerable.Range(0, 30).Select(Function(i) String.Format(Globalization.CultureInfo.InvariantCulture,
+            "{0:yyyy-MM-dd},{1},{2},{3},{1},1000", New Date(2021, 3, 1).AddDays(i), 10 + i / 2, 10.3 + i / 2, 9.7 + i / 2))))
+        Dim oOut As New StringWriter()
+        Dim oOld As TextWriter = Console.Out
+        Console.SetOut(oOut)
+        Try
+            Assert.Equal(0, Global.Host.Program.Main({"run", GetType(CSystemsLib).Assembly.Location, "CDBTrailingStop", sPath}))
+        Finally
+            Console.SetOut(oOld)
+        End Try
+        Assert.Contains("no exit either for the entries of recs 21..29, each the other way", oOut.ToString())
+    End Sub
+
+    <Fact>
     Public Sub CalculateParamTurnsADraggedStopLevelBackIntoTheParameter()
         ' Classic: box bottom 10.8 before rec 20, a stop at 10.5 is a cushion of 0.3. Trailing: box
         ' 13/12.1 broken on rec 13, a stop at 12.325 sits 25% of its height above the bottom.
