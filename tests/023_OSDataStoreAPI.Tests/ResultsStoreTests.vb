@@ -64,6 +64,20 @@ Public Class ResultsStoreTests
     End Sub
 
     <Fact>
+    Public Sub AShorterArraySavedOverALongerOneIsReadBackAsSaved()
+        Dim oResult As CVotingResultBase = New CResultsMgr(msPath, "Trend", moDB).GetResult("B1", "ABC", "US", "NYSE", enuSymbolType.enuSymbolTypeStock)
+        Dim afSaved() As Single = {7, 8, 9}, afVotes() As Single = Nothing
+        oResult.SaveFloatArray(enuPeriodicity.enuPeriodDaily, 1, mdDay, "Votes", New Single() {1, 2, 3, 4, 5})
+        oResult.SaveFloatArray(enuPeriodicity.enuPeriodDaily, 1, mdDay, "Votes", afSaved)
+        afSaved(0) = 0
+        Assert.Equal(3, oResult.LoadFloatArray(enuPeriodicity.enuPeriodDaily, 1, mdDay, "Votes", afVotes))
+        Assert.Equal(New Single() {7, 8, 9}, afVotes)
+        ' A new manager reads the table, not the cache.
+        Dim oReread As CVotingResultBase = New CResultsMgr(msPath, "Trend", moDB).GetResult("B1", "ABC", "US", "NYSE", enuSymbolType.enuSymbolTypeStock)
+        Assert.Equal(3, oReread.LoadFloatArray(enuPeriodicity.enuPeriodDaily, 1, mdDay, "Votes", afVotes))
+    End Sub
+
+    <Fact>
     Public Sub DeletesReachOnlyTheirSymbolOrTheWholeStrategy()
         Dim oMgr As New CResultsMgr(msPath, "Trend", moDB)
         oMgr.GetResult("B1", "ABC", "US", "NYSE", enuSymbolType.enuSymbolTypeStock).SaveFloat(enuPeriodicity.enuPeriodDaily, 1, mdDay, "Score", 1)
