@@ -29,4 +29,16 @@ Public Class HelperTests
         Assert.Equal(1.0F, fR, 5)
     End Sub
 
+    <Fact>
+    Public Sub LinearFitOfRecordsPastFiftyThousandIsExact()
+        ' Records 50000 to 50002 hold 1, 3, 5: slope 2 through -99999 at record 0.
+        Dim afData(50002) As Single
+        afData(50000) = 1 : afData(50001) = 3 : afData(50002) = 5
+        Dim fA, fB As Double
+        Dim fR As Single
+        CLeastSquares.LinearFit(afData, 50000, 50002, fA, fB, fR)
+        Assert.Equal(2.0, fB, 5)
+        Assert.Equal(1.0F, fR, 5)
+    End Sub
+
 End Class
