@@ -43,6 +43,20 @@ Public Class RMStopTests
     End Sub
 
     ''' <summary>
+    ''' In ATR units a stop dragged to 107.5 on rec 26, 12 under the lowest low of recs 18-25 (119.5),
+    ''' is a cushion of 12 ATRs of rec 25, the ATR that the stop on rec 26 is made with.
+    ''' </summary>
+    <Fact>
+    Public Sub CalculateParamDividesByTheAtrOfTheEndRecord()
+        HostRun()
+        Dim oDP As Global.Host.CBarsDP = Global.Host.CBarsDP.FromCsv(Path.Combine(Path.GetTempPath(), "OSRMStopTests.bars.csv"))
+        Dim oStop As New CRMStop()
+        oStop.Unit = EldeLin.enuPriceUnit.enuPriceUnitATR
+        oStop.CalculateParam(124, 107.5, oDP, Nothing, 20, 26, True)
+        Assert.Equal(12 / oDP.ATREx(25, 14), oStop.ParameterValue(1), 2)
+    End Sub
+
+    ''' <summary>
     ''' A cushion of one point moves the level under the low: rec 26 (low 117.5) stays above 116.5,
     ''' and rec 27 falls through 118.5 (recs 18-25 lowest low 119.5, less 1).
     ''' </summary>
