@@ -16,6 +16,7 @@ Module modGapTraderUtils
 		End If
 
 		If oDP.Periodicity = enuPeriodicity.enuPeriodDaily Then
+			If nRec < 1 Then Return 0
 			Return oDP.Close(nRec - 1)
 		Else
 			oTP = oDP.TradePeriod(enuPeriodicity.enuPeriodDaily, 1)
