@@ -279,14 +279,10 @@ Public MustInherit Class CGraphBase
                     dX1 = fPrjX1
                     dY1 = fPrjY1
 
-                ' Support takes both Y values from the projected points while dX2 stays at the
-                ' edge intercept.
                 Case enuGraphType.enuGraphTypeSupport
                     ' X2 -> We're interested in the leftmost screen coordinate of the line segment + the part of the line that is displayed on screen
                     dX1 = fPrjX1
                     dY1 = fPrjY1
-
-                    dY2 = fPrjY2
 
                 Case enuGraphType.enuGraphTypeLine
                     ' X1-2 & Y1-2 -> All coordinates displayed on screen
