@@ -17,6 +17,7 @@ Public Class FormsTests
     End Sub
 
     Friend Shared Sub WhenShown(ByVal sClass As String, ByVal nTimeout As Integer, ByVal oAction As Action(Of Form))
+        If sClass = "MessageBoxForm" Then HostStopsAnswering()
         Dim oHandler As EventHandler = Nothing
         Dim oTimer As New Timer With {.Interval = nTimeout}
         oHandler = Sub(sender As Object, e As EventArgs)
@@ -40,6 +41,19 @@ Public Class FormsTests
                                 End Sub
         AddHandler Application.Idle, oHandler
         oTimer.Start()
+    End Sub
+
+    ''' <summary>
+    ''' The test answers the message box itself. A strategy run earlier on this thread left the host answering message
+    ''' boxes (a timer of the thread, see stubs/Host CHostMessageBoxes), which would race the test for the box; the next
+    ''' run starts it again.
+    ''' </summary>
+    Private Shared Sub HostStopsAnswering()
+        Dim oField As Reflection.FieldInfo = GetType(Host.CBarsDP).Assembly.GetType("Host.CHostMessageBoxes").GetField("moTimer", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+        Dim oTimer As Timer = CType(oField.GetValue(Nothing), Timer)
+        If oTimer Is Nothing Then Return
+        oTimer.Dispose()
+        oField.SetValue(Nothing, Nothing)
     End Sub
 
     Friend Shared mexDialog As Exception
