@@ -1280,8 +1280,6 @@ Inherits EldeLin.CGraphBase
         End If
 
         'Determine Min and Max values to be plotted
-        fMin = FLRVALUE
-        fMax = FLRVALUE
         Call DetermineMinAndMaxValues(mafMinScaleValue, mafMaxScaleValue, nStartRec, nEndRec, fMin, fMax)
 
         ' The same 1% padding as SetCurrentScale, so the labels line up with objects drawn on a
@@ -1465,13 +1463,14 @@ Inherits EldeLin.CGraphBase
         Dim lBoundMinScaleValue As Integer
         Dim lBoundMaxScaleValue As Integer
 
+        ' Where the two exits below leave nothing to scale, fMin and fMax stay at FLRVALUE.
+        fMin = FLRVALUE
+        fMax = FLRVALUE
         Try
 
             lBoundMinScaleValue = UBound(afMinScaleValue)
             lBoundMaxScaleValue = UBound(afMaxScaleValue)
 
-            ' On this exit and the next one, fMin and fMax keep whatever values the caller passed
-            ' in.
             If lBoundMinScaleValue = 0 Or lBoundMaxScaleValue = 0 Then Exit Sub
             If nStartRec > lBoundMinScaleValue Or nStartRec > lBoundMaxScaleValue Then Exit Sub 'nothing to draw
             ' The end is cut to the shorter array, so the loop below never indexes past either
@@ -2268,8 +2267,6 @@ Inherits EldeLin.CGraphBase
             Case Else
 
                 'Determine Min and Max values to be plotted
-                fMin = FLRVALUE
-                fMax = FLRVALUE
                 Call DetermineMinAndMaxValues(mafMinScaleValue, mafMaxScaleValue, nStartRec, nEndRec, fMin, fMax)
                 If Not (fMin > -1.0E+20 And fMin < 1.0E+20 And fMax > -1.0E+20 And fMax < 1.0E+20) Then
                     Return False
