@@ -304,6 +304,7 @@ Partial Public Class CGeneticAlgorithm
     Public Sub SaveGrid(ByVal nGenes As Integer, ByVal bLong As Boolean, ByVal dDate As Date, _
                             ByVal bDeleteExistingRulesTable As Boolean)
         Dim sError As String = String.Empty
+        Dim oDataConn As CADOConnection = Nothing
         Try
             Dim nGeneIdx As Integer
             Dim sSQL As String
@@ -311,7 +312,7 @@ Partial Public Class CGeneticAlgorithm
             Dim oData As DataTable
             Dim bResults As Boolean
 
-            Dim oDataConn As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & msPath)
+            oDataConn = New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & msPath)
             sTableName = msName & If(bLong, LONG_GRID_TABLE, SHORT_GRID_TABLE)
 
             ' The grid table stands for the whole set: when it is missing, the rules, stats and
@@ -350,6 +351,8 @@ Partial Public Class CGeneticAlgorithm
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sError)
             LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbCrLf & vbCrLf & _
                      "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
+        Finally
+            If oDataConn IsNot Nothing Then oDataConn.Dispose()
         End Try
     End Sub
 
@@ -427,6 +430,7 @@ Partial Public Class CGeneticAlgorithm
         Dim nNumEnabled_Required As Integer
         Dim nGene As Integer
         Dim bEnabled As Boolean
+        Dim oDataConn As CADOConnection = Nothing
 
         Try
             nNumRules_ByName = CountRules(atGenes, bLong, dDate, String.Empty, 0)
@@ -444,7 +448,7 @@ Partial Public Class CGeneticAlgorithm
                 If Not bNeedShortKB Then Exit Sub
             End If
 
-            Dim oDataConn As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & msPath)
+            oDataConn = New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & msPath)
             oDataConn.Open()
 
             sTable = msName & If(bLong, LONG_DISABLEDGENES_TABLE, SHORT_DISABLEDGENES_TABLE)
@@ -669,6 +673,8 @@ Partial Public Class CGeneticAlgorithm
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sError)
             LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbCrLf & vbCrLf & _
                      "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
+        Finally
+            If oDataConn IsNot Nothing Then oDataConn.Dispose()
         End Try
     End Sub
 End Class
