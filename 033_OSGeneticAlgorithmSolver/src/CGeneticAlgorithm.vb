@@ -276,6 +276,7 @@ Imports OSUtility
         ' This is forced False for the same reason as the min-hits flag.
         ' mfConstraintMaxHitsPercentage keeps its default.
         mbConstraintMaxHitsAsPercentage = False
+        mnConstraintMaxHits = oData.GetValue("mnConstraintMaxHits", GetType(Int32))
         mbConstraintMinProfitEnabled = oData.GetValue("mbConstraintMinProfitEnabled", GetType(Boolean))
         mbConstraintMinAPREnabled = oData.GetValue("mbConstraintMinAPREnabled", GetType(Boolean))
         mbConstraintMinHitsEnabled = oData.GetValue("mbConstraintMinHitsEnabled", GetType(Boolean))
