@@ -387,6 +387,16 @@ Partial Public Class frmGARun
 
         If oGeneticAlg.Dynamic = True Then Me.Text = TL(Me.Text & " - End Date: " & dEndDate)
 
+        lstDynamicStep.Items.Clear()
+        lstDynamicStep.Items.Add(TL("Daily"))
+        lstDynamicStep.Items.Add(TL("Weekly"))
+        lstDynamicStep.Items.Add(TL("Monthly"))
+        lstDynamicStep.Items.Add(TL("Quarterly"))
+        lstDynamicStep.Items.Add(TL("Biyearly"))
+        lstDynamicStep.Items.Add(TL("Yearly"))
+
+        moGA = oGeneticAlg
+
         DisplaySettings()
 
         cmdStopGA.Visible = False
@@ -492,6 +502,7 @@ Partial Public Class frmGARun
         Dim bLastDynamicGA As Boolean
         Dim nSamplesRemovedByFilter As Integer
         Dim bBlock As Boolean
+        Dim bBlockShort As Boolean
         Dim bContinue As Boolean
 
         Try
@@ -668,7 +679,7 @@ Partial Public Class frmGARun
                         txtNoGenes.Text = nNumLongGenes
 
                         nMaxNodes = moGA.Iterations
-                        If bResume AndAlso Not moGA.Manual Then
+                        If bResume AndAlso moGA.Dynamic = False AndAlso Not moGA.Manual Then
                             If nNoOfNodes >= nMaxNodes Then
                                 ' Resuming past the set count raises the target to the next
                                 ' multiple: with Iterations 100, both 250 and 200 completed
@@ -903,16 +914,18 @@ Partial Public Class frmGARun
                                     moGA.SaveGrid(nNumShortGenes, False, dDateLast, False)
 
                                     If bResume = False Then
-                                        ' Short tables are created only on the first increment of
-                                        ' a fresh run, and nNoOfNodes is reset so training starts
-                                        ' from iteration 0.
-                                        If nCurrentIncrement = 0 Then
+                                        ' Short tables are created once per fresh run, on the
+                                        ' first increment that gets this far, and nNoOfNodes is
+                                        ' reset so training starts from iteration 0.
+                                        If Not bBlockShort Then
                                             moGA.CreateInfoTable(False)
                                             moGA.CreateRulesTable(False, nNumShortGenes, True)
                                             If moGA.Dynamic Then
                                                 moGA.CreateStatsTable(False)
                                                 moGA.CreateDisabledGenesTable(False)
                                             End If
+
+                                            bBlockShort = True
                                         End If
                                         nNoOfNodes = 0
                                     End If
