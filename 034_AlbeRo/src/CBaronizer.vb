@@ -129,8 +129,8 @@ Class CBaronizer
         If oStatement.GenerateCode.Trim.Length = 0 Then Return
 
         If TypeOf oStatement Is CStatementLiteral Then
-            ' A licteral - just add it to the code
-            oInfo.oParsed.Add(oStatement)
+            ' A licteral - add it to the code at the top level; nested, it stays within its parent
+            If bTop = True Then oInfo.oParsed.Add(oStatement)
             Return
         End If
 
@@ -653,6 +653,11 @@ Class CBaronizer
                 Return
             End If
 
+            If colTempVars.ContainsKey(sVarName) = False Then
+                SetStatus(oInfo, oStatement.SourceLineNumber, "Unable to determine the type of variable '" & sVarName & "'.")
+                Return
+            End If
+
             oInfoItem = colTempVars.Item(sVarName)
             ' Constants and initialized variables count as determined. A plain declaration does
             ' not, and keeps bNeverAssigned from the type pass.
@@ -687,6 +692,11 @@ Class CBaronizer
                 sVarName = oPragma.Pragma
                 If oInfo.colVars.ContainsKey(sVarName) = True Then
                     SetStatus(oInfo, oStatement.SourceLineNumber, "Variable '" & sVarName & "' is already declared.")
+                    Return
+                End If
+
+                If colTempVars.ContainsKey(sVarName) = False Then
+                    SetStatus(oInfo, oStatement.SourceLineNumber, "Unable to determine the type of variable '" & sVarName & "'.")
                     Return
                 End If
 
