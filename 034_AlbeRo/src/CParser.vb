@@ -261,7 +261,7 @@ Public Class CParser
                             ' used as the line name.
                             sLine = oCall.TopExpressions(0).TopExpressions(0).GenerateCode
                         Else
-                            sLine = "Line " & asLines.Length 'default name if not defined
+                            sLine = """Line " & asLines.Length & """" 'default name if not defined
                         End If
                         Dim bNewLine As Boolean = True
                         For nIndex As Integer = 0 To asLines.Length - 1
