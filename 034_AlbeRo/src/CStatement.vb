@@ -448,6 +448,7 @@ Friend Class CStatementForLoop
             oExprRtnVal = New CStatementForLoop(moVariable.Clone, moType, moStart.Clone, moEnd.Clone, moStep.Clone, CType(moStatements.Clone, CStatements), mbBarLoop)
         End If
         InternalClone(oExprRtnVal)
+        DirectCast(oExprRtnVal, CStatementForLoop).NextLineNumber = mnNextLineNumber
 
         Return oExprRtnVal
     End Function
@@ -707,6 +708,7 @@ Friend Class CStatementIf
             oExprRtnVal = New CStatementIf(aoIfExpr, aoThenStatement, CType(moElseStatement.Clone, CStatementBase))
         End If
         InternalClone(oExprRtnVal)
+        DirectCast(oExprRtnVal, CStatementIf).EndIfLineNumber = mnEndIfLineNumber
         Return oExprRtnVal
     End Function
 
