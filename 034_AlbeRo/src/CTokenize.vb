@@ -347,8 +347,8 @@ Public Class CTokenize
 
           Case Else
             ' This is tried before the call fallback. Any line with a top-level word ending in '='
-            ' (see IsAssignment) is an assignment, 'x <= 3' included. TokenizeAssignment then
-            ' rejects the operators it does not expand.
+            ' before its first ':' (see IsAssignment) is an assignment, 'x <= 3' included.
+            ' TokenizeAssignment then rejects the operators it does not expand.
             If IsAssignment(asWords, 0) Then
               nStatements(nLine) = enuVBStatements.enuAssignment
             Else
@@ -367,7 +367,7 @@ Public Class CTokenize
 
         ' Runs for every classified line. The split-off remainder is classified in a later pass of
         ' this loop.
-        ProcessLineSeparator(asWords, sComment, nLine, nLine, asLines, anLineNumbers, nStatements)
+        ProcessLineSeparator(asWords, sComment, nLine, anLineNumbers(nLine), asLines, anLineNumbers, nStatements)
 
       ElseIf sComment.Length > 0 Then
         'All words removed because all code is commented out
@@ -564,6 +564,7 @@ Public Class CTokenize
           ' calls return here instead.
           If (bTopBlock = False) Then Return True  'in a sub-block, it must be closing its own block
           nBlockStatement = enuVBStatements.enuUnknown
+          bOnElse = False
 
         Case enuVBStatements.enuIfElse
           If (nBlockStatement <> enuVBStatements.enuIfThen) Then Return SetStatus(oInfo, anLineNumbers(nLineIndex), MissingStatement(anStatements(nLineIndex)))
@@ -652,11 +653,16 @@ Public Class CTokenize
         Dim nOpenParenthesis As Integer = 0
         Dim asChars() As Char = asLines(nLine).Trim().ToCharArray()
 
+        Dim bInString As Boolean = False
+
         For nIndex As Integer = 0 To asChars.Length - 1
-          If (asChars(nIndex) = "("c) Then
+          If (asChars(nIndex) = """"c) Then
+            bInString = Not bInString
+          End If
+          If (asChars(nIndex) = "("c AndAlso Not bInString) Then
             nOpenParenthesis += 1
           End If
-          If (asChars(nIndex) = ")"c) Then
+          If (asChars(nIndex) = ")"c AndAlso Not bInString) Then
             nOpenParenthesis -= 1
           End If
 
@@ -1043,12 +1049,16 @@ Public Class CTokenize
 
             Case "Indicator", "System", "Stop", "NamedFormula", "Float", "Boolean",
             "Filter", "ColorCharts", "TradePlans", "TechnicalFormula", "Measurement",
-            "OmniPilot", "NamedFormulaTradeRanking"
+            "OmniPilot", "NamedFormulaTradeRanking", "NamedFormulaMarketState", "NamedFormulaTradeFiltering"
                 oRetVal = New CStatementPragma(CStatementPragma.enuPragmaType.enuOther, sLine)
 
             Case "Param"
                 'Syntax: #Param "name" values...
 
+                If (asWords.Length < 3) Then
+                    SetStatus(oInfo, anLineNumbers(nLineIndex), "Parameter name expected.")
+                    Return New CStatementInvalidSyntax(sLine)
+                End If
                 sName = asWords(2).Trim()
                 ' '"Len"' becomes Len. A name quoted on one side only is rejected, and so is '""'.
                 ' A bare name with no quotes is used as it stands.
@@ -1240,6 +1250,8 @@ Public Class CTokenize
         oValueExpr = New CExprOperator(oAssignToExpr.Clone(), CExprOperator.enuOperator.enuBitwiseShiftLeft, oValueExpr)
       Case ">>="
         oValueExpr = New CExprOperator(oAssignToExpr.Clone(), CExprOperator.enuOperator.enuBitwiseShiftRight, oValueExpr)
+      Case "&="
+        oValueExpr = New CExprOperator(oAssignToExpr.Clone(), CExprOperator.enuOperator.enuConcatenate, oValueExpr)
       Case Else
         SetStatus(oInfo, anLineNumbers(nStartLine), "Syntax error. '" & asWords(nSeparator) & "' is an improper assignment.")
         Return New CStatementInvalidSyntax(asLines(nStartLine))
@@ -1266,7 +1278,7 @@ Public Class CTokenize
 
     Dim oStatement = New CStatementIf({oIfExpr}, {oThenStatement}, oElseStatement)
     oStatement.SetUnassignedLineNumbers(anLineNumbers(nLineIndex))
-    oStatement.EndIfLineNumber = nLineIndex
+    oStatement.EndIfLineNumber = anLineNumbers(nLineIndex)
 
     Return oStatement
   End Function
@@ -1399,6 +1411,7 @@ Public Class CTokenize
         ' Branches go through the full Tokenize, so they may hold ':'-separated statements; that
         ' call also resets oInfo.oStatus.
         oThenStatement = Tokenize(sThenStatement, nLineNumber, colVars, oInfo)
+        If (Not oInfo.oStatus.bOK) Then Return False
         sElseStatement = String.Join(" ", asWords, nElse + 1, asWords.Length - nElse - 1)
         oElseStatement = Tokenize(sElseStatement, nLineNumber, colVars, oInfo)
       Else
@@ -1505,6 +1518,9 @@ Public Class CTokenize
             ' To 100). The spaces around '(' and ')' are needed by the token scan in ConvertToRPN.
             oCaseFnCall = DirectCast(TokenizeExpression("func ( " & sExpr & " )",
                                            colVars, oInfo, anLineNumbers(nLine)), CExprFunctionCall)
+            If (oCaseFnCall Is Nothing) Then
+              Return New CStatementInvalidSyntax(asLines(nLine))
+            End If
             oCaseFnCall.FunctionName = "" 'Remove the function name "func"
             aoCaseExpr(nCaseCount) = oCaseFnCall
 
@@ -2638,9 +2654,9 @@ Public Class CTokenize
 
   '------------------------------------------------------------------------------------------
   Private Shared Function IsAssignment(ByVal asWords() As String, ByRef nAssignment As Integer) As Boolean
-    ' Returns the first word at parenthesis depth 0 that is '=' or ends in '=', so '+=', '<=' and
-    ' '>=' count too. An '=' inside call arguments, as in 'f(a = b)', is skipped. Word 0 is never
-    ' checked.
+    ' Returns the first word before any ':' at parenthesis depth 0 that is '=' or ends in '=', so
+    ' '+=', '<=' and '>=' count too. An '=' inside call arguments, as in 'f(a = b)', is skipped.
+    ' Word 0 is never checked.
     Dim nIndex As Integer, nParenthesisCount As Integer = 0
     nAssignment = -1
     For nIndex = 1 To asWords.Length - 1
@@ -2649,6 +2665,9 @@ Public Class CTokenize
 
       ElseIf asWords(nIndex) = ")" Then
         nParenthesisCount -= 1
+
+      ElseIf asWords(nIndex) = ":" Then
+        Exit For
 
       ElseIf (nParenthesisCount = 0) AndAlso ((asWords(nIndex) = "=") OrElse asWords(nIndex).EndsWith("=")) Then
         nAssignment = nIndex
@@ -2734,6 +2753,8 @@ Public Class CTokenize
       Case "<" : Return CExprOperator.enuOperator.enuSmaller
       Case "<=" : Return CExprOperator.enuOperator.enuSmallerOrEqual
       Case "<>" : Return CExprOperator.enuOperator.enuUnEqual
+      Case "=>" : Return CExprOperator.enuOperator.enuLargerOrEqual
+      Case "=<" : Return CExprOperator.enuOperator.enuSmallerOrEqual
       Case "&" : Return CExprOperator.enuOperator.enuConcatenate
       Case "[" : Return CExprOperator.enuOperator.enuBarOffset
       Case "To" : Return CExprOperator.enuOperator.enuSelectCaseTo
