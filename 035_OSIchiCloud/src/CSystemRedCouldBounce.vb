@@ -191,9 +191,9 @@ Public Class CSystemRedCouldBounce: Inherits EldeLin.CSystemBase
         For lLoop = Math.Max(1, lStartRec) To lEndRec 
             fBufferSize = oDP.ATR(lLoop) * ParameterValue(4)
             If afEntryFilterLong(lLoop) < afEntryFilterShort(lLoop) Then
-                ' AndAlso and And bind tighter than OrElse, so fLowestTop, built from fDnCloudTop,
+                ' AndAlso and And bind tighter than OrElse, so fHighestTop, built from fUpCloudTop,
                 ' gates only the close-based branch. The low-touch branch stands on its own.
-                If (fLowestTop(lLoop) > 0) AndAlso (afClose(lLoop-1) <= afEntryFilterShort(lLoop-1) + fBufferSize) _
+                If (fHighestTop(lLoop) > 0) AndAlso (afClose(lLoop-1) <= afEntryFilterShort(lLoop-1) + fBufferSize) _
                                 And (afClose(lLoop) > fUpperBuffer(lLoop)) _
                             OrElse (afLow(lLoop-1) > afEntryFilterShort(lLoop-1) + fBufferSize _
                                 And afLow(lLoop) <= fUpperBuffer(lLoop) _
