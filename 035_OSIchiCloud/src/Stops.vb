@@ -128,7 +128,7 @@ Public Class CStopIchiCloud
 
         ElseIf mnUnit = enuPriceUnit.enuPriceUnitPip AndAlso _
             oDP.SymbolType = enuSymbolType.enuSymbolTypeForex Then
-            Return fEntryValue * CSng(oDP.ProfitData.Pip)
+            Return fValue * CSng(oDP.ProfitData.Pip)
         Else
             ' The point unit lands here, and so does the PIP unit on a non-forex symbol, with
             ' the value used as a raw price distance.
@@ -542,7 +542,7 @@ Public Class CStopIchiCloud
                     (Not bLong And fLoss < fRoundedLoss) Then
                     ' The new value is written to afValue on the next iteration, so the
                     ' plotted level moves one bar later, the same as in CalculateExitEx.
-                    fRoundedLoss = fLoss
+                    fRoundedLoss = RoundLevel(fLoss, oDP.TickSize)
                 End If
             Next lExit
 
