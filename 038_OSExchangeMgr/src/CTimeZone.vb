@@ -422,6 +422,7 @@ Friend Class CTimeZone
             ' with the latest OS version (than taking it from the Access database table.
 
             obtzi = ktzReg.GetValue("TZI")
+            ktzReg.Close()
             ' A short value is refused so the reader cannot run past the end. A longer value is
             ' accepted and the extra bytes are ignored.
             If obtzi Is Nothing OrElse obtzi.Length < TIME_ZONE_INFORMATION_REG.Size Then
@@ -486,6 +487,8 @@ Friend Class CTimeZone
             mtDaylightDate = Nothing
             mtStandardDate = Nothing
         End If
+
+        Return True
     End Function
 
     ' Convert a SYSTEMTIME date/time information structure into a date value.
