@@ -188,13 +188,15 @@ Friend Class CTradePeriod
 
     ''' <summary>
     ''' Copies the given values as they are, with no zone conversion or FixDate. adOpen and adClose
-    ''' must not be Nothing even when nNumSessions is 0, because Array.Copy rejects a null source.
+    ''' may be Nothing when nNumSessions is 0; the stored arrays then become empty.
     ''' </summary>
     Public Sub SetSessions(ByVal nNumSessions As Integer, ByVal adOpen() As Date, ByVal adClose() As Date)
         ReDim madSessionOpen(0 To nNumSessions - 1)
-        Array.Copy(adOpen, 0, madSessionOpen, 0, nNumSessions)
         ReDim madSessionClose(0 To nNumSessions - 1)
-        Array.Copy(adClose, 0, madSessionClose, 0, nNumSessions)
+        If nNumSessions > 0 Then
+            Array.Copy(adOpen, 0, madSessionOpen, 0, nNumSessions)
+            Array.Copy(adClose, 0, madSessionClose, 0, nNumSessions)
+        End If
         mnNumSessions = nNumSessions
     End Sub
 
