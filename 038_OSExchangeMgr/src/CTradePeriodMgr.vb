@@ -316,11 +316,15 @@ Partial Public Class CTradePeriodMgr
                 If Not bChanged Then
                     Dim dbInstall As dao.Database
                     dbInstall = oDBEngine.OpenDatabase(sInstallDb)
-                    bChanged = GetContentNumber(dbInstall) > GetContentNumber(dbUser)
-                    dbInstall.Close()
+                    Try
+                        bChanged = GetContentNumber(dbInstall) > GetContentNumber(dbUser)
+                    Finally
+                        dbInstall.Close()
+                    End Try
                 End If
 
                 dbUser.Close()
+                dbUser = Nothing
 
                 goProcess.ProcessMajor = ""
                 CheckDatabaseVersion = bChanged
@@ -336,6 +340,9 @@ Partial Public Class CTradePeriodMgr
                     System.Windows.Forms.Application.Exit()
                 End If
                 LogError(ex, Err.Number, Err.Description, False)
+                If dbUser IsNot Nothing Then
+                    dbUser.Close()
+                End If
             End Try
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -494,7 +501,11 @@ Partial Public Class CTradePeriodMgr
             If oTradePeriodTradePeriodPC.ReferenceCount < 1 Then
                 sKeyPC = KeyPC(oTradePeriodPC.Symbol, oTradePeriodPC.Country, oTradePeriodPC.Exchange, oTradePeriodPC.Periodicity, oTradePeriodPC.Compression, oTradePeriodPC.BasePeriodicity, oTradePeriodPC.BaseCompression, oTradePeriodTradePeriodPC.CalculatedTimeZone, oTradePeriodPC.Offset, oTradePeriodTradePeriodPC.OffsetPeriodicity, oTradePeriodTradePeriodPC.IgnoreHolidays)
 
-                mcolTradePeriodsPC.Remove(sKeyPC)
+                If mcolTradePeriodsPC.ContainsKey(sKeyPC) AndAlso mcolTradePeriodsPC(sKeyPC) Is oTradePeriodTradePeriodPC Then
+                    mcolTradePeriodsPC.Remove(sKeyPC)
+                ElseIf mcolTradePeriodsPC.IndexOfValue(oTradePeriodTradePeriodPC) >= 0 Then
+                    mcolTradePeriodsPC.RemoveAt(mcolTradePeriodsPC.IndexOfValue(oTradePeriodTradePeriodPC))
+                End If
                 oTradePeriodTradePeriodPC.Destroy()
             End If
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
@@ -704,7 +715,7 @@ Partial Public Class CTradePeriodMgr
         If sSymbol Is Nothing OrElse sSymbol.Trim.Length = 0 OrElse CPeriod.IsTimeBased(nPeriodicity) Then
             Return String.Concat(sCountry, ";", sExchange, ";", CInt(nPeriodicity), ";", nCompression, ";", CInt(nTimeZone), ";", nOffset, ";", CInt(nOffsetPeriodicity), ";", modUtility.TIIf(bIgnoreHolidays, 1, 0))
         Else
-            Return String.Concat(sSymbol, ";", sCountry, ";", sExchange, ";", CInt(nPeriodicity), ";", nCompression, ";", CInt(nBasePeriodicity), ";", nBaseCompression, ";", CInt(nTimeZone), ";", nOffset, CInt(nOffsetPeriodicity), ";", modUtility.TIIf(bIgnoreHolidays, 1, 0))
+            Return String.Concat(sSymbol, ";", sCountry, ";", sExchange, ";", CInt(nPeriodicity), ";", nCompression, ";", CInt(nBasePeriodicity), ";", nBaseCompression, ";", CInt(nTimeZone), ";", nOffset, ";", CInt(nOffsetPeriodicity), ";", modUtility.TIIf(bIgnoreHolidays, 1, 0))
         End If
     End Function
 
@@ -988,6 +999,7 @@ Partial Public Class CTradePeriodMgr
                 ' A match by name alone takes that row's country and keeps the current exchange
                 ' name.
                 msDefCountry = rsDefault.GetString(rsDefault.GetOrdinal("Country"))
+                rsDefault.Close()
             End If
 
             If Not mcolTradePeriods.Contains(Me.Key(msDefCountry, msDefExchange)) Then
@@ -1005,7 +1017,7 @@ Partial Public Class CTradePeriodMgr
         'Load the holidays
         sSQL = "SELECT * FROM Holidays "
         If bFilter Then
-            sSQL = sSQL & String.Format(" WHERE Country = '{0}' AND Exchange = '{1}'", SQLFixup(sFilterCountry), SQLFixup(sFilterExchange))
+            sSQL = sSQL & String.Format(" WHERE Country = '{0}' AND (Exchange = '{1}' OR InStr(Exchange, '*') > 0)", SQLFixup(sFilterCountry), SQLFixup(sFilterExchange))
         End If
         sSQL = sSQL & " ORDER BY Country ASC, Exchange ASC, [Start Time] ASC"
         rsHol = gdbExchanges.GetDataReaderEx(sSQL)
@@ -1305,7 +1317,7 @@ Partial Public Class CTradePeriodMgr
             nTimeZoneCol = rs.GetOrdinal("Time Zone")
             While rs.Read
                 nTZ = CShort(modDBUtils.Int16ScreenForNull(rs, nTimeZoneCol, -5))
-                sSQL = String.Format("UPDATE [ExchangeInfo] SET [TimeZoneId] = {0} WHERE [Time Zone]={1}", CInt(DefaultTimeZoneId(nTZ)), CInt(nTZ))
+                sSQL = String.Format("UPDATE [ExchangeInfo] SET [TimeZoneId] = {0} WHERE {1}", CInt(DefaultTimeZoneId(nTZ)), IIf(rs.IsDBNull(nTimeZoneCol), "[Time Zone] IS NULL", "[Time Zone]=" & CInt(nTZ)))
                 gdbExchanges.ExecuteNonQuery(sSQL)
             End While
         Finally
@@ -1445,7 +1457,7 @@ Partial Public Class CTradePeriodMgr
                     oData = New CADOConnection
                     oData.Open(CADOConnection.FormatDSNJET(goGlobals.SymbolDir & "\ExchangeInfo.otd"))
                     Try
-                        sSQL = "SELECT DISTINCT [Country] FROM [ExchangeInfo] ORDER BY [IndexOfTradeSession] ASC"
+                        sSQL = "SELECT [Country] FROM [ExchangeInfo] GROUP BY [Country] ORDER BY MIN([IndexOfTradeSession]) ASC"
                         rs = oData.GetDataReaderEx(sSQL)
                         Try
                             Do While rs.Read
