@@ -442,6 +442,7 @@ Public Class CTradePeriodPCNT
   Public Function NextTradeDate(ByVal dDate As Date) As Date Implements INSTradePeriodPC.NextTradeDate
     Dim sNativeInfo As String = String.Empty
     Try
+      If moDP Is Nothing Then Return moBasePC.NextTradeDate(dDate)
       Return ConvertTBOToDate(ConvertDateToTBO(dDate) + 1)
     Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeInfo)
       modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeInfo, False)
@@ -451,6 +452,7 @@ Public Class CTradePeriodPCNT
   Public Function PrevTradeDate(ByVal dDate As Date) As Date Implements INSTradePeriodPC.PrevTradeDate
     Dim sNativeInfo As String = String.Empty
     Try
+      If moDP Is Nothing Then Return moBasePC.PrevTradeDate(dDate)
       Return ConvertTBOToDate(ConvertDateToTBO(dDate) - 1)
     Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeInfo)
       modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeInfo, False)
