@@ -415,7 +415,7 @@ Friend Class frmExchangeHolidayEdit
 			sExchange = "*"
 		End If
 		sSQL = "SELECT [TimeZoneID] FROM [ExchangeInfo] " & _
-				"WHERE [Country] = '" & SQLFixup(msCountry) & "' AND [Name]='" & SQLFixup(sExchange) & "' " & _
+				"WHERE [Country] = '" & SQLFixup(sCountry) & "' AND [Name]='" & SQLFixup(sExchange) & "' " & _
 				"ORDER BY [Time Zone] DESC"
 		rs = gdbExchanges.GetDataReader(sSQL)
 		Try
