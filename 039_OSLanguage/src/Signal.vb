@@ -268,7 +268,7 @@ Public Class Signal
                 tSignalData = PeekSignalData()
 
                 ' exit level specified and a valid index?
-                If nRec >= 0 And _
+                If tSignalData.tExitLevel.afStopLevel Is Nothing = False AndAlso nRec >= 0 AndAlso _
                    nRec < tSignalData.tExitLevel.afStopLevel.Length Then
                     sRetVal = tSignalData.tExitLevel.afStopLevel(nRec)
                 Else
@@ -297,7 +297,7 @@ Public Class Signal
                 tSignalData = PeekSignalData()
 
                 ' exit level specified and a valid index?
-                If nRec >= 0 And _
+                If tSignalData.tExitLevel.afProfitLevel Is Nothing = False AndAlso nRec >= 0 AndAlso _
                    nRec < tSignalData.tExitLevel.afProfitLevel.Length Then
                     sRetVal = tSignalData.tExitLevel.afProfitLevel(nRec)
                 Else
