@@ -252,7 +252,7 @@ Partial Public Module _modIndicators
         
         Try
                     
-            Return Maximum(SymbolData.ArrClose, nDaysBack)
+            Return Maximum(SymbolData.ArrHigh, nDaysBack)
             
         Catch exBase As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sUserData)
         
@@ -305,7 +305,7 @@ Partial Public Module _modIndicators
         
         Try
   
-            Return Minimum(SymbolData.ArrClose, nDaysBack)
+            Return Minimum(SymbolData.ArrLow, nDaysBack)
             
         Catch exBase As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sUserData)
         
