@@ -35,8 +35,8 @@ Partial Public Module _modIndicators
     <COTLanguageFunctions()> <CProperty("CSI", "OSIndi.CCommoditySelectionIndex", "Indicator", "", "", "H,L,C", CProperty.enuLongsShorts.Both)> Public Function CommoditySelectionIndex(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer, ByVal fCommission As Single) As Single()
         Dim sNativeInfo As String = String.Empty
         Dim retvals() As Single
+        Dim msymbol As INSSymbol = Nothing
         Try
-            Dim msymbol As INSSymbol
             Dim nFirst As Integer = 0
             ' This indicator receives the element count as nLast, not the last index. Each
             ' indicator call in this module follows its own convention, so keep each one as it
@@ -57,11 +57,11 @@ Partial Public Module _modIndicators
                 ' bound of -1 makes zero elements.
                 ReDim retvals(afHigh.Length - 1)
             End If
-            msymbol.Dispose()
-            ' On an exception this line is not reached and msymbol is not disposed here.
             Return retvals
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo) = True
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
+        Finally
+            If msymbol IsNot Nothing Then msymbol.Dispose()
         End Try
     End Function
 
