@@ -192,6 +192,7 @@ Partial Public Module _modIndicators
             ' yields Nothing, not a zeroed array. Callers must handle both a Nothing result and an
             ' all-zero result.
             Call EldeLin.modOTError.LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
+            Call _SetVBAFailure(True)
         End Try
 
     End Function
