@@ -869,9 +869,17 @@ Imports System.Windows.Forms
             ' Past the 5-second window, the cached array is still reused if the source DP reports
             ' the same LastUpdated as when it was stored. Its length must also still match the
             ' chart.
-            If bForceRefresh = True AndAlso oDPData.LastUpdated = oData.GetDataArrayDPLastUpdated(nField) Then
-                Dim af() As Single = oData.GetDataArray(nField)
-                If Not af Is Nothing AndAlso af.Length = oPeek.NumRec Then Return (af)
+            If bForceRefresh = True Then
+                Dim dDPUpdated As Date = oDPData.LastUpdated
+                moDataLock.AcquireReaderLock(TIMEOUT)
+                Try
+                    If dDPUpdated = oData.GetDataArrayDPLastUpdated(nField) Then
+                        Dim af() As Single = oData.GetDataArray(nField)
+                        If Not af Is Nothing AndAlso af.Length = oPeek.NumRec Then Return (af)
+                    End If
+                Finally
+                    moDataLock.ReleaseReaderLock()
+                End Try
             End If
             Select Case nField
                 Case enuField.enuFieldOpen
@@ -896,7 +904,13 @@ Imports System.Windows.Forms
         End If
         ' A symbol that is not found is cached as well, as zeros stamped #1/1/1900#. Repeated
         ' calls within 5 seconds return those zeros without a new lookup or log entry.
-        oData.SetDataArray(nField, GetData, If(oDPData Is Nothing, #1/1/1900#, oDPData.LastUpdated))
+        Dim dStamp As Date = If(oDPData Is Nothing, #1/1/1900#, oDPData.LastUpdated)
+        moDataLock.AcquireWriterLock(TIMEOUT)
+        Try
+            oData.SetDataArray(nField, GetData, dStamp)
+        Finally
+            moDataLock.ReleaseWriterLock()
+        End Try
     End Function
 
     ''' <summary>
