@@ -1745,8 +1745,8 @@ Public Module _modPlot
                   Else
                      ' A constant non-zero series gets a 1% margin on each side. Example: a
                      ' constant 50 gives a scale of 49.5 to 50.5.
-                     InitSingleArray(afScaleMin, afScaleMin(0) * 0.99F)
-                     InitSingleArray(afScaleMax, afScaleMax(0) * 1.01F)
+                     InitSingleArray(afScaleMin, afScaleMin(0) - Math.Abs(afScaleMin(0)) * 0.01F)
+                     InitSingleArray(afScaleMax, afScaleMax(0) + Math.Abs(afScaleMax(0)) * 0.01F)
                   End If
                End If
             End If
@@ -1791,6 +1791,8 @@ Public Module _modPlot
                GetMinMax(nNumRec, atPlots(nCount), atPlots(nCount).nStartRec, _
                   atPlots(nCount).nEndRec)
                If Not (atPlots(nCount).bRealMinMax) Then 'If there were not real min and max 
+                  nStart = atPlots(nCount).nStartRec
+                  nEnd = Math.Min(atPlots(nCount).nEndRec, nNumRec - 1)
                   GetRealMinAndMaxArray(atPlots(nCount), atPlots(nCount).afScaleMinValue, atPlots(nCount).afScaleMaxvalue, True, nStart, nEnd, True)
                End If
             End If
@@ -1996,7 +1998,7 @@ Public Module _modPlot
          ' Same name and same end points: the stored line keeps its place and takes color,
          ' width and style from this call. Points outside the checked range leave it as it was.
          If nIndex > -1 Then
-            If afX1 < nNumRec AndAlso afX1 > 0 AndAlso afX2 > 0 AndAlso afX2 < nNumRec Then
+            If afX1 < nNumRec AndAlso afX1 >= 0 AndAlso afX2 >= 0 AndAlso afX2 < nNumRec Then
 
                   'Save the old values for the necessary calculaions
                   atPlot(nIndex)._x1 = afX1
