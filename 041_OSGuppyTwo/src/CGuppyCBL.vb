@@ -529,6 +529,9 @@ ByVal nPeriods As Integer, ByVal bHigh As Boolean, ByRef afGuppyCBL() As Single)
                             Exit For
                         End If
                     Next nRec
+                    ' Stops when no further point was found, so no slot is searched from or counted
+                    ' twice.
+                    If nPointDepth <= nNewPointsCol Then Exit For
                 Next nNewPointsCol
                 nPoints = nPointDepth
             End If
