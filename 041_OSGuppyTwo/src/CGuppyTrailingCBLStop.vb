@@ -89,9 +89,8 @@ Public Class CGuppyTrailingCBLStop : Inherits CStopBase
         End If
 
         If bLong Then
-            ' A long's countback is built from the lows, over nExitBar - lEntryRec bars starting
-            ' at the entry bar.
-            CGuppyCBL.CalculateCountback(lEntryRec, tExitInfo.nExitBar - lEntryRec, afLowPrice, CInt(MyBase.ParameterValue(0)), False, afCBL)
+            ' A long's countback is built from the lows, from the entry bar through the exit bar.
+            CGuppyCBL.CalculateCountback(lEntryRec, tExitInfo.nExitBar - lEntryRec + 1, afLowPrice, CInt(MyBase.ParameterValue(0)), False, afCBL)
 
             ' The stop starts at the entry bar's countback value, not at fEntryPrice.
             fOldStop = afCBL(lEntryRec)
@@ -132,7 +131,7 @@ Public Class CGuppyTrailingCBLStop : Inherits CStopBase
 
             ' A short mirrors the long case: the countback comes from the highs, the stop only
             ' falls, and a new low is needed to move it.
-            CGuppyCBL.CalculateCountback(lEntryRec, tExitInfo.nExitBar - lEntryRec, afHighPrice, CInt(MyBase.ParameterValue(0)), True, afCBL)
+            CGuppyCBL.CalculateCountback(lEntryRec, tExitInfo.nExitBar - lEntryRec + 1, afHighPrice, CInt(MyBase.ParameterValue(0)), True, afCBL)
 
             fOldStop = afCBL(lEntryRec)
             fStop = afCBL(lEntryRec)
@@ -243,7 +242,8 @@ Public Class CGuppyTrailingCBLStop : Inherits CStopBase
                         lExitIdx = k
                         afTStop(k) = fHHLL
                         oPlot.PlotPriceLine(j, afCBL(j), k, afCBL(j), MyBase.manLineColor(0), MyBase.manLineStyle(0), MyBase.manLineWidth(0))
-                    ElseIf k = oDP.NumRec - 1 Then
+                        Exit For
+                    ElseIf k = lExitIdx Then
                         oPlot.PlotPriceLine(j, afCBL(j), k, afCBL(j), MyBase.manLineColor(0), MyBase.manLineStyle(0), MyBase.manLineWidth(0))
                     End If
 
@@ -282,7 +282,8 @@ Public Class CGuppyTrailingCBLStop : Inherits CStopBase
                         lExitIdx = k
                         afTStop(k) = fHHLL
                         oPlot.PlotPriceLine(j, afCBLShort(j), k, afCBLShort(j), MyBase.manLineColor(0), MyBase.manLineStyle(0), MyBase.manLineWidth(0))
-                    ElseIf k = oDP.NumRec - 1 Then
+                        Exit For
+                    ElseIf k = lExitIdx Then
                         oPlot.PlotPriceLine(j, afCBLShort(j), k, afCBLShort(j), MyBase.manLineColor(0), MyBase.manLineStyle(0), MyBase.manLineWidth(0))
                     End If
 
