@@ -214,7 +214,7 @@ Public Class CGuppyCBLSystem
                     ' above 12 unless the parameter is 0.
                     If oDP.ArrClose(nBarIndex) > (2 * fCurPivotLevel - afPivotLow(0)) Or ParameterValue(1) = 0 Then afLongIndicator(nBarIndex) = -1
                     If bPlot Then oPlot.PlotPriceLine(anPivotType(0), fCurPivotLevel, nBarIndex, fCurPivotLevel, ArrLineColor(1), ArrLineStyle(1), ArrLineWidth(1))
-                    If bPlot And ParameterValue(1) <> 0 Then oPlot.PlotPriceLine(anPivotType(0), (2 * fCurPivotLevel - afPivotLow(0)), nBarIndex, (2 * fCurPivotLevel - afPivotLow(0)), ArrLineColor(0), ArrLineStyle(0), ArrLineWidth(0))
+                    If bPlot And ParameterValue(1) <> 0 Then oPlot.PlotPriceLine(anPivotType(0), (2 * fCurPivotLevel - afPivotLow(0)), nBarIndex, (2 * fCurPivotLevel - afPivotLow(0)), ArrLineColor(1), ArrLineStyle(1), ArrLineWidth(1))
                 Else
                     ' A valid pivot with neither type clears the mark for this bar.
                     afLongIndicator(nBarIndex) = 0
@@ -341,7 +341,7 @@ Public Class CGuppyFixedCBLStop
         If bLong Then
             ' Count back one record at the entry bar over the chosen lows. That level stays fixed
             ' for the whole trade.
-            CGuppyCBL.CalculateCountback(lEntryRec, 1, afL2, ParameterValue(0), False, afPrice)
+            If Not CGuppyCBL.CalculateCountback(lEntryRec, 1, afL2, ParameterValue(0), False, afPrice) Then Exit Sub
             tExitInfo.fCurrentLossLevel = RoundLevel(afPrice(lEntryRec), oDP.TickSize)
             tExitInfo.fNextLossLevel = tExitInfo.fCurrentLossLevel
             tExitInfo.bActive = True
@@ -359,7 +359,7 @@ Public Class CGuppyFixedCBLStop
             Next
 
         Else
-            CGuppyCBL.CalculateCountback(lEntryRec, 1, afH2, ParameterValue(0), True, afPrice)
+            If Not CGuppyCBL.CalculateCountback(lEntryRec, 1, afH2, ParameterValue(0), True, afPrice) Then Exit Sub
             tExitInfo.fCurrentLossLevel = RoundLevel(afPrice(lEntryRec), oDP.TickSize)
             tExitInfo.fNextLossLevel = tExitInfo.fCurrentLossLevel
             tExitInfo.bActive = True
@@ -663,10 +663,9 @@ Public Class CGuppyTVLStop
 
                 For x = nStartRec + 1 To nEndRec
                     fCurrentStopLevel = fCurrentLossLevel
-                    ' Assigning nEndRec does not shorten this For loop, because VB fixes the upper
-                    ' bound when the loop starts; it only ends the plotted active segment at the
-                    ' breach bar.
-                    If afL(x) <= fCurrentStopLevel And bActive Then nEndRec = x : afStopLevel(x) = fCurrentStopLevel
+                    ' VB fixes the upper bound when the loop starts, so the loop is left
+                    ' explicitly; nEndRec ends the plotted active segment at the breach bar.
+                    If afL(x) <= fCurrentStopLevel And bActive Then nEndRec = x : afStopLevel(x) = fCurrentStopLevel : Exit For
                     If afFastEMA(x) > afSlowEMA(x) And afSlowEMA(x) > fCurrentStopLevel Then
                         fCurrentLossLevel = RoundLevel(afFastEMA(x), oDP.TickSize)
                         ' Record the level on the arming bar in the inactive series too, so the
@@ -684,9 +683,9 @@ Public Class CGuppyTVLStop
 
                 For x = nStartRec + 1 To nEndRec
                     fCurrentStopLevel = fCurrentLossLevel
-                    ' As on the long side, the new nEndRec limits only the plotted segment; the
-                    ' loop still runs to the original exit bar.
-                    If afH(x) >= fCurrentStopLevel And bActive Then nEndRec = x : afStopLevel(x) = fCurrentStopLevel
+                    ' As on the long side, the loop is left at the first breach and the new
+                    ' nEndRec ends the plotted segment there.
+                    If afH(x) >= fCurrentStopLevel And bActive Then nEndRec = x : afStopLevel(x) = fCurrentStopLevel : Exit For
                     If afFastEMA(x) < afSlowEMA(x) And afSlowEMA(x) < fCurrentStopLevel Then
                         fCurrentLossLevel = RoundLevel(afFastEMA(x), oDP.TickSize)
                         If Not bActive Then bActive = True : nPrevBar = x : afLossLevel(x) = fCurrentStopLevel
