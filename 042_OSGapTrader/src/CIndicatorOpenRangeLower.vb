@@ -155,11 +155,11 @@ Inherits EldeLin.CIndicatorBase
         Dim bPosChange As Boolean
 
         ReDim afOpenRangeLower(nStartRec + nNumRec - 1)
-        ' The first bar is seeded with its own low. fPrevChangeLow starts at 0, though, so bars
-        ' before the first window carry 0.
+        ' The first bar is seeded with its own low. fPrevChangeLow starts from it too, so bars
+        ' before the first window carry that low.
         afOpenRangeLower(nStartRec) = afLow(nStartRec)
-        Dim nPrevChange As Integer
-        Dim fPrevChangeLow As Single
+        Dim nPrevChange As Integer = nStartRec
+        Dim fPrevChangeLow As Single = afLow(nStartRec)
 
 
         For i As Integer = nStartRec + 1 To nStartRec + nNumRec - 1
