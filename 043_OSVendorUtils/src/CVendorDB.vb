@@ -69,14 +69,17 @@ Public Class CVendorDB
         Dim sStack As String = String.Empty
         Try
 
-            ' The old table is disposed before the reload. If the connection is not open, False is
-            ' returned and mdtTranslation stays Nothing.
-            mdtTranslation.Dispose()
-            mdtTranslation = Nothing
+            ' The new table is loaded first and the old one is disposed only after a successful
+            ' reload. If the connection is not open, False is returned and the old table is kept.
+            Dim dtNew As DataTable = Nothing
 
             If moConn.State = ConnectionState.Open Then
-                mdtTranslation = moConn.GetDataTable("SELECT * FROM SymbolTranslation", "Translation")
-                If (mdtTranslation IsNot Nothing) Then Return True
+                dtNew = moConn.GetDataTable("SELECT * FROM SymbolTranslation", "Translation")
+                If (dtNew IsNot Nothing) Then
+                    If (mdtTranslation IsNot Nothing) Then mdtTranslation.Dispose()
+                    mdtTranslation = dtNew
+                    Return True
+                End If
             End If
             Return False
 
@@ -804,9 +807,9 @@ Public Class CVendorDB
             End If
 
             ' The spot indicator argument is the forward code itself, so an empty forward code
-            ' stays empty rather than taking a spot default. The vendor's contributor separator is
-            ' reused for the OT symbol.
-            If Not BuildVendorForexSymbol("%B%S%C %F", sVendorSym, sContributor, sContributorSeparator, sSpotForwardRateCode, sSpotForwardRateCode, sDefaultContributor, sGalvevanSymbol) Then Return sOtSym
+            ' stays empty rather than taking a spot default. The OT symbol always uses @ as its
+            ' contributor separator.
+            If Not BuildVendorForexSymbol("%B%S%C %F", sVendorSym, sContributor, "@", sSpotForwardRateCode, sSpotForwardRateCode, sDefaultContributor, sGalvevanSymbol) Then Return sOtSym
 
             sOtSym = sGalvevanSymbol
             Return sOtSym
@@ -876,8 +879,10 @@ Public Class CVendorDB
                     colExchangeSuffixes.Add(drRows("CountryCode"), dictExchanges)
                 End If
 
-                'Add the exchanges (keys) with suffixes (values)
-                dictExchanges.Add(drRows("Exchange"), drRows("Suffix"))
+                'Add the exchanges (keys) with suffixes (values); the first suffix found for an exchange is kept
+                If Not dictExchanges.ContainsKey(drRows("Exchange")) Then
+                    dictExchanges.Add(drRows("Exchange"), drRows("Suffix"))
+                End If
             Next
 
             'Return success
