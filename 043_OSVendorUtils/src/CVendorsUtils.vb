@@ -686,9 +686,8 @@ Imports OSUtility.modUtilityMain
 		
 		Try 
 			Dim bFound As Boolean
-			' For vendor ID 14, a base symbol containing "/" loses its first character
-			' wherever the slash is, e.g. "/ABC" becomes "ABC".
-			If nVendorID = 14 AndAlso sVendorSymbolBase.IndexOf("/") >= 0 Then
+			' For vendor ID 14, a leading "/" is dropped, e.g. "/ABC" becomes "ABC".
+			If nVendorID = 14 AndAlso sVendorSymbolBase.StartsWith("/") Then
 				sVendorSymbolBase = sVendorSymbolBase.Substring(1)
 			End If
 			' No reopen is attempted here either, so the database must already be open.
