@@ -131,6 +131,7 @@ Public Class CTradabilityIndex
         If oDP.NumRec < mafParamValue(1) Then Exit Sub
         If oDP.NumRec < mafParamValue(2) Then Exit Sub
         If oDP.NumRec < mafParamValue(0) Then Exit Sub
+        If mafParamValue(0) <= 0 Then Exit Sub
 
         Dim lEndRec As Integer = oDP.NumRec - 1
         Dim lStartRec As Integer = 0
