@@ -7,6 +7,7 @@ Friend Class CDownloadManager : Implements IDisposable
 
 	Private moQueue As CDownloadQueue
 	Private mcolWebClients As Dictionary(Of String, WebClient)
+	Private ReadOnly moLock As New Object()
 
 	Friend Sub New(ByVal oClient As IDownloadClient)
 		moClient = oClient
@@ -19,15 +20,17 @@ Friend Class CDownloadManager : Implements IDisposable
 
 	Friend Sub Dispose() Implements IDisposable.Dispose
 
-		If (mcolWebClients IsNot Nothing) Then
-			For Each oWebClient As System.Net.WebClient In mcolWebClients.Values
-				oWebClient.CancelAsync()
-				oWebClient.Dispose()
-			Next
-			mcolWebClients = Nothing
-		End If
-		moQueue = Nothing
-		moClient = Nothing
+		SyncLock moLock
+			If (mcolWebClients IsNot Nothing) Then
+				For Each oWebClient As System.Net.WebClient In mcolWebClients.Values
+					oWebClient.CancelAsync()
+					oWebClient.Dispose()
+				Next
+				mcolWebClients = Nothing
+			End If
+			moQueue = Nothing
+			moClient = Nothing
+		End SyncLock
 
 		GC.SuppressFinalize(Me)
 	End Sub
@@ -41,18 +44,23 @@ Friend Class CDownloadManager : Implements IDisposable
 
 		oDownloadData = CType(oData, CDownloadData)
 
-		If (Not mcolWebClients.ContainsKey(oDownloadData.URL)) Then
-			Dim oWebClient As System.Net.WebClient
+		Dim oClient As IDownloadClient = Nothing
+		SyncLock moLock
+			If (mcolWebClients IsNot Nothing AndAlso Not mcolWebClients.ContainsKey(oDownloadData.URL)) Then
+				Dim oWebClient As System.Net.WebClient
 
-			oWebClient = New System.Net.WebClient()
-			oWebClient.BaseAddress = oDownloadData.URL
-			mcolWebClients.Add(oWebClient.BaseAddress, oWebClient)
-			AddHandler oWebClient.DownloadFileCompleted, AddressOf DownloadFileCompleted
-			AddHandler oWebClient.DownloadProgressChanged, AddressOf DownloadProgressChanged
-			oWebClient.DownloadFileAsync(New Uri(oDownloadData.URL), oDownloadData.FileName)
+				oWebClient = New System.Net.WebClient()
+				oWebClient.BaseAddress = oDownloadData.URL
+				mcolWebClients.Add(oWebClient.BaseAddress, oWebClient)
+				AddHandler oWebClient.DownloadFileCompleted, AddressOf DownloadFileCompleted
+				AddHandler oWebClient.DownloadProgressChanged, AddressOf DownloadProgressChanged
+				oWebClient.DownloadFileAsync(New Uri(oDownloadData.URL), oDownloadData.FileName)
+				oClient = moClient
+			End If
+		End SyncLock
 
-			moClient.DownloadStarted(oDownloadData.URL, oDownloadData.FileName)
-		End If
+		' Outside the lock: the client marshals to its window, which may be waiting in Dispose.
+		If (oClient IsNot Nothing) Then oClient.DownloadStarted(oDownloadData.URL, oDownloadData.FileName)
 	End Sub
 
 	Private Sub DownloadProgressChanged(ByVal oSender As Object, ByVal oEventData As System.Net.DownloadProgressChangedEventArgs)
@@ -78,7 +86,9 @@ Friend Class CDownloadManager : Implements IDisposable
 			If (moClient IsNot Nothing) Then
 				If (oEventData.Error IsNot Nothing) OrElse oEventData.Cancelled Then
 					' A failed or cancelled download is an error, and the same URL may be queued again.
-					mcolWebClients.Remove(oWebClient.BaseAddress)
+					SyncLock moLock
+						If (mcolWebClients IsNot Nothing) Then mcolWebClients.Remove(oWebClient.BaseAddress)
+					End SyncLock
 					moClient.DownloadError(oWebClient.BaseAddress, If(oEventData.Error Is Nothing, "Cancelled", oEventData.Error.Message))
 				Else
 					moClient.DownloadComplete(oWebClient.BaseAddress)
