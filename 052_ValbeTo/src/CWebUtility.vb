@@ -67,7 +67,6 @@ Public Class CWebUtility
 			Else
 
 				'We know at this point we read a web page, and have some code copy it
-				mbDownloaded = True
 
 				Try
 					SetAttr(sWebIniFile, FileAttribute.Normal)
@@ -87,6 +86,7 @@ Public Class CWebUtility
 				oWriter.Write(sContents)
 
 				oWriter.Close()
+				mbDownloaded = True
 
 
 			End If
