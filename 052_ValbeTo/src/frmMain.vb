@@ -243,8 +243,8 @@ Friend Class frmMain
         Dim ver As System.Version
         Dim verRequired As System.Version
         Dim sFile As String = OSUtility.modAppUtils.AppPath & "\\Database\MSWeb.INI"
-        ver = New System.Version(OSUtility.CIni.LoadStringFromIni(sFile, "Version", "Current", "0"))
-        verRequired = New System.Version(OSUtility.CIni.LoadStringFromIni(sFile, "Version", "Required", "0"))
+        ver = New System.Version(OSUtility.CIni.LoadStringFromIni(sFile, "Version", "Current", "0.0"))
+        verRequired = New System.Version(OSUtility.CIni.LoadStringFromIni(sFile, "Version", "Required", "0.0"))
         If ver <= New System.Version("1.1.65.0") Then
             Me.Close()
             Return False
