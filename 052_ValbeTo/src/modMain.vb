@@ -35,14 +35,17 @@ Module modMain
             Application.Run(New frmMain)
         Else
 
+            Dim currentId As Integer = Process.GetCurrentProcess().Id
+            Dim running As Process = Array.Find(processes, Function(p) p.Id <> currentId)
+
             'Move window to front
-            ShowWindowAsync(processes(0).MainWindowHandle, SW_RESTORE)
+            ShowWindowAsync(running.MainWindowHandle, SW_RESTORE)
             ' SW_RESTORE above brings a minimized window back first. SW_SHOW then activates it at
             ' its current size and position.
-            ShowWindowAsync(processes(0).MainWindowHandle, SW_SHOW)
+            ShowWindowAsync(running.MainWindowHandle, SW_SHOW)
 
             'Bring window to front
-            SetForegroundWindow(processes(0).MainWindowHandle)
+            SetForegroundWindow(running.MainWindowHandle)
         End If
 
     End Sub
