@@ -123,7 +123,8 @@ Public Class CIntrinsicTrendIndSmoothness
                 ' Plot the indicator
                 oPlot.PlotFullHistogramWithColors(nStart, i - 1, 0, afStability, anColor, manLineStyle(0), manLineWidth(0), afLongSeperatorZone, afShortSeperatorZone)
                 nStart = i
-            ElseIf i = oDP.NumRec - 1 Then
+            End If
+            If i = oDP.NumRec - 1 Then
                 ' Draws the last open run, which no later flip would close.
                 oPlot.PlotFullHistogramWithColors(nStart, i, 0, afStability, anColor, manLineStyle(0), manLineWidth(0), afLongSeperatorZone, afShortSeperatorZone)
             End If
