@@ -56,7 +56,7 @@ Public Class CIntrinsicTrendIndTrendQuality
         ' NOTE: Public interface (accessible from the GUI).
         '---------------------------------------------------------------------------------------------------
 
-        If ParameterValue(0) >= 2 Then
+        If ParameterValue(2) >= 2 Then
             Return True
         Else
             sErrorDescription = "Periods cannot be less than two."
@@ -126,7 +126,8 @@ Public Class CIntrinsicTrendIndTrendQuality
                 ' Plot the indicator
                 oPlot.PlotFullHistogramWithColors(nStart, i - 1, 50, afQuality, anColor, manLineStyle(0), manLineWidth(0), afLongSeperatorZone, afShortSeperatorZone)
                 nStart = i
-            ElseIf i = oDP.NumRec - 1 Then
+            End If
+            If i = oDP.NumRec - 1 Then
                 ' Draws the last open run, which no later flip would close.
                 oPlot.PlotFullHistogramWithColors(nStart, i, 50, afQuality, anColor, manLineStyle(0), manLineWidth(0), afLongSeperatorZone, afShortSeperatorZone)
             End If
