@@ -279,12 +279,14 @@ Public NotInheritable Class CCalc_DPCOTData
             mnRecs = lNewNumRecs
             mnWeekRecs = lNewWeeklyRec
 
-            ' With no matched bar, the net-long arrays are released instead of being kept at zero
+            ' With no matched bar, the value arrays are released instead of being kept at zero
             ' length.
             If (mnRecs = 0) Then
                 Erase mafNetLongCommercial
                 Erase mafNetLongNonCommercial
                 Erase mafNetLongUnreportable
+                Erase mafMin
+                Erase mafMax
             Else
                 ' Shrinking with Preserve keeps the first mnRecs values, which are the bars from
                 ' index 0 up to the last matched one.
