@@ -19,8 +19,8 @@ Public NotInheritable Class CCalc_DPTrendLines
     ''' </summary>
     Private manIndexValley() As Integer
     ''' <summary>
-    ''' One count is shared by the upper and lower arrays. SetTrendLineData grows both arrays to
-    ''' this length together.
+    ''' One count is shared by the upper and lower arrays. SetTrendLineData grows each array to
+    ''' at least this length.
     ''' </summary>
     Private mnNumTrendlines As Integer
     'Trendlines data
@@ -470,14 +470,14 @@ Public NotInheritable Class CCalc_DPTrendLines
     Public Overrides Sub SetTrendLineData(ByVal bUpper As Boolean, ByVal nTrendLineRec As Integer, ByRef nData As EldeLin.tTrendLine)
         Dim strNativeInfo As String = String.Empty
         Try
-            ' A record past the end grows both line arrays with ReDim Preserve, keeping the
-            ' upper and lower arrays the same length. This also works when they are still
+            ' A record past the end grows any line array shorter than the new count with
+            ' ReDim Preserve. This also works when they are still
             ' Nothing. CShort throws OverflowException when nTrendLineRec + 1 exceeds 32767. A
             ' negative record skips the growth and fails on the store below.
             If nTrendLineRec >= mnNumTrendlines Then
                 mnNumTrendlines = CShort(nTrendLineRec + 1)
-                ReDim Preserve matTrendLineUpper(0 To mnNumTrendlines - 1)
-                ReDim Preserve matTrendLineLower(0 To mnNumTrendlines - 1)
+                If matTrendLineUpper Is Nothing OrElse matTrendLineUpper.Length < mnNumTrendlines Then ReDim Preserve matTrendLineUpper(0 To mnNumTrendlines - 1)
+                If matTrendLineLower Is Nothing OrElse matTrendLineLower.Length < mnNumTrendlines Then ReDim Preserve matTrendLineLower(0 To mnNumTrendlines - 1)
             End If
             If bUpper Then
                 matTrendLineUpper(nTrendLineRec) = nData
@@ -657,6 +657,7 @@ Public NotInheritable Class CCalc_DPTrendLines
         ' array must hold at least NumRec elements or Array.Copy throws. With NumRec = 0 the
         ' arrays are empty and the bar loop does not run.
         nMaxBar = DirectCast(oDP, EldeLin.CNSDPBase).NumRec
+        mlNumRec = nMaxBar
         ReDim afHighs(0 To nMaxBar - 1)
         ReDim afLows(0 To nMaxBar - 1)
         ReDim alDates(0 To nMaxBar - 1)
@@ -852,6 +853,7 @@ Public NotInheritable Class CCalc_DPTrendLines
                     tTLA.atStack(tTLA.nIdx - 1).nStop = tAsstLine.nStop
                     tTLA.atStack(tTLA.nIdx - 1).nStopValid = tAsstLine.nStopValid
                 End If
+                anIndTL(n) = nCurrentTL
             Else
                 ' An unbroken line is tested against the current bar only. The first crossing
                 ' sets nBroken on both the working copy and the stored entry.
@@ -900,21 +902,22 @@ Public NotInheritable Class CCalc_DPTrendLines
 
     Private Function addLineTLA(ByRef tTLA As EldeLin.tTEMPLINEARRAY, ByRef tAsstLine As EldeLin.tTrendLine) As Boolean
         ' The stack grows by TLACHUNKSIZE when nIdx reaches nMax - 1. Worked example: with
-        ' nMax = 32 and nIdx = 31, the array grows to 64 slots and the line goes into slot 32.
-        ' This function returns True on every path.
+        ' nMax = 32 and nIdx = 31, the array grows to 64 slots and the line goes into slot 31,
+        ' so the newest line is atStack(nIdx - 1). This function returns True on every path.
         If tTLA.nIdx >= tTLA.nMax - 1 Then
             ReDim Preserve tTLA.atStack(0 To tTLA.nMax + TLACHUNKSIZE - 1)
             tTLA.nMax += TLACHUNKSIZE
         End If
-        tTLA.nIdx += 1
         tTLA.atStack(tTLA.nIdx) = tAsstLine
+        tTLA.nIdx += 1
         Return True
     End Function
 
     ''' <summary>
     ''' AddPoint pushes a bar index onto the hull stack. It refuses, returning False, when
     ''' nAllocation = 1. Otherwise the stack grows by HULL_INCREMENT once nSP reaches nSize - 1.
-    ''' Worked example: nSize 32 and nSP 31 give 64 slots, then the push to slot 32.
+    ''' Worked example: nSize 32 and nSP 31 give 64 slots, then the push to slot 31. The stack
+    ''' holds slots 0 to nSP - 1, as ShiftHull and CDCalcTrendLine read it.
     ''' </summary>
     Private Function AddPoint(ByVal nAddeddum As Integer, ByRef tHullLine As EldeLin.tHULL) As Boolean
         If tHullLine.nAllocation = 1 Then
@@ -924,8 +927,8 @@ Public NotInheritable Class CCalc_DPTrendLines
                 ReDim Preserve tHullLine.anStack(0 To tHullLine.nSize + HULL_INCREMENT - 1)
                 tHullLine.nSize += HULL_INCREMENT
             End If
-            tHullLine.nSP += 1
             tHullLine.anStack(tHullLine.nSP) = nAddeddum
+            tHullLine.nSP += 1
             Return True
         End If
     End Function
@@ -961,7 +964,7 @@ Public NotInheritable Class CCalc_DPTrendLines
             Return False
         Else
             nTSP = tHullLine.nSP
-            anSA = DirectCast(tHullLine.anStack.Clone(), Integer())
+            anSA = tHullLine.anStack
             If nType > 0 Then
                 nType = 1
             ElseIf nType < 0 Then
