@@ -57,7 +57,7 @@ Public NotInheritable Class CCalc_DPZigZags
             ' passes to the caller.
             Dim sNativeInfo As String = String.Empty
             Try
-                Name = "PivotPoints"
+                Name = "ZigZags"
             Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
