@@ -269,6 +269,7 @@ Public NotInheritable Class CCalc_EquityCurve
                     Else
                         mafEquity = modMain.CopyArray(afData)
                     End If
+                    mnNumRec = mafEquity.Length
 
                 Case 2
                     If (afData Is Nothing) Then
@@ -497,6 +498,7 @@ Public NotInheritable Class CCalc_EquityCurve
                     Else
                         madDateRange = modMain.CopyArray(adData)
                     End If
+                    mnNumRec = madDateRange.Length
                 Case Else
                     Err.Raise(&H80004001)
             End Select
