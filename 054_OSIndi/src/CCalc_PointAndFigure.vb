@@ -823,7 +823,7 @@ Public NotInheritable Class CCalc_PointAndFigure
             matColumns(0).anBox(mnLOW) = nBox
             matColumns(0).anBox(mnHIGH) = nBox
             matColumns(0).anBox(enuCurDir) = nBox
-            matColumns(0).nPriceIndex = 0
+            matColumns(0).nPriceIndex = nStartRec
             nCurBox = nBox
             matColumns(0).nFirstBoxIndex = nBoxIndex
             nBoxIndex += 1
