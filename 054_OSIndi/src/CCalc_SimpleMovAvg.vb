@@ -589,6 +589,7 @@ Public NotInheritable Class CCalc_SimpleMovAvg
             ' lands in mafMovAvg.
             o.indSimpleMovAvg(nStartRec, CType(oDP, CNSDPBase).NumRec - nStartRec, _
                  afPrice, mnNumPeriods, mafMovAvg)
+            mlNumRec = CType(oDP, CNSDPBase).NumRec
 
         Catch eX As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNATIVE_ERRORS)
             modOTError.LogError(eX, Err.Number, Err.Description, eX.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNATIVE_ERRORS, False)
