@@ -473,7 +473,7 @@ Public NotInheritable Class CCalc_WildersPivots : Inherits EldeLin.CCalculations
         Dim strNativeExceptionInfo As String = String.Empty
         Try
             ' MAXIMUM EFFICIENCY CODE:
-            If manPivotType Is Nothing OrElse manPivotType(nRec) = 0 Then
+            If manPivotType Is Nothing OrElse nRec <= 0 OrElse nRec > manPivotType.Length - 1 OrElse manPivotType(nRec) = 0 Then
                 Return False
             End If
             ' Bar 0 is rejected here even though the arrays include it. A calculated bar is always
