@@ -151,6 +151,7 @@ Public Class CDevPivots
 
             'Initialize array index to the first bar in the range
             afCBSortedValues(0) = afValues(nStartRec)
+            anCBIndex(0) = nStartRec
             nCBNumber = 1   'Number of Values in the Array
             nArraySize = 1
 
@@ -235,6 +236,7 @@ Public Class CDevPivots
                                 Exit For
                             End If
                         Next nPrevBar
+                        If nPrevBar < 0 Then Exit For
                     Next nSlot
 
                     nArraySize = nIndex
