@@ -198,7 +198,7 @@ Public NotInheritable Class CEquityCurve
                     If nOrderCtr < aoOrders.Length Then
                         If aoOrders(nOrderCtr).nExitRec = i Then
                             'position is closed so we move the position value back to Equity. 
-                            If bPositionOpen Then fEquity = fOpenPositionValue + CInt(IIf(aoOrders(nOrderCtr).bLong, 1, -1)) * Math.Abs(fPositions) * (Math.Abs(aoOrders(nOrderCtr).fExitValue) - mafParamValue(2))
+                            If bPositionOpen Then fEquity = fOpenPositionValue + CInt(IIf(aoOrders(nOrderCtr).bLong, 1, -1)) * Math.Abs(fPositions) * Math.Abs(aoOrders(nOrderCtr).fExitValue) - Math.Abs(fPositions) * mafParamValue(2)
                             fPositions = 0
                             fOpenPositionValue = 0
                             bPositionOpen = False
