@@ -25,7 +25,7 @@ Public Class CIndMoneyFlow
         Dim sNativeInfo As String = String.Empty
 
         Try
-            If Me.ParameterValue(0) > 0 Then
+            If CInt(Me.ParameterValue(0)) > 0 Then
                 ValidParameters = True
             Else
                 sErrorDescription = "Periods must be greater than 0."
