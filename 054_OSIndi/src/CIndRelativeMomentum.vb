@@ -28,7 +28,7 @@ Public Class CIndRelativeMomentum
                                              ByVal Periods As Integer, ByVal Sym As String, ByRef afValues() As Single) As Boolean
 
         ' Fewer bars than Periods returns False and leaves afValues untouched.
-        If oDP.NumRec < Periods Then Return False
+        If Periods < 0 OrElse oDP.NumRec < Periods Then Return False
 
         'Code
         Dim fFullScale As Single = GetFullScale(oDP.Period)
@@ -76,13 +76,18 @@ Public Class CIndRelativeMomentum
         If Not oDP.Period.Intraday Then
             ' The longest lookback is 20 bars, so the first 20 values stay 0.
             For n As Integer = 20 To oDP.NumRec - 1
-                Dim s5 As Single = CSng((afSymbol(n) / afSymbol(n - 5) - afSym(n) / afSym(n - 5)) / 2.24)
-                Dim s10 As Single = CSng((afSymbol(n) / afSymbol(n - 10) - afSym(n) / afSym(n - 10)) / 3.16)
-                Dim s20 As Single = CSng((afSymbol(n) / afSymbol(n - 20) - afSym(n) / afSym(n - 20)) / 4.47)
+                If afSymbol(n - 5) > 0 And afSym(n - 5) > 0 And afSymbol(n - 10) > 0 And afSym(n - 10) > 0 _
+                   And afSymbol(n - 20) > 0 And afSym(n - 20) > 0 Then
+                    Dim s5 As Single = CSng((afSymbol(n) / afSymbol(n - 5) - afSym(n) / afSym(n - 5)) / 2.24)
+                    Dim s10 As Single = CSng((afSymbol(n) / afSymbol(n - 10) - afSym(n) / afSym(n - 10)) / 3.16)
+                    Dim s20 As Single = CSng((afSymbol(n) / afSymbol(n - 20) - afSym(n) / afSym(n - 20)) / 4.47)
 
-                ' Example: if s5 + s10 + s20 = 0.05 and the full scale is 10, the value is 100 *
-                ' 0.05 / 10 = 0.5.
-                afValues(n) = 100 * (s5 + s10 + s20) / fFullScale
+                    ' Example: if s5 + s10 + s20 = 0.05 and the full scale is 10, the value is 100 *
+                    ' 0.05 / 10 = 0.5.
+                    afValues(n) = 100 * (s5 + s10 + s20) / fFullScale
+                Else
+                    afValues(n) = 0
+                End If
 
             Next
         Else
