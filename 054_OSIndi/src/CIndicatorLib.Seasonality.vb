@@ -80,7 +80,7 @@ Partial Public Class CIndicatorLib
                 ' the series never contributes.
                 If nStartRec > 0 Then
                     nEndRec = Array.BinarySearch(arrDPDates, New Date(arrDPDates(nStartRec).Year, 12, 31, 23, 59, 59))
-                    If nEndRec < 0 Then nEndRec = Not nEndRec - 1
+                    If nEndRec < 0 Then nEndRec = (Not nEndRec) - 1
                     ' Keeps the end index inside the data.
                     If nEndRec >= oDP.NumRec Then nEndRec = oDP.NumRec - 1
 
@@ -185,7 +185,7 @@ Partial Public Class CIndicatorLib
                 nStartRec = Array.BinarySearch(arrDPDates, New Date(n, 1, 1))
                 If nStartRec < 0 Then nStartRec = Not nStartRec
                 nEndRec = Array.BinarySearch(arrDPDates, New Date(arrDPDates(nStartRec).Year, 12, 31, 23, 59, 59))
-                If nEndRec < 0 Then nEndRec = Not nEndRec - 1
+                If nEndRec < 0 Then nEndRec = (Not nEndRec) - 1
 
                 If nEndRec >= oDP.NumRec Then nEndRec = oDP.NumRec - 1
                 For i As Integer = nStartRec To nEndRec
@@ -387,7 +387,7 @@ Partial Public Class CIndicatorLib
                 End If
             End If
             nEndDPIndex = Array.BinarySearch(arrDPDates, dPageEndDate)
-            If nEndDPIndex < 0 Then nEndDPIndex = Not nEndDPIndex - 1
+            If nEndDPIndex < 0 Then nEndDPIndex = (Not nEndDPIndex) - 1
             If nEndDPIndex >= oDP.NumRec Then nEndDPIndex = oDP.NumRec - 1
 
             'Get the seasonality of the current segment
@@ -438,7 +438,7 @@ Partial Public Class CIndicatorLib
 
             If arrDPDates(n) >= dEnd Then Exit For
             ' Assigning n inside the For moves past the segment; Next still adds one.
-            n = nEndDPIndex + 1
+            n = nEndDPIndex
         Next
         Return True
     End Function
