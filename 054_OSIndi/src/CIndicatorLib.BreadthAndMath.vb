@@ -394,10 +394,10 @@ Partial Public Class CIndicatorLib
 
             Dim nBar As Integer
             For nBar = nStartBar To nEndBar
-                ' A negative base with a positive fractional power, e.g. (-8)^1.5, gets the
+                ' A negative base with a fractional power, e.g. (-8)^1.5 or (-8)^-0.5, gets the
                 ' marker instead of a computed value. Math.Sign throws ArithmeticException on
                 ' NaN input.
-                If Math.Sign(afData(nBar)) = -1 And dblPow Mod 1 > 0 Then
+                If Math.Sign(afData(nBar)) = -1 And dblPow Mod 1 <> 0 Then
                     afResult(nBar) = FLT_FLOOR
                 Else
                     afResult(nBar) = CSng(Math.Pow(afData(nBar), dblPow))
