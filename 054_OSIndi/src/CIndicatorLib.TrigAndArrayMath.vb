@@ -526,9 +526,12 @@ Partial Public Class CIndicatorLib
             If CalculateMarketProfile(oDP, nStartRec, nEndRec, afTPOPriceScale, fPointOfControl, afTPOCount, nPOCIndex, nNumVal) Then
                 ' Calculate Value Area for this profile
                 CalculateValueArea(afTPOPriceScale, afTPOCount, nPOCIndex, nNumVal, fValueAreaLow, fValueAreaHigh, nValueAreaLowIndex, nValueAreaHighIndex)
+            Else
+                indMoneyZoneData = False
+                Exit Try
             End If
-            ' True is returned whether or not CalculateMarketProfile succeeded. When it fails, the
-            ' value-area outputs are left as the caller passed them.
+            ' True is returned only when CalculateMarketProfile succeeded. When it fails, False is
+            ' returned and the value-area outputs are left as the caller passed them.
             indMoneyZoneData = True
         Catch excp As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sSource)
             LogError(excp, Err.Number, Err.Description, excp.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
