@@ -766,7 +766,7 @@ Partial Public Class CIndicatorLib
 			' pivot to the new pivot.
 			ElseIf (afReferenceArray(nIndex) <> afReferenceArray(nIndex - 1)) Then 
 				If (afReferenceArray(nIndex) <> 0) Then
-					afOutputArray(nIndex) = (afReferenceArray(nIndex) - FindNextMove(afReferenceArray, nIndex)) / afReferenceArray(nIndex)
+					afOutputArray(nIndex) = (afReferenceArray(nIndex) - afReferenceArray(FindPreviousMoveIndex(afReferenceArray, nIndex))) / afReferenceArray(nIndex)
 				Else
 					afOutputArray(nIndex) = FLT_FLOOR
 				End If
