@@ -58,11 +58,11 @@ Partial Public Class CIndicatorLib
 
 			'Sum up the 1 period true range to serve as a denominator in our random walk calculation
 			For lLB = nLBMax To 1 Step -1
-				' afAverage(k-1) becomes the mean of the k true ranges afATR(nLBMax-k) to
-				' afATR(nLBMax-1). With nLBMax=3, afAverage(2) = (ATR0+ATR1+ATR2)/3 and
-				' afAverage(0) = ATR2.
+				' afAverage(k-1) becomes the mean of the k true ranges afATR(nStartRec+nLBMax-k) to
+				' afATR(nStartRec+nLBMax-1). With nStartRec=0 and nLBMax=3, afAverage(2) =
+				' (ATR0+ATR1+ATR2)/3 and afAverage(0) = ATR2.
 				For lMinLoop = nLBMax - 1 To nLBMax - lLB Step -1
-					afAverage(lLB - 1) = afAverage(lLB - 1) + afATR(lMinLoop)
+					afAverage(lLB - 1) = afAverage(lLB - 1) + afATR(nStartRec + lMinLoop)
 				Next lMinLoop
 				afAverage(lLB - 1) = (afAverage(lLB - 1) / lLB)
 			Next lLB
@@ -418,7 +418,7 @@ Partial Public Class CIndicatorLib
 				Exit Function
 			End If
 
-			bRetVal = indStdDev(nStartRec, nNumRec, afPrice, nLRPeriods, afSE)
+			bRetVal = indStdErrReg(nStartRec, nNumRec, afPrice, nLRPeriods, afSE)
 			If Not bRetVal Then
 				Exit Function
 			End If
@@ -688,7 +688,7 @@ Partial Public Class CIndicatorLib
 				Exit Function
 			End If
 
-			For nCtr = nStartRec To nNumRec - 1
+			For nCtr = nStartRec To nStartRec + nNumRec - 1
 				' Missing-value markers become 0 so they do not enter the covariance.
 				If afTargetROC(nCtr) = FLT_FLOOR Then
 					afTargetROC(nCtr) = 0
