@@ -504,7 +504,7 @@ badExit:
 			If (nNumRec <= 0) Then indVolatilityBreakoutRange = False : Return indVolatilityBreakoutRange
 			nLastRec = nStartRec + nNumRec - 1
 			' Needs more than nPeriods records before the last one so the seeding loop fits.
-			If ((nPeriods >= nLastRec) Or (nPeriods <= 0)) Then indVolatilityBreakoutRange = False : Return indVolatilityBreakoutRange
+			If ((nPeriods >= (nLastRec - nStartRec)) Or (nPeriods <= 0)) Then indVolatilityBreakoutRange = False : Return indVolatilityBreakoutRange
 
 
 			ReDim afUpper(nLastRec)
