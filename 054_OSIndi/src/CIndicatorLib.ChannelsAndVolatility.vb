@@ -351,7 +351,7 @@ Function_Exit:
             ' is touched. A bar that touches neither band therefore repeats the previous bar's
             ' direction, including a direction that was filtered to 0. When a bar touches both
             ' bands, the upper band wins.
-            For i = 0 To nNumRec - 1
+            For i = nStartRec To nStartRec + nNumRec - 1
                 'Determination of the direction for current period
                 If afHigh(i) = afUpperBand(i) Then
                     fTempDirection = 1
@@ -370,7 +370,7 @@ Function_Exit:
                 End If
 
                 'Loading the array with filtered values of fTempDirection
-                afDirection(i) = fTempDirection
+                afDirection(i - nStartRec) = fTempDirection
             Next
 
             bRetVal = True
@@ -562,7 +562,7 @@ Function_Exit:
                 GoTo Function_Exit
             End If
 
-            For i = 0 To lNumRec - 1
+            For i = lStartRec To lStartRec + lNumRec - 1
                 'Calculation for 3/8, 4/8 and 5/8
                 dBaseLevel = afUpperlevel(i) - afLowerLevel(i)
                 ' Levels lie at 3/8, 1/2 and 5/8 of the distance above the lower level, so an
@@ -1157,7 +1157,7 @@ Function_Exit:
             End If
 
             ' calculate the moving average for the closing price
-            bRetVal = indSimpleMovAvg(0, lNumRec, afClose, lPeriods, afSimpleMovAvg)
+            bRetVal = indSimpleMovAvg(0, lEndRec + 1, afClose, lPeriods, afSimpleMovAvg)
             ' exit in case of failure
             If Not bRetVal Then
                 bRetVal = False
@@ -1165,7 +1165,7 @@ Function_Exit:
             End If
 
             ' calculate True Range
-            bRetVal = indTrueRange(0, lNumRec, afHigh, afLow, afClose, afTRange)
+            bRetVal = indTrueRange(0, lEndRec + 1, afHigh, afLow, afClose, afTRange)
             ' exit in case of failure
             If Not bRetVal Then
                 bRetVal = False
@@ -1173,7 +1173,7 @@ Function_Exit:
             End If
 
             ' calculate average True Range
-            bRetVal = indSimpleMovAvg(0, lNumRec, afTRange, lATRPeriods, afAvgTRange)
+            bRetVal = indSimpleMovAvg(0, lEndRec + 1, afTRange, lATRPeriods, afAvgTRange)
             ' exit in case of failure
             If Not bRetVal Then
                 bRetVal = False
