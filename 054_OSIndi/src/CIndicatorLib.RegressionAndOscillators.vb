@@ -337,9 +337,9 @@ Error_Encountered:
                 GoTo Error_Encountered
             End If
 
-            ' The first EMA covers records nMAPeriods1 to nNumRec - 1 whatever nStartRec is. For
-            ' example, nNumRec 100 and nMAPeriods1 10 give start 10 and count 90.
-            bSuccess = indExpMovAvg(nMAPeriods1, _
+            ' The first EMA covers records nStartRec + nMAPeriods1 to nStartRec + nNumRec - 1. For
+            ' example, nStartRec 0, nNumRec 100 and nMAPeriods1 10 give start 10 and count 90.
+            bSuccess = indExpMovAvg(nStartRec + nMAPeriods1, _
                                     nNumRec - nMAPeriods1, _
                                     afAccelerator, _
                                     nMAPeriods1, _
@@ -350,7 +350,7 @@ Error_Encountered:
             End If
 
             ' The second EMA smooths the first, and their difference is the histogram.
-            bSuccess = indExpMovAvg(nMAPeriods2, _
+            bSuccess = indExpMovAvg(nStartRec + nMAPeriods2, _
                                     nNumRec - nMAPeriods2, _
                                     afMA1, _
                                     nMAPeriods2, _
@@ -476,7 +476,7 @@ Error_Encountered:
             'Get moving average array
             bSuccess = indExpMovAvg _
                     (0, _
-                     nNumRec, _
+                     nStartRec + nNumRec, _
                      afClose, _
                      nPeriod, _
                      afMovAvg)
