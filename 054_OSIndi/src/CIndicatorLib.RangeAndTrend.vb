@@ -98,12 +98,12 @@ Partial Public Class CIndicatorLib
                     afSwingIndex(lRec) = 0
                 Else
                     ' Operators apply left to right. With C' = 10, C = 11, O' = 9.5, O = 10.5, H =
-                    ' 11.5, L = 10.2 and limit 3, R = 1.525 and K = 1.5. The result is 50 * -0.625
-                    ' / 1.525 * 1.5 / 3 ≈ -10.25.
+                    ' 11.5, L = 10.2 and limit 3, R = 1.525 and K = 1.5. The result is 50 * 1.375
+                    ' / 1.525 * 1.5 / 3 ≈ 22.54.
                     afSwingIndex(lRec) = _
-                        50 * (afClose(lRec - 1) - afClose(lRec) + _
-                              0.5! * (afClose(lRec - 1) - afOpen(lRec - 1)) + _
-                              0.25! * (afClose(lRec) - afOpen(lRec))) / fR * _
+                        50 * (afClose(lRec) - afClose(lRec - 1) + _
+                              0.5! * (afClose(lRec) - afOpen(lRec)) + _
+                              0.25! * (afClose(lRec - 1) - afOpen(lRec - 1))) / fR * _
                         fTR / fLimitMove
                 End If
 
@@ -203,9 +203,9 @@ Partial Public Class CIndicatorLib
                 End If
             Next
 
-            'Dev = X - C
+            'Dev = ABS(X - C)
             For lRec = lStartRec + 1 To lEndRec
-                fDev(lRec) = fX(lRec) - fC(lRec)
+                fDev(lRec) = Math.Abs(fX(lRec) - fC(lRec))
             Next
 
             'D = MA(ABS(Dev),P)
@@ -749,9 +749,9 @@ Partial Public Class CIndicatorLib
 
             'Calculate all remaining records
             For nRec = (nStartRec + nPeriods) To (nStartRec + nNumRec - 1)
-                ' The test uses today's delta, not the sum. An unchanged close carries the
-                ' previous value. A high of 110, a low of 100 and a delta sum of 25 give 0.4.
-                If afAbsDelta(nRec) <> 0 Then
+                ' A zero delta sum carries the previous value. A high of 110, a low of 100 and a
+                ' delta sum of 25 give 0.4.
+                If afSumDelta(nRec) <> 0 Then
                     afVHF(nRec) = (afHh(nRec) - afLl(nRec)) / afSumDelta(nRec)
                 Else
                     afVHF(nRec) = afVHF(nRec - 1)
