@@ -275,7 +275,9 @@ Partial Public Class CIndicatorLib
                         ' the next add: with 3 periods at bar 5, bar 3 goes and bar 6 then joins 4
                         ' and 5.
                         fSumAD = fSumAD - afADFactor(lI - (nPeriods - 1))
-                        fSumVol = fSumVol - afVol(lI - (nPeriods - 1))
+                        If (afHigh(lI - (nPeriods - 1)) - afLow(lI - (nPeriods - 1))) <> 0 Then
+                            fSumVol = fSumVol - afVol(lI - (nPeriods - 1))
+                        End If
                     Else
                         ' Bars before the first full window are marked FLT_FLOOR.
                         afChaikinMoney(lI) = FLT_FLOOR
@@ -419,7 +421,7 @@ Partial Public Class CIndicatorLib
             If nPeriods1 < 0 Then Exit Function
             If nPeriods2 < 0 Then Exit Function
 
-            If Not indTimeSeriesForecast(nStartBar, nEndBar - (nStartBar + 1) + 1, nPeriods1, afClose, afTimeSeriesForecast) Then
+            If Not indTimeSeriesForecast(nStartBar, nEndBar, nPeriods1, afClose, afTimeSeriesForecast) Then
                 indForecastOscillator = False
                 Exit Function
             End If
@@ -678,7 +680,7 @@ Partial Public Class CIndicatorLib
             If nStartYear < Math.Max(oDP.Date(0).Year, oDPReference.Date(0).Year) Then
                 nStartYear = Math.Max(oDP.Date(0).Year, oDPReference.Date(0).Year)
             End If
-            If nEndYear < Math.Min(oDP.Date(oDP.NumRec - 1).Year, oDPReference.Date(oDPReference.NumRec - 1).Year) Then
+            If nEndYear > Math.Min(oDP.Date(oDP.NumRec - 1).Year, oDPReference.Date(oDPReference.NumRec - 1).Year) Then
                 nEndYear = Math.Min(oDP.Date(oDP.NumRec - 1).Year, oDPReference.Date(oDPReference.NumRec - 1).Year)
             End If
 
@@ -693,9 +695,11 @@ Partial Public Class CIndicatorLib
             ' Subtracting the reference gives the stock's seasonality relative to it: 1.2 against
             ' 0.5 gives 0.7. Only the shorter length is compared, so extra entries in
             ' afSeasonalityPerDay stay unchanged.
-            For lI As Integer = 0 To Math.Min(afSeasonalityPerDay.Length, afSeasonalityPerDayReference.Length) - 1
-                afSeasonalityPerDay(lI) = afSeasonalityPerDay(lI) - afSeasonalityPerDayReference(lI)
-            Next
+            If nRet Then
+                For lI As Integer = 0 To Math.Min(afSeasonalityPerDay.Length, afSeasonalityPerDayReference.Length) - 1
+                    afSeasonalityPerDay(lI) = afSeasonalityPerDay(lI) - afSeasonalityPerDayReference(lI)
+                Next
+            End If
             ' Returns the result of the two per-series calls.
             SeasonalityPerDay = nRet
             Exit Function
