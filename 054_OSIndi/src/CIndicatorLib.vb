@@ -371,13 +371,20 @@ Partial Public Class CIndicatorLib
                     (afReferenceClose(i) = FLT_FLOOR) Or _
                     (afReferenceClose(i - 1) = 0)) Or _
                     (afReferenceClose(i - 1) = FLT_FLOOR) Then
-                    ' Across a gap the sums and Beta carry forward. The change arrays stay 0 for
+                    ' Across a gap Beta carries forward, and the sums carry forward less the oldest
+                    ' change once the window is full. The change arrays stay 0 for
                     ' this bar, so when it later leaves the window it subtracts nothing.
                     afBeta(i) = afBeta(i - 1)
                     afSumXY(i) = afSumXY(i - 1)
                     afSumX(i) = afSumX(i - 1)
                     afSumY(i) = afSumY(i - 1)
                     afSumXSqr(i) = afSumXSqr(i - 1)
+                    If (i > nPeriods + nStartRec) And (i > nPeriods) Then
+                        afSumXY(i) -= afTargetChange(i - nPeriods) * afReferenceChange(i - nPeriods)
+                        afSumX(i) -= afTargetChange(i - nPeriods)
+                        afSumY(i) -= afReferenceChange(i - nPeriods)
+                        afSumXSqr(i) -= CSng(afReferenceChange(i - nPeriods) ^ 2)
+                    End If
                 Else
                     'Get share % change.
                     fTargetChange = ((afTargetClose(i) - afTargetClose(i - 1)) / afTargetClose(i - 1)) * 100
