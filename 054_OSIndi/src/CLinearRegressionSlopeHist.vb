@@ -135,19 +135,26 @@ Public NotInheritable Class CLinearRegressionSlopeHist
 
         Dim bReturnCode As Boolean
         Dim afMinIndicator() As Single
+        Dim afMaxIndicator() As Single
+        Dim nIndex As Integer
 
         bReturnCode = oIndicators.indLinearRegressionSlopeHistogram(0, oDP.NumRec, oDP.ArrClose, CInt(mafParamValue(mnPARAM_LR_PERIODS)), CInt(mafParamValue(mnPARAM_MA_PERIODS1)), CInt(mafParamValue(mnPARAM_MA_PERIODS2)), afIndicator)
         If (bReturnCode And bShouldPlot) Then
             ' Plot the stuff
             ReDim afMinIndicator(oDP.NumRec - 1)
-            ' ReDim leaves every element 0, so the lower bound is a zero array of NumRec elements
-            ' and the indicator itself is the upper bound. Plot calls take the last index NumRec -
+            ReDim afMaxIndicator(oDP.NumRec - 1)
+            For nIndex = 0 To oDP.NumRec - 1
+                afMinIndicator(nIndex) = Math.Min(0.0F, afIndicator(nIndex))
+                afMaxIndicator(nIndex) = Math.Max(0.0F, afIndicator(nIndex))
+            Next
+            ' Each bar spans from zero to its value, so the lower bound is the smaller and the
+            ' upper bound the larger of the two. Plot calls take the last index NumRec -
             ' 1, while the calculation takes NumRec.
-            oPlot.PlotFullHistogram(0, oDP.NumRec - 1, 0, afIndicator, manLineColor(0), manLineStyle(0), manLineWidth(0), afMinIndicator, afIndicator)
+            oPlot.PlotFullHistogram(0, oDP.NumRec - 1, 0, afIndicator, manLineColor(0), manLineStyle(0), manLineWidth(0), afMinIndicator, afMaxIndicator)
 
             ' Scaling uses the same bound arrays as the histogram so the axis matches what was
             ' drawn.
-            oPlot.PlotFullScaleAuto(afMinIndicator, afIndicator)
+            oPlot.PlotFullScaleAuto(afMinIndicator, afMaxIndicator)
         End If
 
         Return bReturnCode
