@@ -46,9 +46,9 @@ Public NotInheritable Class CMovingAverageAdaptive
 
         Try
 
-            ' This is a range check only. A fraction such as 3.5 passes here and is rounded later
-            ' when converted to the enum.
-            If mafParamValue(mnPARAM_PRICEFIELD) < 0 Or mafParamValue(mnPARAM_PRICEFIELD) >= 4 Then
+            ' This is a range check only. A fraction such as 3.4 passes here and is rounded later
+            ' when converted to the enum; 3.5 and above would round to 4, so they are rejected.
+            If mafParamValue(mnPARAM_PRICEFIELD) < 0 Or mafParamValue(mnPARAM_PRICEFIELD) >= 3.5 Then
                 sErrorDescription = "Price Field must be (0=Open, 1=High, 2=Low, 3=Close)"
                 Exit Function
             ElseIf mafParamValue(mnPARAM_EFF_PERIOD) < 2 Then
