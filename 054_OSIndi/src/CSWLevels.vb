@@ -78,6 +78,8 @@ Public Class CSWLevels
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sEXCEPTION_INFO)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sEXCEPTION_INFO)
+        Finally
+            If Not mbLeaveDBOpen AndAlso moSWLevelsConn.State <> ConnectionState.Closed Then moSWLevelsConn.Close()
         End Try
 
     End Sub
@@ -199,7 +201,11 @@ Public Class CSWLevels
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sEXCEPTION_INFO)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sEXCEPTION_INFO)
+        Finally
+            If Not mbLeaveDBOpen AndAlso moSWLevelsConn.State <> ConnectionState.Closed Then moSWLevelsConn.Close()
         End Try
+
+        Return -1
 
     End Function
 
