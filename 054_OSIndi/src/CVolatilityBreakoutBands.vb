@@ -82,7 +82,7 @@ Public NotInheritable Class CVolatilityBreakoutBands : Inherits EldeLin.CIndicat
                 ' The library fills both arrays itself, so there is no copy step here as in the
                 ' single-line indicators.
                 GetEntryFilterData = oIndicators.indVolatilityBreakoutRange(0, .NumRec, .ArrHigh, .ArrLow, .ArrClose, Me.mafParamValue(0), Me.mafParamValue(1), afLongIndicator, afShortIndicator, Nothing)
-                bSeperateArrays = False
+                bSeperateArrays = True
             End With
 
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
