@@ -42,8 +42,8 @@ Public NotInheritable Class CVolumeMA
         Try
 
             ' The check uses the raw value, so 1 and 0.5 are rejected.
-            If mafParamValue(mnPARAM_PERIODS) <= 1 Then
-                sErrorDescription = "Periods must be greater than one (1)"
+            If mafParamValue(mnPARAM_PERIODS) < 2 Then
+                sErrorDescription = "Periods must be at least two (2)"
                 ' Exit Function skips the Return, so the result is the default False.
                 Exit Function
             End If
