@@ -61,9 +61,9 @@ Public Class CBarsPerc
 					Else
 						aDates = oDP.ArrDate()
 						nStartRec = Array.BinarySearch(Of Date)(aDates, 0, nCountBarsTraded, dtStartDate)
-						' A negative result means no bar falls exactly on dtStartDate. Not (r - 1)
-						' equals -r, so r = -4 gives 4.
-						If nStartRec < 0 Then nStartRec = Not (nStartRec - 1)
+						' A negative result means no bar falls exactly on dtStartDate. Not r
+						' equals -r - 1, the insertion point, so r = -4 gives 3.
+						If nStartRec < 0 Then nStartRec = Not nStartRec
 
 						ReDim afLongIndicator(nCountBarsTraded - 1)
 						If nStartRec > 0 Then
