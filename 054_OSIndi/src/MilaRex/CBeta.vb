@@ -22,7 +22,7 @@ Public NotInheritable Class CBeta
 
 	Public Overrides Function ValidParameters(ByRef sErrorDescription As String) As Boolean
 		Dim sNativeError As String = ""
-		Dim sValPrevClose As Single
+		Dim sValPrevClose As String
 		Try
 			' Only periods from 2 through 100 inclusive pass. Exit Function leaves the result
 			' False.
@@ -37,8 +37,8 @@ Public NotInheritable Class CBeta
 			End If
 
 			'Does the parameter value and parameter ed data symbol data have a value?
-			sValPrevClose = ParameterValue(mnPARAM_SYMBOL)
-			If sValPrevClose.ToString = ("") Then
+			sValPrevClose = ParameterValueString(mnPARAM_SYMBOL)
+			If sValPrevClose = "" Then
 				sErrorDescription = "Please enter a valid reference symbol from the focus list to compare."
 				Return False
 			End If
