@@ -226,6 +226,8 @@ Public Class CSWLevelData
                 ' connection.
                 olrs.Close()
                 osd.LoadData(oConn)
+            Else
+                olrs.Close()
             End If
 
             CreateSWLevelData = osd
@@ -261,37 +263,40 @@ Public Class CSWLevelData
             ReDim Preserve Me.mabUsesLowerLvl(conGrowSize - 1)
             ReDim Preserve Me.mafLowerLvl(conGrowSize - 1)
 
-            While olrs.Read
-                madDate(mnRecs) = olrs.GetDateTime(olrs.GetOrdinal("Date"))
-                mabUsesUpperLvl(mnRecs) = olrs.GetBoolean(olrs.GetOrdinal("UpLevelIsNumeric"))
-                ' The level is read as a 32-bit integer and then stored as Single.
-                mafUpperLvl(mnRecs) = olrs.GetInt32(olrs.GetOrdinal("UpLevel"))
-                mabUsesLowerLvl(mnRecs) = olrs.GetBoolean(olrs.GetOrdinal("DownlevelIsNumeric"))
-                mafLowerLvl(mnRecs) = olrs.GetInt32(olrs.GetOrdinal("Downlevel"))
-                mnRecs += 1
-                ' Growth happens as soon as the count reaches capacity, so the next row always has
-                ' a free slot.
-                If mnRecs = conGrowSize Then
-                    conGrowSize += 100
-                    ' All five arrays must be resized together so that one index addresses the
-                    ' same row in each.
-                    ReDim Preserve Me.madDate(conGrowSize - 1)
-                    ReDim Preserve Me.mabUsesUpperLvl(conGrowSize - 1)
-                    ReDim Preserve Me.mafUpperLvl(conGrowSize - 1)
-                    ReDim Preserve Me.mabUsesLowerLvl(conGrowSize - 1)
-                    ReDim Preserve Me.mafLowerLvl(conGrowSize - 1)
-                End If
-            End While
+            Try
+                While olrs.Read
+                    madDate(mnRecs) = olrs.GetDateTime(olrs.GetOrdinal("Date"))
+                    mabUsesUpperLvl(mnRecs) = olrs.GetBoolean(olrs.GetOrdinal("UpLevelIsNumeric"))
+                    ' The level is read as a 32-bit integer and then stored as Single.
+                    mafUpperLvl(mnRecs) = olrs.GetInt32(olrs.GetOrdinal("UpLevel"))
+                    mabUsesLowerLvl(mnRecs) = olrs.GetBoolean(olrs.GetOrdinal("DownlevelIsNumeric"))
+                    mafLowerLvl(mnRecs) = olrs.GetInt32(olrs.GetOrdinal("Downlevel"))
+                    mnRecs += 1
+                    ' Growth happens as soon as the count reaches capacity, so the next row always has
+                    ' a free slot.
+                    If mnRecs = conGrowSize Then
+                        conGrowSize += 100
+                        ' All five arrays must be resized together so that one index addresses the
+                        ' same row in each.
+                        ReDim Preserve Me.madDate(conGrowSize - 1)
+                        ReDim Preserve Me.mabUsesUpperLvl(conGrowSize - 1)
+                        ReDim Preserve Me.mafUpperLvl(conGrowSize - 1)
+                        ReDim Preserve Me.mabUsesLowerLvl(conGrowSize - 1)
+                        ReDim Preserve Me.mafLowerLvl(conGrowSize - 1)
+                    End If
+                End While
 
-            ' The arrays are trimmed to exactly mnRecs entries. With no rows, an upper bound of -1
-            ' leaves them empty rather than Nothing.
-            ReDim Preserve Me.madDate(mnRecs - 1)
-            ReDim Preserve Me.mabUsesUpperLvl(mnRecs - 1)
-            ReDim Preserve Me.mafUpperLvl(mnRecs - 1)
-            ReDim Preserve Me.mabUsesLowerLvl(mnRecs - 1)
-            ReDim Preserve Me.mafLowerLvl(mnRecs - 1)
+                ' The arrays are trimmed to exactly mnRecs entries. With no rows, an upper bound of -1
+                ' leaves them empty rather than Nothing.
+                ReDim Preserve Me.madDate(mnRecs - 1)
+                ReDim Preserve Me.mabUsesUpperLvl(mnRecs - 1)
+                ReDim Preserve Me.mafUpperLvl(mnRecs - 1)
+                ReDim Preserve Me.mabUsesLowerLvl(mnRecs - 1)
+                ReDim Preserve Me.mafLowerLvl(mnRecs - 1)
 
-            olrs.Close()
+            Finally
+                olrs.Close()
+            End Try
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNATStackTrace)
             'keep this until we turn off the NAT filters and migrate error handling to managed handling only
