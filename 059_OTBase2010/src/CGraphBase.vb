@@ -227,7 +227,6 @@ Public MustInherit Class CGraphBase
                 Case enuGraphType.enuGraphTrendLineCopRight
                     fXLeft = fX1
                     fYBottom = fY1
-                    fYTop = fY2
                 ' In release builds an unknown type draws between the two edge crossings.
                 Case Else 'Something went wrong
                     Debug.Assert(False, "Unknown graph type")
