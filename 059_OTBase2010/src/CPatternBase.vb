@@ -59,7 +59,7 @@ Public MustInherit Class CPatternBase
     ''' Code comparisons ignore case, and StrComp treats Nothing as an empty string, so Nothing and
     ''' "" codes compare equal. Record numbers, dates, term, direction and type must match exactly.
     ''' </summary>
-    Public Function Equals(ByVal tObj As Object) As Boolean
+    Public Overrides Function Equals(ByVal tObj As Object) As Boolean
       Dim tComp As TypePatternData
       If TypeOf tObj Is TypePatternData Then
         tComp = CType(tObj, TypePatternData)
@@ -184,7 +184,6 @@ Public MustInherit Class CPatternBase
       Dim tShort As Short
       Dim tDouble As Double
       Dim tInteger As Integer
-      Dim tBool As Boolean
 
       nSize = 3 * Len(tByte) + _
                sPatternName.Length + _
@@ -197,7 +196,7 @@ Public MustInherit Class CPatternBase
                Len(tDouble) + _
                Len(tDouble) + _
                Len(tInteger) + _
-               Len(tBool) + _
+               Len(tByte) + _
                anBlobData.Length
 
       Return nSize
