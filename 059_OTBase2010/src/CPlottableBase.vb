@@ -335,7 +335,7 @@ Public MustInherit Class CPlottableBase
     Protected Sub ResetParameters()
         ReDim mafMinDisplayValue(-1)
         ReDim mafMaxDisplayValue(-1)
-        ReDim manEnumCount(-1)
+        manEnumCount = Nothing
         ReDim manEnumValues(-1)
         masEnumNames = Nothing
         mbParamDisplaySet = False
@@ -498,7 +498,7 @@ Public MustInherit Class CPlottableBase
             Array.Copy(afMinDisplayValue, mafParamMinValue, afMinDisplayValue.Length)
             Array.Copy(afMaxDisplayValue, mafParamMaxValue, afMaxDisplayValue.Length)
             For nIndex = 0 To mnNumParameters - 1
-                If manParamType(nIndex) <> enuParamType.enuParamTypeString Then
+                If manParamType Is Nothing OrElse manParamType(nIndex) <> enuParamType.enuParamTypeString Then
                     mafParamIncValue(nIndex) = 1
                     mabParamOptimized(nIndex) = False
                 End If
@@ -600,7 +600,7 @@ Public MustInherit Class CPlottableBase
                 ReDim mafMinDisplayValue(mnNumParameters - 1)
                 ReDim mafMaxDisplayValue(mnNumParameters - 1)
                 For nIndex = 0 To mnNumParameters - 1
-                    If anParamType(nIndex) <> enuParamType.enuParamTypeString Then
+                    If anParamType Is Nothing OrElse anParamType(nIndex) <> enuParamType.enuParamTypeString Then
                         mafMinDisplayValue(nIndex) = afMinValue(nIndex)
                         mafMaxDisplayValue(nIndex) = afMaxValue(nIndex)
                     End If
@@ -1342,7 +1342,7 @@ Public MustInherit Class CPlottableBase
             Dim nEnumIndex As Integer
             For nEnumIndex = 0 To manEnumCount(nIndex) - 1
                 If masEnumNames(nIndex)(nEnumIndex) = sValue Then
-                    mafParamValue(nIndex) = nEnumIndex
+                    mafParamValue(nIndex) = manEnumValues(nIndex)(nEnumIndex)
                     Exit Property
                 End If
             Next nEnumIndex
