@@ -405,7 +405,7 @@ Public Structure TypeHotStrategyFinderSettings
             Case sRankBy Is Nothing And Not tSettings.sRankBy Is Nothing
                 nComp = -1
             Case Not sRankBy Is Nothing And tSettings.sRankBy Is Nothing
-                nComp = -1
+                nComp = 1
         End Select
         If nComp <> 0 Then Return nComp
 
