@@ -206,7 +206,7 @@ Imports System.Runtime.InteropServices
    ''' </summary>
    Private Structure NMHDR
        Public hwndFrom As IntPtr
-       Public idFrom As Integer
+       Public idFrom As IntPtr
        Public code As Integer
 
        Public Shared Function GetNotificationHeader(ByVal m As Message) As NMHDR
@@ -227,7 +227,7 @@ Imports System.Runtime.InteropServices
    ''' </summary>
    Private Structure NMHEADER
        Public hwndFrom As IntPtr
-       Public idFrom As Integer
+       Public idFrom As IntPtr
        Public code As Integer
        Public iItem As Integer
        Public iButton As Integer
