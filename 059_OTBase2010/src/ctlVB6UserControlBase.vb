@@ -156,7 +156,7 @@ Imports System.Collections
             If Not IsControlTabHandled(oCtl) Then Return MyBase.ProcessKeyEventArgs(msg)
         End If
 
-        oKeys = msg.WParam.ToInt32
+        oKeys = CType(msg.WParam.ToInt32, Keys) Or Control.ModifierKeys
 
         ' True means the base consumed the key as navigation, so it goes no further.
         If MyBase.ProcessDialogKey(oKeys) Then Return True
