@@ -44,8 +44,9 @@ Friend Class frmMsgBox
     ''' the timeout closes the form. nTimeout is in seconds.
     ''' </summary>
     Public Sub Activate_Form(ByVal sTitle As String, ByVal sCaption As String, ByVal nTimeout As Short)
+        Dim oGraphics As Graphics = Nothing
         Try
-            Dim oGraphics As Graphics = CreateGraphics()
+            oGraphics = CreateGraphics()
             Dim fLineHeight As Single
             Dim fCaptionHeight As Single
             Dim nNumLines As Integer
@@ -113,6 +114,8 @@ Friend Class frmMsgBox
 
         Catch ex As Exception
             LogError(ex, Err.Number, Err.Description, True)
+        Finally
+            If oGraphics IsNot Nothing Then oGraphics.Dispose()
         End Try
     End Sub
 
@@ -149,7 +152,8 @@ Friend Class frmMsgBox
             Try
 
                 ' Elapsed time is in seconds, with fractions.
-                fElapsed = Math.Abs(VB.DateAndTime.Timer - mfTimer)
+                fElapsed = VB.DateAndTime.Timer - mfTimer
+                If fElapsed < 0 Then fElapsed = fElapsed + 86400
                 ' The test is strictly greater, so a timeout of 0 closes on the first tick that
                 ' finds any time elapsed.
                 If fElapsed > mnTimeoutNumSec Then
