@@ -808,6 +808,9 @@ Public Class CFormulaBuildingBlocksMgr
 				bFullName = False
 				Return "" 'used by OmniKnit only.
 
+			Case "CIndMovingAverageOfRSIIndicator".ToUpper
+				Return "SMA(RSI(" & afParams (0) & "), " & afParams (1) & ")"
+
 			Case Else
                 Return ""
 		End Select
