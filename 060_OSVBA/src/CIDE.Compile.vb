@@ -81,8 +81,6 @@ Partial Public Class CIDE
             ' Subscribers are notified whether or not the build succeeded.
             bNotifiedChanged = NotifySubscribers(nCompileType)
 
-            goMouse.Done()
-
             ' ProcessMajor is cleared only when something was compiled or subscribers were told of
             ' a change.
             If bNotifiedChanged OrElse bCompiled Then
@@ -94,6 +92,8 @@ Partial Public Class CIDE
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sStackTrace)
             LogError(ex, Err.Number, CStr(Err.Description), ex.StackTrace & vbCrLf & vbCrLf & _
                      "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStackTrace, False)
+        Finally
+            goMouse.Done()
         End Try
 
     End Function
@@ -218,8 +218,9 @@ Partial Public Class CIDE
 
         Dim bRet As Boolean = True
         ' This ByRef flag is reset on every entry, including each nested CompileDLLs call made by
-        ' the aggregate cases below. So in those cases the value the caller finally sees depends
-        ' only on what happened after the last reset.
+        ' the aggregate cases below. The value held on entry is merged back in before returning,
+        ' so a compile reported by an earlier call is kept.
+        Dim bCompiledOnEntry As Boolean = bCompiled
         bCompiled = False
 
         Select Case nCompileType
@@ -328,9 +329,7 @@ Partial Public Class CIDE
                 ' exists.
                 For Each strProject As String In System.IO.Directory.GetDirectories(UserAppPath & VBA_DIRECTORY)
                     If Not IsReservedDirectory(strProject) Then
-                        ' GetFileNameWithoutExtension on a folder path drops anything after the
-                        ' last dot. A folder "My.Proj" becomes project "My".
-                        sProject = Path.GetFileNameWithoutExtension(strProject)
+                        sProject = Path.GetFileName(strProject)
                         ' And does not short-circuit, so the remaining projects are still compiled
                         ' after one fails. Reserved folders under the VBA root are skipped.
                         bRet = bRet And CompileDLL(sProject, sProject, GetScriptFilesForProject(enuVBACompileProject.enuCompileUserDefined, sProject), enuVBACompileProject.enuCompileUserDefined, True, False, bDebug, _
@@ -446,6 +445,7 @@ Partial Public Class CIDE
                 Return False
         End Select
 
+        bCompiled = bCompiled OrElse bCompiledOnEntry
         Return bRet
 
     End Function
