@@ -604,7 +604,7 @@ NextFile:
                     'Test if any global function has changed and that it's used in this project - else ignore it and return false.
                     Dim bFound As Boolean = False
                     Dim sFunction As String
-                    For Each oFilePath As String In GetScriptFilesForProject(nProject, sProjectName)
+                    For Each oFilePath As String In asPaths
                         sFunction = File.ReadAllText(oFilePath)
                         For Each item In globalFunctionsChanged
                             ' This is a case-insensitive substring match against the whole file
@@ -654,7 +654,7 @@ NextFile:
 
         'Save the complete file with the last modified date and store the hash value.
         CIni.SaveStringToIni(msStatsFile, sSection, "Compiled", dLastCompiled.Ticks.ToString)
-        If lLastModified <> 0 Then
+        If lLastUserModified <> 0 Then
             CIni.SaveStringToIni(msStatsFile, sSection, "LastUserModified", lLastUserModified.ToString)
         End If
         CIni.SaveStringToIni(msStatsFile, sSection, "Modified", lLastModified.ToString)
