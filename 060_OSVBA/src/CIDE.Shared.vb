@@ -110,18 +110,23 @@ Partial Public Class CIDE
                 ' otherwise its final error is lost. An empty log splits into one empty string,
                 ' giving an empty array and no iterations.
                 ReDim ErrorMsg(sErrors.Length - 2)
+                Dim nIndex As Integer = 0
 
                 For nCount = 0 To sErrors.Length - 2
                     sColumn = Split(sErrors(nCount).Trim, ";")
 
-                    sName = Split(sColumn(0), ":")(1).Trim
-                    ErrorMsg(nCount) = New VBAErrorMsg(sName)
-                    'Parse the line number
-                    ErrorMsg(nCount).nLine = Split(sColumn(1), ":")(1).Trim
+                    If sColumn.Length >= 2 AndAlso sColumn(0).Contains(":") AndAlso sColumn(1).Contains(":") Then
+                        sName = Split(sColumn(0), ":")(1).Trim
+                        ErrorMsg(nIndex) = New VBAErrorMsg(sName)
+                        'Parse the line number
+                        ErrorMsg(nIndex).nLine = Split(sColumn(1), ":")(1).Trim
 
-                    'Parse the reason
-                    ErrorMsg(nCount).sDescription &= sColumn(sColumn.GetUpperBound(0)).Trim & " "
+                        'Parse the reason
+                        ErrorMsg(nIndex).sDescription &= sColumn(sColumn.GetUpperBound(0)).Trim & " "
+                        nIndex += 1
+                    End If
                 Next nCount
+                ReDim Preserve ErrorMsg(nIndex - 1)
             End If
 
 
