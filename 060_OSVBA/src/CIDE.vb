@@ -320,7 +320,7 @@ Partial Public Class CIDE
             End If
 
             ' Will delete the Win pad file
-            Dim sTempFilePath As String = UserAppPath & VBA_DIRECTORY & VBA_TEMPDIRECTORY & Path.GetFileNameWithoutExtension(sFileFullPath) & VBA_EXTENSION
+            Dim sTempFilePath As String = UserAppPath & VBA_DIRECTORY & VBA_TEMPDIRECTORY & "\" & Path.GetFileNameWithoutExtension(sFileFullPath) & VBA_EXTENSION
             If File.Exists(sTempFilePath) Then
                 File.Delete(sTempFilePath)
             End If
