@@ -26,7 +26,7 @@ Friend Class CListener
     End Property
 
     ''' <summary>
-    ''' The TraceListener base starts with NeedIndent set, so only the first write gets the
+    ''' The TraceListener base starts with NeedIndent set, so the first write of each line gets the
     ''' indent prefix.
     ''' </summary>
     Public Overloads Overrides Sub Write(sMessage As String)
@@ -40,8 +40,7 @@ Friend Class CListener
         If NeedIndent Then
             Me.WriteIndent()
         End If
-        ' A Nothing argument throws a NullReferenceException on ToString.
-        moFrm.ShowDebugMessage(oObj.ToString, True)
+        moFrm.ShowDebugMessage(If(oObj Is Nothing, "", oObj.ToString), True)
     End Sub
 
     Public Overloads Overrides Sub WriteLine(sMessage As String)
@@ -49,13 +48,15 @@ Friend Class CListener
             Me.WriteIndent()
         End If
         moFrm.ShowDebugMessage(sMessage & vbNewLine, True)
+        NeedIndent = True
     End Sub
 
     Public Overloads Overrides Sub WriteLine(oObj As Object)
         If NeedIndent Then
             Me.WriteIndent()
         End If
-        moFrm.ShowDebugMessage(oObj.ToString & vbNewLine, True)
+        moFrm.ShowDebugMessage(If(oObj Is Nothing, "", oObj.ToString) & vbNewLine, True)
+        NeedIndent = True
     End Sub
 
     Protected Overrides Sub WriteIndent()
