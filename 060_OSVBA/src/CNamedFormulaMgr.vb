@@ -438,6 +438,15 @@ Public Class CNamedFormulaMgr
         Return True
     End Function
 
+    Private Function GetOwningCollection(ByVal oNamedFormula As CNamedFormula) As SortedList
+        For Each colNamedFormula As SortedList In New SortedList() {mcolNamedFormulaColl, mcolNamedFormulaMarketStateColl, mcolNamedFormulaTradeFilteringColl, mcolNamedFormulaTradeRankingColl}
+            If colNamedFormula.IndexOfValue(oNamedFormula) >= 0 Then
+                Return colNamedFormula
+            End If
+        Next
+        Return mcolNamedFormulaColl
+    End Function
+
     Private Function CreateNamedFormulaFromFile(ByVal sFullPath As String, ByRef oNamedFormula As CNamedFormula) As Boolean
 
         '***************************************************************
@@ -556,10 +565,12 @@ Public Class CNamedFormulaMgr
                     If colNamedFormula.ContainsKey(sFormulaName) Then
                         oNamedFormula = colNamedFormula.Item(sFormulaName)
                     ElseIf NameExists(sFormulaName) Then
-                        Try
-                            oNamedFormula = colNamedFormula.GetByIndex(IndexOf(sFormulaName))
-                        Catch
-                        End Try
+                        For i As Integer = 0 To colNamedFormula.Count - 1
+                            If String.Compare(Convert.ToString(colNamedFormula.GetKey(i)), sFormulaName, True) = 0 Then
+                                oNamedFormula = colNamedFormula.GetByIndex(i)
+                                Exit For
+                            End If
+                        Next
                     End If
 
                     If Not oNamedFormula Is Nothing Then
@@ -716,7 +727,9 @@ Public Class CNamedFormulaMgr
         Try
 
             ' The search ignores case, so "RSI" and "rsi" count as the same name.
-            NameExists = GetAllNames.BinarySearch(sFormulaName, New CaseInsensitiveComparer) >= 0
+            Dim aryNames As ArrayList = GetAllNames
+            aryNames.Sort(New CaseInsensitiveComparer)
+            NameExists = aryNames.BinarySearch(sFormulaName, New CaseInsensitiveComparer) >= 0
 
         Catch excep As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(excep, Err.Number, Err.Description, excep.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1119,7 +1132,7 @@ Public Class CNamedFormulaMgr
             End If
 
             'Remove item from collection
-            mcolNamedFormulaColl.Remove(oNamedFormula.FormulaName)
+            GetOwningCollection(oNamedFormula).Remove(oNamedFormula.FormulaName)
 
             ' The event is raised only after removal, so listeners no longer find the formula in
             ' the collection.
@@ -1208,10 +1221,11 @@ Public Class CNamedFormulaMgr
             oNamedFormula.FilePath = sNewFilePath
 
             'Remove from collection
-            mcolNamedFormulaColl.Remove(sOldFormulaName)
+            Dim colOwner As SortedList = GetOwningCollection(oNamedFormula)
+            colOwner.Remove(sOldFormulaName)
 
             'Add to collection with new name
-            mcolNamedFormulaColl.Add(oNamedFormula.FormulaName, oNamedFormula)
+            colOwner.Add(oNamedFormula.FormulaName, oNamedFormula)
 
             ' The event carries the old name so listeners can find entries stored under it.
             RaiseEvent NamedFormulaRenamed(Me, New NamedFormulaEventArgs(oNamedFormula, sOldFormulaName))
