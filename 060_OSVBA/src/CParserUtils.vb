@@ -399,6 +399,7 @@ EndLoop:
               InStr(sVar1, sVar, CompareMethod.Text) >= 1 AndAlso
               Not oSubVars.Contains(sVar1) Then
 
+                bAdded = False
                 For nCount1 = 0 To oSubVars.Count - 1
 
                     If InStr(sVar1, CStr(oSubVars(nCount1)), CompareMethod.Text) >= 1 Then
@@ -538,7 +539,7 @@ EndLoop:
                 nTemp = InStr(nStartPos + 1, sSource, asStr(nCount), CompareMethod.Text)
             End If
 
-            If nFirstQuotePos = -1 OrElse (nTemp < nFirstQuotePos OrElse (nSecQuotePos <> -1 AndAlso nTemp > nSecQuotePos)) Then
+            If nFirstQuotePos = -1 OrElse (nTemp - 1 < nFirstQuotePos OrElse (nSecQuotePos <> -1 AndAlso nTemp - 1 > nSecQuotePos)) Then
 
                 If nTemp > 0 Then
                     'for finding earliest position
@@ -799,9 +800,10 @@ EndLoop:
 
                         'the word has to be followed by SPACE, comma, closing parentheses or bracket,
                         'or be at the end of the string, so that the whole variable name is matched.
-                        If nCount = sLine.Length - 1 OrElse sLine(nCount + 1) = " "c OrElse
+                        If (nCount = sLine.Length - 1 OrElse sLine(nCount + 1) = " "c OrElse
                            sLine(nCount + 1) = ","c OrElse sLine(nCount + 1) = ")"c OrElse
-                           CStr(sLine(nCount + 1)) = "]" Then
+                           CStr(sLine(nCount + 1)) = "]") AndAlso
+                           (nCount - sOld.Length < 0 OrElse Not (Char.IsLetterOrDigit(sLine(nCount - sOld.Length)) OrElse sLine(nCount - sOld.Length) = "_"c)) Then
 
                             'retrieve the string which begins and ends the substring desired
                             If nCount = sLine.Length - 1 Then
@@ -826,7 +828,7 @@ EndLoop:
                             If bStrStart AndAlso bStrEnd <> False Then
                                 sLineCopy = sLineCopy.Replace(sTmp2, sTmp)
                             Else
-                                sLineCopy = ReplacePartOfString(nCount - sOld.Length + 1, nCount + 1, sLine, sTmp2, sTmp)
+                                sLineCopy = ReplacePartOfString(nCount - sOld.Length + 1 + sLineCopy.Length - sLine.Length, nCount + 1 + sLineCopy.Length - sLine.Length, sLineCopy, sTmp2, sTmp)
                             End If
 
                             'record the end position of quotes
@@ -2278,7 +2280,8 @@ EndLoop:
 
                     For nCount = 0 To moErrors.Count - 1
 
-                        If InStr(CStr(moErrors(nCount)), CStr(nTempLineNum) & ";", CompareMethod.Text) = 0 OrElse
+                        If (InStr(CStr(moErrors(nCount)), ":" & CStr(nTempLineNum) & ";", CompareMethod.Text) = 0 AndAlso
+                          InStr(CStr(moErrors(nCount)), ";" & CStr(nTempLineNum) & ";", CompareMethod.Text) = 0) OrElse
                           InStr(CStr(moErrors(nCount)), sDesc, CompareMethod.Text) = 0 Then
 
                             bAdd = True
@@ -2313,13 +2316,14 @@ EndLoop:
                 sErr = sErr & CInt(asLineNums(nCount)) & ", "
             Next
 
-            sErr = sErr & """" & key & """, " & " " & sDesc
+            sErr = sErr & """" & sExp & """, " & " " & sDesc
 
         End If
 
         For nCount = 0 To moErrors.Count - 1
 
-            If InStr(CStr(moErrors(nCount)), CStr(nTempLineNum) & ";", CompareMethod.Text) = 0 OrElse
+            If (InStr(CStr(moErrors(nCount)), ":" & CStr(nTempLineNum) & ";", CompareMethod.Text) = 0 AndAlso
+              InStr(CStr(moErrors(nCount)), ";" & CStr(nTempLineNum) & ";", CompareMethod.Text) = 0) OrElse
               InStr(CStr(moErrors(nCount)), sDesc.Trim, CompareMethod.Text) = 0 Then
 
                 bAdd = True
@@ -2418,7 +2422,7 @@ EndLoop:
         ' only CRLF-terminated lines are recorded.
         Dim nOpenPos As Integer = Nothing, nClosePos As Integer = Nothing, nComment As Integer
         Dim nLineNum As Integer, sTmp As String
-        Dim nInd As Integer
+        Dim nInd As Integer, nJoined As Integer
         Dim bRet As Boolean = False
 
         'initial value for line number
@@ -2459,9 +2463,11 @@ EndLoop:
                 If sTmp.Trim.EndsWith("_") Then
                     ' A continued line is joined by ReadLine, which moves nClosePos past all its
                     ' pieces; nOpenPos is set so the next step resumes there.
+                    nJoined = nClosePos
                     sTmp = ReadLine(sFile, nClosePos)
                     sTmp = sTmp.Trim
                     nOpenPos = nClosePos - 2
+                    nJoined = CountLines(sFile.Substring(nJoined, nClosePos - nJoined)) - 1
                 End If
 
                 nComment = sTmp.IndexOf("'")
@@ -2488,6 +2494,12 @@ EndLoop:
 
             'add lines into a sortedlist for the original lines. this method is called anyway.
             moSortedOriFile.Add(nLineNum, sTmp)
+            ' Each further physical line of a continued line keeps its own number with a blank entry.
+            Do While nJoined > 0
+                nLineNum = nLineNum + 1
+                moSortedOriFile.Add(nLineNum, "")
+                nJoined = nJoined - 1
+            Loop
 
             ' moSortedOriFile gets one entry per line, so its keys run 1, 2, 3 ... without gaps.
             ' GetEndLineForInequation reads line n at index n - 1.
@@ -2592,7 +2604,7 @@ EndLoop:
 
             asVars(nCount) = ""
             sVarName = RemoveParentheses(CStr(oVars(nTemp)), False)
-            nFound = Array.BinarySearch(asVars, sVarName)
+            nFound = Array.IndexOf(asVars, sVarName, 0, nLength)
 
             If nFound < 0 Then
                 asVars(nCount) = CStr(oVars(nTemp)).Trim
@@ -2812,8 +2824,8 @@ EndLoop:
                     sHead = sHead.Substring(sHead.LastIndexOf(" "c)).Trim
                 Else
                     'if the head contains a statement separator
-                    sFront = sHead.Substring(0, sHead.LastIndexOf(":"c))
-                    sHead = sHead.Substring(sHead.LastIndexOf(":"c))
+                    sFront = sHead.Substring(0, sHead.LastIndexOf(":"c) + 1)
+                    sHead = sHead.Substring(sHead.LastIndexOf(":"c) + 1).Trim
                 End If
 
                 ' Text after a ":" belongs to the next statement and is carried over unchanged in
@@ -3219,13 +3231,14 @@ EndLoop:
         If nOpen <= 0 Then Return Nothing
         Do While True
 
-            ' nOpen is ByRef. -2 afterwards means no "(" from there on; together with nClose -1, a
+            ' nPos is ByRef. -2 afterwards means no "(" from there on; together with nClose -1, a
             ' position means that "(" is never closed.
-            nClose = FindClosingPosition(sexp, nOpen)
+            Dim nPos As Integer = nOpen
+            nClose = FindClosingPosition(sexp, nPos)
 
-            If nClose = -1 AndAlso nOpen = -2 Then
+            If nClose = -1 AndAlso nPos = -2 Then
                 Return Nothing
-            ElseIf nClose = -1 AndAlso nOpen >= 0 Then
+            ElseIf nClose = -1 AndAlso nPos >= 0 Then
                 AddToErrors(sexp, "missing closing )", nLineNum)
                 Return Nothing
             Else
@@ -4209,7 +4222,7 @@ EndLoop:
             sOperand = RemoveOuterParentheses(sOperand, True)
         End If
 
-        sOperand = ReplaceStringWith(sOperand, " ", "")
+        sOperand = sOperand.Replace(" ", "")
 
         'if it is a number
         If IsNumeric(sOperand) Then
@@ -4497,7 +4510,7 @@ EndLoop:
             If CStr(moConditionVariableList(nCount)).IndexOfAny(New Char() {"+"c, "-"c, "/"c, "*"c}) <> -1 Then
 
                 anOperand = InStrFn(CStr(moConditionVariableList(nCount)), sName, _
-                  New String() {" ", "+", "-", "*", "/", "(", ","}, New String() {" ", "+", "-", "*", "/", ")", ","})
+                  New String() {"-", " ", "+", "*", "/", "(", ","}, New String() {"-", " ", "+", "*", "/", ")", ","})
 
                 If Not anOperand Is Nothing AndAlso anOperand.Length > 1 Then Return True
 
@@ -4674,7 +4687,7 @@ EndLoop:
 
                         End If
 
-                    ElseIf Not Char.IsLetterOrDigit(sExp.Chars(nIndex + nLength)) Then
+                    ElseIf sExp.Length = nIndex + nLength OrElse Not Char.IsLetterOrDigit(sExp.Chars(nIndex + nLength)) Then
 
                         sExp = ReplacePartOfString(nIndex, nIndex + nLength, sExp, sOld.Trim, sNew.Trim)
 
@@ -5039,7 +5052,7 @@ EndLoop:
             sSecondSubstring = sOriExp.Substring(nStart, nEnd - nStart)
         Else
             sFirstSubstring = ""
-            If nEnd < sOriExp.Length - 1 Then
+            If nEnd < sOriExp.Length Then
                 sSecondSubstring = sOriExp.Substring(0, nEnd)
             Else
                 sSecondSubstring = sOriExp.Substring(0, sOriExp.Length)
@@ -5048,7 +5061,7 @@ EndLoop:
 
         Dim sLastSubstring As String
 
-        If nEnd < sOriExp.Length - 1 Then
+        If nEnd < sOriExp.Length Then
             sLastSubstring = sOriExp.Substring(nEnd, sOriExp.Length - nEnd)
         Else
             sLastSubstring = ""
