@@ -1313,7 +1313,7 @@ Public Class CTesting
                         If StrComp(sCompareTest, sTestResult, CompareMethod.Text) <> 0 Then
                             lNumFailed += 1
                             If bErrorOnFailure Then
-                                Err.Raise(-1, "TestVBAParsingCodeSnippet: Modifying case, changes code generated: " & sTest)
+                                Err.Raise(-1, "TestVBAParsingCodeSnippet", "Modifying case, changes code generated: " & sTest)
                             End If
                         End If
                     Next
@@ -1398,7 +1398,7 @@ Public Class CTesting
                 lNumFailed += 1
                 Log("TestVBAParsingCodeSnippet: Linenumber array has wrong size!: " & sCodeSnippet)
                 If bErrorOnFailure Then
-                    Err.Raise(-1, "TestVBAParsingCodeSnippet: Linenumber array has wrong size!: " & sCodeSnippet)
+                    Err.Raise(-1, "TestVBAParsingCodeSnippet", "Linenumber array has wrong size!: " & sCodeSnippet)
                 End If
             ElseIf bCompile Then
                 ' Keep this reference list, the import list and the DLL folder the same as in
@@ -1580,10 +1580,11 @@ Public Class CTesting
             goIDE.mfrmIDE.SaveCode(False)
 
             Dim sCompileErrors As String = Nothing
-            ' A failed compile ends the test here, before the file is deleted and before the
-            ' second compile.
+            ' A failed compile deletes the file and ends the test here, before the second
+            ' compile.
             If goIDE.Compile(enuVBACompileProject.enuCompileGlobal, "", False, False, False, False, Nothing, sCompileErrors) = False Then
                 lNumFailed += 1
+                goIDE.mfrmIDE.DeleteVBAFile(UserAppPath & "\VBA" & sScriptDir)
                 Exit Sub
             End If
 
@@ -1608,10 +1609,11 @@ Public Class CTesting
     ''' </summary>
     Public Sub TestVBAWrappers(ByVal bErrorOnFailure As Boolean, ByRef lNumTests As Integer, ByRef lNumFailed As Integer)
         Dim sError As String = String.Empty
+        Dim oTextEditorHost As TextEditorControl = Nothing
         Try
             Dim lLoop As Integer
             Dim oData As KeywordProperty
-            Dim oTextEditorHost As New TextEditorControl(False, AppPath, msLanguageDll)
+            oTextEditorHost = New TextEditorControl(False, AppPath, msLanguageDll)
             Dim slAttributes As SortedList
             'when the assembly is reloaded, new wrappers are created
             'we must make sure that all wrappers are correctly registered
@@ -1647,10 +1649,11 @@ Public Class CTesting
             Next
 
             oData = Nothing
-            ' The editor host stays alive for the whole scan and is disposed after it.
-            oTextEditorHost.Dispose()
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
+        Finally
+            ' The editor host stays alive for the whole scan and is disposed after it.
+            If oTextEditorHost IsNot Nothing Then oTextEditorHost.Dispose()
         End Try
     End Sub
 #End Region
@@ -1821,7 +1824,7 @@ Public Class CTesting
         If oCompiler.Compile(False, {sCode}, True, False, "Microsoft.VisualBasic.dll,System.dll,System.Data.dll,System.Drawing.dll,System.Windows.Forms.dll,System.Xml.dll,EldeLin.dll,OSLanguage.dll", "Microsoft.VisualBasic,System,System.Collections,System.Data,System.Diagnostics,System.Drawing,System.Windows.Forms,System.Drawing.Color,EldeLin,OSLanguage,OSLanguage.Signal", New String() {AppPath & "\Dlls"}, "", sOutput, sErrorList, Nothing) = False Then
             lNumFailed += 1
             If bErrorOnFailure Then
-                Err.Raise(-1, "TestVBABarByBarCalculations: Failed to parse/compile: " & sCodeSnippet)
+                Err.Raise(-1, "TestVBABarByBarCalculations", "Failed to parse/compile: " & sCodeSnippet)
             End If
             Exit Sub
         End If
@@ -1838,7 +1841,7 @@ Public Class CTesting
         If afResult.Length <> oDP.NumRec Then
             lNumFailed += 1
             If bErrorOnFailure Then
-                Err.Raise(-1, "TestVBABarByBarCalculations: Result length is different from oDP.NumRec: " & sCodeSnippet)
+                Err.Raise(-1, "TestVBABarByBarCalculations", "Result length is different from oDP.NumRec: " & sCodeSnippet)
             End If
             Exit Sub
         End If
@@ -1861,7 +1864,7 @@ Public Class CTesting
                 If bErrorOnFailure = False Then
                     Exit For
                 Else
-                    Err.Raise(-1, "TestVBABarByBarCalculations: Result is different from GoldenStandard: " & sCodeSnippet)
+                    Err.Raise(-1, "TestVBABarByBarCalculations", "Result is different from GoldenStandard: " & sCodeSnippet)
                     Exit Sub
                 End If
             End If
