@@ -275,7 +275,7 @@ Public NotInheritable Class CVBAFilter
     End Try
   End Sub
 
-  Friend Shared Sub GetProcInfo(ByVal sFileName As String, ByRef sDelegateDeclaration As String, ByRef sParamID As String, ByRef bProcIsFunction As Boolean, ByVal sPlotFlag As String)
+  Friend Shared Sub GetProcInfo(ByVal sFileName As String, ByRef sDelegateDeclaration As String, ByRef sParamID As String, ByRef bProcIsFunction As Boolean, ByRef sPlotFlag As String)
     ' The template contains "_BooleanFunction" once, so exactly one name is replaced.
     sDelegateDeclaration = msPROCPLOT.Replace("_BooleanFunction", sFileName)
     sParamID = msPARAMID
