@@ -357,12 +357,12 @@ Public NotInheritable Class CVBAFuncFloat
                 afData = Me.mdelFloatFunction.Invoke(afParams, False)
                 ' A Nothing parameter array leaves the stored parameter values as they were.
                 If Not afParams Is Nothing Then
-                    If (mafParamValue Is Nothing) Then
+                    If (mafParamValue Is Nothing) OrElse (mafParamValue.Length <> afParams.Length) Then
                         ReDim mafParamValue(afParams.Length - 1)
                     End If
                     ' Stored only after the invoke returns, because an exception jumps to the
                     ' Catch and skips this copy. Later GetFloatData calls then reuse these
-                    ' values. The array is allocated only when it is still Nothing.
+                    ' values. The array is allocated when it is still Nothing or its length differs.
                     System.Array.Copy(afParams, mafParamValue, afParams.Length)
                 End If
 
