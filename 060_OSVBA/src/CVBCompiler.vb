@@ -342,6 +342,7 @@ Public Class CVBCompiler
 				Try
 					moAssembly = Reflection.Assembly.LoadFile(sAssembly)
 				Catch oEX As Exception
+					moAssembly = Nothing
 					LogError(oEX, Err.Number, "Failed to load the assembly " & sAssembly & ": " & Err.Description, True)
 					Try
 						IO.File.Delete(sAssembly)
@@ -484,7 +485,8 @@ Public Class CVBCompiler
 				oParam.GenerateInMemory = sOutputDLLPath.Length = 0
 				If sOutputDLLPath.Length > 0 Then
 					oParam.OutputAssembly = sOutputDLLPath
-					If Not IO.Directory.Exists(IO.Path.GetDirectoryName(sOutputDLLPath)) Then IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(sOutputDLLPath))
+					Dim sOutputDir As String = IO.Path.GetDirectoryName(sOutputDLLPath)
+					If Not String.IsNullOrEmpty(sOutputDir) AndAlso Not IO.Directory.Exists(sOutputDir) Then IO.Directory.CreateDirectory(sOutputDir)
 				End If
 			End If
 
@@ -638,7 +640,7 @@ Public Class CVBCompiler
 			End If
 
 			If bObject And oInvokedObject Is Nothing Then
-				oInvokedObject = oAssembly.CreateInstance(sModuleName)
+				oInvokedObject = oAssembly.CreateInstance(sNamespace & "." & sModuleName)
 			End If
 
 			Try
