@@ -520,6 +520,8 @@ Partial Public Class CIDE
                 Loop While nPriority >= 0
             End If
 
+            Return True
+
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sMsg)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg, False)
         End Try
