@@ -362,7 +362,7 @@ Public Class ctlFormulaBuildingBlocks
     Try
 
       'load categories combo box and list view
-      Return Me.LoadCategories(sCategoryName) And Me.LoadBuildingBlocks(sCategoryName)
+      Return Me.LoadCategories(sCategoryName) And Me.LoadBuildingBlocks(cboCategories.Text)
 
     Catch oEx As System.Exception
       If EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sTraceInfo) Then
