@@ -194,20 +194,24 @@ Public Class frmCriteriaLibrary
                             ' Add a Technical that replaces a Fundamental
 
                             moNamedFormulaMgr.DeleteNamedFormula(sSelectedName)
-                            For Each oListItem As ListViewItem In lvFundamental.Items
-                                If String.Compare(oListItem.Text, sSelectedName, True) = 0 Then
-                                    Dim oTempNamedFormula As CNamedFormula = CType(oListItem.Tag, CNamedFormula)
-                                    oListItem.Remove()
-                                End If
-                            Next
+                            If moNamedFormulaMgr.AddNamedFormula(sSelectedName, oSaveCandidate.FormulaText, oSaveCandidate.Description, oSaveCandidate.Symbol, mnVBAScriptType) Then
+                                For Each oListItem As ListViewItem In lvFundamental.Items
+                                    If String.Compare(oListItem.Text, sSelectedName, True) = 0 Then
+                                        Dim oTempNamedFormula As CNamedFormula = CType(oListItem.Tag, CNamedFormula)
+                                        oListItem.Remove()
+                                    End If
+                                Next
 
-                            UnselectAllActiveListViewItems()
-                            moNamedFormulaSaveCandidate.FormulaName = sSelectedName
-                            colListItems = ActiveListView.Items.Add(sSelectedName)
-                            colListItems.SubItems.Add(oSaveCandidate.FormulaDisplayText)
-                            colListItems.Tag = moNamedFormulaSaveCandidate
-                            colListItems.Selected = True
-                            colListItems.EnsureVisible()
+                                UnselectAllActiveListViewItems()
+                                moNamedFormulaSaveCandidate.FormulaName = sSelectedName
+                                colListItems = ActiveListView.Items.Add(sSelectedName)
+                                colListItems.SubItems.Add(oSaveCandidate.FormulaDisplayText)
+                                colListItems.SubItems.Add(oSaveCandidate.Symbol)
+                                colListItems.SubItems.Add(oSaveCandidate.Description)
+                                colListItems.Tag = moNamedFormulaSaveCandidate
+                                colListItems.Selected = True
+                                colListItems.EnsureVisible()
+                            End If
                         End If
 
                     End If
