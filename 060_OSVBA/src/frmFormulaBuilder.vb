@@ -1000,6 +1000,7 @@ Partial Public Class frmFormulaBuilder
                             ByVal e As System.EventArgs) Handles cmdOK.Click
 
         Dim sNativeStack As String = String.Empty
+        Dim sAppliedBefore As String = msAppliedFormulaText
 
         Try
             Try
@@ -1015,6 +1016,8 @@ Partial Public Class frmFormulaBuilder
                 RaiseEvent OKButtonClick(Me, New FormulaBuilderEventArgs(FormulaText, Description, IsDirty, Symbol, Timeframe, UseCurrentSessionOnly, TradingSession))
 
             Catch ex As Exception
+                msAppliedFormulaText = sAppliedBefore
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace, True)
 
             Finally
                 Me.Enabled = True
@@ -1047,6 +1050,7 @@ Partial Public Class frmFormulaBuilder
                 msAppliedFormulaText = FormulaText
 
             Catch ex As Exception
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace, True)
 
             Finally
                 Me.Enabled = True
@@ -1145,10 +1149,10 @@ Partial Public Class frmFormulaBuilder
                 Exit Sub
             End If
 
-            ' The caption picks the event. Exactly "Save" (case-sensitive) raises SaveButtonClick.
-            ' Any other caption, as set through ChangeToSaveUI, raises SaveAsButtonClick with the
-            ' dirty flag forced to True.
-            If String.Compare(cmdSaveAs.Text, "Save") <> 0 Then
+            ' The caption picks the event. Exactly the translated "Save" (case-sensitive) raises
+            ' SaveButtonClick. Any other caption, as set through ChangeToSaveUI, raises
+            ' SaveAsButtonClick with the dirty flag forced to True.
+            If String.Compare(cmdSaveAs.Text, TL("Save")) <> 0 Then
                 RaiseEvent SaveAsButtonClick(Me, New FormulaBuilderEventArgs(FormulaText, Description, True, Symbol, Timeframe, UseCurrentSessionOnly, TradingSession))
             Else
                 RaiseEvent SaveButtonClick(Me, New FormulaBuilderEventArgs(FormulaText, Description, IsDirty, Symbol, Timeframe, UseCurrentSessionOnly, TradingSession))
@@ -1258,7 +1262,7 @@ Partial Public Class frmFormulaBuilder
                 ' The comparison runs before Symbol is replaced. VB's <> treats Nothing and an
                 ' empty string as equal, so a blank symbol against an unset one does not count as
                 ' a change.
-                IsDirty = (Symbol <> fInput.Symbol)
+                IsDirty = IsDirty OrElse (Symbol <> fInput.Symbol)
                 Symbol = fInput.Symbol
             End If
 
