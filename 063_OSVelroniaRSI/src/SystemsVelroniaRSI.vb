@@ -224,7 +224,7 @@ Partial Public Class CSystemVelroniaStoch
         'in an optimization process, then fill in these arrays for the minimum value,
         'the maximum value, and the parameter step value as a single.
         safOptParamMin = {3, 2, 3, 1, 0, 0}
-        safOptParamMax = {100, 100, 100, 250, -100, -100}
+        safOptParamMax = {100, 100, 100, 250, 100, 100}
         ' Steps are in parameter units: 5 for the three shorter periods, 20 for Percentile
         ' Periods, 5 for each level.
         safOptParamStep = {5, 5, 5, 20, 5, 5}
