@@ -61,64 +61,63 @@ Public Class COleConvertor
         End Function
     End Class
     ''' <summary>
-    ''' Each shared wrapper creates a host only to reach the conversion helper, then disposes it
-    ''' once the result is assigned.
+    ''' Each shared wrapper creates a host only to reach the conversion helper, and disposes it
+    ''' even when the conversion throws.
     ''' </summary>
     <CLSCompliant(False)> _
     Shared Function IPictureDispFromPicture(ByVal oImage As Image) As stdole.IPictureDisp
-        Dim oHost As New CAxHost
-        IPictureDispFromPicture = oHost.IPictureDispFromPicture(oImage)
-        oHost.Dispose()
+        Using oHost As New CAxHost
+            IPictureDispFromPicture = oHost.IPictureDispFromPicture(oImage)
+        End Using
     End Function
     <CLSCompliant(False)> _
     Shared Function IPictureDispFromCursor(ByVal oCursor As Cursor) As stdole.IPictureDisp
-        Dim oHost As New CAxHost
-        IPictureDispFromCursor = oHost.IPictureDispFromCursor(oCursor)
-        oHost.Dispose()
+        Using oHost As New CAxHost
+            IPictureDispFromCursor = oHost.IPictureDispFromCursor(oCursor)
+        End Using
     End Function
     <CLSCompliant(False)> _
     Shared Function IPictureFromPicture(ByVal oImage As Image) As stdole.IPicture
-        Dim oHost As New CAxHost
-        IPictureFromPicture = oHost.IPictureFromPicture(oImage)
-        oHost.Dispose()
+        Using oHost As New CAxHost
+            IPictureFromPicture = oHost.IPictureFromPicture(oImage)
+        End Using
 
     End Function
     <CLSCompliant(False)> _
     Shared Function PictureFromIPictureDisp(ByVal oPicture As stdole.IPictureDisp) As Image
-        Dim oHost As New CAxHost
-        PictureFromIPictureDisp = oHost.PictureFromIPictureDisp(oPicture)
-        oHost.Dispose()
+        Using oHost As New CAxHost
+            PictureFromIPictureDisp = oHost.PictureFromIPictureDisp(oPicture)
+        End Using
     End Function
     <CLSCompliant(False)> _
     Shared Function PictureFromIPicture(ByVal oPicture As stdole.IPicture) As Image
-        Dim oHost As New CAxHost
-        PictureFromIPicture = oHost.PictureFromIPicture(oPicture)
-
-        oHost.Dispose()
+        Using oHost As New CAxHost
+            PictureFromIPicture = oHost.PictureFromIPicture(oPicture)
+        End Using
     End Function
     <CLSCompliant(False)> _
     Shared Function FontFromIFontDisp(ByVal oIFont As stdole.IFontDisp) As Font
-        Dim oHost As New CAxHost
-        FontFromIFontDisp = oHost.FontFromIFontDisp(oIFont)
-        oHost.Dispose()
+        Using oHost As New CAxHost
+            FontFromIFontDisp = oHost.FontFromIFontDisp(oIFont)
+        End Using
     End Function
     <CLSCompliant(False)> _
     Shared Function FontFromIFont(ByVal oIFont As stdole.IFont) As Font
-        Dim oHost As New CAxHost
-        FontFromIFont = oHost.FontFromIFont(oIFont)
-        oHost.Dispose()
+        Using oHost As New CAxHost
+            FontFromIFont = oHost.FontFromIFont(oIFont)
+        End Using
     End Function
     <CLSCompliant(False)> _
     Shared Function IFontDispFromFont(ByVal oFont As Font) As stdole.IFontDisp
-        Dim oHost As New CAxHost
-        IFontDispFromFont = oHost.IFontDispFromFont(oFont)
-        oHost.Dispose()
+        Using oHost As New CAxHost
+            IFontDispFromFont = oHost.IFontDispFromFont(oFont)
+        End Using
     End Function
     <CLSCompliant(False)> _
     Shared Function IFontFromFont(ByVal oFont As Font) As stdole.IFont
-        Dim oHost As New CAxHost
-        IFontFromFont = oHost.IFontFromFont(oFont)
-        oHost.Dispose()
+        Using oHost As New CAxHost
+            IFontFromFont = oHost.IFontFromFont(oFont)
+        End Using
     End Function
 
 End Class
