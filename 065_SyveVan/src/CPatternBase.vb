@@ -177,7 +177,7 @@ Public MustInherit Class CPatternBase
         End Sub
         ''' <summary>
         ''' Counts one byte per string character and uses VB Len sizes. For empty strings and an
-        ''' empty blob it returns 69.
+        ''' empty blob it returns 68.
         ''' </summary>
         Public Function Size() As Integer
             Dim nHeaders As Integer = 3
@@ -189,7 +189,7 @@ Public MustInherit Class CPatternBase
             nTotal += Len(CDbl(0))
             nTotal += Len(CDbl(0))
             nTotal += Len(CInt(0))
-            nTotal += Len(CBool(0))
+            nTotal += Len(CByte(0))
             nTotal += Len(CShort(0))
             nTotal += Len(CDbl(0))
             nTotal += Len(CInt(0))
