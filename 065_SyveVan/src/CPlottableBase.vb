@@ -1050,7 +1050,7 @@ Public MustInherit Class CPlottableBase
         ' Array of parameter indices to the string parameters
         manParamIndexString = anParamIndexString
         ' List containing the string values of the string parameters
-        masParamValueString = asParamFixValueString
+        masParamValueString = If(asParamFixValueString Is Nothing, Nothing, CType(asParamFixValueString.Clone(), String()))
         ' Fixed list containing the string values of the string parameters
         masParamFixValueString = asParamFixValueString
 
@@ -1907,7 +1907,7 @@ Public MustInherit Class CPlottableBase
             ' A name not found in the list leaves the current value unchanged.
             For nIndex2 = 0 To manEnumCount(nIndex) - 1
                 If masEnumNames(nIndex)(nIndex2) = sValue Then
-                    mafParamValue(nIndex) = nIndex2
+                    mafParamValue(nIndex) = manEnumValues(nIndex)(nIndex2)
                     Exit For
                 End If
             Next
