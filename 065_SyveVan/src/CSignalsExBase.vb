@@ -19,11 +19,7 @@ Public MustInherit Class CSignalsExBase : Inherits CSignalsBase : Implements IOT
         Return GetNextTradeEx(nStartRec, nEntryRec, nExitRec, nNextEntryRec, nLastExitRec, fEntryValue, bLong)
     End Function
 
-    Private ReadOnly Property LastSignal() As enuSignals Implements IOTSignalsEx.LastSignal
-        Get
-            Return LastSignal
-        End Get
-    End Property
+    Public MustOverride ReadOnly Property LastSignal() As enuSignals Implements IOTSignalsEx.LastSignal
     ''' <summary>
     ''' IOTSignalsEx and IOTSignals both end in the same Reset override, so one implementation
     ''' clears state for both.
