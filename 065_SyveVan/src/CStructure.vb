@@ -305,7 +305,7 @@ End Structure
             Case Is = CBool(Me.sRankBy Is Nothing And Not tSettings.sRankBy Is Nothing)
                 nCmp = -1
             Case Is = CBool(Not Me.sRankBy Is Nothing And tSettings.sRankBy Is Nothing)
-                nCmp = -1
+                nCmp = 1
         End Select
         If (nCmp <> 0) Then Return (nCmp)
 
