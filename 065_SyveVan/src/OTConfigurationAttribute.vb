@@ -2,18 +2,14 @@
 Public Class OTConfigurationAttribute : Inherits Attribute
 
 #Region " Properties "
-  ''' <summary>
-  ''' Both fields are excluded from serialization, so a deserialized copy has Id and Name set to
-  ''' Nothing.
-  ''' </summary>
-  <NonSerialized()> Dim m_Id As String
+  Dim m_Id As String
   Public ReadOnly Property Id() As String
     Get
       Return m_Id
     End Get
   End Property
 
-  <NonSerialized()> Dim m_Name As String
+  Dim m_Name As String
   Public ReadOnly Property Name() As String
     Get
       Return m_Name
