@@ -58,6 +58,7 @@ Public Class CCrystalUtils
                 End If
             End If
 
+            oForm.Dispose()
             ShowReport = Nothing
             Exit Function
 
