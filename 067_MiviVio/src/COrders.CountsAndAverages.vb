@@ -80,8 +80,8 @@ Partial Public Class COrders
                                 Exit For
                             End If
                             ' Each strategy/period pair gets an equal share of the progress. With
-                            ' 2 strategies and 3 periods, each gets 1/6.
-                            FilterDynamicScansOrdersInternal(rsDynamicSymbols, sScanId, sStrategy, oPeriod, oTPBackTest, oProgressForm, 1 / (asStrategies.Length * aoPeriods.Length))
+                            ' 2 strategies and 3 periods, each gets 100/6 of the 0-100 range.
+                            FilterDynamicScansOrdersInternal(rsDynamicSymbols, sScanId, sStrategy, oPeriod, oTPBackTest, oProgressForm, 100 / (asStrategies.Length * aoPeriods.Length))
                         Next
                     Next
 
@@ -280,7 +280,7 @@ CleanExit:
             ' trades keeps (n−3) and the other factors nonzero. When every trade has the same
             ' profit, s and the sum are both 0, so the Double division yields NaN rather than an
             ' exception.
-            Kurtosis = (sum * lNumberOfTrades * (lNumberOfTrades + 1) / (dStDev4 * (lNumberOfTrades - 1) * (lNumberOfTrades - 2) * (lNumberOfTrades - 3))) - 3 * (lNumberOfTrades - 1) ^ 2 / ((lNumberOfTrades - 2) * (lNumberOfTrades - 3))
+            Kurtosis = (sum * lNumberOfTrades * (lNumberOfTrades + 1) / (dStDev4 * (lNumberOfTrades - 1) * (lNumberOfTrades - 2) * (lNumberOfTrades - 3))) - 3 * (lNumberOfTrades - 1) ^ 2 / (CDbl(lNumberOfTrades - 2) * (lNumberOfTrades - 3))
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sMessage)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMessage, False)
