@@ -547,6 +547,8 @@ Partial Public Class COrders
             Dim oOrders As COrders = New COrders(moDBResults)
             oOrders.Initialize(sStrategyName, New TypeAnalyzeSettings(), String.Empty)
             oOrders.DeleteAllOrders()
+            ' The filter link is shared with this object, so the temporary instance leaves it in place.
+            oOrders.moDBResults = Nothing
             oOrders.Dispose()
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sEText)
