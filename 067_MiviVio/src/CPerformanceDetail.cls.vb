@@ -168,8 +168,8 @@ Public Class CPerformanceDetail
         End Try
     End Sub
     ''' <summary>
-    ''' This fills the tables without running any report. If rows are already present, AddSFData
-    ''' reads the first row of each table, not the new ones.
+    ''' This fills the tables without running any report. Any rows already present are cleared
+    ''' first, so AddSFData reads the new rows.
     ''' </summary>
     Public Sub GetReportData(ByVal oSFData As EldeLin.CSFData)
 
@@ -257,9 +257,14 @@ Public Class CPerformanceDetail
 
     End Sub
     ''' <summary>
-    ''' This appends one row per table and never clears existing rows.
+    ''' This clears existing rows and then adds one row per table.
     ''' </summary>
     Private Sub SetupStrategyDetails()
+
+        'clear out the existing data
+        For Each oTable As DataTable In moStats.Tables
+            oTable.Rows.Clear()
+        Next
 
         AddStatsRow(moStats.Tables.Item("BT_Perf_Detail_Longs"), enuTradeTypes.enuLongs, enuTestPeriod.enuBackTest, "")
         AddStatsRow(moStats.Tables.Item("BT_Perf_Detail_Shorts"), enuTradeTypes.enuShorts, enuTestPeriod.enuBackTest, "")
@@ -282,6 +287,7 @@ Public Class CPerformanceDetail
 
         oForm.Initialize(Me, sSymbols)
         oForm.ShowDialog()
+        oForm.Dispose()
 
     End Sub
     ''' <summary>
