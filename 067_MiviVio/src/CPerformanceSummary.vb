@@ -224,7 +224,7 @@ Public Class CPerformanceSummary
 			Dim sDirection As String
 			Dim nOrderType As EldeLin.enuTradeTypes
 
-			If sStrategy Is Nothing OrElse sStrategy = "" Then sStrategy = "ALLSTRATEGIES"
+			If sStrategy Is Nothing OrElse sStrategy = "" Then sStrategy = "All Strategies"
 			If sDescription Is Nothing Then sDescription = ""
 
 			' This rebuilds the summary rows from the database each time it is called.
@@ -280,6 +280,10 @@ Public Class CPerformanceSummary
 
 		Dim oRpt As CReportPerformanceSummary
 		oRpt = New CReportPerformanceSummary
+		Dim oTbl As DataTable
+		For Each oTbl In moStats.Tables
+			oTbl.Rows.Clear()
+		Next oTbl
 		SetupStrategySummary()
 		CCrystalUtils.SetDataSources(oRpt, moStats)
 
@@ -317,6 +321,7 @@ Public Class CPerformanceSummary
 		oRpt.Initialize(Me, asSymbols)
 
 		oRpt.ShowDialog()
+		oRpt.Dispose()
 
 	End Sub
 
