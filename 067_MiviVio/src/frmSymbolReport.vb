@@ -104,6 +104,7 @@ Partial Friend Class frmSymbolReport
                ' rebuild the report.
                If StrComp(sSymbol, msCurrentSymbol, CompareMethod.Text) <> 0 Then
                    goMouse.Busy()
+                   Try
                    Select Case mnReportType
                        Case enuReportTypes.enuSymbolPerformanceDetail
                            crvReport.ReportSource = moPerfDetail.GetSymbolReport(sSymbol)
@@ -113,7 +114,9 @@ Partial Friend Class frmSymbolReport
                    ' Recorded only after the report is assigned, so if building it throws, the
                    ' same symbol is tried again on the next selection.
                    msCurrentSymbol = sSymbol
-                   goMouse.Done()
+                   Finally
+                       goMouse.Done()
+                   End Try
                End If
 
            Catch oEx As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
