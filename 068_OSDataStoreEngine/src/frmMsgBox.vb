@@ -120,6 +120,8 @@ Friend Class frmMsgBox
 
         Catch ex As Exception
             LogError(ex, Err.Number, Err.Description, True)
+        Finally
+            If Not objGraphics Is Nothing Then objGraphics.Dispose()
         End Try
     End Sub
 
