@@ -102,6 +102,7 @@ Partial Public Class CNeuralNetwork
 				End If
 
 			Catch
+				bSuccess = False
 			End Try
 
 			LoadNetworkStatistics = bSuccess
@@ -257,6 +258,9 @@ Partial Public Class CNeuralNetwork
 								tData = oConn.GetDataTable(sql, sCurrentTable)
 
 								If tData Is Nothing Then
+									ResetNetwork()
+									oConn.Close()
+									oConn.Dispose()
 									Return False
 								End If
 
@@ -279,6 +283,9 @@ Partial Public Class CNeuralNetwork
 							tData = oConn.GetDataTable(sql, sCurrentTable)
 
 							If tData Is Nothing Then
+								ResetNetwork()
+								oConn.Close()
+								oConn.Dispose()
 								Return False
 							End If
 
@@ -303,6 +310,9 @@ Partial Public Class CNeuralNetwork
 							tData = oConn.GetDataTable(sql, sCurrentTable)
 
 							If tData Is Nothing Then
+								ResetNetwork()
+								oConn.Close()
+								oConn.Dispose()
 								Return False
 							End If
 
@@ -342,6 +352,9 @@ Partial Public Class CNeuralNetwork
 						tData = oConn.GetDataTable(sql, sCurrentTable)
 
 						If tData Is Nothing Then
+							ResetNetwork()
+							oConn.Close()
+							oConn.Dispose()
 							Return False
 						End If
 
@@ -454,14 +467,16 @@ Partial Public Class CNeuralNetwork
 			Dim oConn As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & msPath)
 			oConn.Open()
 
-			If Not bTraining Then
-				CreateAllTables(oConn, bLong, sUniqueID)
-			End If
+			Try
+				If Not bTraining Then
+					CreateAllTables(oConn, bLong, sUniqueID)
+				End If
 
-			SaveNetworkData(oConn, bLong, sUniqueID, sSymbol, dEndDate, nIndividual, bTraining, nIterations)
-
-			oConn.Close()
-			oConn.Dispose()
+				SaveNetworkData(oConn, bLong, sUniqueID, sSymbol, dEndDate, nIndividual, bTraining, nIterations)
+			Finally
+				oConn.Close()
+				oConn.Dispose()
+			End Try
 
 		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
