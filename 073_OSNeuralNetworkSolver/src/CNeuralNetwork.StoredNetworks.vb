@@ -149,7 +149,7 @@ SaveStats:
 
                         sValues = NumericToUS(i + 1) & ", " & (AddNecessaryFields(sSymbol, dEndDate, nIndividual))
                         With matVariableStats(j)
-                            sValues = sValues & CStr(.afAvg(i)) & ", " & CStr(.afMax(i)) & ", " & CStr(.afMin(i)) & ", " & CStr(.afBinHigh(i)) & ", " & CStr(.afBinLow(i)) & ", " & CStr(.afMedian(i)) & ", " & CStr(.afQuartileDown(i)) & ", " & CStr(.afQuartileUp(i)) & ", " & CStr(.afStDev(i)) & ", " & CStr(.anSamples(i))
+                            sValues = sValues & NumericToUS(.afAvg(i)) & ", " & NumericToUS(.afMax(i)) & ", " & NumericToUS(.afMin(i)) & ", " & NumericToUS(.afBinHigh(i)) & ", " & NumericToUS(.afBinLow(i)) & ", " & NumericToUS(.afMedian(i)) & ", " & NumericToUS(.afQuartileDown(i)) & ", " & NumericToUS(.afQuartileUp(i)) & ", " & NumericToUS(.afStDev(i)) & ", " & NumericToUS(.anSamples(i))
 
                         End With
                         sSQL = "INSERT INTO [" & sTable & "] VALUES(" & sValues & ")"
@@ -162,8 +162,9 @@ SaveStats:
 ExitSub:
 
             Exit Sub
-        Catch
-            Return
+        Catch ex As Exception
+            modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace, False)
+            Throw
         End Try
 
 
@@ -200,9 +201,9 @@ ExitSub:
 	''' </summary>
 	Public Shared Sub DeleteNetwork(ByVal sPath As String, ByVal sUniqueID As String, ByVal bLong As Boolean, ByVal bResume As Boolean)
 		Dim sError As String = String.Empty
+		Dim oConn As CADOConnection = Nothing
 		Try
 
-			Dim oConn As CADOConnection
 			Dim sTable As String
 
 			oConn = New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & sPath)
@@ -241,10 +242,13 @@ ExitSub:
             End If
 			oConn.Close()
 			oConn.Dispose()
+			oConn = Nothing
 
 		Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sError)
 			modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine _
 			& "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sError, False)
+		Finally
+			If oConn IsNot Nothing Then oConn.Dispose()
 		End Try
 
 	End Sub
@@ -280,15 +284,15 @@ ExitSub:
     ByVal oLongNN As CNeuralNetwork, ByVal oShortNN As CNeuralNetwork)
 
         Dim sError As String = String.Empty
+		Dim oDB As dao.Database = Nothing
+		Dim oIni As CIni = Nothing
 		Try
 
-			Dim oDB As dao.Database
 			Dim oConn As CADOConnection
 			Dim nCounterLong, nCounterShort As Integer
 			Dim fCertaintyLong, fCertaintyShort As Single
 			Dim fCertaintyValLong, fCertaintyGenerLong As Single
 			Dim fCertaintyValShort, fCertaintyGenerShort As Single
-            Dim oIni As CIni
 
             ' Get the basic NN information from the NNInfo table
             oConn = New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & sPath)
@@ -411,6 +415,7 @@ ExitSub:
                 End If
             End If
             oDB.Close()
+            oDB = Nothing
 
             If bLong = False And bShort = False Then
                 sResultLong = TL("No networks for this NN Score block were trained yet.")
@@ -434,11 +439,15 @@ ExitSub:
                 End If
             End If
             oIni.Dispose()
+            oIni = Nothing
 
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sError)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine _
             & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sError, False)
 
+        Finally
+            If oDB IsNot Nothing Then oDB.Close()
+            If oIni IsNot Nothing Then oIni.Dispose()
         End Try
 
 	End Sub
@@ -457,6 +466,7 @@ ExitSub:
 
 		oConn = New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & sPath)
 		oConn.Open()
+		Try
 		If bLong = True Then
 			sTable = sUniqueID & LONG_INFO_TABLE
 		Else
@@ -484,9 +494,11 @@ ExitSub:
             oTable.Dispose()
             oTable = Nothing
         End If
+        Finally
         oConn.Close()
         oConn.Dispose()
         oConn = Nothing
+        End Try
 
     End Sub
 
