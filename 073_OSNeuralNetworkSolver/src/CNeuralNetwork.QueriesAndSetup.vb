@@ -153,6 +153,7 @@ Partial Public Class CNeuralNetwork
 
         'Open our connection
         oConn.Open()
+        Try
 
         'Get our unique table name
         If mbDataMining Then
@@ -217,6 +218,12 @@ Partial Public Class CNeuralNetwork
         oConn.Dispose()
         oConn = Nothing
 
+        Finally
+            If oConn IsNot Nothing Then
+                oConn.Close()
+                oConn.Dispose()
+            End If
+        End Try
 
     End Sub
 
@@ -316,7 +323,11 @@ Partial Public Class CNeuralNetwork
 
                 'Insert the SQL into our table
                 oInfoData = oConn.GetDataTable(sSelectSQL, sTableName)
-                If oInfoData Is Nothing Then Return 0
+                If oInfoData Is Nothing Then
+                    oConn.Close()
+                    oConn.Dispose()
+                    Return 0
+                End If
                 'Loop through each row
                 For nCount = 0 To oInfoData.Rows.Count - 1
                     ' Rows arrive in ascending Epoch order, so after the loop this holds the
@@ -376,7 +387,11 @@ Partial Public Class CNeuralNetwork
 
             'Insert the SQL into our table
             oInfoData = oConn.GetDataTable(sSelectSQL, sTableName)
-            If oInfoData Is Nothing Then Exit Sub
+            If oInfoData Is Nothing Then
+                oConn.Close()
+                oConn.Dispose()
+                Exit Sub
+            End If
             'Loop through each row
             For nCount = 0 To oInfoData.Rows.Count - 1
                 ' Row n goes to slot n + 1, so slot 0 stays unused and the array needs an upper
