@@ -325,7 +325,10 @@ Partial Public Class CNeuralNetwork : Implements Runtime.Serialization.ISerializ
         fAvgError = fAvgError / nNumRecs
 
         For nCnt = 0 To nNumRecs - 1
-            fSumSquares = fSumSquares + (afTarget(nCnt) - fAvgError) ^ 2
+            For nCnt2 = 0 To mnNumInputs - 1
+                afInput(nCnt2) = afDataSet(nCnt, nCnt2)
+            Next
+            fSumSquares = fSumSquares + (afTarget(nCnt) - RunNetwork(afInput) - fAvgError) ^ 2
         Next
 
         If nNumRecs > 1 Then
@@ -453,6 +456,10 @@ Partial Public Class CNeuralNetwork : Implements Runtime.Serialization.ISerializ
             ' Output gradient sums are held per hidden neuron, with the last element for the
             ' output bias.
             ReDim afDeltaho2(mnNumHiddenNeurons)
+            If mbExtraLayer Then
+                ReDim fErrors(mnNumHiddenNeurons, mnNumHiddenNeuronsTwo - 1)
+                ReDim afDeltaho2(mnNumHiddenNeuronsTwo)
+            End If
 
             nNumRecs = afTarget.Length
 
@@ -479,8 +486,7 @@ Partial Public Class CNeuralNetwork : Implements Runtime.Serialization.ISerializ
                 End If
 
                 If mbExtraLayer Then
-                    ReDim fErrors(mnNumHiddenNeurons, mnNumHiddenNeuronsTwo - 1)
-                    ReDim afDeltaho2(mnNumHiddenNeuronsTwo)
+                    ReDim afDeltahh(mnNumHiddenNeurons - 1)
                     ReDim afDeltah2(mnNumHiddenNeuronsTwo - 1)
 
                     For nCntHN = 0 To mnNumHiddenNeuronsTwo - 1
@@ -598,7 +604,9 @@ Partial Public Class CNeuralNetwork : Implements Runtime.Serialization.ISerializ
             End If
 
             'adjust weights in input
-            mafWih_2 = CType(mafWih_1.Clone, Double(,))
+            If bMomentum Then
+                mafWih_2 = CType(mafWih_1.Clone, Double(,))
+            End If
             mafWih_1 = CType(mafWih.Clone, Double(,))
             ' The upper bound includes mnNumInputs, which is the bias row of mafWih.
             For nCntInps = 0 To mnNumInputs
