@@ -198,6 +198,7 @@ Partial Public Class CNeuralNetwork
                     con.ExecuteNonQuery("UPDATE [" & sDataTable & "] SET [Use] = 1" & sWhere)
                     con.Close()
                     con.Dispose()
+                    con = Nothing
                     Return nSize
                 End If
             End If
@@ -286,6 +287,7 @@ RepeatStep:
 
                 con.Close()
                 con.Dispose()
+                con = Nothing
 
                 Return nNumSamples - nValSamples - nGenSamples
 
@@ -298,6 +300,11 @@ RepeatStep:
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sMsg)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg, False)
+        Finally
+            If con IsNot Nothing Then
+                con.Close()
+                con.Dispose()
+            End If
         End Try
 
     End Function
@@ -557,6 +564,7 @@ RepeatStep:
             End If
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sMsg)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg, False)
+            Return True
         End Try
 
     End Function
@@ -637,13 +645,14 @@ RepeatStep:
         ' the range excludes the low bound and includes the high bound, and an infinite bound
         ' drops that side.
         If fBinLow = fBinHigh Then
-            sSQLStatement = sSQLStatement & " AND Input" & nVariable & " = " & fBinHigh
+            sSQLStatement = sSQLStatement & " AND Input" & nVariable & " = " & fBinHigh.ToString(System.Globalization.CultureInfo.InvariantCulture)
         Else
-            If Not Single.IsNegativeInfinity(fBinLow) Then sSQLStatement = sSQLStatement & " AND Input" & nVariable & " > " & fBinLow
-            If Not Single.IsPositiveInfinity(fBinHigh) Then sSQLStatement = sSQLStatement & " AND Input" & nVariable & " <= " & fBinHigh
+            If Not Single.IsNegativeInfinity(fBinLow) Then sSQLStatement = sSQLStatement & " AND Input" & nVariable & " > " & fBinLow.ToString(System.Globalization.CultureInfo.InvariantCulture)
+            If Not Single.IsPositiveInfinity(fBinHigh) Then sSQLStatement = sSQLStatement & " AND Input" & nVariable & " <= " & fBinHigh.ToString(System.Globalization.CultureInfo.InvariantCulture)
         End If
         sSQLStatement = sSQLStatement & " ORDER BY Target ASC"
 
+        Try
         tbTemp = db.GetDataTable(sSQLStatement, sDataTable)
 
         If (Not (tbTemp Is Nothing)) Then
@@ -658,8 +667,10 @@ RepeatStep:
             tbTemp = Nothing
         End If
 
+        Finally
         db.Close()
         db.Dispose()
+        End Try
 
         Return lNumValues
 
