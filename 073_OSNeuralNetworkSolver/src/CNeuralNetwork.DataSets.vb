@@ -273,6 +273,7 @@ Partial Public Class CNeuralNetwork
             ' open.
             Dim oConn As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & msPath)
             oConn.Open()
+            Try
 
 99:         sTable = sUniqueID & IIf(bLong, LONG_DATA_TABLE, SHORT_DATA_TABLE)
 100:        bExists = oConn.TableExists(sTable)
@@ -289,8 +290,10 @@ Partial Public Class CNeuralNetwork
                     aoFields = Nothing
                 End If
             End If
+            Finally
             oConn.Close()
             oConn.Dispose()
+            End Try
 
             ' When an exception is caught, the function falls through and returns 0.
             Return lSize
@@ -375,6 +378,7 @@ Partial Public Class CNeuralNetwork
 99:         sTable = sUniqueID & IIf(bLong, LONG_DATA_TABLE, SHORT_DATA_TABLE)
 
 100:        oConn.Open()
+            Try
 
 101:        bExists = oConn.TableExists(sTable)
 
@@ -413,8 +417,10 @@ Partial Public Class CNeuralNetwork
 
             End If
 
+            Finally
             oConn.Close()
             oConn.Dispose()
+            End Try
 
             Return lSize
 
@@ -444,6 +450,7 @@ Partial Public Class CNeuralNetwork
         Dim sTarget As String = "Target"
 
 105:    oConn.Open()
+        Try
 
         sTable = sUniqueID & IIf(bLong, LONG_DATA_TABLE, SHORT_DATA_TABLE)
         Dim sWhere As String = AddWhereStatement(sSymbol, dStartDate, dEndDate, nIndividual, True)
@@ -486,8 +493,10 @@ Partial Public Class CNeuralNetwork
 
         End If
 
+        Finally
         oConn.Close()
         oConn.Dispose()
+        End Try
 
     End Function
 
@@ -495,8 +504,8 @@ Partial Public Class CNeuralNetwork
     ''' Walks records 0 to lEndRec. Each record whose signal is a long buy (bLong) or a short sell
     ''' (not bLong) takes the next data-set row, counted by lSample. So the data-set rows must be in
     ''' the same order as those signals, one row per signal. Every other record gets 0, and only the
-    ''' chosen side's output array is written. IIf evaluates both branches, so afDataSetLong and
-    ''' afDataSetShort must both have row lSample, even though only one is used.
+    ''' chosen side's output array is written. Only the chosen side's data set is read, so only
+    ''' that set needs row lSample.
     ''' </summary>
     Public Sub CalculatePlotOutput(ByVal bLong As Boolean, ByVal lEndRec As Integer, ByRef anSignals() As Short, ByRef afInputs() As Single, ByRef afDataSetLong(,) As Single, ByRef afDataSetShort(,) As Single, ByRef afOutputIndiLong() As Single, ByRef afOutputIndiShort() As Single)
 
@@ -514,7 +523,7 @@ Partial Public Class CNeuralNetwork
 101:            If anSignals(i) = IIf(bLong, enuSignals.enuSignalsLong, enuSignals.enuSignalsShort) Then
 
 111:                For j = 0 To mnNumInputs - 1
-122:                    afInputs(j) = IIf(bLong, afDataSetLong(lSample, j), afDataSetShort(lSample, j))
+122:                    afInputs(j) = If(bLong, afDataSetLong(lSample, j), afDataSetShort(lSample, j))
                     Next j
 
 123:                If bLong Then
