@@ -325,7 +325,7 @@ CleanUp:
         Dim lCtr2 As Integer = 0
         Dim nCol As Integer
         Dim bRead As Boolean
-        Dim bAtLeastOne As Boolean
+        Dim bAtLeastOne As Boolean = True
 
         Try
             If Not mbDataMining Then
