@@ -31,11 +31,7 @@ Public MustInherit Class CSignalsExBase
     Public MustOverride Overloads ReadOnly Property ArrSignals() As enuSignals()
     Public MustOverride Overloads ReadOnly Property ArrZone() As enuPCDChartZone()
 
-    Private ReadOnly Property LastSignal() As enuSignals Implements IOTSignalsEx.LastSignal
-        Get
-            Return LastSignal
-        End Get
-    End Property
+    Public MustOverride ReadOnly Property LastSignal() As enuSignals Implements IOTSignalsEx.LastSignal
 
     Public MustOverride Overloads ReadOnly Property NumberOfSignals() As Integer
 End Class
