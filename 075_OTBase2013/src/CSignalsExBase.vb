@@ -41,10 +41,6 @@ Public MustInherit Class CSignalsExBase
         Reset()
     End Sub
 
-    Private ReadOnly Property LastSignal() As enuSignals Implements IOTSignalsEx.LastSignal
-        Get
-            Return LastSignal
-        End Get
-    End Property
+    Public MustOverride ReadOnly Property LastSignal() As enuSignals Implements IOTSignalsEx.LastSignal
 
 End Class
