@@ -141,7 +141,7 @@ Public Class CSpectrumIndicator
                 dReal = 0
                 dImag = 0
                 dWeight = 1 / (oParam.mnMinPeriod + i * (oParam.mnMaxPeriod - oParam.mnMinPeriod) / oParam.mnLines)
-                For j As Integer = 1 To oParam.mnParamCount - 1
+                For j As Integer = 1 To oParam.mnParamCount
                     dReal += adX(j - 1) * System.Math.Cos(6.28 * dWeight * j)
                     dImag += adX(j - 1) * System.Math.Sin(6.28 * dWeight * j)
                 Next
@@ -166,6 +166,8 @@ Public Class CSpectrumIndicator
                 oThread.afPower(i) = CSng(System.Math.Max(adSpect(i) / dMaxPower, 0))
             Next
 
+        Catch ex As Exception
+            ' A failed fit leaves this record's outputs at their initial values.
         Finally
             ' This is set even when the fit throws, so the wait loop in CreatePlot always ends. A
             ' failed record keeps zero power and a dominant period of zero.

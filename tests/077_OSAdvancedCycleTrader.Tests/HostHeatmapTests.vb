@@ -5,9 +5,9 @@
 Public Class HostHeatmapTests
 
     ''' <summary>
-    ''' 200 daily bars closing at 100 + 5 sin(2 pi n / 20): the dominant period comes out at 19.58,
+    ''' 200 daily bars closing at 100 + 5 sin(2 pi n / 20): the dominant period comes out at 19.86,
     ''' the row nearest 20, and that row is the hottest (white) on the last record, while the row of
-    ''' period 6 is near the cold end there.
+    ''' period 6 is at the cold end there.
     ''' </summary>
     <Fact>
     Public Sub SpectrumDrawsTheCycleAsTheHottestRow()
@@ -27,10 +27,10 @@ Public Class HostHeatmapTests
             Console.SetOut(oOld)
         End Try
         Dim sOut As String = oOut.ToString().Replace(vbCr, "")
-        Assert.Contains("  2020-07-18  19.58" & vbLf, sOut)
+        Assert.Contains("  2020-07-18  19.86" & vbLf, sOut)
         Assert.Equal(100, Text.RegularExpressions.Regex.Matches(sOut, "PlotFullHeatmap row at").Count)
-        Assert.Matches("PlotFullHeatmap row at 19\.58 recs 0\.\.199: ([0-9A-F]{6} ){199}FFFFFF" & vbLf, sOut)
-        Assert.Matches("PlotFullHeatmap row at 6 recs 0\.\.199: ([0-9A-F]{6} ){199}FD080B" & vbLf, sOut)
+        Assert.Matches("PlotFullHeatmap row at 19\.86 recs 0\.\.199: ([0-9A-F]{6} ){199}FFFFFF" & vbLf, sOut)
+        Assert.Matches("PlotFullHeatmap row at 6 recs 0\.\.199: ([0-9A-F]{6} ){199}FF0000" & vbLf, sOut)
     End Sub
 
 End Class
