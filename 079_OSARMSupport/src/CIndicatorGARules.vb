@@ -241,7 +241,7 @@ Public Class CIndicatorGARules
             If oBlock Is Nothing OrElse dModifiedDate <> dCacheModifiedDate Then
                 ' Releases the block this instance held before it is replaced.
                 If Not moGABlock Is Nothing Then
-                    moGABlock.Dispose()
+                    moGABlock = Nothing
                 End If
 
                 moGABlock = New OSVotingEngine.CBlockGASignals
