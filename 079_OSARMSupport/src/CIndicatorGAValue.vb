@@ -113,13 +113,16 @@ Public Class CIndicatorGAValue
             End If
             'Check GA-Signals block is trained (has rules)
             With New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & sStrategyFilename)
-                .Open()
-                ' The block counts as trained if either the long or the short rules table exists.
-                ' A block trained on one side only passes.
-                bOK = .TableExists(oGASignalsHelper.UniqueID & "_Rules-L") OrElse _
-                      .TableExists(oGASignalsHelper.UniqueID & "_Rules-S")
-                .Close()
-                .Dispose()
+                Try
+                    .Open()
+                    ' The block counts as trained if either the long or the short rules table exists.
+                    ' A block trained on one side only passes.
+                    bOK = .TableExists(oGASignalsHelper.UniqueID & "_Rules-L") OrElse _
+                          .TableExists(oGASignalsHelper.UniqueID & "_Rules-S")
+                    .Close()
+                Finally
+                    .Dispose()
+                End Try
             End With
             If Not bOK Then
                 sErrorDescription = String.Format("GA Signals block not trained.")
@@ -169,7 +172,11 @@ Public Class CIndicatorGAValue
         ReDim afShortIndicator(oDP.NumRec - 1)
 
         If Me.InitGABlock() Then
-            moGABlock.Analyze(oDP, oDP.Periodicity, oDP.Compression, 0, oDP.NumRec, False, Nothing, Nothing, Nothing, Nothing, asignals, ssignals)
+            SyncLock moGABlock
+                moGABlock.Statistic = CInt(Me.ParameterValue(0))
+                moGABlock.Calculation = CInt(Me.ParameterValue(1))
+                moGABlock.Analyze(oDP, oDP.Periodicity, oDP.Compression, 0, oDP.NumRec, False, Nothing, Nothing, Nothing, Nothing, asignals, ssignals)
+            End SyncLock
         End If
         ' The signals are still Nothing when InitGABlock failed, because Analyze was skipped.
         If asignals Is Nothing OrElse ssignals Is Nothing Then
@@ -178,7 +185,7 @@ Public Class CIndicatorGAValue
         ' Analyze returns Int16 values scaled by a power of ten that depends on the statistic.
         ' Dividing by 10^n restores them: with StandardDeviation (n=3), a raw 1234 becomes 1.234.
         ' With n=5, the Int16 ceiling of 32767 caps the value at 0.32767.
-        Select Case moGABlock.Statistic
+        Select Case CInt(Me.ParameterValue(0))
             Case modTypes.enuGASignalsStatistic.Average, modTypes.enuGASignalsStatistic.Median, modTypes.enuGASignalsStatistic.MinimumInTrade, modTypes.enuGASignalsStatistic.MaximumInTrade, modTypes.enuGASignalsStatistic.APR, modTypes.enuGASignalsStatistic.ProfitPerTrade
                 n = 2
             Case modTypes.enuGASignalsStatistic.StandardDeviation
@@ -271,8 +278,10 @@ Public Class CIndicatorGAValue
             End If
 
             'Set the statistic and calculation from the indicator parameters
-            moGABlock.Statistic = CInt(Me.ParameterValue(0))
-            moGABlock.Calculation = CInt(Me.ParameterValue(1))
+            SyncLock moGABlock
+                moGABlock.Statistic = CInt(Me.ParameterValue(0))
+                moGABlock.Calculation = CInt(Me.ParameterValue(1))
+            End SyncLock
 
         Finally
             ' Released on every exit, including the early Return False.
