@@ -98,13 +98,16 @@ Public Class CIndicatorNNScore
                 End If
                 'Check ANN block is trained (has rules)
                 With New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & sStrategyFilename)
-                    .Open()
-                    ' The block counts as trained if the hidden-to-output table exists for either
-                    ' side.
-                    bOK = .TableExists(oNNScoreHelper.UniqueID & "_Whiddenoutput-L") OrElse _
-                          .TableExists(oNNScoreHelper.UniqueID & "_Whiddenoutput-S")
-                    .Close()
-                    .Dispose()
+                    Try
+                        .Open()
+                        ' The block counts as trained if the hidden-to-output table exists for either
+                        ' side.
+                        bOK = .TableExists(oNNScoreHelper.UniqueID & "_Whiddenoutput-L") OrElse _
+                              .TableExists(oNNScoreHelper.UniqueID & "_Whiddenoutput-S")
+                        .Close()
+                    Finally
+                        .Dispose()
+                    End Try
                 End With
                 If Not bOK Then
                     sErrorDescription = String.Format("NN Score block not trained.")
