@@ -100,7 +100,7 @@ Public Class CPivots
         Dim bDone As Boolean
 
         nCount = 0 : bDone = False : nFoundBar = -1
-        While nCount < (nPivotCount - 1) And bDone = False
+        While nCount < nPivotCount And bDone = False
             If (afHighPivot(nCount) < (fLevel + fCushion) And afHighPivot(nCount) > (fLevel - fCushion)) Then
                 nFoundBar = anHighBar(nCount) : fFoundPivot = afHighPivot(nCount) : bDone = True
             Else
