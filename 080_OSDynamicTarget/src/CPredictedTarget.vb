@@ -215,8 +215,8 @@ Public Class CPredictedTarget
 
         '// Loop thru the trades
         bFound = oSignals.GetNextTrade(0, nEntryBar, nExitBar, nNextBar, nSignal, fEntryPrice, bSignalLong)
-        ' An entry at bar 0 on the first trade returns before anything is drawn.
-        If nEntryBar = 0 Then Return
+        ' An entry at bar 0 on the first trade is skipped, since it has no prior bar.
+        If bFound AndAlso nEntryBar = 0 Then bFound = oSignals.GetNextTrade(nExitBar, nEntryBar, nExitBar, nNextBar, nSignal, fEntryPrice, bSignalLong)
 
         Do While bFound
             '// Set Entry level
@@ -274,13 +274,13 @@ Public Class CPredictedTarget
             Select Case ParameterValue(4)
                 Case 1      '// Fibonacci
                     fTargetPct = 0.26 + (0.12 * ParameterValue(5))
-                    sSummary = "Target stop set at the  " & Format(fTargetPct) & "% Fibonacci Level."
+                    sSummary = "Target stop set at the  " & Format(100 * fTargetPct) & "% Fibonacci Level."
                 Case 2      '// Tirone
                     fTargetPct = 0.16 + (0.17 * ParameterValue(5))
-                    sSummary = "Target stop set at the  " & Format(fTargetPct) & "% Tirone Level."
+                    sSummary = "Target stop set at the  " & Format(100 * fTargetPct) & "% Tirone Level."
                 Case 3      '// Fibonacci Extension
                     fTargetPct = IIf(ParameterValue(5) = 1, 1, 1.14 + (0.12 * ParameterValue(5)))
-                    sSummary = "Target stop set at the  " & Format(fTargetPct) & "% Fibonacci Extension Level."
+                    sSummary = "Target stop set at the  " & Format(100 * fTargetPct) & "% Fibonacci Extension Level."
             End Select
             Return sSummary
         End Get
