@@ -176,7 +176,7 @@ Public Class CStopDynamicEights
                 End If
 
                 '// Check for price to move above offset
-                If oClosePercent(nBar) > fOffset Then
+                If oClosePercent(nBar) >= fOffset Then
                     '// Do this to stop massive runaway in case of a computer error
                     If (oClosePercent(nBar) - fOffset) / fStep > 100 Then Return
                     ' Together with the check above, this caps one move at 100 steps and the
