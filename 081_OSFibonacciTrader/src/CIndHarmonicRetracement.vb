@@ -50,7 +50,7 @@ Public Class CIndHarmonicRetracement : Inherits EldeLin.CIndicatorBase
         If Me.ParameterValue(0) <= 0 Then
             sErrorDescription = "Sensitivity must be greater than zero"
             Return False
-        ElseIf Me.ParameterValue(1) <= 2 Then
+        ElseIf Me.ParameterValue(1) < 2 Then
             sErrorDescription = "Periods cannot be less than two."
             Return False
         Else
