@@ -66,7 +66,7 @@ Class CPivots
         Dim fLow As Single
         Dim fClose As Single
         Dim jnr As Integer
-        Dim nPivots As Single
+        Static nPivots As Single
         Dim nStart As Integer
         ' Equals the array length, so the shift moves indexes 0 to 4 up by one and drops the
         ' oldest.
@@ -78,8 +78,6 @@ Class CPivots
         fHigh = afHigh(nRec)
         fLow = afLow(nRec)
         fClose = afClose(nRec)
-
-        nPivots = 0
 
         If nPivotType > 0 Then
 
