@@ -139,8 +139,8 @@ Public Class CSysFibTouch : Inherits EldeLin.CSystemBase
                         If bPlot Then
                             ' Draws the open leg from the latest high to the current candidate
                             ' low, then the last confirmed leg.
-                            oPlot.PlotPriceLine(apiv.anHighBar(0), apiv.afHighPivot(0), apiv.nNewPivotBar, apiv.fNewPivot, manLineColor(0), manLineStyle(0), manLineWidth(0))
-                            oPlot.PlotPriceLine(apiv.anHighBar(0), apiv.afHighPivot(0), apiv.anLowBar(0), apiv.afLowPivot(0), manLineColor(0), manLineStyle(0), manLineWidth(0))
+                            oPlot.PlotPriceLine(apiv.anHighBar(0), apiv.afHighPivot(0), apiv.nNewPivotBar, apiv.fNewPivot, manLineColor(1), manLineStyle(1), manLineWidth(1))
+                            oPlot.PlotPriceLine(apiv.anHighBar(0), apiv.afHighPivot(0), apiv.anLowBar(0), apiv.afLowPivot(0), manLineColor(1), manLineStyle(1), manLineWidth(1))
                         End If
                     End If
 
@@ -153,8 +153,8 @@ Public Class CSysFibTouch : Inherits EldeLin.CSystemBase
                         ' ATR below the entry, and the two-bar high at or above it.
                         oSignals.AddSignal(EldeLin.enuSignals.enuSignalsLong, nBar)
                         If bPlot Then
-                            oPlot.PlotPriceLine(apiv.anLowBar(0), apiv.afLowPivot(0), apiv.nNewPivotBar, apiv.fNewPivot, manLineColor(1), manLineStyle(1), manLineWidth(1))
-                            oPlot.PlotPriceLine(apiv.anHighBar(0), apiv.afHighPivot(0), apiv.anLowBar(0), apiv.afLowPivot(0), manLineColor(1), manLineStyle(1), manLineWidth(1))
+                            oPlot.PlotPriceLine(apiv.anLowBar(0), apiv.afLowPivot(0), apiv.nNewPivotBar, apiv.fNewPivot, manLineColor(0), manLineStyle(0), manLineWidth(0))
+                            oPlot.PlotPriceLine(apiv.anHighBar(0), apiv.afHighPivot(0), apiv.anLowBar(0), apiv.afLowPivot(0), manLineColor(0), manLineStyle(0), manLineWidth(0))
                         End If
 
                     End If
