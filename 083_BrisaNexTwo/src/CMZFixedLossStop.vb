@@ -279,9 +279,10 @@ Public Class CMZFixedLossStop
         bTradesLeft = oSignals.GetNextTrade(0, nEntryBar, nExitBar, nTradeIndex, nEntryPrice, nExitPrice, bLong)
 
 
-        ' The loop ends at the first trade whose entry bar is 0 or less, since no stop is computed
+        ' Trades whose entry bar is 0 or less are skipped, since no stop is computed
         ' there.
-        While (bTradesLeft And (nEntryBar > 0))
+        While (bTradesLeft)
+            If (nEntryBar > 0) Then
             ' A failure here leaves the whole plot undrawn, including segments already built for
             ' earlier trades.
             If (modGeneral.GetMZLevels(oDP, oIndicators, True, oPlot, nEntryBar, mafParamValue, afMoneyZoneHigh, afMoneyZoneLow) = False) Then
@@ -295,6 +296,8 @@ Public Class CMZFixedLossStop
             modCommon.AddPlotLine(nEntryBar, nExitBar, fStopLevel, _
                         afPlotValues, afPlotFilter, Nothing, anPlotIndex, anPlotPoints, anLineColor, anLineStyle, anLineWidth, nLineCount, _
                         Me.manLineColor(0), Me.manLineStyle(0), Me.manLineWidth(0), 1000)
+
+            End If
 
             ' nTradeIndex is both the point to search from and the index returned.
             bTradesLeft = oSignals.GetNextTrade(nTradeIndex, nEntryBar, nExitBar, nTradeIndex, nEntryPrice, nExitPrice, bLong)
