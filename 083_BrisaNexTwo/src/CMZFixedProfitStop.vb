@@ -171,9 +171,10 @@ Public Class CMZFixedProfitStop
         ' Each search resumes from the previous trade's exit record, and an entry record of 0 ends
         ' the loop.
         While bSignal And nEntryRec > 0
-            If Not GetMZLevels(oDP, oIndicators, True, oPlot, nEntryRec, mafParamValue, afMoneyZoneHigh, afMoneyZoneLow) Then Exit Sub
-            If Not GetStop(oDP, bLong, nEntryRec, afMoneyZoneHigh, afMoneyZoneLow, mafParamValue, fStopLevel) Then Exit Sub
-            AddPlotLine(nEntryRec, nEntryBar, fStopLevel, lY, lX, Nothing, lColor, nColorIdx, nXPts, nStyle, nWidth, nXCount, manLineColor(0), manLineStyle(0), manLineWidth(0), 1000)
+            If GetMZLevels(oDP, oIndicators, True, oPlot, nEntryRec, mafParamValue, afMoneyZoneHigh, afMoneyZoneLow) AndAlso _
+                    GetStop(oDP, bLong, nEntryRec, afMoneyZoneHigh, afMoneyZoneLow, mafParamValue, fStopLevel) Then
+                AddPlotLine(nEntryRec, nEntryBar, fStopLevel, lY, lX, Nothing, lColor, nColorIdx, nXPts, nStyle, nWidth, nXCount, manLineColor(0), manLineStyle(0), manLineWidth(0), 1000)
+            End If
             bSignal = oSignals.GetNextTrade(nExitRec, nEntryRec, nEntryBar, nExitRec, nExitBar, fEntryExitPrice, bLong)
         End While
 
