@@ -163,7 +163,6 @@ Public Class CSystemMZReversal2
                                                        False, _
                                                        False, _
                                                        False, _
-                                                       False, _
                                                         True}
 
         '==========================================================================
