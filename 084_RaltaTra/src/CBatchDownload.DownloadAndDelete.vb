@@ -56,6 +56,7 @@ Partial Public Class CBatchDownload
         Dim abSubscriptionsDownloadedSymbols() As StringCollection
         Dim oUpdateHistoryException As Exception = Nothing
         Dim dEarningsStart As Date
+        Dim bConnected As Boolean
 
         Dim bGatewaySupplyingHistory As Boolean
         ' The order of this array ties together abDataGatewayDistData, asStatusFilePath and
@@ -199,6 +200,7 @@ Partial Public Class CBatchDownload
             ' The connection uses the 120-second default timeout set above. Status callbacks are
             ' registered only after the connection attempt has returned.
             oGateway.Connect(enuDataMode.enuEODBatch, sUserID, sPassWord, TimeSpan.FromSeconds(nConnectionTimeoutSeconds), True, oLoginResult)
+            bConnected = True
 
             'Set the status message notification procedures in the shared prilaVik library for database update
             goDBCD.InitializeStatus(AddressOf OnFileStatus, AddressOf OnFileProgress, AddressOf ProcessIsCancelled)
@@ -364,6 +366,7 @@ Partial Public Class CBatchDownload
 
             TraceInfo("Disconnecting from the gateway server...")
             oGateway.Disconnect()
+            bConnected = False
             TraceInfo("Disconnect from the gateway server completed.")
 
 
@@ -480,6 +483,14 @@ Partial Public Class CBatchDownload
             If Not oUpdateMutex Is Nothing Then
                 ' Release the Mutex.
                 oUpdateMutex.ReleaseMutex()
+            End If
+
+            If bConnected Then
+                bConnected = False
+                If msDebugSymbol.Length = 0 Then
+                    oDistribution.Disconnect(True)
+                End If
+                oGateway.Disconnect()
             End If
         End Try
 
