@@ -161,6 +161,8 @@ Partial Public Class CBatchDownload : Implements IOmniDataBatchDownload
             Dim frm As frmBatchDownload = New frmBatchDownload
             Dim nSymbolIndex2 As Integer
 
+            Try
+
             Call SetParent(frm.Handle, hWndParent)
 
             Call frm.Initialize("OmniData Downloader", Nothing)
@@ -228,7 +230,9 @@ Partial Public Class CBatchDownload : Implements IOmniDataBatchDownload
 
             Next nSymbolIndex2
 
-            Call frm.Dispose()
+            Finally
+                Call frm.Dispose()
+            End Try
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sProcName)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sProcName, False)
