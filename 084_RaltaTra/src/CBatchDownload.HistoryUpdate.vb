@@ -246,9 +246,10 @@ Partial Public Class CBatchDownload
             state.Dispose()
             ' After a cancel, AbortUpdateHistory has already stopped and cleared the thread, so it
             ' is stopped here only on a normal or failed finish.
-            If Not ProcessIsCancelled() AndAlso Not moUpdateHistThread Is Nothing Then
+            Dim oThread As CThread = moUpdateHistThread
+            If Not ProcessIsCancelled() AndAlso Not oThread Is Nothing Then
                 TraceVerbose("EndUpdateHistory: Stopping moUpdateHistThread...")
-                moUpdateHistThread.StopThread()
+                oThread.StopThread()
                 TraceVerbose("EndUpdateHistory: moUpdateHistThread stopped successfully.")
                 moUpdateHistThread = Nothing
             End If
@@ -320,7 +321,6 @@ Partial Public Class CBatchDownload
         Dim state As CASyncStateHistUpdate = oAsyncResult
         ' This runs on the worker thread, called from InvokeCallback.
         moFrm.SetStatusMessageMinor(TL(IIf(state.Data, "%1: Update History Database Completed.", "%1: Update Subscriptions Completed."), SymbolTypeDisplayName(state.SymbolType)))
-        state.Dispose()
     End Sub
 
     ' Working thread. Runs in its own thread
@@ -544,7 +544,8 @@ Partial Public Class CBatchDownload
 
         Catch ex As System.Threading.ThreadAbortException
             ' Set Completion events and callbacks
-            moUpdateHistThread.Exception = New CNSException(enuNSError.enuUserAbort)
+            Dim oAbortedThread As CThread = moUpdateHistThread
+            If Not oAbortedThread Is Nothing Then oAbortedThread.Exception = New CNSException(enuNSError.enuUserAbort)
             ' The runtime raises ThreadAbortException again at the end of this block, so
             ' InvokeCallback below is never reached. Signalling completion here is what lets the
             ' wait loop in EndUpdateHistory end.
