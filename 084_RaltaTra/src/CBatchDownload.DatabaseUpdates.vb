@@ -94,6 +94,7 @@ Partial Public Class CBatchDownload
 		Dim oVersion As System.Version
 
 		oReader = New StreamReader(sCmdFile, True)
+		Try
 		sBuf = oReader.ReadLine()
 		If (sBuf Is Nothing) Then
 			Throw New ApplicationException(TL("Empty SQL commands file."))
@@ -106,7 +107,6 @@ Partial Public Class CBatchDownload
 		If (oVersion.CompareTo(moVersionFCM) > 0) Then
 			Throw New ApplicationException(TL("Invalid version. SQL commands file not processed."))
 		End If
-		Try
 			While (True)
 				sBuf = oReader.ReadLine()
 				If (sBuf Is Nothing) Then Exit Sub
