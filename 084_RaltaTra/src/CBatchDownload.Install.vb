@@ -142,6 +142,7 @@ Partial Public Class CBatchDownload
         Dim bInstallMutualFundsFull As Boolean
         Dim nDontAskAgainV1, nDontAskAgainV3 As Boolean
         Dim lResponse As DialogResult
+        Try
 
         If OSUtility.modAppUtils.FileExists(OSUtility.modAppUtils.AppPath & "\Path.txt") Then
             SetFLSymbolsOnly()
@@ -237,6 +238,9 @@ Partial Public Class CBatchDownload
         End If
 
         Return False
+        Finally
+            oInstBox.Dispose()
+        End Try
     End Function
 
     Private Function InstallHistory(ByVal sCountry As String, ByVal nSymbolType As enuSymbolType, _
@@ -465,6 +469,7 @@ Partial Public Class CBatchDownload
                     If goDBCD IsNot Nothing Then
                         oSymbol = goDBCD.GetSymbolsDatabase(sCountry, nTypeArray(i))
                     Else
+                        If fdbDB IsNot Nothing Then fdbDB.Terminate()
                         fdbDB = New CFileDatabase(nTypeArray(i))
                         fdbDB.Initialize(gsRootPath, sCountry, True, False, False, False, False)
                         oSymbol = fdbDB.GetSymbolsDatabase(sCountry, nTypeArray(i))
@@ -548,7 +553,7 @@ Partial Public Class CBatchDownload
             oInet.Dispose()
         End Try
 
-        DownloadFile = Not mbUserAbort
+        DownloadFile = Not (mbUserAbort Or oStatus.Canceled)
 
     End Function
 
@@ -577,7 +582,7 @@ Partial Public Class CBatchDownload
             Dim oStatus As CDownloadStatus = e.UserState
 
             oStatus.Complete = True
-            oStatus.Canceled = e.Cancelled
+            oStatus.Canceled = e.Cancelled OrElse e.Error IsNot Nothing
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, True)
