@@ -503,9 +503,13 @@ Partial Public Class CBatchDownload
                 End If
             Next i
 
-            ' This message box appears even when bSilent is True.
+            ' This message box appears only when bSilent is False; silent runs log it instead.
             If nNumSymbolTypesValid = 0 Then
-                MsgBox(TL("OmniData CD not installed or installation is corrupted. Please install OmniData CD and try again."), MsgBoxStyle.Exclamation, TL("OmniData Not Installed"))
+                If bSilent Then
+                    Log("OmniData CD not installed or installation is corrupted.")
+                Else
+                    MsgBox(TL("OmniData CD not installed or installation is corrupted. Please install OmniData CD and try again."), MsgBoxStyle.Exclamation, TL("OmniData Not Installed"))
+                End If
                 Return False
             End If
 
