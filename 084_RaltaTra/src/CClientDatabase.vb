@@ -361,7 +361,7 @@ Partial Public Class CClientDatabase
 		oSR = New IO.StreamReader(sInfoFile, True)
 		sFileData = oSR.ReadToEnd()
 		oSR.Close()
-		If sFileData Is Nothing Then
+		If String.IsNullOrEmpty(sFileData) Then
 			Throw New ApplicationException("Empty Fundamentals file.")
 		End If
 		' Splits on CR+LF only, so a file with bare LF line ends arrives as one line.
@@ -404,6 +404,7 @@ Partial Public Class CClientDatabase
 
 		' If you need to indicate that the value has not been updated, you can do that here
 		oWork = oDBEngine.OpenDatabase(msDbPath, False)
+		Try
 		If bResetPrevValues Then
 			ResetFieldValues(oWork, sTableName, sHeaderKey, 2, sHeaderKey.Length - 2)
 		End If
@@ -413,8 +414,6 @@ Partial Public Class CClientDatabase
 					"Symbols", dao.RecordsetTypeEnum.dbOpenTable)
 		' Just always seek based on the same index
 		oRs.Index = "PrimaryKey"
-
-		Try
 
 			' Parse the file. Starts from 2 (ignore header). 
 			For i = 2 To sDataLines.Length - 1
@@ -426,7 +425,7 @@ Partial Public Class CClientDatabase
 				sFileData = sDataLines(i)
 
 				' update the status bar
-				If (i Mod 100) = 0 Then mdelProgress(CInt(i / sDataLines.Length * 100))
+				If (i Mod 100) = 0 AndAlso mdelProgress IsNot Nothing Then mdelProgress(CInt(i / sDataLines.Length * 100))
 
 				' Skip the line if for some reason it is empty
 				If sFileData.Length Then
@@ -462,7 +461,7 @@ Partial Public Class CClientDatabase
 								sValSingle = String.Empty
 
 								' You can set a field without a value
-								If asFields(c).Length Then
+								If c < asFields.Length AndAlso asFields(c).Length Then
 
 									bValueSet = True   ' Assume we are OK by default
 
@@ -548,7 +547,7 @@ Partial Public Class CClientDatabase
 
 		Finally
 
-			oRs.Close()
+			If oRs IsNot Nothing Then oRs.Close()
 			oRs = Nothing
 
 			oWork.Close()
