@@ -150,7 +150,7 @@ Public Class CCustomGroup
 
         Try
 
-            Dim sNewFileName As String = ToFileName(msPath, msSymbol, sNewName)
+            Dim sNewFileName As String = ToFileName(IO.Path.GetDirectoryName(msFileName), msSymbol, sNewName)
 
             ' The file is renamed only if it exists, but the name is updated either way, so a
             ' later Save writes under the new name. The symbol and path stay unchanged.
