@@ -175,6 +175,8 @@ Public Class CCustomGroupManager
             Dim oGroup As CCustomGroup
             Dim nSymbols As Integer
 
+            LoadOnDemand()
+
             For Each oGroup In mcolGroups.Values
                 oGroup.Save()
                 nSymbols += oGroup.Count
