@@ -305,6 +305,13 @@ Public Class CDistributionConn
             oIPAddress = System.Net.Dns.GetHostEntry(msHost).AddressList(0)
         End If
         oIPEndPoint = New IPEndPoint(oIPAddress, mnPort)
+        If Not moConnection Is Nothing Then
+            Try
+                moConnection.Disconnect()
+            Catch e As System.Exception
+                modOTError.LogException(e, False)
+            End Try
+        End If
         moConnection = New CConnection("", oIPEndPoint)
 
         moConnection.KeepAlive = True
@@ -922,6 +929,7 @@ Public Class CDistributionConn
                 End If
                 If modUtilityMain.goGlobals.gbExit Then
                     modOTError.Log("Exiting option chain update thread due to application exit...")
+                    moDataSemaphore.Release()
                 Else
                     Try
                         GetOptionChain(CType(oParameters(0), String), CType(oParameters(1), String), CType(oParameters(2), String), CType(oParameters(3), enuSymbolType), CType(oParameters(4), Date), CType(oParameters(5), Date), oResult)
@@ -1199,7 +1207,7 @@ Public Class CDistributionConn
 
         moConnection.QueueOutput(oRequest)
         moConnection.FlushOutput()
-        GetInput(moConnection, mnTimeout, moHistThread, oResponse)
+        GetInput(moConnection, mnTimeout, moOptionableHistThread, oResponse)
 
         ' Process error reply.
 
@@ -1286,6 +1294,7 @@ Public Class CDistributionConn
     ''' and signals completion itself, and why the callback is not invoked on abort.
     ''' </summary>
     Protected Sub DownloadQuoteFilesThread()
+        Dim oResult As CDistributionConn.CDownloadQuoteFilesResult = moDownloadResult
         ' The thread takes its work from moDownloadResult and mnDownloadTimeout rather than from a
         ' state argument. Only one download can be in progress at a time, and
         ' BeginDownloadQuoteFiles aborts any earlier one before replacing these fields.
@@ -1297,8 +1306,8 @@ Public Class CDistributionConn
         Catch e As System.Exception
             moDownloadResult.Exception = e
         End Try
-        moDownloadResult.InvokeCallback()
-        moDownloadResult.SignalCompletion()
+        oResult.InvokeCallback()
+        oResult.SignalCompletion()
     End Sub
 
     Public Sub DownloadQuoteFilesInternal(ByVal nTimeout As TimeSpan, ByRef oResult As CDownloadQuoteFilesResult)
