@@ -257,7 +257,7 @@ Public Class CEODNSData
                         ByRef afVolume() As Single, ByRef afOpenInt() As Single) As Boolean _
                     Implements IOTDownload.GetHistory
 
-        Return GetHistoryEx(sSymbol, "US", sExchange, nType, dStartDate, dEndDate, _
+        Return GetHistoryEx(sSymbol, sExchange, "US", nType, dStartDate, dEndDate, _
                             nNumRecs, adDate, _
                             afOpen, afHigh, afLow, _
                             afClose, afVolume, afOpenInt)
