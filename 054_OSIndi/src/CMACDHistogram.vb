@@ -30,19 +30,24 @@ Public NotInheritable Class CMACDHistogram
 
         Const sPROC As String = "CMACDHistogram.Plot()"
 
-        Dim afIndicator() As Single, afMinIndicator() As Single
+        Dim afIndicator() As Single, afMinIndicator() As Single, afMaxIndicator() As Single
         Dim sNativeError As String = String.Empty
 
         Try
 
             With oDP
                 If oIndicators.indMACDHistogram(0, .NumRec, .ArrClose(), CInt(mafParamValue(0)), CInt(mafParamValue(1)), CInt(mafParamValue(2)), afIndicator) Then
-                    ' Zero-filled lower bound of NumRec elements. The histogram values serve as
-                    ' the upper bound, and the scale uses the same pair.
+                    ' Each bar spans from zero to its value, so the lower bound is the smaller and
+                    ' the upper bound the larger of the two; the scale uses the same pair.
                     ReDim afMinIndicator(.NumRec - 1)
-                    oPlot.PlotFullHistogram(0, .NumRec - 1, 0, afIndicator, manLineColor(0), manLineStyle(0), manLineWidth(0), afMinIndicator, afIndicator)
+                    ReDim afMaxIndicator(.NumRec - 1)
+                    For nIndex As Integer = 0 To .NumRec - 1
+                        afMinIndicator(nIndex) = Math.Min(0.0F, afIndicator(nIndex))
+                        afMaxIndicator(nIndex) = Math.Max(0.0F, afIndicator(nIndex))
+                    Next
+                    oPlot.PlotFullHistogram(0, .NumRec - 1, 0, afIndicator, manLineColor(0), manLineStyle(0), manLineWidth(0), afMinIndicator, afMaxIndicator)
 
-                    Call oPlot.PlotFullScaleAuto(afMinIndicator, afIndicator)
+                    Call oPlot.PlotFullScaleAuto(afMinIndicator, afMaxIndicator)
                 End If
             End With
 
