@@ -137,4 +137,25 @@ Public Class IndicatorLibTests
         Assert.Equal(New Integer() {-1, -1, 3, 3, 3, 6}, anValleys.Skip(2).ToArray())
     End Sub
 
+    <Fact>
+    Public Sub SwingIndexIsPositiveWhenTheCloseRises()
+        Dim afSI() As Single = Nothing
+        ' C' 10, O' 9.5; C 11, O 10.5, H 11.5, L 10.2, limit 3: K 1.5, R 1.5 - 0.5 * 0.2 + 0.25 * 0.5 = 1.525,
+        ' 50 * (1 + 0.5 * 0.5 + 0.25 * 0.5) / 1.525 * 1.5 / 3 = 22.541
+        Assert.True(moLib.indSwingIndex(0, 2, New Single() {9.5F, 10.5F}, New Single() {10.5F, 11.5F}, New Single() {9, 10.2F}, New Single() {10, 11}, 3, afSI))
+        Assert.Equal(22.541F, afSI(1), 3)
+    End Sub
+
+    <Fact>
+    Public Sub BetaWindowLetsTheOldestChangeGoAcrossAGap()
+        Dim afBeta() As Single = Nothing
+        ' The target is flat while the reference moves, then moves twice the reference's percent;
+        ' a 0 reference close at bar 5 makes bars 5 and 6 a gap. Once three changes have come in
+        ' after it, the window of 3 holds only doubled moves, so Beta is 2.
+        Dim afReference() As Single = {100, 100, 110, 99, 108.9F, 0, 100, 110, 99, 108.9F, 98.01F, 107.811F}
+        Dim afTarget() As Single = {50, 50, 50, 50, 50, 50, 50, 60, 48, 57.6F, 46.08F, 55.296F}
+        Assert.True(moLib.indBeta(0, 12, 3, afTarget, afReference, afBeta))
+        AssertValues(New Single() {2, 2, 2}, afBeta, 9)
+    End Sub
+
 End Class
