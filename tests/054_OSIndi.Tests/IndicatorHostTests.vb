@@ -116,6 +116,32 @@ Public Class IndicatorHostTests
     End Sub
 
     <Fact>
+    Public Sub EquityCurveChargesTheExitSlippageOnShortsAsOnLongs()
+        Dim sOut As String = WithChartStrategy("CEquityCurve", "CBlockSystemTesting+CBlockVoting+CBlockStops", "Opening Balance=1000", "Exit Slippage=0.5")
+        Dim sCurve As String = sOut.Substring(sOut.IndexOf("PlotFullIndicator recs 0..9"))
+        ' Each trade buys equity / entry units; at its exit the slippage costs units * 0.5 whichever way the trade went.
+        Dim oTrades = Text.RegularExpressions.Regex.Matches(sOut, "(Long|Short)\s+entry \S+\s+rec\s+\d+\s+(\S+)\s+exit (\S+)\s+rec\s+\d+\s+(\S+)")
+        Assert.Equal(2, oTrades.Count)
+        Dim fEquity As Double = 1000
+        For Each oTrade As Text.RegularExpressions.Match In oTrades
+            Dim fEntry As Double = Double.Parse(oTrade.Groups(2).Value, Globalization.CultureInfo.InvariantCulture)
+            Dim fRatio As Double = Double.Parse(oTrade.Groups(4).Value, Globalization.CultureInfo.InvariantCulture) / fEntry
+            fEquity = fEquity * If(oTrade.Groups(1).Value = "Long", fRatio, 2 - fRatio) - fEquity / fEntry * 0.5
+            Dim sAtExit As String = Text.RegularExpressions.Regex.Match(sCurve, oTrade.Groups(3).Value & "  (\S+)").Groups(1).Value
+            Assert.InRange(Double.Parse(sAtExit, Globalization.CultureInfo.InvariantCulture), fEquity - 0.01, fEquity + 0.01)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub MovingAverageCalculationCountsTheBarsItHolds()
+        ' The bars' own calculation as indicators ask for it: 3 periods of the closes, 8 records.
+        Dim oDP As Global.Host.CBarsDP = Global.Host.CBarsDP.FromCsv(EightBars())
+        Dim oCalc As EldeLin.CCalculationsBase = oDP.GetDPCalculation(EldeLin.enuDPCalculationType.enuDPCalculationTypeSimpleMovAvg, EldeLin.enuTerm.enuTermNone, New Single() {3, EldeLin.enuPrice.enuClose})
+        Assert.Equal(8, oCalc.ArrayNumRec(0))
+        Assert.Equal(11.0F, oCalc.ArraySingleData(0)(2), 3)
+    End Sub
+
+    <Fact>
     Public Sub VotedSignalsMarkTheVoteOfTheChartStrategy()
         ' The short at the high of its bar, the long at the low of its; the exit is not marked.
         Dim sOut As String = WithChartStrategy("CVotedSignalsInd", "CBlockSystemTesting+CBlockVoting").Replace(vbCrLf, vbLf)
