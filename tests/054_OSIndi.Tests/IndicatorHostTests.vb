@@ -142,6 +142,30 @@ Public Class IndicatorHostTests
     End Sub
 
     <Fact>
+    Public Sub TrendLineCalculationGivesEachBarTheLineMadeOnOrBeforeIt()
+        ' 120 bars on two waves drifting down; a short-term upper line is made at bar 25 through the
+        ' high of bar 7 and holds from that bar on, and a lower line at bar 59 through the low of bar 35.
+        Dim sBars As String = IO.Path.Combine(IO.Path.GetTempPath(), "OSIndiTests.waves.csv")
+        Dim oLines As New List(Of String) From {"Date,Open,High,Low,Close,Volume"}
+        For i As Integer = 0 To 119
+            Dim fClose As Double = 100 + 8 * Math.Sin(i / 7) + 5 * Math.Sin(i / 3.1) - 0.05 * i
+            oLines.Add(String.Format(Globalization.CultureInfo.InvariantCulture, "{0:yyyy-MM-dd},{1:0.00},{2:0.00},{3:0.00},{1:0.00},1000", New Date(2020, 1, 1).AddDays(i), fClose, fClose + 1, fClose - 1))
+        Next
+        IO.File.WriteAllLines(sBars, oLines)
+        Dim oDP As Global.Host.CBarsDP = Global.Host.CBarsDP.FromCsv(sBars)
+        Dim oCalc As EldeLin.CCalculationsBase = oDP.GetDPCalculation(EldeLin.enuDPCalculationType.enuDPCalculationTypeTrendLines, EldeLin.enuTerm.enuTermShort, Nothing)
+        Assert.Equal(120, oCalc.ArrayNumRec(0))
+        Dim tUpper As EldeLin.tTrendLine = oCalc.TrendLineDataByRecord(True, 25)
+        Assert.Equal(25, tUpper.nValid)
+        Assert.Equal(7, tUpper.nStart)
+        Assert.Equal(oDP.High(7), tUpper.fSlope * oDP.ArrTBO(7) + tUpper.fIntercept, 2)
+        Dim tLower As EldeLin.tTrendLine = oCalc.TrendLineDataByRecord(False, 59)
+        Assert.Equal(59, tLower.nValid)
+        Assert.Equal(35, tLower.nStart)
+        Assert.Equal(oDP.Low(35), tLower.fSlope * oDP.ArrTBO(35) + tLower.fIntercept, 2)
+    End Sub
+
+    <Fact>
     Public Sub VotedSignalsMarkTheVoteOfTheChartStrategy()
         ' The short at the high of its bar, the long at the low of its; the exit is not marked.
         Dim sOut As String = WithChartStrategy("CVotedSignalsInd", "CBlockSystemTesting+CBlockVoting").Replace(vbCrLf, vbLf)
