@@ -478,11 +478,8 @@ Public NotInheritable Class CVBAFuncBool
 
                 If Not afParams Is Nothing Then
 
-                    If mafParamValue Is Nothing Then
+                    If mafParamValue Is Nothing OrElse mafParamValue.Length <> afParams.Length Then
 
-                        ' The cache is sized only on the first call. A later, longer afParams
-                        ' makes Array.Copy throw, and the inner Catch reports that as a script
-                        ' error and returns False.
                         ReDim mafParamValue(afParams.Length - 1)
 
                     End If
