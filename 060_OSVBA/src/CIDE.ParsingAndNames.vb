@@ -37,9 +37,7 @@ Partial Class CIDE
 
             For nIndex = 0 To asDirectoryPath.Length - 1
                 If Not IsReservedDirectory(sPath, asDirectoryPath(nIndex)) Then
-                    ' GetFileNameWithoutExtension treats the last dot in a folder name as an
-                    ' extension, so "My.Project" is listed as "My".
-                    sDirectoryName = Path.GetFileNameWithoutExtension(asDirectoryPath(nIndex))
+                    sDirectoryName = Path.GetFileName(asDirectoryPath(nIndex))
                     oList.Add(sDirectoryName)
                 End If
             Next
