@@ -54,6 +54,18 @@ Public Class LanguageTests
     End Sub
 
     <Fact>
+    Public Sub MaximumAndMinimumOfAPeriodTakeHighsAndLows()
+        Start(Nothing)
+        _modMain._PushObjects(enumVBAScriptType.enuIndicator, MakeBars())
+        Dim afMax() As Single = _modIndicators.Maximum(3)
+        Dim afMin() As Single = _modIndicators.Minimum(3)
+        _modMain._PopObjects()
+        ' Highest high of bars 27 to 29 (129 + 1), lowest low (127 - 1).
+        Assert.Equal(130.0F, afMax(29))
+        Assert.Equal(126.0F, afMin(29))
+    End Sub
+
+    <Fact>
     Public Sub MathFunctionsOnArrays()
         Start(Nothing)
         _modMain._PushObjects(enumVBAScriptType.enuIndicator, MakeBars())
