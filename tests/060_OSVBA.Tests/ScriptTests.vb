@@ -98,6 +98,23 @@ Public Class ScriptTests
     End Sub
 
     <Fact>
+    Public Sub TheCompileErrorsNameTheFailedScriptAndItsLine()
+        Dim sBad As String = Path.Combine(Path.GetDirectoryName(msIndicator), "Broken.txt")
+        Dim sErrors As String = Nothing
+        File.WriteAllText(sBad, "#Indicator" & vbCrLf & "Dim f As Single" & vbCrLf & "f = C *" & vbCrLf & "Return f" & vbCrLf)
+        Try
+            Assert.False(CIDE.GetInstance().Compile(enuVBACompileProject.enuCompileGlobal, "", False, False, False, True, Date.MinValue, sErrors))
+        Finally
+            File.Delete(sBad)
+        End Try
+        ' The same log ending in a blank line.
+        Dim aoErrors() As CIDE.VBAErrorMsg = CIDE.GetFailedFileVBAErrorMsg(sErrors & vbNewLine)
+        Assert.Equal(1, aoErrors.Length)
+        Assert.Equal("Broken.txt", aoErrors(0).sName)
+        Assert.Equal(3, aoErrors(0).nLine)
+    End Sub
+
+    <Fact>
     Public Sub FormulaBuilderAndIdeOpen()
         Dim sOut As String = HostMain(0, "show", Library, "frmFormulaBuilder", "1")
         Assert.Contains("shown: OSVBA.frmFormulaBuilder ""Formula Builder""", sOut)
