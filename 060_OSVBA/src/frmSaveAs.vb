@@ -212,9 +212,8 @@ Public Class frmSaveAs
             Dim oCompare As New CaseInsensitiveComparer
 
             If PassesValidation() Then
-                ' BinarySearch gives a right answer only when masUsedNames is sorted in the same
-                ' case-insensitive order. An unsorted list can miss a name that is there. A hit
-                ' means the save overwrites, so typing "abc" matches a stored "ABC".
+                ' A hit means the save overwrites, so typing "abc" matches a stored "ABC".
+                masUsedNames.Sort(oCompare)
                 IsOverriding = masUsedNames.BinarySearch(txtSaveAs.Text, oCompare) >= 0
 
                 ' The event is raised before DialogResult is set, so handlers run while the dialog
