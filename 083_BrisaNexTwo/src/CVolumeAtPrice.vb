@@ -62,7 +62,7 @@ Public Class CVolumeAtPrice
         '==========================================================================
         'Add code here to specify the min values for the parameters
         '========================================================================== 
-        Dim afMinValues() As Single = {1, 1, 20, 5, 1, 1}
+        Dim afMinValues() As Single = {1, 1, 20, 1, 0, 1}
 
         '==========================================================================
         'Add code here to specify whether the parameters should be optimized
