@@ -104,8 +104,8 @@ Public Class CSystemMZReversal2
         Dim afMIN_VALUES() As Single = New Single() {1, _
                                                        1, _
                                                        20, _
-                                                       5, _
                                                        1, _
+                                                       0, _
                                                        0.1, _
                                                        1, _
                                                        0.1, _
