@@ -282,15 +282,8 @@ Public Class CMZFixedLossStop
         ' Trades whose entry bar is 0 or less are skipped, since no stop is computed
         ' there.
         While (bTradesLeft)
-            If (nEntryBar > 0) Then
-            ' A failure here leaves the whole plot undrawn, including segments already built for
-            ' earlier trades.
-            If (modGeneral.GetMZLevels(oDP, oIndicators, True, oPlot, nEntryBar, mafParamValue, afMoneyZoneHigh, afMoneyZoneLow) = False) Then
-                Exit Sub
-            End If
-            If GetStop(oDP, bLong, nEntryBar, afMoneyZoneHigh, afMoneyZoneLow, mafParamValue, fStopLevel) = False Then
-                Exit Sub
-            End If
+            If (nEntryBar > 0) AndAlso modGeneral.GetMZLevels(oDP, oIndicators, True, oPlot, nEntryBar, mafParamValue, afMoneyZoneHigh, afMoneyZoneLow) _
+                AndAlso GetStop(oDP, bLong, nEntryBar, afMoneyZoneHigh, afMoneyZoneLow, mafParamValue, fStopLevel) Then
 
             'Add plot for this trade.
             modCommon.AddPlotLine(nEntryBar, nExitBar, fStopLevel, _
