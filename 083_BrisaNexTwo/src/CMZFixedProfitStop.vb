@@ -168,10 +168,9 @@ Public Class CMZFixedProfitStop
         If mafParamValue(1) <= 0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR Then Exit Sub
 
         bSignal = oSignals.GetNextTrade(0, nEntryRec, nEntryBar, nExitRec, nExitBar, fEntryExitPrice, bLong)
-        ' Each search resumes from the previous trade's exit record, and an entry record of 0 ends
-        ' the loop.
-        While bSignal And nEntryRec > 0
-            If GetMZLevels(oDP, oIndicators, True, oPlot, nEntryRec, mafParamValue, afMoneyZoneHigh, afMoneyZoneLow) AndAlso _
+        ' Each search resumes from the previous trade's exit record.
+        While bSignal
+            If nEntryRec > 0 AndAlso GetMZLevels(oDP, oIndicators, True, oPlot, nEntryRec, mafParamValue, afMoneyZoneHigh, afMoneyZoneLow) AndAlso _
                     GetStop(oDP, bLong, nEntryRec, afMoneyZoneHigh, afMoneyZoneLow, mafParamValue, fStopLevel) Then
                 AddPlotLine(nEntryRec, nEntryBar, fStopLevel, lY, lX, Nothing, lColor, nColorIdx, nXPts, nStyle, nWidth, nXCount, manLineColor(0), manLineStyle(0), manLineWidth(0), 1000)
             End If
