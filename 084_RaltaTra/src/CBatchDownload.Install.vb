@@ -58,6 +58,7 @@ Partial Public Class CBatchDownload
         Dim bInstallOptionsFullV2 As Boolean
         Dim nDontAskAgainV1 As Boolean
         Dim lResponse As DialogResult
+        Try
 
         If OSUtility.modAppUtils.FileExists(OSUtility.modAppUtils.AppPath & "\Path.txt") Then
             SetFLSymbolsOnly()
@@ -132,6 +133,9 @@ Partial Public Class CBatchDownload
         End If
 
         Return False
+        Finally
+            oInstBox.Dispose()
+        End Try
     End Function
 
     Private Function CheckInstallSymbolTypeV2(ByVal sCountry As String, ByVal nSymbolType As enuSymbolType, _
