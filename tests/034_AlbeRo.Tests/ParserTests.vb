@@ -102,4 +102,54 @@ Public Class ParserTests
         Assert.StartsWith("Line: 3;", oStatus.sErrorMsg)
     End Sub
 
+    Private Shared Function Script(ByVal ParamArray asLines() As String) As String
+        Return String.Join(vbCrLf, asLines) & vbCrLf
+    End Function
+
+    ''' <summary>
+    ''' Valid lines translate: a Select after another Select's Case Else, a parenthesis inside a string, a string
+    ''' appended with &amp;=, the spelling =&gt;, a call and an assignment on one line, a market-state formula.
+    ''' </summary>
+    <Fact>
+    Public Sub ValidLinesTranslate()
+        Dim oStatus As New CParseStatus()
+        Dim sCode As String = Parse(Script("#Indicator", "Dim f As Single", "Select Case C", "Case 1", "f = 1", "Case Else", "f = 2", "End Select",
+                                           "Select Case O", "Case 1", "f = 3", "End Select", "Return f"), oStatus)
+        Assert.True(oStatus.bOK, oStatus.sErrorMsg)
+        Assert.Contains("Select Case Open(Bar)", sCode)
+
+        sCode = Parse(Script("#Indicator", "Dim s As String = ""Close (""", "s &= ""x""", "Dim f As Single", "If C => O Then f = 1",
+                             "AVG(C, 5) : f = f + 1", "Return f"), oStatus)
+        Assert.True(oStatus.bOK, oStatus.sErrorMsg)
+        Assert.Contains("s = s & ""x""", sCode)
+        Assert.Contains("If Close(Bar) >= Open(Bar) Then", sCode)
+
+        Parse(Script("#NamedFormulaMarketState", "Return C > O"), oStatus)
+        Assert.True(oStatus.bOK, oStatus.sErrorMsg)
+    End Sub
+
+    ''' <summary>
+    ''' Broken lines are reported at their script line, not thrown or lost: after ':' splits, in the Then part
+    ''' of a one-line If with a valid Else part, in a Case list, a #Param without its name.
+    ''' </summary>
+    <Fact>
+    Public Sub BrokenLinesAreReportedAtTheirLine()
+        Dim oStatus As New CParseStatus()
+        Parse(Script("#Indicator", "Dim f As Single : Dim g As Single", "f = 1 : g = C +", "Return f"), oStatus)
+        Assert.False(oStatus.bOK)
+        Assert.Equal(3, oStatus.nLineNumber)
+
+        Parse(Script("#Indicator", "Dim f As Single", "If C > O Then f = C + Else f = 2", "Return f"), oStatus)
+        Assert.False(oStatus.bOK)
+        Assert.Equal(3, oStatus.nLineNumber)
+
+        Parse(Script("#Indicator", "Dim f As Single", "Select Case C", "Case 1 +", "f = 1", "End Select", "Return f"), oStatus)
+        Assert.False(oStatus.bOK)
+        Assert.Equal(4, oStatus.nLineNumber)
+
+        Parse(Script("#Indicator", "#Param", "Return C"), oStatus)
+        Assert.False(oStatus.bOK)
+        Assert.Equal(2, oStatus.nLineNumber)
+    End Sub
+
 End Class
