@@ -39,6 +39,25 @@ Public Class ReportTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A strategy logged without a name is the record of all strategies together.
+    ''' </summary>
+    <Fact>
+    Public Sub AStrategyLoggedWithoutANameIsAllStrategies()
+        Using oDB As New ResultsDB("AAA", "BBB")
+            OrdersTests.SaveTrend(oDB)
+            oDB.Save("All Strategies", "AAA", ResultsDB.Trade(True, 10, 50, 20, 55, 3))
+            Dim sLog As String = Path.Combine(oDB.Dir, "all.csv")
+            Dim oSummary As New CPerformanceSummary(oDB.Results)
+            Assert.True(oSummary.Initialize(enuScanList.enuScanListAll, ResultsDB.PROFILE, {"Trend"}, "Trend", enuPeriodicity.enuPeriodDaily, 1, oDB.Settings))
+
+            oSummary.LogStrategySummaryPerformance(sLog, "", enuTradeTypes.enuLongs, "all")
+
+            ' Back test of the combined orders: 1 long trade, a winner, +10%, 10 bars.
+            Assert.StartsWith("""Long"",""1"",""1"",""100"",""10"",""10"",""10"",", File.ReadAllText(sLog))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub TheDetailDataOfAStrategyGoesToTheStatisticsFilter()
         Using oDB As New ResultsDB("AAA", "BBB")
