@@ -258,7 +258,7 @@ Public Class CIndicatorGAValue
                 End If
                 'The block does not exist or does not mach the loaded strategy file date, reload it
                 If moGABlock IsNot Nothing Then
-                    moGABlock.Dispose()
+                    moGABlock = Nothing
                 End If
                 moGABlock = New CBlockGASignals
 
