@@ -219,7 +219,7 @@ Public Class CIndicatorNNScore
                 End If
                 'The block does not exist or does not mach the loaded strategy file date, reload it
                 If moNNBlock IsNot Nothing Then
-                    moNNBlock.Dispose()
+                    moNNBlock = Nothing
                 End If
                 moNNBlock = New OSVotingEngine.CBlockScoring
 
