@@ -113,13 +113,16 @@ Public Class CIndicatorGARules
                                     "Persist Security Info=False;" & _
                                     "Data Source=" & sStrategyFileName)
 
-        oDBGA.Open()
+        Try
+            oDBGA.Open()
 
-        ' Either "_Rules-L" or "_Rules-S" is enough to count as trained.
-        bDoesGASignalsExistsInFile = (oDBGA.TableExists(oGADoc.UniqueID & "_Rules-L") OrElse oDBGA.TableExists(oGADoc.UniqueID & "_Rules-S"))
+            ' Either "_Rules-L" or "_Rules-S" is enough to count as trained.
+            bDoesGASignalsExistsInFile = (oDBGA.TableExists(oGADoc.UniqueID & "_Rules-L") OrElse oDBGA.TableExists(oGADoc.UniqueID & "_Rules-S"))
 
-        oDBGA.Close()
-        oDBGA.Dispose()
+            oDBGA.Close()
+        Finally
+            oDBGA.Dispose()
+        End Try
 
         If Not bDoesGASignalsExistsInFile Then
             sErrorDescription = String.Format("GA Signals block not trained.")
