@@ -125,15 +125,18 @@ Public Class CIndicatorCBScore
                                     "Persist Security Info=False;" & _
                                     "Data Source=" & sStrategyFileName)
 
-        oDBCB.Open()
+        Try
+            oDBCB.Open()
 
-        ' Either side's matrix table is enough, so a block trained for only one direction still
-        ' passes, e.g. "Consensus2_Matrix-L" alone.
-        bDoesConsensusExistsInFile = (oDBCB.TableExists(oCBDoc.UniqueID & "_Matrix-L") OrElse oDBCB.TableExists(oCBDoc.UniqueID & "_Matrix-S"))
+            ' Either side's matrix table is enough, so a block trained for only one direction still
+            ' passes, e.g. "Consensus2_Matrix-L" alone.
+            bDoesConsensusExistsInFile = (oDBCB.TableExists(oCBDoc.UniqueID & "_Matrix-L") OrElse oDBCB.TableExists(oCBDoc.UniqueID & "_Matrix-S"))
 
-        ' Closed before the result is checked, so the file is released on both outcomes.
-        oDBCB.Close()
-        oDBCB.Dispose()
+            ' Closed before the result is checked, so the file is released on both outcomes.
+            oDBCB.Close()
+        Finally
+            oDBCB.Dispose()
+        End Try
 
         If Not bDoesConsensusExistsInFile Then
             sErrorDescription = String.Format("Consensus block not trained.")
