@@ -183,7 +183,10 @@ Public Class CIndicatorGARules
 
         If InitGABlock() Then
             ' Runs only after InitGABlock succeeds; otherwise both score arrays stay Nothing.
-            moGABlock.Analyze(oDP, oDP.Periodicity, oDP.Compression, 0, oDP.NumRec, False, tBlankAnalyze, Nothing, Nothing, Nothing, anLongScore, anShortScore)
+            SyncLock moGABlock
+                moGABlock.Statistic = -1
+                moGABlock.Analyze(oDP, oDP.Periodicity, oDP.Compression, 0, oDP.NumRec, False, tBlankAnalyze, Nothing, Nothing, Nothing, anLongScore, anShortScore)
+            End SyncLock
         End If
 
         If anLongScore Is Nothing OrElse anShortScore Is Nothing Then
@@ -264,8 +267,6 @@ Public Class CIndicatorGARules
             Else
                 moGABlock = CType(oBlock, OSVotingEngine.CBlockGASignals)
             End If
-            ' Set on every call, for cached and newly loaded blocks alike.
-            moGABlock.Statistic = -1
         Finally
             ' Released even when LoadSettings or the cache call throws.
             olock.ExitWriteLock()
