@@ -146,7 +146,7 @@ Public Class CPivots
         ' -1 means no pivot lies near the level.
         nFindPivots = -1
 
-        Do While n < nPivotCount - 1 And Not bDone
+        Do While n < nPivotCount And Not bDone
             ' Bounds are strict, so level 50 with cushion 1.5 accepts pivots only inside 48.5 to
             ' 51.5. At each index the high pivot is tested before the low, each only while it is
             ' within the lookback (the high and low at one index can be far apart in time).
