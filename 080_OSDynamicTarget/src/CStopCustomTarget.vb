@@ -200,12 +200,9 @@ Public Class CStopCustomTarget
             afLowArray = oDP.ArrLow
         End If
 
-        ' The search starts at record 0. An entry record of 0 stops plotting before any line is
-        ' drawn.
+        ' The search starts at record 0. An entry at record 0 is skipped, since it has no prior bar.
         bReturn = oSignals.GetNextTrade(0, lEntryRec, lExitRec, lEntryDate, lExitDate, fEntryPrice, bLong)
-        If lEntryRec = 0 Then
-            Exit Sub
-        End If
+        If bReturn AndAlso lEntryRec = 0 Then bReturn = oSignals.GetNextTrade(lExitRec, lEntryRec, lExitRec, lEntryDate, lExitDate, fEntryPrice, bLong)
 
         ' Plot the stop for each trade which began during the test period
         Do While bReturn = True
