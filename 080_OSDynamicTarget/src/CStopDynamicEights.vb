@@ -302,7 +302,8 @@ Public Class CStopDynamicEights
 
         '// Loop thru the trades
         bFound = oSignals.GetNextTrade(0, lEntryBar, nExitBar, nNextBar, nSignal, fEntryPrice, bSignalLong)
-        ' An entry at bar 0 ends the loop, since the entry options read the bar before entry.
+        ' An entry at bar 0 is skipped, since the entry options read the bar before entry.
+        If bFound AndAlso lEntryBar = 0 Then bFound = oSignals.GetNextTrade(nNextBar, lEntryBar, nExitBar, nNextBar, nSignal, fEntryPrice, bSignalLong)
         Do While bFound And lEntryBar > 0
             bDrewLine = False
 
