@@ -229,10 +229,8 @@ Public Class CStopRatioLoss
         Dim bFound As Boolean
 
         bFound = oSignals.GetNextTrade(0, lEntryRec, lEntryIndex, lEntrySigRec, lEntrySigIndex, fEntryValue, bLong)
-        ' An entry record of 0 means no trade was found from the start of the data.
-        If lEntryRec = 0 Then
-            Return
-        End If
+        ' An entry at record 0 is skipped, since it has no prior bar.
+        If bFound AndAlso lEntryRec = 0 Then bFound = oSignals.GetNextTrade(lEntryIndex, lEntryRec, lEntryIndex, lEntrySigRec, lEntrySigIndex, fEntryValue, bLong)
 
         Do While bFound
             Select Case mnEntryCalcOption
