@@ -94,4 +94,37 @@ Public Class DynamicTargetTests
         Assert.Matches("short entry 2020-02-27 \(rec 57\) at 136: exit 2020-03-19 \(rec 78\)[^\n]*\[enuStopProfitPivot\]", sOut)
     End Sub
 
+    ''' <summary>
+    ''' A first trade entering on bar 0 has no bar before it, so the stops skip it and still draw
+    ''' the trades after it: the short from rec 57 gets its line.
+    ''' </summary>
+    <Theory>
+    <InlineData(GetType(CPredictedTarget))>
+    <InlineData(GetType(CStopCustomTarget))>
+    <InlineData(GetType(CStopDynamicEights))>
+    <InlineData(GetType(CStopRatioLoss))>
+    Public Sub PlotDrawsTheTradesAfterOneEnteringOnBarZero(ByVal tStop As Type)
+        Dim oDP As Global.Host.CBarsDP = Global.Host.CBarsDP.FromCsv(MakeBars())
+        Dim oStop As EldeLin.CStopBase = CType(Activator.CreateInstance(tStop), EldeLin.CStopBase)
+        Dim oSignals As New OSUtility.CSignals(), anAdvisor(oDP.NumRec - 1) As Short
+        oSignals.AddSignal(EldeLin.enuSignals.enuSignalsLong, oDP.Close(0), 0)
+        oSignals.AddSignal(EldeLin.enuSignals.enuSignalsExit, 10)
+        oSignals.AddSignal(EldeLin.enuSignals.enuSignalsShort, oDP.Close(57), 57)
+        oSignals.AddSignal(EldeLin.enuSignals.enuSignalsExit, 79)
+        Dim oPlot As New Global.Host.CPlotRecorder(oDP), oOut As New StringWriter(), oOld As TextWriter = Console.Out
+        oStop.Plot(oDP, oSignals, New OSIndi.CIndicatorLib(), oPlot, anAdvisor, anAdvisor)
+        Console.SetOut(oOut)
+        oPlot.Print(oDP)
+        Console.SetOut(oOld)
+        Assert.Contains("rec 57 at", oOut.ToString())
+    End Sub
+
+    ''' <summary>
+    ''' Predicted Target's summary gives the Fibonacci fraction as a percentage: number 1 is 38 %.
+    ''' </summary>
+    <Fact>
+    Public Sub PredictedTargetSummaryStatesTheLevelInPercent()
+        Assert.Equal("Target stop set at the  38% Fibonacci Level.", New CPredictedTarget().Summary)
+    End Sub
+
 End Class
