@@ -85,4 +85,10 @@ Public Class FibonacciTraderTests
         Assert.Contains("  PlotPriceLine rec 125 at 138.7957 to rec 136 at 138.7957" & vbLf, sOut)
     End Sub
 
+    <Fact>
+    Public Sub HarmonicRetracementTakesTheLeastAtrPeriodsOfTwo()
+        ' 2 is the parameter's declared minimum and optimisation start.
+        Assert.Contains("  PlotPriceLine rec 109 at 107.64 to rec 111 at 107.64" & vbLf, HostRun("CIndHarmonicRetracement", Gartley(), "ATR Periods=2"))
+    End Sub
+
 End Class
