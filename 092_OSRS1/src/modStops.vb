@@ -233,7 +233,7 @@ Module modStops
             fDistance = fEntryValue * fLevel / 100
         ElseIf (nUnit = enuPriceUnit.enuPriceUnitPip) AndAlso _
          (oDP.SymbolType = enuSymbolType.enuSymbolTypeForex) Then
-            fDistance = fEntryValue * CSng(oDP.ProfitData.Pip)
+            fDistance = fLevel * CSng(oDP.ProfitData.Pip)
         Else
             ' Any other unit, including pips on a non-currency symbol, treats fLevel as a plain
             ' price distance.
