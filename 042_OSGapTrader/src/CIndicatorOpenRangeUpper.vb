@@ -157,11 +157,11 @@ Public Class CIndicatorOpenRangeUpper
         Dim bPosChange As Boolean
 
         ReDim afOpenRangeUpper(nStartRec + nNumRec - 1)
-        ' The first bar is 0, and fPrevChangeHigh also starts at 0, so bars before the first
-        ' window carry 0.
-        afOpenRangeUpper(nStartRec) = 0
-        Dim nPrevChange As Integer
-        Dim fPrevChangeHigh As Single
+        ' The first bar is seeded with its own high, and fPrevChangeHigh starts from it too, so
+        ' bars before the first window carry that high.
+        afOpenRangeUpper(nStartRec) = afHigh(nStartRec)
+        Dim nPrevChange As Integer = nStartRec
+        Dim fPrevChangeHigh As Single = afHigh(nStartRec)
 
 
         For i As Integer = nStartRec + 1 To nStartRec + nNumRec - 1
