@@ -137,7 +137,8 @@ Public Class CIntrinsicTrendIndTrendSlope
                 ' Plot the indicator
                 oPlot.PlotFullIndicatorWithColors(nStart, i - 1, afSlope, anColor, manLineStyle(0), manLineWidth(0), afShortSeperatorZone, afLongSeperatorZone)
                 nStart = i
-            ElseIf i = oDP.NumRec - 1 Then
+            End If
+            If i = oDP.NumRec - 1 Then
                 ' Draws the last open run, which no later flip would close.
                 oPlot.PlotFullIndicatorWithColors(nStart, i, afSlope, anColor, manLineStyle(0), manLineWidth(0), afShortSeperatorZone, afLongSeperatorZone)
             End If
