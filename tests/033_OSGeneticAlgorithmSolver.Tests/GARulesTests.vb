@@ -47,6 +47,25 @@ Public Class GARulesTests
     End Sub
 
     ''' <summary>
+    ''' A saved search (the block keeps its GA through the formatter) comes back with its absolute
+    ''' maximum hits of 50.
+    ''' </summary>
+    <Fact>
+    Public Sub SavedSearchKeepsItsMaximumHits()
+        Dim oGA As New CGeneticAlgorithm("GA1", 3, "")
+        oGA.ConstraintMaxHitsEnabled = True
+        oGA.ConstraintMaxHits = 50
+        Dim oFormatter As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
+        Using oStream As New IO.MemoryStream()
+            oFormatter.Serialize(oStream, oGA)
+            oStream.Position = 0
+            oGA = CType(oFormatter.Deserialize(oStream), CGeneticAlgorithm)
+        End Using
+        Assert.True(oGA.ConstraintMaxHitsEnabled)
+        Assert.Equal(50, oGA.ConstraintMaxHits)
+    End Sub
+
+    ''' <summary>
     ''' Ten days of two symbols: with time slices of 3 training days and 2 days per validation
     ''' part, the days run 0-2 part 0, 3-4 part 1, 5-6 part 2, then again from day 7.
     ''' </summary>
