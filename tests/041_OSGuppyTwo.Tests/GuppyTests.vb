@@ -98,6 +98,17 @@ Public Class GuppyTests
     End Sub
 
     <Fact>
+    Public Sub TrailingStopHoldsAShortThatMakesANewLowOnItsLastBar()
+        ' From the peak of 130 (rec 30) the close falls 0.5 a bar to 70.5 on the last bar (rec 149).
+        ' The long from rec 20 stops on rec 34; the short from rec 35 trails down with every bar
+        ' and is never touched, the last bar's new low included.
+        Dim sBars As String = MakeBars("fall", Function(i) If(i <= 30, 100 + i, 130 - (i - 30) * 0.5F))
+        Dim sOut As String = HostRun(0, "CGuppyTrailingCBLStop", sBars)
+        Assert.Contains("long  entry 2020-01-21 (rec 20) at 120: exit 2020-02-04 (rec 34) at level 127.5", sOut)
+        Assert.Contains("short entry 2020-02-05 (rec 35) at 127.5: no exit up to the last bar", sOut)
+    End Sub
+
+    <Fact>
     Public Sub TrendVolatilityStopTrailsTheFastAverageOnceArmed()
         ' With EMAs of 2 and 3 bars the slow one passes the entry close of 120 on rec 21 and arms
         ' the stop; it then trails the 2-bar EMA of the bar before, 0.5 under that close on a
