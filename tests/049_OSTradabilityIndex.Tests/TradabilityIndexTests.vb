@@ -52,6 +52,13 @@ Public Class TradabilityIndexTests
     End Sub
 
     <Fact>
+    Public Sub ZeroLookbackDrawsNothing()
+        Dim sOut As String = Run(0, "Lookback Periods=0")
+        Assert.Contains("GetEntryFilterData: returned False", sOut)
+        Assert.Contains("(nothing plotted)", sOut)
+    End Sub
+
+    <Fact>
     Public Sub ShortPeriodsMustBeUnderLongPeriods()
         Assert.Contains("Short Periods cannot equal or be greater than Long Periods.", Run(2, "Short Periods=20"))
     End Sub
