@@ -532,6 +532,7 @@ Partial Public Class CIndicatorLib
 							Exit For
 						End If
 					Next 
+					If nNewIndex <= nIndex Then Exit For
 				Next 
 				' The swing count becomes the number of slots actually filled.
 				nSwingCount = nNewIndex
