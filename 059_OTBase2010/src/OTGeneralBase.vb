@@ -81,11 +81,7 @@ Public MustInherit Class CSignalsExBase
         Return GetNextTradeEx(nStartRec, nEntryRec, nExitRec, nNextEntryRec, nLastExitRec, fEntryValue, bLong)
     End Function
 
-    Private ReadOnly Property LastSignal() As enuSignals Implements IOTSignalsEx.LastSignal
-        Get
-            Return LastSignal
-        End Get
-    End Property
+    Public MustOverride ReadOnly Property LastSignal() As enuSignals Implements IOTSignalsEx.LastSignal
 
     ''' <summary>
     ''' Forwards to the overridable Reset, so clearing through either interface has the same effect.
