@@ -56,11 +56,7 @@ Public MustInherit Class CSignalsExBase
         IOTSignalsEx_GetNextTradeEx = GetNextTradeEx(nStartRec, nEntryRec, nExitRec, nNextEntryRec, nLastExitRec, fEntryValue, bLong)
 
     End Function
-    Private ReadOnly Property LastSignal() As enuSignals Implements IOTSignalsEx.LastSignal
-        Get
-            LastSignal = Me.LastSignal
-        End Get
-    End Property
+    MustOverride ReadOnly Property LastSignal() As enuSignals Implements IOTSignalsEx.LastSignal
     ''' <summary>
     ''' Reset through IOTSignalsEx runs the same override as IOTSignals.Reset.
     ''' </summary>
