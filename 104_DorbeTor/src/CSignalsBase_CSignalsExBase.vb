@@ -90,13 +90,7 @@ Public MustInherit Class CSignalsExBase
 
     End Function
 
-    Private ReadOnly Property LastSignal() As enuSignals Implements IOTSignalsEx.LastSignal
-
-        Get
-            LastSignal = LastSignal
-        End Get
-
-    End Property
+    Public MustOverride ReadOnly Property LastSignal() As enuSignals Implements IOTSignalsEx.LastSignal
 
     ''' <summary>
     ''' Both interfaces clear through the one abstract Reset.
