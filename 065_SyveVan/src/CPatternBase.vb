@@ -65,7 +65,7 @@ Public MustInherit Class CPatternBase
         ''' Pattern, slope and time codes compare case-insensitively. StrComp treats Nothing as an
         ''' empty string, so Nothing and "" are equal here.
         ''' </summary>
-        Overloads Function Equals(ByVal tObj As Object) As Boolean
+        Overrides Function Equals(ByVal tObj As Object) As Boolean
             Dim tTest As TypePatternData
             If TypeOf tObj Is TypePatternData Then
                 tTest = CType(tObj, TypePatternData)
