@@ -49,12 +49,10 @@ Public MustInherit Class CPatternBase
         Public nType As enuPatternType
 
         ''' <summary>
-        ''' This Shadows Object.Equals rather than overriding it. Calls through an Object
-        ''' reference, and hashing collections, use the inherited ValueType comparison instead.
         ''' And rather than AndAlso means every field is always evaluated. The three codes
         ''' compare case-insensitively.
         ''' </summary>
-        Public Shadows Function Equals(tObj As Object) As Boolean
+        Public Overrides Function Equals(tObj As Object) As Boolean
 
             Dim sProc As String = String.Empty
 
@@ -213,9 +211,9 @@ Public MustInherit Class CPatternBase
 
         ''' <summary>
         ''' This is the byte count as tallied here, not a measurement of the stream. It counts
-        ''' one byte per string character, and Len counts each Boolean as 2. For example, the
-        ''' fixed part is 3 + 6 + 24 + 4 + 4 + 2 + 8 + 4 + 8 + 8 = 71. A 4-character name, a
-        ''' 10-character key, an empty description and a 16-byte blob give 71 + 14 + 16 = 101.
+        ''' one byte per string character and one per Boolean. For example, the
+        ''' fixed part is 3 + 6 + 24 + 4 + 2 + 2 + 8 + 4 + 8 + 8 = 69. A 4-character name, a
+        ''' 10-character key, an empty description and a 16-byte blob give 69 + 14 + 16 = 99.
         ''' </summary>
         Public Function Size() As Integer
 
@@ -234,8 +232,8 @@ Public MustInherit Class CPatternBase
                 nSize += Len(CDbl(0)) '.dEndDate
                 ' This is the Int32 length prefix written by ByteArrayToBinary.
                 nSize += Len(CInt(0)) 'length of blob data
-                nSize += Len(CBool(0)) '.bCPRM3
-                nSize += Len(CBool(0)) '.bCustom
+                nSize += Len(CByte(0)) '.bCPRM3
+                nSize += Len(CByte(0)) '.bCustom
                 nSize += Len(CShort(0)) '.nTerm
                 nSize += Len(CDbl(0)) '.fProfit
                 nSize += Len(CInt(0)) '.nBarsInTrade
