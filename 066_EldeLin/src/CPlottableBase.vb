@@ -107,9 +107,6 @@ Public MustInherit Class CPlottableBase
     ''' </summary>
     Protected manParamIndexString As Integer()                      ' 0-based-index of each param-value
     Protected masParamValueString As String()                       ' Alphanumerical value of each parameter
-    ''' <summary>
-    ''' InitializeParametersString sets this to the same array object as masParamValueString.
-    ''' </summary>
     Protected masParamFixValueString As String()                    ' Alphanumerical fix value of each parameter 
 
     Private mbParamStringSet As Boolean                         ' Indicates that string parameters have been set correctly
@@ -228,12 +225,13 @@ Public MustInherit Class CPlottableBase
         ' Clears all parameter data and the four set flags, so the next InitializeParameters
         ' computes display and optimization ranges afresh. Arrays become empty rather than
         ' Nothing, which the Length checks in InitializeParameters and in the per-parameter
-        ' InitializeParameterDisplaySettings rely on. masEnumNames is the only array set to
+        ' InitializeParameterDisplaySettings rely on. masEnumNames and manEnumCount are set to
         ' Nothing.
         Dim sNativeInfo As String = String.Empty
         Try
             ' Empty the arrays by reinitializing them to an empty size
-            ReDim mafMinDisplayValue(-1), mafMaxDisplayValue(-1), manEnumCount(-1), manEnumValues(-1)
+            ReDim mafMinDisplayValue(-1), mafMaxDisplayValue(-1), manEnumValues(-1)
+            manEnumCount = Nothing
             masEnumNames = Nothing
             mbParamDisplaySet = False
             mnNumParameters = 0
@@ -782,7 +780,7 @@ ExitHere:
                 Array.Copy(afMaxDisplayValue, mafParamMaxValue, afMaxDisplayValue.Length)
                 Dim nParam As Integer
                 For nParam = 0 To mnNumParameters - 1
-                    If manParamType(nParam) <> enuParamType.enuParamTypeString Then
+                    If (manParamType Is Nothing) OrElse (manParamType(nParam) <> enuParamType.enuParamTypeString) Then
                         mafParamIncValue(nParam) = 1
                         mabParamOptimized(nParam) = False
                     End If
@@ -920,7 +918,7 @@ ExitHere:
                     ReDim mafMinDisplayValue(mnNumParameters - 1)
                     ReDim mafMaxDisplayValue(mnNumParameters - 1)
                     For nParam = 0 To mnNumParameters - 1
-                        If anParamType(nParam) <> enuParamType.enuParamTypeString Then
+                        If (anParamType Is Nothing) OrElse (anParamType(nParam) <> enuParamType.enuParamTypeString) Then
                             mafMinDisplayValue(nParam) = afMin(nParam)
                             mafMaxDisplayValue(nParam) = afMax(nParam)
                         End If
@@ -1073,9 +1071,7 @@ ExitHere:
         Try
             mnNumParametersString = nNumParametersString
             manParamIndexString = anParamIndexString
-            masParamValueString = asParamFixValueString
-            ' Both fields hold the same array object, so writing through ParameterValueString also
-            ' changes what ParameterFixedValueString returns.
+            masParamValueString = If(asParamFixValueString Is Nothing, Nothing, CType(asParamFixValueString.Clone(), String()))
             masParamFixValueString = asParamFixValueString
             mbParamStringSet = True
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
