@@ -713,15 +713,13 @@ Public MustInherit Class CPlottableBase
     End Sub
 
     ''' <summary>
-    ''' The same array becomes both the current and the fixed string values, so a value written
-    ''' through ParameterValueString also shows in ParameterFixedValueString. anParamIndexString(k)
-    ''' is the parameter position that string slot k belongs to, and it needs at least
-    ''' nNumParametersString entries.
+    ''' anParamIndexString(k) is the parameter position that string slot k belongs to, and it
+    ''' needs at least nNumParametersString entries.
     ''' </summary>
     Protected Sub InitializeParametersString(nNumParametersString As Integer, anParamIndexString As Integer(), asParamFixValueString As String())
         mnNumParametersString = nNumParametersString
         manParamIndexString = anParamIndexString
-        masParamValueString = asParamFixValueString
+        masParamValueString = If(asParamFixValueString Is Nothing, Nothing, CType(asParamFixValueString.Clone(), String()))
         masParamFixValueString = asParamFixValueString
         mbParamStringSet = True
     End Sub
