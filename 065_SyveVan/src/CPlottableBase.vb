@@ -357,7 +357,7 @@ Public MustInherit Class CPlottableBase
 		' Maximum Value (for display purposes)
 		ReDim mafMaxDisplayValue(-1)
 		' Count of valid settings for Enum parameters
-		ReDim manEnumCount(-1)
+		manEnumCount = Nothing
 		' Array of value indices for Enum parameters
 		ReDim manEnumValues(-1)
 		' Array of value names for Enum parameters
@@ -803,7 +803,7 @@ Public MustInherit Class CPlottableBase
 			' Relies on manParamType covering mnNumParameters entries, so InitializeParameters has
 			' to run before this method. String parameters get no range.
 			For nIndex = 0 To mnNumParameters - 1
-				If manParamType(nIndex) <> enuParamType.enuParamTypeString Then
+				If (manParamType Is Nothing) OrElse (manParamType(nIndex) <> enuParamType.enuParamTypeString) Then
 					mafParamIncValue(nIndex) = 1
 					mabParamOptimized(nIndex) = False
 				End If
