@@ -162,12 +162,12 @@ Public MustInherit Class CPlottableBase
     ''' <summary>
     ''' Empties every parameter table and clears all the set flags. The next Initialize calls then
     ''' rebuild display and optimization defaults from scratch instead of extending old ones.
-    ''' masEnumNames becomes Nothing, not an empty array.
+    ''' masEnumNames and manEnumCount become Nothing, not empty arrays.
     ''' </summary>
     Public Overridable Sub ResetParameters()
         ReDim mafMinDisplayValue(-1)
         ReDim mafMaxDisplayValue(-1)
-        ReDim manEnumCount(-1)
+        manEnumCount = Nothing
         ReDim manEnumValues(-1)
         masEnumNames = Nothing
         mbParamDisplaySet = False
@@ -543,7 +543,7 @@ Public MustInherit Class CPlottableBase
             Array.Copy(afMinDisplayValue, mafParamMinValue, afMinDisplayValue.Length)
             Array.Copy(afMaxDisplayValue, mafParamMaxValue, afMaxDisplayValue.Length)
             For nIndex As Integer = 0 To mnNumParameters - 1
-                If manParamType(nIndex) <> enuParamType.enuParamTypeString Then
+                If manParamType Is Nothing OrElse manParamType(nIndex) <> enuParamType.enuParamTypeString Then
                     mafParamIncValue(nIndex) = 1.0000000000000000000000000000
                     mabParamOptimized(nIndex) = False
                 End If
@@ -738,13 +738,10 @@ Public MustInherit Class CPlottableBase
         Next
     End Sub
 
-    ''' <summary>
-    ''' The current and fixed string values start out as the same array object.
-    ''' </summary>
     Public Overridable Sub InitializeParametersString(ByVal nNumParametersString As Integer, ByVal anParamIndexString() As Integer, ByVal asParamFixValueString() As String)
         mnNumParametersString = nNumParametersString
         manParamIndexString = anParamIndexString
-        masParamValueString = asParamFixValueString
+        masParamValueString = If(asParamFixValueString Is Nothing, Nothing, CType(asParamFixValueString.Clone(), String()))
         masParamFixValueString = asParamFixValueString
         mbParamStringSet = True
     End Sub
@@ -1405,7 +1402,7 @@ Public MustInherit Class CPlottableBase
         Set(ByVal sValue As String)
             For nCounter As Integer = 0 To manEnumCount(nIndex) - 1
                 If masEnumNames(nIndex)(nCounter) = sValue Then
-                    mafParamValue(nIndex) = nCounter
+                    mafParamValue(nIndex) = manEnumValues(nIndex)(nCounter)
                     Exit For
                 End If
             Next nCounter
