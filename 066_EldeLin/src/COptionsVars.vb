@@ -409,8 +409,8 @@ Public Structure TypeHotStrategyFinderSettings
             Return nCmp
         End If
 
-        ' Nothing equals only Nothing. If exactly one side is Nothing, the result is -1 whichever
-        ' side it is. Two strings are compared with String.CompareTo, which is culture-sensitive.
+        ' Nothing equals only Nothing and sorts before a set value. Two strings are compared with
+        ' String.CompareTo, which is culture-sensitive.
         Select Case True
             Case Me.sRankBy IsNot Nothing And tSettings.sRankBy IsNot Nothing
                 nCmp = Me.sRankBy.CompareTo(tSettings.sRankBy)
@@ -419,7 +419,7 @@ Public Structure TypeHotStrategyFinderSettings
             Case Me.sRankBy Is Nothing And tSettings.sRankBy IsNot Nothing
                 nCmp = -1
             Case Me.sRankBy IsNot Nothing And tSettings.sRankBy Is Nothing
-                nCmp = -1
+                nCmp = 1
         End Select
         If nCmp <> 0 Then
             Return nCmp
