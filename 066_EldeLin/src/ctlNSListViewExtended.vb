@@ -47,7 +47,7 @@ Imports System.Windows.Forms
 
    Private Structure NMHDR
       Public hwndFrom As IntPtr
-      Public idFrom As Integer
+      Public idFrom As IntPtr
       Public code As Integer
       ''' <summary>
       ''' Any other message gives an all-zero header, whose code 0 matches no case below.
@@ -67,7 +67,7 @@ Imports System.Windows.Forms
    ''' </summary>
    Private Structure NMHEADER
       Public hwndFrom As IntPtr
-      Public idFrom As Integer
+      Public idFrom As IntPtr
       Public code As Integer
       Public iItem As Integer
       Public iButton As Integer
