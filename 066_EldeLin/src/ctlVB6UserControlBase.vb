@@ -198,9 +198,8 @@ Imports System.ComponentModel
             End If
          End If
 
-         ' Only the key code is passed, without modifier keys. True means the dialog-key step
-         ' consumed the key.
-         If MyBase.ProcessDialogKey(CType(msg.WParam.ToInt32(), System.Windows.Forms.Keys)) Then
+         ' True means the dialog-key step consumed the key.
+         If MyBase.ProcessDialogKey(CType(msg.WParam.ToInt32(), System.Windows.Forms.Keys) Or Control.ModifierKeys) Then
             Return True
          End If
       End If
