@@ -154,14 +154,15 @@ Friend Class frmMsgBox
 
         Try
             Try
-                lTimer = DateAndTime.Timer
+                lTimer = DateAndTime.Timer - mfTimer
+                If lTimer < 0 Then lTimer = lTimer + 86400
                 'This is used to check whether the elapsed time to close the form has crossed or not
-                If (System.Math.Abs(lTimer - mfTimer) > mnTimeoutNumSec) Then
+                If (lTimer > mnTimeoutNumSec) Then
                     Me.Close()
                 Else
                     ' Fix truncates. With a timeout of 10 and 3.7 seconds elapsed, the label shows
                     ' 7.
-                    lblElapsed.Text = mnTimeoutNumSec - Fix(System.Math.Abs(lTimer - mfTimer))
+                    lblElapsed.Text = mnTimeoutNumSec - Fix(lTimer)
                 End If
             Catch ex As Exception
                 LogError(ex, Err.Number, Err.Description, True)
