@@ -186,7 +186,8 @@ Partial Friend Class frmBatchDownload
             ' DateAndTime.Timer counts seconds since midnight. Example: with a 30 second timeout
             ' and 12.7 seconds elapsed, Fix gives 12 and the label shows 18. The form closes once
             ' more than 30 seconds have passed.
-            fTimer = Math.Abs(Microsoft.VisualBasic.DateAndTime.Timer - mfTimer)
+            fTimer = Microsoft.VisualBasic.DateAndTime.Timer - mfTimer
+            If fTimer < 0 Then fTimer = fTimer + 86400
             If fTimer > mnTimeoutNumSec Then
                 Me.Close()
             Else
