@@ -1,57 +1,57 @@
 Public Class COleConvertor
   <CLSCompliant(False)> _
   Public Shared Function IPictureDispFromPicture(ByVal oImage As Image) As stdole.IPictureDisp
-    Dim c As New CAxHost
-    IPictureDispFromPicture = c.IPictureDispFromPicture(oImage)
-    c.Dispose()
+    Using c As New CAxHost
+      IPictureDispFromPicture = c.IPictureDispFromPicture(oImage)
+    End Using
   End Function
   <CLSCompliant(False)> _
   Public Shared Function IPictureDispFromCursor(ByVal oCursor As Cursor) As stdole.IPictureDisp
-    Dim c As New CAxHost
-    IPictureDispFromCursor = c.IPictureDispFromCursor(oCursor)
-    c.Dispose()
+    Using c As New CAxHost
+      IPictureDispFromCursor = c.IPictureDispFromCursor(oCursor)
+    End Using
   End Function
   <CLSCompliant(False)> _
   Public Shared Function IPictureFromPicture(ByVal oImage As Image) As stdole.IPicture
-    Dim c As New CAxHost
-    IPictureFromPicture = c.IPictureFromPicture(oImage)
-    c.Dispose()
+    Using c As New CAxHost
+      IPictureFromPicture = c.IPictureFromPicture(oImage)
+    End Using
   End Function
   <CLSCompliant(False)> _
   Public Shared Function PictureFromIPictureDisp(ByVal oPicture As stdole.IPictureDisp) As Image
-    Dim c As New CAxHost
-    PictureFromIPictureDisp = c.PictureFromIPictureDisp(oPicture)
-    c.Dispose()
+    Using c As New CAxHost
+      PictureFromIPictureDisp = c.PictureFromIPictureDisp(oPicture)
+    End Using
   End Function
   <CLSCompliant(False)> _
   Public Shared Function PictureFromIPicture(ByVal oPicture As stdole.IPicture) As Image
-    Dim c As New CAxHost
-    PictureFromIPicture = c.PictureFromIPicture(oPicture)
-    c.Dispose()
+    Using c As New CAxHost
+      PictureFromIPicture = c.PictureFromIPicture(oPicture)
+    End Using
   End Function
   <CLSCompliant(False)> _
   Public Shared Function FontFromIFontDisp(ByVal oIFont As stdole.IFontDisp) As Font
-    Dim oAx As New CAxHost
-    FontFromIFontDisp = oAx.FontFromIFontDisp(oIFont)
-    oAx.Dispose()
+    Using oAx As New CAxHost
+      FontFromIFontDisp = oAx.FontFromIFontDisp(oIFont)
+    End Using
   End Function
   <CLSCompliant(False)> _
   Public Shared Function FontFromIFont(ByVal oIFont As stdole.IFont) As Font
-    Dim oAx As New CAxHost
-    FontFromIFont = oAx.FontFromIFont(oIFont)
-    oAx.Dispose()
+    Using oAx As New CAxHost
+      FontFromIFont = oAx.FontFromIFont(oIFont)
+    End Using
   End Function
   <CLSCompliant(False)> _
   Public Shared Function IFontDispFromFont(ByVal oFont As Font) As stdole.IFontDisp
-    Dim oAx As New CAxHost
-    IFontDispFromFont = oAx.IFontDispFromFont(oFont)
-    oAx.Dispose()
+    Using oAx As New CAxHost
+      IFontDispFromFont = oAx.IFontDispFromFont(oFont)
+    End Using
   End Function
   <CLSCompliant(False)> _
   Public Shared Function IFontFromFont(ByVal oFont As Font) As stdole.IFont
-    Dim oAx As New CAxHost
-    IFontFromFont = oAx.IFontFromFont(oFont)
-    oAx.Dispose()
+    Using oAx As New CAxHost
+      IFontFromFont = oAx.IFontFromFont(oFont)
+    End Using
   End Function
   ''' <summary>
   ''' Exists only to reach AxHost's protected shared conversion helpers. Each instance is created
