@@ -14,13 +14,11 @@ Public Class COleConvertor
 		Dim sError As String = String.Empty
 
 		Try
-			' Each call builds its own host. An exception skips the Dispose call, so the host
-			' is disposed only on success.
-			Dim oAxHost As New CAxHost()
-			Dim oPictureDisp As IPictureDisp = oAxHost.IPictureDispFromPicture(oImage)
-			oAxHost.Dispose()
-
-			Return oPictureDisp
+			' Each call builds its own host.
+			Using oAxHost As New CAxHost()
+				Dim oPictureDisp As IPictureDisp = oAxHost.IPictureDispFromPicture(oImage)
+				Return oPictureDisp
+			End Using
 		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sError)
 			' After a caught and logged exception the function ends without a Return. It then
 			' yields Nothing, so callers must handle a null result.
@@ -36,11 +34,10 @@ Public Class COleConvertor
 		Dim sError As String = String.Empty
 
 		Try
-			Dim oAxHost As New CAxHost()
-			Dim oPictureDisp As IPictureDisp = oAxHost.IPictureDispFromCursor(oCursor)
-			oAxHost.Dispose()
-
-			Return oPictureDisp
+			Using oAxHost As New CAxHost()
+				Dim oPictureDisp As IPictureDisp = oAxHost.IPictureDispFromCursor(oCursor)
+				Return oPictureDisp
+			End Using
 		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sError)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace() & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
 		End Try
@@ -50,11 +47,10 @@ Public Class COleConvertor
 		Dim sError As String = String.Empty
 
 		Try
-			Dim oAxHost As New CAxHost()
-			Dim oPicture As IPicture = oAxHost.IPictureFromPicture(oImage)
-			oAxHost.Dispose()
-
-			Return oPicture
+			Using oAxHost As New CAxHost()
+				Dim oPicture As IPicture = oAxHost.IPictureFromPicture(oImage)
+				Return oPicture
+			End Using
 		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sError)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace() & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
 		End Try
@@ -67,11 +63,10 @@ Public Class COleConvertor
 		Dim sError As String = String.Empty
 
 		Try
-			Dim oAxHost As New CAxHost()
-			Dim oImage As Image = oAxHost.PictureFromIPictureDisp(oPicture)
-			oAxHost.Dispose()
-
-			Return oImage
+			Using oAxHost As New CAxHost()
+				Dim oImage As Image = oAxHost.PictureFromIPictureDisp(oPicture)
+				Return oImage
+			End Using
 		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sError)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace() & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
 		End Try
@@ -81,11 +76,10 @@ Public Class COleConvertor
 		Dim sError As String = String.Empty
 
 		Try
-			Dim oAxHost As New CAxHost()
-			Dim oImage As Image = oAxHost.PictureFromIPicture(oPicture)
-			oAxHost.Dispose()
-
-			Return oImage
+			Using oAxHost As New CAxHost()
+				Dim oImage As Image = oAxHost.PictureFromIPicture(oPicture)
+				Return oImage
+			End Using
 		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sError)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace() & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
 		End Try
@@ -95,11 +89,10 @@ Public Class COleConvertor
 		Dim sError As String = String.Empty
 
 		Try
-			Dim oAxHost As New CAxHost()
-			Dim oFont As Drawing.Font = oAxHost.FontFromIFontDisp(oIFont)
-			oAxHost.Dispose()
-
-			Return oFont
+			Using oAxHost As New CAxHost()
+				Dim oFont As Drawing.Font = oAxHost.FontFromIFontDisp(oIFont)
+				Return oFont
+			End Using
 		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sError)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace() & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
 		End Try
@@ -109,11 +102,10 @@ Public Class COleConvertor
 		Dim sError As String = String.Empty
 
 		Try
-			Dim oAxHost As New CAxHost()
-			Dim oFont As Drawing.Font = oAxHost.FontFromIFont(oIFont)
-			oAxHost.Dispose()
-
-			Return oFont
+			Using oAxHost As New CAxHost()
+				Dim oFont As Drawing.Font = oAxHost.FontFromIFont(oIFont)
+				Return oFont
+			End Using
 		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sError)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace() & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
 		End Try
@@ -123,11 +115,10 @@ Public Class COleConvertor
 		Dim sError As String = String.Empty
 
 		Try
-			Dim oAxHost As New CAxHost()
-			Dim oFontDisp As IFontDisp = oAxHost.IFontDispFromFont(oFont)
-			oAxHost.Dispose()
-
-			Return oFontDisp
+			Using oAxHost As New CAxHost()
+				Dim oFontDisp As IFontDisp = oAxHost.IFontDispFromFont(oFont)
+				Return oFontDisp
+			End Using
 		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sError)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace() & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
 		End Try
@@ -137,11 +128,10 @@ Public Class COleConvertor
 		Dim sError As String = String.Empty
 
 		Try
-			Dim oAxHost As New CAxHost()
-			Dim oIFont As IFont = oAxHost.IFontFromFont(oFont)
-			oAxHost.Dispose()
-
-			Return oIFont
+			Using oAxHost As New CAxHost()
+				Dim oIFont As IFont = oAxHost.IFontFromFont(oFont)
+				Return oIFont
+			End Using
 		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sError)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace() & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
 		End Try
