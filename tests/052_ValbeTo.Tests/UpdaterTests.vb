@@ -98,6 +98,14 @@ Public Class UpdaterTests
         OSUtility.modAppUtils.AppPath = msApp
         Assert.False(CBool(CallPrivate(oForm, "InitGlobals")))
     End Sub
+
+    <Fact>
+    Public Sub NoUpdateWhenTheWebIniIsMissing()
+        File.Delete(Path.Combine(msApp, "Database", "MSWeb.INI"))
+        Dim oForm As Form = CType(Activator.CreateInstance(GetType(ValbeTo.CWebUtility).Assembly.GetType("ValbeTo.frmMain"), True), Form)
+        OSUtility.modAppUtils.AppPath = msApp
+        Assert.False(CBool(CallPrivate(oForm, "InitGlobals")))
+    End Sub
     ''' <summary>
     ''' The release notes link opens the address MSWeb.INI names with the system's default handler (xdg-open here, a
     ''' script of the test that writes down what it was given).
