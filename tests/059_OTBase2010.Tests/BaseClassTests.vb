@@ -28,6 +28,19 @@ Public Class BaseClassTests
     End Sub
 
     <Fact>
+    Public Sub RestoringDefaultsGivesAStringParameterItsFixedValueBack()
+        Dim oIndicator As New OSIndi.CRelativeStrength()
+        oIndicator.ParameterValueString(1) = "QQQ"
+        Assert.Equal("QQQ", oIndicator.ParameterValueString(1))
+        Assert.Equal("SPY", oIndicator.ParameterFixedValueString(1))
+
+        Dim oSettings As New OSUtility.ctlPlottableSettings()
+        oSettings.Initialize(oIndicator, enuPeriodicity.enuPeriodDaily, 1)
+        oSettings.RestoreDefaultValues(Nothing)
+        Assert.Equal("SPY", oIndicator.ParameterValueString(1))
+    End Sub
+
+    <Fact>
     Public Sub StopLevelsRoundToTheTickSize()
         Assert.Equal(101.25F, CStopBase.RoundLevel(101.37F, 0.25))
         ' A half tick goes to the even tick count.

@@ -122,4 +122,44 @@ Public Class RecordTests
         Assert.True(tResult.CompareTo(tOther) > 0)
     End Sub
 
+    <Fact>
+    Public Sub APatternResultsSizeIsTheLengthItWrites()
+        Dim tResult As New CPatternBase.TypePatternResult()
+        tResult.InitializeBinaryWrite()
+        tResult.sPatternName = "Flag"
+        tResult.sPatternKey = "F-UP-01"
+        tResult.anBlobData = {1, 2, 3}
+
+        Dim oStream As MemoryStream = WriteAndRewind(Sub(w) tResult.ToBinary(w))
+        Assert.Equal(CInt(oStream.Length), tResult.Size())
+    End Sub
+
+    <Fact>
+    Public Sub PatternDataAreFoundInAListWhateverTheCaseOfTheirCodes()
+        Dim tFound As New CPatternBase.TypePatternData()
+        tFound.nStartRec = 10
+        tFound.nEndRec = 20
+        tFound.nDirection = CPatternBase.enuSignalSign.enuLong
+        tFound.sPatternCode = "LBPCBASE"
+        tFound.sSlopeCode = "SS"
+        tFound.sTimeCode = "SR"
+        Dim tAsked As CPatternBase.TypePatternData = tFound
+        tAsked.sPatternCode = "lbpcbase"
+
+        Assert.Contains(tAsked, New List(Of CPatternBase.TypePatternData) From {tFound})
+        tAsked.nEndRec = 21
+        Assert.DoesNotContain(tAsked, New List(Of CPatternBase.TypePatternData) From {tFound})
+    End Sub
+
+    <Fact>
+    Public Sub HotStrategyFinderSettingsWithARankSortAfterThoseWithout()
+        Dim tRanked As New TypeHotStrategyFinderSettings()
+        tRanked.sRankBy = "APR"
+        Dim tPlain As New TypeHotStrategyFinderSettings()
+
+        Assert.Equal(1, tRanked.CompareTo(tPlain))
+        Assert.Equal(-1, tPlain.CompareTo(tRanked))
+        Assert.Equal(0, tPlain.CompareTo(New TypeHotStrategyFinderSettings()))
+    End Sub
+
 End Class
