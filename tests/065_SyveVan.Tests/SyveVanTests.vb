@@ -69,4 +69,16 @@ Public Class SyveVanTests
         Assert.False(modOTError.ErrorOccurred())
     End Sub
 
+    <Fact>
+    Public Sub AConfigurationAttributeKeepsItsIdAndNameThroughSerialization()
+        Dim oFormatter As New Runtime.Serialization.Formatters.Binary.BinaryFormatter()
+        Using oStream As New MemoryStream()
+            oFormatter.Serialize(oStream, New OTConfigurationAttribute("B1", "Voting"))
+            oStream.Position = 0
+            Dim oCopy As OTConfigurationAttribute = CType(oFormatter.Deserialize(oStream), OTConfigurationAttribute)
+            Assert.Equal("B1", oCopy.Id)
+            Assert.Equal("Voting", oCopy.Name)
+        End Using
+    End Sub
+
 End Class
