@@ -612,38 +612,7 @@ Partial Public Class CGDIPlus
     ''' disposed afterwards. Any vFont other than a Font throws ArgumentException.
     ''' </summary>
     Private Function TextHeightEx(ByVal sText As String, ByVal vFont As Object) As Single Implements EldeLin.IOTPicture.TextHeightEx
-        Dim oFont As System.Drawing.Font
-        ' GenericDefault returns a new StringFormat on each access, so disposing it here
-        ' affects no other user.
-        Dim oStringFormat As System.Drawing.StringFormat = StringFormat.GenericDefault
-        Dim nHeight As Single
-        Dim oGraphics As System.Drawing.Graphics
-
-        'Use the graphics object or the surface
-        If moGraphics IsNot Nothing Then
-            oGraphics = moGraphics
-        Else
-            oGraphics = moSurface.CreateGraphics
-        End If
-        Try
-            If TypeOf vFont Is System.Drawing.Font Then
-                oFont = CType(vFont, System.Drawing.Font)
-                nHeight = oGraphics.MeasureString(sText, oFont, New System.Drawing.PointF(0, 0), oStringFormat).Height
-            Else
-                Throw New ArgumentException("Invalid font type")
-            End If
-        Finally
-            'Done
-            oStringFormat.Dispose()
-
-            If moGraphics IsNot oGraphics Then
-                'we created the local graphics object, so dispose is needed.
-                oGraphics.Dispose()
-            End If
-            oGraphics = Nothing
-        End Try
-
-        Return nHeight
+        Return MeasureText(sText, vFont).Height
     End Function
 
     Private Function TextWidth(ByVal sText As String) As Single Implements EldeLin.IOTPicture.TextWidth
@@ -654,9 +623,15 @@ Partial Public Class CGDIPlus
     ''' Same rules as TextHeightEx, returning the width instead.
     ''' </summary>
     Private Function TextWidthEx(ByVal sText As String, ByVal vFont As Object) As Single Implements EldeLin.IOTPicture.TextWidthEx
+        Return MeasureText(sText, vFont).Width
+    End Function
+
+    Private Function MeasureText(ByVal sText As String, ByVal vFont As Object) As System.Drawing.SizeF
         Dim oFont As System.Drawing.Font
+        ' GenericDefault returns a new StringFormat on each access, so disposing it here
+        ' affects no other user.
         Dim oStringFormat As System.Drawing.StringFormat = StringFormat.GenericDefault
-        Dim nWidth As Single
+        Dim oSize As System.Drawing.SizeF
         Dim oGraphics As System.Drawing.Graphics
 
         'Use the graphics object or the surface
@@ -668,7 +643,7 @@ Partial Public Class CGDIPlus
         Try
             If TypeOf vFont Is System.Drawing.Font Then
                 oFont = CType(vFont, System.Drawing.Font)
-                nWidth = oGraphics.MeasureString(sText, oFont, New System.Drawing.PointF(0, 0), oStringFormat).Width
+                oSize = oGraphics.MeasureString(sText, oFont, New System.Drawing.PointF(0, 0), oStringFormat)
             Else
                 Throw New ArgumentException("Invalid font type")
             End If
@@ -683,7 +658,7 @@ Partial Public Class CGDIPlus
             oGraphics = Nothing
         End Try
 
-        Return nWidth
+        Return oSize
     End Function
 
     ''' <summary>
