@@ -405,15 +405,15 @@ Partial Public Class CClientDatabase
 		' If you need to indicate that the value has not been updated, you can do that here
 		oWork = oDBEngine.OpenDatabase(msDbPath, False)
 		Try
-		If bResetPrevValues Then
-			ResetFieldValues(oWork, sTableName, sHeaderKey, 2, sHeaderKey.Length - 2)
-		End If
-		' Seek needs a table-type recordset. Rows are found by symbol alone through
-		' PrimaryKey.
-		oRs = oWork.OpenRecordset( _
-					"Symbols", dao.RecordsetTypeEnum.dbOpenTable)
-		' Just always seek based on the same index
-		oRs.Index = "PrimaryKey"
+			If bResetPrevValues Then
+				ResetFieldValues(oWork, sTableName, sHeaderKey, 2, sHeaderKey.Length - 2)
+			End If
+			' Seek needs a table-type recordset. Rows are found by symbol alone through
+			' PrimaryKey.
+			oRs = oWork.OpenRecordset( _
+						"Symbols", dao.RecordsetTypeEnum.dbOpenTable)
+			' Just always seek based on the same index
+			oRs.Index = "PrimaryKey"
 
 			' Parse the file. Starts from 2 (ignore header). 
 			For i = 2 To sDataLines.Length - 1
