@@ -21,7 +21,6 @@ Public Class CPositionUtils
 
       Else
         oPosition.RealizedPL = 0
-        oPosition.RealizedPL = 0
         For i = 0 To oPosition.NumTransactions - 1
           oLastTrans = oPosition.Transactions(i)
 
