@@ -673,11 +673,6 @@ Public Class CDrawCycleLines : Inherits CGraphBase
       mfRec2 = 0
     End If
 
-    If mfRec1 = mfRec2 Then
-      mfDistance = 0
-      Exit Sub
-    End If
-
     ' The cycle length is counted in records, not in time. Example: points on records 3 and 8 give
     ' 5, so lines fall on 8, 13, 18 and so on forward, and on 3 going back.
     mfDistance = Abs(mfRec1 - mfRec2)

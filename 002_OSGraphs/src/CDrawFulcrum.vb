@@ -232,13 +232,11 @@ Public Class CDrawFulcrum
     ' S: sets a property on this graph
     Public Overrides Sub SetProperties(ByVal nPropID As Short, ByVal Value As Object)
         Dim fTemp As Single
-        Dim bChanged As Boolean
         Dim sNativeInfo As String = String.Empty
 
         Try
             'date and price values are set thru the "pass on" accessors, 
             'but when passed back to the user they must be returned from the settings object (which are always in date value).
-            bChanged = True
             Select Case nPropID
                 Case GRAPH_PROP.enuTradingCushionWidth
                     moSettings.nTradingCushionWidth = CShort(Value)
@@ -340,7 +338,7 @@ Public Class CDrawFulcrum
                     'do nothing
             End Select
             'if any settings changed, redraw this graph
-            If bChanged And Not (moPCD Is Nothing) Then
+            If Not (moPCD Is Nothing) Then
                 moPCD.GraphChange(Me)
             End If
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)

@@ -95,13 +95,13 @@ Public Class CDrawRegressionChannel
             mfWidth = fWidth
             mfHeight = fHeight
 
-            ' A collapsed channel gets its handles here, so a freshly placed point still shows
-            ' them. Otherwise they are drawn at the fitted prices after the lines.
-            If mbSelected And mfX1 = mfX2 And mfY1 = mfY2 Then DrawSelection()
-
             ' Both ends at the same spot means the channel has not been stretched yet, so there is
-            ' nothing to fit.
-            If mfX1 = mfX2 And mfY1 = mfY2 Then Exit Sub
+            ' nothing to fit. Its handles are drawn here, so a freshly placed point still shows them;
+            ' otherwise they are drawn at the fitted prices after the lines.
+            If mfX1 = mfX2 And mfY1 = mfY2 Then
+                If mbSelected Then DrawSelection()
+                Exit Sub
+            End If
 
             Dim eDrawModePrev As enuPCDDrawMode
             eDrawModePrev = moPCD.DrawMode

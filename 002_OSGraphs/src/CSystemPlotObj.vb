@@ -1717,11 +1717,9 @@ Inherits EldeLin.CGraphBase
 
         fValue = moPicture.YDevToUser(fY, mlCurrentScale)
         fTBO = Fix(moPicture.XDevToUser(fX, mlCurrentScale))
-        lIndex = moDP.FindRecordByTBO(CInt(fTBO))
+        lIndex = moDP.FindRecordByTBO(CInt(fTBO)) - mnStartRec
 
-        If mafValue Is Nothing OrElse lIndex - mnStartRec > (mafValue.Length - 1) Then Exit Function 'Out of map
-
-        lIndex = lIndex - mnStartRec
+        If mafValue Is Nothing OrElse lIndex > (mafValue.Length - 1) Then Exit Function 'Out of map
 
         If lIndex < 0 Then Exit Function
 

@@ -134,10 +134,9 @@ Public Class CRhinoSynapse
         lagger = CInt(ParameterValue(1)) * 3
         Alphaz = Math.Cos(2 * Math.PI / CInt(ParameterValue(0)))
         Betaz = Math.Cos(ParameterValue(2) * 2 * Math.PI / CInt(ParameterValue(0)))
-        ' Guards the division when Betaz is zero, for example Period 2 with Bandwidth 0.5.
-        If Betaz = 0 Then
-            Gammaz = 0.0
-        ElseIf Betaz > 0 Then
+        ' For Betaz of 0 or more, the form with no division by Betaz (it gives 0 at Betaz 0, for
+        ' example Period 2 with Bandwidth 0.5).
+        If Betaz >= 0 Then
             Gammaz = Betaz / (1.0 + Math.Sqrt(1.0 - Betaz * Betaz))
         Else
             Gammaz = 1.0 / Betaz - Math.Sqrt(1.0 / (Betaz * Betaz) - 1.0)

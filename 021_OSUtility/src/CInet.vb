@@ -285,10 +285,7 @@ Public Class CInet
 
 		Dim s As String = String.Empty
 		Try
-			If e.Cancelled Then
-				mbReadFailed = True
-				msResponse = ""
-			ElseIf e.Error IsNot Nothing Then
+			If e.Cancelled OrElse e.Error IsNot Nothing Then
 				mbReadFailed = True
 				msResponse = ""
 			ElseIf e.Result Is Nothing Then

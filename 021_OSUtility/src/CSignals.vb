@@ -289,12 +289,9 @@ Public Class CSignals
 
         Try
 
-            If manZone Is Nothing Then
-                ReDim manZone(Math.Max(anZones.Length, mnNumAlloc) - 1)
-            Else
-                If manZone.Length <> Math.Max(anZones.Length, mnNumAlloc) Then
-                    ReDim manZone(Math.Max(anZones.Length, mnNumAlloc) - 1)
-                End If
+            Dim nLength As Integer = Math.Max(anZones.Length, mnNumAlloc)
+            If manZone Is Nothing OrElse manZone.Length <> nLength Then
+                ReDim manZone(nLength - 1)
             End If
 
             ' The zones are copied, so later changes to the caller's array do not reach this

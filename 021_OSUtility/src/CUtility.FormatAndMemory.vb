@@ -76,7 +76,8 @@ Partial Public Class CUtility
 
             sDate = Format$(dDate, "short date")
             If CPeriod.IsIntradayPeriodicity(nPeriodicity) Then
-                ' The text is cut at the second date separator, so "dd/MM/yyyy" becomes "dd/MM ".
+                ' The text is cut at the second date separator, so "dd/MM/yyyy" becomes "dd/MM ";
+                ' where the year comes first, the text after the first separator is kept instead.
                 ' It relies on the culture's pattern having two separators.
                 Dim n As Integer = sDate.IndexOf(CultureInfo.CurrentCulture.DateTimeFormat.DateSeparator)
                 If n > 0 Then
