@@ -71,7 +71,7 @@ Friend Class CPivots
         nNewPivotType = 0
 
         fHigh = afHigh(nRec) : fLow = afLow(nRec) : fClose = afClose(nRec)
-        Static fBOPP As Single = 0
+        Static fBOPP As Single
 
         If nPivotType > 0 Then
             'Previous cycle was an up cycle

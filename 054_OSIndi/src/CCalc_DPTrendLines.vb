@@ -894,7 +894,7 @@ Public NotInheritable Class CCalc_DPTrendLines
         End If
         ' The count is taken from this run's stack. Because of the call order in Calculate,
         ' the lower run's count is the one that remains.
-        mnNumTrendlines = tTLA.nIdx + 1
+        mnNumTrendlines = tTLA.nIdx
         tHullComposite.Destroy()
         tTLA.Destroy()
         Return True

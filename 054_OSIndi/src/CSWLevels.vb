@@ -74,8 +74,6 @@ Public Class CSWLevels
                 osd.LoadData(moSWLevelsConn)
             Next
 
-            If Not mbLeaveDBOpen Then moSWLevelsConn.Close()
-
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sEXCEPTION_INFO)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sEXCEPTION_INFO)
         Finally
@@ -185,14 +183,12 @@ Public Class CSWLevels
 
             aData = CSWLevelData.CreateSWLevelData(moSWLevelsConn, sSymbol)
 
-            ' A symbol with no data is not stored and -1 is returned. In both branches the
-            ' connection is closed again outside keep-open mode.
+            ' A symbol with no data is not stored and -1 is returned. The Finally closes the
+            ' connection again outside keep-open mode.
             If aData Is Nothing Then
-                If Not mbLeaveDBOpen Then moSWLevelsConn.Close()
                 Return -1
             Else
                 moSWLevelData.Add(sSymbol, aData)
-                If Not mbLeaveDBOpen Then moSWLevelsConn.Close()
                 ' This is the sorted position, which equals Count - 1 only when the new symbol
                 ' sorts last.
                 Return IndexOf(sSymbol)

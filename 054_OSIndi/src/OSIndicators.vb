@@ -222,13 +222,11 @@ Public Class CSWLevelData
                 ' The stored symbol comes from the database row rather than the argument, so
                 ' LoadData uses the spelling found in Symbols as the table name.
                 osd.msSymbol = olrs.GetString(olrs.GetOrdinal("Symbol"))
-                ' The reader is closed before LoadData opens its own reader on the same
-                ' connection.
-                olrs.Close()
-                osd.LoadData(oConn)
-            Else
-                olrs.Close()
             End If
+            ' The reader is closed before LoadData opens its own reader on the same
+            ' connection.
+            olrs.Close()
+            If osd IsNot Nothing Then osd.LoadData(oConn)
 
             CreateSWLevelData = osd
 

@@ -217,11 +217,8 @@ Partial Public Class CIDE
                                  ByRef sErrorLog As String) As Boolean
 
         Dim bRet As Boolean = True
-        ' This ByRef flag is reset on every entry, including each nested CompileDLLs call made by
-        ' the aggregate cases below. The value held on entry is merged back in before returning,
-        ' so a compile reported by an earlier call is kept.
-        Dim bCompiledOnEntry As Boolean = bCompiled
-        bCompiled = False
+        ' This ByRef flag is only ever set True, here and in CompileDLL; the caller starts it
+        ' False, so the nested CompileDLLs calls of the aggregate cases below keep earlier compiles.
 
         Select Case nCompileType
 
@@ -445,7 +442,6 @@ Partial Public Class CIDE
                 Return False
         End Select
 
-        bCompiled = bCompiled OrElse bCompiledOnEntry
         Return bRet
 
     End Function

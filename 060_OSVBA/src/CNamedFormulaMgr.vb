@@ -564,7 +564,7 @@ Public Class CNamedFormulaMgr
                     ' SortedList comparer.
                     If colNamedFormula.ContainsKey(sFormulaName) Then
                         oNamedFormula = colNamedFormula.Item(sFormulaName)
-                    ElseIf NameExists(sFormulaName) Then
+                    Else
                         For i As Integer = 0 To colNamedFormula.Count - 1
                             If String.Compare(Convert.ToString(colNamedFormula.GetKey(i)), sFormulaName, True) = 0 Then
                                 oNamedFormula = colNamedFormula.GetByIndex(i)
@@ -734,27 +734,6 @@ Public Class CNamedFormulaMgr
         Catch excep As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(excep, Err.Number, Err.Description, excep.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
-    End Function
-
-    Private Function IndexOf(ByVal sFormulaName As String) As Integer
-
-        '***************************************************************
-        'DESCRIPTION:Returns index of NamedFormula specified
-        'PARAMETERS:sFormulaName - Search name
-        'RETURNS:   Index of NamedFormula
-        'MODIFIES:  Nothing
-        'CREATED:   5/16/06
-        'MODIFICATION HISTORY:
-        '***************************************************************
-
-        If NameExists(sFormulaName) Then
-            ' The same case-insensitive comparer as NameExists is used, so both agree on what
-            ' matches.
-            Return GetAllNames.BinarySearch(sFormulaName, New CaseInsensitiveComparer)
-        Else
-            Return -1
-        End If
-
     End Function
 
     Public Function IsValidName(ByVal sFormulaName As String) As Boolean
