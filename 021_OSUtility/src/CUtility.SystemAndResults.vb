@@ -19,7 +19,6 @@ Partial Public Class CUtility
     Private Const STRATEGY_FINDER_RESULTS_TABLE As String = "StrategyFinderResults"
     Private Const HOT_STRATEGY_FINDER_PROFILE As String = "StrategyFinder"
 
-    Private moTimer As System.Threading.Timer
     Private ReadOnly moTimers As New Dictionary(Of CCallbackData, System.Threading.Timer)
 
 #Region "Public Methods"

@@ -220,18 +220,9 @@ Public Class ctlHistogramPlot
 
             fScale = DetermineScale(mafValues, False)
 
-            ' A zero scale ends painting here with only the white background, for example when
-            ' mfMaxScale is 0 and no plotted value is positive.
-            If fScale = 0 Then
-
-                oPen.Dispose()
-                oBrush.Dispose()
-                oFont.Dispose()
-                oStringFormat.Dispose()
-                Exit Sub
-            End If
-
-            If mbTwoYAxes Then
+            ' A zero scale leaves only the white background, for example when mfMaxScale is 0
+            ' and no plotted value is positive.
+            If mbTwoYAxes AndAlso fScale <> 0 Then
 
                 DetermineScale(mafValues2, True)
             End If

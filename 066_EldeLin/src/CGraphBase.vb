@@ -370,11 +370,7 @@ Public MustInherit Class CGraphBase
                     fX10 = fPZoom
                     fY10 = fDX
 
-                Case enuGraphType.enuGraphTypeRay
-                    fX10 = fPZoom
-                    fY10 = fDX
-
-                Case enuGraphType.enuGraphTypeSupport
+                Case enuGraphType.enuGraphTypeRay, enuGraphType.enuGraphTypeSupport
                     fX10 = fPZoom
                     fY10 = fDX
 

@@ -311,6 +311,7 @@ Partial Public Class CNeuralNetwork : Implements Runtime.Serialization.ISerializ
         Dim fTarget As Single
         Dim afInput(mnNumInputs - 1) As Single
         Dim fDeviation As Double
+        Dim afDeviation(nNumRecs - 1) As Double
 
         For nCnt = 0 To nNumRecs - 1
             fTarget = afTarget(nCnt)
@@ -319,16 +320,14 @@ Partial Public Class CNeuralNetwork : Implements Runtime.Serialization.ISerializ
             Next
 
             fDeviation = fTarget - RunNetwork(afInput)
+            afDeviation(nCnt) = fDeviation
             fAvgError = fAvgError + fDeviation
         Next
 
         fAvgError = fAvgError / nNumRecs
 
         For nCnt = 0 To nNumRecs - 1
-            For nCnt2 = 0 To mnNumInputs - 1
-                afInput(nCnt2) = afDataSet(nCnt, nCnt2)
-            Next
-            fSumSquares = fSumSquares + (afTarget(nCnt) - RunNetwork(afInput) - fAvgError) ^ 2
+            fSumSquares = fSumSquares + (afDeviation(nCnt) - fAvgError) ^ 2
         Next
 
         If nNumRecs > 1 Then

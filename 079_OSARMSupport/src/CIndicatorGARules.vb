@@ -245,11 +245,6 @@ Public Class CIndicatorGARules
             ' through dCacheModifiedDate.
             oBlock = OSUtility.modUtilityMain.goGlobals.Utility.GASignals(sBlockUniqueName, sStrategyFileNameWithoutPath, dCacheModifiedDate)
             If oBlock Is Nothing OrElse dModifiedDate <> dCacheModifiedDate Then
-                ' Releases the block this instance held before it is replaced.
-                If Not moGABlock Is Nothing Then
-                    moGABlock = Nothing
-                End If
-
                 moGABlock = New OSVotingEngine.CBlockGASignals
                 moGABlock.UniqueID = sBlockUniqueName
                 moGABlock.LoadSettings(sStrategyFileName, "", "", "")

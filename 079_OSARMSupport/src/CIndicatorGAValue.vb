@@ -257,9 +257,6 @@ Public Class CIndicatorGAValue
                     Return False
                 End If
                 'The block does not exist or does not mach the loaded strategy file date, reload it
-                If moGABlock IsNot Nothing Then
-                    moGABlock = Nothing
-                End If
                 moGABlock = New CBlockGASignals
 
                 moGABlock.UniqueID = sGASignalsName
@@ -276,12 +273,6 @@ Public Class CIndicatorGAValue
                                       sStrategy, dtStorageModifyDate, dtStorageModifyDateCache)
 
             End If
-
-            'Set the statistic and calculation from the indicator parameters
-            SyncLock moGABlock
-                moGABlock.Statistic = CInt(Me.ParameterValue(0))
-                moGABlock.Calculation = CInt(Me.ParameterValue(1))
-            End SyncLock
 
         Finally
             ' Released on every exit, including the early Return False.

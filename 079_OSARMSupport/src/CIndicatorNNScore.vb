@@ -218,9 +218,6 @@ Public Class CIndicatorNNScore
                     Return False
                 End If
                 'The block does not exist or does not mach the loaded strategy file date, reload it
-                If moNNBlock IsNot Nothing Then
-                    moNNBlock = Nothing
-                End If
                 moNNBlock = New OSVotingEngine.CBlockScoring
 
                 moNNBlock.UniqueID = sNNScoreName

@@ -18,7 +18,6 @@ Public Class CCustomGroup
     Public Const EventsId As String = "1BE43E93-60A4-4B6B-A183-45B9127A16BD"
 #End Region
 
-    Private msPath As String
     Private msSymbol As String
     Private msName As String
     Private msFileName As String
@@ -32,7 +31,6 @@ Public Class CCustomGroup
 
         Try
 
-            msPath = sPath
             msSymbol = sSymbol
             msName = sName
             ' The file name is derived here and kept. Symbol and name must not change later

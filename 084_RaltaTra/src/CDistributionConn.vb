@@ -1299,12 +1299,12 @@ Public Class CDistributionConn
         ' state argument. Only one download can be in progress at a time, and
         ' BeginDownloadQuoteFiles aborts any earlier one before replacing these fields.
         Try
-            DownloadQuoteFilesInternal(mnDownloadTimeout, moDownloadResult)
+            DownloadQuoteFilesInternal(mnDownloadTimeout, oResult)
         Catch oE As Threading.ThreadAbortException
-            moDownloadResult.Exception = New CNSException(enuNSError.enuUserAbort)
-            moDownloadResult.SignalCompletion()
+            oResult.Exception = New CNSException(enuNSError.enuUserAbort)
+            oResult.SignalCompletion()
         Catch e As System.Exception
-            moDownloadResult.Exception = e
+            oResult.Exception = e
         End Try
         oResult.InvokeCallback()
         oResult.SignalCompletion()

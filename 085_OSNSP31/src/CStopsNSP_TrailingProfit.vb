@@ -611,7 +611,6 @@ Public Class CStopsNSP_TrailingProfit
             ' Prepare for stop analysis
             lStopExit = 0
 
-            ' Return if time limit is up
             If mafParamValue(3) > 0 Then
                 ' A trade that outlasts the limit is drawn only up to the capped bar.
                 If lEndRec > lStartExit + mafParamValue(3) Then lEndRec = lStartExit + CInt(mafParamValue(3))

@@ -274,12 +274,7 @@ Public MustInherit Class CGraphBase
                     dX1 = fPrjX1
                     dY1 = fPrjY1
 
-                Case enuGraphType.enuGraphTypeRay
-                    ' X2 -> We're interested in the leftmost screen coordinate of the line segment + the part of the line that is displayed on screen
-                    dX1 = fPrjX1
-                    dY1 = fPrjY1
-
-                Case enuGraphType.enuGraphTypeSupport
+                Case enuGraphType.enuGraphTypeRay, enuGraphType.enuGraphTypeSupport
                     ' X2 -> We're interested in the leftmost screen coordinate of the line segment + the part of the line that is displayed on screen
                     dX1 = fPrjX1
                     dY1 = fPrjY1
