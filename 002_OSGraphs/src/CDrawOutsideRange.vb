@@ -902,10 +902,10 @@ Public Class CDrawOutsideRange
             ' that form reports changed settings.
             Using frm As New frmTrendLineSet
 
-            frm.Initialize(Me, moPCD)
-            frm.Text = EldeLin.modLocalize.TL("Outside Range Settings")
-            frm.ShowDialog()
-            DoSettings = frm.SettingsChanged
+                frm.Initialize(Me, moPCD)
+                frm.Text = EldeLin.modLocalize.TL("Outside Range Settings")
+                frm.ShowDialog()
+                DoSettings = frm.SettingsChanged
             End Using
 
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), e)

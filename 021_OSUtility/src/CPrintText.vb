@@ -76,36 +76,36 @@ Public Class CPrintText
             Dim oPrintDocument As New System.Drawing.Printing.PrintDocument
             Try
 
-            ' Neither title may be Nothing, because Trim would throw.
-            msTitleLeft = sTitleLeft.Trim
-            msTitleRight = sTitleRight.Trim
+                ' Neither title may be Nothing, because Trim would throw.
+                msTitleLeft = sTitleLeft.Trim
+                msTitleRight = sTitleRight.Trim
 
-            ' The untrimmed left title is the name shown for the job.
-            oPrintDocument.DocumentName = sTitleLeft
-            oPrintDocument.DefaultPageSettings = oPageSettings
+                ' The untrimmed left title is the name shown for the job.
+                oPrintDocument.DocumentName = sTitleLeft
+                oPrintDocument.DefaultPageSettings = oPageSettings
 
-            oPrintDialog.Document = oPrintDocument
+                oPrintDialog.Document = oPrintDocument
 
-            ' If the dialog is cancelled, nothing prints and the page state is not reset.
-            If oPrintDialog.ShowDialog = Windows.Forms.DialogResult.OK Then
+                ' If the dialog is cancelled, nothing prints and the page state is not reset.
+                If oPrintDialog.ShowDialog = Windows.Forms.DialogResult.OK Then
 
-                ' Splits only on CR+LF. A bare LF stays inside one line.
-                masLines = Split(sText, vbCrLf)
-                mnPageNumber = 1
-                mnLine = 0
-                mdDate = Now
-                AddHandler oPrintDocument.PrintPage, AddressOf PrintPageHandler
-                Try
-                    oPrintDocument.Print()
-                Finally
-                    ' The handler is attached only for this one Print call.
-                    RemoveHandler oPrintDocument.PrintPage, AddressOf PrintPageHandler
-                End Try
-            End If
+                    ' Splits only on CR+LF. A bare LF stays inside one line.
+                    masLines = Split(sText, vbCrLf)
+                    mnPageNumber = 1
+                    mnLine = 0
+                    mdDate = Now
+                    AddHandler oPrintDocument.PrintPage, AddressOf PrintPageHandler
+                    Try
+                        oPrintDocument.Print()
+                    Finally
+                        ' The handler is attached only for this one Print call.
+                        RemoveHandler oPrintDocument.PrintPage, AddressOf PrintPageHandler
+                    End Try
+                End If
 
             Finally
-            oPrintDialog.Dispose()
-            oPrintDocument.Dispose()
+                oPrintDialog.Dispose()
+                oPrintDocument.Dispose()
             End Try
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeMessage)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeMessage, False)

@@ -54,23 +54,23 @@ Partial Public Class CProfile
         sSQL = "SELECT * From [Columns] WHERE [Class]=0"
         rsTemp = Nothing
         Try
-        rsTemp = goGlobals.gdbProfile.OpenRecordset(sSQL)
+            rsTemp = goGlobals.gdbProfile.OpenRecordset(sSQL)
 
-        Do While rsTemp.EOF = False
-            If (masIndicatorColumns.Length <= i) Then
-                ReDim Preserve masIndicatorColumns(masIndicatorColumns.Length + 8)
-                ' The settings array is sized from the column array after that array has grown, so
-                ' it is always the longer one. Example with 10 rows: columns grows to 9 and then
-                ' 18 entries, settings to 18 and then 27. The trim below cuts both to 10.
-                ReDim Preserve masIndicatorColumnsSettings(masIndicatorColumns.Length + 8)
-            End If
+            Do While rsTemp.EOF = False
+                If (masIndicatorColumns.Length <= i) Then
+                    ReDim Preserve masIndicatorColumns(masIndicatorColumns.Length + 8)
+                    ' The settings array is sized from the column array after that array has grown, so
+                    ' it is always the longer one. Example with 10 rows: columns grows to 9 and then
+                    ' 18 entries, settings to 18 and then 27. The trim below cuts both to 10.
+                    ReDim Preserve masIndicatorColumnsSettings(masIndicatorColumns.Length + 8)
+                End If
 
-            masIndicatorColumns(i) = CStr(rsTemp.Fields("ColName").Value)
-            masIndicatorColumnsSettings(i) = CStr(rsTemp.Fields("Memo").Value)
+                masIndicatorColumns(i) = CStr(rsTemp.Fields("ColName").Value)
+                masIndicatorColumnsSettings(i) = CStr(rsTemp.Fields("Memo").Value)
 
-            i += 1
-            rsTemp.MoveNext()
-        Loop
+                i += 1
+                rsTemp.MoveNext()
+            Loop
         Catch
             masIndicatorColumns = Nothing
             masIndicatorColumnsSettings = Nothing
@@ -115,21 +115,21 @@ Partial Public Class CProfile
             End If
 
             Try
-            Do While (rsTemp.EOF = False)
-                'if array is full, Redim Preserve it with room for more elements.
-                If asFields.Length <= i Then
-                    ' This grows the arrays the same way as LoadIndicatorColumnsVT: asSettings is
-                    ' sized from the already-grown asFields, and both are trimmed to i after the
-                    ' loop.
-                    ReDim Preserve asFields(asFields.Length + 8)
-                    ReDim Preserve asSettings(asFields.Length + 8)
-                End If
-                asFields(i) = CStr(rsTemp.Fields("Field").Value)
-                asSettings(i) = CStr(rsTemp.Fields("Memo").Value)
+                Do While (rsTemp.EOF = False)
+                    'if array is full, Redim Preserve it with room for more elements.
+                    If asFields.Length <= i Then
+                        ' This grows the arrays the same way as LoadIndicatorColumnsVT: asSettings is
+                        ' sized from the already-grown asFields, and both are trimmed to i after the
+                        ' loop.
+                        ReDim Preserve asFields(asFields.Length + 8)
+                        ReDim Preserve asSettings(asFields.Length + 8)
+                    End If
+                    asFields(i) = CStr(rsTemp.Fields("Field").Value)
+                    asSettings(i) = CStr(rsTemp.Fields("Memo").Value)
 
-                i = i + 1
-                rsTemp.MoveNext()
-            Loop
+                    i = i + 1
+                    rsTemp.MoveNext()
+                Loop
             Finally
                 rsTemp.Close()
             End Try
@@ -167,26 +167,26 @@ Partial Public Class CProfile
             ' first and returns with MoveFirst below. An empty result makes MoveLast raise an
             ' error, so that case ends in the catch block instead of giving a count of 0 here.
             Try
-            rsTemp.MoveLast(0)
-            nCount = rsTemp.RecordCount
+                rsTemp.MoveLast(0)
+                nCount = rsTemp.RecordCount
 
-            ' Keys restart at 0 on every call, so a list passed in must be empty. SortedList.Add
-            ' rejects a duplicate key, and setting Capacity below the current Count throws.
-            If nCount > 0 Then
-                If aoNames Is Nothing Then
-                    aoNames = New SortedList(nCount)
-                Else
-                    aoNames.Capacity = nCount
+                ' Keys restart at 0 on every call, so a list passed in must be empty. SortedList.Add
+                ' rejects a duplicate key, and setting Capacity below the current Count throws.
+                If nCount > 0 Then
+                    If aoNames Is Nothing Then
+                        aoNames = New SortedList(nCount)
+                    Else
+                        aoNames.Capacity = nCount
+                    End If
                 End If
-            End If
 
-            rsTemp.MoveFirst()
-            Do While rsTemp.EOF = False
-                ' Names are upper-cased, and their integer keys keep them in recordset order.
-                aoNames.Add(i, CStr(rsTemp.Fields("Column").Value).ToUpper)
-                i += 1
-                rsTemp.MoveNext()
-            Loop
+                rsTemp.MoveFirst()
+                Do While rsTemp.EOF = False
+                    ' Names are upper-cased, and their integer keys keep them in recordset order.
+                    aoNames.Add(i, CStr(rsTemp.Fields("Column").Value).ToUpper)
+                    i += 1
+                    rsTemp.MoveNext()
+                Loop
             Finally
                 rsTemp.Close()
             End Try
@@ -444,11 +444,11 @@ Partial Public Class CProfile
             End If
 
             Try
-            Do While rsIndicators.EOF = False
-                aoColIndicatorNames.Add(i, CStr(rsIndicators.Fields("Column").Value).ToUpper)
-                i += 1
-                rsIndicators.MoveNext()
-            Loop
+                Do While rsIndicators.EOF = False
+                    aoColIndicatorNames.Add(i, CStr(rsIndicators.Fields("Column").Value).ToUpper)
+                    i += 1
+                    rsIndicators.MoveNext()
+                Loop
 
             Finally
                 rsIndicators.Close()

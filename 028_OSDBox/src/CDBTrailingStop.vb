@@ -210,117 +210,117 @@ Public Class CDBTrailingStop
 
         ' Entries on bar 0 are skipped, matching CalculateExit, which gives no stop there.
         Do While bFound
-          If lEntry > 0 Then
-            ' ****************************************************
-            ' Get the current fStopValue
-            ' ****************************************************
-            fStopValue = GetStop(oDP, bLong, lEntry)
+            If lEntry > 0 Then
+                ' ****************************************************
+                ' Get the current fStopValue
+                ' ****************************************************
+                fStopValue = GetStop(oDP, bLong, lEntry)
 
-            ' ****************************************************
-            ' Connect the first fStopValue 
-            ' ****************************************************
-            lPrevPlotBar = lEntry
+                ' ****************************************************
+                ' Connect the first fStopValue 
+                ' ****************************************************
+                lPrevPlotBar = lEntry
 
-            ' ****************************************************
-            ' Plot out the stop
-            ' ****************************************************
-            For x = lEntry To lExit
+                ' ****************************************************
+                ' Plot out the stop
+                ' ****************************************************
+                For x = lEntry To lExit
 
-                ' ************************************************
-                ' Set the current stops
-                ' ************************************************
-                fPrevStopValue = fStopValue
-                ' At x = lEntry this equals the value taken before the loop, so the first bar
-                ' never registers a change.
-                fStopValue = GetStop(oDP, bLong, x)
+                    ' ************************************************
+                    ' Set the current stops
+                    ' ************************************************
+                    fPrevStopValue = fStopValue
+                    ' At x = lEntry this equals the value taken before the loop, so the first bar
+                    ' never registers a change.
+                    fStopValue = GetStop(oDP, bLong, x)
 
-                ' ************************************************
-                ' See if the stop has changed
-                ' ************************************************
-                If (fPrevStopValue <> fStopValue) Then
+                    ' ************************************************
+                    ' See if the stop has changed
+                    ' ************************************************
+                    If (fPrevStopValue <> fStopValue) Then
 
-                    ' ********************************************
-                    ' The stop changed do the plot it there was a
-                    ' change
-                    ' ********************************************
-                    If (x <> lExit) Then
+                        ' ********************************************
+                        ' The stop changed do the plot it there was a
+                        ' change
+                        ' ********************************************
+                        If (x <> lExit) Then
 
-                        ' ****************************************
-                        ' Plot the current fStopValue
-                        ' ****************************************
-                        oPlot.PlotPriceLine( _
-                            lPrevPlotBar, fPrevStopValue, x, fPrevStopValue, _
-                            manLineColor(0), manLineStyle(0), manLineWidth(0))
-
-                        ' ****************************************
-                        ' Plot the Stop Line
-                        ' ****************************************
-                        oPlot.PlotPriceLine( _
-                            x, fPrevStopValue, x, fStopValue, _
-                            manLineColor(1), manLineStyle(1), manLineWidth(1))
-
-                        lPrevPlotBar = x
-                        fPrevStopValue = fStopValue
-
-                    Else
-
-                        ' ****************************************
-                        ' Plot the current stop
-                        ' ****************************************
-                        If lEntry <> x - 1 Then
-                            ' A change on the exit bar is drawn one bar early. The old level runs
-                            ' to x - 1 and the step sits at x - 1, leaving the new level a one-bar
-                            ' segment up to the exit. When the trade began on the previous bar
-                            ' this part is skipped, and only that last segment shows.
+                            ' ****************************************
+                            ' Plot the current fStopValue
+                            ' ****************************************
                             oPlot.PlotPriceLine( _
-                                lPrevPlotBar, _
-                                fPrevStopValue, _
+                                lPrevPlotBar, fPrevStopValue, x, fPrevStopValue, _
+                                manLineColor(0), manLineStyle(0), manLineWidth(0))
+
+                            ' ****************************************
+                            ' Plot the Stop Line
+                            ' ****************************************
+                            oPlot.PlotPriceLine( _
+                                x, fPrevStopValue, x, fStopValue, _
+                                manLineColor(1), manLineStyle(1), manLineWidth(1))
+
+                            lPrevPlotBar = x
+                            fPrevStopValue = fStopValue
+
+                        Else
+
+                            ' ****************************************
+                            ' Plot the current stop
+                            ' ****************************************
+                            If lEntry <> x - 1 Then
+                                ' A change on the exit bar is drawn one bar early. The old level runs
+                                ' to x - 1 and the step sits at x - 1, leaving the new level a one-bar
+                                ' segment up to the exit. When the trade began on the previous bar
+                                ' this part is skipped, and only that last segment shows.
+                                oPlot.PlotPriceLine( _
+                                    lPrevPlotBar, _
+                                    fPrevStopValue, _
+                                    x - 1, _
+                                    fPrevStopValue, _
+                                    manLineColor(0), _
+                                    manLineStyle(0), _
+                                    manLineWidth(0))
+
+                                oPlot.PlotPriceLine( _
+                                    x - 1, _
+                                    fPrevStopValue, _
+                                    x - 1, _
+                                    fStopValue, _
+                                    manLineColor(1), _
+                                    manLineStyle(1), _
+                                    manLineWidth(1))
+                            End If
+
+                            ' ****************************************
+                            ' Plot the Stop Line
+                            ' ****************************************
+                            oPlot.PlotPriceLine( _
                                 x - 1, _
-                                fPrevStopValue, _
+                                fStopValue, _
+                                x, _
+                                fStopValue, _
                                 manLineColor(0), _
                                 manLineStyle(0), _
                                 manLineWidth(0))
-
-                            oPlot.PlotPriceLine( _
-                                x - 1, _
-                                fPrevStopValue, _
-                                x - 1, _
-                                fStopValue, _
-                                manLineColor(1), _
-                                manLineStyle(1), _
-                                manLineWidth(1))
                         End If
 
-                        ' ****************************************
-                        ' Plot the Stop Line
-                        ' ****************************************
-                        oPlot.PlotPriceLine( _
-                            x - 1, _
-                            fStopValue, _
-                            x, _
-                            fStopValue, _
-                            manLineColor(0), _
-                            manLineStyle(0), _
-                            manLineWidth(0))
                     End If
+                Next
+
+                ' ****************************************************
+                ' Plot the exit
+                ' ****************************************************
+                If fPrevStopValue = fStopValue Then
+                    ' This is drawn only when the level held on the exit bar, because a change there
+                    ' was already drawn in full inside the loop.
+                    oPlot.PlotPriceLine(
+                        lPrevPlotBar, fStopValue, lExit, fStopValue, _
+                        manLineColor(0), manLineStyle(0), manLineWidth(0))
 
                 End If
-            Next
 
-            ' ****************************************************
-            ' Plot the exit
-            ' ****************************************************
-            If fPrevStopValue = fStopValue Then
-                ' This is drawn only when the level held on the exit bar, because a change there
-                ' was already drawn in full inside the loop.
-                oPlot.PlotPriceLine(
-                    lPrevPlotBar, fStopValue, lExit, fStopValue, _
-                    manLineColor(0), manLineStyle(0), manLineWidth(0))
 
             End If
-
-
-          End If
 
             ' ****************************************************
             ' Get the next entry/exit

@@ -386,34 +386,34 @@ Partial Public Class CGeneticAlgorithm
         osConn.Open()
         Try
 
-        sTable = sUniqueID & If(bLong, LONG_INFO_TABLE, SHORT_INFO_TABLE)
-        ' Only the first iteration row of each training run is read, giving one row per trained
-        ' date.
-        sSQL = "SELECT * FROM [" & sTable & "] WHERE Iteration = 1"
-        If mbDynamic Then sSQL &= " ORDER BY Date ASC"
-        oDT = osConn.GetDataTable(sSQL, sTable)
+            sTable = sUniqueID & If(bLong, LONG_INFO_TABLE, SHORT_INFO_TABLE)
+            ' Only the first iteration row of each training run is read, giving one row per trained
+            ' date.
+            sSQL = "SELECT * FROM [" & sTable & "] WHERE Iteration = 1"
+            If mbDynamic Then sSQL &= " ORDER BY Date ASC"
+            oDT = osConn.GetDataTable(sSQL, sTable)
 
-        If oDT Is Nothing Then Exit Sub
+            If oDT Is Nothing Then Exit Sub
 
-        For i = 0 To oDT.Rows.Count - 1
-            dDate = CDate(oDT.Rows(i)("Date"))
-            ' lOldSize starts at 0, so anything already in adDates is overwritten from the front.
-            ' The callers here pass Nothing.
-            If adDates Is Nothing OrElse Array.IndexOf(adDates, dDate) < 0 Then
-                ReDim Preserve adDates(lOldSize)
+            For i = 0 To oDT.Rows.Count - 1
+                dDate = CDate(oDT.Rows(i)("Date"))
+                ' lOldSize starts at 0, so anything already in adDates is overwritten from the front.
+                ' The callers here pass Nothing.
+                If adDates Is Nothing OrElse Array.IndexOf(adDates, dDate) < 0 Then
+                    ReDim Preserve adDates(lOldSize)
 
-                adDates(lOldSize) = dDate
-                lOldSize += 1
-            End If
-        Next
+                    adDates(lOldSize) = dDate
+                    lOldSize += 1
+                End If
+            Next
 
-        oDT.Dispose()
-        oDT = Nothing
+            oDT.Dispose()
+            oDT = Nothing
 
         Finally
-        osConn.Close()
-        osConn.Dispose()
-        osConn = Nothing
+            osConn.Close()
+            osConn.Dispose()
+            osConn = Nothing
         End Try
     End Sub
 
@@ -541,23 +541,23 @@ Partial Public Class CGeneticAlgorithm
             Dim i As Integer = 2
 
             Using osConn As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & msPath)
-            With osConn
-                .Open()
-                ' The unsuffixed table is the first block; continuations are numbered from 2.
-                If .TableExists(msName & DATA_TABLE) Then .ExecuteNonQuery("DROP TABLE [" & msName & "_Data]")
+                With osConn
+                    .Open()
+                    ' The unsuffixed table is the first block; continuations are numbered from 2.
+                    If .TableExists(msName & DATA_TABLE) Then .ExecuteNonQuery("DROP TABLE [" & msName & "_Data]")
 
-                ' Stops at the first missing number, so a gap in the numbering leaves later tables
-                ' in place.
-                Do While .TableExists(msName & DATA_TABLE & i.ToString)
-                    .ExecuteNonQuery("DROP TABLE [" & msName & DATA_TABLE & i.ToString & "]")
-                    i += 1
-                Loop
-                If .TableExists(msName & SYMBOLS_TABLE) Then .ExecuteNonQuery("DROP TABLE [" & msName & "_Symbols]")
-                If .TableExists(msName & GROUPS_TABLE) Then .ExecuteNonQuery("DROP TABLE [" & msName & "_Groups]")
+                    ' Stops at the first missing number, so a gap in the numbering leaves later tables
+                    ' in place.
+                    Do While .TableExists(msName & DATA_TABLE & i.ToString)
+                        .ExecuteNonQuery("DROP TABLE [" & msName & DATA_TABLE & i.ToString & "]")
+                        i += 1
+                    Loop
+                    If .TableExists(msName & SYMBOLS_TABLE) Then .ExecuteNonQuery("DROP TABLE [" & msName & "_Symbols]")
+                    If .TableExists(msName & GROUPS_TABLE) Then .ExecuteNonQuery("DROP TABLE [" & msName & "_Groups]")
 
-                .Close()
-                .Dispose()
-            End With
+                    .Close()
+                    .Dispose()
+                End With
             End Using
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
@@ -628,12 +628,12 @@ Partial Public Class CGeneticAlgorithm
         Try
             Using osConn As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & msPath)
 
-            With osConn
-                .Open()
-                DeleteRulesTable(osConn, bLong, bWipeDeletedInputFlag, bWipeMarkedRules)
-                .Close()
-                .Dispose()
-            End With
+                With osConn
+                    .Open()
+                    DeleteRulesTable(osConn, bLong, bWipeDeletedInputFlag, bWipeMarkedRules)
+                    .Close()
+                    .Dispose()
+                End With
             End Using
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)

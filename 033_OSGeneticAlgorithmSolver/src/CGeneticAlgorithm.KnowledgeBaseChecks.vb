@@ -40,43 +40,43 @@ Partial Public Class CGeneticAlgorithm
             oConn = New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & msPath)
             Try
 
-            oConn.Open()
+                oConn.Open()
 
-            'Build table name
-            sTable = msName & If(bLong, LONG_DISABLEDGENES_TABLE, SHORT_DISABLEDGENES_TABLE)
+                'Build table name
+                sTable = msName & If(bLong, LONG_DISABLEDGENES_TABLE, SHORT_DISABLEDGENES_TABLE)
 
-            'Create table
-            CreateDisabledGenesTable(bLong)
+                'Create table
+                CreateDisabledGenesTable(bLong)
 
-            'Insert records
-            If anDisabled IsNot Nothing AndAlso anDisabled.Length > 0 Then
+                'Insert records
+                If anDisabled IsNot Nothing AndAlso anDisabled.Length > 0 Then
 
-                nSize = atGenes.Length - 1
-                ' The loop starts at 1, so atGenes(0) is never written.
-                For i = 1 To nSize
+                    nSize = atGenes.Length - 1
+                    ' The loop starts at 1, so atGenes(0) is never written.
+                    For i = 1 To nSize
 
 
-                    nGene = atGenes(i).nNumber
+                        nGene = atGenes(i).nNumber
 
-                    sValue = NumericToUS(nGene) & ","
-                    ' Every gene gets a row. The flag is True only when its Number appears in
-                    ' anDisabled.
-                    sValue &= If(anDisabled.Contains(nGene), "True", "False")
+                        sValue = NumericToUS(nGene) & ","
+                        ' Every gene gets a row. The flag is True only when its Number appears in
+                        ' anDisabled.
+                        sValue &= If(anDisabled.Contains(nGene), "True", "False")
 
-                    ' There is no column list, so the values must follow the table's column order:
-                    ' gene number, then the disabled flag.
-                    sSQL = "INSERT INTO [" & sTable & "] VALUES(" & sValue & ")"
+                        ' There is no column list, so the values must follow the table's column order:
+                        ' gene number, then the disabled flag.
+                        sSQL = "INSERT INTO [" & sTable & "] VALUES(" & sValue & ")"
 
-                    oConn.ExecuteNonQuery(sSQL)
+                        oConn.ExecuteNonQuery(sSQL)
 
-                Next
+                    Next
 
-            End If
+                End If
 
-            'Close connection
-            oConn.Close()
-            oConn.Dispose()
-            oConn = Nothing
+                'Close connection
+                oConn.Close()
+                oConn.Dispose()
+                oConn = Nothing
 
             Finally
                 If Not oConn Is Nothing Then

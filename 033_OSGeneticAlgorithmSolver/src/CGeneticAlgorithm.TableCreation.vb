@@ -156,35 +156,35 @@ Partial Public Class CGeneticAlgorithm
 
             adoDatabase.Open()
             Try
-            adoDatabase.ExecuteNonQuery(strSQL)
-
-            ' create additional tables if necessary for > 220 genes
-            nTable = 2
-            ' Table k is needed only while genes remain past (k - 1) * 220. For 440 genes the loop
-            ' builds _Data2 for genes 221–440, then stops at k = 3 because 440 > 440 is false.
-            ' With 220 or fewer genes, including zero, it builds no overflow table.
-            Do While (nNumGenes > (nTable - 1) * MAX_GENES_PER_TABLE)
-                strSQL = "CREATE TABLE [" & msName & DATA_TABLE & nTable.ToString & "] "
-                ' An overflow table has only Rec plus its genes, so its rows pair with the base
-                ' table through the shared Rec key.
-                strSQL = strSQL & "([Rec]                  INT Not NULL, "
-
-                ' Gene numbers continue from the previous table instead of restarting at 1.
-                ' Readers must use the same numbering to find a gene's table and column.
-                For i = ((nTable - 1) * MAX_GENES_PER_TABLE) + 1 To System.Math.Min(nNumGenes, nTable * MAX_GENES_PER_TABLE)
-                    strSQL = strSQL & "[Gene" & i & "] SINGLE Not NULL, "
-                Next
-
-                strSQL = strSQL & "Primary Key ([Rec]))"
-
                 adoDatabase.ExecuteNonQuery(strSQL)
 
-                nTable += 1
-            Loop
+                ' create additional tables if necessary for > 220 genes
+                nTable = 2
+                ' Table k is needed only while genes remain past (k - 1) * 220. For 440 genes the loop
+                ' builds _Data2 for genes 221–440, then stops at k = 3 because 440 > 440 is false.
+                ' With 220 or fewer genes, including zero, it builds no overflow table.
+                Do While (nNumGenes > (nTable - 1) * MAX_GENES_PER_TABLE)
+                    strSQL = "CREATE TABLE [" & msName & DATA_TABLE & nTable.ToString & "] "
+                    ' An overflow table has only Rec plus its genes, so its rows pair with the base
+                    ' table through the shared Rec key.
+                    strSQL = strSQL & "([Rec]                  INT Not NULL, "
 
-            adoDatabase.Close()
+                    ' Gene numbers continue from the previous table instead of restarting at 1.
+                    ' Readers must use the same numbering to find a gene's table and column.
+                    For i = ((nTable - 1) * MAX_GENES_PER_TABLE) + 1 To System.Math.Min(nNumGenes, nTable * MAX_GENES_PER_TABLE)
+                        strSQL = strSQL & "[Gene" & i & "] SINGLE Not NULL, "
+                    Next
+
+                    strSQL = strSQL & "Primary Key ([Rec]))"
+
+                    adoDatabase.ExecuteNonQuery(strSQL)
+
+                    nTable += 1
+                Loop
+
+                adoDatabase.Close()
             Finally
-            adoDatabase.Dispose()
+                adoDatabase.Dispose()
             End Try
 
             ' Symbols and groups tables are created only after every data table exists. A failure

@@ -105,15 +105,15 @@ Partial Friend Class frmSymbolReport
                If StrComp(sSymbol, msCurrentSymbol, CompareMethod.Text) <> 0 Then
                    goMouse.Busy()
                    Try
-                   Select Case mnReportType
-                       Case enuReportTypes.enuSymbolPerformanceDetail
-                           crvReport.ReportSource = moPerfDetail.GetSymbolReport(sSymbol)
-                       Case enuReportTypes.enuSymbolPerformanceSummary
-                           crvReport.ReportSource = moPerfSummary.GetSymbolReport(sSymbol)
-                   End Select
-                   ' Recorded only after the report is assigned, so if building it throws, the
-                   ' same symbol is tried again on the next selection.
-                   msCurrentSymbol = sSymbol
+                       Select Case mnReportType
+                           Case enuReportTypes.enuSymbolPerformanceDetail
+                               crvReport.ReportSource = moPerfDetail.GetSymbolReport(sSymbol)
+                           Case enuReportTypes.enuSymbolPerformanceSummary
+                               crvReport.ReportSource = moPerfSummary.GetSymbolReport(sSymbol)
+                       End Select
+                       ' Recorded only after the report is assigned, so if building it throws, the
+                       ' same symbol is tried again on the next selection.
+                       msCurrentSymbol = sSymbol
                    Finally
                        goMouse.Done()
                    End Try

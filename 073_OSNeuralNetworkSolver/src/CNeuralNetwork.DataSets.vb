@@ -275,24 +275,24 @@ Partial Public Class CNeuralNetwork
             oConn.Open()
             Try
 
-99:         sTable = sUniqueID & IIf(bLong, LONG_DATA_TABLE, SHORT_DATA_TABLE)
-100:        bExists = oConn.TableExists(sTable)
+99:             sTable = sUniqueID & IIf(bLong, LONG_DATA_TABLE, SHORT_DATA_TABLE)
+100:            bExists = oConn.TableExists(sTable)
 
-101:        If bExists = True Then
-102:            sSQL = "SELECT * FROM [" & sTable & "]" & AddWhereStatement(sSymbol, dStartDate, dEndDate, 0, True)
-                aoFields = oConn.GetDataTable(sSQL, sTable)
+101:            If bExists = True Then
+102:                sSQL = "SELECT * FROM [" & sTable & "]" & AddWhereStatement(sSymbol, dStartDate, dEndDate, 0, True)
+                    aoFields = oConn.GetDataTable(sSQL, sTable)
 
-                If aoFields Is Nothing Then
-                    lSize = 0
-                Else
-                    lSize = aoFields.Rows.Count
-                    aoFields.Dispose()
-                    aoFields = Nothing
+                    If aoFields Is Nothing Then
+                        lSize = 0
+                    Else
+                        lSize = aoFields.Rows.Count
+                        aoFields.Dispose()
+                        aoFields = Nothing
+                    End If
                 End If
-            End If
             Finally
-            oConn.Close()
-            oConn.Dispose()
+                oConn.Close()
+                oConn.Dispose()
             End Try
 
             ' When an exception is caught, the function falls through and returns 0.
@@ -380,46 +380,46 @@ Partial Public Class CNeuralNetwork
 100:        oConn.Open()
             Try
 
-101:        bExists = oConn.TableExists(sTable)
+101:            bExists = oConn.TableExists(sTable)
 
-102:        If bExists = False Then
-103:            lSize = 0
-            Else
+102:            If bExists = False Then
+103:                lSize = 0
+                Else
 
-105:            sSQL = "SELECT * FROM [" & sTable & "]" & AddWhereStatement(sSymbol, dStartDate, dEndDate, 0, True)
-                aoFields = oConn.GetDataTable(sSQL, sTable)
+105:                sSQL = "SELECT * FROM [" & sTable & "]" & AddWhereStatement(sSymbol, dStartDate, dEndDate, 0, True)
+                    aoFields = oConn.GetDataTable(sSQL, sTable)
 
-107:            If aoFields IsNot Nothing Then
+107:                If aoFields IsNot Nothing Then
 
-110:                lSize = aoFields.Rows.Count
-111:                ReDim afData(lSize - 1, nNumInputs - 1)
-112:                ReDim afTarget(lSize - 1)
-113:                ReDim anRec(lSize - 1)
-114:                ReDim adDates(lSize - 1)
-115:                ReDim asSymbol(lSize - 1)
+110:                    lSize = aoFields.Rows.Count
+111:                    ReDim afData(lSize - 1, nNumInputs - 1)
+112:                    ReDim afTarget(lSize - 1)
+113:                    ReDim anRec(lSize - 1)
+114:                    ReDim adDates(lSize - 1)
+115:                    ReDim asSymbol(lSize - 1)
 
-116:                For nRecord = 0 To lSize - 1
-                        anRec(nRecord) = aoFields.Rows(nRecord)("Rec")
-                        asSymbol(nRecord) = aoFields.Rows(nRecord)("Symbol")
-                        adDates(nRecord) = aoFields.Rows(nRecord)("Date")
-117:                    afTarget(nRecord) = aoFields.Rows(nRecord)("Target")
-118:                    For i = 1 To nNumInputs
-                            ' The table numbers its columns Input1..InputN, while the array starts
-                            ' at 0. A DBNull in any of these columns throws when it is converted.
-                            afData(nRecord, i - 1) = aoFields.Rows(nRecord)("Input" & i)
-                        Next i
-                    Next
+116:                    For nRecord = 0 To lSize - 1
+                            anRec(nRecord) = aoFields.Rows(nRecord)("Rec")
+                            asSymbol(nRecord) = aoFields.Rows(nRecord)("Symbol")
+                            adDates(nRecord) = aoFields.Rows(nRecord)("Date")
+117:                        afTarget(nRecord) = aoFields.Rows(nRecord)("Target")
+118:                        For i = 1 To nNumInputs
+                                ' The table numbers its columns Input1..InputN, while the array starts
+                                ' at 0. A DBNull in any of these columns throws when it is converted.
+                                afData(nRecord, i - 1) = aoFields.Rows(nRecord)("Input" & i)
+                            Next i
+                        Next
 
-                    aoFields.Dispose()
-                    aoFields = Nothing
+                        aoFields.Dispose()
+                        aoFields = Nothing
+                    End If
+
+
                 End If
 
-
-            End If
-
             Finally
-            oConn.Close()
-            oConn.Dispose()
+                oConn.Close()
+                oConn.Dispose()
             End Try
 
             Return lSize
@@ -452,50 +452,50 @@ Partial Public Class CNeuralNetwork
 105:    oConn.Open()
         Try
 
-        sTable = sUniqueID & IIf(bLong, LONG_DATA_TABLE, SHORT_DATA_TABLE)
-        Dim sWhere As String = AddWhereStatement(sSymbol, dStartDate, dEndDate, nIndividual, True)
-        sSQL = "SELECT " & sInput & ", " & sTarget & " FROM [" & sTable & "]" & sWhere
+            sTable = sUniqueID & IIf(bLong, LONG_DATA_TABLE, SHORT_DATA_TABLE)
+            Dim sWhere As String = AddWhereStatement(sSymbol, dStartDate, dEndDate, nIndividual, True)
+            sSQL = "SELECT " & sInput & ", " & sTarget & " FROM [" & sTable & "]" & sWhere
 
 
-        ' AddWhereStatement can return an empty string, so the keyword depends on whether a clause
-        ' already exists. Only rows with USE = 1 feed the grid, unlike in GetDataSet and
-        ' GetDataSetSize.
-        sSQL &= IIf(sWhere.Length = 0, " WHERE ", " AND ") & "USE = 1"
+            ' AddWhereStatement can return an empty string, so the keyword depends on whether a clause
+            ' already exists. Only rows with USE = 1 feed the grid, unlike in GetDataSet and
+            ' GetDataSetSize.
+            sSQL &= IIf(sWhere.Length = 0, " WHERE ", " AND ") & "USE = 1"
 
-        sSQL &= " ORDER BY " & sInput & " ASC"
+            sSQL &= " ORDER BY " & sInput & " ASC"
 
-        aoFields = oConn.GetDataTable(sSQL, sTable)
+            aoFields = oConn.GetDataTable(sSQL, sTable)
 
-        If aoFields IsNot Nothing Then
+            If aoFields IsNot Nothing Then
 
-            lSize = aoFields.Rows.Count
-            ReDim afData(lSize - 1)
-            ReDim afTarget(lSize - 1)
+                lSize = aoFields.Rows.Count
+                ReDim afData(lSize - 1)
+                ReDim afTarget(lSize - 1)
 
-            ' The function name doubles as the loop counter and the return value. After the loop
-            ' it equals lSize, so the function returns the number of rows read. With no rows, or
-            ' when GetDataTable returns Nothing, it returns 0.
-            For GetSortedData = 0 To lSize - 1
-106:            afTarget(GetSortedData) = aoFields.Rows(GetSortedData)(sTarget)
-                afData(GetSortedData) = aoFields.Rows(GetSortedData)(sInput)
-                ' Progress is raised every 250 rows. lSize is at least 1 inside the loop, so the
-                ' percentage never divides by zero.
-                If GetSortedData Mod 250 = 0 Then
-108:                RaiseEvent Message(sProgress, TL("%1%", Format$(GetSortedData / lSize * 100, "#.00")))
-                End If
-            Next GetSortedData
+                ' The function name doubles as the loop counter and the return value. After the loop
+                ' it equals lSize, so the function returns the number of rows read. With no rows, or
+                ' when GetDataTable returns Nothing, it returns 0.
+                For GetSortedData = 0 To lSize - 1
+106:                afTarget(GetSortedData) = aoFields.Rows(GetSortedData)(sTarget)
+                    afData(GetSortedData) = aoFields.Rows(GetSortedData)(sInput)
+                    ' Progress is raised every 250 rows. lSize is at least 1 inside the loop, so the
+                    ' percentage never divides by zero.
+                    If GetSortedData Mod 250 = 0 Then
+108:                    RaiseEvent Message(sProgress, TL("%1%", Format$(GetSortedData / lSize * 100, "#.00")))
+                    End If
+                Next GetSortedData
 
-            ' GRID_POINTS is 100, so the final message shows 100.00.
-            RaiseEvent Message(sProgress, TL("%1%", Format$(GRID_POINTS, "#.00")))
+                ' GRID_POINTS is 100, so the final message shows 100.00.
+                RaiseEvent Message(sProgress, TL("%1%", Format$(GRID_POINTS, "#.00")))
 
-            aoFields.Dispose()
-            aoFields = Nothing
+                aoFields.Dispose()
+                aoFields = Nothing
 
-        End If
+            End If
 
         Finally
-        oConn.Close()
-        oConn.Dispose()
+            oConn.Close()
+            oConn.Dispose()
         End Try
 
     End Function

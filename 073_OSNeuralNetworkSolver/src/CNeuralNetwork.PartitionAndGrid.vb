@@ -653,23 +653,23 @@ RepeatStep:
         sSQLStatement = sSQLStatement & " ORDER BY Target ASC"
 
         Try
-        tbTemp = db.GetDataTable(sSQLStatement, sDataTable)
+            tbTemp = db.GetDataTable(sSQLStatement, sDataTable)
 
-        If (Not (tbTemp Is Nothing)) Then
-            lNumValues = tbTemp.Rows.Count
-            ReDim afTarget(lNumValues - 1)
+            If (Not (tbTemp Is Nothing)) Then
+                lNumValues = tbTemp.Rows.Count
+                ReDim afTarget(lNumValues - 1)
 
-            For lPelatis = 0 To lNumValues - 1
-                afTarget(lPelatis) = tbTemp.Rows(lPelatis)("Target")
-            Next
+                For lPelatis = 0 To lNumValues - 1
+                    afTarget(lPelatis) = tbTemp.Rows(lPelatis)("Target")
+                Next
 
-            tbTemp.Dispose()
-            tbTemp = Nothing
-        End If
+                tbTemp.Dispose()
+                tbTemp = Nothing
+            End If
 
         Finally
-        db.Close()
-        db.Dispose()
+            db.Close()
+            db.Dispose()
         End Try
 
         Return lNumValues

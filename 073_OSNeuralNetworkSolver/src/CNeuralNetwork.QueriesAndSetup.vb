@@ -155,68 +155,68 @@ Partial Public Class CNeuralNetwork
         oConn.Open()
         Try
 
-        'Get our unique table name
-        If mbDataMining Then
-            sTableName = sUniqueID & CStr(IIf(bLong, "_Stats1-L", "_Stats1-S"))
-            sSelectSQL = "SELECT * FROM [" & sTableName & "] WHERE Bin = 1"
-        Else
-            sTableName = sUniqueID & CStr(IIf(bLong, LONG_INFO_TABLE, SHORT_INFO_TABLE))
-            sSelectSQL = "SELECT * FROM [" & sTableName & "] WHERE Epoch = 1"
-        End If
-        ' Sort clauses chain in the order Symbol, Date, Individual. The first clause present opens
-        ' ORDER BY and the later ones add commas. A global, dynamic, clustered run gives " ORDER
-        ' BY Date ASC, Individual ASC".
-        If Not mbGlobal Then sSelectSQL = sSelectSQL & " ORDER BY Symbol ASC"
-        If mbDynamic Then sSelectSQL = sSelectSQL & CStr(IIf(mbGlobal, " ORDER BY ", ", ")) & "Date ASC"
-        ' Individual opens ORDER BY only when neither the Symbol clause (added when not global)
-        ' nor the Date clause (added when dynamic) came before it.
-        If mbCluster Then sSelectSQL = sSelectSQL & CStr(IIf(mbGlobal And Not mbDynamic, " ORDER BY ", ", ")) & "Individual ASC"
+            'Get our unique table name
+            If mbDataMining Then
+                sTableName = sUniqueID & CStr(IIf(bLong, "_Stats1-L", "_Stats1-S"))
+                sSelectSQL = "SELECT * FROM [" & sTableName & "] WHERE Bin = 1"
+            Else
+                sTableName = sUniqueID & CStr(IIf(bLong, LONG_INFO_TABLE, SHORT_INFO_TABLE))
+                sSelectSQL = "SELECT * FROM [" & sTableName & "] WHERE Epoch = 1"
+            End If
+            ' Sort clauses chain in the order Symbol, Date, Individual. The first clause present opens
+            ' ORDER BY and the later ones add commas. A global, dynamic, clustered run gives " ORDER
+            ' BY Date ASC, Individual ASC".
+            If Not mbGlobal Then sSelectSQL = sSelectSQL & " ORDER BY Symbol ASC"
+            If mbDynamic Then sSelectSQL = sSelectSQL & CStr(IIf(mbGlobal, " ORDER BY ", ", ")) & "Date ASC"
+            ' Individual opens ORDER BY only when neither the Symbol clause (added when not global)
+            ' nor the Date clause (added when dynamic) came before it.
+            If mbCluster Then sSelectSQL = sSelectSQL & CStr(IIf(mbGlobal And Not mbDynamic, " ORDER BY ", ", ")) & "Individual ASC"
 
-        'Insert the SQL into our table
-        oInfoData = oConn.GetDataTable(sSelectSQL, sTableName)
-        If oInfoData Is Nothing Then Exit Sub
+            'Insert the SQL into our table
+            oInfoData = oConn.GetDataTable(sSelectSQL, sTableName)
+            If oInfoData Is Nothing Then Exit Sub
 
-        'Loop through each row
-        For nCount = 0 To oInfoData.Rows.Count - 1
-            'define key variables
-            Select Case nNetworkType
-                Case enuNetworkType.enuDate
-                    dDate = CDate(oInfoData.Rows(nCount)("Date"))
-                    'Do not duplicate entries.
-                    If adDates Is Nothing OrElse Array.IndexOf(adDates, dDate) < 0 Then
-                        ' nIndex starts at 0 on every call, so the ByRef arrays are expected to
-                        ' arrive as Nothing. Entries keep the query's row order, and repeats are
-                        ' dropped.
-                        ReDim Preserve adDates(nIndex)
-                        adDates(nIndex) = dDate
-                        nIndex += 1
-                    End If
+            'Loop through each row
+            For nCount = 0 To oInfoData.Rows.Count - 1
+                'define key variables
+                Select Case nNetworkType
+                    Case enuNetworkType.enuDate
+                        dDate = CDate(oInfoData.Rows(nCount)("Date"))
+                        'Do not duplicate entries.
+                        If adDates Is Nothing OrElse Array.IndexOf(adDates, dDate) < 0 Then
+                            ' nIndex starts at 0 on every call, so the ByRef arrays are expected to
+                            ' arrive as Nothing. Entries keep the query's row order, and repeats are
+                            ' dropped.
+                            ReDim Preserve adDates(nIndex)
+                            adDates(nIndex) = dDate
+                            nIndex += 1
+                        End If
 
-                Case enuNetworkType.enuSymbol
-                    sSymbol = CStr(oInfoData.Rows(nCount)("Symbol"))
-                    If asSymbols Is Nothing OrElse Array.IndexOf(asSymbols, sSymbol) < 0 Then
-                        ReDim Preserve asSymbols(nIndex)
-                        asSymbols(nIndex) = sSymbol
-                        nIndex += 1
-                    End If
+                    Case enuNetworkType.enuSymbol
+                        sSymbol = CStr(oInfoData.Rows(nCount)("Symbol"))
+                        If asSymbols Is Nothing OrElse Array.IndexOf(asSymbols, sSymbol) < 0 Then
+                            ReDim Preserve asSymbols(nIndex)
+                            asSymbols(nIndex) = sSymbol
+                            nIndex += 1
+                        End If
 
-                Case enuNetworkType.enuIndividual
-                    nIndividual = CInt(oInfoData.Rows(nCount)("Individual"))
-                    If anIndividuals Is Nothing OrElse Array.IndexOf(anIndividuals, nIndividual) < 0 Then
-                        ReDim Preserve anIndividuals(nIndex)
-                        anIndividuals(nIndex) = nIndividual
-                        nIndex += 1
-                    End If
+                    Case enuNetworkType.enuIndividual
+                        nIndividual = CInt(oInfoData.Rows(nCount)("Individual"))
+                        If anIndividuals Is Nothing OrElse Array.IndexOf(anIndividuals, nIndividual) < 0 Then
+                            ReDim Preserve anIndividuals(nIndex)
+                            anIndividuals(nIndex) = nIndividual
+                            nIndex += 1
+                        End If
 
-            End Select
-        Next nCount
+                End Select
+            Next nCount
 
-        'Dispose
-        oInfoData.Dispose()
-        oInfoData = Nothing
-        oConn.Close()
-        oConn.Dispose()
-        oConn = Nothing
+            'Dispose
+            oInfoData.Dispose()
+            oInfoData = Nothing
+            oConn.Close()
+            oConn.Dispose()
+            oConn = Nothing
 
         Finally
             If oConn IsNot Nothing Then

@@ -467,37 +467,37 @@ ExitSub:
 		oConn = New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & sPath)
 		oConn.Open()
 		Try
-		If bLong = True Then
-			sTable = sUniqueID & LONG_INFO_TABLE
-		Else
-			sTable = sUniqueID & SHORT_INFO_TABLE
-		End If
-        sSQL = "SELECT * FROM [" & sTable & "]"
-		sSQL = sSQL & AddWhereStatement(sSymbol, dTemp, dDate, nIndividual, False)
-		sSQL = sSQL & " ORDER BY Epoch ASC"
-		oTable = oConn.GetDataTable(sSQL, sTable)
-		' When the table is missing or has no rows, the ByRef outputs keep whatever values the
-		' caller passed in.
-		If oTable Is Nothing = False Then
-			If oTable.Rows.Count = 0 Then
-				bLong = False
+			If bLong = True Then
+				sTable = sUniqueID & LONG_INFO_TABLE
 			Else
-				' Rows are ordered by ascending epoch, so the outputs end up holding the last
-				' epoch's number and certainties.
-				For nCurrent = 0 To oTable.Rows.Count - 1
-					nCount = CInt(oTable.Rows(nCurrent).Item("Epoch"))
-					fCertainty = CSng(oTable.Rows(nCurrent).Item("Certainty"))
-					If mbValidation = True Then fValCertainty = CSng(oTable.Rows(nCurrent).Item("ValidationCertainty"))
-					If mbGeneralization = True Then fGenerCertainty = CSng(oTable.Rows(nCurrent).Item("GeneralizationCertainty"))
-				Next
+				sTable = sUniqueID & SHORT_INFO_TABLE
+			End If
+            sSQL = "SELECT * FROM [" & sTable & "]"
+			sSQL = sSQL & AddWhereStatement(sSymbol, dTemp, dDate, nIndividual, False)
+			sSQL = sSQL & " ORDER BY Epoch ASC"
+			oTable = oConn.GetDataTable(sSQL, sTable)
+			' When the table is missing or has no rows, the ByRef outputs keep whatever values the
+			' caller passed in.
+			If oTable Is Nothing = False Then
+				If oTable.Rows.Count = 0 Then
+					bLong = False
+				Else
+					' Rows are ordered by ascending epoch, so the outputs end up holding the last
+					' epoch's number and certainties.
+					For nCurrent = 0 To oTable.Rows.Count - 1
+						nCount = CInt(oTable.Rows(nCurrent).Item("Epoch"))
+						fCertainty = CSng(oTable.Rows(nCurrent).Item("Certainty"))
+						If mbValidation = True Then fValCertainty = CSng(oTable.Rows(nCurrent).Item("ValidationCertainty"))
+						If mbGeneralization = True Then fGenerCertainty = CSng(oTable.Rows(nCurrent).Item("GeneralizationCertainty"))
+					Next
+                End If
+                oTable.Dispose()
+                oTable = Nothing
             End If
-            oTable.Dispose()
-            oTable = Nothing
-        End If
         Finally
-        oConn.Close()
-        oConn.Dispose()
-        oConn = Nothing
+            oConn.Close()
+            oConn.Dispose()
+            oConn = Nothing
         End Try
 
     End Sub

@@ -285,10 +285,10 @@ Public Class CMZFixedLossStop
             If (nEntryBar > 0) AndAlso modGeneral.GetMZLevels(oDP, oIndicators, True, oPlot, nEntryBar, mafParamValue, afMoneyZoneHigh, afMoneyZoneLow) _
                 AndAlso GetStop(oDP, bLong, nEntryBar, afMoneyZoneHigh, afMoneyZoneLow, mafParamValue, fStopLevel) Then
 
-            'Add plot for this trade.
-            modCommon.AddPlotLine(nEntryBar, nExitBar, fStopLevel, _
-                        afPlotValues, afPlotFilter, Nothing, anPlotIndex, anPlotPoints, anLineColor, anLineStyle, anLineWidth, nLineCount, _
-                        Me.manLineColor(0), Me.manLineStyle(0), Me.manLineWidth(0), 1000)
+                'Add plot for this trade.
+                modCommon.AddPlotLine(nEntryBar, nExitBar, fStopLevel, _
+                            afPlotValues, afPlotFilter, Nothing, anPlotIndex, anPlotPoints, anLineColor, anLineStyle, anLineWidth, nLineCount, _
+                            Me.manLineColor(0), Me.manLineStyle(0), Me.manLineWidth(0), 1000)
 
             End If
 

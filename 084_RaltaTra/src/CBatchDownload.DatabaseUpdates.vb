@@ -95,18 +95,18 @@ Partial Public Class CBatchDownload
 
 		oReader = New StreamReader(sCmdFile, True)
 		Try
-		sBuf = oReader.ReadLine()
-		If (sBuf Is Nothing) Then
-			Throw New ApplicationException(TL("Empty SQL commands file."))
-		End If
-		vVersionInfo = sBuf.Split("=".ToCharArray)
-		' The first line must have the form "name=version". Without an "=", index 1 is out of
-		' range and an exception is thrown. A file whose version is newer than moVersionFCM is
-		' rejected, while equal or older versions are processed.
-		oVersion = New Version(vVersionInfo(1))
-		If (oVersion.CompareTo(moVersionFCM) > 0) Then
-			Throw New ApplicationException(TL("Invalid version. SQL commands file not processed."))
-		End If
+			sBuf = oReader.ReadLine()
+			If (sBuf Is Nothing) Then
+				Throw New ApplicationException(TL("Empty SQL commands file."))
+			End If
+			vVersionInfo = sBuf.Split("=".ToCharArray)
+			' The first line must have the form "name=version". Without an "=", index 1 is out of
+			' range and an exception is thrown. A file whose version is newer than moVersionFCM is
+			' rejected, while equal or older versions are processed.
+			oVersion = New Version(vVersionInfo(1))
+			If (oVersion.CompareTo(moVersionFCM) > 0) Then
+				Throw New ApplicationException(TL("Invalid version. SQL commands file not processed."))
+			End If
 			While (True)
 				sBuf = oReader.ReadLine()
 				If (sBuf Is Nothing) Then Exit Sub

@@ -60,79 +60,79 @@ Partial Public Class CBatchDownload
         Dim lResponse As DialogResult
         Try
 
-        If OSUtility.modAppUtils.FileExists(OSUtility.modAppUtils.AppPath & "\Path.txt") Then
-            SetFLSymbolsOnly()
+            If OSUtility.modAppUtils.FileExists(OSUtility.modAppUtils.AppPath & "\Path.txt") Then
+                SetFLSymbolsOnly()
+                Return False
+            End If
+
+            If nSymbolType = enuSymbolType.enuSymbolTypeOptionableEquityV2 And LoadStringBooleanFromIni(gsDalrizaINI, "OmniData", "DontAskToInstallOptionsV2", False) Then Return False
+            If nSymbolType = enuSymbolType.enuSymbolTypeFuture And LoadStringBooleanFromIni(gsDalrizaINI, "OmniData", "DontAskToInstallFutures", False) Then Return False
+            If LoadStringBooleanFromIni(gsDalrizaINI, "OmniData", "DontAskToInstall", False) Then Return False
+
+            goOTProcessCallback.ShowSplash(False)
+            goOTProcessCallback.DownloadWEBIniFile(False)
+
+            If nSymbolType = enuSymbolType.enuSymbolTypeNotSet Then
+                Dim nStocks As Long
+                Dim nStocksFull As Long
+                Dim nOptionsFull As Long
+
+                goMouse.Busy()
+                Try
+                    nStocks = GetFileSize(GetInstallURL(True, False, False))
+                    nStocksFull = GetFileSize(GetInstallURL(True, True, False))
+                    nOptionsFull = GetFileSize(GetInstallURL(False, False, True))
+                Finally
+                    goMouse.Done()
+                End Try
+
+                oInstBox.Initialize(bUsingOmniDataFeed, bOutdated, nStocks, nStocksFull, nOptionsFull)
+                lResponse = oInstBox.ShowDialog()
+                SaveStringBooleanToIni(gsDalrizaINI, "OmniData", "DontAskToInstall", oInstBox.chkDontAskAgain.Checked)
+                SaveStringBooleanToIni(gsDalrizaINI, "OmniData", "DontAskToInstallOptionsV2", oInstBox.chkDontAskAgain.Checked)
+
+                If lResponse <> DialogResult.OK OrElse oInstBox.optNo.Checked Then
+                    Return False
+                ElseIf oInstBox.optYesEverything.Checked Then
+                    bInstallStocksIndexesFull = oInstBox.chkStocksIndexesFull.Checked
+                    bInstallStocksIndexesSmall = bInstallStocksIndexesFull
+                    bInstallOptionsFullV2 = oInstBox.chkOptionsFull.Checked
+                Else
+                    bInstallStocksIndexesFull = oInstBox.chkStocksIndexesFull.Checked
+                    bInstallStocksIndexesSmall = False
+                    bInstallOptionsFullV2 = oInstBox.chkOptionsFull.Checked
+                End If
+            Else
+                If nSymbolType = enuSymbolType.enuSymbolTypeOptionableEquityV2 Then
+                    lResponse = frmNSMessageBox.Show(String.Format(TL("Options2 Modeling Data is {0}.") & vbNewLine & _
+                        TL("Would you like to download and install it now?"), _
+                        TIIf(bOutdated, TL("outdated"), TL("not installed"))), _
+                        MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, TL("Options Modeling Data not Installed"), nDontAskAgainV1)
+                    SaveStringBooleanToIni(gsDalrizaINI, "OmniData", "DontAskToInstallOptionsV2", nDontAskAgainV1)
+                Else
+                    lResponse = frmNSMessageBox.Show(String.Format(TL("OmniData history for {0} is {1}.") & vbNewLine & _
+                        TL("Would you like to download and install it now?"), _
+                        SymbolTypeToList(nSymbolType), TIIf(bOutdated, TL("outdated"), TL("not installed"))), _
+                        MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, TL("OmniData not Installed"), nDontAskAgainV1)
+                    SaveStringBooleanToIni(gsDalrizaINI, "OmniData", "DontAskToInstall", nDontAskAgainV1)
+                End If
+
+                If lResponse <> DialogResult.Yes Then
+                    Return False
+                End If
+
+                bInstallStocksIndexesFull = nSymbolType = enuSymbolType.enuSymbolTypeStock
+                bInstallStocksIndexesSmall = nSymbolType = enuSymbolType.enuSymbolTypeFund
+                If bInstallStocksIndexesSmall Then bInstallStocksIndexesFull = True
+                bInstallOptionsFullV2 = nSymbolType = enuSymbolType.enuSymbolTypeOptionableEquityV2
+            End If
+
+            InstallHistory(sCountry, nSymbolType, bOutdated, bInstallStocksIndexesFull, bInstallStocksIndexesSmall, False)
+            If bInstallOptionsFullV2 Then
+                InstallHistory(sCountry, nSymbolType, bOutdated, False, False, bInstallOptionsFullV2)
+            End If
+
             Return False
-        End If
-
-        If nSymbolType = enuSymbolType.enuSymbolTypeOptionableEquityV2 And LoadStringBooleanFromIni(gsDalrizaINI, "OmniData", "DontAskToInstallOptionsV2", False) Then Return False
-        If nSymbolType = enuSymbolType.enuSymbolTypeFuture And LoadStringBooleanFromIni(gsDalrizaINI, "OmniData", "DontAskToInstallFutures", False) Then Return False
-        If LoadStringBooleanFromIni(gsDalrizaINI, "OmniData", "DontAskToInstall", False) Then Return False
-
-        goOTProcessCallback.ShowSplash(False)
-        goOTProcessCallback.DownloadWEBIniFile(False)
-
-        If nSymbolType = enuSymbolType.enuSymbolTypeNotSet Then
-            Dim nStocks As Long
-            Dim nStocksFull As Long
-            Dim nOptionsFull As Long
-
-            goMouse.Busy()
-            Try
-                nStocks = GetFileSize(GetInstallURL(True, False, False))
-                nStocksFull = GetFileSize(GetInstallURL(True, True, False))
-                nOptionsFull = GetFileSize(GetInstallURL(False, False, True))
-            Finally
-                goMouse.Done()
-            End Try
-
-            oInstBox.Initialize(bUsingOmniDataFeed, bOutdated, nStocks, nStocksFull, nOptionsFull)
-            lResponse = oInstBox.ShowDialog()
-            SaveStringBooleanToIni(gsDalrizaINI, "OmniData", "DontAskToInstall", oInstBox.chkDontAskAgain.Checked)
-            SaveStringBooleanToIni(gsDalrizaINI, "OmniData", "DontAskToInstallOptionsV2", oInstBox.chkDontAskAgain.Checked)
-
-            If lResponse <> DialogResult.OK OrElse oInstBox.optNo.Checked Then
-                Return False
-            ElseIf oInstBox.optYesEverything.Checked Then
-                bInstallStocksIndexesFull = oInstBox.chkStocksIndexesFull.Checked
-                bInstallStocksIndexesSmall = bInstallStocksIndexesFull
-                bInstallOptionsFullV2 = oInstBox.chkOptionsFull.Checked
-            Else
-                bInstallStocksIndexesFull = oInstBox.chkStocksIndexesFull.Checked
-                bInstallStocksIndexesSmall = False
-                bInstallOptionsFullV2 = oInstBox.chkOptionsFull.Checked
-            End If
-        Else
-            If nSymbolType = enuSymbolType.enuSymbolTypeOptionableEquityV2 Then
-                lResponse = frmNSMessageBox.Show(String.Format(TL("Options2 Modeling Data is {0}.") & vbNewLine & _
-                    TL("Would you like to download and install it now?"), _
-                    TIIf(bOutdated, TL("outdated"), TL("not installed"))), _
-                    MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, TL("Options Modeling Data not Installed"), nDontAskAgainV1)
-                SaveStringBooleanToIni(gsDalrizaINI, "OmniData", "DontAskToInstallOptionsV2", nDontAskAgainV1)
-            Else
-                lResponse = frmNSMessageBox.Show(String.Format(TL("OmniData history for {0} is {1}.") & vbNewLine & _
-                    TL("Would you like to download and install it now?"), _
-                    SymbolTypeToList(nSymbolType), TIIf(bOutdated, TL("outdated"), TL("not installed"))), _
-                    MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, TL("OmniData not Installed"), nDontAskAgainV1)
-                SaveStringBooleanToIni(gsDalrizaINI, "OmniData", "DontAskToInstall", nDontAskAgainV1)
-            End If
-
-            If lResponse <> DialogResult.Yes Then
-                Return False
-            End If
-
-            bInstallStocksIndexesFull = nSymbolType = enuSymbolType.enuSymbolTypeStock
-            bInstallStocksIndexesSmall = nSymbolType = enuSymbolType.enuSymbolTypeFund
-            If bInstallStocksIndexesSmall Then bInstallStocksIndexesFull = True
-            bInstallOptionsFullV2 = nSymbolType = enuSymbolType.enuSymbolTypeOptionableEquityV2
-        End If
-
-        InstallHistory(sCountry, nSymbolType, bOutdated, bInstallStocksIndexesFull, bInstallStocksIndexesSmall, False)
-        If bInstallOptionsFullV2 Then
-            InstallHistory(sCountry, nSymbolType, bOutdated, False, False, bInstallOptionsFullV2)
-        End If
-
-        Return False
         Finally
             oInstBox.Dispose()
         End Try
@@ -148,100 +148,100 @@ Partial Public Class CBatchDownload
         Dim lResponse As DialogResult
         Try
 
-        If OSUtility.modAppUtils.FileExists(OSUtility.modAppUtils.AppPath & "\Path.txt") Then
-            SetFLSymbolsOnly()
-            Return False
-        End If
-
-        If nSymbolType = enuSymbolType.enuSymbolTypeOptionableEquityV2 And LoadStringBooleanFromIni(gsDalrizaINI, "OmniData", "DontAskToInstallOptionsV2", False) Then Return False
-        If nSymbolType = enuSymbolType.enuSymbolTypeFuture And LoadStringBooleanFromIni(gsDalrizaINI, "OmniData", "DontAskToInstallFutures", False) Then Return False
-        If LoadStringBooleanFromIni(gsDalrizaINI, "OmniData", "DontAskToInstall", False) Then Return False
-
-        If goGlobals.goIni IsNot Nothing Then
-            If goGlobals.goIni.LoadData("OmniData", "DownloadFLSymbolsOnly", False) _
-                    OrElse goGlobals.OmniDataBatchDownloadFLSymbolsOnly Then
+            If OSUtility.modAppUtils.FileExists(OSUtility.modAppUtils.AppPath & "\Path.txt") Then
+                SetFLSymbolsOnly()
                 Return False
             End If
-        End If
 
-        goOTProcessCallback.ShowSplash(False)
-        goOTProcessCallback.DownloadWEBIniFile(False)
+            If nSymbolType = enuSymbolType.enuSymbolTypeOptionableEquityV2 And LoadStringBooleanFromIni(gsDalrizaINI, "OmniData", "DontAskToInstallOptionsV2", False) Then Return False
+            If nSymbolType = enuSymbolType.enuSymbolTypeFuture And LoadStringBooleanFromIni(gsDalrizaINI, "OmniData", "DontAskToInstallFutures", False) Then Return False
+            If LoadStringBooleanFromIni(gsDalrizaINI, "OmniData", "DontAskToInstall", False) Then Return False
 
-        If nSymbolType = enuSymbolType.enuSymbolTypeNotSet Then
-            Dim nStocks As Long
-            Dim nStocksFull As Long
-            Dim nMutualFunds As Long
-            Dim nMutualFundsFull As Long
-            Dim nOptionsFull As Long
-
-            goMouse.Busy()
-            Try
-                nStocks = GetFileSize(GetInstallURL(True, False, False))
-                nStocksFull = GetFileSize(GetInstallURL(True, True, False))
-                nOptionsFull = GetFileSize(GetInstallURL(False, False, True))
-            Finally
-                goMouse.Done()
-            End Try
-
-            oInstBox.Initialize(bUsingOmniDataFeed, bOutdated, nStocks, nMutualFunds, nMutualFundsFull, nStocksFull, nOptionsFull)
-            lResponse = oInstBox.ShowDialog()
-            SaveStringBooleanToIni(gsDalrizaINI, "OmniData", "DontAskToInstall", oInstBox.chkDontAskAgain.Checked)
-            SaveStringBooleanToIni(gsDalrizaINI, "OmniData", "DontAskToInstallOptionsV2", oInstBox.chkDontAskAgain.Checked)
-
-            If lResponse <> DialogResult.OK Then
-                Return False
-            Else
-                Dim bYesInstallFullStocksIndexMFOpts As Boolean = oInstBox.optYesFull.Checked
-
-                If oInstBox.optDownloadDataFL.Checked Then
-                    If goGlobals.goIni IsNot Nothing Then
-                        goGlobals.goIni.SaveData("Options", "OmniDataBatchDownloadFLSymbolsOnly", True)
-                    End If
-                    goGlobals.OmniDataBatchDownloadFLSymbolsOnly = True
-                    SetForPartialBatchDownload("US", nSymbolType, True)
+            If goGlobals.goIni IsNot Nothing Then
+                If goGlobals.goIni.LoadData("OmniData", "DownloadFLSymbolsOnly", False) _
+                        OrElse goGlobals.OmniDataBatchDownloadFLSymbolsOnly Then
+                    Return False
                 End If
+            End If
 
-                If bYesInstallFullStocksIndexMFOpts Then
-                    bInstallStocksIndexesFull = oInstBox.chkStocksIndexesFull.Checked
-                    bInstallMutualFundsFull = oInstBox.chkMutualFundsFull.Checked
-                    bInstallOptionsFullV2 = oInstBox.chkOptionsFull.Checked
+            goOTProcessCallback.ShowSplash(False)
+            goOTProcessCallback.DownloadWEBIniFile(False)
+
+            If nSymbolType = enuSymbolType.enuSymbolTypeNotSet Then
+                Dim nStocks As Long
+                Dim nStocksFull As Long
+                Dim nMutualFunds As Long
+                Dim nMutualFundsFull As Long
+                Dim nOptionsFull As Long
+
+                goMouse.Busy()
+                Try
+                    nStocks = GetFileSize(GetInstallURL(True, False, False))
+                    nStocksFull = GetFileSize(GetInstallURL(True, True, False))
+                    nOptionsFull = GetFileSize(GetInstallURL(False, False, True))
+                Finally
+                    goMouse.Done()
+                End Try
+
+                oInstBox.Initialize(bUsingOmniDataFeed, bOutdated, nStocks, nMutualFunds, nMutualFundsFull, nStocksFull, nOptionsFull)
+                lResponse = oInstBox.ShowDialog()
+                SaveStringBooleanToIni(gsDalrizaINI, "OmniData", "DontAskToInstall", oInstBox.chkDontAskAgain.Checked)
+                SaveStringBooleanToIni(gsDalrizaINI, "OmniData", "DontAskToInstallOptionsV2", oInstBox.chkDontAskAgain.Checked)
+
+                If lResponse <> DialogResult.OK Then
+                    Return False
                 Else
-                    Return True
+                    Dim bYesInstallFullStocksIndexMFOpts As Boolean = oInstBox.optYesFull.Checked
+
+                    If oInstBox.optDownloadDataFL.Checked Then
+                        If goGlobals.goIni IsNot Nothing Then
+                            goGlobals.goIni.SaveData("Options", "OmniDataBatchDownloadFLSymbolsOnly", True)
+                        End If
+                        goGlobals.OmniDataBatchDownloadFLSymbolsOnly = True
+                        SetForPartialBatchDownload("US", nSymbolType, True)
+                    End If
+
+                    If bYesInstallFullStocksIndexMFOpts Then
+                        bInstallStocksIndexesFull = oInstBox.chkStocksIndexesFull.Checked
+                        bInstallMutualFundsFull = oInstBox.chkMutualFundsFull.Checked
+                        bInstallOptionsFullV2 = oInstBox.chkOptionsFull.Checked
+                    Else
+                        Return True
+                    End If
                 End If
-            End If
 
-        Else
-            If nSymbolType = enuSymbolType.enuSymbolTypeOptionableEquityV2 Then
-
-                lResponse = frmNSMessageBox.Show(String.Format(TL("Options2 Modeling Data is {0}.") & vbNewLine & _
-                    TL("Would you like to download and install it now?"), _
-                    TIIf(bOutdated, TL("outdated"), TL("not installed"))), _
-                    MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, TL("Options Modeling Data not Installed"), nDontAskAgainV3)
-                SaveStringBooleanToIni(gsDalrizaINI, "OmniData", "DontAskToInstallOptionsV2", nDontAskAgainV3)
             Else
-                lResponse = frmNSMessageBox.Show(String.Format(TL("OmniData history for {0} is {1}.") & vbNewLine & _
-                    TL("Would you like to download and install it now?"), _
-                    SymbolTypeToList(nSymbolType), TIIf(bOutdated, TL("outdated"), TL("not installed"))), _
-                    MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, TL("OmniData not Installed"), nDontAskAgainV1)
-                SaveStringBooleanToIni(gsDalrizaINI, "OmniData", "DontAskToInstall", nDontAskAgainV1)
+                If nSymbolType = enuSymbolType.enuSymbolTypeOptionableEquityV2 Then
+
+                    lResponse = frmNSMessageBox.Show(String.Format(TL("Options2 Modeling Data is {0}.") & vbNewLine & _
+                        TL("Would you like to download and install it now?"), _
+                        TIIf(bOutdated, TL("outdated"), TL("not installed"))), _
+                        MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, TL("Options Modeling Data not Installed"), nDontAskAgainV3)
+                    SaveStringBooleanToIni(gsDalrizaINI, "OmniData", "DontAskToInstallOptionsV2", nDontAskAgainV3)
+                Else
+                    lResponse = frmNSMessageBox.Show(String.Format(TL("OmniData history for {0} is {1}.") & vbNewLine & _
+                        TL("Would you like to download and install it now?"), _
+                        SymbolTypeToList(nSymbolType), TIIf(bOutdated, TL("outdated"), TL("not installed"))), _
+                        MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, TL("OmniData not Installed"), nDontAskAgainV1)
+                    SaveStringBooleanToIni(gsDalrizaINI, "OmniData", "DontAskToInstall", nDontAskAgainV1)
+                End If
+
+                If lResponse <> DialogResult.Yes Then
+                    Return False
+                End If
+
+                Dim bFullHistoryInstalled As Boolean = IsFullHistoryInstalled(sCountry, nSymbolType)
+                bInstallStocksIndexesFull = nSymbolType = enuSymbolType.enuSymbolTypeStock
+                bInstallMutualFundsFull = nSymbolType = enuSymbolType.enuSymbolTypeFund
+                bInstallOptionsFullV2 = nSymbolType = enuSymbolType.enuSymbolTypeOptionableEquityV2
             End If
 
-            If lResponse <> DialogResult.Yes Then
-                Return False
+            InstallHistory(sCountry, nSymbolType, bOutdated, bInstallStocksIndexesFull, bInstallMutualFundsFull, False)
+            If bInstallOptionsFullV2 Then
+                InstallHistory(sCountry, nSymbolType, bOutdated, False, False, bInstallOptionsFullV2)
             End If
 
-            Dim bFullHistoryInstalled As Boolean = IsFullHistoryInstalled(sCountry, nSymbolType)
-            bInstallStocksIndexesFull = nSymbolType = enuSymbolType.enuSymbolTypeStock
-            bInstallMutualFundsFull = nSymbolType = enuSymbolType.enuSymbolTypeFund
-            bInstallOptionsFullV2 = nSymbolType = enuSymbolType.enuSymbolTypeOptionableEquityV2
-        End If
-
-        InstallHistory(sCountry, nSymbolType, bOutdated, bInstallStocksIndexesFull, bInstallMutualFundsFull, False)
-        If bInstallOptionsFullV2 Then
-            InstallHistory(sCountry, nSymbolType, bOutdated, False, False, bInstallOptionsFullV2)
-        End If
-
-        Return False
+            Return False
         Finally
             oInstBox.Dispose()
         End Try

@@ -163,72 +163,72 @@ Partial Public Class CBatchDownload : Implements IOmniDataBatchDownload
 
             Try
 
-            Call SetParent(frm.Handle, hWndParent)
+                Call SetParent(frm.Handle, hWndParent)
 
-            Call frm.Initialize("OmniData Downloader", Nothing)
+                Call frm.Initialize("OmniData Downloader", Nothing)
 
-            Call CenterWindow(frm.Handle, hWndParent, True)
+                Call CenterWindow(frm.Handle, hWndParent, True)
 
-            frm.ProgressFileEnabled = False
+                frm.ProgressFileEnabled = False
 
-            frm.Show()
+                frm.Show()
 
-            ' With bAll the passed symbols are ignored. The list is built from the US database for
-            ' each requested type in turn.
-            If bAll Then
+                ' With bAll the passed symbols are ignored. The list is built from the US database for
+                ' each requested type in turn.
+                If bAll Then
 
-                frm.SetStatusMessage(TL("Building the symbol list to export..."))
+                    frm.SetStatusMessage(TL("Building the symbol list to export..."))
 
-                System.Windows.Forms.Application.DoEvents()
+                    System.Windows.Forms.Application.DoEvents()
 
-                For nSymbolTypeIndex = 0 To nNumSymbolTypes - 1
-                    Call goDBCD.GetFilteredSymbolList("US", anSymbolType(nSymbolTypeIndex), False, 0, 0, tSelectedSymbols, nNumSelectedSymbols)
-                    If nNumSelectedSymbols <> 0 Then
-                        ' The array grows with each type, so symbols from every type end up in one
-                        ' list. tSelectedSymbols is refilled on each call.
-                        ReDim Preserve tFilteredSymbols(0 To nNumFilteredSymbolsTotal + nNumSelectedSymbols - 1)
-                        For nSymbolIndex = 0 To nNumSelectedSymbols - 1
-                            tFilteredSymbols(nNumFilteredSymbolsTotal + nSymbolIndex) = tSelectedSymbols(nSymbolIndex).tSymbol
-                        Next nSymbolIndex
-                        nNumFilteredSymbolsTotal = nNumFilteredSymbolsTotal + nNumSelectedSymbols
-                    End If
-                Next nSymbolTypeIndex
+                    For nSymbolTypeIndex = 0 To nNumSymbolTypes - 1
+                        Call goDBCD.GetFilteredSymbolList("US", anSymbolType(nSymbolTypeIndex), False, 0, 0, tSelectedSymbols, nNumSelectedSymbols)
+                        If nNumSelectedSymbols <> 0 Then
+                            ' The array grows with each type, so symbols from every type end up in one
+                            ' list. tSelectedSymbols is refilled on each call.
+                            ReDim Preserve tFilteredSymbols(0 To nNumFilteredSymbolsTotal + nNumSelectedSymbols - 1)
+                            For nSymbolIndex = 0 To nNumSelectedSymbols - 1
+                                tFilteredSymbols(nNumFilteredSymbolsTotal + nSymbolIndex) = tSelectedSymbols(nSymbolIndex).tSymbol
+                            Next nSymbolIndex
+                            nNumFilteredSymbolsTotal = nNumFilteredSymbolsTotal + nNumSelectedSymbols
+                        End If
+                    Next nSymbolTypeIndex
 
-            Else
+                Else
 
-                ' With nNumSymbols = 0 this creates an empty array, and the export loop does not
-                ' run.
-                ReDim tFilteredSymbols(0 To nNumSymbols - 1)
-                For nSymbolIndex = 0 To nNumSymbols - 1
-                    tFilteredSymbols(nSymbolIndex).FromOTSymbol(atSymbols(nSymbolIndex))
-                Next nSymbolIndex
-                nNumFilteredSymbolsTotal = nNumSymbols
-
-            End If
-
-            frm.SetStatusMessage(TL("Exporting data into MetaStock format..."))
-
-            For nSymbolIndex2 = 0 To nNumFilteredSymbolsTotal - 1
-
-                tSymbol = tFilteredSymbols(nSymbolIndex2)
-                ' Symbols without history are skipped, but they still count toward the progress.
-                If LoadHistory(tSymbol, Date.MaxValue, Integer.MaxValue, tBars, nNumBars) Then
-
-                    Dim sFilename As String = sMetaStockPath + "\" + CFileDatabase.SymbolToPath(tSymbol.sSymbol)
-
-                    Call ConvertBarsToArrays(tBars, nNumBars, adEvalDates, anOpens, anHighs, anLows, anCloses, anVolumes, anOpenInterests)
-                    Call oINSLoadSave.SaveData(tFilteredSymbols(nSymbolIndex2).sSymbol, tFilteredSymbols(nSymbolIndex2).sCountry, tFilteredSymbols(nSymbolIndex2).sExchange, tFilteredSymbols(nSymbolIndex2).nType, tFilteredSymbols(nSymbolIndex2).sName, sFilename, nProfileMode, EldeLin.enuPeriodicity.enuPeriodDaily, 1, False, nNumBars, adEvalDates, anOpens, anHighs, anLows, anCloses, anVolumes, anOpenInterests, nBaseFileDate, #1/1/1900#)
+                    ' With nNumSymbols = 0 this creates an empty array, and the export loop does not
+                    ' run.
+                    ReDim tFilteredSymbols(0 To nNumSymbols - 1)
+                    For nSymbolIndex = 0 To nNumSymbols - 1
+                        tFilteredSymbols(nSymbolIndex).FromOTSymbol(atSymbols(nSymbolIndex))
+                    Next nSymbolIndex
+                    nNumFilteredSymbolsTotal = nNumSymbols
 
                 End If
 
-                ' The progress is a percentage of all symbols: symbol 3 of 200 gives 1.5, which
-                ' CInt rounds to 2.
-                frm.SetProgressOverall(CInt((nSymbolIndex2 + 1) / nNumFilteredSymbolsTotal * 100))
+                frm.SetStatusMessage(TL("Exporting data into MetaStock format..."))
 
-                ' Pumping messages keeps the progress window responsive during a long export.
-                System.Windows.Forms.Application.DoEvents()
+                For nSymbolIndex2 = 0 To nNumFilteredSymbolsTotal - 1
 
-            Next nSymbolIndex2
+                    tSymbol = tFilteredSymbols(nSymbolIndex2)
+                    ' Symbols without history are skipped, but they still count toward the progress.
+                    If LoadHistory(tSymbol, Date.MaxValue, Integer.MaxValue, tBars, nNumBars) Then
+
+                        Dim sFilename As String = sMetaStockPath + "\" + CFileDatabase.SymbolToPath(tSymbol.sSymbol)
+
+                        Call ConvertBarsToArrays(tBars, nNumBars, adEvalDates, anOpens, anHighs, anLows, anCloses, anVolumes, anOpenInterests)
+                        Call oINSLoadSave.SaveData(tFilteredSymbols(nSymbolIndex2).sSymbol, tFilteredSymbols(nSymbolIndex2).sCountry, tFilteredSymbols(nSymbolIndex2).sExchange, tFilteredSymbols(nSymbolIndex2).nType, tFilteredSymbols(nSymbolIndex2).sName, sFilename, nProfileMode, EldeLin.enuPeriodicity.enuPeriodDaily, 1, False, nNumBars, adEvalDates, anOpens, anHighs, anLows, anCloses, anVolumes, anOpenInterests, nBaseFileDate, #1/1/1900#)
+
+                    End If
+
+                    ' The progress is a percentage of all symbols: symbol 3 of 200 gives 1.5, which
+                    ' CInt rounds to 2.
+                    frm.SetProgressOverall(CInt((nSymbolIndex2 + 1) / nNumFilteredSymbolsTotal * 100))
+
+                    ' Pumping messages keeps the progress window responsive during a long export.
+                    System.Windows.Forms.Application.DoEvents()
+
+                Next nSymbolIndex2
 
             Finally
                 Call frm.Dispose()
