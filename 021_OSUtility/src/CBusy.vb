@@ -38,7 +38,7 @@ Public Class CBusy
 
     Private mbDragging As Boolean
     Private mbDropSupported As Boolean
-    ' Drag cursor created by this object; it is disposed when its level is popped.
+    ' The drag cursor, made from its resource on the first drag and kept for this object's life.
     Private moDragCursor As Cursor
     Private mbLocked As Boolean
     ''' <summary>
@@ -137,10 +137,6 @@ Public Class CBusy
                 With Me.maMouse(mnIndex)
                     ' Clearing the icon drops this object's reference to the popped Cursor; the
                     ' pointer value stays and is overwritten by the next push.
-                    If Not .icMouseIcon Is Nothing AndAlso .icMouseIcon Is moDragCursor Then
-                        moDragCursor.Dispose()
-                        moDragCursor = Nothing
-                    End If
                     .icMouseIcon = Nothing
                     Me.mnIndex = Me.mnIndex - 1
                 End With
@@ -238,6 +234,17 @@ Public Class CBusy
         End Set
     End Property
 
+    Private ReadOnly Property DragCursor() As Cursor
+        Get
+            If moDragCursor Is Nothing Then
+                Using ms As New MemoryStream(My.Resources.FL_DragSymbolCursor)
+                    moDragCursor = New Cursor(ms)
+                End Using
+            End If
+            Return moDragCursor
+        End Get
+    End Property
+
     Public Property Dragging() As Boolean
         Get
             Dim sWhere As String = String.Empty
@@ -248,17 +255,12 @@ Public Class CBusy
             End Try
         End Get
         Set(ByVal bDragging As Boolean)
-            Dim ms As MemoryStream
-
             ' Only a change pushes or pops, so setting the same value twice does not stack levels.
             ' Ending a drag calls done, which pops whatever level is on top at that time.
             If mbDragging <> bDragging Then
                 If bDragging Then
                     If mbDropSupported Then
-                        ms = New MemoryStream(My.Resources.FL_DragSymbolCursor)
-                        moDragCursor = New Cursor(ms)
-                        Me.MouseIcon = moDragCursor
-                        ms.Dispose()
+                        Me.MouseIcon = DragCursor
                     Else
                         Pointer = enuMousePointers.enuSizeNS
                     End If
@@ -283,8 +285,6 @@ Public Class CBusy
             End Try
         End Get
         Set(ByVal bDropSupported As Boolean)
-            Dim ms As MemoryStream
-
             ' <> binds tighter than And, so this reads mbDragging And (mbDropSupported <>
             ' bDropSupported). During a drag the current drag cursor is popped and the other kind
             ' pushed, keeping the depth the same; outside a drag only the flag is stored for the
@@ -292,10 +292,7 @@ Public Class CBusy
             If mbDragging And mbDropSupported <> bDropSupported Then
                 done()
                 If bDropSupported Then
-                    ms = New MemoryStream(My.Resources.FL_DragSymbolCursor)
-                    moDragCursor = New Cursor(ms)
-                    Me.MouseIcon = moDragCursor
-                    ms.Dispose()
+                    Me.MouseIcon = DragCursor
                 Else
                     Pointer = enuMousePointers.enuSizeNS
                 End If
