@@ -354,8 +354,15 @@ Partial Public Class frmGARun
         optShorts.Checked = moGA.RunFor = CGeneticAlgorithm.enuRunFor.enuShorts
         optStatic.Checked = Not moGA.Dynamic
         optDynamic.Checked = moGA.Dynamic
-        ' The list must already hold the six items added in Run (0 Daily to 5 Yearly); an index
-        ' past the last item throws ArgumentOutOfRangeException.
+        ' Item order must match the moGA.DynamicStep values (0 Daily to 5 Yearly), because
+        ' DynamicStep is the SelectedIndex.
+        lstDynamicStep.Items.Clear()
+        lstDynamicStep.Items.Add(TL("Daily"))
+        lstDynamicStep.Items.Add(TL("Weekly"))
+        lstDynamicStep.Items.Add(TL("Monthly"))
+        lstDynamicStep.Items.Add(TL("Quarterly"))
+        lstDynamicStep.Items.Add(TL("Biyearly"))
+        lstDynamicStep.Items.Add(TL("Yearly"))
         lstDynamicStep.SelectedIndex = moGA.DynamicStep
         optBackTest.Checked = Not moGA.DataPeriod
         optCustomDate.Checked = moGA.DataPeriod
@@ -386,14 +393,6 @@ Partial Public Class frmGARun
         Me.Text = TL("Run Genetic Algorithm")
 
         If oGeneticAlg.Dynamic = True Then Me.Text = TL(Me.Text & " - End Date: " & dEndDate)
-
-        lstDynamicStep.Items.Clear()
-        lstDynamicStep.Items.Add(TL("Daily"))
-        lstDynamicStep.Items.Add(TL("Weekly"))
-        lstDynamicStep.Items.Add(TL("Monthly"))
-        lstDynamicStep.Items.Add(TL("Quarterly"))
-        lstDynamicStep.Items.Add(TL("Biyearly"))
-        lstDynamicStep.Items.Add(TL("Yearly"))
 
         moGA = oGeneticAlg
 
@@ -531,16 +530,6 @@ Partial Public Class frmGARun
             Me.Text = "Run Genetic Algorithm: " & sStrategyName
 
             Try
-
-                ' Item order must match the moGA.DynamicStep values, because DisplaySettings uses
-                ' DynamicStep as the SelectedIndex.
-                lstDynamicStep.Items.Clear()
-                lstDynamicStep.Items.Add(TL("Daily"))
-                lstDynamicStep.Items.Add(TL("Weekly"))
-                lstDynamicStep.Items.Add(TL("Monthly"))
-                lstDynamicStep.Items.Add(TL("Quarterly"))
-                lstDynamicStep.Items.Add(TL("Biyearly"))
-                lstDynamicStep.Items.Add(TL("Yearly"))
 
                 moGA = oGeneticAlg
 

@@ -490,7 +490,6 @@ Partial Public Class CTradePeriodMgr
     Public Sub FreeReference(ByVal oTradePeriodPC As INSTradePeriodPC, ByVal oNotify As ITradePeriodNotify)
         Dim sNativeInfo As String = String.Empty
         Try
-            Dim sKeyPC As String
             Dim oTradePeriodTradePeriodPC As CTradePeriodPCBase
 
             oTradePeriodTradePeriodPC = CType(oTradePeriodPC, CTradePeriodPCBase)
@@ -499,13 +498,10 @@ Partial Public Class CTradePeriodMgr
             ' The last reference removes the calendar from the cache and destroys it. A later
             ' request builds a new one.
             If oTradePeriodTradePeriodPC.ReferenceCount < 1 Then
-                sKeyPC = KeyPC(oTradePeriodPC.Symbol, oTradePeriodPC.Country, oTradePeriodPC.Exchange, oTradePeriodPC.Periodicity, oTradePeriodPC.Compression, oTradePeriodPC.BasePeriodicity, oTradePeriodPC.BaseCompression, oTradePeriodTradePeriodPC.CalculatedTimeZone, oTradePeriodPC.Offset, oTradePeriodTradePeriodPC.OffsetPeriodicity, oTradePeriodTradePeriodPC.IgnoreHolidays)
-
-                If mcolTradePeriodsPC.ContainsKey(sKeyPC) AndAlso mcolTradePeriodsPC(sKeyPC) Is oTradePeriodTradePeriodPC Then
-                    mcolTradePeriodsPC.Remove(sKeyPC)
-                ElseIf mcolTradePeriodsPC.IndexOfValue(oTradePeriodTradePeriodPC) >= 0 Then
-                    mcolTradePeriodsPC.RemoveAt(mcolTradePeriodsPC.IndexOfValue(oTradePeriodTradePeriodPC))
-                End If
+                ' Found by the object itself, as the key rebuilt from its properties may no longer
+                ' be the one it was cached under.
+                Dim nIndex As Integer = mcolTradePeriodsPC.IndexOfValue(oTradePeriodTradePeriodPC)
+                If nIndex >= 0 Then mcolTradePeriodsPC.RemoveAt(nIndex)
                 oTradePeriodTradePeriodPC.Destroy()
             End If
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
@@ -994,13 +990,12 @@ Partial Public Class CTradePeriodMgr
                     msDefCountry = rsDefault.GetString(rsDefault.GetOrdinal("Country"))
                     msDefExchange = rsDefault.GetString(rsDefault.GetOrdinal("Name"))
                 End If
-                rsDefault.Close()
             Else
                 ' A match by name alone takes that row's country and keeps the current exchange
                 ' name.
                 msDefCountry = rsDefault.GetString(rsDefault.GetOrdinal("Country"))
-                rsDefault.Close()
             End If
+            rsDefault.Close()
 
             If Not mcolTradePeriods.Contains(Me.Key(msDefCountry, msDefExchange)) Then
                 oTP = CType(mcolTradePeriods.GetByIndex(0), CTradePeriod)

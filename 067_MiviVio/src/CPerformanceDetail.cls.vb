@@ -198,17 +198,7 @@ Public Class CPerformanceDetail
 
         Dim oReport As New CReportPerformanceDetail
 
-        'clear out the existing data
-        For Each oTable As DataTable In moStats.Tables
-            oTable.Rows.Clear()
-        Next
-
-        AddStatsRow(moStats.Tables.Item("BT_Perf_Detail_Longs"), enuTradeTypes.enuLongs, enuTestPeriod.enuBackTest, sSymbol)
-        AddStatsRow(moStats.Tables.Item("BT_Perf_Detail_Shorts"), enuTradeTypes.enuShorts, enuTestPeriod.enuBackTest, sSymbol)
-        AddStatsRow(moStats.Tables.Item("BT_Perf_Detail_Both"), enuTradeTypes.enuBoth, enuTestPeriod.enuBackTest, sSymbol)
-        AddStatsRow(moStats.Tables.Item("FT_Perf_Detail_Longs"), enuTradeTypes.enuLongs, enuTestPeriod.enuForwardTest, sSymbol)
-        AddStatsRow(moStats.Tables.Item("FT_Perf_Detail_Shorts"), enuTradeTypes.enuShorts, enuTestPeriod.enuForwardTest, sSymbol)
-        AddStatsRow(moStats.Tables.Item("FT_Perf_Detail_Both"), enuTradeTypes.enuBoth, enuTestPeriod.enuForwardTest, sSymbol)
+        SetupStrategyDetails(sSymbol)
 
         'set the datasource of the report to our data set
         CCrystalUtils.SetDataSources(oReport, moStats)
@@ -259,19 +249,19 @@ Public Class CPerformanceDetail
     ''' <summary>
     ''' This clears existing rows and then adds one row per table.
     ''' </summary>
-    Private Sub SetupStrategyDetails()
+    Private Sub SetupStrategyDetails(Optional ByVal sSymbol As String = "")
 
         'clear out the existing data
         For Each oTable As DataTable In moStats.Tables
             oTable.Rows.Clear()
         Next
 
-        AddStatsRow(moStats.Tables.Item("BT_Perf_Detail_Longs"), enuTradeTypes.enuLongs, enuTestPeriod.enuBackTest, "")
-        AddStatsRow(moStats.Tables.Item("BT_Perf_Detail_Shorts"), enuTradeTypes.enuShorts, enuTestPeriod.enuBackTest, "")
-        AddStatsRow(moStats.Tables.Item("BT_Perf_Detail_Both"), enuTradeTypes.enuBoth, enuTestPeriod.enuBackTest, "")
-        AddStatsRow(moStats.Tables.Item("FT_Perf_Detail_Longs"), enuTradeTypes.enuLongs, enuTestPeriod.enuForwardTest, "")
-        AddStatsRow(moStats.Tables.Item("FT_Perf_Detail_Shorts"), enuTradeTypes.enuShorts, enuTestPeriod.enuForwardTest, "")
-        AddStatsRow(moStats.Tables.Item("FT_Perf_Detail_Both"), enuTradeTypes.enuBoth, enuTestPeriod.enuForwardTest, "")
+        AddStatsRow(moStats.Tables.Item("BT_Perf_Detail_Longs"), enuTradeTypes.enuLongs, enuTestPeriod.enuBackTest, sSymbol)
+        AddStatsRow(moStats.Tables.Item("BT_Perf_Detail_Shorts"), enuTradeTypes.enuShorts, enuTestPeriod.enuBackTest, sSymbol)
+        AddStatsRow(moStats.Tables.Item("BT_Perf_Detail_Both"), enuTradeTypes.enuBoth, enuTestPeriod.enuBackTest, sSymbol)
+        AddStatsRow(moStats.Tables.Item("FT_Perf_Detail_Longs"), enuTradeTypes.enuLongs, enuTestPeriod.enuForwardTest, sSymbol)
+        AddStatsRow(moStats.Tables.Item("FT_Perf_Detail_Shorts"), enuTradeTypes.enuShorts, enuTestPeriod.enuForwardTest, sSymbol)
+        AddStatsRow(moStats.Tables.Item("FT_Perf_Detail_Both"), enuTradeTypes.enuBoth, enuTestPeriod.enuForwardTest, sSymbol)
 
     End Sub
     Private Sub GenerateSymbolDetail()

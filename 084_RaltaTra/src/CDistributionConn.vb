@@ -927,16 +927,15 @@ Public Class CDistributionConn
                 If Not moDataSemaphore.WaitOne(mnTimeout, True) Then
                     Throw New ApplicationException("Failed to retried the option's chain: Timeout.")
                 End If
-                If modUtilityMain.goGlobals.gbExit Then
-                    modOTError.Log("Exiting option chain update thread due to application exit...")
-                    moDataSemaphore.Release()
-                Else
-                    Try
+                Try
+                    If modUtilityMain.goGlobals.gbExit Then
+                        modOTError.Log("Exiting option chain update thread due to application exit...")
+                    Else
                         GetOptionChain(CType(oParameters(0), String), CType(oParameters(1), String), CType(oParameters(2), String), CType(oParameters(3), enuSymbolType), CType(oParameters(4), Date), CType(oParameters(5), Date), oResult)
-                    Finally
-                        moDataSemaphore.Release()
-                    End Try
-                End If
+                    End If
+                Finally
+                    moDataSemaphore.Release()
+                End Try
             End If
             oResult.InvokeCallback()
             oResult.SignalCompletion()
