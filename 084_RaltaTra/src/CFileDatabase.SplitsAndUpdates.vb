@@ -33,6 +33,7 @@ Partial Public Class CFileDatabase
 
         If oCorrections Is Nothing OrElse oCorrections.Count = 0 Then Exit Sub
 
+        Try
         For Each oCorrection In oCorrections.Values
             If oCorrection.tSymbol.nType <> nSymbolType Or oCorrection.tSymbol.sCountry <> sCountry Then
                 If listCorrections.Count > 0 Then
@@ -60,6 +61,7 @@ Partial Public Class CFileDatabase
                 tFile = OpenFile(sCorrFile, IO.FileMode.OpenOrCreate, IO.FileAccess.ReadWrite, IO.FileShare.None, mbFileLocking, LOCK_TIMEOUT)
 
                 listCorrFile = New SortedList
+                bExistingTimeStamps = False
 
                 If tFile.Length > 0 Then
                     ReDim abData(CInt(tFile.Length) - 1)
@@ -89,6 +91,10 @@ Partial Public Class CFileDatabase
             ' group.
             listCorrections.Add(oCorrection.tSymbol.sSymbol, oCorrection)
         Next
+        Catch
+            If Not tFile Is Nothing Then CloseFile(tFile, mbFileLocking) : tFile = Nothing
+            Throw
+        End Try
 
         ' The loop only saves a group when the next one starts, so the last group is saved here.
         If listCorrections.Count > 0 Then
@@ -619,7 +625,7 @@ Partial Public Class CFileDatabase
                     oNewField = 0
 
                 Case Else
-                    Throw New ApplicationException(TL("ConvertNullToValue: Data type not handled [%1]", CStr(oNewField)))
+                    Throw New ApplicationException(TL("ConvertNullToValue: Data type not handled [%1]", oOldField.GetType().ToString()))
             End Select
         End If
     End Sub
@@ -645,7 +651,7 @@ Partial Public Class CFileDatabase
                     oNewField = 0
 
                 Case Else
-                    Throw New ApplicationException(TL("ConvertNullToValue: Data type not handled [%1]", CStr(oNewField)))
+                    Throw New ApplicationException(TL("ConvertNullToValue: Data type not handled [%1]", oColumn.DataType.ToString()))
             End Select
         End If
     End Sub
