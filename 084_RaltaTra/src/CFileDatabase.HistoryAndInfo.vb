@@ -407,13 +407,16 @@ Partial Public Class CFileDatabase
 			End If
 
 			For i = nIndex To nNumBars - 1
-				If atBars(i).dDate > dEndDate Then
+				If i >= nNumBars Then
+					Exit For
+				ElseIf atBars(i).dDate > dEndDate Then
 					Exit For
 				ElseIf atBars(i).dDate >= dStartDate Then
 					If i + 1 < nNumBars Then
 						Array.Copy(atBars, i + 1, atBars, i, nNumBars - i - 1)
 					End If
 					nNumBars -= 1
+					i -= 1
 
 					bChanged = True
 				End If
@@ -748,7 +751,7 @@ Partial Public Class CFileDatabase
 		End If
 		tInfo.tLastBar = atBars(nNumBars - 1).tQuote
 
-		SetHistoryInfo(tSymbol.sCountry, tSymbol.nType, tSymbol.sSymbol, tInfo, False)
+		SetHistoryInfo(tSymbol.sCountry, tSymbol.nType, tSymbol.sSymbol, tInfo, bRefresh)
 	End Sub
 
 	Public Sub SetHistoryInfo(ByVal sCountry As String, ByVal nType As enuSymbolType,
@@ -827,6 +830,7 @@ Partial Public Class CFileDatabase
 		Dim aoFiles() As FileInfo
 		Dim nStartIndex As Integer, bStartSymbolReached As Boolean
 		Dim bAddToList As Boolean
+		Dim tStaleInfo As TypeHistoryInfo
 
 		nNumSymbols = 0
 
@@ -839,8 +843,8 @@ Partial Public Class CFileDatabase
 		nType = SymbolListToTypeEx(sList)
 		aoDirTemp = oDir.GetDirectories()
 
-		If sStartSymbol.Length = 0 AndAlso sStartSymbol.Length > 0 Then
-			sStartSymbol = Left(sStartSymbol, 1)
+		If sStartWithLetter.Length = 0 AndAlso sStartSymbol.Length > 0 Then
+			sStartWithLetter = Left(sStartSymbol, 1)
 		End If
 
 		For Each aoSubDirTemp In aoDirTemp
@@ -875,7 +879,9 @@ Partial Public Class CFileDatabase
 
 							bAddToList = False
 							If oList IsNot Nothing Then
-								oList.Add(atSymbols(i).tSymbol.sSymbol)
+								If GetSymbolInfoFromFileInternal(aoFiles(i).FullName, nType, tStaleInfo) Then
+									oList.Add(tStaleInfo.tSymbol.sSymbol)
+								End If
 							End If
 						End If
 					End If
@@ -901,7 +907,9 @@ Partial Public Class CFileDatabase
 						If aoFiles(i).LastWriteTime.AddDays(5) < dCutOffDate Then
 							bAddToList = False
 							If oList IsNot Nothing Then
-								oList.Add(atSymbols(i).tSymbol.sSymbol)
+								If GetSymbolInfoFromFileInternal(aoFiles(i).FullName, nType, tStaleInfo) Then
+									oList.Add(tStaleInfo.tSymbol.sSymbol)
+								End If
 							End If
 						End If
 					End If
