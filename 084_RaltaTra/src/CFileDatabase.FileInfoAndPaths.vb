@@ -474,7 +474,7 @@ Partial Public Class CFileDatabase
             File.Copy(sOrgFile, sTmpFile)
         End If
 
-        oWriter = New StreamWriter(sTmpFile, False)
+        oWriter = New StreamWriter(sTmpFile, True)
 
         Try
             SaveCorporateActionsRecord(oWriter, oRow, sExceptColumns)
