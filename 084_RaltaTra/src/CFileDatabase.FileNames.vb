@@ -703,7 +703,12 @@ Partial Public Class CFileDatabase
                 ' wait up to nTimeout by itself. Only IOException is retried; any other exception
                 ' goes to the caller.
                 If bUseFileLocking Then LockFile(sPath, nShare, nTimeout)
-                Return File.Open(sPath, nMode, nAccess, nShare)
+                Try
+                    Return File.Open(sPath, nMode, nAccess, nShare)
+                Catch
+                    If bUseFileLocking Then UnlockFile(sPath)
+                    Throw
+                End Try
             Catch oExcpt As IOException
                 NSLogException(oExcpt)
                 nFailures += 1
