@@ -89,6 +89,25 @@ Partial Public Class CFileDatabase
          ByVal nValue As Integer, _
          ByVal sFileName As String) As Integer
 
+    <StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Unicode)> _
+    Private Structure NETRESOURCE
+        Public dwScope As Integer
+        Public dwType As Integer
+        Public dwDisplayType As Integer
+        Public dwUsage As Integer
+        Public lpLocalName As String
+        Public lpRemoteName As String
+        Public lpComment As String
+        Public lpProvider As String
+    End Structure
+
+    <DllImport("mpr.dll", CharSet:=CharSet.Unicode)> _
+    Private Shared Function WNetAddConnection2(ByRef lpNetResource As NETRESOURCE, _
+                                               ByVal lpPassword As String, _
+                                               ByVal lpUserName As String, _
+                                               ByVal dwFlags As Integer) As Integer
+    End Function
+
     Public Shared SHARE_SEPARATOR As Char = "|"c 'Share separator.
     Public Shared MACHINE_SEPARATOR As Char = ":"c 'Machine separator.
 
@@ -101,7 +120,7 @@ Partial Public Class CFileDatabase
     ''' Entries pair by index with masFundamentalHistoryKey, so both arrays must keep the same
     ''' length and order.
     ''' </summary>
-    Private Shared masFundamentalHistoryKeyType() As String = {"S", "D"} 'Field types of the key for the fundamental history data.
+    Private Shared masFundamentalHistoryKeyType() As String = {"D", "S"} 'Field types of the key for the fundamental history data.
 
     Private moListCachedTypes As New SortedList 'Cached Symbol types.
 
@@ -382,13 +401,15 @@ Partial Public Class CFileDatabase
             '--------------------
             If Not DirectoryExists(sDrive) Then
 
-                sCmdLine = String.Format("USE {0} {1} {2} /USER:{3}", sDrive, sShare, sPassword, sUser)
-                netCmdProcess = Process.Start("NET.EXE", sCmdLine)
-                netCmdProcess.WaitForExit()
+                Dim nrShare As New NETRESOURCE
+                nrShare.dwType = 1 'Disk resource.
+                nrShare.lpLocalName = sDrive
+                nrShare.lpRemoteName = sShare
+                Dim nResult As Integer = WNetAddConnection2(nrShare, sPassword, sUser, 0)
 
-                If netCmdProcess.ExitCode <> 0 Then
+                If nResult <> 0 Then
                     Throw New CNSException(enuNSError.enuConfigError, _
-                        String.Format("Couldn't map the database drive. NET process exit code={0}", netCmdProcess.ExitCode))
+                        String.Format("Couldn't map the database drive. Error code={0}", nResult))
                 End If
             End If
 
