@@ -252,7 +252,7 @@ Public Class CGatewayConn
         Try
             moConnection.QueueOutput(oOutput)
 
-            moConnection.ReadInput(TimeSpan.FromSeconds(10), oData)
+            moConnection.ReadInput(nTimeSpan, oData)
             If oData.Type <> enuBinaryDataType.enuBLogoutNotify Then Throw New ApplicationException(String.Format("Unexpected notification ({0}).", oData.Type))
 
             mdLastUpdate = Now
@@ -437,8 +437,8 @@ Public Class CGatewayConn
                 moConnection.QueueOutput(oOutput)
                 moConnection.FlushOutput()
                 System.Threading.Thread.Sleep(250)
-                If moConnection IsNot Nothing Then moConnection.Disconnect()
             Finally
+                If moConnection IsNot Nothing Then moConnection.Disconnect()
                 moConnection = Nothing
                 mbConnected = False
             End Try
