@@ -185,7 +185,7 @@ Public Class CLanraFen
                 If (InitializeLanraFen(nSymbolType, True, True, bMaintenance)) Then
                     mbIsCorrupted = False
 
-                    If (oSymbolsDB.IsOriginalDatabase) Then
+                    If (oSymbolsDB IsNot Nothing) AndAlso (oSymbolsDB.IsOriginalDatabase) Then
                         If (goDBCD.IsDatabaseInstalled(gsCountry, nSymbolType, True)) Then
                             If (Not oSymbolsDB.LanraFenListsRestored) Then
                                 If (goSymbolListManager.OmniScanBackupExists(False)) Then
@@ -281,10 +281,11 @@ Public Class CLanraFen
         Dim sNativeStack As String = String.Empty
 
         Try
-            ' There is nothing to tear down unless Initialize finished. mbInitialized is not
+            ' There is nothing to tear down unless Initialize finished. mbInitialized is
             ' cleared here.
             If (Not mbInitialized) Then Exit Sub
 
+            mbInitialized = False
             Call TerminateLanraFen()
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
             Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStack, False)
@@ -1475,7 +1476,7 @@ Public Class CLanraFen
             Dim oDB As CClientDatabase = goDBCD.GetSymbolsDatabase(sCountry, nSymbolType)
             If (oDB Is Nothing) Then Return 0
 
-            dLastUpdated = goDBCD.SubscriptionLastUpdated(sCountry, nSymbolType, sField)
+            dLastUpdated = goDBCD.SubscriptionLastUpdated(sCountry, nSymbolType, "ZacksRanking")
             ReDim adDates(nNumRec - 1)
             adDates(nNumRec - 1) = Now.Date
             For i = 0 To nNumRec - 2
