@@ -14,7 +14,7 @@ Public Class CNSAsyncResult
     Private mbCompleted As Boolean
     Private mbCompletedSynchronous As Boolean
 
-    Private moWaitHandle As AutoResetEvent
+    Private moWaitHandle As ManualResetEvent
     Private moException As Exception
     Private moSyncLock As CNSLock
 
@@ -28,7 +28,7 @@ Public Class CNSAsyncResult
 
         moSyncLock.AcquireWriterLock()
         Try
-            moWaitHandle = New AutoResetEvent(False)
+            moWaitHandle = New ManualResetEvent(False)
             mbCompleted = False
         Finally
             moSyncLock.ReleaseWriterLock()
