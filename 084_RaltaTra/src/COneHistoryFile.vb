@@ -330,6 +330,7 @@ Partial Public Class COneHistoryFile
         Set(nMaxNumBars As Integer)
 
             mnMaxNumBars = nMaxNumBars
+            ReDim mafOpenInt(2 * nMaxNumBars)
 
             ' A new limit changes every slot size, so a file built with the old limit is moved to
             ' "_bak" at once.
@@ -573,6 +574,7 @@ Partial Public Class COneHistoryFile
             If nCachedNumBars > 0 Then
                 CIni.SaveStringToIni(gsDalrizaINI, "OmniScan", "NumBarsCached", Format(nCachedNumBars))
                 mnMaxNumBars = nCachedNumBars
+                ReDim mafOpenInt(2 * nCachedNumBars)
             End If
 
         Catch oEx As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), s)
@@ -2282,6 +2284,8 @@ DataLoaded:
 
         Catch oEx As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), s)
             modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & s, False)
+        Finally
+            CloseStatusForm()
         End Try
     End Function
 
@@ -3152,7 +3156,7 @@ NoData:
             ' Load only the requested number of bars and the specified amount
             ' Returns the number of bars that were loaded.
 
-            Dim nIndex As Integer = Array.BinarySearch(madDate, dEndDate)
+            Dim nIndex As Integer = Array.BinarySearch(madDate, 0, mnNumBars, dEndDate)
 
             If nIndex < 0 Then
                 nIndex = Not nIndex
