@@ -274,6 +274,11 @@ Public Class CPatternPlotManager
                 Next i
             End If
 
+            If moPivotPlot IsNot Nothing Then
+                CType(moPivotPlot, CSystemPlotExBase).Terminate(False)
+                moPivotPlot = Nothing
+            End If
+
             moDP = Nothing
             moPicture = Nothing
             moGraphManager = Nothing
@@ -871,7 +876,7 @@ Public Class CPatternPlotManager
                                 bExclude = Not MostRecentAssistant(oAssist(nLoop2), nStartRec, nEndRec)
                             ElseIf mtPlotSettings.nAssistantVisibility = enuPatternVisibility.enuPatternVisibilityRightEdge _
                             Then
-                                bExclude = moDP.FindRecordByTBO(oAssist(nLoop2).nEndTBO) < (nEndRec - mtPlotSettings.nRightEdge)
+                                bExclude = moDP.FindRecordByTBO(oAssist(nLoop2).nEndTBO) <= (nEndRec - mtPlotSettings.nRightEdge)
                             End If
                         End If
 
@@ -1400,6 +1405,11 @@ Public Class CPatternPlotManager
             ReDim fPivotPercent(0)
             fPivotPercent(0) = 1
 
+            If moPivotPlot IsNot Nothing Then
+                CType(moPivotPlot, CSystemPlotExBase).Terminate(False)
+                moPivotPlot = Nothing
+            End If
+
             If mtPlotSettings.nPivotTerm = enuTerm.enuTermNone _
             Then Exit Sub
 
@@ -1414,7 +1424,7 @@ Public Class CPatternPlotManager
                 nDownPivot = .ArrayIntegerData(1)
             End With
 
-            nCount = CShort(IIf(UBound(nUpPivot) > UBound(nDownPivot), UBound(nUpPivot), UBound(nDownPivot)))
+            nCount = CInt(IIf(UBound(nUpPivot) > UBound(nDownPivot), UBound(nUpPivot), UBound(nDownPivot)))
 
             ReDim nPivots(nCount)
             ReDim fPivotPrices(nCount)
