@@ -153,11 +153,12 @@ Friend Class CProxySettings
     ''' written.
     ''' </summary>
     Public Sub EditSettings(ByVal oIni As CIni, ByVal sSection As String)
-        Dim dlg As New frmProxySettings
-        dlg.Initialize(mbProxyEnabled, msProxyHost, mnProxyPort, mnProxyType, msProxyLogin, msProxyPassword)
-        If dlg.ShowDialog <> DialogResult.OK Then Exit Sub
-        dlg.GetValues(mbProxyEnabled, msProxyHost, mnProxyPort, mnProxyType, msProxyLogin, msProxyPassword)
-        Save(oIni, sSection)
+        Using dlg As New frmProxySettings
+            dlg.Initialize(mbProxyEnabled, msProxyHost, mnProxyPort, mnProxyType, msProxyLogin, msProxyPassword)
+            If dlg.ShowDialog <> DialogResult.OK Then Exit Sub
+            dlg.GetValues(mbProxyEnabled, msProxyHost, mnProxyPort, mnProxyType, msProxyLogin, msProxyPassword)
+            Save(oIni, sSection)
+        End Using
     End Sub
 #End Region
 
