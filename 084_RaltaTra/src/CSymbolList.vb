@@ -2535,6 +2535,7 @@ Partial Public Class CSymbolList
                                 ' oProgress is Nothing when bShowProgress is False, so the
                                 ' cancel check is skipped then.
                                 If oProgress IsNot Nothing AndAlso oProgress.Cancelled Then
+                                    If Not oTechFormula Is Nothing Then oTechFormula.Dispose()
                                     oProgress.Close()
                                     goProcess.ProcessMajor = TL("Done.")
                                     Return False
@@ -2727,7 +2728,7 @@ Partial Public Class CSymbolList
                                 ' rules A then B, the counts are for A, then for A and B
                                 ' together.
                                 sAdditionalSQL = String.Format("{0} AND ({1})", sAdditionalSQL, oRule.SQLText)
-                                sRecordCountSQL = "SELECT Count(*) FROM [Symbols] WHERE (" & sStartListSQL & ")" & sAdditionalSQL
+                                sRecordCountSQL = "SELECT Count(*) FROM [Symbols] WHERE " & If(sStartListSQL <> String.Empty, "(" & sStartListSQL & ")" & sAdditionalSQL, sAdditionalSQL.Substring(5))
                                 oRule.SymbolCount = oConn.ExecuteScalar(sRecordCountSQL)
                             End If
                         Next
@@ -2740,7 +2741,7 @@ Partial Public Class CSymbolList
                         ' to be substituted.
                         sSQL = String.Format("INSERT INTO [ScanSymbols] SELECT {0} AS [ScanId],Symbols.[Symbol],Symbols.[Country],Symbols.[Type] AS [SymbolType] FROM [Symbols] WHERE (" & sStartListSQL & ")" & sAdditionalSQL, msListID)
                     ElseIf sAdditionalSQL <> "" Then
-                        sSQL = String.Format("INSERT INTO [ScanSymbols] SELECT {0} AS [ScanId],Symbols.[Symbol],Symbols.[Country],Symbols.[Type] AS [SymbolType] FROM [Symbols] WHERE " & sAdditionalSQL, msListID)
+                        sSQL = String.Format("INSERT INTO [ScanSymbols] SELECT {0} AS [ScanId],Symbols.[Symbol],Symbols.[Country],Symbols.[Type] AS [SymbolType] FROM [Symbols] WHERE " & sAdditionalSQL.Substring(5), msListID)
                     Else
                         sSQL = ""
                     End If
@@ -2881,6 +2882,8 @@ Partial Public Class CSymbolList
             Next nRow
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
+        Finally
+            If Not oFuncSort Is Nothing Then oFuncSort.Dispose()
         End Try
     End Sub
 
