@@ -263,9 +263,8 @@ Public Class CSymbolListFolder
     Public Overloads Function DeleteList(ByVal sListID As String) As Boolean
         Dim sError As String = String.Empty
         Try
-            ' Reads the field directly, so the collection must already exist through Lists or
-            ' AddList.
-            DeleteList = moSymbolLists.Remove(sListID)
+            ' Goes through Lists, which creates the collection if it does not exist yet.
+            DeleteList = Lists.Remove(sListID)
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sError)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sError, False)
@@ -274,7 +273,7 @@ Public Class CSymbolListFolder
     Public Overloads Function DeleteList(ByVal oSymbolList As CSymbolList) As Boolean
         Dim sError As String = String.Empty
         Try
-            DeleteList = moSymbolLists.Remove(oSymbolList)
+            DeleteList = Lists.Remove(oSymbolList)
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sError)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sError, False)
@@ -336,10 +335,10 @@ Public Class CSymbolListFolder
                 Exit Function
             End If
 
-            ' Reads the field directly, so the collection must already exist. The loop does not
+            ' Goes through Lists, which creates the collection if needed. The loop does not
             ' stop at the first match: the result is True if any list matches, and False for an
             ' empty collection.
-            For Each oSymbolList In moSymbolLists
+            For Each oSymbolList In Lists
                 If oSymbolList.ContainsTimeframe(nTimeframeFilter, oTimeframe, bOnlyThisTimeframe) Then bValid = True
             Next
 
