@@ -714,7 +714,7 @@ Partial Public Class CSymbolListManager
                     End If
                     ' Progress steps: 10 for cleanup, then 5 each for backup, removal and restore.
                     ' That gives 25 before recalculation, or 15 without cleanup.
-                    SetProgressOverall(oBatchDownload, oBatchDownload.ProgressOverall + 10)
+                    If Not bSilent Then SetProgressOverall(oBatchDownload, oBatchDownload.ProgressOverall + 10)
 
                 End If
 
@@ -722,7 +722,7 @@ Partial Public Class CSymbolListManager
                 ' Must run before any folder is deleted: both failure paths below call
                 ' RestoreBackupDBTables to roll the database back to this copy.
                 CreateBackupDBTables()
-                SetProgressOverall(oBatchDownload, oBatchDownload.ProgressOverall + 5)
+                If Not bSilent Then SetProgressOverall(oBatchDownload, oBatchDownload.ProgressOverall + 5)
 
                 SetStatusMessage(oBatchDownload, TL("Removing existing custom lists and folders..."))
                 ' Walks backwards so indexes stay valid if DeleteFolder removes the folder from
@@ -741,7 +741,7 @@ Partial Public Class CSymbolListManager
                     End If
                 Next
 
-                SetProgressOverall(oBatchDownload, oBatchDownload.ProgressOverall + 5)
+                If Not bSilent Then SetProgressOverall(oBatchDownload, oBatchDownload.ProgressOverall + 5)
 
                 SetStatusMessage(oBatchDownload, TL("Restoring the lists from the backup file..."))
                 If Not RestoreBackupFile(sFilePath) Then
@@ -754,7 +754,7 @@ Partial Public Class CSymbolListManager
                 ' The copy is dropped only after RestoreBackupFile succeeded. From here on nothing
                 ' can be rolled back, including a failed recalculation.
                 DeleteBackupDBTables()
-                SetProgressOverall(oBatchDownload, oBatchDownload.ProgressOverall + 5)
+                If Not bSilent Then SetProgressOverall(oBatchDownload, oBatchDownload.ProgressOverall + 5)
 
 
                 If bRecalculate Then
