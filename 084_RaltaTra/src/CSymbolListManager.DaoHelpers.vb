@@ -265,7 +265,7 @@ Partial Public Class CSymbolListManager
 	Private Sub SetProgressOverall(ByVal progressForm As frmBatchDownload, ByVal nProgress As Integer)
 		' A Nothing form is allowed and makes the call a no-op.
 		If progressForm IsNot Nothing Then
-			progressForm.SetProgressOverall(0)
+			progressForm.SetProgressOverall(nProgress)
 		End If
 	End Sub
 
