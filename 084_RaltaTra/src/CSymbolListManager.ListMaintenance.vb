@@ -329,6 +329,7 @@ Partial Public Class CSymbolListManager
             SetProfileListAnalyzed(oSymbolList.ListID, bIsAnalyzed)
             oSymbolList.IsAnalyzed = bIsAnalyzed
             UpdateAllAnalyzedList()
+            UpdateAnalyzed = True
 
         Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNSExcStack)
 
