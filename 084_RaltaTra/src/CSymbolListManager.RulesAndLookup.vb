@@ -32,6 +32,7 @@ Partial Public Class CSymbolListManager
 		Dim sNativeExceptionInfo As String = String.Empty
 		Try
 			oSymbolList.CriteriaRules.Add(oCriteriaRule)
+			Return True
 		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
 		End Try
