@@ -386,12 +386,12 @@ Partial Public Class CSymbolListManager
                 If (goGlobals.ShowOmniVestAccounts = True) Then
 
                     If (colFolders.Contains(oFolder) = False) Then
-                        ' The insert position is 1 or 2 depending on whether a folder with
-                        ' OMNIVEST_FOLDER_ID is already in the collection.
-                        If (FindFolderByID(colFolders, OMNIVEST_FOLDER_ID) Is Nothing) Then
-                            colFolders.Insert(1, oFolder)
+                        ' Goes first unless a folder with ID "0" exists, in which case it goes right
+                        ' after that folder.
+                        If (FindFolderByID(colFolders, "0") Is Nothing) Then
+                            colFolders.Insert(0, oFolder)
                         Else
-                            colFolders.Insert(2, oFolder)
+                            colFolders.Insert(1, oFolder)
                         End If
                     End If
 
