@@ -305,6 +305,9 @@ Partial Public Class CSymbolListManager
         Dim sCurrTrace As String = String.Empty
 
         Try
+            If xmlCriteriaRulesNode Is Nothing Then
+                Return True
+            End If
             With xmlCriteriaRulesNode
                 ' Stops at the first rule that cannot be built and returns False; rules added
                 ' before it stay on the list.
