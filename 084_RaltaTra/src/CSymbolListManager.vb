@@ -430,6 +430,7 @@ Partial Public Class CSymbolListManager
 
                 'Get content number
                 If New Version(CStr(cADODestConnection.ExecuteScalar("SELECT [Number] FROM [OSVersion]"))) < New Version("2013.1") Then
+                    nInstallContentNumber = CInt(cADOSourceConnection.ExecuteScalar("SELECT [ContentNumber] FROM [OSVersion]"))
                     bDoUpdate = True
                 Else
 
