@@ -245,7 +245,7 @@ Public Class CSymbolSplit
         Dim sExceptionInfo As String = String.Empty
 
         Try
-            For i As Integer = 0 To atSplits.Length - 1
+            For i As Integer = 0 To If(atSplits Is Nothing, -1, atSplits.Length - 1)
                 With atSplits(i)
                     ' Requires the same calendar day and ratios equal after rounding to 3
                     ' decimals. 1.5 and 1.5004 match, while 1.5 and 1.5006 do not. Math.Round
@@ -272,7 +272,7 @@ Public Class CSymbolSplit
         Dim sExceptionInfo As String = String.Empty
 
         Try
-            For i As Integer = 0 To atSplits.Length - 1
+            For i As Integer = 0 To If(atSplits Is Nothing, -1, atSplits.Length - 1)
                 With atSplits(i)
                     If .dDate.Date = dDate.Date Then
                         Return True
@@ -298,7 +298,7 @@ Public Class CSymbolSplit
         Try
             Dim bFound As Boolean = False
 
-            For Each tSplitInc As TypeSplit In atSplits
+            For Each tSplitInc As TypeSplit In If(atSplits, New TypeSplit() {})
                 With tSplitInc
                     ' Matches on calendar day only. A second record on the same day throws,
                     ' reporting both ratios. If none matches, tSplit is left as passed in.
@@ -673,7 +673,7 @@ Public Class CSymbolSplit
             ' structure, so elements are copied by value and later changes to either array do not
             ' affect the other. A count of 0 gives a zero-length array.
             ReDim oDst.atSplits(Me.nNumSplits - 1)
-            Me.atSplits.CopyTo(oDst.atSplits, 0)
+            If Me.atSplits IsNot Nothing Then Me.atSplits.CopyTo(oDst.atSplits, 0)
             oDst.nNumSplits = Me.nNumSplits
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sExceptionInfo)
