@@ -86,6 +86,7 @@ Public Class CTechnicalScans
       If Not mbInitialized Then Exit Sub
 
       TerminateCacheFile()
+      mbInitialized = False
 
     Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sFunctName)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & _
@@ -97,6 +98,7 @@ Public Class CTechnicalScans
     If mbCacheFileInitialized AndAlso Not gbServerScans Then
       goOneHistoryFile.Terminate()
     End If
+    mbCacheFileInitialized = False
   End Sub
 
   '---=== P R O P E R T I E S ===---
@@ -229,6 +231,8 @@ Public Class CTechnicalScans
     Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sFunctName)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & _
                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sFunctName, False)
+    Finally
+      If oStreamWriter IsNot Nothing Then oStreamWriter.Close()
     End Try
   End Function
 
