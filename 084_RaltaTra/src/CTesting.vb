@@ -69,8 +69,8 @@ Public Class CTesting
     Dim sFunctName As String = String.Empty
 
     Try
-      ' Setup runs before the form test. This call does not set mbIsLanraFenetupCompleted, so on
-      ' the first run the form test runs setup once more with bErrorOnFailure True.
+      ' Setup runs before the form test. A passing setup sets mbIsLanraFenetupCompleted, so the
+      ' form test does not run setup again.
       Call TestLanraFenetup(bErrorOnFailure, nNumTests, nNumFailed)
       Call TestOmniScanAddStartListForm(bErrorOnFailure, nNumTests, nNumFailed, True)
     Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sFunctName)
@@ -120,8 +120,7 @@ Public Class CTesting
     Try
       Log("Start OmniScan Smoke tests.")
 
-      ' On a fresh instance this adds 3 to nNumTests: this setup, the repeated setup inside the
-      ' form test, and the form test itself. Later runs on the same instance add 2.
+      ' When setup passes this adds 2 to nNumTests: this setup and the form test itself.
       Call TestLanraFenetup(bErrorOnFailure, nNumTests, nNumFailed)
       Call TestOmniScanAddStartListForm(bErrorOnFailure, nNumTests, nNumFailed, False)
 
@@ -173,10 +172,12 @@ Public Class CTesting
         If goSymbolListManager.Folders.Count = 0 Then Throw New Exception("Folders Collection count is zero.")
         ' Only the first folder is checked for lists here.
         If goSymbolListManager.Folders(0).Lists.Count = 0 Then Throw New Exception("Lists Collection count is zero.")
+        mbIsLanraFenetupCompleted = True
 
       Catch ex As Exception
-        ' Without bErrorOnFailure a failed check leaves only the completion log line. With it, the
+        ' A failed check is counted in nNumFailed. With bErrorOnFailure, the
         ' message is rethrown with the test name prefixed.
+        nNumFailed += 1
         If bErrorOnFailure Then
           Throw New Exception("TestLanraFenetup Failed: " & ex.Message)
         End If
@@ -214,16 +215,19 @@ Public Class CTesting
             oListForm = New frmSelectSymbolList
             ' The test passes if construction and Initialize raise no exception. The form is
             ' disposed right after without being shown.
-            oListForm.Initialize(goSymbolListManager.Folders, goSymbolListManager.Folders(nFolderLoop).Lists(nListLoop))
-
-            ' ==== Clean up all objects and test it. ====
-            oListForm.Dispose()
+            Try
+              oListForm.Initialize(goSymbolListManager.Folders, goSymbolListManager.Folders(nFolderLoop).Lists(nListLoop))
+            Finally
+              ' ==== Clean up all objects and test it. ====
+              oListForm.Dispose()
+            End Try
 
           Next nListLoop
         Next nFolderLoop
       Catch ex As Exception
         Log("Start TestOmniScanAddStartListForm test.")
         ' Same rule as setup: a failure is rethrown only when bErrorOnFailure is True.
+        nNumFailed += 1
         If bErrorOnFailure Then
           Throw New Exception("TestOmniScanAddStartListForm Failed: " & ex.Message)
         End If
