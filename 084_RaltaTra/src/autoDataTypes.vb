@@ -491,6 +491,10 @@ Public Class CSymbolCorrection
         
         End If
       
+      Else
+        ' Nothing to remove...
+        Return False
+
       End If
       
       nNumCorrections -= 1
@@ -642,7 +646,7 @@ Public Class CSymbolCorrection
 
       ' Grows by one TypeCorrection.Size per entry. A record with no corrections still counts the
       ' symbol and the count field. After a logged exception, the function returns 0.
-      Return tSymbol.Size() + Len(0) + (nNumCorrections * TypeCorrection.Size(nPriceType, bTimeStamps))
+      Return tSymbol.Size() + Len(CShort(0)) + (nNumCorrections * TypeCorrection.Size(nPriceType, bTimeStamps))
       
     Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
 
@@ -691,7 +695,7 @@ Public Class CSymbolCorrection
 
       ' The destination gets a new array sized to the source count; its tSymbol is not changed.
       ReDim oDst.atCorrections(nNumCorrections - 1)
-      atCorrections.CopyTo(oDst.atCorrections, 0)
+      If Not atCorrections Is Nothing Then atCorrections.CopyTo(oDst.atCorrections, 0)
       oDst.nNumCorrections = nNumCorrections
 
     Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
