@@ -113,9 +113,9 @@ Partial Public Class ctlLanraFen
     Public Sub Initialize(nWndParent As IntPtr)
         Dim sNativeStack As String = String.Empty
         Try
-            ' This goes through the shadowed setter, so mbVisible also becomes False. The Finally
+            ' This bypasses the shadowed setter, so mbVisible keeps the requested visibility. The Finally
             ' below restores whatever mbVisible holds at that point.
-            Visible = False
+            MyBase.Visible = False
             ' we want this next control to paint as quickly as possible, don't do it until the main UI is complete.
             ctlNSTreeview.Visible = False
 
