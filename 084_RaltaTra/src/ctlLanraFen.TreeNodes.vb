@@ -124,7 +124,7 @@ Partial Public Class ctlLanraFen
     End Sub
 	
 	''' <summary>
-	''' Before initialization, only the filter and timeframe are stored. The tree is built later
+	''' Before initialization, only the filter, timeframe and strictness are stored. The tree is built later
 	''' from these fields.
 	''' </summary>
 	Public Sub SetTimeframeFilter(ByVal nFilter As enuTimeframeFilter, ByVal oTimeframe As CPeriod, ByVal bStrictTimeframeFilter As Boolean)
@@ -133,6 +133,7 @@ Partial Public Class ctlLanraFen
             
             If IsInitialized = False Then
                 mnTimeframeFilter = nFilter
+                mbStrictTimeframeFilter = bStrictTimeframeFilter
                 moSelectedTimeframe = oTimeframe
                 Exit Sub
             End If
@@ -156,8 +157,8 @@ Partial Public Class ctlLanraFen
             Try
                 ctlNSTreeview.LoadingTreeview = True
                 InitializeSymbolLists()
-				ctlNSTreeview.LoadingTreeview = False
             Finally
+				ctlNSTreeview.LoadingTreeview = False
                 ctlNSTreeview.Visible = True
             End Try
 		Catch ex As Exception When ModOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), pbFilterLogMsg)
@@ -624,6 +625,8 @@ Partial Public Class ctlLanraFen
         RemoveHandler mnuList_BackupLists.Click, AddressOf OnBackupLists
         RemoveHandler mnuList_RestoreListsAuto.Click, AddressOf OnRestoreListsFromAutoBackup
         RemoveHandler mnuList_RestoreListsManual.Click, AddressOf OnRestoreListsFromManualBackup
+        RemoveHandler mnuList_RestoreOTListsManual.Click, AddressOf OnRestoreOTListsFromManualBackup
+        RemoveHandler mnuList_RestoreOTListsAuto.Click, AddressOf OnRestoreOTListsFromAutoBackup
         RemoveHandler mnuList_ConvertToStatic.Click, AddressOf OnConvertToStatic
         RemoveHandler mnuList_ConvertToGroup.Click, AddressOf OnConvertToGroup
     End Sub
