@@ -486,7 +486,10 @@ Partial Public Class ctlLanraFen
                         gnAppWindow = frmCriteria.Handle
                         ' On cancel the sub leaves before the rule is changed. The Finally block
                         ' still restores gnAppWindow.
-                        If .ShowDialog <> DialogResult.OK Then Exit Sub
+                        If .ShowDialog <> DialogResult.OK Then
+                            frmCriteria.Dispose()
+                            Exit Sub
+                        End If
                     Finally
                         gnAppWindow = nWindowHandle
                     End Try
@@ -598,8 +601,8 @@ Partial Public Class ctlLanraFen
             goMouse.Busy()
             Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
-            lvCriteriaRules.BeginUpdate()
             If Not SelectedList Is Nothing AndAlso lvCriteriaRules.SelectedItems.Count > 0 Then
+                lvCriteriaRules.BeginUpdate()
 
                 ' The loop starts at 1 because row 0 has nothing above it. The code relies on row
                 ' i matching rule i in SelectedList.CriteriaRules, the same order that
