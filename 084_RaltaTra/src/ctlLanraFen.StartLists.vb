@@ -116,10 +116,10 @@ Partial Public Class ctlLanraFen
             Dim lStartListCount As Int32 = lvStartLists.SelectedIndices.Count
             Dim bMultiSelect As Boolean = (lStartListCount > 1)
 
-            mnuAddStartList.Enabled = (SelectedList.IsEditable)
+            mnuAddStartList.Enabled = (Not SelectedList Is Nothing AndAlso SelectedList.IsEditable)
             ' Delete needs at least one selected start list and an editable scan list. Add needs
             ' only the editable list.
-            mnuDeleteStartList.Enabled = (lStartListCount > 0 AndAlso SelectedList.IsEditable)
+            mnuDeleteStartList.Enabled = (lStartListCount > 0 AndAlso Not SelectedList Is Nothing AndAlso SelectedList.IsEditable)
 
             mnuAddStartList.Text = TL("Add List")
             ' The plural text is shown only when more than one start list is selected.
@@ -470,7 +470,7 @@ Partial Public Class ctlLanraFen
         Dim sMsg As String = String.Empty
 
         Try
-            Dim oTargetFolder As CSymbolListFolder = oFolderTreeNode.Folder
+            Dim oTargetFolder As CSymbolListFolder
             Dim oList As CSymbolList
             Dim oNode As CNSTreeNodeSymbolList
             Dim oGroup As CCustomGroup = Nothing
@@ -478,6 +478,7 @@ Partial Public Class ctlLanraFen
             IsProcessing = True
 
             If Not oFolderTreeNode Is Nothing Then
+                oTargetFolder = oFolderTreeNode.Folder
                 ' This is raised before group or list creation, so it fires even when that
                 ' creation fails.
                 RaiseEvent BeforeAddList()
