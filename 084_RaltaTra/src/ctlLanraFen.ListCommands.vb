@@ -313,6 +313,9 @@ Partial Public Class ctlLanraFen
             ctlNSTreeview.RefreshSymbolCount(True)
             ctlNSTreeview.EnsureSelectedNodeVisible(1)
 
+            ' Processing completed.
+            IsProcessing = False
+
             Call OnRenameFolder(Nothing, Nothing)
         End If
 
@@ -686,10 +689,11 @@ Partial Public Class ctlLanraFen
 
                 End If
             End If
-            Cursor.Current = Cursors.Default
-            goMouse.Done()
         Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sStackTrace)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + sStackTrace, True)
+        Finally
+            Cursor.Current = Cursors.Default
+            goMouse.Done()
         End Try
     End Sub
 
