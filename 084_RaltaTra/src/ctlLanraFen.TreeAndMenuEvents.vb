@@ -412,8 +412,6 @@ Partial Public Class ctlLanraFen
             End If
          End If
       Next lFld
-      ReDim Preserve aMenuItems(aMenuItems.GetUpperBound(0) + 1)
-      aMenuItems(aMenuItems.GetUpperBound(0)) = miFund
       Return aMenuItems
    End Function
    Private Sub InitializeFundamentalFieldsMenu()
