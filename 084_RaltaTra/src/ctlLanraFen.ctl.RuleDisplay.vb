@@ -37,10 +37,9 @@ Partial Public Class ctlLanraFen
             goMouse.Busy()
             Cursor.Current = Cursors.WaitCursor
 
-            lvCriteriaRules.BeginUpdate()
-
             If Not (SelectedList Is Nothing) Then
                 If lvCriteriaRules.SelectedItems.Count > 0 Then
+                    lvCriteriaRules.BeginUpdate()
 
                     ' Walks bottom-up so the lowest selected row moves first and frees the slot
                     ' for the one above it. A top-down walk would stop a run of selected rows at
