@@ -211,7 +211,7 @@ Partial Public Class ctlLanraFen
                 ' A formula that is only whitespace counts as empty, and the rule is left
                 ' unchanged.
                 If e.FormulaText.Trim.Length = 0 Then
-                    Call NSMsgBox(TL("The Technical Formula is empty.  The Criteria Rule could not be updated."), MsgBoxStyle.Question + MsgBoxStyle.YesNo, TL("OmniScan Criteria Rule Update"))
+                    Call NSMsgBox(TL("The Technical Formula is empty.  The Criteria Rule could not be updated."), MsgBoxStyle.Question + MsgBoxStyle.OkOnly, TL("OmniScan Criteria Rule Update"))
                     Exit Sub
                 End If
 
@@ -365,6 +365,7 @@ Partial Public Class ctlLanraFen
                         ' saved to the library.
                         If NSMsgBox("The Criteria Rule had the following compile errors:" & vbNewLine & vbNewLine & sErrors & vbNewLine & vbNewLine & sErrorMsg & "Do you want to save the Criteria Rule anyways?", MsgBoxStyle.Critical + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2 + MsgBoxStyle.YesNo, "Compile Error") = vbNo Then
                             mfrmSaveAsDlg.Close()
+                            mfrmSaveAsDlg.Dispose()
                             mfrmTechFormulaEditor.Text = "Formula Builder - " & oNewCriteriaRule.Name
                             Call mfrmTechFormulaEditor.ChangeToSaveUI("Save", "Select to save changes.")
                             mfrmTechFormulaEditor.ShowSymbolButton = False
@@ -389,6 +390,7 @@ Partial Public Class ctlLanraFen
 
             ' This is reached whether the save-as dialog returned OK or not.
             mfrmSaveAsDlg.Close()
+            mfrmSaveAsDlg.Dispose()
             mfrmSaveAsDlg = Nothing
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sErrorDescription)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrorDescription, True)
