@@ -200,6 +200,6 @@ Partial Public Class ctlLanraFen
     ''' PostMessage puts the message in the window's queue and returns without waiting. Its handler
     ''' runs only after the current event handler has finished.
     ''' </summary>
-    Private Declare Function PostMessage Lib "user32" Alias "PostMessageA" (ByVal hWnd As IntPtr, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal Int32 As Long) As Long
+    Private Declare Function PostMessage Lib "user32" Alias "PostMessageA" (ByVal hWnd As IntPtr, ByVal wMsg As Integer, ByVal wParam As IntPtr, ByVal Int32 As IntPtr) As Integer
 
 End Class
