@@ -341,7 +341,10 @@ Partial Friend Class frmBatchDownload
         Try
             ' lblElapsed is placed in the bottom-right corner, with room for three digits in the
             ' form font.
-            Dim sizeText As SizeF = Me.CreateGraphics().MeasureString("000", Me.Font)
+            Dim sizeText As SizeF
+            Using gText As Graphics = Me.CreateGraphics()
+                sizeText = gText.MeasureString("000", Me.Font)
+            End Using
 
             lblElapsed.Left = ClientRectangle.Width - sizeText.Width
             lblElapsed.Top = ClientRectangle.Height - sizeText.Height
