@@ -207,6 +207,7 @@ Public Class frmFundamentalRuleEditor
             Dim dlgSaveToLibrary As New frmSaveToLibrary
 
             UpdateRule(moCurrentCriteriaRule)
+            Me.CurrentCriteriaRule.Description = txtDescription.Text
 
             ' A named rule is updated in the library under its existing name and the editor closes
             ' with OK; an unnamed one goes through Save As, where SaveToLibrarySuccess does the
@@ -222,6 +223,7 @@ Public Class frmFundamentalRuleEditor
 
             Else
 
+                oFormula.Initialize(EldeLin.enumVBAScriptType.enuNamedFormulas)
                 mfrmSaveAsDlg = New OSVBA.frmSaveAs
                 mfrmSaveAsDlg.Initialize( _
                         oFormula.GetDefaultName("NewCriteria"), _
@@ -232,6 +234,7 @@ Public Class frmFundamentalRuleEditor
                 mfrmSaveAsDlg.ShowDialog()
                 ' The save has already happened in SaveToLibrarySuccess by the time ShowDialog
                 ' returns.
+                mfrmSaveAsDlg.Dispose()
                 mfrmSaveAsDlg = Nothing
 
             End If
@@ -311,7 +314,7 @@ Public Class frmFundamentalRuleEditor
 
             oFormula = OSVBA.CNamedFormulaMgr.GetInstance
             ' Must run before the default name and the list of taken names are read.
-            oFormula.Initialize(EldeLin.enumVBAScriptType.enuTechFormula)
+            oFormula.Initialize(EldeLin.enumVBAScriptType.enuNamedFormulas)
             UpdateRule(moCurrentCriteriaRule)
 
             mfrmSaveAsDlg = New OSVBA.frmSaveAs
@@ -322,6 +325,7 @@ Public Class frmFundamentalRuleEditor
                     oFormula.ValidationPattern, _
                     "The new name must consist of one letter followed by alphanumeric characters or underscores.")
             mfrmSaveAsDlg.ShowDialog()
+            mfrmSaveAsDlg.Dispose()
             mfrmSaveAsDlg = Nothing
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sBuffer)
@@ -344,9 +348,6 @@ Public Class frmFundamentalRuleEditor
             oLib = CCriteriaRuleLibrary.GetInstance
             oRule = oLib.GetRuleByName(sSelectedName)
             oFormula = OSVBA.CNamedFormulaMgr.GetInstance
-            ' The name is set before the library call so the stored rule and the title both carry
-            ' it.
-            Me.CurrentCriteriaRule.Name = sSelectedName
 
             If bIsOverriding Then
 
@@ -361,6 +362,9 @@ Public Class frmFundamentalRuleEditor
                     mfrmSaveAsDlg.Focus()
                     Exit Sub
                 End If
+                ' The name is set before the library call so the stored rule and the title both carry
+                ' it.
+                Me.CurrentCriteriaRule.Name = sSelectedName
                 If Not oRule Is Nothing Then
                     ' A technical rule is deleted and added again rather than updated in place.
                     ' Its formula text is passed when a named formula of that name exists.
@@ -375,8 +379,11 @@ Public Class frmFundamentalRuleEditor
                     Else
                         oLib.UpdateRule(sSelectedName, Me.CurrentCriteriaRule)
                     End If
+                Else
+                    oLib.AddSavedRule(sSelectedName, Me.CurrentCriteriaRule)
                 End If
             Else
+                Me.CurrentCriteriaRule.Name = sSelectedName
                 oLib.AddSavedRule(sSelectedName, Me.CurrentCriteriaRule)
             End If
             Me.SetFormTitle()
