@@ -379,14 +379,16 @@ Partial Friend Class frmPatternCriteria
     End Sub
 
     ''' <summary>
-    ''' Both checkboxes write chkAllSubpatterns.Checked into Enabled of the selected subpattern
-    ''' rows. They also raise CheckedChanged, handled by chkEnableAll_Click, so one click runs both
-    ''' handlers.
+    ''' Only chkAllSubpatterns writes its Checked value into Enabled of the selected subpattern
+    ''' rows. Both checkboxes also raise CheckedChanged, handled by chkEnableAll_Click, so one click
+    ''' runs both handlers.
     ''' </summary>
     Private Sub chkEnabled_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkAllMainPatterns.Click, chkAllSubpatterns.Click
         Dim sMessage As String = ""
         Try
-            UpdateCheckboxInRow("Enabled", chkAllSubpatterns.Checked)
+            If sender Is chkAllSubpatterns Then
+                UpdateCheckboxInRow("Enabled", chkAllSubpatterns.Checked)
+            End If
         Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sMessage)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMessage, True)
         End Try
