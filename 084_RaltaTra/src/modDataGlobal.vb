@@ -250,6 +250,9 @@ Module modDataGlobal
 					TraceInfo("Initializing Symbols List Manager...")
 					If Not goSymbolListManager.Initialize(True) Then
 						Log("Initialize Symbols List Manager failed.")
+						goTechnicalScans.Terminate()
+						goFundamentalScans.Terminate()
+						goSymbolListManager.Terminate()
 						Return False
 					End If
 					TraceInfo("Initialize Symbols List Manager completed.")
@@ -339,8 +342,8 @@ Module modDataGlobal
 
 		Try
 			If nSymbolType = enuSymbolType.enuSymbolTypeIndex Or nSymbolType = enuSymbolType.enuSymbolTypeGroup Then nSymbolType = enuSymbolType.enuSymbolTypeStock
-			' Reloads even when already cached; only changed, new or newest files are read
-			' again.
+			' Reloads even when already cached; correction files are all read again, other
+			' files only when changed, new or newest.
 			LoadAllDataFiles("US", nSymbolType)
 
 			If gbOmniScanEntitled Then
@@ -802,10 +805,10 @@ Module modDataGlobal
 			End If
 
 			' Removes cached, updates-database and main-database data in that order, each from
-			' dDeleteAfterDate through today.
-			DeleteCachedData(tSymbol, dDeleteAfterDate, Date.Today)
-			goDBUpdates.DeleteHistory(tSymbol, dDeleteAfterDate, Date.Today)
-			goDBCD.DeleteHistory(tSymbol, dDeleteAfterDate, Date.Today)
+			' the day after dDeleteAfterDate through today.
+			DeleteCachedData(tSymbol, dDeleteAfterDate.Date.AddDays(1), Date.Today)
+			goDBUpdates.DeleteHistory(tSymbol, dDeleteAfterDate.Date.AddDays(1), Date.Today)
+			goDBCD.DeleteHistory(tSymbol, dDeleteAfterDate.Date.AddDays(1), Date.Today)
 		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeErrorInfo)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeErrorInfo)
 		End Try
@@ -827,6 +830,7 @@ Module modDataGlobal
 			oCacheData = GetCacheDataObject(nType)
 
 			LoadDataFiles(sCountry, nType, enuFileType.enuQuote, oCacheData.QuoteFiles)
+			oCacheData.CorrectionFiles.Clear()
 			LoadDataFiles(sCountry, nType, enuFileType.enuCorrections, oCacheData.CorrectionFiles)
 			LoadDataFiles(sCountry, nType, enuFileType.enuSplits, oCacheData.SplitFiles)
 			LoadDataFiles(sCountry, nType, enuFileType.enuDividends, oCacheData.DividendFiles)
@@ -843,6 +847,7 @@ Module modDataGlobal
 			' Cache corrections are loaded only when entitled. They are adjusted for dividends
 			' when either dividends or distributions adjustment is on.
 			If gbOmniScanEntitled Then
+				oCacheData.CacheCorrectionFiles.Clear()
 				LoadDataFiles(sCountry, nType, enuFileType.enuCacheCorrections, oCacheData.CacheCorrectionFiles)
 
 				If goGlobals.OmniDataSplitAdjustment Then
@@ -920,7 +925,7 @@ Module modDataGlobal
 				lstCachedFiles.Add(tFileInfo.dFileDate, New CCachedFile(sCountry, nSymbolType, nFileType, tFileInfo))
 			End If
 		Catch ex As Exception
-			goDBCD.HandleDecodingException("LoadDataFiles", ex, "US", nSymbolType, tFileInfo.sFileName, enuFileType.enuQuote)
+			goDBCD.HandleDecodingException("LoadDataFiles", ex, "US", nSymbolType, tFileInfo.sFileName, nFileType)
 			Throw ex
 		End Try
 	End Sub
