@@ -652,8 +652,7 @@ Public Module modGeneral
 
 		Try
 			' Handles only grow, and each call advances the shared counter by one.
-			Call System.Threading.Interlocked.Increment(mnConnectionHandle)
-			Return mnConnectionHandle
+			Return System.Threading.Interlocked.Increment(mnConnectionHandle)
 
 		Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
 			LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStack)
