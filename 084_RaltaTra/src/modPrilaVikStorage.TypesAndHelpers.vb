@@ -444,7 +444,7 @@ Public Module modPrilaVikStorage
           Return enuFileType.enuFunLists
         Case "SYMBOL UPDATES"
           Return enuFileType.enuSymbolInfo
-        Case "SYMBOL UPDATES V2"
+        Case "SYMBOL UPDATES V2", "SYMBOL UPDATES (V2)"
           Return enuFileType.enuSymbolInfoV2
         Case "HISTORY"
           Return enuFileType.enuHistory
