@@ -312,8 +312,8 @@ Public Class CStops_FixedProfitOnClose
         bTradeValid = oSignals.GetNextTrade(0, lEntryRec, lExitRec, lNextRec, lEndRec, fEntryValue, bLongTrade)
         Do While bTradeValid And lEntryRec > 0
 
-            If mafParamValue(TIME_LIMIT) > 0 Then ' ignore trades with duration longer than TimeLimit
-                If lExitRec > lEntryRec + mafParamValue(TIME_LIMIT) Then Exit Do
+            If mafParamValue(TIME_LIMIT) > 0 Then ' trades longer than TimeLimit are drawn up to it, as CalculateExit tests them
+                If lExitRec > lEntryRec + mafParamValue(TIME_LIMIT) Then lExitRec = lEntryRec + CType(mafParamValue(TIME_LIMIT), Integer)
             End If
 
             'Calculate Entry Value depending on entry calculation option
