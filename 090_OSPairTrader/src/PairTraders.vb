@@ -145,10 +145,13 @@ Public Class CPairTrader
 
     Public Overrides Function GetEntryFilterData(ByVal oDP As EldeLin.CNSDPBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByRef afLongIndicator() As Single, ByRef afShortIndicator() As Single, ByRef bSeperateArrays As Boolean) As Boolean
         ' Passing Nothing for the plot makes Calculate fill the arrays without drawing.
+        afLongIndicator = Nothing
+        afShortIndicator = Nothing
         Call Me.Calculate(oDP, oIndicators, Nothing, afLongIndicator, afShortIndicator)
         ' Long uses leg 1 and short uses the ratio-scaled leg 2.
         bSeperateArrays = True
-        Return afLongIndicator IsNot Nothing AndAlso afShortIndicator IsNot Nothing
+        Return afLongIndicator IsNot Nothing AndAlso afShortIndicator IsNot Nothing AndAlso afLongIndicator.Length > 0 _
+               AndAlso afLongIndicator.Length = afShortIndicator.Length
     End Function
 
     Public Overrides Sub Plot(ByVal oDP As EldeLin.CNSDPBase, ByVal oIndicators As EldeLin.CIndicatorLibBase, ByVal oPlot As EldeLin.CSystemPlotExBase, ByVal oSignals As EldeLin.CVoteLineBase)
