@@ -843,9 +843,9 @@ Public Class CSystemVWAPBounce
             ReDim anLineWidth(nNumLevels - 1)
         End If
 
-        ' Once the count reaches the last row, the X and Y rows shift up by one, dropping row
+        ' Once every row is filled, the X and Y rows shift up by one, dropping row
         ' 0, and the new segment goes into the last row; the other arrays are not shifted.
-        If nLineIndex >= nNumLevels - 1 Then
+        If nLineIndex >= nNumLevels Then
             nLevel = nNumLevels - 1
             For nIndex = 1 To nLevel
                 afX(nIndex - 1, 0) = afX(nIndex, 0)
