@@ -92,15 +92,15 @@ Public Class CSystemVWAPPivotsBounce
 
         'Section 1.3(d): Parameter Ranges
         Dim afl14_ParamMinValues() As Single = {
-            1, 1, 0, 1, 1, 0.1, 1, 0.1, 0.1, 1, 0.1, 1, 0.1, 0}
+            1, 1, 0, 1, 1, 0.1, 1, 0.1, 0.1, 0.1, 1, 1, 0.1, 0}
         Dim afl14_ParamMaxValues() As Single = {
-            3, 100, 3, 3, 300, 10, 20, 10, 10, 200, 10, 20, 3, 1}
+            3, 100, 3, 3, 300, 10, 20, 10, 10, 10, 200, 20, 3, 1}
 
         'SECTION 2: Set Optimization Defaults
         Dim afl14_OptimizationMinValues() As Single = {
-            1, 1, 0, 1, 5, 0.5, 1, 0.1, 0.5, 1, 0.1, 1, 0.1, 0}
+            1, 1, 0, 1, 5, 0.5, 1, 0.1, 0.5, 0.1, 1, 1, 0.1, 0}
         Dim afl14_OptimizationMaxValues() As Single = {
-            3, 100, 3, 3, 200, 10, 20, 10, 10, 200, 10, 20, 3, 1}
+            3, 100, 3, 3, 200, 10, 20, 10, 10, 10, 200, 20, 3, 1}
         Dim afl14_OptimizationSteps() As Single = {
             1, 1, 1, 1, 5, 0.5, 1, 0.1, 0.5, 1, 1, 1, 0.1, 1}
         Dim abl14_OptimizationSwitches() As Boolean = {
@@ -623,17 +623,17 @@ Public Class CSystemVWAPPivotsBounce
         If nLineIndex = 0 Then
             ReDim afX(nNumLevels - 1, 1)
             ReDim afY(nNumLevels - 1, 1)
-            ReDim anBox(nNumLevels - 1)
+            ReDim Preserve anBox(nNumLevels - 1)
             ReDim anNumPoints(nNumLevels - 1)
-            ReDim anStyleIndex(nNumLevels - 1)
-            ReDim anLineColor(nNumLevels - 1)
-            ReDim anLineStyle(nNumLevels - 1)
-            ReDim anLineWidth(nNumLevels - 1)
+            ReDim Preserve anStyleIndex(nNumLevels - 1)
+            ReDim Preserve anLineColor(nNumLevels - 1)
+            ReDim Preserve anLineStyle(nNumLevels - 1)
+            ReDim Preserve anLineWidth(nNumLevels - 1)
         End If
 
-        ' Once nLineIndex reaches nNumLevels - 1, each new line shifts the X and Y rows down
+        ' Once nLineIndex reaches nNumLevels, each new line shifts the X and Y rows down
         ' by one, dropping row 0, and is written to the last row. Only X and Y are shifted.
-        If nLineIndex >= nNumLevels - 1 Then
+        If nLineIndex >= nNumLevels Then
             nIndex = nNumLevels - 1
             For i = 1 To nIndex
                 afX(i - 1, 0) = afX(i, 0)
