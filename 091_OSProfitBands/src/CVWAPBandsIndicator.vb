@@ -59,7 +59,7 @@ Public Class CVWAPBandsIndicator
         afMaxParam = {3, 100, 3, 300, 3, 3}
         afOptMinParam = {1, 1, 1, 1, 0, 0}
         afOptMaxParam = {3, 100, 3, 300, 3, 3}
-        afStepParam = {1, 1, 1, 25, 1, 0.1F}
+        afStepParam = {1, 1, 1, 25, 0.1F, 1}
         abOptimize = {False, False, False, False, False, False}
         abLogScale = {False, False, False, False, False, False}
 
