@@ -66,7 +66,7 @@ Public Class CVWAPPivotsIndicator
 
         Dim abValuesSet As Boolean() = {False, False, False, True, False, False, False}
 
-        Dim anParamDefaults As Integer() = {cnBoundaryDefault, cnBoundaryPeriodsDefault, cnMethodDefault, cnPeriodsDefault, CInt(cfDeviationsDefault), cnBandsDefault}
+        Dim anParamDefaults As Integer() = {cnBoundaryDefault, cnBoundaryPeriodsDefault, cnMethodDefault, cnPeriodsDefault, CInt(cfDeviationsDefault), cnBandsDefault, 0}
 
         Dim anParamValueIds As Integer()() = _
         {New Integer() {1, 2, 3, 4}, _
@@ -74,7 +74,8 @@ Public Class CVWAPPivotsIndicator
             New Integer() {1, 2, 3}, _
             New Integer() {0, 0, 0}, _
             New Integer() {0, 0, 0}, _
-            New Integer() {1, 2, 3, 4}}
+            New Integer() {1, 2, 3, 4}, _
+            New Integer() {0, 0, 0}}
 
         Dim asParamValueList As String()() = _
         {New String() {"1 - Daily", "2 - Weekly", "3 - Monthly", "4 - Quarterly"}, _
@@ -82,7 +83,8 @@ Public Class CVWAPPivotsIndicator
             New String() {"1. ABS(VWAP - Close)", "2. VWAP - Close", "3. Close"}, _
             New String() {"", "", ""}, _
             New String() {"", "", ""}, _
-            New String() {"1 - VWAP", "2 - Low1", "3 - High1", "4 - All"}}
+            New String() {"1 - VWAP", "2 - Low1", "3 - High1", "4 - All"}, _
+            New String() {"", "", ""}}
 
         MyBase.InitializeParameterDisplaySettings(afMinValue, afMaxValue, abValuesSet, anParamDefaults, anParamValueIds, asParamValueList)
 
