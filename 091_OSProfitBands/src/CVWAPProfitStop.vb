@@ -252,6 +252,11 @@ Public Class CVWAPProfitStop
 
         End If
 
+        ' Target not reached by the exit bar - plot the levels collected so far
+        If Not (oPlot Is Nothing) AndAlso m > 0 Then _
+            oPlot.PlotPricePolyLine(anRecsForPlot, _
+             afValsForPlot, m, manLineColor(0), manLineStyle(0), manLineWidth(0))
+
     End Sub
 	
     Public Overrides ReadOnly Property Summary() As String
