@@ -59,7 +59,7 @@ Public NotInheritable Class CRS1SmoothStrength
 
 
         Dim afParamDef() As Single = New Single() {2, 0, 1, 0}
-        Dim afParamInc() As Single = New Single() {100, 100, 1, 0}
+        Dim afParamInc() As Single = New Single() {100, 100, 2, 0}
 
         ' Parameter 3 is the text parameter and defaults to the reference symbol given here.
         Dim anParamString() As Integer = New Integer() {3}
