@@ -186,10 +186,10 @@ Public Class CSystemCCIFP
                         aLines(2) = CSng(fLevel2)
                         aLinesText(2) = fLevel2.ToString
                         ' The arguments are a start record and a count. The minimum skips the
-                        ' nMinLag leading records.
+                        ' nMinLag leading records; the maximum starts at the first averaged record.
                         aLines(3) = oIndicators.indMin(lStartRec + nMinLag, lLen - nMinLag, afAvg)
                         aLinesText(3) = ""
-                        aLines(4) = oIndicators.indMax(lStartRec, lLen, afAvg)
+                        aLines(4) = oIndicators.indMax(lStartRec + (nPERIODMD * 2) - 1, lLen - (nPERIODMD * 2) + 1, afAvg)
                         aLinesText(4) = ""
 
                         oPlot.PlotFullScaleCustom(5, aLines, aLinesText, afAvg, afAvg, True, oPlot.Palette(enuPCDPalette.enuPalScale))
