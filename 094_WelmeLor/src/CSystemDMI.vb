@@ -167,18 +167,17 @@ Public Class CSystemDMI
         Dim fPrevMinusDI As Single
         Dim lRec As Integer
 
-        ' The first bar tested is compared with the values at index nPeriods - 1, not with the bar
-        ' just before it.
-        fPrevPlusDI = afPlusDIP(nPeriods - 1)
-        fPrevMinusDI = afMinusDIP(nPeriods - 1)
-
         If nStartRec < nPeriods Then
             nStartRec = nPeriods
         End If
 
-        ' The start is raised to at least nPeriods and then offset by another nPeriods. With
-        ' nPeriods 14 and nStartRec 0, the scan starts at record 28.
-        For lRec = (nStartRec + nPeriods) To nEndRec
+        ' The first bar tested is compared with the bar just before it.
+        fPrevPlusDI = afPlusDIP(nStartRec - 1)
+        fPrevMinusDI = afMinusDIP(nStartRec - 1)
+
+        ' The start is raised to at least nPeriods. With nPeriods 14 and nStartRec 0, the scan
+        ' starts at record 14.
+        For lRec = nStartRec To nEndRec
             'Overall code logic step 3
             If (fPrevPlusDI < fPrevMinusDI) And (afPlusDIP(lRec) > afMinusDIP(lRec)) Then  'Overall system - 1 of 3 signals
                 ' A buy is placed at the +DI value and a sell at the -DI value.
