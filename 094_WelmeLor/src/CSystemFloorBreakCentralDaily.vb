@@ -160,7 +160,7 @@ ByVal anColor() As Integer, ByVal anStyle() As EldeLin.enuLineStyle, ByVal anWid
             ' The next session starts right after this one's last bar. The loop body runs at
             ' least once.
             nOpenBar = nCloseBar + 1
-        Loop While nOpenBar < nEndRec
+        Loop While nOpenBar <= nEndRec AndAlso nOpenBar < oDP.NumRec
 
     End Sub
 
@@ -391,7 +391,7 @@ ByVal anColor() As Integer, ByVal anStyle() As EldeLin.enuLineStyle, ByVal anWid
             If nNextOpenBar = 0 Then
                 nNextOpenBar = oDP.NumRec - 1
             ElseIf nNextOpenBar = oDP.NumRec - 1 Then
-                Return nNextOpenBar
+                Return nNextOpenBar - 1
             Else
                 nNextOpenBar = nNextOpenBar - 1
             End If
