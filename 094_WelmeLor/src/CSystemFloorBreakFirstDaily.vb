@@ -521,7 +521,7 @@ Public Class CSystemFloorBreakFirstDaily
             If nRecOpen = 0 Then
                 nRecEnd = oDP.NumRec - 1
             ElseIf nRecOpen = oDP.NumRec - 1 Then
-                nRecEnd = nRecOpen
+                nRecEnd = nRecOpen - 1
             Else
                 ' Return the record before the open record
                 nRecEnd = nRecOpen - 1
