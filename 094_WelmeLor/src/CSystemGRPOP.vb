@@ -239,8 +239,12 @@ Public Class CSystemGRPOP
             ' Create Scale
 
             afTempfMin = oIndicators.indMinArray(lStartRec, lNumrec, afTempfMin, afPriceChange)
-            ' The scale is derived from the price change series only.
+            afTempfMin = oIndicators.indMinArray(lStartRec, lNumrec, afTempfMin, afThresholdNeg)
+            afTempfMin = oIndicators.indMinArray(lStartRec, lNumrec, afTempfMin, afRelStrength)
+            ' The scale is derived from the price change, band and index series.
             afTempfMax = oIndicators.indMaxArray(lStartRec, lNumrec, afTempfMax, afPriceChange)
+            afTempfMax = oIndicators.indMaxArray(lStartRec, lNumrec, afTempfMax, afThresholdPos)
+            afTempfMax = oIndicators.indMaxArray(lStartRec, lNumrec, afTempfMax, afRelStrength)
 
             oPlot.PlotFullScaleAuto(afTempfMin, afTempfMax)
 
