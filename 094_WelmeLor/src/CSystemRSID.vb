@@ -140,14 +140,14 @@ Public Class CSystemRSID
 
             Const DIV_ZIGZAGPCT As Single = 25
 
-            ' Needs at least lPeriods + 1 records. RSI is computed over the requested range
-            ' only, while the zigzag scans from record 0 to lEndRec.
+            ' Needs at least lPeriods + 1 records. RSI is computed from record 0 to lEndRec,
+            ' the same span the zigzag scans.
             If lNumRec <= 0 Or _
                     lPeriods < 1 Or _
                               lNumRec <= lPeriods Then Exit Sub
 
             ' get the indicators
-            If oIndicators.indRelStrengthIndex(lStartRec, lNumRec, oDP.ArrClose, lPeriods, afRSI) AndAlso _
+            If oIndicators.indRelStrengthIndex(0, lEndRec + 1, oDP.ArrClose, lPeriods, afRSI) AndAlso _
                    oIndicators.indZigZagOld(0, lEndRec + 1, afRSI, afRSI, DIV_ZIGZAGPCT, lHighValleyIndex, lLowValleyIndex) Then
                 If bPlot Then
                     ' ReDim (lEndRec) gives indexes 0 to lEndRec, one slot per record up to
