@@ -159,7 +159,7 @@ Public Class CSystemRWI
     ''' <summary>
     ''' Output arrays are indexed by absolute record and hold 0 up to lStartRec + lLBMax - 1.
     ''' afMeanTR(k) is the mean true range of k + 1 consecutive records. It starts on the window
-    ''' ending at index lLBMax - 1 and slides one record per scored record.
+    ''' ending at index lStartRec + lLBMax - 1 and slides one record per scored record.
     ''' </summary>
     Private Shared Sub CalcRandomWalkIndicator(ByVal lStartRec As Integer, ByVal lEndRec As Integer, ByVal lLBMin As Integer, ByVal lLBMax As Integer, ByVal afArrHigh() As Single, ByVal afArrLow() As Single, ByVal afArrClose() As Single, ByRef afRWIHi() As Single, ByRef afRWILo() As Single, ByRef afRWISum() As Single)
         ReDim afRWIHi(lEndRec), afRWILo(lEndRec), afRWISum(lEndRec)
@@ -172,10 +172,10 @@ Public Class CSystemRWI
 
         '* Complete the steps in lookback
         CalcTrueRange(afArrHigh, afArrLow, afArrClose, afTR, lStartRec, lEndRec)        'Calc True Range
-        ' Seed example: with lLBMax 3, afMeanTR(0) = TR(2), afMeanTR(1) = (TR(1) + TR(2)) / 2 and
+        ' Seed example: with lStartRec 0 and lLBMax 3, afMeanTR(0) = TR(2), afMeanTR(1) = (TR(1) + TR(2)) / 2 and
         ' afMeanTR(2) = (TR(0) + TR(1) + TR(2)) / 3.
         For lLbp = lLBMax To 1 Step -1
-            For lLbc = lLBMax - 1 To lLBMax - lLbp Step -1
+            For lLbc = lStartRec + lLBMax - 1 To lStartRec + lLBMax - lLbp Step -1
                 afMeanTR(lLbp - 1) = afMeanTR(lLbp - 1) + afTR(lLbc)
             Next lLbc
             afMeanTR(lLbp - 1) = afMeanTR(lLbp - 1) / lLbp
@@ -239,7 +239,7 @@ Public Class CSystemRWI
         Dim lStep As Integer
 
         '* Determine the current Range, HI-LO
-        afTR(0) = afArrHigh(0) - afArrLow(0)
+        afTR(lStartRec) = afArrHigh(lStartRec) - afArrLow(lStartRec)
         '* Cycle through the loop
         For lStep = lStartRec + 1 To lEndRec
             '* DownGap (CLOSE < LO of the Current)
