@@ -137,6 +137,7 @@ Public Class CSystemSAR
                 Else
                     fDynHP = afArrLow(i)
                 End If
+                fMinMax = fDynHP
             End If
 
             If nHighLow = 1 Then
