@@ -91,10 +91,10 @@ Public Class CSystemVAPD2
                             'plot indicator
                             'compute scale minimum
                             lStartIndexShort = GetStartIndex(afVAPB)
-                            ' The minimum starts at the GetStartIndex offset, while the maximum
-                            ' covers the whole range.
+                            ' The minimum and the maximum both start at the GetStartIndex
+                            ' offset.
                             fScaleMin = oIndicators.indMin(lStartRec + lStartIndexShort, lNumRecs - lStartIndexShort, afVAPB)
-                            fScaleMax = oIndicators.indMax(lStartRec, lNumRecs, afVAPB)
+                            fScaleMax = oIndicators.indMax(lStartRec + lStartIndexShort, lNumRecs - lStartIndexShort, afVAPB)
                             ' The scale has only the minimum and maximum marks, both unlabelled,
                             ' and no zero line.
                             iPlotOffset(0) = fScaleMin : atxLabels(0) = ""
