@@ -175,7 +175,7 @@ Public Class CSystemVOLT
                         lGreaterCount = lGreaterCount + 1
                         'lets see successive number of values greater than the
                         'moving average
-                        If lGreaterCount > lTSB Then
+                        If lGreaterCount >= lTSB Then
                             'gotta a buy item!
                             oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, lLoop, afAverage(lLoop), EldeLin.enuPCDChartZone.enuChartZoneVolumePlot)
 
