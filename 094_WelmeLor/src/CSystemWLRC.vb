@@ -86,9 +86,9 @@ Public Class CSystemWLRC
                 If bPlot Then
                     ' The zone lines are fixed at -80 and -20 whatever the band parameters are.
                     farrZoneValues(0) = -80
-                    sarrZoneText(0) = "-20"
+                    sarrZoneText(0) = "-80"
                     farrZoneValues(1) = -20
-                    sarrZoneText(1) = "-80"
+                    sarrZoneText(1) = "-20"
 
                     oPlot.PlotFullScaleCustom(2, farrZoneValues, sarrZoneText, afOscVal, afOscVal, False, oPlot.Palette(enuPCDPalette.enuPalScale))
 
