@@ -86,7 +86,7 @@ Public Class CSystemWLRP
                 ' A long needs the previous value below the lower band and a trough there: the
                 ' value at i - 1 is at or under the one at i - 2, and the value at i is higher. A
                 ' short mirrors this above the upper band.
-                For i = (lStartRec + lWRdays) To lEndRec
+                For i = (lStartRec + lWRdays + 1) To lEndRec
                     'WillRs over 70 and then peaking
                     If (afOscVal(i - 1) < flowerBand) AndAlso (afOscVal(i) > afOscVal(i - 1)) AndAlso (afOscVal(i - 1) <= afOscVal(i - 2)) Then
                         ' The plotted value is 100 plus the previous reading, so -85 plots at 15.
@@ -99,12 +99,12 @@ Public Class CSystemWLRP
                 Next
 
                 If bPlot Then
-                    ' Undoes the negation so the zone lines and labels show the entered values.
-                    ' For example, -80 gives 80 and the label "80".
-                    farrZoneValues(0) = fupperBand * -1
-                    sarrZoneText(0) = fupperBand * -1
-                    farrZoneValues(1) = flowerBand * -1
-                    sarrZoneText(1) = flowerBand * -1
+                    ' Shifts the bands by 100 like the oscillator, so the zone lines and labels
+                    ' sit where the band tests apply. For example, -80 gives 20 and the label "20".
+                    farrZoneValues(0) = 100 + fupperBand
+                    sarrZoneText(0) = 100 + fupperBand
+                    farrZoneValues(1) = 100 + flowerBand
+                    sarrZoneText(1) = 100 + flowerBand
 
                     ' Read before the shift, on the raw values.
                     Dim lStartIndex As Integer = GetStartIndex(afOscVal)
