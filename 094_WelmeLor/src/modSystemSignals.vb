@@ -415,19 +415,19 @@ Module modSystemSignals
             End If
 
             If tTopper.nStart > lStartRec Then
-                ' Only falling resistance lines are used, and as on the support line, distances
-                ' are taken from afLow. A current low more than a band below the line is a Sell;
+                ' Only falling resistance lines are used, and distances are taken from afHigh.
+                ' A current high more than a band below the line is a Sell;
                 ' with bBreak, more than a band above it is a Buy.
                 If tTopper.fSlope < 0 Then
                     'Signals based on resistance trendline
                     fTrendDPValue = (tTopper.fSlope * alTBO(i - 1)) + tTopper.fIntercept
                     fBand = (fTrendDPValue * fTBand) / 100
-                    fTrackPrice = fTrendDPValue - afLow(i - 1)
+                    fTrackPrice = fTrendDPValue - afHigh(i - 1)
                     If fTrackPrice < 0 Then fTrackPrice *= -1
                     If fTrackPrice < fBand Then
                         fTrendDPValue = (tTopper.fSlope * alTBO(i)) + tTopper.fIntercept
                         fBand = (fTrendDPValue * fTBand) / 100
-                        fTrackPrice = afLow(i) - fTrendDPValue
+                        fTrackPrice = afHigh(i) - fTrendDPValue
                         If Not bBreak AndAlso fTrackPrice < -fBand Then
                             oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, i, afHigh(i) + fBand, enuPCDChartZone.enuChartZonePricePlot)
                             lCursor = i
