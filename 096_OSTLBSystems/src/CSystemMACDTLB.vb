@@ -240,7 +240,7 @@ Public Class CSystemMACDTLB : Inherits CSystemBase
         Dim oIndiPatterns() As CPatternBase.TypePatternResult
         Dim bPlotStaticLines As Boolean
 
-        ' These stay Nothing unless the close-based MACD and its average both succeed. PlotSignals
+        ' These stay Nothing unless the second MACD pass and its average both succeed. PlotSignals
         ' receives them either way.
         Dim aflMin() As Single = Nothing, aflMax() As Single = Nothing
 
@@ -291,10 +291,10 @@ Public Class CSystemMACDTLB : Inherits CSystemBase
                 oIndiPatterns = FilterSignals(0, oDP.NumRec - 1, nTolerancePct, nDiscount, 0, bSetAlerts, oDP, afLeadIndi, oIndiPatterns)
                 RecordSignals(oIndiPatterns, oDP, oSignals, afLeadIndi)
 
-                ' This call overwrites afLeadIndi with MACD on closing prices after the high-based
+                ' This call recomputes afLeadIndi with MACD on high prices after the high-based
                 ' signals have been recorded. The drawn lines and PlotSignals below see the
-                ' close-based series.
-                If oIndicators.indMACD(0, oDP.NumRec, oDP.ArrClose, nBarStrength, nPeriods, afLeadIndi) Then
+                ' same high-based series.
+                If oIndicators.indMACD(0, oDP.NumRec, oDP.ArrHigh, nBarStrength, nPeriods, afLeadIndi) Then
 
                     ' plot the moving average if necessary
                     '
