@@ -284,7 +284,7 @@ Public Class CSystemTSFTR
 
             End If
             'plot data in window 2
-            lIndex = GetStartIndex(afMACD)
+            lIndex = GetSignedStartIndex(afMACD)
             ' Both arrays span 0 to nEndRec. afBase stays all zeros as the histogram baseline.
             ' Only nStartRec to nEndRec of afHist is filled, with MACD minus its signal line.
             ReDim afBase(nEndRec)
@@ -322,5 +322,27 @@ Public Class CSystemTSFTR
         If lIndex > afData.Length - 1 Then lIndex = afData.Length - 1
 
         GetStartIndex = lIndex
+    End Function
+
+    ''' <summary>
+    ''' Returns the index of the first nonzero value whose size is below 1E+20, of either sign.
+    ''' If there is none, it returns the last index; for an empty array it returns -1.
+    ''' </summary>
+    Private Function GetSignedStartIndex(ByVal afData() As Single) As Integer
+
+        Dim lIndex As Integer
+        Dim lMax As Integer
+
+        lMax = afData.Length - 1
+
+        For lIndex = 0 To lMax
+            If afData(lIndex) <> 0 And Math.Abs(afData(lIndex)) < 1.0E+20 Then
+                Exit For
+            End If
+        Next lIndex
+
+        If lIndex > lMax Then lIndex = lMax
+
+        GetSignedStartIndex = lIndex
     End Function
 End Class
