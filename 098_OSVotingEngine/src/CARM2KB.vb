@@ -1009,7 +1009,7 @@ Friend Class CARM2KB
                         oCalcKeyOutput.KeyString(nFactorIndex) = "Z"
                         oCalcKeyOutput.KeyValue(nFactorIndex) = 0
                     Else
-                        oCalcKeyOutput.KeyString(nFactorIndex) = CalcBucket(46, fPeriodVal)
+                        oCalcKeyOutput.KeyString(nFactorIndex) = CalcBucket(nFactorIndex, fPeriodVal)
                         oCalcKeyOutput.KeyValue(nFactorIndex) = fPeriodVal
                     End If
                 Case enuFactorType.enuFactorTypeRetracement
