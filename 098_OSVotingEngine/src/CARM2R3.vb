@@ -166,6 +166,9 @@ Class CARM2R3
                         MsgBox("The MicroPredictor object for ARM2 Release 3 could not be created. Please (re-)install ARM2.", MsgBoxStyle.OkOnly, "ARM2 Failure")
                         bSuppressErrors = True
                     End If
+                Else
+                    MsgBox("The network for ARM2 Release 3 could not be loaded ('" & sNetworkName & _
+                      "'): " & ex.Message, MsgBoxStyle.OkOnly, "ARM2 Failure")
                 End If
             End Try
         End If
