@@ -338,9 +338,9 @@ Imports System.Runtime.InteropServices
     Public Overrides Sub DeleteSettings(ByVal sPath As String)
 
         Dim sNativeInfo As String = String.Empty
+        Dim oConn As CADOConnection = Nothing
 
         Try
-            Dim oConn As CADOConnection
 
             oConn = New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & sPath)
             oConn.Open()
@@ -351,8 +351,11 @@ Imports System.Runtime.InteropServices
             End If
             oConn.Close()
             oConn.Dispose()
+            oConn = Nothing
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
+        Finally
+            If Not oConn Is Nothing Then oConn.Dispose()
         End Try
 
     End Sub
@@ -590,7 +593,7 @@ Imports System.Runtime.InteropServices
         Dim bCalcStats As Boolean
     End Structure
 
-    Private Sub AnalyzePC(ByVal oSignals As CVotingSignalsBase, ByVal oPeriod As CPeriod, ByVal oDP As CNSDPBase, ByVal oSymbol As INSSymbol, ByVal oResult As CVotingResultBase, ByVal bOptimize As Boolean, ByVal nStartRec As Integer, ByVal nNumRec As Integer, ByVal tSettings As EldeLin.TypeAnalyzeSettings)
+    Private Sub AnalyzePC(ByVal oSignals As CVotingSignalsBase, ByVal oPeriod As CPeriod, ByVal oDP As CNSDPBase, ByVal oSymbol As INSSymbol, ByVal oResult As CVotingResultBase, ByVal bOptimize As Boolean, ByVal nStartRec As Integer, ByVal nNumRec As Integer, ByRef tSettings As EldeLin.TypeAnalyzeSettings)
 
         Dim i As Integer
         Dim nNumSig As Integer
@@ -785,7 +788,7 @@ Imports System.Runtime.InteropServices
         End If
 
         ' Reports whether a forced optimization took place.
-        tSettings.bOptimized = bForceOptimize
+        tSettings.bOptimized = tSettings.bOptimized Or bForceOptimize
 
         nLastLineHit = 20
 
