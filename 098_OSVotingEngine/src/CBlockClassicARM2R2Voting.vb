@@ -612,7 +612,8 @@ Imports OSUtility.modSignals.enuSigSign
 													oSymbol, _
 													nRec, _
 													oLongShort)
-		' Modal, so this call blocks until the probe window closes. The form is not disposed here.
+		' Modal, so this call blocks until the probe window closes. The form is disposed afterwards.
 		ofrmVoteProbe.ShowDialog()
+		ofrmVoteProbe.Dispose()
 	End Sub
 End Class
