@@ -304,10 +304,11 @@ Imports System.Runtime.Serialization
             ' Values are copied back only on OK; Cancel leaves both sub-blocks unchanged.
             Dim bOK As Boolean = oFrm.ShowDialog = Windows.Forms.DialogResult.OK
             If bOK Then
-                ' No sync runs here, so a tolerance edited in the dialog reaches the ARM2R3 block
-                ' at the next save or load.
+                ' The sync after reading the values passes a tolerance edited in the dialog on to
+                ' the ARM2R3 block at once.
                 oVote.GetValuesFromUI(oFrm.ctlBlockVoting1)
                 oARM2R3.GetValuesFromUI(oFrm.ctlBlockARM2R31)
+                Call SynchronizeVoteProperties()
             End If
             ' Runs on both OK and Cancel, and before Dispose, so the ARM2R3 control shuts down
             ' while the form still exists.
@@ -434,6 +435,7 @@ Imports System.Runtime.Serialization
 
         ' Modal; returns only when the user closes the probe.
         Call oFrm.ShowDialog()
+        oFrm.Dispose()
     End Sub
 
 End Class
