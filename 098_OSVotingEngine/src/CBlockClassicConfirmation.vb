@@ -517,10 +517,9 @@ Imports System.Runtime.InteropServices
                     bRunMainSystem = tLocalAnalyzeSettings.dLastOptimized < tSettings.dBTEndDate
                     tLocalAnalyzeSettings.bOptimized = False
                     oADP = oDP.GetDPEx(oConfirmSymbol.Symbol, oConfirmSymbol.Country, oConfirmSymbol.Exchange, oConfirmSymbol.SymbolType, nPeriodicity, nCompression)
-                    ' With no systems enabled, a missing or empty series does not stop the run
-                    ' here.
+                    ' With no systems enabled, an empty series does not stop the run here.
                     If oADP Is Nothing OrElse oADP.NumRec = 0 Then
-                        If moSystems.HasSystemsEnabled = True Then
+                        If moSystems.HasSystemsEnabled = True OrElse oADP Is Nothing Then
                             Call oConfirmSymbol.Dispose()
                             Call oSignals.ClearTracks(nPeriodicity, nCompression)
                             Call oSignals.SetVoteLine(nPeriodicity, nCompression, 0, 0, Nothing, Nothing, Nothing, Nothing, Nothing)
@@ -553,6 +552,10 @@ Imports System.Runtime.InteropServices
             ' reads the signals already voted in oSignals for this period.
             If moSystems.Timeframe > 0 AndAlso HigherTimeframesMethod = enuHigherTimeframesMethod.enuUseCurrentBar Then
                 If Not PrepareAlignedSignals(moSystems.Timeframe, oADP, nPeriodicity, nCompression, oSignals, bOptimize, tLocalAnalyzeSettings, oConfirmSymbol, oADPResult) Then
+                    If bConfirmSystemReRun = True Then
+                        Call oConfirmSymbol.Dispose()
+                        Call oADPResult.Dispose()
+                    End If
                     Call oSignals.ClearTracks(nPeriodicity, nCompression)
                     Exit Sub
                 End If
@@ -566,12 +569,20 @@ Imports System.Runtime.InteropServices
                 ' entry of mcolTimeframes, and the whole adjusted series is then analyzed.
                 If moSystems.Timeframe <> 0 Then
                     If Not CStrategyBlockUtils.AdjustTimeFrame(oADP, mcolTimeframes, moSystems.Timeframe, oHigherTimeframesPeriod, oADP) Then
+                        If bConfirmSystemReRun = True Then
+                            Call oConfirmSymbol.Dispose()
+                            Call oADPResult.Dispose()
+                        End If
                         Call oSignals.ClearTracks(nPeriodicity, nCompression)
                         Exit Sub
                     End If
                     ' Missing data, or an empty series while systems are enabled, leaves a cleared
                     ' track set and a zero vote line.
                     If oADP Is Nothing OrElse (oADP.NumRec = 0 AndAlso moSystems.HasSystemsEnabled) Then
+                        If bConfirmSystemReRun = True Then
+                            Call oConfirmSymbol.Dispose()
+                            Call oADPResult.Dispose()
+                        End If
                         Call oSignals.ClearTracks(nPeriodicity, nCompression)
                         Call oSignals.SetVoteLine(nPeriodicity, nCompression, 0, 0, Nothing, Nothing, Nothing, Nothing, Nothing)
                         Exit Sub
@@ -823,6 +834,7 @@ Imports System.Runtime.InteropServices
         If nRec - nOptimalTrade >= 0 Then
             Call frmBlockProbe.ShowDialog()
         End If
+        Call frmBlockProbe.Dispose()
     End Sub
 
 End Class
