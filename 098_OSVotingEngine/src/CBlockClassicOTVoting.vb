@@ -343,6 +343,7 @@ Public Class CBlockClassicOTVoting
                 ' read before the filter.
                 vote.GetValuesFromUI(oForm.ctlBlockVoting1)
                 advisorFilter.GetValuesFromUI(oForm.ctlAdvisorFiltering1)
+                SynchronizeVoteProperties()
             End If
             oForm.Dispose()
 
@@ -523,6 +524,7 @@ Public Class CBlockClassicOTVoting
         ' Unlike the vote probe, the filter probe also needs oResult and tSettings.
         DirectCast(moAdvisorFilter, CBlockAdvisorFiltering).SetupVoteProbe(oFormAdvisorProbe, oSignals, oResult, oDP, nRec, tSettings)
         oForm.ShowDialog()
+        oForm.Dispose()
     End Sub
 
     ''' <summary>
