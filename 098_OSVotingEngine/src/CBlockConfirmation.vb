@@ -205,7 +205,7 @@ Imports System.Runtime.InteropServices
 
     Public Overrides Sub LoadSettings(ByVal sStrategyPath As String, ByVal sProfilePath As String, ByVal sResultsPath As String, ByVal sStrategyPassWord As String, ByVal oDB As dao.Database, ByVal oADOConn As System.Data.OleDb.OleDbConnection)
         Dim sPath As String
-        Dim oIni As CIni
+        Dim oIni As CIni = Nothing
         Dim sSection As String
         Dim sNativeException As String = String.Empty
 
@@ -229,12 +229,12 @@ Imports System.Runtime.InteropServices
                 oIni.SaveData("General", "SettingsDate", mdSettingsDate)
             End If
 
-            oIni.Dispose()
-
             ' Freshly loaded settings match the file, so they start clean.
             mbDirty = False
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeException)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeException, False)
+        Finally
+            If Not oIni Is Nothing Then oIni.Dispose()
         End Try
     End Sub
 
@@ -305,7 +305,7 @@ Imports System.Runtime.InteropServices
     End Function
 
     Public Overrides Sub DeleteSettings(ByVal sPath As String)
-        Dim db As CADOConnection
+        Dim db As CADOConnection = Nothing
         Dim sNativeException As String = String.Empty
 
         Try
@@ -323,9 +323,10 @@ Imports System.Runtime.InteropServices
 
             'Close DB
             db.Close()
-            db.Dispose()
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeException)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeException, False)
+        Finally
+            If Not db Is Nothing Then db.Dispose()
         End Try
     End Sub
 
@@ -919,7 +920,7 @@ Imports System.Runtime.InteropServices
         End If
 
         'Use the match of this date, rather than the actual current date
-        nRecord = oDP.FindRecordByDate(dLastKnownDate)
+        nRecord = oDPConfirm.FindRecordByDate(dLastKnownDate)
 
         Return nRecord
     End Function
