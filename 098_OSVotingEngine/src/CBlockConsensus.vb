@@ -1018,8 +1018,8 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
         Dim sStrategy As String
         Dim sUniqueID As String
         Dim sPath As String
-        Dim sSavedUniqueID As String
-        Dim sSavedStrategyPath As String
+        Dim sSavedUniqueID As String = msUniqueID
+        Dim sSavedStrategyPath As String = msStrategyPath
         Dim oConnection As CADOConnection
         Dim oIni As CIni
         Dim bLongMatrixExists As Boolean
@@ -1092,6 +1092,9 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
+        Finally
+            msUniqueID = sSavedUniqueID
+            msStrategyPath = sSavedStrategyPath
         End Try
 
     End Sub
@@ -1271,7 +1274,7 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
 
                 Case enuNeuralNetworkPass.enuCollectDataFinalize
                     mbDataCollectionComplete = True
-                    modOTError.Log(TL("Data collection complete: %1 sec.", (Now.Subtract(mdBenchmark)).Seconds))
+                    modOTError.Log(TL("Data collection complete: %1 sec.", (Now.Subtract(mdBenchmark)).TotalSeconds))
 
                 Case enuNeuralNetworkPass.enuTrain
                     Train()
@@ -2409,6 +2412,7 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
             oFile.WriteLine(sHeader)
         End If
         oFile.WriteLine(sData)
+        oFile.Close()
 
     End Sub
 
@@ -2996,6 +3000,7 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
 
             'Show probe form.
             oFrmVp.ShowDialog()
+            oFrmVp.Dispose()
         End If
 
     End Sub
