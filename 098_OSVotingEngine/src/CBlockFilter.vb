@@ -83,11 +83,11 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
             oToFilter.bOptimize = oFromFilter.bOptimize
 
             If bWithVBADelegate Then
-                If oFromFilter.oLongVBAFunc IsNot Nothing Then
-                    oFromFilter.oLongVBAFunc.Dispose()
+                If oToFilter.oLongVBAFunc IsNot Nothing AndAlso oToFilter.oLongVBAFunc IsNot oFromFilter.oLongVBAFunc Then
+                    oToFilter.oLongVBAFunc.Dispose()
                 End If
-                If oFromFilter.oShortVBAFunc IsNot Nothing Then
-                    oFromFilter.oShortVBAFunc.Dispose()
+                If oToFilter.oShortVBAFunc IsNot Nothing AndAlso oToFilter.oShortVBAFunc IsNot oFromFilter.oShortVBAFunc Then
+                    oToFilter.oShortVBAFunc.Dispose()
                 End If
                 oToFilter.oLongVBAFunc = oFromFilter.oLongVBAFunc
                 oToFilter.oShortVBAFunc = oFromFilter.oShortVBAFunc
@@ -279,7 +279,7 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
                     sTimeFrame = ", "
                 End If
                 sTimeFrame = sTimeFrame & modLocalize.TL("Current %1", CStr(IIf(mnTimeframe > 0, " +", " -")) & _
-                               mnTimeframe.ToString)
+                               Math.Abs(mnTimeframe).ToString)
             End If
             sTitle = sTitle & vbCrLf & msSymbol & sTimeFrame
 
@@ -395,7 +395,8 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
             goProcess.ProcessMajor = modLocalize.TL("Loading: %1: %2", msStrategyDisplayName, msUniqueID)
 
             oIni = New CIni(sPath, msUniqueID, sStrategyPassWord, oDB)
-            Dim oConnection As CADOConnection
+            Dim oConnection As CADOConnection = Nothing
+            Try
             If oDB Is Nothing Or oADOConn Is Nothing Then
                 oConnection = New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;" & _
                                       "Jet OLEDB:Compact Without Replica Repair=False;" & _
@@ -430,12 +431,15 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
                 oIni.SaveData("General", "SettingsDate", mdSettingsDate)
             End If
 
-            oConnection.Close()
-            oConnection.Dispose()
-            oConnection = Nothing
             mbDirty = False
-
-            oIni.Dispose()
+            Finally
+                If oConnection IsNot Nothing Then
+                    oConnection.Close()
+                    oConnection.Dispose()
+                    oConnection = Nothing
+                End If
+                oIni.Dispose()
+            End Try
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sEH)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sEH, False)
         End Try
@@ -845,6 +849,7 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
 
             'Load new strategy data.
             msUniqueID = sUniqueID
+            Try
             ' msUniqueID is switched so that LoadFilters and the CIni below read the source block.
             LoadFilters(oConn)
 
@@ -855,7 +860,9 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
             ApplySettings(oIni, sBaseStrategy)
             oIni.Dispose()
 
-            msUniqueID = sOldUniqueID
+            Finally
+                msUniqueID = sOldUniqueID
+            End Try
 
             If bSaveSettings Then
                 sPath = UserAppPath & "\Strategies\" & sBaseStrategy & ".ots"
@@ -2807,7 +2814,7 @@ ErrorHandler:
         For nNum As Integer = 0 To aRows.Length - 1
             aRows(nNum).Item("Name") = sNewName
         Next
-        mdtFilters.Rows.Find(sOldName).Item("Name") = "GA Separation"
+        mdtFilters.Rows.Find(sOldName).Item("Name") = sNewName
     End Sub
 
     Private Sub Update06ParameterTable(ByVal atParams() As FilterParameters, ByVal bNeedFixName As Boolean)
@@ -2873,9 +2880,16 @@ ErrorHandler:
         Dim aRows() As DataRow
         Dim asNewNames() As String
         Dim nPos As Integer
+        Dim nCur As Integer
 
         For nNum As Integer = 0 To anIndex.Length - 1
-            aRows = mdtParameters.Select("Name ='" & SQLFixup(sFilterName) & "' And ParameterName='" & SQLFixup(asParamName(anIndex(nNum))) & "'")
+            nCur = anIndex(nNum)
+            If bRemoveName Then
+                For nPrev As Integer = 0 To nNum - 1
+                    If anIndex(nPrev) < anIndex(nNum) Then nCur -= 1
+                Next nPrev
+            End If
+            aRows = mdtParameters.Select("Name ='" & SQLFixup(sFilterName) & "' And ParameterName='" & SQLFixup(asParamName(nCur)) & "'")
             If aRows Is Nothing Then Exit For
             If bRemoveInTable Then
                 aRows(0).Delete()
@@ -2884,15 +2898,12 @@ ErrorHandler:
             End If
             'Remove the name
             If bRemoveName Then
-                ReDim asNewNames(asParamName.Length - 1 - anIndex.Length)
+                ReDim asNewNames(asParamName.Length - 2)
                 nPos = 0
-                For nIndex As Integer = 0 To asNewNames.Length - 1
-                    If nIndex <> anIndex(nNum) Then 'Not changed
-                        asNewNames(nIndex) = asParamName(nPos)
+                For nIndex As Integer = 0 To asParamName.Length - 1
+                    If nIndex <> nCur Then 'Not changed
+                        asNewNames(nPos) = asParamName(nIndex)
                         nPos += 1
-                    Else
-                        nPos += 1
-                        asNewNames(nIndex) = asParamName(nPos)
                     End If
                 Next nIndex
                 asParamName = asNewNames
@@ -2905,13 +2916,18 @@ ErrorHandler:
         Dim sPara As String = ""
         Dim asOPHL() As String = {"close", "open", "High", "low", "Volume"}
         If asNames Is Nothing Then
+            Dim bPrice As Boolean = False
             For nNum As Integer = 0 To asOPHL.Length - 1
-                If StrComp(sLongName, asOPHL(nNum), CompareMethod.Text) <> 0 Then
-                    sLongName = sLongName & "()"
-                    sShortName = sShortName & "()"
-                    Exit Sub
+                If StrComp(sLongName, asOPHL(nNum), CompareMethod.Text) = 0 Then
+                    bPrice = True
+                    Exit For
                 End If
             Next nNum
+            If Not bPrice Then
+                sLongName = sLongName & "()"
+                sShortName = sShortName & "()"
+                Exit Sub
+            End If
         Else
             ' Joins the trimmed names with ", "; for example, {"Periods ", "Shift"} gives
             ' "Name(Periods, Shift)".
@@ -3291,8 +3307,8 @@ ErrorHandler:
                         'Strategy blocks
                         'Extract the function name and compare
                         If Not sFunctionName Is Nothing AndAlso sFunctionName.Length > 0 AndAlso oFilterInfo.bEnabled AndAlso _
-                            InStr(oFilterInfo.sLongCondition, sFunctionName & "(", CompareMethod.Text) > 0 OrElse _
-                            InStr(oFilterInfo.sShortCondition, sFunctionName & "(", CompareMethod.Text) > 0 Then
+                            (InStr(oFilterInfo.sLongCondition, sFunctionName & "(", CompareMethod.Text) > 0 OrElse _
+                            InStr(oFilterInfo.sShortCondition, sFunctionName & "(", CompareMethod.Text) > 0) Then
                             Compile()
                             Exit Sub
                         End If
@@ -3329,8 +3345,8 @@ ErrorHandler:
                             'Strategy blocks
                             'Extract the function name and compare
                             If Not sFunctionName Is Nothing AndAlso sFunctionName.Length > 0 AndAlso oFilterInfo.bEnabled AndAlso _
-                                InStr(oFilterInfo.sLongCondition, sFunctionName & "(", CompareMethod.Text) > 0 OrElse _
-                                InStr(oFilterInfo.sShortCondition, sFunctionName & "(", CompareMethod.Text) > 0 Then
+                                (InStr(oFilterInfo.sLongCondition, sFunctionName & "(", CompareMethod.Text) > 0 OrElse _
+                                InStr(oFilterInfo.sShortCondition, sFunctionName & "(", CompareMethod.Text) > 0) Then
                                 Compile()
                                 Exit Sub
                             End If
@@ -3482,12 +3498,13 @@ ErrorHandler:
         Dim sValue As String
 
         If sNameRoot Is Nothing OrElse sNameRoot.Length = 0 OrElse tErrors Is Nothing Then Exit Sub
-        For nTempIndex = 0 To gcolAllfiltersPath.Count - 1
+        For nTempIndex = gcolAllfiltersPath.Count - 1 To 0 Step -1
             sValue = CStr(gcolAllfiltersPath.GetByIndex(nTempIndex))
             If InStr(sValue, "_" & sNameRoot & "_", CompareMethod.Text) > 0 Then
                 For nIndex = 0 To tErrors.Length - 1
                     If InStr(sValue, tErrors(nIndex).sName, CompareMethod.Text) > 0 Then
                         gcolAllfiltersPath.RemoveAt(nTempIndex)
+                        Exit For
                     End If
                 Next
             End If
@@ -3800,8 +3817,8 @@ ErrorHandler:
                     If Not atNewFilter.sShortPath Is Nothing AndAlso atNewFilter.sShortPath.Length <> 0 Then
                         atNewFilter.sShortPath = atNewFilter.sShortPath.Replace("_" & sOldName & "_", "_" & sNewName & "_")
                     End If
-                    atNewFilter.oLongVBAFunc = New CVBAFilter(atNewFilter.sLongPath)
-                    atNewFilter.oShortVBAFunc = New CVBAFilter(atNewFilter.sShortPath)
+                    If atTempStruct.oLongVBAFunc IsNot Nothing Then atNewFilter.oLongVBAFunc = New CVBAFilter(atNewFilter.sLongPath)
+                    If atTempStruct.oShortVBAFunc IsNot Nothing Then atNewFilter.oShortVBAFunc = New CVBAFilter(atNewFilter.sShortPath)
                     CleanVBAObjs(atTempStruct)
                     mcolFilters.Remove(atTempStruct.sName)
                     mcolFilters.Add(atNewFilter, atNewFilter.sName)
