@@ -331,6 +331,7 @@ Public Class CBlockFulgentAI
             ' Editing requires a live connection. Without a web client, or when the Profiles
             ' request fails, the dialog is never shown and False is returned.
             If moWebClient Is Nothing Then
+                oFrm.Dispose()
                 Return False
             End If
             Try
@@ -351,11 +352,11 @@ Public Class CBlockFulgentAI
                     GetValuesFromUI(oFrm)
                     mbDirty = True
                 End If
-
-                oFrm.Dispose()
             Catch ex As Exception
                 Log(ex.Message)
                 Return False
+            Finally
+                oFrm.Dispose()
             End Try
 
             Return bOK
@@ -566,7 +567,7 @@ Public Class CBlockFulgentAI
         End If
 
         Dim sPrefix As String
-        Dim oIni As CIni
+        Dim oIni As CIni = Nothing
         Dim sError As String
 
         Try
@@ -621,12 +622,13 @@ Public Class CBlockFulgentAI
                 Next
             Next
 
-            oIni.Dispose()
         Catch ex As Exception
 
             sError = "Could not connect to Fulgent." & vbCrLf & "Please ensure that the Fulgent AI app is running."
             If Not bSilent Then MessageBox.Show(sError, "Fulgent AI Connection Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Log(ex.Message)
+        Finally
+            If oIni IsNot Nothing Then oIni.Dispose()
         End Try
     End Sub
 
@@ -925,11 +927,11 @@ Public Class CBlockFulgentAI
 
         For nIndex As Integer = 0 To mlistEnableExperts.Keys.Count - 1
             sName = mlistEnableExperts.Keys.Item(nIndex)
-            ' Every key is built as profile_expert in ConnectToFulgent, so IndexOf always finds an
-            ' underscore here.
-            sPrefix = sName.Substring(0, sName.IndexOf("_"c))
+            ' Every key is built as profile_expert in ConnectToFulgent, so the current profile's
+            ' keys start with its name followed by an underscore.
+            sPrefix = msProfile & "_"
 
-            If (msProfile = sPrefix) AndAlso (sName.Substring(sName.IndexOf("_"c) + 1).StartsWith(sSource)) Then
+            If sName.StartsWith(sPrefix, StringComparison.Ordinal) AndAlso (sName.Substring(sPrefix.Length).StartsWith(sSource)) Then
                 Return mlistEnableExperts.Item(sName)
             End If
         Next
@@ -995,8 +997,8 @@ Public Class CBlockFulgentAI
 
     ''' <summary>
     ''' Writes the same keys that ApplySettings reads, plus one flag per expert. The expert flags
-    ''' are read back in ConnectToFulgent, not in ApplySettings. mlistEnableExperts must already
-    ''' exist.
+    ''' are read back in ConnectToFulgent, not in ApplySettings. When mlistEnableExperts does not
+    ''' exist, no expert flags are written.
     ''' </summary>
     Friend Sub SaveINISettings(oIni As CIni)
         oIni.SaveData("Fulgent", "Profile", msProfile)
@@ -1008,9 +1010,11 @@ Public Class CBlockFulgentAI
         oIni.SaveData("Fulgent", "Benchmark", msBenchmark)
         oIni.SaveData("Fulgent", "Train", mbTrain)
 
-        For index As Integer = 0 To mlistEnableExperts.Count - 1
-            oIni.SaveData("Fulgent", mlistEnableExperts.Keys(index), mlistEnableExperts.Values(index))
-        Next
+        If mlistEnableExperts IsNot Nothing Then
+            For index As Integer = 0 To mlistEnableExperts.Count - 1
+                oIni.SaveData("Fulgent", mlistEnableExperts.Keys(index), mlistEnableExperts.Values(index))
+            Next
+        End If
     End Sub
 
     ''' <summary>
