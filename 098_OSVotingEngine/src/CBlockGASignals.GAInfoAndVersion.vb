@@ -173,6 +173,7 @@ Partial Public Class CBlockGASignals
                                                        sGroup, _
                                                        nGenes)
             frmProbe.ShowDialog()
+            frmProbe.Dispose()
             ' Only the first bar that yields any results is shown. If none of the 21 bars do, no
             ' dialog appears.
             Exit For
