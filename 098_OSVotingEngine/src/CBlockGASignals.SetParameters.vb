@@ -209,7 +209,7 @@ Partial Public Class CBlockGASignals
                             True, tLookup.MinWildersRisk, False, tLookup.MinExcursion, _
                             False, tLookup.MinBarsInTrade, False, tLookup.MaxBarsInTrade, _
                             False, tLookup.MinNumActiveGenes, False, tLookup.MaxNumActiveGenes, _
-                            False, tLookup.MinUniqueness, False, moGeneticAlgorithm.AutomaticMetric, tLookup.DesiredSignals)
+                            False, tLookup.MinUniqueness, tLookup.AutomaticAdjustment, moGeneticAlgorithm.AutomaticMetric, tLookup.DesiredSignals)
                     Case CGeneticAlgorithm.enuGALookupType.enuExcursion
                         tLookup = New CGeneticAlgorithm.TypeGALookup(False, tLookup.MinAPR, False, tLookup.MinPPT, _
                             False, tLookup.MinHitRate, False, tLookup.MinHits, _
@@ -227,7 +227,7 @@ Partial Public Class CBlockGASignals
                             False, tLookup.MinNumActiveGenes, False, tLookup.MaxNumActiveGenes, _
                             False, tLookup.MinUniqueness, tLookup.AutomaticAdjustment, moGeneticAlgorithm.AutomaticMetric, tLookup.DesiredSignals)
                     Case CGeneticAlgorithm.enuGALookupType.enuMaxBIT
-                        tLookup = New CGeneticAlgorithm.TypeGALookup(tLookup.EnableMinAPR, tLookup.MinAPR, False, tLookup.MinPPT, _
+                        tLookup = New CGeneticAlgorithm.TypeGALookup(False, tLookup.MinAPR, False, tLookup.MinPPT, _
                             False, tLookup.MinHitRate, False, tLookup.MinHits, _
                             False, tLookup.MaxDeviation, False, tLookup.MinSNR, _
                             False, tLookup.MinWildersRisk, False, tLookup.MinExcursion, _
