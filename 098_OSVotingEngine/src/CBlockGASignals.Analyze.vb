@@ -299,8 +299,8 @@ Partial Public Class CBlockGASignals
                     'reset training status on last pass
                     If Trainable = enuAITrain.enuAITrainFull Then
                         ' TrainSolve logs the seconds elapsed since this value, so this pass must
-                        ' run before it. The log uses the Seconds component only: 2 min 5 s is
-                        ' logged as 5.
+                        ' run before it. The log uses the total whole seconds: 2 min 5 s is
+                        ' logged as 125.
                         h = Now
                         moGeneticAlgorithm.DeleteSamples() 'delete sample table, if possible so we don't access grid table for disabled genes and reset date start for finding out
                         moGeneticAlgorithm.DeleteGridTable(True)
@@ -396,7 +396,7 @@ Partial Public Class CBlockGASignals
                             End Using
                         End If
 
-                        EldeLin.modOTError.Log(modLocalize.TL("Data collection complete: %1 sec.", Now.Subtract(h).Seconds))
+                        EldeLin.modOTError.Log(modLocalize.TL("Data collection complete: %1 sec.", CInt(System.Math.Floor(Now.Subtract(h).TotalSeconds))))
                     End If
 
                 Case EldeLin.enuNeuralNetworkPass.enuCollectDataFinalize
