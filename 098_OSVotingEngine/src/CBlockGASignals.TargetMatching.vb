@@ -48,7 +48,7 @@ Partial Public Class CBlockGASignals
                 ' fall back to a lookup by their commodity root.
                 If Array.BinarySearch(tSymbolFilter.asCommodities, oDP.Symbol) >= 0 Then
                     bValid = True
-                ElseIf bCommodity Then
+                ElseIf bCommodity AndAlso oSymbol IsNot Nothing Then
                     bValid = Array.BinarySearch(tSymbolFilter.asCommodities, oSymbol.Commodity.Trim) >= 0
                 Else
                     bValid = False
