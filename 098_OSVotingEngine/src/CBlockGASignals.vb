@@ -176,9 +176,9 @@ Partial Public Class CBlockGASignals
         oData.AddValue("mdtGridL", IIf(bGridL, mdtGridL, Nothing), GetType(DataTable))
         oData.AddValue("madtRulesL", IIf(bGridL, madtRulesL, Nothing), GetType(DataTable))
         oData.AddValue("mdtInfoL", IIf(bGridL, mdtInfoL, Nothing), GetType(DataTable))
-        oData.AddValue("mdtStatsL", IIf(bGridS, mdtStatsL, Nothing), GetType(DataTable))
+        oData.AddValue("mdtStatsL", IIf(bGridL, mdtStatsL, Nothing), GetType(DataTable))
 
-        oData.AddValue("mdtDisabledGenesL", IIf(bGridS, mdtDisabledGenesL, Nothing), GetType(DataTable))
+        oData.AddValue("mdtDisabledGenesL", IIf(bGridL, mdtDisabledGenesL, Nothing), GetType(DataTable))
         oData.AddValue("mdtGridS", IIf(bGridS, mdtGridS, Nothing), GetType(DataTable))
         oData.AddValue("madtRulesS", IIf(bGridS, madtRulesS, Nothing), GetType(DataTable))
         oData.AddValue("mdtInfoS", IIf(bGridS, mdtInfoS, Nothing), GetType(DataTable))
