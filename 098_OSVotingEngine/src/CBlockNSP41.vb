@@ -295,8 +295,9 @@ Imports EldeLin
             If oFrm.ShowDialog() = DialogResult.OK Then
 
                 oFrm.GetValues(mbAllowShorts)
-                mbDirty = bOldAllowShorts <> mbAllowShorts
+                mbDirty = mbDirty Or (bOldAllowShorts <> mbAllowShorts)
             End If
+            oFrm.Dispose()
 
         Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sMsg)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMsg, False)
