@@ -167,7 +167,7 @@ Partial Public Class CBlockStops
                         End If
                         If colStopParam.Contains("Unit") Then
                             oStopType.oStop.Unit = CType(colStopParam.Item("Unit"), enuPriceUnit)
-                            mdtStops.Rows(i).Item("Unit") = CType(colStopParam.Item("Unit"), Boolean)
+                            mdtStops.Rows(i).Item("Unit") = CType(colStopParam.Item("Unit"), enuPriceUnit)
                         End If
                     End If
                 End If
@@ -209,22 +209,27 @@ Partial Public Class CBlockStops
             ' msUniqueID is swapped so that LoadStops and the settings sections read belong to the
             ' chosen strategy. It is restored after the settings are applied.
             msUniqueID = sStrategyID
+            Try
 
-            'stops
-            LoadStops(oConnection)
+                'stops
+                Try
+                    LoadStops(oConnection)
+                Finally
+                    ' The connection is closed before the strategy's settings are read from the same path.
+                    oConnection.Close()
+                    oConnection.Dispose()
+                End Try
 
-            ' The connection is closed before the strategy's settings are read from the same path.
-            oConnection.Close()
-            oConnection.Dispose()
+                Dim oIni As CIni
+                'get the stop parameters for the current strategy and system
+                oIni = New CIni(sPath, msUniqueID, "", Nothing)
+                ApplySettings(oIni)
+                oIni.Dispose()
 
-            Dim oIni As CIni
-            'get the stop parameters for the current strategy and system
-            oIni = New CIni(sPath, msUniqueID, "", Nothing)
-            ApplySettings(oIni)
-            oIni.Dispose()
-
-            'switch back to the base strategy
-            msUniqueID = sTempID
+            Finally
+                'switch back to the base strategy
+                msUniqueID = sTempID
+            End Try
 
             ' The loaded stops are written into the base strategy's file after its earlier
             ' settings are deleted.
