@@ -348,6 +348,7 @@ Partial Public Class CBlockStops
 
     Overrides Sub LoadSettings(ByVal sStrategyPath As String, ByVal sProfilePath As String, ByVal sResultsPath As String, ByVal sStrategyPassWord As String, ByVal oDB As dao.Database, ByVal oADOConn As System.Data.OleDb.OleDbConnection)
         Dim sNativeInfo As String = String.Empty
+        Dim oConn As CADOConnection = Nothing
         Try
             ' The path is taken from the caller only when it does not pass both a DAO database and
             ' an ADO connection. Otherwise sStrategyPath is ignored and the open database's own
@@ -364,7 +365,6 @@ Partial Public Class CBlockStops
             Dim oIni As New CIni(msStrategyPath, msUniqueID, sStrategyPassWord, oDB)
 
             ' Load the settings from the database
-            Dim oConn As CADOConnection
             If oDB Is Nothing Or oADOConn Is Nothing Then
                 oConn = New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & msStrategyPath, msStrategyPassWord)
             Else
@@ -416,6 +416,11 @@ Partial Public Class CBlockStops
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeInfo, False)
 
+        Finally
+            If oConn IsNot Nothing Then
+                If oConn.State <> ConnectionState.Closed Then oConn.Close()
+                oConn.Dispose()
+            End If
         End Try
     End Sub
 
@@ -631,7 +636,7 @@ Partial Public Class CBlockStops
     End Function
 
     Overrides Sub DeleteSettings(ByVal sPath As String)
-        Dim oConn As CADOConnection
+        Dim oConn As CADOConnection = Nothing
         Dim sNativeInfo As String = String.Empty
 
         Try
@@ -663,10 +668,16 @@ Partial Public Class CBlockStops
 
             oConn.Close()
             oConn.Dispose()
+            oConn = Nothing
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeInfo, False)
 
+        Finally
+            If oConn IsNot Nothing Then
+                If oConn.State <> ConnectionState.Closed Then oConn.Close()
+                oConn.Dispose()
+            End If
         End Try
     End Sub
 
