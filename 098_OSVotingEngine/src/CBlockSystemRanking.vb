@@ -315,14 +315,16 @@ Imports System.Security.Permissions
 
             oDB.Open()
 
-            ' Settings live in a table named after msUniqueID inside the strategy database. The
-            ' brackets allow the ID to be used as a table name.
-            If oDB.TableExists(msUniqueID) Then
-                oDB.ExecuteNonQuery("DROP TABLE [" & msUniqueID & "]")
-            End If
-
-            oDB.Close()
-            oDB.Dispose()
+            Try
+                ' Settings live in a table named after msUniqueID inside the strategy database. The
+                ' brackets allow the ID to be used as a table name.
+                If oDB.TableExists(msUniqueID) Then
+                    oDB.ExecuteNonQuery("DROP TABLE [" & msUniqueID & "]")
+                End If
+            Finally
+                oDB.Close()
+                oDB.Dispose()
+            End Try
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
@@ -601,9 +603,9 @@ Imports System.Security.Permissions
             mnRateBy = nRateBy
         End Sub
         ''' <summary>
-        ''' In the metric modes this never returns 0: when both the metric and the signal rate are
-        ''' equal, x is placed after y. SortedList therefore treats no two such entries as equal
-        ''' keys, and entries with identical statistics can all be added.
+        ''' This never returns 0: when both the metric and the signal rate are equal (with no rating,
+        ''' the names), x is placed after y. SortedList therefore treats no two entries as equal keys,
+        ''' and entries with identical statistics or names can all be added.
         ''' </summary>
         Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
             Dim tx As TypeSortSignals, ty As TypeSortSignals
@@ -629,7 +631,9 @@ Imports System.Security.Permissions
             ' default and plays no part.
             Select Case mnRateBy
                 Case enuSystemRate.enuNone
-                    Return String.Compare(tx.sName, ty.sName, True)
+                    Dim nCmp As Integer = String.Compare(tx.sName, ty.sName, True)
+                    If nCmp = 0 Then Return 1
+                    Return nCmp
                 Case enuSystemRate.enuAPR
                     'Just in case apr value the same we look at signals
                     If tx.fAPR > ty.fAPR Then
@@ -889,5 +893,6 @@ Imports System.Security.Permissions
         Dim fProbe As frmBlockSystemRankingProbe = New frmBlockSystemRankingProbe(oSignals, dBTEndDate, oDP, nRec, _
                             sMinHitRate, sMinAPR, sMinNumSignals, sMaxSystems)
         fProbe.ShowDialog()
+        fProbe.Dispose()
     End Sub
 End Class
