@@ -240,7 +240,7 @@ Partial Public Class CBlockSystemTesting
                 End If
                 ' mnTimeframe = 2 passes " +2" into "Current %1". The ", " separator goes in only
                 ' when a symbol is set.
-                sParams &= TL("Current %1", IIf(mnTimeframe > 0, " +", " -") & mnTimeframe.ToString)
+                sParams &= TL("Current %1", IIf(mnTimeframe > 0, " +", " -") & Math.Abs(mnTimeframe).ToString)
             End If
             ' The symbol and timeframe go on a second line.
             sSystems &= vbCrLf & msSymbol & sParams
@@ -361,6 +361,7 @@ Partial Public Class CBlockSystemTesting
     ''' </summary>
     Public Overrides Sub LoadSettings(ByVal sStrategyPath As String, ByVal sProfilePath As String, ByVal sResultsPath As String, ByVal sStrategyPassWord As String, ByVal oDB As dao.Database, ByVal oADOConn As System.Data.OleDb.OleDbConnection)
         Dim sNativeInfo As String = String.Empty
+        Dim oDBConnection As OSUtility.CADOConnection = Nothing
         Try
             'Store for later
             If oDB Is Nothing Or oADOConn Is Nothing Then
@@ -375,7 +376,6 @@ Partial Public Class CBlockSystemTesting
 
             Dim oIni As New OSUtility.CIni(msStrategyPath, msUniqueID, sStrategyPassWord, oDB)
 
-            Dim oDBConnection As OSUtility.CADOConnection
             If oDB Is Nothing Or oADOConn Is Nothing Then
                 oDBConnection = New OSUtility.CADOConnection(DB_CONNECTION_STRING_PREFIX & msStrategyPath, sStrategyPassWord)
             Else
@@ -420,6 +420,8 @@ Partial Public Class CBlockSystemTesting
             mbDirty = False
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
+        Finally
+            If oDBConnection IsNot Nothing Then oDBConnection.Dispose()
         End Try
     End Sub
 
@@ -761,6 +763,8 @@ Partial Public Class CBlockSystemTesting
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
+        Finally
+            If sSaveUniqueID IsNot Nothing Then msUniqueID = sSaveUniqueID
         End Try
     End Sub
 
@@ -1040,7 +1044,7 @@ Partial Public Class CBlockSystemTesting
                     enSystemClass = tSysInfo.oSystem.Class
                     ' Pour chaque track du système
                     For nSys = 0 To oSignals.NumTracks(nPeriodicity, nCompression) - 1
-                        oSignals.TrackSignals(oDP.Periodicity, oDP.Compression, CType(nSys, Short), sSignal, False, False, 0, 0, Nothing, Nothing, Nothing, 0)
+                        oSignals.TrackSignals(nPeriodicity, nCompression, CType(nSys, Short), sSignal, False, False, 0, 0, Nothing, Nothing, Nothing, 0)
                         If sName = sSignal Then
                             ' Est-ce cette track-là
                             ' Obtenir les données de performance
@@ -1110,6 +1114,7 @@ Partial Public Class CBlockSystemTesting
 
             Dim frmAssistant As New FrmSystemAssistant(sSymbol, Nothing, sDisplayName, sHeader, sSystemName, sSystemParameters, sPErfStatictics, True, enSystemClass)
             frmAssistant.ShowDialog()
+            frmAssistant.Dispose()
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
@@ -1607,7 +1612,10 @@ Partial Public Class CBlockSystemTesting
                             End If
                         End If
 
-                        ' In the non-global path, afParams is the stored set read from colResult.
+                        If afParams Is Nothing Then afParams = tSystemInfo.afDefParam
+
+                        ' In the non-global path, afParams is the stored set read from colResult,
+                        ' or the defaults when there is none.
                         colAllParameters.Add(tSystemInfo.sName, afParams)
                     End If
 
@@ -2198,6 +2206,7 @@ Partial Public Class CBlockSystemTesting
         SetupVoteProbe(ctlVoteTestingProbe, oSignals, dBTEndDate, oDP, nRec, nLookBack)
 
         frmTestingProbe.ShowDialog()
+        frmTestingProbe.Dispose()
 
     End Sub
 
