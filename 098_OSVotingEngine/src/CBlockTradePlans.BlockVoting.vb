@@ -305,11 +305,14 @@ Partial Public Class CBlockTradePlans
 
             'should only save the template once... argh.
             oDBConn.Open()
-            ' The template is written once, after both passes, under msUniqueID, to the file named
-            ' by msStrategyPath.
-            SaveTemplateData(oDBConn, moBaseTemplate, msUniqueID)
-            oDBConn.Close()
-            oDBConn.Dispose()
+            Try
+                ' The template is written once, after both passes, under msUniqueID, to the file named
+                ' by msStrategyPath.
+                SaveTemplateData(oDBConn, moBaseTemplate, msUniqueID)
+            Finally
+                oDBConn.Close()
+                oDBConn.Dispose()
+            End Try
 
             ' moTemplate is rebuilt from the updated base so that Analyze sees the new values.
             moTemplate = moTradePlanMgr.CloneTemplate(moBaseTemplate)
@@ -362,26 +365,32 @@ Partial Public Class CBlockTradePlans
             sOldUniqueID = msUniqueID
             msUniqueID = sUniqueID
 
-            oDBConn.Open()
-            moBaseTemplate = LoadTemplateData(moTradePlanMgr, sStrategy, msUniqueID, oDBConn)
-            ' moTemplate is the copy used for analysis and display. moBaseTemplate stays the
-            ' source for parameters and saving.
-            moTemplate = moTradePlanMgr.CloneTemplate(moBaseTemplate)
-            oDBConn.Close()
+            Try
+                oDBConn.Open()
+                Try
+                    moBaseTemplate = LoadTemplateData(moTradePlanMgr, sStrategy, msUniqueID, oDBConn)
+                    ' moTemplate is the copy used for analysis and display. moBaseTemplate stays the
+                    ' source for parameters and saving.
+                    moTemplate = moTradePlanMgr.CloneTemplate(moBaseTemplate)
+                Finally
+                    oDBConn.Close()
 
-            oDBConn.Dispose()
+                    oDBConn.Dispose()
+                End Try
 
-            ' A missing template counts as invalid, and Analyze then produces no orders. The
-            ' validation error and message are not used further.
-            mbTemplateValid = If(moBaseTemplate Is Nothing = True, False, moBaseTemplate.ValidateForStrategies(eError, sMessage))
+                ' A missing template counts as invalid, and Analyze then produces no orders. The
+                ' validation error and message are not used further.
+                mbTemplateValid = If(moBaseTemplate Is Nothing = True, False, moBaseTemplate.ValidateForStrategies(eError, sMessage))
 
-            ' Settings are read from the same .ots file, in the section named by the loaded
-            ' block's ID.
-            oIni = New CIni(sStrategyFile, msUniqueID, "", Nothing)
-            ApplySettings(oIni)
-            oIni.Dispose()
-            ' The block's own ID is restored before any settings are saved.
-            msUniqueID = sOldUniqueID
+                ' Settings are read from the same .ots file, in the section named by the loaded
+                ' block's ID.
+                oIni = New CIni(sStrategyFile, msUniqueID, "", Nothing)
+                ApplySettings(oIni)
+                oIni.Dispose()
+            Finally
+                ' The block's own ID is restored before any settings are saved.
+                msUniqueID = sOldUniqueID
+            End Try
 
             'Now we set this as the initial values for block override
             If bSaveSettings = True Then
