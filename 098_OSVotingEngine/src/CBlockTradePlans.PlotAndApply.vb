@@ -142,8 +142,8 @@ Partial Public Class CBlockTradePlans
 
                     oTradePlanData.anLongScore = anLongScore
                     oTradePlanData.anShortScore = anShortScore
-                    ' tComm is never assigned, so plotted trades carry the structure's default
-                    ' commission values.
+                    ' tComm takes the commissions configured in the analyze settings.
+                    tComm = tSettings.tCommissions
                     oTradePlanData.tCommissions = tComm
 
                     oTradePlanData.nNumBarsPerYear = oOTDP.TradePeriodPC.NumBarsPerYear()
@@ -301,6 +301,7 @@ Partial Public Class CBlockTradePlans
             Dim oAsst As New FrmSystemAssistant(sTitle, Nothing, sKey, "", _
                                                 "", "", "", False, enuSystemClass.enuSystemClassTrend)
             oAsst.ShowDialog()
+            oAsst.Dispose()
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sError)
             LogError(ex, Err.Number, Err.Description, _
