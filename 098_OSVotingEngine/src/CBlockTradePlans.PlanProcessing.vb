@@ -670,7 +670,7 @@ Partial Public Class CBlockTradePlans
 
             ' A market virtual stop firing before any order exists carries no exit code.
             If oData.oCurrentCondition.ConditionType = ITradeCondition.enuConditionType.enuOrder AndAlso oData.oCurrentCondition.VirtualType = ITradeCondition.enuVirtualType.enuStop Then
-                If oData.oStrategyOrder.aoOrderTradePlan Is Nothing OrElse oData.oStrategyOrder.aoOrderTradePlan.Length <= 0 Then
+                If oData.oStrategyOrder.aoOrderTradePlan Is Nothing OrElse oData.nNumPlanOrders <= 0 Then
                     oData.nFinalExitCode = 0
                 End If
             End If
