@@ -70,6 +70,7 @@ Partial Public Class CBlockTradePlans
             oTPCondition = oData.oCurrentStep.Conditions.Item(s)
 
             nNewVExecutedRec = nVExecutedRec
+            bNewVExit = False
             bStopActive = False
             bNewStopActive = False
             dNewVLevel = 0.0
@@ -778,8 +779,8 @@ Partial Public Class CBlockTradePlans
                         oTPPosition.fUnderlyerAtEntry = CSng(dFillPrice)
                     End If
                 End If
+                oTPPosition.nNumOrders += 1
             Next
-            oTPPosition.nNumOrders += 1
             nExecutedRec = nRec
         End If
     End Sub
