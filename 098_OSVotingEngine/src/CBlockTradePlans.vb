@@ -409,6 +409,8 @@ Imports System.Security.Permissions
 				oDBRegS = New CADOConnection(oADOConn)
 			End If
 
+			Try
+
 			' A connection passed in by the caller may already be open, so it is opened only
 			' when closed.
 			If oDBRegS.State = ConnectionState.Closed Then oDBRegS.Open()
@@ -440,9 +442,11 @@ Imports System.Security.Permissions
                ' Need to update this any time the block is loaded...
                moTradePlanMgr.UpdateSDKCollections()
 
+			Finally
                Call oINI.Dispose()
-			Call oDBRegS.Close()
+			If oDBRegS.State <> ConnectionState.Closed Then Call oDBRegS.Close()
 			Call oDBRegS.Dispose()
+			End Try
 			oDBRegS = Nothing
 
 			' Cleared after loading, since the settings date stamped above was already
@@ -517,6 +521,7 @@ Imports System.Security.Permissions
            Try
                Dim oDBReg As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & sPath)
                Dim oINI As New CIni(sPath, msUniqueID)
+               Try
 
                goProcess.ProcessMajor = TL("Saving: %1: %2", IO.Path.GetFileNameWithoutExtension(sPath), msUniqueID)
 
@@ -560,11 +565,13 @@ Imports System.Security.Permissions
                ' The working copy is replaced by a fresh clone of what was just saved.
                moTemplate = moTradePlanMgr.CloneTemplate(moBaseTemplate)
 
+               Finally
+               If oDBReg.State <> ConnectionState.Closed Then Call oDBReg.Close()
                Call oINI.Dispose()
+               Call oDBReg.Dispose()
+               End Try
 
                mbDirty = False
-
-               Call oDBReg.Dispose()
 
            Catch oEx As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sTempStr)
                Call LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & CR2 & "NATIVE EXCEPTION INFO/STACK:" & CR & sTempStr)
@@ -693,6 +700,8 @@ Imports System.Security.Permissions
 			Call oINI.Dispose()
 			Call oINI2.Dispose()
 
+			Return bTrackDirty
+
 		Catch oEx As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sTempStr)
 			Call LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & CR2 & "NATIVE EXCEPTION INFO/STACK:" & CR & sTempStr)
 		End Try
@@ -715,6 +724,7 @@ Imports System.Security.Permissions
 		Try
 			Dim oDBReg As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & sPath)
 			' Wipe them out!
+               Try
                Call oDBReg.Open()
                ' Each of the three tables named after msUniqueID is dropped only if it exists, so
                ' a partly created set is removed without error. The names are bracketed because
@@ -722,8 +732,10 @@ Imports System.Security.Permissions
                If oDBReg.TableExists(msUniqueID) Then oDBReg.ExecuteNonQuery("DROP TABLE [" & msUniqueID & "]")
                If oDBReg.TableExists(msUniqueID & "_TradePlans") Then oDBReg.ExecuteNonQuery("DROP TABLE [" & msUniqueID & "_TradePlans]")
                If oDBReg.TableExists(msUniqueID & "_Data") Then oDBReg.ExecuteNonQuery("DROP TABLE [" & msUniqueID & "_Data]")
-               Call oDBReg.Close()
+               Finally
+               If oDBReg.State <> ConnectionState.Closed Then Call oDBReg.Close()
                Call oDBReg.Dispose()
+               End Try
            Catch oEx As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sTempStr)
                Call LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & CR2 & "NATIVE EXCEPTION INFO/STACK:" & CR & sTempStr)
            End Try
