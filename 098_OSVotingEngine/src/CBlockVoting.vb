@@ -313,14 +313,17 @@ Partial Public Class CBlockVoting
             If Not oDB Is Nothing Then sStrategyPath = oDB.Name
 
             Dim oIni As New CIni(sStrategyPath, msUniqueID, sStrategyPassWord, oDB)
-            ApplySettings(oIni)
-            ' 1/1/1970 is the default ApplySettings uses when no date is stored. Such a block is
-            ' stamped with the current time, and the stamp is written back to the file.
-            If mdSettingsDate = #1/1/1970# Then
-                mdSettingsDate = Now
-                oIni.SaveData("General", "SettingsDate", mdSettingsDate)
-            End If
-            oIni.Dispose()
+            Try
+                ApplySettings(oIni)
+                ' 1/1/1970 is the default ApplySettings uses when no date is stored. Such a block is
+                ' stamped with the current time, and the stamp is written back to the file.
+                If mdSettingsDate = #1/1/1970# Then
+                    mdSettingsDate = Now
+                    oIni.SaveData("General", "SettingsDate", mdSettingsDate)
+                End If
+            Finally
+                oIni.Dispose()
+            End Try
             mbDirty = False
 
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sSource)
@@ -367,14 +370,17 @@ Partial Public Class CBlockVoting
         Try
 
             Dim oADO As New OSUtility.CADOConnection(("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" + sPath))
-            oADO.Open()
-            ' Each block's settings live in a table named by its unique ID. Doubling ']' keeps the
-            ' name valid inside the brackets.
-            If oADO.TableExists(msUniqueID) Then
-                oADO.ExecuteNonQuery("DROP TABLE [" & Replace(msUniqueID, "]", "]]") & "]")
-            End If
-            oADO.Close()
-            oADO.Dispose()
+            Try
+                oADO.Open()
+                ' Each block's settings live in a table named by its unique ID. Doubling ']' keeps the
+                ' name valid inside the brackets.
+                If oADO.TableExists(msUniqueID) Then
+                    oADO.ExecuteNonQuery("DROP TABLE [" & Replace(msUniqueID, "]", "]]") & "]")
+                End If
+                oADO.Close()
+            Finally
+                oADO.Dispose()
+            End Try
             oADO = Nothing
 
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sSource)
