@@ -255,10 +255,10 @@ Partial Public Class CDP
                     'get rid of leading bad dates
                     While mlNumRec > lStartRec
 
-                        'Only check the first record because the shifting routine
+                        'Only check the start record because the shifting routine
                         'will fix the rest of the records.
-                        If madDate(0) <> Date.MinValue Then
-                            ' The loop ends when the first bar has a valid date, or when the
+                        If madDate(lStartRec) <> Date.MinValue Then
+                            ' The loop ends when the bar at lStartRec has a valid date, or when the
                             ' count falls to lStartRec.
                             Exit While
                         End If
