@@ -333,6 +333,7 @@ Partial Public Class CDP
                     mafLow(lRec) *= fPriceModifier
                     mafOpen(lRec) *= fPriceModifier
                 Next lRec
+                mbDirty = True
                 mdLastUpdated = DateTime.Now
                 ' Prices changed, so the last option-chain sort counts as stale.
                 mdLastOptionChainSorted = DateTime.MinValue
