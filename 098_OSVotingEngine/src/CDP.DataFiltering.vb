@@ -639,6 +639,7 @@ Partial Public Class CDP
     Dim dPrevCloseDate As Date
 
     For i = nStartRec To mlNumRec - 1
+      If i >= mlNumRec Then Exit For
       fOpen = mafOpen(i)
       fHigh = mafHigh(i)
       fLow = mafLow(i)
@@ -842,7 +843,7 @@ Partial Public Class CDP
 
       End If
 
-      If (mafOpen(i) <> fOpen) OrElse (mafHigh(i) <> fHigh) OrElse (mafLow(i) <> fLow) OrElse (mafLow(i) <> fLow) Then
+      If (mafOpen(i) <> fOpen) OrElse (mafHigh(i) <> fHigh) OrElse (mafLow(i) <> fLow) OrElse (mafClose(i) <> fClose) Then
         TraceVerbose("{0} {1}/{2}, Possible bad tick on {3}, Original=O:{4} H:{5} L:{6} C:{7}, Corrected=O:{8} H:{9} L:{10} C:{11}", _
                      msSymbol, moPeriod.Periodicity, moPeriod.Compression, madDate(i), mafOpen(i), mafHigh(i), mafLow(i), mafClose(i), _
                      fOpen, fHigh, fLow, fClose)
