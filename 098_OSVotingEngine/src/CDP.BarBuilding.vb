@@ -23,10 +23,10 @@ Partial Public Class CDP
 
         If mlNumRec = 0 Then    'First Calc
             If mnCalcParamUnit = enuPriceUnit.enuPriceUnitPoints Then
-                ' The first bar's price is floored to a multiple of mfUserParam1 and kept at 0.01
+                ' The first bar's price is floored to a multiple of mfCalcParam and kept at 0.01
                 ' or more. Example: 103.7 with 3 gives floor(34.57) * 3 = 102.
-                CreateNewBar(CSng(Max(Floor(fPrice / mfUserParam1) * mfUserParam1, 0.01)), fVolume, dTime, dTime, bProcessDP, nNumBarsAdded)
-                mafOpenInt(0) = mfUserParam1    'Current box size
+                CreateNewBar(CSng(Max(Floor(fPrice / mfCalcParam) * mfCalcParam, 0.01)), fVolume, dTime, dTime, bProcessDP, nNumBarsAdded)
+                mafOpenInt(0) = mfCalcParam    'Current box size
                 Return
             Else
                 ' The return value is not used because both prices are equal here, so zero boxes
@@ -662,7 +662,7 @@ Partial Public Class CDP
                     moPeriod.Periodicity = enuPeriodicity.enuPeriodInvalid Or moPeriod.Periodicity = enuPeriodicity.enuPeriodTicks Or _
                     moPeriod.Compression <= 0 Then
                 nNumBarsAdded = -1
-                Exit Function
+                Return nNumBarsAdded
             End If
 
             For lCnt = 0 To nTicks - 1
