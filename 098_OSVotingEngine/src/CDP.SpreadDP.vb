@@ -213,7 +213,7 @@ Partial Public Class CDP
             End While
 
             'If an appropriate starting date has been found
-            If oDP1.Date(nDP1Date) = oDP2.Date(nDP2Date) Then
+            If nDP1Date < oDP1.NumRec AndAlso nDP2Date < oDP2.NumRec AndAlso oDP1.Date(nDP1Date) = oDP2.Date(nDP2Date) Then
                 'Store the either of the dps' first record
                 nDP1DateMin = nDP1Date
                 nDP2DateMin = nDP2Date
@@ -462,7 +462,7 @@ Partial Public Class CDP
 
                         ' Add only dates greater than the last active date of the continuous contract
                         ' Add new data point
-                        If ltradesingle.dp.Date(nDPDate) > dContinuousDate Then
+                        If nCCDPIndex = 0 OrElse ltradesingle.dp.Date(nDPDate) > dContinuousDate Then
                             oCCDP.SetDate(nCCDPIndex, ltradesingle.dp.Date(nDPDate))
                             oCCDP.SetPrice(nCCDPIndex, ltradesingle.dp.Open(nDPDate), ltradesingle.dp.High(nDPDate), ltradesingle.dp.Low(nDPDate), ltradesingle.dp.Close(nDPDate), ltradesingle.dp.Volume(nDPDate), ltradesingle.dp.OpenInt(nDPDate))
                             dContinuousDate = ltradesingle.dp.Date(nDPDate)
