@@ -131,6 +131,9 @@ Partial Public Class CDP
                 End If
             Next
             oDP.Dispose()
+            oDP = New CDP()
+            oDP.InitializeInternal(msSymbol, msCountry, msExchange, mnSymbolType, mdTickSize, moPeriod, moTradePeriodPC, moDPMgr, moCOTCmdtyData, moSeasonalityData, False)
+            oDP.InitialSize = mlNumRec + Math.Max(nNumBars, nMaxNumBars)
         End If
 
         ' When bars already exist, the last stored bar seeds the new series so ticks continue from
@@ -232,6 +235,8 @@ Partial Public Class CDP
                         oDP.ProcessTick(adDate(i).AddMilliseconds(nMS + 1), afHigh(i), afVolume(i), False, True, nMS)
                     End If
                     oDP.ProcessTick(adDate(i).AddMilliseconds(nMS + 1), afOpen(i), afVolume(i), False, True, nMS)
+                Else
+                    oDP.ProcessTick(adDate(i), afClose(i), afVolume(i), False, True, nMS)
                 End If
                 If oDP.NumRec > 1.2 * nMaxNumBars Then
                     nStartRec = i
@@ -239,6 +244,9 @@ Partial Public Class CDP
                 End If
             Next
             oDP.Dispose()
+            oDP = New CDP()
+            oDP.InitializeInternal(msSymbol, msCountry, msExchange, mnSymbolType, mdTickSize, moPeriod, moTradePeriodPC, moDPMgr, moCOTCmdtyData, moSeasonalityData, False)
+            oDP.InitialSize = mlNumRec + Math.Max(nNumBars, nMaxNumBars)
         End If
 
         If mlNumRec > 0 Then
@@ -449,7 +457,7 @@ Partial Public Class CDP
     End Function
 
     ''' <summary>
-    ''' Re-sorts the chain by the last close at most once per 60 seconds. The sort date starts at
+    ''' Re-sorts the chain by the last close at most once per 60 seconds unless forced. The sort date starts at
     ''' Date.MinValue, so the first call always sorts.
     ''' </summary>
     Public Sub SortOptionChain(ByVal bForce As Boolean)
@@ -458,7 +466,7 @@ Partial Public Class CDP
             If NumRec > 0 AndAlso moOptionData IsNot Nothing Then
                 Dim dNow As Date = Now
                 Dim tsElapsed As TimeSpan = dNow.Subtract(mdLastOptionChainSorted)
-                If tsElapsed.TotalSeconds > 60 Then
+                If bForce OrElse tsElapsed.TotalSeconds > 60 Then
                     moOptionData.Sort(Close(NumRec - 1), Nothing, True)
                     ' The time is taken after the sort, so a slow sort pushes back the next one.
                     mdLastOptionChainSorted = Now
