@@ -9,8 +9,8 @@ Public Class CProfileImport
     Public Sub ImportProfile(ByVal sOldProfileLocation As String, ByVal sOldProfileName As String, ByVal sModelsPath As String)
         Dim sNatvSignature As String = ""
 
-        Dim oDBStrategy As dao.Database
-        Dim oDBOldProfile As dao.Database
+        Dim oDBStrategy As dao.Database = Nothing
+        Dim oDBOldProfile As dao.Database = Nothing
         Dim sStrategyName As String
         Dim sStrategyPath As String
         Dim oSystemTesting As CStrategyBlockBase
@@ -61,6 +61,9 @@ Public Class CProfileImport
 
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNatvSignature)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNatvSignature, False)
+        Finally
+            If oDBOldProfile IsNot Nothing Then oDBOldProfile.Close()
+            If oDBStrategy IsNot Nothing Then oDBStrategy.Close()
         End Try
 
     End Sub
@@ -80,7 +83,7 @@ Public Class CProfileImport
                 sStrategyName = sStrategyName & "_" & nIncrement
                 'otherwise, replace increment - 1 with increment
             Else
-                sStrategyName = Replace(sStrategyName, "_" & CStr(nIncrement - 1), "_" & nIncrement.ToString)
+                sStrategyName = Left(sStrategyName, InStrRev(sStrategyName, "_" & CStr(nIncrement - 1), -1, CompareMethod.Text) - 1) & "_" & nIncrement.ToString
             End If
 
             'keep looking for a unique name
@@ -169,7 +172,7 @@ Public Class CProfileImport
 
         Dim sTable As String
         Dim sCriteria As String
-        Dim oDBModel As dao.Database
+        Dim oDBModel As dao.Database = Nothing
         Dim oRSModelType As dao.Recordset
         Dim oRSEnabled As dao.Recordset
         Dim oRSStops As dao.Recordset
@@ -181,6 +184,7 @@ Public Class CProfileImport
         ' If the old profile names no model, the stops keep the template's values and no model
         ' file is opened.
         If Not oRSModelType.EOF Then
+            Try
             'open the OTM_MT OTM
             oDBModel = goDBEngine.OpenDatabase(sModelsPath & CType(oRSModelType.Fields("DataString").Value, String) & ".otm")
 
@@ -208,6 +212,9 @@ Public Class CProfileImport
 
                 oRSEnabled.MoveNext()
             End While
+
+            oRSEnabled.Close()
+            oRSStops.Close()
 
             'get the stop values
             sTable = "Select * From [INI] Order By [Section] Asc"
@@ -237,7 +244,9 @@ Public Class CProfileImport
 
             oRSStops.Close()
             oRSEnabled.Close()
-            oDBModel.Close()
+            Finally
+                If oDBModel IsNot Nothing Then oDBModel.Close()
+            End Try
         End If
 
         ' The model-type recordset is closed on both paths, but the model database is only
