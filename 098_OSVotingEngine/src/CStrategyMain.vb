@@ -798,7 +798,7 @@ Public Class CStrategyMain
 				For nIndex = oTree.maoTree.Length - 1 To 0 Step -1
 					GetClassicOTVotingBlock = GetClassicOTVotingBlock(oTree.maoTree(nIndex))
 
-					Exit Function
+					If Not GetClassicOTVotingBlock Is Nothing Then Exit Function
 				Next
 			End If
 
@@ -1106,7 +1106,7 @@ Public Class CStrategyMain
 		oIni = New CIni(sStrategyPath, "INI")
 		bMechanicalExits = True
 		bNonOptimized = True
-		bUsesOptions = True
+		bUsesOptions = False
 		GetStrategyInfoFromTree(moTree, bMechanicalExits, bNonOptimized, bUsesOptions)
 		oIni.SaveData(INI_SECTION_STRATEGY_INFO, INI_ITEM_MECHANICAL_EXITS, bMechanicalExits)
 		oIni.SaveData(INI_SECTION_STRATEGY_INFO, INI_ITEM_NON_OPTIMIZED, bNonOptimized)
@@ -1361,7 +1361,7 @@ Public Class CStrategyMain
 	''' are skipped.
 	''' </summary>
 	Public Overrides Sub DeleteSettings(ByVal sPath As String)
-		Dim oDB As CADOConnection
+		Dim oDB As CADOConnection = Nothing
 		Dim sNativeMessage As String = String.Empty
 
 		Try
@@ -1374,10 +1374,13 @@ Public Class CStrategyMain
 			If oDB.TableExists("_VotingTree") Then
 				oDB.ExecuteNonQuery("DROP TABLE [_VotingTree]")
 			End If
-			oDB.Close()
-			oDB.Dispose()
 		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeMessage)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeMessage, False)
+		Finally
+			If Not oDB Is Nothing Then
+				oDB.Close()
+				oDB.Dispose()
+			End If
 		End Try
 	End Sub
 
@@ -1965,7 +1968,7 @@ Public Class CStrategyMain
 				Do While sSymbols.IndexOf("||") >= 0
 					sSymbols = sSymbols.Replace("||", "|")
 				Loop
-				sSymbols = sSymbols.Substring(1)
+				If sSymbols.StartsWith("|") Then sSymbols = sSymbols.Substring(1)
 
 				asSymbols = sSymbols.Split("|"c)
 			End If
