@@ -183,18 +183,21 @@ Partial Public Class CStrategyManager
         Dim oOrdersMgr As COrders
 
         oOrdersMgr = New COrders(oDBResults)
-        oOrdersMgr.Initialize("", Nothing, String.Empty)
+        Try
+            oOrdersMgr.Initialize("", Nothing, String.Empty)
 
-        'Delete the global orders for the strategy manager
-        oOrdersMgr.DeleteSymbolOrders(sSymbol, sCountry, nSymbolType)
-
-        'Delete the global orders of the substrategies
-        For Each oStrategy In mcolStrategies.Values
-            oOrdersMgr.ChangeOrdersTable(oStrategy.UniqueID)
+            'Delete the global orders for the strategy manager
             oOrdersMgr.DeleteSymbolOrders(sSymbol, sCountry, nSymbolType)
-        Next
 
-        oOrdersMgr.Dispose()
+            'Delete the global orders of the substrategies
+            For Each oStrategy In mcolStrategies.Values
+                oOrdersMgr.ChangeOrdersTable(oStrategy.UniqueID)
+                oOrdersMgr.DeleteSymbolOrders(sSymbol, sCountry, nSymbolType)
+            Next
+        Finally
+            oOrdersMgr.Dispose()
+
+        End Try
     End Sub
 
     Public Sub DeleteStrategyOrders(ByVal sProfileName As String, ByVal sStrategyName As String)
@@ -396,6 +399,12 @@ Partial Public Class CStrategyManager
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), nativeErrorInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & nativeErrorInfo, False)
 
+        Finally
+            If Not oConnection Is Nothing Then
+                oConnection.Close()
+                oConnection.Dispose()
+                oConnection = Nothing
+            End If
         End Try
     End Function
 
@@ -510,6 +519,11 @@ Partial Public Class CStrategyManager
         Catch ex As Exception
             Log("ValidateStrategy failure: sUniqueID = " & sUniqueID & "  Message: " & ex.Message)
             Throw ex
+        Finally
+            If Not oReader Is Nothing Then
+                oReader.Close()
+                oReader = Nothing
+            End If
         End Try
     End Function
 
@@ -521,7 +535,7 @@ Partial Public Class CStrategyManager
         Dim iOrderedCount As Integer
         Dim iIndex As Integer
         Dim sStrategyName As String
-        Dim asOrderedPaths() As String
+        Dim asOrderedPaths(-1) As String
 
         'Initialize the first file
         sFile = Dir(UserAppPath & "\Strategies\*.ots", vbNormal)
