@@ -125,6 +125,8 @@ Partial Public Class CStrategyManager
       Log("LoadVerifyCompileStrategy failure. Step=" & nStep & vbNewLine &
           vbTab & "Strategy=" & sStrategy & ", BestStrategy Saved=" & sBestStrategy & ", BestStrategy Current=" & BestStrategy & vbNewLine &
           vbTab & "oDB-" & If(oDB Is Nothing, "", oDB.Name) & vbTab & "ADO-" & If(oADOConn Is Nothing, "", oADOConn.ConnectionString))
+      If oADOConn IsNot Nothing Then oADOConn.Dispose()
+      If oDB IsNot Nothing Then oDB.Close()
       Throw ex
     End Try
 
@@ -180,10 +182,10 @@ Partial Public Class CStrategyManager
         nStep = 4
 
         ' Eliminate empty path.
-        For i As Int32 = 0 To colStrategiesToLoad.Count - 1
+        For i As Int32 = colStrategiesToLoad.Count - 1 To 0 Step -1
           ' Dir returns an empty string when the file does not exist.
           Dim strFile As String = Dir(CStr(colStrategiesToLoad(i)), FileAttribute.Normal)
-          If strFile.Length = 0 Then colStrategiesToLoad.Remove(strFile)
+          If strFile.Length = 0 Then colStrategiesToLoad.RemoveAt(i)
         Next i
 
         nStep = 5
@@ -232,9 +234,9 @@ Partial Public Class CStrategyManager
             nStep = 11
             For Each sBlockSymbol As String In asSymbols
               If Len(sBlockSymbol) > 0 Then   'skip blank symbols or The Market Symbol/indexes
-                ' This is a case-insensitive substring test against the bar-delimited list, so
+                ' This is a case-insensitive whole-entry test against the bar-delimited list, so
                 ' "$index" is skipped as well as "$INDEX".
-                If InStr("|$INDEX|$SECTOR|$GROUP|$SUBGROUP|", sBlockSymbol, CompareMethod.Text) <= 0 Then    ' 2021-08-17 Now, special symbols like $INDEX, etc. are usually used/programmed in the strategies
+                If InStr("|$INDEX|$SECTOR|$GROUP|$SUBGROUP|", "|" & sBlockSymbol & "|", CompareMethod.Text) <= 0 Then    ' 2021-08-17 Now, special symbols like $INDEX, etc. are usually used/programmed in the strategies
                   nStep = 12
                   ' mnNumSymbols is the next free slot. The slot is reserved before the lookup,
                   ' and the counter advances only when a symbol is kept.
