@@ -287,7 +287,7 @@ Partial Public Class CStrategyManager
             End If
 
             moRanking.LoadSettings(msProfilePath, sProfilePath, sResultsPath, sStrategyPassWord, oDB, oADOConn)
-            moVote.LoadSettings(msProfilePath, msProfilePath, sResultsPath, sStrategyPassWord, oDB, oADOConn)
+            moVote.LoadSettings(msProfilePath, sProfilePath, sResultsPath, sStrategyPassWord, oDB, oADOConn)
 
             ' Both signal flags default to True when no value is stored.
             mbExitOnReversingSignals = oIni.LoadData("General", "UseReversing", True)
