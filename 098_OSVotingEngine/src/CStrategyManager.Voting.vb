@@ -192,9 +192,9 @@ Partial Public Class CStrategyManager
                         If Not aoStrategy(j) Is Nothing Then
                             If anSource.Contains(aoStrategy(j).UniqueID) Then
                                 Dim nScore As Short
-                                ' The short score is used when anSig2(n) equals 2; the long score
-                                ' is used otherwise.
-                                If anSig2(n) = 2 Then
+                                ' The short score is used when the signal on the voted record
+                                ' equals 2; the long score is used otherwise.
+                                If anSig2(anOrigVote(n)) = 2 Then
                                     nScore = anVotedShortScore(j)(anOrigVote(n))
                                 Else
                                     nScore = anVotedLongScore(j)(anOrigVote(n))
@@ -270,7 +270,11 @@ Partial Public Class CStrategyManager
                             If oOrder.aoOrderTradePlan(0).dDate > oOrder.aoOrderTradePlan(oOrder.aoOrderTradePlan.Length - 1).dDate Then
                                 bOrderPassedExits = False
                             ElseIf nNumOrders > 0 Then
-                                If oOrder.aoOrderTradePlan(0).dDate <= aoOrders(nNumOrders - 1).aoOrderTradePlan(aoOrders(nNumOrders - 1).aoOrderTradePlan.Length - 1).dDate Then
+                                If aoOrders(nNumOrders - 1).aoOrderTradePlan Is Nothing Then
+                                    If oOrder.aoOrderTradePlan(0).dDate <= aoOrders(nNumOrders - 1).dExitDate Then
+                                        bOrderPassedExits = False
+                                    End If
+                                ElseIf oOrder.aoOrderTradePlan(0).dDate <= aoOrders(nNumOrders - 1).aoOrderTradePlan(aoOrders(nNumOrders - 1).aoOrderTradePlan.Length - 1).dDate Then
                                     bOrderPassedExits = False
                                 End If
                             End If
