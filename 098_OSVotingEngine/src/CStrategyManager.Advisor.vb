@@ -541,6 +541,7 @@ Partial Public Class CStrategyManager
 
                 ' ShowDialog blocks until the user closes the advisor.
                 CType(oForm, System.Windows.Forms.Form).ShowDialog()
+                CType(oForm, System.Windows.Forms.Form).Dispose()
             End If
 
             ' This is the only assignment, so a caught exception or an empty order list returns 0.
