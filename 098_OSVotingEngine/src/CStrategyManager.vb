@@ -194,12 +194,17 @@ Partial Public Class CStrategyManager
             If mcolStrategies.Contains(sPath) Then
                 Throw New Exception("AddStrategy: duplicate strategy - " & sPath)
             Else
-                ' The entry is registered before InitStrategy runs, so it stays in the list even
-                ' if loading fails. With bLoad False it is added uninitialized and no
+                ' The entry is registered before InitStrategy runs, and is taken out of the list
+                ' again if loading fails. With bLoad False it is added uninitialized and no
                 ' StrategyAdded event is raised.
                 mcolStrategies.Add(sPath, loStrategy)
                 If bLoad Then
-                    InitStrategy(loStrategy, sPath, oDB, oADOConn)
+                    Try
+                        InitStrategy(loStrategy, sPath, oDB, oADOConn)
+                    Catch
+                        mcolStrategies.Remove(sPath)
+                        Throw
+                    End Try
                     RaiseEvent StrategyAdded(loStrategy.UniqueID)
                 End If
             End If
@@ -432,7 +437,7 @@ Partial Public Class CStrategyManager
             Dim loIniStrat As New CIni(sStrategyPath, "Ini")
             CStrategyMain.GetStrategyInfo(loIniStrat, bEnabled, bMechanical, bNonOptimized, False)
             loIniStrat.Dispose()
-            IsMechanicalStrategy = bEnabled
+            IsMechanicalStrategy = bMechanical
 
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -459,6 +464,7 @@ Partial Public Class CStrategyManager
             Dim loIniStrat As New CIni(sStrategyPath, "Ini")
             CStrategyMain.GetStrategyInfo(loIniStrat, bEnabled, bMechanical, bNonOptimized, False)
             loIniStrat.Dispose()
+            IsNonOptimizedStrategy = bNonOptimized
 
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
