@@ -54,15 +54,18 @@ Partial Public Class CVotingSignals
 					End If
 				End With
 				oOrders = New MiviVio.COrders(oDBResults)
-				oOrders.Initialize(msUniqueId, msSymbol, msCountry, msExchange, mnSymbolType, nPeriodicity, nCompression, Nothing, "")
-				' In the DSS path no data provider is passed, so the back-test and forward-test
-				' ranges come from the stored statistics instead.
-				If tAnalyzeSettings.bDSSEnabled = True Then
-					oOrders.SaveOrders(Nothing, msSymbol, msCountry, msExchange, mnSymbolType, oDP.ProfitData, oSignal.tStats.BTBegin, oSignal.tStats.BTLength, oSignal.tStats.FTBegin, oSignal.tStats.FTLength, oStrategy, tStats, tAnalyzeSettings, True)
-				Else
-					oOrders.SaveOrders(oDP, oStrategy, tStats, tAnalyzeSettings, True)
-				End If
-				oOrders.Dispose()
+				Try
+					oOrders.Initialize(msUniqueId, msSymbol, msCountry, msExchange, mnSymbolType, nPeriodicity, nCompression, Nothing, "")
+					' In the DSS path no data provider is passed, so the back-test and forward-test
+					' ranges come from the stored statistics instead.
+					If tAnalyzeSettings.bDSSEnabled = True Then
+						oOrders.SaveOrders(Nothing, msSymbol, msCountry, msExchange, mnSymbolType, oDP.ProfitData, oSignal.tStats.BTBegin, oSignal.tStats.BTLength, oSignal.tStats.FTBegin, oSignal.tStats.FTLength, oStrategy, tStats, tAnalyzeSettings, True)
+					Else
+						oOrders.SaveOrders(oDP, oStrategy, tStats, tAnalyzeSettings, True)
+					End If
+				Finally
+					oOrders.Dispose()
+				End Try
 				' The progress text is cleared only after a save has actually run.
 				EldeLin.modMain.goProcess.ProcessMajor = ""
 			End If
