@@ -428,11 +428,11 @@ Partial Public Class CVotingSignals
                 Return 0
             Else
                 If Me.anLongScore IsNot Nothing Then
-                    ReDim anLongScore(Me.anLongScore.Length)
+                    ReDim anLongScore(Me.anLongScore.Length - 1)
                     Me.anLongScore.CopyTo(anLongScore, 0)
                 End If
                 If Me.anShortScore IsNot Nothing Then
-                    ReDim anShortScore(Me.anShortScore.Length)
+                    ReDim anShortScore(Me.anShortScore.Length - 1)
                     Me.anShortScore.CopyTo(anShortScore, 0)
                 End If
                 Return nStartRec + nNumRec
@@ -577,7 +577,7 @@ Partial Public Class CVotingSignals
                             Else
                                 bIsSignal = (aoOrders(nStrategyRec + 1).nSigEntryRec >= nRec)
                             End If
-                            If bIsSignal Then
+                            If bIsSignal AndAlso oDP IsNot Nothing Then
                                 If oDP.GetPivotPointForDate(oDP.Date(nRec), IIf(aoOrders(nStrategyRec).bLong, 0, 1)) >= aoOrders(nStrategyRec).nSigExitRec Then
                                     bIsSignal = False
                                 End If
@@ -613,7 +613,7 @@ Partial Public Class CVotingSignals
                 End If
 
                 'Set signal date
-                tStats.dSignalDate = oDP.Date(nRec)
+                If oDP IsNot Nothing Then tStats.dSignalDate = oDP.Date(nRec)
 
                 'Set the ADV value
                 'Do not return the ADV value when analyzing the vote line as a whole.  This causes vote line statistics
