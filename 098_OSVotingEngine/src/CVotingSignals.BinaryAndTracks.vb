@@ -504,10 +504,10 @@ Partial Public Class CVotingSignals
             Me.anRec = anRec
             Me.atPatternInfo = atPatternInfo
 
-            ReDim anLongScore(vscore.GetLength(0))
+            ReDim anLongScore(vscore.GetLength(0) - 1)
             vscore.CopyTo(anLongScore, 0)
 
-            ReDim anShortScore(vshrtscore.GetLength(0))
+            ReDim anShortScore(vshrtscore.GetLength(0) - 1)
             vshrtscore.CopyTo(anShortScore, 0)
 
             nColor = 0
@@ -524,6 +524,7 @@ Partial Public Class CVotingSignals
         Public Sub CopyTo(ByRef tTrack As TypeTrack)
             tTrack.sSystem = Me.sSystem
             tTrack.bPassed = Me.bPassed
+            tTrack.bForced = Me.bForced
             tTrack.nPeriodicity = Me.nPeriodicity
             tTrack.nCompression = Me.nCompression
             tTrack.nDataPeriodicity = Me.nDataPeriodicity
