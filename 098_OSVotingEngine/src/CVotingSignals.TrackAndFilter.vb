@@ -127,8 +127,7 @@ Partial Public Class CVotingSignals
          Dim anTmpSignals() As Integer
          Dim anTmpRecords() As Integer
          ' This local counts the output signals, while Me.nNumSignals stays the input count for
-         ' the whole loop. Me.nNumSignals is only rewritten at the end, and only when the two
-         ' differ.
+         ' the whole loop. Me.nNumSignals is only rewritten at the end.
          Dim nNumSignals As Integer
          Dim nLastRecord As Integer
          Dim nLastPosRec As Integer
@@ -285,13 +284,13 @@ Partial Public Class CVotingSignals
                          bOverlappingBars)
             End If
          End If
-         ' When the count equals NumRec, the buffers and Me.nNumSignals already match. A count
+         ' When the count equals NumRec, the buffers already match. A count
          ' of 0 leaves empty arrays.
          If nNumSignals <> anTmpSignals.Length Then
             ReDim Preserve anTmpSignals(nNumSignals - 1), _
                            anTmpRecords(nNumSignals - 1)
-            Me.nNumSignals = nNumSignals
          End If
+         Me.nNumSignals = nNumSignals
          Me.anSig = anTmpSignals
          Me.anRec = anTmpRecords
       End Sub
@@ -504,7 +503,7 @@ Partial Public Class CVotingSignals
                tStats.SigType = -1
             ElseIf (nSignal And 65536) = 65536 Then
                tStats.sig = 1
-               tStats.SigType = -1
+               tStats.SigType = 1
             ElseIf (nSignal And 131072) = 131072 Then
                tStats.sig = 2
                tStats.SigType = -1
