@@ -251,6 +251,8 @@ Public Class CBlockNSP33
                     ' any earlier dirty state.
                     MyBase.mbDirty = bOldNSPFilter <> bNewNSPFilter
                 End If
+
+                .Dispose()
             End With
 
             ' Returns False on every path, including after OK. A change shows only through
