@@ -43,6 +43,7 @@ Partial Public Class CVotingSignals
                     ' index into the source is ever attempted.
                     ReDim Preserve abLongs(-1)
                     ReDim Preserve abShorts(-1)
+                    nNumRec = 0
                     Exit Sub
                 End If
 
@@ -223,10 +224,10 @@ Partial Public Class CVotingTree
     Public Sub Load(ByVal sPath As String, ByVal sIniTable As String, ByVal sPassWord As String, _
       ByVal oDB As DAO.Database)
         Dim sNativeInfo As String = String.Empty
-        Dim oIni As OSUtility.CIni
+        Dim oIni As OSUtility.CIni = Nothing
 
         ' CheckVersion may clear General/Setup, so it has to run before msSetup is read below.
-        ' Dispose sits inside the Try, so it is skipped if a load step throws.
+        ' Dispose sits in the Finally, so it runs even if a load step throws.
         Try
 
             ' Open the file.
@@ -253,19 +254,19 @@ Partial Public Class CVotingTree
             ' Load the template that was used to create this voting.
             msTemplate = oIni.LoadData("General", "Template", "")
 
-            ' Dispose of the ini file.
-            oIni.Dispose()
-
         Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
 
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
 
+        Finally
+            ' Dispose of the ini file.
+            If Not oIni Is Nothing Then oIni.Dispose()
         End Try
     End Sub
 
     Public Sub Save(ByVal sPath As String, ByVal sIniTable As String)
         Dim sNativeInfo As String = String.Empty
-        Dim oIni As OSUtility.CIni
+        Dim oIni As OSUtility.CIni = Nothing
 
         Try
 
@@ -294,13 +295,13 @@ Partial Public Class CVotingTree
             ' Save the template that was used to create this voting.
             oIni.SaveData("General", "Template", msTemplate)
 
-            ' Dispose of the ini file.
-            oIni.Dispose()
-
         Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
 
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
 
+        Finally
+            ' Dispose of the ini file.
+            If Not oIni Is Nothing Then oIni.Dispose()
         End Try
     End Sub
 
