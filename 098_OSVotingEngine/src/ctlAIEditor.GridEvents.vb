@@ -104,10 +104,10 @@ Partial Public Class ctlAIEditor
 				chkPreserveGene.Enabled = True
 			End If
 
-			mbSemaphore = False
-
 		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
+		Finally
+			mbSemaphore = False
 		End Try
 	End Sub
 
@@ -570,9 +570,12 @@ Partial Public Class ctlAIEditor
 
 			' The busy cursor covers reading the clipboard and adding the inputs.
 			goMouse.Busy()
-			anInputCopy = idata.GetData(anInputCopy.GetType())
-			AddInputs(anInputCopy, True, False)
-			goMouse.Done()
+			Try
+				anInputCopy = idata.GetData(anInputCopy.GetType())
+				AddInputs(anInputCopy, True, False)
+			Finally
+				goMouse.Done()
+			End Try
 
 		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
