@@ -78,7 +78,7 @@ Partial Public Class ctlAIEditor
             Dim i As Integer
             Dim iInputIndex As Integer
 
-            Dim frmAI As New OSVBA.frmFormulaBuilder
+            Dim frmAI As OSVBA.frmFormulaBuilder
             Dim dr As DialogResult
             Dim typInput As TypeInput
             Dim frmSysSel As frmAISystemSelection
@@ -136,10 +136,12 @@ Partial Public Class ctlAIEditor
                                         atyp(m).sFrequencyDomain = IIf(atyp(m).bFrequencyDomain, frmAI.FormulaText, "")
                                         atyp(m).nFrequencyDomain = typInput.nNumber
                                         atyp(m).sFormula = asFormulae(m)
+                                        atyp(m).sSymbol = frmAI.Symbol
                                         ' Each piece is checked in turn. If any piece fails,
                                         ' InsertInputs is never reached, so none of them are
                                         ' inserted.
                                         If Not AddBoolean(atyp(m), False, iInputIndex, False, True, (m > 0), False, True) Then
+                                            frmAI.Dispose()
                                             Exit Sub
                                         End If
                                     Next
@@ -179,8 +181,10 @@ Partial Public Class ctlAIEditor
                                         atyp(m).sFrequencyDomain = IIf(atyp(m).bFrequencyDomain, frmAI.FormulaText, "")
                                         atyp(m).nFrequencyDomain = typInput.nNumber
                                         atyp(m).sFormula = asFormulae(m)
+                                        atyp(m).sSymbol = frmAI.Symbol
                                         ' Same all-or-nothing insertion as for Boolean inputs.
                                         If Not AddMeasurement(atyp(m), False, iInputIndex, True, (m > 0), False, True) Then
+                                            frmAI.Dispose()
                                             Exit Sub
                                         End If
                                     Next
