@@ -552,6 +552,9 @@ Partial Public Class ctlAIEditor
 								value = sTemp(0)
 								endValue = sTemp(1)
 								increment = sTemp(2)
+								If increment <= 0 AndAlso value <= endValue Then
+									Throw New ArgumentException("Invalid range step.")
+								End If
 								'now add to the list
 								Do
 									termination = origin(c)
