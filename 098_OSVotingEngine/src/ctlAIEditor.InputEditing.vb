@@ -81,7 +81,11 @@ Partial Public Class ctlAIEditor
 
             'Adding new row
             dvr("Input") = sFormula
-            dvr("Symbol") = tInput.sSymbol
+            If tInput.sSymbol Is Nothing Then
+                dvr("Symbol") = ""
+            Else
+                dvr("Symbol") = tInput.sSymbol
+            End If
             dvr("Timeframe") = TimeframeToString(tInput.nTimeframe)
             dvr("Dynamic") = tInput.bDynamic
 
