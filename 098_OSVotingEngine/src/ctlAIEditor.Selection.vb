@@ -58,6 +58,7 @@ Partial Public Class ctlAIEditor
             ' ThisBM is a grid bookmark used as an index into mdvAIEditor; a bookmark outside the
             ' view is skipped.
             Dim ThisBM As Integer
+            Dim nCount As Integer
 
 100:        If tdbAIEditor.SelectedRows.Count > 0 Then
 102:            ReDim anInputNumbers(tdbAIEditor.SelectedRows.Count - 1)
@@ -76,10 +77,12 @@ Partial Public Class ctlAIEditor
                             End If
                         End If
 126:                    nNumber = DrvCurrentRow.Item("Number")
-128:                    anInputNumbers(nRow) = nNumber
+128:                    anInputNumbers(nCount) = nNumber
+                    nCount = nCount + 1
                     End If
                 Next
 
+                ReDim Preserve anInputNumbers(nCount - 1)
 130:            Array.Sort(Of Integer)(anInputNumbers)
 
 132:            If bFrequencyDomain And anInputNumbers.Length = 1 Then
