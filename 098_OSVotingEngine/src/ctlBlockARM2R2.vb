@@ -186,6 +186,11 @@ Friend Class ctlBlockARM2R2
             sName = cmbCommodity.Text
             nIndex = GetCommodityIndex(sName)
 
+            optFuturesCustom.Checked = False
+            optFutures55.Checked = False
+            optFutures60.Checked = False
+            optFutures65.Checked = False
+
             optFuturesCustom.Checked = (matFutures(nIndex).nIndex = 0)
             optFutures55.Checked = (matFutures(nIndex).nIndex = 3)
             optFutures60.Checked = (matFutures(nIndex).nIndex = 2)
@@ -472,7 +477,7 @@ Friend Class ctlBlockARM2R2
     ''' that.
     ''' </summary>
     Private Function ValidateStocksInput() As Boolean
-        Dim nValue As Integer
+        Dim nValue As Double
 
         If Not tabStocks.Enabled Then
             ValidateStocksInput = True
@@ -485,9 +490,9 @@ Friend Class ctlBlockARM2R2
                 MsgBox(TL("The minimum advisor value for stocks needs to be a numeric value!"), MsgBoxStyle.Exclamation)
                 Exit Function
             Else
-                ' CInt rounds half to even, so "100.5" becomes 100 and passes, while "100.6"
+                ' Math.Round rounds half to even, so "100.5" becomes 100 and passes, while "100.6"
                 ' becomes 101 and fails the 0 to 100 check.
-                nValue = CInt(Trim(txtStocksMinAdv.Text))
+                nValue = Math.Round(CDbl(Trim(txtStocksMinAdv.Text)))
                 If nValue < 0 Or nValue > 100 Then
                     MsgBox(TL("The minimum advisor value needs to be between 0 and 100!"), MsgBoxStyle.Exclamation)
                     Exit Function
@@ -498,7 +503,7 @@ Friend Class ctlBlockARM2R2
             If Not IsNumeric(Trim(txtStocksMinHits.Text)) Then
                 MsgBox(TL("The minimum number of hits for stocks needs to be a numeric value!"), MsgBoxStyle.Exclamation)
                 Exit Function
-            ElseIf CInt(Trim(txtStocksMinHits.Text)) < 0 Then
+            ElseIf Math.Round(CDbl(Trim(txtStocksMinHits.Text))) < 0 Then
                 MsgBox(TL("The minimum number of hits cannot be negative!"), MsgBoxStyle.Exclamation)
                 Exit Function
             End If
@@ -522,7 +527,7 @@ Friend Class ctlBlockARM2R2
     End Function
 
     Private Function ValidateFuturesInput() As Boolean
-        Dim nValue As Integer
+        Dim nValue As Double
 
         If Not TabFutures.Enabled Then
             ValidateFuturesInput = True
@@ -534,7 +539,7 @@ Friend Class ctlBlockARM2R2
                 MsgBox(TL("The minimum advisor value for futures needs to be a numeric value!"), MsgBoxStyle.Exclamation)
                 Exit Function
             Else
-                nValue = CInt(Trim(txtFuturesMinAdv.Text))
+                nValue = Math.Round(CDbl(Trim(txtFuturesMinAdv.Text)))
                 If nValue < 0 Or nValue > 100 Then
                     MsgBox(TL("The minimum advisor value needs to be between 0 and 100!"), MsgBoxStyle.Exclamation)
                     Exit Function
@@ -545,7 +550,7 @@ Friend Class ctlBlockARM2R2
             If Not IsNumeric(Trim(txtFuturesMinHits.Text)) Then
                 MsgBox(TL("The minimum number of hits for futures needs to be a numeric value!"), MsgBoxStyle.Exclamation)
                 Exit Function
-            ElseIf CInt(Trim(txtFuturesMinHits.Text)) < 0 Then
+            ElseIf Math.Round(CDbl(Trim(txtFuturesMinHits.Text))) < 0 Then
                 MsgBox(TL("The minimum number of hits cannot be negative!"), MsgBoxStyle.Exclamation)
                 Exit Function
             End If
@@ -567,7 +572,7 @@ Friend Class ctlBlockARM2R2
     End Function
 
     Private Function ValidateFundsInput() As Boolean
-        Dim nValue As Integer
+        Dim nValue As Double
 
         If Not TabFunds.Enabled Then
             ValidateFundsInput = True
@@ -579,7 +584,7 @@ Friend Class ctlBlockARM2R2
                 MsgBox(TL("The minimum advisor value for funds needs to be a numeric value!"), MsgBoxStyle.Exclamation)
                 Exit Function
             Else
-                nValue = CInt(Trim(txtFundsMinAdv.Text))
+                nValue = Math.Round(CDbl(Trim(txtFundsMinAdv.Text)))
                 If nValue < 0 Or nValue > 100 Then
                     MsgBox(TL("The minimum advisor value needs to be between 0 and 100!"), MsgBoxStyle.Exclamation)
                     Exit Function
@@ -590,7 +595,7 @@ Friend Class ctlBlockARM2R2
             If Not IsNumeric(Trim(txtFundsMinHits.Text)) Then
                 MsgBox(TL("The minimum number of hits for funds needs to be a numeric value!"), MsgBoxStyle.Exclamation)
                 Exit Function
-            ElseIf CInt(Trim(txtFundsMinHits.Text)) < 0 Then
+            ElseIf Math.Round(CDbl(Trim(txtFundsMinHits.Text))) < 0 Then
                 MsgBox(TL("The minimum number of hits cannot be negative!"), MsgBoxStyle.Exclamation)
                 Exit Function
             End If
