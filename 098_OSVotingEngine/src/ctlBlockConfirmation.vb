@@ -116,9 +116,10 @@ Friend Class ctlBlockConfirmation
         Dim sNativeStack As String = String.Empty
 
         Try
-            ' Marks every key as handled in finder mode.
+            ' Marks every key as handled in finder mode and suppresses the typed character.
             If Not mdelAddParam Is Nothing Then
                 e.Handled = True
+                e.SuppressKeyPress = True
             End If
             Exit Sub
         Catch ex As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
@@ -220,14 +221,20 @@ Friend Class ctlBlockConfirmation
         If IsNumeric(txtToleranceBefore.Text) = False Then
             MsgBox(TL("The confirmation tolerance 'Before signal' needs to be a numeric value!"), MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly)
             Exit Function
-        ElseIf CInt(txtToleranceBefore.Text) < 0 Then
+        ElseIf CDbl(txtToleranceBefore.Text) < 0 Then
             MsgBox(TL("The confirmation tolerance 'Before signal' cannot be negative!"), MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly)
+            Exit Function
+        ElseIf CDbl(txtToleranceBefore.Text) > Integer.MaxValue Then
+            MsgBox(TL("The confirmation tolerance 'Before signal' is too large!"), MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly)
             Exit Function
         ElseIf IsNumeric(txtToleranceAfter.Text) = False Then
             MsgBox(TL("The confirmation tolerance 'After signal' needs to be a numeric value!"), MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly)
             Exit Function
-        ElseIf CInt(txtToleranceAfter.Text) < 0 Then
+        ElseIf CDbl(txtToleranceAfter.Text) < 0 Then
             MsgBox(TL("The confirmation tolerance 'After signal' cannot be negative!"), MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly)
+            Exit Function
+        ElseIf CDbl(txtToleranceAfter.Text) > Integer.MaxValue Then
+            MsgBox(TL("The confirmation tolerance 'After signal' is too large!"), MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly)
             Exit Function
         ElseIf IsNumeric(txtConfirmPct.Text) = False Then
             MsgBox(TL("The confirmation percentage needs to be a numeric value!"), MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly)
