@@ -426,13 +426,13 @@ Partial Public Class ctlBlockStopsExits
                         If oStop IsNot Nothing Then
                             ' The stop object is given the value and then read back. If it holds
                             ' anything other than what was typed, the old text is restored and the
-                            ' user is told. The parameter grid's Bookmark, which is the row
-                            ' position in the filtered parameter view, is used as the stop's
-                            ' parameter index.
-                            oStop.ParameterValue(tdbParameters.Bookmark) = CSng(nDefaultValue)
-                            If nDefaultValue <> oStop.ParameterValue(tdbParameters.Bookmark) Then
+                            ' user is told. The stop's parameter index is read from the Parameter
+                            ' field of the row at the grid's Bookmark in the filtered parameter view.
+                            Dim nParamIndex As Integer = CInt(mdvParameters(tdbParameters.Bookmark)("Parameter"))
+                            oStop.ParameterValue(nParamIndex) = CSng(nDefaultValue)
+                            If nDefaultValue <> oStop.ParameterValue(nParamIndex) Then
                                 tdbParameters.Columns(e.ColIndex).Text = CStr(e.OldValue)
-                                MsgBox(TL("The parameter value you entered for '%1' is invalid.  Please re-enter.", oStop.ParameterName(tdbParameters.Bookmark)), MsgBoxStyle.Exclamation, TL("Invalid Parameter Value"))
+                                MsgBox(TL("The parameter value you entered for '%1' is invalid.  Please re-enter.", oStop.ParameterName(nParamIndex)), MsgBoxStyle.Exclamation, TL("Invalid Parameter Value"))
                             End If
                         End If
                     End If
