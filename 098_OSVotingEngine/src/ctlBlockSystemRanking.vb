@@ -316,18 +316,24 @@ Friend Class ctlBlockSystemRanking
     Friend Function ValidateInput() As Boolean
         If Not IsNumeric(txtMinHitRate.Text) Then
             MsgBox(TL("The minimum HitRate needs to be a numeric value!"), MsgBoxStyle.Exclamation)
-        ElseIf CInt(txtMinHitRate.Text) < 0 Or CInt(txtMinHitRate.Text) > 100 Then
+        ElseIf Not FitsInteger(txtMinHitRate.Text) OrElse (CInt(txtMinHitRate.Text) < 0 Or CInt(txtMinHitRate.Text) > 100) Then
             MsgBox(TL("The minimum HitRate value needs needs to be between 0 and 100!"), MsgBoxStyle.Exclamation)
         ElseIf Not IsNumeric(txtMinAPR.Text) Then
             MsgBox(TL("The minimum APR needs to be a numeric value!"), MsgBoxStyle.Exclamation)
+        ElseIf Not FitsInteger(txtMinAPR.Text) Then
+            MsgBox(TL("The minimum APR value is out of range!"), MsgBoxStyle.Exclamation)
         ElseIf CInt(txtMinAPR.Text) < 0 Then
             MsgBox(TL("The minimum APR value cannot be negative!"), MsgBoxStyle.Exclamation)
         ElseIf Not IsNumeric(txtMinNumSignals.Text) Then
             MsgBox(TL("The minimum Number of Signals needs to be a numeric value!"), MsgBoxStyle.Exclamation)
+        ElseIf Not FitsInteger(txtMinNumSignals.Text) Then
+            MsgBox(TL("The minimum Number of Signals value is out of range!"), MsgBoxStyle.Exclamation)
         ElseIf CInt(txtMinNumSignals.Text) < 0 Then
             MsgBox(TL("The inimum Number of Signals value cannot be negative!"), MsgBoxStyle.Exclamation)
         ElseIf Not IsNumeric(txtMaxNumSystems.Text) Then
             MsgBox(TL("The maximum Number of systems needs to be a numeric value!"), MsgBoxStyle.Exclamation)
+        ElseIf Not FitsInteger(txtMaxNumSystems.Text) Then
+            MsgBox(TL("The maximum Number of systems value is out of range!"), MsgBoxStyle.Exclamation)
         ElseIf CInt(txtMaxNumSystems.Text) <= 0 Then
             MsgBox(TL("The maximum Number of systems value needs to be positive!"), MsgBoxStyle.Exclamation)
         Else
@@ -344,6 +350,15 @@ Friend Class ctlBlockSystemRanking
             mbClosing = bValue
         End Set
     End Property
+
+    Private Function FitsInteger(ByVal sText As String) As Boolean
+        Try
+            Dim nValue As Integer = CInt(sText)
+            Return True
+        Catch ex As OverflowException
+            Return False
+        End Try
+    End Function
 
     Private Sub UpdateEnabledState()
         txtMinHitRate.Enabled = chkMinHitRate.Checked
