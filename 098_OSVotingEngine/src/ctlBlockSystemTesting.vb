@@ -716,7 +716,7 @@ Friend Class ctlBlockSystemTesting
 
         If (tdbSystems.SelectedRows.Count = 1) Then
             nRow = tdbSystems.SelectedRows(0)
-            mdvParameters.RowFilter = "Name='" & OSUtility.modDBUtils.SQLFixup(tdbSystems.Columns("System").CellText(nRow)) & "'"
+            mdvParameters.RowFilter = "Name='" & OSUtility.modDBUtils.SQLFixup(tdbSystems.Columns("Name").CellText(nRow)) & "'"
             Call GetFlags()
         Else
             mdvParameters.RowFilter = "Name=''"
