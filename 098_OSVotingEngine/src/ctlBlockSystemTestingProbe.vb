@@ -67,7 +67,7 @@ Friend Class ctlBlockSystemTestingProbe
         Me.tdbSystems.Splits(0).DisplayColumns(0).Width = 215
         Me.tdbSystems.Splits(0).DisplayColumns(1).Width = 30
         If nLookBack <> 0 Then
-            Me.tdbSystems.Splits(0).DisplayColumns(1).Width = 100
+            Me.tdbSystems.Splits(0).DisplayColumns(2).Width = 100
         End If
 
     End Sub
