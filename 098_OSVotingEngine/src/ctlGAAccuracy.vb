@@ -816,7 +816,7 @@ Friend Class ctlGAAccuracy
             If Not VB.IsNumeric(VB.Trim(txtDesiredSignals.Text)) Then
                 VB.MsgBox(modLocalize.TL("The desired signals needs to be a numeric value!"), MsgBoxStyle.Exclamation, "GA Signals")
                 Exit Function
-            ElseIf CInt(VB.Trim(txtDesiredSignals.Text)) <= 0 Then
+            ElseIf CSng(VB.Trim(txtDesiredSignals.Text)) <= 0 Then
                 VB.MsgBox(modLocalize.TL("The minimum uniqueness needs to be a positive number!"), MsgBoxStyle.Exclamation, "GA Signals")
                 Exit Function
             End If
@@ -1077,6 +1077,7 @@ Friend Class ctlGAAccuracy
         Dim iNumSignalsLong As Integer
         Dim iNumSignalsShort As Integer
         Dim iNumOfBars As Integer
+        Dim bHasBars As Boolean
         Dim sInfo As String
         Dim iNumberOfGenes As Integer
         Dim listAllGenes As System.Collections.Generic.List(Of OSUtility.TypeInput)
@@ -1107,6 +1108,7 @@ Friend Class ctlGAAccuracy
                     iNumRulesLong = iNumRulesLong + iRulesCountLong
                     iNumRulesShort = iNumRulesShort + iRulesCountShort
                     If iNumOfBars > 0 Then
+                        bHasBars = True
                         ' Each strategy is scaled per 1000 bars and rounded before summing. For
                         ' example, 10 signals over 2000 bars gives 5, and 30 over 1000 gives 30,
                         ' for a total of 35.
@@ -1120,12 +1122,12 @@ Friend Class ctlGAAccuracy
 
             If mbShowLong Then
                 sInfo = sInfo & modLocalize.TL("Long Signals\nNumber of rules: %1", iNumRulesLong)
-                If iNumOfBars > 0 Then
+                If bHasBars Then
                     sInfo = sInfo & vbCrLf & modLocalize.TL("Number of signals: %1", iNumSignalsLong)
                 End If
             Else
                 sInfo = sInfo & modLocalize.TL("Short Signals\nNumber of rules: %1", iNumRulesShort)
-                If iNumOfBars > 0 Then
+                If bHasBars Then
                     sInfo = sInfo & vbCrLf & modLocalize.TL("Number of signals: %1", iNumSignalsShort)
                 End If
             End If
