@@ -231,12 +231,12 @@ Friend Class ctlOptimizationMetrics
 
     Friend Function ValidateInput() As Boolean
 
-        ' Exit Function returns False. A value such as "0.4" is numeric, but CInt gives 0, so it
+        ' Exit Function returns False. A value such as "0.4" is numeric, but it is below one, so it
         ' is rejected as not positive.
         If Not IsNumeric(txtNumBars.Text) Then
             MsgBox(EldeLin.TL("The 'Number of Bars' value needs to be a numeric value!"), MsgBoxStyle.Exclamation)
             Exit Function
-        ElseIf CInt(txtNumBars.Text) <= 0 Then
+        ElseIf CDbl(txtNumBars.Text) < 1 Then
             MsgBox(EldeLin.TL("The 'Number of Bars' value needs to be positive!"), MsgBoxStyle.Exclamation)
             Exit Function
         End If
