@@ -477,6 +477,7 @@ Partial Public Class ctlStrategyFlowChart
             ' When mbPaintFlowChart is False nothing is drawn, not even the selection highlight or
             ' the rubber-band rectangle.
             If Not mbPaintFlowChart Then
+                pc.Dispose()
                 Exit Sub
             End If
 
@@ -497,6 +498,7 @@ Partial Public Class ctlStrategyFlowChart
                         End If
                         ' The line and arrow always get a new black pen, whatever pen the
                         ' connection drawing used before.
+                        pc.Dispose()
                         pc = New Pen(Color.Black)
 
                         ' lCX1, lCY1 and lCX2 go to SetOffsets and then to both drawing calls, so
