@@ -1516,7 +1516,7 @@ Public Class CLanraFen
             Dim oDB As CClientDatabase = goDBCD.GetSymbolsDatabase(sCountry, nSymbolType)
             If (oDB Is Nothing) Then Return 0
 
-            dLastUpdated = goDBCD.SubscriptionLastUpdated(sCountry, nSymbolType, sField)
+            dLastUpdated = goDBCD.SubscriptionLastUpdated(sCountry, nSymbolType, "ZacksRanking")
             ReDim adDates(nNumRec - 1)
             adDates(nNumRec - 1) = Now.Date
             For i = 0 To nNumRec - 2
