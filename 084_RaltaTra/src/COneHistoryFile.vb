@@ -2372,7 +2372,7 @@ DataLoaded:
                 If bFilterDatesFrom Then
                     ' In the case of updates, we only take in account the symbols that have OHLCV data in common.
                     ' It doesn't apply for saved prices because its dates should not overlap the cache file.
-                    nIndex = Array.BinarySearch(oSymbol.madDate, dLastBar)
+                    nIndex = Array.BinarySearch(oSymbol.madDate, 0, oSymbol.mnNumBars, dLastBar)
                     ' Needs the old last date to be found, with a later bar after it.
                     If nIndex >= 0 AndAlso nIndex + 1 < oSymbol.mnNumBars Then
                         atBars(0).dDate = oSymbol.madDate(nIndex)
@@ -3297,7 +3297,7 @@ NoData:
             Dim nIndex As Integer
             If mnNumBars = 0 Then Return False
 
-            nIndex = Array.BinarySearch(madDate, tBar.dDate)
+            nIndex = Array.BinarySearch(madDate, 0, mnNumBars, tBar.dDate)
             If nIndex < 0 Then Return False
 
             Return ComparePrices(mafOpen(nIndex), tBar.tQuote.fOpen) = 0 AndAlso _
