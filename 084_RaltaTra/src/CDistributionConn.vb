@@ -694,7 +694,7 @@ Public Class CDistributionConn
         oCmd.SetDate(1, Now)
         Try
             moConnection.QueueOutput(oCmd)
-            moConnection.PeekInput(TimeSpan.FromSeconds(10), oResponse)
+            moConnection.PeekInput(TimeSpan.FromSeconds(nTimeout), oResponse)
             ' The reply is consumed only if it is a ping reply. Any other message stays queued for
             ' the next reader.
             If Not oResponse Is Nothing AndAlso oResponse.Type = modCommDataFeed.enuDataCommand.enuPingReply Then
