@@ -24,4 +24,19 @@ Public Class FileDatabaseTests
         Assert.Equal(5000.0F, afVolume(4))
     End Sub
 
+    ''' <summary>Deleting a symbol's data after a date removes every bar after it, not every other one.</summary>
+    <Fact>
+    Public Sub DeletingTheDataAfterADateRemovesEveryBarAfterIt()
+        Dim oEngine As New EngineSetup("AAA")
+        Dim tSymbol As New TypeSymbol("AAA", "US", "NYSE", enuSymbolType.enuSymbolTypeStock)
+        goDBUpdates.SaveHistory(tSymbol, EngineSetup.MakeBars(#1/5/2026#, 5), 5, False)
+
+        modDataGlobal.DeleteHistory(tSymbol, #1/6/2026#)
+
+        Dim atBars() As TypeBar = Nothing, nNumBars As Integer
+        Assert.True(goDBUpdates.LoadHistory(tSymbol, atBars, nNumBars))
+        Assert.Equal(2, nNumBars)
+        Assert.Equal(#1/6/2026#, atBars(1).dDate)
+    End Sub
+
 End Class
