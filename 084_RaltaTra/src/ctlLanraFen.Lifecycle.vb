@@ -134,7 +134,6 @@ Partial Public Class ctlLanraFen
                 mbUserListsChanged = False
                 ctlNSTreeview.LoadingTreeview = True
                 InitializeSymbolLists()
-                ctlNSTreeview.LoadingTreeview = False
                 ' moTreeView is assigned only after the tree is built, and the event handlers are
                 ' attached after it, so loading does not fire them.
                 moTreeView = ctlNSTreeview.TreeView
@@ -152,6 +151,7 @@ Partial Public Class ctlLanraFen
                 moCriteriaLibrary = CCriteriaRuleLibrary.GetInstance()
 
             Finally
+                ctlNSTreeview.LoadingTreeview = False
                 goProcess.ProcessMajor = TL("")
                 goMouse.Done()
                 ctlNSTreeview.Visible = mbVisible
