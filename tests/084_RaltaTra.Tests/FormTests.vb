@@ -53,4 +53,21 @@ Public Class FormTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The scan-list control made visible before it starts (as a host that shows it at once does) is still visible, its
+    ''' tree too, once it has built the tree.
+    ''' </summary>
+    <Fact>
+    Public Sub ScanListControlMadeVisibleIsStillVisibleOnceStarted()
+        Dim oEngine As New EngineSetup("AAA")
+        Call New CLanraFen().Initialize("", enuSymbolType.enuSymbolTypeStock, False)
+        Using oCtl As New ctlLanraFen
+            oCtl.Visible = True
+            oCtl.Initialize(IntPtr.Zero)
+            Assert.True(oCtl.IsInitialized)
+            Assert.True(oCtl.Visible)
+            Assert.True(oCtl.ctlNSTreeview.Visible)
+        End Using
+    End Sub
+
 End Class
