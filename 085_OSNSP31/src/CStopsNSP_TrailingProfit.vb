@@ -473,9 +473,7 @@ Public Class CStopsNSP_TrailingProfit
 
         ' Convert the threshold back to the appropriate unit
         If mnUnit = EldeLin.enuPriceUnit.enuPriceUnitATR Then
-            ' ATR here is taken at lEntryRec - 1, one bar earlier than in GetStop and
-            ' CalculateParam.
-            fATR = oDP.ATREx(lEntryRec - 1, CInt(mafParamValue(2)))
+            fATR = oDP.ATREx(lEntryRec, CInt(mafParamValue(2)))
             If fATR > -1.0E+38 And _
                fATR < 1.0E+38 And _
                fATR > 0 Then
