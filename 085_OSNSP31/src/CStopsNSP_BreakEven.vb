@@ -217,7 +217,7 @@ Public Class CStopsNSP_BreakEven
         Dim fDiff As Single = CSng(IIf(bLong, fStopLevel - fEntryValue, fEntryValue - fStopLevel))
 
         If mnUnit = enuPriceUnit.enuPriceUnitATR Then
-            Dim fATR As Single = oDP.ATREx(lEntryRec - 1, CInt(mafParamValue(2)))
+            Dim fATR As Single = oDP.ATREx(lEntryRec, CInt(mafParamValue(2)))
 
             If fATR > CSng(-10 ^ 38) And fATR < CSng(10 ^ 38) And fATR > 0 Then mafParamValue(0) = fDiff / fATR
         ElseIf mnUnit = enuPriceUnit.enuPriceUnitPercent Then
