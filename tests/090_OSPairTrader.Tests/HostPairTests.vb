@@ -10,7 +10,7 @@ Public Class HostPairTests
     ''' </summary>
     Private Shared ReadOnly MIRRORED As Func(Of Integer, Integer) = Function(n) If(n < 20, 100 + n, 100 - n)
 
-    Private Shared Function Run(ByVal sClass As String, ByVal nBars As Integer, ByVal fnLeg2 As Func(Of Integer, Integer)) As String
+    Private Shared Function Run(ByVal sClass As String, ByVal nBars As Integer, ByVal fnLeg2 As Func(Of Integer, Integer), Optional ByVal nLeg2Missing As Integer = -1) As String
         Dim sFolder As String = Path.Combine(Path.GetTempPath(), "OSPairTraderHostPair")
         Directory.CreateDirectory(sFolder)
         Dim oLeg1 As New List(Of String) From {"Date,Open,High,Low,Close,Volume"}
@@ -19,7 +19,7 @@ Public Class HostPairTests
             Dim dDay As Date = New Date(2020, 1, 1).AddDays(n)
             Dim nLeg2 As Integer = fnLeg2(n)
             oLeg1.Add(String.Format("{0:yyyy-MM-dd},{1},{2},{3},{1},1000", dDay, 100 + n, 101 + n, 99 + n))
-            oLeg2.Add(String.Format("{0:yyyy-MM-dd},{1},{2},{3},{1},1000", dDay, nLeg2, nLeg2 + 1, nLeg2 - 1))
+            If n <> nLeg2Missing Then oLeg2.Add(String.Format("{0:yyyy-MM-dd},{1},{2},{3},{1},1000", dDay, nLeg2, nLeg2 + 1, nLeg2 - 1))
         Next
         Dim sBars As String = Path.Combine(sFolder, "LEG.csv")
         File.WriteAllLines(sBars, oLeg1)
@@ -79,6 +79,15 @@ Public Class HostPairTests
         Dim sOut As String = Run("CPairTrader", 2, Function(n) 50 + n)
         Assert.Contains("  PlotFullText rec 1 at 100: -LEG" & vbLf, sOut)
         Assert.DoesNotContain("-LEG.pair", sOut)
+    End Sub
+
+    ''' <summary>
+    ''' Leg 2 has no bar on rec 5, so it gives one value fewer than leg 1 over the chart's dates:
+    ''' Pairs hands no entry filter data rather than two arrays of different lengths.
+    ''' </summary>
+    <Fact>
+    Public Sub PairsGivesNoFilterDataWhereTheSecondLegMissesADay()
+        Assert.Contains("GetEntryFilterData: returned False", Run("CPairTrader", 12, Function(n) 50 + n, 5))
     End Sub
 
 End Class
