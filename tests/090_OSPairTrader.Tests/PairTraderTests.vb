@@ -120,4 +120,29 @@ Public Class PairTraderTests
         Assert.Contains("long  entry 2020-01-21 (rec 20) at 120: exit 2020-01-23 (rec 22) at level 0 [enuStopFixedProfit]", sOut)
     End Sub
 
+    ''' <summary>
+    ''' A trade longer than Time Limit (long rec 20 to 40, limit 5) is drawn up to rec 25, as far as
+    ''' CalculateExit tests it, and the short from rec 41 after it is drawn too.
+    ''' </summary>
+    <Theory>
+    <InlineData(GetType(CStopsFixedLossOnClose))>
+    <InlineData(GetType(CStops_FixedProfitOnClose))>
+    Public Sub PlotDrawsTradesAfterOneLongerThanTheTimeLimit(ByVal tStop As Type)
+        Dim oDP As Global.Host.CBarsDP = Global.Host.CBarsDP.FromCsv(MakeBars(Enumerable.Range(0, 45).Select(Function(i) CSng(100 + i)), 1))
+        Dim oStop As EldeLin.CStopBase = CType(Activator.CreateInstance(tStop), EldeLin.CStopBase)
+        Dim oSignals As New OSUtility.CSignals(), anAdvisor(oDP.NumRec - 1) As Short
+        oSignals.AddSignal(EldeLin.enuSignals.enuSignalsLong, oDP.Close(20), 20)
+        oSignals.AddSignal(EldeLin.enuSignals.enuSignalsExit, 40)
+        oSignals.AddSignal(EldeLin.enuSignals.enuSignalsShort, oDP.Close(41), 41)
+        oSignals.AddSignal(EldeLin.enuSignals.enuSignalsExit, 43)
+        oStop.ParameterValue(2) = 5
+        Dim oPlot As New Global.Host.CPlotRecorder(oDP), oOut As New StringWriter(), oOld As TextWriter = Console.Out
+        oStop.Plot(oDP, oSignals, New OSIndi.CIndicatorLib(), oPlot, anAdvisor, anAdvisor)
+        Console.SetOut(oOut)
+        oPlot.Print(oDP)
+        Console.SetOut(oOld)
+        Assert.Contains("to rec 25 at", oOut.ToString())
+        Assert.Contains("rec 41 at", oOut.ToString())
+    End Sub
+
 End Class
