@@ -347,6 +347,7 @@ Imports OSUtility.modSignals.enuSigSign
 			If bReturn = True Then
 				oVote.GetValuesFromUI(ofrmVoting.ctlBlockVoting1)
 				oARM2R2.GetValuesFromUI(ofrmVoting.ctlBlockARM2R21)
+				SynchronizeVoteProperties()
 			End If
 
 			' Disposed only after both children have read their controls.
