@@ -1068,6 +1068,7 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
 
                     Dim oFrm As FrmSystemAssistant = New FrmSystemAssistant(sTitle, Nothing, sUse, "", "", sText, "", False, enuSystemClass.enuSystemClassOscillator)
                     oFrm.ShowDialog()
+                    oFrm.Dispose()
 
                     Exit For
                 End If
@@ -2206,6 +2207,7 @@ ErrorHandler:
         oAnalysisPeriod = New CPeriod(oDP.Periodicity, oDP.Compression)
         oFrm = New frmBlockFilterProbe(oSignals, oAnalysisPeriod, nRec, mnFilterMethod, mfFilterPct)
         oFrm.ShowDialog()
+        oFrm.Dispose()
     End Sub
 
 #Region "Tables"
