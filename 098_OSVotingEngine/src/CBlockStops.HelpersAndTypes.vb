@@ -89,6 +89,7 @@ Partial Public Class CBlockStops
             End If
             Dim frm As New FrmSystemAssistant(sTitle, Nothing, sName, "", "", sParameters, "", False, enuSystemClass.enuSystemClassPattern)
             frm.ShowDialog()
+            frm.Dispose()
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
@@ -104,6 +105,7 @@ Partial Public Class CBlockStops
             Dim oPeriod As New CPeriod(oDP.Periodicity, oDP.Compression)
             Dim frm As New frmBlockStopsProbe(oDP, oSignals, oPeriod, nRec, mtEntryExecution, mdtEntryParameters, mtExitExecution, mdtStops, mtReEntryExecution, mdtReEntryParameters)
             frm.ShowDialog()
+            frm.Dispose()
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
