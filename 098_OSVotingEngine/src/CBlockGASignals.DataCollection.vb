@@ -682,6 +682,7 @@ Partial Public Class CBlockGASignals
         ofrmGA = New frmBlockGASignalsAssistant(msStrategyPath, msUniqueID)
         ' Modal, so this returns only after the assistant closes.
         ofrmGA.ShowDialog()
+        ofrmGA.Dispose()
 
     End Sub
 
