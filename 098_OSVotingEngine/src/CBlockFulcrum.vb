@@ -1439,6 +1439,7 @@ Partial Public Class CBlockFulcrum
 
             oForm = New FrmSystemAssistant(sTitle, Nothing, sSystemID, "", "", "", "", False, enuSystemClass.enuSystemClassPattern)
             oForm.ShowDialog()
+            oForm.Dispose()
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
