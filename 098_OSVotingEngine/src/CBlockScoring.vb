@@ -3235,6 +3235,7 @@ Partial Public Class CBlockScoring
             Dim frmProbe As New frmBlockScoringProbe(nAlgoProbe, nScoreProbe, Me.mcolInputs, sInfo, _
                         Me.mnTargetType, Me.moStopNBar, Me.moStopNPP, oProbe, fPrediction, fScore(nRec), CInt(fActualScore(nRec)))
             frmProbe.ShowDialog()
+            frmProbe.Dispose()
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
