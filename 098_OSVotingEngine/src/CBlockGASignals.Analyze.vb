@@ -182,6 +182,14 @@ Partial Public Class CBlockGASignals
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), nError)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & nError, False)
+        Finally
+            If sUniqueIDOld IsNot Nothing Then
+                msUniqueID = sUniqueIDOld
+                msStrategyPath = sStrategyPathOld
+                msStrategyName = IO.Path.GetFileNameWithoutExtension(msStrategyPath)
+                moGeneticAlgorithm.Name = msUniqueID
+                moGeneticAlgorithm.Path = msStrategyPath
+            End If
         End Try
     End Sub
 
