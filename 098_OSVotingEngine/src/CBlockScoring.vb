@@ -1061,6 +1061,8 @@ Partial Public Class CBlockScoring
     ''' </summary>
     Public Overrides Sub SetBlocks(ByVal sBaseStrategy As String, ByVal asBaseUniqueID() As String, ByVal asStrategy() As String, ByVal asUniqueID() As String, ByVal nIndex As Integer, ByVal bSaveSettings As Boolean)
         Dim sNativeInfo As String = String.Empty
+        Dim sSourceUniqueID As String = msUniqueID
+        Dim sSourceStrategyPath As String = msStrategyPath
 
         Try
             Dim sVBAScripts As New System.Collections.Generic.HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
@@ -1068,8 +1070,6 @@ Partial Public Class CBlockScoring
             Dim sStrategy As String
             Dim sUniqueID As String
             Dim sPath As String
-            Dim sSourceUniqueID As String
-            Dim sSourceStrategyPath As String
             Dim oIni As CIni
 
             If asStrategy Is Nothing Then
@@ -1084,8 +1084,6 @@ Partial Public Class CBlockScoring
             sPath = modAppUtils.UserAppPath & "\Strategies\" & sStrategy & ".ots"
 
             ' >>> We change these temporarily to save settings in correct section of strategy
-            sSourceUniqueID = msUniqueID
-            sSourceStrategyPath = msStrategyPath
             msUniqueID = sUniqueID
             msStrategyPath = sPath
 
@@ -1150,6 +1148,9 @@ Partial Public Class CBlockScoring
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
+        Finally
+            msUniqueID = sSourceUniqueID
+            msStrategyPath = sSourceStrategyPath
         End Try
     End Sub
 
