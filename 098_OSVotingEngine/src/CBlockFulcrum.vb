@@ -620,12 +620,12 @@ Partial Public Class CBlockFulcrum
     End Sub
     Public Overrides Sub SetBlocks(ByVal sBaseStrategy As String, ByVal asBaseUniqueID() As String, ByVal asStrategy() As String, ByVal asUniqueID() As String, ByVal nIndex As Integer, ByVal bSaveSettings As Boolean)
         Dim sNativeInfo As String = String.Empty
+        Dim sBaseUniqueID As String = msUniqueID
         Try
             Dim sStrategy As String
             Dim sBlockUniqueID As String
             Dim sSettingsPath As String
             Dim oDB As CADOConnection
-            Dim sBaseUniqueID As String
             Dim sScriptNamePrefix As String
 
             ' Without a strategy list, the source block is taken from the base strategy's own IDs.
@@ -640,9 +640,7 @@ Partial Public Class CBlockFulcrum
             sSettingsPath = UserAppPath & "\Strategies\" & sStrategy & ".ots"
             oDB = New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & sSettingsPath, "")
             ' msUniqueID is swapped to the source block's ID while its template and INI rows are
-            ' read, and it is restored before saving. Any exception before the restore leaves the
-            ' swapped ID in place.
-            sBaseUniqueID = msUniqueID
+            ' read, and it is restored before saving.
             msUniqueID = sBlockUniqueID
 
             oDB.Open()
@@ -673,6 +671,8 @@ Partial Public Class CBlockFulcrum
             End If
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
+        Finally
+            msUniqueID = sBaseUniqueID
         End Try
     End Sub
 
