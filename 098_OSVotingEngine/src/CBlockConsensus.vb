@@ -865,7 +865,7 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
     End Function
 
     Public Overrides Sub DeleteSettings(ByVal sPath As String)
-        Dim oConn As CADOConnection
+        Dim oConn As CADOConnection = Nothing
         Dim sNativeInfo As String = String.Empty
 
         Try
@@ -901,6 +901,8 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
+        Finally
+            If oConn IsNot Nothing Then oConn.Dispose()
         End Try
 
     End Sub
