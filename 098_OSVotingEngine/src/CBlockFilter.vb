@@ -597,8 +597,8 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
     ''' </summary>
     Public Overrides Sub DeleteSettings(ByVal sPath As String)
         Dim sEH As String = String.Empty
+        Dim oConn As CADOConnection = Nothing
         Try
-            Dim oConn As CADOConnection
 
             'Delete records for this unique ID.
             oConn = New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;" & _
@@ -633,10 +633,13 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
 
             oConn.Close()
             oConn.Dispose()
+            oConn = Nothing
             'Clean all strategy VBA project and delete from the path collection
             CStrategyManager.DeleteScriptsOfThisBlock(IO.Path.GetFileNameWithoutExtension(sPath), NameRoot(sPath), Nothing)
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sEH)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sEH, False)
+        Finally
+            If oConn IsNot Nothing Then oConn.Dispose()
         End Try
     End Sub
     ''' <summary>
