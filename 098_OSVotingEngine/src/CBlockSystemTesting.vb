@@ -531,7 +531,7 @@ Partial Public Class CBlockSystemTesting
     End Function
 
     Public Overrides Sub DeleteSettings(ByVal sPath As String)
-        Dim oDBConn As OSUtility.CADOConnection
+        Dim oDBConn As OSUtility.CADOConnection = Nothing
         Dim sNativeInfo As String = String.Empty
         Try
             oDBConn = New OSUtility.CADOConnection(DB_CONNECTION_STRING_PREFIX & sPath)
@@ -555,8 +555,11 @@ Partial Public Class CBlockSystemTesting
 
 
             oDBConn.Dispose()
+            oDBConn = Nothing
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
+        Finally
+            If oDBConn IsNot Nothing Then oDBConn.Dispose()
         End Try
     End Sub
 
