@@ -489,8 +489,8 @@ Partial Public Class CBlockFulcrum
 
     Public Overrides Sub DeleteSettings(ByVal sPath As String)
         Dim sNativeInfo As String = String.Empty
+        Dim oADOConn As CADOConnection = Nothing
         Try
-            Dim oADOConn As CADOConnection
 
             oADOConn = New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & sPath)
             oADOConn.Open()
@@ -504,8 +504,11 @@ Partial Public Class CBlockFulcrum
             End If
             oADOConn.Close()
             oADOConn.Dispose()
+            oADOConn = Nothing
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
+        Finally
+            If oADOConn IsNot Nothing Then oADOConn.Dispose()
         End Try
     End Sub
 
