@@ -920,8 +920,9 @@ Partial Public Class CBlockScoring
 
     Public Overrides Sub DeleteSettings(ByVal sPath As String)
         Dim sNativeInfo As String = String.Empty
+        Dim oConn As CADOConnection = Nothing
         Try
-            Dim oConn As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;" & _
+            oConn = New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;" & _
                         "Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;" & _
                         "Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;" & _
                         "Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;" & _
@@ -956,6 +957,8 @@ Partial Public Class CBlockScoring
             Call CStrategyManager.DeleteScriptsOfThisBlock(sStrategyName, msVBARootName, Nothing)
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
+        Finally
+            If oConn IsNot Nothing Then oConn.Dispose()
         End Try
     End Sub
 
