@@ -462,10 +462,11 @@ Partial Public Class CBlockGASignals
 
 		Const sPROCEDURE As String = "DeleteSettings"
 		Dim sFilename As String = String.Empty
+		Dim oDB As CADOConnection = Nothing
 
 		Try
 			' delete datatables
-			Dim oDB As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & sPath)
+			oDB = New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & sPath)
 			' ver 4.0.837 - SRM
 			oDB.Open()
 			' Each table is dropped only if it exists, so a partly created block can still be
@@ -502,6 +503,8 @@ Partial Public Class CBlockGASignals
 		Catch ex As Exception When EldeLin.modOTError.FilterNativeException( _
 			System.Runtime.InteropServices.Marshal.GetExceptionPointers, sFilename)
 			EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbCrLf + vbCrLf + "NATIVE EXCEPTION INFO/STACK:" + vbCrLf + sFilename, False)
+		Finally
+			If oDB IsNot Nothing Then oDB.Dispose()
 		End Try
 
 	End Sub
