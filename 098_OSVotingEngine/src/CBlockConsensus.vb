@@ -551,7 +551,7 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
     End Sub
 
     Public Overrides Sub LoadSettings(ByVal sStrategyPath As String, ByVal sProfilePath As String, ByVal sResultsPath As String, ByVal sStrategyPassWord As String, ByVal oDB As dao.Database, ByVal oADOConn As System.Data.OleDb.OleDbConnection)
-        Dim oConn As CADOConnection
+        Dim oConn As CADOConnection = Nothing
         Dim oIni As CIni
         Dim sStrategyName As String
         Dim sNativeInfo As String = String.Empty
@@ -634,6 +634,8 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
+        Finally
+            If oConn IsNot Nothing Then oConn.Dispose()
         End Try
     End Sub
 
