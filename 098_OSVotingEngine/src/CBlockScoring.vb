@@ -581,6 +581,7 @@ Partial Public Class CBlockScoring
 
     Public Overrides Sub LoadSettings(ByVal sStrategyPath As String, ByVal sProfilePath As String, ByVal sResultsPath As String, ByVal sStrategyPassWord As String, ByVal oDB As dao.Database, ByVal oADOConn As System.Data.OleDb.OleDbConnection)
         Dim sNativeInfo As String = String.Empty
+        Dim oConn As CADOConnection = Nothing
         Try
             Dim sVBAScripts As New System.Collections.Generic.HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
 
@@ -599,7 +600,6 @@ Partial Public Class CBlockScoring
             mcolShortNNScoreValues = New Dictionary(Of String, Short())
             mcolNNScoreLastDate = New Dictionary(Of String, DateTime)
 
-            Dim oConn As CADOConnection
             Dim oIni As CIni
             Dim sStrategyName As String
 
@@ -661,6 +661,8 @@ Partial Public Class CBlockScoring
             mbDirty = False
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
+        Finally
+            If oConn IsNot Nothing Then oConn.Dispose()
         End Try
     End Sub
 
