@@ -270,9 +270,9 @@ Partial Public Class CBlockFulcrum
 
     Public Overrides Sub LoadSettings(ByVal sStrategyPath As String, ByVal sProfilePath As String, ByVal sResultsPath As String, ByVal sStrategyPassWord As String, ByVal oDB As DAO.Database, ByVal oADOConn As OleDb.OleDbConnection)
         Dim sNativeInfo As String = String.Empty
+        Dim oADO As CADOConnection = Nothing
         Try
             Dim oIni As CIni
-            Dim oADO As CADOConnection
             Dim sScriptNamePrefix As String
 
             ' The file name comes from the open database only when both connections are supplied.
@@ -340,6 +340,8 @@ Partial Public Class CBlockFulcrum
             mbDirty = False
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
+        Finally
+            If oADO IsNot Nothing Then oADO.Dispose()
         End Try
     End Sub
 
