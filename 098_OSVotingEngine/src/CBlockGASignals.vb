@@ -401,6 +401,7 @@ Partial Public Class CBlockGASignals
     End Sub
     Public Overrides Sub LoadSettings(ByVal sStrategyPath As String, ByVal sProfilePath As String, ByVal sResultsPath As String, ByVal sStrategyPassWord As String, ByVal oDB As Database, ByVal oADOConn As OleDbConnection)
         Dim sNativeInfo As String = String.Empty
+        Dim PLADO As CADOConnection = Nothing
         Try
             If oDB Is Nothing Or oADOConn Is Nothing Then
                 msStrategyPath = sStrategyPath
@@ -428,7 +429,6 @@ Partial Public Class CBlockGASignals
             mbSecurityARMStocksLiquid = (String.Compare(strSecurityCode, "SECURITY_CODE_LIQUID_PLACEHOLDER", False) = 0)
             mbSecurityARMStocksRTM = (String.Compare(strSecurityCode, "SECURITY_CODE_RTM_PLACEHOLDER", False) = 0)
 
-            Dim PLADO As CADOConnection
             If oDB Is Nothing Or oADOConn Is Nothing Then
                 PLADO = New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & msStrategyPath, sStrategyPassWord)
             Else
@@ -480,6 +480,8 @@ Partial Public Class CBlockGASignals
             mbDirty = False
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
+        Finally
+            If PLADO IsNot Nothing Then PLADO.Dispose()
         End Try
     End Sub
 #End Region
