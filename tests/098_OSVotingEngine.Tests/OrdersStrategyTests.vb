@@ -80,4 +80,25 @@ Public Class OrdersStrategyTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AStopsUnitSetByParameterIsSavedWithIt()
+        HostEngine.Bars()
+        If OSUtility.modUtilityMain.goVote Is Nothing Then OSUtility.modUtilityMain.goVote = New CStrategyManager()
+        Dim sStrategy As String = Path.Combine(HostEngine.Root, "StopUnit.ots")
+        File.Delete(sStrategy)
+        Dim oBlock As CStrategyBlockBase = VotingTests.CreateBlock("CBlockStops")
+        oBlock.UniqueID = "O1"
+        Call New OSUtility.CIni(sStrategy, "O1").Dispose()
+        oBlock.LoadSettings(sStrategy, "", "", "")
+
+        ' Fixed Loss Stop enabled in percent of the price, as a parameter list sets it: saved, its unit stays percent (not ATR).
+        oBlock.SetParameters(New SortedList From {{"Fixed Loss Stop", New SortedList From {{"Enabled", True}, {"Unit", CInt(enuPriceUnit.enuPriceUnitPercent)}}}}, False)
+        oBlock.SaveSettings(sStrategy, False)
+        Using oConn As New OSUtility.CADOConnection(OSUtility.CADOConnection.FormatDSNJET(sStrategy))
+            oConn.Open()
+            Dim dtStops As DataTable = oConn.GetDataTable("SELECT [Unit] FROM [O1_Stops] WHERE [Stop] = 'Fixed Loss Stop'", "O1_Stops")
+            Assert.Equal(CInt(enuPriceUnit.enuPriceUnitPercent), CInt(dtStops.Rows(0)("Unit")))
+        End Using
+    End Sub
+
 End Class
