@@ -456,8 +456,8 @@ Public Class CSignalWithStops
 
             If LoadSettings(oSettings, nType, tSettings, mdtStops, mdtParameters) Then
                 If Not moDP Is Nothing And mbRealSignal Then
-                    mfX1 = ConvertDateToTBO(mtSettings.dX1)
-                    mfY1 = mtSettings.fY1
+                    mfX1 = ConvertDateToTBO(tSettings.dX1)
+                    mfY1 = tSettings.fY1
                     CalcDeviceCoords()
                 End If
 
@@ -2128,6 +2128,7 @@ Public Class CSignalWithStops
                 oParams.Dispose()
                 oData.Dispose()
             End If
+            frmSettings.Dispose()
             Call moPicture.Refresh()
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sDesc)
             Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sDesc, False)
@@ -2582,6 +2583,7 @@ Public Class CSignalWithStops
     Private Sub DeleteStopsPlots()
         If moPlot IsNot Nothing Then
             moGraphManager.DeleteSystemPlot(moPlot)
+            moPlot = Nothing
         End If
     End Sub
 
@@ -2689,7 +2691,7 @@ Public Class CSignalWithStops
         ' Delete stop from recordset if the stop was deleted in the GUI
         '
         If bNewlyCreating = False Then
-            For i = 0 To mdtStops.Rows.Count - 1
+            For i = mdtStops.Rows.Count - 1 To 0 Step -1
                 rs = mdtStops.Rows(i)
                 sName = rs("Stop")
                 If Not modSDK.gcolAllStops.ContainsKey(sName) Then
@@ -2812,7 +2814,7 @@ Public Class CSignalWithStops
         ' Add stop to table
         '
         drStop = mdtStops.NewRow()
-        drStop("Stop") = OSUtility.modDBUtils.SQLFixup(oStop.Name)
+        drStop("Stop") = oStop.Name
         drStop("Enabled") = bEnable
         drStop("Optimize") = False
         drStop("Unit") = oStop.Unit
@@ -2839,7 +2841,7 @@ Public Class CSignalWithStops
         '
         For i = 0 To oStop.NumParameters - 1
             drParam = mdtParameters.NewRow()
-            drParam("Stop") = OSUtility.modDBUtils.SQLFixup(oStop.Name)
+            drParam("Stop") = oStop.Name
             drParam("Parameter") = CStr(i)
             drParam("ParameterName") = OSUtility.modDBUtils.SQLFixup(oStop.ParameterName(i))
             drParam("Optimize") = oStop.ParameterOptimized(i)
