@@ -587,4 +587,14 @@ Public Class FormsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TheSymbolOfTheTopBlockIsNamedWhole()
+        ' The filter on top of the vote analyses $SPX: the strategy names that symbol for the profile's check.
+        Dim sStrategy As String = MakeStrategy("TopSymbol", False, "CBlockFilter", "Filter")
+        Using oIni As New OSUtility.CIni(sStrategy, "Filter")
+            oIni.SaveData("General", "Symbol", "$SPX")
+        End Using
+        Assert.Equal({"$SPX"}, LoadStrategy(sStrategy).GetBlockSymbols())
+    End Sub
+
 End Class
