@@ -597,4 +597,13 @@ Public Class FormsTests
         Assert.Equal({"$SPX"}, LoadStrategy(sStrategy).GetBlockSymbols())
     End Sub
 
+    <Fact>
+    Public Sub AProfileWithoutStrategiesListsNone()
+        ' The user's Strategies folder holds no strategy file: the list the host asks for is empty.
+        Profile()
+        Dim atInfo() As TypeStrategyRecord = Nothing
+        Assert.Equal(0, Manager.GetStrategiesInfo(atInfo, False))
+        Assert.Empty(atInfo)
+    End Sub
+
 End Class
