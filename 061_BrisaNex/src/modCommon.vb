@@ -273,11 +273,11 @@ Public Module modCommon
             ReDim anLineStyle(nNumLevels - 1)
             ReDim anLineWidth(nNumLevels - 1)
         End If
-        ' Once the last slot is reached, the coordinates shift down one place, dropping the oldest
+        ' Once every slot is filled, the coordinates shift down one place, dropping the oldest
         ' line, and the new line goes into the last slot. Only the coordinates shift; the
         ' attribute slots stay where they are. Example: with nNumLevels 100, the 100th call and
         ' every later one writes slot 99.
-        If nLineIndex >= nNumLevels - 1 Then
+        If nLineIndex >= nNumLevels Then
             'drop the oldest line
             nIndex = nNumLevels - 1
             For i = 1 To nIndex
