@@ -432,6 +432,7 @@ Partial Public Class ctlStrategyFlowChart
 
             With oBlock
                 ' oPen is ByRef, so the caller's variable ends up holding this new 2-pixel pen.
+                oPen.Dispose()
                 oPen = New Pen(Color.Black, 2)
                 ' A pending parent or the root gets a stub across the full mnSpacingX. Other
                 ' blocks get a half-length stub plus a short upward tick. In both cases the
@@ -479,6 +480,7 @@ Partial Public Class ctlStrategyFlowChart
             ' Parent marks are drawn only when no child attachment is pending.
             If VB.Len(msLastChildBlockID) = 0 Then
                 If ValidParentConnection() Then
+                    oPen.Dispose()
                     oPen = New Pen(Color.Black, 2)
                     ' Only the vertical parent gets the vertical stub. Any other block gets just a
                     ' short horizontal stub and a square at its left.
