@@ -63,4 +63,22 @@ Public Class VotingTests
         Assert.Empty(Vote(oBlock, oDP))
     End Sub
 
+    ''' <summary>
+    ''' The statistics of a vote line's signal as the host asks for them (SignalStatistics on the signal's date): a long
+    ''' entry (65536) whose exits are all protected (496) is a long signal.
+    ''' </summary>
+    <Fact>
+    Public Sub ProtectedLongEntryIsALongSignal()
+        Dim oDP As Host.CBarsDP = HostEngine.Bars()
+        Dim oSignals As New CVotingSignals("Vote", True, False, False, 0)
+        Dim tStats As TSTATS
+        ' The host's globals, as the host sets them up.
+        If OSUtility.modUtilityMain.goGlobals Is Nothing Then OSUtility.modUtilityMain.goGlobals = New OSUtility.CGlobals()
+        oSignals.SetVoteLine(DAILY, 1, oDP.NumRec, 1, {65536 Or 496}, {2}, Nothing, Nothing, Nothing)
+
+        oSignals.SignalStatistics(oDP, DAILY, 1, oDP.ArrDate(2), False, tStats)
+        Assert.Equal(1, tStats.sig)
+        Assert.Equal(1S, tStats.SigType)
+    End Sub
+
 End Class
