@@ -156,7 +156,7 @@ NextSession:
             ' the data and ends the loop.
             nBarStart = nBarEnd + 1
 
-        Loop While nBarStart < nEndRec
+        Loop While nBarStart <= nEndRec AndAlso nBarStart < oDP.NumRec
 
     End Sub
 
@@ -422,8 +422,7 @@ NextSession:
 
     End Function
     ''' <summary>
-    ''' Unlike FindSessionEnd, a next open on the last record is returned as is, not one bar
-    ''' earlier. A filtered exception is logged and the function returns 0.
+    ''' A filtered exception is logged and the function returns 0.
     ''' </summary>
     Public Function FindSessionEndDaily(ByVal oDP As CNSDPBase, ByVal nStartBar As Integer) As Integer
 
@@ -434,12 +433,9 @@ NextSession:
 
             ' Hmm, what is logical here?
             ' An opening bar at zero has no end at all
-            ' An opening at numrec-1 is open [latest bar]
             If nBar = 0 Then
                 'EndOfLastSession
                 nBar = oDP.NumRec - 1
-            ElseIf nBar = oDP.NumRec - 1 Then
-                ' Already on end of data
             Else
                 nBar = nBar - 1
             End If
