@@ -416,13 +416,9 @@ Public Class CSystemFloorBreakSecondDaily
         Try
             nSessionOpen = FindSessionOpen(oDP, nStartBar)
 
-            ' 0 means the session runs to the last record. When the next open would be the
-            ' last record, that record stays in the current session and never forms a session
-            ' of its own.
+            ' 0 means the session runs to the last record.
             If nSessionOpen = 0 Then
                 nSessionEnd = oDP.NumRec - 1
-            ElseIf nSessionOpen = oDP.NumRec - 1 Then
-                nSessionEnd = nSessionOpen
             Else
                 nSessionEnd = nSessionOpen - 1
             End If
