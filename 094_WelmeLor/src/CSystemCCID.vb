@@ -125,7 +125,7 @@ Public Class CSystemCCID
         'Check that we have enough data for at least one calculation
         If (lLen <= 0) Or (lLen < nPer) Or (nPer < 1) Then Exit Sub
 
-        If oIndicators.indCCI(lStartRec:=lStartRec, lNumRec:=lLen, afHigh:=oDP.ArrHigh, afLow:=oDP.ArrLow, afClose:=oDP.ArrClose, lPeriods:=nPer, afCCI:=afBltCCI) Then
+        If oIndicators.indCCI(lStartRec:=0, lNumRec:=lEndRec + 1, afHigh:=oDP.ArrHigh, afLow:=oDP.ArrLow, afClose:=oDP.ArrClose, lPeriods:=nPer, afCCI:=afBltCCI) Then
             ' The zigzag runs over the CCI from record 0 through lEndRec, not from lStartRec, with
             ' the CCI used as both highs and lows. fZigZag is its minimum change percent.
             If oIndicators.indZigZagOld(lStartRec:=0, lNumRec:=lEndRec + 1, afHigh:=afBltCCI, afLow:=afBltCCI, fPercentAdjusted:=fZigZag, anPeaks:=alPkTrPosL, anValleys:=alPkTrPosS) Then
