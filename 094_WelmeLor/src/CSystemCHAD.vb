@@ -136,7 +136,7 @@ Public Class CSystemCHAD
         Dim fZigZag As Single = 25
 
         ' Calculate Chaikin Index...
-        If oIndicators.indChaikinOsc(lStartRec, lNumRec, oDP.ArrHigh(), oDP.ArrLow(), oDP.ArrClose(), oDP.ArrVolume(), afChaik) Then
+        If oIndicators.indChaikinOsc(0, lEndRec + 1, oDP.ArrHigh(), oDP.ArrLow(), oDP.ArrClose(), oDP.ArrVolume(), afChaik) Then
 
             ' Build the technicals needed for divergence
             If oIndicators.indZigZagOld(0, CInt(lEndRec + 1), afChaik, afChaik, fZigZag, alTrendLine, alSigType) Then
