@@ -145,7 +145,7 @@ Public Class CSystemMACD
 
 
       ' Calculate Indicator
-      If oIndicators.indMACD(lStartRec, lNumRec, oDP.ArrClose, nStartPeriod, nEndPeriod, afTempMACD) Then
+      If oIndicators.indMACD(0, lEndRec + 1, oDP.ArrClose, nStartPeriod, nEndPeriod, afTempMACD) Then
         ' get the high and lows
         If oIndicators.indZigZagOld(0, lEndRec + 1, afTempMACD, afTempMACD, fAutoMaxStrength, afMACDHigh, afMACDLow) Then
           ' CHANGE TO GENERIC .. 7/25/2004
