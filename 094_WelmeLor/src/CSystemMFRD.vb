@@ -156,7 +156,7 @@ Public Class CSystemMFRD
                 'Create indicator and signal
 
                 'Create MFI data
-                If oIndicators.indMoneyFlowIndex(lStartRec, lInterval, oDP.ArrHigh, oDP.ArrLow, oDP.ArrClose, oDP.ArrVolume, lPeriodMFI, afMFData) Then
+                If oIndicators.indMoneyFlowIndex(0, lEndRec + 1, oDP.ArrHigh, oDP.ArrLow, oDP.ArrClose, oDP.ArrVolume, lPeriodMFI, afMFData) Then
                     ' Create MFI high-low pivots
                     ' Get pivots for indicator data
                     If oIndicators.indZigZagOld(0, lEndRec + 1, afMFData, afMFData, iPivotThreshold, alPivotRecs, alPivotData) Then
