@@ -111,7 +111,7 @@ Public Class CSystemSTOD
         ' If indStochastic fails, the system adds no signals and draws no plot. The zigzag below
         ' then runs from index 0 over lEndRec + 1 values of afSlow, which it passes as both
         ' series.
-        If Not oIndicators.indStochastic(lStartRec, lnDataPoints, oDP.ArrHigh(), _
+        If Not oIndicators.indStochastic(0, lEndRec + 1, oDP.ArrHigh(), _
                 oDP.ArrLow(), oDP.ArrClose(), lKPeriod, lDPeriod, lSPeriod, _
                 afFast, afSlow) Then Exit Sub
 
