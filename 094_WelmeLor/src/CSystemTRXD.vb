@@ -95,7 +95,7 @@ Public Class CSystemTRXD
             If lLength <= 0 Or lLength <= lSmoothLen Or lSmoothLen < 1 Then Exit Sub
 
             ' A failed Trix calculation leaves no signals and no plot.
-            If oIndicators.indTrix(lStartRec, lLength, oDP.ArrClose, lSmoothLen, afTrix) = False Then Exit Sub
+            If oIndicators.indTrix(0, lEndRec + 1, oDP.ArrClose, lSmoothLen, afTrix) = False Then Exit Sub
 
             '===GET THE ZIGZAG VALUES
             fZZ_Days = 25 'Price change required to form a new zigzag point
