@@ -138,6 +138,20 @@ Public Class SystemsTests
         Assert.Contains("2020-04-10  -88.4615" & vbLf & "    2020-04-11  -79.1667" & vbLf, sOut)
     End Sub
 
+    <Fact>
+    Public Sub SarTrendReversedOnItsFirstBarStartsTheNextFromItsOwnExtreme()
+        ' Long from rec 6, short at rec 11 (low 90), long again at rec 12, whose high of 111 passes
+        ' the short's starting SAR of 110. That long starts at rec 12's low, 91, so rec 13 (low 108)
+        ' keeps it.
+        Dim afHigh() As Single = {101, 100, 97, 95, 93, 91, 102, 104, 106, 108, 110, 107, 111, 112, 113, 114}
+        Dim afLow() As Single = {99, 97, 95, 93, 91, 89, 90, 100, 102, 104, 106, 90, 91, 108, 109, 110}
+        Dim sBars As String = Path.Combine(Path.GetTempPath(), "WelmeLorTests.sar.csv")
+        File.WriteAllLines(sBars, {"Date,Open,High,Low,Close,Volume"}.Concat(afHigh.Select(Function(f, i) String.Format(
+            Globalization.CultureInfo.InvariantCulture, "{0:yyyy-MM-dd},{1},{2},{3},{1},1000", New Date(2020, 1, 1).AddDays(i), f - 1, f, afLow(i)))))
+        Dim sOut As String = Host("run", GetType(CSystemsLib).Assembly.Location, "CSystemSAR", sBars).Replace(vbCrLf, vbLf)
+        Assert.Matches("CreateSignals: 3 signals\n  2020-01-07  rec    6  enuSignalsLong\n  2020-01-12  rec   11  enuSignalsShort\n  2020-01-13  rec   12  enuSignalsLong\n", sOut)
+    End Sub
+
     ''' <summary>
     ''' Bars for the divergence systems: flat at 100 for 30 bars, up 2 a bar to 140 (rec 49), down
     ''' 1 a bar to 125 (rec 64), up 0.6 a bar to 152 (rec 109), then down 1 a bar; each bar spans
