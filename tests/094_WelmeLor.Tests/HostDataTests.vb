@@ -120,6 +120,35 @@ Public Class HostDataTests
     End Sub
 
     ''' <summary>
+    ''' Weekday bars a point either side of 90 in December 2020, 100 in January and 110 in February,
+    ''' each month's last closing 0.6 higher: March trades on February's pivot 110.2, bottom 110 and
+    ''' top 110.4, not on January's 100.2, 100 and 100.4. Mon 2021-03-01 dips to 99.5 and closes at
+    ''' 100.8, Tue 2021-03-02 dips to 109 and closes at 110.8. The newest bar is tested on its own
+    ''' month's levels.
+    ''' </summary>
+    <Fact>
+    Public Sub CentralBreakDailyTestsTheNewestBarOnItsOwnMonthsLevels()
+        Dim oLines As New List(Of String) From {"Date,Open,High,Low,Close,Volume"}
+        For Each dDay As Date In Enumerable.Range(0, 90).Select(Function(i) New Date(2020, 12, 1).AddDays(i)).Where(Function(d) d.DayOfWeek <> DayOfWeek.Saturday AndAlso d.DayOfWeek <> DayOfWeek.Sunday)
+            Dim fBase As Single = If(dDay.Month = 12, 90, If(dDay.Month = 1, 100, 110))
+            Dim fClose As Single = If(dDay.AddDays(If(dDay.DayOfWeek = DayOfWeek.Friday, 3, 1)).Month <> dDay.Month, fBase + 0.6F, fBase)
+            oLines.Add(String.Format(Globalization.CultureInfo.InvariantCulture, "{0:yyyy-MM-dd},{1},{2},{3},{4},1000", dDay, fBase, fBase + 1, fBase - 1, fClose))
+        Next
+        oLines.Add("2021-03-01,100,101,99.5,100.8,1000")
+        Dim oSignals As New OSUtility.CSignals()
+        Dim oDP As Host.CBarsDP = Host.CBarsDP.FromCsv(Write("CENTRAL.csv", oLines))
+        Call New CSystemFloorBreakCentralDaily().CreateSignals(0, oDP.NumRec - 1, oDP, oSignals, New OSIndi.CIndicatorLib())
+        Assert.Equal(0, oSignals.NumberOfSignals)
+        oLines.Add("2021-03-02,110,111,109,110.8,1000")
+        oSignals = New OSUtility.CSignals()
+        oDP = Host.CBarsDP.FromCsv(Write("CENTRAL.csv", oLines))
+        Call New CSystemFloorBreakCentralDaily().CreateSignals(0, oDP.NumRec - 1, oDP, oSignals, New OSIndi.CIndicatorLib())
+        Assert.Equal(1, oSignals.NumberOfSignals)
+        Assert.Equal(oDP.NumRec - 1, oSignals.ArrRecordNumbers(0))
+        Assert.Equal(EldeLin.enuSignals.enuSignalsLong, oSignals.ArrSignals(0))
+    End Sub
+
+    ''' <summary>
     ''' $SPX (in $SPX.csv beside the bars) climbs 0.1 a bar from 100; the stock is flat at 100 to rec
     ''' 40, then climbs a point a bar. On rec 47 its 20-bar change, 7%, first passes the index's
     ''' change (200 / 102.7 = 1.947%) plus the threshold of 5.
