@@ -152,6 +152,18 @@ Public Class SystemsTests
         Assert.Matches("CreateSignals: 3 signals\n  2020-01-07  rec    6  enuSignalsLong\n  2020-01-12  rec   11  enuSignalsShort\n  2020-01-13  rec   12  enuSignalsLong\n", sOut)
     End Sub
 
+    <Fact>
+    Public Sub VolumeThrustBuysOnTheThirdRisingBarAsItSellsOnTheThirdFallingOne()
+        ' Closes 100 on 1000 to rec 9, a trough at 98 on rec 11, then up a point a bar from rec 12
+        ' with volume up 300 a bar from rec 13: recs 13, 14 and 15 beat the 10% tolerance.
+        Dim afClose() As Single = {100, 100, 100, 100, 100, 100, 100, 100, 100, 100, 99, 98, 99, 100, 101, 102, 103}
+        Dim sBars As String = Path.Combine(Path.GetTempPath(), "WelmeLorTests.volt.csv")
+        File.WriteAllLines(sBars, {"Date,Open,High,Low,Close,Volume"}.Concat(afClose.Select(Function(f, i) String.Format(
+            Globalization.CultureInfo.InvariantCulture, "{0:yyyy-MM-dd},{1},{2},{3},{1},{4}", New Date(2020, 1, 1).AddDays(i), f, f + 0.5, f - 0.5, 1000 + 300 * Math.Max(0, i - 12)))))
+        Dim sOut As String = Host("run", GetType(CSystemsLib).Assembly.Location, "CSystemVOLT", sBars).Replace(vbCrLf, vbLf)
+        Assert.Matches("CreateSignals: 1 signals\n  2020-01-16  rec   15  enuSignalsLong\n", sOut)
+    End Sub
+
     ''' <summary>
     ''' Bars for the divergence systems: flat at 100 for 30 bars, up 2 a bar to 140 (rec 49), down
     ''' 1 a bar to 125 (rec 64), up 0.6 a bar to 152 (rec 109), then down 1 a bar; each bar spans
