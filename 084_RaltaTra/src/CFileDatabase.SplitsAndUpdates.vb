@@ -34,63 +34,63 @@ Partial Public Class CFileDatabase
         If oCorrections Is Nothing OrElse oCorrections.Count = 0 Then Exit Sub
 
         Try
-        For Each oCorrection In oCorrections.Values
-            If oCorrection.tSymbol.nType <> nSymbolType Or oCorrection.tSymbol.sCountry <> sCountry Then
-                If listCorrections.Count > 0 Then
+            For Each oCorrection In oCorrections.Values
+                If oCorrection.tSymbol.nType <> nSymbolType Or oCorrection.tSymbol.sCountry <> sCountry Then
+                    If listCorrections.Count > 0 Then
 
-                    Try
-                        ' The save happens only when the merge reports a change. Once a file has
-                        ' timestamps it keeps them, hence the Or.
-                        If UpdateCorrections(listCorrections, listCorrFile, False, Now) Then SaveCorrections(tFile, ePriceType, bTimeStamps Or bExistingTimeStamps, listCorrFile)
-                        listCorrections.Clear()
-                    Finally
-                        ' This runs in Finally so the lock is released even when the merge or save
-                        ' throws.
-                        CloseFile(tFile, mbFileLocking) : tFile = Nothing
-                    End Try
+                        Try
+                            ' The save happens only when the merge reports a change. Once a file has
+                            ' timestamps it keeps them, hence the Or.
+                            If UpdateCorrections(listCorrections, listCorrFile, False, Now) Then SaveCorrections(tFile, ePriceType, bTimeStamps Or bExistingTimeStamps, listCorrFile)
+                            listCorrections.Clear()
+                        Finally
+                            ' This runs in Finally so the lock is released even when the merge or save
+                            ' throws.
+                            CloseFile(tFile, mbFileLocking) : tFile = Nothing
+                        End Try
 
-                End If
-
-                nSymbolType = oCorrection.tSymbol.nType
-                ePriceType = SymbolTypeToPriceType(nSymbolType)
-                sCountry = oCorrection.tSymbol.sCountry
-
-                sCorrFile = GetCorrectionsFileName(sCountry, nSymbolType, bCacheCorr, dDate)
-                ' The file stays exclusively open for the whole group, so reading, merging and
-                ' writing back happen under one lock.
-                tFile = OpenFile(sCorrFile, IO.FileMode.OpenOrCreate, IO.FileAccess.ReadWrite, IO.FileShare.None, mbFileLocking, LOCK_TIMEOUT)
-
-                listCorrFile = New SortedList
-                bExistingTimeStamps = False
-
-                If tFile.Length > 0 Then
-                    ReDim abData(CInt(tFile.Length) - 1)
-                    tFile.Read(abData, 0, abData.Length)
-                    tStream = New MemoryStream(abData)
-
-                    Try
-                        bExistingTimeStamps = False
-                        LoadCorrections(tStream, sCorrFile, sCountry, nSymbolType, bExistingTimeStamps, listCorrFile)
-                    Finally
-                        tStream.Close() : tStream = Nothing
-                    End Try
-                End If
-            End If
-
-            ' The file already stores timestamps but the incoming data does not. Entries posted on
-            ' or before 1/1/1900 are given dDate's date so they are not saved undated.
-            If bExistingTimeStamps And Not bTimeStamps Then
-                For nIndex = 0 To oCorrection.nNumCorrections - 1
-                    If (oCorrection.atCorrections(nIndex).dDatePosted <= #1/1/1900#) Then
-                        oCorrection.atCorrections(nIndex).dDatePosted = dDate.Date
                     End If
-                Next
-            End If
 
-            ' SortedList.Add throws ArgumentException if the same sSymbol appears twice within one
-            ' group.
-            listCorrections.Add(oCorrection.tSymbol.sSymbol, oCorrection)
-        Next
+                    nSymbolType = oCorrection.tSymbol.nType
+                    ePriceType = SymbolTypeToPriceType(nSymbolType)
+                    sCountry = oCorrection.tSymbol.sCountry
+
+                    sCorrFile = GetCorrectionsFileName(sCountry, nSymbolType, bCacheCorr, dDate)
+                    ' The file stays exclusively open for the whole group, so reading, merging and
+                    ' writing back happen under one lock.
+                    tFile = OpenFile(sCorrFile, IO.FileMode.OpenOrCreate, IO.FileAccess.ReadWrite, IO.FileShare.None, mbFileLocking, LOCK_TIMEOUT)
+
+                    listCorrFile = New SortedList
+                    bExistingTimeStamps = False
+
+                    If tFile.Length > 0 Then
+                        ReDim abData(CInt(tFile.Length) - 1)
+                        tFile.Read(abData, 0, abData.Length)
+                        tStream = New MemoryStream(abData)
+
+                        Try
+                            bExistingTimeStamps = False
+                            LoadCorrections(tStream, sCorrFile, sCountry, nSymbolType, bExistingTimeStamps, listCorrFile)
+                        Finally
+                            tStream.Close() : tStream = Nothing
+                        End Try
+                    End If
+                End If
+
+                ' The file already stores timestamps but the incoming data does not. Entries posted on
+                ' or before 1/1/1900 are given dDate's date so they are not saved undated.
+                If bExistingTimeStamps And Not bTimeStamps Then
+                    For nIndex = 0 To oCorrection.nNumCorrections - 1
+                        If (oCorrection.atCorrections(nIndex).dDatePosted <= #1/1/1900#) Then
+                            oCorrection.atCorrections(nIndex).dDatePosted = dDate.Date
+                        End If
+                    Next
+                End If
+
+                ' SortedList.Add throws ArgumentException if the same sSymbol appears twice within one
+                ' group.
+                listCorrections.Add(oCorrection.tSymbol.sSymbol, oCorrection)
+            Next
         Catch
             If Not tFile Is Nothing Then CloseFile(tFile, mbFileLocking) : tFile = Nothing
             Throw

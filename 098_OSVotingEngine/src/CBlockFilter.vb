@@ -397,41 +397,41 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
             oIni = New CIni(sPath, msUniqueID, sStrategyPassWord, oDB)
             Dim oConnection As CADOConnection = Nothing
             Try
-            If oDB Is Nothing Or oADOConn Is Nothing Then
-                oConnection = New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;" & _
-                                      "Jet OLEDB:Compact Without Replica Repair=False;" & _
-                                      "Jet OLEDB:Create System Database=False;" & _
-                                      "Jet OLEDB:Database Locking Mode=1;" & _
-                                      "Jet OLEDB:Don't Copy Locale on Compact=False;" & _
-                                      "Jet OLEDB:Encrypt Database=False;" & _
-                                      "Jet OLEDB:Global Bulk Transactions=1;" & _
-                                      "Jet OLEDB:Global Partial Bulk Ops=2;" & _
-                                      "Jet OLEDB:Registry Path=;" & _
-                                      "Jet OLEDB:SFP=False;" & _
-                                      "Jet OLEDB:System database=;" & _
-                                      "Extended Properties=;" & _
-                                      "Mode=Share Deny None;Persist Security Info=False;Data Source=" & sPath, sStrategyPassWord)
-            Else
-                oConnection = New CADOConnection(oADOConn)
-            End If
+                If oDB Is Nothing Or oADOConn Is Nothing Then
+                    oConnection = New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;" & _
+                                          "Jet OLEDB:Compact Without Replica Repair=False;" & _
+                                          "Jet OLEDB:Create System Database=False;" & _
+                                          "Jet OLEDB:Database Locking Mode=1;" & _
+                                          "Jet OLEDB:Don't Copy Locale on Compact=False;" & _
+                                          "Jet OLEDB:Encrypt Database=False;" & _
+                                          "Jet OLEDB:Global Bulk Transactions=1;" & _
+                                          "Jet OLEDB:Global Partial Bulk Ops=2;" & _
+                                          "Jet OLEDB:Registry Path=;" & _
+                                          "Jet OLEDB:SFP=False;" & _
+                                          "Jet OLEDB:System database=;" & _
+                                          "Extended Properties=;" & _
+                                          "Mode=Share Deny None;Persist Security Info=False;Data Source=" & sPath, sStrategyPassWord)
+                Else
+                    oConnection = New CADOConnection(oADOConn)
+                End If
 
-            '2006 R1: lacks of some filter condition setting tables in 2006 R1
-            If oConnection.State = ConnectionState.Closed Then oConnection.Open()
+                '2006 R1: lacks of some filter condition setting tables in 2006 R1
+                If oConnection.State = ConnectionState.Closed Then oConnection.Open()
 
-            CheckVersion(oIni, oConnection, sPath)
-            CreateAllTables(oConnection, oIni)
-            ValidateTables(oConnection)
-            LoadFilters(oConnection)
+                CheckVersion(oIni, oConnection, sPath)
+                CreateAllTables(oConnection, oIni)
+                ValidateTables(oConnection)
+                LoadFilters(oConnection)
 
-            ApplySettings(oIni, System.IO.Path.GetFileNameWithoutExtension(sPath))
-            ' 1970-01-01 is ApplySettings' default for a missing SettingsDate. A first load stamps
-            ' the current time and saves it.
-            If mdSettingsDate = DateSerial(1970, 1, 1) Then
-                mdSettingsDate = Now
-                oIni.SaveData("General", "SettingsDate", mdSettingsDate)
-            End If
+                ApplySettings(oIni, System.IO.Path.GetFileNameWithoutExtension(sPath))
+                ' 1970-01-01 is ApplySettings' default for a missing SettingsDate. A first load stamps
+                ' the current time and saves it.
+                If mdSettingsDate = DateSerial(1970, 1, 1) Then
+                    mdSettingsDate = Now
+                    oIni.SaveData("General", "SettingsDate", mdSettingsDate)
+                End If
 
-            mbDirty = False
+                mbDirty = False
             Finally
                 If oConnection IsNot Nothing Then
                     oConnection.Close()
@@ -853,15 +853,15 @@ Partial Public Class CBlockFilter : Inherits CStrategyBlockBase : Implements IDi
             'Load new strategy data.
             msUniqueID = sUniqueID
             Try
-            ' msUniqueID is switched so that LoadFilters and the CIni below read the source block.
-            LoadFilters(oConn)
+                ' msUniqueID is switched so that LoadFilters and the CIni below read the source block.
+                LoadFilters(oConn)
 
-            oConn.Close()
-            oConn.Dispose()
+                oConn.Close()
+                oConn.Dispose()
 
-            Dim oIni As New CIni(sPath, msUniqueID, "", Nothing)
-            ApplySettings(oIni, sBaseStrategy)
-            oIni.Dispose()
+                Dim oIni As New CIni(sPath, msUniqueID, "", Nothing)
+                ApplySettings(oIni, sBaseStrategy)
+                oIni.Dispose()
 
             Finally
                 msUniqueID = sOldUniqueID

@@ -411,36 +411,36 @@ Imports System.Security.Permissions
 
 			Try
 
-			' A connection passed in by the caller may already be open, so it is opened only
-			' when closed.
-			If oDBRegS.State = ConnectionState.Closed Then oDBRegS.Open()
+				' A connection passed in by the caller may already be open, so it is opened only
+				' when closed.
+				If oDBRegS.State = ConnectionState.Closed Then oDBRegS.Open()
 
-			' The version check runs before the template is read from this connection.
-			Call CheckVersion(oINI, oDBRegS)
+				' The version check runs before the template is read from this connection.
+				Call CheckVersion(oINI, oDBRegS)
 
-			moBaseTemplate = LoadTemplateData(moTradePlanMgr, msStrategyDisplayName, msUniqueID, oDBRegS)
-               moTemplate = moTradePlanMgr.CloneTemplate(moBaseTemplate)
+				moBaseTemplate = LoadTemplateData(moTradePlanMgr, msStrategyDisplayName, msUniqueID, oDBRegS)
+	               moTemplate = moTradePlanMgr.CloneTemplate(moBaseTemplate)
 
-			Dim nError As ITradePlan.enuValidationError
+				Dim nError As ITradePlan.enuValidationError
 
-			' The validation message is discarded here; only the pass or fail result is kept.
-			mbTemplateValid = If(moBaseTemplate IsNot Nothing AndAlso moBaseTemplate.ValidateForStrategies(nError, ""), True, False)
+				' The validation message is discarded here; only the pass or fail result is kept.
+				mbTemplateValid = If(moBaseTemplate IsNot Nothing AndAlso moBaseTemplate.ValidateForStrategies(nError, ""), True, False)
 
-			ApplySettings(oINI)
+				ApplySettings(oINI)
 
-			' 1970-01-01 is the fallback ApplySettings uses when no date is stored. On the
-			' first load the current time is stamped and written at once, so later loads keep
-			' it.
-			If mdSettingsDate = New Date(1970, 1, 1) Then
-				mdSettingsDate = Now
-				Call oINI.SaveData("General", "SettingsDate", mdSettingsDate)
-			End If
+				' 1970-01-01 is the fallback ApplySettings uses when no date is stored. On the
+				' first load the current time is stamped and written at once, so later loads keep
+				' it.
+				If mdSettingsDate = New Date(1970, 1, 1) Then
+					mdSettingsDate = Now
+					Call oINI.SaveData("General", "SettingsDate", mdSettingsDate)
+				End If
 
-			' The AI check is keyed on the display name, not the full path.
-			mbAIStrategy = goVote.IsAIStrategy(msStrategyDisplayName)
+				' The AI check is keyed on the display name, not the full path.
+				mbAIStrategy = goVote.IsAIStrategy(msStrategyDisplayName)
 
-               ' Need to update this any time the block is loaded...
-               moTradePlanMgr.UpdateSDKCollections()
+	               ' Need to update this any time the block is loaded...
+	               moTradePlanMgr.UpdateSDKCollections()
 
 			Finally
                Call oINI.Dispose()
@@ -523,52 +523,52 @@ Imports System.Security.Permissions
                Dim oINI As New CIni(sPath, msUniqueID)
                Try
 
-               goProcess.ProcessMajor = TL("Saving: %1: %2", IO.Path.GetFileNameWithoutExtension(sPath), msUniqueID)
+                   goProcess.ProcessMajor = TL("Saving: %1: %2", IO.Path.GetFileNameWithoutExtension(sPath), msUniqueID)
 
-               ' The new settings date is set before SaveINISettings runs.
-               If mbDirty Then
-                   mdSettingsDate = Now
-               End If
+                   ' The new settings date is set before SaveINISettings runs.
+                   If mbDirty Then
+                       mdSettingsDate = Now
+                   End If
 
-               ' A re-save creates the trade plan table before writing and does not reload the
-               ' settings afterwards. The normal save writes into the existing table and then
-               ' reapplies the saved settings.
-               If bReSave Then
+                   ' A re-save creates the trade plan table before writing and does not reload the
+                   ' settings afterwards. The normal save writes into the existing table and then
+                   ' reapplies the saved settings.
+                   If bReSave Then
 
-                   Call oDBReg.Open()
+                       Call oDBReg.Open()
 
-                   Call CreateTradePlanTable(msUniqueID, oDBReg)
+                       Call CreateTradePlanTable(msUniqueID, oDBReg)
 
-                   ' save data
-                   Call SaveTemplateData(oDBReg, moBaseTemplate, msUniqueID)
+                       ' save data
+                       Call SaveTemplateData(oDBReg, moBaseTemplate, msUniqueID)
 
-                   Call oDBReg.Close()
+                       Call oDBReg.Close()
 
-                   Call SaveINISettings(oINI)
+                       Call SaveINISettings(oINI)
 
-               Else
+                   Else
 
-                   Call oDBReg.Open()
+                       Call oDBReg.Open()
 
-                   ' save data
-                   Call SaveTemplateData(oDBReg, moBaseTemplate, msUniqueID)
+                       ' save data
+                       Call SaveTemplateData(oDBReg, moBaseTemplate, msUniqueID)
 
-                   Call oDBReg.Close()
+                       Call oDBReg.Close()
 
-                   Call SaveINISettings(oINI)
+                       Call SaveINISettings(oINI)
 
-                   ' Now reload from the datastore
-                   Call ApplySettings(oINI)
+                       ' Now reload from the datastore
+                       Call ApplySettings(oINI)
 
-               End If
+                   End If
 
-               ' The working copy is replaced by a fresh clone of what was just saved.
-               moTemplate = moTradePlanMgr.CloneTemplate(moBaseTemplate)
+                   ' The working copy is replaced by a fresh clone of what was just saved.
+                   moTemplate = moTradePlanMgr.CloneTemplate(moBaseTemplate)
 
                Finally
-               If oDBReg.State <> ConnectionState.Closed Then Call oDBReg.Close()
-               Call oINI.Dispose()
-               Call oDBReg.Dispose()
+                   If oDBReg.State <> ConnectionState.Closed Then Call oDBReg.Close()
+                   Call oINI.Dispose()
+                   Call oDBReg.Dispose()
                End Try
 
                mbDirty = False
@@ -725,16 +725,16 @@ Imports System.Security.Permissions
 			Dim oDBReg As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & sPath)
 			' Wipe them out!
                Try
-               Call oDBReg.Open()
-               ' Each of the three tables named after msUniqueID is dropped only if it exists, so
-               ' a partly created set is removed without error. The names are bracketed because
-               ' the ID is used directly as a table name.
-               If oDBReg.TableExists(msUniqueID) Then oDBReg.ExecuteNonQuery("DROP TABLE [" & msUniqueID & "]")
-               If oDBReg.TableExists(msUniqueID & "_TradePlans") Then oDBReg.ExecuteNonQuery("DROP TABLE [" & msUniqueID & "_TradePlans]")
-               If oDBReg.TableExists(msUniqueID & "_Data") Then oDBReg.ExecuteNonQuery("DROP TABLE [" & msUniqueID & "_Data]")
+                   Call oDBReg.Open()
+                   ' Each of the three tables named after msUniqueID is dropped only if it exists, so
+                   ' a partly created set is removed without error. The names are bracketed because
+                   ' the ID is used directly as a table name.
+                   If oDBReg.TableExists(msUniqueID) Then oDBReg.ExecuteNonQuery("DROP TABLE [" & msUniqueID & "]")
+                   If oDBReg.TableExists(msUniqueID & "_TradePlans") Then oDBReg.ExecuteNonQuery("DROP TABLE [" & msUniqueID & "_TradePlans]")
+                   If oDBReg.TableExists(msUniqueID & "_Data") Then oDBReg.ExecuteNonQuery("DROP TABLE [" & msUniqueID & "_Data]")
                Finally
-               If oDBReg.State <> ConnectionState.Closed Then Call oDBReg.Close()
-               Call oDBReg.Dispose()
+                   If oDBReg.State <> ConnectionState.Closed Then Call oDBReg.Close()
+                   Call oDBReg.Dispose()
                End Try
            Catch oEx As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sTempStr)
                Call LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & CR2 & "NATIVE EXCEPTION INFO/STACK:" & CR & sTempStr)

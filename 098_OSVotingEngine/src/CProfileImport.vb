@@ -185,65 +185,65 @@ Public Class CProfileImport
         ' file is opened.
         If Not oRSModelType.EOF Then
             Try
-            'open the OTM_MT OTM
-            oDBModel = goDBEngine.OpenDatabase(sModelsPath & CType(oRSModelType.Fields("DataString").Value, String) & ".otm")
+                'open the OTM_MT OTM
+                oDBModel = goDBEngine.OpenDatabase(sModelsPath & CType(oRSModelType.Fields("DataString").Value, String) & ".otm")
 
-            'get the disabled stops
-            sTable = "Select * From [INI] Where [Item] = 'Enabled' Order By [Section] Asc"
-            oRSEnabled = oDBModel.OpenRecordset(sTable, dao.RecordsetTypeEnum.dbOpenDynaset)
+                'get the disabled stops
+                sTable = "Select * From [INI] Where [Item] = 'Enabled' Order By [Section] Asc"
+                oRSEnabled = oDBModel.OpenRecordset(sTable, dao.RecordsetTypeEnum.dbOpenDynaset)
 
-            'assign the disabled stops to the new stops table in the strategy
-            sTable = "Select * From [" & sUniqueID & "_Stops] Order By [Stop] Asc"
-            oRSStops = oDBStrategy.OpenRecordset(sTable, dao.RecordsetTypeEnum.dbOpenDynaset)
+                'assign the disabled stops to the new stops table in the strategy
+                sTable = "Select * From [" & sUniqueID & "_Stops] Order By [Stop] Asc"
+                oRSStops = oDBStrategy.OpenRecordset(sTable, dao.RecordsetTypeEnum.dbOpenDynaset)
 
-            While Not oRSEnabled.EOF
-                sCriteria = "[Stop] = '" & Replace(CType(oRSEnabled.Fields("Section").Value, String), "'", "''") & "'"
-                oRSStops.FindFirst(sCriteria)
+                While Not oRSEnabled.EOF
+                    sCriteria = "[Stop] = '" & Replace(CType(oRSEnabled.Fields("Section").Value, String), "'", "''") & "'"
+                    oRSStops.FindFirst(sCriteria)
 
-                If Not oRSStops.NoMatch Then
-                    oRSStops.Edit()
+                    If Not oRSStops.NoMatch Then
+                        oRSStops.Edit()
 
-                    ' The enabled flag is copied as an integer, without the 1 to -1 mapping
-                    ' used for systems.
-                    oRSStops.Fields("Enabled").Value = CType(oRSEnabled.Fields("DataBoolean").Value, Integer)
+                        ' The enabled flag is copied as an integer, without the 1 to -1 mapping
+                        ' used for systems.
+                        oRSStops.Fields("Enabled").Value = CType(oRSEnabled.Fields("DataBoolean").Value, Integer)
 
-                    oRSStops.Update()
-                End If
+                        oRSStops.Update()
+                    End If
 
-                oRSEnabled.MoveNext()
-            End While
+                    oRSEnabled.MoveNext()
+                End While
 
-            oRSEnabled.Close()
-            oRSStops.Close()
+                oRSEnabled.Close()
+                oRSStops.Close()
 
-            'get the stop values
-            sTable = "Select * From [INI] Order By [Section] Asc"
-            oRSEnabled = oDBModel.OpenRecordset(sTable, dao.RecordsetTypeEnum.dbOpenDynaset)
+                'get the stop values
+                sTable = "Select * From [INI] Order By [Section] Asc"
+                oRSEnabled = oDBModel.OpenRecordset(sTable, dao.RecordsetTypeEnum.dbOpenDynaset)
 
-            'assign the stop values to the new stops table in the strategy
-            sTable = "Select * From [" & sUniqueID & "_Parameters] Order By [Stop] Asc"
-            oRSStops = oDBStrategy.OpenRecordset(sTable, dao.RecordsetTypeEnum.dbOpenDynaset)
+                'assign the stop values to the new stops table in the strategy
+                sTable = "Select * From [" & sUniqueID & "_Parameters] Order By [Stop] Asc"
+                oRSStops = oDBStrategy.OpenRecordset(sTable, dao.RecordsetTypeEnum.dbOpenDynaset)
 
-            While Not oRSStops.EOF
-                ' Stop values are keyed by Section and an Item of "Parameter_" plus the
-                ' parameter number. For example, Stop "Trailing" with Parameter 3 matches Item
-                ' "Parameter_3".
-                sCriteria = "[Section] = '" & Replace(CType(oRSStops.Fields("Stop").Value, String), "'", "''") & "' AND [Item] = 'Parameter_" & Replace(CType(oRSStops.Fields("Parameter").Value, String), "'", "''") & "'"
-                oRSEnabled.FindFirst(sCriteria)
+                While Not oRSStops.EOF
+                    ' Stop values are keyed by Section and an Item of "Parameter_" plus the
+                    ' parameter number. For example, Stop "Trailing" with Parameter 3 matches Item
+                    ' "Parameter_3".
+                    sCriteria = "[Section] = '" & Replace(CType(oRSStops.Fields("Stop").Value, String), "'", "''") & "' AND [Item] = 'Parameter_" & Replace(CType(oRSStops.Fields("Parameter").Value, String), "'", "''") & "'"
+                    oRSEnabled.FindFirst(sCriteria)
 
-                If Not oRSEnabled.NoMatch Then
-                    oRSStops.Edit()
+                    If Not oRSEnabled.NoMatch Then
+                        oRSStops.Edit()
 
-                    oRSStops.Fields("DefaultValue").Value = oRSEnabled.Fields("DataSingle").Value
+                        oRSStops.Fields("DefaultValue").Value = oRSEnabled.Fields("DataSingle").Value
 
-                    oRSStops.Update()
-                End If
+                        oRSStops.Update()
+                    End If
 
-                oRSStops.MoveNext()
-            End While
+                    oRSStops.MoveNext()
+                End While
 
-            oRSStops.Close()
-            oRSEnabled.Close()
+                oRSStops.Close()
+                oRSEnabled.Close()
             Finally
                 If oDBModel IsNot Nothing Then oDBModel.Close()
             End Try
