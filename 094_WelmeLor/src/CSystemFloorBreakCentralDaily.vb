@@ -390,8 +390,6 @@ ByVal anColor() As Integer, ByVal anStyle() As EldeLin.enuLineStyle, ByVal anWid
 
             If nNextOpenBar = 0 Then
                 nNextOpenBar = oDP.NumRec - 1
-            ElseIf nNextOpenBar = oDP.NumRec - 1 Then
-                Return nNextOpenBar - 1
             Else
                 nNextOpenBar = nNextOpenBar - 1
             End If

@@ -520,8 +520,6 @@ Public Class CSystemFloorBreakFirstDaily
             nRecOpen = FindSessionOpen(oDP, nStartBar)
             If nRecOpen = 0 Then
                 nRecEnd = oDP.NumRec - 1
-            ElseIf nRecOpen = oDP.NumRec - 1 Then
-                nRecEnd = nRecOpen - 1
             Else
                 ' Return the record before the open record
                 nRecEnd = nRecOpen - 1
