@@ -925,11 +925,11 @@ Public Class CBlockFulgentAI
         If sSource.Length = 0 Then Return False
         If Not IsNumeric(sSource) Then Return False
 
+        ' Every key is built as profile_expert in ConnectToFulgent, so the current profile's
+        ' keys start with its name followed by an underscore.
+        sPrefix = msProfile & "_"
         For nIndex As Integer = 0 To mlistEnableExperts.Keys.Count - 1
             sName = mlistEnableExperts.Keys.Item(nIndex)
-            ' Every key is built as profile_expert in ConnectToFulgent, so the current profile's
-            ' keys start with its name followed by an underscore.
-            sPrefix = msProfile & "_"
 
             If sName.StartsWith(sPrefix, StringComparison.Ordinal) AndAlso (sName.Substring(sPrefix.Length).StartsWith(sSource)) Then
                 Return mlistEnableExperts.Item(sName)
