@@ -284,7 +284,7 @@ Public Class CSystemTSFTR
 
             End If
             'plot data in window 2
-            lIndex = GetSignedStartIndex(afMACD)
+            lIndex = GetStartIndex(afMACD, True)
             ' Both arrays span 0 to nEndRec. afBase stays all zeros as the histogram baseline.
             ' Only nStartRec to nEndRec of afHist is filled, with MACD minus its signal line.
             ReDim afBase(nEndRec)
@@ -300,10 +300,11 @@ Public Class CSystemTSFTR
     End Sub
 
     ''' <summary>
-    ''' Returns the index of the first value above 0 and below 1E+20. If there is none, it
-    ''' returns the last index; for an empty array it returns -1.
+    ''' Returns the index of the first value above 0 and below 1E+20 (with bSigned, the first
+    ''' nonzero value of either sign whose size is below 1E+20). If there is none, it returns the
+    ''' last index; for an empty array it returns -1.
     ''' </summary>
-    Private Function GetStartIndex(ByVal afData() As Single) As Integer
+    Private Function GetStartIndex(ByVal afData() As Single, Optional ByVal bSigned As Boolean = False) As Integer
 
         Dim lIndex As Integer
         Dim lMax As Integer
@@ -312,9 +313,9 @@ Public Class CSystemTSFTR
 
         'find first valid-positive value
         For lIndex = 0 To lMax
-            ' Zero, negative and very large values all count as not yet valid, so a series
-            ' starting below zero begins at its first positive value.
-            If afData(lIndex) > 0 And afData(lIndex) < 1.0E+20 Then
+            ' Zero, very large and (without bSigned) negative values count as not yet valid, so
+            ' an unsigned series starting below zero begins at its first positive value.
+            If (afData(lIndex) > 0 OrElse (bSigned AndAlso afData(lIndex) < 0)) And Math.Abs(afData(lIndex)) < 1.0E+20 Then
                 Exit For
             End If
         Next lIndex
@@ -322,27 +323,5 @@ Public Class CSystemTSFTR
         If lIndex > afData.Length - 1 Then lIndex = afData.Length - 1
 
         GetStartIndex = lIndex
-    End Function
-
-    ''' <summary>
-    ''' Returns the index of the first nonzero value whose size is below 1E+20, of either sign.
-    ''' If there is none, it returns the last index; for an empty array it returns -1.
-    ''' </summary>
-    Private Function GetSignedStartIndex(ByVal afData() As Single) As Integer
-
-        Dim lIndex As Integer
-        Dim lMax As Integer
-
-        lMax = afData.Length - 1
-
-        For lIndex = 0 To lMax
-            If afData(lIndex) <> 0 And Math.Abs(afData(lIndex)) < 1.0E+20 Then
-                Exit For
-            End If
-        Next lIndex
-
-        If lIndex > lMax Then lIndex = lMax
-
-        GetSignedStartIndex = lIndex
     End Function
 End Class
