@@ -110,12 +110,20 @@ Partial Public Class CDP
         Return True
     End Function
 
-    Private Function CalculateGeneric(ByVal nMaxNumBars As Integer, ByRef nNumBars As Integer, ByRef afOpen() As Single, ByRef afHigh() As Single, ByRef afLow() As Single, ByRef afClose() As Single, ByRef afVolume() As Single, ByRef afOpenInt() As Single, ByRef adDate() As Date, ByRef adCloseDate() As Date, ByRef anTBO() As Integer) As Boolean
+    ''' <summary>
+    ''' A scratch series with this one's symbol and period, sized for nInitialSize bars.
+    ''' </summary>
+    Private Function NewWorkDP(ByVal nInitialSize As Integer) As CDP
         Dim oDP As New CDP()
         oDP.InitializeInternal(msSymbol, msCountry, msExchange, mnSymbolType, mdTickSize, moPeriod, moTradePeriodPC, moDPMgr, moCOTCmdtyData, moSeasonalityData, False)
+        oDP.InitialSize = nInitialSize
+        Return oDP
+    End Function
+
+    Private Function CalculateGeneric(ByVal nMaxNumBars As Integer, ByRef nNumBars As Integer, ByRef afOpen() As Single, ByRef afHigh() As Single, ByRef afLow() As Single, ByRef afClose() As Single, ByRef afVolume() As Single, ByRef afOpenInt() As Single, ByRef adDate() As Date, ByRef adCloseDate() As Date, ByRef anTBO() As Integer) As Boolean
         ' Room for the stored records plus the larger of the input count and the requested
         ' maximum.
-        oDP.InitialSize = mlNumRec + Math.Max(nNumBars, nMaxNumBars)
+        Dim oDP As CDP = NewWorkDP(mlNumRec + Math.Max(nNumBars, nMaxNumBars))
         Dim nStartRec As Integer
         Dim nEndRec As Integer
 
@@ -131,9 +139,7 @@ Partial Public Class CDP
                 End If
             Next
             oDP.Dispose()
-            oDP = New CDP()
-            oDP.InitializeInternal(msSymbol, msCountry, msExchange, mnSymbolType, mdTickSize, moPeriod, moTradePeriodPC, moDPMgr, moCOTCmdtyData, moSeasonalityData, False)
-            oDP.InitialSize = mlNumRec + Math.Max(nNumBars, nMaxNumBars)
+            oDP = NewWorkDP(mlNumRec + Math.Max(nNumBars, nMaxNumBars))
         End If
 
         ' When bars already exist, the last stored bar seeds the new series so ticks continue from
@@ -184,9 +190,7 @@ Partial Public Class CDP
     ''' stored bars.
     ''' </summary>
     Private Function CalculateHeikinAshi(ByVal nMaxNumBars As Integer, ByRef nNumBars As Integer, ByRef afOpen() As Single, ByRef afHigh() As Single, ByRef afLow() As Single, ByRef afClose() As Single, ByRef afVolume() As Single, ByRef afOpenInt() As Single, ByRef adDate() As Date, ByRef adCloseDate() As Date, ByRef anTBO() As Integer) As Boolean
-        Dim oDP As New CDP()
-        oDP.InitializeInternal(msSymbol, msCountry, msExchange, mnSymbolType, mdTickSize, moPeriod, moTradePeriodPC, moDPMgr, moCOTCmdtyData, moSeasonalityData, False)
-        oDP.InitialSize = nNumBars
+        Dim oDP As CDP = NewWorkDP(nNumBars)
         Dim nStartRec As Integer
         Dim nEndRec As Integer = nNumBars - 1
 
@@ -211,9 +215,7 @@ Partial Public Class CDP
     End Function
 
     Private Function CalculateGenericEx(ByVal nMaxNumBars As Integer, ByRef nNumBars As Integer, ByRef afOpen() As Single, ByRef afHigh() As Single, ByRef afLow() As Single, ByRef afClose() As Single, ByRef afVolume() As Single, ByRef afOpenInt() As Single, ByRef adDate() As Date, ByRef adCloseDate() As Date, ByRef anTBO() As Integer) As Boolean
-        Dim oDP As New CDP()
-        oDP.InitializeInternal(msSymbol, msCountry, msExchange, mnSymbolType, mdTickSize, moPeriod, moTradePeriodPC, moDPMgr, moCOTCmdtyData, moSeasonalityData, False)
-        oDP.InitialSize = mlNumRec + Math.Max(nNumBars, nMaxNumBars)
+        Dim oDP As CDP = NewWorkDP(mlNumRec + Math.Max(nNumBars, nMaxNumBars))
         Dim nStartRec As Integer
         Dim nEndRec As Integer
         Dim nMS As Integer
@@ -244,9 +246,7 @@ Partial Public Class CDP
                 End If
             Next
             oDP.Dispose()
-            oDP = New CDP()
-            oDP.InitializeInternal(msSymbol, msCountry, msExchange, mnSymbolType, mdTickSize, moPeriod, moTradePeriodPC, moDPMgr, moCOTCmdtyData, moSeasonalityData, False)
-            oDP.InitialSize = mlNumRec + Math.Max(nNumBars, nMaxNumBars)
+            oDP = NewWorkDP(mlNumRec + Math.Max(nNumBars, nMaxNumBars))
         End If
 
         If mlNumRec > 0 Then
