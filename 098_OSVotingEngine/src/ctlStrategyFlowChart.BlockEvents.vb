@@ -65,6 +65,7 @@ Partial Public Class ctlStrategyFlowChart
     Public Sub BlockPaste()
 
         Dim sStackTrace As String = String.Empty
+        Dim bBusy As Boolean = False
         Try
 
             Dim ostm As MemoryStream
@@ -81,6 +82,7 @@ Partial Public Class ctlStrategyFlowChart
             vbData = Clipboard.GetDataObject
             If Not vbData.GetDataPresent("System.Byte[]") Then Exit Sub
             goMouse.Busy()
+            bBusy = True
 
             'Deserialize block
             ob = vbData.GetData("System.Byte[]")
@@ -108,11 +110,14 @@ Partial Public Class ctlStrategyFlowChart
 
             End If
 
-            goMouse.Done()
-            goProcess.ProcessMajor = ""
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sStackTrace)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & _
                "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStackTrace, False)
+        Finally
+            If bBusy Then
+                goMouse.Done()
+                goProcess.ProcessMajor = ""
+            End If
         End Try
 
     End Sub
