@@ -176,6 +176,7 @@ Partial Public Class ctlStrategyFlowChart
                 OrElse TypeOf oTree.moBlock Is CBlockNSP41 _
                 Then
                 oBlock.chkType.Enabled = False
+                oBlock.Checked = False
                 oTree.moBlock.BlockChecked = False  'Disabled blocks are unchecked
             End If
 
@@ -246,6 +247,17 @@ Partial Public Class ctlStrategyFlowChart
                     End If
                 Next
             End With
+
+            ' The sizing pass only measures, so its block and fonts are released here.
+            If bDetermineSize Then
+                oBlock.Dispose()
+                If mdelAddBlock IsNot Nothing Then
+                    oBlock.chkType.Font.Dispose()
+                Else
+                    oBlock.lblType.Font.Dispose()
+                End If
+                oBlock.lblDescription.Font.Dispose()
+            End If
 
         End If
     End Sub
@@ -377,7 +389,9 @@ Partial Public Class ctlStrategyFlowChart
         End If
 
         oGraphics.DrawPolygon(oPen, oPoints)
-        oGraphics.FillPolygon(New SolidBrush(Color.Black), oPoints)
+        Using oBrush As New SolidBrush(Color.Black)
+            oGraphics.FillPolygon(oBrush, oPoints)
+        End Using
 
 
     End Sub
