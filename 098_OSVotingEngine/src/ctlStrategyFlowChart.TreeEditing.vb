@@ -358,8 +358,12 @@ Partial Public Class ctlStrategyFlowChart
                 Return True
             End If
         ElseIf Not oOldParent Is Nothing And bHorizontal = True Then
-            ' The old parent's whole child array is replaced by an empty one here.
-            oOldParent.maoTree = New CVotingTree() {}
+            ' The moved block is taken out of the old parent's child array.
+            If oOldParent.maoTree.Length > 1 Then
+                CleanUpTopParent(oTreeToMove, oOldParent)
+            Else
+                oOldParent.maoTree = New CVotingTree() {}
+            End If
             Return True
         Else
             ' bHorizontal is False only when MoveTree found a holding parent, so oOldParent is set
@@ -370,6 +374,8 @@ Partial Public Class ctlStrategyFlowChart
                 Else
                     If Not oOldChild Is Nothing Then
                         oOldParent.maoTree(0) = oOldChild
+                    Else
+                        oOldParent.maoTree = New CVotingTree() {}
                     End If
                 End If
                 Return True
