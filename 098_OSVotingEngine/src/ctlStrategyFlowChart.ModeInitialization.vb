@@ -640,6 +640,9 @@ Partial Public Class ctlStrategyFlowChart
             oBlockLabel.Font = New Font(Me.Font, FontStyle.Regular)
             oBlockLabel.BackColor = Me.BackColor
         End If
+        RemoveHandler oBlockLabel.MouseDown, AddressOf LabelMouseDown
+        RemoveHandler oBlockLabel.MouseMove, AddressOf LabelMouseMove
+        RemoveHandler oBlockLabel.MouseUp, AddressOf LabelMouseUp
         AddHandler oBlockLabel.MouseDown, AddressOf LabelMouseDown
         AddHandler oBlockLabel.MouseMove, AddressOf LabelMouseMove
         AddHandler oBlockLabel.MouseUp, AddressOf LabelMouseUp
