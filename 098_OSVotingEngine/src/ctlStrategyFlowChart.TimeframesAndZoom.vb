@@ -51,6 +51,7 @@ Partial Public Class ctlStrategyFlowChart
                     RemoveHandler oBlk.MouseMove, AddressOf BlockMouseMove
 
                     RemoveHandler oBlk.DeleteBlock, AddressOf DeleteBlock
+                    oBlk.Dispose()
 
                 Else
                     nControl = nControl + 1
@@ -292,7 +293,7 @@ Partial Public Class ctlStrategyFlowChart
                         sMessage = "The first block of all branches needs to be "
                         ' The message lists only the starting blocks the user is authorized for.
                         ' Systems is always named.
-                        If Not (bNNScoreAvailable Or bGASignalsAvailable Or bNSPAvailable) Then
+                        If Not (bNNScoreAvailable Or bGASignalsAvailable Or bConsensusAvailable Or bNSPAvailable) Then
                             sMessage = sMessage & "a Systems block"
                         Else
                             sMessage = sMessage & "one of the following blocks: Systems"
