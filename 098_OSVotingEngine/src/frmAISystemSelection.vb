@@ -97,10 +97,12 @@ Friend Class frmAISystemSelection
                             End If
                         Next iPosition
                     End If
+                Else
+                    bInvalidRange = Not IsNumeric(sFields.Trim())
                 End If
             Else
                 ' Without ranges, the text is checked against the Value column type.
-                bInvalidRange = Not (OSUtility.CGrid.ValidateGridData(e, mdtParameters.Columns.Item(lsField).DataType, sFields))
+                bInvalidRange = Not (OSUtility.CGrid.ValidateGridData(e, mdtParameters.Columns.Item(lsField).DataType, sFields)) OrElse Not IsNumeric(sFields.Trim())
             End If
 
             If bInvalidRange Then
@@ -246,7 +248,7 @@ Friend Class frmAISystemSelection
         Dim sRange() As String
         Dim aLastMin(), aLastMax(), aSlideValue(), aStartValue() As Single
         Dim abIsRange() As Boolean
-        Dim sLastValue As Single
+        Dim sLastValue As Decimal
         Dim iTotLoop As Integer
         Dim iLoop As Integer
         Dim aoSys() As CSystemBase
@@ -311,7 +313,7 @@ Friend Class frmAISystemSelection
             ReDim aoSystems(0)
             aoSystems(0) = oTempSys
             Do
-                For iParameter = 0 To aoSystems(iMem).NumParameters - 1
+                For iParameter = 0 To oTempSys.NumParameters - 1
                     iRangeItem = 0
                     If abIsRange(iParameter) Then 'create a range of values
                         ' Each pass expands one range parameter across every member built so far.
@@ -321,7 +323,7 @@ Friend Class frmAISystemSelection
                         For iMem = 0 To aoSystems.Length - 1 'multiply the existing array of system objects
 
                             ' Each member's run starts again at the minimum.
-                            sLastValue = aStartValue(iParameter)
+                            sLastValue = CDec(aStartValue(iParameter))
 
                             'create the needed number of system (member) objects
                             Do
@@ -354,7 +356,7 @@ Friend Class frmAISystemSelection
                                 ' The loop tests after adding, so the max is included and a range
                                 ' always yields at least one value. For example, 0:1:0.25 gives 0,
                                 ' 0.25, 0.5, 0.75 and 1.
-                                sLastValue = sLastValue + aSlideValue(iParameter)
+                                sLastValue = sLastValue + CDec(aSlideValue(iParameter))
                             Loop Until sLastValue > aLastMax(iParameter)
                         Next iMem
 
@@ -398,8 +400,8 @@ Friend Class frmAISystemSelection
                 bReturn = True
             End If
         Else
-            ' Empty tolerance text passes validation.
-            bReturn = True
+            ' Empty tolerance text fails validation.
+            MsgBox(TL("The tolerance value needs to be a non-negative numeric value!"), MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly)
         End If
 
         Return bReturn
