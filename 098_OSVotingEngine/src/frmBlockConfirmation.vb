@@ -102,6 +102,8 @@ Friend Class frmBlockConfirmation
             'If this is the readonly version, then if the ok button is clicked... just close the dialog.
             If mbBlockReadOnly Then
                 Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
+                Me.Close()
+                Exit Sub
             End If
 
             'Ensure it passes input validation.
