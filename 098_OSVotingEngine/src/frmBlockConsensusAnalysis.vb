@@ -279,7 +279,7 @@ Friend Class frmBlockConsensusAnalysis
         Dim anInputList() As Integer
         Dim i As Integer
         Dim sSQL As String
-        Dim oConn As OSUtility.CADOConnection
+        Dim oConn As OSUtility.CADOConnection = Nothing
         Dim nIDDest As Integer
         Dim sLongMatrixTableName As String
         Dim sLongColumnTableName As String
@@ -328,6 +328,7 @@ Friend Class frmBlockConsensusAnalysis
                 Call RemoveInputList(anInputList)
                 oConn.Close()
                 oConn.Dispose()
+                oConn = Nothing
                 Exit Sub
             End If
 
@@ -336,7 +337,7 @@ Friend Class frmBlockConsensusAnalysis
 
             nInput = anInputList(0)
 
-            If MsgBox(TL("You are about to remove the variable " & nInput & " and edit the %1 Matrix." & vbCrLf & "Do you want to proceed?", CStr(IIf(mbShowLong, "Long", "Short"))), MsgBoxStyle.YesNo Or MsgBoxStyle.Critical Or MsgBoxStyle.Question, TL("Post-Training Analysis")) = MsgBoxResult.Yes Then
+            If MsgBox(TL("You are about to remove the variable " & nInput & " and edit the %1 Matrix." & vbCrLf & "Do you want to proceed?", CStr(IIf(mbShowLong, "Long", "Short"))), MsgBoxStyle.YesNo Or MsgBoxStyle.Question, TL("Post-Training Analysis")) = MsgBoxResult.Yes Then
 
                 bDataLong = oConn.TableExists(sLongDataTableName)
                 bExists = oConn.TableExists(sLongMatrixTableName)
@@ -355,8 +356,10 @@ Friend Class frmBlockConsensusAnalysis
                     End If
                     If mbShowLong Then
                         mbLong = False
+                        mbLongMatrix = False
                     Else
                         mbShort = False
+                        mbShortMatrix = False
                     End If
 
 
@@ -420,6 +423,7 @@ Friend Class frmBlockConsensusAnalysis
                 ' rather than this connection.
                 oConn.Close()
                 oConn.Dispose()
+                oConn = Nothing
 
                 'reorder (matrix sort by input)
                 If nMatrixInputs > 1 And bExists Then
@@ -440,11 +444,17 @@ Friend Class frmBlockConsensusAnalysis
             Else
                 oConn.Close()
                 oConn.Dispose()
+                oConn = Nothing
             End If
 
 
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), procName)
             EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & procName, True)
+        Finally
+            If oConn IsNot Nothing Then
+                oConn.Close()
+                oConn.Dispose()
+            End If
         End Try
     End Sub
 
