@@ -93,7 +93,11 @@ Friend Class frmBlockConsensusProbe
             lblActual.Text = TL("Actual Value: " & Math.Round(fActualValue, 5))
             ' This is the relative gap between the actual and the predicted score. For example,
             ' with nScore 50 and nActualScore 60, it gives |10 / 50 * 100| = 20 %.
-            lblError.Text = TL("Score Error: " & Math.Round(Math.Abs((nActualScore - nScore) / nScore * 100), 2) & " %")
+            If nScore = 0 Then
+                lblError.Text = TL("Score Error: Not Available")
+            Else
+                lblError.Text = TL("Score Error: " & Math.Round(Math.Abs((nActualScore - nScore) / nScore * 100), 2) & " %")
+            End If
             lblActualScore.Text = TL("Actual Score: " & nActualScore)
         End If
 
@@ -208,11 +212,11 @@ Friend Class frmBlockConsensusProbe
                 ' is neither long-only nor short-only is kept for both decisions.
                 fActualInput = moProbe.AIResults(nScoreIndex).Value
                 nResult = 0
-                ' NaN and the two Single extremes leave nResult at 0. CInt rounds half to even, so
-                ' 2.5 becomes 2 and 3.5 becomes 4.
+                ' NaN and values outside the Integer range leave nResult at 0. CInt rounds half to
+                ' even, so 2.5 becomes 2 and 3.5 becomes 4.
                 If Not Single.IsNaN(fActualInput) AndAlso _
-                   fActualInput > Single.MinValue AndAlso _
-                   fActualInput < Single.MaxValue Then
+                   fActualInput > CSng(Integer.MinValue) AndAlso _
+                   fActualInput < CSng(Integer.MaxValue) Then
 
                     ' Value valid
                     nResult = CInt(fActualInput)
