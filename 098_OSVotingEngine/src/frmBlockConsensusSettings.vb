@@ -107,13 +107,13 @@ Friend Class frmBlockConsensusSettings
                     sMessage &= TL(" trained matrices,")
                 End If
                 If mbStatsExist And bNeedMining Then
-                    If Not (mbSamplesExist And mbNeedNewSamples) Then
+                    If mbMatrixExist And mbDirty And Not (mbSamplesExist And mbNeedNewSamples) Then
                         sMessage &= " and"
                     End If
                     sMessage &= TL(" data mining statistics,")
                 End If
                 If mbSamplesExist And mbNeedNewSamples Then
-                    If mbMatrixExist And mbDirty Or mbSamplesExist And mbNeedNewSamples Then
+                    If mbMatrixExist And mbDirty Or mbStatsExist And bNeedMining Then
                         sMessage &= " and"
                     End If
                     sMessage &= TL(" data samples,")
