@@ -427,6 +427,7 @@ Partial Friend Class frmBlockFilter
             'set up the Formula Builder before opening it
             InitializeFormulaBuilder(ofrm, True)
             ofrm.ShowDialog()
+            ofrm.Dispose()
             ofrm = Nothing
 
         Catch ex As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeErrorMessage)
@@ -450,6 +451,7 @@ Partial Friend Class frmBlockFilter
 
             InitializeFormulaBuilder(ofrm, False)
             ofrm.ShowDialog()
+            ofrm.Dispose()
             ofrm = Nothing
 
         Catch ex As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeErrorMessage)
