@@ -130,9 +130,11 @@ Public Class frmBlockFulgentAI
                 ' just the visible ones.
                 For Each rowData In mdtExperts.Rows
                     sProfileExpert = CStr(rowData("Profile")) & "_" & CStr(rowData("Experts"))
-                    ' Only keys already in the list are updated. No key is ever added here.
+                    ' Keys already in the list are updated, and missing keys are added.
                     If listEnabledExperts.ContainsKey(sProfileExpert) Then
                         listEnabledExperts(sProfileExpert) = rowData("Enabled")
+                    Else
+                        listEnabledExperts.Add(sProfileExpert, rowData("Enabled"))
                     End If
                 Next
             Next
