@@ -145,8 +145,8 @@ Partial Friend Class frmBlockGASignals
         Dim sMethodName As String = String.Empty
 
         Try
-            ' The dirty flag is set here only when the strategy-finder callback is set.
-            If mdelAddParam Is Nothing Then
+            ' The dirty flag is set here only when no strategy-finder callback is set.
+            If Not mdelAddParam Is Nothing Then
                 Return
             End If
 
