@@ -192,6 +192,7 @@ Partial Friend Class frmBlockGASignals
         txtAPR.KeyDown, _
         txtReInitialize.KeyDown, _
         txtMinGenes.KeyDown, _
+        txtMaxGenes.KeyDown, _
         txtMinProfit.KeyDown, _
         txtBarsPriorTo.KeyDown, _
         txtUniqueness.KeyDown, _
@@ -243,15 +244,16 @@ Partial Friend Class frmBlockGASignals
 
             ' The delegate is passed on so the validation dialog can run in the same read-only or
             ' edit mode as this one.
-            Dim frmGAInternalValid As New frmBlockGAInternaValidation
-            frmGAInternalValid.Initialize(mnDataSetValidationMethod, mnNumValidationDataSets, _
-                                          mnValidationTrainNumBars, mnValidateNumBars, mdelAddParam)
-            ' The values are copied back only on OK. Cancelling leaves the four validation fields
-            ' exactly as they were.
-            If frmGAInternalValid.ShowDialog = Windows.Forms.DialogResult.OK Then
-                frmGAInternalValid.GetValues(mnDataSetValidationMethod, mnNumValidationDataSets, _
-                                          mnValidationTrainNumBars, mnValidateNumBars)
-            End If
+            Using frmGAInternalValid As New frmBlockGAInternaValidation
+                frmGAInternalValid.Initialize(mnDataSetValidationMethod, mnNumValidationDataSets, _
+                                              mnValidationTrainNumBars, mnValidateNumBars, mdelAddParam)
+                ' The values are copied back only on OK. Cancelling leaves the four validation fields
+                ' exactly as they were.
+                If frmGAInternalValid.ShowDialog = Windows.Forms.DialogResult.OK Then
+                    frmGAInternalValid.GetValues(mnDataSetValidationMethod, mnNumValidationDataSets, _
+                                              mnValidationTrainNumBars, mnValidateNumBars)
+                End If
+            End Using
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strSource)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strSource, True)
         End Try
@@ -262,13 +264,14 @@ Partial Friend Class frmBlockGASignals
         Try
             ' Like the validation dialog, this gets the current flags plus the delegate, and the
             ' flags are only overwritten on OK.
-            Dim frmGATune As New frmBlockGATuning
-            frmGATune.Initialize(mbTuning_TunePPT, mbTuning_TuneHR, mbTuning_TuneEC, mbTuning_TuneAPR, _
-                                mbTuning_TuneUniqueness, mbTuning_TuneHits, mdelAddParam)
-            If frmGATune.ShowDialog = Windows.Forms.DialogResult.OK Then
-                frmGATune.GetValues(mbTuning_TunePPT, mbTuning_TuneHR, mbTuning_TuneEC, mbTuning_TuneAPR, _
-                     mbTuning_TuneUniqueness, mbTuning_TuneHits)
-            End If
+            Using frmGATune As New frmBlockGATuning
+                frmGATune.Initialize(mbTuning_TunePPT, mbTuning_TuneHR, mbTuning_TuneEC, mbTuning_TuneAPR, _
+                                    mbTuning_TuneUniqueness, mbTuning_TuneHits, mdelAddParam)
+                If frmGATune.ShowDialog = Windows.Forms.DialogResult.OK Then
+                    frmGATune.GetValues(mbTuning_TunePPT, mbTuning_TuneHR, mbTuning_TuneEC, mbTuning_TuneAPR, _
+                         mbTuning_TuneUniqueness, mbTuning_TuneHits)
+                End If
+            End Using
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strSource)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strSource, True)
         End Try
@@ -297,7 +300,9 @@ Partial Friend Class frmBlockGASignals
         msVBABaseName = sVBABaseName
         ' The last-date box is shown only when the registry ProductName begins with "Windows 10".
         ' The test is a plain prefix match on that string.
-        mbWindows10 = CStr(Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows NT\CurrentVersion").GetValue("ProductName")).StartsWith("Windows 10")
+        Using rkVersion As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows NT\CurrentVersion")
+            mbWindows10 = CStr(rkVersion.GetValue("ProductName")).StartsWith("Windows 10")
+        End Using
         txtLastDate.Visible = mbWindows10
         ' The list is cleared first so calling Initialize again does not duplicate entries. The
         ' steps are always added from Daily to Yearly, giving each a fixed position.
