@@ -17,6 +17,8 @@ Partial Friend Class frmBlockGASignalsProbe
     Dim msSymbol As String
     Dim msGroup As String
     Dim manDisabledGenes() As Integer
+    ' Maps each grid row to its position in AIResults.
+    Dim mdicGeneRows As New System.Collections.Generic.Dictionary(Of DataRow, Integer)
 
     Public Sub New(ByVal colGenes As Collection, ByVal oProbe As OSUtility.CAIProbe, ByVal nFitnessType As OSGeneticAlgorithmSolver.CGeneticAlgorithm.enuFitnessType, ByVal sPath As String, ByVal sUniqueID As String, ByVal oStopNBar As CStopBase, ByVal oStopNPP As CStopBase, ByVal anSigTypes() As Integer, ByVal sSymbol As String, ByVal sGroup As String, ByVal anDisabled() As Integer)
         ' This call is required by the Windows Form Designer.
@@ -310,6 +312,7 @@ Partial Friend Class frmBlockGASignalsProbe
                     drv("Bin Req") = sReq
 
                     drv.EndEdit()
+                    mdicGeneRows(drv.Row) = nGeneRow
                 End If
                 ' nGeneRow counts only the genes that pass the direction filter. AIResults and
                 ' RuleReqBin are indexed by that filtered position, not by the collection index.
@@ -440,6 +443,10 @@ Partial Friend Class frmBlockGASignalsProbe
         End Try
     End Sub
 
+    Private Function GeneRowIndex(ByVal nBookmark As Integer) As Integer
+        Return mdicGeneRows(mdvGenes.Item(nBookmark).Row)
+    End Function
+
     Private Sub mnuGeneRanges_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuGeneRanges.Click
         Const sPROCEDURE As String = "mnuGeneRanges_Click"
 
@@ -447,9 +454,11 @@ Partial Friend Class frmBlockGASignalsProbe
 
         Try
             Dim ofrmBins As frmBlockGASignalsProbeBins
-            ' The grid bookmark is used as the index into AIResults.
-            ofrmBins = New frmBlockGASignalsProbeBins(moProbe.AIResults(tdbChromosome.Bookmark).SystemBased, moProbe.AIResults(tdbChromosome.Bookmark).BoolOperator, moProbe.AIResults(tdbChromosome.Bookmark).Bins)
+            ' The grid bookmark is mapped to its index into AIResults.
+            Dim nIndex As Integer = GeneRowIndex(tdbChromosome.Bookmark)
+            ofrmBins = New frmBlockGASignalsProbeBins(moProbe.AIResults(nIndex).SystemBased, moProbe.AIResults(nIndex).BoolOperator, moProbe.AIResults(nIndex).Bins)
             ofrmBins.ShowDialog()
+            ofrmBins.Dispose()
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sTrace)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sTrace, True)
         End Try
@@ -470,8 +479,10 @@ Partial Friend Class frmBlockGASignalsProbe
                 tdbChromosome.SelectedRows.Clear()
                 tdbChromosome.SelectedRows.Add(tdbChromosome.RowContaining(oCurPos.Y))
                 tdbChromosome.Bookmark = tdbChromosome.RowContaining(oCurPos.Y)
-                ofrmBins = New frmBlockGASignalsProbeBins(moProbe.AIResults(tdbChromosome.Bookmark).SystemBased, moProbe.AIResults(tdbChromosome.Bookmark).BoolOperator, moProbe.AIResults(tdbChromosome.Bookmark).Bins)
+                Dim nIndex As Integer = GeneRowIndex(tdbChromosome.Bookmark)
+                ofrmBins = New frmBlockGASignalsProbeBins(moProbe.AIResults(nIndex).SystemBased, moProbe.AIResults(nIndex).BoolOperator, moProbe.AIResults(nIndex).Bins)
                 ofrmBins.ShowDialog()
+                ofrmBins.Dispose()
             End If
         Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sTrace)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sTrace, True)
