@@ -729,8 +729,8 @@ Friend Class frmBlockScore
 
                     End If
 
-                    ' Falls back to the last listed date when no item is selected.
-                    If lstDate.SelectedItem Is Nothing AndAlso lstDate.Items.Count > 0 Then mdDate = CType(lstDate.Items(lstDate.Items.Count - 1), Date)
+                    ' Falls back to the last listed date when the saved date is not in the list.
+                    If Not lstDate.Items.Contains(mdDate.ToString) AndAlso lstDate.Items.Count > 0 Then mdDate = CType(lstDate.Items(lstDate.Items.Count - 1), Date)
 
                     ' Selection is by exact string. A date that matches no listed string leaves
                     ' nothing selected, which keeps Analyze disabled for dynamic networks.
@@ -950,6 +950,9 @@ Friend Class frmBlockScore
                 End If
 
             End If
+        Else
+            MsgBox(TL("The long filter cutoff value needs to be a numeric value!"), MsgBoxStyle.Exclamation)
+            Exit Function
         End If
 
         If Len(Trim(txtIgnore.Text)) > 0 Then
