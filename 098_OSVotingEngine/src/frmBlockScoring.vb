@@ -267,18 +267,19 @@ Friend Class frmBlockScoring
                 Exit Sub
             End If
 
-            Dim oConn As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & msPath)
-            oConn.Open()
+            Using oConn As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & msPath)
+                oConn.Open()
 
-            ' Each table name is the unique ID plus a suffix, for example "B1_Grid-L" copied to
-            ' "B1_Grid-S". Existing short tables are left as they are.
-            CopyTable(oConn, msUniqueID & "_Winputhidden-L", msUniqueID & "_Winputhidden-S")
-            CopyTable(oConn, msUniqueID & "_Whiddenhidden-L", msUniqueID & "_Whiddenhidden-S")
-            CopyTable(oConn, msUniqueID & "_Whiddenoutput-L", msUniqueID & "_Whiddenoutput-S")
-            CopyTable(oConn, msUniqueID & "_Grid-L", msUniqueID & "_Grid-S")
-            CopyTable(oConn, msUniqueID & "_Certainty-L", msUniqueID & "_Certainty-S")
+                ' Each table name is the unique ID plus a suffix, for example "B1_Grid-L" copied to
+                ' "B1_Grid-S". Existing short tables are left as they are.
+                CopyTable(oConn, msUniqueID & "_Winputhidden-L", msUniqueID & "_Winputhidden-S")
+                CopyTable(oConn, msUniqueID & "_Whiddenhidden-L", msUniqueID & "_Whiddenhidden-S")
+                CopyTable(oConn, msUniqueID & "_Whiddenoutput-L", msUniqueID & "_Whiddenoutput-S")
+                CopyTable(oConn, msUniqueID & "_Grid-L", msUniqueID & "_Grid-S")
+                CopyTable(oConn, msUniqueID & "_Certainty-L", msUniqueID & "_Certainty-S")
 
-            oConn.Close()
+                oConn.Close()
+            End Using
 
             Exit Sub
 
