@@ -92,7 +92,11 @@ Friend Class frmBlockScoringProbe
             lblActual.Text = TL("Actual Value: " & Math.Round(fActualValue, 5))
             ' Error is relative to the network's score, e.g. actual 60 against score 50 gives |10
             ' / 50 * 100| = 20 %.
-            lblError.Text = TL("Score Error: " & Math.Round(Math.Abs((nActualScore - nScore) / nScore * 100), 2) & " %")
+            If nScore = 0 Then
+                lblError.Text = TL("Score Error: Not Available")
+            Else
+                lblError.Text = TL("Score Error: " & Math.Round(Math.Abs((nActualScore - nScore) / nScore * 100), 2) & " %")
+            End If
             lblActualScore.Text = TL("Actual Score: " & nActualScore)
 
         End If
