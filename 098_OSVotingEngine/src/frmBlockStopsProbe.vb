@@ -248,7 +248,7 @@ Partial Friend Class frmBlockStopsProbe
         ' show as raw text.
         tdbStops.Splits(0).DisplayColumns(5).OwnerDraw = True
         tdbStops.Splits(0).FilterActive = True
-        tdbStops.Columns(0).FilterText = "True"
+        tdbStops.Columns(1).FilterText = "True"
 
     End Sub
     Private Sub SetupReEntry(ByVal oDP As EldeLin.COTDPBase, ByVal oSignals As EldeLin.CVotingSignalsBase, ByVal oPeriod As OSUtility.CPeriod, ByVal tReEntryExecution As OSVotingEngine.CBlockStops.TypeReEntryExecution, ByVal dtReEntryParameters As DataTable, ByVal nRec As Integer, ByVal nEntrySig As modSignals.enuSigSign, ByVal bExit As Boolean)
