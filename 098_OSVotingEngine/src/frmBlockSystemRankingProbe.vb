@@ -330,7 +330,7 @@ Friend Class frmBlockSystemRankingProbe
             Dim fPass As Boolean = False
             Dim sMessage As String = ""
 
-            If e.Column.Name = "Pass" Then
+            If e.Column.Name = EldeLin.modLocalize.TL("Pass") Then
                 e.Handled = True
 
                 'Set the passed variable
@@ -353,7 +353,7 @@ Friend Class frmBlockSystemRankingProbe
                     e.Handled = False
                 End If
 
-            ElseIf e.Column.Name = "Signal" Then
+            ElseIf e.Column.Name = EldeLin.modLocalize.TL("Signal") Then
                 e.Handled = True
                 ' The Signal column shows only the icon, never text.
                 fPass = True
@@ -367,7 +367,7 @@ Friend Class frmBlockSystemRankingProbe
                     e.Handled = False
                 End If
 
-            ElseIf e.Column.Name = "Rank" And msMaxNumSystems <> "" Then
+            ElseIf e.Column.Name = EldeLin.modLocalize.TL("Rank") And msMaxNumSystems <> "" Then
                 e.Handled = True
                 ' Strips the leading marker digit and the zeros, so "90005" is shown as "5" and
                 ' compared as 5. A rank equal to the maximum passes.
@@ -381,7 +381,7 @@ Friend Class frmBlockSystemRankingProbe
                     'Fail
                     oDrawImage = moXImage
                 End If
-            ElseIf e.Column.Name = "Hit Rate" And msReqHitRate <> "" Then
+            ElseIf e.Column.Name = EldeLin.modLocalize.TL("Hit Rate") And msReqHitRate <> "" Then
                 e.Handled = True
 
                 'Check to make sure the Hit Rate is above the user defined # 
@@ -392,7 +392,7 @@ Friend Class frmBlockSystemRankingProbe
                     'Fail
                     oDrawImage = moXImage
                 End If
-            ElseIf e.Column.Name = "Annual % Rate" And msReqAnnualRate <> "" Then
+            ElseIf e.Column.Name = EldeLin.modLocalize.TL("Annual % Rate") And msReqAnnualRate <> "" Then
                 e.Handled = True
 
                 'Check to make sure the Annual Rate is above the user defined # 
@@ -403,7 +403,7 @@ Friend Class frmBlockSystemRankingProbe
                     'Fail
                     oDrawImage = moXImage
                 End If
-            ElseIf e.Column.Name = "# Of Signals" And msMinNumSignals <> "" Then
+            ElseIf e.Column.Name = EldeLin.modLocalize.TL("# Of Signals") And msMinNumSignals <> "" Then
                 e.Handled = True
 
                 'Check to make sure the number of signals is above the user defined # 
