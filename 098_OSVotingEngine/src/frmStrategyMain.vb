@@ -272,6 +272,7 @@ Friend Class frmStrategyMain
             ' A fresh TypeAnalyzeSettings means the report starts from default analysis settings.
             frmReports.Initialize(msProfilePath, CtlStrategyFlowChart.ProfileName, asStrategies, oTfs, New EldeLin.TypeAnalyzeSettings())
             frmReports.ShowDialog()
+            frmReports.Dispose()
 
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeError)
 
