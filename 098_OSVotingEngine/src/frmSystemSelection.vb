@@ -62,6 +62,7 @@ Partial Friend Class frmSystemSelection
     Public Sub Initialize(ByVal dtExistingSystems As DataTable, ByVal bIncludePriceSystems As Boolean, ByVal sTitle As String, ByVal sDescriptionCaption As String, ByVal sDescriptionToolTip As String)
 
         mdtExistingSystems = dtExistingSystems
+        Me.Text = sTitle
 
         'caption and tooltip for the description
         lblDescription.Text = sDescriptionCaption
