@@ -239,7 +239,7 @@ Friend Class frmVotingAdvisor
                     End If
                     oControl.Height = oControl.Height * (1 + oControl.PreferredWidth \ oControl.Width)
                     Me.Controls.Add(oControl)
-                    nPrevControlHeight = oControl.Height
+                    If oControl.Height > nPrevControlHeight Then nPrevControlHeight = oControl.Height
 
 
                     ' Set Date for output
