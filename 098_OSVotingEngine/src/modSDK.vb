@@ -369,13 +369,16 @@ Public Module modSDK
                 If StrComp(Trim(oIndicator.Name), oIndicator.Name, CompareMethod.Text) <> 0 Then
                     'ERROR, indicator name cannot contain white space
                     EldeLin.modOTError.Log(EldeLin.modLocalize.TL("Indicator name cannot contain white space. Indicator '%1', defined in %2, is not valid!", oIndicator.Name, sProgIDs(nIndex)))
+                    oIndicator.Dispose()
                 ElseIf Err.Number = 0 Then
                     'ERROR, indicator name cannot be "Indicator"
                     If StrComp(oIndicator.Name, "Indicator", CompareMethod.Text) = 0 Or StrComp(oIndicator.Name, "Float", CompareMethod.Text) = 0 Then
                         EldeLin.modOTError.Log(EldeLin.modLocalize.TL("Indicator '%1', defined in %2, is not valid! 'Indicator', and 'Float' are reserved indicator names.", oIndicator.Name, sProgIDs(nIndex)))
+                        oIndicator.Dispose()
                     ElseIf gcolAllIndicators.Contains(oIndicator.Name) Then
                         'ERROR, indicator name cannot appear twice
                         EldeLin.modOTError.Log(EldeLin.modLocalize.TL("Indicator name is not unique! Indicator '%1' is defined in: %2 and in %3", oIndicator.Name, gcolAllIndicators(oIndicator.Name), sProgIDs(nIndex)))
+                        oIndicator.Dispose()
                     Else
                         gcolAllIndicators.Add(oIndicator.Name, sProgIDs(nIndex))
                         If Not gcolAllIndicatorsByShortName.ContainsKey(oIndicator.ShortName) Then
@@ -549,6 +552,7 @@ Public Module modSDK
                     'ERROR, stop name cannot appear twice
                     EldeLin.modOTError.Log(EldeLin.modLocalize.TL("Stop name is not unique! Stop '%1' is defined in: %2 and in %3", oStop.Name, gcolAllStops(oStop.Name), sProgIDs(nIndex)))
                     MsgBox(EldeLin.modLocalize.TL("Stop name is not unique! Stop '%1' is defined in:\n- %2 \n\tand in \n- %3", oStop.Name, gcolAllStops(oStop.Name), sProgIDs(nIndex)), MsgBoxStyle.Exclamation, "Duplicate Stop")
+                    oStop.Dispose()
                 Else
                     gcolAllStops.Add(oStop.Name, sProgIDs(nIndex))
                     gcolAllStopsPath.Add(sProgIDs(nIndex), sPath)
@@ -739,6 +743,7 @@ Public Module modSDK
         'Has to be put on the loading, or else the add code will throw an already registered error.
         Try
             Dim oIndicator As EldeLin.CIndicatorBase
+            Dim oRegistered As EldeLin.CPlottableBase = Nothing
             Dim sProgIDs() As String
             Dim nIndex As Int16
             Dim nLoop As Integer
@@ -747,8 +752,13 @@ Public Module modSDK
                 For nLoop = 0 To nIndex - 1
                     oIndicator = CVotingEngineLib.CreatePlottableObject(sPath, sProgIDs(nLoop))
                     gcolAllIndicators.Remove(oIndicator.Name)
+                    If gcolAllIndicatorsByShortName.ContainsKey(oIndicator.ShortName) AndAlso StrComp(CStr(gcolAllIndicatorsByShortName(oIndicator.ShortName)), sProgIDs(nLoop), CompareMethod.Text) = 0 Then
+                        gcolAllIndicatorsByShortName.Remove(oIndicator.ShortName)
+                    End If
                     gcolAllIndicatorsPath.Remove(sProgIDs(nLoop))
+                    If gcolAllIndicatorObjects.TryGetValue(oIndicator.Name, oRegistered) Then oRegistered.Dispose()
                     gcolAllIndicatorObjects.Remove(oIndicator.Name)
+                    oIndicator.Dispose()
                 Next
             End If
         Catch ex As Exception
@@ -814,6 +824,7 @@ Public Module modSDK
                     If gcolAllSystems.Contains(CType(oSystem, EldeLin.CPlottableBase).ShortName) Then
                         'ERROR, system name cannot appear twice
                         EldeLin.modOTError.Log(EldeLin.modLocalize.TL("System name is not unique! System '%1' is defined in: %2 and in %3", oSystem.ShortName, gcolAllSystems(oSystem.ShortName), sSystems(nIndex)))
+                        oSystem.Dispose()
                     Else
                         gcolAllSystems.Add(oSystem.ShortName, sSystems(nIndex))
                         gcolAllSystemsPath.Add(sSystems(nIndex), sPath)
