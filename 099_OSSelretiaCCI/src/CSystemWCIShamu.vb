@@ -70,16 +70,16 @@ Public Class CSystemWCIShamu
     '****************************************************************************************************************************************
     Overrides Sub CreatePlot(ByVal oDP As CNSDPBase, ByVal oSignals As CSignalsBase, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotBase)
         ' Inner Threshold, Reject Magnitude, Exit Magnitude and Origin Threshold are declared
-        ' as doubles but converted to whole numbers here, so fractions are lost. Argument
+        ' as doubles and passed as singles here, so fractions are kept. Argument
         ' order must track the RunSignals signature.
         RunSignals( _
             0, oDP.NumRec - 1, _
             CType(ParameterValue(0), Int32), _
-            CType(ParameterValue(1), Int32), _
-            CType(ParameterValue(2), Int32), _
-            CType(ParameterValue(3), Int32), _
+            CType(ParameterValue(1), Single), _
+            CType(ParameterValue(2), Single), _
+            CType(ParameterValue(3), Single), _
             CType(ParameterValue(4), Int32), _
-            CType(ParameterValue(5), Int32), _
+            CType(ParameterValue(5), Single), _
             oDP, _
             oSignals, _
             oIndicators, _
@@ -97,11 +97,11 @@ Public Class CSystemWCIShamu
         RunSignals( _
             nStartRec, nEndRec, _
             CType(ParameterValue(0), Int32), _
-            CType(ParameterValue(1), Int32), _
-            CType(ParameterValue(2), Int32), _
-            CType(ParameterValue(3), Int32), _
+            CType(ParameterValue(1), Single), _
+            CType(ParameterValue(2), Single), _
+            CType(ParameterValue(3), Single), _
             CType(ParameterValue(4), Int32), _
-            CType(ParameterValue(5), Int32), _
+            CType(ParameterValue(5), Single), _
             oDP, _
             oSignals, oIndicators, Nothing, False, _
             manLineColor, manLineStyle, manLineWidth _
