@@ -70,8 +70,8 @@ Public Class CStops_WCIZLCross
 		tExitInfo.bActive = True
 
 		' The CCI window starts 2 * nCCI_Length - 1 bars before entry, clamped at bar 0. With CCI
-		' Periods 14, entry 100 and nExitBar 150, it starts at bar 73 with a count of 79.
-		oIndicators.indCCI(Math.Max(0, lEntryRec - 2 * nCCI_Length + 1), tExitInfo.nExitBar - lEntryRec + 2 * nCCI_Length + 1, hi, lo, cl, nCCI_Length, cci)
+		' Periods 14, entry 100 and nExitBar 150, it starts at bar 73 with a count of 78.
+		oIndicators.indCCI(Math.Max(0, lEntryRec - 2 * nCCI_Length + 1), tExitInfo.nExitBar - lEntryRec + 2 * nCCI_Length, hi, lo, cl, nCCI_Length, cci)
 
 		If bLong Then
 			For i As Integer = nFirstBar To tExitInfo.nExitBar
