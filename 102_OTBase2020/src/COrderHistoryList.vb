@@ -30,6 +30,7 @@ Public Class COrderHistoryList
             ' Appends to the end, so insertion order is preserved and indexes reflect arrival
             ' order.
             mlistOrders.Add(oHistOrder)
+            Return mlistOrders.Count - 1
         Finally
             Me.moOrdersLock.ExitWriteLock()
         End Try
@@ -64,6 +65,7 @@ Public Class COrderHistoryList
         Finally
             Me.moOrdersLock.ExitReadLock()
         End Try
+        Return -1
     End Function
     Private Function GetOrderByNumber(ByVal sOrderNumber As String) As IOrder Implements IOrderHistoryList.GetOrderByNumber
 
