@@ -230,9 +230,11 @@ Public Class CPosition
                 If nComparison <> 0 Then GoTo CompareToExit
             End If
 
-            ' When only oObject holds a contract, nComparison stays 0 and the positions compare
-            ' equal. When only this position holds one, the result is -1.
+            ' When only oObject holds a contract, the result is 1. When only this position holds
+            ' one, the result is -1.
             If Not i.OptionContract Is Nothing AndAlso moOption Is Nothing Then ' 1st is Option, 2nd is stock
+                nComparison = 1
+                GoTo CompareToExit
             ElseIf Not moOption Is Nothing AndAlso i.OptionContract Is Nothing Then    ' 1st is stock, 2nd is Option
                 nComparison = -1
                 GoTo CompareToExit
