@@ -73,9 +73,9 @@ Public Class CPositionCollection
         Try
             ' IDs are matched with a text compare that ignores case, so "abc" and "ABC" count as
             ' the same position.
-            o = From IPositionManager As IPositionManager In mcolPositions.Values
-                Where StrComp(IPositionManager.ID, sID, CompareMethod.Text) = 0
-                Select IPositionManager
+            o = (From IPositionManager As IPositionManager In mcolPositions.Values
+                 Where StrComp(IPositionManager.ID, sID, CompareMethod.Text) = 0
+                 Select IPositionManager).ToList()
         Finally
             moPositionsLock.ExitReadLock()
 
@@ -263,9 +263,9 @@ Public Class CPositionCollection
 
             moPositionsLock.EnterReadLock()
             Try
-                t = From IPositionManager As IPositionManager In mcolPositions.Values
-                    Where StrComp(IPositionManager.ID, sID, CompareMethod.Text) = 0
-                    Select IPositionManager
+                t = (From IPositionManager As IPositionManager In mcolPositions.Values
+                     Where StrComp(IPositionManager.ID, sID, CompareMethod.Text) = 0
+                     Select IPositionManager).ToList()
             Finally
                 moPositionsLock.ExitReadLock()
             End Try
