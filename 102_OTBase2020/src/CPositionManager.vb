@@ -767,7 +767,7 @@ Public Class CPositionManager
             oSource = oObject
             
             'Compare properties. Ensures no stack overflow
-            lCompareResult = oSource.ID.CompareTo(msID)
+            lCompareResult = String.Compare(msID, oSource.ID)
             If lCompareResult <> 0 Then
                 CompareTo = lCompareResult
                 Exit Function
