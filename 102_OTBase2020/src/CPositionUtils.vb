@@ -26,6 +26,7 @@ Public Class CPositionUtils
             ' With no transactions nothing is updated, not even LastPrice.
             If oPosition.NumTransactions <= 0 Then Exit Sub
             
+            oPosition.RealizedPL = 0
             For lPosition = 0 To oPosition.NumTransactions - 1
                 ' Each transaction is treated as the entry for the next one. Its own quantity and
                 ' price are priced against the next transaction's price.
