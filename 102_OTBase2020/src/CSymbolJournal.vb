@@ -15,7 +15,7 @@ Public Class COrderNotification
     '******************************************************************************
     Private msAccountName As String = ""
     ''' <summary>
-    ''' The Symbol, Country and Exchange setters store Nothing as "", so CompareTo and the
+    ''' The AccountName, Symbol, Country and Exchange setters store Nothing as "", so CompareTo and the
     ''' collection key never meet a Nothing in those fields.
     ''' </summary>
     Private msSymbol As String = ""
@@ -56,31 +56,31 @@ Public Class COrderNotification
             ' Fields are tried in a fixed order: account, acknowledged, country, date, loss
             ' stop, profit stop, exchange, symbol, symbol type. The first non-zero result
             ' decides, so reordering these blocks changes how lists sort.
-            nComparison = oOrderNotification.AccountName.CompareTo(msAccountName)
+            nComparison = msAccountName.CompareTo(oOrderNotification.AccountName)
             If (nComparison <> 0) Then Return (nComparison)
 
-            nComparison = oOrderNotification.Acknowledged.CompareTo(mbAcknowledged)
+            nComparison = mbAcknowledged.CompareTo(oOrderNotification.Acknowledged)
             If (nComparison <> 0) Then Return (nComparison)
 
-            nComparison = oOrderNotification.Country.CompareTo(msCountry)
+            nComparison = msCountry.CompareTo(oOrderNotification.Country)
             If (nComparison <> 0) Then Return (nComparison)
 
-            nComparison = oOrderNotification.Date.CompareTo(mdDate)
+            nComparison = mdDate.CompareTo(oOrderNotification.Date)
             If (nComparison <> 0) Then Return (nComparison)
 
-            nComparison = oOrderNotification.LossStopLevel.CompareTo(mdLossStopLevel)
+            nComparison = mdLossStopLevel.CompareTo(oOrderNotification.LossStopLevel)
             If (nComparison <> 0) Then Return (nComparison)
 
-            nComparison = oOrderNotification.ProfitStopLevel.CompareTo(mdProfitStopLevel)
+            nComparison = mdProfitStopLevel.CompareTo(oOrderNotification.ProfitStopLevel)
             If (nComparison <> 0) Then Return (nComparison)
 
-            nComparison = oOrderNotification.Exchange.CompareTo(msExchange)
+            nComparison = msExchange.CompareTo(oOrderNotification.Exchange)
             If (nComparison <> 0) Then Return (nComparison)
 
-            nComparison = oOrderNotification.Symbol.CompareTo(msSymbol)
+            nComparison = msSymbol.CompareTo(oOrderNotification.Symbol)
             If (nComparison <> 0) Then Return (nComparison)
 
-            nComparison = oOrderNotification.SymbolType.CompareTo(mnSymbolType)
+            nComparison = mnSymbolType.CompareTo(oOrderNotification.SymbolType)
             If (nComparison <> 0) Then Return (nComparison)
 
             ' Reached only when every compared field matches, so the result here is 0.
@@ -102,7 +102,11 @@ Public Class COrderNotification
             IOrderNotification_AccountName = msAccountName
         End Get
         Set(ByVal sAccountName As String)
-            msAccountName = sAccountName
+            If (sAccountName IsNot Nothing) Then
+                msAccountName = sAccountName
+            Else
+                msAccountName = ""
+            End If
         End Set
     End Property
     Private Property IOrderNotification_Symbol() As String Implements IOrderNotification.Symbol
