@@ -17,10 +17,10 @@ Public Class CUpdateOptionableAsyncResult
     Private mbCompleted As Boolean
     Private mbCompletedSynchronous As Boolean
     ''' <summary>
-    ''' AutoResetEvent: each Set releases a single wait and then resets, so only one wait on
-    ''' AsyncWaitHandle returns per completion.
+    ''' ManualResetEvent: once Set it stays signalled, so every wait on AsyncWaitHandle
+    ''' returns after completion.
     ''' </summary>
-    Private moWaitHandle As Threading.AutoResetEvent
+    Private moWaitHandle As Threading.ManualResetEvent
     Private moException As Exception
 
     Public Sub New(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, _
@@ -32,7 +32,7 @@ Public Class CUpdateOptionableAsyncResult
         moCallback = oCallback
         moState = oState
         moSyncLock = New System.Threading.ReaderWriterLockSlim(Threading.LockRecursionPolicy.NoRecursion)
-        moWaitHandle = New System.Threading.AutoResetEvent(False)
+        moWaitHandle = New System.Threading.ManualResetEvent(False)
         mbCompleted = False
     End Sub
 
