@@ -27,6 +27,7 @@ Partial Public Class frmMsgBox
         Try
             If Not (goExistingErrorMsg Is Nothing) AndAlso String.Compare(goExistingErrorMsg.Text, sTitle, True) = 0 AndAlso _
                 String.Compare(goExistingErrorMsg.lblMessage.Text, sCaption, True) = 0 Then
+                MyBase.Dispose()
                 Exit Sub
             ElseIf (goExistingErrorMsg Is Nothing) Then
                 Me.Text = sTitle
