@@ -392,7 +392,7 @@ Public Module modOTError
     Catch e As Exception
       LogError(e, Err.Number, Err.Description, True)
     Finally
-      moLogFile.Close()
+      If moLogFile IsNot Nothing Then moLogFile.Close()
       If moLogLock.IsWriterLockHeld Then
         moLogLock.ReleaseWriterLock()
       End If
@@ -420,6 +420,7 @@ Public Module modOTError
     Dim sCallStack As String
     Dim sLogText As String
     Dim sCurrentThreadId As String
+    Dim bShowReport As Boolean
 
     sAssembly = ""
     sModule = ""
@@ -449,7 +450,7 @@ Public Module modOTError
                                  sCurrentThreadId, AppDomain.GetCurrentThreadId())
         moLogFile.WriteLine(sLogText)
         If bTopRoutine And bSilent = False Then
-          Report(sErrorDescription)
+          bShowReport = True
         End If
         ' When this is not the top routine, the exception is rethrown with Source set to the
         ' parsed first segment, so the caller's own handler receives it.
@@ -471,11 +472,14 @@ Public Module modOTError
                               Now.ToString, Err.Number, Err.Description, "modOTError", "LogError", ex.StackTrace)
         End If
       Finally
-        moLogFile.Close()
+        If moLogFile IsNot Nothing Then moLogFile.Close()
         If moLogLock.IsWriterLockHeld Then
           moLogLock.ReleaseWriterLock()
         End If
       End Try
+      If bShowReport Then
+        Report(sErrorDescription)
+      End If
     End If
   End Sub
 
@@ -527,7 +531,7 @@ Public Module modOTError
     Catch e As Exception
       LogError(e, Err.Number, Err.Description, True)
     Finally
-      moLogFile.Close()
+      If moLogFile IsNot Nothing Then moLogFile.Close()
       If moLogLock.IsWriterLockHeld Then
         moLogLock.ReleaseWriterLock()
       End If
@@ -654,7 +658,11 @@ Public Module modOTError
 
   Public Sub CloseAllErrorForms()
     Dim fm As Form
+    Dim colForms As New List(Of Form)
     For Each fm In Application.OpenForms
+      colForms.Add(fm)
+    Next
+    For Each fm In colForms
       If TypeOf fm Is frmMsgBox Then
         Log("CloseAllErrorForms: Form closed.")
         fm.Close()
