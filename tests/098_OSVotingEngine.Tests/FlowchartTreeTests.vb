@@ -1,0 +1,40 @@
+''' <summary>
+''' The flowchart's strategy tree after a block is dragged away from its parent and dropped clear of every block (which
+''' takes it out of the strategy), with the drag state a mouse-down leaves (the block, the parent to its right).
+''' </summary>
+Public Class FlowchartTreeTests
+
+    Private Shared Sub SetField(ByVal oChart As ctlStrategyFlowChart, ByVal sName As String, ByVal oValue As Object)
+        GetType(ctlStrategyFlowChart).GetField(sName, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(oChart, oValue)
+    End Sub
+
+    ''' <summary>Drops sBlock clear of every block, dragged from the parent sStartParent, and returns the tree's block IDs.</summary>
+    Private Shared Function DropClear(ByVal oTree As CVotingTree, ByVal sBlock As String, ByVal sStartParent As String) As String()
+        Using oChart As New ctlStrategyFlowChart()
+            SetField(oChart, "moTree", oTree)
+            SetField(oChart, "msBlockID", sBlock)
+            SetField(oChart, "msStartParentBlockID", sStartParent)
+            GetType(ctlStrategyFlowChart).GetMethod("MoveTree", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oChart, {oTree.GetTreeCollection()})
+        End Using
+        Return oTree.GetTreeCollection().Keys.Cast(Of String)().ToArray()
+    End Function
+
+    <Fact>
+    Public Sub DraggingAParentsFirstInputAwayKeepsItsOtherInputs()
+        Dim oVote As New CVotingTree(VotingTests.CreateBlock("CBlockClassicOTVoting"), "Vote", 2)
+        oVote.maoTree(0) = New CVotingTree(VotingTests.CreateBlock("CBlockSystemTesting"), "Systems", 0)
+        oVote.maoTree(1) = New CVotingTree(VotingTests.CreateBlock("CBlockSystemTesting"), "Side", 0)
+
+        Assert.Equal({"Side", "Vote"}, DropClear(oVote, "Systems", "Vote"))
+    End Sub
+
+    <Fact>
+    Public Sub DraggingAParentsOnlyInputAwayTakesItOut()
+        Dim oVote As New CVotingTree(VotingTests.CreateBlock("CBlockClassicOTVoting"), "Vote", 1)
+        oVote.maoTree(0) = New CVotingTree(VotingTests.CreateBlock("CBlockSystemTesting"), "Systems", 0)
+
+        ' No parent to its right was recorded at the mouse-down: the tree that holds the block is its parent.
+        Assert.Equal({"Vote"}, DropClear(oVote, "Systems", ""))
+    End Sub
+
+End Class
