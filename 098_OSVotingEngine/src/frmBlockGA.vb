@@ -712,9 +712,8 @@ Partial Friend Class frmBlockGA
                 Next
             End If
 
-            ' The list was just cleared, so nothing is selected at this point. Whenever dates
-            ' exist, mdDate becomes the last listed date, replacing dSelectedDate.
-            If lstDate.SelectedItem Is Nothing AndAlso lstDate.Items.Count > 0 Then
+            ' Falls back to the last listed date when the saved date is not in the list.
+            If Not lstDate.Items.Contains(mdDate.ToString) AndAlso lstDate.Items.Count > 0 Then
                 mdDate = CType(lstDate.Items(lstDate.Items.Count - 1), Date)
             End If
             ' Selection is by string, so mdDate must format exactly like the listed items.
