@@ -196,6 +196,13 @@ Public Class AdvisorFormsTests
     End Sub
 
     <Fact>
+    Public Sub OrdersProbeListsTheEnabledStops()
+        Dim asShown() As String = New Run(ExitOnClose(MakeStrategy("OrdersProbedStops"))).Click(1, "Orders", 8, "frmBlockStopsProbe")
+        ' The grid is filtered on the Enabled column: the two stops a new block enables.
+        Assert.Equal({"tdbStops:Eights Stop|True|False|1|False|2|", "tdbStops:Fixed Loss Stop|True|False|1|False|2|"}, asShown.Where(Function(x) x.StartsWith("tdbStops:")))
+    End Sub
+
+    <Fact>
     Public Sub OrdersAssistantListsTheStopsParameters()
         Dim oRun As New Run(ExitOnClose(MakeStrategy("OrdersAssisted")))
         Dim sCaption As String = Nothing
