@@ -523,6 +523,22 @@ Public Class AIFormsTests
     ''' settings, each with its inputs editor): each is shown and closed, and counted as one test.
     ''' </summary>
     <Fact>
+    Public Sub NNScoreSettingsRefuseAnEmptyLongCutoff()
+        Dim nResult As DialogResult
+        Using oDialog As Form = CType(Activator.CreateInstance(GetType(CBlockScoring).Assembly.GetType("OSVotingEngine.frmBlockScore", True), True), Form)
+            Dim asShown As List(Of String) = Watch(New Dictionary(Of String, Action(Of Form)) From {{"frmBlockScore", Sub(f)
+                                                                                                                           FormsTests.Find(Of TextBox)(f, "txtLongCutoff").Text = ""
+                                                                                                                           FormsTests.Find(Of Button)(f, "cmdOK").PerformClick()
+                                                                                                                           nResult = f.DialogResult
+                                                                                                                           f.Close()
+                                                                                                                       End Sub}}, Sub() oDialog.ShowDialog())
+            ' OK is refused with a message: GetValues could not read the empty cutoff back as a number.
+            Assert.Equal({"frmBlockScore", "OSVotingEngine: The long filter cutoff value needs to be a numeric value!"}, asShown)
+            Assert.NotEqual(DialogResult.OK, nResult)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SelfTestShowsTheAIBlocksDialogs()
         HostEngine.Bars()
         Dim nTests As Integer = 3
