@@ -770,6 +770,7 @@ Public Module modSDK
         'Has to be put on the loading, or else the add code will throw an already registered error.
         Try
             Dim oSystem As EldeLin.CSystemBase
+            Dim oRegistered As EldeLin.CPlottableBase = Nothing
             Dim sProgIDs() As String
             Dim nIndex As Int16
             Dim nLoop As Integer
@@ -779,7 +780,9 @@ Public Module modSDK
                     oSystem = CVotingEngineLib.CreatePlottableObject(sPath, sProgIDs(nLoop))
                     gcolAllSystems.Remove(oSystem.ShortName)
                     gcolAllSystemsPath.Remove(sProgIDs(nLoop))
+                    If gcolAllSystemObjects.TryGetValue(oSystem.ShortName, oRegistered) Then oRegistered.Dispose()
                     gcolAllSystemObjects.Remove(oSystem.ShortName)
+                    oSystem.Dispose()
                 Next
             End If
         Catch ex As Exception
