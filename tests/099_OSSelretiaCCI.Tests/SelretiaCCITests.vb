@@ -171,6 +171,8 @@ Public Class SelretiaCCITests
     ''' CCI falls below the 120 origin at rec 31, zig-zags inside ±50 (low 19.6 at rec 35, high 45.3
     ''' at rec 36: 25.7 apart, over the reject magnitude 10) and drops to -9.2 at rec 37, more than
     ''' the exit magnitude below the high: the failed bullish reject is a short.
+    ''' A fractional Reject Magnitude is kept: 25.6 (not 26) is under the 25.66 zig-zag, so rec 37
+    ''' still sells.
     ''' </summary>
     <Fact>
     Public Sub ShamuSellsAFailedZigZagNearZeroAfterARise()
@@ -186,6 +188,9 @@ Public Class SelretiaCCITests
             afClose.Add(157 - 2 * i)
         Next
         Dim sOut As String = RunOn(afClose.ToArray(), "CSystemWCIShamu")
+        Assert.Contains("CreateSignals: 1 signals", sOut)
+        Assert.Contains("rec   37  enuSignalsShort", sOut)
+        sOut = RunOn(afClose.ToArray(), "CSystemWCIShamu", "Reject Magnitude=25.6")
         Assert.Contains("CreateSignals: 1 signals", sOut)
         Assert.Contains("rec   37  enuSignalsShort", sOut)
     End Sub
