@@ -145,7 +145,7 @@ Public Module modBrokerSDK
             If dTickSize <= Nothing Then
                 Return dLevel
             End If
-            Dim nDecimals As Integer = dTickSize.ToString.Substring(dTickSize.ToString.IndexOf(".") + 1).Length
+            Dim nDecimals As Integer = dTickSize.ToString("0.###############").Substring(dTickSize.ToString("0.###############").IndexOf(".") + 1).Length
 
             ' CLng rounds halves to even and throws OverflowException outside the Long range. In
             ' that case the unrounded level is returned.
