@@ -78,4 +78,12 @@ Public Class BaseLibAndInvestmentTests
         Assert.Equal(4850.0, OTBase2021.CPositionUtils.CalcFuturesInvestment(1, 97, 100, 5000, 50))
     End Sub
 
+    ''' <summary>
+    ''' A tick finer than 0.0001 prints in exponent form ("5E-07"); the price still snaps to it.
+    ''' </summary>
+    <Fact>
+    Public Sub APriceSnapsToATickFinerThanATenThousandth()
+        Assert.Equal(0.0012345, modBrokerSDK.RoundPrice(0.0012343, 0.0000005))
+    End Sub
+
 End Class
