@@ -123,13 +123,13 @@ Imports System.Windows.Forms
 
    ''' <summary>
    ''' The base list view handles the message first, so every event below is raised after its
-   ''' default processing. If that processing throws, the message is dropped and no event is raised.
+   ''' default processing. If that processing throws, the exception propagates and no event is raised.
    ''' </summary>
    Protected Overrides Sub WndProc(ByRef oMessage As System.Windows.Forms.Message)
       Try
          MyBase.WndProc(oMessage)
       Catch
-         Return
+         Throw
       End Try
 
       Select Case oMessage.Msg
