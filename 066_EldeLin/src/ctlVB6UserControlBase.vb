@@ -107,8 +107,8 @@ Imports System.ComponentModel
 
    ''' <summary>
    ''' Only a Button yields a rectangle, inset by 3 pixels, so a 75 x 23 button gives (3, 3, 69,
-   ''' 17). Other types return False and nothing is drawn. PaintEvent passes a Control, so its calls
-   ''' bind to this overload.
+   ''' 17). Other types return False and nothing is drawn. PaintEvent uses this overload for
+   ''' types other than check boxes and radio buttons.
    ''' </summary>
    Private Function GetFocusRect(ByVal oCtl As Control, ByVal oGraph As Graphics, ByRef tRect As Rectangle) As Boolean
       ' Button is a special case.
@@ -214,7 +214,13 @@ Imports System.ComponentModel
       oCtl = CType(sender, Control)
 
       If oCtl.Focused Then
-         If GetFocusRect(oCtl, e.Graphics, rRect) Then
+         If TypeOf oCtl Is Windows.Forms.CheckBox Then
+            GetFocusRect(CType(oCtl, Windows.Forms.CheckBox), e.Graphics, rRect)
+            ControlPaint.DrawFocusRectangle(e.Graphics, rRect)
+         ElseIf TypeOf oCtl Is Windows.Forms.RadioButton Then
+            GetFocusRect(CType(oCtl, Windows.Forms.RadioButton), e.Graphics, rRect)
+            ControlPaint.DrawFocusRectangle(e.Graphics, rRect)
+         ElseIf GetFocusRect(oCtl, e.Graphics, rRect) Then
             ControlPaint.DrawFocusRectangle(e.Graphics, rRect)
          End If
       End If
