@@ -279,19 +279,19 @@ Public MustInherit Class CPlottableBase
         Next nIndex
 
         If oPlottable1.Heatmap <> oPlottable2.Heatmap Then
-            nResult = -1
+            nResult = oPlottable1.Heatmap.CompareTo(oPlottable2.Heatmap)
             Return nResult
         ElseIf oPlottable1.MarketVision <> oPlottable2.MarketVision Then
-            nResult = -1
+            nResult = oPlottable1.MarketVision.CompareTo(oPlottable2.MarketVision)
             Return nResult
         ElseIf String.Compare(oPlottable1.Symbol, oPlottable2.Symbol) <> 0 Then
             nResult = String.Compare(oPlottable1.Symbol, oPlottable2.Symbol)
             Return nResult
         ElseIf oPlottable1.Timeframe <> oPlottable2.Timeframe Then
-            nResult = -1
+            nResult = oPlottable1.Timeframe.CompareTo(oPlottable2.Timeframe)
             Return nResult
         ElseIf oPlottable1.TimeframeMethod <> oPlottable2.TimeframeMethod Then
-            nResult = -1
+            nResult = oPlottable1.TimeframeMethod - oPlottable2.TimeframeMethod
             Return nResult
 
         ElseIf oPlottable1.Heatmap = True OrElse oPlottable1.MarketVision = True Then
@@ -327,23 +327,23 @@ Public MustInherit Class CPlottableBase
                 End If
             ElseIf oPlottable1.MarketVision = True Then
                 If oPlottable1.MTVBinMethod <> oPlottable2.MTVBinMethod Then
-                    nResult = -1
+                    nResult = oPlottable1.MTVBinMethod - oPlottable2.MTVBinMethod
                     Return nResult
                 End If
                 If oPlottable1.MTVBinMinimum <> oPlottable2.MTVBinMinimum Then
-                    nResult = -1
+                    nResult = oPlottable1.MTVBinMinimum.CompareTo(oPlottable2.MTVBinMinimum)
                     Return nResult
                 End If
                 If oPlottable1.MTVBinMaximum <> oPlottable2.MTVBinMaximum Then
-                    nResult = -1
+                    nResult = oPlottable1.MTVBinMaximum.CompareTo(oPlottable2.MTVBinMaximum)
                     Return nResult
                 End If
                 If oPlottable1.MTVBinNumbers <> oPlottable2.MTVBinNumbers Then
-                    nResult = -1
+                    nResult = oPlottable1.MTVBinNumbers.CompareTo(oPlottable2.MTVBinNumbers)
                     Return nResult
                 End If
                 If oPlottable1.msMTVBinCustom <> oPlottable2.msMTVBinCustom Then
-                    nResult = -1
+                    nResult = String.CompareOrdinal(oPlottable1.msMTVBinCustom, oPlottable2.msMTVBinCustom)
                     Return nResult
                 End If
             End If
@@ -1027,9 +1027,13 @@ Public MustInherit Class CPlottableBase
             msCountry = oReferenceDP.Country
             msExchange = oReferenceDP.Exchange
             mnSymbolType = oReferenceDP.SymbolType
-            mbSymbolResolved = True
+            If moDataReference IsNot Nothing Then
+                goIDataServer.FreeDataReference(moDataReference, Nothing, Nothing)
+                moDataReference = Nothing
+            End If
             moDataReference = goIDataServer.GetDataReference(msSymbol, msCountry, msExchange, mnSymbolType, Nothing, Nothing)
             If moDataReference Is Nothing Then Return False
+            mbSymbolResolved = True
         End If
 
         '*** Code Update for #1039: no need to change symbol session for datetime plots. Since the plots
@@ -1199,7 +1203,7 @@ Public MustInherit Class CPlottableBase
 
     Public Overridable ReadOnly Property LineWidthDefault(ByVal nIndex As Integer) As Short
         Get
-            Return 1
+            Return manLineWidthDefault(nIndex)
         End Get
     End Property
 
