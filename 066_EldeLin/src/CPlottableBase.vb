@@ -365,13 +365,13 @@ Public MustInherit Class CPlottableBase
             ' Compare Heatmap switched on or off
             If oP1.Heatmap <> oP2.Heatmap Then
                 ' Any difference here makes the pair unequal.
-                nRet = -1
+                nRet = oP1.Heatmap.CompareTo(oP2.Heatmap)
                 GoTo ExitHere
             End If
 
             ' Compare MarketVision switched on or off
             If oP1.MarketVision <> oP2.MarketVision Then
-                nRet = -1
+                nRet = oP1.MarketVision.CompareTo(oP2.MarketVision)
                 GoTo ExitHere
             End If
 
@@ -385,13 +385,13 @@ Public MustInherit Class CPlottableBase
 
             ' Compare timeframe
             If oP1.Timeframe <> oP2.Timeframe Then
-                nRet = -1
+                nRet = oP1.Timeframe.CompareTo(oP2.Timeframe)
                 GoTo ExitHere
             End If
 
             ' Compare fixed timeframe method
             If oP1.TimeframeMethod <> oP2.TimeframeMethod Then
-                nRet = -1
+                nRet = oP1.TimeframeMethod - oP2.TimeframeMethod
                 GoTo ExitHere
             End If
 
@@ -437,25 +437,25 @@ Public MustInherit Class CPlottableBase
                     If oP1.MarketVision = True Then
                         ' MarketVision settings are compared only when the heatmap flag is off.
                         If oP1.MTVBinMethod <> oP2.MTVBinMethod Then
-                            nRet = -1
+                            nRet = oP1.MTVBinMethod - oP2.MTVBinMethod
                             GoTo ExitHere
                         End If
                         If oP1.MTVBinMinimum <> oP2.MTVBinMinimum Then
-                            nRet = -1
+                            nRet = oP1.MTVBinMinimum.CompareTo(oP2.MTVBinMinimum)
                             GoTo ExitHere
                         End If
                         If oP1.MTVBinMaximum <> oP2.MTVBinMaximum Then
-                            nRet = -1
+                            nRet = oP1.MTVBinMaximum.CompareTo(oP2.MTVBinMaximum)
                             GoTo ExitHere
                         End If
                         If oP1.MTVBinNumbers <> oP2.MTVBinNumbers Then
-                            nRet = -1
+                            nRet = oP1.MTVBinNumbers.CompareTo(oP2.MTVBinNumbers)
                             GoTo ExitHere
                         End If
                         ' The custom bin list is compared as raw text, so "20,50,80" and "20, 50,
                         ' 80" count as different.
                         If oP1.msMTVBinCustom <> oP2.msMTVBinCustom Then
-                            nRet = -1
+                            nRet = String.CompareOrdinal(oP1.msMTVBinCustom, oP2.msMTVBinCustom)
                             GoTo ExitHere
                         End If
                     End If
@@ -1544,13 +1544,17 @@ ExitHere:
                 msCountry = oNewDP.Country
                 msExchange = oNewDP.Exchange
                 mnSymbolType = oNewDP.SymbolType
-                mbSymbolResolved = True
+                If moDataReference IsNot Nothing Then
+                    goIDataServer.FreeDataReference(moDataReference, Nothing, Nothing)
+                    moDataReference = Nothing
+                End If
                 ' The data reference obtained here is held until Dispose frees it.
                 moDataReference = goIDataServer.GetDataReference(msSymbol, msCountry, msExchange, mnSymbolType, Nothing, Nothing)
                 If moDataReference Is Nothing Then
                     AdjustDP = False
                     Exit Function
                 End If
+                mbSymbolResolved = True
             End If
 
             ' adjust symbol if necessary
@@ -1782,7 +1786,7 @@ ExitHere:
         Get
             Dim sNativeInfo As String = String.Empty
             Try
-                LineWidthDefault = 1
+                LineWidthDefault = manLineWidthDefault(nIndex)
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
