@@ -207,4 +207,21 @@ Public Class SdkTests
         Assert.Null(oDP)
     End Sub
 
+    <Fact>
+    Public Sub ALineReportsTheDefaultWidthItWasInitialisedWith()
+        Dim oPlottable As New CPlottable
+        oPlottable.InitializeDisplaySettings(2, New String() {"Pivot", "Band"}, Nothing, Nothing, New Short() {2, 3})
+        Assert.Equal(2S, oPlottable.LineWidthDefault(0))
+        Assert.Equal(3S, oPlottable.LineWidthDefault(1))
+    End Sub
+
+    <Fact>
+    Public Sub PlotsThatDifferOnlyInTimeframeCompareInOppositeOrders()
+        Dim oDaily As New CPlottable, oWeekly As New CPlottable
+        oDaily.SetTimeframe(1)
+        oWeekly.SetTimeframe(2)
+        Assert.Equal(-1, Math.Sign(oDaily.Compare(oDaily, oWeekly)))
+        Assert.Equal(1, Math.Sign(oDaily.Compare(oWeekly, oDaily)))
+    End Sub
+
 End Class
