@@ -224,4 +224,12 @@ Public Class SdkTests
         Assert.Equal(1, Math.Sign(oDaily.Compare(oWeekly, oDaily)))
     End Sub
 
+    <Fact>
+    Public Sub ACompletedOptionUpdateReleasesEveryWaiter()
+        Dim oResult As New CUpdateOptionableAsyncResult("IBM", "US", "", enuSymbolType.enuSymbolTypeStock, Nothing, Nothing)
+        oResult.SignalCompletion()
+        Assert.True(oResult.AsyncWaitHandle.WaitOne(1000))
+        Assert.True(oResult.AsyncWaitHandle.WaitOne(1000))
+    End Sub
+
 End Class
