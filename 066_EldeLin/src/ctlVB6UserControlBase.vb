@@ -106,9 +106,9 @@ Imports System.ComponentModel
    End Function
 
    ''' <summary>
-   ''' Only a Button yields a rectangle, inset by 3 pixels, so a 75 x 23 button gives (3, 3, 69,
-   ''' 17). Other types return False and nothing is drawn. PaintEvent uses this overload for
-   ''' types other than check boxes and radio buttons.
+   ''' A Button yields a rectangle inset by 3 pixels, so a 75 x 23 button gives (3, 3, 69, 17).
+   ''' Check boxes and radio buttons take their own overloads below. Other types return False and
+   ''' nothing is drawn. PaintEvent passes a Control, so its calls bind to this overload.
    ''' </summary>
    Private Function GetFocusRect(ByVal oCtl As Control, ByVal oGraph As Graphics, ByRef tRect As Rectangle) As Boolean
       ' Button is a special case.
@@ -116,6 +116,12 @@ Imports System.ComponentModel
          tRect = New Rectangle(3, 3, oCtl.Width - 6, oCtl.Height - 6)
          GetFocusRect = True
          Return GetFocusRect
+      ElseIf TypeOf oCtl Is Windows.Forms.CheckBox Then
+         GetFocusRect(CType(oCtl, Windows.Forms.CheckBox), oGraph, tRect)
+         Return True
+      ElseIf TypeOf oCtl Is Windows.Forms.RadioButton Then
+         GetFocusRect(CType(oCtl, Windows.Forms.RadioButton), oGraph, tRect)
+         Return True
       End If
    End Function
 
@@ -214,13 +220,7 @@ Imports System.ComponentModel
       oCtl = CType(sender, Control)
 
       If oCtl.Focused Then
-         If TypeOf oCtl Is Windows.Forms.CheckBox Then
-            GetFocusRect(CType(oCtl, Windows.Forms.CheckBox), e.Graphics, rRect)
-            ControlPaint.DrawFocusRectangle(e.Graphics, rRect)
-         ElseIf TypeOf oCtl Is Windows.Forms.RadioButton Then
-            GetFocusRect(CType(oCtl, Windows.Forms.RadioButton), e.Graphics, rRect)
-            ControlPaint.DrawFocusRectangle(e.Graphics, rRect)
-         ElseIf GetFocusRect(oCtl, e.Graphics, rRect) Then
+         If GetFocusRect(oCtl, e.Graphics, rRect) Then
             ControlPaint.DrawFocusRectangle(e.Graphics, rRect)
          End If
       End If
