@@ -1660,7 +1660,8 @@ BoxExit:
         Else
             ' Without a '.' in the text, IndexOf returns -1 and the whole string is counted, so a
             ' tick of 1 gives 1 decimal.
-            nLength = dTickSize.ToString("0.###############").Substring(dTickSize.ToString("0.###############").IndexOf(".") + 1).Length
+            Dim sTick As String = dTickSize.ToString("0.###############")
+            nLength = sTick.Substring(sTick.IndexOf(".") + 1).Length
             RoundPrice = Math.Round(CLng(dLevel / dTickSize) * dTickSize, nLength)
         End If
     End Function

@@ -145,7 +145,8 @@ Public Module modBrokerSDK
             If dTickSize <= Nothing Then
                 Return dLevel
             End If
-            Dim nDecimals As Integer = dTickSize.ToString("0.###############").Substring(dTickSize.ToString("0.###############").IndexOf(".") + 1).Length
+            Dim sTick As String = dTickSize.ToString("0.###############")
+            Dim nDecimals As Integer = sTick.Substring(sTick.IndexOf(".") + 1).Length
 
             ' CLng rounds halves to even and throws OverflowException outside the Long range. In
             ' that case the unrounded level is returned.

@@ -262,7 +262,8 @@ Public Module modBrokerSDK
 
                 ' Decimal places are counted from the text after the first '.', so 0.01 gives 2.
                 ' With no '.' in the text its whole length is used, so a tick of 1 gives 1.
-                nDigitPrecision = dTickSize.ToString("0.###############").Substring(dTickSize.ToString("0.###############").IndexOf(".") + 1).Length
+                Dim sTick As String = dTickSize.ToString("0.###############")
+                nDigitPrecision = sTick.Substring(sTick.IndexOf(".") + 1).Length
 
                 ' CLng throws OverflowException when the tick count is beyond the Long range, and
                 ' the handler below then returns dLevel unrounded. Other exceptions go to the
