@@ -2,8 +2,8 @@ Option Explicit On
 
 ''' <summary>
 ''' The hidden form that holds the stops' pictures; modStops keeps one (gofrmPictures), and stop
-''' libraries hand a picture's Image to InitializeDisplaySettings. No image file is in the repo,
-''' so each Image stays Nothing.
+''' libraries hand a picture's Image to InitializeDisplaySettings. The picture boxes are given no
+''' image, so each Image is Nothing.
 ''' </summary>
 Public Class frmPictures
     Inherits System.Windows.Forms.Form
