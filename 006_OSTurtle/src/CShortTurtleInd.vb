@@ -85,7 +85,7 @@ Public Class CShortTurtleInd : Inherits CIndicatorBase
         Dim afUpper(0 To oDP.NumRec - 1) As Single
         Dim afLower(0 To oDP.NumRec - 1) As Single
         Dim afProfit(0 To oDP.NumRec - 1) As Single
-        Dim ox As Single = 0, oX2 As Single = 0
+        Dim fMaxProfit As Single = 0, fMinProfit As Single = 0
 
         ' If the calculation fails, nothing is plotted.
         If (indLastTrade(oIndicators, 0, oDP.NumRec,
@@ -93,13 +93,13 @@ Public Class CShortTurtleInd : Inherits CIndicatorBase
                          ParameterValue(3), oDP, afProfit, False) = True) Then
 
             For i As Integer = 0 To oDP.NumRec - 1
-                ox = Math.Max(afProfit(i), ox)
-                oX2 = Math.Min(afProfit(i), oX2)
+                fMaxProfit = Math.Max(afProfit(i), fMaxProfit)
+                fMinProfit = Math.Min(afProfit(i), fMinProfit)
             Next
 
             For i As Integer = 0 To oDP.NumRec - 1
-                afUpper(i) = ox
-                afLower(i) = oX2
+                afUpper(i) = fMaxProfit
+                afLower(i) = fMinProfit
 
             Next
             oPlot.PlotFullIndicator(0, oDP.NumRec - 1, afProfit, ArrLineColor(0), ArrLineStyle(0),
