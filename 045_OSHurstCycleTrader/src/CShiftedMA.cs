@@ -188,36 +188,36 @@ namespace OSHurstCycleTrader
                 {
                     case (int)enuMAType.enuExponential:
                         {
-                            var tempArrClose = oDP.ArrClose();
-                            oIndicators.indExpMovAvg(0, oDP.NumRec, ref tempArrClose, nMAPeriods, ref afMA);
+                            var afCloses = oDP.ArrClose();
+                            oIndicators.indExpMovAvg(0, oDP.NumRec, ref afCloses, nMAPeriods, ref afMA);
                             break;
                         }
 
                     case (int)enuMAType.enuSimple:
                         {
-                            var tempArrClose2 = oDP.ArrClose();
-                            oIndicators.indSimpleMovAvg(0, oDP.NumRec, ref tempArrClose2, nMAPeriods, ref afMA);
+                            var afCloses = oDP.ArrClose();
+                            oIndicators.indSimpleMovAvg(0, oDP.NumRec, ref afCloses, nMAPeriods, ref afMA);
                             break;
                         }
 
                     case (int)enuMAType.enuTriangular:
                         {
-                            var tempArrClose3 = oDP.ArrClose();
-                            oIndicators.indTriangularMovingAverage(0, oDP.NumRec, ref tempArrClose3, nMAPeriods, ref afMA);
+                            var afCloses = oDP.ArrClose();
+                            oIndicators.indTriangularMovingAverage(0, oDP.NumRec, ref afCloses, nMAPeriods, ref afMA);
                             break;
                         }
 
                     case (int)enuMAType.enuWeighted:
                         {
-                            var tempArrClose4 = oDP.ArrClose();
-                            oIndicators.indWeightedMovAvg(0, oDP.NumRec, ref tempArrClose4, nMAPeriods, ref afMA);
+                            var afCloses = oDP.ArrClose();
+                            oIndicators.indWeightedMovAvg(0, oDP.NumRec, ref afCloses, nMAPeriods, ref afMA);
                             break;
                         }
 
                     case (int)enuMAType.enuZeroLagExponential:
                         {
-                            var tempArrClose5 = oDP.ArrClose();
-                            oIndicators.indZeroLagExponentialMovingAverage(0, oDP.NumRec, ref tempArrClose5, nMAPeriods, ref afMA);
+                            var afCloses = oDP.ArrClose();
+                            oIndicators.indZeroLagExponentialMovingAverage(0, oDP.NumRec, ref afCloses, nMAPeriods, ref afMA);
                             break;
                         }
 
