@@ -256,8 +256,8 @@ namespace OSHurstCycleTrader
                 i = nLoopStart;
                 while (i <= nLoopEnd)
                 {
-                    afDistA[i] = (float)Math.Abs(afLongIndicator[i] - afClose[i]);
-                    afDistB[i] = (float)Math.Abs(afOpen[i] - afShortIndicator[i]);
+                    afDistA[i] = Math.Abs(afLongIndicator[i] - afClose[i]);
+                    afDistB[i] = Math.Abs(afOpen[i] - afShortIndicator[i]);
                     i = i + 1;
                 }
 
@@ -436,8 +436,8 @@ namespace OSHurstCycleTrader
                 nEnd = oDP.NumRec - 1 - nShiftPeriods;
                 for (i = 0; i <= nEnd; i++)
                 {
-                    afDistA[i] = (float)Math.Abs(afShiftedUpper[i] - (float)((double)(oDP.get_Open(i) + oDP.get_Close(i)) / 2.0f));
-                    afDistB[i] = (float)Math.Abs(afShiftedLower[i] - (float)((double)(oDP.get_Open(i) + oDP.get_Close(i)) / 2.0f));
+                    afDistA[i] = Math.Abs(afShiftedUpper[i] - (float)((double)(oDP.get_Open(i) + oDP.get_Close(i)) / 2.0f));
+                    afDistB[i] = Math.Abs(afShiftedLower[i] - (float)((double)(oDP.get_Open(i) + oDP.get_Close(i)) / 2.0f));
                 }
 
                 nEnd = oDP.NumRec - 1;
