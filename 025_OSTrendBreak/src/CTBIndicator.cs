@@ -80,25 +80,25 @@ namespace OSTrendBreak
 
         public override bool GetEntryFilterData(CNSDPBase oDP, CIndicatorLibBase oIndicators, ref float[] afLongIndicator, ref float[] afShortIndicator, ref bool bSeperateArrays)
         {
-            bool indTBIndicator;
+            bool bResult;
             if (oDP.NumRec <= 0)
             {
-                indTBIndicator = false;
+                bResult = false;
             }
             else if (oDP.NumRec < mafParamValue[0])
             {
-                indTBIndicator = false;
+                bResult = false;
             }
             else
             {
-                indTBIndicator = this.indTBIndicator(0, oDP.NumRec, ref oDP, checked((int)Math.Round((double)mafParamValue[0])), ref afLongIndicator);
+                bResult = this.indTBIndicator(0, oDP.NumRec, ref oDP, checked((int)Math.Round((double)mafParamValue[0])), ref afLongIndicator);
                 // Long and short filters share the same values, so bSeperateArrays is set to
                 // false.
                 afShortIndicator = (float[])afLongIndicator.Clone();
                 bSeperateArrays = false;
             }
             
-            return indTBIndicator;
+            return bResult;
         }
         
         /// <summary>
@@ -108,7 +108,7 @@ namespace OSTrendBreak
         /// </summary>
         public bool indTBIndicator(int lStartRec, int lNumRec, ref CNSDPBase oDP, int lPeriods, ref float[] afIndicator)
         {
-            bool indTBIndicator;
+            bool bResult;
             int lEnd;
             checked
             {
@@ -174,9 +174,9 @@ namespace OSTrendBreak
                         afIndicator[j] = afIndicator[checked(j - 1)];
                     }
                 }
-                indTBIndicator = true;
+                bResult = true;
             }
-            return indTBIndicator;
+            return bResult;
         }
         
         /// <summary>
