@@ -70,9 +70,9 @@ namespace OSTrendBreak
             }
             // The indicator is computed over every record from zero. Index lPeriods - 1 is the
             // seed, and the line is filled from lPeriods onwards.
-            if (indTBIndicator(0, oDP.NumRec, ref oDP, checked((int)Math.Round((double)mafParamValue[0])), ref afTB))
+            if (indTBIndicator(0, oDP.NumRec, ref oDP, checked((int)Math.Round(mafParamValue[0])), ref afTB))
             {
-                int nStartRec = checked((int)Math.Round((double)mafParamValue[0]) - 1);
+                int nStartRec = checked((int)Math.Round(mafParamValue[0]) - 1);
                 int nEndRec = checked(oDP.NumRec - 1);
                 oPlot.PlotPriceIndicator(nStartRec, nEndRec, ref afTB, manLineColor[0], manLineStyle[0], manLineWidth[0]);
             }
@@ -91,7 +91,7 @@ namespace OSTrendBreak
             }
             else
             {
-                bResult = this.indTBIndicator(0, oDP.NumRec, ref oDP, checked((int)Math.Round((double)mafParamValue[0])), ref afLongIndicator);
+                bResult = this.indTBIndicator(0, oDP.NumRec, ref oDP, checked((int)Math.Round(mafParamValue[0])), ref afLongIndicator);
                 // Long and short filters share the same values, so bSeperateArrays is set to
                 // false.
                 afShortIndicator = (float[])afLongIndicator.Clone();
@@ -122,9 +122,9 @@ namespace OSTrendBreak
                 mlStart = lStart;
                 // The seed bar lStart - 1 gives the first line value and the first low and high
                 // references. For example, with lPeriods 10 and lStartRec 0 it is bar 9.
-                afIndicator[lStart - 1] = (float)oDP.get_Open(lStart - 1);
-                maOplfX[lStart - 1] = (float)oDP.get_Low(lStart - 1);
-                maOphfX[lStart - 1] = (float)oDP.get_High(lStart - 1);
+                afIndicator[lStart - 1] = oDP.get_Open(lStart - 1);
+                maOplfX[lStart - 1] = oDP.get_Low(lStart - 1);
+                maOphfX[lStart - 1] = oDP.get_High(lStart - 1);
                 mfHigh = (float[])oDP.ArrHigh().Clone();
                 mfLow = (float[])oDP.ArrLow().Clone();
                 mfClose = oDP.ArrClose();
@@ -189,7 +189,7 @@ namespace OSTrendBreak
             checked
             {
                 float fLast = maOplfX[lRec - 1];
-                if ((double)fCurrent < (double)fLast && (double)mfClose[lRec] > (double)fLast)
+                if (fCurrent < fLast && mfClose[lRec] > fLast)
                 {
                     return maOplfX[lRec - 1];
                 }
@@ -210,7 +210,7 @@ namespace OSTrendBreak
             checked
             {
                 float fLast = maOphfX[lRec - 1];
-                if ((double)fCurrent > (double)fLast && (double)mfClose[lRec] < (double)fLast)
+                if (fCurrent > fLast && mfClose[lRec] < fLast)
                 {
                     return maOphfX[lRec - 1];
                 }
@@ -236,12 +236,12 @@ namespace OSTrendBreak
                 // lRec - 1 at or above mlStart.
                 while (lRec > mlStart & nCount < nLookBack)
                 {
-                    if ((double)mfHigh[lRec] > (double)mfHigh[lRec - 1])
+                    if (mfHigh[lRec] > mfHigh[lRec - 1])
                     {
                         nCount++;
                     }
-                    float fCur = (float)mfOpen[lRec];
-                    if ((double)fCur < (double)fLowest)
+                    float fCur = mfOpen[lRec];
+                    if (fCur < fLowest)
                     {
                         fLowest = fCur;
                     }
@@ -268,18 +268,18 @@ namespace OSTrendBreak
             {
                 while (lRec > mlStart & nCount < nLookBack)
                 {
-                    if ((double)mfLow[lRec] < (double)mfLow[lRec - 1])
+                    if (mfLow[lRec] < mfLow[lRec - 1])
                     {
                         nCount++;
                     }
-                    float fCur = (float)mfOpen[lRec];
-                    if ((double)fCur > (double)fHighest)
+                    float fCur = mfOpen[lRec];
+                    if (fCur > fHighest)
                     {
                         fHighest = fCur;
                     }
                     lRec--;
                 }
-                if ((double)fHighest == 0.0)
+                if (fHighest == 0f)
                 {
                     fHighest = mfOpen[mlStart];
                 }

@@ -60,7 +60,7 @@ namespace OSTrendBreak
         /// </summary>
         public override int WarmupPeriod(ref float[] afMaxParm)
         {
-            return checked((int)Math.Round((double)afMaxParm[0]));
+            return checked((int)Math.Round(afMaxParm[0]));
         }
 
         public override void CreateSignals(int lStartRec, int lEndRec, CNSDPBase oDP, CSignalsBase oSignals, CIndicatorLibBase oIndicators)
@@ -91,13 +91,13 @@ namespace OSTrendBreak
                 {
                     return;
                 }
-                int lStart = lStartRec + (int)Math.Round((double)mafParamValue[0]);
+                int lStart = lStartRec + (int)Math.Round(mafParamValue[0]);
                 int lEnd = lStartRec + lNumRec - 1;
                 CNSDPBase oDpT = (CNSDPBase)oDP;
                 indicator = new CTBIndicator();
                 // A new indicator is built on each run, so its stored arrays never carry over
                 // between calls.
-                if (!indicator.indTBIndicator(lStartRec, lNumRec, ref oDpT, (int)Math.Round((double)mafParamValue[0]), ref afTBi))
+                if (!indicator.indTBIndicator(lStartRec, lNumRec, ref oDpT, (int)Math.Round(mafParamValue[0]), ref afTBi))
                 {
                     return;
                 }
@@ -108,14 +108,14 @@ namespace OSTrendBreak
                     // on the same bar still sees the old signal, but the close cannot be both
                     // above and below the line.
                     enuSignals signal = ((IOTSignalsEx)oSignals).LastSignal;
-                    if (((signal == enuSignals.enuSignalsNone) | (signal == enuSignals.enuSignalsShort)) && (double)oDP.get_Close(lRec) > (double)afTBi[lRec])
+                    if (((signal == enuSignals.enuSignalsNone) | (signal == enuSignals.enuSignalsShort)) && oDP.get_Close(lRec) > afTBi[lRec])
                     {
                         checked
                         {
                             oSignals.AddSignal(enuSignals.enuSignalsLong, lRec);
                         }
                     }
-                    if (((signal == enuSignals.enuSignalsNone) | (signal == enuSignals.enuSignalsLong)) && (double)oDP.get_Close(lRec) < (double)afTBi[lRec])
+                    if (((signal == enuSignals.enuSignalsNone) | (signal == enuSignals.enuSignalsLong)) && oDP.get_Close(lRec) < afTBi[lRec])
                     {
                         checked
                         {
