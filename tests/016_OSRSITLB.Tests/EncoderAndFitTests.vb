@@ -1,4 +1,4 @@
-Public Class HelperTests
+Public Class EncoderAndFitTests
 
     <Fact>
     Public Sub BitEncoderRoundTripsFieldsAndWholeValues()
