@@ -22,7 +22,7 @@ namespace OSOTUPatterns101 {
         
         public override int LibraryID {
             get {
-                return 0;
+                return gnLibraryID;
             }
         }
         
