@@ -1,7 +1,7 @@
 ''' <summary>
-''' Stops the host could not bring to an exit before: the pivot stops, which need a pivot before
-''' the entry (the host now tries the next bar where a trade finds no exit), and the session
-''' boundary stop, which needs minute bars (the host now reads a time column).
+''' The stops that need more of the host than one trade on daily bars: the pivot stops, which need
+''' a pivot before the entry (the host tries the next bar where a trade finds no exit), and the
+''' session boundary stop, which needs minute bars (the host reads a time column).
 ''' </summary>
 Public Class HostChainTests
 
