@@ -185,7 +185,7 @@ Public Class CBitEncoder
     ''' <remarks></remarks>
     Public Function Decode(ByVal nNumBits As Integer, ByVal oType As Type) As Object
         Dim lMask As Long
-        Dim nRetVar As Integer
+        Dim nBitsLeft As Integer
 
         If mbHasError = True Then
             Return Nothing
@@ -206,10 +206,10 @@ Public Class CBitEncoder
 
         ' Takes the top nNumBits and keeps the rest. For example, 8 bits buffered and 3 requested
         ' leaves 5 pending.
-        nRetVar = mnCurBit - nNumBits
-        lMask = mlBits >> nRetVar
-        mlBits = mlBits And ((1 << nRetVar) - 1)
-        mnCurBit = nRetVar
+        nBitsLeft = mnCurBit - nNumBits
+        lMask = mlBits >> nBitsLeft
+        mlBits = mlBits And ((1 << nBitsLeft) - 1)
+        mnCurBit = nBitsLeft
 
         Select Case Type.GetTypeCode(oType)
             Case TypeCode.Boolean
