@@ -66,22 +66,22 @@ Public Class CRhinoHMA
 	    Dim lLastRec As Integer = oDP.NumRec - 1
 	    Dim lPeriod As Integer = ParameterValue(0)
         Dim afClose() As Single = oDP.ArrClose
-	    Dim afEMA1() As Single = New Single(lLastRec) {}
-	    Dim afEMA2() As Single = New Single(lLastRec) {}
+	    Dim afWMA() As Single = New Single(lLastRec) {}
+	    Dim afHalfWMA() As Single = New Single(lLastRec) {}
         Dim afEMA() As Single = New Single(lLastRec) {}
         Dim afHMA() As Single = New Single(lLastRec) {}
         lupColor = New Integer(lLastRec) {}
         ReDim afIndicator(lLastRec)
-	    If (Not oIndicators.indWeightedMovAvg(0, oDP.NumRec, afClose, lPeriod, afEMA1)) Then
+	    If (Not oIndicators.indWeightedMovAvg(0, oDP.NumRec, afClose, lPeriod, afWMA)) Then
             Return False
         End If
 	    ' CInt rounds half to even, so period 20 gives 10, 5 gives 2 and 7 gives 4.
-	    If (Not oIndicators.indWeightedMovAvg(0, oDP.NumRec, afClose, CInt(lPeriod / 2), afEMA2)) Then
+	    If (Not oIndicators.indWeightedMovAvg(0, oDP.NumRec, afClose, CInt(lPeriod / 2), afHalfWMA)) Then
 		    Return False
 	    End If
 	    For i = (lPeriod - 1) To lLastRec
 		    ' Raw Hull value. For example, WMA10 = 102 and WMA20 = 100 give 2 * 102 - 100 = 104.
-		    afHMA(i) = 2 * afEMA2(i) - afEMA1(i)
+		    afHMA(i) = 2 * afHalfWMA(i) - afWMA(i)
 	    Next i
 	    ' The smoothing period is CInt(Sqrt(period)), so 20 gives CInt(4.47) = 4; its first full
 	    ' value, the first one plotted, is at (period - 1) + (4 - 1) = 22.
