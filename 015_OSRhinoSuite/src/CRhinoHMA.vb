@@ -61,7 +61,7 @@ Public Class CRhinoHMA
 	    Return True
     End Function
 	
-    Friend Function CalcIndicatorValue(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal bPlot As Boolean, ByVal oPlot As CSystemPlotExBase, ByRef afIndicator() As Single, Optional ByRef lupColor() As Integer = Nothing) As Boolean
+    Friend Function CalcIndicatorValue(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal bPlot As Boolean, ByVal oPlot As CSystemPlotExBase, ByRef afIndicator() As Single, Optional ByRef anBarColor() As Integer = Nothing) As Boolean
 	    Dim i As Integer
 	    Dim lLastRec As Integer = oDP.NumRec - 1
 	    Dim lPeriod As Integer = ParameterValue(0)
@@ -70,7 +70,7 @@ Public Class CRhinoHMA
 	    Dim afHalfWMA() As Single = New Single(lLastRec) {}
         Dim afEMA() As Single = New Single(lLastRec) {}
         Dim afHMA() As Single = New Single(lLastRec) {}
-        lupColor = New Integer(lLastRec) {}
+        anBarColor = New Integer(lLastRec) {}
         ReDim afIndicator(lLastRec)
 	    If (Not oIndicators.indWeightedMovAvg(0, oDP.NumRec, afClose, lPeriod, afWMA)) Then
             Return False
@@ -94,7 +94,7 @@ Public Class CRhinoHMA
 	    ' zero and are not plotted.
 	    For i = lPeriod To lLastRec
 		    ' The colour carries forward unless a fresh run of two closes confirms a change.
-		    lupColor(i) = lupColor(i - 1)
+		    anBarColor(i) = anBarColor(i - 1)
 		    If (afClose(i) <= afClose(i - 1)) Then
 			    lDnCnt += 1
 		    Else
@@ -109,14 +109,14 @@ Public Class CRhinoHMA
 		    ' The slope is read from the unsmoothed afHMA, not from the plotted afIndicator.
 		    If (afHMA(i) > afHMA(i - 1)) Then
 			    If (lUpCnt >= 2) Then
-				    lupColor(i) = manLineColor(0)
+				    anBarColor(i) = manLineColor(0)
 			    End If
 		    ElseIf (lDnCnt >= 2) Then
-			    lupColor(i) = manLineColor(1)
+			    anBarColor(i) = manLineColor(1)
 		    End If
 	    Next i
 	    If (bPlot) Then
-		    oPlot.PlotPriceIndicatorWithColors(lPeriod + CInt(Math.Sqrt(lPeriod)) - 2, lLastRec, afIndicator, lupColor, manLineStyle(0), manLineWidth(0))
+		    oPlot.PlotPriceIndicatorWithColors(lPeriod + CInt(Math.Sqrt(lPeriod)) - 2, lLastRec, afIndicator, anBarColor, manLineStyle(0), manLineWidth(0))
 	    End If
 	    Return True
     End Function
