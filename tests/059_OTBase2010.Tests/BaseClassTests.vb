@@ -2,7 +2,7 @@ Imports System.Globalization
 Imports OSTurtle
 
 ''' <summary>
-''' The SDK base classes with code of their own that 059 held (now built once, in EldeLin), through
+''' The SDK base classes of 059 with code of their own (built once, in EldeLin), through
 ''' the plug-ins and controls of the suite that use them.
 ''' </summary>
 Public Class BaseClassTests

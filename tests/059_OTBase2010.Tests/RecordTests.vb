@@ -1,5 +1,5 @@
 ''' <summary>
-''' The SDK's data records that 059 held (now built once, in EldeLin): their binary layouts as
+''' The SDK's data records of 059 (built once, in EldeLin): their binary layouts as
 ''' files of bars, statistics and pattern results use them.
 ''' </summary>
 Public Class RecordTests

@@ -1,5 +1,5 @@
 ''' <summary>
-''' The broker helpers (modBrokerSDK, moved from this part into EldeLin): open P/L, forex spread cost, tick rounding.
+''' The broker helpers (modBrokerSDK, built in EldeLin): open P/L, forex spread cost, tick rounding.
 ''' </summary>
 Public Class BrokerTests
 

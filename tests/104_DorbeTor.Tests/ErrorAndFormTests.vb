@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Error logging with its message box, and the base form's pointer sync with the host's mouse (modOTError,
-''' frmMsgBox and frmBase, moved from this part into EldeLin).
+''' frmMsgBox and frmBase, built in EldeLin).
 ''' </summary>
 Public Class ErrorAndFormTests
 

@@ -1,5 +1,5 @@
 ''' <summary>
-''' The results records (moved from this part into EldeLin): condition texts numbered in the results database through
+''' The results records (built in EldeLin): condition texts numbered in the results database through
 ''' DAO (stubs/dao) and trade records written and read back against a data file whose bars have moved.
 ''' </summary>
 Public Class RecordTests

@@ -2,7 +2,7 @@ Imports System.Threading
 
 ''' <summary>
 ''' A drawing tool's settings kept as bytes in the chart file (CDrawSettingsLineBase), and the result object of an
-''' asynchronous option-data update (CUpdateOptionableAsyncResult); both moved from this part into EldeLin.
+''' asynchronous option-data update (CUpdateOptionableAsyncResult); both built in EldeLin.
 ''' </summary>
 Public Class SettingsAndAsyncTests
 
