@@ -737,7 +737,7 @@ Public Class CAccount
 
     Private Property PermedForForex() As Boolean Implements IAccount.PermedForForex
         Get
-            PermedForForex = CBool(mbPermedForForex)
+            PermedForForex = mbPermedForForex
         End Get
         Set(value As Boolean)
             mbPermedForForex = value
@@ -811,7 +811,7 @@ Public Class CAccount
             msTrace = String.Empty
 
             Try
-                OpeningBalance = CDbl(mdOpeningBalance)
+                OpeningBalance = mdOpeningBalance
 
             Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), msTrace)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & msTrace, False)
@@ -824,7 +824,7 @@ Public Class CAccount
 
     Private Property StockBuyingPower() As Double Implements IAccount.StockBuyingPower
         Get
-            StockBuyingPower = CDbl(mdStockBuyingPower)
+            StockBuyingPower = mdStockBuyingPower
         End Get
         Set(value As Double)
             mdStockBuyingPower = value
@@ -833,7 +833,7 @@ Public Class CAccount
 
     Private Property StockBuyingPowerSOD() As Double Implements IAccount.StockBuyingPowerSOD
         Get
-            StockBuyingPowerSOD = CDbl(mdStockBuyingPowerSOD)
+            StockBuyingPowerSOD = mdStockBuyingPowerSOD
         End Get
         Set(value As Double)
             mdStockBuyingPowerSOD = value
@@ -842,7 +842,7 @@ Public Class CAccount
 
     Private Property OptionBuyingPower() As Double Implements IAccount.OptionBuyingPower
         Get
-            OptionBuyingPower = CDbl(mdOptionBuyingPower)
+            OptionBuyingPower = mdOptionBuyingPower
         End Get
         Set(value As Double)
             mdOptionBuyingPower = value
@@ -851,7 +851,7 @@ Public Class CAccount
 
     Private Property OptionBuyingPowerSOD() As Double Implements IAccount.OptionBuyingPowerSOD
         Get
-            OptionBuyingPowerSOD = CDbl(mdOptionBuyingPowerSOD)
+            OptionBuyingPowerSOD = mdOptionBuyingPowerSOD
         End Get
         Set(value As Double)
             mdOptionBuyingPowerSOD = value
@@ -860,7 +860,7 @@ Public Class CAccount
 
     Private Property DayTradingBuyingPower() As Double Implements IAccount.DayTradingBuyingPower
         Get
-            DayTradingBuyingPower = CDbl(mdDayTradingBuyingPower)
+            DayTradingBuyingPower = mdDayTradingBuyingPower
         End Get
         Set(value As Double)
             mdDayTradingBuyingPower = value
@@ -869,7 +869,7 @@ Public Class CAccount
 
     Private Property DayTradingBuyingPowerSOD() As Double Implements IAccount.DayTradingBuyingPowerSOD
         Get
-            DayTradingBuyingPowerSOD = CDbl(mdDayTradingBuyingPowerSOD)
+            DayTradingBuyingPowerSOD = mdDayTradingBuyingPowerSOD
         End Get
         Set(value As Double)
             mdDayTradingBuyingPowerSOD = value
@@ -878,7 +878,7 @@ Public Class CAccount
 
     Private Property CurrentBP() As Double Implements IAccount.CurrentBP
         Get
-            CurrentBP = CDbl(mdCurrentBP)
+            CurrentBP = mdCurrentBP
         End Get
         Set(value As Double)
             mdCurrentBP = value
@@ -887,7 +887,7 @@ Public Class CAccount
 
     Private Property CurrentCash() As Double Implements IAccount.CurrentCash
         Get
-            CurrentCash = CDbl(mdCurrentCash)
+            CurrentCash = mdCurrentCash
         End Get
         Set(value As Double)
             mdCurrentCash = value
@@ -896,7 +896,7 @@ Public Class CAccount
 
     Private Property CurrentEquity() As Double Implements IAccount.CurrentEquity
         Get
-            CurrentEquity = CDbl(mdCurrentEquity)
+            CurrentEquity = mdCurrentEquity
         End Get
         Set(value As Double)
             mdCurrentEquity = value
@@ -905,7 +905,7 @@ Public Class CAccount
 
     Private Property UnsettledFunds() As Double Implements IAccount.UnsettledFunds
         Get
-            UnsettledFunds = CDbl(mdUnsettledFunds)
+            UnsettledFunds = mdUnsettledFunds
         End Get
         Set(value As Double)
             mdUnsettledFunds = value
@@ -914,7 +914,7 @@ Public Class CAccount
 
     Private Property FundsForWithdrawal() As Double Implements IAccount.FundsForWithdrawal
         Get
-            FundsForWithdrawal = CDbl(mdFundsFOrWithDrawal)
+            FundsForWithdrawal = mdFundsFOrWithDrawal
         End Get
         Set(value As Double)
             mdFundsFOrWithDrawal = value
@@ -923,7 +923,7 @@ Public Class CAccount
 
     Private Property LongStocksPositionsValue() As Double Implements IAccount.LongStocksPositionsValue
         Get
-            LongStocksPositionsValue = CDbl(mdLongStocksPositionsValue)
+            LongStocksPositionsValue = mdLongStocksPositionsValue
         End Get
         Set(value As Double)
             mdLongStocksPositionsValue = value
@@ -932,7 +932,7 @@ Public Class CAccount
 
     Private Property ShortStocksPositionsValue() As Double Implements IAccount.ShortStocksPositionsValue
         Get
-            ShortStocksPositionsValue = CDbl(mdShortStocksPositionsValue)
+            ShortStocksPositionsValue = mdShortStocksPositionsValue
         End Get
         Set(value As Double)
             mdShortStocksPositionsValue = value
@@ -941,7 +941,7 @@ Public Class CAccount
 
     Private Property LongOptionsPositionsValue() As Double Implements IAccount.LongOptionsPositionsValue
         Get
-            LongOptionsPositionsValue = CDbl(mdLongOptionsPositionsValue)
+            LongOptionsPositionsValue = mdLongOptionsPositionsValue
         End Get
         Set(value As Double)
             mdLongOptionsPositionsValue = value
@@ -950,7 +950,7 @@ Public Class CAccount
 
     Private Property ShortOptionsPositionsValue() As Double Implements IAccount.ShortOptionsPositionsValue
         Get
-            ShortOptionsPositionsValue = CDbl(mdShortOptionsPositionsValue)
+            ShortOptionsPositionsValue = mdShortOptionsPositionsValue
         End Get
         Set(value As Double)
             mdShortOptionsPositionsValue = value
@@ -959,7 +959,7 @@ Public Class CAccount
 
     Private Property LongPositionsValue() As Double Implements IAccount.LongPositionsValue
         Get
-            LongPositionsValue = CDbl(mdLongPositionsValue)
+            LongPositionsValue = mdLongPositionsValue
         End Get
         Set(value As Double)
             mdLongPositionsValue = value
@@ -968,7 +968,7 @@ Public Class CAccount
 
     Private Property ShortPositionsValue() As Double Implements IAccount.ShortPositionsValue
         Get
-            ShortPositionsValue = CDbl(mdShortPositionsValue)
+            ShortPositionsValue = mdShortPositionsValue
         End Get
         Set(value As Double)
             mdShortPositionsValue = value
@@ -977,7 +977,7 @@ Public Class CAccount
 
     Private Property TotalPositionsValue() As Double Implements IAccount.TotalPositionsValue
         Get
-            TotalPositionsValue = CDbl(mdTotalPositionsValue)
+            TotalPositionsValue = mdTotalPositionsValue
         End Get
         Set(value As Double)
             mdTotalPositionsValue = value
@@ -986,7 +986,7 @@ Public Class CAccount
 
     Private Property CurrentExcess() As Double Implements IAccount.CurrentExcess
         Get
-            CurrentExcess = CDbl(mdCurrentExcess)
+            CurrentExcess = mdCurrentExcess
         End Get
         Set(value As Double)
             mdCurrentExcess = value
@@ -1008,7 +1008,7 @@ Public Class CAccount
 
     Private Property ExchangeRate() As Double Implements IAccount.ExchangeRate
         Get
-            ExchangeRate = CDbl(mdExchangeRate)
+            ExchangeRate = mdExchangeRate
         End Get
         Set(value As Double)
             mdExchangeRate = value
@@ -1017,7 +1017,7 @@ Public Class CAccount
 
     Private Property Loaded() As Boolean Implements IAccount.Loaded
         Get
-            Loaded = CBool(mbLoaded)
+            Loaded = mbLoaded
         End Get
         Set(value As Boolean)
             mbLoaded = value
@@ -1026,7 +1026,7 @@ Public Class CAccount
 
     Private Property RealizedPL() As Double Implements IAccount.RealizedPL
         Get
-            RealizedPL = CDbl(mdRealizedPL)
+            RealizedPL = mdRealizedPL
         End Get
         Set(value As Double)
             mdRealizedPL = value
@@ -1035,7 +1035,7 @@ Public Class CAccount
 
     Private Property UnrealizedPL() As Double Implements IAccount.UnrealizedPL
         Get
-            UnrealizedPL = CDbl(mdUnrealizedPL)
+            UnrealizedPL = mdUnrealizedPL
         End Get
         Set(value As Double)
             mdUnrealizedPL = value
@@ -1044,7 +1044,7 @@ Public Class CAccount
 
     Private Property RequireNotificationConfirmation() As Boolean Implements IAccount.RequireNotificationConfirmation
         Get
-            RequireNotificationConfirmation = CBool(mbRequireNotificationConfirmation)
+            RequireNotificationConfirmation = mbRequireNotificationConfirmation
         End Get
         Set(value As Boolean)
             mbRequireNotificationConfirmation = value
@@ -1074,7 +1074,7 @@ Public Class CAccount
 
     Private Property Margin() As Double Implements IAccount.Margin
         Get
-            Margin = CDbl(mdMargin)
+            Margin = mdMargin
         End Get
         Set(value As Double)
             mdMargin = value
@@ -1083,7 +1083,7 @@ Public Class CAccount
 
     Private Property MarginBalance() As Double Implements IAccount.MarginBalance
         Get
-            MarginBalance = CDbl(mdMarginBalance)
+            MarginBalance = mdMarginBalance
         End Get
         Set(value As Double)
             mdMarginBalance = value
@@ -1092,7 +1092,7 @@ Public Class CAccount
 
     Private Property MorningBP() As Double Implements IAccount.MorningBP
         Get
-            MorningBP = CDbl(mdMorningBP)
+            MorningBP = mdMorningBP
         End Get
         Set(value As Double)
             mdMorningBP = value
@@ -1101,7 +1101,7 @@ Public Class CAccount
 
     Private Property MorningCash() As Double Implements IAccount.MorningCash
         Get
-            MorningCash = CDbl(mdMorningCash)
+            MorningCash = mdMorningCash
         End Get
         Set(value As Double)
             mdMorningCash = value
@@ -1110,7 +1110,7 @@ Public Class CAccount
 
     Private Property MorningEquity() As Double Implements IAccount.MorningEquity
         Get
-            MorningEquity = CDbl(mdMorningEquity)
+            MorningEquity = mdMorningEquity
         End Get
         Set(value As Double)
             mdMorningEquity = value
@@ -1119,7 +1119,7 @@ Public Class CAccount
 
     Private Property MorningExcess() As Double Implements IAccount.MorningExcess
         Get
-            MorningExcess = CDbl(mdMorningExcess)
+            MorningExcess = mdMorningExcess
         End Get
         Set(value As Double)
             mdMorningExcess = value
@@ -1128,7 +1128,7 @@ Public Class CAccount
 
     Private Property MorningOvernightBP() As Double Implements IAccount.MorningOvernightBP
         Get
-            MorningOvernightBP = CDbl(mdMorningOvernightBP)
+            MorningOvernightBP = mdMorningOvernightBP
         End Get
         Set(value As Double)
             mdMorningOvernightBP = value
@@ -1163,7 +1163,7 @@ Public Class CAccount
 
     Private Property QuantityToday() As Single Implements IAccount.QuantityToday
         Get
-            QuantityToday = CSng(mfQuantityToday)
+            QuantityToday = mfQuantityToday
         End Get
         Set(value As Single)
             mfQuantityToday = value
@@ -1172,7 +1172,7 @@ Public Class CAccount
 
     Private Property TradesToday() As Integer Implements IAccount.TradesToday
         Get
-            TradesToday = CInt(mnTradesToday)
+            TradesToday = mnTradesToday
         End Get
         Set(value As Integer)
             mnTradesToday = value
@@ -1181,7 +1181,7 @@ Public Class CAccount
 
     Private Property PermedForEquities() As Boolean Implements IAccount.PermedForEquities
         Get
-            PermedForEquities = CBool(mbPermedForEquities) 'CB59090
+            PermedForEquities = mbPermedForEquities 'CB59090
         End Get
         Set(value As Boolean)
             mbPermedForEquities = value 'CB59090
@@ -1190,7 +1190,7 @@ Public Class CAccount
 
     Private Property PermedForFutures() As Boolean Implements IAccount.PermedForFutures
         Get
-            PermedForFutures = CBool(mbPermedForFutures) 'CB59090
+            PermedForFutures = mbPermedForFutures 'CB59090
         End Get
         Set(value As Boolean)
             mbPermedForFutures = value 'CB59090
@@ -1203,7 +1203,7 @@ Public Class CAccount
             msTrace = String.Empty
 
             Try
-                PermedForOptions = CBool(mbPermedForOptions)
+                PermedForOptions = mbPermedForOptions
 
             Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), msTrace)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & msTrace, False)
@@ -1223,7 +1223,7 @@ Public Class CAccount
             Commissions = moCommissions
         End Get
         Set(value As ICommissions)
-            moCommissions = CType(value, ICommissions)
+            moCommissions = value
         End Set
     End Property
 
@@ -1280,7 +1280,7 @@ Public Class CAccount
 
     Private Property StartingBalance() As Double Implements IAccount.StartingBalance
         Get
-            StartingBalance = CDbl(mdStartingBalance)
+            StartingBalance = mdStartingBalance
         End Get
         Set(value As Double)
             mdStartingBalance = value
@@ -1289,7 +1289,7 @@ Public Class CAccount
 
     Private Property EndingBalance() As Double Implements IAccount.EndingBalance
         Get
-            EndingBalance = CDbl(mdEndingBalance)
+            EndingBalance = mdEndingBalance
         End Get
         Set(value As Double)
             mdEndingBalance = value
@@ -1298,7 +1298,7 @@ Public Class CAccount
 
     Private Property NetProfit() As Double Implements IAccount.NetProfit
         Get
-            NetProfit = CDbl(mdNetProfit)
+            NetProfit = mdNetProfit
         End Get
         Set(value As Double)
             mdNetProfit = value
@@ -1307,7 +1307,7 @@ Public Class CAccount
 
     Private Property PercentReturn() As Single Implements IAccount.PercentReturn
         Get
-            PercentReturn = CSng(mfPercentReturn)
+            PercentReturn = mfPercentReturn
         End Get
         Set(value As Single)
             mfPercentReturn = value
@@ -1316,7 +1316,7 @@ Public Class CAccount
 
     Private Property AnnualPercentReturn() As Single Implements IAccount.AnnualPercentReturn
         Get
-            AnnualPercentReturn = CSng(mfAnnualPercentReturn)
+            AnnualPercentReturn = mfAnnualPercentReturn
         End Get
         Set(value As Single)
             mfAnnualPercentReturn = value
@@ -1325,7 +1325,7 @@ Public Class CAccount
 
     Private Property AveragePercentInvested() As Single Implements IAccount.AveragePercentInvested
         Get
-            AveragePercentInvested = CSng(mfAveragePercentInvested)
+            AveragePercentInvested = mfAveragePercentInvested
         End Get
         Set(value As Single)
             mfAveragePercentInvested = value
@@ -1334,7 +1334,7 @@ Public Class CAccount
 
     Private Property MaxDrawdown() As Single Implements IAccount.MaxDrawdown
         Get
-            MaxDrawdown = CSng(mfMaxDrawdown)
+            MaxDrawdown = mfMaxDrawdown
         End Get
         Set(value As Single)
             mfMaxDrawdown = value
@@ -1343,7 +1343,7 @@ Public Class CAccount
 
     Private Property MaxDrawdownPercent() As Single Implements IAccount.MaxDrawdownPercent
         Get
-            MaxDrawdownPercent = CSng(mfMaxDrawdownPercent)
+            MaxDrawdownPercent = mfMaxDrawdownPercent
         End Get
         Set(value As Single)
             mfMaxDrawdownPercent = value
@@ -1352,7 +1352,7 @@ Public Class CAccount
 
     Private Property ReturnvsDrawdown() As Single Implements IAccount.ReturnvsDrawdown
         Get
-            ReturnvsDrawdown = CSng(mfReturnvsDrawdown)
+            ReturnvsDrawdown = mfReturnvsDrawdown
         End Get
         Set(value As Single)
             mfReturnvsDrawdown = value
@@ -1361,7 +1361,7 @@ Public Class CAccount
 
     Private Property NumberOfTrades() As Integer Implements IAccount.NumberOfTrades
         Get
-            NumberOfTrades = CInt(mnNumberOfTrades)
+            NumberOfTrades = mnNumberOfTrades
         End Get
         Set(value As Integer)
             mnNumberOfTrades = value
@@ -1370,7 +1370,7 @@ Public Class CAccount
 
     Private Property HitRate() As Single Implements IAccount.HitRate
         Get
-            HitRate = CSng(mfHitRate)
+            HitRate = mfHitRate
         End Get
         Set(value As Single)
             mfHitRate = value
@@ -1379,7 +1379,7 @@ Public Class CAccount
 
     Private Property ProfitPerTrade() As Single Implements IAccount.ProfitPerTrade
         Get
-            ProfitPerTrade = CSng(mfProfitPerTrade)
+            ProfitPerTrade = mfProfitPerTrade
         End Get
         Set(value As Single)
             mfProfitPerTrade = value
