@@ -19,7 +19,7 @@ Public Class COrderNotification
     ' A result of 0 means that every compared field matches.
     Public Function CompareTo(ByVal oObject As Object) As Integer Implements IComparable.CompareTo
         Dim oNotification As IOrderNotification
-        Dim x As Integer
+        Dim nComp As Integer
         Dim sNativeInfo As String = String.Empty
 
         Try
@@ -36,60 +36,60 @@ Public Class COrderNotification
                 ' Each field compares the argument against this instance, so a positive result
                 ' means the argument sorts after this one. Fields are checked in this fixed order
                 ' and the first difference decides.
-                x = oNotification.AccountName.CompareTo(msAccountName)
-                If x <> 0 Then
-                    CompareTo = x
+                nComp = oNotification.AccountName.CompareTo(msAccountName)
+                If nComp <> 0 Then
+                    CompareTo = nComp
                     Exit Function
                 End If
 
-                x = oNotification.Acknowledged.CompareTo(mbAcknowledged)
-                If x <> 0 Then
-                    CompareTo = x
+                nComp = oNotification.Acknowledged.CompareTo(mbAcknowledged)
+                If nComp <> 0 Then
+                    CompareTo = nComp
                     Exit Function
                 End If
 
                 ' String.CompareTo uses culture-sensitive comparison, so the result can depend on
                 ' the current culture.
-                x = oNotification.Country.CompareTo(msCountry)
-                If x <> 0 Then
-                    CompareTo = x
+                nComp = oNotification.Country.CompareTo(msCountry)
+                If nComp <> 0 Then
+                    CompareTo = nComp
                     Exit Function
                 End If
 
-                x = oNotification.Date.CompareTo(mdDate)
-                If x <> 0 Then
-                    CompareTo = x
+                nComp = oNotification.Date.CompareTo(mdDate)
+                If nComp <> 0 Then
+                    CompareTo = nComp
                     Exit Function
                 End If
 
-                x = oNotification.LossStopLevel.CompareTo(mdLossStopLevel)
-                If x <> 0 Then
-                    CompareTo = x
+                nComp = oNotification.LossStopLevel.CompareTo(mdLossStopLevel)
+                If nComp <> 0 Then
+                    CompareTo = nComp
                     Exit Function
                 End If
 
-                x = oNotification.ProfitStopLevel.CompareTo(mdProfitStopLevel)
-                If x <> 0 Then
-                    CompareTo = x
+                nComp = oNotification.ProfitStopLevel.CompareTo(mdProfitStopLevel)
+                If nComp <> 0 Then
+                    CompareTo = nComp
                     Exit Function
                 End If
 
-                x = oNotification.Exchange.CompareTo(msExchange)
-                If x <> 0 Then
-                    CompareTo = x
+                nComp = oNotification.Exchange.CompareTo(msExchange)
+                If nComp <> 0 Then
+                    CompareTo = nComp
                     Exit Function
                 End If
 
-                x = oNotification.Symbol.CompareTo(msSymbol)
-                If x <> 0 Then
-                    CompareTo = x
+                nComp = oNotification.Symbol.CompareTo(msSymbol)
+                If nComp <> 0 Then
+                    CompareTo = nComp
                     Exit Function
                 End If
 
                 ' Periodicity and Compression are never compared, so two notifications that differ
                 ' only in those fields compare as equal (0).
-                x = oNotification.SymbolType.CompareTo(mnSymbolType)
-                CompareTo = x
+                nComp = oNotification.SymbolType.CompareTo(mnSymbolType)
+                CompareTo = nComp
 
             Else
 

@@ -118,42 +118,42 @@ Public Class CPositionManager
       Dim oPositionManager As IPositionManager = CType(oObject, IPositionManager)
 
       Dim i As Int32
-      Dim nTemp As Int32
+      Dim nComp As Int32
 
       ' Each field compares the other manager against this one, so the sign gives the other's
       ' order relative to this one.
-      nTemp = oPositionManager.ID.CompareTo(msID)
-      If nTemp <> 0 Then Return nTemp
+      nComp = oPositionManager.ID.CompareTo(msID)
+      If nComp <> 0 Then Return nComp
 
-      nTemp = oPositionManager.AccountName.CompareTo(msAccountName)
-      If nTemp <> 0 Then Return nTemp
+      nComp = oPositionManager.AccountName.CompareTo(msAccountName)
+      If nComp <> 0 Then Return nComp
 
-      nTemp = oPositionManager.Country.CompareTo(msCountry)
-      If nTemp <> 0 Then Return nTemp
+      nComp = oPositionManager.Country.CompareTo(msCountry)
+      If nComp <> 0 Then Return nComp
 
-      nTemp = oPositionManager.Exchange.CompareTo(msExchange)
-      If nTemp <> 0 Then Return nTemp
+      nComp = oPositionManager.Exchange.CompareTo(msExchange)
+      If nComp <> 0 Then Return nComp
 
-      nTemp = oPositionManager.Symbol.CompareTo(msSymbol)
-      If nTemp <> 0 Then Return nTemp
+      nComp = oPositionManager.Symbol.CompareTo(msSymbol)
+      If nComp <> 0 Then Return nComp
 
-      nTemp = oPositionManager.SymbolType.CompareTo(mnSymbolType)
-      If nTemp <> 0 Then Return nTemp
+      nComp = oPositionManager.SymbolType.CompareTo(mnSymbolType)
+      If nComp <> 0 Then Return nComp
 
       Dim colPositions As Generic.List(Of IPosition) = IPositionManager_Positions
       Dim colOtherPositions As Generic.List(Of IPosition) = oPositionManager.Positions
 
       Dim nCount As Int32 = colPositions.Count
-      nTemp = nCount.CompareTo(colOtherPositions.Count)
-      If nTemp <> 0 Then Return nTemp
+      nComp = nCount.CompareTo(colOtherPositions.Count)
+      If nComp <> 0 Then Return nComp
 
       For i = 0 To colPositions.Count - 1
         ' Positions are paired by index in dictionary enumeration order, not by symbol.
-        nTemp = colPositions(i).CompareTo(colOtherPositions(i))
-        If nTemp <> 0 Then Return nTemp
+        nComp = colPositions(i).CompareTo(colOtherPositions(i))
+        If nComp <> 0 Then Return nComp
       Next
 
-      Return nTemp
+      Return nComp
 
     Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sERR_MESSAGE)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sERR_MESSAGE, False)
