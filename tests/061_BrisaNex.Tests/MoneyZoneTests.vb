@@ -48,8 +48,8 @@ Public Class MoneyZoneTests
 
     ''' <summary>
     ''' February's zone is January's value area (99..105, the 100 bars and the 105 bars of Jan 13-31);
-    ''' March's runs from 94 (the 95 bars) to 120. Before the mend daily bars never crossed a session
-    ''' (the new-day test looked at the hour) and the zone was 0 throughout.
+    ''' March's runs from 94 (the 95 bars) to 120. On daily bars the session is the month (the day of
+    ''' the month going down), not the hour going down, so each new month starts a new zone.
     ''' </summary>
     <Fact>
     Public Sub MoneyZoneStepsOnEachMonthOfDailyBars()
