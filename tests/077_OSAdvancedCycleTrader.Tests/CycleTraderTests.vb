@@ -137,8 +137,8 @@ Public Class CycleTraderTests
 
     ''' <summary>
     ''' The spectrum's dominant period is the bars' cycle: 12.02 (the line nearest 12) on a 12-bar
-    ''' sine, from the first record with a full window (71); before the mend every line looked at
-    ''' twice its frequency, and this read 19.86.
+    ''' sine, from the first record with a full window (71); each line is measured at its own
+    ''' frequency (one over its period), over every bar of the window.
     ''' </summary>
     <Fact>
     Public Sub SpectrumFindsTheCycleLength()
