@@ -110,7 +110,7 @@ Public Class ProfitBandsTests
     ''' <summary>
     ''' Flat bars: all bands are 100 and ATR(14) is 1, so the loss level is the band less 0.1 ATR
     ''' (99.9) for a long and above it (100.1) for a short; the 99.5 low / 100.5 high reach it at once.
-    ''' Before the ATR Period check was mended the stop gave up whenever ATR Period was above 0.
+    ''' The stop runs when ATR Period is above 0 (in the Points unit); with ATR Period 0 or less it sets no stop.
     ''' </summary>
     <Fact>
     Public Sub FixedLossStopsACushionBeyondTheBand()
