@@ -16,7 +16,7 @@ Public Class CSystemAdaptADX
         '         1 - Maximum Periods for ADX (Default = 50, Cannot Optimize)
         '         2 - ADX Setpoint (Default = 25, Can Optimize)
         Dim acolLineColors() As Color = {Color.DarkGray, Color.DarkRed, Color.Purple}
-        Dim as3LineNames() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, _
+        Dim aeLineStyles() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, _
                                                 enuLineStyle.enuLineStyleSolid}
         Dim aeParamTypes() As enuParamType = {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat}
         Dim asParamNames() As String = {"Min Periods", "Max Periods", "ADX Level"}
@@ -33,7 +33,7 @@ Public Class CSystemAdaptADX
 
         MyBase.InitializeSystem(enuSystemClass.enuSystemClassTrend)
         MyBase.InitializeDescription("Adaptive Average Directional Movement", "AADX-B", sDescription)
-        MyBase.InitializeDisplaySettings(3, Nothing, acolLineColors, as3LineNames)
+        MyBase.InitializeDisplaySettings(3, Nothing, acolLineColors, aeLineStyles)
         MyBase.InitializeParameters(asParamNames.Length, asParamNames, aeParamTypes, afParamDefaultValue)
         MyBase.InitializeParameterDisplaySettings(afParamStepValue, afParamWidth)
         MyBase.InitializeOptimization(afOptParamMinValue, afOptParamMaxValue, afOptParamStepValue, abCanOptimize)

@@ -16,7 +16,7 @@ Public Class CSystemAdaptBOLC
         '         2 - Standard Deviations from MA (Default = 2, Can Optimize)
 
         Dim acolLineColors() As Color = {Color.DarkGray, Color.Green, Color.Green}
-        Dim as3LineNames() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, _
+        Dim aeLineStyles() As enuLineStyle = {enuLineStyle.enuLineStyleSolid, enuLineStyle.enuLineStyleSolid, _
                                                 enuLineStyle.enuLineStyleSolid}
         Dim aeParamTypes() As enuParamType = {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeFloat}
         Dim asParamNames() As String = {"Min Periods", "Max Periods", "Deviations"}
@@ -30,7 +30,7 @@ Public Class CSystemAdaptBOLC
 
         MyBase.InitializeSystem(enuSystemClass.enuSystemClassMovingAverage)
         MyBase.InitializeDescription("Adaptive Bollinger Band Crossover", "ABOL-C", sDescription)
-        MyBase.InitializeDisplaySettings(3, Nothing, acolLineColors, as3LineNames)
+        MyBase.InitializeDisplaySettings(3, Nothing, acolLineColors, aeLineStyles)
         MyBase.InitializeParameters(asParamNames.Length, asParamNames, aeParamTypes, afParamDefaultValue)
         MyBase.InitializeOptimization(afOptParamMinValue, afOptParamMaxValue, afOptParamStepValue, abCanOptimize)
     End Sub
