@@ -175,7 +175,7 @@ Public Class CStopsNSP_NNTrailingProfit
                 If tExitInfo.bActive Then
                     If afActualLowArray(lRec) <= tExitInfo.fCurrentLossLevel Then
                         tExitInfo.nExitBar = lRec
-                        tExitInfo.nSigExit = CType(128, enuStops)
+                        tExitInfo.nSigExit = enuStops.enuStopProfitTrail
                         Exit For
                     End If
                 ElseIf Not tExitInfo.bActive Then
@@ -208,7 +208,7 @@ Public Class CStopsNSP_NNTrailingProfit
                 If tExitInfo.bActive Then
                     If afActualHighArray(lRec) >= tExitInfo.fCurrentLossLevel Then
                         tExitInfo.nExitBar = lRec
-                        tExitInfo.nSigExit = CType(128, enuStops)
+                        tExitInfo.nSigExit = enuStops.enuStopProfitTrail
                         Exit For
                     End If
                 ElseIf Not tExitInfo.bActive Then
