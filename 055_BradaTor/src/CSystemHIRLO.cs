@@ -129,13 +129,13 @@ namespace BradaTor
                 if (aC[i] > aO[i] && aC[i - 1] < aO[i - 1])
                 {
                     if (fPreviousHigh < fHigh)
-                        oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, i, aC[i], (EldeLin.enuPCDChartZone)(-2));
+                        oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsLong, i, aC[i], EldeLin.enuPCDChartZone.enuChartZoneSystemPlot);
                 }
                 // The current bar closes down after an up bar.
                 if (aC[i] < aO[i] && aC[i - 1] > aO[i - 1])
                 {
                     if (fPreviousLow > fLow)
-                        oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsShort, i, aC[i], (EldeLin.enuPCDChartZone)(-2));
+                        oSignals.AddSignalToPlot(EldeLin.enuSignals.enuSignalsShort, i, aC[i], EldeLin.enuPCDChartZone.enuChartZoneSystemPlot);
                 }
             }
         }
