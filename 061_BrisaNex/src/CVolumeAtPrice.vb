@@ -152,7 +152,7 @@ Public Class CVolumeAtPrice
         'Add each of your plots to the chart X at a time where X is the same
         '   number of plots, starting from the left-most as found on screen
 
-        lngSize = CType(Me.ParameterValue(0), Single)
+        lngSize = Me.ParameterValue(0)
         ' The Unit list box stores 1 to 3, which is converted straight to the enum value.
         elngUnit = CType(CInt(Me.ParameterValue(1)), enuMoneyZoneUnit)
         lngHistograms = CInt(ParameterValue(4))
