@@ -271,7 +271,7 @@ Public Class CSpectrumIndicator
 
             If bPlot Then
                 ' Each line pass draws one heat-map row at its period.
-                oPlot.PlotFullHeatmap(CSng(fPeriod), oParam.mnMinPeriod, oParam.mnMaxPeriod, oParam.mnLines, 0, oDP.NumRec - 1, anData)
+                oPlot.PlotFullHeatmap(fPeriod, oParam.mnMinPeriod, oParam.mnMaxPeriod, oParam.mnLines, 0, oDP.NumRec - 1, anData)
             End If
         Next
         If bPlot Then oPlot.PlotFullScaleAuto(afLimitMin, afLimitMax)
