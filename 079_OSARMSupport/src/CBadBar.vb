@@ -124,7 +124,7 @@ ByVal oSignals As CVoteLineBase)
 
         ' Get the parameter values necessary for your indicator that are to be used in the system
         Dim intATRPeriods As Integer = CInt(ParameterValue(1))
-        Dim fMultiplier As Single = CSng(ParameterValue(0))
+        Dim fMultiplier As Single = ParameterValue(0)
 
         ' Bars before the first tested index keep the default 0.
         Dim afIndicator(nNumRec) As Single
