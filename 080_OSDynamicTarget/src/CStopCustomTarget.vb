@@ -256,7 +256,7 @@ Public Class CStopCustomTarget
             Dim fTargetPct As Single
             Dim ReturnString As String = ""
             fTargetPct = MyBase.ParameterValue(4)
-            ReturnString = "Target stop with a profit level of " & Format(CSng(fTargetPct), "") & " percent."
+            ReturnString = "Target stop with a profit level of " & Format(fTargetPct, "") & " percent."
             Return ReturnString
         End Get
     End Property
