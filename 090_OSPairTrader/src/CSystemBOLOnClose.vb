@@ -103,7 +103,7 @@ Public Class CSystemBOLOnClose
         afClose = oDP.ArrClose()
 
         'Compute BOLINGER BANDS
-        If Not oIndicators.indBollingerBands(nStartRec, nEndRec - nStartRec + 1, afClose, nLookbackPeriod, CSng(fDistance), afUpperBand, fMovAvg, afStdDev, afLowerBand) Then Exit Sub
+        If Not oIndicators.indBollingerBands(nStartRec, nEndRec - nStartRec + 1, afClose, nLookbackPeriod, fDistance, afUpperBand, fMovAvg, afStdDev, afLowerBand) Then Exit Sub
 
         'Plot Bollinger Bands
         If bPlot Then
