@@ -137,9 +137,9 @@ Public Class CSystemVWAPMaxReversal
         For I = nStartRec + 1 To nEndRec
             ' Both comparisons are strict, so a close exactly on the band neither arms nor
             ' fires a cross.
-            If CSng(oDP.Close(I - 1)) < afLower3(I) AndAlso CSng(oDP.Close(I)) > afLower3(I) Then
+            If oDP.Close(I - 1) < afLower3(I) AndAlso oDP.Close(I) > afLower3(I) Then
                 oSignals.AddSignal(enuSignals.enuSignalsLong, I)
-            ElseIf CSng(oDP.Close(I - 1)) > afUpper3(I) AndAlso CSng(oDP.Close(I)) < afUpper3(I) Then
+            ElseIf oDP.Close(I - 1) > afUpper3(I) AndAlso oDP.Close(I) < afUpper3(I) Then
                 oSignals.AddSignal(enuSignals.enuSignalsShort, I)
             End If
         Next I
