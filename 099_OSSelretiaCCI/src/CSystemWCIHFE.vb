@@ -47,11 +47,11 @@ Public Class CSystemWCIHFE
     Public Overrides Sub CreatePlot(ByVal oDP As CNSDPBase, ByVal oSignals As CSignalsBase, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotBase)
         ' The plot always covers the whole series, 0 to NumRec - 1. Threshold and hook
         ' magnitude pass as singles, so fractions are kept.
-        RunSignals(0, oDP.NumRec - 1, ParameterValue(0), CSng(ParameterValue(1)), CSng(ParameterValue(2)), oDP, oSignals, oIndicators, oPlot, True, manLineColor, manLineStyle, manLineWidth)
+        RunSignals(0, oDP.NumRec - 1, ParameterValue(0), ParameterValue(1), ParameterValue(2), oDP, oSignals, oIndicators, oPlot, True, manLineColor, manLineStyle, manLineWidth)
     End Sub
 
     Public Overrides Sub CreateSignals(ByVal nStartRec As Integer, ByVal nEndRec As Integer, ByVal oDP As CNSDPBase, ByVal oSignals As CSignalsBase, ByVal oIndicators As CIndicatorLibBase)
-        RunSignals(nStartRec, nEndRec, ParameterValue(0), CSng(ParameterValue(1)), CSng(ParameterValue(2)), oDP, oSignals, oIndicators, Nothing, False, manLineColor, manLineStyle, manLineWidth)
+        RunSignals(nStartRec, nEndRec, ParameterValue(0), ParameterValue(1), ParameterValue(2), oDP, oSignals, oIndicators, Nothing, False, manLineColor, manLineStyle, manLineWidth)
     End Sub
 
     ''' <summary>

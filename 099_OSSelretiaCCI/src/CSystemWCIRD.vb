@@ -82,7 +82,7 @@ Public Class CSystemWCIRD
             CType(ParameterValue(2), Int32), _
             CType(ParameterValue(3), Int32), _
             oDP, _
-            CType(ParameterValue(4), Single), _
+            ParameterValue(4), _
             CType(ParameterValue(5), Int32), _
             oSignals, _
             oIndicators, _
@@ -104,7 +104,7 @@ Public Class CSystemWCIRD
             CType(ParameterValue(2), Int32), _
             CType(ParameterValue(3), Int32), _
             oDP, _
-            CType(ParameterValue(4), Single), _
+            ParameterValue(4), _
             CType(ParameterValue(5), Int32), _
             oSignals, oIndicators, Nothing, False, _
             manLineColor, manLineStyle, manLineWidth _

@@ -75,11 +75,11 @@ Public Class CSystemWCIShamu
         RunSignals( _
             0, oDP.NumRec - 1, _
             CType(ParameterValue(0), Int32), _
-            CType(ParameterValue(1), Single), _
-            CType(ParameterValue(2), Single), _
-            CType(ParameterValue(3), Single), _
+            ParameterValue(1), _
+            ParameterValue(2), _
+            ParameterValue(3), _
             CType(ParameterValue(4), Int32), _
-            CType(ParameterValue(5), Single), _
+            ParameterValue(5), _
             oDP, _
             oSignals, _
             oIndicators, _
@@ -97,11 +97,11 @@ Public Class CSystemWCIShamu
         RunSignals( _
             nStartRec, nEndRec, _
             CType(ParameterValue(0), Int32), _
-            CType(ParameterValue(1), Single), _
-            CType(ParameterValue(2), Single), _
-            CType(ParameterValue(3), Single), _
+            ParameterValue(1), _
+            ParameterValue(2), _
+            ParameterValue(3), _
             CType(ParameterValue(4), Int32), _
-            CType(ParameterValue(5), Single), _
+            ParameterValue(5), _
             oDP, _
             oSignals, oIndicators, Nothing, False, _
             manLineColor, manLineStyle, manLineWidth _

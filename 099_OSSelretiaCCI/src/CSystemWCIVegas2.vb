@@ -156,7 +156,7 @@ Public Class CSystemWCIVegas2
                                     ByVal oPlot As CSystemPlotBase)
 
         'Call subroutine to run through data
-        RunSignals(0, oDP.NumRec, CInt(ParameterValue(0)), CSng(ParameterValue(1)), CInt(ParameterValue(2)), CInt(ParameterValue(3)), oDP, oSignals, _
+        RunSignals(0, oDP.NumRec, CInt(ParameterValue(0)), ParameterValue(1), CInt(ParameterValue(2)), CInt(ParameterValue(3)), oDP, oSignals, _
                    oIndicators, oPlot, True, _
                      manLineColor, manLineStyle, manLineWidth)
     End Sub
@@ -168,7 +168,7 @@ Public Class CSystemWCIVegas2
     Public Overrides Sub CreateSignals(ByVal nStartRec As Integer, ByVal nEndRec As Integer, ByVal oDP As CNSDPBase, ByVal oSignals As CSignalsBase, ByVal oIndicators As CIndicatorLibBase)
 
         'Call subroutine to run through data
-        RunSignals(nStartRec, nEndRec, CInt(ParameterValue(0)), CSng(ParameterValue(1)), CInt(ParameterValue(2)), CInt(ParameterValue(3)), oDP, oSignals, _
+        RunSignals(nStartRec, nEndRec, CInt(ParameterValue(0)), ParameterValue(1), CInt(ParameterValue(2)), CInt(ParameterValue(3)), oDP, oSignals, _
                    oIndicators, Nothing, False, _
                                        manLineColor, manLineStyle, manLineWidth)
 

@@ -160,7 +160,7 @@ Public Class CSystemWCIZLR
                                     ByVal oPlot As CSystemPlotBase)
 
         'Call subroutine to run through data
-        RunSignals(0, oDP.NumRec - 1, CInt(ParameterValue(0)), CSng(ParameterValue(1)), CSng(ParameterValue(2)), CInt(ParameterValue(3)), CSng(ParameterValue(4)), oDP, oSignals, _
+        RunSignals(0, oDP.NumRec - 1, CInt(ParameterValue(0)), ParameterValue(1), ParameterValue(2), CInt(ParameterValue(3)), ParameterValue(4), oDP, oSignals, _
                    oIndicators, oPlot, True, _
                      manLineColor, manLineStyle, manLineWidth)
     End Sub
@@ -168,7 +168,7 @@ Public Class CSystemWCIZLR
     Public Overrides Sub CreateSignals(ByVal nStartRec As Integer, ByVal nEndRec As Integer, ByVal oDP As CNSDPBase, ByVal oSignals As CSignalsBase, ByVal oIndicators As CIndicatorLibBase)
 
         'Call subroutine to run through data
-        RunSignals(nStartRec, nEndRec, CInt(ParameterValue(0)), CSng(ParameterValue(1)), CSng(ParameterValue(2)), CInt(ParameterValue(3)), CSng(ParameterValue(4)), oDP, oSignals, _
+        RunSignals(nStartRec, nEndRec, CInt(ParameterValue(0)), ParameterValue(1), ParameterValue(2), CInt(ParameterValue(3)), ParameterValue(4), oDP, oSignals, _
                    oIndicators, Nothing, False, _
                                        manLineColor, manLineStyle, manLineWidth)
 
