@@ -30,7 +30,7 @@ Public Class CGaltaToServer
 
     Private Const SERVICE_NAMESPACE As String = "http://tempuri.org/"
     Private ReadOnly soap As XNamespace = "http://schemas.xmlsoap.org/soap/envelope/"
-    Private ReadOnly xs As XNamespace = SERVICE_NAMESPACE
+    Private ReadOnly service As XNamespace = SERVICE_NAMESPACE
 
     ''' <summary>One input's statistics from one run.</summary>
     Public Class CInputStats
@@ -80,7 +80,7 @@ Public Class CGaltaToServer
             Using oReader As New StreamReader(oContext.Request.InputStream, Encoding.UTF8)
                 oCall = XElement.Parse(oReader.ReadToEnd()).Element(soap + "Body").Elements().First()
             End Using
-            Dim oResponse As New XElement(xs + (oCall.Name.LocalName & "Response"))
+            Dim oResponse As New XElement(service + (oCall.Name.LocalName & "Response"))
             SyncLock InputStats
                 Answer(oCall, oResponse)
             End SyncLock
@@ -101,10 +101,10 @@ Public Class CGaltaToServer
     End Function
 
     Private Sub Answer(ByVal oCall As XElement, ByVal oResponse As XElement)
-        Dim p = Function(sName As String) CStr(oCall.Element(xs + sName))
+        Dim p = Function(sName As String) CStr(oCall.Element(service + sName))
         Select Case oCall.Name.LocalName
             Case "GACreateRunIDEx"
-                oResponse.Add(New XElement(xs + "GACreateRunIDExResult", mnNextRunID))
+                oResponse.Add(New XElement(service + "GACreateRunIDExResult", mnNextRunID))
                 mnNextRunID += 1
             Case "GADeleteInputStatsEx"
                 InputStats.RemoveAll(Function(o) o.TableID = CInt(p("nTableID")) AndAlso o.RunID = CInt(p("nRunID")))
@@ -121,7 +121,7 @@ Public Class CGaltaToServer
             Case "GASaveHighQualityRuleEx"
                 Rules.Add(p("sRuleXML"))
             Case "NClubServerEnabled"
-                oResponse.Add(New XElement(xs + "NClubServerEnabledResult", "false"))
+                oResponse.Add(New XElement(service + "NClubServerEnabledResult", "false"))
             Case Else
                 Throw New InvalidOperationException("Unknown operation " & oCall.Name.LocalName)
         End Select
@@ -143,7 +143,7 @@ Public Class CGaltaToServer
             End If
         Next
 
-        Dim aoArrays() As XElement = Array.ConvertAll({"oInputHash", "oInput", "oSymbol", "oType", "oCondition", "oRankPPT", "oNumRunsPPT", "oRankHR", "oNumRunsHR", "oRankEC", "oNumRunsEC"}, Function(s) New XElement(xs + s))
+        Dim aoArrays() As XElement = Array.ConvertAll({"oInputHash", "oInput", "oSymbol", "oType", "oCondition", "oRankPPT", "oNumRunsPPT", "oRankHR", "oNumRunsHR", "oRankEC", "oNumRunsEC"}, Function(s) New XElement(service + s))
         Dim nCount As Integer
         For Each sHash As String In colInputs.Keys
             If nCount >= nMax Then Exit For
@@ -155,11 +155,11 @@ Public Class CGaltaToServer
                                         CSng(colRuns.Average(Function(o) o.DeltaEC)), colRuns.Count}
             For n As Integer = 0 To aoArrays.Length - 1
                 Dim sItem As String = If(TypeOf aoValues(n) Is String, "string", If(TypeOf aoValues(n) Is Single, "float", "int"))
-                aoArrays(n).Add(New XElement(xs + sItem, If(TypeOf aoValues(n) Is Single, System.Xml.XmlConvert.ToString(CSng(aoValues(n))), aoValues(n))))
+                aoArrays(n).Add(New XElement(service + sItem, If(TypeOf aoValues(n) Is Single, System.Xml.XmlConvert.ToString(CSng(aoValues(n))), aoValues(n))))
             Next
             nCount += 1
         Next
-        oResponse.Add(New XElement(xs + "GAGetInputsExResult", nCount))
+        oResponse.Add(New XElement(service + "GAGetInputsExResult", nCount))
         oResponse.Add(aoArrays)
     End Sub
 
