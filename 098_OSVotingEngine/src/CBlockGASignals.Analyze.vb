@@ -14,7 +14,7 @@ Partial Public Class CBlockGASignals
     Inherits EldeLin.CStrategyBlockBase
 
     ' When the last collection pass began the training; the training pass logs the time since.
-    Private h As Date
+    Private mdLastPassStart As Date
 
     ''' <summary>
     ''' Only genes named "Gene n" in colList survive. A True value keeps the gene enabled for long
@@ -309,7 +309,7 @@ Partial Public Class CBlockGASignals
                         ' TrainSolve logs the seconds elapsed since this value, so this pass must
                         ' run before it. The log uses the total whole seconds: 2 min 5 s is
                         ' logged as 125.
-                        h = Now
+                        mdLastPassStart = Now
                         moGeneticAlgorithm.DeleteSamples() 'delete sample table, if possible so we don't access grid table for disabled genes and reset date start for finding out
                         moGeneticAlgorithm.DeleteGridTable(True)
                         moGeneticAlgorithm.DeleteGridTable(False)
@@ -404,7 +404,7 @@ Partial Public Class CBlockGASignals
                             End Using
                         End If
 
-                        EldeLin.modOTError.Log(modLocalize.TL("Data collection complete: %1 sec.", CInt(System.Math.Floor(Now.Subtract(h).TotalSeconds))))
+                        EldeLin.modOTError.Log(modLocalize.TL("Data collection complete: %1 sec.", CInt(System.Math.Floor(Now.Subtract(mdLastPassStart).TotalSeconds))))
                     End If
 
                 Case EldeLin.enuNeuralNetworkPass.enuCollectDataFinalize
