@@ -955,7 +955,7 @@ Public Class CBlockARM2R3
 
 
                 ' The network is always queried with the medium term.
-                kboutput = moLastNetwork.MICROPREDITOR(asSystem(nSys), sNewSigSys, CType(enuTerm.enuTermMedium, enuTerm), oKBInfo)
+                kboutput = moLastNetwork.MICROPREDITOR(asSystem(nSys), sNewSigSys, enuTerm.enuTermMedium, oKBInfo)
 
                 If Not kboutput Is Nothing Then
 

@@ -852,7 +852,7 @@ Imports System.Security.Permissions
         oIni.SaveData("General", "MinHitRate", mfMinHitRate)
         oIni.SaveData("General", "MinAPR", mfMinAPR)
         oIni.SaveData("General", "MinAvgPerTrade", mfMinAvgPerTrade)
-        oIni.SaveData("General", "MinSignals", CInt(mnMinSignals))
+        oIni.SaveData("General", "MinSignals", mnMinSignals)
         oIni.SaveData("General", "LimitSystems", mbLimitSystems)
         oIni.SaveData("General", "MaxActive", mnMaxActive)
 

@@ -1804,7 +1804,7 @@ Public Class CStrategyMain
 			bNonOptimized = True
 			bUsesOptions = True
 			If Not moTree Is Nothing Then GetStrategyInfoFromTree(moTree, bMechanicalExits, bNonOptimized, bUsesOptions)
-			MechanicalExits = CBool(bMechanicalExits)
+			MechanicalExits = bMechanicalExits
 		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeMessage)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeMessage, False)
 		End Try
@@ -1820,7 +1820,7 @@ Public Class CStrategyMain
 			bNonOptimized = True
 			bUsesOptions = True
 			If Not moTree Is Nothing Then GetStrategyInfoFromTree(moTree, bMechanicalExits, bNonOptimized, bUsesOptions)
-			NoOptimization = CBool(bNonOptimized)
+			NoOptimization = bNonOptimized
 		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeMessage)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeMessage, False)
 		End Try
@@ -1836,7 +1836,7 @@ Public Class CStrategyMain
 			bNonOptimized = True
 			' bUsesOptions starts False, so only a block that uses options makes the result True.
 			If Not moTree Is Nothing Then GetStrategyInfoFromTree(moTree, bMechanicalExits, bNonOptimized, bUsesOptions)
-			bValue = CBool(bUsesOptions)
+			bValue = bUsesOptions
 
 			UsesOptions = bValue
 		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeMessage)

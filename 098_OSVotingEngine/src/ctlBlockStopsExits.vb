@@ -429,7 +429,7 @@ Partial Public Class ctlBlockStopsExits
                             ' user is told. The stop's parameter index is read from the Parameter
                             ' field of the row at the grid's Bookmark in the filtered parameter view.
                             Dim nParamIndex As Integer = CInt(mdvParameters(tdbParameters.Bookmark)("Parameter"))
-                            oStop.ParameterValue(nParamIndex) = CSng(nDefaultValue)
+                            oStop.ParameterValue(nParamIndex) = nDefaultValue
                             If nDefaultValue <> oStop.ParameterValue(nParamIndex) Then
                                 tdbParameters.Columns(e.ColIndex).Text = CStr(e.OldValue)
                                 MsgBox(TL("The parameter value you entered for '%1' is invalid.  Please re-enter.", oStop.ParameterName(nParamIndex)), MsgBoxStyle.Exclamation, TL("Invalid Parameter Value"))

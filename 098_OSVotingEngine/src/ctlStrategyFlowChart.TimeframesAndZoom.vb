@@ -361,7 +361,7 @@ Partial Public Class ctlStrategyFlowChart
 				sSymbol = oVotingTree.moBlock.Symbol
 				If Len(sSymbol) > 0 Then
 					If Not SymbolInDatabase(sSymbol) Then
-						ValidateStrategy = TL("The symbol %1 is not in the FocusList, and no signals will be generated. Add it to the FocusList to make the strategy work properly.", CStr(sSymbol))
+						ValidateStrategy = TL("The symbol %1 is not in the FocusList, and no signals will be generated. Add it to the FocusList to make the strategy work properly.", sSymbol)
 						Exit Function
 					End If
 				End If
