@@ -1827,7 +1827,7 @@ Public Class CStrategyMain
 	End Function
 
 	Public Overrides Function UsesOptions() As Boolean
-		Dim bValue As Boolean, bMechanicalExits As Boolean, bNonOptimized As Boolean
+		Dim bMechanicalExits As Boolean, bNonOptimized As Boolean
 		Dim bUsesOptions As Boolean
 		Dim sNativeMessage As String = String.Empty
 
@@ -1836,9 +1836,7 @@ Public Class CStrategyMain
 			bNonOptimized = True
 			' bUsesOptions starts False, so only a block that uses options makes the result True.
 			If Not moTree Is Nothing Then GetStrategyInfoFromTree(moTree, bMechanicalExits, bNonOptimized, bUsesOptions)
-			bValue = bUsesOptions
-
-			UsesOptions = bValue
+			UsesOptions = bUsesOptions
 		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeMessage)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeMessage, False)
 		End Try
