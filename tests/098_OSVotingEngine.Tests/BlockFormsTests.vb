@@ -123,7 +123,7 @@ Public Class BlockFormsTests
         Return bOK
     End Function
 
-    ''' <summary>Turns the systems block's MV2C on, the close against its 3-bar EMA (see SystemTestingTests).</summary>
+    ''' <summary>Turns the systems block's MV2C on, the close against its 3-bar EMA.</summary>
     Private Shared Sub EnableMV2C(ByVal sStrategy As String)
         Using oConn As New OSUtility.CADOConnection(OSUtility.CADOConnection.FormatDSNJET(sStrategy))
             oConn.Open()
