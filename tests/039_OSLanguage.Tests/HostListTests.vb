@@ -21,7 +21,7 @@ Public Class HostListTests
 
     ''' <summary>
     ''' The library's only plug-in class, the indicator wrapper, needs the script it wraps: the host
-    ''' cannot create it and lists nothing, where it used to stop with an error.
+    ''' cannot create it, so the listing leaves it out and ends without an error.
     ''' </summary>
     <Fact>
     Public Sub ListSkipsTheWrapperItCannotCreate()
