@@ -135,8 +135,8 @@ Public Class CSystemBOLT
         If lLen <= 0 Or (lStartRec < 0 Or lEndRec < 0) Then Exit Sub
 
         ' If any indicator call returns False, no signals are generated and nothing is drawn.
-        If oIndicators.indADX(lStartRec:=lStartRec, lNumRec:=lLen, afHigh:=oDP.ArrHigh, afLow:=oDP.ArrLow, afClose:=oDP.ArrClose, lPeriods:=CInt(nADXPer), afADX:=afADX, afADXR:=Nothing, afPlusDIp:=Nothing, afMinusDIp:=Nothing) Then
-            If oIndicators.indExpMovAvg(lStartRec:=lStartRec, lNumRec:=lLen, afValues:=oDP.ArrClose, lPeriods:=CInt(nSTDPer), afExpMovAvg:=afEMA) Then
+        If oIndicators.indADX(lStartRec:=lStartRec, lNumRec:=lLen, afHigh:=oDP.ArrHigh, afLow:=oDP.ArrLow, afClose:=oDP.ArrClose, lPeriods:=nADXPer, afADX:=afADX, afADXR:=Nothing, afPlusDIp:=Nothing, afMinusDIp:=Nothing) Then
+            If oIndicators.indExpMovAvg(lStartRec:=lStartRec, lNumRec:=lLen, afValues:=oDP.ArrClose, lPeriods:=nSTDPer, afExpMovAvg:=afEMA) Then
                 If oIndicators.indStdDev(lStartRec:=lStartRec, lNumRec:=lLen, afValues:=oDP.ArrClose, lPeriods:=nSTDPer, afStdDev:=afSTD) Then
 
                     'Modify STD by STD factor
@@ -151,7 +151,7 @@ Public Class CSystemBOLT
                     ' EMA period (14 and 20 give lStartRec + 28). This keeps every lookback in
                     ' GenerateSignalsBOLT at or after lStartRec: one bar of ADX, nADXPer bars of
                     ' highs or lows, and nEMAPer bars of EMA.
-                    GenerateSignalsBOLT(nStartRec:=lStartRec + Math.Max(CInt(nADXPer * 2), CInt(nSTDPer)), nEndRec:=lEndRec, nEMAPer:=CInt(nSTDPer), nADXPer:=CInt(nADXPer), fADXLev:=CSng(fADXlev), afEMA:=afEMA, afBND:=afSTD, afADX:=afADX, afHigh:=oDP.ArrHigh, afLow:=oDP.ArrLow, afClose:=oDP.ArrClose, oSignals:=oSignals)
+                    GenerateSignalsBOLT(nStartRec:=lStartRec + Math.Max(nADXPer * 2, nSTDPer), nEndRec:=lEndRec, nEMAPer:=nSTDPer, nADXPer:=nADXPer, fADXLev:=fADXlev, afEMA:=afEMA, afBND:=afSTD, afADX:=afADX, afHigh:=oDP.ArrHigh, afLow:=oDP.ArrLow, afClose:=oDP.ArrClose, oSignals:=oSignals)
 
                     If bPlot = True Then
                         ' Plot arrays are indexed by record number up to lEndRec, so entries below

@@ -261,7 +261,7 @@ Public Class CSystemCCIC
                 bDidItP = True
                 ' The marker sits on the band value, not the CCI value. The tests use <= on the
                 ' previous value, so -100 followed by -95 counts as a crossing.
-                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lRec, CSng(fLevel1), enuPCDChartZone.enuChartZoneSystemPlot)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lRec, fLevel1, enuPCDChartZone.enuChartZoneSystemPlot)
                 lLastSignal = enuSignals.enuSignalsLong
                 bAllowLong = False
                 bAllowShort = True
@@ -269,7 +269,7 @@ Public Class CSystemCCIC
             ElseIf bDidItA = False AndAlso bAllowShort = True AndAlso fLastRec >= flevel2 AndAlso afData(lRec) < flevel2 Then
                 ' SELL SIGNAL
                 bDidItP = True
-                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lRec, CSng(flevel2), enuPCDChartZone.enuChartZoneSystemPlot)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lRec, flevel2, enuPCDChartZone.enuChartZoneSystemPlot)
                 lLastSignal = enuSignals.enuSignalsShort
                 bAllowLong = True
                 bAllowShort = False

@@ -179,11 +179,11 @@ Public Class CSystemCCIFP
                     If bPlot = True Then
                         nMinLag = GetStartIndex(afAvg)
 
-                        aLines(0) = CSng(fLevel1)
+                        aLines(0) = fLevel1
                         aLinesText(0) = fLevel1.ToString
                         aLines(1) = 0
                         aLinesText(1) = "0"
-                        aLines(2) = CSng(fLevel2)
+                        aLines(2) = fLevel2
                         aLinesText(2) = fLevel2.ToString
                         ' The arguments are a start record and a count. The minimum skips the
                         ' nMinLag leading records; the maximum starts at the first averaged record.
@@ -242,7 +242,7 @@ Public Class CSystemCCIFP
         lTrend = 0
 
         'Calculate average of three elements
-        ReDim afAvg(CInt(lEndRec))
+        ReDim afAvg(lEndRec)
         ' afAvg is indexed by record up to lEndRec. Entries below lStartRec stay 0.
         For lIdx = lStartRec To lEndRec
             afAvg(lIdx) = CSng((afDest1(lIdx) + afDest2(lIdx) + afDest3(lIdx)) / 3)
@@ -257,7 +257,7 @@ Public Class CSystemCCIFP
             ' A buy needs the buy side armed, yesterday below the low level and the average
             ' turning up. With a level of -100, yesterday -120 and today -110 gives a buy. A buy
             ' disarms itself and arms the sell side.
-            If Not (bPlot) AndAlso bState = True AndAlso (fYest < CSng(fLevel1) AndAlso afAvg(lIdx) > fYest) Then
+            If Not (bPlot) AndAlso bState = True AndAlso (fYest < fLevel1 AndAlso afAvg(lIdx) > fYest) Then
                 bSignal = True
                 oSignals.AddSignalToPlot(nSignal:=enuSignals.enuSignalsLong, nRec:=lIdx, fPlotAtValue:=afAvg(lIdx),
                                          nZone:=enuPCDChartZone.enuChartZoneSystemPlot)
@@ -265,7 +265,7 @@ Public Class CSystemCCIFP
                 bState = False
                 bStateOld = True
 
-            ElseIf Not (bPlot) AndAlso bStateOld = True AndAlso (fYest > CSng(fLevel2) AndAlso afAvg(lIdx) < fYest) Then
+            ElseIf Not (bPlot) AndAlso bStateOld = True AndAlso (fYest > fLevel2 AndAlso afAvg(lIdx) < fYest) Then
                 ' A sell mirrors the buy above the high level, and it arms the buy side.
                 bSignal = True
                 oSignals.AddSignalToPlot(nSignal:=enuSignals.enuSignalsShort, nRec:=lIdx, fPlotAtValue:=afAvg(lIdx),
@@ -274,7 +274,7 @@ Public Class CSystemCCIFP
                 bState = True
                 bStateOld = False
 
-            ElseIf fYest > CSng(fLevel1) AndAlso afAvg(lIdx) < CSng(fLevel1) Then
+            ElseIf fYest > fLevel1 AndAlso afAvg(lIdx) < fLevel1 Then
 
                 'If reversed before crossing 0 then we come back to the liquidate position, old trend
                 If lTrend = 1 OrElse bFirstSignal = True Then
@@ -285,7 +285,7 @@ Public Class CSystemCCIFP
                     bFirstSignal = False
                 End If
 
-            ElseIf fYest < CSng(fLevel2) AndAlso afAvg(lIdx) > CSng(fLevel2) Then
+            ElseIf fYest < fLevel2 AndAlso afAvg(lIdx) > fLevel2 Then
 
                 'If reversed before crossing 0 then we come back to the liquidate position, old trend
                 If lTrend = 2 OrElse bFirstSignal = True Then
