@@ -10,7 +10,7 @@ Imports System.Runtime.InteropServices
 Public Module modSDKWrapper
 
     Public Const SDK_NAMESPACE As String = "SDKWrapper"
-    Private Const MODULENSME As String = "_modSDKWrapperDll"
+    Private Const MODULENAME As String = "_modSDKWrapperDll"
     Private Const EDITOR As String = "OSEditor"
     Friend Const SDKCATEGORY As String = "SDK"
 
@@ -97,7 +97,7 @@ Public Module modSDKWrapper
 
             oCompiler = New CVBCompiler(SDK_NAMESPACE, enuVBACompileProject.enuCompileInvalid)
 
-            ' Wraps all collected code in a single module named by MODULENSME.
+            ' Wraps all collected code in a single module named by MODULENAME.
             msCode = MakeModule()
 
             If Not oCompiler.Compile(False, _
@@ -136,7 +136,7 @@ Public Module modSDKWrapper
     ''' For example, code "X" gives "Public Module _modSDKWrapperDll", then X, then "End Module".
     ''' </summary>
     Private Function MakeModule() As String
-        MakeModule = "Public Module " & MODULENSME & vbNewLine & _
+        MakeModule = "Public Module " & MODULENAME & vbNewLine & _
                      msCode & _
                      "End Module" & vbNewLine
     End Function
