@@ -501,7 +501,7 @@ Partial Public Class frmGARun
         Dim bLastDynamicGA As Boolean
         Dim nSamplesRemovedByFilter As Integer
         Dim bBlock As Boolean
-        Dim bBlockShort As Boolean
+        Dim bShortTablesCreated As Boolean
         Dim bContinue As Boolean
 
         Try
@@ -906,7 +906,7 @@ Partial Public Class frmGARun
                                         ' Short tables are created once per fresh run, on the
                                         ' first increment that gets this far, and nNoOfNodes is
                                         ' reset so training starts from iteration 0.
-                                        If Not bBlockShort Then
+                                        If Not bShortTablesCreated Then
                                             moGA.CreateInfoTable(False)
                                             moGA.CreateRulesTable(False, nNumShortGenes, True)
                                             If moGA.Dynamic Then
@@ -914,7 +914,7 @@ Partial Public Class frmGARun
                                                 moGA.CreateDisabledGenesTable(False)
                                             End If
 
-                                            bBlockShort = True
+                                            bShortTablesCreated = True
                                         End If
                                         nNoOfNodes = 0
                                     End If
