@@ -62,9 +62,9 @@ Partial Public Class CNeuralNetwork
 
 100:            If bPostTraining = False Then
 
-                    ' The 100 here matches GRID_POINTS and gives columns 0 to 100. Row mnNumInputs
-                    ' holds the target grid, so nNumInputs must not exceed mnNumInputs.
-                    ReDim mafGrid(mnNumInputs, 100)
+                    ' Columns 0 to GRID_POINTS. Row mnNumInputs holds the target grid, so nNumInputs
+                    ' must not exceed mnNumInputs.
+                    ReDim mafGrid(mnNumInputs, GRID_POINTS)
                     ' There is one flag per input plus one for the target. Discrete and
                     ' analog-discrete inputs get False, and the target always gets True.
                     ReDim mabPerf(mnNumInputs)
