@@ -1,4 +1,5 @@
-' Enumerations and the delegate the data engine's files name but the first commit does not define, written from their uses.
+' Enumerations of the data engine (error codes, download and update status, data protocol, tree icons, vendors) and the
+' delegate that reports a download's status.
 
 ''' <summary>Codes of the data servers' error replies and of the engine's own errors (CNSException.ErrorCode).</summary>
 Public Enum enuNSError

@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 ' The small dialogs the data engine opens (admin message, install questions, message box with "don't ask again",
-' proxy settings, save to library), written from what their callers set and read.
+' proxy settings, save to library).
 
 ''' <summary>Base of these dialogs: a message label and OK (and Cancel) buttons at the bottom.</summary>
 Public Class frmSimpleDialog
