@@ -1020,7 +1020,7 @@ namespace LanraFen
                 // mentions "user" also matches.
                 return (CNSException.IsNSError(exception, ref sErrCode) &&
                     (
-                        (sErrCode == enuNSError.enuInvalidUserPassword || sErrCode == enuNSError.enuInvalidUserPassword) ||
+                        sErrCode == enuNSError.enuInvalidUserPassword ||
                         (sErrCode == enuNSError.enuAccessDenied || sErrCode == enuNSError.enuNotEntitled)
                     )) ||
                     sMessage.Contains("USER") || sMessage.Contains("PASSWORD") || sMessage.Contains("ACCOUNT") ||
