@@ -189,9 +189,9 @@ namespace RenveDor
                                         if (!summarylist.ContainsKey(symbol))
                                         {
                                             // A missing exit time is written as 1 January 1900.
-                                            DateTime ticv1 = row["ExitedAt"] != DBNull.Value ? (DateTime)row["ExitedAt"] : new DateTime(1900, 1, 1);
-                                            DateTime ticv2 = row["EnteredAt"] != DBNull.Value ? (DateTime)row["EnteredAt"] : new DateTime(1900, 1, 1);
-                                            summarylist.Add(symbol, new SymbolExportInfo(symbol, name, ticv2, ticv1, (bool)row["Halted"]));
+                                            DateTime exitedAt = row["ExitedAt"] != DBNull.Value ? (DateTime)row["ExitedAt"] : new DateTime(1900, 1, 1);
+                                            DateTime enteredAt = row["EnteredAt"] != DBNull.Value ? (DateTime)row["EnteredAt"] : new DateTime(1900, 1, 1);
+                                            summarylist.Add(symbol, new SymbolExportInfo(symbol, name, enteredAt, exitedAt, (bool)row["Halted"]));
                                         }
                                     }
 
@@ -214,14 +214,14 @@ namespace RenveDor
                                         {
                                             string symbol = (string)row["Symbol"];
                                             string name = ((string)row["Name"]).Replace(",", ""); // remove commas from name just in case
-                                            DateTime ticv1 = row["ExitedAt"] != DBNull.Value ? (DateTime)row["ExitedAt"] : new DateTime(1900, 1, 1);
-                                            DateTime ticv2 = row["EnteredAt"] != DBNull.Value ? (DateTime)row["EnteredAt"] : new DateTime(1900, 1, 1);
-                                            w.WriteLine(String.Format("{0},{1},{2},{3},{4}", symbol, modDBUtils.DateFormatToUS(ticv2),
-                                                modDBUtils.DateFormatToUS(ticv1), (bool)row["Halted"] ? "1" : "0", name));
+                                            DateTime exitedAt = row["ExitedAt"] != DBNull.Value ? (DateTime)row["ExitedAt"] : new DateTime(1900, 1, 1);
+                                            DateTime enteredAt = row["EnteredAt"] != DBNull.Value ? (DateTime)row["EnteredAt"] : new DateTime(1900, 1, 1);
+                                            w.WriteLine(String.Format("{0},{1},{2},{3},{4}", symbol, modDBUtils.DateFormatToUS(enteredAt),
+                                                modDBUtils.DateFormatToUS(exitedAt), (bool)row["Halted"] ? "1" : "0", name));
 
                                             // build summary list
                                             if (!summarylist.ContainsKey(symbol))
-                                                summarylist.Add(symbol, new SymbolExportInfo(symbol, name, ticv2, ticv1, (bool)row["Halted"]));
+                                                summarylist.Add(symbol, new SymbolExportInfo(symbol, name, enteredAt, exitedAt, (bool)row["Halted"]));
 
                                             // keep track of unique symbols
                                             if (!uniqueSymbols.Contains(symbol))
