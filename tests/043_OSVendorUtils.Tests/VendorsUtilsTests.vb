@@ -87,9 +87,9 @@ Public Class VendorsUtilsTests
 
     <Fact>
     Public Sub ParsesForexNotation()
-        Dim s1 As String = "", s2 As String = "", sContrib As String = "", sSpot As String = ""
-        Assert.True(moUtils.ParseForexSymbol("EURUSD@C 1M", s1, s2, sContrib, sSpot))
-        Assert.Equal({"EUR", "USD", "C", "1M"}, {s1, s2, sContrib, sSpot})
+        Dim sFirstCurrency As String = "", sSecondCurrency As String = "", sContrib As String = "", sSpot As String = ""
+        Assert.True(moUtils.ParseForexSymbol("EURUSD@C 1M", sFirstCurrency, sSecondCurrency, sContrib, sSpot))
+        Assert.Equal({"EUR", "USD", "C", "1M"}, {sFirstCurrency, sSecondCurrency, sContrib, sSpot})
     End Sub
 
     <Fact>
