@@ -172,7 +172,7 @@ Friend Class CResult
             If nIndex > 0 Then
                 afValues = afTemp
 
-                moResultsMgr.Cache.AddItem(sCacheKey, CType(afValues, System.Array))
+                moResultsMgr.Cache.AddItem(sCacheKey, afValues)
 
                 LoadFloatArray = nIndex
             Else
@@ -351,7 +351,7 @@ Friend Class CResult
 		
 		' Runs only if every element was written. A failure part way leaves the earlier rows
 		' written and the cache unchanged.
-		moResultsMgr.Cache.UpdateItem(MakeKey(sItem, nPeriodicity, nCompression, dDate), CType(afValues, System.Array))
+		moResultsMgr.Cache.UpdateItem(MakeKey(sItem, nPeriodicity, nCompression, dDate), afValues)
 	End Sub
 	
 	Public Overrides Function LoadResults(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByVal dDate As Date, ByVal sItem As String, ByRef atResults() As TypeResult) As Integer
