@@ -514,7 +514,7 @@ Partial Public Class CFileDatabase
         Try
             tHeader.FromBinary(oReader)
             ' Header versions above 2 are rejected as corrupt; the Finally still closes the file.
-            If tHeader.nVersion > 2 Then
+            If tHeader.nVersion > HIST_FILE_VERSION Then
                 Throw New ApplicationException(sFile & ": Invalid file version (" & tHeader.nVersion & "). Possible corrupted file.")
             End If
 

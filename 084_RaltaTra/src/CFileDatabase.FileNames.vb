@@ -463,7 +463,7 @@ Partial Public Class CFileDatabase
             tHeader.FromBinary(oReader)
             ' Versions above 2 are rejected, so this reader must be changed together with any new
             ' header layout.
-            If tHeader.nVersion > 2 Then
+            If tHeader.nVersion > HIST_FILE_VERSION Then
                 Throw New ApplicationException(sHistFile & ": Invalid file version (" & tHeader.nVersion & "). Possible corrupted file.")
             End If
             lFileSize = oReader.BaseStream.Length - tHeader.nSize
@@ -511,7 +511,7 @@ Partial Public Class CFileDatabase
             If oFile.Length > 0 Then
 
                 tHeader.FromBinary(oBinaryReader)
-                If tHeader.nVersion > 2 Then
+                If tHeader.nVersion > HIST_FILE_VERSION Then
                     Throw New ApplicationException(sHistFile & ": Invalid history file version (" & tHeader.nVersion & "). Possible corrupted file.")
                 End If
 

@@ -210,7 +210,7 @@ Partial Public Class CFileDatabase
 			' Every bar is then written with the header's price type, so all bars in the file
 			' share one size.
 			If fsHist.Length = 0 Then
-				tHeader.nVersion = 2
+				tHeader.nVersion = HIST_FILE_VERSION
 				tHeader.nPriceType = SymbolTypeToPriceType(tSymbol.nType)
 				tHeader.tSymbol = tSymbol
 				tHeader.ToBinary(bwFileBin)
@@ -282,7 +282,7 @@ Partial Public Class CFileDatabase
 		Try
 			bwFileBin = New BinaryWriter(fsHist, System.Text.Encoding.ASCII)
 			If fsHist.Length = 0 Then
-				tHeader.nVersion = 2
+				tHeader.nVersion = HIST_FILE_VERSION
 				tHeader.nPriceType = SymbolTypeToPriceType(tSymbol.nType)
 				tHeader.tSymbol = tSymbol
 				tHeader.ToBinary(bwFileBin)

@@ -554,7 +554,7 @@ Partial Public Class CFileDatabase
                 tHead.FromBinary(oReader)
                 ' Header versions above 2 are rejected as corrupt instead of being read with the
                 ' wrong layout.
-                If tHead.nVersion > 2 Then Throw New ApplicationException(sFileName & ": Invalid file version (" & tHead.nVersion & "). Possible corrupted file.")
+                If tHead.nVersion > QUOTES_FILE_VERSION Then Throw New ApplicationException(sFileName & ": Invalid file version (" & tHead.nVersion & "). Possible corrupted file.")
                 QuotesTimeStamps = tHead.bTimeStamps
             Finally
                 oFile.Close()

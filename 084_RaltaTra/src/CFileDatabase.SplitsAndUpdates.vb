@@ -124,7 +124,7 @@ Partial Public Class CFileDatabase
 
                 ' Only header versions up to 3 are accepted. A higher number is reported as
                 ' corruption rather than read.
-                If tCorrHeader.nVersion > 3 Then
+                If tCorrHeader.nVersion > CORR_FILE_VERSION Then
                     Throw New ApplicationException(sCorrFile & ": Invalid file version (" & CInt(tCorrHeader.nVersion) & "). Possible corrupted file.")
                 End If
 
@@ -336,7 +336,7 @@ Partial Public Class CFileDatabase
                 tSplitsHeader.FromBinary(tReader)
 
                 ' Splits headers are accepted only up to version 2.
-                If tSplitsHeader.nVersion > 2 Then
+                If tSplitsHeader.nVersion > SPLITS_FILE_VERSION Then
                     Throw New ApplicationException(sSplitsFile & ": Invalid file version (" & CInt(tSplitsHeader.nVersion) & "). Possible corrupted file.")
                 End If
 
