@@ -2,7 +2,7 @@ Imports System.Runtime.InteropServices
 
 ''' <summary>
 ''' The plot a system, indicator or stop draws on. The host's chart supplies it (OSGraphs
-''' CSystemPlot through CSystemPlotExBase); the members are those that plot overrides and callers use.
+''' CSystemPlot through CSystemPlotExBase).
 ''' </summary>
 Public MustInherit Class CSystemPlotBase
     Implements IOTSystemPlot

@@ -2,7 +2,7 @@ Imports System.Runtime.InteropServices
 
 ''' <summary>
 ''' Automation of the host trading application: profiles, charts, lists and settings. The host
-''' implements it; the members are those its callers use.
+''' implements it.
 ''' </summary>
 <Guid(IOTLanbeTro_GUID)> _
 Public Interface IOTLanbeTro

@@ -1,6 +1,5 @@
 ''' <summary>
-''' The signal list a system fills and a stop or the host walks. CSignalsBase implements it; the
-''' members are those its Implements clauses name.
+''' The signal list a system fills and a stop or the host walks. CSignalsBase implements it.
 ''' </summary>
 Public Interface IOTSignals
     Property AcceptableSignals() As CSignalsBase.enumAcceptableSignals
