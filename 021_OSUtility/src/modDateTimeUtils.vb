@@ -1,4 +1,4 @@
-''' <summary>Date helpers (named by 084_RaltaTra's split and dividend history walks).</summary>
+''' <summary>Weekday date arithmetic for the split and dividend history walks.</summary>
 Public Module modDateTimeUtils
     ''' <summary>The next Monday-to-Friday date after dDate (Friday gives the next Monday).</summary>
     Public Function NextWeekdayDate(ByVal dDate As Date) As Date
