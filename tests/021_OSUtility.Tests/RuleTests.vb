@@ -149,7 +149,7 @@ Public Class RuleTests
 
     <Fact>
     Public Sub RecursiveCopyKeepsTheExtensionFilterInSubfolders()
-        Dim sSrc As String = Path.Combine(Path.GetTempPath(), "osutility-mends-" & Guid.NewGuid().ToString("N"))
+        Dim sSrc As String = Path.Combine(Path.GetTempPath(), "osutility-rules-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Path.Combine(sSrc, "sub"))
         File.WriteAllText(Path.Combine(sSrc, "sub", "a.txt"), "a")
         File.WriteAllText(Path.Combine(sSrc, "sub", "b.dat"), "b")
@@ -164,7 +164,7 @@ Public Class RuleTests
     <Fact>
     Public Sub UpgradeScriptCreatesATableWithoutAKey()
         Call New CUtility().SetDBEngine(New DAO.DBEngine)
-        Dim sPath As String = Path.Combine(Path.GetTempPath(), "osutility-mends-" & Guid.NewGuid().ToString("N") & ".otd")
+        Dim sPath As String = Path.Combine(Path.GetTempPath(), "osutility-rules-" & Guid.NewGuid().ToString("N") & ".otd")
         File.WriteAllBytes(sPath, New Byte() {})
         Using oConn As New CADOConnection(CADOConnection.FormatDSNJET(sPath))
             oConn.Open()
