@@ -408,7 +408,7 @@ Public Class CCommissions
         oWriter.Write(mbIncrementalCommissionEnabled)
         oWriter.Write(mdIncrementalCommission)
         oWriter.Write(CShort(mnIncrementalCommissionType))
-        oWriter.Write(CInt(mnIncrementalCommissionLimit))
+        oWriter.Write(mnIncrementalCommissionLimit)
         oWriter.Write(mbMaxCommissionEnabled)
         oWriter.Write(mdMaxCommission)
         oWriter.Write(CShort(mnMaxCommissionType))
