@@ -91,8 +91,7 @@ Public Class CCompactMessageElement
 
       Get
 
-         Dim test As TextMessageEncodingElement = CType(Me("textMessageEncoding"), TextMessageEncodingElement)
-         Return test
+         Return CType(Me("textMessageEncoding"), TextMessageEncodingElement)
 
       End Get
 
@@ -103,8 +102,7 @@ Public Class CCompactMessageElement
 
       Get
 
-         Dim test As BinaryMessageEncodingElement = CType(Me("binaryMessageEncoding"), BinaryMessageEncodingElement)
-         Return test
+         Return CType(Me("binaryMessageEncoding"), BinaryMessageEncodingElement)
 
       End Get
 
