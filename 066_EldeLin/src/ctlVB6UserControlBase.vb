@@ -236,8 +236,7 @@ Imports System.ComponentModel
 
 
    Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
-      Dim nResult As Integer = CType(x, Control).TabIndex.CompareTo(CType(y, Control).TabIndex)
-      Return nResult
+      Return CType(x, Control).TabIndex.CompareTo(CType(y, Control).TabIndex)
    End Function
 #End Region
 End Class
