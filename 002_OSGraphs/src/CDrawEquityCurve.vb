@@ -215,7 +215,7 @@ Public Class CDrawEquityCurve
                     ' When mnMethod equals mnNumMethods, every method is shown, so every method is
                     ' tested. Otherwise only the one shown method is tested.
                     If (i = mnMethod) Or (mnMethod = mnNumMethods) Then
-                        oEquityBal = moDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationEquityCurve, CType(-1, enuTerm), New Single() {i})
+                        oEquityBal = moDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationEquityCurve, enuTerm.enuTermNone, New Single() {i})
 
                         afEquityData = oEquityBal.ArraySingleData(1)
                         ' A method whose data is shorter than the bracketing records is skipped
@@ -366,7 +366,7 @@ Public Class CDrawEquityCurve
 #Region "Helper Functions"
     Private Sub DrawCurve(ByVal nMethod As Integer, ByVal bSummary As Boolean, ByVal nStartRec As Integer, ByVal nEndRec As Integer)
         Dim oEquityBal As CCalculationsBase
-        oEquityBal = moDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationEquityCurve, CType(-1, enuTerm), New Single() {nMethod})
+        oEquityBal = moDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationEquityCurve, enuTerm.enuTermNone, New Single() {nMethod})
 
         ' BooleanValue(0) false means this method has nothing to draw. Its caption is skipped the
         ' same way.
@@ -431,7 +431,7 @@ Public Class CDrawEquityCurve
     End Sub
     Private Function DrawSingleCaption(ByVal nMethod As Integer, ByVal bSummary As Boolean, ByVal fOri_X As Single, ByVal fOri_Y As Single, ByVal fWidth As Single, ByVal fHeight As Single) As Single
         Dim oEquityBal As CCalculationsBase
-        oEquityBal = moDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationEquityCurve, CType(-1, enuTerm), New Single() {nMethod})
+        oEquityBal = moDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationEquityCurve, enuTerm.enuTermNone, New Single() {nMethod})
 
         If Not oEquityBal.BooleanValue(0) Then
             Exit Function

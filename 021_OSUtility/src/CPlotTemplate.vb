@@ -214,8 +214,7 @@ Partial Public Class CPlotTemplate
                 ' An empty ProgID has no dot, so a ProgName that is still Nothing stays Nothing.
                 .msProgID = ""
                 .moPlottable = Nothing
-                ' -1 is cast directly rather than taken from a named member of enuPCDChartZone.
-                .mnPlotArea = CType(-1, EldeLin.enuPCDChartZone)
+                .mnPlotArea = EldeLin.enuPCDChartZone.enuChartZoneNone
                 .mnSubProgId = 0
                 .mnTabIndex = 0
                 .msScale = String.Empty

@@ -53,7 +53,7 @@ Partial Public Class CProfile
          '-----------------------------------------------------------------------------------------------------
          'Get the default voting period if one wasn't supplied
          '-----------------------------------------------------------------------------------------------------
-         If nMinPeriodicity = CType(-100, enuPeriodicity) Then
+         If nMinPeriodicity = enuPeriodicity.enuPeriodInvalid Then
             nMinPeriodicity = mnMinPeriodicity
             nMinCompression = mnMinCompression
          End If

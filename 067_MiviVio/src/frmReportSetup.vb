@@ -272,7 +272,7 @@ Public Class frmReportSetup
             mcolTimeFrames = colTimeFrames
 
             ctlCmbPC.AddALLPCs(colTimeFrames)
-            ctlCmbPC.Init(CType(-100, enuPeriodicity), -1)
+            ctlCmbPC.Init(enuPeriodicity.enuPeriodInvalid, -1)
 
             'for throwing up the focus list(if turned on at a dialog in the analyze process)
             SetupSymbolsList(masStrategyNames(0))

@@ -233,7 +233,7 @@ Public Module modGeneral
 
 		Try
 			'check if already initialized
-			If mnTranslation <> CType(0, enuVendor) Then Exit Sub
+			If mnTranslation <> enuVendor.enuNoVendor Then Exit Sub
 
 			'get vendors util instance
 			moTranslation = OSVendorUtils.CVendorsUtils.GetInstance
@@ -246,7 +246,7 @@ Public Module modGeneral
 			Else
 				' Clearing this keeps the early-exit guard from treating the failed attempt as
 				' initialized, so a later call tries again.
-				mnTranslation = CType(0, enuVendor)
+				mnTranslation = enuVendor.enuNoVendor
 				Throw New FileNotFoundException("Vendors translation database not found(" & _
 					sTranDB & "). Indexes will not work!!!", sTranDB) 'this error is mandatory
 			End If
@@ -300,7 +300,7 @@ Public Module modGeneral
 			moTranslation = Nothing
 			' This resets the guard so that InitializeVendorUtils builds a new instance on its
 			' next call.
-			mnTranslation = CType(0, enuVendor)
+			mnTranslation = enuVendor.enuNoVendor
 
 
 		Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)

@@ -853,7 +853,7 @@ Partial Public Class CBlockSystemTesting
             ' Optimized systems use the stored result for this period and end date, and fall back
             ' to the defaults.
             If tMatchSystemInfo.oSystem.NumParameters > 0 And tMatchSystemInfo.bOptimize Then
-                Utility.goProfile.GetAnalyzeSettings(Nothing, CType(-100, EldeLin.enuPeriodicity), 0, tSettings)
+                Utility.goProfile.GetAnalyzeSettings(Nothing, EldeLin.enuPeriodicity.enuPeriodInvalid, 0, tSettings)
                 If Not OSUtility.CStrategyBlockUtils.LoadResult(oResult, nPeriodicity, nCompression, tSettings.dBTEndDate, "Systems", tMatchSystemInfo.sName, tSettings, afParams) Then
                     afParams = tMatchSystemInfo.afDefParam
                 End If

@@ -303,7 +303,7 @@ Partial Public Class CStrategyManager
             ' A negative argument means "use the profile's own settings". Those count as dynamic
             ' only with a floating back-test and a forward length above 0.
             If nForwardTest < 0 Then
-                goProfile.GetAnalyzeSettings(Nothing, CType(-100, enuPeriodicity), 0, oAnalyzeSetting)
+                goProfile.GetAnalyzeSettings(Nothing, enuPeriodicity.enuPeriodInvalid, 0, oAnalyzeSetting)
                 If oAnalyzeSetting.bFloatingBacktest AndAlso oAnalyzeSetting.nLenFT > 0 Then
                 Else
                     Return False
