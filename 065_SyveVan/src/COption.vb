@@ -32,22 +32,20 @@ Public Class COption
         Dim nResult As Integer
         Dim oOption As IOption = CType(oObject, IOption)
 
-        ' Each key compares the other option against this one. A positive result means the other
-        ' value is larger: another strike of 50 against this strike of 45 gives 1.
-        nResult = oOption.Call.CompareTo(mbCall)
+        nResult = -oOption.Call.CompareTo(mbCall)
         If nResult <> 0 Then Return nResult
-        nResult = oOption.ExpirationDate.CompareTo(mdExpirationDate)
+        nResult = -oOption.ExpirationDate.CompareTo(mdExpirationDate)
         If nResult <> 0 Then Return nResult
         ' String keys start as "" here. A Nothing string on the other option throws at this call.
-        nResult = oOption.OldSymbol.CompareTo(msOldSymbol)
+        nResult = -oOption.OldSymbol.CompareTo(msOldSymbol)
         If nResult <> 0 Then Return nResult
-        nResult = oOption.StrikePrice.CompareTo(mfStrikePrice)
+        nResult = -oOption.StrikePrice.CompareTo(mfStrikePrice)
         If nResult <> 0 Then Return nResult
-        nResult = oOption.Symbol.CompareTo(msSymbol)
+        nResult = -oOption.Symbol.CompareTo(msSymbol)
         If nResult <> 0 Then Return nResult
-        nResult = oOption.UnderlyingSymbol.CompareTo(msUnderlyingSymbol)
+        nResult = -oOption.UnderlyingSymbol.CompareTo(msUnderlyingSymbol)
         If nResult <> 0 Then Return nResult
-        nResult = oOption.Unit.CompareTo(mnUnit)
+        nResult = -oOption.Unit.CompareTo(mnUnit)
         Return nResult
     End Function
 #End Region

@@ -32,39 +32,36 @@ Public Class COption
         End If
         Dim oOption As IOption = oObject
         Dim nResult As Int32
-        ' Each key compares the other option's value against this one's. The sign is therefore the
-        ' reverse of this.CompareTo(other), and a sort with this method gives descending order on
-        ' every key.
-        nResult = oOption.Call.CompareTo(mbCall)
+        nResult = -oOption.Call.CompareTo(mbCall)
         If nResult <> 0 Then
             Return nResult
         End If
 
-        nResult = oOption.ExpirationDate.CompareTo(mdExpirationDate)
+        nResult = -oOption.ExpirationDate.CompareTo(mdExpirationDate)
         If nResult <> 0 Then
             Return nResult
         End If
 
-        nResult = oOption.OldSymbol.CompareTo(msOldSymbol)
+        nResult = -oOption.OldSymbol.CompareTo(msOldSymbol)
         If nResult <> 0 Then
             Return nResult
         End If
 
-        nResult = oOption.StrikePrice.CompareTo(mfStrikePrice)
+        nResult = -oOption.StrikePrice.CompareTo(mfStrikePrice)
         If nResult <> 0 Then
             Return nResult
         End If
 
-        nResult = oOption.Symbol.CompareTo(msSymbol)
+        nResult = -oOption.Symbol.CompareTo(msSymbol)
         If nResult <> 0 Then
             Return nResult
         End If
-        nResult = oOption.UnderlyingSymbol.CompareTo(msUnderlyingSymbol)
+        nResult = -oOption.UnderlyingSymbol.CompareTo(msUnderlyingSymbol)
         If nResult <> 0 Then
             Return nResult
         End If
 
-        Return oOption.Unit.CompareTo(mnUnit)
+        Return -oOption.Unit.CompareTo(mnUnit)
     End Function
 
     '***********************************************************************

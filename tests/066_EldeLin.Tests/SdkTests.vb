@@ -225,6 +225,15 @@ Public Class SdkTests
     End Sub
 
     <Fact>
+    Public Sub OptionsSortInAscendingOrderOfTheirKeys()
+        Dim aoOptions() As COption = {New COption, New COption}
+        aoOptions(0).StrikePrice = 50
+        aoOptions(1).StrikePrice = 45
+        Array.Sort(aoOptions)
+        Assert.Equal(45.0F, aoOptions(0).StrikePrice)
+    End Sub
+
+    <Fact>
     Public Sub ACompletedOptionUpdateReleasesEveryWaiter()
         Dim oResult As New CUpdateOptionableAsyncResult("IBM", "US", "", enuSymbolType.enuSymbolTypeStock, Nothing, Nothing)
         oResult.SignalCompletion()
