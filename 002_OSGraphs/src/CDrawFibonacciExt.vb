@@ -832,19 +832,19 @@ Public Class CDrawFibonacciExt
                 Return True
             End If
 
-            ' As a side effect, the stored first two points are rewritten with the clipped segment
+            ' As a side effect, the stored points 2 and 3 are rewritten with the clipped segment
             ' ends. Their bar offsets are truncated with CInt before conversion back to dates.
             With moSettings
                 If .bShowAcrossTimeframes Then
-                    .dX1 = oDP.ConvertTBOToDate(CInt(tClipTrendLineP1.dX), oDP.Periodicity, oDP.Compression)
-                    .dX2 = oDP.ConvertTBOToDate(CInt(tClipTrendLineP2.dX), oDP.Periodicity, oDP.Compression)
+                    .dX2 = oDP.ConvertTBOToDate(CInt(tClipTrendLineP1.dX), oDP.Periodicity, oDP.Compression)
+                    .dX3 = oDP.ConvertTBOToDate(CInt(tClipTrendLineP2.dX), oDP.Periodicity, oDP.Compression)
                 Else
-                    .dX1 = oDP.ConvertTBOToDate(CInt(tClipTrendLineP1.dX), .nPeriod, .nCompression)
-                    .dX2 = oDP.ConvertTBOToDate(CInt(tClipTrendLineP2.dX), .nPeriod, .nCompression)
+                    .dX2 = oDP.ConvertTBOToDate(CInt(tClipTrendLineP1.dX), .nPeriod, .nCompression)
+                    .dX3 = oDP.ConvertTBOToDate(CInt(tClipTrendLineP2.dX), .nPeriod, .nCompression)
                 End If
 
-                .fY1 = CSng(tClipTrendLineP1.dY)
-                .fY2 = CSng(tClipTrendLineP2.dY)
+                .fY2 = CSng(tClipTrendLineP1.dY)
+                .fY3 = CSng(tClipTrendLineP2.dY)
             End With
 
             Return False

@@ -127,6 +127,24 @@ Public Class DrawingToolTests
         Assert.Equal(90.0F, CSng(oCopy.GetProperties(enuPCDPropertyID.enuPCDGraphY3)))
     End Sub
 
+    ' Panned so that no point is in the pane but the level lines from point 2 (bar 6) to point 3
+    ' (bar 16) cross it: the clipped ends go to points 2 and 3, point 1 stays where it was.
+    <Fact>
+    Public Sub FibonacciExt_ReplacedIntoThePane_KeepsItsFirstPoint()
+        Dim oDP As CTestDP = NewDP(20)
+        Dim oTool As New CDrawFibonacciExt()
+        Place(oTool, oDP, 6, 85)
+        oTool.SetProperties(enuPCDPropertyID.enuPCDGraphX3, START.AddDays(16))
+        oTool.SetProperties(enuPCDPropertyID.enuPCDGraphY3, 85.0F)
+        Dim oSaved As New CDrawFibonacciExt()
+        oSaved.SetSettings(oTool.GetSettings())
+
+        Assert.False(oSaved.IsOutdated(oDP, START, START.AddDays(19), 8, 80, 12, 120))
+        oSaved.Initialize(New CTestPicture(), Nothing, oDP)
+        Assert.Equal(START.AddDays(2), oSaved.GetProperties(enuPCDPropertyID.enuPCDGraphX1))
+        Assert.Equal(101.0F, CSng(oSaved.GetProperties(enuPCDPropertyID.enuPCDGraphY1)))
+    End Sub
+
     ' The alert line goes to the level nearest the higher point: point 2 (level nDivideBy) here.
     <Fact>
     Public Sub Eights_DrawnUpward_PutsTheAlertOnTheTopLevel()
