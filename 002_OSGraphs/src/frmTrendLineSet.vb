@@ -280,6 +280,7 @@ Friend Class frmTrendLineSet
         Try
             With moPicture
                 With moGraph
+                    If Not CheckInput() Then Exit Sub
                     WriteSettings()
 
                     Me.Close()

@@ -84,7 +84,7 @@ Public Class DrawingToolTests
     End Sub
 
     ' Places a tool by a left press at (2, 101), a drag to (nX, fY) and the release there.
-    Private Shared Sub Place(ByVal oTool As CGraphBase, ByVal oDP As CTestDP, ByVal nX As Integer, ByVal fY As Single, Optional ByVal nFromX As Integer = 2)
+    Friend Shared Sub Place(ByVal oTool As CGraphBase, ByVal oDP As CTestDP, ByVal nX As Integer, ByVal fY As Single, Optional ByVal nFromX As Integer = 2)
         oTool.Initialize(New CTestPicture(), Nothing, oDP)
         oTool.MouseDown(enuMouseButtons.enuLeftButton, 0, nFromX, 101, 0, 0, 100, 200)
         oTool.MouseMove(enuMouseButtons.enuLeftButton, 0, nX, fY, 0, 0, 100, 200)

@@ -35,6 +35,34 @@ Public Class FormTests
         Assert.Equal(4, CInt(oLine.GetProperties(enuGraphPropId.lLineWidth)))
     End Sub
 
+    ' OK with the extend bars out of range says so (the box answered) and keeps the dialog; OK
+    ' after the correction saves the edits.
+    <Fact>
+    Public Sub EightsSettings_OkWithABadFieldKeepsTheDialogForTheCorrection()
+        Dim oEights As New CDrawEights()
+        DrawingToolTests.Place(oEights, DrawingToolTests.NewDP(20), 6, 117)
+        Dim bKept As Boolean
+        Dim oBox As EventHandler = Sub(sender, e)
+                                       Dim oForm As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm")
+                                       If oForm IsNot Nothing Then oForm.Controls.OfType(Of Button)().First().PerformClick()
+                                   End Sub
+        AddHandler Application.Idle, oBox
+        Try
+            Assert.True(RunDialog(oEights, "frmTrendLineSet",
+                                  Sub(oForm)
+                                      CType(oForm.Controls.Find("UdLineWidth", True)(0), NumericUpDown).Value = 4
+                                      oForm.Controls.Find("txtNumExtendBars", True)(0).Text = "0"
+                                      CType(oForm.Controls.Find("cmdOK", True)(0), Button).PerformClick()
+                                      bKept = oForm.DialogResult = DialogResult.None
+                                      oForm.Controls.Find("txtNumExtendBars", True)(0).Text = "5"
+                                  End Sub))
+        Finally
+            RemoveHandler Application.Idle, oBox
+        End Try
+        Assert.True(bKept)
+        Assert.Equal(4, CInt(oEights.GetProperties(TrendVectorProperty.LineWidth)))
+    End Sub
+
     <Fact>
     Public Sub FulcrumSettings_OpensAndOkWithoutChangesChangesNothing()
         Dim oFulcrum As New CDrawFulcrum()
