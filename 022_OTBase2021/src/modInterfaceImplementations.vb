@@ -329,19 +329,19 @@ Public Class COption
 			' Keys are compared in a fixed priority: call/put first, then expiry, old symbol,
 			' strike, symbol, underlying and unit. Changing this order changes how sorted option
 			' lists come out.
-			i = oOption.Call.CompareTo(mbCall)
+			i = -oOption.Call.CompareTo(mbCall)
 			If i <> 0 Then Return i
-			i = oOption.ExpirationDate.CompareTo(mdExpirationDate)
+			i = -oOption.ExpirationDate.CompareTo(mdExpirationDate)
 			If i <> 0 Then Return i
-			i = String.Compare(oOption.OldSymbol, msOldSymbol)
+			i = -String.Compare(oOption.OldSymbol, msOldSymbol)
 			If i <> 0 Then Return i
-			i = oOption.StrikePrice.CompareTo(mfStrikePrice)
+			i = -oOption.StrikePrice.CompareTo(mfStrikePrice)
 			If i <> 0 Then Return i
-			i = oOption.Symbol.CompareTo(msSymbol)
+			i = -oOption.Symbol.CompareTo(msSymbol)
 			If i <> 0 Then Return i
-			i = String.Compare(oOption.UnderlyingSymbol, msUnderlyingSymbol)
+			i = -String.Compare(oOption.UnderlyingSymbol, msUnderlyingSymbol)
 			If i <> 0 Then Return i
-			i = oOption.Unit.CompareTo(mnUnit)
+			i = -oOption.Unit.CompareTo(mnUnit)
 			Return i
 
 		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sExceptionInfo)
