@@ -168,7 +168,10 @@ Public Class Database
         Return New Recordset(Me, Translate(Name, Nothing), Nothing, eType, Options)
     End Function
 
+    ''' <summary>DROP TABLE of a linked table removes the link, as Jet does (TableDefs.Delete).</summary>
     Public Sub Execute(ByVal Query As String, Optional ByVal Options As Object = Nothing)
+        Dim oLink As Match = Regex.Match(Query, "^\s*DROP\s+TABLE\s+\[?(\w+)\]?\s*$", RegexOptions.IgnoreCase)
+        If oLink.Success AndAlso Exists(oLink.Groups(1).Value, True) Then TableDefs.Delete(oLink.Groups(1).Value) : Return
         _RecordsAffected = RunAction(Translate(Query, Nothing), Nothing, Options)
     End Sub
 
