@@ -2384,8 +2384,6 @@ ExitHandler:
             If dbDest.RecordsAffected = 0 Then CopyTableDataFromExternalDB = False
             ' delete linked table
             dbDest.Execute("DROP TABLE LinkedTable")
-
-            CopyTableDataFromExternalDB = True
         Catch e As Exception When EldeLin.modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNative)
             EldeLin.modOTError.LogError(e, Err.Number, Err.Description, e.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNative, False)
         End Try

@@ -46,6 +46,22 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub IniCopyFromAnExternalDatabaseReportsWhetherRowsWereCopied()
+        SetDBEngine()
+        Dim sSource As String = TempPath("Source.otd")
+        Dim oSource As New CIni(sSource, "Ini")
+        oSource.SaveData("Chart", "Bars", 250)
+        oSource.Dispose()
+        Dim sDest As String = TempPath("Dest.otd")
+        Call New CIni(sDest, "Ini").Dispose()
+
+        Dim oDB As DAO.Database = New DAO.DBEngine().OpenDatabase(sDest)
+        Assert.True(New CIni().CopyTableDataFromExternalDB(oDB, "Ini", sSource, "Chart"))
+        Assert.False(New CIni().CopyTableDataFromExternalDB(oDB, "Ini", sSource, "Missing"))
+        oDB.Close()
+    End Sub
+
+    <Fact>
     Public Sub IniInMemoryDeletesItemsAndClonesItsValues()
         Dim oIni As New CIni()
         oIni.SaveData("A", "x", "1")
