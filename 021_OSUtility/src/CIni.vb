@@ -2357,7 +2357,6 @@ ExitHandler:
             Dim sSQL As String
             Dim tdLinked As dao.TableDef
 
-            CopyTableDataFromExternalDB = True
             ' delete temp table if exists
             dbDest.TableDefs.Refresh()
             ' Any table named LinkedTable, including a link left from an earlier call, is deleted
@@ -2381,6 +2380,7 @@ ExitHandler:
             ' SELECT * relies on both tables having the same columns in the same order.
             If sSection <> String.Empty Then sSQL = sSQL & " WHERE Section LIKE '" & modDBUtils.SQLFixup(sSection) & "'"
             dbDest.Execute(sSQL)
+            CopyTableDataFromExternalDB = True
             If dbDest.RecordsAffected = 0 Then CopyTableDataFromExternalDB = False
             ' delete linked table
             dbDest.Execute("DROP TABLE LinkedTable")
