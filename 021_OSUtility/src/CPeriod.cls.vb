@@ -510,11 +510,12 @@ Partial Public Class CPeriod
                     Select Case nPeriodicity
 
                         Case EldeLin.enuPeriodicity.enuPeriodThreeLineBreak
-                            ' In this format a 3-line-break that is its own base prints only its
-                            ' name. The other formats decode the real base from the packed
-                            ' compression and print it.
+                            ' A 3-line-break that is its own base holds its real base in the
+                            ' packed compression, which is decoded and printed, as in the other
+                            ' formats.
                             If nBasePeriodicity = EldeLin.enuPeriodicity.enuPeriodThreeLineBreak Then
-                                nResult = "3LINE BREAK"
+                                DecodeCompression(nCompression, nBasePeriodicity, nBaseCompression)
+                                nResult = "3LINE BREAK" & " - " & GetDescription(nBasePeriodicity, nBaseCompression, nFormat)
                             Else
                                 ' The base is described through the overload without parameters. A
                                 ' base for which HasParameters is True therefore throws.
@@ -1288,10 +1289,11 @@ Partial Public Class CPeriod
                     nBaseCompression = 1
 
                 'CHART PATTERN?
-                Case StrComp(GetDescription(EldeLin.enuPeriodicity.enuPeriodThreeLineBreak, nCompression, nFormat), sBasePeriodicity, vbTextCompare) = 0
+                Case StrComp(GetDescription(EldeLin.enuPeriodicity.enuPeriodThreeLineBreak, nCompression, nFormat).Split("-"c)(0).Trim, sBasePeriodicity, vbTextCompare) = 0
                     ' Chart patterns and calculated periodicities compare only the head before the
-                    ' base (sBasePeriodicity). The base text is then parsed through a recursive
-                    ' call.
+                    ' base (sBasePeriodicity); a 3-line-break's candidate text carries its decoded
+                    ' base, so only its part before the first '-' is compared. The base text is
+                    ' then parsed through a recursive call.
                     nPeriodicity = EldeLin.enuPeriodicity.enuPeriodThreeLineBreak
                     GetTimeframe(sDescr, nFormat, nBasePeriodicity, nBaseCompression)
                     ' The base timeframe is packed into the compression. A base periodicity value

@@ -97,6 +97,18 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub ThreeLineBreakOnItsOwnBaseDescribesItsBaseAndParsesBack()
+        Dim oBreak As New CPeriod(enuPeriodicity.enuPeriodThreeLineBreak, CPeriod.CodeCompression(enuPeriodicity.enuPeriodMinutes, 5))
+        Assert.Equal("3LINE BREAK - 5 MINUTES", oBreak.Description)
+
+        Dim oParsed As New CPeriod()
+        oParsed.Description = oBreak.Description
+        Assert.Equal(enuPeriodicity.enuPeriodThreeLineBreak, oParsed.Periodicity)
+        Assert.Equal(oBreak.Compression, oParsed.Compression)
+        Assert.Equal(enuPeriodicity.enuPeriodMinutes, oParsed.BasePeriodicity)
+    End Sub
+
+    <Fact>
     Public Sub ProfitOfALongTradeAndItsRoundTripCommission()
         Dim oProfitData As New CProfitData()
         oProfitData.SymbolType = enuSymbolType.enuSymbolTypeStock
