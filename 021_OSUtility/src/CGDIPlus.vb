@@ -854,7 +854,7 @@ Partial Public Class CGDIPlus
             'Draw strings in buffer, if any
             If .nDrawNumStrings <= 0 Then Exit Sub
             oCurrentColor = .atStrings(.nDrawStartString).oColor
-            oBrush = New System.Drawing.SolidBrush(.atStrings(nI).oColor)
+            oBrush = New System.Drawing.SolidBrush(.atStrings(.nDrawStartString).oColor)
 
             For nI = .nDrawStartString To .nDrawStartString + .nDrawNumStrings - 1
                 oFont = .atStrings(nI).oFont
@@ -913,7 +913,7 @@ Partial Public Class CGDIPlus
             'Draw strings in buffer, if any
             If .nNumText <= 0 Then Exit Sub
 
-            oCurrentColor = .atClipText(.nDrawStartString).oColor
+            oCurrentColor = .atClipText(0).oColor
             oBrush = New System.Drawing.SolidBrush(.atClipText(nI).oColor)
 
             For nI = 0 To .nNumText - 1
