@@ -416,6 +416,7 @@ Partial Public Class CProfile
             MsgBox(TL("The total test period is longer than the amount of bars loaded." & vbNewLine &
                "The number of bars loaded has been adjusted to match the test period and no" & " more than the max " & nLimitBars & " bars. "), MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, TL("Not enough data"))
          End If
+         ValidateNumberOfBarsLoadedVT = bModified
 
       Catch ex As Exception When EldeLin.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sMsg)
          EldeLin.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg, False)
