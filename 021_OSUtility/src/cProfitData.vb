@@ -367,9 +367,8 @@ ErrorHandler:
                 moDPMargin = Nothing
                 moDPExchangeRate = Nothing
             End If
-        Else
-            If oDP.NumRec > 0 Then CalculateAdjustments(oDP.Close(oDP.NumRec - 1))
         End If
+        If oDP.NumRec > 0 Then CalculateAdjustments(oDP.Close(oDP.NumRec - 1))
 
         Exit Sub
 ErrorHandler:

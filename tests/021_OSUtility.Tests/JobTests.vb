@@ -130,6 +130,30 @@ Public Class JobTests
         Assert.Equal(100.0F, tProfit.fAPRNet)
     End Sub
 
+    ''' <summary>A crypto symbol that usually trades far above its quoted close (the host's symbol otherwise).</summary>
+    Private Class CCryptoSymbol
+        Inherits Global.Host.CHostSymbol
+        Implements INSSymbol
+        Public Sub New(ByVal oDP As Global.Host.CBarsDP)
+            MyBase.New(oDP)
+        End Sub
+        Private ReadOnly Property Kind As enuSymbolType = enuSymbolType.enuSymbolTypeForexBase Implements INSSymbol.SymbolType
+        Private ReadOnly Property OneMargin As Double = 1 Implements INSSymbol.Margin
+        Private ReadOnly Property Typical As Single = 20000 Implements INSSymbol.TypicalPrice
+        Private ReadOnly Property Currency As enuGlobalCurrencyIndicator = enuGlobalCurrencyIndicator.enuGlobalCurrencyBase Implements INSSymbol.GlobalCurrencyIndicator
+        Private ReadOnly Property NoSpread As Double Implements INSSymbol.Spread
+        Private ReadOnly Property NoPip As Double Implements INSSymbol.Pip
+    End Class
+
+    <Fact>
+    Public Sub CryptoPriceFactorIsScaledToItsTypicalPrice()
+        Dim sPath As String = TempPath("BTC.csv")
+        File.WriteAllText(sPath, "2024-01-02,49,51,48,50,10" & vbLf & "2024-01-03,50,52,49,50,10" & vbLf)
+        Dim oDP As Global.Host.CBarsDP = Global.Host.CBarsDP.FromCsv(sPath)
+        ' A typical price of 20000 is two decades above the close of 50.
+        Assert.Equal(100.0#, CProfitData.GetProfitData(New CCryptoSymbol(oDP), oDP).PriceFactor)
+    End Sub
+
     <Fact>
     Public Sub AccountCommissionChargesTheIncrementalTierAboveTheLimit()
         Dim oCommissions As New CCommissions()
