@@ -1563,7 +1563,7 @@ Partial Public Class ctlPlottableSettings
             ' ParamValue_Changed. For a numeric parameter the bar only holds whole numbers, so a
             ' typed 2.7 would come back as 3 and overwrite the value just stored.
             RemoveHandler maoValueRange(Tag).ValueChanged, AddressOf ParamValue_Changed
-            If moPlottable.ParameterType(Tag) = EldeLin.enuParamType.enuParamTypeFloat Then
+            If moPlottable.ParameterType(nParameter) = EldeLin.enuParamType.enuParamTypeFloat Then
                 nScrollValue = TranslateToScrollValue(moPlottable.ParameterDisplayMin(nParameter), moPlottable.ParameterDisplayMax(nParameter), nParamValue, maoValueRange(Tag).Maximum)
             Else
                 ' Assigning the Single to an Integer rounds it, so 2.7 becomes 3.

@@ -40,6 +40,28 @@ Public Class FormTests
         End Using
     End Sub
 
+    ''' <summary>The test indicator with a switch before its factor.</summary>
+    Private Class CSwitchIndicator
+        Inherits CTestIndicator
+        Public Sub New()
+            InitializeParameters(2, New String() {"Smooth", "Factor"}, New enuParamType() {enuParamType.enuParamTypeBoolean, enuParamType.enuParamTypeFloat}, New Single() {0, 2})
+            InitializeParameterDisplaySettings(New Single() {0, 2}, New Single() {1, 10}, New Boolean() {False, False})
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub TypedFactorAfterASwitchMovesItsBarToItsPlaceInTheRange()
+        Using oSettings As New ctlPlottableSettings()
+            oSettings.Initialize(New CSwitchIndicator(), enuPeriodicity.enuPeriodDaily, 1)
+            Dim oFrame As Control = oSettings.Controls.Find("fraParameters", True)(0)
+            Dim oBox As TextBox = oFrame.Controls.OfType(Of TextBox)().First(Function(o) TypeOf o.Tag Is Integer)
+            oBox.Text = "6"
+            GetType(TextBox).GetMethod("OnLeave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oBox, {EventArgs.Empty})
+            ' 6 lies half way along the factor's display range 2..10, on a bar of 0..100.
+            Assert.Equal(50, oFrame.Controls.OfType(Of HScrollBar)().Single().Value)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub TimeframePickerListsPeriodsAndReportsTheChosenOne()
         Using oForm As New Form()
