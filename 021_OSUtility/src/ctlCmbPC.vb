@@ -119,7 +119,7 @@ Partial Public Class ctlCmbPC
                 Else
                     ' Add rebuilds the list and keeps the previous selection. SetPeriod then moves
                     ' the selection to the new entry.
-                    Add(oPeriod)
+                    Add(oPeriod, True)
                     SetPeriod(oPeriod)
                 End If
             End If
@@ -261,8 +261,8 @@ Partial Public Class ctlCmbPC
             ' SortedList.Add throws on a duplicate key, so periods that are already stored are
             ' skipped.
             If Not PeriodExists(oPeriod) Then mcolPeriods.Add(oPeriod, oPeriod)
-            ' Rebuilds the items from every stored period and then selects the old period again if
-            ' its label is still there.
+            ' Rebuilds the items from the stored periods that Init would show and then selects the
+            ' old period again if its label is still there.
             ReloadPeriods(GetSelectedPeriod())
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeError, False)
@@ -379,7 +379,9 @@ Partial Public Class ctlCmbPC
         If mcolPeriods Is Nothing Then Exit Sub
         Dim oTempPeriod As CPeriod
         For Each oTempPeriod In mcolPeriods.Values
-            If mbShort Then
+            If Not (mbShowAll Or oTempPeriod.Analyze) Then
+                ' Hidden, as in Init
+            ElseIf mbShort Then
                 Items.Add(oTempPeriod.ShortDescription)
             Else
                 Items.Add(oTempPeriod.Description)

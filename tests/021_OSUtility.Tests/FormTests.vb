@@ -86,6 +86,18 @@ Public Class FormTests
     End Sub
 
     <Fact>
+    Public Sub TimeframePickerShowsPeriodsNotAnalyzedOnlyWithShowAll()
+        Using oCombo As New ctlCmbPC()
+            oCombo.ResetCollection()
+            oCombo.Add(New CPeriod(enuPeriodicity.enuPeriodDaily, 1), True)
+            oCombo.Add(New CPeriod(enuPeriodicity.enuPeriodMinutes, 5), False)
+            Assert.Equal({"DAILY"}, oCombo.Items.Cast(Of String)())
+            oCombo.ShowAll = True
+            Assert.Equal({"5 MINUTES", "DAILY"}, oCombo.Items.Cast(Of String)())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AboutBoxShowsTheEditionAndRelease()
         If goGlobals Is Nothing Then goGlobals = New CGlobals()
         Dim oAbout As New frmAbout()
