@@ -379,9 +379,9 @@ Partial Public Class ctlCmbPC
         If mcolPeriods Is Nothing Then Exit Sub
         Dim oTempPeriod As CPeriod
         For Each oTempPeriod In mcolPeriods.Values
-            If Not (mbShowAll Or oTempPeriod.Analyze) Then
-                ' Hidden, as in Init
-            ElseIf mbShort Then
+            ' Periods not marked Analyze are shown only when ShowAll is set, as in Init.
+            If Not (mbShowAll Or oTempPeriod.Analyze) Then Continue For
+            If mbShort Then
                 Items.Add(oTempPeriod.ShortDescription)
             Else
                 Items.Add(oTempPeriod.Description)
