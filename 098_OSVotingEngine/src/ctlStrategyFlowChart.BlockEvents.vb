@@ -69,7 +69,7 @@ Partial Public Class ctlStrategyFlowChart
         Try
 
             Dim ostm As MemoryStream
-            Dim oBinFormatter As New BinaryFormatter
+            Dim oBinFormatter As New BinaryFormatter With {.Binder = New CBlockBinder}
             Dim sParent As String
             Dim difBlock As EldeLin.CStrategyBlockBase
             Dim oTree As CVotingTree
@@ -603,5 +603,31 @@ Partial Public Class ctlStrategyFlowChart
         End Try
 
     End Function
+
+    ''' <summary>
+    ''' Binds only the types a copied block is made of, so that the bytes another program put on the clipboard make no
+    ''' other object: the program's own types (none of the global assembly cache), and of the framework's the values,
+    ''' enums, arrays, collections and their comparers, versions, colours and data tables (a generic type's arguments
+    ''' alike).
+    ''' </summary>
+    Private NotInheritable Class CBlockBinder
+        Inherits Runtime.Serialization.SerializationBinder
+
+        Public Overrides Function BindToType(ByVal sAssemblyName As String, ByVal sTypeName As String) As Type
+            Dim oType As Type = Type.GetType(sTypeName & ", " & sAssemblyName, True)
+            If Not IsBlockType(oType) Then Throw New Runtime.Serialization.SerializationException("Not a strategy block type: " & sTypeName)
+            Return oType
+        End Function
+
+        Private Shared Function IsBlockType(ByVal oType As Type) As Boolean
+            If oType.IsArray Then Return IsBlockType(oType.GetElementType())
+            If oType.IsGenericType AndAlso Not oType.GetGenericArguments().All(AddressOf IsBlockType) Then Return False
+            If Not oType.Assembly.GlobalAssemblyCache AndAlso oType.Assembly IsNot GetType(Object).Assembly Then Return True
+            Return oType.IsPrimitive OrElse oType.IsEnum OrElse (oType.Namespace & ".").StartsWith("System.Collections.") OrElse
+                {"System.String", "System.Decimal", "System.DateTime", "System.TimeSpan", "System.Version", "System.CultureAwareComparer",
+                 "System.OrdinalComparer", "System.Globalization.CompareInfo", "System.Data.DataTable", "System.Drawing.Color",
+                 "Microsoft.VisualBasic.Collection"}.Contains(oType.FullName)
+        End Function
+    End Class
 
 End Class

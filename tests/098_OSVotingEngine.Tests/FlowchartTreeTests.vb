@@ -1,6 +1,7 @@
 ''' <summary>
 ''' The flowchart's strategy tree after a block is dragged away from its parent and dropped clear of every block (which
-''' takes it out of the strategy), with the drag state a mouse-down leaves (the block, the parent to its right).
+''' takes it out of the strategy), with the drag state a mouse-down leaves (the block, the parent to its right); and what
+''' a paste makes of the clipboard's bytes.
 ''' </summary>
 Public Class FlowchartTreeTests
 
@@ -35,6 +36,35 @@ Public Class FlowchartTreeTests
 
         ' No parent to its right was recorded at the mouse-down: the tree that holds the block is its parent.
         Assert.Equal({"Vote"}, DropClear(oVote, "Systems", ""))
+    End Sub
+
+    ''' <summary>An object of the test's own, noted as it is made of serialized bytes.</summary>
+    <Serializable>
+    Private Class CMade
+        Friend Shared Made As Boolean
+        <Runtime.Serialization.OnDeserialized> Private Sub Done(ByVal oContext As Runtime.Serialization.StreamingContext)
+            Made = True
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' Bytes another program put on the clipboard (a serialized tuple of an object) are refused as they are read: no
+    ''' object is made of them.
+    ''' </summary>
+    <Fact>
+    Public Sub PastingAnotherProgramsBytesMakesNoObjectOfThem()
+        HostEngine.Bars()
+        Dim oStream As New MemoryStream()
+        Call New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Serialize(oStream, Tuple.Create(New CMade()))
+        Clipboard.SetDataObject(New DataObject("System.Byte[]", oStream.ToArray()))
+        Using oChart As New ctlStrategyFlowChart()
+            ' The paste fails either way (its error handling lets the error out here); what counts is what it made.
+            Try
+                oChart.BlockPaste()
+            Catch
+            End Try
+        End Using
+        Assert.False(CMade.Made)
     End Sub
 
 End Class
