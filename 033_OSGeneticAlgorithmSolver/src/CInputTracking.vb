@@ -109,11 +109,11 @@ Partial Public Class CInputTracking
                 oConn.Open()
                 For Each oInputTracking As CInputTracking In colInputTracking.Values
                     sSQL = "UPDATE [" & SQLFixup(sName & INPUT_TRACKING_TABLE) & "] " & _
-                        "SET [ServerRankPPT]=" & oInputTracking.mfServerRankPPT & ", " & _
+                        "SET [ServerRankPPT]=" & NumericToUS(oInputTracking.mfServerRankPPT) & ", " & _
                         "    [ServerNumRunsPPT]=" & oInputTracking.mnServerNumRunsPPT & ", " & _
-                        "    [ServerRankHR]=" & oInputTracking.mfServerRankHR & ", " & _
+                        "    [ServerRankHR]=" & NumericToUS(oInputTracking.mfServerRankHR) & ", " & _
                         "    [ServerNumRunsHR]=" & oInputTracking.mnServerNumRunsHR & ", " & _
-                        "    [ServerRankEC]=" & oInputTracking.mfServerRankEC & ", " & _
+                        "    [ServerRankEC]=" & NumericToUS(oInputTracking.mfServerRankEC) & ", " & _
                         "    [ServerNumRunsEC]=" & oInputTracking.mnServerNumRunsEC & " " & _
                         "WHERE [InputHash]='" & SQLFixup(oInputTracking.msInputHash) & "'"
 
@@ -138,11 +138,11 @@ Partial Public Class CInputTracking
                             "'" & SQLFixup(oInputTracking.msInputCondition) & "', " & _
                             CInt(oInputTracking.mnInputType) & ", " & _
                             oInputTracking.mbLong & ", " & _
-                            oInputTracking.mfServerRankPPT & ", " & _
+                            NumericToUS(oInputTracking.mfServerRankPPT) & ", " & _
                             oInputTracking.mnServerNumRunsPPT & ", " & _
-                            oInputTracking.mfServerRankHR & ", " & _
+                            NumericToUS(oInputTracking.mfServerRankHR) & ", " & _
                             oInputTracking.mnServerNumRunsHR & ", " & _
-                            oInputTracking.mfServerRankEC & ", " & _
+                            NumericToUS(oInputTracking.mfServerRankEC) & ", " & _
                             oInputTracking.mnServerNumRunsEC & ", " & _
                             "0, " & _
                             "'1/1/1970', " & _
@@ -181,14 +181,14 @@ Partial Public Class CInputTracking
                         ' affects 0 rows.
                         sInputHash = CalculateInputHash(tGene.sFormula, tGene.sSymbol, tGene.sCondition, tGene.nType, bLong)
                         sSQL = "UPDATE [" & SQLFixup(sName & INPUT_TRACKING_TABLE) & "] " & _
-                            "SET [DeltaFitness]=" & If(bLong, tGene.dDeltaFitnessLong, tGene.dDeltaFitnessShort) & ", " & _
-                            "    [StdDevDeltaFitness]=" & If(bLong, tGene.dDFStDevLong, tGene.dDFStDevShort) & ", " & _
-                            "    [DeltaFitnessPPT]=" & If(bLong, tGene.dDeltaPPTLong, tGene.dDeltaPPTShort) & ", " & _
-                            "    [StdDevDeltaFitnessPPT]=" & If(bLong, tGene.dStDevPPTLong, tGene.dStDevPPTShort) & ", " & _
-                            "    [DeltaFitnessHR]=" & If(bLong, tGene.dDeltaHRLong, tGene.dDeltaHRShort) & ", " & _
-                            "    [StdDevDeltaFitnessHR]=" & If(bLong, tGene.dStDevHRLong, tGene.dStDevHRShort) & ", " & _
-                            "    [DeltaFitnessEC]=" & If(bLong, tGene.dDeltaECLong, tGene.dDeltaECShort) & ", " & _
-                            "    [StdDevDeltaFitnessEC]=" & If(bLong, tGene.dStDevECLong, tGene.dStDevECShort) & " " & _
+                            "SET [DeltaFitness]=" & NumericToUS(If(bLong, tGene.dDeltaFitnessLong, tGene.dDeltaFitnessShort)) & ", " & _
+                            "    [StdDevDeltaFitness]=" & NumericToUS(If(bLong, tGene.dDFStDevLong, tGene.dDFStDevShort)) & ", " & _
+                            "    [DeltaFitnessPPT]=" & NumericToUS(If(bLong, tGene.dDeltaPPTLong, tGene.dDeltaPPTShort)) & ", " & _
+                            "    [StdDevDeltaFitnessPPT]=" & NumericToUS(If(bLong, tGene.dStDevPPTLong, tGene.dStDevPPTShort)) & ", " & _
+                            "    [DeltaFitnessHR]=" & NumericToUS(If(bLong, tGene.dDeltaHRLong, tGene.dDeltaHRShort)) & ", " & _
+                            "    [StdDevDeltaFitnessHR]=" & NumericToUS(If(bLong, tGene.dStDevHRLong, tGene.dStDevHRShort)) & ", " & _
+                            "    [DeltaFitnessEC]=" & NumericToUS(If(bLong, tGene.dDeltaECLong, tGene.dDeltaECShort)) & ", " & _
+                            "    [StdDevDeltaFitnessEC]=" & NumericToUS(If(bLong, tGene.dStDevECLong, tGene.dStDevECShort)) & " " & _
                             "WHERE [InputHash]='" & SQLFixup(sInputHash) & "'"
 
                         nResult = oConn.ExecuteNonQuery(sSQL)

@@ -193,6 +193,33 @@ Public Class GARulesTests
         End Try
     End Sub
 
+    ''' <summary>An input's server rank and its statistics are kept where the decimal separator is a comma.</summary>
+    <Fact>
+    Public Sub InputStatisticsAreSavedUnderADecimalComma()
+        Dim sPath As String = IO.Path.Combine(IO.Path.GetTempPath(), "track" & Guid.NewGuid().ToString("N") & ".ots")
+        IO.File.WriteAllBytes(sPath, New Byte() {})
+        Dim oCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Dim tGene As New TypeInput With {.sFormula = "X1", .sSymbol = "", .sCondition = "", .nType = enuAIMeasurementType.enuMeasurement, .nSignal = enuAISignalType.enuLong}
+            Dim oTracked As New CInputTracking(tGene) With {.mfServerRankPPT = 0.5F}
+            CInputTracking.SaveServerInputs(sPath, "GA1", New SortedList(Of String, CInputTracking) From {{oTracked.msInputHash, oTracked}})
+            tGene.nIterationsLong = 150
+            tGene.dDeltaFitnessLong = 1.5
+            CInputTracking.SaveTrackingStats(sPath, "GA1", New TypeInput() {tGene}, True)
+
+            Using oConn As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Data Source=" & sPath)
+                oConn.Open()
+                Dim oRow As DataRow = oConn.GetDataTable("SELECT * FROM [GA1" & CInputTracking.INPUT_TRACKING_TABLE & "]", "Tracking").Rows(0)
+                oConn.Close()
+                Assert.Equal({0.5, 1.5}, {CDbl(oRow("ServerRankPPT")), CDbl(oRow("DeltaFitness"))})
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = oCulture
+            IO.File.Delete(sPath)
+        End Try
+    End Sub
+
     ''' <summary>
     ''' A rule that uses no input matches every sample: scored as a voting set over one day, and
     ''' when its samples are read back (all 600 of the strategy's long samples).
