@@ -159,10 +159,13 @@ Public Class GARulesTests
         End Using
     End Function
 
+    ''' <summary>Short statistics and an input's server rank are kept, also where the decimal separator is a comma.</summary>
     <Fact>
     Public Sub ShortStatisticsAreSavedForTheShortSide()
         Dim sPath As String = IO.Path.Combine(IO.Path.GetTempPath(), "track" & Guid.NewGuid().ToString("N") & ".ots")
         IO.File.WriteAllBytes(sPath, New Byte() {})
+        Dim oCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
         Try
             Dim tGene As New TypeInput
             tGene.sFormula = "X1"
@@ -170,7 +173,7 @@ Public Class GARulesTests
             tGene.sCondition = ""
             tGene.nType = enuAIMeasurementType.enuMeasurement
             tGene.nSignal = enuAISignalType.enuShort
-            Dim oTracked As New CInputTracking(tGene)
+            Dim oTracked As New CInputTracking(tGene) With {.mfServerRankPPT = 0.5F}
             Dim colTracked As New SortedList(Of String, CInputTracking)
             colTracked.Add(oTracked.msInputHash, oTracked)
             CInputTracking.SaveServerInputs(sPath, "GA1", colTracked)
@@ -183,36 +186,11 @@ Public Class GARulesTests
 
             Using oConn As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Data Source=" & sPath)
                 oConn.Open()
-                Dim dtTracking As DataTable = oConn.GetDataTable("SELECT [DeltaFitness], [DeltaFitnessPPT] FROM [GA1" & CInputTracking.INPUT_TRACKING_TABLE & "]", "Tracking")
+                Dim dtTracking As DataTable = oConn.GetDataTable("SELECT [DeltaFitness], [DeltaFitnessPPT], [ServerRankPPT] FROM [GA1" & CInputTracking.INPUT_TRACKING_TABLE & "]", "Tracking")
                 oConn.Close()
                 Assert.Equal(1.5, CDbl(dtTracking.Rows(0)("DeltaFitness")))
                 Assert.Equal(0.25, CDbl(dtTracking.Rows(0)("DeltaFitnessPPT")))
-            End Using
-        Finally
-            IO.File.Delete(sPath)
-        End Try
-    End Sub
-
-    ''' <summary>An input's server rank and its statistics are kept where the decimal separator is a comma.</summary>
-    <Fact>
-    Public Sub InputStatisticsAreSavedUnderADecimalComma()
-        Dim sPath As String = IO.Path.Combine(IO.Path.GetTempPath(), "track" & Guid.NewGuid().ToString("N") & ".ots")
-        IO.File.WriteAllBytes(sPath, New Byte() {})
-        Dim oCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
-        Try
-            Dim tGene As New TypeInput With {.sFormula = "X1", .sSymbol = "", .sCondition = "", .nType = enuAIMeasurementType.enuMeasurement, .nSignal = enuAISignalType.enuLong}
-            Dim oTracked As New CInputTracking(tGene) With {.mfServerRankPPT = 0.5F}
-            CInputTracking.SaveServerInputs(sPath, "GA1", New SortedList(Of String, CInputTracking) From {{oTracked.msInputHash, oTracked}})
-            tGene.nIterationsLong = 150
-            tGene.dDeltaFitnessLong = 1.5
-            CInputTracking.SaveTrackingStats(sPath, "GA1", New TypeInput() {tGene}, True)
-
-            Using oConn As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Data Source=" & sPath)
-                oConn.Open()
-                Dim oRow As DataRow = oConn.GetDataTable("SELECT * FROM [GA1" & CInputTracking.INPUT_TRACKING_TABLE & "]", "Tracking").Rows(0)
-                oConn.Close()
-                Assert.Equal({0.5, 1.5}, {CDbl(oRow("ServerRankPPT")), CDbl(oRow("DeltaFitness"))})
+                Assert.Equal(0.5, CDbl(dtTracking.Rows(0)("ServerRankPPT")))
             End Using
         Finally
             Threading.Thread.CurrentThread.CurrentCulture = oCulture
