@@ -492,7 +492,7 @@ Partial Public Module _modIndicators
             ' Parameters: (None)
             ' Returns:    EBITDA Margin
             ' ==========================================================================
-            Return _modIndicators.PluginData("Fundamental", True, New Single() {9, 0})
+            Return _modIndicators.PluginData("Fundamental", True, New Single() {17, 0})
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strErrInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strErrInfo, False)
         End Try

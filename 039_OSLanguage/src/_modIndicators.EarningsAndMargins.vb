@@ -33,9 +33,9 @@ Public Function EBITDAMargin(ByVal nQuartersAgo As Integer) As Single()
         ' here and goes on to the caller.
         Try
             ' The array literal is inferred as Single(), so nQuartersAgo is widened to Single. The
-            ' first element selects the fundamental field, 9 here. The second is the quarters-ago
+            ' first element selects the fundamental field, 17 here. The second is the quarters-ago
             ' value, which the parameterless overloads always send as 0.
-            dValues = PluginData("Fundamental", True, {9.0F, nQuartersAgo})
+            dValues = PluginData("Fundamental", True, {17.0F, nQuartersAgo})
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sMsg)
             ' Inside the Catch, Err.Number and Err.Description are filled from ex. The native
             ' detail is appended after the managed stack trace.

@@ -129,6 +129,40 @@ Public Class LanguageTests
         Assert.Equal(131006.5F, afMF(29))
     End Sub
 
+    ' Stands in for the host's fundamentals plug-in: each bar holds the number of the field asked for.
+    Private Class CFundamentalField
+        Inherits CIndicatorBase
+
+        Public Sub New()
+            InitializeIndicator(enuIndicatorType.enuIndicatorTypeLevel)
+            InitializeDescription("Fundamental", "FUND", "The field asked for")
+            InitializeParameters(2, New String() {"Field", "Quarters Ago"}, New enuParamType() {enuParamType.enuParamTypeInteger, enuParamType.enuParamTypeInteger}, New Single() {1, 0})
+        End Sub
+
+        Public Overrides Function GetEntryFilterData(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByRef afLongIndicator() As Single, ByRef afShortIndicator() As Single, ByRef bSeperateArrays As Boolean) As Boolean
+            afLongIndicator = Enumerable.Repeat(ParameterValue(0), oDP.NumRec).ToArray()
+            Return True
+        End Function
+
+        Public Overrides Sub Plot(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotExBase, ByVal oSignals As CVoteLineBase)
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub EbitdaMarginAsksForTheEbitdaMarginField()
+        Start(Nothing)
+        EldeLin.modMain.gdelCreatePlottable = AddressOf CreateByName
+        Call New CLanguageLib().InitSDK(New SortedList From {{"Fundamental", GetType(CFundamentalField).FullName}}, New SortedList(), New SortedList())
+        _modMain._PushObjects(enumVBAScriptType.enuIndicator, MakeBars())
+        Dim afMargin() As Single = _modIndicators.EBITDAMargin()
+        Dim afMarginAgo() As Single = _modIndicators.EBITDAMargin(1)
+        Dim afEbitda() As Single = _modIndicators.EarningsBeforeInterestTaxesDepreciationAndAmortization()
+        _modMain._PopObjects()
+        Assert.Equal(CSng(enuFundamentalHistoricalField.enuEBITDAMargin), afMargin(29))
+        Assert.Equal(CSng(enuFundamentalHistoricalField.enuEBITDAMargin), afMarginAgo(29))
+        Assert.Equal(CSng(enuFundamentalHistoricalField.enuOperatingIncomeBeforeDepreciation), afEbitda(29))
+    End Sub
+
     <Fact>
     Public Sub PluginFunctionWithoutItsPluginGivesZerosAndFails()
         Start(Nothing)
