@@ -219,7 +219,7 @@ Partial Public Module _modIndicators
 			ByVal fMaxWidth As Single, _
 			ByVal nMinLength As Integer, _
 			ByVal nMaxLength As Integer, _
-			ByVal fAnchorDistance As Integer, _
+			ByVal fAnchorDistance As Single, _
 			ByVal fMinAspectRatio As Single, _
 			ByVal fMaxAspectRatio As Single, _
 			ByVal nConfirmBars As Integer, _

@@ -260,6 +260,36 @@ Public Class LanguageTests
         Assert.Equal(afExpected, afSys)
     End Sub
 
+    ' Stands in for a pattern system: keeps the parameters it last ran with.
+    Private Class CPatternParameters
+        Inherits CSystemBase
+
+        Public Shared afLastRun() As Single
+
+        Public Sub New()
+            InitializeParameters(11, Enumerable.Range(1, 11).Select(Function(n) "P" & n).ToArray(), Enumerable.Repeat(enuParamType.enuParamTypeFloat, 11).ToArray(), New Single(10) {})
+        End Sub
+
+        Public Overrides Sub CreateSignals(ByVal lStartRec As Integer, ByVal lEndRec As Integer, ByVal oDP As CNSDPBase, ByVal oSignals As CSignalsBase, ByVal oIndicators As CIndicatorLibBase)
+            afLastRun = CType(ArrParameterValue.Clone(), Single())
+        End Sub
+
+        Public Overrides Sub CreatePlot(ByVal oDP As CNSDPBase, ByVal oSignals As CSignalsBase, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotBase)
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub ConsolidationPatternHandsOnAFractionalAnchorDistance()
+        Start(Nothing)
+        EldeLin.modMain.gdelCreatePlottable = AddressOf CreateByName
+        Call New CLanguageLib().InitSDK(New SortedList(), New SortedList(), New SortedList From {{"PAT7-CNS", GetType(CPatternParameters).FullName}})
+        _modMain._PushObjects(enumVBAScriptType.enuIndicator, MakeBars())
+        _modIndicators.PatternConsolidation(0, 0, 1.5F, 8.0F, 10, 50, 2.5F, 0.5F, 4.0F, 1, 2)
+        _modMain._PopObjects()
+        ' The anchor distance is the seventh value the system gets.
+        Assert.Equal(2.5F, CPatternParameters.afLastRun(6))
+    End Sub
+
     <Fact>
     Public Sub StopScriptTakesTheFirstExitFromEntryOn()
         Start(Nothing)
