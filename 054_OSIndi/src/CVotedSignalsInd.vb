@@ -157,13 +157,12 @@ Public NotInheritable Class CVotedSignalsInd
                 If SiDir = enuSignals.enuSignalsLong Then '   -- look for buy signals
 
                     ' Buy markers sit at the bar low and sell markers at the bar high, both at
-                    ' the signal date. The price arrays are read at the vote index nCount, so
-                    ' they need at least nVotes entries.
-                    oPlotSignals.AddSignalToPlot(enuSignals.enuSignalsLong, anDateNum(nCount), afLow(nCount), enuPCDChartZone.enuChartZonePricePlot)
+                    ' the signal's bar: anDateNum holds the record of each vote.
+                    oPlotSignals.AddSignalToPlot(enuSignals.enuSignalsLong, anDateNum(nCount), afLow(anDateNum(nCount)), enuPCDChartZone.enuChartZonePricePlot)
 
                 ElseIf SiDir = enuSignals.enuSignalsShort Then '   -- look for sell signals
 
-                    oPlotSignals.AddSignalToPlot(enuSignals.enuSignalsShort, anDateNum(nCount), afHigh(nCount), enuPCDChartZone.enuChartZonePricePlot)
+                    oPlotSignals.AddSignalToPlot(enuSignals.enuSignalsShort, anDateNum(nCount), afHigh(anDateNum(nCount)), enuPCDChartZone.enuChartZonePricePlot)
 
                 End If
 

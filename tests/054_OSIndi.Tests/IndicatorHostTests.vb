@@ -172,6 +172,45 @@ Public Class IndicatorHostTests
         Assert.EndsWith("Plot:" & vbLf & "  PlotPriceSignals rec 4 at 12.5: enuSignalsShort" & vbLf & "  PlotPriceSignals rec 8 at 9.5: enuSignalsLong" & vbLf, sOut)
     End Sub
 
+    ''' <summary>
+    ''' A vote line holding the given signals at the given records.
+    ''' </summary>
+    Private NotInheritable Class CFixedVoteLine
+        Inherits EldeLin.CVoteLineBase
+        Public anSig() As Integer
+        Public anRec() As Integer
+        Public Overrides Function GetOrders(ByVal nPeriodicity As EldeLin.enuPeriodicity, ByVal nCompression As Short, ByRef atOrders() As EldeLin.COrderStrategy) As Integer
+            Return 0
+        End Function
+        Public Overrides Function GetOrdersEx(ByVal nPeriodicity As EldeLin.enuPeriodicity, ByVal nCompression As Short, ByRef aoOrders() As EldeLin.IOrderStrategy) As Integer
+            Return 0
+        End Function
+        Public Overrides Function NumOrders(ByVal nPeriodicity As EldeLin.enuPeriodicity, ByVal nCompression As Short) As Integer
+            Return 0
+        End Function
+        Public Overrides Function NumVotedSignals(ByVal nPeriodicity As EldeLin.enuPeriodicity, ByVal nCompression As Short) As Integer
+            Return anSig.Length
+        End Function
+        Public Overrides Function VotedSignals(ByVal nPeriodicity As EldeLin.enuPeriodicity, ByVal nCompression As Short, ByRef anSig() As Integer, ByRef anRec() As Integer, ByRef atPatternInfo() As EldeLin.TypePatternSystemInfo, ByRef anLongScore() As Short, ByRef anShortScore() As Short) As Integer
+            anSig = Me.anSig
+            anRec = Me.anRec
+            Return Me.anSig.Length
+        End Function
+        Public Overrides Sub VotedStatistics(ByVal nPeriodicity As EldeLin.enuPeriodicity, ByVal nCompression As Short, ByRef TSTATS As EldeLin.TSTATS)
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub VotedSignalsArePlacedAtTheLowOrHighOfTheirOwnBar()
+        ' Eight bars: a short voted on bar 5 (high 15), a long on bar 6 (low 12).
+        Dim oDP As Global.Host.CBarsDP = Global.Host.CBarsDP.FromCsv(EightBars())
+        Dim oVotes As New CFixedVoteLine With {.anSig = {2, 1}, .anRec = {5, 6}}
+        Dim oSignals As New OSUtility.CSignals()
+        Assert.True(New CVotedSignalsInd().indVotedSignals(oDP, oVotes, oSignals))
+        Assert.Equal(New Integer() {5, 6}, oSignals.ArrRecordNumbers)
+        Assert.Equal(New Single() {15, 12}, oSignals.ArrPlotAtValues)
+    End Sub
+
     <Fact>
     Public Sub BollingerBandsThroughTheHostMatchAHandComputation()
         ' The last five closes 13 7 11 9 10: the mean is 10 and the deviations 3 -3 1 -1 0 give a
