@@ -819,7 +819,7 @@ Partial Public Class CIndicatorLib
                             Array.Sort(afValues)
                             ' For an even count, the two middle values are averaged. For
                             ' example, four values use indexes 1 and 2.
-                            fTotal = afValues(CInt(afValues.Length / 2))
+                            fTotal = afValues(afValues.Length \ 2)
 
                             If afValues.Length Mod 2 = 0 Then
                                 fTotal = (fTotal + afValues((CInt(afValues.Length / 2)) - 1)) / 2
