@@ -154,6 +154,7 @@ Public NotInheritable Class CCalc_DynamicTarget
                 Case 2 : ParameterValueDefault = 1
                 Case 3 : ParameterValueDefault = 1
                 Case 4 : ParameterValueDefault = 0
+                Case 5 : ParameterValueDefault = 100
                 Case Else
                     Throw New ArgumentException("Invalid Parameter Index!")
                 End Select
