@@ -1280,7 +1280,7 @@ Public NotInheritable Class CCalc_OptionP_LCurves
             'our curve should end there.
             If afUpperStarts(i) = -1 OrElse afLowerStarts(i) = -1 Then
                 'set the day with the least bounds on at the intercept
-                If afUpperStarts(i) = -1 AndAlso afUpperStarts(i) = -1 AndAlso i > 1 Then
+                If afUpperStarts(i) = -1 AndAlso afLowerStarts(i) = -1 AndAlso i > 1 Then
                     nConverge = i
                     fConvergeOffset = afLowerStarts(nConverge - 1) - afLowerStarts(nConverge - 2) - afUpperStarts(nConverge - 1) + afUpperStarts(nConverge - 2)
                     'Now calculate the % offset from day by day
