@@ -324,9 +324,9 @@ Partial Public Class COrders
                 ' legs subtract. For example, a main high of 100 with quantity 1 and an option
                 ' high of 3 with quantity -2 gives 94.
                 Dim fHighLow As Single
-                ' Starting at 0 means a position whose summed value is negative on every bar
-                ' reports 0.
-                fHighValue = 0
+                ' Starts at Single.MinValue, which is returned unchanged when nExitRec is below
+                ' nEntryRec.
+                fHighValue = Single.MinValue
                 For nDPIndex = oOrder.nEntryRec To oOrder.nExitRec
                     fHighLow = 0
                     For i As Integer = 0 To aoSecurityByLegID.Count - 1

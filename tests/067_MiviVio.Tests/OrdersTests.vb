@@ -112,6 +112,25 @@ Public Class OrdersTests
     End Sub
 
     <Fact>
+    Public Sub AShortPositionsHighestAndLowestValueComeFromItsBars()
+        Dim sDir As String = Path.Combine(Path.GetTempPath(), "mivivio_bars_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(sDir)
+        Try
+            Dim sBars As String = Path.Combine(sDir, "bars.csv")
+            File.WriteAllLines(sBars, {"Date,Open,High,Low,Close,Volume", "2025-01-01,60,61,59,60,100", "2025-01-02,60,62,59,60,100",
+                                       "2025-01-03,59,60,57,58,100", "2025-01-06,57,58,55,56,100", "2025-01-07,56,57,54,55,100"})
+            Dim oDP As Host.CBarsDP = Host.CBarsDP.FromCsv(sBars)
+            ' Short 100 from bar 1 to bar 3: its value is -100 x the price, highest at the high of 58 on bar 3,
+            ' lowest at the low of 59 on bar 1.
+            Dim oOrder As COrderStrategy = ResultsDB.Trade(False, 1, 60, 3, 56)
+            Assert.Equal(-5800.0F, COrders.HighestHigh(oOrder, oDP))
+            Assert.Equal(-5900.0F, COrders.LowestLow(oOrder, oDP))
+        Finally
+            Directory.Delete(sDir, True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub CommissionsComeOffTheNetProfitOnly()
         Dim aoPlan() As COrderTradePlan = ResultsDB.Trade(False, 10, 60, 20, 54).aoOrderTradePlan
         aoPlan(0).fCommissions = 10
