@@ -501,9 +501,9 @@ Partial Public Class CIDE
             If bNotifySubscribers Then
                 Dim sProgID As String = GetVBAProgID(sFileName, nType)
 
-                ' Returning here gives False to the caller even though the script file has already
-                ' been deleted.
-                If sProgID = String.Empty Then Return False
+                ' A script type without a prog ID has no subscribers to tell, so the delete
+                ' stands as done.
+                If sProgID = String.Empty Then Return True
 
                 ' Subscribers are notified from High down to value 0, one step at a time, and each
                 ' pass walks every subscriber. All High ones are told before any lower ones, and a

@@ -114,6 +114,28 @@ Public Class ScriptTests
         Assert.Equal(3, aoErrors(0).nLine)
     End Sub
 
+    ' Without notice, and with it for a kind of script no subscriber knows by name (a quick indicator, as a failed build
+    ' deletes it).
+    <Fact>
+    Public Sub DeletingAScriptReportsThatItWasDeleted()
+        EldeLin.modMain.goMouse = New Host.CHostMouse()
+        EldeLin.modMain.goProcess = New Host.CHostProcess()
+        Dim oIDE As CIDE = CIDE.GetInstance()
+        Dim sScript As String = Path.Combine(msRoot, "User", "VBA", "QuickIndicators", "Quick1.txt")
+        Directory.CreateDirectory(Path.GetDirectoryName(sScript))
+        Try
+            File.WriteAllText(sScript, "Return C" & vbCrLf)
+            Assert.True(oIDE.DeleteScript("Quick1", enumVBAScriptType.enuQuickIndicator, "", False))
+            Assert.False(File.Exists(sScript))
+
+            File.WriteAllText(sScript, "Return C" & vbCrLf)
+            Assert.True(oIDE.DeleteScript("Quick1", enumVBAScriptType.enuQuickIndicator, "", True))
+            Assert.False(File.Exists(sScript))
+        Finally
+            File.Delete(sScript)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub FormulaBuilderAndIdeOpen()
         Dim sOut As String = HostMain(0, "show", Library, "frmFormulaBuilder", "1")
