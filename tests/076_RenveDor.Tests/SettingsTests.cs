@@ -11,7 +11,8 @@ namespace RenveDor.Tests
 {
     /// <summary>
     /// The login and settings dialogs as the program opens them (their Load and OK handlers) on a settings file made
-    /// here, and the command queue's timeout that scan requests rest on.
+    /// here, the command queue's timeout that scan requests rest on, and the main window's assembly resolver for an
+    /// external charting program's start.
     /// </summary>
     public class SettingsTests : IDisposable
     {
@@ -151,6 +152,18 @@ namespace RenveDor.Tests
             {
                 queue.Terminate();
             }
+        }
+
+        [Fact]
+        public void AnAssemblyInNeitherChartingFolderIsLeftUnresolved()
+        {
+            // The main window as the resolve event reaches it: only its charting program's folder (here one without the
+            // assembly) is read.
+            frmLanraFen form = (frmLanraFen)System.Runtime.Serialization.FormatterServices.GetUninitializedObject(typeof(frmLanraFen));
+            typeof(frmLanraFen).GetField("m_exePath", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(form, m_dir + "/");
+            // A satellite resource assembly that no folder holds: the resolver answers null, so the runtime reports the
+            // failed load, and does not load by the same name, which would raise the event again inside it.
+            Assert.Null(form.ResolveReferences(null, new ResolveEventArgs("RenveDor.resources, Version=1.1.65.0, Culture=de, PublicKeyToken=null")));
         }
     }
 }

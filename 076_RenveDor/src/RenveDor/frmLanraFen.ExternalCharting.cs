@@ -985,8 +985,8 @@ namespace RenveDor
 		public System.Reflection.Assembly ResolveReferences(object sender, ResolveEventArgs oRequestedAssembly)
 		{
 			// Resolves assemblies that VisualTrader needs by looking first in m_exePath\Dlls as a
-			// .dll, then in m_exePath itself as an .exe. Otherwise it falls back to loading by the
-			// full requested name.
+			// .dll, then in m_exePath itself as an .exe. Otherwise it answers null, so the runtime
+			// reports the failed load.
 			System.Reflection.Assembly asm = null;
 			string sRequestedAssemblyInfo = string.Empty;
 			string sRequestedAssemblyShortName = string.Empty;
@@ -1015,9 +1015,9 @@ namespace RenveDor
 			}
 			else
 			{
-				// This fallback runs when neither file exists. A load failure here propagates to
-				// the caller of the resolve.
-				asm = System.Reflection.Assembly.Load(sRequestedAssemblyInfo);
+				// Neither file exists. Loading by the same name here would raise this event again
+				// without end, so null is returned and the load fails in the caller of the resolve.
+				asm = null;
 			}
 
 			return asm;
