@@ -581,15 +581,15 @@ Public Class CCriteriaRuleLibrary
 
     Private Function NameFixupNeeded(ByVal sCurrentName As String, ByRef sNewName As String) As Boolean
         ' Names the manager already accepts are left as they are. Otherwise sNewName drops every
-        ' character that is not a letter or digit, e.g. "My Rule-1" gives "MyRule1".
+        ' character that is not a letter or digit, e.g. "My Rule-1" gives "MyRule1", and where that
+        ' is still not valid ("1% Up" gives "1Up") it is the next free "NewCriteria" name.
         If moNamedFormulaMgr.IsValidName(sCurrentName) Then
             Return False
         End If
 
         sNewName = System.Text.RegularExpressions.Regex.Replace(sCurrentName, "[^A-Za-z0-9]", "")
-        If moNamedFormulaMgr.IsValidName(sCurrentName) Then
+        If Not moNamedFormulaMgr.IsValidName(sNewName) Then
             sNewName = FindNewRuleName("NewCriteria", False)
-            Return False
         End If
         Return True
     End Function

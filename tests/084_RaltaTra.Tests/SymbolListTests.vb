@@ -75,4 +75,26 @@ Public Class SymbolListTests
         Assert.Equal(New String() {"My Symbols Lists/My Symbols", "Scans/All Scans", "New Folder/Breakouts"}, asLists.ToArray())
     End Sub
 
+    ''' <summary>
+    ''' A saved rule of the criteria library whose name the script language does not take is renamed as the engine
+    ''' starts: to its letters and digits, or, where those start with a digit, to the next free NewCriteria name.
+    ''' </summary>
+    <Fact>
+    Public Sub ASavedRuleWhoseLettersAndDigitsAreNoValidNameIsRenamedNewCriteriaAsTheEngineStarts()
+        Dim oEngine As New EngineSetup("AAA")
+        Dim oLanraFen As New CLanraFen
+        oLanraFen.Initialize("", enuSymbolType.enuSymbolTypeStock, False)
+        ' The library's table with the columns the library writes, holding a range rule (PE of 1 or more) saved as "1% Up".
+        Dim oDB As dao.Database = New dao.DBEngine().OpenDatabase(goDBCD.GetSymbolsDatabaseName("US", enuSymbolType.enuSymbolTypeStock))
+        oDB.Execute("DROP TABLE [CriteriaLibrary]")
+        oDB.Execute("CREATE TABLE [CriteriaLibrary] ([RuleName] TEXT(100), [Script] MEMO, [IsEditable] BIT, [IsViewable] BIT, [IsDeletable] BIT, [TotalCount] INTEGER, [LastEdited] DATETIME)")
+        oDB.Execute("INSERT INTO [CriteriaLibrary] VALUES ('1% Up', '<CriteriaRule name=""1% Up"" type=""5"" field=""PE"" fieldDisplay=""Price/Earnings"" " &
+                    "usePercent=""0"" lowerValue=""1"" />', True, True, True, 0, #1/1/2026#)")
+        oDB.Close()
+
+        oLanraFen.Initialize("", enuSymbolType.enuSymbolTypeStock, False)
+        Assert.Null(CCriteriaRuleLibrary.GetInstance.GetRuleByName("1Up"))
+        Assert.Equal("PE", CCriteriaRuleLibrary.GetInstance.GetRuleByName("NewCriteria").FieldShortName)
+    End Sub
+
 End Class
