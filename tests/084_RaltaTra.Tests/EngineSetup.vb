@@ -69,7 +69,7 @@ Friend Class EngineSetup
                     "[DisplayType] INTEGER, [NumDataPoints] INTEGER, [DataPointsValues] MEMO)",
                 "INSERT INTO [FundamentalCriteria] VALUES ('Price/Earnings', 'Price to earnings ratio', 'PE', 0, 100, 1, 0, '')",
                 "INSERT INTO [FundamentalCriteria] VALUES ('Sales', 'Sales, millions', 'Sales', 0, 100000, 1, 0, '')",
-                "CREATE TABLE [CriteriaLibrary] ([Name] TEXT(100), [RuleText] MEMO)"}
+                "CREATE TABLE [CriteriaLibrary] ([RuleName] TEXT(100), [Script] MEMO, [IsEditable] BIT, [IsViewable] BIT, [IsDeletable] BIT, [TotalCount] LONG, [LastEdited] DATETIME)"}
             oDB.Execute(sSQL)
         Next
         oDB.Close()

@@ -84,10 +84,8 @@ Public Class SymbolListTests
         Dim oEngine As New EngineSetup("AAA")
         Dim oLanraFen As New CLanraFen
         oLanraFen.Initialize("", enuSymbolType.enuSymbolTypeStock, False)
-        ' The library's table with the columns the library writes, holding a range rule (PE of 1 or more) saved as "1% Up".
+        ' The library holds a range rule (PE of 1 or more) saved as "1% Up".
         Dim oDB As dao.Database = New dao.DBEngine().OpenDatabase(goDBCD.GetSymbolsDatabaseName("US", enuSymbolType.enuSymbolTypeStock))
-        oDB.Execute("DROP TABLE [CriteriaLibrary]")
-        oDB.Execute("CREATE TABLE [CriteriaLibrary] ([RuleName] TEXT(100), [Script] MEMO, [IsEditable] BIT, [IsViewable] BIT, [IsDeletable] BIT, [TotalCount] INTEGER, [LastEdited] DATETIME)")
         oDB.Execute("INSERT INTO [CriteriaLibrary] VALUES ('1% Up', '<CriteriaRule name=""1% Up"" type=""5"" field=""PE"" fieldDisplay=""Price/Earnings"" " &
                     "usePercent=""0"" lowerValue=""1"" />', True, True, True, 0, #1/1/2026#)")
         oDB.Close()
