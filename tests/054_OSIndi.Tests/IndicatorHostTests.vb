@@ -89,13 +89,20 @@ Public Class IndicatorHostTests
     ''' blocks): MV2C at periods 1 and 3 goes short on 2024-01-05 (12), long on 2024-01-11 (10) and exits on 2024-01-12.
     ''' </summary>
     Private Shared Function WithChartStrategy(ByVal sIndicator As String, ByVal sBlocks As String, ByVal ParamArray asParams() As String) As String
+        Return Host({"run", GetType(CSimpleMovAvg).Assembly.Location, sIndicator, StrategyBars(sIndicator),
+                     "Chart Strategy=" & GetType(OSVotingEngine.CVotingEngineLib).Assembly.Location & ":" & sBlocks}.Concat(StrategyParams).Concat(asParams).ToArray())
+    End Function
+
+    ' The chart strategy's crossover: the 1-bar average over the 3-bar one.
+    Private Shared ReadOnly StrategyParams() As String = {"MV2C.Enabled=True", "MV2C.Periods 1.DefaultValue=1", "MV2C.Periods 2.DefaultValue=3"}
+
+    ' Ten bars in a folder of the indicator's own: closes 10 11 12 13 12 11 10 9 10 11, each high 0.5 above its close, each low 0.5 below 1 less.
+    Private Shared Function StrategyBars(ByVal sIndicator As String) As String
         Dim sDir As String = IO.Path.Combine(IO.Path.GetTempPath(), "OSIndiTests.strategy." & sIndicator)
         IO.Directory.CreateDirectory(sDir)
         IO.File.WriteAllLines(IO.Path.Combine(sDir, "bars.csv"), {"Date,Open,High,Low,Close,Volume"}.Concat({10, 11, 12, 13, 12, 11, 10, 9, 10, 11}.Select(
                               Function(n, i) String.Format("{0:yyyy-MM-dd},{1},{1}.5,{2}.5,{1},100", New Date(2024, 1, 1).AddDays(i + 2 * (i \ 5)), n, n - 1))))
-        Return Host({"run", GetType(CSimpleMovAvg).Assembly.Location, sIndicator, IO.Path.Combine(sDir, "bars.csv"),
-                     "Chart Strategy=" & GetType(OSVotingEngine.CVotingEngineLib).Assembly.Location & ":" & sBlocks,
-                     "MV2C.Enabled=True", "MV2C.Periods 1.DefaultValue=1", "MV2C.Periods 2.DefaultValue=3"}.Concat(asParams).ToArray())
+        Return IO.Path.Combine(sDir, "bars.csv")
     End Function
 
     <Fact>
@@ -172,43 +179,17 @@ Public Class IndicatorHostTests
         Assert.EndsWith("Plot:" & vbLf & "  PlotPriceSignals rec 4 at 12.5: enuSignalsShort" & vbLf & "  PlotPriceSignals rec 8 at 9.5: enuSignalsLong" & vbLf, sOut)
     End Sub
 
-    ''' <summary>
-    ''' A vote line holding the given signals at the given records.
-    ''' </summary>
-    Private NotInheritable Class CFixedVoteLine
-        Inherits EldeLin.CVoteLineBase
-        Public anSig() As Integer
-        Public anRec() As Integer
-        Public Overrides Function GetOrders(ByVal nPeriodicity As EldeLin.enuPeriodicity, ByVal nCompression As Short, ByRef atOrders() As EldeLin.COrderStrategy) As Integer
-            Return 0
-        End Function
-        Public Overrides Function GetOrdersEx(ByVal nPeriodicity As EldeLin.enuPeriodicity, ByVal nCompression As Short, ByRef aoOrders() As EldeLin.IOrderStrategy) As Integer
-            Return 0
-        End Function
-        Public Overrides Function NumOrders(ByVal nPeriodicity As EldeLin.enuPeriodicity, ByVal nCompression As Short) As Integer
-            Return 0
-        End Function
-        Public Overrides Function NumVotedSignals(ByVal nPeriodicity As EldeLin.enuPeriodicity, ByVal nCompression As Short) As Integer
-            Return anSig.Length
-        End Function
-        Public Overrides Function VotedSignals(ByVal nPeriodicity As EldeLin.enuPeriodicity, ByVal nCompression As Short, ByRef anSig() As Integer, ByRef anRec() As Integer, ByRef atPatternInfo() As EldeLin.TypePatternSystemInfo, ByRef anLongScore() As Short, ByRef anShortScore() As Short) As Integer
-            anSig = Me.anSig
-            anRec = Me.anRec
-            Return Me.anSig.Length
-        End Function
-        Public Overrides Sub VotedStatistics(ByVal nPeriodicity As EldeLin.enuPeriodicity, ByVal nCompression As Short, ByRef TSTATS As EldeLin.TSTATS)
-        End Sub
-    End Class
-
     <Fact>
     Public Sub VotedSignalsArePlacedAtTheLowOrHighOfTheirOwnBar()
-        ' Eight bars: a short voted on bar 5 (high 15), a long on bar 6 (low 12).
-        Dim oDP As Global.Host.CBarsDP = Global.Host.CBarsDP.FromCsv(EightBars())
-        Dim oVotes As New CFixedVoteLine With {.anSig = {2, 1}, .anRec = {5, 6}}
+        ' The vote line of the chart strategy above: the short at the high of bar 4 (12.5), the long at the low of bar 8 (9.5).
+        Dim sBars As String = StrategyBars("CVotedSignalsInd")
+        Dim oDP As Global.Host.CBarsDP = Global.Host.CBarsDP.FromCsv(sBars)
+        Dim oVotes As EldeLin.CVoteLineBase = Global.Host.StrategyRun.VotingSignals(GetType(OSVotingEngine.CVotingEngineLib).Assembly.Location, "CBlockSystemTesting+CBlockVoting", oDP,
+                                                                                    IO.Path.GetDirectoryName(sBars), IO.Path.ChangeExtension(sBars, ".ots"), StrategyParams)
         Dim oSignals As New OSUtility.CSignals()
         Assert.True(New CVotedSignalsInd().indVotedSignals(oDP, oVotes, oSignals))
-        Assert.Equal(New Integer() {5, 6}, oSignals.ArrRecordNumbers)
-        Assert.Equal(New Single() {15, 12}, oSignals.ArrPlotAtValues)
+        Assert.Equal(New Integer() {4, 8}, oSignals.ArrRecordNumbers)
+        Assert.Equal(New Single() {12.5, 9.5}, oSignals.ArrPlotAtValues)
     End Sub
 
     <Fact>
