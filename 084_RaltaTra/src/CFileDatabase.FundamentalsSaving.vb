@@ -451,7 +451,7 @@ Partial Public Class CFileDatabase
     '*                                      <IG fields>|<IG Values> 
     '**********************************************************
     Public Function UpdateIndustryGroupInfo(ByVal sCountry As String, ByVal nType As enuSymbolType, ByVal dDate As DateTime) As Boolean
-        Dim sInfoFile As String = GetFundamentalsFileName(sCountry, nType, dDate)
+        Dim sInfoFile As String = GetIndustryGroupFileName(sCountry, nType, dDate)
         Return UpdateIndustryGroupInfo(sCountry, nType, sInfoFile)
     End Function
 
@@ -489,7 +489,7 @@ Partial Public Class CFileDatabase
     '*                                      <LISTS fields>|<LISTS Values> 
     '**********************************************************
     Public Function UpdateListsInfo(ByVal sCountry As String, ByVal nType As enuSymbolType, ByVal dDate As DateTime) As Boolean
-        Dim sInfoFile As String = GetFundamentalsFileName(sCountry, nType, dDate)
+        Dim sInfoFile As String = GetFundamentalListsFileName(sCountry, nType, dDate)
 
         Return UpdateListsInfo(sCountry, nType, sInfoFile)
     End Function
@@ -584,7 +584,7 @@ Partial Public Class CFileDatabase
     '*                                      <FOLDERS fields>|<FOLDERS Values> 
     '**********************************************************
     Public Function UpdateFoldersInfo(ByVal sCountry As String, ByVal nType As enuSymbolType, ByVal dDate As DateTime) As Boolean
-        Dim sInfoFile As String = GetFundamentalsFileName(sCountry, nType, dDate)
+        Dim sInfoFile As String = GetFundamentalFoldersFileName(sCountry, nType, dDate)
 
         Return UpdateFoldersInfo(sCountry, nType, sInfoFile)
     End Function
@@ -698,7 +698,7 @@ Partial Public Class CFileDatabase
     '*                                      <FUNDAMENTAL_CRITERIA fields>|<FUNDAMENTAL_CRITERIA Values> 
     '**********************************************************
     Public Function UpdateFundamentalCriteria(ByVal sCountry As String, ByVal nType As enuSymbolType, ByVal dDate As DateTime) As Boolean
-        Dim sInfoFile As String = GetFundamentalsFileName(sCountry, nType, dDate)
+        Dim sInfoFile As String = GetFundamentalCriteriaFileName(sCountry, nType, dDate)
 
         Return UpdateFundamentalCriteriaInformation(sCountry, nType, sInfoFile)
     End Function

@@ -39,4 +39,32 @@ Public Class FileDatabaseTests
         Assert.Equal(#1/6/2026#, atBars(1).dDate)
     End Sub
 
+    ''' <summary>
+    ''' A date's industry groups, lists, folders and fundamental criteria are updated from their own files of that date,
+    ''' not from the date's fundamentals file (whose values would land in the Symbols table).
+    ''' </summary>
+    <Fact>
+    Public Sub UpdatingADatesTablesReadsTheirOwnFilesNotTheFundamentalsFile()
+        Dim oEngine As New EngineSetup("AAA")
+        Dim tSymbol As New TypeSymbol("AAA", "US", "NYSE", enuSymbolType.enuSymbolTypeStock)
+        Dim nType As enuSymbolType = enuSymbolType.enuSymbolTypeStock
+        Dim dDate As Date = #1/12/2026#
+        Directory.CreateDirectory(goDBCD.GetFundamentalsPath("US", nType))
+        File.WriteAllText(goDBCD.GetFundamentalsFileName("US", nType, dDate), "Version=2005.1" & vbCrLf & "Operation:S:1|Symbol:S:20|PE:N:" & vbCrLf & "U|AAA|12.5" & vbCrLf)
+        File.WriteAllText(goDBCD.GetIndustryGroupFileName("US", nType, dDate), "Version=2005.1" & vbCrLf & "Operation:S:1|GroupID:I:|GroupName:S:100" & vbCrLf & "U|10|Semiconductors" & vbCrLf)
+        File.WriteAllText(goDBCD.GetFundamentalListsFileName("US", nType, dDate), "Version=2005.1" & vbCrLf & "Operation:S:1|ListID:I:|ListName:S:100" & vbCrLf & "U|2|All Stocks" & vbCrLf)
+        File.WriteAllText(goDBCD.GetFundamentalFoldersFileName("US", nType, dDate), "Version=2005.1" & vbCrLf & "Operation:S:1|FolderID:I:|FolderName:S:100" & vbCrLf & "U|1|Scans" & vbCrLf)
+        File.WriteAllText(goDBCD.GetFundamentalCriteriaFileName("US", nType, dDate), "Version=2005.1" & vbCrLf & "Operation:S:1|ShortName:S:50|MaximumValue:N:" & vbCrLf & "U|PE|200" & vbCrLf)
+
+        Assert.True(goDBCD.UpdateIndustryGroupInfo("US", nType, dDate))
+        Assert.True(goDBCD.UpdateListsInfo("US", nType, dDate))
+        Assert.True(goDBCD.UpdateFoldersInfo("US", nType, dDate))
+        Assert.True(goDBCD.UpdateFundamentalCriteria("US", nType, dDate))
+
+        Dim oSymbolsDB As CClientDatabase = goDBCD.GetSymbolsDatabase("US", nType)
+        oSymbolsDB.Refresh(True)
+        Dim dPE As Double
+        Assert.False(oSymbolsDB.GetFieldDouble(tSymbol, "PE", dPE), "PE set to " & dPE)
+    End Sub
+
 End Class
