@@ -795,7 +795,7 @@ Partial Public Class CFileDatabase
         If nStartIndex < 0 Then nStartIndex = Not nStartIndex ' Index of closest
         nEndIndex = Array.BinarySearch(atBarSource, dEndDate)
         If nEndIndex < 0 Then
-            nEndIndex = Not nEndIndex
+            nEndIndex = (Not nEndIndex) - 1 ' Index of the last bar before dEndDate
             If nEndIndex >= nNumSourceBars Then nEndIndex = nNumSourceBars - 1
         End If
 

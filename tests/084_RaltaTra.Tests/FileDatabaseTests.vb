@@ -67,4 +67,19 @@ Public Class FileDatabaseTests
         Assert.False(oSymbolsDB.GetFieldDouble(tSymbol, "PE", dPE), "PE set to " & dPE)
     End Sub
 
+    ''' <summary>Bars loaded for a date range that ends on a weekend stop at the last bar before it, not the Monday after.</summary>
+    <Fact>
+    Public Sub BarsOfADateRangeEndingOnAWeekendStopAtTheBarBeforeIt()
+        Dim oEngine As New EngineSetup("AAA")
+        Dim tSymbol As New TypeSymbol("AAA", "US", "NYSE", enuSymbolType.enuSymbolTypeStock)
+        ' Monday 1/5 to Friday 1/9, then Monday 1/12.
+        goDBUpdates.SaveHistory(tSymbol, EngineSetup.MakeBars(#1/5/2026#, 6), 6, False)
+
+        Dim atBars() As TypeBar = Nothing, nNumBars As Integer
+        Assert.True(goDBUpdates.LoadHistory(tSymbol, #1/6/2026#, #1/10/2026#, atBars, nNumBars))
+        Assert.Equal(4, nNumBars)
+        Assert.Equal(#1/6/2026#, atBars(0).dDate)
+        Assert.Equal(#1/9/2026#, atBars(nNumBars - 1).dDate)
+    End Sub
+
 End Class
