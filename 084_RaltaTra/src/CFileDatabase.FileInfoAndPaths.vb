@@ -594,7 +594,7 @@ Partial Public Class CFileDatabase
         For nIndex = 0 To nNumFiles - 1
             oFile = New FileInfo(sSrcFiles(nIndex))
             'Store File Folder.
-            sPath = sDstDbDir & oFile.DirectoryName.Substring(msRootPath.Length + 1)
+            sPath = sDstDbDir & oFile.DirectoryName.Substring(msRootPath.Length)
             'Check If DB Folder Exists. Create It.
             If Not DirectoryExists(sPath) Then
                 MkDir(sPath)

@@ -82,4 +82,17 @@ Public Class FileDatabaseTests
         Assert.Equal(#1/9/2026#, atBars(nNumBars - 1).dDate)
     End Sub
 
+    ''' <summary>A type's history copied to another data folder keeps its place under the country folder there.</summary>
+    <Fact>
+    Public Sub CopiedHistoryKeepsItsPlaceUnderTheCountryFolder()
+        Dim oEngine As New EngineSetup("AAA")
+        Dim tSymbol As New TypeSymbol("AAA", "US", "NYSE", enuSymbolType.enuSymbolTypeStock)
+        goDBUpdates.SaveHistory(tSymbol, EngineSetup.MakeBars(#1/5/2026#, 5), 5, False)
+        Dim sCopy As String = Path.Combine(oEngine.DataRoot, "Copy")
+
+        Assert.Equal(1, goDBUpdates.CopyHistory("US", enuSymbolType.enuSymbolTypeStock, sCopy))
+
+        Assert.True(File.Exists(sCopy & "\US\History\" & SymbolTypeToPath(enuSymbolType.enuSymbolTypeStock) & "\A\AAA.his"))
+    End Sub
+
 End Class
