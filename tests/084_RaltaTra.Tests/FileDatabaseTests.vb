@@ -95,4 +95,22 @@ Public Class FileDatabaseTests
         Assert.True(File.Exists(sCopy & "\US\History\" & SymbolTypeToPath(enuSymbolType.enuSymbolTypeStock) & "\A\AAA.his"))
     End Sub
 
+    ''' <summary>A date's file commands are saved to their own file, where the update looks for them, and leave the date's SQL commands as they were.</summary>
+    <Fact>
+    Public Sub FileCommandsOfADateAreSavedApartFromItsSQLCommands()
+        Dim oEngine As New EngineSetup("AAA")
+        Dim nType As enuSymbolType = enuSymbolType.enuSymbolTypeStock
+        Directory.CreateDirectory(goDBUpdates.GetQuotesPath("US", nType))
+        Assert.True(goDBUpdates.SaveBinaryData(enuFileType.enuSQLCommands, "US", nType, #1/12/2026#, False, System.Text.Encoding.ASCII.GetBytes("SQL commands")))
+        Assert.True(goDBUpdates.SaveBinaryData(enuFileType.enuFileCommands, "US", nType, #1/12/2026#, False, System.Text.Encoding.ASCII.GetBytes("File commands")))
+
+        Dim atFiles() As TypeFileInfo = Nothing, nFiles As Integer
+        Assert.True(goDBUpdates.GetFileInfo(enuFileType.enuFileCommands, "US", nType, #1/1/1970#, False, atFiles, nFiles))
+        Assert.Equal(1, nFiles)
+        Assert.Equal("File commands", File.ReadAllText(atFiles(0).sFileName))
+        Assert.True(goDBUpdates.GetFileInfo(enuFileType.enuSQLCommands, "US", nType, #1/1/1970#, False, atFiles, nFiles))
+        Assert.Equal(1, nFiles)
+        Assert.Equal("SQL commands", File.ReadAllText(atFiles(0).sFileName))
+    End Sub
+
 End Class
