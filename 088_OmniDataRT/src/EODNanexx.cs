@@ -108,8 +108,8 @@ public class EODNanexx : IOTDownload, IOTProcessV2, IOTRealTimeClient
 		try
 		{
 			ResetProcessStatus();
-			// The process stays pending until OnConnect, OnLogon, OnError or OnDisconnect clears
-			// it.
+			// The process stays pending until OnConnect, a failed OnLogon, OnError or OnDisconnect
+			// clears it.
 			mbProcessIsPending = true;
 
 			// The client must be registered before Initialize so that the connect and logon
@@ -392,9 +392,9 @@ public class EODNanexx : IOTDownload, IOTProcessV2, IOTRealTimeClient
         try
         {
             RTUtils.Log("OnLogon");
-            // A successful logon keeps the process pending, because the data request still has to
-            // be waited for; only a failed logon ends the wait.
-            mbProcessIsPending = nErrCode == enuErrorCode.enuSuccess;
+            // A successful logon leaves the pending flag as it is: OnConnect ends the wait, and a
+            // logon reported after it must not start the wait again. Only a failed logon ends it.
+            if (nErrCode != enuErrorCode.enuSuccess) mbProcessIsPending = false;
             moProcessResult = nErrCode == enuErrorCode.enuSuccess;
             if (nErrCode == enuErrorCode.enuSuccess) { msProcessStatus = "Logon succeded"; }
             else { msProcessStatus = "Logon failed"; }

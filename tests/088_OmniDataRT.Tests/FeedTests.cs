@@ -276,6 +276,26 @@ public class FeedTests : IDisposable
 		Assert.Equal(new[] { 1100f, 1200f, 900f }, afVolume);
 	}
 
+	/// <summary>
+	/// A successful logon the feed reports after its connect callback (the stream and history servers
+	/// each finish the logon as they get ready) leaves Connect finished, not waiting again.
+	/// </summary>
+	[Fact]
+	public void ALogonReportedAfterTheConnectLeavesConnectFinished()
+	{
+		EODNanexx oEOD = new EODNanexx(modUtilityMain.goTradePeriodMgr);
+		oEOD.Initialize("trader", "secret", 10, 1, 1);
+		oEOD.Connect();
+		WaitFor(() => oEOD.Connected);
+		bool bPendingAtConnect = oEOD.ProcessIsPending();
+		oEOD.OnLogon(enuErrorCode.enuSuccess);
+		bool bPendingAfterLogon = oEOD.ProcessIsPending();
+		oEOD.Disconnect();
+		Assert.False(bPendingAtConnect);
+		Assert.False(bPendingAfterLogon);
+		Assert.Equal(true, oEOD.ProcessResult);
+	}
+
 	[Fact]
 	public void AWrongPasswordIsRefusedAndAnUnknownSymbolReported()
 	{
