@@ -131,6 +131,8 @@ public class EODNanexx : IOTDownload, IOTProcessV2, IOTRealTimeClient
 		{
 			moRTObject.Terminate();
             moRTObject.Unadvise(mnAdviseCookie);
+            // Terminate drops the connection without calling OnDisconnect.
+            mbConnected = false;
 		}
 		catch (Exception err)
 		{

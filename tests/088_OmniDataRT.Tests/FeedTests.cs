@@ -296,6 +296,20 @@ public class FeedTests : IDisposable
 		Assert.Equal(true, oEOD.ProcessResult);
 	}
 
+	/// <summary>After Disconnect the end-of-day feed no longer says it is connected.</summary>
+	[Fact]
+	public void DisconnectEndsTheEndOfDayConnection()
+	{
+		EODNanexx oEOD = new EODNanexx(modUtilityMain.goTradePeriodMgr);
+		oEOD.Initialize("trader", "secret", 10, 1, 1);
+		oEOD.Connect();
+		WaitFor(() => oEOD.Connected);
+		bool bConnected = oEOD.Connected;
+		oEOD.Disconnect();
+		Assert.True(bConnected);
+		Assert.False(oEOD.Connected);
+	}
+
 	[Fact]
 	public void AWrongPasswordIsRefusedAndAnUnknownSymbolReported()
 	{
