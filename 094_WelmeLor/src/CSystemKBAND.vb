@@ -239,11 +239,11 @@ Public Class CSystemKBAND
       ' later bar. ElseIf allows at most one signal per bar, with buy checked first.
       If bLookBuy = True And afLow(lIndex) > afDest4(lIndex) Then
         ' Reversal - this is the buy
-        oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lIndex, afDest2(lIndex), enuPCDChartZone.enuChartZonePricePlot)
+        oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, lIndex, afDest4(lIndex), enuPCDChartZone.enuChartZonePricePlot)
         bLookBuy = False
       ElseIf bLookSell = True And afHigh(lIndex) < afDest3(lIndex) Then
         ' Reversal - this is the sell
-        oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lIndex, afDest2(lIndex), enuPCDChartZone.enuChartZonePricePlot)
+        oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, lIndex, afDest3(lIndex), enuPCDChartZone.enuChartZonePricePlot)
         bLookSell = False
       End If
     Next

@@ -227,6 +227,32 @@ Public Class SystemsTests
     End Sub
 
     ''' <summary>
+    ''' Run on the host's bars, data provider and indicator library: the flat start pierces both
+    ''' bands (both at the EMA(20), 100, the standard error being 0), the first rising bar
+    ''' re-enters the lower one (long, rec 30), the fall re-enters the upper one (short, rec 63).
+    ''' Each signal sits in the price pane on the band it came back inside (99.67 at rec 30), not
+    ''' at the standard error (0.21).
+    ''' </summary>
+    <Fact>
+    Public Sub KirshenbaumBandPlotsEachSignalOnTheBandItReenters()
+        Dim oDP As Global.Host.CBarsDP = Global.Host.CBarsDP.FromCsv(MakeBars())
+        Dim oIndicators As New OSIndi.CIndicatorLib()
+        Dim oSignals As New OSUtility.CSignals()
+        Dim afEMA() As Single = Nothing, afStdErr() As Single = Nothing
+        Assert.True(oIndicators.indExpMovAvg(0, oDP.NumRec, oDP.ArrClose, 20, afEMA))
+        Assert.True(oIndicators.indStdErrReg(0, oDP.NumRec, oDP.ArrClose, 20, afStdErr))
+
+        Call New CSystemKBAND().CreateSignals(0, oDP.NumRec - 1, oDP, oSignals, oIndicators)
+
+        Assert.Equal({30, 63, 103}, oSignals.ArrRecordNumbers.Take(oSignals.NumberOfSignals))
+        Assert.Equal(EldeLin.enuSignals.enuSignalsLong, oSignals.ArrSignals(0))
+        Assert.Equal(afEMA(30) - 2 * afStdErr(30), oSignals.ArrPlotAtValues(0), 3)
+        Assert.Equal(EldeLin.enuSignals.enuSignalsShort, oSignals.ArrSignals(1))
+        Assert.Equal(afEMA(63) + 2 * afStdErr(63), oSignals.ArrPlotAtValues(1), 3)
+        Assert.Equal(EldeLin.enuPCDChartZone.enuChartZonePricePlot, oSignals.ArrZone(0))
+    End Sub
+
+    ''' <summary>
     ''' Every other system the host can run on these bars gets through CreateSignals and CreatePlot.
     ''' </summary>
     <Theory>
