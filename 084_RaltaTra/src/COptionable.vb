@@ -56,7 +56,7 @@ Public Class COptionable
     ''' Ascending by date. The array also serves as the lock for the history and the double IV
     ''' parameters.
     ''' </summary>
-    Private matHistory() As TypeOptionableHistoryRecord
+    Private matHistory() As TypeOptionableHistoryRecord = New TypeOptionableHistoryRecord() {}
     Private mnNumRecords As Integer
     Private mbHistoryLoaded As Boolean
 
@@ -70,8 +70,8 @@ Public Class COptionable
     ''' moCallChain is the lock for both live chains, their sorted arrays, the date groupings and
     ''' the contract cache.
     ''' </summary>
-    Private moCallChain As SortedList(Of String, IOptionContract)
-    Private moPutChain As SortedList(Of String, IOptionContract)
+    Private moCallChain As New SortedList(Of String, IOptionContract)
+    Private moPutChain As New SortedList(Of String, IOptionContract)
     'Data realted to the underlying
     Private mfUnderlyingPrice As Single
     Private mfInterestRate As Single
@@ -101,11 +101,11 @@ Public Class COptionable
     Private mbResort As Boolean
 
     'Historical chain
-    Private moHistCallChain As SortedList(Of String, IOptionContract)
+    Private moHistCallChain As New SortedList(Of String, IOptionContract)
     ''' <summary>
     ''' moHistCallChain is the lock for both historical chains and their sorted arrays.
     ''' </summary>
-    Private moHistPutChain As SortedList(Of String, IOptionContract)
+    Private moHistPutChain As New SortedList(Of String, IOptionContract)
     Private moHistSortedCall() As IOptionContract
     Private moHistSortedPut() As IOptionContract
 

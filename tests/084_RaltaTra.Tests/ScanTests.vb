@@ -63,4 +63,22 @@ Public Class ScanTests
         Assert.Equal("BBB", atSymbols(0).sSymbol)
     End Sub
 
+    ''' <summary>
+    ''' The option data a scan hands each symbol's data provider: its chains hold the contracts added (OSI symbols, a
+    ''' call and two puts of ABC expiring 18 Dec 2026).
+    ''' </summary>
+    <Fact>
+    Public Sub AnOptionablesChainsHoldTheContractsAddedToIt()
+        Dim oOptionable As New COptionable("ABC", "US", "NYSE")
+        oOptionable.AddContract(New COptionContract("ABC   261218C00100000", "ABC"))
+        oOptionable.AddContract(New COptionContract("ABC   261218P00090000", "ABC"))
+        oOptionable.AddContract(New COptionContract("ABC   261218P00110000", "ABC"))
+
+        Assert.Equal(New Single() {100}, oOptionable.Chain(True).Select(Function(o) o.Contract.StrikePrice).ToArray())
+        Assert.Equal(New Single() {90, 110}, oOptionable.Chain(False).Select(Function(o) o.Contract.StrikePrice).ToArray())
+        Dim oContract As IOptionContract = Nothing
+        Assert.True(oOptionable.TryGetContract("ABC   261218P00110000", oContract))
+        Assert.False(oContract.Contract.Call)
+    End Sub
+
 End Class
