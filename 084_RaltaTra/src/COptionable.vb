@@ -95,7 +95,8 @@ Public Class COptionable
     'Current sort order
     Private mnSortField As IOptionable.enuSortingField
     ''' <summary>
-    ''' The last explicit comparer passed to Sort, used to skip sorting again with the same one.
+    ''' The last explicit comparer passed to Sort, used to skip sorting again with the same one;
+    ''' cleared when the comparer for the sort field sorts the arrays.
     ''' </summary>
     Private moComparer As IComparer
     Private mbResort As Boolean
@@ -767,11 +768,11 @@ Public Class COptionable
                     Next
                     mbResort = True
                 End If
-                ' An explicit comparer sorts only when it differs from the last one used, by
-                ' Equals. Otherwise the comparer for mnSortField is used when a resort is pending
-                ' or forced.
+                ' An explicit comparer sorts when a resort is pending (the arrays were rebuilt) or
+                ' it differs from the last one used, by Equals. Otherwise the comparer for
+                ' mnSortField is used when a resort is pending or forced.
                 If Not oComparer Is Nothing Then
-                    If Not moComparer.Equals(oComparer) Then
+                    If mbResort OrElse moComparer Is Nothing OrElse Not moComparer.Equals(oComparer) Then
                         Array.Sort(moSortedCall, oComparer)
                         Array.Sort(moSortedPut, oComparer)
                         moComparer = oComparer
@@ -782,6 +783,7 @@ Public Class COptionable
                     If Not oComparerTemp Is Nothing Then
                         Array.Sort(moSortedCall, oComparerTemp)
                         Array.Sort(moSortedPut, oComparerTemp)
+                        moComparer = Nothing
                         mbResort = False
                     End If
                 End If

@@ -81,4 +81,31 @@ Public Class ScanTests
         Assert.False(oContract.Contract.Call)
     End Sub
 
+    ''' <summary>
+    ''' A put chain (beside a call) sorted with a comparer (puts in the money first, the stock at 100: the highest strike
+    ''' first) is in its order from the first sort on, again after a put is added and sorted with the same comparer, and
+    ''' again after the sort field's comparer (expiry, then strike) sorted it in between.
+    ''' </summary>
+    <Fact>
+    Public Sub AnOptionChainSortedWithAComparerIsInItsOrderEachTimeItIsSortedWithIt()
+        Dim oOptionable As New COptionable("ABC", "US", "NYSE")
+        For Each sContract As String In {"ABC   261218C00100000", "ABC   261218P00090000", "ABC   261218P00100000", "ABC   261218P00110000"}
+            oOptionable.AddContract(New COptionContract(sContract, "ABC"))
+        Next
+        Dim oInTheMoney As New OSUtility.COptionContractITMComparer(100)
+        Dim fnStrikes = Function() oOptionable.Chain(False).Select(Function(o) o.Contract.StrikePrice).ToArray()
+
+        oOptionable.Sort(100, oInTheMoney, False)
+        Assert.Equal(New Single() {110, 100, 90}, fnStrikes())
+
+        oOptionable.AddContract(New COptionContract("ABC   261218P00120000", "ABC"))
+        oOptionable.Sort(100, oInTheMoney, False)
+        Assert.Equal(New Single() {120, 110, 100, 90}, fnStrikes())
+
+        oOptionable.Sort(100, Nothing, True)
+        Assert.Equal(New Single() {90, 100, 110, 120}, fnStrikes())
+        oOptionable.Sort(100, oInTheMoney, False)
+        Assert.Equal(New Single() {120, 110, 100, 90}, fnStrikes())
+    End Sub
+
 End Class
