@@ -116,12 +116,15 @@ Public Class COptionsTelvoDexager
             If goDBCD Is Nothing Then Return New COptionable(sSymbol, sCountry, sExchange)
 
             Dim oOptionable As COptionable
-            SyncLock maoOptionData
+            moOptionDataLock.EnterWriteLock()
+            Try
                 If maoOptionData.TryGetValue(sSymbol, oOptionable) = True Then
                     oOptionable.RefCount += 1
                     Return oOptionable
                 End If
-            End SyncLock
+            Finally
+                moOptionDataLock.ExitWriteLock()
+            End Try
 
             ' The disk load runs outside the lock, so the new entry becomes visible to others
             ' only once it is added below.
@@ -158,9 +161,19 @@ Public Class COptionsTelvoDexager
                 oOptionable.SupportsOptions = oOptionable.HasChain OrElse oOptionable.HistoryStartDate <> DateTime.MinValue
             End If
 
-            SyncLock maoOptionData
+            moOptionDataLock.EnterWriteLock()
+            Try
+                ' A background update may have added the symbol during the disk load; its entry
+                ' is then taken as above and this one dropped.
+                Dim oCachedOptionable As COptionable = Nothing
+                If maoOptionData.TryGetValue(sSymbol, oCachedOptionable) = True Then
+                    oCachedOptionable.RefCount += 1
+                    Return oCachedOptionable
+                End If
                 maoOptionData.Add(sSymbol, oOptionable)
-            End SyncLock
+            Finally
+                moOptionDataLock.ExitWriteLock()
+            End Try
 
             Return oOptionable
 
@@ -180,9 +193,12 @@ Public Class COptionsTelvoDexager
             oRef.RefCount -= 1
             If oRef.RefCount > 0 Then Return oRef.RefCount
             'removeref taken to 0, remove it from the refcounted collection
-            SyncLock maoOptionData
+            moOptionDataLock.EnterWriteLock()
+            Try
                 If maoOptionData.ContainsKey(oRef.Symbol) Then maoOptionData.Remove(oRef.Symbol)
-            End SyncLock
+            Finally
+                moOptionDataLock.ExitWriteLock()
+            End Try
             'RefCount is at 0, can be safely released now
             Return 0
         Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sMsg)
