@@ -333,7 +333,7 @@ Partial Public Class CSymbolListManager
                 ' Stocks also take sector columns through a LEFT JOIN, so a stock with no
                 ' ScanSymbols row is still returned with empty sector fields.
                 sSQL = "SELECT Symbols.Symbol, Symbols.Country, Symbols.Type, Symbols.Exchange, MGSECT, MG_IG2, MG_IG3, ZGSector, ZGGroup, ZGSubGroup " & _
-                       " FROM [Symbols] LEFT JOIN [ScanSymbols] ss ON sy.Symbol=ss.Symbol AND sy.Country=ss.Country AND sy.Type=ss.SymbolType " & _
+                       " FROM [Symbols] LEFT JOIN [ScanSymbols] ss ON Symbols.Symbol=ss.Symbol AND Symbols.Country=ss.Country AND Symbols.Type=ss.SymbolType " & _
                        "WHERE (" & sFilter & ") AND (Status='A')"
             Else
                 ' The filter is wrapped in parentheses so an OR inside it cannot bypass the

@@ -95,4 +95,24 @@ Public Class SymbolListTests
         Assert.Equal("PE", CCriteriaRuleLibrary.GetInstance.GetRuleByName("NewCriteria").FieldShortName)
     End Sub
 
+    ''' <summary>
+    ''' The stocks a list's filter selects from a symbols database (the filter of All Stocks), each with its sector
+    ''' classification; a symbol that is not active is left out.
+    ''' </summary>
+    <Fact>
+    Public Sub StockSymbolsLoadedByAListsFilterAreTheActiveStocksWithTheirSectors()
+        Dim oEngine As New EngineSetup("AAA", "BBB", "CCC")
+        Dim oLanraFen As New CLanraFen
+        oLanraFen.Initialize("", enuSymbolType.enuSymbolTypeStock, False)
+        Dim oDB As dao.Database = New dao.DBEngine().OpenDatabase(goDBCD.GetSymbolsDatabaseName("US", enuSymbolType.enuSymbolTypeStock))
+        oDB.Execute("UPDATE [Symbols] SET [MGSECT] = 7 WHERE [Symbol] = 'AAA'")
+        oDB.Execute("UPDATE [Symbols] SET [Status] = 'D' WHERE [Symbol] = 'CCC'")
+
+        Dim atSymbols() As TypeSymbol = Nothing
+        Dim nNumSymbols As Integer
+        goSymbolListManager.GetSymbolsDAO(oDB, enuSymbolType.enuSymbolTypeStock, "[Type] = 1", atSymbols, nNumSymbols)
+        oDB.Close()
+        Assert.Equal(New String() {"AAA:MG7", "BBB:"}, atSymbols.Take(nNumSymbols).Select(Function(t) t.sSymbol & ":" & t.sSector).OrderBy(Function(s) s).ToArray())
+    End Sub
+
 End Class
