@@ -164,10 +164,11 @@ Partial Public Class CBlockStops
                 End With
 
                 ' Despite the names, tPairProfitGross holds leg 0's profit and tPairProfitNet
-                ' holds leg 1's. Each gets its own leg's entry plus exit commissions, and their
-                ' gross and net fields are summed below.
+                ' holds leg 1's. Each gets its own leg's entry plus exit commissions and its own
+                ' leg's direction (leg 1 against leg 0), and their gross and net fields are summed
+                ' below.
                 tPairProfitGross.Calculate(anTBO, nNumBarsPerYear, oDP.PairDP1.ProfitData, oOrder.aoOrderTradePlan(0).fCommissions + oOrder.aoOrderTradePlan(2).fCommissions, IIf(oOrder.bLong, 1, -1), oOrder.nEntryRec, oOrder.aoOrderTradePlan(0).fPrice, oOrder.nExitRec, oOrder.aoOrderTradePlan(2).fPrice)
-                tPairProfitNet.Calculate(anTBO, nNumBarsPerYear, oDP.PairDP2.ProfitData, oOrder.aoOrderTradePlan(1).fCommissions + oOrder.aoOrderTradePlan(3).fCommissions, IIf(oOrder.bLong, 1, -1), oOrder.nEntryRec, oOrder.aoOrderTradePlan(1).fPrice, oOrder.nExitRec, oOrder.aoOrderTradePlan(3).fPrice)
+                tPairProfitNet.Calculate(anTBO, nNumBarsPerYear, oDP.PairDP2.ProfitData, oOrder.aoOrderTradePlan(1).fCommissions + oOrder.aoOrderTradePlan(3).fCommissions, IIf(oOrder.bLong, -1, 1), oOrder.nEntryRec, oOrder.aoOrderTradePlan(1).fPrice, oOrder.nExitRec, oOrder.aoOrderTradePlan(3).fPrice)
 
 
                 Dim dEntryValueRatioPair1, dEntryValueRatioPair2 As Double

@@ -1,7 +1,8 @@
 ''' <summary>
 ''' A strategy of systems, voting and orders run by the host (stubs/Host run) through the engine: the orders block enters
 ''' on the voted signals at the signal bar's close (market on close), reverses at the close of the opposite signal and
-''' closes the last trade on the last bar; then the orders block's settings saved into its strategy.
+''' closes the last trade on the last bar; the profit of its pair trade, whose second leg trades against the first; then
+''' the orders block's settings saved into its strategy.
 ''' </summary>
 Public Class OrdersStrategyTests
 
@@ -78,6 +79,59 @@ Public Class OrdersStrategyTests
             Assert.Equal("Stop", CStr(dtParameters.Rows(0)("ParameterName")))
             Assert.Equal(3.0F, CSng(dtParameters.Rows(0)("DefaultValue")))
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub APairTradesItsSecondLegAgainstItsFirst()
+        Dim oBars As Host.CBarsDP = HostEngine.Bars()
+        If OSUtility.modUtilityMain.goVote Is Nothing Then OSUtility.modUtilityMain.goVote = New CStrategyManager()
+        ' The first leg: the ten bars of HostEngine (closes 10 11 12 13 12 11 10 9 10 11); the second closes at 30 less, so it falls
+        ' where the first rises. The pair chart is the engine's data provider with the two legs, at a fixed weight of 1.
+        Dim sLeg2 As String = Path.Combine(HostEngine.Root, "Leg2.csv")
+        Dim asLeg2 As New List(Of String) From {"Date,Open,High,Low,Close,Volume"}
+        For nRec As Integer = 0 To oBars.NumRec - 1
+            asLeg2.Add(String.Format("{0:yyyy-MM-dd},{1},{1},{1},{1},100", oBars.Date(nRec), 30 - oBars.Close(nRec)))
+        Next
+        File.WriteAllLines(sLeg2, asLeg2)
+        oBars.ProfitData = New OSUtility.CProfitData()
+        Dim oDP As CDP = BlockFormsTests.EngineDP(oBars)
+        oDP.IsPairTrader = True
+        oDP.RightEdgePairWeight2 = 1
+        ' The block reads the legs through IOTDP, whose profit data is the one set through it.
+        oDP.PairDP1 = BlockFormsTests.EngineDP(oBars)
+        oDP.PairDP1.ProfitData = New OSUtility.CProfitData() With {.PriceFactor = 1}
+        oDP.PairDP2 = BlockFormsTests.EngineDP(Host.CBarsDP.FromCsv(sLeg2))
+        oDP.PairDP2.ProfitData = New OSUtility.CProfitData() With {.PriceFactor = 1}
+
+        ' The orders block at market on close, its stops off: long on rec 2, held to the last bar.
+        Dim sStrategy As String = Path.Combine(HostEngine.Root, "PairOrders.ots")
+        File.Delete(sStrategy)
+        Using oIni As New OSUtility.CIni(sStrategy, "P1")
+            oIni.SaveData("Execution", "ExitExecution", CInt(CBlockStops.enumExitExecution.enuMarketOnClose))
+        End Using
+        Dim oBlock As CStrategyBlockBase = VotingTests.CreateBlock("CBlockStops")
+        oBlock.UniqueID = "P1"
+        oBlock.LoadSettings(sStrategy, "", "", "")
+        oBlock.SetParameters(New SortedList From {{"Eights Stop", New SortedList From {{"Enabled", False}}}, {"Fixed Loss Stop", New SortedList From {{"Enabled", False}}}}, False)
+        Dim oVote As New CVotingSignals("Vote", True, False, False, 0)
+        Dim anLong(9), anShort(9) As Short
+        oVote.SetVoteLineRange(enuPeriodicity.enuPeriodDaily, 1, 0, 10, {0, 0, 1, 0, 0, 0, 0, 0, 0, 0}, Nothing, anLong, anShort)
+        Dim oSignals As New CVotingSignals("P1", oBlock.HasVote, oBlock.HasTracks, oBlock.HasFilters, 1)
+        oVote.CopyTo(oSignals, True, True, True)
+        oSignals.ChildSignals(0) = oVote
+        Dim tSettings As TypeAnalyzeSettings
+        oBlock.Analyze(oDP, enuPeriodicity.enuPeriodDaily, 1, 0, oDP.NumRec, False, tSettings, Nothing, Nothing, oSignals, Nothing, Nothing)
+
+        ' The long pair buys the first leg at 12 and sells the second at 18, both closed on the last bar (11 and 19): 1 lost on
+        ' each leg, 2 of the 30 put in.
+        Dim aoOrders() As COrderStrategy = Nothing
+        Assert.True(oSignals.GetOrders(enuPeriodicity.enuPeriodDaily, 1, aoOrders) > 0)
+        With aoOrders(0)
+            Assert.True(.bLong)
+            Assert.Equal({1.0F, -1.0F, -1.0F, 1.0F}, .aoOrderTradePlan.Select(Function(p) p.fQuantity).ToArray())
+            Assert.Equal({12.0F, 18.0F, 11.0F, 19.0F}, .aoOrderTradePlan.Select(Function(p) p.fPrice).ToArray())
+            Assert.Equal(-6.67F, .fProfitPctGross)
+        End With
     End Sub
 
     <Fact>
