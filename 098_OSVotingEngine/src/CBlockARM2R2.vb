@@ -822,7 +822,7 @@ Imports OSVotingEngine.CVotingSignals
 
         ' kboutput is returned ByRef and ends up holding the last record fetched, or an empty
         ' output if no system agreed. This is what the vote probe displays.
-        kboutput = oARM2KB.FetchRecord(asSystem(nSystem), aSystemParams, sSystemCorrectness, enuTerm.enuTermMedium, nCommodity, mtStocks.atKBLookup(mtStocks.nIndex), tCalcKey)
+        kboutput = oARM2KB.FetchRecord(asSystem(nSystem), aSystemParams, sSystemCorrectness, enuTerm.enuTermMedium, nCommodity, tCannedSettings.atKBLookup(tCannedSettings.nIndex), tCalcKey)
 
         If Not kboutput Is Nothing AndAlso CShort(kboutput.nGHits + kboutput.nLHits) <> 0 Then
           ' Confidence is the share of gain hits among all hits, as a percentage. For example, 30
