@@ -484,6 +484,7 @@ Partial Public Class CBlockFulcrum
 
             ' A block already marked dirty stays dirty even when this edit changed nothing.
             mbDirty = mbDirty Or bRet
+            Return bRet
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
