@@ -275,7 +275,7 @@ Partial Public Class CBlockScoring
 
         If Not mcolInputs Is Nothing Then
             For i As Integer = 1 To mcolInputs.Count
-                sTableName = msUniqueID & "_Stats" & CStr(i) & CStr(IIf(bLongTablesFound, "-L", "-S"))
+                sTableName = msUniqueID & "_Stats" & CStr(i) & "-L"
                 If oConn.TableExists(sTableName) Then
                     sSQL = sSqlSelect & sTableName & sSqlOrderBinAsc & EditOrderStatement(True)
                     ReDim Preserve Me.madtStatsL(i - 1)
@@ -284,7 +284,7 @@ Partial Public Class CBlockScoring
                 End If
             Next i
             For i As Integer = 1 To mcolInputs.Count
-                sTableName = msUniqueID & "_Stats" & CStr(i) & CStr(IIf(bLongTablesFound, "-L", "-S"))
+                sTableName = msUniqueID & "_Stats" & CStr(i) & "-S"
                 If oConn.TableExists(sTableName) Then
                     sSQL = sSqlSelect & sTableName & sSqlOrderBinAsc & EditOrderStatement(False)
                     ReDim Preserve Me.madtStatsS(i - 1)

@@ -1,6 +1,7 @@
 ''' <summary>
 ''' Strategy blocks the engine creates (CVotingEngineLib.CreateStrategyBlock, as the host does by ProgID), analysed on bars
 ''' made here: the voting block votes the signals of the systems before it; a block behind a licence stops at the check.
+''' A block loaded from a strategy file is copied (serialized) as the flowchart copies it.
 ''' </summary>
 Public Class VotingTests
 
@@ -79,6 +80,46 @@ Public Class VotingTests
         oSignals.SignalStatistics(oDP, DAILY, 1, oDP.ArrDate(2), False, tStats)
         Assert.Equal(1, tStats.sig)
         Assert.Equal(1S, tStats.SigType)
+    End Sub
+
+    ''' <summary>
+    ''' An NN Score block whose strategy holds a long and a short network (their input-hidden weights) and the statistics
+    ''' of its one input on each side (_Stats1-L, _Stats1-S, each a bin with its average target): the copy the flowchart
+    ''' serializes carries each side's statistics.
+    ''' </summary>
+    <Fact>
+    Public Sub NNScoreCopyCarriesEachSidesStatistics()
+        HostEngine.Bars()
+        Dim sPath As String = Path.Combine(HostEngine.Root, "NNStats.ots")
+        Call New OSUtility.CIni(sPath, "NN1").Dispose()
+        Dim oBlock As CStrategyBlockBase = CreateBlock("CBlockScoring")
+        oBlock.UniqueID = "NN1"
+        oBlock.LoadSettings(sPath, "", "", "")
+        oBlock.SaveSettings(sPath, False)
+        Using oConn As New OSUtility.CADOConnection(OSUtility.CADOConnection.FormatDSNJET(sPath))
+            oConn.Open()
+            oConn.ExecuteNonQuery("INSERT INTO [NN1_NNInputs] ([Number], [Measurement], [Symbol], [Timeframe], [Dynamic], [Tolerance], [Signal], [Type]) " &
+                                  "VALUES (1, 'MV2C', '', 0, False, 0, " & CInt(OSUtility.enuAISignalType.enuBoth) & ", " & CInt(OSUtility.enuAIMeasurementType.enuSystem) & ")")
+            ' A global network's tables (no weights stored yet) and a bin of statistics on each side.
+            For Each sSide As String In {"L", "S"}
+                oConn.ExecuteNonQuery("CREATE TABLE [NN1_Winputhidden-" & sSide & "] ([ID] INT PRIMARY KEY NOT NULL, [H1] FLOAT NOT NULL)")
+                oConn.ExecuteNonQuery("CREATE TABLE [NN1_Whiddenoutput-" & sSide & "] ([ID] INT PRIMARY KEY NOT NULL, [OUT] FLOAT NOT NULL)")
+                oConn.ExecuteNonQuery("CREATE TABLE [NN1_Grid-" & sSide & "] ([ID] INT PRIMARY KEY NOT NULL, [Perf] BIT NOT NULL)")
+                oConn.ExecuteNonQuery("CREATE TABLE [NN1_Stats1-" & sSide & "] ([Bin] INT PRIMARY KEY NOT NULL, [AvgTarget] FLOAT NOT NULL, [Samples] INT NOT NULL)")
+                oConn.ExecuteNonQuery("INSERT INTO [NN1_Stats1-" & sSide & "] VALUES (1, " & If(sSide = "L", "1.5", "-2.5") & ", 4)")
+            Next
+            oConn.Close()
+        End Using
+        oBlock = CreateBlock("CBlockScoring")
+        oBlock.UniqueID = "NN1"
+        oBlock.LoadSettings(sPath, "", "", "")
+
+        Dim oInfo As New Runtime.Serialization.SerializationInfo(GetType(CBlockScoring), New Runtime.Serialization.FormatterConverter())
+        CType(oBlock, Runtime.Serialization.ISerializable).GetObjectData(oInfo, New Runtime.Serialization.StreamingContext())
+        Dim adtLong() As DataTable = CType(oInfo.GetValue("madtStatsL", GetType(DataTable())), DataTable())
+        Dim adtShort() As DataTable = CType(oInfo.GetValue("madtStatsS", GetType(DataTable())), DataTable())
+        Assert.Equal(1.5, CDbl(Assert.Single(adtLong).Rows(0)("AvgTarget")))
+        Assert.Equal(-2.5, CDbl(Assert.Single(adtShort).Rows(0)("AvgTarget")))
     End Sub
 
 End Class
