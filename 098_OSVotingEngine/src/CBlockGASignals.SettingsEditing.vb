@@ -69,7 +69,6 @@ Partial Public Class CBlockGASignals
 	Public Function Compile(ByVal sStrategyName As String, ByVal bSaveScripts As Boolean) As Boolean
 
 		Const sPROCEDURE As String = "Compile"
-		Dim sError As String
 		Dim sFilename As String = String.Empty
 
 		Try
@@ -77,9 +76,7 @@ Partial Public Class CBlockGASignals
 			' tables. The Boolean from SaveScripts is not checked.
 			If bSaveScripts Then SaveScripts(sStrategyName)
 
-			modAIUtils.CompileInputScripts(sStrategyName, True)
-
-			If sError Is Nothing Then
+			If modAIUtils.CompileInputScripts(sStrategyName, True) Then
 				Return True
 			Else
 				Return False

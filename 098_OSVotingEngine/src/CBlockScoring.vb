@@ -980,7 +980,6 @@ Partial Public Class CBlockScoring
 
     '/////////////////////////////////////////////////////////////////////////////////////////////////////
     Public Function Compile(ByVal sStrategyName As String, ByVal bSaveScripts As Boolean) As Boolean
-        Dim sSubName As String
         Dim sNativeInfo As String = String.Empty
 
         Try
@@ -989,9 +988,7 @@ Partial Public Class CBlockScoring
             End If
 
             ' Input scripts are compiled whether or not they were saved first.
-            modAIUtils.CompileInputScripts(sStrategyName, True)
-
-            If sSubName Is Nothing Then
+            If modAIUtils.CompileInputScripts(sStrategyName, True) Then
                 Return True
             Else
                 Return False
