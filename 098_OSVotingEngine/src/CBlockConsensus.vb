@@ -932,7 +932,6 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
 
     Public Function Compile(ByVal sStrategyName As String, ByVal bSaveScripts As Boolean) As Boolean
         Dim bRet As Boolean
-        Dim sError As String
         Dim sNativeInfo As String = String.Empty
 
         Try
@@ -941,9 +940,7 @@ Partial Public Class CBlockConsensus : Inherits CStrategyBlockBase : Implements 
                 SaveScripts(sStrategyName)
             End If
 
-            modAIUtils.CompileInputScripts(sStrategyName, True)
-
-            If sError Is Nothing Then
+            If modAIUtils.CompileInputScripts(sStrategyName, True) Then
                 bRet = True
             Else
                 bRet = False
