@@ -796,7 +796,6 @@ Partial Public Class CFileDatabase
         nEndIndex = Array.BinarySearch(atBarSource, dEndDate)
         If nEndIndex < 0 Then
             nEndIndex = (Not nEndIndex) - 1 ' Index of the last bar before dEndDate
-            If nEndIndex >= nNumSourceBars Then nEndIndex = nNumSourceBars - 1
         End If
 
         nNumBars = nEndIndex - nStartIndex + 1

@@ -278,35 +278,25 @@ public class FeedTests : IDisposable
 
 	/// <summary>
 	/// A successful logon the feed reports after its connect callback (the stream and history servers
-	/// each finish the logon as they get ready) leaves Connect finished, not waiting again.
+	/// each finish the logon as they get ready) leaves Connect finished, not waiting again; after
+	/// Disconnect the end-of-day feed no longer says it is connected.
 	/// </summary>
 	[Fact]
-	public void ALogonReportedAfterTheConnectLeavesConnectFinished()
-	{
-		EODNanexx oEOD = new EODNanexx(modUtilityMain.goTradePeriodMgr);
-		oEOD.Initialize("trader", "secret", 10, 1, 1);
-		oEOD.Connect();
-		WaitFor(() => oEOD.Connected);
-		bool bPendingAtConnect = oEOD.ProcessIsPending();
-		oEOD.OnLogon(enuErrorCode.enuSuccess);
-		bool bPendingAfterLogon = oEOD.ProcessIsPending();
-		oEOD.Disconnect();
-		Assert.False(bPendingAtConnect);
-		Assert.False(bPendingAfterLogon);
-		Assert.Equal(true, oEOD.ProcessResult);
-	}
-
-	/// <summary>After Disconnect the end-of-day feed no longer says it is connected.</summary>
-	[Fact]
-	public void DisconnectEndsTheEndOfDayConnection()
+	public void ALogonReportedAfterTheConnectLeavesConnectFinishedAndDisconnectEndsIt()
 	{
 		EODNanexx oEOD = new EODNanexx(modUtilityMain.goTradePeriodMgr);
 		oEOD.Initialize("trader", "secret", 10, 1, 1);
 		oEOD.Connect();
 		WaitFor(() => oEOD.Connected);
 		bool bConnected = oEOD.Connected;
+		bool bPendingAtConnect = oEOD.ProcessIsPending();
+		oEOD.OnLogon(enuErrorCode.enuSuccess);
+		bool bPendingAfterLogon = oEOD.ProcessIsPending();
 		oEOD.Disconnect();
 		Assert.True(bConnected);
+		Assert.False(bPendingAtConnect);
+		Assert.False(bPendingAfterLogon);
+		Assert.Equal(true, oEOD.ProcessResult);
 		Assert.False(oEOD.Connected);
 	}
 
