@@ -25,15 +25,15 @@ Partial Public Class CBlockTradePlans
             ' Buy and Cover give positive shares. Every other action gives negative shares.
             If oTPOrder.OrderAction = IOrder.enuOrderAction.enuCover Or oTPOrder.OrderAction = IOrder.enuOrderAction.enuBuy Then fShares = oTPOrder.Quantity Else fShares = -1 * oTPOrder.Quantity
             dFillPrice = GetOrderFillPrice(oTPOrder, .oDP, oOption, nStartRec, nRec, oPosition.nLastOrderRec, fLastOrderPrice, oPosition.fClosableQuantity, .bLossStop, .bPositionStop, .bDirection, dCurrentDate)
-            ' This must run before nLastOrderRec is overwritten on the next line, because it
+            ' This must run before nLastOrderRec is overwritten after the stats, because it
             ' counts bars from the previous order to this one.
             Dim nBarsPos As Integer = .oOTDP.ArrTBO(nRec) - .oOTDP.ArrTBO(oPosition.nLastOrderRec)
-            oPosition.nLastOrderRec = nRec
             oTPOrder.OrderNumber = .oDP.Symbol & "-" & nRec & "-" & dFillPrice
-            ' This reads fLastOrderPrice before it is replaced by the new fill below, so the stats
-            ' start from the previous order price.
+            ' This reads nLastOrderRec and fLastOrderPrice before they are replaced by this fill
+            ' below, so the stats start from the previous order.
             CalculateTradeStats(oPosition, oPosition.nLastOrderRec, nRec, oPosition.fLastOrderPrice, dFillPrice, _
                                  .oOTDP.ArrTBO, .oDP.ProfitData, .tCommissions, nBarsPos, .nNumBarsPerYear)
+            oPosition.nLastOrderRec = nRec
             oPosition.fPrevOrderPrice = oPosition.fLastOrderPrice
             oPosition.fLastOrderPrice = dFillPrice
             ' With no earlier order price (zero or below), the previous price falls back to this
