@@ -556,8 +556,8 @@ Partial Public Class CBlockTradePlans
                 oTemplate.TemplateName = oReader.ReadString
                 oTemplate.CopyLong = oReader.ReadBoolean
 
-                oTemplate.LongPlan = moTradePlanMgr.TradePlanFromPriorBinary(oReader, "2018 PR2D")
-                oTemplate.ShortPlan = moTradePlanMgr.TradePlanFromPriorBinary(oReader, "2018 PR2D")
+                oTemplate.LongPlan = moTradePlanMgr.TradePlanFromPriorBinary(oReader, "2018 R1")
+                oTemplate.ShortPlan = moTradePlanMgr.TradePlanFromPriorBinary(oReader, "2018 R1")
 
                 SaveTemplateData(oConn, oTemplate, sUniqueID)
             Else
